@@ -1,0 +1,5 @@
+Option Strict Off
+Option Explicit On
+Partial Class IzborOpstGrp
+    Private WithEvents KopceDA As System.Windows.Forms.Button = New System.Windows.Forms.Button
+End Class

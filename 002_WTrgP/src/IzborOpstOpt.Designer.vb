@@ -1,0 +1,6 @@
+Option Strict Off
+Option Explicit On
+
+Partial Class IzborOpstOpt
+    Private WithEvents KopceDA As System.Windows.Forms.Button = New System.Windows.Forms.Button
+End Class

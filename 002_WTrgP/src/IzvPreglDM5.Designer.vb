@@ -1,0 +1,28 @@
+Partial Public Class IzvPreglDM5
+    Inherits IzvPreglOpst
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+
+    End Sub
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+        components = New System.ComponentModel.Container
+        Me.Name = "IzvPreglDM5"
+
+    End Sub
+
+End Class

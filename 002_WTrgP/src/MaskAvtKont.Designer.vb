@@ -1,0 +1,28 @@
+Partial Class MaskAvtKont
+Inherits MaskOpst
+
+   Private components As System.ComponentModel.IContainer
+
+   Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+      If disposing Then
+         If Not (components Is Nothing) Then
+            components.Dispose()
+         End If
+      End If
+      MyBase.Dispose(disposing)
+   End Sub
+   
+   'NOTE: The following procedure is required by the Windows Form Designer
+   'It can be modified using the Windows Form Designer.
+   'Do not modify it using the code editor.
+   <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+      '
+      'MaskAvtKont
+      '
+      Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+      Me.ClientSize = New System.Drawing.Size(656, 365)
+      Me.Name = "MaskAvtKont"
+
+   End Sub
+
+End Class

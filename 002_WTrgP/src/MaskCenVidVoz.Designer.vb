@@ -1,0 +1,38 @@
+Partial Public Class MaskCenVidVoz
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Private GreskaProv As New System.Windows.Forms.ErrorProvider
+    Private lblSifra_Vid_Voz As New System.Windows.Forms.Label
+    Private lblImeVidVoz As New System.Windows.Forms.Label
+    Private WithEvents txtSifra_Vid_Voz As New TugaSifra("VidVozila", 20, lblImeVidVoz, True, GreskaProv)
+    Private grboxOsn As New System.Windows.Forms.GroupBox
+    Private txtKM As New OpstTextBox
+    Private txtCena As New NumTextBox
+    Private WithEvents lstStavki As NasLstEd
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'MaskArt
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = "MaskArt"
+
+    End Sub
+
+End Class

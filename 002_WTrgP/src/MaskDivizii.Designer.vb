@@ -1,0 +1,27 @@
+Partial Public Class MaskDivizii
+
+#Region " Windows Form Designer generated code "
+
+	Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+           'Fill in your own Dispose code here
+           If disposing Then
+           	If Not components Is Nothing Then
+           		components.Dispose()
+           	End If
+           End If
+           MyBase.Dispose(disposing)
+       End Sub
+
+       Private components As System.ComponentModel.IContainer
+
+       'Forma se generira vo ovaa procedura
+       <DebuggerStepThrough()> Private Sub InitializeComponent()
+           Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+           Me.ClientSize = New System.Drawing.Size(656, 365)
+           Me.Name = "MaskTarifi"
+
+       End Sub
+
+#End Region
+
+   End Class

@@ -1,0 +1,4 @@
+Partial Public Class MaskDoznakiTX
+	Inherits WTrgP.MaskOpst
+
+End Class

@@ -1,0 +1,34 @@
+Partial Class MaskOpstSoTab
+    Inherits WTrgP.MaskOpst
+
+    Private components As System.ComponentModel.IContainer
+
+#Region " Site Windows"
+
+    ' Site Windows 
+
+    '   ps. obavezen Dispose i doverba vo generiraniot kod od 
+    ' IDE - ni vo ovaa rutina ni vo InitializeComponent ne smees da stavis nisto!
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'MaskTarifi
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = "MaskTarifi"
+
+    End Sub
+
+#End Region
+
+End Class

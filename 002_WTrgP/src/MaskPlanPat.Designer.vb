@@ -1,0 +1,29 @@
+Partial Public Class MaskPlanPat
+
+    Private components As System.ComponentModel.IContainer
+
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If (Not components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+
+        MyBase.Dispose(disposing)
+    End Sub
+
+#Region " Windows Form Designer generated code "
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'MaskArt
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = "MaskArt"
+
+    End Sub
+
+#End Region
+
+End Class

@@ -1,0 +1,28 @@
+Partial Public Class MaskRabKalendar
+
+    Private grboxOsn As New System.Windows.Forms.GroupBox
+    Private lblDatum As New System.Windows.Forms.Label
+    Private lblSto As New System.Windows.Forms.Label
+    Private lblOpis As New System.Windows.Forms.Label
+
+#Region " Windows Form Designer generated code "
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container
+        Me.Text = "MaskTipKup"
+    End Sub
+#End Region
+End Class

@@ -1,0 +1,42 @@
+Partial Class MaskTipAktivnosti
+	Inherits MaskOpst
+#Region " Windows Form Designer generated code "
+
+	'NOTE: The following procedure is required by the Windows Form Designer
+	'It can be modified using the Windows Form Designer. 
+	'Do not modify it using the code editor.
+	Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+		If disposing Then
+			If Not (components Is Nothing) Then
+				components.Dispose()
+			End If
+		End If
+		MyBase.Dispose(disposing)
+	End Sub
+
+	'Required by the Windows Form Designer
+	Private components As System.ComponentModel.IContainer
+
+	'NOTE: The following procedure is required by the Windows Form Designer
+	'It can be modified using the Windows Form Designer. 
+	'Do not modify it using the code editor.
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+		'
+		'MaskTipAktivnosti
+		'
+		Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+		Me.ClientSize = New System.Drawing.Size(656, 365)
+		Me.Name = "MaskTarifi"
+
+	End Sub
+
+#End Region
+
+	Private GreskaProv As New ErrorProvider
+	Private grboxKluc As New System.Windows.Forms.GroupBox
+	Private lblTip_Akt As New System.Windows.Forms.Label
+	Private lblIme_Akt As New System.Windows.Forms.Label
+	Private WithEvents txtIme As New StrTextBox(50, "", False, GreskaProv)
+	Private WithEvents txtTip_Akt As Kluc
+
+End Class

@@ -1,0 +1,42 @@
+Partial Class NorrelorBojaVel
+    Inherits NorrelorOpst
+
+#Region " Windows Form Designer generated code "
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'NorrelorBojaVel
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = "NorrelorKojArt"
+
+    End Sub
+
+#End Region
+
+    Private GreskaProv As New System.Windows.Forms.ErrorProvider
+    Private lblArt As New Label
+    Private lblImeArt As New Label
+    Public WithEvents txtArt As New TugaSifra("KatArt", 6, lblImeArt, Nothing)
+    Private lblSifBoja As New Label
+    Private lblImeBoja As New Label
+    Public WithEvents txtSifBoja As New TugaSifra("Boja", 4, lblImeBoja, GreskaProv)
+
+End Class

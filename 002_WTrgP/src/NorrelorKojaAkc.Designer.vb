@@ -1,0 +1,38 @@
+Partial Class NorrelorKojaAkc
+    Inherits WTrgP.NorrelorOpst
+
+
+#Region " Windows Form Designer generated code "
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not components Is Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    Private GreskaProv As New ErrorProvider()
+
+    Private lblAkc As Label = New Label
+    Private lblImeAkc As Label = New Label
+
+    Public WithEvents txtAkc As TugaSifra = New TugaSifra("AkciiPromo", 10, lblImeAkc, True, Nothing)
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = "MaskTarifi"
+
+    End Sub
+
+#End Region
+
+End Class

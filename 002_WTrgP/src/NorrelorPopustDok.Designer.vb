@@ -1,0 +1,39 @@
+Partial Class NorrelorPopustDok
+
+#Region " Windows Form Designer generated code "
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            'Form overrides dispose to clean up the component list.
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'NorrelorPopustDok
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = "NorrelorPopustDok"
+
+    End Sub
+
+#End Region
+
+    Private lblRabatCelDok As New Label
+    Private WithEvents txtRabatCelDok As New NumTextBox("+0")
+
+End Class 'NorrelorPopustDok

@@ -1,0 +1,33 @@
+Partial Public Class ObrBlok_1_Kom
+
+    Private GreskaProv As New System.Windows.Forms.ErrorProvider
+    Private lblSifraKup As Label = New Label
+    Private lblImeKup As Label = New Label
+    Private WithEvents txtSifraKup As TugaSifra = New TugaSifra("Komint", 6, lblImeKup, GreskaProv)
+    Private grboxMoze As GroupBox = New GroupBox
+    Private optMozeTek As New OpstRadioButton
+    Private optMozeTrajno As New OpstRadioButton
+    Private optBlokTek As New OpstRadioButton
+    Private optBlokTrajno As New OpstRadioButton
+    Private lblProverka As Label = New Label
+    Private txtProverka As OpstTextBox = New OpstTextBox
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container()
+    End Sub
+
+End Class

@@ -1,0 +1,345 @@
+Imports System.Data.SqlClient
+Imports System.Drawing.Printing
+
+Partial Public Class PecEtikGS1
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Reads the item data from sp_DajPodatArtZaWHMEtik, fills one KojTekstEtiketa entry per label
+    ''' (brEtik copies of every returned row) and prints only if at least one entry was filled.
+    ''' </summary>
+    Public Sub New(ByVal VoForma As EkranOpst, ByVal SifArt As String, ByVal SifKatPak As String, ByVal Rok As String, ByVal LotBr As String, ByVal AltIme As WTrgP.DaNe, ByVal brEtik As Integer, ByVal Kolic As Integer, ByVal ImeFajl As String, ByVal ImePrinter As String, Optional ByVal SSCC_Oznaka As String = "")
+        Dim sCom As String
+        sCom = "sp_DajPodatArtZaWHMEtik"
+        Dim sDaliMK As String
+        ' AltIme = Da selects "N" (English headers), anything else "D" (Macedonian headers); the
+        ' same flag also goes to the procedure as @DaliMK.
+        sDaliMK = Konv.ObjVoStr(IIf(AltIme = WTrgP.DaNe.Da, "N", "D"))
+        ' An empty item code stops here with a message, before any field is set, the query runs or
+        ' anything is printed.
+        If SifArt = "" Then
+            Msg.Por("VnArtikl")
+            Exit Sub
+        End If
+        bImeFajl = ImeFajl
+        bImePrinter = ImePrinter
+        bVoForm = VoForma
+        bKirilica = sDaliMK
+        Dim pBazaTipKatPakuv As New BazaTipKatPakuv
+        Dim Prc As Greski
+        ' If the package type cannot be loaded, bImeKatPak is not assigned here, and the
+        ' Macedonian count header below uses whatever value it already holds.
+        If pBazaTipKatPakuv.Podigni(SifKatPak, PodigniOpcii.Postoecki, Prc) = True Then
+            bImeKatPak = pBazaTipKatPakuv.ImeKatPak.ToUpper
+        End If
+        Dim Cmd As New SqlCommand
+        With Cmd
+            ' ExecuteReader needs cn to be open already; nothing here opens or closes the
+            ' connection.
+            .Connection = cn
+            .CommandType = CommandType.StoredProcedure
+            .CommandText = sCom
+            .Parameters.Clear()
+            ' SifArt cannot be empty at this point because of the check above, so this parameter
+            ' never becomes DBNull.
+            .Parameters.Add(New SqlParameter("@Sifra_Art", IIf(SifArt = "", DBNull.Value, SifArt)))
+            ' An empty package code is sent as NULL, not as an empty string.
+            .Parameters.Add(New SqlParameter("@Sifra_KatPak", IIf(SifKatPak = "", DBNull.Value, SifKatPak)))
+            ' Rok and LotBr are passed as given, so an empty value reaches the procedure as an
+            ' empty string, not NULL.
+            .Parameters.Add(New SqlParameter("@Rok", Rok))
+            .Parameters.Add(New SqlParameter("@LotBr", LotBr))
+            .Parameters.Add(New SqlParameter("@DaliMK", sDaliMK))
+            .Parameters.Add(New SqlParameter("@Kolic", Kolic))
+        End With
+        ' The open reader keeps the connection busy until rs.Close below, so no other command can
+        ' use cn inside the loop.
+        Dim rs As SqlDataReader = Cmd.ExecuteReader
+        Dim I, j As Integer, K As Integer
+        Dim sDBLabel As String
+        I = -1
+        While rs.Read()
+            ' Each row is repeated brEtik times; a brEtik of zero or less adds no labels for that
+            ' row. Example: 3 rows with brEtik = 2 end with I = 5, giving six entries.
+            For j = 1 To brEtik
+                I = I + 1
+                ' The first label creates the array, and each later one grows it by one while
+                ' keeping the entries already filled.
+                If KojTekstEtiketa Is Nothing Then
+                    ReDim KojTekstEtiketa(I)
+                Else
+                    ReDim Preserve KojTekstEtiketa(I)
+                End If
+                K = I
+                With KojTekstEtiketa(K)
+                    .bFirma = TekParam.ImePret.Trim
+                    .bSifra = Konv.ObjVoStr(rs("Sifra_Art")).Trim
+                    ' A header is added only to a non-empty value, so a missing field stays empty
+                    ' instead of printing a header on its own.
+                    If (sDaliMK = "D" AndAlso .bSifra <> "") Then
+                        .bSifra = "[IFRA NA ARTIKAL" & vbCrLf & .bSifra
+                    ElseIf (sDaliMK = "N" AndAlso .bSifra <> "") Then
+                        .bSifra = "COMMON ITEM CODE" & vbCrLf & .bSifra
+                    End If
+                    .bIme = Konv.ObjVoStr(rs("ImeArt")).Trim
+                    .bContent = Konv.ObjVoStr(rs("Content")).Trim
+                    If (sDaliMK = "D" AndAlso .bContent <> "") Then
+                        .bContent = "SODR@INA" & vbCrLf & .bContent
+                    ElseIf (sDaliMK = "N" AndAlso .bContent <> "") Then
+                        .bContent = "CONTENT" & vbCrLf & .bContent
+                    End If
+                    .bCount = Konv.ObjVoStr(rs("CountKol")).Trim
+                    If (sDaliMK = "D" AndAlso .bCount <> "") Then
+                        ' The Macedonian count header includes the package type name in upper
+                        ' case; the English header does not.
+                        .bCount = "BR. " & bImeKatPak & vbCrLf & .bCount
+                    ElseIf (sDaliMK = "N" AndAlso .bCount <> "") Then
+                        .bCount = "COUNT" & vbCrLf & .bCount
+                    End If
+                    .bCountUnitMeasure = Konv.ObjVoStr(rs("KolicEdMera")).Trim
+                    If (sDaliMK = "D" AndAlso .bCount <> "") Then
+                        .bCountUnitMeasure = "KOL.ED.MERA" & vbCrLf & .bCountUnitMeasure
+                    ElseIf (sDaliMK = "N" AndAlso .bCount <> "") Then
+                        .bCountUnitMeasure = "COUNT" & vbCrLf & .bCountUnitMeasure
+                    End If
+                    .bBatch = Konv.ObjVoStr(rs("Batch")).Trim
+                    If (sDaliMK = "D" AndAlso .bBatch <> "") Then
+                        .bBatch = "LOT" & vbCrLf & .bBatch
+                    ElseIf (sDaliMK = "N" AndAlso .bBatch <> "") Then
+                        .bBatch = "BATCH\LOT" & vbCrLf & .bBatch
+                    End If
+                    sDBLabel = Konv.ObjVoStr(rs("BestBefore")).Trim
+                    If sDBLabel <> "" Then
+                        ' BestBefore must be in YYMMDD form with at least six characters, or
+                        ' Substring throws. The century is fixed at 20. Example: "250317" becomes
+                        ' "17.03.2025".
+                        .bBestBefore = sDBLabel.Substring(4, 2) & "." & sDBLabel.Substring(2, 2) & ".20" & sDBLabel.Substring(0, 2)
+                        ' The value was just formatted, so it is never empty here and one of the
+                        ' two headers is always added.
+                        If (sDaliMK = "D" AndAlso .bBestBefore <> "") Then
+                            .bBestBefore = "UPOTREBLIVO DO" & vbCrLf & .bBestBefore
+                        ElseIf (sDaliMK = "N" AndAlso .bBestBefore <> "") Then
+                            .bBestBefore = "BEST BEFORE" & vbCrLf & .bBestBefore
+                        End If
+                    Else
+                        .bBestBefore = ""
+                    End If
+                    .bBarkod = Konv.ObjVoStr(rs("BarKod")).Trim
+                    .bBarkodPrik = Konv.ObjVoStr(rs("BarKodPrik")).Trim
+
+                    ' Without an SSCC code the three SSCC fields are not assigned and keep
+                    ' whatever they held before.
+                    If SSCC_Oznaka <> "" Then
+                        If (sDaliMK = "D") Then
+                            .bSSCCOznaka = "SSCC OZNAKA:" & " " & SSCC_Oznaka
+                        Else
+                            .bSSCCOznaka = "SSCC TAG:" & " " & SSCC_Oznaka
+                        End If
+                        ' 00 is the GS1 application identifier for an SSCC. The code is stored
+                        ' bare and also with the identifier in parentheses, the form printed under
+                        ' a GS1 barcode. Example: "123456789012345678" gives
+                        ' "00123456789012345678" and "(00)123456789012345678".
+                        .bSSCCKod = "00" & SSCC_Oznaka
+                        .bSSCCKodPrik = "(00)" & SSCC_Oznaka
+                    End If
+                End With
+                ' The stop request is checked after each label is filled, and Exit While leaves
+                ' both loops. Labels filled so far, including the current one, are still printed.
+                If bVoForm.SakaPrekin Then
+                    Exit While
+                End If
+            Next
+        End While
+        ' The reader is closed before printing, so the connection is released even when printing
+        ' takes long.
+        rs.Close()
+        ' An empty result or an immediate stop prints nothing and shows no message.
+        If I >= 0 Then
+            PecatiOpst(1)
+        End If
+    End Sub
+
+#Region "  Konstruktivni Brojki za proektot   "
+Dim iBrojac As Integer = 0
+Dim iBrojacDosegaVkupno As Integer = 0
+Dim bBrojacEtik As Integer = 1
+Dim iBrEtikHor As Integer = 0
+Dim iBrEtikVert As Integer = 0
+Dim bImePrinter As String = ""
+
+
+''' <summary>
+''' There are 103 rows of seven values each. The first value of each row equals its position, so
+''' rows must stay in order.
+''' </summary>
+Dim aSiteCode As Integer()() = New Integer(102)() {New Integer(6) {0, 1, 2, 4, 2, 8, 2}, New Integer(6) {1, 1, 2, 5, 2, 8, 2}, New Integer(6) {2, 1, 2, 5, 2, 9, 2}, New Integer(6) {3, 1, 1, 4, 1, 7, 2}, _
+         New Integer(6) {4, 1, 1, 4, 1, 8, 2}, New Integer(6) {5, 1, 1, 5, 1, 8, 2}, New Integer(6) {6, 1, 1, 4, 2, 8, 1}, New Integer(6) {7, 1, 1, 4, 2, 9, 1}, New Integer(6) {8, 1, 1, 5, 2, 9, 1}, _
+         New Integer(6) {9, 1, 2, 5, 1, 8, 1}, New Integer(6) {10, 1, 2, 5, 1, 9, 1}, New Integer(6) {11, 1, 2, 6, 1, 9, 1}, New Integer(6) {12, 1, 1, 3, 2, 7, 3}, New Integer(6) {13, 1, 1, 4, 2, 7, 3}, _
+         New Integer(6) {14, 1, 1, 4, 2, 8, 3}, New Integer(6) {15, 1, 1, 3, 3, 8, 2}, New Integer(6) {16, 1, 1, 4, 3, 8, 2}, New Integer(6) {17, 1, 1, 4, 3, 9, 2}, New Integer(6) {18, 1, 2, 5, 3, 10, 1}, _
+         New Integer(6) {19, 1, 2, 5, 1, 7, 3}, New Integer(6) {20, 1, 2, 5, 1, 8, 3}, New Integer(6) {21, 1, 2, 4, 3, 9, 1}, New Integer(6) {22, 1, 2, 5, 3, 9, 1}, New Integer(6) {23, 1, 3, 5, 2, 8, 3}, _
+         New Integer(6) {24, 1, 3, 5, 1, 8, 2}, New Integer(6) {25, 1, 3, 6, 1, 8, 2}, New Integer(6) {26, 1, 3, 6, 1, 9, 2}, New Integer(6) {27, 1, 3, 5, 2, 9, 1}, New Integer(6) {28, 1, 3, 6, 2, 9, 1}, _
+         New Integer(6) {29, 1, 3, 6, 2, 10, 1}, New Integer(6) {30, 1, 2, 4, 2, 7, 2}, New Integer(6) {31, 1, 2, 4, 2, 9, 2}, New Integer(6) {32, 1, 2, 6, 2, 9, 2}, New Integer(6) {33, 1, 1, 3, 1, 7, 2}, _
+         New Integer(6) {34, 1, 1, 5, 1, 7, 2}, New Integer(6) {35, 1, 1, 5, 1, 9, 2}, New Integer(6) {36, 1, 1, 3, 2, 8, 1}, New Integer(6) {37, 1, 1, 5, 2, 8, 1}, New Integer(6) {38, 1, 1, 5, 2, 10, 1}, _
+         New Integer(6) {39, 1, 2, 4, 1, 8, 1}, New Integer(6) {40, 1, 2, 6, 1, 8, 1}, New Integer(6) {41, 1, 2, 6, 1, 10, 1}, New Integer(6) {42, 1, 1, 3, 2, 6, 3}, New Integer(6) {43, 1, 1, 3, 2, 8, 3}, _
+         New Integer(6) {44, 1, 1, 5, 2, 8, 3}, New Integer(6) {45, 1, 1, 3, 3, 7, 2}, New Integer(6) {46, 1, 1, 3, 3, 9, 2}, New Integer(6) {47, 1, 1, 5, 3, 9, 2}, New Integer(6) {48, 1, 3, 5, 3, 9, 2}, _
+         New Integer(6) {49, 1, 2, 4, 1, 8, 3}, New Integer(6) {50, 1, 2, 6, 1, 8, 3}, New Integer(6) {51, 1, 2, 4, 3, 8, 1}, New Integer(6) {52, 1, 2, 4, 3, 10, 1}, New Integer(6) {53, 1, 2, 4, 3, 8, 3}, _
+         New Integer(6) {54, 1, 3, 5, 1, 7, 2}, New Integer(6) {55, 1, 3, 5, 1, 9, 2}, New Integer(6) {56, 1, 3, 7, 1, 9, 2}, New Integer(6) {57, 1, 3, 5, 2, 8, 1}, New Integer(6) {58, 1, 3, 5, 2, 10, 1}, _
+         New Integer(6) {59, 1, 3, 7, 2, 10, 1}, New Integer(6) {60, 1, 3, 5, 4, 10, 1}, New Integer(6) {61, 1, 2, 5, 1, 10, 1}, New Integer(6) {62, 1, 4, 8, 1, 10, 1}, New Integer(6) {63, 1, 1, 3, 1, 6, 2}, _
+         New Integer(6) {64, 1, 1, 3, 1, 8, 2}, New Integer(6) {65, 1, 1, 4, 1, 6, 2}, New Integer(6) {66, 1, 1, 4, 1, 9, 2}, New Integer(6) {67, 1, 1, 6, 1, 8, 2}, New Integer(6) {68, 1, 1, 6, 1, 9, 2}, _
+         New Integer(6) {69, 1, 1, 3, 2, 7, 1}, New Integer(6) {70, 1, 1, 3, 2, 9, 1}, New Integer(6) {71, 1, 1, 4, 2, 7, 1}, New Integer(6) {72, 1, 1, 4, 2, 10, 1}, New Integer(6) {73, 1, 1, 6, 2, 9, 1}, _
+         New Integer(6) {74, 1, 1, 6, 2, 10, 1}, New Integer(6) {75, 1, 2, 7, 1, 10, 1}, New Integer(6) {76, 1, 2, 5, 1, 7, 1}, New Integer(6) {77, 1, 4, 6, 3, 10, 1}, New Integer(6) {78, 1, 2, 7, 1, 9, 1}, _
+         New Integer(6) {79, 1, 1, 5, 4, 10, 1}, New Integer(6) {80, 1, 1, 3, 1, 6, 4}, New Integer(6) {81, 1, 1, 4, 1, 6, 4}, New Integer(6) {82, 1, 1, 4, 1, 7, 4}, New Integer(6) {83, 1, 1, 3, 4, 9, 1}, _
+         New Integer(6) {84, 1, 1, 4, 4, 9, 1}, New Integer(6) {85, 1, 1, 4, 4, 10, 1}, New Integer(6) {86, 1, 4, 6, 1, 9, 1}, New Integer(6) {87, 1, 4, 7, 1, 9, 1}, New Integer(6) {88, 1, 4, 7, 1, 10, 1}, _
+         New Integer(6) {89, 1, 2, 4, 2, 7, 4}, New Integer(6) {90, 1, 2, 4, 4, 9, 2}, New Integer(6) {91, 1, 4, 6, 2, 9, 2}, New Integer(6) {92, 1, 1, 3, 1, 5, 4}, New Integer(6) {93, 1, 1, 3, 1, 7, 4}, _
+         New Integer(6) {94, 1, 1, 5, 1, 7, 4}, New Integer(6) {95, 1, 1, 3, 4, 8, 1}, New Integer(6) {96, 1, 1, 3, 4, 10, 1}, New Integer(6) {97, 1, 4, 6, 1, 8, 1}, New Integer(6) {98, 1, 4, 6, 1, 10, 1}, _
+         New Integer(6) {99, 1, 1, 3, 3, 7, 4}, New Integer(6) {100, 1, 1, 3, 4, 8, 3}, New Integer(6) {101, 1, 3, 5, 1, 7, 4}, New Integer(6) {102, 1, 4, 6, 1, 8, 3}}
+
+    ''' <summary>
+    ''' The start rows carry 103 to 105 as their first value, continuing the numbering after the
+    ''' last aSiteCode row (102).
+    ''' </summary>
+    Dim aStartA As Integer() = New Integer(6) {103, 1, 2, 4, 1, 9, 1}
+    Dim aStartB As Integer() = New Integer(6) {104, 1, 2, 4, 1, 7, 1}
+    Dim aStartC As Integer() = New Integer(6) {105, 1, 2, 4, 1, 7, 3}
+    Dim aStop As Integer() = New Integer(6) {0, 1, 2, 6, 3, 10, 1}
+    Dim aTerm As Integer() = New Integer(6) {0, 1, 2, 0, 0, 0, 0}
+    Dim aShiftB As Integer() = New Integer(6) {100, 1, 1, 3, 4, 8, 3}
+    Dim aShiftC As Integer() = New Integer(6) {99, 1, 1, 3, 3, 7, 4}
+
+    ''' <summary>
+    ''' Each of these tables has ten entries, one per digit 0 to 9. Patterns are seven characters of
+    ''' 0 and 1; parity strings are six characters of O and E.
+    ''' </summary>
+    Dim LeftHand_Odd As String() = New String(9) {"0001101", "0011001", "0010011", "0111101", "0100011", "0110001", "0101111", _
+                                "0111011", "0110111", "0001011"}
+    Dim LeftHand_Even As String() = New String(9) {"0100111", "0110011", "0011011", "0100001", "0011101", "0111001", "0000101", _
+                                "0010001", "0001001", "0010111"}
+    Dim Right_Hand As String() = New String(9) {"1110010", "1100110", "1101100", "1000010", "1011100", "1001110", "1010000", _
+                                "1000100", "1001000", "1110100"}
+    Dim Parity As String() = New String(9) {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", _
+                                "OEOEOE", "OEOEEO", "OEEOEO"}
+
+    ''' <summary>
+    ''' Holds the printable ASCII characters from space to tilde in code order. Cyrillic letters,
+    ''' tabs and line breaks are not in it.
+    ''' </summary>
+    Dim sKarakteri As String = " !""#$%&'()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\]^_`abcdefghijklmnopqrstuvwxyz{|}~"
+
+    ''' <summary>
+    ''' There are 106 patterns of eleven characters each, one for every aSiteCode row and start row
+    ''' (103 + 3).
+    ''' </summary>
+    Dim Code_B As String() = New String(105) {"11011001100", "11001101100", "11001100110", "10010011000", "10010001100", _
+                          "10001001100", "10011001000", "10011000100", "10001100100", "11001001000", "11001000100", _
+                          "11000100100", "10110011100", "10011011100", "10011001110", "10111001100", "10011101100", _
+                          "10011100110", "11001110010", "11001011100", "11001001110", "11011100100", "11001110100", _
+                          "11101101110", "11101001100", "11100101100", "11100100110", "11101100100", "11100110100", _
+                          "11100110010", "11011011000", "11011000110", "11000110110", "10100011000", "10001011000", _
+                          "10001000110", "10110001000", "10001101000", "10001100010", "11010001000", "11000101000", _
+                          "11000100010", "10110111000", "10110001110", "10001101110", "10111011000", "10111000110", _
+                          "10001110110", "11101110110", "11010001110", "11000101110", "11011101000", "11011100010", _
+                          "11011101110", "11101011000", "11101000110", "11100010110", "11101101000", "11101100010", _
+                          "11100011010", "11101111010", "11001000010", "11110001010", "10100110000", "10100001100", _
+                          "10010110000", "10010000110", "10000101100", "10000100110", "10110010000", "10110000100", _
+                          "10011010000", "10011000010", "10000110100", "10000110010", "11000010010", "11001010000", _
+                          "11110111010", "11000010100", "10001111010", "10100111100", "10010111100", "10010011110", _
+                          "10111100100", "10011110100", "10011110010", "11110100100", "11110010100", "11110010010", _
+                          "11011011110", "11011110110", "11110110110", "10101111000", "10100011110", "10001011110", _
+                          "10111101000", "10111100010", "11110101000", "11110100010", "10111011110", "10111101110", _
+                          "11101011110", "11110101110", "11010000100", "11010010000", "11010011100"}
+
+    ''' <summary>
+    ''' Field initializers run when the form is created, so the default printer is looked up even
+    ''' when the constructor later receives bImePrinter.
+    ''' </summary>
+    Dim sPrinter As String = DajImeDefaultPrinter()
+    Dim sOrientation As String = "P"
+    Dim sPaperSize As String = ""
+    ''' <summary>
+    ''' The ! suffix declares Single and % declares Integer; the same holds for the layout fields
+    ''' below.
+    ''' </summary>
+    Dim TopMarg! = 0, LeftMarg! = 0, BrEtikHor% = 1, BrEtikVert% = 1, EtikHorOff! = 0, EtikVertOff! = 0
+    Dim EtikRamka As String = "N"
+    Dim LogoPec As String = "N", LogoFile As String = "", LogoX! = 0, LogoY! = 0, LogoSir! = 24, LogoVis! = 24
+    ''' <summary>
+    ''' The layout fields below use "D" and "N" strings as yes and no flags, the same way sDaliMK
+    ''' does. Their values are only defaults and stay in effect until something assigns them.
+    ''' </summary>
+    Dim ImePec As String = "D", ImeX! = 5, ImeY! = 2, ImeRectW! = 250, ImeRectH! = 40, ImeAlligneH As String = "L", ImeAlligneV As String = "T", ImePecRamka As String = "N", ImeFont As String = "Mac C Swiss", ImeGFont% = 9, ImeSFont As String = "R"
+
+    Dim BarKodPec As String = "D", BarKodX! = 10, BarKodY! = 65, GFontBarKod% = 7, SirinaBar! = 1, VisinaBar! = 20, BarKodBroj As String = "D"
+
+    Dim ItemCodePec As String = "D", ItemCodeX! = 5, ItemCodeY! = 2, ItemCodeRectW! = 250, ItemCodeRectH! = 40, ItemCodeAlligneH As String = "L", ItemCodeAlligneV As String = "T", ItemCodePecRamka As String = "N", ItemCodeFont As String = "Mac C Swiss", ItemCodeGFont% = 9, ItemCodeSFont As String = "R"
+
+    Dim ContentPec As String = "D", ContentX! = 5, ContentY! = 2, ContentRectW! = 250, ContentRectH! = 40, ContentAlligneH As String = "L", ContentAlligneV As String = "T", ContentPecRamka As String = "N", ContentFont As String = "Mac C Swiss", ContentGFont% = 9, ContentSFont As String = "R"
+
+    Dim CountLineX1 As Single = 5
+    Dim CountLineX2 As Single = 5
+    Dim CountLineY1 As Single = 2
+    Dim CountLineY2 As Single = 2
+    Dim CountPec As String = "D", CountX! = 5, CountY! = 2, CountRectW! = 250, CountRectH! = 40, CountAlligneH As String = "L", CountAlligneV As String = "T", CountPecRamka As String = "N", CountFont As String = "Mac C Swiss", CountGFont% = 9, CountSFont As String = "R", CountTekst As String = ""
+
+
+    Dim BatchPec As String = "D", BatchX! = 5, BatchY! = 2, BatchRectW! = 250, BatchRectH! = 40, BatchAlligneH As String = "L", BatchAlligneV As String = "T", BatchPecRamka As String = "N", BatchFont As String = "Mac C Swiss", BatchGFont% = 9, BatchSFont As String = "R", BatchTekst As String = ""
+
+    Dim BBeforePec As String = "D", BBeforeX! = 5, BBeforeY! = 2, BBeforeRectW! = 250, BBeforeRectH! = 40, BBeforeAlligneH As String = "L", BBeforeAlligneV As String = "T", BBeforePecRamka As String = "N", BBeforeFont As String = "Mac C Swiss", BBeforeGFont% = 9, BBeforeSFont As String = "R", BBeforeTekst As String = ""
+
+    Dim FirmaPec As String = "D", FirmaX! = 5, FirmaY! = 2, FirmaFont As String = "Mac C Swiss", FirmaGFont% = 9, FirmaSFont As String = "R"
+
+    Dim SifraPec As String = "D", SifraX! = 5, SifraY! = 2, SifraRectW! = 250, SifraRectH! = 40, SifraAlligneH As String = "L", SifraAlligneV As String = "T", SifraPecRamka As String = "N", SifraFont As String = "Mac C Swiss", SifraGFont% = 9, SifraSFont As String = "R"
+
+    Dim RodenoVoPec As String = "D", RodenoVoX! = 5, RodenoVoY! = 2, RodenoVoRectW! = 250, RodenoVoRectH! = 40, RodenoVoAlligneH As String = "L", RodenoVoAlligneV As String = "T", RodenoVoPecRamka As String = "N", RodenoVoFont As String = "Mac C Swiss", RodenoVoGFont% = 9, RodenoVoSFont As String = "R", RodenoVoTekst As String = "", RodenoVoZamena As String = ""
+
+    Dim OdgledanoVoPec As String = "D", OdgledanoVoX! = 5, OdgledanoVoY! = 2, OdgledanoVoRectW! = 250, OdgledanoVoRectH! = 40, OdgledanoVoAlligneH As String = "L", OdgledanoVoAlligneV As String = "T", OdgledanoVoPecRamka As String = "N", OdgledanoVoFont As String = "Mac C Swiss", OdgledanoVoGFont% = 9, OdgledanoVoSFont As String = "R", OdgledanoVoTekst As String = "", OdgledanoVoZamena As String = ""
+
+    Dim ZaklanoVoPec As String = "D", ZaklanoVoX! = 5, ZaklanoVoY! = 2, ZaklanoVoRectW! = 250, ZaklanoVoRectH! = 40, ZaklanoVoAlligneH As String = "L", ZaklanoVoAlligneV As String = "T", ZaklanoVoPecRamka As String = "N", ZaklanoVoFont As String = "Mac C Swiss", ZaklanoVoGFont% = 9, ZaklanoVoSFont As String = "R", ZaklanoVoTekst As String = "", ZaklanoVoZamena As String = ""
+
+    Dim DatKolenjePec As String = "D", DatKolenjeX! = 5, DatKolenjeY! = 2, DatKolenjeRectW! = 250, DatKolenjeRectH! = 40, DatKolenjeAlligneH As String = "L", DatKolenjeAlligneV As String = "T", DatKolenjePecRamka As String = "N", DatKolenjeFont As String = "Mac C Swiss", DatKolenjeGFont% = 9, DatKolenjeSFont As String = "R", DatKolenjeTekst As String = "", DatKolenjeZamena As String = ""
+
+    Dim DaSeCuvaDoPec As String = "D", DaSeCuvaDoX! = 5, DaSeCuvaDoY! = 2, DaSeCuvaDoRectW! = 250, DaSeCuvaDoRectH! = 40, DaSeCuvaDoAlligneH As String = "L", DaSeCuvaDoAlligneV As String = "T", DaSeCuvaDoPecRamka As String = "N", DaSeCuvaDoFont As String = "Mac C Swiss", DaSeCuvaDoGFont% = 9, DaSeCuvaDoSFont As String = "R", DaSeCuvaDoTekst As String = "", DaSeCuvaDoZamena As String = ""
+
+    Dim RasecenoVoPec As String = "D", RasecenoVoX! = 5, RasecenoVoY! = 2, RasecenoVoRectW! = 250, RasecenoVoRectH! = 40, RasecenoVoAlligneH As String = "L", RasecenoVoAlligneV As String = "T", RasecenoVoPecRamka As String = "N", RasecenoVoFont As String = "Mac C Swiss", RasecenoVoGFont% = 9, RasecenoVoSFont As String = "R", RasecenoVoTekst As String = "", RasecenoVoZamena As String = ""
+
+    Dim DatRasekuvPec As String = "D", DatRasekuvX! = 5, DatRasekuvY! = 2, DatRasekuvRectW! = 250, DatRasekuvRectH! = 40, DatRasekuvAlligneH As String = "L", DatRasekuvAlligneV As String = "T", DatRasekuvPecRamka As String = "N", DatRasekuvFont As String = "Mac C Swiss", DatRasekuvGFont% = 9, DatRasekuvSFont As String = "R", DatRasekuvTekst As String = "", DatRasekuvZamena As String = ""
+
+    Dim UvoznikPec As String = "D", UvoznikX! = 5, UvoznikY! = 2, UvoznikRectW! = 250, UvoznikRectH! = 40, UvoznikAlligneH As String = "L", UvoznikAlligneV As String = "T", UvoznikPecRamka As String = "N", UvoznikFont As String = "Mac C Swiss", UvoznikGFont% = 9, UvoznikSFont As String = "R", UvoznikTekst As String = "", UvoznikZamena As String = ""
+
+    Dim ProizPakuvPec As String = "D", ProizPakuvX! = 5, ProizPakuvY! = 2, ProizPakuvRectW! = 250, ProizPakuvRectH! = 40, ProizPakuvAlligneH As String = "L", ProizPakuvAlligneV As String = "T", ProizPakuvPecRamka As String = "N", ProizPakuvFont As String = "Mac C Swiss", ProizPakuvGFont% = 9, ProizPakuvSFont As String = "R", ProizPakuvTekst As String = "", ProizPakuvZamena As String = ""
+
+    Dim MegOznakaPec As String = "D", MegOznakaX! = 5, MegOznakaY! = 2, MegOznakaRectW! = 250, MegOznakaRectH! = 40, MegOznakaAlligneH As String = "L", MegOznakaAlligneV As String = "T", MegOznakaPecRamka As String = "N", MegOznakaFont As String = "Mac C Swiss", MegOznakaGFont% = 9, MegOznakaSFont As String = "R", MegOznakaTekst As String = "MK", MegOznakaZamena As String = ""
+
+    ''' <summary>
+    ''' Printing date, organisational unit, breed, mark number, health certificate and lot are off
+    ''' by default; the other text fields are on.
+    ''' </summary>
+    Dim DatPecatenjePec As String = "N", DatPecatenjeX! = 5, DatPecatenjeY! = 2, DatPecatenjeRectW! = 250, DatPecatenjeRectH! = 40, DatPecatenjeAlligneH As String = "L", DatPecatenjeAlligneV As String = "T", DatPecatenjePecRamka As String = "N", DatPecatenjeFont As String = "Mac C Swiss", DatPecatenjeGFont% = 9, DatPecatenjeSFont As String = "R", DatPecatenjeTekst As String = "", DatPecatenjeZamena As String = ""
+
+    Dim OrgEdPec As String = "N", OrgEdX! = 5, OrgEdY! = 2, OrgEdRectW! = 250, OrgEdRectH! = 40, OrgEdAlligneH As String = "L", OrgEdAlligneV As String = "T", OrgEdPecRamka As String = "N", OrgEdFont As String = "Mac C Swiss", OrgEdGFont% = 9, OrgEdSFont As String = "R", OrgEdTekst As String = ""
+
+    Dim DatRagjanjePec As String = "D", DatRagjanjeX! = 5, DatRagjanjeY! = 2, DatRagjanjeRectW! = 250, DatRagjanjeRectH! = 40, DatRagjanjeAlligneH As String = "L", DatRagjanjeAlligneV As String = "T", DatRagjanjePecRamka As String = "N", DatRagjanjeFont As String = "Mac C Swiss", DatRagjanjeGFont% = 9, DatRagjanjeSFont As String = "R", DatRagjanjeTekst As String = "", DatRagjanjeZamena As String = ""
+
+    Dim RasaPec As String = "N", RasaX! = 5, RasaY! = 2, RasaRectW! = 250, RasaRectH! = 40, RasaAlligneH As String = "L", RasaAlligneV As String = "T", RasaPecRamka As String = "N", RasaFont As String = "Mac C Swiss", RasaGFont% = 9, RasaSFont As String = "R", RasaTekst As String = "", RasaZamena As String = ""
+
+    Dim BrMarkPec As String = "N", BrMarkX! = 5, BrMarkY! = 2, BrMarkRectW! = 250, BrMarkRectH! = 40, BrMarkAlligneH As String = "L", BrMarkAlligneV As String = "T", BrMarkPecRamka As String = "N", BrMarkFont As String = "Mac C Swiss", BrMarkGFont% = 9, BrMarkSFont As String = "R", BrMarkTekst As String = "", BrMarkZamena As String = ""
+
+    Dim BrZdrSertPec As String = "N", BrZdrSertX! = 5, BrZdrSertY! = 2, BrZdrSertRectW! = 250, BrZdrSertRectH! = 40, BrZdrSertAlligneH As String = "L", BrZdrSertAlligneV As String = "T", BrZdrSertPecRamka As String = "N", BrZdrSertFont As String = "Mac C Swiss", BrZdrSertGFont% = 9, BrZdrSertSFont As String = "R", BrZdrSertTekst As String = "", BrZdrSertZamena As String = ""
+
+    Dim LotPec As String = "N", LotX! = 5, LotY! = 2, LotRectW! = 250, LotRectH! = 40, LotAlligneH As String = "L", LotAlligneV As String = "T", LotPecRamka As String = "N", LotFont As String = "Mac C Swiss", LotGFont% = 9, LotSFont As String = "R", LotTekst As String = "", LotZamena As String = ""
+
+    Dim SSCCOznPec As String = "D", SSCCOznX! = 5, SSCCOznY! = 2, SSCCOznRectW! = 500, SSCCOznRectH! = 20, SSCCOznAlligneH As String = "L", SSCCOznAlligneV As String = "T", SSCCOznPecRamka As String = "N", SSCCOznFont As String = "Mac C Swiss", SSCCOznGFont% = 9, SSCCOznSFont As String = "R", SSCCOznTekst As String = ""
+
+    ''' <summary>
+    ''' The SSCC barcode itself is off by default, while its text line (SSCCOznPec) is on.
+    ''' </summary>
+    Dim SSCCPec As String = "N", SSCCX! = 10, SSCCY! = 230, GFontSSCC% = 12, SirinaSSCC! = 1, VisinaSSCC! = 20, SSCCBroj As String = "D"
+    Dim PaperOrient As String = "P"
+    ''' <summary>
+    ''' Each form has its own PrintDocument.
+    ''' </summary>
+    Dim pd As New System.Drawing.Printing.PrintDocument
+    Dim ProcitajKonfig As New Zemi
+
+#End Region
+
+End Class

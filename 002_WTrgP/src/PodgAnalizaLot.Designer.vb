@@ -1,0 +1,43 @@
+Partial Class PodgAnalizaLot
+
+#Region " Windows Form Designer generated code "
+
+    Private GreskaProv As New ErrorProvider
+
+    Private lblDatumOd As New Label
+    Private lblDatumDo As New Label
+    Private lblBilZalDatum As New Label
+
+    Private txtDatumOd As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
+    Private txtDatumDo As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
+    Private txtBilZalDatum As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
+    Private grpBox As New System.Windows.Forms.GroupBox
+
+    Private lblOrgEd As New Label
+    Private lblImeOrgEd As New Label
+    Private WithEvents txtOrgEd As New TugaSifra("OrgEd", 6, lblImeOrgEd, True, Nothing)
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = ""
+    End Sub
+
+#End Region
+
+End Class

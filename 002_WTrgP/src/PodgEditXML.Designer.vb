@@ -1,0 +1,42 @@
+Partial Class PodgEditXML
+    Inherits PodgOpst
+
+    Private GreskaProv As New ErrorProvider
+    Private OFD As New OpenFileDialog
+    Private WithEvents MojTabOsnoven As New OpstEdenTabPage("", TipoviEkrani.Podg)
+    Private WithEvents MojTabProba As New OpstEdenTabPage("", TipoviEkrani.Podg)
+    Private WithEvents MojTabVtor As New OpstEdenTabPage("", TipoviEkrani.Podg)
+    Private WithEvents cmdOpenXML As New Button
+    Private WithEvents cmdInsertXML As New Button
+    Private WithEvents txtXML As New OpstTextMultBox("D")
+    Private WithEvents grd_Data As New DataGrid
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'MaskTarifi
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = "MaskTarifi"
+
+    End Sub
+
+End Class

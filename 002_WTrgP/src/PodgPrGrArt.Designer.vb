@@ -1,0 +1,39 @@
+Partial Class PodgPrGrArt
+    Inherits PodgOpst
+
+    Private lblGrArt As New System.Windows.Forms.Label()
+    Private lblDiviz As New System.Windows.Forms.Label()
+    Private WithEvents lstGrArt As New OpstChkListBox()
+    Private WithEvents lstDiviz As New OpstChkListBox()
+    Private WithEvents optNaslov As New OpstRadioButton()
+    Private WithEvents optKomint As New OpstRadioButton()
+    Private WithEvents optDiviz As New OpstRadioButton()
+    Private WithEvents grboxOpt As New System.Windows.Forms.GroupBox()
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        '
+        'MaskTarifi
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = "MaskTarifi"
+
+    End Sub
+
+End Class

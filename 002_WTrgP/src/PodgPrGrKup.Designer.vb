@@ -1,0 +1,35 @@
+Partial Class PodgPrGrKup
+    Inherits PodgOpst
+#Region " Windows Form Designer generated code "
+
+    Private GreskaProv As New ErrorProvider
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not components Is Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer. 
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(656, 365)
+        Me.Name = "PodgPrGrKup"
+
+    End Sub
+
+#End Region
+    Private lblGrKup As New Label, lblDiviz As New Label
+    Private WithEvents lstGrKup As New OpstChkListBox, lstDiviz As New OpstChkListBox
+    Private WithEvents optNaslov As New OpstRadioButton
+    Private WithEvents optKomint As New OpstRadioButton
+    Private WithEvents optDiviz As New OpstRadioButton
+    Private WithEvents grboxOpt As New System.Windows.Forms.GroupBox
+End Class

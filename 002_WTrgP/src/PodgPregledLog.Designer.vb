@@ -1,0 +1,36 @@
+Partial Class PodgPregledLog
+
+    Private lblImeLog As New Label
+    Private WithEvents cboImeLog As New OpstSifComboBox(True, OpstSifrovnik.KakovSifrovnikString.SamoIme)
+    Private lblOd As New Label, lblDo As New Label
+    Private WithEvents txtOd As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
+    Private WithEvents txtDo As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
+    Private lblLog As New Label
+    Private WithEvents cmdLog As New Button
+    Private WithEvents cmdDetalen As New Button
+    Private WithEvents txtILog As New OpstTextBox
+    Private WithEvents txtVLog As New OpstTextBox
+    Private WithEvents lstStavki As NasLstEd
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container
+
+    End Sub
+
+End Class

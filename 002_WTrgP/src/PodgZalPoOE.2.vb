@@ -1,0 +1,5 @@
+Option Strict Off
+Option Explicit On
+Partial Public Class PodgZalPoOE
+	Inherits PodgOpst
+End Class
