@@ -1,0 +1,4 @@
+Namespace FiscProj
+    Public Class Fisc
+    End Class
+End Namespace
