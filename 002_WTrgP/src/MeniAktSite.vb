@@ -28,17 +28,17 @@ Partial Public Class MeniAktSite
         Dim AktMoznost = "a-katart"
         ' When permission is refused, the user is notified and the catalog is not opened.
         If Not ProveriDozvVlez(AktMoznost) Then Return
-        Dim X = Artikl(AktMoznost, True)
+        Artikl(AktMoznost, True)
     End Sub
     Public Shared Sub MaskKomOdnadvor()
         Dim AktMoznost = "a-komint"
         If Not ProveriDozvVlez(AktMoznost) Then Return
-        Dim X = Komint(AktMoznost, True)
+        Komint(AktMoznost, True)
     End Sub
     Public Shared Sub MaskVozOdnadvor()
         Dim AktMoznost = "a-vozila"
         If Not ProveriDozvVlez(AktMoznost) Then Return
-        Dim X = Vozila(AktMoznost, True)
+        Vozila(AktMoznost, True)
     End Sub
     Private Shared Function ProveriDozvVlez(ByVal AktMoznost As String) As Boolean
         If Not modPrv.TekKorisnik.ImaDozvola(AktMoznost, Korisnik.TipOperacija.Vleguvanje) Then

@@ -1,0 +1,2 @@
+Public Module AltIm
+End Module

@@ -1,0 +1,2 @@
+Public Module DatVre
+End Module

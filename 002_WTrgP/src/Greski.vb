@@ -1,0 +1,3 @@
+Public Structure Greski
+    Public Poraka As String
+End Structure

@@ -1,0 +1,82 @@
+' Stand-in for SQL Server: the program's database server. It listens on 127.0.0.1 at the port
+' given on the command line and answers System.Data.SqlClient over TDS (Sesija.vb). The data
+' live in SQLite (Mono.Data.Sqlite): the file is made anew at every start from wtrg.sql, the
+' schema and seed of the "wtrg" database. Procedures are files of SQLite statements in procs/.
+' Every request is appended to the log file.
+'
+'   mono SqlServer.exe <port> <logfile> [dbfile]
+'
+' dbfile is where SQLite keeps the data for this run (default: wtrg-<port>.sqlite in the temp
+' folder); it is overwritten at start.
+
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Threading
+Imports Mono.Data.Sqlite
+
+Module Glavna
+
+    ' The one database this server has; its schema and seed are in <ImeBaza>.sql.
+    Public Const ImeBaza As String = "wtrg"
+    Public VrskaString As String
+    ' Procedure name in lower case -> its file of SQLite statements.
+    Public Proceduri As New Dictionary(Of String, String)
+    Private Dnevnik As StreamWriter
+    Private ReadOnly DnevnikZakl As New Object
+
+    Function Main(ByVal args() As String) As Integer
+        Dim Port As Integer
+        If args.Length < 2 OrElse Not Integer.TryParse(args(0), Port) Then
+            Console.Error.WriteLine("usage: mono SqlServer.exe <port> <logfile> [dbfile]")
+            Return 2
+        End If
+        Dim Papka As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim PatekaBaza As String = If(args.Length > 2, args(2), Path.Combine(Path.GetTempPath(), ImeBaza & "-" & Port & ".sqlite"))
+
+        Dnevnik = New StreamWriter(args(1), True) With {.AutoFlush = True}
+        KreirajBaza(PatekaBaza, Path.Combine(Papka, ImeBaza & ".sql"))
+        For Each f As String In Directory.GetFiles(Path.Combine(Papka, "procs"), "*.sql")
+            Proceduri(Path.GetFileNameWithoutExtension(f).ToLowerInvariant()) = f
+        Next
+
+        Dim Slusa As New TcpListener(IPAddress.Loopback, Port)
+        Slusa.Start()
+        Console.WriteLine("SqlServer stand-in: database " & ImeBaza & " (" & PatekaBaza & "), listening on 127.0.0.1," & Port)
+        Dim Spid As Integer = 50
+        Do
+            Dim Klient As TcpClient = Slusa.AcceptTcpClient()
+            Spid += 1
+            Dim s As New Sesija(Klient, Spid)
+            Dim t As New Thread(AddressOf s.Rabota)
+            t.IsBackground = True
+            t.Start()
+        Loop
+    End Function
+
+    ' Makes the SQLite file anew from the schema and seed file.
+    Private Sub KreirajBaza(ByVal PatekaBaza As String, ByVal PatekaSema As String)
+        For Each f As String In {PatekaBaza, PatekaBaza & "-wal", PatekaBaza & "-shm", PatekaBaza & "-journal"}
+            If File.Exists(f) Then File.Delete(f)
+        Next
+        VrskaString = "Data Source=" & PatekaBaza & ";Version=3"
+        Using v As New SqliteConnection(VrskaString)
+            v.Open()
+            Using k As SqliteCommand = v.CreateCommand()
+                k.CommandText = File.ReadAllText(PatekaSema)
+                k.ExecuteNonQuery()
+                ' WAL lets one session read while another holds a transaction open.
+                k.CommandText = "PRAGMA journal_mode=WAL"
+                k.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ' Appends one request to the log, on one line.
+    Public Sub Zapisi(ByVal Spid As Integer, ByVal Tekst As String)
+        SyncLock DnevnikZakl
+            Dnevnik.WriteLine(Date.Now.ToString("yyyy-MM-dd HH:mm:ss.fff") & " [" & Spid & "] " & Tekst.Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbCr, " "))
+        End SyncLock
+    End Sub
+
+End Module

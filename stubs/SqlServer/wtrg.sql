@@ -1,0 +1,132 @@
+-- Stand-in for SQL Server: schema and seed of the "wtrg" database, run in SQLite at every
+-- start of SqlServer.exe. Only the tables WTrgP's start path reads (modPrv.ZapocniSe through
+-- Korisnik, PrivKor, MeniParam and TekParam to the main window), with values that keep the
+-- program's default behaviour. Text columns compare case-insensitively, as in SQL Server.
+
+-- Logins the server accepts, and the program's user codes (sp_NajdiKorisnikID).
+CREATE TABLE Korisnici (
+    Sifra_Kor INT PRIMARY KEY,
+    Ime_Kor NVARCHAR(50) NOT NULL UNIQUE COLLATE NOCASE,
+    Lozinka NVARCHAR(128) NOT NULL
+);
+INSERT INTO Korisnici (Sifra_Kor, Ime_Kor, Lozinka) VALUES (1, 'operator', 'lozinka');
+
+-- Database roles of each user (SP_Kor_Grupa). Only db_owner and public: no group has its own
+-- menu configuration, so the full menu is drawn.
+CREATE TABLE Kor_Grupa (
+    Sifra_Kor INT NOT NULL,
+    Name NVARCHAR(128) NOT NULL COLLATE NOCASE
+);
+INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (1, 'public');
+INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (1, 'db_owner');
+
+-- Rights per operation code (SP_KOR_OPERACIJA). Operacija is a LIKE pattern; the exact code
+-- wins over a pattern. 'D' = allowed. The operator may open every screen.
+CREATE TABLE Kor_Operacija (
+    Sifra_Kor INT NOT NULL,
+    Operacija NVARCHAR(50) NOT NULL COLLATE NOCASE,
+    Gener_Moze CHAR(1),
+    Vnes CHAR(1),
+    Izmena CHAR(1),
+    Brisenje CHAR(1),
+    Pregled CHAR(1)
+);
+INSERT INTO Kor_Operacija VALUES (1, '%', 'D', 'D', 'D', 'D', 'D');
+
+-- Program settings: one row. Only the columns the start reads, each with the value the
+-- program uses when the setting is not made (TekParam.DefaultOpciiSQL and the checks after
+-- ZemiOdKonfigSQL).
+CREATE TABLE Konfig (
+    kojafirma NVARCHAR(50),
+    posebnimaskifirma NVARCHAR(50),
+    imepret NVARCHAR(100),
+    drzava NVARCHAR(10),
+    unicode_fors NVARCHAR(1),
+    fors_latin NVARCHAR(1),
+    bojameni NVARCHAR(50),
+    meni_sistem NVARCHAR(1),
+    specmenimagsql NVARCHAR(50),
+    sm_marza_tip_presm_spec INT,
+    orgnezavis NVARCHAR(1),
+    def_org NVARCHAR(10),
+    siranalkto INT,
+    fiskdrivflex NVARCHAR(50),
+    itidali NVARCHAR(1),
+    dodaj_mag_meni NVARCHAR(1),
+    NajavaMetodIntegriran NVARCHAR(1),
+    Paralelna_Baza NVARCHAR(50)
+);
+INSERT INTO Konfig VALUES ('', '', '', 'MK', '', '', '', '', '', 0, '', '0', 10, '', '', '', 'N', '');
+
+-- Changes to the built-in menus (SELECT * FROM KonfMeni): none.
+CREATE TABLE KonfMeni (
+    podmeni NVARCHAR(50) COLLATE NOCASE,
+    moznost NVARCHAR(50) COLLATE NOCASE,
+    aktdane NVARCHAR(1),
+    linijapred NVARCHAR(1),
+    predmoznost NVARCHAR(50)
+);
+
+-- Document shortcuts by group for the MAG= menu (SELECT * FROM SkrDok where skrgrupa = ...).
+CREATE TABLE SkrDok (
+    skrgrupa NVARCHAR(20) COLLATE NOCASE,
+    rbrmeni INT,
+    skroznaka NVARCHAR(50)
+);
+
+-- Menu configuration per user group or per workstation mark (SP_Podigni_KonfMeniUser): none.
+CREATE TABLE KonfMeniUser (
+    Grupa_Kor NVARCHAR(128) COLLATE NOCASE,
+    OznPC NVARCHAR(50) COLLATE NOCASE,
+    Rbr INT,
+    PodMeni NVARCHAR(50),
+    Moznost NVARCHAR(50)
+);
+
+-- Privilege configuration (fx_daj_priv_konf). Fors_Meni other than 'A' or 'B' keeps the menus
+-- and the login free of the privilege groups.
+CREATE TABLE Priv_Konf (
+    Fors_Meni NVARCHAR(1),
+    Fors_User NVARCHAR(1)
+);
+INSERT INTO Priv_Konf VALUES ('N', 'N');
+
+-- Privilege groups and their members (fx_Najdi_Grupa_Kor), used when Fors_Meni is 'A'.
+CREATE TABLE Priv_GrKor (
+    Sifra_GrKor NVARCHAR(20) PRIMARY KEY COLLATE NOCASE,
+    Opis NVARCHAR(100),
+    Moze_Najava NVARCHAR(1)
+);
+INSERT INTO Priv_GrKor VALUES ('ADMIN', 'Administratori', 'D');
+CREATE TABLE Priv_GrKor_User (
+    NIme_User NVARCHAR(50) COLLATE NOCASE,
+    Sifra_GrKor NVARCHAR(20) COLLATE NOCASE
+);
+INSERT INTO Priv_GrKor_User VALUES ('operator', 'ADMIN');
+
+-- Privileges per user (fx_DajUserPrivil), e.g. TipPrivil 'MeniSistem' names a menu in
+-- Priv_Meni: none.
+CREATE TABLE Priv_User (
+    NIme_User NVARCHAR(50) COLLATE NOCASE,
+    TipPrivil NVARCHAR(20) COLLATE NOCASE,
+    ImePrivil NVARCHAR(50) COLLATE NOCASE,
+    PrivilSodrz NVARCHAR(50),
+    Param1 NVARCHAR(50), Param2 NVARCHAR(50), Param3 NVARCHAR(50), Param4 NVARCHAR(50),
+    Param5 NVARCHAR(50), Param6 NVARCHAR(50), Param7 NVARCHAR(50),
+    dParam1 DECIMAL(18,4), dParam2 DECIMAL(18,4), dParam3 DECIMAL(18,4)
+);
+
+-- Menus by menu code (FX_DajUserMeni): none.
+CREATE TABLE Priv_Meni (
+    Sifra_Meni NVARCHAR(20) COLLATE NOCASE,
+    Rbr INT,
+    PodMeni NVARCHAR(50),
+    Moznost NVARCHAR(50)
+);
+
+-- Custom paper sizes (sp_DaliPecatimeCustom): none, so printing keeps the standard sizes.
+CREATE TABLE CustomPaper (
+    Ime NVARCHAR(50),
+    Sirina DECIMAL(9,2),
+    Visina DECIMAL(9,2)
+);
