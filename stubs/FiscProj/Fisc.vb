@@ -335,7 +335,7 @@ Namespace FiscProj
             If Detalen Then
                 For Each Z As String() In Zapisi
                     Pec.Add("Z " & Z(0) & "  " & Z(1).Substring(6, 2) & "-" & Z(1).Substring(4, 2) & "-" & Z(1).Substring(2, 2) & _
-                            "  promet " & Z(2) & "  storno " & Z(5) & "  smetki " & Z(8))
+                            "  promet " & Decimal.Parse(Z(2), Inv).ToString("0.00", Inv) & "  storno " & Decimal.Parse(Z(5), Inv).ToString("0.00", Inv) & "  smetki " & Z(8))
                 Next
             End If
             Dim Zbir() As Decimal = Zbiraj(Zapisi)
@@ -457,7 +457,7 @@ Namespace FiscProj
             Rezultat = ""
             Return Odgovori("DijagnostikaPrinter()", Rezultat, Status, New String() {"DIJAGNOSTIKA", Casovnik().ToString("dd-MM-yy HH:mm:ss", Inv), _
                 "DDV A 18.00%  B 5.00%  V 0.00%", "Posledna smetka " & Broj("BrSmetka"), "Posleden Z izvestaj " & Broj("BrZ"), _
-                "Slobodni zapisi vo fiskalnata memorija " & (3000 - FiskMem.Count)})
+                "Zapisi vo fiskalnata memorija " & FiskMem.Count})
         End Function
 
         ''' <summary>
@@ -547,7 +547,7 @@ Namespace FiscProj
         End Function
 
         Private Shared Function Nav(ByVal Tekst As String) As String
-            Return """" & Tekst & """"
+            Return """" & Replace(Tekst, vbCrLf, " / ") & """"
         End Function
 
         Private Shared Function Br(ByVal Vr As Decimal) As String

@@ -3,6 +3,7 @@
 ' RPC requests (procedures, and sp_executesql for parameterized text), transaction manager
 ' requests (begin, commit, rollback) and attention. SQL text runs in SQLite as it is sent.
 
+Imports System.Collections.Concurrent
 Imports System.IO
 Imports System.Net.Sockets
 Imports System.Text
@@ -44,26 +45,40 @@ Friend Class Sesija
         Spid = s
     End Sub
 
+    ' A message as it came: packet type, status of its first packet, payload.
+    Private Class Poraka
+        Public Tip, Status As Integer
+        Public Podatoci As Byte()
+    End Class
+
+    Private ReadOnly Dojdeni As New BlockingCollection(Of Poraka)
+    ' Set when an attention arrives, until it is answered: the request it cancels sends nothing.
+    Private Prekinato As Boolean
+    Private TekovnaKomanda As SqliteCommand
+
     Public Sub Rabota()
+        Dim Citanje As New Thread(AddressOf Citaj)
+        Citanje.IsBackground = True
+        Citanje.Start()
         Try
             Do
-                Dim Tip, Status As Integer
-                Dim p As Byte() = CitajPoraka(Tip, Status)
-                If p Is Nothing Then Exit Do
+                Dim p As Poraka = Dojdeni.Take()
+                If p.Podatoci Is Nothing Then Exit Do
                 ' A pooled connection taken again starts with a reset: an open transaction ends.
-                If (Status And &H8) <> 0 AndAlso Transakcija <> 0 Then
+                If (p.Status And &H8) <> 0 AndAlso Transakcija <> 0 Then
                     SqliteIzvrsi("ROLLBACK")
                     Transakcija = 0
                 End If
-                If Vrska Is Nothing AndAlso Tip <> &H12 AndAlso Tip <> &H10 Then Exit Do
-                Select Case Tip
+                If Vrska Is Nothing AndAlso p.Tip <> &H12 AndAlso p.Tip <> &H10 Then Exit Do
+                Select Case p.Tip
                     Case &H12 : PreLogin()
-                    Case &H10 : If Not Najava(p) Then Exit Do
-                    Case 1 : Batch(p)
-                    Case 3 : Rpc(p)
-                    Case 14 : TranBaranje(p)
+                    Case &H10 : If Not Najava(p.Podatoci) Then Exit Do
+                    Case 1 : Batch(p.Podatoci)
+                    Case 3 : Rpc(p.Podatoci)
+                    Case 14 : TranBaranje(p.Podatoci)
                     Case 6
                         Zapisi(Spid, "ATTENTION")
+                        Prekinato = False
                         Dim o As New Pisuvac
                         o.Done(DONE, DONE_ATTN, 0, 0)
                         Isprati(o)
@@ -77,6 +92,25 @@ Friend Class Sesija
             If Vrska IsNot Nothing Then Vrska.Close()
             Klient.Close()
         End Try
+    End Sub
+
+    ' Reads messages as they come, so that an attention stops the statement that is running.
+    Private Sub Citaj()
+        Try
+            Do
+                Dim p As New Poraka
+                p.Podatoci = CitajPoraka(p.Tip, p.Status)
+                If p.Podatoci Is Nothing Then Exit Do
+                If p.Tip = 6 Then
+                    Prekinato = True
+                    Dim k As SqliteCommand = TekovnaKomanda
+                    If k IsNot Nothing Then k.Cancel()
+                End If
+                Dojdeni.Add(p)
+            Loop
+        Catch ex As Exception
+        End Try
+        Dojdeni.Add(New Poraka)
     End Sub
 
     '------------------------------------------------------------------ packets
@@ -111,6 +145,7 @@ Friend Class Sesija
 
     ' Sends a response as tabular-result packets no larger than the agreed packet size.
     Private Sub Isprati(ByVal o As Pisuvac)
+        If Prekinato Then Exit Sub
         Dim b As Byte() = o.m.ToArray()
         Dim Poz As Integer = 0
         Do
@@ -363,6 +398,7 @@ Friend Class Sesija
     Private Function Izvrsi(ByVal Sql As String, ByVal Params As List(Of Parametar), ByVal o As Pisuvac,
                             ByVal DoneToken As Integer, ByVal Izlezni As List(Of Parametar), ByVal Proc As String) As Boolean
         For Each Izraz As String In RazdeliIzrazi(Sql)
+            If Prekinato Then Return False
             Try
                 Dim Iminja As New List(Of String), Deklarirani As New List(Of String), Redovi As New List(Of Object())
                 Dim Zafateni As Integer
@@ -371,6 +407,7 @@ Friend Class Sesija
                     For Each pr As Parametar In Params
                         k.Parameters.Add(New SqliteParameter(pr.Ime, ZaSqlite(pr.Vrednost)))
                     Next
+                    TekovnaKomanda = k
                     Using r As SqliteDataReader = k.ExecuteReader()
                         For i As Integer = 0 To r.FieldCount - 1
                             Iminja.Add(r.GetName(i))
@@ -385,6 +422,7 @@ Friend Class Sesija
                         End While
                         Zafateni = r.RecordsAffected
                     End Using
+                    TekovnaKomanda = Nothing
                 End Using
                 If Iminja.Count = 0 Then
                     Dim Kom As Integer = Komanda(Izraz)
@@ -414,6 +452,7 @@ Friend Class Sesija
                 PoslednoDone = o.Dolzina + 1
                 o.Done(DoneToken, DONE_MORE Or DONE_COUNT, &HC1, Redovi.Count)
             Catch ex As Exception
+                TekovnaKomanda = Nothing
                 Dim Broj As Integer
                 Dim Poraka As String = Prevedi(ex, Broj)
                 Zapisi(Spid, "  error " & Broj & ": " & Poraka)
