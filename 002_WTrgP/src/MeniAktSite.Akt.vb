@@ -2,15 +2,17 @@ Partial Public Class MeniAktSite
 
     ''' <summary>
     ''' Runs the action of a menu code and returns the window it opened, or Nothing when the action
-    ''' opens no window, opens a modal one, or is refused. Separators ("-") and submenu headers
-    ''' ("x+") carry no action. Entry permission is checked before anything opens.
+    ''' opens no window, opens a modal one, or is refused. Entry permission is checked before
+    ''' anything opens.
     ''' NekojParam starting with "DirArt", "DirKom" or "DirNal" opens one record: the rest of it is
     ''' the article, client or unit code, NekojParam2 and NekojParam3 the further keys. NekojParam3
     ''' "NADV" opens an order from "unit,type,number" in NekojParam, with the order ID in
     ''' NekojParam2.
     ''' </summary>
     Public Shared Function MeniAkt(ByVal AktMoznost As String, ByVal NekojParam As String, ByVal NekojParam2 As String, ByVal NekojParam3 As String, ByVal NekojForm As Form, ByVal NekojObj As Object) As Form
-        If AktMoznost Is Nothing OrElse AktMoznost = "" OrElse AktMoznost = "-" OrElse AktMoznost.EndsWith("+") Then Return Nothing
+        ' Only "a-" codes carry an action; "-" separators, "x+" submenu headers and the labels of
+        ' the left menu do not.
+        If AktMoznost Is Nothing OrElse Not AktMoznost.StartsWith("a-") OrElse AktMoznost.EndsWith("+") Then Return Nothing
         ' Closing the program is not subject to a permission.
         If AktMoznost = "a-kraj" Then
             RaiseEvent Kraj()
@@ -498,8 +500,8 @@ Partial Public Class MeniAktSite
                 KomArtSifArt(AktMoznost)
             Case "a-prevoznik"
                 VnesPrevoznik(AktMoznost)
-            Case "a-katlisti"
-                DefPAramArt(AktMoznost)
+            Case "a-katlisti", "a-katasortlista"
+                KatAsortListi(AktMoznost)
             Case "a-grupaweb"
                 GrupiWeb(AktMoznost)
             Case "a-podgrweb"
@@ -1102,8 +1104,6 @@ Partial Public Class MeniAktSite
                 OpstiUslPoKomint(AktMoznost)
             Case "a-preg_kol_rab"
                 PreglKolRab(AktMoznost)
-            Case "a-katasortlista"
-                KatAsortListi(AktMoznost)
             Case "a-vnes_akciipromo"
                 VnAkciiPromo(AktMoznost)
             Case "a-pregl_akcii"

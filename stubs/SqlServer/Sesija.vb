@@ -6,6 +6,7 @@
 Imports System.Collections.Concurrent
 Imports System.IO
 Imports System.Net.Sockets
+Imports System.Reflection
 Imports System.Text
 Imports System.Text.RegularExpressions
 Imports System.Threading
@@ -41,6 +42,7 @@ Friend Class Sesija
 
     Public Sub New(ByVal k As TcpClient, ByVal s As Integer)
         Klient = k
+        Klient.NoDelay = True
         Tok = k.GetStream()
         Spid = s
     End Sub
@@ -66,7 +68,10 @@ Friend Class Sesija
                 If p.Podatoci Is Nothing Then Exit Do
                 ' A pooled connection taken again starts with a reset: an open transaction ends.
                 If (p.Status And &H8) <> 0 AndAlso Transakcija <> 0 Then
-                    SqliteIzvrsi("ROLLBACK")
+                    Try
+                        SqliteIzvrsi("ROLLBACK")
+                    Catch ex As SqliteException
+                    End Try
                     Transakcija = 0
                 End If
                 If Vrska Is Nothing AndAlso p.Tip <> &H12 AndAlso p.Tip <> &H10 Then Exit Do
@@ -103,14 +108,21 @@ Friend Class Sesija
                 If p.Podatoci Is Nothing Then Exit Do
                 If p.Tip = 6 Then
                     Prekinato = True
-                    Dim k As SqliteCommand = TekovnaKomanda
-                    If k IsNot Nothing Then k.Cancel()
+                    If TekovnaKomanda IsNot Nothing Then PrekiniSqlite()
                 End If
                 Dojdeni.Add(p)
             Loop
         Catch ex As Exception
         End Try
         Dojdeni.Add(New Poraka)
+    End Sub
+
+    ' Stops the statement running on this session's SQLite connection (sqlite3_interrupt).
+    ' SqliteCommand.Cancel only reaches a statement whose reader is already open, and the
+    ' connection's own Cancel is internal to Mono.Data.Sqlite.
+    Private Sub PrekiniSqlite()
+        Dim Sql As Object = GetType(SqliteConnection).GetField("_sql", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Vrska)
+        Sql.GetType().GetMethod("Cancel", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Sql, Nothing)
     End Sub
 
     '------------------------------------------------------------------ packets
@@ -364,7 +376,13 @@ Friend Class Sesija
                     o.EnvChangeBajti(8, BitConverter.GetBytes(Transakcija), New Byte() {})
                 Case 7, 8
                     Zapisi(Spid, If(Vid = 7, "COMMIT", "ROLLBACK") & " TRANSACTION")
-                    If Transakcija <> 0 Then SqliteIzvrsi(If(Vid = 7, "COMMIT", "ROLLBACK"))
+                    If Transakcija <> 0 Then
+                        Try
+                            SqliteIzvrsi(If(Vid = 7, "COMMIT", "ROLLBACK"))
+                        Catch ex As SqliteException When Vid = 8
+                            ' SQLite has already rolled back a transaction whose statement was interrupted.
+                        End Try
+                    End If
                     o.EnvChangeBajti(If(Vid = 7, 9, 10), New Byte() {}, BitConverter.GetBytes(Transakcija))
                     Transakcija = 0
                 Case Else

@@ -33,9 +33,11 @@ CREATE TABLE Kor_Operacija (
 );
 INSERT INTO Kor_Operacija VALUES (1, '%', 'D', 'D', 'D', 'D', 'D');
 
--- Program settings: one row. Only the columns the start reads, each with the value the
--- program uses when the setting is not made (TekParam.DefaultOpciiSQL and the checks after
--- ZemiOdKonfigSQL).
+-- Program settings: one row. Only the columns the start reads (ZapocniSe after
+-- ZemiOdKonfigSQL, the menus, toolbar and tiles of the main window, and the single-column reads
+-- TekParam.ZemiStr makes on the way), each with the value the program uses when the setting is
+-- not made (TekParam.DefaultOpciiSQL). def_org '0' means no default unit; siranalkto 10 is
+-- the fallback ZemiOdKonfigSQL puts for 0.
 CREATE TABLE Konfig (
     kojafirma NVARCHAR(50),
     posebnimaskifirma NVARCHAR(50),
@@ -52,11 +54,13 @@ CREATE TABLE Konfig (
     siranalkto INT,
     fiskdrivflex NVARCHAR(50),
     itidali NVARCHAR(1),
+    autoauto NVARCHAR(1),
+    sifavtodel NVARCHAR(1),
     dodaj_mag_meni NVARCHAR(1),
     NajavaMetodIntegriran NVARCHAR(1),
     Paralelna_Baza NVARCHAR(50)
 );
-INSERT INTO Konfig VALUES ('', '', '', 'MK', '', '', '', '', '', 0, '', '0', 10, '', '', '', 'N', '');
+INSERT INTO Konfig VALUES ('', '', '', 'MK', '', '', '', '', '', 0, '', '0', 10, '', '', 'N', '', '', 'N', '');
 
 -- Changes to the built-in menus (SELECT * FROM KonfMeni): none.
 CREATE TABLE KonfMeni (
