@@ -471,6 +471,10 @@ Friend Class Sesija
                 o.Done(DoneToken, DONE_MORE Or DONE_COUNT, &HC1, Redovi.Count)
             Catch ex As Exception
                 TekovnaKomanda = Nothing
+                If Prekinato Then
+                    Zapisi(Spid, "  cancelled by attention")
+                    Return False
+                End If
                 Dim Broj As Integer
                 Dim Poraka As String = Prevedi(ex, Broj)
                 Zapisi(Spid, "  error " & Broj & ": " & Poraka)
