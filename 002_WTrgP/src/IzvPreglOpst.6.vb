@@ -19,7 +19,6 @@ Partial Public Class IzvPreglOpst
 
   'Za pecatenje na draft
 
-  Dim Align As CrystalDecisions.Shared.Alignment
 #End Region
 
 #Region " Shared Members "

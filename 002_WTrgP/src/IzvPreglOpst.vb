@@ -46,7 +46,6 @@ Partial Public Class IzvPreglOpst
 	''' </summary>
 	Private AltBoja As Integer = RGB(255, 255, 255)
 	Private crTekFont As New System.Drawing.Font("Arial Black", 9, FontStyle.Underline)
-	Private Align As New Alignment()
   Protected iAdapt As New System.Data.SqlClient.SqlDataAdapter
   Public dsTek As New DataSet
   Public dsTekOrig As DataSet

@@ -9,8 +9,6 @@ Partial Public Class MaskArt
 
 #End Region
 
-    Private Property MojArtikl() As BazaArtikl
-
     Private Sub txtArtSabl_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtArtSabl.Validated
         If txtKategArt.Text.Trim <> "2" Then
             ' se rapezenja definicijata

@@ -1,17 +1,17 @@
 Partial Public Class MaskArt
     Inherits MaskOpst
 
-    Private WithEvents txtCarProcKata, txtMarza, txtMinS, txtMaxS, txtOptS, txtVolumen As NumTextBox
-    Private WithEvents txtLokac, txtMatUsl, txtMakProiz, txtPopustM As StrTextBox
-    Private WithEvents txtSifKom, txtCarBr As TugaSifra
-    Private WithEvents txtSifAmb, txtSifra_ATC As TugaSifra
-    Private WithEvents txtImabroevi, txtImakomerc, txtImaPaleti, txtTezina, txtBruto As NumTextBox
-    Private WithEvents txtSodrziEd, txtProcAlkoh As NumTextBox
-    Private WithEvents txtRokKontrDali, txtDaliSurov As StrTextBox
-    Private WithEvents txtRokTraDen, txtMultiFaktor, txtParcVoArt As NumTextBox
-    Private WithEvents txtDogcena, txtMalcena, txtGotcena, txtSpecena, txtFakturna, txtPCena4, txtPCena5, txtPCena6 As NumTextBox
-    Private WithEvents txtSpecRabatOd, txtSpecRabatDo As DatumTextBox
-    Private WithEvents txtVisina, txtSirina, txtDolzina As NumTextBox
+    Private WithEvents txtCarProcKata As NumTextBox
+    Private WithEvents txtLokac As StrTextBox
+    Private WithEvents txtSifKom As TugaSifra
+    Private WithEvents txtSifAmb As TugaSifra
+    Private WithEvents txtImabroevi As NumTextBox
+    Private WithEvents txtSodrziEd As NumTextBox
+    Private WithEvents txtRokKontrDali As StrTextBox
+    Private WithEvents txtRokTraDen As NumTextBox
+    Private WithEvents txtDogcena As NumTextBox
+    Private WithEvents txtSpecRabatOd As DatumTextBox
+    Private WithEvents txtVisina As NumTextBox
 
     Private Sub txtLokac_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLokac.Validated
         ' Location is forced to upper case only when bPocOeTend is non-empty. Otherwise it is

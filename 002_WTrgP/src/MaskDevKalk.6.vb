@@ -3,16 +3,8 @@ Imports System.Data.SqlClient
 Partial Public Class MaskDevKalk
     Inherits WTrgP.MaskOpstSoTab
 
-    Private WithEvents txtSifNal, txtSifArt As WTrgP.TugaSifra
-    Private WithEvents txtUces, txtProdCena As WTrgP.NumTextBox
 
-    Private WithEvents txtAkciza, txtDrugo, txtBProvizija, txtSpedicija, txtCarina As WTrgP.NumTextBox
-    Private WithEvents txtBrKalk, txtOsiguruv, txtBrDok As WTrgP.NumTextBox
 
-    Private WithEvents txtNeFaktTr, txtNeFaktD1, txtNeFaktD2 As WTrgP.NumTextBox
-    Private WithEvents txtDodDanok1, txtPrelevman As WTrgP.NumTextBox
-    Private WithEvents txtDodDanok2, txtDevCena, txtKasa As WTrgP.NumTextBox
-    Private WithEvents txtPrevoz, txtMojaSuma As WTrgP.NumTextBox
 
 
     ''' <summary>

@@ -4,8 +4,6 @@ Imports System.Data.SqlClient
 Partial Public Class MaskDokRabNal
 	Inherits WTrgP.MaskOpst
 
-    Public Overridable Property MojDokRabNal() As BazaDokRabNal
-
 #Region "Dokum"
 #End Region
 

@@ -12,7 +12,7 @@ Imports WTrgPDll.BazaPartnDB
 
 
 Partial Public Class MaskDokRabNal
-	Inherits WTrgPDll.MDIChild.MaskOpst
+	Inherits WTrgP.MaskOpst
 
     Private Sub lstStavki_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 		If e.KeyCode = System.Windows.Forms.Keys.F4 AndAlso e.Alt = False Then

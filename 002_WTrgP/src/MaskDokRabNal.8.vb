@@ -1,13 +1,5 @@
 Partial Public Class MaskDokRabNal
     Inherits MaskOpst
-    Public Overridable Property MojDokRabNal() As BazaDokRabNal
-        Get
-            Return _MojDokRabNal
-        End Get
-        Set(ByVal Value As BazaDokRabNal)
-            _MojDokRabNal = Value
-        End Set
-    End Property
     Private Sub DodeliMat(ByVal lstOpst As NasLstEd, ByVal MatStavki As Stavr())
         Dim n, i As Integer
         Dim s As String

@@ -6,7 +6,6 @@ Imports WTrgP.Konv
 Partial Public Class MaskDokRabNal
 	Inherits MaskOpst
 
-	Private MoraOznPriPriemRabN$, ProizLotFormatRL$, RabNOELotNeVlezi$, RabNSamo1Art$
 
     ''' <summary>
     ''' Checks the rows and builds the document lines and warehouse lines from them. It stops at the

@@ -3,7 +3,6 @@ Option Explicit On
 
 Partial Public Class MaskDokrStavki
 
-    Private WithEvents txtCena As NumTextBox, txtAltKolic As NumTextBox
 
 #Region " LOKALNI PROCEDURI SO STAVKI "
     ''' <summary>

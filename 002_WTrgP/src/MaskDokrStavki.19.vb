@@ -13,13 +13,6 @@ Imports System.Math
 Partial Public Class MaskDokrStavki
     Inherits System.Windows.Forms.Form
 
-    Public WithEvents btnCena1 As System.Windows.Forms.RadioButton
-    Public WithEvents btnCena2 As System.Windows.Forms.RadioButton
-    Public WithEvents btnCena3 As System.Windows.Forms.RadioButton
-    Public WithEvents btnCena0 As System.Windows.Forms.RadioButton
-    Public WithEvents btnSpeCena As System.Windows.Forms.RadioButton
-    Public WithEvents btnKatNabCena As System.Windows.Forms.RadioButton
-    Public WithEvents btnFakturna As System.Windows.Forms.RadioButton
 
     Private Sub PresmFixProdCena(ByRef Cena As Decimal, ByVal selCmd As SqlCommand, ByVal OrgEdSoa As String, ByVal wSifArt As String, ByRef wSoaRabat As Decimal, ByVal OdTekRedicaVoGrid As Boolean)
         Dim wProcentZgol As Decimal

@@ -2,7 +2,7 @@ Imports System.Drawing.Printing
 Imports System.Data.SqlClient
 
 Partial Public Class MaskDokrStavki
-    Inherits MaskBase
+    Inherits System.Windows.Forms.Form
 
     Private Sub PrikTrajn(ByVal wSifArt As String)
 

@@ -2,7 +2,7 @@ Imports WTrgP.Baza
 Imports WTrgP.modPrv
 
 Partial Public Class MaskDokrStavki
-    Inherits System.Windows.Forms.UserControl
+    Inherits System.Windows.Forms.Form
 
     ''' <summary> Daliop podminzal za status I-minzal, a tipdok=1 </summary>
     Private Function ProvPodMinZal(ByVal wSifArt As String, ByVal wKolic As Decimal) As Boolean

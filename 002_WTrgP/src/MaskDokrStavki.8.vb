@@ -3,7 +3,6 @@ Imports System.Data.SqlClient
 Partial Public Class MaskDokrStavki
 
 
-  Private WithEvents txtPloviUcesOsn As NumTextBox, txtRabat As NumTextBox, MojList As NasLstEd
 
 
   ''' <summary>

@@ -17,18 +17,8 @@ Partial Public Class MaskDokrStavki
 	Public Shared FixImeNabcKata As String = ResNasi.CenaNabSifr
 	Private WithEvents MojList As NasLstEd
 	
-	Private WithEvents txtSifVel As TugaSifra
-	Private WithEvents txtPloviSifraTar As OpstTextBox
-	Private WithEvents txtPloviProcOsn As OpstTextBox
     Dim bGranDanok As Integer
-    Private WithEvents DesnoMeni As System.Windows.Forms.ContextMenu
-    Private WithEvents txtPloviMarza As OpstTextBox
-    Private WithEvents txtPloviNabCena As OpstTextBox
-    Private WithEvents txtAkciiKolku As NumTextBox
-    Private WithEvents txtArtPaket As OpstTextBox
     Private WithEvents txtCRR As TugaSifra
-    Private WithEvents txtNarVrska As OpstTextBox
-    Private WithEvents txtPloviUcesKol As NumTextBox
     ''' <summary>
     ''' Stays Nothing until code creates a table, so readers must allow for a missing table.
     ''' MapArtIma is a separate flag that the shown code does not tie to this field.

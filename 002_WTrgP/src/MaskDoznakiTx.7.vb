@@ -1,5 +1,5 @@
 Partial Public Class MaskDoznakiTX
-	Inherits WTrgPCommon.MaskOpst
+	Inherits WTrgP.MaskOpst
 #Region " Windows Form Designer generated code "
 #End Region
 

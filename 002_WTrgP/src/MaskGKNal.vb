@@ -224,4 +224,37 @@ Partial Public Class MaskGKNal
 
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
+
+    Public Sub New(ByVal LokObj As BazaGKNal, ByVal AktMoznost As String)
+        MyBase.New(LokObj, True, AktMoznost)
+        MojGKNal = LokObj
+    End Sub
+
+    ''' <summary>
+    ''' Nalogot wTipNal/wBrojNal se otvora od druga forma: bTimer go vnesuva koga ovaa forma ke
+    ''' stane aktivna (SendKeys odi vo aktivniot prozorec).
+    ''' </summary>
+    Public Sub New(ByVal LokObj As BazaGKNal, ByVal AktMoznost As String, ByVal wTipNal As String, ByVal wBrojNal As String, ByVal wPovikanOdForm As Form)
+        Me.New(LokObj, AktMoznost)
+        bOdnadvorTipNal = wTipNal
+        bOdnadvorBrNal = wBrojNal
+        bPovikanOdForm = wPovikanOdForm
+        bTimer = New System.Windows.Forms.Timer
+        bTimer.Interval = 300
+        bTimer.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Edenas, okolu 300 ms po otvoranjeto: gi vpisuva vidot i brojot na nalogot i pusta dva Enter,
+    ''' pa nalogot se podiga kako da go vnel korisnikot.
+    ''' </summary>
+    Private Sub bTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bTimer.Tick
+        bTimer.Enabled = False
+        Try
+            txtSifNal.Text = bOdnadvorTipNal
+            txtBrNal.Text = bOdnadvorBrNal
+            SendKeys.Send(ChrW(13) + ChrW(13))
+        Catch ex As System.Exception
+        End Try
+    End Sub
 End Class

@@ -6,8 +6,6 @@ Partial Public Class MaskNar
 
 #Region " Windows Form Designer generated code "
 
-    Private WithEvents cmdOdProfra, cmdNedNar As Button
-    Private WithEvents cmdOdDokr, cmdNerealizirani As Button
 
 #End Region
 

@@ -1,14 +1,6 @@
 Partial Public Class MaskNarStavBO
 
-  Private WithEvents txtSifraTar, txtStatus As OpstTextBox
-  Private WithEvents txtImeArt, txtEdMera As OpstTextBox
-  Private WithEvents txtKolic, txtRabat, txtCena, txtPCena As NumTextBox
-  Private WithEvents txtPakuv, txtKolicBO As NumTextBox
-  Private WithEvents txtNarIdOdNar, txtLokacija As OpstTextBox
 
-  Private WithEvents txtPloviSifraTar, txtPloviProcOsn As OpstTextBox
-  Private WithEvents txtPloviTekSost, txtPloviTekCena As OpstTextBox
-  Private WithEvents txtPloviKontrSer, txtPloviTez, txtPloviMarza As OpstTextBox
 
   ''' <summary>
   ''' Builds the line-item grid, the details panel under it and the optional price panels.

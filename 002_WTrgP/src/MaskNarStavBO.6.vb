@@ -1,10 +1,8 @@
 Option Strict Off
 Option Explicit On
 Partial Public Class MaskNarStavBO
-	Inherits System.Windows.Forms.UserControl
+	Inherits System.Windows.Forms.Form
 	
-	Private WithEvents txtPakuv, txtKolicBO As NumTextBox
-	Private WithEvents txtCena, txtPCena, txtRezerKolic As NumTextBox
 	
 	Public Sub PostaviRabat(ByVal NovUces As Decimal)
 		Dim i As Integer

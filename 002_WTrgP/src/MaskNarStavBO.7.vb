@@ -6,13 +6,7 @@ Imports CrystalDecisions.Shared
 Imports System.Runtime.InteropServices.Marshal
 Partial Public Class MaskNarStavBO
 
-    <System.CLSCompliant(False)> WithEvents txtSifraTar As WTrgP.OpstTextBox
     <System.CLSCompliant(False)> WithEvents MojList As WTrgP.NasLstEd
-    <System.CLSCompliant(False)> WithEvents txtEdMera As WTrgP.OpstTextBox
-    <System.CLSCompliant(False)> WithEvents txtPakuv As WTrgP.NumTextBox
-    <System.CLSCompliant(False)> WithEvents txtKolicBO As WTrgP.NumTextBox
-    <System.CLSCompliant(False)> WithEvents txtPCena As WTrgP.NumTextBox
-    <System.CLSCompliant(False)> WithEvents txtRezerKolic As WTrgP.NumTextBox
 
 #Region "Kategorija na Artikli"
 

@@ -15,8 +15,6 @@ Imports WTrgP.NasProekti
 Partial Public Class MaskNarStavki
     Inherits System.Windows.Forms.Form
 
-    Private Property MojList As NasLstEd
-    Private Property bVoForma As MaskNar
 
 
     Public Structure PodelArtUsl

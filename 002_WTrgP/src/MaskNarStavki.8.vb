@@ -13,12 +13,7 @@ Partial Public Class MaskNarStavki
     ' ***** Objekti od klasata *********************************
     ' *************************************************************
 
-    Private WithEvents txtImeArt, txtEdMera, txtBarKod As OpstTextBox
-    Private WithEvents txtKolic, txtAltKolic, txtKolicBO, txtCena, txtRabat, txtPCena, txtPakuv, txtPloviUcesOsn, txtPloviUcesKol As NumTextBox
-    Private WithEvents txtSifVel, txtSifBoja, txtCRR As TugaSifra
 
-    Private WithEvents txtFceCena1, txtFceCena2, txtFceCena3, txtFceCenaFak As NumTextBox
-    Private WithEvents txtFceMarza1, txtFceMarza2, txtFceMarza3, txtFceMarzaFak As NumTextBox
 
     Private Sub PrikSpecKart(ByVal sender As Object, ByVal e As System.EventArgs)
         If bVoForma.MojNar.VlIzl = "I" Then

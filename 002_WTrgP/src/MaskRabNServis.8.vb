@@ -4,14 +4,6 @@ Imports ADOR
 Partial Public Class MaskRabNServis
  Inherits MaskOpst
 
- Private WithEvents txtPocMin, txtKrMin As OpstTextBox
- Private WithEvents optServis, optKlima As OpstRadioButton
- Private WithEvents optAltServis, optAltMont As OpstRadioButton
- Private WithEvents txtCenaR, txtCena As NumTextBox
- Private WithEvents txtSifArt, txtRabotnik As TugaSifra
- Private WithEvents txtRabTros, txtCenPoRab, txtKrVredn As NumTextBox
- Private WithEvents txtOpisDog, txtDogovor As OpstTextBox
- Private WithEvents pnlRabCasovi, pnlStavDog, pnlFaktura, pnlStavki As Panel
 
  Private Sub OtvoriListaFakt(ByVal VoPanel As Panel)
   VoPanel.Location = New Point(0, 175)

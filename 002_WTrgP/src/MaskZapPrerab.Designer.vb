@@ -32,7 +32,6 @@ Partial Class MaskZapPrerab
     Private WithEvents txtPOsn2 As NumTextBox
     Private WithEvents txtKolic As NumTextBox
     Private WithEvents txtSifTar2 As OpstTextBox
-    Public WithEvents chkSoDanokProiz As WTrgP.OpstCheckBox
     Private WithEvents txtAltBrRN As OpstTextBox
     Private WithEvents txtPCena2 As NumTextBox
     Private WithEvents txtEdM2 As OpstTextBox
@@ -42,13 +41,11 @@ Partial Class MaskZapPrerab
     Private WithEvents bTimer As System.Windows.Forms.Timer
     Private WithEvents txtPakuv2 As NumTextBox
     Private WithEvents txtSifArt2 As TugaSifra
-    Private WithEvents lstStavki2 As NasLstEd
     Private WithEvents txtSifNal As TugaSifra
     Private WithEvents cmdPoSostav As System.Windows.Forms.Button
     Private WithEvents txtPOsn As NumTextBox
     Private WithEvents txtCena2 As NumTextBox
     Private WithEvents chAvtPecEtik As OpstCheckBox
-    Public WithEvents chkSoDanokTros As WTrgP.OpstCheckBox
     Private WithEvents txtOpis As StrTextBox
 
     'Form overrides dispose to clean up the component list.

@@ -239,6 +239,5 @@ Partial Public Class MaskZapPrerab
     Private lblImePFazi As System.Windows.Forms.Label
     Private lblSifra_PFaza As System.Windows.Forms.Label
     Private bZapZaPrerabVredn As String
-    Private bPresmNCRast_ProdOdOE As String
 
 End Class

@@ -1,65 +1,9 @@
 Partial Public Class MaskNar
     Inherits MaskOpst
 
-    Dim PodigPodrStaNar As String = "", LimitPoDiv As String = ""
-    Public CenPoPodgrTipArt As String = "", CenPoPodgr_Rabat2 As String = "", KomercMnoziNeto As String = ""
-    Public bNabCKatArtBezDDV As String = "", NabCenaSifrovnik As String = "", PredlCenaVlezNar As String = ""
 
-    Protected lblSifra_oe As New Label
-    Protected lblSifra_nar As New Label
-    Protected lblBroj_nar As New Label
-    Dim lblToc200 As New Label
-    Protected lblSifra_kup As New Label
-    Protected lblSifra_Obj As New Label
-    Protected lblIdentif_br As New Label
-    Dim lblSmena As New Label
-    Dim lblPrvaVtora As New Label
-    Dim lblGarancija As New Label
-    Protected lblDatum_dok As New Label
-    Protected lblRok As New Label
-    Protected lblDatum_dosp As New Label
-    Protected lblUces As New Label
-    Protected lblSifra_Pat As New Label
-    Dim lblKasa As New Label
-    Protected lblNivo As New Label
-    Dim lblSoDanok As New Label
-    Dim lblMagSoDanok As New Label
-    Dim lblPlatenDDV As New Label
-    Protected lblImeDok As New Label
-    Protected lblImeOrg As New Label
-    Protected lblImeKup As New Label
-    Protected lblImePat As New Label
-    Protected lblImeNivo As New Label
-    Dim lblKojaSmetka As New Label
-    Dim lbltxtGarancija As New Label
-    Dim lblSaldo As New Label
-    Dim lbltxtSaldo As New Label
-    Dim txtFloatingWait As New Label
-    Dim lblKojaSmetkaOpis As New Label
-    Dim lblProcMarza As New Label
-    Dim lblKurs As New Label
-    Dim lblDat_Ocek_Dali As New Label
-    Dim lblDat_Ocek As New Label
-    Dim lblPrev As New Label
-    Dim lblImePrev As New Label
 
-    Dim grboxOsn, grboxEkst As New GroupBox
-    Private WithEvents cmdScanpal As New Button
-    Private WithEvents cmdOdProfra As New Button
-    Private WithEvents cmdNedNar As New Button
-    Private WithEvents cmdPredlOdOdjava As New Button
-    Private WithEvents cmdPredlOdZal0 As New Button
-    Private WithEvents cmdExcel As New Button
-    Private WithEvents cmdOdDokr As New Button
-    Private WithEvents cmdNerealizirani As New Button
-    Private WithEvents cmdCelAsort As New Button
-    Private WithEvents cmdImport As New Button
-    Dim lblBrProekt, lblImeBrProekt As New Label
-    Private WithEvents MeniKomint As New ContextMenu
-    Dim lblOsnUslProd As New Label
-    Private WithEvents lstOsnUslProd As New OpstComboBox(ComboBoxStyle.DropDownList, False, True)
 
-    Dim bBeseKurs As Decimal = 0
 
     Public Sub New(ByVal LokObj As BazaNaracki, ByVal AktMoznost As String, ByVal PodTipNar As String, ByVal wSifOe As String, ByVal wSifDok As String, ByVal wBrDok As String, ByVal wPovikanOdForm As Form, ByVal NarID_Poteklo As Integer)
         MyBase.New(LokObj, True, AktMoznost)

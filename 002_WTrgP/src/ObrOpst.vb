@@ -110,6 +110,13 @@ Partial Public Class ObrOpst
     End Function
 
     ''' <summary>
+    ''' Asked when the form is closing; False keeps it open.
+    ''' </summary>
+    Protected Overridable Function MozeDaZatvoriForma() As Boolean
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Background of the panels and of the labels left by the cursor; a screen with an edit mode
     ''' returns its own colour while editing.
     ''' </summary>
@@ -383,6 +390,10 @@ Partial Public Class ObrOpst
 
     Private Sub cmdDodatni_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDodatni.Click
         StesniRasiriForma()
+    End Sub
+
+    Private Sub ObrOpst_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        If Not MozeDaZatvoriForma() Then e.Cancel = True
     End Sub
 
     Private Sub cmdKraj_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdKraj.Click

@@ -39,8 +39,6 @@ Partial Public Class ObrSMCenArtProdTab
 #Region " Web Form Designer Generated Code "
     
     Friend WithEvents lstCenDob_NNN As NasLstEd
-    Friend WithEvents MojTabOtvAkc As OpstEdenTabPage
-    Friend WithEvents MojTabAnaliza As OpstEdenTabPage
 
 #End Region
     ''' <summary>

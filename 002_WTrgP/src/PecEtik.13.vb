@@ -29,20 +29,8 @@ Partial Public Class PecEtik : Inherits System.Windows.Forms.Form
     Dim sCelos As String
     Dim fontSpecijalen As System.Drawing.Font
     '***********************
-    Structure TekstEtiketa
-        ''' <summary>
-        ''' One entry describes one printed label. In this form the fields hold partner and outlet
-        ''' values rather than article values.
-        ''' </summary>
-        Dim bImeArt As String
-        Dim bSif_bar As String
-        Dim bImeObj As String
-        Dim bImeArt2 As String
-    End Structure
     '***********************
 
-    Public pd As New System.Drawing.Printing.PrintDocument
-    Public ProcitajKonfig As New Zemi
     '******     
     Dim iVoFirmaIme As String    'TEKSTUALNA DEKLARACIJA - IME
     Dim iVoFirmaAdresa As String 'TEKSTUALNA DEKLARACIJA - ADRESA

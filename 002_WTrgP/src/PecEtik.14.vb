@@ -14,8 +14,6 @@ Imports CrystalDecisions.Shared
 Partial Public Class PecEtik
     Inherits System.Windows.Forms.Form
 
-    Dim pd As New System.Drawing.Printing.PrintDocument
-    Dim ProcitajKonfig As New Zemi
 
     ''' <summary>
     ''' Loads the layout settings for every label style, fills the EAN-13 and Code 128 tables,

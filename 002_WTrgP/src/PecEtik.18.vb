@@ -37,11 +37,8 @@ Partial Public Class PecEtik
     Dim FontIznos128B As String
     Dim GFontIznos128B As Single
 
-    Dim bGoleminaFont As Integer = 9
-    Dim bOffYPredCovecki As Integer = 2
     Dim iKolkuCoveckiZnaci As Integer
 
-    Dim ProcitajKonfig As New Zemi
     Dim KonfBarkod As BarkodKonfig  'celata konfiguracijata na barkodovite
 
     'Print data for Code 128 barcode
@@ -181,172 +178,24 @@ Partial Public Class PecEtik
 #Region "Barcode Arrays"
     Dim bForm As Form
     ' EAN13
-    Dim LeftHand_Odd() As String = {"0001101", "0011001", "0010011", "0111101", "0100011", "0110001", "0101111", "0111011", "0110111", "0001011"}
-    Dim LeftHand_Even() As String = {"0100111", "0110011", "0011011", "0100001", "0011101", "0111001", "0000101", "0010001", "0001001", "0010111"}
-    Dim Right_Hand() As String = {"1110010", "1100110", "1101100", "1000010", "1011100", "1001110", "1010000", "1000100", "1001000", "1110100"}
     ''' <summary>
     ''' StartSegment and StopSegment have no initializer and are Nothing until they are assigned.
     ''' </summary>
     Dim StartSegment() As String
     Dim StopSegment() As String
 
-    ''' <summary>
-    ''' Indexed by the leading EAN-13 digit. Each of its six letters chooses LeftHand_Odd ('O') or
-    ''' LeftHand_Even ('E') for the six left-hand digits in order, and the first letter is always
-    ''' 'O'.
-    ''' </summary>
-    Dim Parity() As String = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
 
     ' Code128
     '    A pattern consists of three bars and three spaces, a sequence of light and dark modules. Each of the 107 symbols
     '    (95 printable ASCII characters, 3 start characters, stop characters, and the quiet zone at the end) has a
     '    unique pattern. Common elements of all symbols are the quiet zone and the start/stop patterns.
 
-    Dim aSiteCode()() As Integer = { _
-        New Integer() {0, 1, 2, 4, 2, 8, 2}, _
-        New Integer() {1, 1, 2, 5, 2, 8, 2}, _
-        New Integer() {2, 1, 2, 5, 2, 9, 2}, _
-        New Integer() {3, 1, 1, 4, 1, 7, 2}, _
-        New Integer() {4, 1, 1, 4, 1, 8, 2}, _
-        New Integer() {5, 1, 1, 5, 1, 8, 2}, _
-        New Integer() {6, 1, 1, 4, 2, 8, 1}, _
-        New Integer() {7, 1, 1, 4, 2, 9, 1}, _
-        New Integer() {8, 1, 1, 5, 2, 9, 1}, _
-        New Integer() {9, 1, 2, 5, 1, 8, 1}, _
-        New Integer() {10, 1, 2, 5, 1, 9, 1}, _
-        New Integer() {11, 1, 2, 6, 1, 9, 1}, _
-        New Integer() {12, 1, 1, 3, 2, 7, 3}, _
-        New Integer() {13, 1, 1, 4, 2, 7, 3}, _
-        New Integer() {14, 1, 1, 4, 2, 8, 3}, _
-        New Integer() {15, 1, 1, 3, 3, 8, 2}, _
-        New Integer() {16, 1, 1, 4, 3, 8, 2}, _
-        New Integer() {17, 1, 1, 4, 3, 9, 2}, _
-        New Integer() {18, 1, 2, 5, 3, 10, 1}, _
-        New Integer() {19, 1, 2, 5, 1, 7, 3}, _
-        New Integer() {20, 1, 2, 5, 1, 8, 3}, _
-        New Integer() {21, 1, 2, 4, 3, 9, 1}, _
-        New Integer() {22, 1, 2, 5, 3, 9, 1}, _
-        New Integer() {23, 1, 3, 5, 2, 8, 3}, _
-        New Integer() {24, 1, 3, 5, 1, 8, 2}, _
-        New Integer() {25, 1, 3, 6, 1, 8, 2}, _
-        New Integer() {26, 1, 3, 6, 1, 9, 2}, _
-        New Integer() {27, 1, 3, 5, 2, 9, 1}, _
-        New Integer() {28, 1, 3, 6, 2, 9, 1}, _
-        New Integer() {29, 1, 3, 6, 2, 10, 1}, _
-        New Integer() {30, 1, 2, 4, 2, 7, 2}, _
-        New Integer() {31, 1, 2, 4, 2, 9, 2}, _
-        New Integer() {32, 1, 2, 6, 2, 9, 2}, _
-        New Integer() {33, 1, 1, 3, 1, 7, 2}, _
-        New Integer() {34, 1, 1, 5, 1, 7, 2}, _
-        New Integer() {35, 1, 1, 5, 1, 9, 2}, _
-        New Integer() {36, 1, 1, 3, 2, 8, 1}, _
-        New Integer() {37, 1, 1, 5, 2, 8, 1}, _
-        New Integer() {38, 1, 1, 5, 2, 10, 1}, _
-        New Integer() {39, 1, 2, 4, 1, 8, 1}, _
-        New Integer() {40, 1, 2, 6, 1, 8, 1}, _
-        New Integer() {41, 1, 2, 6, 1, 10, 1}, _
-        New Integer() {42, 1, 1, 3, 2, 6, 3}, _
-        New Integer() {43, 1, 1, 3, 2, 8, 3}, _
-        New Integer() {44, 1, 1, 5, 2, 8, 3}, _
-        New Integer() {45, 1, 1, 3, 3, 7, 2}, _
-        New Integer() {46, 1, 1, 3, 3, 9, 2}, _
-        New Integer() {47, 1, 1, 5, 3, 9, 2}, _
-        New Integer() {48, 1, 3, 5, 3, 9, 2}, _
-        New Integer() {49, 1, 2, 4, 1, 8, 3}, _
-        New Integer() {50, 1, 2, 6, 1, 8, 3}, _
-        New Integer() {51, 1, 2, 4, 3, 8, 1}, _
-        New Integer() {52, 1, 2, 4, 3, 10, 1}, _
-        New Integer() {53, 1, 2, 4, 3, 8, 3}, _
-        New Integer() {54, 1, 3, 5, 1, 7, 2}, _
-        New Integer() {55, 1, 3, 5, 1, 9, 2}, _
-        New Integer() {56, 1, 3, 7, 1, 9, 2}, _
-        New Integer() {57, 1, 3, 5, 2, 8, 1}, _
-        New Integer() {58, 1, 3, 5, 2, 10, 1}, _
-        New Integer() {59, 1, 3, 7, 2, 10, 1}, _
-        New Integer() {60, 1, 3, 5, 4, 10, 1}, _
-        New Integer() {61, 1, 2, 5, 1, 10, 1}, _
-        New Integer() {62, 1, 4, 8, 1, 10, 1}, _
-        New Integer() {63, 1, 1, 3, 1, 6, 2}, _
-        New Integer() {64, 1, 1, 3, 1, 8, 2}, _
-        New Integer() {65, 1, 1, 4, 1, 6, 2}, _
-        New Integer() {66, 1, 1, 4, 1, 9, 2}, _
-        New Integer() {67, 1, 1, 6, 1, 8, 2}, _
-        New Integer() {68, 1, 1, 6, 1, 9, 2}, _
-        New Integer() {69, 1, 1, 3, 2, 7, 1}, _
-        New Integer() {70, 1, 1, 3, 2, 9, 1}, _
-        New Integer() {71, 1, 1, 4, 2, 7, 1}, _
-        New Integer() {72, 1, 1, 4, 2, 10, 1}, _
-        New Integer() {73, 1, 1, 6, 2, 9, 1}, _
-        New Integer() {74, 1, 1, 6, 2, 10, 1}, _
-        New Integer() {75, 1, 2, 7, 1, 10, 1}, _
-        New Integer() {76, 1, 2, 5, 1, 7, 1}, _
-        New Integer() {77, 1, 4, 6, 3, 10, 1}, _
-        New Integer() {78, 1, 2, 7, 1, 9, 1}, _
-        New Integer() {79, 1, 1, 5, 4, 10, 1}, _
-        New Integer() {80, 1, 1, 3, 1, 6, 4}, _
-        New Integer() {81, 1, 1, 4, 1, 6, 4}, _
-        New Integer() {82, 1, 1, 4, 1, 7, 4}, _
-        New Integer() {83, 1, 1, 3, 4, 9, 1}, _
-        New Integer() {84, 1, 1, 4, 4, 9, 1}, _
-        New Integer() {85, 1, 1, 4, 4, 10, 1}, _
-        New Integer() {86, 1, 4, 6, 1, 9, 1}, _
-        New Integer() {87, 1, 4, 7, 1, 9, 1}, _
-        New Integer() {88, 1, 4, 7, 1, 10, 1}, _
-        New Integer() {89, 1, 2, 4, 2, 7, 4}, _
-        New Integer() {90, 1, 2, 4, 4, 9, 2}, _
-        New Integer() {91, 1, 4, 6, 2, 9, 2}, _
-        New Integer() {92, 1, 1, 3, 1, 5, 4}, _
-        New Integer() {93, 1, 1, 3, 1, 7, 4}, _
-        New Integer() {94, 1, 1, 5, 1, 7, 4}, _
-        New Integer() {95, 1, 1, 3, 4, 8, 1}, _
-        New Integer() {96, 1, 1, 3, 4, 10, 1}, _
-        New Integer() {97, 1, 4, 6, 1, 8, 1}, _
-        New Integer() {98, 1, 4, 6, 1, 10, 1}, _
-        New Integer() {99, 1, 1, 3, 3, 7, 4}, _
-        New Integer() {100, 1, 1, 3, 4, 8, 3}, _
-        New Integer() {101, 1, 3, 5, 1, 7, 4}, _
-        New Integer() {102, 1, 4, 6, 1, 8, 3}} 'Code128SubCode
 
 
-    ''' <summary>
-    ''' One entry per printed label. Copies of the same article are separate entries holding the
-    ''' same values.
-    ''' </summary>
-    Private Structure TekstEtiketa
-        Public bSif_art As String '9
-        Public bSif_bar As String '12
-        Public bImeart As String '25
-        Public bImeArt2 As String '25
-        Public bImaKomerc As Double '5
-        Public bImaBroevi As Double '5
-        Public bDDVProc As Double '5
-        Public bCena As Double '8
-        Public bCena2 As Double '8
-        Public bMalCena As Double
-        Public bDogCena As Double
-        Public bCenaBezDDV As Double
-        Public bCenaSoDDVA As Double
-        Public bCenaSoDDV As Double
-        Public bCenaPak As Double
-        Public bCenaVal As Double
-
-    End Structure
     ' Code 16 K
     Dim TotalSegments As Integer
 #End Region
 
-    ''' <summary>
-    ''' System.Drawing silently substitutes a default family when a named font such as "Arial
-    ''' Narrow" is not installed, so labels still print but with different metrics.
-    ''' </summary>
-    Dim fKirGol As Font = New Font(TekProm.fontTek, 16.0F, FontStyle.Regular)
-    Dim fLatMal As Font = New Font(TekProm.fontTekNum, 8.0F, FontStyle.Regular)
-    Dim fLatGol As Font = New Font("Arial Narrow", 42.0F, FontStyle.Bold)
-    Dim fLatMid As Font = New Font("Arial Narrow", 21.0F, FontStyle.Bold)
-    ''' <summary>
-    ''' A single PrintDocument is created per form instance.
-    ''' </summary>
-    Dim pd As New PrintDocument
     ''' <summary>
     ''' Loads every article that matches the filters through sp_Katart_Pregled and builds one
     ''' TekstEtiketa entry per requested copy. The first and second prices are computed with or

@@ -734,11 +734,15 @@ Partial Public Class PecEtik
     Public PaperOrient As String = "P"
     ''' <summary>
     ''' A single PrintDocument is shared by every print from this form instance.
+    ''' A single PrintDocument is created per form instance.
+    ''' One PrintDocument per form instance.
+    ''' A single PrintDocument belongs to each form instance.
+    ''' Handlers declared with Handles pd follow whatever PrintDocument is in this field: assigning
+    ''' a new instance moves them to it, and setting it to Nothing detaches them.
     ''' </summary>
-    Private pd As New Drawing.Printing.PrintDocument()
+    Private WithEvents pd As New Drawing.Printing.PrintDocument()
     'ваков тип на променлива се користи кога се зема
     'од sekoja vrednost sto e vo Baza=Zemi ova treba vo Baza
-    Private ProcitajKonfig As Zemi = New Zemi()
     '------------------------------------------
     'Оваа променлива ни кажува од фризерската етикета
     'колку е големо нашето лого

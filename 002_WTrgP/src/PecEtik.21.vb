@@ -5,11 +5,6 @@ Imports ADODB
 
 Partial Public Class PecEtik : Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' A single PrintDocument belongs to each form instance.
-    ''' </summary>
-    Dim pd As New System.Drawing.Printing.PrintDocument
-    Dim ProcitajKonfig As New Zemi
 
 
 
@@ -907,15 +902,6 @@ Partial Public Class PecEtik : Inherits System.Windows.Forms.Form
 
 
 
-    ''' <summary>
-    ''' These fonts have fixed sizes and are not taken from the configuration. If Arial Narrow is
-    ''' not installed, GDI+ substitutes a default family instead of failing, so text metrics change
-    ''' without any error.
-    ''' </summary>
-    Dim fKirGol As Font = New Font(TekProm.fontTek, 16, FontStyle.Regular)
-    Dim fLatMal As Font = New Font(TekProm.fontTekNum, 8, FontStyle.Regular)
-    Dim fLatGol As Font = New Font("Arial Narrow", 42, FontStyle.Bold)
-    Dim fLatMid As Font = New Font("Arial Narrow", 21, FontStyle.Bold)
 
 
 
@@ -923,135 +909,8 @@ Partial Public Class PecEtik : Inherits System.Windows.Forms.Form
     'CODE128-B
 
     Dim bBarKodDigit As Integer
-    ''' <summary>
-    ''' EAN-13 L-code patterns for digits 0–9, 7 modules each, "1" for bar. These are used for
-    ''' left-half digits whose Parity letter is "O".
-    ''' </summary>
-    Dim LeftHand_Odd As String() = {"0001101", "0011001", "0010011", "0111101", "0100011", "0110001", "0101111", "0111011", "0110111", "0001011"}
-    ''' <summary>
-    ''' EAN-13 G-code patterns for left-half digits whose Parity letter is "E". Each entry is the
-    ''' mirror image of the Right_Hand entry for the same digit; for example, 0 gives "1110010"
-    ''' reversed, "0100111".
-    ''' </summary>
-    Dim LeftHand_Even As String() = {"0100111", "0110011", "0011011", "0100001", "0011101", "0111001", "0000101", "0010001", "0001001", "0010111"}
-    ''' <summary>
-    ''' EAN-13 R-code patterns for the six right-half digits. Each is the bitwise inverse of the
-    ''' LeftHand_Odd entry for the same digit; for example, "0001101" becomes "1110010".
-    ''' </summary>
-    Dim Right_Hand As String() = {"1110010", "1100110", "1101100", "1000010", "1011100", "1001110", "1010000", "1000100", "1001000", "1110100"}
-    ''' <summary>
-    ''' Indexed by the first EAN-13 digit, which is not drawn as bars. The six letters choose L
-    ''' ("O") or G ("E") for digits 2 to 7. For example, a leading 5 gives "OEEOOE": digit 2 uses L,
-    ''' digits 3 and 4 use G, digits 5 and 6 use L, and digit 7 uses G. A leading 0 uses L
-    ''' throughout.
-    ''' </summary>
-    Dim Parity As String() = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
 
     'START,STOP,...
-    Dim aSiteCode As Integer()() = New Integer()() { _
-        New Integer() {0, 1, 2, 4, 2, 8, 2}, _
-        New Integer() {1, 1, 2, 5, 2, 8, 2}, _
-        New Integer() {2, 1, 2, 5, 2, 9, 2}, _
-        New Integer() {3, 1, 1, 4, 1, 7, 2}, _
-        New Integer() {4, 1, 1, 4, 1, 8, 2}, _
-        New Integer() {5, 1, 1, 5, 1, 8, 2}, _
-        New Integer() {6, 1, 1, 4, 2, 8, 1}, _
-        New Integer() {7, 1, 1, 4, 2, 9, 1}, _
-        New Integer() {8, 1, 1, 5, 2, 9, 1}, _
-        New Integer() {9, 1, 2, 5, 1, 8, 1}, _
-        New Integer() {10, 1, 2, 5, 1, 9, 1}, _
-        New Integer() {11, 1, 2, 6, 1, 9, 1}, _
-        New Integer() {12, 1, 1, 3, 2, 7, 3}, _
-        New Integer() {13, 1, 1, 4, 2, 7, 3}, _
-        New Integer() {14, 1, 1, 4, 2, 8, 3}, _
-        New Integer() {15, 1, 1, 3, 3, 8, 2}, _
-        New Integer() {16, 1, 1, 4, 3, 8, 2}, _
-        New Integer() {17, 1, 1, 4, 3, 9, 2}, _
-        New Integer() {18, 1, 2, 5, 3, 10, 1}, _
-        New Integer() {19, 1, 2, 5, 1, 7, 3}, _
-        New Integer() {20, 1, 2, 5, 1, 8, 3}, _
-        New Integer() {21, 1, 2, 4, 3, 9, 1}, _
-        New Integer() {22, 1, 2, 5, 3, 9, 1}, _
-        New Integer() {23, 1, 3, 5, 2, 8, 3}, _
-        New Integer() {24, 1, 3, 5, 1, 8, 2}, _
-        New Integer() {25, 1, 3, 6, 1, 8, 2}, _
-        New Integer() {26, 1, 3, 6, 1, 9, 2}, _
-        New Integer() {27, 1, 3, 5, 2, 9, 1}, _
-        New Integer() {28, 1, 3, 6, 2, 9, 1}, _
-        New Integer() {29, 1, 3, 6, 2, 10, 1}, _
-        New Integer() {30, 1, 2, 4, 2, 7, 2}, _
-        New Integer() {31, 1, 2, 4, 2, 9, 2}, _
-        New Integer() {32, 1, 2, 6, 2, 9, 2}, _
-        New Integer() {33, 1, 1, 3, 1, 7, 2}, _
-        New Integer() {34, 1, 1, 5, 1, 7, 2}, _
-        New Integer() {35, 1, 1, 5, 1, 9, 2}, _
-        New Integer() {36, 1, 1, 3, 2, 8, 1}, _
-        New Integer() {37, 1, 1, 5, 2, 8, 1}, _
-        New Integer() {38, 1, 1, 5, 2, 10, 1}, _
-        New Integer() {39, 1, 2, 4, 1, 8, 1}, _
-        New Integer() {40, 1, 2, 6, 1, 8, 1}, _
-        New Integer() {41, 1, 2, 6, 1, 10, 1}, _
-        New Integer() {42, 1, 1, 3, 2, 6, 3}, _
-        New Integer() {43, 1, 1, 3, 2, 8, 3}, _
-        New Integer() {44, 1, 1, 5, 2, 8, 3}, _
-        New Integer() {45, 1, 1, 3, 3, 7, 2}, _
-        New Integer() {46, 1, 1, 3, 3, 9, 2}, _
-        New Integer() {47, 1, 1, 5, 3, 9, 2}, _
-        New Integer() {48, 1, 3, 5, 3, 9, 2}, _
-        New Integer() {49, 1, 2, 4, 1, 8, 3}, _
-        New Integer() {50, 1, 2, 6, 1, 8, 3}, _
-        New Integer() {51, 1, 2, 4, 3, 8, 1}, _
-        New Integer() {52, 1, 2, 4, 3, 10, 1}, _
-        New Integer() {53, 1, 2, 4, 3, 8, 3}, _
-        New Integer() {54, 1, 3, 5, 1, 7, 2}, _
-        New Integer() {55, 1, 3, 5, 1, 9, 2}, _
-        New Integer() {56, 1, 3, 7, 1, 9, 2}, _
-        New Integer() {57, 1, 3, 5, 2, 8, 1}, _
-        New Integer() {58, 1, 3, 5, 2, 10, 1}, _
-        New Integer() {59, 1, 3, 7, 2, 10, 1}, _
-        New Integer() {60, 1, 3, 5, 4, 10, 1}, _
-        New Integer() {61, 1, 2, 5, 1, 10, 1}, _
-        New Integer() {62, 1, 4, 8, 1, 10, 1}, _
-        New Integer() {63, 1, 1, 3, 1, 6, 2}, _
-        New Integer() {64, 1, 1, 3, 1, 8, 2}, _
-        New Integer() {65, 1, 1, 4, 1, 6, 2}, _
-        New Integer() {66, 1, 1, 4, 1, 9, 2}, _
-        New Integer() {67, 1, 1, 6, 1, 8, 2}, _
-        New Integer() {68, 1, 1, 6, 1, 9, 2}, _
-        New Integer() {69, 1, 1, 3, 2, 7, 1}, _
-        New Integer() {70, 1, 1, 3, 2, 9, 1}, _
-        New Integer() {71, 1, 1, 4, 2, 7, 1}, _
-        New Integer() {72, 1, 1, 4, 2, 10, 1}, _
-        New Integer() {73, 1, 1, 6, 2, 9, 1}, _
-        New Integer() {74, 1, 1, 6, 2, 10, 1}, _
-        New Integer() {75, 1, 2, 7, 1, 10, 1}, _
-        New Integer() {76, 1, 2, 5, 1, 7, 1}, _
-        New Integer() {77, 1, 4, 6, 3, 10, 1}, _
-        New Integer() {78, 1, 2, 7, 1, 9, 1}, _
-        New Integer() {79, 1, 1, 5, 4, 10, 1}, _
-        New Integer() {80, 1, 1, 3, 1, 6, 4}, _
-        New Integer() {81, 1, 1, 4, 1, 6, 4}, _
-        New Integer() {82, 1, 1, 4, 1, 7, 4}, _
-        New Integer() {83, 1, 1, 3, 4, 9, 1}, _
-        New Integer() {84, 1, 1, 4, 4, 9, 1}, _
-        New Integer() {85, 1, 1, 4, 4, 10, 1}, _
-        New Integer() {86, 1, 4, 6, 1, 9, 1}, _
-        New Integer() {87, 1, 4, 7, 1, 9, 1}, _
-        New Integer() {88, 1, 4, 7, 1, 10, 1}, _
-        New Integer() {89, 1, 2, 4, 2, 7, 4}, _
-        New Integer() {90, 1, 2, 4, 4, 9, 2}, _
-        New Integer() {91, 1, 4, 6, 2, 9, 2}, _
-        New Integer() {92, 1, 1, 3, 1, 5, 4}, _
-        New Integer() {93, 1, 1, 3, 1, 7, 4}, _
-        New Integer() {94, 1, 1, 5, 1, 7, 4}, _
-        New Integer() {95, 1, 1, 3, 4, 8, 1}, _
-        New Integer() {96, 1, 1, 3, 4, 10, 1}, _
-        New Integer() {97, 1, 4, 6, 1, 8, 1}, _
-        New Integer() {98, 1, 4, 6, 1, 10, 1}, _
-        New Integer() {99, 1, 1, 3, 3, 7, 4}, _
-        New Integer() {100, 1, 1, 3, 4, 8, 3}, _
-        New Integer() {101, 1, 3, 5, 1, 7, 4}, _
-        New Integer() {102, 1, 4, 6, 1, 8, 3}}
 
 #End Region
 

@@ -466,11 +466,23 @@ Partial Public Class PecEtik
         End If
     End Sub
 
+    ''' <summary>
+    ''' One entry describes one printed label. In this form the fields hold partner and outlet
+    ''' values rather than article values.
+    ''' One entry per printed label. Copies of the same article are separate entries holding the
+    ''' same values.
+    ''' One element per printed label, not per article; an article asked for twice appears as two
+    ''' equal elements.
+    ''' </summary>
     Private Structure TekstEtiketa
         Public bSif_art As String
         Public bImeart As String
         Public bImeArt2 As String
         Public bAltImeArt As String
+        ''' <summary>
+        ''' Filled with the extra text passed to the constructor, the same for every label, not with
+        ''' a value read from the database.
+        ''' </summary>
         Public bSif_bar As String
         Public bSif_bar2 As String
         Public bImeObj As String
@@ -496,5 +508,7 @@ Partial Public Class PecEtik
         Public bStaraCenaPak As Double
         Public bStaraMalCena As Double
         Public bStaraDogCena As Double
+        Public bCenaSoDDVA As Double
+        Public bCenaVal As Double
     End Structure
 End Class

@@ -6,7 +6,6 @@ Partial Public Class PecEtik
 
 #Region "DEKLARACII"
 
-    Dim pd As New PrintDocument
     Dim ProcitajKonfig As New Zemi
 
     ''' <summary>
@@ -738,9 +737,7 @@ Partial Public Class PecEtik
     Dim ImeSpeCena As String = TekParam.CenaNaslovSpe
 
     Dim bDaliCoveckiZnaci As Boolean = True 'vmetnuva (Enter) pred poteshki zborovi za da e prvata bukva golema
-    Dim bGoleminaFont As Int16 = 9 'golemina na Fontot vo slucaj kogash treba da ima blago umanjuvanje
     Dim bImeFont As String = TekProm.fontTekNum 'moze da se filovat od konfigi
-    Dim bOffYPredCovecki As Int16 = 2 'off-set vo Y osa prethodna etiketa za da ima procep megju etiketite so po 1 mm
 
     '31.05.19
     Dim bPecIme As DaNe = DaNe.Da 'vo slucaj Kartonka da pecati ime na artikal ili ne (vo slucaj na Rucno cenkanje treba preku form)
@@ -753,157 +750,66 @@ Partial Public Class PecEtik
 
 #Region "BARKOD"
 
-    ''' <summary>
-    ''' The first element of each row equals its row index, 0 to 102, so rows must not be reordered
-    ''' or removed.
-    ''' </summary>
-    Dim aSiteCode As Integer()() = { _
-        New Integer() {0, 1, 2, 4, 2, 8, 2}, _
-        New Integer() {1, 1, 2, 5, 2, 8, 2}, _
-        New Integer() {2, 1, 2, 5, 2, 9, 2}, _
-        New Integer() {3, 1, 1, 4, 1, 7, 2}, _
-        New Integer() {4, 1, 1, 4, 1, 8, 2}, _
-        New Integer() {5, 1, 1, 5, 1, 8, 2}, _
-        New Integer() {6, 1, 1, 4, 2, 8, 1}, _
-        New Integer() {7, 1, 1, 4, 2, 9, 1}, _
-        New Integer() {8, 1, 1, 5, 2, 9, 1}, _
-        New Integer() {9, 1, 2, 5, 1, 8, 1}, _
-        New Integer() {10, 1, 2, 5, 1, 9, 1}, _
-        New Integer() {11, 1, 2, 6, 1, 9, 1}, _
-        New Integer() {12, 1, 1, 3, 2, 7, 3}, _
-        New Integer() {13, 1, 1, 4, 2, 7, 3}, _
-        New Integer() {14, 1, 1, 4, 2, 8, 3}, _
-        New Integer() {15, 1, 1, 3, 3, 8, 2}, _
-        New Integer() {16, 1, 1, 4, 3, 8, 2}, _
-        New Integer() {17, 1, 1, 4, 3, 9, 2}, _
-        New Integer() {18, 1, 2, 5, 3, 10, 1}, _
-        New Integer() {19, 1, 2, 5, 1, 7, 3}, _
-        New Integer() {20, 1, 2, 5, 1, 8, 3}, _
-        New Integer() {21, 1, 2, 4, 3, 9, 1}, _
-        New Integer() {22, 1, 2, 5, 3, 9, 1}, _
-        New Integer() {23, 1, 3, 5, 2, 8, 3}, _
-        New Integer() {24, 1, 3, 5, 1, 8, 2}, _
-        New Integer() {25, 1, 3, 6, 1, 8, 2}, _
-        New Integer() {26, 1, 3, 6, 1, 9, 2}, _
-        New Integer() {27, 1, 3, 5, 2, 9, 1}, _
-        New Integer() {28, 1, 3, 6, 2, 9, 1}, _
-        New Integer() {29, 1, 3, 6, 2, 10, 1}, _
-        New Integer() {30, 1, 2, 4, 2, 7, 2}, _
-        New Integer() {31, 1, 2, 4, 2, 9, 2}, _
-        New Integer() {32, 1, 2, 6, 2, 9, 2}, _
-        New Integer() {33, 1, 1, 3, 1, 7, 2}, _
-        New Integer() {34, 1, 1, 5, 1, 7, 2}, _
-        New Integer() {35, 1, 1, 5, 1, 9, 2}, _
-        New Integer() {36, 1, 1, 3, 2, 8, 1}, _
-        New Integer() {37, 1, 1, 5, 2, 8, 1}, _
-        New Integer() {38, 1, 1, 5, 2, 10, 1}, _
-        New Integer() {39, 1, 2, 4, 1, 8, 1}, _
-        New Integer() {40, 1, 2, 6, 1, 8, 1}, _
-        New Integer() {41, 1, 2, 6, 1, 10, 1}, _
-        New Integer() {42, 1, 1, 3, 2, 6, 3}, _
-        New Integer() {43, 1, 1, 3, 2, 8, 3}, _
-        New Integer() {44, 1, 1, 5, 2, 8, 3}, _
-        New Integer() {45, 1, 1, 3, 3, 7, 2}, _
-        New Integer() {46, 1, 1, 3, 3, 9, 2}, _
-        New Integer() {47, 1, 1, 5, 3, 9, 2}, _
-        New Integer() {48, 1, 3, 5, 3, 9, 2}, _
-        New Integer() {49, 1, 2, 4, 1, 8, 3}, _
-        New Integer() {50, 1, 2, 6, 1, 8, 3}, _
-        New Integer() {51, 1, 2, 4, 3, 8, 1}, _
-        New Integer() {52, 1, 2, 4, 3, 10, 1}, _
-        New Integer() {53, 1, 2, 4, 3, 8, 3}, _
-        New Integer() {54, 1, 3, 5, 1, 7, 2}, _
-        New Integer() {55, 1, 3, 5, 1, 9, 2}, _
-        New Integer() {56, 1, 3, 7, 1, 9, 2}, _
-        New Integer() {57, 1, 3, 5, 2, 8, 1}, _
-        New Integer() {58, 1, 3, 5, 2, 10, 1}, _
-        New Integer() {59, 1, 3, 7, 2, 10, 1}, _
-        New Integer() {60, 1, 3, 5, 4, 10, 1}, _
-        New Integer() {61, 1, 2, 5, 1, 10, 1}, _
-        New Integer() {62, 1, 4, 8, 1, 10, 1}, _
-        New Integer() {63, 1, 1, 3, 1, 6, 2}, _
-        New Integer() {64, 1, 1, 3, 1, 8, 2}, _
-        New Integer() {65, 1, 1, 4, 1, 6, 2}, _
-        New Integer() {66, 1, 1, 4, 1, 9, 2}, _
-        New Integer() {67, 1, 1, 6, 1, 8, 2}, _
-        New Integer() {68, 1, 1, 6, 1, 9, 2}, _
-        New Integer() {69, 1, 1, 3, 2, 7, 1}, _
-        New Integer() {70, 1, 1, 3, 2, 9, 1}, _
-        New Integer() {71, 1, 1, 4, 2, 7, 1}, _
-        New Integer() {72, 1, 1, 4, 2, 10, 1}, _
-        New Integer() {73, 1, 1, 6, 2, 9, 1}, _
-        New Integer() {74, 1, 1, 6, 2, 10, 1}, _
-        New Integer() {75, 1, 2, 7, 1, 10, 1}, _
-        New Integer() {76, 1, 2, 5, 1, 7, 1}, _
-        New Integer() {77, 1, 4, 6, 3, 10, 1}, _
-        New Integer() {78, 1, 2, 7, 1, 9, 1}, _
-        New Integer() {79, 1, 1, 5, 4, 10, 1}, _
-        New Integer() {80, 1, 1, 3, 1, 6, 4}, _
-        New Integer() {81, 1, 1, 4, 1, 6, 4}, _
-        New Integer() {82, 1, 1, 4, 1, 7, 4}, _
-        New Integer() {83, 1, 1, 3, 4, 9, 1}, _
-        New Integer() {84, 1, 1, 4, 4, 9, 1}, _
-        New Integer() {85, 1, 1, 4, 4, 10, 1}, _
-        New Integer() {86, 1, 4, 6, 1, 9, 1}, _
-        New Integer() {87, 1, 4, 7, 1, 9, 1}, _
-        New Integer() {88, 1, 4, 7, 1, 10, 1}, _
-        New Integer() {89, 1, 2, 4, 2, 7, 4}, _
-        New Integer() {90, 1, 2, 4, 4, 9, 2}, _
-        New Integer() {91, 1, 4, 6, 2, 9, 2}, _
-        New Integer() {92, 1, 1, 3, 1, 5, 4}, _
-        New Integer() {93, 1, 1, 3, 1, 7, 4}, _
-        New Integer() {94, 1, 1, 5, 1, 7, 4}, _
-        New Integer() {95, 1, 1, 3, 4, 8, 1}, _
-        New Integer() {96, 1, 1, 3, 4, 10, 1}, _
-        New Integer() {97, 1, 4, 6, 1, 8, 1}, _
-        New Integer() {98, 1, 4, 6, 1, 10, 1}, _
-        New Integer() {99, 1, 1, 3, 3, 7, 4}, _
-        New Integer() {100, 1, 1, 3, 4, 8, 3}, _
-        New Integer() {101, 1, 3, 5, 1, 7, 4}, _
-        New Integer() {102, 1, 4, 6, 1, 8, 3}}
 
     ''' <summary>
     ''' The start rows continue the numbering after the table's last row, 102.
+    ''' Each start row repeats the aSiteCode layout for its value. For example, 103 matches
+    ''' Code_B(103) "11010000100", with bars at modules 1, 4 and 9.
     ''' </summary>
     Dim aStartA As Integer() = {103, 1, 2, 4, 1, 9, 1}
     Dim aStartB As Integer() = {104, 1, 2, 4, 1, 7, 1}
     Dim aStartC As Integer() = {105, 1, 2, 4, 1, 7, 3}
+    ''' <summary>
+    ''' Together with aTerm, this row gives the 13-module Code 128 stop. Its three bars (1,2), (6,3)
+    ''' and (10,1) are the first 11 modules, "11000111010". Element 0 is 0 here, not a symbol value.
+    ''' </summary>
     Dim aStop As Integer() = {0, 1, 2, 6, 3, 10, 1}
+    ''' <summary>
+    ''' This is the final 2-module bar that completes the stop ("11"). Its first three elements
+    ''' match the start of aStop, so the two rows cannot be told apart by element 0 alone.
+    ''' </summary>
     Dim aTerm As Integer() = {0, 1, 2, 0, 0, 0, 0}
     ''' <summary>
     ''' These two rows are identical to rows 100 and 99 of aSiteCode. Keep them the same if either
     ''' copy changes.
+    ''' This row is identical to aSiteCode(100), and aShiftC is identical to aSiteCode(99). If
+    ''' either table changes, both copies must be kept in step.
     ''' </summary>
     Dim aShiftB As Integer() = {100, 1, 1, 3, 4, 8, 3}
     Dim aShiftC As Integer() = {99, 1, 1, 3, 3, 7, 4}
 
     'EAN13
-    Dim LeftHand_Odd As String() = {"0001101", "0011001", "0010011", "0111101", "0100011", _
-                                    "0110001", "0101111", "0111011", "0110111", "0001011"}
-    ''' <summary>
-    ''' Like the odd set above, this is indexed by digit value 0 to 9. Each entry is seven modules,
-    ''' with 1 as a bar. Parity picks which set a left-half digit uses.
-    ''' </summary>
-    Dim LeftHand_Even As String() = {"0100111", "0110011", "0011011", "0100001", "0011101", _
-                                     "0111001", "0000101", "0010001", "0001001", "0010111"}
-    ''' <summary>
-    ''' This is the right-half set, indexed by digit value 0 to 9 and seven modules per digit.
-    ''' </summary>
-    Dim Right_Hand As String() = {"1110010", "1100110", "1101100", "1000010", "1011100", _
-                                  "1001110", "1010000", "1000100", "1001000", "1110100"}
-    ''' <summary>
-    ''' Indexed by the first EAN-13 digit. Each letter, O for odd or E for even, picks the set for
-    ''' one of the six left-half digits, in order.
-    ''' </summary>
-    Dim Parity As String() = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", _
-                              "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
 
     'Code 128 B
+    ''' <summary>
+    ''' Chr(34) is spliced in because a bare double quote would end the VB string literal. The
+    ''' string has 95 characters, running from space to "~" in ASCII order, so a character's
+    ''' position is its code minus 32. Example: "A" (65) sits at position 33, which is also its Code
+    ''' 128 set B value.
+    ''' This is the contiguous printable ASCII run from space (32) to "~" (126). Chr(34) supplies
+    ''' the double quote. A character's position in the string is its Code 128 set B value, Asc(c) -
+    ''' 32, so "A" sits at 33. Accented, Cyrillic and control characters have no position in this
+    ''' string.
+    ''' </summary>
     Dim sKarakteri As String = " !""#$%&'()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\]^_`abcdefghijklmnopqrstuvwxyz{|}~"
     ''' <summary>
     ''' The index is the Code 128 symbol value, with 106 entries for values 0 to 105, each 11
     ''' modules long and 1 as a bar. A character's value is its position in sKarakteri above, so
     ''' that string's order must match this table.
+    ''' There are 106 patterns of 11 modules each, indexed by Code 128 value 0 to 105. Indexes 0 to
+    ''' 94 line up with sKarakteri, and indexes 103 to 105 line up with the start rows above.
+    ''' 106 patterns of 11 modules each, indexed by Code 128 value 0 to 105. The last three (103 to
+    ''' 105) are the start codes, so a set B value taken from sKarakteri indexes this array
+    ''' directly.
+    ''' 107 patterns of eleven 1/0 characters each, indexed from 0 to 106; order is significant, so
+    ''' entries must not be inserted, removed or sorted.
+    ''' There are 106 patterns here, and the index is the Code 128 value (0 to 105). Each pattern is
+    ''' 11 characters, where "1" is a bar module and "0" is a space module. Entries 103, 104 and 105
+    ''' are the Start A, B and C patterns that aStartA, aStartB and aStartC also describe. The stop
+    ''' symbol is not in this array; aStop and aTerm hold it.
+    ''' Code 128 bar patterns, 11 modules each, indexed by symbol value from 0 to 105. The last
+    ''' three are the start patterns for sets A, B and C. The order must not change, because the
+    ''' position in the array is the symbol value.
     ''' </summary>
     Dim Code_B As String() = { _
         "11011001100", "11001101100", "11001100110", "10010011000", "10010001100", _

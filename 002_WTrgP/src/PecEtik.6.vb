@@ -2,8 +2,6 @@ Imports System.Data.SqlClient
 Partial Public Class PecEtik
     Inherits System.Windows.Forms.Form
 
-    Dim pd As New System.Drawing.Printing.PrintDocument
-    Dim ProcitajKonfig As New Zemi
 
     ''' <summary>
     ''' Does all the work of the form in one pass: it loads every label layout from the

@@ -5,8 +5,6 @@ Imports VB = Microsoft.VisualBasic
 Partial Public Class PecEtik
     Inherits System.Windows.Forms.Form
 
-    Private pd As New System.Drawing.Printing.PrintDocument
-    Private ProcitajKonfig As New Zemi
 
     ''' <summary>
     ''' Loads every label layout setting, fills the barcode tables, reads the article and builds a

@@ -3,10 +3,7 @@ Option Strict Off
 Imports System.Data.OleDb
 Partial Public Class PecEtik
     Inherits System.Windows.Forms.Form
-    Dim pd As New System.Drawing.Printing.PrintDocument
-    Dim ProcitajKonfig As New Zemi
 
-    Dim bFixKolkuElem As Short = 11
     'zemanje od konfig
     'Etiketa MALOPR
 
@@ -42,51 +39,76 @@ Partial Public Class PecEtik
     Dim ACode(,) As Integer
     ''' <summary>
     ''' EAN-13 left-half codes with odd parity, 7 modules each, indexed by the digit 0 to 9.
+    ''' These are EAN-13 digit patterns indexed by digit, seven modules each, with 1 for a bar and 0
+    ''' for a space. Each Right_Hand entry is the bitwise complement of the LeftHand_Odd entry for
+    ''' the same digit. Each LeftHand_Even entry is that Right_Hand entry reversed. An edit should
+    ''' keep both relations.
+    ''' Each entry has seven modules and is indexed by the digit itself, 0 to 9. The three tables
+    ''' depend on each other: Right_Hand(d) is LeftHand_Odd(d) with every module flipped.
+    ''' Three tables of ten entries each, indexed by a digit from 0 to 9. Every entry is exactly
+    ''' seven characters of "0" and "1".
+    ''' Ten seven-character patterns, one per digit 0 to 9 by position; every pattern in Right_Hand
+    ''' is this one with each 0 and 1 swapped.
+    ''' This is the EAN-13 left-half odd-parity set, indexed by digit 0 to 9, with 7 modules per
+    ''' digit.
+    ''' EAN-13 L-code patterns for digits 0–9, 7 modules each, "1" for bar. These are used for
+    ''' left-half digits whose Parity letter is "O".
     ''' </summary>
     Dim LeftHand_Odd() As String = {"0001101", "0011001", "0010011", "0111101", "0100011", "0110001", "0101111", "0111011", "0110111", "0001011"}
     ''' <summary>
     ''' Even-parity left-half codes. Each one is the Right_Hand code for the same digit read
     ''' backwards. For digit 0, "1110010" reversed gives "0100111".
+    ''' LeftHand_Even(d) is Right_Hand(d) read backwards. Example for digit 1: odd "0011001",
+    ''' flipped "1100110", reversed "0110011".
+    ''' Each entry is the matching Right_Hand entry read backwards, for example "1110010" becomes
+    ''' "0100111", so the three digit tables must be edited together.
+    ''' Each entry is the Right_Hand entry for the same digit written backwards. For digit 0,
+    ''' "1110010" reversed is "0100111".
+    ''' EAN-13 G-code patterns for left-half digits whose Parity letter is "E". Each entry is the
+    ''' mirror image of the Right_Hand entry for the same digit; for example, 0 gives "1110010"
+    ''' reversed, "0100111".
+    ''' Like the odd set above, this is indexed by digit value 0 to 9. Each entry is seven modules,
+    ''' with 1 as a bar. Parity picks which set a left-half digit uses.
     ''' </summary>
     Dim LeftHand_Even() As String = {"0100111", "0110011", "0011011", "0100001", "0011101", "0111001", "0000101", "0010001", "0001001", "0010111"}
     ''' <summary>
     ''' Right-half codes. Each one is the bitwise inverse of the LeftHand_Odd code for the same
     ''' digit. For digit 0, "0001101" becomes "1110010".
+    ''' This is the set used for the six right-hand digits. Per the relation above, it must stay the
+    ''' bitwise complement of LeftHand_Odd.
+    ''' Each entry is the bitwise inverse of LeftHand_Odd for the same digit. For digit 0, "0001101"
+    ''' becomes "1110010". All three digit tables must keep 10 entries of 7 characters each.
+    ''' EAN-13 R-code patterns for the six right-half digits. Each is the bitwise inverse of the
+    ''' LeftHand_Odd entry for the same digit; for example, "0001101" becomes "1110010".
+    ''' This is the right-half set, indexed by digit value 0 to 9 and seven modules per digit.
     ''' </summary>
     Dim Right_Hand() As String = {"1110010", "1100110", "1101100", "1000010", "1011100", "1001110", "1010000", "1000100", "1001000", "1110100"}
     ''' <summary>
     ''' Indexed by the first EAN-13 digit, which is not drawn as bars itself. Each letter chooses
     ''' the odd table or the even table for one of the six left-half digits. A code starting with 0
     ''' uses the odd table for all six. A code starting with 5 uses odd, even, even, odd, odd, even.
+    ''' There is one string per leading digit. Each letter picks LeftHand_Odd (O) or LeftHand_Even
+    ''' (E) for the six left-side digits, in order. Leading digit 0 uses odd parity throughout.
+    ''' This table is indexed by the leading digit of an EAN-13 number, which is not drawn as bars
+    ''' of its own. Its six letters choose, for each of the next six digits, LeftHand_Odd (O) or
+    ''' LeftHand_Even (E). Example: a leading 0 gives "OOOOOO", so all six are odd.
+    ''' Ten entries, indexed by a digit from 0 to 9. Each entry is six characters, each either "O"
+    ''' or "E".
+    ''' Indexed by the leading EAN-13 digit. Each of its six letters chooses LeftHand_Odd ('O') or
+    ''' LeftHand_Even ('E') for the six left-hand digits in order, and the first letter is always
+    ''' 'O'.
+    ''' Ten six-letter O/E choices, one per digit by position; every one starts with O.
+    ''' The index is the leading EAN-13 digit, which gets no bars of its own. Character k chooses
+    ''' LeftHand_Odd ("O") or LeftHand_Even ("E") for left-half digit k+1. A leading 0 gives all
+    ''' "O", and a leading 5 gives "OEEOOE".
+    ''' Indexed by the first EAN-13 digit, which is not drawn as bars. The six letters choose L
+    ''' ("O") or G ("E") for digits 2 to 7. For example, a leading 5 gives "OEEOOE": digit 2 uses L,
+    ''' digits 3 and 4 use G, digits 5 and 6 use L, and digit 7 uses G. A leading 0 uses L
+    ''' throughout.
+    ''' Indexed by the first EAN-13 digit. Each letter, O for odd or E for even, picks the set for
+    ''' one of the six left-half digits, in order.
     ''' </summary>
     Dim Parity() As String = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
-    ''' <summary>
-    ''' Code 128 bar patterns, 11 modules each, indexed by symbol value from 0 to 105. The last
-    ''' three are the start patterns for sets A, B and C. The order must not change, because the
-    ''' position in the array is the symbol value.
-    ''' </summary>
-    Dim Code_B() As String = {"11011001100", "11001101100", "11001100110", "10010011000", "10010001100",
-                              "10001001100", "10011001000", "10011000100", "10001100100", "11001001000",
-                              "11001000100", "11000100100", "10110011100", "10011011100", "10011001110",
-                              "10111001100", "10011101100", "10011100110", "11001110010", "11001011100",
-                              "11001001110", "11011100100", "11001110100", "11101101110", "11101001100",
-                              "11100101100", "11100100110", "11101100100", "11100110100", "11100110010",
-                              "11011011000", "11011000110", "11000110110", "10100011000", "10001011000",
-                              "10001000110", "10110001000", "10001101000", "10001100010", "11010001000",
-                              "11000101000", "11000100010", "10110111000", "10110001110", "10001101110",
-                              "10111011000", "10111000110", "10001110110", "11101110110", "11010001110",
-                              "11000101110", "11011101000", "11011100010", "11011101110", "11101011000",
-                              "11101000110", "11100010110", "11101101000", "11101100010", "11100011010",
-                              "11101111010", "11001000010", "11110001010", "10100110000", "10100001100",
-                              "10010110000", "10010000110", "10000101100", "10000100110", "10110010000",
-                              "10110000100", "10011010000", "10011000010", "10000110100", "10000110010",
-                              "11000010010", "11001010000", "11110111010", "11000010100", "10001111010",
-                              "10100111100", "10010111100", "10010011110", "10111100100", "10011110100",
-                              "10011110010", "11110100100", "11110010100", "11110010010", "11011011110",
-                              "11011110110", "11110110110", "10101111000", "10100011110", "10001011110",
-                              "10111101000", "10111100010", "11110101000", "11110100010", "10111011110",
-                              "10111101110", "11101011110", "11110101110", "11010000100", "11010010000",
-                              "11010011100"}
 
     Dim iBrojksiEtLANRAVAN As String
 
@@ -146,26 +168,11 @@ Partial Public Class PecEtik
     Dim aArtiklNiza(,) As String
 
     Dim bDaliPecDekl As Short
-    Dim bPecIme As Short = DaNe.Da
-    Dim bPecBarKod As Short = DaNe.Da
-    Dim bPecDekl As Short = DaNe.Da
     Dim bBrojacEtikDe As Integer
-    Dim bOffYPredCovecki As Short = 2
     Dim bBrojacEtikLANRAVAN As Integer
     Dim bBrojacEtikLANRAVAN2 As Integer
     Dim bBrojacEtikKor As Integer
     Dim iOdEtikBr As Integer = 0
-    ''' <summary>
-    ''' These four fonts are built with fixed sizes, and the last two also with a fixed family. The
-    ''' label configuration does not reach them.
-    ''' </summary>
-    Dim fKirGol As New System.Drawing.Font(TekProm.fontTek, 16, FontStyle.Regular)
-    ''' <summary>
-    ''' Uses the same numeric font family as bImeFont, but at size 8.
-    ''' </summary>
-    Dim fLatMal As New System.Drawing.Font(TekProm.fontTekNum, 8, FontStyle.Regular)
-    Dim fLatGol As New System.Drawing.Font("Arial Narrow", 42, FontStyle.Bold)
-    Dim fLatMid As New System.Drawing.Font("Arial Narrow", 21, FontStyle.Bold)
     Dim bMagBarKod() As String
 
 
@@ -205,6 +212,23 @@ Partial Public Class PecEtik
     ''' <summary>
     ''' The first number in each row equals that row's position, from 0 to 102. Rows must keep this
     ''' order so the two stay equal.
+    ''' There are 103 rows, indexed 0 to 102. The first item of each row equals its index, so a row
+    ''' can be checked against the value it is looked up by. The start, stop and shift rows are
+    ''' declared separately below.
+    ''' The bound 102 gives 103 rows, and VB requires the initializer to supply exactly that many.
+    ''' The first number in each row equals the row's index (0 to 102), so the same number can serve
+    ''' as a position and as a value. Inserting or removing a row shifts every row after it.
+    ''' A jagged table with 103 rows of seven integers each. The first integer in every row equals
+    ''' the row index, so aSiteCode(n)(0) is n for every row. Keep that true if rows are added or
+    ''' reordered.
+    ''' Each row is a Code 128 symbol value followed by three (start module, width) pairs, one pair
+    ''' per bar, with modules counted from 1. Row 0 matches Code_B(0) "11011001100": bars start at
+    ''' modules 1, 4 and 8, each 2 wide. If a row here changes, the Code_B entry for the same value
+    ''' must change with it.
+    ''' The first element of each row equals its row index, 0 to 102, so rows must not be reordered
+    ''' or removed.
+    ''' Jagged array: each row is allocated on its own and may have its own length. Both the outer
+    ''' array and every row are Nothing until created.
     ''' </summary>
     Dim aSiteCode()() As Integer = {
         New Integer() {0, 1, 2, 4, 2, 8, 2}, New Integer() {1, 1, 2, 5, 2, 8, 2}, New Integer() {2, 1, 2, 5, 2, 9, 2},

@@ -6,11 +6,6 @@ Imports System.Drawing.Printing
 Partial Public Class PecEtik
 	Inherits System.Windows.Forms.Form
 	
-    ''' <summary>
-    ''' Handlers declared with Handles pd follow whatever PrintDocument is in this field: assigning
-    ''' a new instance moves them to it, and setting it to Nothing detaches them.
-    ''' </summary>
-    Private WithEvents pd As PrintDocument
 
     Private pkInstalledPrinters As String
 
@@ -90,11 +85,6 @@ Partial Public Class PecEtik
 
     'PROMENLIVI ZA GLASSES ETIKETI
 
-    ''' <summary>
-    ''' Jagged array: each row is allocated on its own and may have its own length. Both the outer
-    ''' array and every row are Nothing until created.
-    ''' </summary>
-    Private aSiteCode()() As Integer
 
     Private TekStrana As Integer
     Private PoslStrana As Integer

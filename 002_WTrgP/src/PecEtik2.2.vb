@@ -231,6 +231,24 @@ Partial Public Class PecEtik2
     ''' <summary>
     ''' The first number in each row equals the row's own index (0 to 102), so a row can be found by
     ''' position.
+    ''' Each row's first element equals its index, 0 to 102. The start and stop rows are held in the
+    ''' separate arrays below, so a data value can never select them.
+    ''' 103 rows, indexed 0 to 102, and the first value of each row equals its own index, so keep a
+    ''' row's position and its first value in step when editing. aStartA, aStartB and aStartC carry
+    ''' on the same numbering with 103, 104 and 105.
+    ''' Each row holds seven integers, and its first item equals its own position, 0 to 102. The
+    ''' aStart rows below continue that numbering with 103, 104 and 105.
+    ''' Rows are in value order, 0 to 102, and each row's first number equals its position, so
+    ''' indexing by value and reading element 0 agree. Values 103 to 105 are kept outside the table in
+    ''' aStartA, aStartB and aStartC, so don't append rows for them.
+    ''' The first value of every row equals the row's position, 0 to 102. Keep it so if rows are
+    ''' added or moved.
+    ''' Rows 0 to 102 in order, and the first number of each row equals the row index, so a symbol
+    ''' value can index the row directly. The start symbols 103 to 105 are kept in separate arrays
+    ''' below.
+    ''' Code 128 symbol table for values 0 to 102, where each row's first entry is the symbol value
+    ''' and equals its row index. Other code can index rows by value, so rows must stay in order
+    ''' with none missing.
     ''' </summary>
     Dim aSiteCode As Integer()() = { _
         New Integer() {0, 1, 2, 4, 2, 8, 2}, _
@@ -340,6 +358,8 @@ Partial Public Class PecEtik2
     ''' <summary>
     ''' The start rows carry 103, 104 and 105. These are the same positions as the last three
     ''' entries of Code_B.
+    ''' Start symbols for code sets A, B and C use the Code 128 values 103, 104 and 105. They are
+    ''' kept out of aSiteCode, so that table stops at value 102.
     ''' </summary>
     Dim aStartA As Integer() = {103, 1, 2, 4, 1, 9, 1}
     Dim aStartB As Integer() = {104, 1, 2, 4, 1, 7, 1}
@@ -348,37 +368,41 @@ Partial Public Class PecEtik2
     Dim aTerm As Integer() = {0, 1, 2, 0, 0, 0, 0}
     ''' <summary>
     ''' aShiftB repeats row 100 of aSiteCode and aShiftC repeats row 99.
+    ''' Same numbers as row 100 of aSiteCode.
+    ''' Code-set switch symbols. Value 100 selects set B and value 99 selects set C, so these rows
+    ''' must stay identical to rows 100 and 99 of aSiteCode.
     ''' </summary>
     Dim aShiftB As Integer() = {100, 1, 1, 3, 4, 8, 3}
+    ''' <summary>
+    ''' Same numbers as row 99 of aSiteCode.
+    ''' </summary>
     Dim aShiftC As Integer() = {99, 1, 1, 3, 3, 7, 4}
 
-    ''' <summary>
-    ''' EAN-13 digit patterns, indexed by digit 0 to 9, with 7 modules each. LeftHand_Odd and
-    ''' LeftHand_Even are the two left-half sets, and Right_Hand is the right-half set.
-    ''' </summary>
-    Dim LeftHand_Odd As String() = {"0001101", "0011001", "0010011", "0111101", "0100011", _
-                                    "0110001", "0101111", "0111011", "0110111", "0001011"}
-    Dim LeftHand_Even As String() = {"0100111", "0110011", "0011011", "0100001", "0011101", _
-                                     "0111001", "0000101", "0010001", "0001001", "0010111"}
-    Dim Right_Hand As String() = {"1110010", "1100110", "1101100", "1000010", "1011100", _
-                                  "1001110", "1010000", "1000100", "1001000", "1110100"}
-    ''' <summary>
-    ''' Indexed by the leading EAN-13 digit. Each letter says whether the matching one of the next
-    ''' six digits uses the odd (O) or even (E) left set. For example, leading digit 1 gives
-    ''' "OOEOEE".
-    ''' </summary>
-    Dim Parity As String() = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", _
-                              "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
 
     ''' <summary>
     ''' Printable ASCII from space to tilde in order. A character's position here equals its Code
     ''' 128 set B value, so space is 0 and "A" is 33.
+    ''' Holds every character from code 32 (space) to 126 (~) in order, so a character's position
+    ''' here is its code minus 32. Any character outside that range is not found.
+    ''' Printable ASCII from space to "~". A character's position here equals its Code 128 set B
+    ''' value, so the space is 0 and "A" is 33. Order and length must not change.
     ''' </summary>
     Dim sKarakteri As String = " !""#$%&'()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\]^_`abcdefghijklmnopqrstuvwxyz{|}~"
 
     ''' <summary>
     ''' Code 128 bar patterns of 11 modules, indexed by symbol value 0 to 105. The last three
     ''' entries are the start codes for sets A, B and C.
+    ''' There are 106 patterns of 11 modules, one per symbol value 0 to 105, in the same order as
+    ''' aSiteCode and the start arrays.
+    ''' 106 patterns, each exactly 11 characters of 0 and 1; the printing code relies on that fixed
+    ''' width.
+    ''' There are 106 entries, indexed 0 to 105, and each is 11 characters long.
+    ''' Code 128 bar patterns for values 0 to 105, in value order, eleven modules each, where 1 is a
+    ''' bar module and 0 a space. Entries 103, 104 and 105 are the start symbols for sets A, B and
+    ''' C, and the stop symbol is not in this table. The patterns are the same in every code set, so
+    ''' the index is the symbol value whatever set is active.
+    ''' Code 128 bar patterns of 11 modules each, indexed by symbol value 0 to 105, including the
+    ''' three start symbols.
     ''' </summary>
     Dim Code_B As String() = { _
         "11011001100", "11001101100", "11001100110", "10010011000", "10010001100", _
@@ -413,11 +437,18 @@ Partial Public Class PecEtik2
     Dim sPaperSize As String = ""
     Dim TopMarg As Single = 0
     Dim LeftMarg As Single = 0
+    ''' <summary>
+    ''' Defaults to one label across and one down.
+    ''' </summary>
     Dim BrEtikHor As Integer = 1
     Dim BrEtikVert As Integer = 1
     Dim EtikHorOff As Single = 0
     Dim EtikVertOff As Single = 0
 
+    ''' <summary>
+    ''' The Pec and Ramka fields hold "D" or "N", the same letters the constructor tests for
+    ''' DanDokCena.
+    ''' </summary>
     Dim LogoPec As String = "N"
     Dim LogoFile As String = "N"
     Dim LogoX As Single = 0

@@ -265,269 +265,85 @@ Partial Public Class PecEtik2
 
 #Region " Constants "
     ''' <summary>
-    ''' 103 rows, indexed 0 to 102, and the first value of each row equals its own index, so keep a
-    ''' row's position and its first value in step when editing. aStartA, aStartB and aStartC carry
-    ''' on the same numbering with 103, 104 and 105.
-    ''' </summary>
-    Dim aSiteCode As Integer()() = New Integer(102)() _
-    {New Integer(6) {0, 1, 2, 4, 2, 8, 2}, _
-     New Integer(6) {1, 1, 2, 5, 2, 8, 2}, _
-     New Integer(6) {2, 1, 2, 5, 2, 9, 2}, _
-     New Integer(6) {3, 1, 1, 4, 1, 7, 2}, _
-     New Integer(6) {4, 1, 1, 4, 1, 8, 2}, _
-     New Integer(6) {5, 1, 1, 5, 1, 8, 2}, _
-     New Integer(6) {6, 1, 1, 4, 2, 8, 1}, _
-     New Integer(6) {7, 1, 1, 4, 2, 9, 1}, _
-     New Integer(6) {8, 1, 1, 5, 2, 9, 1}, _
-     New Integer(6) {9, 1, 2, 5, 1, 8, 1}, _
-     New Integer(6) {10, 1, 2, 5, 1, 9, 1}, _
-     New Integer(6) {11, 1, 2, 6, 1, 9, 1}, _
-     New Integer(6) {12, 1, 1, 3, 2, 7, 3}, _
-     New Integer(6) {13, 1, 1, 4, 2, 7, 3}, _
-     New Integer(6) {14, 1, 1, 4, 2, 8, 3}, _
-     New Integer(6) {15, 1, 1, 3, 3, 8, 2}, _
-     New Integer(6) {16, 1, 1, 4, 3, 8, 2}, _
-     New Integer(6) {17, 1, 1, 4, 3, 9, 2}, _
-     New Integer(6) {18, 1, 2, 5, 3, 10, 1}, _
-     New Integer(6) {19, 1, 2, 5, 1, 7, 3}, _
-     New Integer(6) {20, 1, 2, 5, 1, 8, 3}, _
-     New Integer(6) {21, 1, 2, 4, 3, 9, 1}, _
-     New Integer(6) {22, 1, 2, 5, 3, 9, 1}, _
-     New Integer(6) {23, 1, 3, 5, 2, 8, 3}, _
-     New Integer(6) {24, 1, 3, 5, 1, 8, 2}, _
-     New Integer(6) {25, 1, 3, 6, 1, 8, 2}, _
-     New Integer(6) {26, 1, 3, 6, 1, 9, 2}, _
-     New Integer(6) {27, 1, 3, 5, 2, 9, 1}, _
-     New Integer(6) {28, 1, 3, 6, 2, 9, 1}, _
-     New Integer(6) {29, 1, 3, 6, 2, 10, 1}, _
-     New Integer(6) {30, 1, 2, 4, 2, 7, 2}, _
-     New Integer(6) {31, 1, 2, 4, 2, 9, 2}, _
-     New Integer(6) {32, 1, 2, 6, 2, 9, 2}, _
-     New Integer(6) {33, 1, 1, 3, 1, 7, 2}, _
-     New Integer(6) {34, 1, 1, 5, 1, 7, 2}, _
-     New Integer(6) {35, 1, 1, 5, 1, 9, 2}, _
-     New Integer(6) {36, 1, 1, 3, 2, 8, 1}, _
-     New Integer(6) {37, 1, 1, 5, 2, 8, 1}, _
-     New Integer(6) {38, 1, 1, 5, 2, 10, 1}, _
-     New Integer(6) {39, 1, 2, 4, 1, 8, 1}, _
-     New Integer(6) {40, 1, 2, 6, 1, 8, 1}, _
-     New Integer(6) {41, 1, 2, 6, 1, 10, 1}, _
-     New Integer(6) {42, 1, 1, 3, 2, 6, 3}, _
-     New Integer(6) {43, 1, 1, 3, 2, 8, 3}, _
-     New Integer(6) {44, 1, 1, 5, 2, 8, 3}, _
-     New Integer(6) {45, 1, 1, 3, 3, 7, 2}, _
-     New Integer(6) {46, 1, 1, 3, 3, 9, 2}, _
-     New Integer(6) {47, 1, 1, 5, 3, 9, 2}, _
-     New Integer(6) {48, 1, 3, 5, 3, 9, 2}, _
-     New Integer(6) {49, 1, 2, 4, 1, 8, 3}, _
-     New Integer(6) {50, 1, 2, 6, 1, 8, 3}, _
-     New Integer(6) {51, 1, 2, 4, 3, 8, 1}, _
-     New Integer(6) {52, 1, 2, 4, 3, 10, 1}, _
-     New Integer(6) {53, 1, 2, 4, 3, 8, 3}, _
-     New Integer(6) {54, 1, 3, 5, 1, 7, 2}, _
-     New Integer(6) {55, 1, 3, 5, 1, 9, 2}, _
-     New Integer(6) {56, 1, 3, 7, 1, 9, 2}, _
-     New Integer(6) {57, 1, 3, 5, 2, 8, 1}, _
-     New Integer(6) {58, 1, 3, 5, 2, 10, 1}, _
-     New Integer(6) {59, 1, 3, 7, 2, 10, 1}, _
-     New Integer(6) {60, 1, 3, 5, 4, 10, 1}, _
-     New Integer(6) {61, 1, 2, 5, 1, 10, 1}, _
-     New Integer(6) {62, 1, 4, 8, 1, 10, 1}, _
-     New Integer(6) {63, 1, 1, 3, 1, 6, 2}, _
-     New Integer(6) {64, 1, 1, 3, 1, 8, 2}, _
-     New Integer(6) {65, 1, 1, 4, 1, 6, 2}, _
-     New Integer(6) {66, 1, 1, 4, 1, 9, 2}, _
-     New Integer(6) {67, 1, 1, 6, 1, 8, 2}, _
-     New Integer(6) {68, 1, 1, 6, 1, 9, 2}, _
-     New Integer(6) {69, 1, 1, 3, 2, 7, 1}, _
-     New Integer(6) {70, 1, 1, 3, 2, 9, 1}, _
-     New Integer(6) {71, 1, 1, 4, 2, 7, 1}, _
-     New Integer(6) {72, 1, 1, 4, 2, 10, 1}, _
-     New Integer(6) {73, 1, 1, 6, 2, 9, 1}, _
-     New Integer(6) {74, 1, 1, 6, 2, 10, 1}, _
-     New Integer(6) {75, 1, 2, 7, 1, 10, 1}, _
-     New Integer(6) {76, 1, 2, 5, 1, 7, 1}, _
-     New Integer(6) {77, 1, 4, 6, 3, 10, 1}, _
-     New Integer(6) {78, 1, 2, 7, 1, 9, 1}, _
-     New Integer(6) {79, 1, 1, 5, 4, 10, 1}, _
-     New Integer(6) {80, 1, 1, 3, 1, 6, 4}, _
-     New Integer(6) {81, 1, 1, 4, 1, 6, 4}, _
-     New Integer(6) {82, 1, 1, 4, 1, 7, 4}, _
-     New Integer(6) {83, 1, 1, 3, 4, 9, 1}, _
-     New Integer(6) {84, 1, 1, 4, 4, 9, 1}, _
-     New Integer(6) {85, 1, 1, 4, 4, 10, 1}, _
-     New Integer(6) {86, 1, 4, 6, 1, 9, 1}, _
-     New Integer(6) {87, 1, 4, 7, 1, 9, 1}, _
-     New Integer(6) {88, 1, 4, 7, 1, 10, 1}, _
-     New Integer(6) {89, 1, 2, 4, 2, 7, 4}, _
-     New Integer(6) {90, 1, 2, 4, 4, 9, 2}, _
-     New Integer(6) {91, 1, 4, 6, 2, 9, 2}, _
-     New Integer(6) {92, 1, 1, 3, 1, 5, 4}, _
-     New Integer(6) {93, 1, 1, 3, 1, 7, 4}, _
-     New Integer(6) {94, 1, 1, 5, 1, 7, 4}, _
-     New Integer(6) {95, 1, 1, 3, 4, 8, 1}, _
-     New Integer(6) {96, 1, 1, 3, 4, 10, 1}, _
-     New Integer(6) {97, 1, 4, 6, 1, 8, 1}, _
-     New Integer(6) {98, 1, 4, 6, 1, 10, 1}, _
-     New Integer(6) {99, 1, 1, 3, 3, 7, 4}, _
-     New Integer(6) {100, 1, 1, 3, 4, 8, 3}, _
-     New Integer(6) {101, 1, 3, 5, 1, 7, 4}, _
-     New Integer(6) {102, 1, 4, 6, 1, 8, 3}}
-    ''' <summary>
     ''' Ten patterns each, indexed by digit 0 to 9 and seven characters of 0 and 1; LeftHand_Odd,
     ''' LeftHand_Even and Right_Hand must keep the same count and width.
+    ''' These are EAN-13 digit patterns, indexed by digit 0 to 9 and seven modules each. Right_Hand
+    ''' is the bit complement of LeftHand_Odd, and LeftHand_Even is Right_Hand reversed.
+    ''' EAN-13 digit patterns, indexed by digit 0 to 9, with 7 modules each. LeftHand_Odd and
+    ''' LeftHand_Even are the two left-half sets, and Right_Hand is the right-half set.
+    ''' Each of these tables has ten 7-character entries, one per index 0 to 9.
+    ''' Each set has ten seven-module patterns indexed by digit 0 to 9. The left odd, left even and
+    ''' right-hand sets are the three EAN-13 digit encodings.
+    ''' LeftHand_Odd, LeftHand_Even and Right_Hand each hold ten seven-character patterns. Parity
+    ''' holds ten six-letter strings, so all four must keep ten entries.
+    ''' Seven modules per digit, indexed by the digit value. Digit 3 in the odd set is "0111101".
+    ''' EAN-13 digit patterns, indexed by digit 0 to 9, seven modules each (1 = bar, 0 = space). The
+    ''' odd-parity left-hand set is the EAN "L" code.
     ''' </summary>
     Dim LeftHand_Odd() As String = {"0001101", "0011001", "0010011", "0111101", "0100011", "0110001", "0101111", "0111011", "0110111", "0001011"}
+    ''' <summary>
+    ''' Each even left-hand pattern is the right-hand pattern for the same digit read backwards. For
+    ''' 0, "1110010" reversed is "0100111".
+    ''' The even-parity left-hand set (the EAN "G" code) is the mirror image of Right_Hand for the
+    ''' same digit.
+    ''' </summary>
     Dim LeftHand_Even() As String = {"0100111", "0110011", "0011011", "0100001", "0011101", "0111001", "0000101", "0010001", "0001001", "0010111"}
+    ''' <summary>
+    ''' Each right-hand pattern is the bit-inverse of the odd left-hand pattern for the same digit,
+    ''' "0001101" against "1110010" for 0. Both tables must be changed together.
+    ''' Right-hand patterns (the EAN "R" code) are the bitwise complement of LeftHand_Odd for the
+    ''' same digit.
+    ''' </summary>
     Dim Right_Hand() As String = {"1110010", "1100110", "1101100", "1000010", "1011100", "1001110", "1010000", "1000100", "1001000", "1110100"}
     ''' <summary>
     ''' One six-letter string of O and E per digit 0 to 9.
+    ''' Under EAN-13, the row picked by the first digit tells which of the six left-hand digits use
+    ''' the odd (O) or even (E) table.
+    ''' Indexed by the leading EAN-13 digit. Each letter says whether the matching one of the next
+    ''' six digits uses the odd (O) or even (E) left set. For example, leading digit 1 gives
+    ''' "OOEOEE".
+    ''' Indexed by the first of the thirteen EAN-13 digits, which gets no bars of its own. Each letter
+    ''' says whether the matching one of the six left-hand digits uses LeftHand_Odd (O) or
+    ''' LeftHand_Even (E). For example, first digit 1 gives OOEOEE, so the third, fifth and sixth left
+    ''' digits use the even set.
+    ''' EAN-13 encodes the first digit only through which of the six left-hand digits use the odd
+    ''' (O) or even (E) table. First digit 5 gives "OEEOOE", so the second digit uses the odd table
+    ''' and the third the even table. First digit 0 uses the odd table for all six, which matches
+    ''' EAN-8 and UPC-A style left halves.
+    ''' Parity pattern for the six left-hand digits, indexed by the first EAN-13 digit, which has no
+    ''' bars of its own. For example, a leading 0 uses "OOOOOO", so all six are odd.
     ''' </summary>
     Dim Parity() As String = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
-    ''' <summary>
-    ''' Holds every character from code 32 (space) to 126 (~) in order, so a character's position
-    ''' here is its code minus 32. Any character outside that range is not found.
-    ''' </summary>
-    Dim sKarakteri As String = " !" + Chr(34) + "#$%&" + Chr(39) + "()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\]^_`abcdefghijklmnopqrstuvwxyz{|}~"
-    ''' <summary>
-    ''' 106 patterns, each exactly 11 characters of 0 and 1; the printing code relies on that fixed
-    ''' width.
-    ''' </summary>
-    Dim Code_B() As String = {"11011001100", "11001101100", "11001100110", "10010011000", "10010001100", _
-                              "10001001100", "10011001000", "10011000100", "10001100100", "11001001000", _
-                              "11001000100", "11000100100", "10110011100", "10011011100", "10011001110", _
-                              "10111001100", "10011101100", "10011100110", "11001110010", "11001011100", _
-                              "11001001110", "11011100100", "11001110100", "11101101110", "11101001100", _
-                              "11100101100", "11100100110", "11101100100", "11100110100", "11100110010", _
-                              "11011011000", "11011000110", "11000110110", "10100011000", "10001011000", _
-                              "10001000110", "10110001000", "10001101000", "10001100010", "11010001000", _
-                              "11000101000", "11000100010", "10110111000", "10110001110", "10001101110", _
-                              "10111011000", "10111000110", "10001110110", "11101110110", "11010001110", _
-                              "11000101110", "11011101000", "11011100010", "11011101110", "11101011000", _
-                              "11101000110", "11100010110", "11101101000", "11101100010", "11100011010", _
-                              "11101111010", "11001000010", "11110001010", "10100110000", "10100001100", _
-                              "10010110000", "10010000110", "10000101100", "10000100110", "10110010000", _
-                              "10110000100", "10011010000", "10011000010", "10000110100", "10000110010", _
-                              "11000010010", "11001010000", "11110111010", "11000010100", "10001111010", _
-                              "10100111100", "10010111100", "10010011110", "10111100100", "10011110100", _
-                              "10011110010", "11110100100", "11110010100", "11110010010", "11011011110", _
-                              "11011110110", "11110110110", "10101111000", "10100011110", "10001011110", _
-                              "10111101000", "10111100010", "11110101000", "11110100010", "10111011110", _
-                              "10111101110", "11101011110", "11110101110", "11010000100", "11010010000", _
-                              "11010011100"}
 
 
     'Selektovana printer na makinata Ova se sostoi od
     'Ime_na_Printer$enter$Printer_fizik_port$ Kada ke se snimi etiketata toa treba ne samo ime na printer tuku do toj port
-    Dim sPrinter As String = ""
 #End Region
 
     Public bStampac As String
 
 #Region " Variables "
 
-    Dim TopMarg As Single = 0.0
-    Dim LeftMarg As Single = 0.0
-
-    Dim BrEtikHor As Int16 = 1
-    Dim BrEtikVert As Int16 = 1
-
-    Dim EtikHorOff As Single = 0.0
-    Dim EtikVertOff As Single = 0.0
-
-    Dim LogoPec As String = "N"
-    Dim LogoX As Single = 0.0
-    Dim LogoY As Single = 0.0
-    Dim LogoSir As Single = 0.0
-    Dim LogoVis As Single = 0.0
-
-    Dim ImePec As String = "D"
-    Dim ImeX As Single = 2.0
-    Dim ImeY As Single = 2.0
-    Dim ImeRectW As Single = 60.0
-    Dim ImeRectH As Single = 10.0
-    Dim ImeAlligneH As String = "L"
-    Dim ImeGFont As Int16 = 12
-
-    Dim CenaPec As String = "D"
-    Dim CenaX As Single = 2.0
-    Dim CenaY As Single = 10.0
-    Dim CenaRectW As Single = 60.0
-    Dim CenaRectH As Single = 20.0
-    Dim CenaAlligneH As String = "R"
-    Dim CenaGFont As Int16 = 24
-    Dim CenaFormat As String = ""
-
-    Dim DeklPec As String = "D"
-    Dim DeklX As Single = 2.0
-    Dim DeklY As Single = 10.0
-    Dim DeklRectW As Single = 60.0
-    Dim DeklRectH As Single = 15.0
-    Dim DeklAlligneH As String = "L"
-    Dim DeklGFont As Int16 = 7
-
-    Dim SlTextPec As String = "N"
-    Dim SlTextX As Single = 0.0
-    Dim SlTextY As Single = 0.0
-    Dim SlTextRectW As Single = 0.0
-    Dim SlTextRectH As Single = 0.0
-    Dim SlTextAlligneH As String = "L"
-    Dim SlTextGFont As Int16 = 7
-
-    Dim SifArtPec As String = "D"
-    Dim SifArtX As Single = 50.0
-    Dim SifArtY As Single = 22.0
-    Dim SifArtFont As String = "Tahoma"
-    Dim SifArtGFont As Int16 = 7
-
-    Dim BarKodPec As String = "D"
-    Dim BarKodX As Single = 5.0
-    Dim BarKodY As Single = 17.0
-    Dim BarKod1KarX As Single = 5.0
-    Dim BarKod1KarY As Single = 17.0
-    Dim GFontBarKod As Int16 = 18
-    Dim SirinaBar As Single = 1.0
-    Dim VisinaBar As Single = 20.0
-
-    Dim BarKod13Pec As String = "D" ' N ne, B broj pod, V broj vrz, D dole vo desno
-    Dim BarKod13X As Single = 5.0
-    Dim BarKod13Y As Single = 17.0
 
 
-    Dim Dekl2Pec As String = "D"
-    Dim Dekl2X As Single = 2.0
-    Dim Dekl2Y As Single = 10.0
-    Dim Dekl2RectW As Single = 60.0
-    Dim Dekl2RectH As Single = 15.0
-    Dim Dekl2AlligneH As String = "L"
-    Dim Dekl2GFont As Int16 = 7
 
-    Dim PecZWOddelno As String = "N"
 
-    Dim LokacXYX As Single = 0.0
-    Dim LokacXYY As Single = 0.0
 
-    Dim LokacZX As Single = 0.0
-    Dim LokacZY As Single = 0.0
 
-    Dim LokacWX As Single = 0.0
-    Dim LokacWY As Single = 0.0
 
-    Dim PravVisina As Single = 0.0
-    Dim PravSirina As Single = 0.0
 
-    Dim GFontLokacXY As Int16 = 40
-    Dim GFontLokacZW As Int16 = 18
 
-    Dim GoleminaPec As String = "N"
-    Dim GoleminaX As Single = 2.0
-    Dim GoleminaY As Single = 10.0
-    Dim GoleminaRectW As Single = 60.0
-    Dim GoleminaRectH As Single = 15.0
-    Dim GoleminaAlligneH As String = "L"
-    Dim GoleminaGFont As Int16 = 7
 
-    Dim iBrEtikHor As Integer = 0
+
+
+
+
+
+
+
+
+
+
 
     Dim sSifOrgEd As String
     Dim sArtikalOd As String

@@ -8,7 +8,6 @@ Partial Public Class PecEtik2
     Dim pkInstalledPrinters As String
     Dim pkResolution As System.Drawing.Printing.PrinterResolution
 
-    Dim aSiteCode()() As Integer
     Dim KojTekstEtiketa() As TekstEtiketa
     Dim bVoForm As EkranOpst
     Dim bImeFajl As String

@@ -171,6 +171,9 @@ Dim bImePrinter As String = ""
 ''' <summary>
 ''' There are 103 rows of seven values each. The first value of each row equals its position, so
 ''' rows must stay in order.
+''' There are 103 rows, and the first column of each row equals its row index, from 0 to 102.
+''' Jagged array: each inner row is a separate Integer array that must be created before it is
+''' indexed, and rows may differ in length.
 ''' </summary>
 Dim aSiteCode As Integer()() = New Integer(102)() {New Integer(6) {0, 1, 2, 4, 2, 8, 2}, New Integer(6) {1, 1, 2, 5, 2, 8, 2}, New Integer(6) {2, 1, 2, 5, 2, 9, 2}, New Integer(6) {3, 1, 1, 4, 1, 7, 2}, _
          New Integer(6) {4, 1, 1, 4, 1, 8, 2}, New Integer(6) {5, 1, 1, 5, 1, 8, 2}, New Integer(6) {6, 1, 1, 4, 2, 8, 1}, New Integer(6) {7, 1, 1, 4, 2, 9, 1}, New Integer(6) {8, 1, 1, 5, 2, 9, 1}, _
@@ -194,21 +197,15 @@ Dim aSiteCode As Integer()() = New Integer(102)() {New Integer(6) {0, 1, 2, 4, 2
          New Integer(6) {94, 1, 1, 5, 1, 7, 4}, New Integer(6) {95, 1, 1, 3, 4, 8, 1}, New Integer(6) {96, 1, 1, 3, 4, 10, 1}, New Integer(6) {97, 1, 4, 6, 1, 8, 1}, New Integer(6) {98, 1, 4, 6, 1, 10, 1}, _
          New Integer(6) {99, 1, 1, 3, 3, 7, 4}, New Integer(6) {100, 1, 1, 3, 4, 8, 3}, New Integer(6) {101, 1, 3, 5, 1, 7, 4}, New Integer(6) {102, 1, 4, 6, 1, 8, 3}}
 
-    ''' <summary>
-    ''' The start rows carry 103 to 105 as their first value, continuing the numbering after the
-    ''' last aSiteCode row (102).
-    ''' </summary>
-    Dim aStartA As Integer() = New Integer(6) {103, 1, 2, 4, 1, 9, 1}
-    Dim aStartB As Integer() = New Integer(6) {104, 1, 2, 4, 1, 7, 1}
-    Dim aStartC As Integer() = New Integer(6) {105, 1, 2, 4, 1, 7, 3}
-    Dim aStop As Integer() = New Integer(6) {0, 1, 2, 6, 3, 10, 1}
-    Dim aTerm As Integer() = New Integer(6) {0, 1, 2, 0, 0, 0, 0}
-    Dim aShiftB As Integer() = New Integer(6) {100, 1, 1, 3, 4, 8, 3}
-    Dim aShiftC As Integer() = New Integer(6) {99, 1, 1, 3, 3, 7, 4}
 
     ''' <summary>
     ''' Each of these tables has ten entries, one per digit 0 to 9. Patterns are seven characters of
     ''' 0 and 1; parity strings are six characters of O and E.
+    ''' There are ten seven-character patterns indexed by digit 0 to 9. The same holds for
+    ''' LeftHand_Even and Right_Hand.
+    ''' Each entry is a 7-module pattern indexed by digit 0 to 9. Right_Hand is the bitwise
+    ''' complement of LeftHand_Odd, and LeftHand_Even is Right_Hand reversed. For digit 0 that gives
+    ''' "0001101", "1110010" and "0100111", so the three arrays must be edited together.
     ''' </summary>
     Dim LeftHand_Odd As String() = New String(9) {"0001101", "0011001", "0010011", "0111101", "0100011", "0110001", "0101111", _
                                 "0111011", "0110111", "0001011"}
@@ -216,6 +213,11 @@ Dim aSiteCode As Integer()() = New Integer(102)() {New Integer(6) {0, 1, 2, 4, 2
                                 "0010001", "0001001", "0010111"}
     Dim Right_Hand As String() = New String(9) {"1110010", "1100110", "1101100", "1000010", "1011100", "1001110", "1010000", _
                                 "1000100", "1001000", "1110100"}
+    ''' <summary>
+    ''' There are ten six-letter strings of O and E indexed by digit, and each one begins with O.
+    ''' Indexed by a leading digit. Each of the six letters picks LeftHand_Odd (O) or LeftHand_Even
+    ''' (E) for one of the six left-hand digits; for example, leading digit 1 gives "OOEOEE".
+    ''' </summary>
     Dim Parity As String() = New String(9) {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", _
                                 "OEOEOE", "OEOEEO", "OEEOEO"}
 
@@ -228,6 +230,11 @@ Dim aSiteCode As Integer()() = New Integer(102)() {New Integer(6) {0, 1, 2, 4, 2
     ''' <summary>
     ''' There are 106 patterns of eleven characters each, one for every aSiteCode row and start row
     ''' (103 + 3).
+    ''' There are 106 eleven-character patterns, indices 0 to 105. Indices 103 to 105 are the values
+    ''' that head aStartA, aStartB and aStartC.
+    ''' Code_B holds 106 patterns of 11 modules each, indexed by symbol value 0 to 105. Entries 103,
+    ''' 104 and 105 are the start patterns whose values aStartA, aStartB and aStartC carry in their
+    ''' first element. The stop pattern is not in this array.
     ''' </summary>
     Dim Code_B As String() = New String(105) {"11011001100", "11001101100", "11001100110", "10010011000", "10010001100", _
                           "10001001100", "10011001000", "10011000100", "10001100100", "11001001000", "11001000100", _
@@ -255,89 +262,47 @@ Dim aSiteCode As Integer()() = New Integer(102)() {New Integer(6) {0, 1, 2, 4, 2
     Dim sPrinter As String = DajImeDefaultPrinter()
     Dim sOrientation As String = "P"
     Dim sPaperSize As String = ""
-    ''' <summary>
-    ''' The ! suffix declares Single and % declares Integer; the same holds for the layout fields
-    ''' below.
-    ''' </summary>
-    Dim TopMarg! = 0, LeftMarg! = 0, BrEtikHor% = 1, BrEtikVert% = 1, EtikHorOff! = 0, EtikVertOff! = 0
     Dim EtikRamka As String = "N"
-    Dim LogoPec As String = "N", LogoFile As String = "", LogoX! = 0, LogoY! = 0, LogoSir! = 24, LogoVis! = 24
-    ''' <summary>
-    ''' The layout fields below use "D" and "N" strings as yes and no flags, the same way sDaliMK
-    ''' does. Their values are only defaults and stay in effect until something assigns them.
-    ''' </summary>
-    Dim ImePec As String = "D", ImeX! = 5, ImeY! = 2, ImeRectW! = 250, ImeRectH! = 40, ImeAlligneH As String = "L", ImeAlligneV As String = "T", ImePecRamka As String = "N", ImeFont As String = "Mac C Swiss", ImeGFont% = 9, ImeSFont As String = "R"
 
-    Dim BarKodPec As String = "D", BarKodX! = 10, BarKodY! = 65, GFontBarKod% = 7, SirinaBar! = 1, VisinaBar! = 20, BarKodBroj As String = "D"
 
-    Dim ItemCodePec As String = "D", ItemCodeX! = 5, ItemCodeY! = 2, ItemCodeRectW! = 250, ItemCodeRectH! = 40, ItemCodeAlligneH As String = "L", ItemCodeAlligneV As String = "T", ItemCodePecRamka As String = "N", ItemCodeFont As String = "Mac C Swiss", ItemCodeGFont% = 9, ItemCodeSFont As String = "R"
 
-    Dim ContentPec As String = "D", ContentX! = 5, ContentY! = 2, ContentRectW! = 250, ContentRectH! = 40, ContentAlligneH As String = "L", ContentAlligneV As String = "T", ContentPecRamka As String = "N", ContentFont As String = "Mac C Swiss", ContentGFont% = 9, ContentSFont As String = "R"
 
     Dim CountLineX1 As Single = 5
     Dim CountLineX2 As Single = 5
     Dim CountLineY1 As Single = 2
     Dim CountLineY2 As Single = 2
-    Dim CountPec As String = "D", CountX! = 5, CountY! = 2, CountRectW! = 250, CountRectH! = 40, CountAlligneH As String = "L", CountAlligneV As String = "T", CountPecRamka As String = "N", CountFont As String = "Mac C Swiss", CountGFont% = 9, CountSFont As String = "R", CountTekst As String = ""
 
 
-    Dim BatchPec As String = "D", BatchX! = 5, BatchY! = 2, BatchRectW! = 250, BatchRectH! = 40, BatchAlligneH As String = "L", BatchAlligneV As String = "T", BatchPecRamka As String = "N", BatchFont As String = "Mac C Swiss", BatchGFont% = 9, BatchSFont As String = "R", BatchTekst As String = ""
 
-    Dim BBeforePec As String = "D", BBeforeX! = 5, BBeforeY! = 2, BBeforeRectW! = 250, BBeforeRectH! = 40, BBeforeAlligneH As String = "L", BBeforeAlligneV As String = "T", BBeforePecRamka As String = "N", BBeforeFont As String = "Mac C Swiss", BBeforeGFont% = 9, BBeforeSFont As String = "R", BBeforeTekst As String = ""
 
-    Dim FirmaPec As String = "D", FirmaX! = 5, FirmaY! = 2, FirmaFont As String = "Mac C Swiss", FirmaGFont% = 9, FirmaSFont As String = "R"
 
-    Dim SifraPec As String = "D", SifraX! = 5, SifraY! = 2, SifraRectW! = 250, SifraRectH! = 40, SifraAlligneH As String = "L", SifraAlligneV As String = "T", SifraPecRamka As String = "N", SifraFont As String = "Mac C Swiss", SifraGFont% = 9, SifraSFont As String = "R"
 
-    Dim RodenoVoPec As String = "D", RodenoVoX! = 5, RodenoVoY! = 2, RodenoVoRectW! = 250, RodenoVoRectH! = 40, RodenoVoAlligneH As String = "L", RodenoVoAlligneV As String = "T", RodenoVoPecRamka As String = "N", RodenoVoFont As String = "Mac C Swiss", RodenoVoGFont% = 9, RodenoVoSFont As String = "R", RodenoVoTekst As String = "", RodenoVoZamena As String = ""
 
-    Dim OdgledanoVoPec As String = "D", OdgledanoVoX! = 5, OdgledanoVoY! = 2, OdgledanoVoRectW! = 250, OdgledanoVoRectH! = 40, OdgledanoVoAlligneH As String = "L", OdgledanoVoAlligneV As String = "T", OdgledanoVoPecRamka As String = "N", OdgledanoVoFont As String = "Mac C Swiss", OdgledanoVoGFont% = 9, OdgledanoVoSFont As String = "R", OdgledanoVoTekst As String = "", OdgledanoVoZamena As String = ""
 
-    Dim ZaklanoVoPec As String = "D", ZaklanoVoX! = 5, ZaklanoVoY! = 2, ZaklanoVoRectW! = 250, ZaklanoVoRectH! = 40, ZaklanoVoAlligneH As String = "L", ZaklanoVoAlligneV As String = "T", ZaklanoVoPecRamka As String = "N", ZaklanoVoFont As String = "Mac C Swiss", ZaklanoVoGFont% = 9, ZaklanoVoSFont As String = "R", ZaklanoVoTekst As String = "", ZaklanoVoZamena As String = ""
 
-    Dim DatKolenjePec As String = "D", DatKolenjeX! = 5, DatKolenjeY! = 2, DatKolenjeRectW! = 250, DatKolenjeRectH! = 40, DatKolenjeAlligneH As String = "L", DatKolenjeAlligneV As String = "T", DatKolenjePecRamka As String = "N", DatKolenjeFont As String = "Mac C Swiss", DatKolenjeGFont% = 9, DatKolenjeSFont As String = "R", DatKolenjeTekst As String = "", DatKolenjeZamena As String = ""
 
-    Dim DaSeCuvaDoPec As String = "D", DaSeCuvaDoX! = 5, DaSeCuvaDoY! = 2, DaSeCuvaDoRectW! = 250, DaSeCuvaDoRectH! = 40, DaSeCuvaDoAlligneH As String = "L", DaSeCuvaDoAlligneV As String = "T", DaSeCuvaDoPecRamka As String = "N", DaSeCuvaDoFont As String = "Mac C Swiss", DaSeCuvaDoGFont% = 9, DaSeCuvaDoSFont As String = "R", DaSeCuvaDoTekst As String = "", DaSeCuvaDoZamena As String = ""
 
-    Dim RasecenoVoPec As String = "D", RasecenoVoX! = 5, RasecenoVoY! = 2, RasecenoVoRectW! = 250, RasecenoVoRectH! = 40, RasecenoVoAlligneH As String = "L", RasecenoVoAlligneV As String = "T", RasecenoVoPecRamka As String = "N", RasecenoVoFont As String = "Mac C Swiss", RasecenoVoGFont% = 9, RasecenoVoSFont As String = "R", RasecenoVoTekst As String = "", RasecenoVoZamena As String = ""
 
-    Dim DatRasekuvPec As String = "D", DatRasekuvX! = 5, DatRasekuvY! = 2, DatRasekuvRectW! = 250, DatRasekuvRectH! = 40, DatRasekuvAlligneH As String = "L", DatRasekuvAlligneV As String = "T", DatRasekuvPecRamka As String = "N", DatRasekuvFont As String = "Mac C Swiss", DatRasekuvGFont% = 9, DatRasekuvSFont As String = "R", DatRasekuvTekst As String = "", DatRasekuvZamena As String = ""
 
-    Dim UvoznikPec As String = "D", UvoznikX! = 5, UvoznikY! = 2, UvoznikRectW! = 250, UvoznikRectH! = 40, UvoznikAlligneH As String = "L", UvoznikAlligneV As String = "T", UvoznikPecRamka As String = "N", UvoznikFont As String = "Mac C Swiss", UvoznikGFont% = 9, UvoznikSFont As String = "R", UvoznikTekst As String = "", UvoznikZamena As String = ""
 
-    Dim ProizPakuvPec As String = "D", ProizPakuvX! = 5, ProizPakuvY! = 2, ProizPakuvRectW! = 250, ProizPakuvRectH! = 40, ProizPakuvAlligneH As String = "L", ProizPakuvAlligneV As String = "T", ProizPakuvPecRamka As String = "N", ProizPakuvFont As String = "Mac C Swiss", ProizPakuvGFont% = 9, ProizPakuvSFont As String = "R", ProizPakuvTekst As String = "", ProizPakuvZamena As String = ""
 
-    Dim MegOznakaPec As String = "D", MegOznakaX! = 5, MegOznakaY! = 2, MegOznakaRectW! = 250, MegOznakaRectH! = 40, MegOznakaAlligneH As String = "L", MegOznakaAlligneV As String = "T", MegOznakaPecRamka As String = "N", MegOznakaFont As String = "Mac C Swiss", MegOznakaGFont% = 9, MegOznakaSFont As String = "R", MegOznakaTekst As String = "MK", MegOznakaZamena As String = ""
 
-    ''' <summary>
-    ''' Printing date, organisational unit, breed, mark number, health certificate and lot are off
-    ''' by default; the other text fields are on.
-    ''' </summary>
-    Dim DatPecatenjePec As String = "N", DatPecatenjeX! = 5, DatPecatenjeY! = 2, DatPecatenjeRectW! = 250, DatPecatenjeRectH! = 40, DatPecatenjeAlligneH As String = "L", DatPecatenjeAlligneV As String = "T", DatPecatenjePecRamka As String = "N", DatPecatenjeFont As String = "Mac C Swiss", DatPecatenjeGFont% = 9, DatPecatenjeSFont As String = "R", DatPecatenjeTekst As String = "", DatPecatenjeZamena As String = ""
 
-    Dim OrgEdPec As String = "N", OrgEdX! = 5, OrgEdY! = 2, OrgEdRectW! = 250, OrgEdRectH! = 40, OrgEdAlligneH As String = "L", OrgEdAlligneV As String = "T", OrgEdPecRamka As String = "N", OrgEdFont As String = "Mac C Swiss", OrgEdGFont% = 9, OrgEdSFont As String = "R", OrgEdTekst As String = ""
 
-    Dim DatRagjanjePec As String = "D", DatRagjanjeX! = 5, DatRagjanjeY! = 2, DatRagjanjeRectW! = 250, DatRagjanjeRectH! = 40, DatRagjanjeAlligneH As String = "L", DatRagjanjeAlligneV As String = "T", DatRagjanjePecRamka As String = "N", DatRagjanjeFont As String = "Mac C Swiss", DatRagjanjeGFont% = 9, DatRagjanjeSFont As String = "R", DatRagjanjeTekst As String = "", DatRagjanjeZamena As String = ""
 
-    Dim RasaPec As String = "N", RasaX! = 5, RasaY! = 2, RasaRectW! = 250, RasaRectH! = 40, RasaAlligneH As String = "L", RasaAlligneV As String = "T", RasaPecRamka As String = "N", RasaFont As String = "Mac C Swiss", RasaGFont% = 9, RasaSFont As String = "R", RasaTekst As String = "", RasaZamena As String = ""
 
-    Dim BrMarkPec As String = "N", BrMarkX! = 5, BrMarkY! = 2, BrMarkRectW! = 250, BrMarkRectH! = 40, BrMarkAlligneH As String = "L", BrMarkAlligneV As String = "T", BrMarkPecRamka As String = "N", BrMarkFont As String = "Mac C Swiss", BrMarkGFont% = 9, BrMarkSFont As String = "R", BrMarkTekst As String = "", BrMarkZamena As String = ""
 
-    Dim BrZdrSertPec As String = "N", BrZdrSertX! = 5, BrZdrSertY! = 2, BrZdrSertRectW! = 250, BrZdrSertRectH! = 40, BrZdrSertAlligneH As String = "L", BrZdrSertAlligneV As String = "T", BrZdrSertPecRamka As String = "N", BrZdrSertFont As String = "Mac C Swiss", BrZdrSertGFont% = 9, BrZdrSertSFont As String = "R", BrZdrSertTekst As String = "", BrZdrSertZamena As String = ""
 
-    Dim LotPec As String = "N", LotX! = 5, LotY! = 2, LotRectW! = 250, LotRectH! = 40, LotAlligneH As String = "L", LotAlligneV As String = "T", LotPecRamka As String = "N", LotFont As String = "Mac C Swiss", LotGFont% = 9, LotSFont As String = "R", LotTekst As String = "", LotZamena As String = ""
 
-    Dim SSCCOznPec As String = "D", SSCCOznX! = 5, SSCCOznY! = 2, SSCCOznRectW! = 500, SSCCOznRectH! = 20, SSCCOznAlligneH As String = "L", SSCCOznAlligneV As String = "T", SSCCOznPecRamka As String = "N", SSCCOznFont As String = "Mac C Swiss", SSCCOznGFont% = 9, SSCCOznSFont As String = "R", SSCCOznTekst As String = ""
 
-    ''' <summary>
-    ''' The SSCC barcode itself is off by default, while its text line (SSCCOznPec) is on.
-    ''' </summary>
-    Dim SSCCPec As String = "N", SSCCX! = 10, SSCCY! = 230, GFontSSCC% = 12, SirinaSSCC! = 1, VisinaSSCC! = 20, SSCCBroj As String = "D"
     Dim PaperOrient As String = "P"
     ''' <summary>
     ''' Each form has its own PrintDocument.
+    ''' Declared WithEvents, so handlers marked Handles pd.&lt;event&gt; attach to whatever
+    ''' PrintDocument is assigned here. Assigning a new instance moves them to it, and while pd is
+    ''' Nothing no handler runs.
     ''' </summary>
-    Dim pd As New System.Drawing.Printing.PrintDocument
+    Private WithEvents pd As New System.Drawing.Printing.PrintDocument
     Dim ProcitajKonfig As New Zemi
 
 #End Region

@@ -4,6 +4,10 @@ Partial Public Class PecEtikGS1
     Inherits System.Windows.Forms.Form
 
 #Region " Variables: Pstragi "
+    ''' <summary>
+    ''' The ! suffix declares Single and % declares Integer; the same holds for the layout fields
+    ''' below.
+    ''' </summary>
     Dim TopMarg As Single = 0
     Dim LeftMarg As Single = 0
     Dim BrEtikHor As Integer = 1
@@ -14,6 +18,10 @@ Partial Public Class PecEtikGS1
     Dim LogoFile As String = ""
     Dim LogoX As Single = 0 : Dim LogoY As Single = 0
     Dim LogoSir As Single = 24 : Dim LogoVis As Single = 24
+    ''' <summary>
+    ''' The layout fields below use "D" and "N" strings as yes and no flags, the same way sDaliMK
+    ''' does. Their values are only defaults and stay in effect until something assigns them.
+    ''' </summary>
     Dim ImePec As String = "D"
     Dim ImeX As Single = 5 : Dim ImeY As Single = 2
     Dim ImeRectW As Single = 250 : Dim ImeRectH As Single = 40
@@ -47,8 +55,6 @@ Partial Public Class PecEtikGS1
     Dim ContentFont As String = "Mac C Swiss"
     Dim ContentGFont As Integer = 9
     Dim ContentSFont As String = "R"
-    Dim CountLineX1 As Single = 5 : Dim CountLineX2 As Single = 5
-    Dim CountLineY1 As Single = 2 : Dim CountLineY2 As Single = 2
     Dim CountPec As String = "D"
     Dim CountX As Single = 5 : Dim CountY As Single = 2
     Dim CountRectW As Single = 250 : Dim CountRectH As Single = 40
@@ -205,6 +211,8 @@ Partial Public Class PecEtikGS1
     Dim MegOznakaZamena As String = ""
     ''' <summary>
     ''' This element and those after it with "N" are off by default, unlike the "D" elements above.
+    ''' Printing date, organisational unit, breed, mark number, health certificate and lot are off
+    ''' by default; the other text fields are on.
     ''' </summary>
     Dim DatPecatenjePec As String = "N"
     Dim DatPecatenjeX As Single = 5 : Dim DatPecatenjeY As Single = 2
@@ -297,6 +305,7 @@ Partial Public Class PecEtikGS1
     Dim SSCCOznTekst As String = ""
     ''' <summary>
     ''' The second barcode is off by default, while the first one (BarKodPec) is on.
+    ''' The SSCC barcode itself is off by default, while its text line (SSCCOznPec) is on.
     ''' </summary>
     Dim SSCCPec As String = "N"
     Dim SSCCX As Single = 10 : Dim SSCCY As Single = 230
@@ -306,32 +315,6 @@ Partial Public Class PecEtikGS1
     Dim SSCCBroj As String = "D"
 #End Region
 
-    Private Structure TekstGS1
-        Dim bIme As String
-        Dim bBarkod As String
-        Dim bBarkodPrik As String
-        Dim bCount As String
-        Dim bSifra As String
-        Dim bBestBefore As String
-        Dim bBatch As String
-        Dim bRodenoVo As String
-        Dim bOdgledanoVo As String
-        Dim bZaklanoVo As String
-        Dim bDatKolenje As String
-        Dim bDaSeCuvaDo As String
-        Dim bRasecenoVo As String
-        Dim bUvoznik As String
-        Dim bProizPakuv As String
-        Dim bDatRasekuv As String
-        Dim bDatRagjanje As String
-        Dim bRasa As String
-        Dim bBrMark As String
-        Dim bBrZdrSert As String
-        Dim bLot As String
-        Dim TipEtiketaFile As String
-        Dim DeklArt As String
-    End Structure
-    Dim pd As New Printing.PrintDocument
     Dim WithEvents pg As prnPageGDI
     Dim bKojaEtiketa As String = ""
     Dim aSiteStarti() As Integer
@@ -342,112 +325,29 @@ Partial Public Class PecEtikGS1
     Dim aSiteShiftB() As Integer
     Dim aSiteShiftC() As Integer
     ''' <summary>
-    ''' There are ten seven-character patterns indexed by digit 0 to 9. The same holds for
-    ''' LeftHand_Even and Right_Hand.
-    ''' </summary>
-    Dim LeftHand_Odd() As String = {"0001101", "0011001", "0010011", "0111101", "0100011", _
-        "0110001", "0101111", "0111011", "0110111", "0001011"}
-    Dim LeftHand_Even() As String = {"0100111", "0110011", "0011011", "0100001", "0011101", _
-        "0111001", "0000101", "0010001", "0001001", "0010111"}
-    Dim Right_Hand() As String = {"1110010", "1100110", "1101100", "1000010", "1011100", _
-        "1001110", "1010000", "1000100", "1001000", "1110100"}
-    ''' <summary>
-    ''' There are ten six-letter strings of O and E indexed by digit, and each one begins with O.
-    ''' </summary>
-    Dim Parity() As String = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", _
-        "OEOOEE", "OEEOOE", _
-        "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
-    ''' <summary>
-    ''' There are 106 eleven-character patterns, indices 0 to 105. Indices 103 to 105 are the values
-    ''' that head aStartA, aStartB and aStartC.
-    ''' </summary>
-    Dim Code_B() As String = {"11011001100", "11001101100", "11001100110", "10010011000", _
-        "10010001100", "10001001100", "10011001000", "10011000100", "10001100100", _
-        "11001001000", "11001000100", "11000100100", "10110011100", "10011011100", _
-        "10011001110", "10111001100", "10011101100", "10011100110", "11001110010", _
-        "11001011100", "11001001110", "11011100100", "11001110100", "11101101110", _
-        "11101001100", "11100101100", "11100100110", "11101100100", "11100110100", _
-        "11100110010", "11011011000", "11011000110", "11000110110", "10100011000", _
-        "10001011000", "10001000110", "10110001000", "10001101000", "10001100010", _
-        "11010001000", "11000101000", "11000100010", "10110111000", "10110001110", _
-        "10001101110", "10111011000", "10111000110", "10001110110", "11101110110", _
-        "11010001110", "11000101110", "11011101000", "11011100010", "11011101110", _
-        "11101011000", "11101000110", "11100010110", "11101101000", "11101100010", _
-        "11100011010", "11101111010", "11001000010", "11110001010", "10100110000", _
-        "10100001100", "10010110000", "10010000110", "10000101100", "10000100110", _
-        "10110010000", "10110000100", "10011010000", "10011000010", "10000110100", _
-        "10000110010", "11000010010", "11001010000", "11110111010", "11000010100", _
-        "10001111010", "10100111100", "10010111100", "10010011110", "10111100100", _
-        "10011110100", "10011110010", "11110100100", "11110010100", "11110010010", _
-        "11011011110", "11011110110", "11110110110", "10101111000", "10100011110", _
-        "10001011110", "10111101000", "10111100010", "11110101000", "11110100010", _
-        "10111011110", "10111101110", "11101011110", "11110101110", _
-        "11010000100", "11010010000", "11010011100"}
-    ''' <summary>
     ''' Each of these rows has the same seven columns as the rows of aSiteCode.
+    ''' The start rows carry 103 to 105 as their first value, continuing the numbering after the
+    ''' last aSiteCode row (102).
     ''' </summary>
     Dim aStartA() As Integer = {103, 1, 2, 4, 1, 9, 1}
+    ''' <summary>
+    ''' As in aStartA, the first element is the symbol value, and it matches the index of the same
+    ''' start pattern in Code_B.
+    ''' </summary>
     Dim aStartB() As Integer = {104, 1, 2, 4, 1, 7, 1}
     Dim aStartC() As Integer = {105, 1, 2, 4, 1, 7, 3}
+    ''' <summary>
+    ''' The first element here is 0 rather than a symbol value, unlike the start rows, which carry
+    ''' 103 to 105.
+    ''' </summary>
     Dim aStop() As Integer = {0, 1, 2, 6, 3, 10, 1}
     Dim aTerm() As Integer = {0, 1, 2, 0, 0, 0, 0}
+    ''' <summary>
+    ''' These two rows repeat aSiteCode rows 100 and 99 exactly, so a change to one must be made in
+    ''' the other as well.
+    ''' </summary>
     Dim aShiftB() As Integer = {100, 1, 1, 3, 4, 8, 3}
     Dim aShiftC() As Integer = {99, 1, 1, 3, 3, 7, 4}
-    ''' <summary>
-    ''' There are 103 rows, and the first column of each row equals its row index, from 0 to 102.
-    ''' </summary>
-    Dim aSiteCode(,) As Integer = {{0, 1, 2, 4, 2, 8, 2}, _
-        {1, 1, 2, 5, 2, 8, 2}, {2, 1, 2, 5, 2, 9, 2}, _
-        {3, 1, 1, 4, 1, 7, 2}, {4, 1, 1, 4, 1, 8, 2}, _
-        {5, 1, 1, 5, 1, 8, 2}, {6, 1, 1, 4, 2, 8, 1}, _
-        {7, 1, 1, 4, 2, 9, 1}, {8, 1, 1, 5, 2, 9, 1}, _
-        {9, 1, 2, 5, 1, 8, 1}, {10, 1, 2, 5, 1, 9, 1}, _
-        {11, 1, 2, 6, 1, 9, 1}, {12, 1, 1, 3, 2, 7, 3}, _
-        {13, 1, 1, 4, 2, 7, 3}, {14, 1, 1, 4, 2, 8, 3}, _
-        {15, 1, 1, 3, 3, 8, 2}, {16, 1, 1, 4, 3, 8, 2}, _
-        {17, 1, 1, 4, 3, 9, 2}, {18, 1, 2, 5, 3, 10, 1}, _
-        {19, 1, 2, 5, 1, 7, 3}, {20, 1, 2, 5, 1, 8, 3}, _
-        {21, 1, 2, 4, 3, 9, 1}, {22, 1, 2, 5, 3, 9, 1}, _
-        {23, 1, 3, 5, 2, 8, 3}, {24, 1, 3, 5, 1, 8, 2}, _
-        {25, 1, 3, 6, 1, 8, 2}, {26, 1, 3, 6, 1, 9, 2}, _
-        {27, 1, 3, 5, 2, 9, 1}, {28, 1, 3, 6, 2, 9, 1}, _
-        {29, 1, 3, 6, 2, 10, 1}, {30, 1, 2, 4, 2, 7, 2}, _
-        {31, 1, 2, 4, 2, 9, 2}, {32, 1, 2, 6, 2, 9, 2}, _
-        {33, 1, 1, 3, 1, 7, 2}, {34, 1, 1, 5, 1, 7, 2}, _
-        {35, 1, 1, 5, 1, 9, 2}, {36, 1, 1, 3, 2, 8, 1}, _
-        {37, 1, 1, 5, 2, 8, 1}, {38, 1, 1, 5, 2, 10, 1}, _
-        {39, 1, 2, 4, 1, 8, 1}, {40, 1, 2, 6, 1, 8, 1}, _
-        {41, 1, 2, 6, 1, 10, 1}, {42, 1, 1, 3, 2, 6, 3}, _
-        {43, 1, 1, 3, 2, 8, 3}, {44, 1, 1, 5, 2, 8, 3}, _
-        {45, 1, 1, 3, 3, 7, 2}, {46, 1, 1, 3, 3, 9, 2}, _
-        {47, 1, 1, 5, 3, 9, 2}, {48, 1, 3, 5, 3, 9, 2}, _
-        {49, 1, 2, 4, 1, 8, 3}, {50, 1, 2, 6, 1, 8, 3}, _
-        {51, 1, 2, 4, 3, 8, 1}, {52, 1, 2, 4, 3, 10, 1}, _
-        {53, 1, 2, 4, 3, 8, 3}, {54, 1, 3, 5, 1, 7, 2}, _
-        {55, 1, 3, 5, 1, 9, 2}, {56, 1, 3, 7, 1, 9, 2}, _
-        {57, 1, 3, 5, 2, 8, 1}, {58, 1, 3, 5, 2, 10, 1}, _
-        {59, 1, 3, 7, 2, 10, 1}, {60, 1, 3, 5, 4, 10, 1}, _
-        {61, 1, 2, 5, 1, 10, 1}, {62, 1, 4, 8, 1, 10, 1}, _
-        {63, 1, 1, 3, 1, 6, 2}, {64, 1, 1, 3, 1, 8, 2}, _
-        {65, 1, 1, 4, 1, 6, 2}, {66, 1, 1, 4, 1, 9, 2}, _
-        {67, 1, 1, 6, 1, 8, 2}, {68, 1, 1, 6, 1, 9, 2}, _
-        {69, 1, 1, 3, 2, 7, 1}, {70, 1, 1, 3, 2, 9, 1}, _
-        {71, 1, 1, 4, 2, 7, 1}, {72, 1, 1, 4, 2, 10, 1}, _
-        {73, 1, 1, 6, 2, 9, 1}, {74, 1, 1, 6, 2, 10, 1}, _
-        {75, 1, 2, 7, 1, 10, 1}, {76, 1, 2, 5, 1, 7, 1}, _
-        {77, 1, 4, 6, 3, 10, 1}, {78, 1, 2, 7, 1, 9, 1}, _
-        {79, 1, 1, 5, 4, 10, 1}, {80, 1, 1, 3, 1, 6, 4}, _
-        {81, 1, 1, 4, 1, 6, 4}, {82, 1, 1, 4, 1, 7, 4}, _
-        {83, 1, 1, 3, 4, 9, 1}, {84, 1, 1, 4, 4, 9, 1}, _
-        {85, 1, 1, 4, 4, 10, 1}, {86, 1, 4, 6, 1, 9, 1}, _
-        {87, 1, 4, 7, 1, 9, 1}, {88, 1, 4, 7, 1, 10, 1}, _
-        {89, 1, 2, 4, 2, 7, 4}, {90, 1, 2, 4, 4, 9, 2}, _
-        {91, 1, 4, 6, 2, 9, 2}, {92, 1, 1, 3, 1, 5, 4}, _
-        {93, 1, 1, 3, 1, 7, 4}, {94, 1, 1, 5, 1, 7, 4}, _
-        {95, 1, 1, 3, 4, 8, 1}, {96, 1, 1, 3, 4, 10, 1}, _
-        {97, 1, 4, 6, 1, 8, 1}, {98, 1, 4, 6, 1, 10, 1}, _
-        {99, 1, 1, 3, 3, 7, 4}, {100, 1, 1, 3, 4, 8, 3}, _
-        {101, 1, 3, 5, 1, 7, 4}, {102, 1, 4, 6, 1, 8, 3}}
 
     ''' <summary>
     ''' Loads the items of one document and builds one KojTekstEtiketa entry per label to print,

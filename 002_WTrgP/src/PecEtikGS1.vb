@@ -4,12 +4,6 @@ Imports CrystalDecisions.CrystalReports.Engine
 Partial Public Class PecEtikGS1
     Inherits System.Windows.Forms.Form
     ''' <summary>
-    ''' Declared WithEvents, so handlers marked Handles pd.&lt;event&gt; attach to whatever
-    ''' PrintDocument is assigned here. Assigning a new instance moves them to it, and while pd is
-    ''' Nothing no handler runs.
-    ''' </summary>
-    Private WithEvents pd As PrintDocument
-    ''' <summary>
     ''' One statement declares two String fields, and both start as Nothing.
     ''' </summary>
     Private pkInstalledPrinters As String
@@ -21,11 +15,6 @@ Partial Public Class PecEtikGS1
     ''' </summary>
     Private Shared ProcitajXML As New UnvFunkcii
     'Variables od CodaBar
-    ''' <summary>
-    ''' Jagged array: each inner row is a separate Integer array that must be created before it is
-    ''' indexed, and rows may differ in length.
-    ''' </summary>
-    Private aSiteCode()() As Integer
 
     'Variables write data in PEC
     Private KojTekstEtiketa() As TekstGS1

@@ -3,11 +3,6 @@ Imports System.Drawing.Drawing2D
 Partial Public Class PecEtikNov
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Each row holds a symbol value in element 0, followed by three bar offset/width pairs as read
-    ''' by PecElement.
-    ''' </summary>
-    Private aSiteCode()() As Int32
     ''--------------------------
     ''Parametri za etiketa
     'site drugi goleminni varijabli odozgora

@@ -10,6 +10,13 @@ Partial Public Class PecEtikNov
 #Region " TekstEtiketa "
     ''' <summary>
     ''' A Structure, so assigning a label copies all fields.
+    ''' One entry per row returned for the article. The constructor fills bSif_art, bCena, bSif_bar
+    ''' and bImeart; the other fields keep their default values at that point.
+    ''' One label's data. A new entry has 0 in every Decimal field and Nothing in every String
+    ''' field until assigned, and the SSCC constructor fills only bSif_bar.
+    ''' This is a value type. KojTekstEtiketa(X).bLinKup1 = ... writes into the array element
+    ''' itself, but copying an element into a local and changing the local leaves the array
+    ''' untouched. String members stay Nothing, not "", until assigned.
     ''' </summary>
     Private Structure TekstEtiketa
         Dim bSif_art As String
@@ -65,6 +72,28 @@ Partial Public Class PecEtikNov
         Dim bBruto As String
         Dim bBrKutija As String
         Dim bSlobTekstArt As String
+        Dim bBoja As String
+        Dim bDatVal As Date
+        Dim bDatAzuir As DateTime
+        Dim BrBodi As Double
+        Dim BrPoeni As Int32
+        Dim bGramaza As Double
+        Dim bCenaPariEtik As Decimal 'Cena zapisana na ovaa etiketa
+        Dim bCenaStaraEtik As Decimal   'STAROTO ILI POGRESNO VCITANATA CENA
+        Dim bCenaValutaEtik As Decimal
+        Dim bTezinaEtik As Decimal                      'DODADENO NA 20.10.2010
+        Dim bImeEtik As String 'Ime na artikl etiketa
+        Dim bImeEtik1 As String
+        Dim bTekstPush As String                    'Podgotveno site cinjenici ima ili nema "Celi ili Polovina puska" itn
+        Dim bTekPrn As String                      'Konkretnata fraza sto se pecati-za BrojPush se koristi tekstot
+        Dim bSifArt As String                      'ova sifra za artikal i barkod e od glava na rec primka
+        Dim bPodSifArt As String                   'dodadeno na 10.12.2007
+        Dim bRokTraenje As String
+        Dim bRokTraenjeDat As String                  'NA 10.10.2011 zatoa sto od varijabilno stana na lice mesto - so to mora da se presmeta so rokot
+        Dim bLTSys_trgovija As String                   'NA 10.10.2011 za proverka - da ne se etiketira ispravkata
+        Dim bAdrKup As String
+        Dim bBarKod As String                   'Barkodot za artikl etiketa
+        Dim bKategorija As String
     End Structure
 #End Region
 End Class

@@ -1,6 +1,5 @@
 Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Dim PaperOrient As String = "P"
-	Dim pd As New System.Drawing.Printing.PrintDocument
 	Dim ProcitajKonfig As New Zemi
 	Dim bKojaEtiketa As String = ""
 	Dim i As Integer
@@ -9,6 +8,30 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	''' Each row holds seven values and begins with its own index, so aSiteCode(n)(0) = n for n from
 	''' 0 to 102. aStartA, aStartB and aStartC continue that numbering with 103, 104 and 105. Keep
 	''' rows in this order if any are added.
+	''' The first column of every row equals that row's own index, from 0 to 102, so a row can be
+	''' found either by value or by position. Keep this true when adding or reordering rows.
+	''' Each row holds a symbol value in element 0, followed by three bar offset/width pairs as read
+	''' by PecElement.
+	''' The bound 102 gives 103 rows, so the initializer must list exactly 103 rows or the
+	''' declaration will not compile. The first value of each row equals its row index, from 0 to
+	''' 102.
+	''' There is one row per Code 128 symbol value, and each row's first entry equals its index (0
+	''' to 102), so aSiteCode(n)(0) = n. Lookups by value depend on keeping the rows in this order.
+	''' Every row has seven entries, and the start, stop, term and shift rows below keep the same
+	''' shape.
+	''' Lookup table of 103 rows with seven integers each. The first integer of every row equals the
+	''' row's own index, 0 to 102, so a row can be fetched directly by that value. Keep the rows in
+	''' order and do not insert or remove any.
+	''' Every row has 7 integers, and its first integer equals its index, 0 to 102. The rows must
+	''' stay in this order because the first value identifies the row.
+	''' Each row starts with its own position, 0 to 102, so aSiteCode(n)(0) = n. Keep the rows in
+	''' order; a lookup by value relies on this.
+	''' Each row holds seven integers, and its first value equals the row's own index, 0 to 102. The
+	''' sequence continues at 103 to 105 in aStartA, aStartB and aStartC below, so keep the rows in
+	''' order if any are edited.
+	''' Code 128 table with one row per symbol value from 0 to 102. The first number in each row
+	''' equals its index, so a lookup by value and a lookup by position agree. The 103 rows cover
+	''' every possible modulo-103 check character.
 	''' </summary>
 	Dim aSiteCode()() As Integer = { _
 				New Integer() {0, 1, 2, 4, 2, 8, 2}, _
@@ -116,30 +139,47 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 				New Integer() {102, 1, 4, 6, 1, 8, 3} _
 			}
 
+	''' <summary>
+	''' The first values 103, 104 and 105 carry on the numbering of aSiteCode past its last row,
+	''' 102.
+	''' </summary>
 	Dim aStartA() As Integer = {103, 1, 2, 4, 1, 9, 1}
 	Dim aStartB() As Integer = {104, 1, 2, 4, 1, 7, 1}
 	Dim aStartC() As Integer = {105, 1, 2, 4, 1, 7, 3}
 	Dim aStop() As Integer = {0, 1, 2, 6, 3, 10, 1}
+	''' <summary>
+	''' The last four values are zero, unlike every other row in these tables.
+	''' </summary>
 	Dim aTerm() As Integer = {0, 1, 2, 0, 0, 0, 0}
+	''' <summary>
+	''' Identical to row 100 of aSiteCode, so a change to one must be made in the other as well.
+	''' </summary>
 	Dim aShiftB() As Integer = {100, 1, 1, 3, 4, 8, 3}
 
-	Dim LeftHand_Odd() As String = {"0001101", "0011001", "0010011", "0111101", "0100011", _
-									"0110001", "0101111", "0111011", "0110111", "0001011"}
-	Dim LeftHand_Even() As String = {"0100111", "0110011", "0011011", "0100001", "0011101", _
-									 "0111001", "0000101", "0010001", "0001001", "0010111"}
-	Dim Right_Hand() As String = {"1110010", "1100110", "1101100", "1000010", "1011100", _
-								  "1001110", "1010000", "1000100", "1001000", "1110100"}
-	Dim Parity() As String = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", _
-							  "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
+
 
 	''' <summary>
-	''' The position of a character in this string equals its character code minus 32. For example,
-	''' space is at index 0 and "A" (65) is at index 33. The string must stay complete and in this
-	''' order for that to hold.
+	''' Holds 106 patterns of 11 characters each. That is the 103 rows of aSiteCode plus the three
+	''' start rows below, so the counts must stay in step.
+	''' There are 106 patterns, indices 0 to 105, matching the 0 to 105 numbering of aSiteCode and
+	''' the start rows. Every pattern is 11 characters of 0 and 1, so any added or changed entry
+	''' must keep that length.
+	''' These are eleven-character module patterns indexed by Code 128 symbol value, 106 entries
+	''' covering 0 to 105. The last three (103, 104, 105) are the Start A, Start B and Start C
+	''' patterns. There is no entry for the stop value 106, so Code_B(106) throws
+	''' IndexOutOfRangeException.
+	''' One 11-character bar/space pattern per Code 128 value, indexed in the same order as the
+	''' values.
+	''' Every entry is 11 characters of "1" and "0". The position in the array is the value the
+	''' pattern belongs to, so entries must not be reordered.
+	''' There are 106 patterns, at positions 0 to 105, each exactly 11 characters long. This matches
+	''' the index range covered by aSiteCode together with aStartA, aStartB and aStartC.
+	''' There are 106 patterns, indexes 0 to 105, and each is 11 characters long. Indexes 103 to 105
+	''' line up with the numbers in the start rows above.
+	''' Eleven-module patterns indexed by Code 128 symbol value, with 106 entries from 0 to 105. The
+	''' last three match the start values in aStartA, aStartB and aStartC. The same patterns serve
+	''' sets A, B and C, and only the mapping from value to character differs between sets.
 	''' </summary>
-	Dim sKarakteri As String = " !""#$%&'()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\" & _
-										"]^_`abcdefghijklmnopqrstuvwxyz{|}~"
-
 	Dim Code_B() As String = { _
 	 "11011001100", _
 	 "11001101100", _
@@ -249,30 +289,22 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	 "11010011100"}
 
 #Region "Deklarirani promenlivi"
-	Public sPrinter As String = "ETISYS EP-725"
 	Public sOrientation As String = "P"
 	Public sPaperSize As String = ""
-	Public TopMarg As Single = 0
 	Public LeftMarg As Single = 0
-	Public BrEtikHor As Integer = 1
 	Public BrEtikVert As Integer = 1
-	Public EtikHorOff As Single = 0
 	Public EtikVertOff As Single = 0
-	Public EtikRamka As String = "N"
 	'Logo
 	Public LogoPec As String = "N"
 	Public LogoFile As String = ""
-	Public LogoX As Single = 0
 	Public LogoY As Single = 0
 	Public LogoSir As Single = 24
 	Public LogoVis As Single = 24
 	'Ime
 	Public ImePec As String = "D"
-	Public ImeX As Single = 5
 	Public ImeY As Single = 2
 	Public ImeRectW As Single = 250
 	Public ImeRectH As Single = 40
-	Public ImeAlligneH As String = "L"
 	Public ImeAlligneV As String = "T"
 	Public ImePecRamka As String = "N"
 	Public ImeFont As String = "Mac C Swiss"
@@ -280,46 +312,36 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public ImeSFont As String = "R"
 	'Cena
 	Public CenaPec As String = "D"
-	Public DenariX As Single = 5
 	Public DenariY As Single = 25
 	Public DenariRectW As Single = 200
 	Public DenariRectH As Single = 40
-	Public DenariAlligneH As String = "R"
 	Public DenariAlligneV As String = "T"
 	Public DenariFont As String = "Tahoma"
 	Public DenariGFont As Integer = 22
 	Public DenariSFont As String = "B"
 	Public OdvoiPariVal As String = "N"
-	Public PariPrikDali As String = ""
 	Public ValutaPrikDali As String = ""
-	Public PariX As Single = 200
 	Public PariY As Single = 20
 	Public PariRectW As Single = 60
 	Public PariRectH As Single = 80
-	Public PariAlligneH As String = "L"
 	Public PariAlligneV As String = "T"
 	Public PariFont As String = "Tahoma"
 	Public PariGFont As Integer = 12
 	Public PariSFont As String = "B"
-	Public ValutaX As Single = 200
 	Public ValutaY As Single = 20
 	Public ValutaRectW As Single = 60
 	Public ValutaRectH As Single = 80
-	Public ValutaAlligneH As String = "L"
 	Public ValutaAlligneV As String = "T"
 	Public ValutaFont As String = "Tahoma"
 	Public ValutaGFont As Integer = 12
 	Public ValutaSFont As String = "B"
 	Public CenaDecimali As Integer = 2
-	Public CenaValuta As String = "den."
 	Public CenaFormat As String = "###,###,###0.00"
 	'Deklaracija
 	Public DeklPec As String = "N"
-	Public DeklX As Single = 5
 	Public DeklY As Single = 40
 	Public DeklRectW As Single = 220
 	Public DeklRectH As Single = 40
-	Public DeklAlligneH As String = "L"
 	Public DeklAlligneV As String = "B"
 	Public DeklPecRamka As String = "N"
 	Public DeklFont As String = "Mac C Swiss"
@@ -327,27 +349,22 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public DeklSFont As String = "R"
 	'Sifra na artikal
 	Public SifArtPec As String = "D"
-	Public SifArtX As Single = 210
 	Public SifArtY As Single = 90
 	Public SifArtFont As String = "Tahoma"
 	Public SifArtGFont As Integer = 7
 	Public SifArtSFont As String = "R"
 	'Bar Kod
 	Public BarKodPec As String = "D"
-	Public BarKodX As Single = 10
 	Public BarKodY As Single = 65
 	Public GFontBarKod As Integer = 7
 	Public BarKodTip As String = ""
-	Public SirinaBar As Single = 1
 	Public VisinaBar As Single = 20
 	Public BarKodBroj As String = "D"
 	'Nabavna cena
 	Public StCenaPec As String = "N"
-	Public StCenaX As Single = 2
 	Public StCenaY As Single = 10
 	Public StCenaRectW As Single = 200
 	Public StCenaRectH As Single = 30
-	Public StCenaAlligneH As String = "R"
 	Public StCenaAlligneV As String = "T"
 	Public StCenaPecRamka As String = "N"
 	Public StCenaFont As String = "Tahoma"
@@ -356,17 +373,14 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public StCenaFormat As String = "###,###,###0.00"
 	'Podatok za firma
 	Public FirmaPec As String = "N"
-	Public FirmaX As Single = 5
 	Public FirmaY As Single = 2
 	Public FirmaFont As String = "Mac C Swiss"
 	Public FirmaGFont As Integer = 9
 	Public FirmaSFont As String = "B"
 	Public TekstPec As String = "N"
-	Public TekstX As Single = 2
 	Public TekstY As Single = 10
 	Public TekstRectW As Single = 200
 	Public TekstRectH As Single = 30
-	Public TekstAlligneH As String = "R"
 	Public TekstAlligneV As String = "T"
 	Public TekstPecRamka As String = "N"
 	Public TekstFont As String = "Tahoma"
@@ -375,11 +389,9 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public TekstPred As String = ""
 	' Podgrupa
 	Public PodgPec As String = "N"
-	Public PodgX As Single = 2
 	Public PodgY As Single = 10
 	Public PodgRectW As Single = 200
 	Public PodgRectH As Single = 30
-	Public PodgAlligneH As String = "R"
 	Public PodgAlligneV As String = "T"
 	Public PodgPecRamka As String = "N"
 	Public PodgFont As String = "Tahoma"
@@ -388,16 +400,13 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	'Logo 2
 	Public Logo2Pec As String = "N"
 	Public Logo2File As String = ""
-	Public Logo2X As Single = 0
 	Public Logo2Y As Single = 0
 	Public Logo2Sir As Single = 24
 	Public Logo2Vis As Single = 24
 	Public Podelba3Pec As String = "N"
-	Public Podelba3X As Single = 2
 	Public Podelba3Y As Single = 10
 	Public Podelba3RectW As Single = 200
 	Public Podelba3RectH As Single = 30
-	Public Podelba3AlligneH As String = "R"
 	Public Podelba3AlligneV As String = "T"
 	Public Podelba3PecRamka As String = "N"
 	Public Podelba3Font As String = "Tahoma"
@@ -405,11 +414,9 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public Podelba3SFont As String = "S"
 	Public TekstPred3 As String = ""
 	Public Podelba4Pec As String = "N"
-	Public Podelba4X As Single = 2
 	Public Podelba4Y As Single = 10
 	Public Podelba4RectW As Single = 200
 	Public Podelba4RectH As Single = 40
-	Public Podelba4AlligneH As String = "R"
 	Public Podelba4AlligneV As String = "T"
 	Public Podelba4PecRamka As String = "N"
 	Public Podelba4Font As String = "Tahoma"
@@ -418,26 +425,21 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public TekstPred4 As String = ""
 	' Rok na trajna sostojba
 	Public RokSpecPec As String = "N"
-	Public RokSpecX As Single = 2
 	Public RokSpecY As Single = 10
 	Public RokSpecRectW As Single = 200
 	Public RokSpecRectH As Single = 40
-	Public RokSpecAlligneH As String = "R"
 	Public RokSpecAlligneV As String = "T"
 	Public RokSpecPecRamka As String = "N"
 	Public RokSpecFont As String = "Tahoma"
 	Public RokSpecGFont As Integer = 10
 	Public RokSpecSFont As String = "S"
-	Public RokSpecTekstPred As String = ""
 	Public RokSpecTekstPo As String = ""
 	Public RokNeogr As String = ""
 	'Sifra na kupuvac
 	Public SifKupPec As String = "N"
-	Public SifKupX As Single = 2
 	Public SifKupY As Single = 10
 	Public SifKupRectW As Single = 200
 	Public SifKupRectH As Single = 40
-	Public SifKupAlligneH As String = "R"
 	Public SifKupAlligneV As String = "T"
 	Public SifKupPecRamka As String = "N"
 	Public SifKupFont As String = "Tahoma"
@@ -446,7 +448,6 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public SifKupTekstPred As String = ""
 	'Sifra na dokument
 	Public BrDokPec As String = "N"
-	Public BrDokPecX As Single = 10
 	Public BrDokPecY As Single = 55
 	Public BrDokPecFont As String = "Tahoma"
 	Public BrDokPecGFont As Integer = 12
@@ -459,110 +460,90 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public iBrEtikVert As Integer = 0
 	'Dopolnitelni Linijii na karticki podatoci 
 	Public LinKup1Pec As String = "N"
-	Public LinKup1X As Single = 2
 	Public LinKup1Y As Single = 10
 	Public LinKup1RectW As Single = 200
 	Public LinKup1RectH As Single = 30
-	Public LinKup1AlligneH As String = "R"
 	Public LinKup1AlligneV As String = "T"
 	Public LinKup1PecRamka As String = "N"
 	Public LinKup1Font As String = "Tahoma"
 	Public LinKup1GFont As Integer = 10
 	Public LinKup1SFont As String = "S"
 	Public LinKup2Pec As String = "N"
-	Public LinKup2X As Single = 2
 	Public LinKup2Y As Single = 10
 	Public LinKup2RectW As Single = 200
 	Public LinKup2RectH As Single = 30
-	Public LinKup2AlligneH As String = "R"
 	Public LinKup2AlligneV As String = "T"
 	Public LinKup2PecRamka As String = "N"
 	Public LinKup2Font As String = "Tahoma"
 	Public LinKup2GFont As Integer = 10
 	Public LinKup2SFont As String = "S"
 	Public LinKup3Pec As String = "N"
-	Public LinKup3X As Single = 2
 	Public LinKup3Y As Single = 10
 	Public LinKup3RectW As Single = 200
 	Public LinKup3RectH As Single = 30
-	Public LinKup3AlligneH As String = "R"
 	Public LinKup3AlligneV As String = "T"
 	Public LinKup3PecRamka As String = "N"
 	Public LinKup3Font As String = "Tahoma"
 	Public LinKup3GFont As Integer = 10
 	Public LinKup3SFont As String = "S"
 	Public LinKup4Pec As String = "N"
-	Public LinKup4X As Single = 2
 	Public LinKup4Y As Single = 10
 	Public LinKup4RectW As Single = 200
 	Public LinKup4RectH As Single = 30
-	Public LinKup4AlligneH As String = "R"
 	Public LinKup4AlligneV As String = "T"
 	Public LinKup4PecRamka As String = "N"
 	Public LinKup4Font As String = "Tahoma"
 	Public LinKup4GFont As Integer = 10
 	Public LinKup4SFont As String = "S"
 	Public LinKup5Pec As String = "N"
-	Public LinKup5X As Single = 2
 	Public LinKup5Y As Single = 10
 	Public LinKup5RectW As Single = 200
 	Public LinKup5RectH As Single = 30
-	Public LinKup5AlligneH As String = "R"
 	Public LinKup5AlligneV As String = "T"
 	Public LinKup5PecRamka As String = "N"
 	Public LinKup5Font As String = "Tahoma"
 	Public LinKup5GFont As Integer = 10
 	Public LinKup5SFont As String = "S"
 	Public LinFir1Pec As String = "N"
-	Public LinFir1X As Single = 2
 	Public LinFir1Y As Single = 10
 	Public LinFir1RectW As Single = 200
 	Public LinFir1RectH As Single = 30
-	Public LinFir1AlligneH As String = "R"
 	Public LinFir1AlligneV As String = "T"
 	Public LinFir1PecRamka As String = "N"
 	Public LinFir1Font As String = "Tahoma"
 	Public LinFir1GFont As Integer = 10
 	Public LinFir1SFont As String = "S"
 	Public LinFir2Pec As String = "N"
-	Public LinFir2X As Single = 2
 	Public LinFir2Y As Single = 10
 	Public LinFir2RectW As Single = 200
 	Public LinFir2RectH As Single = 30
-	Public LinFir2AlligneH As String = "R"
 	Public LinFir2AlligneV As String = "T"
 	Public LinFir2PecRamka As String = "N"
 	Public LinFir2Font As String = "Tahoma"
 	Public LinFir2GFont As Integer = 10
 	Public LinFir2SFont As String = "S"
 	Public LinFir3Pec As String = "N"
-	Public LinFir3X As Single = 2
 	Public LinFir3Y As Single = 10
 	Public LinFir3RectW As Single = 200
 	Public LinFir3RectH As Single = 30
-	Public LinFir3AlligneH As String = "R"
 	Public LinFir3AlligneV As String = "T"
 	Public LinFir3PecRamka As String = "N"
 	Public LinFir3Font As String = "Tahoma"
 	Public LinFir3GFont As Integer = 10
 	Public LinFir3SFont As String = "S"
 	Public LinFir4Pec As String = "N"
-	Public LinFir4X As Single = 2
 	Public LinFir4Y As Single = 10
 	Public LinFir4RectW As Single = 200
 	Public LinFir4RectH As Single = 30
-	Public LinFir4AlligneH As String = "R"
 	Public LinFir4AlligneV As String = "T"
 	Public LinFir4PecRamka As String = "N"
 	Public LinFir4Font As String = "Tahoma"
 	Public LinFir4GFont As Integer = 10
 	Public LinFir4SFont As String = "S"
 	Public LinFir5Pec As String = "N"
-	Public LinFir5X As Single = 2
 	Public LinFir5Y As Single = 10
 	Public LinFir5RectW As Single = 200
 	Public LinFir5RectH As Single = 30
-	Public LinFir5AlligneH As String = "R"
 	Public LinFir5AlligneV As String = "T"
 	Public LinFir5PecRamka As String = "N"
 	Public LinFir5Font As String = "Tahoma"
@@ -571,11 +552,9 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	'Neto masa
 
 	Public NetoPec As String = "N"
-	Public NetoX As Single = 2
 	Public NetoY As Single = 10
 	Public NetoRectW As Single = 200
 	Public NetoRectH As Single = 30
-	Public NetoAlligneH As String = "R"
 	Public NetoAlligneV As String = "T"
 	Public NetoPecRamka As String = "N"
 	Public NetoFont As String = "Tahoma"
@@ -583,11 +562,9 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public NetoSFont As String = "S"
 	'Bruto masa
 	Public BrutoPec As String = "N"
-	Public BrutoX As Single = 2
 	Public BrutoY As Single = 10
 	Public BrutoRectW As Single = 200
 	Public BrutoRectH As Single = 30
-	Public BrutoAlligneH As String = "R"
 	Public BrutoAlligneV As String = "T"
 	Public BrutoPecRamka As String = "N"
 	Public BrutoFont As String = "Tahoma"
@@ -595,11 +572,9 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public BrutoSFont As String = "S"
 	'Broj na kutija
 	Public BrKutijaPec As String = "N"
-	Public BrKutijaX As Single = 2
 	Public BrKutijaY As Single = 10
 	Public BrKutijaRectW As Single = 200
 	Public BrKutijaRectH As Single = 30
-	Public BrKutijaAlligneH As String = "R"
 	Public BrKutijaAlligneV As String = "T"
 	Public BrKutijaPecRamka As String = "N"
 	Public BrKutijaFont As String = "Tahoma"
@@ -607,46 +582,36 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public BrKutijaSFont As String = "S"
 	'ECena
 	Public ECenaPec As String = "N"
-	Public EDenariX As Single = 5
 	Public EDenariY As Single = 25
 	Public EDenariRectW As Single = 200
 	Public EDenariRectH As Single = 40
-	Public EDenariAlligneH As String = "R"
 	Public EDenariAlligneV As String = "T"
 	Public EDenariFont As String = "Tahoma"
 	Public EDenariGFont As Integer = 22
 	Public EDenariSFont As String = "B"
 	Public EOdvoiPariVal As String = "N"
-	Public EPariPrikDali As String = ""
 	Public EValutaPrikDali As String = ""
-	Public EPariX As Single = 200
 	Public EPariY As Single = 20
 	Public EPariRectW As Single = 60
 	Public EPariRectH As Single = 80
-	Public EPariAlligneH As String = "L"
 	Public EPariAlligneV As String = "T"
 	Public EPariFont As String = "Tahoma"
 	Public EPariGFont As Integer = 12
 	Public EPariSFont As String = "B"
-	Public EValutaX As Single = 200
 	Public EValutaY As Single = 20
 	Public EValutaRectW As Single = 60
 	Public EValutaRectH As Single = 80
-	Public EValutaAlligneH As String = "L"
 	Public EValutaAlligneV As String = "T"
 	Public EValutaFont As String = "Tahoma"
 	Public EValutaGFont As Integer = 12
 	Public EValutaSFont As String = "B"
 	Public ECenaDecimali As Integer = 2
-	Public ECenaValuta As String = "eur"
 	Public ECenaFormat As String = "###,###,###0.00"
 	'Tezina     
 	Public TezinaPec As String = "N"
-	Public TezinaX As Single = 2
 	Public TezinaY As Single = 10
 	Public TezinaRectW As Single = 200
 	Public TezinaRectH As Single = 30
-	Public TezinaAlligneH As String = "R"
 	Public TezinaAlligneV As String = "T"
 	Public TezinaPecRamka As String = "N"
 	Public TezinaFont As String = "Tahoma"

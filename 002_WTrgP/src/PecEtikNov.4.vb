@@ -7,170 +7,57 @@ Imports System.Drawing.Printing
 Partial Public Class PecEtikNov
   Inherits System.Windows.Forms.Form
 
-  Dim pd As New System.Drawing.Printing.PrintDocument
 
-  ''' <summary>
-  ''' Lookup table of 103 rows with seven integers each. The first integer of every row equals the
-  ''' row's own index, 0 to 102, so a row can be fetched directly by that value. Keep the rows in
-  ''' order and do not insert or remove any.
-  ''' </summary>
-  Dim aSiteCode As Integer()() = {
-    New Integer() {0, 1, 2, 4, 2, 8, 2},
-    New Integer() {1, 1, 2, 5, 2, 8, 2},
-    New Integer() {2, 1, 2, 5, 2, 9, 2},
-    New Integer() {3, 1, 1, 4, 1, 7, 2},
-    New Integer() {4, 1, 1, 4, 1, 8, 2},
-    New Integer() {5, 1, 1, 5, 1, 8, 2},
-    New Integer() {6, 1, 1, 4, 2, 8, 1},
-    New Integer() {7, 1, 1, 4, 2, 9, 1},
-    New Integer() {8, 1, 1, 5, 2, 9, 1},
-    New Integer() {9, 1, 2, 5, 1, 8, 1},
-    New Integer() {10, 1, 2, 5, 1, 9, 1},
-    New Integer() {11, 1, 2, 6, 1, 9, 1},
-    New Integer() {12, 1, 1, 3, 2, 7, 3},
-    New Integer() {13, 1, 1, 4, 2, 7, 3},
-    New Integer() {14, 1, 1, 4, 2, 8, 3},
-    New Integer() {15, 1, 1, 3, 3, 8, 2},
-    New Integer() {16, 1, 1, 4, 3, 8, 2},
-    New Integer() {17, 1, 1, 4, 3, 9, 2},
-    New Integer() {18, 1, 2, 5, 3, 10, 1},
-    New Integer() {19, 1, 2, 5, 1, 7, 3},
-    New Integer() {20, 1, 2, 5, 1, 8, 3},
-    New Integer() {21, 1, 2, 4, 3, 9, 1},
-    New Integer() {22, 1, 2, 5, 3, 9, 1},
-    New Integer() {23, 1, 3, 5, 2, 8, 3},
-    New Integer() {24, 1, 3, 5, 1, 8, 2},
-    New Integer() {25, 1, 3, 6, 1, 8, 2},
-    New Integer() {26, 1, 3, 6, 1, 9, 2},
-    New Integer() {27, 1, 3, 5, 2, 9, 1},
-    New Integer() {28, 1, 3, 6, 2, 9, 1},
-    New Integer() {29, 1, 3, 6, 2, 10, 1},
-    New Integer() {30, 1, 2, 4, 2, 7, 2},
-    New Integer() {31, 1, 2, 4, 2, 9, 2},
-    New Integer() {32, 1, 2, 6, 2, 9, 2},
-    New Integer() {33, 1, 1, 3, 1, 7, 2},
-    New Integer() {34, 1, 1, 5, 1, 7, 2},
-    New Integer() {35, 1, 1, 5, 1, 9, 2},
-    New Integer() {36, 1, 1, 3, 2, 8, 1},
-    New Integer() {37, 1, 1, 5, 2, 8, 1},
-    New Integer() {38, 1, 1, 5, 2, 10, 1},
-    New Integer() {39, 1, 2, 4, 1, 8, 1},
-    New Integer() {40, 1, 2, 6, 1, 8, 1},
-    New Integer() {41, 1, 2, 6, 1, 10, 1},
-    New Integer() {42, 1, 1, 3, 2, 6, 3},
-    New Integer() {43, 1, 1, 3, 2, 8, 3},
-    New Integer() {44, 1, 1, 5, 2, 8, 3},
-    New Integer() {45, 1, 1, 3, 3, 7, 2},
-    New Integer() {46, 1, 1, 3, 3, 9, 2},
-    New Integer() {47, 1, 1, 5, 3, 9, 2},
-    New Integer() {48, 1, 3, 5, 3, 9, 2},
-    New Integer() {49, 1, 2, 4, 1, 8, 3},
-    New Integer() {50, 1, 2, 6, 1, 8, 3},
-    New Integer() {51, 1, 2, 4, 3, 8, 1},
-    New Integer() {52, 1, 2, 4, 3, 10, 1},
-    New Integer() {53, 1, 2, 4, 3, 8, 3},
-    New Integer() {54, 1, 3, 5, 1, 7, 2},
-    New Integer() {55, 1, 3, 5, 1, 9, 2},
-    New Integer() {56, 1, 3, 7, 1, 9, 2},
-    New Integer() {57, 1, 3, 5, 2, 8, 1},
-    New Integer() {58, 1, 3, 5, 2, 10, 1},
-    New Integer() {59, 1, 3, 7, 2, 10, 1},
-    New Integer() {60, 1, 3, 5, 4, 10, 1},
-    New Integer() {61, 1, 2, 5, 1, 10, 1},
-    New Integer() {62, 1, 4, 8, 1, 10, 1},
-    New Integer() {63, 1, 1, 3, 1, 6, 2},
-    New Integer() {64, 1, 1, 3, 1, 8, 2},
-    New Integer() {65, 1, 1, 4, 1, 6, 2},
-    New Integer() {66, 1, 1, 4, 1, 9, 2},
-    New Integer() {67, 1, 1, 6, 1, 8, 2},
-    New Integer() {68, 1, 1, 6, 1, 9, 2},
-    New Integer() {69, 1, 1, 3, 2, 7, 1},
-    New Integer() {70, 1, 1, 3, 2, 9, 1},
-    New Integer() {71, 1, 1, 4, 2, 7, 1},
-    New Integer() {72, 1, 1, 4, 2, 10, 1},
-    New Integer() {73, 1, 1, 6, 2, 9, 1},
-    New Integer() {74, 1, 1, 6, 2, 10, 1},
-    New Integer() {75, 1, 2, 7, 1, 10, 1},
-    New Integer() {76, 1, 2, 5, 1, 7, 1},
-    New Integer() {77, 1, 4, 6, 3, 10, 1},
-    New Integer() {78, 1, 2, 7, 1, 9, 1},
-    New Integer() {79, 1, 1, 5, 4, 10, 1},
-    New Integer() {80, 1, 1, 3, 1, 6, 4},
-    New Integer() {81, 1, 1, 4, 1, 6, 4},
-    New Integer() {82, 1, 1, 4, 1, 7, 4},
-    New Integer() {83, 1, 1, 3, 4, 9, 1},
-    New Integer() {84, 1, 1, 4, 4, 9, 1},
-    New Integer() {85, 1, 1, 4, 4, 10, 1},
-    New Integer() {86, 1, 4, 6, 1, 9, 1},
-    New Integer() {87, 1, 4, 7, 1, 9, 1},
-    New Integer() {88, 1, 4, 7, 1, 10, 1},
-    New Integer() {89, 1, 2, 4, 2, 7, 4},
-    New Integer() {90, 1, 2, 4, 4, 9, 2},
-    New Integer() {91, 1, 4, 6, 2, 9, 2},
-    New Integer() {92, 1, 1, 3, 1, 5, 4},
-    New Integer() {93, 1, 1, 3, 1, 7, 4},
-    New Integer() {94, 1, 1, 5, 1, 7, 4},
-    New Integer() {95, 1, 1, 3, 4, 8, 1},
-    New Integer() {96, 1, 1, 3, 4, 10, 1},
-    New Integer() {97, 1, 4, 6, 1, 8, 1},
-    New Integer() {98, 1, 4, 6, 1, 10, 1},
-    New Integer() {99, 1, 1, 3, 3, 7, 4},
-    New Integer() {100, 1, 1, 3, 4, 8, 3},
-    New Integer() {101, 1, 3, 5, 1, 7, 4},
-    New Integer() {102, 1, 4, 6, 1, 8, 3}}
 
-  ''' <summary>
-  ''' The four tables below are EAN-13 digit patterns. Each of the first three holds ten 7-character
-  ''' bar/space strings, one per digit 0 to 9. Parity holds ten 6-letter O/E strings that choose
-  ''' between the odd and even left-hand sets.
-  ''' </summary>
-  Dim LeftHand_Odd As String() = {"0001101", "0011001", "0010011", "0111101", "0100011", "0110001", "0101111", "0111011", "0110111", "0001011"}
-  Dim LeftHand_Even As String() = {"0100111", "0110011", "0011011", "0100001", "0011101", "0111001", "0000101", "0010001", "0001001", "0010111"}
-  Dim Right_Hand As String() = {"1110010", "1100110", "1101100", "1000010", "1011100", "1001110", "1010000", "1000100", "1001000", "1110100"}
-  Dim Parity As String() = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
 
   ''' <summary>
   ''' Printable characters from space through tilde, in ascending character-code order, so a
   ''' character's position here is its code minus 32. For example, "0" is at index 16 and "A" is at
   ''' index 33.
+  ''' A character's position in this string is its ASCII code minus 32. For example, "A" (65) sits
+  ''' at index 33, and the doubled quote in the literal counts as one character. Only the
+  ''' printable characters from space to tilde have a position here.
+  ''' The doubled quote stands for one quote character in a VB string, so the text holds 95
+  ''' characters running from the space to the tilde.
+  ''' This is printable ASCII from space (32) to tilde (126) in order, 95 characters. A
+  ''' character's zero-based position therefore equals its ASCII code minus 32, which is its Code
+  ''' 128 set B value; for example "A" (65) sits at 33. Chr(34) supplies the double quote without
+  ''' doubling it inside a literal. Accented, Cyrillic and control characters are not in the
+  ''' string.
+  ''' The position of a character in this string equals its character code minus 32. For example,
+  ''' space is at index 0 and "A" (65) is at index 33. The string must stay complete and in this
+  ''' order for that to hold.
+  ''' Characters appear in ascending code order from space to tilde, so a character's position
+  ''' here (space = 0) equals its character code minus 32.
+  ''' This is every printable ASCII character from space to tilde, in code order. The doubled
+  ''' quote is a single character in a VB literal, so the string has 95 characters. A character's
+  ''' position equals its ASCII code minus 32; for example, "A" (65) sits at 33.
+  ''' This string runs from space to tilde without gaps, so a character's position equals its
+  ''' character code minus 32. For example, "A" is at 33 and "0" is at 16. The doubled quote is a
+  ''' single character.
+  ''' Printable ASCII from space to tilde, 95 characters, since the doubled quote in the literal
+  ''' is one " character. A character's position here equals its Code 128 set B value, so space is
+  ''' 0, "0" is 16 and "A" is 33. A character that is not in this string has no position here.
   ''' </summary>
   Dim sKarakteri As String = " !""#$%&'()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\]^_`abcdefghijklmnopqrstuvwxyz{|}~"
 
-  ''' <summary>
-  ''' One 11-character bar/space pattern per Code 128 value, indexed in the same order as the
-  ''' values.
-  ''' </summary>
-  Dim Code_B As String() = {
-    "11011001100", "11001101100", "11001100110", "10010011000", "10010001100",
-    "10001001100", "10011001000", "10011000100", "10001100100", "11001001000",
-    "11001000100", "11000100100", "10110011100", "10011011100", "10011001110",
-    "10111001100", "10011101100", "10011100110", "11001110010", "11001011100",
-    "11001001110", "11011100100", "11001110100", "11101101110", "11101001100",
-    "11100101100", "11100100110", "11101100100", "11100110100", "11100110010",
-    "11011011000", "11011000110", "11000110110", "10100011000", "10001011000",
-    "10001000110", "10110001000", "10001101000", "10001100010", "11010001000",
-    "11000101000", "11000100010", "10110111000", "10110001110", "10001101110",
-    "10111011000", "10111000110", "10001110110", "11101110110", "11010001110",
-    "11000101110", "11011101000", "11011100010", "11011101110", "11101011000",
-    "11101000110", "11100010110", "11101101000", "11101100010", "11100011010",
-    "11101111010", "11001000010", "11110001010", "10100110000", "10100001100",
-    "10010110000", "10010000110", "10000101100", "10000100110", "10110010000",
-    "10110000100", "10011010000", "10011000010", "10000110100", "10000110010",
-    "11000010010", "11001010000", "11110111010", "11000010100", "10001111010",
-    "10100111100", "10010111100", "10010011110", "10111100100", "10011110100",
-    "10011110010", "11110100100", "11110010100", "11110010010", "11011011110",
-    "11011110110", "11110110110", "10101111000", "10100011110", "10001011110",
-    "10111101000", "10111100010", "11110101000", "11110100010", "10111011110",
-    "10111101110", "11101011110", "11110101110", "11010000100", "11010010000",
-    "11010011100"}
 
   ''' <summary>
   ''' Printer name used unless another one is configured.
+  ''' This is only a default. The constructor stores the printer name it receives in bImePrinter.
   ''' </summary>
   Dim sPrinter As String = "ETISYS EP-725"
   Dim TopMarg As Single = 0
+  ''' <summary>
+  ''' By default the page holds a single label, one across and one down.
+  ''' The default grid is one label across by one label down.
+  ''' </summary>
   Dim BrEtikHor As Integer = 1
   Dim EtikHorOff As Single = 0
+  ''' <summary>
+  ''' The on/off fields in this region hold the strings "D" or "N" in their defaults. Compare
+  ''' against these exact letters.
+  ''' </summary>
   Dim EtikRamka As String = "N"
 
   Dim LogoX As Single = 0
@@ -185,6 +72,11 @@ Partial Public Class PecEtikNov
   Dim PariAlligneH As String = "L"
   Dim ValutaX As Single = 200
   Dim ValutaAlligneH As String = "L"
+  ''' <summary>
+  ''' This format groups thousands and always shows two decimals and at least one integer digit.
+  ''' For example, 1234.5 becomes "1,234.50" and 0.5 becomes "0.50", with separators following the
+  ''' current culture.
+  ''' </summary>
   Dim CenaValuta As String = "den."
 
   Dim DeklX As Single = 5

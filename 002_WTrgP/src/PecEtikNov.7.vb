@@ -7,272 +7,92 @@ Imports System.Drawing.Printing.PaperSize
 Partial Public Class PecEtikNov
     Inherits System.Windows.Forms.Form
 
-    Dim pd As New System.Drawing.Printing.PrintDocument
 
-    ''' <summary>
-    ''' Each row holds seven integers, and its first value equals the row's own index, 0 to 102. The
-    ''' sequence continues at 103 to 105 in aStartA, aStartB and aStartC below, so keep the rows in
-    ''' order if any are edited.
-    ''' </summary>
-    Dim aSiteCode()() As Integer = { _
-        New Integer() {0, 1, 2, 4, 2, 8, 2}, _
-        New Integer() {1, 1, 2, 5, 2, 8, 2}, _
-        New Integer() {2, 1, 2, 5, 2, 9, 2}, _
-        New Integer() {3, 1, 1, 4, 1, 7, 2}, _
-        New Integer() {4, 1, 1, 4, 1, 8, 2}, _
-        New Integer() {5, 1, 1, 5, 1, 8, 2}, _
-        New Integer() {6, 1, 1, 4, 2, 8, 1}, _
-        New Integer() {7, 1, 1, 4, 2, 9, 1}, _
-        New Integer() {8, 1, 1, 5, 2, 9, 1}, _
-        New Integer() {9, 1, 2, 5, 1, 8, 1}, _
-        New Integer() {10, 1, 2, 5, 1, 9, 1}, _
-        New Integer() {11, 1, 2, 6, 1, 9, 1}, _
-        New Integer() {12, 1, 1, 3, 2, 7, 3}, _
-        New Integer() {13, 1, 1, 4, 2, 7, 3}, _
-        New Integer() {14, 1, 1, 4, 2, 8, 3}, _
-        New Integer() {15, 1, 1, 3, 3, 8, 2}, _
-        New Integer() {16, 1, 1, 4, 3, 8, 2}, _
-        New Integer() {17, 1, 1, 4, 3, 9, 2}, _
-        New Integer() {18, 1, 2, 5, 3, 10, 1}, _
-        New Integer() {19, 1, 2, 5, 1, 7, 3}, _
-        New Integer() {20, 1, 2, 5, 1, 8, 3}, _
-        New Integer() {21, 1, 2, 4, 3, 9, 1}, _
-        New Integer() {22, 1, 2, 5, 3, 9, 1}, _
-        New Integer() {23, 1, 3, 5, 2, 8, 3}, _
-        New Integer() {24, 1, 3, 5, 1, 8, 2}, _
-        New Integer() {25, 1, 3, 6, 1, 8, 2}, _
-        New Integer() {26, 1, 3, 6, 1, 9, 2}, _
-        New Integer() {27, 1, 3, 5, 2, 9, 1}, _
-        New Integer() {28, 1, 3, 6, 2, 9, 1}, _
-        New Integer() {29, 1, 3, 6, 2, 10, 1}, _
-        New Integer() {30, 1, 2, 4, 2, 7, 2}, _
-        New Integer() {31, 1, 2, 4, 2, 9, 2}, _
-        New Integer() {32, 1, 2, 6, 2, 9, 2}, _
-        New Integer() {33, 1, 1, 3, 1, 7, 2}, _
-        New Integer() {34, 1, 1, 5, 1, 7, 2}, _
-        New Integer() {35, 1, 1, 5, 1, 9, 2}, _
-        New Integer() {36, 1, 1, 3, 2, 8, 1}, _
-        New Integer() {37, 1, 1, 5, 2, 8, 1}, _
-        New Integer() {38, 1, 1, 5, 2, 10, 1}, _
-        New Integer() {39, 1, 2, 4, 1, 8, 1}, _
-        New Integer() {40, 1, 2, 6, 1, 8, 1}, _
-        New Integer() {41, 1, 2, 6, 1, 10, 1}, _
-        New Integer() {42, 1, 1, 3, 2, 6, 3}, _
-        New Integer() {43, 1, 1, 3, 2, 8, 3}, _
-        New Integer() {44, 1, 1, 5, 2, 8, 3}, _
-        New Integer() {45, 1, 1, 3, 3, 7, 2}, _
-        New Integer() {46, 1, 1, 3, 3, 9, 2}, _
-        New Integer() {47, 1, 1, 5, 3, 9, 2}, _
-        New Integer() {48, 1, 3, 5, 3, 9, 2}, _
-        New Integer() {49, 1, 2, 4, 1, 8, 3}, _
-        New Integer() {50, 1, 2, 6, 1, 8, 3}, _
-        New Integer() {51, 1, 2, 4, 3, 8, 1}, _
-        New Integer() {52, 1, 2, 4, 3, 10, 1}, _
-        New Integer() {53, 1, 2, 4, 3, 8, 3}, _
-        New Integer() {54, 1, 3, 5, 1, 7, 2}, _
-        New Integer() {55, 1, 3, 5, 1, 9, 2}, _
-        New Integer() {56, 1, 3, 7, 1, 9, 2}, _
-        New Integer() {57, 1, 3, 5, 2, 8, 1}, _
-        New Integer() {58, 1, 3, 5, 2, 10, 1}, _
-        New Integer() {59, 1, 3, 7, 2, 10, 1}, _
-        New Integer() {60, 1, 3, 5, 4, 10, 1}, _
-        New Integer() {61, 1, 2, 5, 1, 10, 1}, _
-        New Integer() {62, 1, 4, 8, 1, 10, 1}, _
-        New Integer() {63, 1, 1, 3, 1, 6, 2}, _
-        New Integer() {64, 1, 1, 3, 1, 8, 2}, _
-        New Integer() {65, 1, 1, 4, 1, 6, 2}, _
-        New Integer() {66, 1, 1, 4, 1, 9, 2}, _
-        New Integer() {67, 1, 1, 6, 1, 8, 2}, _
-        New Integer() {68, 1, 1, 6, 1, 9, 2}, _
-        New Integer() {69, 1, 1, 3, 2, 7, 1}, _
-        New Integer() {70, 1, 1, 3, 2, 9, 1}, _
-        New Integer() {71, 1, 1, 4, 2, 7, 1}, _
-        New Integer() {72, 1, 1, 4, 2, 10, 1}, _
-        New Integer() {73, 1, 1, 6, 2, 9, 1}, _
-        New Integer() {74, 1, 1, 6, 2, 10, 1}, _
-        New Integer() {75, 1, 2, 7, 1, 10, 1}, _
-        New Integer() {76, 1, 2, 5, 1, 7, 1}, _
-        New Integer() {77, 1, 4, 6, 3, 10, 1}, _
-        New Integer() {78, 1, 2, 7, 1, 9, 1}, _
-        New Integer() {79, 1, 1, 5, 4, 10, 1}, _
-        New Integer() {80, 1, 1, 3, 1, 6, 4}, _
-        New Integer() {81, 1, 1, 4, 1, 6, 4}, _
-        New Integer() {82, 1, 1, 4, 1, 7, 4}, _
-        New Integer() {83, 1, 1, 3, 4, 9, 1}, _
-        New Integer() {84, 1, 1, 4, 4, 9, 1}, _
-        New Integer() {85, 1, 1, 4, 4, 10, 1}, _
-        New Integer() {86, 1, 4, 6, 1, 9, 1}, _
-        New Integer() {87, 1, 4, 7, 1, 9, 1}, _
-        New Integer() {88, 1, 4, 7, 1, 10, 1}, _
-        New Integer() {89, 1, 2, 4, 2, 7, 4}, _
-        New Integer() {90, 1, 2, 4, 4, 9, 2}, _
-        New Integer() {91, 1, 4, 6, 2, 9, 2}, _
-        New Integer() {92, 1, 1, 3, 1, 5, 4}, _
-        New Integer() {93, 1, 1, 3, 1, 7, 4}, _
-        New Integer() {94, 1, 1, 5, 1, 7, 4}, _
-        New Integer() {95, 1, 1, 3, 4, 8, 1}, _
-        New Integer() {96, 1, 1, 3, 4, 10, 1}, _
-        New Integer() {97, 1, 4, 6, 1, 8, 1}, _
-        New Integer() {98, 1, 4, 6, 1, 10, 1}, _
-        New Integer() {99, 1, 1, 3, 3, 7, 4}, _
-        New Integer() {100, 1, 1, 3, 4, 8, 3}, _
-        New Integer() {101, 1, 3, 5, 1, 7, 4}, _
-        New Integer() {102, 1, 4, 6, 1, 8, 3}}
 
     ''' <summary>
     ''' Each of these three tables holds ten 7-character patterns of 0 and 1, indexed by digit 0 to
     ''' 9. Parity holds ten 6-letter strings, and by the names their O and E letters pick between
     ''' the odd and even left-hand tables.
+    ''' Each pattern has seven characters, one per module, and "1" marks a bar. Right_Hand and
+    ''' LeftHand_Even are derived from these rows, so edit all three tables together.
+    ''' Each of the three digit tables holds ten 7-character patterns, one for each index from 0 to
+    ''' 9. The index must stay in the range 0 to 9.
+    ''' These are EAN-13 digit patterns, seven modules each, indexed by digit 0 to 9. LeftHand_Odd
+    ''' entries have an odd count of 1s (digit 0 is "0001101", three of them). LeftHand_Even entries
+    ''' have an even count (digit 0 is "0100111", four). Each Right_Hand entry is the bitwise
+    ''' complement of LeftHand_Odd for the same digit, and each LeftHand_Even entry is the matching
+    ''' Right_Hand entry reversed; editing one table breaks these relations.
+    ''' The four tables below are EAN-13 digit patterns. Each of the first three holds ten 7-character
+    ''' bar/space strings, one per digit 0 to 9. Parity holds ten 6-letter O/E strings that choose
+    ''' between the odd and even left-hand sets.
+    ''' Each of these three tables has ten 7-character patterns, indexed by the digit 0 to 9.
+    ''' EAN digit patterns of seven modules each, indexed by digit 0 to 9.
     ''' </summary>
     Dim LeftHand_Odd() As String = {"0001101", "0011001", "0010011", "0111101", "0100011", "0110001", "0101111", "0111011", "0110111", "0001011"}
+    ''' <summary>
+    ''' Each entry is the Right_Hand entry for the same digit read backwards. For digit 0, "1110010"
+    ''' reversed gives "0100111".
+    ''' Each pattern is the matching Right_Hand pattern read backwards. For digit 0, "1110010"
+    ''' </summary>
     Dim LeftHand_Even() As String = {"0100111", "0110011", "0011011", "0100001", "0011101", "0111001", "0000101", "0010001", "0001001", "0010111"}
+    ''' <summary>
+    ''' Each entry is the character-by-character complement of LeftHand_Odd for the same digit. For
+    ''' digit 1, "0011001" becomes "1100110". The index is the digit value, 0 to 9.
+    ''' Each pattern is the matching LeftHand_Odd pattern with every module inverted. For digit 0,
+    ''' "0001101" becomes "1110010".
+    ''' </summary>
     Dim Right_Hand() As String = {"1110010", "1100110", "1101100", "1000010", "1011100", "1001110", "1010000", "1000100", "1001000", "1110100"}
+    ''' <summary>
+    ''' Indexed by the leading digit of a thirteen-digit code. The six letters pick O (LeftHand_Odd)
+    ''' or E (LeftHand_Even) for the six left-half digits, in order. A leading 0 uses odd patterns
+    ''' throughout.
+    ''' Ten 6-letter strings of O and E, one for each index from 0 to 9.
+    ''' This is indexed by the first EAN-13 digit, which has no bars of its own. The six letters
+    ''' choose, in order for the six left-hand digits, LeftHand_Odd ("O") or LeftHand_Even ("E").
+    ''' For a code starting with 5 the pattern is "OEEOOE": the code's second digit uses
+    ''' LeftHand_Odd, and its third and fourth use LeftHand_Even.
+    ''' Each Parity entry is indexed by a digit. Its six letters choose, position by position,
+    ''' between the odd ("O") and even ("E") left-hand table.
+    ''' Indexed by the leading digit of an EAN-13 code. The k-th letter says whether the k-th
+    ''' left-half digit is taken from LeftHand_Odd (O) or LeftHand_Even (E). The leading digit gets
+    ''' no bars of its own and shows only through this choice, so a leading 5 gives "OEEOOE" and a
+    ''' leading 0 gives all O.
+    ''' </summary>
     Dim Parity() As String = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
 
-    ''' <summary>
-    ''' This string runs from space to tilde without gaps, so a character's position equals its
-    ''' character code minus 32. For example, "A" is at 33 and "0" is at 16. The doubled quote is a
-    ''' single character.
-    ''' </summary>
-    Dim sKarakteri As String = " !""#$%&'()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\]^_`abcdefghijklmnopqrstuvwxyz{|}~"
 
-    ''' <summary>
-    ''' There are 106 patterns, indexes 0 to 105, and each is 11 characters long. Indexes 103 to 105
-    ''' line up with the numbers in the start rows above.
-    ''' </summary>
-    Dim Code_B() As String = { _
-        "11011001100", "11001101100", "11001100110", "10010011000", "10010001100", _
-        "10001001100", "10011001000", "10011000100", "10001100100", "11001001000", _
-        "11001000100", "11000100100", "10110011100", "10011011100", "10011001110", _
-        "10111001100", "10011101100", "10011100110", "11001110010", "11001011100", _
-        "11001001110", "11011100100", "11001110100", "11101101110", "11101001100", _
-        "11100101100", "11100100110", "11101100100", "11100110100", "11100110010", _
-        "11011011000", "11011000110", "11000110110", "10100011000", "10001011000", _
-        "10001000110", "10110001000", "10001101000", "10001100010", "11010001000", _
-        "11000101000", "11000100010", "10110111000", "10110001110", "10001101110", _
-        "10111011000", "10111000110", "10001110110", "11101110110", "11010001110", _
-        "11000101110", "11011101000", "11011100010", "11011101110", "11101011000", _
-        "11101000110", "11100010110", "11101101000", "11101100010", "11100011010", _
-        "11101111010", "11001000010", "11110001010", "10100110000", "10100001100", _
-        "10010110000", "10010000110", "10000101100", "10000100110", "10110010000", _
-        "10110000100", "10011010000", "10011000010", "10000110100", "10000110010", _
-        "11000010010", "11001010000", "11110111010", "11000010100", "10001111010", _
-        "10100111100", "10010111100", "10010011110", "10111100100", "10011110100", _
-        "10011110010", "11110100100", "11110010100", "11110010010", "11011011110", _
-        "11011110110", "11110110110", "10101111000", "10100011110", "10001011110", _
-        "10111101000", "10111100010", "11110101000", "11110100010", "10111011110", _
-        "10111101110", "11101011110", "11110101110", "11010000100", "11010010000", _
-        "11010011100"}
 
-    ''' <summary>
-    ''' This is only a default. The constructor stores the printer name it receives in bImePrinter.
-    ''' </summary>
-    Dim sPrinter As String = "ETISYS EP-725"
-    Dim TopMarg As Single = 0
-    Dim BrEtikHor As Integer = 1
-    Dim EtikHorOff As Single = 0
-    Dim EtikRamka As String = "N"
 
-    Dim LogoX As Single = 0
 
-    Dim ImeX As Single = 5
-    Dim ImeAlligneH As String = "L"
 
-    Dim DenariX As Single = 5
-    Dim DenariAlligneH As String = "R"
-    Dim PariPrikDali As String = ""
-    Dim PariX As Single = 200
-    Dim PariAlligneH As String = "L"
-    Dim ValutaX As Single = 200
-    Dim ValutaAlligneH As String = "L"
-    Dim CenaValuta As String = "den."
 
-    Dim DeklX As Single = 5
-    Dim DeklAlligneH As String = "L"
 
-    Dim SifArtX As Single = 210
 
-    Dim BarKodX As Single = 10
-    Dim SirinaBar As Single = 1
 
-    Dim StCenaX As Single = 2
-    Dim StCenaAlligneH As String = "R"
 
-    Dim FirmaX As Single = 5
 
-    Dim TekstX As Single = 2
-    Dim TekstAlligneH As String = "R"
 
-    Dim PodgX As Single = 2
-    Dim PodgAlligneH As String = "R"
 
-    Dim Logo2X As Single = 0
 
-    Dim Podelba3X As Single = 2
-    Dim Podelba3AlligneH As String = "R"
 
-    Dim Podelba4X As Single = 2
-    Dim Podelba4AlligneH As String = "R"
 
-    Dim RokSpecX As Single = 2
-    Dim RokSpecAlligneH As String = "R"
-    Dim RokSpecTekstPred As String = ""
 
-    Dim SifKupX As Single = 2
-    Dim SifKupAlligneH As String = "R"
 
-    Dim BrDokPecX As Single = 10
 
-    Dim LinKup1X As Single = 2
-    Dim LinKup1AlligneH As String = "R"
 
-    Dim LinKup2X As Single = 2
-    Dim LinKup2AlligneH As String = "R"
 
-    Dim LinKup3X As Single = 2
-    Dim LinKup3AlligneH As String = "R"
 
-    Dim LinKup4X As Single = 2
-    Dim LinKup4AlligneH As String = "R"
 
-    Dim LinKup5X As Single = 2
-    Dim LinKup5AlligneH As String = "R"
 
-    Dim LinFir1X As Single = 2
-    Dim LinFir1AlligneH As String = "R"
 
-    Dim LinFir2X As Single = 2
-    Dim LinFir2AlligneH As String = "R"
 
-    Dim LinFir3X As Single = 2
-    Dim LinFir3AlligneH As String = "R"
 
-    Dim LinFir4X As Single = 2
-    Dim LinFir4AlligneH As String = "R"
 
-    Dim LinFir5X As Single = 2
-    Dim LinFir5AlligneH As String = "R"
 
-    Dim NetoX As Single = 2
-    Dim NetoAlligneH As String = "R"
 
-    Dim BrutoX As Single = 2
-    Dim BrutoAlligneH As String = "R"
 
-    Dim BrKutijaX As Single = 2
-    Dim BrKutijaAlligneH As String = "R"
 
-    Dim EDenariX As Single = 5
-    Dim EDenariAlligneH As String = "R"
-    Dim EPariPrikDali As String = ""
-    Dim EPariX As Single = 200
-    Dim EPariAlligneH As String = "L"
-    Dim EValutaX As Single = 200
-    Dim EValutaAlligneH As String = "L"
-    Dim ECenaValuta As String = "eur"
 
-    Dim TezinaX As Single = 2
-    Dim TezinaAlligneH As String = "R"
 
     ''' <summary>
     ''' Reads the filtered articles and adds brEtik label entries per article to KojTekstEtiketa. It

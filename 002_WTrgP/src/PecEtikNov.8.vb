@@ -16,27 +16,7 @@ Partial Public Class PecEtikNov
     Dim PrinterName As String
     Dim Paper As PaperKind
 
-    ''' <summary>
-    ''' One entry per row returned for the article. The constructor fills bSif_art, bCena, bSif_bar
-    ''' and bImeart; the other fields keep their default values at that point.
-    ''' </summary>
-    Public Structure TekstEtiketa
-        Dim bSif_art As String
-        Dim bImeart As String
-        Dim bBoja As String
-        Dim bCena As Double
-        Dim bDatVal As Date
-        Dim bDatAzuir As DateTime
-        Dim BrBodi As Double
-        Dim BrPoeni As Int32
-        Dim bGramaza As Double
-        Dim bSif_bar As String
-    End Structure
 
-    ''' <summary>
-    ''' Created together with the form instance, so each form has its own print document.
-    ''' </summary>
-    Private pd As New Printing.PrintDocument
 
     ''' <summary>
     ''' Loads the article's rows and may start printing from inside the constructor, so creating

@@ -18,7 +18,6 @@ Partial Public Class PecEtikNov
     ''' </summary>
     Private Shared ProcitajXML As New UnvFunkcii
     '----------- Menuvanje za Printer Paint-----------------
-    Private aSiteCode()() As Integer
     Private KojTekstEtiketa() As TekstEtiketa
     Private bVoForm As EkranOpst
     Private bImeFajl As String

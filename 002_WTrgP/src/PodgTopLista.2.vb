@@ -29,18 +29,5 @@ Partial Public Class PodgTopLista
     End Sub
 
 
-    Private WithEvents chPoBrand As OpstCheckBox
-    Private WithEvents txtTipPerCen As TugaSifra
-    Private WithEvents txtLok As OpstTextBox
-    Private WithEvents optPoGr As OpstRadioButton
-    Private WithEvents txtKom3 As TugaSifra
-    Private WithEvents chPrikLitri As OpstCheckBox
-    Private WithEvents txtKom4 As TugaSifra
-    Private WithEvents chPrikBKolic As OpstCheckBox
-    Private WithEvents chPrikRazlCena As OpstCheckBox
-    Private WithEvents chSoProsek As OpstCheckBox
-    Private WithEvents chPrikDobav As OpstCheckBox
-    Private WithEvents chProcZast As OpstCheckBox
-    Private WithEvents chPrikTezina As OpstCheckBox
 
 End Class

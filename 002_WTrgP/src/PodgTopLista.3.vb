@@ -55,6 +55,9 @@ Partial Public Class PodgTopLista
     ''' <summary>
     ''' All tab pages start with an empty caption. MojTabCelD below is a plain TabControl and not an
     ''' OpstEdenTabPage.
+    ''' The tab pages follow the same rule. Since all these fields are Private, only code in this
+    ''' class's partial files can name them in a Handles clause; PodgOpst and any form derived from
+    ''' this one cannot.
     ''' </summary>
     Private MojTabOsnoven As New OpstEdenTabPage("", TipoviEkrani.Podg)
     Private MojTabPrv As New OpstEdenTabPage("", TipoviEkrani.Podg)
@@ -68,13 +71,13 @@ Partial Public Class PodgTopLista
 
     Private MojTabPodArt As New OpstEdenTabPage("", TipoviEkrani.Podg)
     Private MojTabGrPodg As New OpstEdenTabPage("", TipoviEkrani.Podg)
-    Private MojTabParalBaza As New OpstEdenTabPage("", TipoviEkrani.Podg)
+    Private WithEvents MojTabParalBaza As New OpstEdenTabPage("", TipoviEkrani.Podg)
     ''' <summary>
     ''' Unlike the surrounding fields, this is a plain TabControl rather than an OpstEdenTabPage.
     ''' </summary>
     Private MojTabCelD As New TabControl()
     Private MojTabPrvDesno As New OpstEdenTabPage("", TipoviEkrani.Podg)
-    Private MojTabVtorDesno As New OpstEdenTabPage("", TipoviEkrani.Podg)
+    Private WithEvents MojTabVtorDesno As New OpstEdenTabPage("", TipoviEkrani.Podg)
 
     Private lstObj As New OpstSifComboBox(True, OpstSifrovnik.KakovSifrovnikString.SifraPaIme)
     Private lblSifra_Obj As New Label()
@@ -83,26 +86,30 @@ Partial Public Class PodgTopLista
     ''' <summary>
     ''' Each TugaSifra receives its name label as an argument, so that label must be declared on an
     ''' earlier line. The same holds for every lookup box below.
+    ''' Every field here is declared WithEvents, so any method of this class with a Handles clause
+    ''' naming it is wired through the field. Assigning a new control moves those handlers to the
+    ''' new instance, and assigning Nothing detaches them. A control created but never stored here
+    ''' gets none of its Handles methods.
     ''' </summary>
-    Private txtOrgEd As New TugaSifra("OrgEd", 6, lblImeOrgEd, Nothing)
+    Private WithEvents txtOrgEd As New TugaSifra("OrgEd", 6, lblImeOrgEd, Nothing)
     Private lblGOrgEd As New Label()
     Private lblGImeOrgEd As New Label()
-    Private txtGOrgEd As New TugaSifra("GrOrg", 6, lblGImeOrgEd, True, Nothing)
+    Private WithEvents txtGOrgEd As New TugaSifra("GrOrg", 6, lblGImeOrgEd, True, Nothing)
     Private chkPatLok As New OpstCheckBox()
     Private lblBezPromet As New Label()
-    Private chkBezPromet As New OpstCheckBox()
+    Private WithEvents chkBezPromet As New OpstCheckBox()
     Private lblTZOrgEd As New Label()
     Private lblTZImeOrgEd As New Label()
-    Private txtTZOrgEd As New TugaSifra("OrgEd", 6, lblTZImeOrgEd, Nothing)
+    Private WithEvents txtTZOrgEd As New TugaSifra("OrgEd", 6, lblTZImeOrgEd, Nothing)
     Private lblTZGOrgEd As New Label()
     Private lblTZGImeOrgEd As New Label()
-    Private txtTZGOrgEd As New TugaSifra("GrOrg", 6, lblTZGImeOrgEd, True, Nothing)
+    Private WithEvents txtTZGOrgEd As New TugaSifra("GrOrg", 6, lblTZGImeOrgEd, True, Nothing)
     Private lblLstOE As New Label()
-    Private lstOrgEd As New OpstChkListBox()
+    Private WithEvents lstOrgEd As New OpstChkListBox()
     Private lblGradovi As New Label()
     Private lstGradovi As New OpstChkListBox()
     Private lblPat As New Label()
-    Private lstPat As New OpstChkListBox()
+    Private WithEvents lstPat As New OpstChkListBox()
     Private lblTipDokNab As New Label()
     Private lstTipDokNab As New OpstChkListBox()
     Private lblTipDokProd As New Label()
@@ -113,14 +120,14 @@ Partial Public Class PodgTopLista
     ''' Both date boxes are created with OgranicuvanjaDatum.Nema. The order of the two dates is not
     ''' enforced at construction.
     ''' </summary>
-    Private txtOd As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
-    Private txtDo As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
+    Private WithEvents txtOd As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
+    Private WithEvents txtDo As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
     Private chSite As New OpstCheckBox()
     Private lblch As New Label()
     Private chDatVnes As New OpstCheckBox()
     Private lblTipKup As New Label()
     Private lblImeKup As New Label()
-    Private txtTipKup As New TugaSifra("Gtipkup", 11, lblImeKup, True, Nothing)
+    Private WithEvents txtTipKup As New TugaSifra("Gtipkup", 11, lblImeKup, True, Nothing)
     Private lblSifraTip As New Label()
     Private lblImeSifraTip As New Label()
     Private txtSifraTip As New TugaSifra("TipKomint", 3, lblImeSifraTip, True, Nothing)
@@ -140,13 +147,13 @@ Partial Public Class PodgTopLista
     Private lblDijagram As New Label()
     Private chDijagram As New OpstCheckBox()
     Private lblStandKol As New Label()
-    Private chStandKol As New OpstCheckBox()
-    Private chPrikRabat As New OpstCheckBox()
-    Private chPoBrand As New OpstCheckBox()
+    Private WithEvents chStandKol As New OpstCheckBox()
+    Private WithEvents chPrikRabat As New OpstCheckBox()
+    Private WithEvents chPoBrand As New OpstCheckBox()
     Private lblNovaStrana As New Label()
     Private chNovaStrana As New OpstCheckBox()
     Private lblPoMes As New Label()
-    Private chPoMes As New OpstCheckBox()
+    Private WithEvents chPoMes As New OpstCheckBox()
     Private lblArt As New Label()
     Private lblImeArt As New Label()
     Private txtArtOd As New TugaSifra("KatArt", 6, lblImeArt, Nothing)
@@ -170,16 +177,16 @@ Partial Public Class PodgTopLista
     Private txtPosr As New TugaSifra("Komint", 6, lblImePosr, Nothing)
     Private lblGr As New Label()
     Private lblImeGr As New Label()
-    Private txtGr As New TugaSifra("Grupi", 3, lblImeGr, Nothing)
+    Private WithEvents txtGr As New TugaSifra("Grupi", 3, lblImeGr, Nothing)
     Private lblPodg As New Label()
     Private lblImePodg As New Label()
-    Private txtPodg As New TugaSifra("Podgrupi", 6, lblImePodg, Nothing)
+    Private WithEvents txtPodg As New TugaSifra("Podgrupi", 6, lblImePodg, Nothing)
     Private lblLok As New Label()
     Private txtLok As New OpstTextBox()
     Private lblSifra As New Label()
     Private lblImeSifra As New Label()
     Private lblImeSifraOd As New Label()
-    Private txtSifraOd As New TugaSifra("Komint", 6, lblImeSifraOd, Nothing)
+    Private WithEvents txtSifraOd As New TugaSifra("Komint", 6, lblImeSifraOd, Nothing)
     ''' <summary>
     ''' The "Do" box takes lblImeSifra and the "Od" box takes lblImeSifraOd. The pairing does not
     ''' follow the names, so check it before renaming either label.
@@ -191,7 +198,7 @@ Partial Public Class PodgTopLista
     ''' This lookup and the other "True"-terminated ones below take the label in the third slot and
     ''' Nothing for the error provider. Errors in them are not shown through GreskaProv.
     ''' </summary>
-    Private txtBrandOd As New TugaSifra("DrgPodel", 4, lblImeBrand, Nothing, True)
+    Private WithEvents txtBrandOd As New TugaSifra("DrgPodel", 4, lblImeBrand, Nothing, True)
     Private lblBrand As New Label()
     Private lstBrand As New OpstChkListBox()
     Private lblSubBrand As New Label()
@@ -200,24 +207,24 @@ Partial Public Class PodgTopLista
     Private chRazbij As New OpstCheckBox()
     Private lblStavki As New Label()
     Private chStavki As New OpstCheckBox()
-    Private chSoProsek As New OpstCheckBox()
-    Private chProcZast As New OpstCheckBox()
+    Private WithEvents chSoProsek As New OpstCheckBox()
+    Private WithEvents chProcZast As New OpstCheckBox()
     Private grboxTopPoMes As New GroupBox()
     Private lblNabavki As New Label()
-    Private chNabavki As New OpstCheckBox()
-    Private chPrikProd As New OpstCheckBox()
+    Private WithEvents chNabavki As New OpstCheckBox()
+    Private WithEvents chPrikProd As New OpstCheckBox()
     Private chPrikTezina As New OpstCheckBox()
     Private chPrikDobav As New OpstCheckBox()
-    Private chPrikRazlCena As New OpstCheckBox()
-    Private chPrikKolic As New OpstCheckBox()
-    Private chPrikBKolic As New OpstCheckBox()
+    Private WithEvents chPrikRazlCena As New OpstCheckBox()
+    Private WithEvents chPrikKolic As New OpstCheckBox()
+    Private WithEvents chPrikBKolic As New OpstCheckBox()
     Private optProdazna As New OpstRadioButton()
     Private optNabavna As New OpstRadioButton()
     Private chPrikAdr As New OpstCheckBox()
     Private chPrikLitri As New OpstCheckBox()
     Private lblPrikLitri As New Label()
     Private lblPrikKolic As New Label()
-    Private chTop10 As New OpstCheckBox()
+    Private WithEvents chTop10 As New OpstCheckBox()
     Private optPoGr As New OpstRadioButton()
     Private optPoPodg As New OpstRadioButton()
     Private optVrednost As New OpstRadioButton()
@@ -231,9 +238,9 @@ Partial Public Class PodgTopLista
     Private grboxPrikaziPo As New GroupBox()
     Private lblPrikTezina As New Label()
     Private lblPrikRCena As New Label()
-    Private chSoPodgr As New OpstCheckBox()
-    Private chSoBrendovi As New OpstCheckBox()
-    Private chSoAPod4 As New OpstCheckBox()
+    Private WithEvents chSoPodgr As New OpstCheckBox()
+    Private WithEvents chSoBrendovi As New OpstCheckBox()
+    Private WithEvents chSoAPod4 As New OpstCheckBox()
     Private lblSoVred As New Label()
     Private chSoVred As New OpstCheckBox()
     Private lblSifZbiren As New Label()
@@ -241,25 +248,25 @@ Partial Public Class PodgTopLista
     Private txtSifZbiren As New TugaSifra("DrgPodel1", 4, lblImeSifZbiren, Nothing, True)
     Private lblPod1 As New Label()
     Private lblImePod1 As New Label()
-    Private txtPod1 As New TugaSifra("KDrugo1", 4, lblImePod1, Nothing, True)
+    Private WithEvents txtPod1 As New TugaSifra("KDrugo1", 4, lblImePod1, Nothing, True)
     Private lblPod2 As New Label()
     Private lblImePod2 As New Label()
-    Private txtPod2 As New TugaSifra("KDrugo2", 4, lblImePod2, Nothing, True)
+    Private WithEvents txtPod2 As New TugaSifra("KDrugo2", 4, lblImePod2, Nothing, True)
     Private lblPod3 As New Label()
     Private lblImePod3 As New Label()
-    Private txtPod3 As New TugaSifra("KDrugo3", 4, lblImePod3, Nothing, True)
+    Private WithEvents txtPod3 As New TugaSifra("KDrugo3", 4, lblImePod3, Nothing, True)
     Private lblPod4 As New Label()
     Private lblImePod4 As New Label()
-    Private txtPod4 As New TugaSifra("KDrugo4", 4, lblImePod4, Nothing, True)
+    Private WithEvents txtPod4 As New TugaSifra("KDrugo4", 4, lblImePod4, Nothing, True)
     Private lblPod5 As New Label()
     Private lblImePod5 As New Label()
-    Private txtPod5 As New TugaSifra("KDrugo5", 4, lblImePod5, Nothing, True)
+    Private WithEvents txtPod5 As New TugaSifra("KDrugo5", 4, lblImePod5, Nothing, True)
     Private lblPod6 As New Label()
     Private lblImePod6 As New Label()
-    Private txtPod6 As New TugaSifra("KDrugo6", 4, lblImePod6, Nothing, True)
+    Private WithEvents txtPod6 As New TugaSifra("KDrugo6", 4, lblImePod6, Nothing, True)
     Private lblPod7 As New Label()
     Private lblImePod7 As New Label()
-    Private txtPod7 As New TugaSifra("KDrugo7", 4, lblImePod7, Nothing, True)
+    Private WithEvents txtPod7 As New TugaSifra("KDrugo7", 4, lblImePod7, Nothing, True)
     Private lblChPod1 As New Label()
     Private chKPod1 As New OpstCheckBox()
     Private lblChPod2 As New Label()
@@ -276,10 +283,10 @@ Partial Public Class PodgTopLista
     Private chKPod7 As New OpstCheckBox()
     Private lblPatnik As New Label()
     Private lblImePat As New Label()
-    Private txtPat As New TugaSifra("Patnici", 4, lblImePat, Nothing, True)
+    Private WithEvents txtPat As New TugaSifra("Patnici", 4, lblImePat, Nothing, True)
     Private lblGrPat As New Label()
     Private lblImeGrPat As New Label()
-    Private txtGrPat As New TugaSifra("GrPat", 6, lblImeGrPat, True, Nothing)
+    Private WithEvents txtGrPat As New TugaSifra("GrPat", 6, lblImeGrPat, True, Nothing)
     ''' <summary>
     ''' These labels must stay above txtDrugo1-7, which take them in their constructors.
     ''' </summary>
@@ -340,8 +347,8 @@ Partial Public Class PodgTopLista
     Private optKomint As New OpstRadioButton()
     Private optADrugo4 As New OpstRadioButton()
     Private optKArtikli As New OpstRadioButton()
-    Private optPod4PatBrArt As New OpstRadioButton()
-    Private optPod4Datum As New OpstRadioButton()
+    Private WithEvents optPod4PatBrArt As New OpstRadioButton()
+    Private WithEvents optPod4Datum As New OpstRadioButton()
     Private optObjekt As New OpstRadioButton()
     Private grboxPoMes As New GroupBox()
     Private optULT As New OpstRadioButton()
@@ -368,7 +375,7 @@ Partial Public Class PodgTopLista
     Private lblchPoOrgEd As New Label()
     Private chPoOrgEd As New OpstCheckBox()
     Private lblPoGodini As New Label()
-    Private chPoGodini As New OpstCheckBox()
+    Private WithEvents chPoGodini As New OpstCheckBox()
     Private optPoOrgEd As New OpstRadioButton()
     Private optPoPat As New OpstRadioButton()
     Private optPoGrPat As New OpstRadioButton()
@@ -398,21 +405,21 @@ Partial Public Class PodgTopLista
     Private lblKojaCena As New Label()
     Private txtKojaCena As New OpstTextBox()
     Private lblGrupa As New Label()
-    Private lstGrupa As New OpstChkListBox()
+    Private WithEvents lstGrupa As New OpstChkListBox()
     Private lblPodg1 As New Label()
-    Private lstPodg As New OpstChkListBox()
+    Private WithEvents lstPodg As New OpstChkListBox()
     ''' <summary>
     ''' The value is read from the "PrethBaza" parameter and trimmed. chPrethBaza and lstFirParal
     ''' below belong to the same option.
     ''' </summary>
     Private ImeParBaza As String = TekParam.ZemiStr("PrethBaza").Trim
     Private lblchPrethBaza As New Label()
-    Private chPrethBaza As New OpstCheckBox()
+    Private WithEvents chPrethBaza As New OpstCheckBox()
     Private chPrikAltIme As New OpstCheckBox()
     Private chPrikAltSif As New OpstCheckBox()
     Private chPrikBarKod As New OpstCheckBox()
     Private lblFirParal As New Label()
-    Private lstFirParal As New OpstChkListBox()
+    Private WithEvents lstFirParal As New OpstChkListBox()
     ''' <summary>
     ''' This starts empty on every new instance and is not loaded from a parameter.
     ''' </summary>
@@ -436,21 +443,21 @@ Partial Public Class PodgTopLista
 
     Private MojTabGrKup As New OpstEdenTabPage("", TipoviEkrani.Podg)
     Private lblGrKup As New Label()
-    Private btnGrKup As New Button()
+    Private WithEvents btnGrKup As New Button()
     ''' <summary>
     ''' The popup is created together with the form, before InitializeComponent places btnGrKup on
     ''' MojTabGrKup.
     ''' </summary>
-    Private wPopUpKomint As New NasPanelPopUpGrKomObj(5, 100, Nothing, Nothing, True, "M")
+    Private WithEvents wPopUpKomint As New NasPanelPopUpGrKomObj(5, 100, Nothing, Nothing, True, "M")
 
     Private MojTabGrArt As New OpstEdenTabPage("", TipoviEkrani.Podg)
     Private lblGrArt As New Label()
-    Private btnGrArt As New Button()
+    Private WithEvents btnGrArt As New Button()
     ''' <summary>
     ''' Like wPopUpKomint, this popup exists before InitializeComponent runs, so that method can
     ''' wire it up.
     ''' </summary>
-    Private wPopUpArt As New NasPanelPopUpGrArt(5, 100, Nothing, Nothing, True)
+    Private WithEvents wPopUpArt As New NasPanelPopUpGrArt(5, 100, Nothing, Nothing, True)
 
     Private pnlGrArtKup As New Panel()
 

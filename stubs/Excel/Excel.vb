@@ -87,16 +87,14 @@ Namespace Excel
 
         Public Function Open(ByVal Filename As String) As Workbook
             Dim Kniga As XLWorkbook
-            Dim Glava(7) As Byte
-            Using Tok As New FileStream(Filename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-                Tok.Read(Glava, 0, 8)
-                Tok.Position = 0
-                If Glava(0) = &HD0 AndAlso Glava(1) = &HCF AndAlso Glava(2) = &H11 AndAlso Glava(3) = &HE0 Then
-                    Kniga = StaraKniga(Tok)
-                Else
-                    Kniga = New XLWorkbook(Tok)
-                End If
-            End Using
+            ' ClosedXML reads the file again when the workbook is saved, so its stream stays open.
+            Dim B As Byte() = File.ReadAllBytes(Filename)
+            Dim Tok As New MemoryStream(B)
+            If B.Length > 4 AndAlso B(0) = &HD0 AndAlso B(1) = &HCF AndAlso B(2) = &H11 AndAlso B(3) = &HE0 Then
+                Kniga = StaraKniga(Tok)
+            Else
+                Kniga = New XLWorkbook(Tok)
+            End If
             Dim K As New Workbook(Me, Kniga, Path.GetFileNameWithoutExtension(Filename), Filename)
             Lista.Add(K)
             Dnevnik.Zapis("Open " & Filename & " (" & Kniga.Worksheets.Count & " sheets)")
@@ -182,9 +180,7 @@ Namespace Excel
         ''' <summary>Saves as .xlsx under the given name; a name without extension gets ".xlsx" (as Excel does).</summary>
         Friend Sub Zacuvaj(ByVal Filename As String)
             If Path.GetExtension(Filename) = "" Then Filename &= ".xlsx"
-            Using Tok As New FileStream(Filename, FileMode.Create, FileAccess.Write)
-                Kniga.SaveAs(Tok)
-            End Using
+            Snimi(Filename)
             Pateka = Filename
             Ime = Path.GetFileNameWithoutExtension(Filename)
             Dnevnik.Zapis("SaveAs " & Filename)
@@ -201,10 +197,15 @@ Namespace Excel
                 n += 1
                 Fajl = Path.Combine(Papka, Ime & " (" & n & ").xlsx")
             End While
-            Using Tok As New FileStream(Fajl, FileMode.Create, FileAccess.Write)
-                Kniga.SaveAs(Tok)
-            End Using
+            Snimi(Fajl)
             Dnevnik.Zapis("Shown " & Ime & " as " & Fajl)
+        End Sub
+
+        ' ClosedXML reads the stream it last saved to when it saves again, so that stays open.
+        Private Sub Snimi(ByVal Fajl As String)
+            Dim Tok As New MemoryStream
+            Kniga.SaveAs(Tok)
+            File.WriteAllBytes(Fajl, Tok.ToArray())
         End Sub
 
     End Class

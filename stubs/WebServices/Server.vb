@@ -84,7 +84,7 @@ Module Server
 
     ''' <summary>Finds the operation by the request's wrapper element, runs it and writes the response envelope.</summary>
     Private Function Izvrsi(ByVal Servis As Object, ByVal Telo As String) As String
-        Dim Dok As New XmlDocument
+        Dim Dok As New XmlDocument With {.PreserveWhitespace = True}
         Dok.LoadXml(Telo)
         Dim Nsm As New XmlNamespaceManager(Dok.NameTable)
         Nsm.AddNamespace("soap", SoapNs)

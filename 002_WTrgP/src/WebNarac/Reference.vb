@@ -20,7 +20,7 @@ Public Class WebShopNaracSrv
     Public Sub New()
         MyBase.New
         ' Default endpoint. Assign Url before a call to reach a different server.
-        Me.Url = "http://shopserver.example/WebShopNarac/WebShopNaracSrv.asmx"
+        Me.Url = If(System.Configuration.ConfigurationSettings.AppSettings("WTrgP.WebNarac.WebShopNaracSrv"), "http://shopserver.example/WebShopNarac/WebShopNaracSrv.asmx")
     End Sub
     
     '''<remarks/>
@@ -179,7 +179,7 @@ Public Class Service
     Public Sub New()
         MyBase.New
         ' Default endpoint, replaceable through Url before any call.
-        Me.Url = "http://203.0.113.10/webservicedocs/service.asmx"
+        Me.Url = If(System.Configuration.ConfigurationSettings.AppSettings("WTrgP.WebImportZL.Service"), "http://203.0.113.10/webservicedocs/service.asmx")
     End Sub
     
     '''<remarks/>
