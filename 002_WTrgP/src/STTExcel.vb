@@ -259,8 +259,8 @@ EndLoop:
         ' Any earlier report file is removed before the workbook is saved under that name.
         If System.IO.File.Exists("C:\IB\rptTemp.xls") Then System.IO.File.Delete("C:\IB\rptTemp.xls")
         excelWorkbook.Close(True, "C:\IB\rptTemp.xls", Nothing)
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(excelWorkbook)
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(excelApplication)
+        If System.Runtime.InteropServices.Marshal.IsComObject(excelWorkbook) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excelWorkbook)
+        If System.Runtime.InteropServices.Marshal.IsComObject(excelApplication) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(excelApplication)
         excelWorkbook = Nothing
         excelApplication = Nothing
 

@@ -420,10 +420,10 @@ Namespace OfficeExcel
                     lObjBookx.Close(True, ExcelParam.FajlSave.Trim, Nothing)
 
                     lObjAppx.Quit()
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(lObjRange)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(lObjSheet)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(lObjBookx)
-                    System.Runtime.InteropServices.Marshal.ReleaseComObject(lObjAppx)
+                    releaseObject(lObjRange)
+                    releaseObject(lObjSheet)
+                    releaseObject(lObjBookx)
+                    releaseObject(lObjAppx)
                     lObjSheet = Nothing
                     lObjBookx = Nothing
                     lObjAppx = Nothing
