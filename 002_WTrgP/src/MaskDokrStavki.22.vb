@@ -2,7 +2,7 @@ Imports System.Drawing.Printing
 Imports System.Data.SqlClient
 
 Partial Public Class MaskDokrStavki
-    Inherits System.Windows.Forms.Form
+    Inherits MaskBase
 
     Private Sub PrikTrajn(ByVal wSifArt As String)
 

@@ -1,5 +1,5 @@
 Partial Public Class MaskDoznakiTX
-	Inherits WTrgP.MaskOpst
+	Inherits WTrgPCommon.MaskOpst
 #Region " Windows Form Designer generated code "
 #End Region
 

@@ -1,6 +1,6 @@
 Imports WTrgP
 Imports System.Data.SqlClient
-Namespace Global.BralaRix
+Namespace Global.WTrgP
 ''' <summary>
 ''' Record for one cost centre: key, name, organisational unit, capacity, unit of measure, kind and
 ''' an extra text field. New rows and changes go through their own stored procedures, while delete

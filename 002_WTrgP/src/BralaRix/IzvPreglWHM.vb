@@ -1,5 +1,5 @@
 Imports WTrgP
-Namespace Global.BralaRix
+Namespace Global.WTrgP
 Public Class IzvPreglWHM
     Public gSifraOe As String
     Public Sub New()

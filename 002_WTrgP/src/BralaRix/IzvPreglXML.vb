@@ -1,6 +1,6 @@
 Imports WTrgP
 Imports System.Xml.XPath
-Namespace Global.BralaRix
+Namespace Global.WTrgP
 Public Class IzvPreglXML
     ''' <summary>
     ''' nGrupi is the highest index, not the count, so both arrays need nGrupi + 1 elements.

@@ -1,5 +1,5 @@
 Imports WTrgP
-Namespace Global.BralaRix
+Namespace Global.WTrgP
 Public Class IzvProekt
     Public Shared Sub PreglDokProekt(ByVal EkranPrinter As String, ByVal SiteDatumiDali As Boolean, ByVal DatOd As DateTime, ByVal DatDo As DateTime, ByVal SifOe As String, ByVal ListaOrgEd As String, ByVal BrojProekt As String, ByVal wDaliCrossTab As Boolean, ByVal wDaliZbiren As Boolean, ByVal wDaliPoArt As Boolean, ByVal ArtikalOd As String, ByVal ArtikalDo As String, ByVal Konto As String, ByVal Grupa As String, ByVal Podgrupa As String, ByVal Lokacija As String, ByVal wListaDok As String, ByVal wListaNar As String)
         Dim sPomOpisi As String

@@ -6,7 +6,7 @@ Imports VB = Microsoft.VisualBasic
 Imports System.Data.SqlClient
 Imports Microsoft.Office
 
-Namespace Global.BralaRix
+Namespace Global.WTrgP
 Partial Public Class MaskNar
 	Inherits MaskOpst
 	

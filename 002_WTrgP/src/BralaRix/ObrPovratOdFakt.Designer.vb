@@ -1,5 +1,5 @@
 Imports WTrgP
-Namespace Global.BralaRix
+Namespace Global.WTrgP
    Partial Class ObrPovratOdFakt
 
       Protected Overrides Sub Dispose(ByVal disposing As Boolean)

@@ -1,7 +1,7 @@
 Imports WTrgP
 Imports System.Data.SqlClient
 
-Namespace Global.BralaRix
+Namespace Global.WTrgP
    Public Class ObrPovratOdFakt
       Inherits ObrOpst
 #Region "Akt Vnatresni Varijabli "

@@ -2,7 +2,7 @@ Imports WTrgP
 Imports System.Data.SqlClient
 Imports System.Drawing.Printing
 
-Namespace Global.BralaRix
+Namespace Global.WTrgP
 Partial Public Class PecEtik2
     Inherits System.Windows.Forms.Form
 

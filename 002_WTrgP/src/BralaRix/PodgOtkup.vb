@@ -7,7 +7,7 @@ Imports System.Resources
 Imports Ops = System.StringComparison
 
 
-Namespace Global.BralaRix
+Namespace Global.WTrgP
 Public Class PodgOtkup
     Inherits PodgOpst
 

@@ -1,7 +1,7 @@
 Imports WTrgP
 Imports Microsoft.Win32
 
-Namespace Global.BralaRix
+Namespace Global.WTrgP
 Public Class PodgZVProd
     Inherits PodgOpst
 

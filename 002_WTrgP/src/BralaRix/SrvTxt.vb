@@ -2,7 +2,7 @@ Imports WTrgP
 Imports System.Data.SqlClient
 Imports System.IO
 
-Namespace Global.BralaRix
+Namespace Global.WTrgP
     Public Class StrTextBox
         Inherits OpstTextBox
 

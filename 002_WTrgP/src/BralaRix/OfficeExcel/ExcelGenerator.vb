@@ -5,7 +5,7 @@ Imports WTrgP
 Imports Microsoft.Office.Interop
 Imports System.Runtime.InteropServices.Marshal
 
-Namespace Global.BralaRix.OfficeExcel
+Namespace Global.WTrgP.OfficeExcel
 Partial Public Class ExcelGenerator
     Public KojIzvestaj As String
     Private ArrGrSum As ArrayList
