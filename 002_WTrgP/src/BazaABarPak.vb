@@ -271,7 +271,7 @@ Public Class BazaABarPak
 #End Region
 
 #Region "Funk : Podigni"
-    Public Function Podigni(ByRef wKojCen As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByRef wKojCen As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' pKojCen is stored before the load, so the load runs with it already set.
         pKojCen = wKojCen
         Dim Uspeshno As Boolean = Podigni(False, OpcPostoi, NasaGreska)

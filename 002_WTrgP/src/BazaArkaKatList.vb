@@ -262,7 +262,7 @@ Public Class BazaArkaKatList
     End Function
 
 
-    Public Function Podigni(ByRef wKojCen As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByRef wKojCen As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pKojCen = wKojCen
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function

@@ -221,7 +221,7 @@ Public Class BazaArtTrosVid
         Return False
     End Function
 
-    Public Function Podigni(wSifra_Linija As String, wNisto As String,
+    Public Overloads Function Podigni(wSifra_Linija As String, wNisto As String,
               OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' The field must be set before loading because ParamKluc reads bSifra_Linija, not a
         ' parameter.

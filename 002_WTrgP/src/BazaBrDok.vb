@@ -163,7 +163,7 @@ Public Class BazaBrDok
     ''' The requested key goes into pSifOE and pSifDok, not the key fields. ParamKluc_OdParam
     ''' reads it from there, so the loaded key is untouched before the lookup.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_dok As String _
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_dok As String _
                         , ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
 
         pSifOE = Sifra_oe

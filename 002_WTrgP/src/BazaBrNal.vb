@@ -128,7 +128,7 @@ Public Class BazaBrNal
     Public Overrides Function KompletenKluc(ByVal GledajBroj As Boolean) As Boolean
         Return True
     End Function
-    Public Function Podigni(ByVal Sifra_Nal As String, ByVal DrNepotrebno As String, _
+    Public Overloads Function Podigni(ByVal Sifra_Nal As String, ByVal DrNepotrebno As String, _
                             ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' Podigni(False, ...) binds this stored value through ParamKluc_OdParam, leaving Sifra_Nal
         ' as it was.

@@ -142,7 +142,7 @@ Public Class BazaBrNar
     ''' The key is stored in the p-fields, so the load binds these arguments and leaves Sifra_OE and
     ''' Sifra_Nar untouched.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_nar As String, _
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_nar As String, _
                             ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifOE = Sifra_oe
         pSifNar = Sifra_nar

@@ -146,7 +146,7 @@ Public Class BazaBrojacVlezDen
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
         End Try
     End Sub
-    Public Function Podigni(ByRef Sifra_OE As String, ByRef Kapija As String, _
+    Public Overloads Function Podigni(ByRef Sifra_OE As String, ByRef Kapija As String, _
         ByVal Biznis_Den As String, _
      ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
 

@@ -447,7 +447,7 @@ Public Class BazaCenGrOrg
     ''' <summary>
     ''' The code is stored in pSifArt before the load runs.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_Art As String, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Art As String, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifArt = Sifra_Art
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function

@@ -280,7 +280,7 @@ Public Class BazaCenNabPoArt
     ''' ParamPodigni reads them when the load is not triggered by this object itself. They must be
     ''' set before the call.
     ''' </summary>
-    Public Function Podigni(ByVal Godina As Integer, ByVal Mesec As Integer, _
+    Public Overloads Function Podigni(ByVal Godina As Integer, ByVal Mesec As Integer, _
             ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pGodina = Godina
         pMesec = Mesec
@@ -593,7 +593,7 @@ Public Class BazaCenKartKor
         Return True
     End Function
 
-    Public Function Podigni(ByRef wSifra_Kor As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByRef wSifra_Kor As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifKor = wSifra_Kor
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function

@@ -353,7 +353,7 @@ Public Class BazaCenovnikDog
         Return True
     End Function
 
-    Public Function Podigni(ByRef wSifra_Kup As String, ByRef wTipKup As String, _
+    Public Overloads Function Podigni(ByRef wSifra_Kup As String, ByRef wTipKup As String, _
            ByRef wDogBr As String, ByVal OpcPostoi As PodigniOpcii, _
             ByRef NasaGreska As Greski) As Boolean
         ' The inputs are held in the p fields, not the b fields used by ParamKluc. DodeliOdObj is

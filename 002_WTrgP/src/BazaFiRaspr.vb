@@ -193,7 +193,7 @@ Public Class BazaFiRaspr
 		If bSifRsp = "" Then Return False
 		Return True
 	End Function
-	Public Function Podigni(ByVal Sif_FiRsp As String, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+	Public Overloads Function Podigni(ByVal Sif_FiRsp As String, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
 		pSifRsp = Sif_FiRsp
 		Podigni = MyBase.Podigni(False, OpcPostoi, NasaGreska)
 	End Function

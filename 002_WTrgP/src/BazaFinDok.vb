@@ -1183,7 +1183,7 @@ Public Class BazaFinDok
         Return True
     End Function
 
-    Public Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_dok As String, ByVal Broj_dok As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_dok As String, ByVal Broj_dok As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' These are the keys that ParamKluc_OdParam sends when Podigni is called with False.
         pSifOE = Sifra_oe
         pSifDok = Sifra_dok

@@ -241,7 +241,7 @@ Public Class BazaFiskProm
 		If bBrKasa < 0 Then Return False
 		Return True
 	End Function
-	Public Function Podigni(ByVal Sifra_OE As String, ByVal Datum As Date, ByVal OpcPostoi As PodigniOpcii, ByVal BrKasa As Integer, ByRef NasaGreska As Greski) As Boolean
+	Public Overloads Function Podigni(ByVal Sifra_OE As String, ByVal Datum As Date, ByVal OpcPostoi As PodigniOpcii, ByVal BrKasa As Integer, ByRef NasaGreska As Greski) As Boolean
 		pSifOE = Sifra_OE
 		pDatum = Datum
 		pBrKasa = BrKasa

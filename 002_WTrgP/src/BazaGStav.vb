@@ -879,7 +879,7 @@ Public Class BazaGStav
     ''' The id is stored in pGStID, which ParamKluc_OdParam uses, and the load is started with its
     ''' first argument False. SebePodigni passes True for the same load.
     ''' </summary>
-    Public Function Podigni(ByRef ID As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByRef ID As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pGStID = Konv.TxtVoInt(ID)
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function

@@ -195,7 +195,7 @@ Public Class BazaGrpGrpOrg
         End If
         Return True
     End Function
-    Public Function Podigni(ByVal Sifra_Art As String, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Art As String, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         Dim bSezdadi As Boolean
         bSezdadi = Podigni(False, OpcPostoi, NasaGreska)
         Return bSezdadi

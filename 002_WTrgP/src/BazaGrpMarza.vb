@@ -199,7 +199,7 @@ Public Class BazaGrpMarza
         End If
         Return True
     End Function
-    Public Function Podigni(ByVal Sifra_Art As String, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Art As String, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         Dim bSezdadi As Boolean
         pSifArt = Sifra_Art
         bSezdadi = Podigni(False, OpcPostoi, NasaGreska)

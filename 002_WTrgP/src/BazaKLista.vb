@@ -255,7 +255,7 @@ Public Class BazaKLista
         Return True
     End Function
 
-    Public Function Podigni(ByVal BrLista As Integer, ByVal OpcPostoi As PodigniOpcii, _
+    Public Overloads Function Podigni(ByVal BrLista As Integer, ByVal OpcPostoi As PodigniOpcii, _
         ByRef NasaGreska As Greski) As Boolean
         pBroj = BrLista
         Return MyBase.Podigni(False, OpcPostoi, NasaGreska)

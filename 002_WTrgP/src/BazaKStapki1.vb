@@ -140,7 +140,7 @@ Public Class BazaKStapki1
         stPorakaII = resTek.GetStrRob("pole")
         stSuf = ""
 
-        If eSostojba = Wtrg.Gen.SostDataObj.Nedefiniran Then
+        If eSostojba = SostDataObj.Nedefiniran Then
             NasaGreska.Poraka = "Nedefiniran"
             Return False
         End If

@@ -240,7 +240,7 @@ Public Class BazaKartKor1
         Return True
     End Function
 
-    Public Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_Kor As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_Kor As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         Dim loOdg As Boolean
 
         ' The requested key is kept in pSifra_* so the current key is not overwritten before the

@@ -190,7 +190,7 @@ Public Class BazaKartProm
 
         Return (True)
     End Function
-    Public Function Podigni(ByVal wSifra_mark As String, ByVal wSifra_oe As String, ByVal wSifra_Kor As String, ByVal wSifra_Kup As String, ByVal wSifra_Nac As String, ByVal wDatum_Ska As Date, ByVal wBroj_Ska As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wSifra_mark As String, ByVal wSifra_oe As String, ByVal wSifra_Kor As String, ByVal wSifra_Kup As String, ByVal wSifra_Nac As String, ByVal wDatum_Ska As Date, ByVal wBroj_Ska As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifraMark = wSifra_mark
         pSifraOe = wSifra_oe
         pSifraKor = wSifra_Kor

@@ -1025,7 +1025,7 @@ Public Class BazaKasStav
     ''' The key is stored in the p fields because ParamPodigni reads them when SebePodigni is False.
     ''' DodeliOdObj is raised after the load whatever its result.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_Nal As String, ByVal P_I As String, ByVal Broj_dok As String, ByVal TipBlag As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Nal As String, ByVal P_I As String, ByVal Broj_dok As String, ByVal TipBlag As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         'Posebno takov vo nov kod koga se trgat odat i podatoci
         pSifNal = Sifra_Nal
         pPI = P_I

@@ -220,7 +220,7 @@ Public Class BazaKatAsortListi
         Return True
     End Function
     Private pBroj_Lista As Integer
-    Public Function Podigni(ByRef Broj_Lista As Integer, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByRef Broj_Lista As Integer, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' ParamKluc_OdParam reads the number from pBroj_Lista, so it has to be set before the base
         ' load runs.
         pBroj_Lista = Broj_Lista

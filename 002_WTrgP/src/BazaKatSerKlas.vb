@@ -193,7 +193,7 @@ Public Class BazaKatSerKlas
 #Region "Custom metodi"
     Private pSifra_Art As String
     Private pKontrSer As String
-    Public Function Podigni(ByVal wSifra_Art As String, ByVal wKontrSer As String, _
+    Public Overloads Function Podigni(ByVal wSifra_Art As String, ByVal wKontrSer As String, _
         ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         Dim bOk As Boolean
 

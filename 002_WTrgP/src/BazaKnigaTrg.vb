@@ -195,7 +195,7 @@ Public Class BazaKnigaTrg
     ''' The requested key goes into pInterenBr, not bInterenBr, so the current key stays as it is
     ''' until a row is loaded.
     ''' </summary>
-    Public Function Podigni(ByVal InterenBr As Integer, ByVal OpcPostoi As PodigniOpcii, _
+    Public Overloads Function Podigni(ByVal InterenBr As Integer, ByVal OpcPostoi As PodigniOpcii, _
         ByRef NasaGreska As Greski) As Boolean
         pInterenBr = InterenBr
         Return MyBase.Podigni(False, OpcPostoi, NasaGreska)

@@ -592,7 +592,7 @@ Public Class BazaKredit
 
 #Region " Javni Metodi "
 
-    Public Function Podigni(ByVal wBroj_kredit As Integer, ByVal wSifOe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wBroj_kredit As Integer, ByVal wSifOe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         Dim uspeh As Boolean
         pBroj_Kredit = wBroj_kredit
         pSifOe = wSifOe

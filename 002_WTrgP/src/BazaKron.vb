@@ -274,7 +274,7 @@ Public Class BazaTrosPatn
 
     End Function
 
-    Public Function Podigni(ByRef wSifra_Oe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByRef wSifra_Oe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
 
     End Function
 

@@ -249,7 +249,7 @@ Public Class BazaLPopisAmb
         Return True
     End Function
 
-    Public Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_amb As String, ByVal Datum As Date, _
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_amb As String, ByVal Datum As Date, _
                             ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         bSifOE = Sifra_oe
         bDatum = Datum

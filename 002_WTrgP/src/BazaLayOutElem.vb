@@ -234,7 +234,7 @@ Public Class BazaLayOutElem
         stPorakaII = resTek.GetStrRob("pole")
         stSuf = ""
 
-        If eSostojba = Wtrg.Gen.SostDataObj.Nedefiniran Then
+        If eSostojba = SostDataObj.Nedefiniran Then
             NasaGreska.Poraka = "Nedefiniran"
             Return False
         End If

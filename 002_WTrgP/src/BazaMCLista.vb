@@ -145,7 +145,7 @@ Public Class BazaMCLista
     ''' DodeliOdObj is raised whether or not a record was found, so listeners refresh even after a
     ''' failed load.
     ''' </summary>
-    Public Function Podigni(ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         Dim Vratena As Boolean = Podigni(False, OpcPostoi, NasaGreska)
         RaiseEvent DodeliOdObj()
         Return Vratena

@@ -529,7 +529,7 @@ Public Class BazaMagZapPrerab : Inherits BazaOpstObj
         Return True
     End Function
 
-    Public Function Podigni(ByVal Sifra_oe As String, ByVal Broj_RabN As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Broj_RabN As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         Dim Rezultat As Boolean
         pSifra_oe = Sifra_oe
         pBrojRabN = Broj_RabN

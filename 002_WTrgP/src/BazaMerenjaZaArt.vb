@@ -182,7 +182,7 @@ Public Class BazaMerenjaZaArt
     ''' The key is kept apart from the object's own key fields, so the load sends exactly the key
     ''' passed in.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_Kup As String, ByVal Datum As Date, ByVal Sifra_Art As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Kup As String, ByVal Datum As Date, ByVal Sifra_Art As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_Kup = Sifra_Kup
         pDatum = Datum
         pSifra_Art = Sifra_Art

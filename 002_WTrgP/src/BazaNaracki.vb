@@ -1235,7 +1235,7 @@ Public Class BazaNaracki
     ''' setters find it incomplete and do not load by themselves. They still apply the unit and type
     ''' settings. The load then uses the p-fields through ParamKluc_OdParam.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_OeNar As String, _
+    Public Overloads Function Podigni(ByVal Sifra_OeNar As String, _
                             ByVal Sifra_dok As String, _
                             ByVal Broj_dok As String, _
                             ByVal OpcPostoi As PodigniOpcii, _

@@ -204,7 +204,7 @@ Public Class BazaNormPresmTros
             Return False
         End If
     End Function
-    Public Function Podigni(ByVal wSif_Oper As String, ByVal wSif_PodOper As String, ByVal wSifra_MasVid As String, ByVal wSif_RabMesto As String, ByVal wUslovi As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wSif_Oper As String, ByVal wSif_PodOper As String, ByVal wSifra_MasVid As String, ByVal wSif_RabMesto As String, ByVal wUslovi As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' This overload sets the five fields directly, bypassing the setters, so Podigni runs only
         ' once. Sifra_MasVidPrikl keeps its current value.
         bSif_Oper = wSif_Oper

@@ -163,7 +163,7 @@ Public Class BazaNaplata
     ''' The requested key goes into the p fields. DodeliOdObj is raised after the load attempt,
     ''' whatever its result.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_Dok As String, ByVal Broj_Dok As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_Dok As String, ByVal Broj_Dok As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_OE = Sifra_oe
         pSifra_Dok = Sifra_Dok
         pBroj_Dok = Broj_Dok
@@ -448,7 +448,7 @@ Public Class BazaNalozi
     ''' The requested key goes into the p fields, not the current key fields. DodeliOdObj is raised
     ''' whether or not the load succeeded.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_Nal As String, ByVal Broj_Nal As Integer, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Nal As String, ByVal Broj_Nal As Integer, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
 
         pSifra_Nal = Sifra_Nal
         pBrNal = Broj_Nal

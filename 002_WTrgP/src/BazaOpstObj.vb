@@ -414,7 +414,7 @@ Public MustInherit Class BazaOpstObj
     ''' <summary>
     ''' Raises only when the value changes.
     ''' </summary>
-    Protected Sub ObrabCepnat(ByVal Cepnat As Boolean)
+    Protected Sub ObrabCepnat(Optional ByVal Cepnat As Boolean = True)
         If Cepnat = eCepnat Then Exit Sub
         eCepnat = Cepnat
 

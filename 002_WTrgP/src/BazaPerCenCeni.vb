@@ -403,9 +403,9 @@ Public Class BazaPerCenCeni
     End Function
 
 
-    Public Function Podigni(ByVal Sifra_TipC As String, _
+    Public Overloads Function Podigni(ByVal Sifra_TipC As String, _
                             ByVal Datum_Od As Date, _
-                            ByVal OpcPostoi As BazaOpstObj.PodigniOpcii, _
+                            ByVal OpcPostoi As PodigniOpcii, _
                             ByRef NasaGreska As Greski) As Boolean
 
         ' The requested key is kept apart from the current key until the load runs.
@@ -422,7 +422,7 @@ Public Class BazaPerCenCeni
 
         Dim tmpG As Greski
 
-        Return Podigni(True, BazaOpstObj.PodigniOpcii.PostoiNepostoi, tmpG)
+        Return Podigni(True, PodigniOpcii.PostoiNepostoi, tmpG)
 
     End Function
 

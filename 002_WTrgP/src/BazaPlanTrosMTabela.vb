@@ -334,7 +334,7 @@ Public Class BazaPlanTrosMTabela : Inherits BazaOpstObj
 
     End Function
 
-    Public Function Podigni(ByVal wGodina As String, ByVal wSifra_TrosM As String, ByVal wSifra_Div As String, ByVal wRbrZetva As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wGodina As String, ByVal wSifra_TrosM As String, ByVal wSifra_Div As String, ByVal wRbrZetva As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
 
         bGodina = wGodina
         bRbrZetva = wRbrZetva

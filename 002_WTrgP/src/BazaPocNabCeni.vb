@@ -234,7 +234,7 @@ Public Class BazaPocNabCeni : Inherits BazaOpstObj
     ''' Loads through the codes kept in pSifra_Oe and pSifra_Art, not the current key, and raises
     ''' DodeliOdObj whether or not the load succeeded.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_Oe As String, ByVal Sifra_Art As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Oe As String, ByVal Sifra_Art As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_Oe = Sifra_Oe
         pSifra_Art = Sifra_Art
         Podigni = Podigni(False, OpcPostoi, NasaGreska)

@@ -256,7 +256,7 @@ Public Class BazaProizProcesFazi
         Return False
     End Function
 
-    Public Function Podigni(ByVal wSifra_PProces As Integer, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wSifra_PProces As Integer, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_PProces = wSifra_PProces
         ' DodeliOdObj is raised whether the load succeeded or not.
         Podigni = MyBase.Podigni(False, OpcPostoi, NasaGreska)

@@ -565,7 +565,7 @@ Public Class BazaPromet
     ''' because ParamKluc_OdParam converts it with Convert.ToInt32. DodeliOdObj is raised whether or
     ''' not the load succeeded.
     ''' </summary>
-    Public Function Podigni(ByVal wSifra_oe As String, ByVal wGrp_Kasa As String, ByVal wBrKasa As String, ByVal wBroj_Ska As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wSifra_oe As String, ByVal wGrp_Kasa As String, ByVal wBrKasa As String, ByVal wBroj_Ska As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         'brakasa prosleduvaj go kako int16
         Dim vr As Boolean
 

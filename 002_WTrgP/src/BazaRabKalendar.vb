@@ -124,7 +124,7 @@ Public Class BazaRabKalendar
         Return True
     End Function
 
-    Public Function Podigni(ByVal wDatum As Date, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wDatum As Date, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' Podigni passes False to the base load, so ParamPodigni binds this requested date through
         ' ParamKluc_OdParam rather than the current bDatum.
         pDatum = wDatum

@@ -243,7 +243,7 @@ Public Class BazaRelacIspor
 		End If
 	End Function
 
-	Public Function Podigni(ByRef Sifra_RelIspor As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+	Public Overloads Function Podigni(ByRef Sifra_RelIspor As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
 		pSifra_RelIspor = Sifra_RelIspor
 		'UPGRADE_WARNING: Детектиран е користен Me.Podigni, кликнете за повеќе
 		Podigni = Podigni(False, OpcPostoi, NasaGreska)

@@ -182,7 +182,7 @@ Public Class BazaSostavKontr
     End Function
     Private pSifArt As String
     Private pKontrSer As String
-    Public Function Podigni(ByRef Sifra_Art As String, _
+    Public Overloads Function Podigni(ByRef Sifra_Art As String, _
                             ByRef KontrSer As String, _
                               ByVal OpcPostoi As PodigniOpcii, _
                               ByRef NasaGreska As Greski) As Boolean
@@ -474,7 +474,7 @@ Public Class BazaSostav
         Return True
     End Function
     Private pSifArt As String
-    Public Function Podigni(ByRef Sifra_Art As String, _
+    Public Overloads Function Podigni(ByRef Sifra_Art As String, _
                               ByVal OpcPostoi As PodigniOpcii, _
                               ByRef NasaGreska As Greski) As Boolean
         ' ParamKluc_OdParam reads pSifArt when the base class loads by parameter.

@@ -178,7 +178,7 @@ Public Class BazaTrosVCeni
     ''' Sets the key fields directly, not through the properties, so no automatic load runs before
     ''' this explicit one.
     ''' </summary>
-    Public Function Podigni(ByVal wSifra_TrosV As String, ByVal wVaziOd As Date, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wSifra_TrosV As String, ByVal wVaziOd As Date, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         bSifra_TrosV = wSifra_TrosV
         bVazi_Od = wVaziOd
         Dim i As Boolean

@@ -249,7 +249,7 @@ Public Class BazaUslKolRabArt
     ''' <summary>
     ''' DodeliOdObj is raised whether or not the load succeeded, so listeners refresh either way.
     ''' </summary>
-    Public Function Podigni(ByVal OpcPostoi As PodigniOpcii, _
+    Public Overloads Function Podigni(ByVal OpcPostoi As PodigniOpcii, _
                    ByRef NasaGreska As Greski) As Boolean
         Dim b As Boolean
         b = MyBase.Podigni(False, OpcPostoi, NasaGreska)

@@ -220,7 +220,7 @@ Public Class BazaUslKolRabFra
     Public Overrides Function KompletenKluc(ByVal GledajBroj As Boolean) As Boolean
         Return True
     End Function
-    Public Function Podigni(ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         Dim Rezultat As Boolean
         ' Raised whatever the load result is, so listeners refresh after a failure too.
         Rezultat = Podigni(False, OpcPostoi, NasaGreska)

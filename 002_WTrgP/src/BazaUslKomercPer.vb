@@ -368,7 +368,7 @@ Public Class BazaUslKomercPer
     ''' Stores the requested key in the p fields but the date in bDatOd. It raises DodeliOdObj
     ''' whatever the load returned.
     ''' </summary>
-    Public Function Podigni(ByVal wVlIzl As String, ByVal wTip_Sif_Kup As String, ByVal wSif_Kup_gen As String, ByVal wTip_Sif_Art As String, ByVal wSif_Art_Gen As String, ByVal wDatum_Od As Date, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wVlIzl As String, ByVal wTip_Sif_Kup As String, ByVal wSif_Kup_gen As String, ByVal wTip_Sif_Art As String, ByVal wSif_Art_Gen As String, ByVal wDatum_Od As Date, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pVlIzl = wVlIzl
         pTip_Sif_Kup = wTip_Sif_Kup
         pSif_Kup_Gen = wSif_Kup_gen

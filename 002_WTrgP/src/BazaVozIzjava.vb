@@ -232,7 +232,7 @@ Public Class BazaVozIzjava
 
     Private pSifra_oe As String
     Private pBroj_Izjava As Integer
-    Public Function Podigni(ByVal wSifra_Oe As String, ByVal wBroj_Izjava As Integer, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wSifra_Oe As String, ByVal wBroj_Izjava As Integer, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_oe = wSifra_Oe
         pBroj_Izjava = wBroj_Izjava
         ' False makes ParamPodigni take the key from pSifra_oe and pBroj_Izjava, so both are

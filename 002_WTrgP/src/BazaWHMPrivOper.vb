@@ -268,7 +268,7 @@ Public Class BazaWHMPrivOper
     'delegatot DodeliOdObj (dva pati postoj) e ednoto sigurno mesto kako prominlivive
     'vo ovoj objekt da se izmenat sekvencijalno a ne algoritamski (od aspekt na toa
     'kako treba da se najdat
-    Public Function Podigni(ByRef Sifra_Oper As String, ByRef Sif_Org As String, _
+    Public Overloads Function Podigni(ByRef Sifra_Oper As String, ByRef Sif_Org As String, _
                             ByVal OpcPostoi As PodigniOpcii, _
                             ByRef NasaGreska As Greski) As Boolean
 

@@ -772,7 +772,7 @@ Public Class BazaZapPrerab
     ''' Loads by the given key without changing this object's own key fields. DodeliOdObj is raised
     ''' whatever the result.
     ''' </summary>
-    Public Function Podigni(ByVal Sifra_oe As String, ByVal Broj_RabN As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Broj_RabN As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_oe = Sifra_oe
         pBrojRabN = Broj_RabN
         Podigni = Podigni(False, OpcPostoi, NasaGreska)

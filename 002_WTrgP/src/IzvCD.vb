@@ -721,7 +721,7 @@ Public Class IzvCD
         frmTabOpisi.PopolniOpisi(OrgEd, KoiOE, "", DatDokOd.ToShortDateString, DatDokDo.ToShortDateString, BrDokOd, BrDokDo, _
                 DatNalOd.ToShortDateString, DatNalDo.ToShortDateString, BrNalOd, BrNalDo, "", "", "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, "", "", DaNe.Ne, "", _
                 "", DaNe.Ne, "", "", DaNe.Ne, "", "", TipDokList, "", "", TipNal, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, _
-                "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", Pat, DaNe.Ne, "", "", DaNe.Ne, Nivo, DaNe.Ne, "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", _
+                "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", Pat, DaNe.Ne, "", "", DaNe.Ne, Nivo, DaNe.Ne, "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", _
                 DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", "", "", "", PoKojDatum, "", "", "", "", "", "", "", _
                 DaNe.Ne, "", aFlaOpisi, "", "")
         frmIzv.FlaOpisi = aFlaOpisi

@@ -11,10 +11,10 @@ Partial Public Class IzvFin
     ''' strings.
     ''' </summary>
     Public Shared Sub SpecOtvSta(ByVal EkranPrinter As String, _
-        ByVal Podred As WTrg.Br.PodreduvanjeArtikli, _
+        ByVal Podred As PodreduvanjeArtikli, _
         ByVal Konta As String, _
         ByVal KomintOd As String, _
-        ByVal KontraKomint As WTrg.Br.DaNe, _
+        ByVal KontraKomint As DaNe, _
         ByVal KomintDo As String, _
         ByVal SifOrged As String, _
         ByVal KoiOE As String, _
@@ -22,63 +22,63 @@ Partial Public Class IzvFin
         ByVal DatFraDo As String, _
         ByVal DatUplOd As String, _
         ByVal DatUplDo As String, _
-        ByVal KupDob As WTrg.Br.KupuvacDobavuvac, _
+        ByVal KupDob As KupuvacDobavuvac, _
         ByVal DatFaktOd As String, _
         ByVal DatFaktDo As String, _
         ByVal Pod1 As String, _
-        ByVal KontraPod1 As WTrg.Br.DaNe, _
+        ByVal KontraPod1 As DaNe, _
         ByVal Pod2 As String, _
-        ByVal KontraPod2 As WTrg.Br.DaNe, _
+        ByVal KontraPod2 As DaNe, _
         ByVal TipKup As String, _
-        ByVal KontraTipKup As WTrg.Br.DaNe, _
+        ByVal KontraTipKup As DaNe, _
         ByVal ImeOd As String, _
         ByVal ImeDo As String, _
         ByVal KojIzv As String, _
         ByVal SifraZaZa As String, _
-        ByVal PrikNegSaldo As WTrg.Br.DaNe, _
+        ByVal PrikNegSaldo As DaNe, _
         ByVal Nivo As String, _
         ByVal Komerc As String, _
-        ByVal ZbPoKomint As WTrg.Br.DaNe, _
-        ByVal PoDatDok As WTrg.Br.DaNe, _
+        ByVal ZbPoKomint As DaNe, _
+        ByVal PoDatDok As DaNe, _
         ByVal TipDok As String, _
         ByVal ImeParBaza As String, _
-        ByVal Grupiran As WTrg.Br.DaNe, _
+        ByVal Grupiran As DaNe, _
         ByVal Pod3 As String, _
         ByVal Pod4 As String, _
         ByVal Pod5 As String, _
         ByVal SifTip As String, _
-        ByVal PrikStavki As WTrg.Br.DaNe, _
+        ByVal PrikStavki As DaNe, _
         ByVal KomercKako As String, _
-        ByVal dSiteOdobr As WTrg.Br.DaNe, _
+        ByVal dSiteOdobr As DaNe, _
         ByVal KoiGradovi As String, _
         ByVal KoiRegioni As String, _
         ByVal PrvGrpBy As String, _
-        ByVal IKupIDob As WTrg.Br.DaNe, _
-        ByVal ISiteKupDob As WTrg.Br.DaNe, _
+        ByVal IKupIDob As DaNe, _
+        ByVal ISiteKupDob As DaNe, _
         ByVal sKupDob As String, _
         ByVal Div As String, _
-        ByVal CelaKart As WTrg.Br.DaNe, _
-        ByVal PrikSamoGrupi As WTrg.Br.DaNe, _
+        ByVal CelaKart As DaNe, _
+        ByVal PrikSamoGrupi As DaNe, _
         ByVal TopN As Integer, _
         ByVal GrupaTopN As Integer, _
         ByVal Pod6 As String, _
         ByVal Pod7 As String, _
-        ByVal KontraPod3 As WTrg.Br.DaNe, _
-        ByVal KontraPod4 As WTrg.Br.DaNe, _
-        ByVal KontraPod5 As WTrg.Br.DaNe, _
-        ByVal KontraPod6 As WTrg.Br.DaNe, _
-        ByVal KontraPod7 As WTrg.Br.DaNe, _
+        ByVal KontraPod3 As DaNe, _
+        ByVal KontraPod4 As DaNe, _
+        ByVal KontraPod5 As DaNe, _
+        ByVal KontraPod6 As DaNe, _
+        ByVal KontraPod7 As DaNe, _
         ByVal KojaVal As String, _
-        ByVal PrikNezatvUpl As WTrg.Br.DaNe, _
+        ByVal PrikNezatvUpl As DaNe, _
         ByVal KoiPat As String, _
         ByVal BrDokPocSo As String, _
         ByVal SaldoOd As Decimal, _
         ByVal SaldoDo As Decimal, _
         ByVal SaldoFaktOd As String, _
         ByVal SaldoFaktDo As String, _
-        ByVal EOS As WTrg.Br.DaNe, _
-        ByVal ZaZatv As WTrg.Br.DaNe, _
-        ByVal KF_Nivo As WTrg.Br.DaNe, _
+        ByVal EOS As DaNe, _
+        ByVal ZaZatv As DaNe, _
+        ByVal KF_Nivo As DaNe, _
         ByVal NivoIstTek As String, _
         ByVal DatNalOd As String, _
         ByVal DatNalDo As String)

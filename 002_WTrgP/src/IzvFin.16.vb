@@ -474,7 +474,7 @@ Partial Public Class IzvFin
         rep.ImaFlaOpisi = True
         Opisi = New IzvPreglOpisi
         ' Positional call: each argument's place must match the parameter order of PopolniOpisi.
-        Opisi.PopolniOpisi(SifOrgEd, "", "", DatDokOd, DatDokDo, "", "", DatNalOd, DatNalDo, "", "", "", "", "", DaNe.Ne, KomOd, KontraKomOd, KomDo, DaNe.Ne, Kto, DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", TipKup, KontraTipKup, "", SifDok, "", "", "", TipNal, "", "", DaNe.Ne, "", Pod1, KontraPod1, "", Pod2, KontraPod2, "", Pod3, DaNe.Ne, "", Pod4, DaNe.Ne, "", Pod5, DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, Komerc, "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, KoiGradovi, "", DaNe.Ne, KoiRegioni, "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", "", "", "", "", KomercKako, "", "", "", "", "", "", DaNe.Ne, "", OpisiFte, "", "")
+        Opisi.PopolniOpisi(SifOrgEd, "", "", DatDokOd, DatDokDo, "", "", DatNalOd, DatNalDo, "", "", "", "", "", DaNe.Ne, KomOd, KontraKomOd, KomDo, DaNe.Ne, Kto, DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", TipKup, KontraTipKup, "", SifDok, "", "", "", TipNal, "", "", DaNe.Ne, "", Pod1, KontraPod1, "", Pod2, KontraPod2, "", Pod3, DaNe.Ne, "", Pod4, DaNe.Ne, "", Pod5, DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, Komerc, "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, KoiGradovi, "", DaNe.Ne, KoiRegioni, "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", "", "", "", "", KomercKako, "", "", "", "", "", "", DaNe.Ne, "", OpisiFte, "", "")
         rep.FlaOpisi = OpisiFte
         rep.Text = NazRep
         rep.OutPutNa = EkranPrinter

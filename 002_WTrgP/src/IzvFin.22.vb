@@ -515,7 +515,7 @@ Partial Public Class IzvFin
         "", DaNe.Ne, "", "", DaNe.Ne, _
         "", "", DaNe.Ne, "", "", _
         DaNe.Ne, "", "", DaNe.Ne, "", _
-        "", DaNe.Ne, "", KojaVal, "", _
+        "", DaNe.Ne, "", "", DaNe.Ne, "", KojaVal, "", _
         "", "", "", IstTek, "", _
         "", "", "", "", "", _
         DaNe.Ne, "", FlaOpisi, "", "")

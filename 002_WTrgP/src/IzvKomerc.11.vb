@@ -232,7 +232,7 @@ Partial Public Class IzvKomerc
                  "", SifDok, "", "", "", "", "", "", DaNe.Ne, _
                  "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, _
                  "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, _
-                 "", DaNe.Ne, "", DaNe.Ne, _
+                 "", "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, _
                  "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, _
                  "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, _
                  "", SifNar, DaNe.Ne, "", "", DaNe.Ne, _
@@ -488,7 +488,7 @@ Partial Public Class IzvKomerc
                  "", "", "", "", "", "", "", "", DaNe.Ne, _
                  "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, _
                  "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, _
-                 "", DaNe.Ne, "", DaNe.Ne, _
+                 "", "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, _
                  "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, _
                  "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, _
                  "", SifNar, DaNe.Ne, "", "", DaNe.Ne, _

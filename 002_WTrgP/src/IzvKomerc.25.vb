@@ -268,11 +268,11 @@ Partial Public Class IzvKomerc
             ' KDrugo1 to KDrugo5, Pat, SifObj and KomercKako; the other reports pass blanks in
             ' those places. KDrugo6 and KDrugo7 reach the stored procedure but never the
             ' caption.
-            DajKoment(OrgEDOE, sOrg, "", DatOd, DatDo, ArtOd, ArtDo, Kto, Komint, "", Gru, Podgr, "", Brendovi, KDrugo1, KDrugo2, KDrugo3, KDrugo4, KDrugo5, "", "", Pat, SifObj, "", "", "", "", "", "", "", _
+            DajKoment(OrgEDOE, sOrg, "", DatOd, DatDo, ArtOd, ArtDo, Kto, Komint, "", Gru, Podgr, "", Brendovi, KDrugo1, KDrugo2, KDrugo3, KDrugo4, KDrugo5, "", "", Pat, SifObj, "", "", "", "", "", "", _
                  "", "", "", TipDokProd, "", "", "", KomercKako, "", "")
         Else
             DajKoment(OrgEDOE, sOrg, "", DatOd, DatDo, "", "", Kto, Komint, "", Gru, Podgr, "", Brendovi, "", "", "", "", "", "", "", _
-                 "", "", "", "", "", "", "", "", "", _
+                 "", "", "", "", "", "", "", "", _
                  "", "", "", TipDokProd, "", "", "", "", "", "")
         End If
 

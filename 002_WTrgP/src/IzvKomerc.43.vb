@@ -347,7 +347,7 @@ Partial Public Class IzvKomerc
                                    Drugo4, DaNe.Ne, "", _
                                    Drugo5, DaNe.Ne, "", _
                                    "", DaNe.Ne, "", "", DaNe.Ne, "", _
-                                   "", "", "", "", "", "", _
+                                   "", "", "", "", "", _
                                    KomercKako, _
                                    "", _
                                    "", _

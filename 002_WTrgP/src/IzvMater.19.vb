@@ -598,7 +598,7 @@ Partial Public Class IzvMater
                              DaNe.Ne, "", "", _
                              DaNe.Ne, "", Drugo1, DaNe.Ne, "", Drugo2, DaNe.Ne, "", "", DaNe.Ne, "", _
                              "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", _
-                             "", "", "", pPocnuvaSo, _
+                             "", DaNe.Ne, "", "", "", "", pPocnuvaSo, _
                              "", "", "", "", "", "", pDanok, Tarifa, DaNe.Ne, "", acFlaOpisi, "", _
                              "")
         IzvZal.FlaOpisi = acFlaOpisi

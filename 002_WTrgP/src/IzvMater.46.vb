@@ -406,13 +406,13 @@ Partial Public Class IzvMater
                                     DaNe.Ne, "", _
                                     Grupa, DaNe.Ne, "", _
                                     Podgrupa, DaNe.Ne, "", _
-                                    "", DaNe.Ne, "", "", "", "", "", "", "", "", Brand, DaNe.Ne, "", "", DaNe.Ne, "", _
+                                    "", DaNe.Ne, "", "", "", "", "", "", "", Brand, DaNe.Ne, "", "", DaNe.Ne, "", _
                                     "", DaNe.Ne, "", "", DaNe.Ne, "", _
                                     "", DaNe.Ne, "", "", DaNe.Ne, "", ZbBrand, DaNe.Ne, "", _
                                     "", DaNe.Ne, "", Lokacija, KFLok, "", DaNe.Ne, "", DaNe.Ne, "", "", DaNe.Ne, "", _
                                     Drugo1, DaNe.Ne, "", Drugo2, DaNe.Ne, "", "", DaNe.Ne, "", _
                                     "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", _
-                                    "", "", "", "", "", "", "", "", "", "", "", _
+                                    "", "", "", "", "", "", "", "", "", "", _
                                     PorZal, "", DaNe.Ne, "", FlaOpisi, "", "")
 
         ' PorZal (the SoDDV flag) goes to the descriptions as well as to @SoDDV, so both follow

@@ -157,7 +157,7 @@ Partial Public Class IzvMatic
                            DaNe.Ne, "", SifReg, DaNe.Ne, "", "", DaNe.Ne, "", _
                            "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", _
                            "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", _
-                           "", DaNe.Ne, "", "", DaNe.Ne, "", "", "", "", "", "", "", _
+                           "", "", "", "", "", _
                            "", "", "", "", "", "", "", DaNe.Ne, "", FlaOpisi, "", "")
         ' FlaOpisi is read only after PopolniOpisi, so these two steps must stay in this order.
         TekRep.FlaOpisi = FlaOpisi

@@ -6,44 +6,44 @@ Public Class IzvPreglOpisi
     ''' sp_VratiIminja on cn. In most blocks a failed lookup still uses up the item's position but
     ''' writes no text.
     ''' </summary>
-    Public Shared Function PopolniOpisi(ByVal SifOrgEd As String, ByVal KoiOrgEd As String, ByVal KojaGOrgEd As String, _
-     ByVal DatDokOd As String, ByVal DatDokDo As String, ByVal BrDokOd As String, ByVal BrDokDo As String, _
-     ByVal DatNalOd As String, ByVal DatNalDo As String, ByVal BrNalOd As String, ByVal BrNalDo As String, _
-     ByVal ArtOd As String, ByVal ArtDo As String, ByVal Komint As String, ByVal KF_Komint As DaNe, _
-     ByVal KupOd As String, ByVal KF_KupOd As DaNe, ByVal KupDo As String, ByVal KF_KupDo As DaNe, _
-     ByVal Konto As String, ByVal KF_Konto As DaNe, ByVal KoiKonta As String, _
-     ByVal Grupa As String, ByVal KF_Grupa As DaNe, ByVal KoiGrupi As String, _
-     ByVal Podgr As String, ByVal KF_Podgr As DaNe, ByVal KoiPodgrupi As String, _
-     ByVal TipKup As String, ByVal KF_TipKup As DaNe, ByVal KoiTipKup As String, _
-     ByVal TipDok As String, ByVal KoiTipDok As String, _
-     ByVal TipDokProd As String, ByVal TipDokNab As String, _
-     ByVal TipNal As String, ByVal KoiTipNal As String, _
-     ByVal Brand As String, ByVal KF_Brand As DaNe, ByVal KoiBrandovi As String, _
-     ByVal KDrugo1 As String, ByVal KF_KDrugo1 As DaNe, ByVal KoiKDrugo1 As String, _
-     ByVal KDrugo2 As String, ByVal KF_KDrugo2 As DaNe, ByVal KoiKDrugo2 As String, _
-     ByVal KDrugo3 As String, ByVal KF_KDrugo3 As DaNe, ByVal KoiKDrugo3 As String, _
-     ByVal KDrugo4 As String, ByVal KF_KDrugo4 As DaNe, ByVal KoiKDrugo4 As String, _
-     ByVal KDrugo5 As String, ByVal KF_KDrugo5 As DaNe, ByVal KoiKDrugo5 As String, _
-     ByVal ZBrand As String, ByVal KF_ZBrand As DaNe, ByVal KoiZBrand As String, _
-     ByVal Pat As String, ByVal KF_Pat As DaNe, ByVal KoiPat As String, _
-     ByVal Lok As String, ByVal KF_Lok As DaNe, _
-     ByVal Nivo As String, ByVal KF_Nivo As DaNe, _
-     ByVal Grad As String, ByVal KF_Grad As DaNe, ByVal KoiGradovi As String, _
-     ByVal Region As String, ByVal KF_Region As DaNe, ByVal KoiRegioni As String, _
-     ByVal Drugo1 As String, ByVal KF_Drugo1 As DaNe, ByVal KoiDrugo1 As String, _
-     ByVal Drugo2 As String, ByVal KF_Drugo2 As DaNe, ByVal KoiDrugo2 As String, _
-     ByVal Drugo3 As String, ByVal KF_Drugo3 As DaNe, ByVal KoiDrugo3 As String, _
-     ByVal Drugo4 As String, ByVal KF_Drugo4 As DaNe, ByVal KoiDrugo4 As String, _
-     ByVal Drugo5 As String, ByVal KF_Drugo5 As DaNe, ByVal KoiDrugo5 As String, _
-     ByVal Nar As String, ByVal KF_Nar As DaNe, ByVal KoiNar As String, _
-     ByVal GrNar As String, ByVal KF_GrNar As DaNe, ByVal KoiGrNar As String, _
-     ByVal Valuta As String, ByVal KoiValuti As String, _
-     ByVal KomObj As String, ByVal RSostav As String, _
-     ByVal PoKojDatum As String, ByVal KomercKako As String, _
-     ByVal ProdMest As String, ByVal Posrednik As String, ByVal KojaCena As String, _
-     ByVal Obj As String, ByVal SoDanok As String, ByVal Tarifa As String, ByVal KF_Tarifa As DaNe, ByVal KoiTarifi As String, _
-     ByRef Opisi() As String, _
-     ByVal DatIsporOd As String, ByVal DatIsporDo As String) As Boolean
+    Public Shared Function PopolniOpisi(Optional ByVal SifOrgEd As String = "", Optional ByVal KoiOrgEd As String = "", Optional ByVal KojaGOrgEd As String = "", _
+     Optional ByVal DatDokOd As String = "", Optional ByVal DatDokDo As String = "", Optional ByVal BrDokOd As String = "", Optional ByVal BrDokDo As String = "", _
+     Optional ByVal DatNalOd As String = "", Optional ByVal DatNalDo As String = "", Optional ByVal BrNalOd As String = "", Optional ByVal BrNalDo As String = "", _
+     Optional ByVal ArtOd As String = "", Optional ByVal ArtDo As String = "", Optional ByVal Komint As String = "", Optional ByVal KF_Komint As DaNe = DaNe.Ne, _
+     Optional ByVal KupOd As String = "", Optional ByVal KF_KupOd As DaNe = DaNe.Ne, Optional ByVal KupDo As String = "", Optional ByVal KF_KupDo As DaNe = DaNe.Ne, _
+     Optional ByVal Konto As String = "", Optional ByVal KF_Konto As DaNe = DaNe.Ne, Optional ByVal KoiKonta As String = "", _
+     Optional ByVal Grupa As String = "", Optional ByVal KF_Grupa As DaNe = DaNe.Ne, Optional ByVal KoiGrupi As String = "", _
+     Optional ByVal Podgr As String = "", Optional ByVal KF_Podgr As DaNe = DaNe.Ne, Optional ByVal KoiPodgrupi As String = "", _
+     Optional ByVal TipKup As String = "", Optional ByVal KF_TipKup As DaNe = DaNe.Ne, Optional ByVal KoiTipKup As String = "", _
+     Optional ByVal TipDok As String = "", Optional ByVal KoiTipDok As String = "", _
+     Optional ByVal TipDokProd As String = "", Optional ByVal TipDokNab As String = "", _
+     Optional ByVal TipNal As String = "", Optional ByVal KoiTipNal As String = "", _
+     Optional ByVal Brand As String = "", Optional ByVal KF_Brand As DaNe = DaNe.Ne, Optional ByVal KoiBrandovi As String = "", _
+     Optional ByVal KDrugo1 As String = "", Optional ByVal KF_KDrugo1 As DaNe = DaNe.Ne, Optional ByVal KoiKDrugo1 As String = "", _
+     Optional ByVal KDrugo2 As String = "", Optional ByVal KF_KDrugo2 As DaNe = DaNe.Ne, Optional ByVal KoiKDrugo2 As String = "", _
+     Optional ByVal KDrugo3 As String = "", Optional ByVal KF_KDrugo3 As DaNe = DaNe.Ne, Optional ByVal KoiKDrugo3 As String = "", _
+     Optional ByVal KDrugo4 As String = "", Optional ByVal KF_KDrugo4 As DaNe = DaNe.Ne, Optional ByVal KoiKDrugo4 As String = "", _
+     Optional ByVal KDrugo5 As String = "", Optional ByVal KF_KDrugo5 As DaNe = DaNe.Ne, Optional ByVal KoiKDrugo5 As String = "", _
+     Optional ByVal ZBrand As String = "", Optional ByVal KF_ZBrand As DaNe = DaNe.Ne, Optional ByVal KoiZBrand As String = "", _
+     Optional ByVal Pat As String = "", Optional ByVal KF_Pat As DaNe = DaNe.Ne, Optional ByVal KoiPat As String = "", _
+     Optional ByVal Lok As String = "", Optional ByVal KF_Lok As DaNe = DaNe.Ne, _
+     Optional ByVal Nivo As String = "", Optional ByVal KF_Nivo As DaNe = DaNe.Ne, _
+     Optional ByVal Grad As String = "", Optional ByVal KF_Grad As DaNe = DaNe.Ne, Optional ByVal KoiGradovi As String = "", _
+     Optional ByVal Region As String = "", Optional ByVal KF_Region As DaNe = DaNe.Ne, Optional ByVal KoiRegioni As String = "", _
+     Optional ByVal Drugo1 As String = "", Optional ByVal KF_Drugo1 As DaNe = DaNe.Ne, Optional ByVal KoiDrugo1 As String = "", _
+     Optional ByVal Drugo2 As String = "", Optional ByVal KF_Drugo2 As DaNe = DaNe.Ne, Optional ByVal KoiDrugo2 As String = "", _
+     Optional ByVal Drugo3 As String = "", Optional ByVal KF_Drugo3 As DaNe = DaNe.Ne, Optional ByVal KoiDrugo3 As String = "", _
+     Optional ByVal Drugo4 As String = "", Optional ByVal KF_Drugo4 As DaNe = DaNe.Ne, Optional ByVal KoiDrugo4 As String = "", _
+     Optional ByVal Drugo5 As String = "", Optional ByVal KF_Drugo5 As DaNe = DaNe.Ne, Optional ByVal KoiDrugo5 As String = "", _
+     Optional ByVal Nar As String = "", Optional ByVal KF_Nar As DaNe = DaNe.Ne, Optional ByVal KoiNar As String = "", _
+     Optional ByVal GrNar As String = "", Optional ByVal KF_GrNar As DaNe = DaNe.Ne, Optional ByVal KoiGrNar As String = "", _
+     Optional ByVal Valuta As String = "", Optional ByVal KoiValuti As String = "", _
+     Optional ByVal KomObj As String = "", Optional ByVal RSostav As String = "", _
+     Optional ByVal PoKojDatum As String = "", Optional ByVal KomercKako As String = "", _
+     Optional ByVal ProdMest As String = "", Optional ByVal Posrednik As String = "", Optional ByVal KojaCena As String = "", _
+     Optional ByVal Obj As String = "", Optional ByVal SoDanok As String = "", Optional ByVal Tarifa As String = "", Optional ByVal KF_Tarifa As DaNe = DaNe.Ne, Optional ByVal KoiTarifi As String = "", _
+     Optional ByRef Opisi() As String = Nothing, _
+     Optional ByVal DatIsporOd As String = "", Optional ByVal DatIsporDo As String = "") As Boolean
 
         Dim n As Integer, komb As IzvIfcKom = New IzvIfcKom
         Dim ivoopisi As Boolean, iBrojac As Integer, iNi As Integer

@@ -4,9 +4,6 @@ Partial Public Class MaskDevKalk
     Inherits WTrgP.MaskOpstSoTab
 
 
-
-
-
     ''' <summary>
     ''' Loads the item's unit, packing factor, stock and default prices into the current row. An
     ''' empty code does nothing. A nonzero return from the procedure leaves every field as it was.

@@ -6,7 +6,6 @@ Imports WTrgP.Konv
 Partial Public Class MaskDokRabNal
 	Inherits MaskOpst
 
-
     ''' <summary>
     ''' Checks the rows and builds the document lines and warehouse lines from them. It stops at the
     ''' first failed check, shows its message and returns False. The document receives the built

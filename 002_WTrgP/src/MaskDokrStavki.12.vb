@@ -3,7 +3,6 @@ Option Explicit On
 
 Partial Public Class MaskDokrStavki
 
-
 #Region " LOKALNI PROCEDURI SO STAVKI "
     ''' <summary>
     ''' Returns False to keep the user on the current row. The row's tariff, tax rate, text, weight

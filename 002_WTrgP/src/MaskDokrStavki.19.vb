@@ -13,7 +13,6 @@ Imports System.Math
 Partial Public Class MaskDokrStavki
     Inherits System.Windows.Forms.Form
 
-
     Private Sub PresmFixProdCena(ByRef Cena As Decimal, ByVal selCmd As SqlCommand, ByVal OrgEdSoa As String, ByVal wSifArt As String, ByRef wSoaRabat As Decimal, ByVal OdTekRedicaVoGrid As Boolean)
         Dim wProcentZgol As Decimal
         Dim wProcOsn As Decimal

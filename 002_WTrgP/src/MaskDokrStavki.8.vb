@@ -3,8 +3,6 @@ Imports System.Data.SqlClient
 Partial Public Class MaskDokrStavki
 
 
-
-
   ''' <summary>
   ''' Recomputes every line's document price from its foreign-currency price in altkolic and the
   ''' document rate. Lines with no article code are skipped.

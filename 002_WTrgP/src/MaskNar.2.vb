@@ -6,7 +6,6 @@ Partial Public Class MaskNar
 
 #Region " Windows Form Designer generated code "
 
-
 #End Region
 
     ''' <summary>

@@ -1,7 +1,5 @@
 Partial Public Class MaskNarStavBO
 
-
-
   ''' <summary>
   ''' Builds the line-item grid, the details panel under it and the optional price panels.
   ''' Everything here goes into VoPanel except pnlFce, which goes onto the form itself.

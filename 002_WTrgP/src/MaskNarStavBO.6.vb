@@ -3,7 +3,6 @@ Option Explicit On
 Partial Public Class MaskNarStavBO
 	Inherits System.Windows.Forms.Form
 	
-	
 	Public Sub PostaviRabat(ByVal NovUces As Decimal)
 		Dim i As Integer
 		Dim Pom, NovaVred, SifArtTrim As String

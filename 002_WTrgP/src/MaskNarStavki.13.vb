@@ -16,7 +16,6 @@ Partial Public Class MaskNarStavki
     Inherits System.Windows.Forms.Form
 
 
-
     Public Structure PodelArtUsl
         Dim PodelArt As String
         Dim Kolic As Decimal

@@ -13,8 +13,6 @@ Partial Public Class MaskNarStavki
     ' ***** Objekti od klasata *********************************
     ' *************************************************************
 
-
-
     Private Sub PrikSpecKart(ByVal sender As Object, ByVal e As System.EventArgs)
         If bVoForma.MojNar.VlIzl = "I" Then
             IzvMater.KarticaArtikalSamoVlez("G", "", txtSifraArt.Text.Trim, bVoForma.MojNar.Sifra_Kup, _

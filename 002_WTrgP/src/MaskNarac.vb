@@ -170,6 +170,8 @@ Partial Public Class MaskNar
     Public TovList_Odma As String = ""
     ''' <summary>
     ''' The bound is an upper index, so this holds four entries, 0 through 3.
+    ''' When bKolkuPecOeDok is above zero, printing uses these documents instead of the current
+    ''' order.
     ''' </summary>
     Public bacPecOeDok(3) As OeDokBroj
     Public SifGrOrgZaRezZal As String = String.Empty

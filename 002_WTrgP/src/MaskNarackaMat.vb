@@ -406,7 +406,7 @@ Partial Public Class MaskNar
 		
 		Dim NovaStavSem$ = "nargen"
         Dim ImDataSet As DataSet
-        If ImpNar(NovaStavSem, ImDataSet) = False Then Exit Sub
+        If ObrImportGen.ImpNar(NovaStavSem, ImDataSet) = False Then Exit Sub
 		
 		Dim StavNaracki() As StaNaracki
 		

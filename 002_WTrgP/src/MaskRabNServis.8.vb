@@ -4,7 +4,6 @@ Imports ADOR
 Partial Public Class MaskRabNServis
  Inherits MaskOpst
 
-
  Private Sub OtvoriListaFakt(ByVal VoPanel As Panel)
   VoPanel.Location = New Point(0, 175)
   VoPanel.Size = New Size(890, 450)

@@ -1,10 +1,6 @@
 Partial Public Class MaskNar
     Inherits MaskOpst
 
-
-
-
-
     Public Sub New(ByVal LokObj As BazaNaracki, ByVal AktMoznost As String, ByVal PodTipNar As String, ByVal wSifOe As String, ByVal wSifDok As String, ByVal wBrDok As String, ByVal wPovikanOdForm As Form, ByVal NarID_Poteklo As Integer)
         MyBase.New(LokObj, True, AktMoznost)
 

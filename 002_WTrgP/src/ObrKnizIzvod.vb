@@ -278,11 +278,11 @@ Public Class ObrKnizIzvod
             ' Only items the service reports as saved are counted in the closing message.
             If rez = SrvGlk.RezAzStavkaGlk.Zacuvano Then bp1 = bp1 + 1
         Next
-        OslobTekNalog(wSifNal, wBrNal)
+        obrKniz.OslobTekNalog(wSifNal, wBrNal)
         txtPor.Text = resTek.GetStrRob("zavrsi") '"Završi"
         If bp1 > 0 Then txtPor.Text = txtPor.Text & vbCrLf & resTek.GetStrRob("vneseni-stavki") & " " & bp1.ToString
         If Norrelor("izberi-opcija", "", DaNe.Da, True, "x-azur", "x-pregled") Then
-            MeniAkt("a-gknal", "DirNal" & wSifNal, wBrNal, Nothing, TekForm)
+            MeniAktSite.MeniAkt("a-gknal", "DirNal" & wSifNal, wBrNal, Nothing, TekForm)
         Else
             PreglNalog("E", wSifNal, wBrNal, 1, KakovReport.Detalen, "", DaNe.Ne, DaNe.Ne, DaNe.Ne, DaNe.Ne, "", "", "", "", DaNe.Ne, DaNe.Ne, "")
         End If

@@ -38,7 +38,7 @@ Public Class ObrKonPsion
 
     Protected Overrides Sub NacrtajEkran()
         ' PsionPath is set here because DosSraboti builds the batch path from it.
-        OdrediPsionPath(PsionPath)
+        PrevzOdPsion.OdrediPsionPath(PsionPath)
         GreskaProv.ContainerControl = Me
         OpstiPodatociForma("meni-konPsion", 380, TekProm.fontTekNum, 9, 880)
         SetirajParamForma(TipoviMaski.Gusta)

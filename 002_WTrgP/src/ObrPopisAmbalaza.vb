@@ -329,7 +329,7 @@ Public Class ObrPopisAmbalaza  'VLEZNI
         If bBeseKom <> tSifKom Then
             lstObj.BrisiCelaLista()
             If tSifKom <> "" Then
-                KomObjZemi(tSifKom, lstObj)
+                UnvKomObj.KomObjZemi(tSifKom, lstObj)
                 bBeseKom = txtSifKup.Text
             End If
         End If

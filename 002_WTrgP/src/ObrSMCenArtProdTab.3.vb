@@ -164,10 +164,6 @@ Partial Public Class ObrSMCenArtProdTab
     Friend WithEvents lblImeCen As New System.Windows.Forms.Label
     Friend WithEvents txtImeCen As New OpstTextBox
     Friend WithEvents lblVaziOd As New System.Windows.Forms.Label
-    ''' <summary>
-    ''' In a comma list, WithEvents and the type apply to each name, so both date boxes are
-    ''' wired for events alike.
-    ''' </summary>
     Friend WithEvents txtVaziOd As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
     Friend WithEvents lblVaziDo As New System.Windows.Forms.Label
     Friend WithEvents txtVaziDo As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)

@@ -6,8 +6,6 @@ Partial Public Class PecEtik
 
     Dim bOffYPredCovecki As Integer = 2
 
-
-
     ''' <summary>
     ''' These fonts are created once per form and held for its whole lifetime.
     ''' These four fonts have fixed faces and sizes and do not come from configuration, unlike every

@@ -14,7 +14,6 @@ Imports CrystalDecisions.Shared
 Partial Public Class PecEtik
     Inherits System.Windows.Forms.Form
 
-
     ''' <summary>
     ''' Loads the layout settings for every label style, fills the EAN-13 and Code 128 tables,
     ''' builds the entry list from wTabela and then prints. LMarg and brEtik arrive as text and are

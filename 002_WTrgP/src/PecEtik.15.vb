@@ -1,8 +1,6 @@
 Partial Public Class PecEtik
     Inherits System.Windows.Forms.Form
 
-
-
     '------- Celosen pecat na FIRMA + ADRESA + MESTO --- 02 05 2008 --------
     '----------------------------------------------------------------------------
 
@@ -85,9 +83,6 @@ Partial Public Class PecEtik
 
     '----- standard za etiketi Kozmetika 28 04 2008 -----------------------------
     '----------------------------------------------------------------------------
-
-
-
 
     ''' <summary>
     ''' Builds the label list from ArtEtiketi and then starts printing from inside the constructor.

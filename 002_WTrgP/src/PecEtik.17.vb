@@ -14,29 +14,9 @@ Partial Public Class PecEtik
 
 
 
-
 #Region "128B"
 
 #End Region
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
 
 
     ''' <summary>

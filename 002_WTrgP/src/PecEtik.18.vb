@@ -184,13 +184,10 @@ Partial Public Class PecEtik
     Dim StartSegment() As String
     Dim StopSegment() As String
 
-
     ' Code128
     '    A pattern consists of three bars and three spaces, a sequence of light and dark modules. Each of the 107 symbols
     '    (95 printable ASCII characters, 3 start characters, stop characters, and the quiet zone at the end) has a
     '    unique pattern. Common elements of all symbols are the quiet zone and the start/stop patterns.
-
-
 
     ' Code 16 K
     Dim TotalSegments As Integer

@@ -41,7 +41,6 @@ Partial Public Class PecEtik
     Dim sokrivo2 As String
     Dim sokrivo21 As String
 
-
     ''' <summary>
     ''' The fields from here down to GFontCena2128B have no initializer and are not read from
     ''' configuration. They hold 0 or Nothing until they are assigned.

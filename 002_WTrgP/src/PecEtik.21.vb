@@ -7,7 +7,6 @@ Partial Public Class PecEtik : Inherits System.Windows.Forms.Form
 
 
 
-
 #Region "Globalni"
 
     ''' <summary>
@@ -898,9 +897,6 @@ Partial Public Class PecEtik : Inherits System.Windows.Forms.Form
     '****Code 128*****                                    
 
     Dim iStartB As Integer
-
-
-
 
 
 

@@ -467,8 +467,6 @@ Partial Public Class PecEtik
     End Sub
 
     ''' <summary>
-    ''' One entry describes one printed label. In this form the fields hold partner and outlet
-    ''' values rather than article values.
     ''' One entry per printed label. Copies of the same article are separate entries holding the
     ''' same values.
     ''' One element per printed label, not per article; an article asked for twice appears as two
@@ -479,10 +477,6 @@ Partial Public Class PecEtik
         Public bImeart As String
         Public bImeArt2 As String
         Public bAltImeArt As String
-        ''' <summary>
-        ''' Filled with the extra text passed to the constructor, the same for every label, not with
-        ''' a value read from the database.
-        ''' </summary>
         Public bSif_bar As String
         Public bSif_bar2 As String
         Public bImeObj As String

@@ -750,7 +750,6 @@ Partial Public Class PecEtik
 
 #Region "BARKOD"
 
-
     ''' <summary>
     ''' The start rows continue the numbering after the table's last row, 102.
     ''' Each start row repeats the aSiteCode layout for its value. For example, 103 matches

@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Partial Public Class PecEtik
     Inherits System.Windows.Forms.Form
 
-
     ''' <summary>
     ''' Does all the work of the form in one pass: it loads every label layout from the
     ''' configuration, builds the barcode tables, runs the customer query with the given filters

@@ -5,7 +5,6 @@ Imports VB = Microsoft.VisualBasic
 Partial Public Class PecEtik
     Inherits System.Windows.Forms.Form
 
-
     ''' <summary>
     ''' Loads every label layout setting, fills the barcode tables, reads the article and builds a
     ''' single label record. It prints only when KolkuEtik is zero or more; a negative count leaves

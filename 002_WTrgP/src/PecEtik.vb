@@ -6,7 +6,6 @@ Imports System.Drawing.Printing
 Partial Public Class PecEtik
 	Inherits System.Windows.Forms.Form
 	
-
     Private pkInstalledPrinters As String
 
     ''' <summary>
@@ -84,7 +83,6 @@ Partial Public Class PecEtik
     'PROMENLIVI ZA GLASSES ETIKETI
 
     'PROMENLIVI ZA GLASSES ETIKETI
-
 
     Private TekStrana As Integer
     Private PoslStrana As Integer

@@ -160,36 +160,10 @@ Partial Public Class PecEtik2
 
 #Region " Variables That Come From Print Setup "
 
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
 #End Region
 
 
 #Region " Variables That Do NOT Come From Design-Time "
-
 
     Private bImeart As String
     Private bSif_bar As String

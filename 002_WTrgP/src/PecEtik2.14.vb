@@ -2,6 +2,10 @@ Partial Public Class PecEtik2
 	Inherits System.Windows.Forms.Form
 
 
+	''' <summary>
+	''' One entry per printed copy. The constructor always sets bSif_bar to "", and the EAN digits
+	''' go to bSif_bar2.
+	''' </summary>
 	Private Structure TekstEtiketa
 		Public bSif_art As String
 		Public bImeart As String

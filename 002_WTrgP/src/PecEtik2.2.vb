@@ -249,6 +249,7 @@ Partial Public Class PecEtik2
     ''' Code 128 symbol table for values 0 to 102, where each row's first entry is the symbol value
     ''' and equals its row index. Other code can index rows by value, so rows must stay in order
     ''' with none missing.
+    ''' The first value in each row equals the row index, 0 to 102, matching the Code_B indices.
     ''' </summary>
     Dim aSiteCode As Integer()() = { _
         New Integer() {0, 1, 2, 4, 2, 8, 2}, _
@@ -360,6 +361,8 @@ Partial Public Class PecEtik2
     ''' entries of Code_B.
     ''' Start symbols for code sets A, B and C use the Code 128 values 103, 104 and 105. They are
     ''' kept out of aSiteCode, so that table stops at value 102.
+    ''' Start values 103, 104 and 105 use the same seven-value layout as aSiteCode and match the
+    ''' last three Code_B entries.
     ''' </summary>
     Dim aStartA As Integer() = {103, 1, 2, 4, 1, 9, 1}
     Dim aStartB As Integer() = {104, 1, 2, 4, 1, 7, 1}
@@ -371,13 +374,14 @@ Partial Public Class PecEtik2
     ''' Same numbers as row 100 of aSiteCode.
     ''' Code-set switch symbols. Value 100 selects set B and value 99 selects set C, so these rows
     ''' must stay identical to rows 100 and 99 of aSiteCode.
+    ''' Values 100 and 99 are the Code 128 switches to sets B and C. These two rows are identical to
+    ''' rows 100 and 99 of aSiteCode.
     ''' </summary>
     Dim aShiftB As Integer() = {100, 1, 1, 3, 4, 8, 3}
     ''' <summary>
     ''' Same numbers as row 99 of aSiteCode.
     ''' </summary>
     Dim aShiftC As Integer() = {99, 1, 1, 3, 3, 7, 4}
-
 
     ''' <summary>
     ''' Printable ASCII from space to tilde in order. A character's position here equals its Code
@@ -386,6 +390,8 @@ Partial Public Class PecEtik2
     ''' here is its code minus 32. Any character outside that range is not found.
     ''' Printable ASCII from space to "~". A character's position here equals its Code 128 set B
     ''' value, so the space is 0 and "A" is 33. Order and length must not change.
+    ''' A character's position here is its ASCII code minus 32, which is its Code 128 set B value.
+    ''' For example "A" (65) is at 33, and Code_B(33) is "10100011000".
     ''' </summary>
     Dim sKarakteri As String = " !""#$%&'()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\]^_`abcdefghijklmnopqrstuvwxyz{|}~"
 
@@ -403,6 +409,8 @@ Partial Public Class PecEtik2
     ''' the index is the symbol value whatever set is active.
     ''' Code 128 bar patterns of 11 modules each, indexed by symbol value 0 to 105, including the
     ''' three start symbols.
+    ''' 106 patterns of 11 modules each, indexed by Code 128 value. Entries 103 to 105 are the start
+    ''' patterns for sets A, B and C.
     ''' </summary>
     Dim Code_B As String() = { _
         "11011001100", "11001101100", "11001100110", "10010011000", "10010001100", _
@@ -580,6 +588,8 @@ Partial Public Class PecEtik2
     ''' <summary>
     ''' This field initializer reads the parameter before the constructor body runs, once per form
     ''' instance.
+    ''' Field initialisers run before the constructor body, so this parameter is read every time the
+    ''' form is created, even when the constructor returns early.
     ''' </summary>
     Dim SifArt_Barkod As String = TekParam.ZemiStr("MagStEtik_SifArt_Barkod")
 

@@ -279,6 +279,9 @@ Partial Public Class PecEtik2
     ''' Seven modules per digit, indexed by the digit value. Digit 3 in the odd set is "0111101".
     ''' EAN-13 digit patterns, indexed by digit 0 to 9, seven modules each (1 = bar, 0 = space). The
     ''' odd-parity left-hand set is the EAN "L" code.
+    ''' EAN-13 digit patterns, seven modules per digit, indexed by the digit. Right_Hand is the
+    ''' bitwise inverse of LeftHand_Odd, and LeftHand_Even is Right_Hand reversed. For 0, "0001101"
+    ''' inverts to "1110010", which reversed is "0100111".
     ''' </summary>
     Dim LeftHand_Odd() As String = {"0001101", "0011001", "0010011", "0111101", "0100011", "0110001", "0101111", "0111011", "0110111", "0001011"}
     ''' <summary>
@@ -312,6 +315,8 @@ Partial Public Class PecEtik2
     ''' EAN-8 and UPC-A style left halves.
     ''' Parity pattern for the six left-hand digits, indexed by the first EAN-13 digit, which has no
     ''' bars of its own. For example, a leading 0 uses "OOOOOO", so all six are odd.
+    ''' Indexed by the first EAN-13 digit, which has no bars of its own but selects odd (O) or even
+    ''' (E) patterns for the next six digits. Digit 0 gives all odd, the same layout as UPC-A.
     ''' </summary>
     Dim Parity() As String = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
 
@@ -323,27 +328,6 @@ Partial Public Class PecEtik2
     Public bStampac As String
 
 #Region " Variables "
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
 
     Dim sSifOrgEd As String
     Dim sArtikalOd As String

@@ -4,22 +4,6 @@ Imports System.Drawing.Printing
 Partial Public Class PecEtik2
   Inherits System.Windows.Forms.Form
 
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
   ''' <summary>
   ''' Loads one label record per row returned by the stored procedure, then prints only if at least
   ''' one row was read.

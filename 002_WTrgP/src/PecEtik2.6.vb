@@ -132,12 +132,8 @@ l1:
 #End Region
 #Region "INIT PARAMETRI & DEFAULTS"
 
-
 #End Region
 #Region "VBCode Generated Parameters"
-
-
-
 
 #End Region
 End Class

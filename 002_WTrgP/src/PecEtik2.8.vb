@@ -10,7 +10,6 @@ Partial Public Class PecEtik2
 
     '-----НОВО
 
-
     ''---------------------------------------------------------------------------
 
     '------------ Snimeni vrednosti sto odnesuvaat na etiketestana ----------------------------------------------
@@ -19,7 +18,6 @@ Partial Public Class PecEtik2
     '----------------------- Celen tekst na deklaracija. Vo sprotivno se zema od tabelata deklaracii ----------
     '----------------------------------------------------------------------------------------------------------
     ''-------------------------------------------------------------------------------------------------------------------
-
 
     ''' <summary>
     ''' Decodes SpecOzn as a GS1 barcode, loads the article and its group, and builds a single label

@@ -5,23 +5,6 @@ Partial Public Class PecEtik2
     Inherits Form
 
 
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
     Public Sub New(ByVal VoForma As EkranOpst, ByVal SifOrgEd As String, ByVal SifraDok As String, ByVal BrojDok As String, ByVal KolicPoDok As DaNe, ByVal ImeFajl As String)
         Dim Cmd As SqlCommand
         Dim SelectStr As String = "sp_PodigniMagStavr_Oe_Dok_Broj"

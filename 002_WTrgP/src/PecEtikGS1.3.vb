@@ -197,7 +197,6 @@ Dim aSiteCode As Integer()() = New Integer(102)() {New Integer(6) {0, 1, 2, 4, 2
          New Integer(6) {94, 1, 1, 5, 1, 7, 4}, New Integer(6) {95, 1, 1, 3, 4, 8, 1}, New Integer(6) {96, 1, 1, 3, 4, 10, 1}, New Integer(6) {97, 1, 4, 6, 1, 8, 1}, New Integer(6) {98, 1, 4, 6, 1, 10, 1}, _
          New Integer(6) {99, 1, 1, 3, 3, 7, 4}, New Integer(6) {100, 1, 1, 3, 4, 8, 3}, New Integer(6) {101, 1, 3, 5, 1, 7, 4}, New Integer(6) {102, 1, 4, 6, 1, 8, 3}}
 
-
     ''' <summary>
     ''' Each of these tables has ten entries, one per digit 0 to 9. Patterns are seven characters of
     ''' 0 and 1; parity strings are six characters of O and E.
@@ -264,35 +263,10 @@ Dim aSiteCode As Integer()() = New Integer(102)() {New Integer(6) {0, 1, 2, 4, 2
     Dim sPaperSize As String = ""
     Dim EtikRamka As String = "N"
 
-
-
-
     Dim CountLineX1 As Single = 5
     Dim CountLineX2 As Single = 5
     Dim CountLineY1 As Single = 2
     Dim CountLineY2 As Single = 2
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
 
 
     Dim PaperOrient As String = "P"

@@ -4,10 +4,6 @@ Partial Public Class PecEtikGS1
     Inherits System.Windows.Forms.Form
 
 #Region " Variables: Pstragi "
-    ''' <summary>
-    ''' The ! suffix declares Single and % declares Integer; the same holds for the layout fields
-    ''' below.
-    ''' </summary>
     Dim TopMarg As Single = 0
     Dim LeftMarg As Single = 0
     Dim BrEtikHor As Integer = 1

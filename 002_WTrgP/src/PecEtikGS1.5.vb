@@ -57,7 +57,6 @@ Partial Public Class PecEtikGS1
 
 #End Region
 
-
     '-----------------------------------------------------------------------------
 
     '-----------------------------------------------------------------------------
@@ -71,29 +70,5 @@ Partial Public Class PecEtikGS1
     '  bar at the end), and their bar code representation
     '  is defined here.
     '------------------------------------------------------
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
 
 End Class

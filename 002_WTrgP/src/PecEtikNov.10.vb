@@ -29,57 +29,9 @@ Partial Public Class PecEtikNov
 
 #Region " Variables and Objects Definition"
 
-
-
-
 #Region " Code_A"
 
 #End Region
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
 
 #End Region
 

@@ -9,10 +9,6 @@ Partial Public Class PecEtikNov
 
 
 
-
-
-
-
     ' Code vo Public
     Public Sub New(ByVal VoForma As EkranOpst, ByVal ImeFajl As String, ByVal ImePrinter As String, ByVal wSifKup As String, ByVal wSifObj As String, ByVal wBrutoTez As Decimal, ByVal wNetoTez As Decimal, ByVal wBrojKutija As String)
 

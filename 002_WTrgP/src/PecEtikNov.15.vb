@@ -77,70 +77,31 @@ Partial Public Class PecEtikNov
 
 
 
-
-
-
-
-
-
 #Region "Sredi na forma"
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
 
 #End Region
 
 #Region "Linii 1.5 cm"
 
-
 #End Region
 
 #Region "Linii 1.9 cm"
-
 
 #End Region
 
 #Region "Linii 2.3 cm"
 
-
 #End Region
 
 #Region "Linii 2.7 cm"
-
 
 #End Region
 
 #Region "Linii 3.1 cm"
 
-
 #End Region
 
 #Region "Firma 1.5 cm"
-
 
 #End Region
 
@@ -148,17 +109,14 @@ Partial Public Class PecEtikNov
 #Region "Firma 1.9 cm"
 
 
-
 #End Region
 
 
 #Region "Firma 2.3 cm"
 
-
 #End Region
 
 #Region "Firma 2.7 cm"
-
 
 #End Region
 
@@ -166,40 +124,27 @@ Partial Public Class PecEtikNov
 #Region "Firma 3.1 cm"
 
 
-
 #End Region
 
 
 #Region "Neto Etiket"
 
-
 #End Region
 
 #Region "Bruto Etiket"
 
-
 #End Region
 
 #Region "BrKutija Etiket"
-
 
 #End Region
 
 
 #Region "Evrovalutni Etiket"
 
-
-
-
-
-
-
 #End Region
 
 #Region "Tezina Etiket"
-
-
-
 
 #End Region
 

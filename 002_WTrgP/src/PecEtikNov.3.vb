@@ -336,6 +336,11 @@ Partial Public Class PecEtikNov : Inherits System.Windows.Forms.Form
 	Public ValutaGFont As Integer = 12
 	Public ValutaSFont As String = "B"
 	Public CenaDecimali As Integer = 2
+	''' <summary>
+	''' This format groups thousands and always shows two decimals and at least one integer digit.
+	''' For example, 1234.5 becomes "1,234.50" and 0.5 becomes "0.50", with separators following the
+	''' current culture.
+	''' </summary>
 	Public CenaFormat As String = "###,###,###0.00"
 	'Deklaracija
 	Public DeklPec As String = "N"

@@ -7,9 +7,6 @@ Imports System.Drawing.Printing
 Partial Public Class PecEtikNov
   Inherits System.Windows.Forms.Form
 
-
-
-
   ''' <summary>
   ''' Printable characters from space through tilde, in ascending character-code order, so a
   ''' character's position here is its code minus 32. For example, "0" is at index 16 and "A" is at
@@ -41,7 +38,6 @@ Partial Public Class PecEtikNov
   ''' </summary>
   Dim sKarakteri As String = " !""#$%&'()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\]^_`abcdefghijklmnopqrstuvwxyz{|}~"
 
-
   ''' <summary>
   ''' Printer name used unless another one is configured.
   ''' This is only a default. The constructor stores the printer name it receives in bImePrinter.
@@ -72,11 +68,6 @@ Partial Public Class PecEtikNov
   Dim PariAlligneH As String = "L"
   Dim ValutaX As Single = 200
   Dim ValutaAlligneH As String = "L"
-  ''' <summary>
-  ''' This format groups thousands and always shows two decimals and at least one integer digit.
-  ''' For example, 1234.5 becomes "1,234.50" and 0.5 becomes "0.50", with separators following the
-  ''' current culture.
-  ''' </summary>
   Dim CenaValuta As String = "den."
 
   Dim DeklX As Single = 5

@@ -8,44 +8,6 @@ Imports System.Drawing.Printing
 Partial Public Class PecEtikNov
     Inherits System.Windows.Forms.Form
 
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
     ''' <summary>
     ''' The whole job runs here. It validates the document keys, reads its item lines, builds one
     ''' KojTekstEtiketa entry per physical label, and prints only if at least one entry was built.

@@ -7,42 +7,6 @@ Partial Public Class PecEtikNov
     Inherits System.Windows.Forms.Form
 
 
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
     ''' <summary>
     ''' Reads every line of one order and builds one entry in KojTekstEtiketa per physical label. It
     ''' then prints them, but only when at least one label was produced.

@@ -7,8 +7,6 @@ Imports System.Drawing.Printing.PaperSize
 Partial Public Class PecEtikNov
     Inherits System.Windows.Forms.Form
 
-
-
     ''' <summary>
     ''' Each of these three tables holds ten 7-character patterns of 0 and 1, indexed by digit 0 to
     ''' 9. Parity holds ten 6-letter strings, and by the names their O and E letters pick between
@@ -59,40 +57,6 @@ Partial Public Class PecEtikNov
     ''' leading 0 gives all O.
     ''' </summary>
     Dim Parity() As String = {"OOOOOO", "OOEOEE", "OOEEOE", "OOEEEO", "OEOOEE", "OEEOOE", "OEEEOO", "OEOEOE", "OEOEEO", "OEEOEO"}
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
-
 
     ''' <summary>
     ''' Reads the filtered articles and adds brEtik label entries per article to KojTekstEtiketa. It

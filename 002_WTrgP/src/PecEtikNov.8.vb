@@ -16,8 +16,6 @@ Partial Public Class PecEtikNov
     Dim PrinterName As String
     Dim Paper As PaperKind
 
-
-
     ''' <summary>
     ''' Loads the article's rows and may start printing from inside the constructor, so creating
     ''' this form already hits the database and can print. The shared connection cn must be open

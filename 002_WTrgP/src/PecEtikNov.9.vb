@@ -58,6 +58,4 @@ Partial Public Class PecEtikNov
 
     'Site cinjenici vo vrska so ovaa etiketa
 
-
-
 End Class

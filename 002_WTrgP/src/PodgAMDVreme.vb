@@ -283,7 +283,7 @@ Public Class PodgAMDVreme
             lstObj.BrisiCelaLista()
 
             If BrKom <> "" Then
-                KomObjZemi(BrKom, lstObj)
+                UnvKomObj.KomObjZemi(BrKom, lstObj)
                 bBeseKom = txtKomint.Text.Trim
             End If
         End If

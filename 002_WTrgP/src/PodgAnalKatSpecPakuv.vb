@@ -897,7 +897,7 @@ Public Class PodgAnalKatSpecPakuv
         If bBeseKom <> sLok Then
             lstObj.BrisiCelaLista()
             If sLok <> "" Then
-                KomObjZemi(sLok, lstObj)
+                UnvKomObj.KomObjZemi(sLok, lstObj)
                 bBeseKom = txtKomint.Text.Trim
             End If
         End If

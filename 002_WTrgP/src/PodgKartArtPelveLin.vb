@@ -198,7 +198,7 @@ Public Class PodgKartArtPelveLin
         If bBeseKom <> TekstKom Then
             lstObj.BrisiCelaLista()
             If TekstKom <> "" Then
-                KomObjZemi(TekstKom, lstObj)
+                UnvKomObj.KomObjZemi(TekstKom, lstObj)
                 bBeseKom = txtKomint.Text.Trim
             End If
         End If

@@ -414,7 +414,7 @@ Partial Public Class PodgKumulProd
 			' A new lower customer code is copied to the upper one, so a single code gives a
 			' one-customer range.
 			Me.txtSifraDo.Text = txtNovSifra
-			KomObjZemi(txtNovSifra, lstObj)
+			UnvKomObj.KomObjZemi(txtNovSifra, lstObj)
 			bBeseKom = Me.txtSifraOd.Text.Trim
 		End If
 	End Sub

@@ -421,7 +421,7 @@ Public Class PodgPreglAmb
             If bBeseKom <> Kom Then
                 Me.lstObj.BrisiCelaLista()
                 If Kom <> "" Then
-                    txtKom.Text = Kom : KomObjZemi(Kom, lstObj)
+                    txtKom.Text = Kom : UnvKomObj.KomObjZemi(Kom, lstObj)
                     bBeseKom = Me.txtKom.Text
                 End If
             End If

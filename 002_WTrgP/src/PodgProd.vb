@@ -877,7 +877,7 @@ Partial Public Class PodgProd
         Sifra = txtKomint.Text.Trim
         lstObj.BrisiCelaLista()
         If Sifra <> "" Then
-            KomObjZemi(Sifra, lstObj)
+            UnvKomObj.KomObjZemi(Sifra, lstObj)
         End If
     End Sub
     ''' <summary>

@@ -29,5 +29,4 @@ Partial Public Class PodgTopLista
     End Sub
 
 
-
 End Class

@@ -55,9 +55,6 @@ Partial Public Class PodgTopLista
     ''' <summary>
     ''' All tab pages start with an empty caption. MojTabCelD below is a plain TabControl and not an
     ''' OpstEdenTabPage.
-    ''' The tab pages follow the same rule. Since all these fields are Private, only code in this
-    ''' class's partial files can name them in a Handles clause; PodgOpst and any form derived from
-    ''' this one cannot.
     ''' </summary>
     Private MojTabOsnoven As New OpstEdenTabPage("", TipoviEkrani.Podg)
     Private MojTabPrv As New OpstEdenTabPage("", TipoviEkrani.Podg)
@@ -86,10 +83,6 @@ Partial Public Class PodgTopLista
     ''' <summary>
     ''' Each TugaSifra receives its name label as an argument, so that label must be declared on an
     ''' earlier line. The same holds for every lookup box below.
-    ''' Every field here is declared WithEvents, so any method of this class with a Handles clause
-    ''' naming it is wired through the field. Assigning a new control moves those handlers to the
-    ''' new instance, and assigning Nothing detaches them. A control created but never stored here
-    ''' gets none of its Handles methods.
     ''' </summary>
     Private WithEvents txtOrgEd As New TugaSifra("OrgEd", 6, lblImeOrgEd, Nothing)
     Private lblGOrgEd As New Label()

@@ -210,7 +210,7 @@ Public Class BazaStaProd : Inherits BazaOpstObj
     ''' <param name="Broj_Dok">Sifra na objektot.</param>
     ''' <returns>True Ako uspee</returns>
     ''' <remarks></remarks>
-    Public Function Podigni(ByVal NistoNeTreba As String, ByVal Broj_Dok As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal NistoNeTreba As String, ByVal Broj_Dok As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         'Ova e overload-nato zatoa sto Upd istata sifra ( Fields(Sifra_Mest & Sifra_Ser) ) ima dva vo nizata,
         ' pa smeta deka ima dva istoimeni kluca
         pBrojDok = Broj_Dok

@@ -176,7 +176,7 @@ Public Class BazaWhmSekcija
     Private pSifra_Oe As String
     Private pSolsalixID As String
 
-    Public Function Podigni(ByRef Sifra_OE As String, ByRef SolsalixID As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByRef Sifra_OE As String, ByRef SolsalixID As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' The key goes into the p fields before the load, because ParamPodigni reads pSifra_Oe and
         ' pSolsalixID when its flag is False. The current key fields are not used for this load.
         pSolsalixID = SolsalixID
@@ -523,7 +523,7 @@ Public Class BazaWhmSekcii
 
     Private pSifra_OE As String
 
-    Public Function Podigni(ByRef Sifra_Oe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByRef Sifra_Oe As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_OE = Sifra_Oe
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function

@@ -10,52 +10,6 @@ Namespace Global.WTrgP
 Partial Public Class MaskNar
 	Inherits MaskOpst
 	
-	Public PecNaracPoLok As String
-	Public SegaCeniKomintTend As Boolean
-	Public bNarSamoDat As String
-	
-	Private bDefOe As String
-	Private bDefNar As String
-	Private bDefNar2 As String
-	
-	Public KontrPovNarKup As String
-	Public NarBezVredn As String
-	
-	Private GarKrijNar As String
-	Public PustiSlobKupNar As String
-    Public FixniCeniNar As String
-
-	Protected MatStavki As MaskNarStavki
-	
-    Protected lblSifra_Obj As System.Windows.Forms.Label
-	
-    Private bBeseSifraKup As String
-	Public PodTipNar As String
-	Private bOdnadvorNarId As Integer
-	
-	Public TovList_Odma As String
-	''' <summary>
-	''' When bKolkuPecOeDok is above zero, printing uses these documents instead of the current
-	''' order.
-	''' </summary>
-	Public bacPecOeDok() As OeDokBroj
-	Public bKolkuPecOeDok As Integer
-	Protected TekOpcijaFixCena As Integer
-	
-    Private WithEvents cmdScanpal As System.Windows.Forms.Button
-	Protected WithEvents txtNivo As TugaSifra
-    Public WithEvents txtDatum_dok As DatumTextBox
-    Protected WithEvents lstObj As OpstSifComboBox
-    Protected WithEvents txtRok As NumTextBox
-    Friend WithEvents txtSifra_nar As TugaSifra
-    Private WithEvents cmdOdProfra As System.Windows.Forms.Button
-	Friend WithEvents txtIdentif_br As OpstTextBox
-    Protected WithEvents txtDatum_dosp As DatumTextBox
-    Friend WithEvents txtSifra_oe As TugaSifra
-    Public WithEvents txtSifra_kup As TugaSifra
-
-    Friend WithEvents MojNar As BazaNaracki
-	
 	Protected Overrides Sub PecatiTekObjekt()
 		Dim wOE As String
         Dim WBrPri As Integer

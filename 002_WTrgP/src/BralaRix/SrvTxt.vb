@@ -12,7 +12,7 @@ Namespace Global.WTrgP
         Private bMozePrazen As Boolean
         Private tekGreska As ErrorProvider
 
-        Public Sub New(ByVal Dolzina As Integer, ByVal Vrednosti As String, ByVal MozePrazen As Boolean, ByVal errProv As ErrorProvider)
+        Public Sub New(ByVal Dolzina As Integer, Optional ByVal Vrednosti As String = "", Optional ByVal MozePrazen As Boolean = False, Optional ByVal errProv As ErrorProvider = Nothing)
             iDolz = Dolzina
             sVred = Vrednosti
             bMozePrazen = MozePrazen

@@ -320,9 +320,9 @@ Namespace OfficeExcel
                                 lObjRange = lObjSheet.Range(ConvertToAlpha(ColWithImage) & (lIntSetStartCellDataRed + R + 1))
                                 lIntCellTop = Konv.ObjVoInt(lObjRange.Top) + lPadding
 
-                                Dim bytearray() As Byte = GetSlika(lData.Rows(R).Item(CurrColWithImage))
+                                Dim bytearray() As Byte = DataGridMojColumnStyle.GetSlika(lData.Rows(R).Item(CurrColWithImage))
                                 If Not bytearray Is Nothing Then
-                                    Dim ima As Image = ByteArrayToImage(bytearray)
+                                    Dim ima As Image = DataGridMojColumnStyle.ByteArrayToImage(bytearray)
                                     Dim bmap As Bitmap = ima : bmap.Save(lsFileName, lsEncoderImage)
                                 End If
                             Next

@@ -7,8 +7,6 @@ Imports System.Runtime.InteropServices.Marshal
 
 Namespace Global.WTrgP.OfficeExcel
 Partial Public Class ExcelGenerator
-    Public KojIzvestaj As String
-    Private ArrGrSum As ArrayList
 
 
     ''' <summary>
