@@ -829,17 +829,17 @@ Public Class FLXGIfc
         Dim wApos As String
         wApos = "'"
         If wTipDatOpseg = DatVre.TipDatOpseg.Range Then
-            Return wOpisDat & " >= " & wApos & VoSqlDatStandardno(txtPocDatum.Value) & wApos & " and " & wOpisDat & " <= " & wApos & VoSqlDatStandardno(txtKrDatum.Value) & wApos
+            Return wOpisDat & " >= " & wApos & VoSqlDat(txtPocDatum.Value) & wApos & " and " & wOpisDat & " <= " & wApos & VoSqlDat(txtKrDatum.Value) & wApos
         ElseIf wTipDatOpseg = DatVre.TipDatOpseg.GreaterEqual Then
-            Return wOpisDat & " >= " & wApos & VoSqlDatStandardno(txtPocDatum.Value) & wApos
+            Return wOpisDat & " >= " & wApos & VoSqlDat(txtPocDatum.Value) & wApos
         ElseIf wTipDatOpseg = DatVre.TipDatOpseg.LessEqual Then
-            Return wOpisDat & " <= " & wApos & VoSqlDatStandardno(txtPocDatum.Value) & wApos
+            Return wOpisDat & " <= " & wApos & VoSqlDat(txtPocDatum.Value) & wApos
         ElseIf wTipDatOpseg = DatVre.TipDatOpseg.GreaterThan Then
-            Return wOpisDat & " > " & wApos & VoSqlDatStandardno(txtPocDatum.Value) & wApos
+            Return wOpisDat & " > " & wApos & VoSqlDat(txtPocDatum.Value) & wApos
         ElseIf wTipDatOpseg = DatVre.TipDatOpseg.LessThan Then
-            Return wOpisDat & " < " & wApos & VoSqlDatStandardno(txtPocDatum.Value) & wApos
+            Return wOpisDat & " < " & wApos & VoSqlDat(txtPocDatum.Value) & wApos
         ElseIf wTipDatOpseg = DatVre.TipDatOpseg.GreaterEqual Then
-            Return wOpisDat & " = " & wApos & VoSqlDatStandardno(txtPocDatum.Value) & wApos
+            Return wOpisDat & " = " & wApos & VoSqlDat(txtPocDatum.Value) & wApos
         Else
             Return ""
         End If

@@ -204,10 +204,27 @@ Public Enum PodigniOpcii
     PostoiNepostoi
     Postoecki
     Nepostoecki
+    ' Drugi iminja so koi povicite baraat postoecki zapis (po sifra); vazat kako Postoecki.
+    PoSifra = Postoecki
+    poIsto = Postoecki
+    Prv = Postoecki
+    Site = Postoecki
+    siObjekt = Postoecki
+    SoStavki = Postoecki
+    OVEcn = Postoecki
+    Zemi_Nalogoprimac = Postoecki
 End Enum
 Public Enum WHMVarijanti
     Nema
     Nestle
+    Telnevex
+End Enum
+''' <summary>
+''' Vid na MaskRabPoOperReal: planirana rabota po operacii ili izvrsena (realizirana).
+''' </summary>
+Public Enum AktMaskRabPoOperReal
+    Planiran
+    Real
 End Enum
 Public Enum VlezIzlez
     ''' <summary>
@@ -283,6 +300,12 @@ Public Enum PosebniMaskiMozni
     GS1Plus
     GS1_128
     BoiGolemini
+    Telnevex
+    Selviria
+    IXVORO
+    CalsaRio
+    Welrefen
+    WelbeVio
 End Enum
 #End Region
 

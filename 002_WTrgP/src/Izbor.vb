@@ -31,6 +31,11 @@ Public Class Izbor
     Private WithEvents KopceNE As New System.Windows.Forms.Button
     Private bGreska As New ErrorProvider
 
+    ''' <summary>Prazen dijalog; go koristi podrazbiranata instanca (With Izbor ... .Opcii).</summary>
+    Public Sub New()
+        Me.New("", New List(Of Prasanje))
+    End Sub
+
     Private Sub New(ByVal Naslov As String, ByVal Prasanja As List(Of Prasanje))
         MyBase.New()
         bPrasanja = Prasanja

@@ -44,21 +44,21 @@ Partial Public Class IzvFin
             ' even when the date is empty, and only the chosen value is sent. SpecKomintDir uses
             ' If...Else, so its conversions run only on non-empty text.
             .Parameters.Add(New SqlParameter("@Datum_Dok_Od", _
-            CVar(IIf(DatDokOd = "", DBNull.Value, Konv.ObjVoDate(DatDokOd)))))
+            CObj(IIf(DatDokOd = "", DBNull.Value, Konv.ObjVoDate(DatDokOd)))))
             .Parameters.Add(New SqlParameter("@Datum_Dok_Do", _
-            CVar(IIf(DatDokDo = "", DBNull.Value, Konv.ObjVoDate(DatDokDo)))))
+            CObj(IIf(DatDokDo = "", DBNull.Value, Konv.ObjVoDate(DatDokDo)))))
 
             ' An empty filter is sent as DBNull rather than as an empty string. The same holds for
             ' every optional filter below.
-            .Parameters.Add(New SqlParameter("@Sifra_Kup_Od", CVar(IIf(KomintOd = "", DBNull.Value, KomintOd))))
-            .Parameters.Add(New SqlParameter("@Sifra_Kup_Do", CVar(IIf(KomintDo = "", DBNull.Value, KomintDo))))
-            .Parameters.Add(New SqlParameter("@KoiKta", CVar(IIf(Konta = "", DBNull.Value, Konta))))
+            .Parameters.Add(New SqlParameter("@Sifra_Kup_Od", CObj(IIf(KomintOd = "", DBNull.Value, KomintOd))))
+            .Parameters.Add(New SqlParameter("@Sifra_Kup_Do", CObj(IIf(KomintDo = "", DBNull.Value, KomintDo))))
+            .Parameters.Add(New SqlParameter("@KoiKta", CObj(IIf(Konta = "", DBNull.Value, Konta))))
 
-            .Parameters.Add(New SqlParameter("@Pod1", CVar(IIf(Pod1 = "", DBNull.Value, Pod1))))
-            .Parameters.Add(New SqlParameter("@Pod2", CVar(IIf(Pod2 = "", DBNull.Value, Pod2))))
-            .Parameters.Add(New SqlParameter("@Pod3", CVar(IIf(Pod3 = "", DBNull.Value, Pod3))))
-            .Parameters.Add(New SqlParameter("@Pod4", CVar(IIf(Pod4 = "", DBNull.Value, Pod4))))
-            .Parameters.Add(New SqlParameter("@Pod5", CVar(IIf(Pod5 = "", DBNull.Value, Pod5))))
+            .Parameters.Add(New SqlParameter("@Pod1", CObj(IIf(Pod1 = "", DBNull.Value, Pod1))))
+            .Parameters.Add(New SqlParameter("@Pod2", CObj(IIf(Pod2 = "", DBNull.Value, Pod2))))
+            .Parameters.Add(New SqlParameter("@Pod3", CObj(IIf(Pod3 = "", DBNull.Value, Pod3))))
+            .Parameters.Add(New SqlParameter("@Pod4", CObj(IIf(Pod4 = "", DBNull.Value, Pod4))))
+            .Parameters.Add(New SqlParameter("@Pod5", CObj(IIf(Pod5 = "", DBNull.Value, Pod5))))
 
             .Parameters.Add(New SqlParameter("@ParalelnaBaza", ParBaza))
             ' The parallel database name is always sent, even when @ParalelnaBaza is "N". The form
@@ -67,7 +67,7 @@ Partial Public Class IzvFin
             .Parameters.Add(New SqlParameter("@PrikaziZaedno", SoZaedno))
 
             ' The lookup above uses Div as text, while the procedure receives it as an integer.
-            .Parameters.Add(New SqlParameter("@Sifra_Div", CVar(IIf(Div = "", DBNull.Value, Konv.ObjVoInt(Div)))))
+            .Parameters.Add(New SqlParameter("@Sifra_Div", CObj(IIf(Div = "", DBNull.Value, Konv.ObjVoInt(Div)))))
 
         End With
 
@@ -260,15 +260,15 @@ Partial Public Class IzvFin
             .Parameters.Add(New SqlParameter("@PodelArt", PodArt))
 
             .Parameters.Add(New SqlParameter("@KojIzv", KojIzv1))
-            .Parameters.Add(New SqlParameter("@Sifra_OE", CVar(IIf(OrgEd = "", DBNull.Value, Konv.ObjVoInt(OrgEd)))))
-            .Parameters.Add(New SqlParameter("@Koi_Oe", CVar(IIf(KoiOE = "", DBNull.Value, KoiOE))))
+            .Parameters.Add(New SqlParameter("@Sifra_OE", CObj(IIf(OrgEd = "", DBNull.Value, Konv.ObjVoInt(OrgEd)))))
+            .Parameters.Add(New SqlParameter("@Koi_Oe", CObj(IIf(KoiOE = "", DBNull.Value, KoiOE))))
             ' The start date has no NULL branch; it is always converted and sent.
             .Parameters.Add(New SqlParameter("@Datum_Poc", Konv.ObjVoDate(DatPoc)))
 
-            .Parameters.Add(New SqlParameter("@Datum_Od", CVar(IIf(DatDokOd = "", DBNull.Value, Konv.ObjVoDate(DatDokOd)))))
-            .Parameters.Add(New SqlParameter("@Datum_Do", CVar(IIf(DatDokDo = "", DBNull.Value, Konv.ObjVoDate(DatDokDo)))))
+            .Parameters.Add(New SqlParameter("@Datum_Od", CObj(IIf(DatDokOd = "", DBNull.Value, Konv.ObjVoDate(DatDokOd)))))
+            .Parameters.Add(New SqlParameter("@Datum_Do", CObj(IIf(DatDokDo = "", DBNull.Value, Konv.ObjVoDate(DatDokDo)))))
 
-            .Parameters.Add(New SqlParameter("@Sifra_Kup", CVar(IIf(Kom = "", DBNull.Value, Kom))))
+            .Parameters.Add(New SqlParameter("@Sifra_Kup", CObj(IIf(Kom = "", DBNull.Value, Kom))))
 
         End With
 

@@ -58,7 +58,7 @@ Public Class IzvFiscGeneralen
       Dim wFiskNovBroj As Int32 = 0
       If wNovBroj Then
         Dim wObj As Decimal = 0
-        If Izbor.Opcii(PrefixNeKod & "", "po-fisk-smetka-broj", wObj) Then
+        If Izbor.Opcii(EkranOpst.PrefixNeKod & "", "po-fisk-smetka-broj", wObj) Then
           wFiskNovBroj = Konv.ObjVoInt(Math.Round(wObj, 0))
         End If
       End If

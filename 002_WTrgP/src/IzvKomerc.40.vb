@@ -53,11 +53,11 @@ Partial Public Class IzvKomerc
         SoDDV = "N"
         Podatok = "T"
         ' Podatok stays "T" when Prikazi matches none of the three options.
-        If Prikazi = TekOpc.PrikaziSto.Kolicina Then
+        If Prikazi = PrikaziSto.Kolicina Then
             Podatok = "K"
-        ElseIf Prikazi = TekOpc.PrikaziSto.Paketi Then
+        ElseIf Prikazi = PrikaziSto.Paketi Then
             Podatok = "P"
-        ElseIf Prikazi = TekOpc.PrikaziSto.Vrednost Then
+        ElseIf Prikazi = PrikaziSto.Vrednost Then
             Podatok = "V"
         End If
         ' These values overwrite the ones set at declaration, so sp_ProdazbaPoPodelbi is the

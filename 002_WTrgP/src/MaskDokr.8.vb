@@ -306,8 +306,8 @@ Partial Public Class MaskDokr
         TekOpcijaFixCena = -100
         ' This runs after the mask-type branch, so a restricted or default unit replaces the one
         ' just set for retail.
-        If ModPrv.Zemi.OgraniciSamoNaOrgedVns <> "" Then
-            txtSifra_oe.Text = ModPrv.Zemi.OgraniciSamoNaOrgedVns.Trim()
+        If Zemi.OgraniciSamoNaOrgedVns <> "" Then
+            txtSifra_oe.Text = Zemi.OgraniciSamoNaOrgedVns.Trim()
             txtSifra_oe_Validated(Nothing, Nothing)
         Else
             If TekParam.DefOeMat > 0 Then

@@ -433,9 +433,9 @@ Public Class MaskKObj
         Dim VidDatObj As String = ""
         ' VidDatObj tells the service whether this is a new site ("NOV") or a change to one loaded
         ' from the database ("POST"). Any other state sends an empty string.
-        If MojKObj.SostObj = BazaOpstObj.SostDataObj.DefiniranNov Then
+        If MojKObj.SostObj = SostDataObj.DefiniranNov Then
             VidDatObj = "NOV"
-        ElseIf MojKObj.SostObj = BazaOpstObj.SostDataObj.DefiniranOdBaza Then
+        ElseIf MojKObj.SostObj = SostDataObj.DefiniranOdBaza Then
             VidDatObj = "POST"
         End If
 

@@ -113,7 +113,7 @@ Public Class MaskKonfCeni
         Me.lblOpisFakturna.Font = wFont
 
         Me.lblKojaOpcija.Font = New System.Drawing.Font(TekProm.fontTek, 12)
-        Dim wOpc As String = Me.TekParam.KonfICeni
+        Dim wOpc As String = TekParam.KonfICeni
         ' Any value of KonfICeni other than C, K or D shows the text for "not activated".
         Select Case wOpc
             Case "C"

@@ -763,11 +763,11 @@ Public Class ObrKnizBlag
             Dim RNorrelor As ResN = ResNasi.ResNorrelorDaj
 
             Pos = RNorrelor.GetStrRob("prodolzi")
-            Prodolzi = Msg.Norrelor("knizvogstav", Pos, Tuga.DaNe.Ne)
+            Prodolzi = Msg.Norrelor("knizvogstav", Pos, DaNe.Ne)
 
 
             If Prodolzi Then
-                BrisiStGStav = Msg.Norrelor("BrisiStaroKniz", Tuga.DaNe.Da)
+                BrisiStGStav = Msg.Norrelor("BrisiStaroKniz", DaNe.Da)
             End If
         End If
 

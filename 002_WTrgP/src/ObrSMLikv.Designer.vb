@@ -39,6 +39,7 @@ Partial Class ObrSMLikv
     Private WithEvents txtRok As New NumTextBox
     Private txtProveren As New OpstTextBox
     Private pnlStavki As New Panel
+    Private WithEvents MojList As NasLstEd
     Private lblSUMIznos As New Label, lblSUMTar1 As New Label, lblSUMTar2 As New Label, lblSUMMarza As New Label, lblSUMProdVred As New Label
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)

@@ -1,8 +1,6 @@
 Imports WTrgP.Konv
 Imports WTrgP.BarCodeGen
 Imports System.Math
-Imports Interop.FiscProj
-Imports Interop.FiscProj.VAT_RATES
 Partial Public Class PecEtikGS1
     Inherits System.Windows.Forms.Form
 

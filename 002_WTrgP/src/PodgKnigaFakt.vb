@@ -123,12 +123,12 @@ Partial Public Class PodgKnigaFakt
                 DodPoleRadio("p-vlez", optVlez)
                 DodPoleRadio("p-izlez", optIzlez)
 
-                If Me.TekParam.Drzava.Trim <> "HR" Then
+                If TekParam.Drzava.Trim <> "HR" Then
                     'ne se pokazuvaat za HR
                     DodPoleRadio("m-trosok", optTros)
                 End If
 
-                If Me.TekParam.Drzava.Trim = "KS" Then
+                If TekParam.Drzava.Trim = "KS" Then
                     'novo za Investicii
                     DodPoleRadio("m-invest", optInvest)
                 End If

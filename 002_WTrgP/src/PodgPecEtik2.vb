@@ -152,6 +152,7 @@ Public Class PodgPecEtik2
     Private Shared ImeXML As String = ""
     Dim file As String
     Dim FI As IO.FileInfo
+    Dim opt As OpstRadioButton
     Private oDS As DataSet
 
     ''Za narackite

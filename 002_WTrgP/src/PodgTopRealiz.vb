@@ -604,7 +604,7 @@ Public Class PodgTopRealiz
         Dim LimitGrad As String
         Dim GorOrgIme As String
         Dim TipKomer As String
-        Dim KojaCena As modPrv.KojaCena
+        Dim KojaCena As KojaCena
         Dim FromSoErr As String
         Dim sKomObj As modPrv.KomintObjekt
         Dim sOrgEd As String
@@ -745,7 +745,7 @@ Public Class PodgTopRealiz
 
 
         ' The ordering stays PoPatnik unless the brand option is chosen.
-        If optPoBrand.Checked = bezPar Then Podr = modDokument.Podreduvanje.PoPodgr
+        If optPoBrand.Checked = bezPar Then Podr = Podreduvanje.PoPodgr
 
 
         ' optProdazna starts checked in DrugoLoad, so by default the margin percentage is based on
@@ -779,13 +779,13 @@ Public Class PodgTopRealiz
         ' PoNetoCeni ("D" selects the no-VAT option). If no radio is checked, KojaCena keeps its
         ' type default.
         If optSoDDV.Checked = bezPar Then
-            KojaCena = modPrv.KojaCena.Krajna
+            KojaCena = KojaCena.Krajna
         ElseIf optBezDDV.Checked = True Then
-            KojaCena = modPrv.KojaCena.SoRabat
+            KojaCena = KojaCena.SoRabat
         ElseIf optBezRab.Checked = True Then
-            KojaCena = modPrv.KojaCena.Osnovna
+            KojaCena = KojaCena.Osnovna
         ElseIf optNPS.Checked = True Then
-            KojaCena = modPrv.KojaCena.DeviznaNPS
+            KojaCena = KojaCena.DeviznaNPS
         End If
 
         ' Gak is the year of the "to" date. It is taken even when chSite is checked, and only the

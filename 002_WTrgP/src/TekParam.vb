@@ -417,6 +417,8 @@ Public Class TekParam
     Public Shared IsklOrgEdSostArt As String
     Public Shared TextilImeEtikIzvedi As String
     Public Shared DaliAvic As String
+    Public Shared DaliBeltebex As String
+    Public Shared LanbeLor As String
     Public Shared PakNarSys As String
     Public Shared FiskDrivFlex As String
     Public Shared ItiDali As String
@@ -909,6 +911,8 @@ Public Class TekParam
         IsklOrgEdSostArt = ""
         TextilImeEtikIzvedi = ""
         DaliAvic = ""
+        DaliBeltebex = ""
+        LanbeLor = ""
         PakNarSys = ""
         FiskDrivFlex = ""
         ItiDali = ""
@@ -2164,6 +2168,10 @@ Public Class TekParam
                 TextilImeEtikIzvedi = Konv.ObjVoStr(Itemot)
             Case "daliavic"
                 DaliAvic = Konv.ObjVoStr(Itemot)
+            Case "dalibeltebex"
+                DaliBeltebex = Konv.ObjVoStr(Itemot)
+            Case "lanbelor"
+                LanbeLor = Konv.ObjVoStr(Itemot)
             Case "paknarsys"
                 PakNarSys = Konv.ObjVoStr(Itemot)
             Case "fiskdrivflex"

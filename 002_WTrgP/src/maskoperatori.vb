@@ -151,7 +151,7 @@ Public Class MaskOperatori
         End If
         Dim BazaOE As New BazaOrgEd
         Dim mKoriGres As Greski
-        If BazaOE.Podigni(wOe, WTrgP.OobjBazi.PodigniOpcii.Postoecki, mKoriGres) Then
+        If BazaOE.Podigni(wOe, PodigniOpcii.Postoecki, mKoriGres) Then
             Return BazaOE.ImeOE.Trim
         Else
             Return ""

@@ -36,6 +36,8 @@ Module modPrv
     Private PosebniMaskiLok As PosebniMaskiMozni = PosebniMaskiMozni.Nema
     Public resTek As ResN
     Public resOpisi As ResN
+    ''' <summary>Nov red vo tekstovite na izvestaite (naslovi).</summary>
+    Public Const CRLF As String = vbCrLf
 
     Public TekKorisnik As Korisnik
     Public MeniOznPCIkona As String = ""

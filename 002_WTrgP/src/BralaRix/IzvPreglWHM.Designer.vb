@@ -1,7 +1,7 @@
 Imports WTrgP
 Namespace Global.WTrgP
 Partial Class IzvPreglWHM
-    Inherits BralaRix.IzvPreglOpst
+    Inherits IzvPreglOpst
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then

@@ -8,7 +8,7 @@ Imports System.Drawing.Printing
 Imports System.Data.OleDb
 Imports CrystalDecisions.CrystalReports.Engine
 Imports CrystalDecisions.Shared
-Imports DataGridIfc.UnvMakKodnaStr
+Imports WTrgP.UnvMakKodnaStr
 Imports System.Drawing.Imaging
 Imports WTrgP.DBIfc
 Imports CrystalDecisions.ReportSource
@@ -16,7 +16,7 @@ Imports WTrgP.TekstPoraki
 Imports System.Globalization
 Imports System.Data.SqlClient
 Imports WTrgP.PechatiBukvSoPoraka
-Imports DataGridIfc.DataGridMojColumnStyle
+Imports WTrgP.DataGridMojColumnStyle
 Imports System.Threading
 Imports System.Runtime.InteropServices
 
