@@ -67,7 +67,7 @@ Partial Public Class IzvKomerc
             End If
 
             ' RabDenMes maps to @VkDenovi and RabDenPer to @Denovi. The same two values are passed
-            ' again to MesIzvTelnevex, so keep the two places in step.
+            ' again to MesIzvNestle, so keep the two places in step.
             .Parameters.Add(New SqlParameter("@VkDenovi", RabDenMes))
             .Parameters.Add(New SqlParameter("@Denovi", RabDenPer))
 
@@ -294,7 +294,7 @@ Partial Public Class IzvKomerc
         cr.OutPutNa = EkranPrinter
         cr.Orientacija = ssCrV
         cr.PostTekRep(cmd)
-        cr.MesIzvTelnevex(RabDenMes, RabDenPer)
+        cr.MesIzvNestle(RabDenMes, RabDenPer)
         cr.Startuvaj()
         ' For any other output target the report is started without showing the form.
         If EkranPrinter = "E" Or EkranPrinter = "G" Then

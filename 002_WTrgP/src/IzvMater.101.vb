@@ -534,7 +534,7 @@ Partial Public Class IzvMater
     ''' This prints the packing list for one document. The header holds the recipient and the
     ''' document number with its date.
     ''' </summary>
-    Public Shared Sub PecPakingListaBRIVIREN(ByVal EkranPrinter As String, _
+    Public Shared Sub PecPakingListaITI(ByVal EkranPrinter As String, _
                               ByVal OrgEd As String, _
                               ByVal Dok As String, _
                               ByVal Broj As String, _

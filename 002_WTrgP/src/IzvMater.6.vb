@@ -604,7 +604,7 @@ Partial Public Class IzvMater
                             FaktBull(EkranPrinter, SifOrgEd, SifTipDok, BrDok, _
                                      SegaIgraOrgEdPrima, KojObrazec, PoOpseg, Smetka)
                         ElseIf KojaFirma = "PIL" Then
-                            FaktPilko(EkranPrinter, SifOrgEd, SifTipDok, BrDok, _
+                            FaktTorvador(EkranPrinter, SifOrgEd, SifTipDok, BrDok, _
                                      SegaIgraOrgEdPrima, KojObrazec, PoOpseg, Smetka, KojaFirma)
                         ElseIf KojaFirma = "JUG" Then
                             FaktJugo(EkranPrinter, SifOrgEd, SifTipDok, BrDok, _

@@ -536,7 +536,7 @@ Public Class Korisnik
     ''' Bounds 0..16 give 17 slots, one per PrivKoncept value. A new enum value above 16 needs a
     ''' larger array; otherwise the index throws and the fallback is returned.
     ''' </summary>
-    Private acPrivKoncept(16) As String
+    Private acPrivKoncept(17) As String
     Private bProvereniPrivKoncept As Boolean = False
 
     Public Enum PrivKoncept
@@ -558,6 +558,7 @@ Public Class Korisnik
         DozvoliDokCenaIzlez = 14
         DozvoliOtvZatvRabN = 15
         ZabraniPreglTekZal = 16
+        GrOrgF12Art = 17
 
     End Enum
 

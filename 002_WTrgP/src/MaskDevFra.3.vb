@@ -422,7 +422,7 @@ Partial Public Class MaskDevFra
         ' NazadStavki runs before the panel is opened as a list and added to the form.
         NazadStavki()
 
-        MyBase.OtvoriLista(pnlStavki)
+        OtvoriLista(pnlStavki)
 
         Me.Controls.Add(pnlStavki)
 

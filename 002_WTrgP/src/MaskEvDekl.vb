@@ -173,7 +173,7 @@ Public Class MaskEvDekl
             Dim Iter As Integer
             Dim iMax As Integer = UBound(MojEvDekl.Stavki)
             For Iter = 0 To iMax
-                With MojEvDekl.Stavki
+                With CType(MojEvDekl.Stavki, IList(Of BazaEvDekl.EvDeklStav))
                     ' CarBroj is shown trimmed, matching the trimmed comparison used in
                     ' ProveriStavki.
                     vVr = New String() {.Item(Iter).CarBroj.ToString.Trim, .Item(Iter).Ime.ToString, .Item(Iter).NetoTez.ToString, .Item(Iter).BrutoTez.ToString, .Item(Iter).FaktVred.ToString, .Item(Iter).StatVred.ToString}

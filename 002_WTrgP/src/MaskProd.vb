@@ -256,7 +256,7 @@ Public Class MaskProd
         Dim DozvoliVnesCena As Boolean = True
 
         With New BazaOperatori
-            If .Podigni(bTekOperator, OperNaArt, New Greski) Then
+            If .Podigni(bTekOperator, PodigniOpcii.Postoecki, New Greski) Then
                 GrupaOper = .Sifra_GrOper
             End If
 

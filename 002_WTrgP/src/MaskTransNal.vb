@@ -203,7 +203,7 @@ Public Class MaskTransNal
             Next
             ' For an order read from the database, documents not yet on any order are appended
             ' under its saved items. PredloziNovi clears the list only for a new order.
-            If MojTransNal.SostObj = DataModules.SostDataObj.DefiniranOdBaza Then
+            If MojTransNal.SostObj = SostDataObj.DefiniranOdBaza Then
                 PredloziNovi()
             End If
         End If
@@ -355,7 +355,7 @@ Public Class MaskTransNal
 
             ' A new order starts from an empty list. For a saved order the proposals are appended
             ' under the rows already drawn.
-            If MojTransNal.SostObj = DataModules.SostDataObj.DefiniranNov Then
+            If MojTransNal.SostObj = SostDataObj.DefiniranNov Then
                 lstStavki.PocniCrtanje()
                 lstStavki.BrisiLista()
             End If

@@ -395,6 +395,9 @@ Public Class NorrelorKatAmb
         Nisto
         IstoSoDadeno
         ZapisanoVrateno
+        ' Cistenje na ambalazata: vratenoto se pokazuva prazno, kako Nisto.
+        NemaVrateno = Nisto
+        Brisi = Nisto
     End Enum
 
     Public Enum KakoPopolniPotvrda

@@ -232,7 +232,7 @@ Public Class ObrExportCALNORELCydelix
                         objWorkSheet.Cells.Item(lngRowCount, j) = Trim(ObjVoStr(objDataRow(objColumn.ColumnName))).Replace("=", "")
                     ElseIf j = 4 OrElse j = 5 Then
                         objRange.NumberFormat = "000000"
-                        objWorkSheet.Cells.Item(lngRowCount, j) = ObjVoNum(objDataRow(objColumn.ColumnName))
+                        objWorkSheet.Cells.Item(lngRowCount, j) = ObjVoDec(objDataRow(objColumn.ColumnName))
                     Else
                         objWorkSheet.Cells.Item(lngRowCount, j) = objDataRow(objColumn.ColumnName)
                     End If

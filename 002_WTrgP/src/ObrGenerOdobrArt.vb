@@ -421,7 +421,7 @@ Partial Public Class ObrGenerOdobrArt
         If wSifra <> "" AndAlso wMojTipDok.Podigni(wSifra, PodigniOpcii.Postoecki, greska) Then
             If wMojTipDok.DaliMater <> "N" Then
                 Msg.Por("tipdok-nemater")
-                Ponisti_Akc(True)
+                IzvrsiPonistuvanje()
                 txtTipDok.Text = ""
                 txtTipDok.Focus()
                 Exit Sub

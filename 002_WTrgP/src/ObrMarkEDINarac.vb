@@ -151,7 +151,7 @@ Public Class ObrMarkEDINarac
         InitializeComponent()
 
         'Add any initialization after the InitializeComponent() call
-        Me.MeniLevo.DeaktLevo()
+        MeniLevo.DeaktLevo()
 
     End Sub
 

@@ -334,7 +334,7 @@ Public Class ObrPodelNar
                     If UnvNarForm.DaliRealiziranaNaracka(MojNaracDev.MojaBazaNarac.NarID) = True Then
                         Msg.Por("nar-izm-ne")
                         ' The unlike checks above, this branch also cancels the screen.
-                        Ponisti_Akc(True)
+                        IzvrsiPonistuvanje()
                         Return False
                     End If
                     If Not DaliOdobrenaNaracka(MojNaracDev.MojaBazaNarac.NarID) Then
@@ -366,7 +366,7 @@ Public Class ObrPodelNar
                     End If
                     If UnvNarForm.DaliRealiziranaNaracka(MojNarac.NarID) = True Then
                         Msg.Por("nar-izmReal-ne")
-                        Ponisti_Akc(True)
+                        IzvrsiPonistuvanje()
                         Return False
                     End If
                     If Not DaliOdobrenaNaracka(MojNarac.NarID) Then

@@ -56,7 +56,7 @@ Partial Public Class PodgAutoInter
 
         NadoluTekMe(1)
         DodButtonMe("prazen", 20, btnNov)
-        btnNov.BackColor = BojaPozadinaObr
+        btnNov.BackColor = ObrOpst.BojaPozadinaObr
         btnNov.Height *= 2
         btnNov.Text = resTek.GetStrRob("priem-vozilo")
         btnNov.TabStop = False

@@ -660,7 +660,7 @@ Public Class PodgKorisnici
             ' and the K branch prints nothing.
             If BrKor >= 50 Then ImaIznos = Msg.Norrelor("p-brdok")
         End If
-        If optSkraten.Checked = bSve Then KakovReport = GestApp.KakovReport.Skraten
+        If optSkraten.Checked = bSve Then KakovReport = KakovReport.Skraten
         Dim i As Integer
         ' **************** kartici ************************
         If sKojIzv = "S" Then
@@ -709,7 +709,7 @@ Public Class PodgKorisnici
             ' the form; every other argument is fixed.
             IzvMater.KorPreglFakt(KadeIzv, "", txtTipDok.Text, txtOrgEd.Text, "", "",
                                   "", "", "", DatOd, DatDo, "", "", txtKomint.Text, VlezIzlez.Site,
-                                GestApp.KakovReport.Detalen, DaNe.Da, DaNe.Da, "", "", "", DaNe.Ne,
+                                KakovReport.Detalen, DaNe.Da, DaNe.Da, "", "", "", DaNe.Ne,
                                   DaNe.Ne, "", DaNe.Ne, DaNe.Ne, "", DaNe.Ne, "", "", "",
                                   DaNe.Ne, "", "", "", "", "", DaNe.Ne, DaNe.Ne, "", "", "", "",
                                   "", DaNe.Ne, DaNe.Ne, "", DaNe.Ne, "", "", DaNe.Ne,

@@ -66,7 +66,7 @@ Partial Public Class PodgMesecIzvReal
         NovBezGroup()
         NadoluTekMe(0.1)
         DodPoleMe("m-datdok", 8, lblOd, txtOd)
-        DodPoleMeDesnoTxt(DigIliTxtX.Tekst, 8, lblOd, txtDo)
+        DodPoleMeDesnoTxt(1, 8, lblOd, txtDo)
         DodPoleMe("prazen", 9, lblch, chSite)
         DodPoleMe("m-kurs_evro", 6, lblKurs, txtKurs)
         ' Layout depends on sKojIzv when NacrtajEkran runs, so KojIzv must be set before then; "S"

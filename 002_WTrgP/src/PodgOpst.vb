@@ -208,6 +208,15 @@ Partial Public Class PodgOpst
     Protected Overridable Sub IzvrsiDirPec()
     End Sub
 
+    ''' <summary>Kursor za cekanje dodeka izvestajot se podgotvuva; StopPfm go vrakja.</summary>
+    Protected Sub StartPfm()
+        Me.Cursor = Cursors.WaitCursor
+    End Sub
+
+    Protected Sub StopPfm()
+        Me.Cursor = Cursors.Default
+    End Sub
+
     Private Sub NamestiGrupaPrikaziNa()
         ' Only moves the group down, so its bottom ends 20 above cmdPrikazi. A group already lower
         ' is left alone.

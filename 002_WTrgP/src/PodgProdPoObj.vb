@@ -174,11 +174,11 @@ Partial Public Class PodgProdPoObj
         ' KC keeps Krajna when optSoDDV is checked. PredNum is True, so each test is simply "is
         ' checked".
         If optBezDDV.Checked = PredNum Then
-            KC = PomFunkcii.KojaCena.SoRabat
+            KC = KojaCena.SoRabat
         ElseIf optBezRab.Checked = PredNum Then
-            KC = PomFunkcii.KojaCena.Osnovna
+            KC = KojaCena.Osnovna
         ElseIf optNPS.Checked = PredNum Then
-            KC = PomFunkcii.KojaCena.DeviznaNPS
+            KC = KojaCena.DeviznaNPS
         End If
         If optKolicVredn.Checked = PredNum Then bVredn = DaNe.Ne
         ' Organisational unit filter precedence: a single unit wins, then a unit group, then the

@@ -53,7 +53,7 @@ Partial Class PodgSledProekt
 
         NadoluTekMe(2)
         DodButtonMe("prazen", 20, btnNov)
-        btnNov.BackColor = BojaPozadinaObr
+        btnNov.BackColor = ObrOpst.BojaPozadinaObr
         btnNov.Height = btnNov.Height * 2
         btnNov.Text = resTek.GetStrRob("nov-dokument")
 
@@ -62,7 +62,7 @@ Partial Class PodgSledProekt
         If ProektPoz = "D" Then
             NadoluTekMe(2)
             DodButtonMe("prazen", 20, btnSituacija)
-            btnSituacija.BackColor = BojaPozadinaObr
+            btnSituacija.BackColor = ObrOpst.BojaPozadinaObr
             btnSituacija.Height = btnSituacija.Height * 2
             btnSituacija.Text = resTek.GetStrRob("form-situacija")
         End If

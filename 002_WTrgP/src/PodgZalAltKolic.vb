@@ -126,7 +126,7 @@ Public Class PodgZalAltKolic
         ' Arguments are positional. The date is passed as a string via Konv.ObjVoStr, and the sort
         ' code comes just before the control number.
         Call IzvMater.PreglZalAltKol( _
-                KonstWTrgP.KadeIzv, _
+                KadeIzv, _
                 txtOrgEd.Text, _
                 Konv.ObjVoStr(txtDatum.Value), _
                 txtKom.Text, _

@@ -355,7 +355,7 @@ Partial Public Class obrKniz
                         End If
                     End With
                 Next
-            ElseIf (Nalozi(b).Dev = "D") AndAlso (Nalozi(b).VlIzl = "V") AndAlso ObrOpst.SpecKonsVlezDok(Nalozi(b).iTipDok.ToString, wacKonsVlezDok) Then
+            ElseIf (Nalozi(b).Dev = "D") AndAlso (Nalozi(b).VlIzl = "V") AndAlso SpecKonsVlezDok(Nalozi(b).iTipDok.ToString, wacKonsVlezDok) Then
                 For StIndexBrZap = 0 To UBound(MatDok)
                     Dim KonsDok = New BazaKonsDok
                     With KonsDok
