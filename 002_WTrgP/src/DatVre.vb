@@ -48,6 +48,13 @@ Public Module DatVre
     End Function
 
     ''' <summary>
+    ''' The first day of month Mesec ("1".."12") in the year of Datum.
+    ''' </summary>
+    Public Function PrvDatumNekojMesec(ByVal Mesec As String, ByVal Datum As Date) As Date
+        Return New Date(Datum.Year, CInt(Mesec), 1)
+    End Function
+
+    ''' <summary>
     ''' The last day of the month of Datum, e.g. 29 February in a leap year.
     ''' </summary>
     Public Function PosledenDatumMesec(ByVal Datum As Date) As Date

@@ -193,6 +193,14 @@ Public Module Konv
     End Function
 
     ''' <summary>
+    ''' A Long as text, as IntVoStr: 0 gives "".
+    ''' </summary>
+    Public Function LongVoStr(ByVal Broj As Long) As String
+        If Broj = 0 Then Return ""
+        Return Broj.ToString()
+    End Function
+
+    ''' <summary>
     ''' The Excel column name of a 1-based column number: 1 gives "A", 26 "Z", 27 "AA", 53 "BA".
     ''' 0 or less gives "".
     ''' </summary>

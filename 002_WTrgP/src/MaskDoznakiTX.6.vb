@@ -183,13 +183,13 @@ Partial Public Class MaskDoznakiTX
             ' records the code the list was filled for, so txtKom_Validated does not rebuild it
             ' and lose the selection when the same code is validated again.
             If .Nal_Sifra_Ban >= 0 AndAlso txtKom.Text <> "" Then
-                KomObjZemi(txtKom.Text, lstBan)
+                UnvKomBanki.KomObjZemi(txtKom.Text, lstBan)
                 bBeseBan = txtKom.Text.Trim
                 lstBan.SelectedIndex = .Nal_Sifra_Ban
             End If
             ' Same rule for lstPBan, tracked by bPBeseBan.
             If .Prim_Sifra_Ban >= 0 AndAlso txtKom2.Text <> "" Then
-                KomObjZemi(txtKom2.Text, lstPBan)
+                UnvKomBanki.KomObjZemi(txtKom2.Text, lstPBan)
                 bPBeseBan = txtKom2.Text.Trim
                 lstPBan.SelectedIndex = .Prim_Sifra_Ban
             End If
@@ -227,7 +227,7 @@ Partial Public Class MaskDoznakiTX
         If chPecPrvaStr1451.Checked = False Then pecDatVal = DaNe.Ne
         If chPecAkrBanka1451.Checked = False Then pecAkrBanka = DaNe.Ne
 
-        PecDoznaka(txtBrDozn.Text, PoBan, pecPrvaStr, strSkBR, sifraBan, pecDatVal, pecAkrBanka)
+        IzvVirmaniTX.PecDoznaka(txtBrDozn.Text, PoBan, pecPrvaStr, strSkBR, sifraBan, pecDatVal, pecAkrBanka)
     End Sub
 
     ''' <summary>
@@ -256,7 +256,7 @@ Partial Public Class MaskDoznakiTX
             If bBeseBan <> bNovaBan Then
                 lstBan.BrisiCelaLista()
                 If bNovaBan <> "" Then
-                    KomObjZemi(bNovaBan, lstBan)
+                    UnvKomBanki.KomObjZemi(bNovaBan, lstBan)
                     bBeseBan = txtKom.Text.Trim
                 End If
             End If
@@ -294,7 +294,7 @@ Partial Public Class MaskDoznakiTX
             If bPBeseBan <> bNovaBan Then
                 lstPBan.BrisiCelaLista()
                 If bNovaBan <> "" Then
-                    KomObjZemi(bNovaBan, lstPBan)
+                    UnvKomBanki.KomObjZemi(bNovaBan, lstPBan)
                     bPBeseBan = txtKom2.Text.Trim
                 End If
             End If

@@ -49,7 +49,7 @@ Partial Public Class MaskNarStavBO
                     Beep()
                     If Me.bVoForma.MojNar.VlIzl <> "V" Then
                         If Me.bVoForma.MojNar.DozvNeg <> "D" Then
-                            Konfig.Msg.Kazi("nedovolna-zaliha")
+                            Msg.Kazi("nedovolna-zaliha")
                         End If
                     End If
                 End If

@@ -59,6 +59,11 @@ Partial Public Class ObrOpst
         Return True
     End Function
 
+    ''' <summary>
+    ''' Set by forms without the extra-options button whose right panel still opens with F11.
+    ''' </summary>
+    Protected DodOpcSoKey As Boolean
+
     Protected Overridable Function ImaPonisti() As Boolean
         Return False
     End Function
@@ -281,7 +286,7 @@ Partial Public Class ObrOpst
     ''' pnlDesen). Without the extra options only the first call sets the width.
     ''' </summary>
     Protected Sub StesniRasiriForma()
-        If ImaDodOpc() = False Then
+        If ImaDodOpc() = False AndAlso Not DodOpcSoKey Then
             If PrvoTesnenje Then
                 Me.Width = KonfSirinaLevPanel + 15
                 PrvoTesnenje = False

@@ -606,7 +606,7 @@ Public Class PodgTopRealiz
         Dim TipKomer As String
         Dim KojaCena As KojaCena
         Dim FromSoErr As String
-        Dim sKomObj As modPrv.KomintObjekt
+        Dim sKomObj As KomintObjekt
         Dim sOrgEd As String
         Dim kodPodr As PodreduvanjeKomerc
         Dim Podr As Podreduvanje
