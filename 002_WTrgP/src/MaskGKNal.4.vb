@@ -83,7 +83,7 @@ Partial Public Class MaskGKNal
         Dim DaliDev As String
         Dim ImeAnal As String
 
-        If cAnal.Podigni(wKto, PodigniOpcii.Postoecki) Then
+        If cAnal.Podigni(wKto, PodigniOpcii.Postoecki, Nothing) Then
             DaliKupuv = cAnal.DaliKupuv
             DaliDev = cAnal.DaliDev
             ImeAnal = cAnal.ImeAnal
@@ -153,7 +153,7 @@ Partial Public Class MaskGKNal
         Dim DaliDev As String
         Dim ImeAnal As String
 
-        If cAnal.Podigni(wKto, PodigniOpcii.Postoecki) Then
+        If cAnal.Podigni(wKto, PodigniOpcii.Postoecki, Nothing) Then
             DaliKupuv = cAnal.DaliKupuv
             DaliDev = cAnal.DaliDev
             ImeAnal = cAnal.ImeAnal
@@ -237,7 +237,7 @@ Partial Public Class MaskGKNal
         Dim sw As String = wKojaValTxt.Trim
         If sw <> "" Then
             Dim cValuti As New BazaValuti
-            If cValuti.Podigni(sw, PodigniOpcii.Postoecki) Then
+            If cValuti.Podigni(sw, PodigniOpcii.Postoecki, Nothing) Then
                 wImeVal = cValuti.ImeVal.Trim
             End If
         End If

@@ -102,10 +102,10 @@ Partial Public Class MaskGKNal
             .DodajKolona("kto", resTek.GetStrRob("m-kto"), txtKto, 70, False, AddressOf ProvKto_Izlez)
             .DodajKolona("datdok", resTek.GetStrRob("m-datdok"), txtDatDok, 80, False, AddressOf ProvDatDok)
             .DodajKolona("sifoe", resTek.GetStrRob("m-oe"), txtSifraOE, 35, False, AddressOf ProvOE)
-            .DodajKolona("div", AltIm.NajdiOpcImeMaskaCist("p-divizija"), txtSifraDiv, SirDiv, SirDiv = 0, AddressOf ProvDiv)
+            .DodajKolona("div", ImeKolona("p-divizija"), txtSifraDiv, SirDiv, SirDiv = 0, AddressOf ProvDiv)
             .DodajKolona("sifkup", resTek.GetStrRob("komint"), txtSifraKup, 60, False, AddressOf ProvKup)
             .DodajKolona("imekup", resTek.GetStrRob("m-ime"), txtImeKup, 130, True, Nothing)
-            .DodajKolona("pat", AltIm.NajdiOpcImeMaskaCist("p-komerc"), txtSifPat, SirPat, SirPat = 0, AddressOf ProvPat)
+            .DodajKolona("pat", ImeKolona("p-komerc"), txtSifPat, SirPat, SirPat = 0, AddressOf ProvPat)
             .DodajKolona("rok", resTek.GetStrRob("m-rok"), txtRok, 35, False, AddressOf ProvRok)
             .DodajKolona("brdok", resTek.GetStrRob("m-brdok"), txtBrDok, 90, False, AddressOf ProvBrDok)
             .DodajKolona("dolzi", resTek.GetStrRob("m-dolzi"), txtDolzi, 95, False, AddressOf ProvDolzi)
@@ -220,7 +220,7 @@ Partial Public Class MaskGKNal
         StaviLabela(txtImeKto, "", 70, 14, 260)
         StaviLabela(lblImeOE, resTek.GetStrRob("m-oe"), 340, 14, 60)
         StaviLabela(txtImeOE, "", 400, 14, 200)
-        StaviLabela(lblImeDivGore, AltIm.NajdiOpcImeMaskaCist("p-divizija"), 610, 14, 80)
+        StaviLabela(lblImeDivGore, ImeKolona("p-divizija"), 610, 14, 80)
         StaviLabela(lblImeDiv, "", 690, 14, 200)
         StaviLabela(lblImeKup, resTek.GetStrRob("komint"), 8, 36, 60)
         StaviLabela(lbltxtImeKup, "", 70, 36, 260)
@@ -229,6 +229,16 @@ Partial Public Class MaskGKNal
         StaviLabela(lbltxtDevIznos, "", 690, 36, 200)
         Me.Controls.Add(grboxDodStavki)
     End Sub
+
+    ''' <summary>
+    ''' Naslov za kolona ili labela: drugoto ime od AltIm koga go ima (oznaceno so "#nekod#", kako vo
+    ''' NacrtajZatvStavki), inaku tekstot od resursite.
+    ''' </summary>
+    Private Function ImeKolona(ByVal Kluc As String) As String
+        Dim pom As String = AltIm.NajdiOpcImeMaska(Kluc)
+        If InStr(pom, "#nekod#") > 0 Then Return Replace(pom, "#nekod#", "")
+        Return resTek.GetStrRob(Kluc)
+    End Function
 
     Private Sub StaviLabela(ByVal lbl As Label, ByVal Tekst As String, ByVal x As Integer, ByVal y As Integer, ByVal Sirina As Integer)
         lbl.Location = New Point(x, y)
@@ -381,12 +391,13 @@ Partial Public Class MaskGKNal
             Next
             .DodajRedica()
             .ZavrsiCrtanjeBezFokus()
+            ' PocniBezFokus javuva VoNovaRedica za prviot red, pa toj gi podiga i negovite
+            ' otvoreni stavki.
+            bGledajStavki = True
             .PocniBezFokus()
         End With
-        bGledajStavki = True
 
         PresmZbirovi()
-        DajStavkiZatvPoNovo(True)
     End Sub
 
     ''' <summary>
@@ -481,7 +492,7 @@ Partial Public Class MaskGKNal
         If txtKto.Text.Trim <> "" Then
             ' Vidot na nalogot bara komintent na kupuvackite i dobavuvackite konta.
             If MojGKNal.MoraSubAn = "D" AndAlso (bDaliKupuv = "D" OrElse bDaliKupuv = "K") AndAlso txtSifraKup.Text.Trim = "" Then
-                Msg.Por("ne-e-vnesen-komint")
+                Msg.Por("VnKomint")
                 Return False
             End If
             If ImaSubAnDiviz() AndAlso txtDivB.Text.Trim <> "" AndAlso Not ProvVrednPoDiviz(txtDivB.Text, Dolzi, Pobar) Then

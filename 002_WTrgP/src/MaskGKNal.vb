@@ -245,16 +245,22 @@ Partial Public Class MaskGKNal
     End Sub
 
     ''' <summary>
-    ''' Edenas, okolu 300 ms po otvoranjeto: gi vpisuva vidot i brojot na nalogot i pusta dva Enter,
-    ''' pa nalogot se podiga kako da go vnel korisnikot.
+    ''' Po otvoranjeto, vo dva cekora od po okolu 300 ms: prvo go vpisuva vidot na nalogot i pusta
+    ''' Enter (Validated na vidot go brise brojot), pa go vpisuva brojot i pusta Enter, taka sto
+    ''' nalogot se podiga kako da go vnel korisnikot.
     ''' </summary>
     Private Sub bTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bTimer.Tick
-        bTimer.Enabled = False
         Try
-            txtSifNal.Text = bOdnadvorTipNal
-            txtBrNal.Text = bOdnadvorBrNal
-            SendKeys.Send(ChrW(13) + ChrW(13))
+            If txtSifNal.Text.Trim <> bOdnadvorTipNal.Trim Then
+                txtSifNal.Text = bOdnadvorTipNal
+                SendKeys.Send(ChrW(13))
+            Else
+                bTimer.Enabled = False
+                txtBrNal.Text = bOdnadvorBrNal
+                SendKeys.Send(ChrW(13))
+            End If
         Catch ex As System.Exception
+            bTimer.Enabled = False
         End Try
     End Sub
 End Class

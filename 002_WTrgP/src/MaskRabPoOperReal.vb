@@ -92,7 +92,7 @@ Public Class MaskRabPoOperReal
 				.DodajKolona("imetrosok", resTek.GetStrRob("kat-parcela"), txtImeTrosokMesto, 100, True)
 				.DodajKolona("divizii", resTek.GetStrRob("p-sif-prik"), txtDivizii, 50)
 				.DodajKolona("imedivizii", AltIm.NajdiOpcImeMaskaCist("p-divizija"), txtImeDivizii, 100, True)
-				.DodajKolona("operac", resTek.GetStrRob("p-sif-prik"), txtOperac, 50, , , AddressOf txtOperacija_Izlez)
+				.DodajKolona("operac", resTek.GetStrRob("p-sif-prik"), txtOperac, 50, , AddressOf txtOperacija_Izlez)
 				.DodajKolona("imeoperac", resTek.GetStrRob("operacija"), txtImeOperac, 100, True)
 				.DodajKolona("podoperac", resTek.GetStrRob("p-sif-prik"), txtPodOperac, 50, , AddressOf ProveriPodOperacija)
 				.DodajKolona("imepodoperac", resTek.GetStrRob("podoperacija"), txtImePodOperac, 100, True)

@@ -211,6 +211,7 @@ Public Class MaskUslKomercPer
         MojUsl.Odnovo()
         MojUsl_DodeliOdObj()
         If bOdnadvor Then Exit Sub
+        txtKup.Text = ""
         If ImaKup() AndAlso txtKup.Enabled Then
             Me.ActiveControl = txtKup
         ElseIf txtDatOd.Enabled Then

@@ -242,7 +242,7 @@ Public Class NasLstEd : Inherits ListView
     End Property
 
     Public Sub DodajKolonaSirChar(ByVal KlucKolona As String, ByVal ImeKolona As String, ByVal TxtPlovi As OpstTextBox _
-                                        , ByVal KolkuKarakteri As Integer, ByVal SkokajGo As Boolean, ByVal RutinaIzlezPole As IzlezOdPole)
+                                        , ByVal KolkuKarakteri As Integer, Optional ByVal SkokajGo As Boolean = False, Optional ByVal RutinaIzlezPole As IzlezOdPole = Nothing)
 
         Dim Sirina As Integer = KolkuKarakteri * TockiVoProsecenChar
 
@@ -250,12 +250,8 @@ Public Class NasLstEd : Inherits ListView
 
     End Sub
 
-    Private Sub DodajKolona(ByVal KlucKolona As String, ByVal ImeKolona As String, ByVal TxtPlovi As OpstTextBox, ByVal Sirina As Integer)
-        DodajKolona(KlucKolona, ImeKolona, TxtPlovi, Sirina, False, Nothing)
-    End Sub
-
     Public Sub DodajKolona(ByVal KlucKolona As String, ByVal ImeKolona As String, ByVal TxtPlovi As OpstTextBox, ByVal Sirina As Integer, _
-                                                         ByVal SkokajGo As Boolean, ByVal RutinaIzlezPole As IzlezOdPole)
+                                                         Optional ByVal SkokajGo As Boolean = False, Optional ByVal RutinaIzlezPole As IzlezOdPole = Nothing)
         DodajKolona(KlucKolona, ImeKolona, TxtPlovi, Sirina, SkokajGo, RutinaIzlezPole, Nothing)
     End Sub
 

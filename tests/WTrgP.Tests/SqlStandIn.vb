@@ -1,0 +1,192 @@
+Imports System.Collections.Concurrent
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Every test class that runs WTrgP joins this collection: the classes then run one after
+''' another and share one SqlStandIn.
+''' </summary>
+<CollectionDefinition("WTrgP")>
+Public Class WTrgPKolekcija
+    Implements ICollectionFixture(Of SqlStandIn)
+End Class
+
+''' <summary>
+''' Shared fixture of the WTrgP tests: the SQL Server stand-in (stubs/SqlServer) on a free port of
+''' 127.0.0.1, its log, and the one thread on which the program's forms run. Zapocni runs
+''' modPrv.ZapocniSe as Main does after AnalizaArgumenti, answering the program's dialogs.
+''' </summary>
+Public Class SqlStandIn
+    Implements IDisposable
+
+    Public ReadOnly Port As Integer
+    Public ReadOnly LogPateka As String
+    ''' <summary>The folder of the tests, WTrgP.exe and its icons.</summary>
+    Public ReadOnly Papka As String = Path.GetDirectoryName(GetType(SqlStandIn).Assembly.Location)
+    Private ReadOnly Server As Process
+    Private ReadOnly Raboti As New BlockingCollection(Of Action)
+    Private ReadOnly UiNitka As Thread
+
+    Public Sub New()
+        Dim Slusa As New TcpListener(IPAddress.Loopback, 0)
+        Slusa.Start()
+        Port = CType(Slusa.LocalEndpoint, IPEndPoint).Port
+        Slusa.Stop()
+        LogPateka = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-sql-" & Port & ".log")
+        File.Delete(LogPateka)
+        Dim Mono As String = Process.GetCurrentProcess().MainModule.FileName
+        If Not Path.GetFileName(Mono).StartsWith("mono") Then Mono = "mono"
+        Dim Info As New ProcessStartInfo(Mono, """" & Path.Combine(Papka, "SqlServer.exe") & """ " & Port & " """ & LogPateka & """ """ & Path.Combine(Path.GetTempPath(), "WTrgP.Tests-" & Port & ".sqlite") & """")
+        Info.UseShellExecute = False
+        Info.RedirectStandardOutput = True
+        Server = Process.Start(Info)
+        ' Ready once it accepts a connection.
+        Dim Kraj As Date = Date.Now.AddSeconds(30)
+        Do
+            Try
+                Using k As New TcpClient("127.0.0.1", Port)
+                End Using
+                Exit Do
+            Catch ex As SocketException
+                If Server.HasExited OrElse Date.Now > Kraj Then Throw New InvalidOperationException("SqlServer.exe did not start on port " & Port)
+                Thread.Sleep(200)
+            End Try
+        Loop
+
+        UiNitka = New Thread(Sub()
+                                 For Each a As Action In Raboti.GetConsumingEnumerable()
+                                     a()
+                                 Next
+                             End Sub)
+        UiNitka.SetApartmentState(ApartmentState.STA)
+        UiNitka.IsBackground = True
+        UiNitka.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Raboti.CompleteAdding()
+        If Not Server.HasExited Then Server.Kill()
+        Server.WaitForExit(5000)
+    End Sub
+
+    ''' <summary>"127.0.0.1,port", the S= argument.</summary>
+    Public ReadOnly Property ImeServer() As String
+        Get
+            Return "127.0.0.1," & Port
+        End Get
+    End Property
+
+    ''' <summary>What the stand-in has logged so far: logins, SQL texts, procedure calls.</summary>
+    Public Function Log() As String
+        Using r As New StreamReader(New FileStream(LogPateka, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            Return r.ReadToEnd()
+        End Using
+    End Function
+
+    ''' <summary>The module with Main (Friend in WTrgP, so reached through reflection).</summary>
+    Public Shared ReadOnly ModPrv As Type = GetType(WTrgP.mdiPrv).Assembly.GetType("WTrgP.modPrv", True)
+
+    Public Shared Sub Postavi(ByVal Ime As String, ByVal Vrednost As Object)
+        ModPrv.GetField(Ime, BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic).SetValue(Nothing, Vrednost)
+    End Sub
+
+    ''' <summary>
+    ''' Runs Akcija on the forms thread and waits for it (at most Sekundi); its exception comes
+    ''' back here.
+    ''' </summary>
+    Public Sub VoUi(ByVal Akcija As Action, Optional ByVal Sekundi As Integer = 120)
+        Dim Greska As Exception = Nothing
+        Using Gotovo As New ManualResetEventSlim
+            Raboti.Add(Sub()
+                           Try
+                               Akcija()
+                           Catch ex As Exception
+                               Greska = ex
+                           Finally
+                               Gotovo.Set()
+                           End Try
+                       End Sub)
+            If Not Gotovo.Wait(Sekundi * 1000) Then Throw New TimeoutException("the forms thread did not finish in " & Sekundi & " s")
+        End Using
+        If Greska IsNot Nothing Then Throw New TargetInvocationException(Greska)
+    End Sub
+
+    ''' <summary>
+    ''' Points modPrv at the stand-in (S=, B=, U=, L= and A= as the README's command gives them),
+    ''' then runs modPrv.ZapocniSe on the forms thread. Each window the program opens outside the
+    ''' main window (KorNajavi, message boxes) is passed once to Odgovor, which answers it. Once
+    ''' the main window is up, VoGlaven runs on it and the main window is closed, which ends
+    ''' ZapocniSe. After Sekundi every open window is closed. Returns whether the main window came.
+    ''' </summary>
+    Public Function Zapocni(ByVal Korisnik As String, ByVal Lozinka As String, ByVal Odgovor As Action(Of Form),
+                            Optional ByVal VoGlaven As Action(Of WTrgP.mdiPrv) = Nothing, Optional ByVal Sekundi As Integer = 90) As Boolean
+        Dim Glaven As Boolean = False
+        Dim GreskaVoGlaven As Exception = Nothing
+        VoUi(Sub()
+                 Postavi("ImeNaSQLServerot", ImeServer)
+                 Postavi("ImeNaBazata", "wtrg")
+                 Postavi("ImeNaUserot", Korisnik)
+                 Postavi("Passwordot", Lozinka)
+                 Postavi("PatekaExe", Papka & Path.DirectorySeparatorChar)
+                 Dim Videni As New List(Of Form)
+                 Dim Kraj As Date = Date.Now.AddSeconds(Sekundi)
+                 Dim Tajmer As New System.Windows.Forms.Timer With {.Interval = 200}
+                 AddHandler Tajmer.Tick,
+                     Sub()
+                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                             If Date.Now > Kraj Then
+                                 f.Close()
+                             ElseIf f.Visible AndAlso Not f.IsMdiChild AndAlso Not Videni.Contains(f) Then
+                                 Videni.Add(f)
+                                 If TypeOf f Is WTrgP.mdiPrv Then
+                                     Glaven = True
+                                     Try
+                                         If VoGlaven IsNot Nothing Then VoGlaven(CType(f, WTrgP.mdiPrv))
+                                     Catch ex As Exception
+                                         GreskaVoGlaven = ex
+                                     End Try
+                                     f.Close()
+                                 Else
+                                     Odgovor(f)
+                                 End If
+                             End If
+                         Next
+                     End Sub
+                 Tajmer.Start()
+                 Try
+                     ModPrv.GetMethod("ZapocniSe", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, Nothing)
+                 Finally
+                     Tajmer.Dispose()
+                 End Try
+                 If Date.Now > Kraj Then Throw New TimeoutException("WTrgP still had windows open after " & Sekundi & " s")
+             End Sub, Sekundi + 30)
+        If GreskaVoGlaven IsNot Nothing Then Throw New TargetInvocationException(GreskaVoGlaven)
+        Return Glaven
+    End Function
+
+    ''' <summary>
+    ''' Answers KorNajavi as a user does: types the name and the password into its fields, moving
+    ''' the focus on (so their Validated handlers take them), and presses its OK button.
+    ''' </summary>
+    Public Shared Sub VnesiNajava(ByVal Najava As Form, ByVal Korisnik As String, ByVal Lozinka As String)
+        Dim Kontrola = Function(Ime As String) CType(Najava.GetType().GetProperty(Ime, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Najava, Nothing), Control)
+        Kontrola("txtIzbor1").Focus()
+        Kontrola("txtIzbor1").Text = Korisnik
+        Kontrola("txtIzbor2").Focus()
+        Kontrola("txtIzbor2").Text = Lozinka
+        Kontrola("KopceDA").Focus()
+        CType(Kontrola("KopceDA"), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The text of a message box (Mono's MessageBoxForm keeps it in a private field).</summary>
+    Public Shared Function TekstNaPoraka(ByVal Poraka As Form) As String
+        Return String.Join(vbLf, Poraka.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly).
+                           Where(Function(p) p.FieldType Is GetType(String)).Select(Function(p) CStr(p.GetValue(Poraka))))
+    End Function
+
+End Class
