@@ -77,7 +77,7 @@ Public Class IzvPreglFin
                 ' and stops. It never falls through to the live document. Declining the prompt
                 ' continues to the live document below.
                 If Norrelor("x-izb-OdkadeDOK", "", DaNe.Ne, True, "x-pregl-arhDok", "x-pregl-cfmaDok") Then
-                    If UnvArhDok.PodigniArhivskiDokument(sOrg, iTip, iBr, cn, "Arhivski Dokument: " & OeDokBroj(sOrg, iTip, iBr)) Then
+                    If UnvArhDok.PodigniArhivskiDokument(sOrg, iTip, iBr, cn, "Arhivski Dokument: " & UnvFormat.OeDokBroj(sOrg, iTip, iBr)) Then
                         Return
                     Else
                         MsgBox("Nema dokument vo arhiva")

@@ -305,7 +305,7 @@ Partial Public Class MaskDokr
                 If MojDokr.Sifra_Za = "2" Then
                     'Vo slucaj dokt da e od fira 2, i da se povikuva po vtor pat odat vo istata godina dokt, 
                     'ne treba da stigne ista pratenica so ist ident. broj za vtor pat
-                    If OdDrugaBaza Then MojDokr.Identif_Br = OeDokBroj(vOe, vWDok, vWBroj)
+                    If OdDrugaBaza Then MojDokr.Identif_Br = UnvFormat.OeDokBroj(vOe, vWDok, vWBroj)
                 End If
             Else
                 MojDokr.KopirajOdDrugObj(StarDokr, True, True, False, False, False, False, "M", False, False)

@@ -305,7 +305,7 @@ Public Class ObrExcelNarLanleno
                         ' Only saved orders are counted and reported with their document number.
                         If MojNar.Zacuvaj(wGreska) Then
                             Rez.PrevZapisi = Rez.PrevZapisi + 1
-                            TekstPoraki.Text = TekstPoraki.Text & "Prevzemeno vo dokument " & OeDokBroj(MojNar.Sifra_oe, MojNar.Sifra_Nar, MojNar.Broj_Nar) & vbCrLf
+                            TekstPoraki.Text = TekstPoraki.Text & "Prevzemeno vo dokument " & UnvFormat.OeDokBroj(MojNar.Sifra_oe, MojNar.Sifra_Nar, MojNar.Broj_Nar) & vbCrLf
                         End If
 
                     End If

@@ -245,7 +245,7 @@ Partial Public Class obrKniz
                     If ZapisiVrski = "N" Then
                         MAvtKont(Ind).Kumul = "N"
                         If Not (MAvtKont(Ind).DaliKupuv = "D") And Not (MAvtKont(Ind).DaliKupuv = "K") Then
-                            cOpisKniz = OeDokBroj(TekMatDok.sOEDok, TekNalog.iTipDok.ToString, TekMatDok.sBrDok)
+                            cOpisKniz = UnvFormat.OeDokBroj(TekMatDok.sOEDok, TekNalog.iTipDok.ToString, TekMatDok.sBrDok)
                         End If
                     End If
 
@@ -452,7 +452,7 @@ Partial Public Class obrKniz
                             ' is "D". The reader is closed before leaving, because an open reader
                             ' blocks other commands on the same connection.
                             If cKtoAnalPom = "" AndAlso MozeBezArtMap <> "D" Then
-                                Msg.Por("art-bez-kto", OeDokBroj(TekMatDokMPom.sOEDok, TekNalog.iTipDok.ToString, TekMatDokMPom.sBrDok))
+                                Msg.Por("art-bez-kto", UnvFormat.OeDokBroj(TekMatDokMPom.sOEDok, TekNalog.iTipDok.ToString, TekMatDokMPom.sBrDok))
                                 .Close()
                                 NapraviGStav = False
                                 Exit Function

@@ -592,7 +592,7 @@ Partial Public Class ObrKnizDP
         str = Month(dDatum)
         If Len(str) = 1 Then str = "0" & str
         Sqldens = str & "/"
-        str = Day(dDatum)
+        str = DateAndTime.Day(dDatum)
         If Len(str) = 1 Then str = "0" & str
         Sqldens &= str & "/"
         str = Year(dDatum)

@@ -334,11 +334,11 @@ Public Class ObrOtkupMleko
                 If KojaDok.Brisi(greska) Then
                     Return (True)
                 Else
-                    Por("doknemen", OeDokBroj(txtOrgEd.Text, DefSifDok, wBrDok.ToString))
+                    Por("doknemen", UnvFormat.OeDokBroj(txtOrgEd.Text, DefSifDok, wBrDok.ToString))
                     Return (False)
                 End If
             Else
-                Por("doknepost", OeDokBroj(txtOrgEd.Text, DefSifDok, wBrDok.ToString))
+                Por("doknepost", UnvFormat.OeDokBroj(txtOrgEd.Text, DefSifDok, wBrDok.ToString))
                 Return (False)
             End If
         End If
@@ -375,7 +375,7 @@ Public Class ObrOtkupMleko
                 ' from SledenBroj.
                 If wBrDok > 0 Then
                     If Not KojaDok.Podigni(txtOrgEd.Text, DefSifDok, wBrDok.ToString, "", "", PodigniOpcii.Postoecki, greska) Then
-                        Por("doknepost", OeDokBroj(txtOrgEd.Text, DefSifDok, wBrDok.ToString))
+                        Por("doknepost", UnvFormat.OeDokBroj(txtOrgEd.Text, DefSifDok, wBrDok.ToString))
                         Return False
                     End If
                 Else

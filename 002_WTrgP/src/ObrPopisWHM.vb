@@ -334,7 +334,7 @@ Public Class ObrPopisWHM
         uspeh = dokPopis.Zacuvaj(Greska)
 
         If uspeh Then
-            TekstPoraki.Text &= "Zapi{an dokument " & OeDokBroj(dokPopis.Sifra_oe, dokPopis.Sifra_dok, dokPopis.Broj_dok) & vbNewLine
+            TekstPoraki.Text &= "Zapi{an dokument " & UnvFormat.OeDokBroj(dokPopis.Sifra_oe, dokPopis.Sifra_dok, dokPopis.Broj_dok) & vbNewLine
             Application.DoEvents()
         End If
         Return uspeh

@@ -188,7 +188,7 @@ Public Class ObrStatNar
                 SifraOe = Convert.ToString(Dr.Item("Sifra_Oe"))
                 SifraNar = Convert.ToString(Dr.Item("Sifra_Nar"))
                 BrojNar = Convert.ToString(Dr.Item("Broj_Nar"))
-                DokBroj = OeDokBroj(SifraOe, SifraNar, BrojNar)
+                DokBroj = UnvFormat.OeDokBroj(SifraOe, SifraNar, BrojNar)
                 ImeKup = (ObjVoStr(Dr.Item("ImeKup"))).Trim()
                 ImeObj = (ObjVoStr(Dr.Item("ImeObj"))).Trim()
                 If ImeObj <> "" Then

@@ -636,7 +636,7 @@ Public Class ObrZbMarkPrevNalog
 
                 Dim SifDok As String = ObjVoStr(Reader.Item("Sifra_Dok"))
                 Dim BrDok As String = ObjVoStr(Reader.Item("Broj_Dok"))
-                Dim StrOeDokBr As String = OeDokBroj(OeReal, SifDok, BrDok)
+                Dim StrOeDokBr As String = UnvFormat.OeDokBroj(OeReal, SifDok, BrDok)
 
                 Dim ProtokolId As Integer = ObjVoInt(Reader.Item("DokrId"))
 
@@ -689,7 +689,7 @@ Public Class ObrZbMarkPrevNalog
                 If wDSifOe <> "" Then
                     ' The identification column combines DReal with the linked document's unit,
                     ' code and number. It is empty when there is no linked unit.
-                    mDReal = ObjVoStr(Reader.Item("DReal")).Trim & " " & OeDokBroj(wDSifOe, ObjVoStr(Reader.Item("DSifra_Dok")), ObjVoStr(Reader.Item("DBroj_Dok")).Trim)
+                    mDReal = ObjVoStr(Reader.Item("DReal")).Trim & " " & UnvFormat.OeDokBroj(wDSifOe, ObjVoStr(Reader.Item("DSifra_Dok")), ObjVoStr(Reader.Item("DBroj_Dok")).Trim)
                 Else
                     mDReal = ""
                 End If

@@ -201,7 +201,7 @@ Public Class PodgBrutoBilans
         pdo = Convert.ToString(txtDatNalDo.Value)
         SpT = Nothing
 
-        If KadeIzv = "T" AndAlso Msg.Norrelor("skraten-bbil", DaNe.Da) Then SpT = New SrvTxt.SpecStaviVoTxt(SrvTxt.BBilSkraten)
+        If KadeIzv = "T" AndAlso Msg.Norrelor("skraten-bbil", DaNe.Da) Then SpT = New SrvTxt.SpecStaviVoTxt(AddressOf SrvTxt.BBilSkraten)
 
         IzvNal.BrutoBilans(KadeIzv, SpT,
             klasi, p, pdo, txtOrgEd.Text.Trim,

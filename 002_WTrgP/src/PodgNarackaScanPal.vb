@@ -1012,7 +1012,7 @@ Public Class PodgNarackaScanPal
             End If
         Else
 
-            Dim StaviZaTxt As New SrvTxt.SpecStaviVoTxt(SrvTxt.NarSkraten)
+            Dim StaviZaTxt As New SrvTxt.SpecStaviVoTxt(AddressOf SrvTxt.NarSkraten)
 
             ' The automatic path prints a type "X" picking list for the starting number only and
             ' also writes it through the text export object.

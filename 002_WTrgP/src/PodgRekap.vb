@@ -628,7 +628,7 @@ Partial Public Class PodgRekap
         Temp = CStr(Month(dDatum))
         If Len(Temp) = 1 Then Temp = "0" & Temp
         VoSqlDat = Temp & "/"
-        Temp = CStr(Day(dDatum))
+        Temp = CStr(DateAndTime.Day(dDatum))
         If Len(Temp) = 1 Then Temp = "0" & Temp
         VoSqlDat = VoSqlDat & Temp & "/"
         Temp = CStr(Year(dDatum))

@@ -248,7 +248,7 @@ Partial Public Class PrefCentrala
             str1 = "0" & str1
         End If
         str = str1 & "/"
-        str1 = CStr(Day(dDatum))
+        str1 = CStr(DateAndTime.Day(dDatum))
         If Len(str1) = 1 Then
             str1 = "0" & str1
         End If

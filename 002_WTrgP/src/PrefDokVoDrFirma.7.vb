@@ -447,7 +447,7 @@ Partial Public Class PrefDokVoDrFirma
         If Len(sDen) = 1 Then sDen = "0" & sDen
         sDat = sDen & "/"
 
-        sDen = Day(dDatum)
+        sDen = DateAndTime.Day(dDatum)
         If Len(sDen) = 1 Then sDen = "0" & sDen
         sDat = sDat & sDen & "/"
 

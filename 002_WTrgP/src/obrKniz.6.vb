@@ -235,7 +235,7 @@ Partial Public Class obrKniz
         If ZapisiVrski = "N" Then
             MAvtKont.Kumul = "N"
             If MAvtKont.DaliKupuv <> "D" And MAvtKont.DaliKupuv <> "K" Then
-                Opis = (OeDokBroj(wTekMatDok.sOEDok, wTekNalog.iTipDok.ToString, wTekMatDok.sBrDok))
+                Opis = (UnvFormat.OeDokBroj(wTekMatDok.sOEDok, wTekNalog.iTipDok.ToString, wTekMatDok.sBrDok))
             End If
         End If
 
@@ -321,7 +321,7 @@ Partial Public Class obrKniz
                     ' An empty suffix stops the posting, because the account alone would not be
                     ' analytic.
                     If wAnal.Sufiks_Avt = "" Then
-                        MessageBox.Show("morasufixkto", KontoOdAvtKont + " dok." + OeDokBroj(wTekDok.sOEDok, wSifDok, wTekDok.sBrDok))
+                        MessageBox.Show("morasufixkto", KontoOdAvtKont + " dok." + UnvFormat.OeDokBroj(wTekDok.sOEDok, wSifDok, wTekDok.sBrDok))
 
                         DajTocnoKontoSporedArtikal = False
 
