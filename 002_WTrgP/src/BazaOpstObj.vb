@@ -915,7 +915,7 @@ Public MustInherit Class BazaOpstObj
         Return DODaliOK
     End Function
 
-    Public Function Podigni(ByRef Sifra As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Function Podigni(ByRef Sifra As String, ByVal OpcPostoi As PodigniOpcii, Optional ByRef NasaGreska As Greski = Nothing) As Boolean
         ' A connection set in KonekcijaOpc takes precedence over cn. SebesiReset clears it.
         If KonekcijaOpc Is Nothing Then
             Podigni = Podigni(Sifra, OpcPostoi, NasaGreska, cn)

@@ -358,7 +358,7 @@ Public Class EkranOpst
         TabCel.Anchor = CType(AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles)
     End Sub
 
-    Public Sub NovTabCelFixSir(ByVal TabCel As TabControl, ByVal Visina As Integer, ByVal Sirina As Integer, ByVal YKoord As Integer)
+    Public Sub NovTabCelFixSir(ByVal TabCel As TabControl, ByVal Visina As Integer, ByVal Sirina As Integer, Optional ByVal YKoord As Integer = 0)
         TekContainer.Controls.Add(TabCel)
         TabCel.Location = New Point(0, YKoord)
         TabCel.Size = New Size(Sirina, Visina)
@@ -446,7 +446,7 @@ Public Class EkranOpst
     ''' <summary>
     ''' Moves down by a fraction of a row step, e.g. 1.5 at the default 30 pixels gives 45.
     ''' </summary>
-    Public Sub NadoluTekMe(ByVal Faktor As Single)
+    Public Sub NadoluTekMe(Optional ByVal Faktor As Single = 1)
         Dim NoSirina As Integer = Convert.ToInt32(Faktor * KonfOffSlednoPoleY)
 
         If PrvoPole Then
@@ -471,7 +471,7 @@ Public Class EkranOpst
         TekX = TekX + NoSirina
     End Sub
 
-    Protected Sub NadoluTek(ByVal Faktor As Single)
+    Protected Sub NadoluTek(Optional ByVal Faktor As Single = 1)
         If PrvoPole Then
             TekX = KonfOffPrvoPoleX
             TekY = KonfOffPrvoPoleY
@@ -990,7 +990,7 @@ Public Class EkranOpst
         TekContainer.Controls.Add(lblOpis)
     End Sub
 
-    Public Sub DodPoleOpisMe(ByVal Kod As String, ByVal SirChar As Integer, ByVal lbl As Label, ByVal txt As Control, ByVal lblOpis As Label, ByVal lblOpisSirChar As Integer)
+    Public Sub DodPoleOpisMe(ByVal Kod As String, ByVal SirChar As Integer, ByVal lbl As Label, ByVal txt As Control, ByVal lblOpis As Label, Optional ByVal lblOpisSirChar As Integer = 10)
         Dim NoSirina As Integer = Convert.ToInt32(SirChar * KonfProsecnaSirinaChar)
         Dim NoSirinaOpis As Integer = Convert.ToInt32(lblOpisSirChar * KonfProsecnaSirinaChar)
 
@@ -1004,7 +1004,7 @@ Public Class EkranOpst
         TekContainer.Controls.Add(lblOpis)
     End Sub
 
-    Public Sub DodPoleOpis(ByVal Kod As String, ByVal SirChar As Integer, ByVal lbl As Label, ByVal txt As Control, ByVal lblOpis As Label, ByVal lblOpisSirChar As Integer)
+    Public Sub DodPoleOpis(ByVal Kod As String, ByVal SirChar As Integer, ByVal lbl As Label, ByVal txt As Control, ByVal lblOpis As Label, Optional ByVal lblOpisSirChar As Integer = 10)
         Dim NoSirina As Integer = Convert.ToInt32(SirChar * KonfProsecnaSirinaChar)
         Dim NoSirinaOpis As Integer = Convert.ToInt32(lblOpisSirChar * KonfProsecnaSirinaChar)
 
@@ -1208,7 +1208,7 @@ Public Class EkranOpst
         MojContainer.Controls.Add(TekGroup)
     End Sub
 
-    Public Sub ZavrsiGroup(ByVal Sirina As Integer)
+    Public Sub ZavrsiGroup(Optional ByVal Sirina As Integer = 624)
         ' Group height is the last row plus a bottom margin. Default density: group at Y 20,
         ' fields at 22, 52 and 82, height 82 + 25 = 107. PocY becomes 20 + 107 = 127, so the next
         ' group starts at 132.
