@@ -341,7 +341,7 @@ Public Class BazaDeklArt
 		RaiseEvent DodeliOdObj()
 	End Function
 
-	Public Overloads Function Podigni(ByVal Sifra_Art As String, ByVal Ozn As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+	Public Overloads Function Podigni(ByVal Sifra_Art As String, ByVal Ozn As String, ByVal OpcPostoi As PodigniOpcii, Optional ByRef NasaGreska As Greski = Nothing) As Boolean
 		pSifra_Art = Sifra_Art
 		pOzn = Ozn
 

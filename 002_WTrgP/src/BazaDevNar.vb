@@ -829,7 +829,7 @@ Inherits BazaOpstObj
         Return True
 
     End Function
-    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_Nar As String, ByVal Broj_DevN As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_Nar As String, ByVal Broj_DevN As String, ByVal OpcPostoi As PodigniOpcii, Optional ByRef NasaGreska As Greski = Nothing) As Boolean
 
         pSifra_oe = Sifra_oe
         pSifra_Nar = Sifra_Nar

@@ -402,7 +402,7 @@ Partial Public Class BazaDokr
     ''' <summary>
     ''' DodeliOdObj is raised whether or not the load succeeded.
     ''' </summary>
-    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_dok As String, ByVal Broj_dok As String, ByVal Sifra_prim As String, ByVal Imadodatna As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_dok As String, ByVal Broj_dok As String, Optional ByVal Sifra_prim As String = "", Optional ByVal Imadodatna As String = "", Optional ByVal OpcPostoi As PodigniOpcii = PodigniOpcii.Postoecki, Optional ByRef NasaGreska As Greski = Nothing) As Boolean
         pSifra_oe = Sifra_oe
         pSifra_dok = Sifra_dok
         pBroj_dok = Broj_dok

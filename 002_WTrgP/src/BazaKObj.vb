@@ -593,7 +593,7 @@ Public Class BazaKObj
     ''' The key goes into pSifKup and pSifObj, not into the record fields, and is read from there by
     ''' ParamKluc_OdParam. DodeliOdObj is raised whether or not the load succeeded.
     ''' </summary>
-    Public Overloads Function Podigni(ByVal Sifra_Kup As String, ByVal Sifra_Obj As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal Sifra_Kup As String, ByVal Sifra_Obj As String, Optional ByVal OpcPostoi As PodigniOpcii = PodigniOpcii.Postoecki, Optional ByRef NasaGreska As Greski = Nothing) As Boolean
         pSifKup = Sifra_Kup
         pSifObj = Sifra_Obj
 

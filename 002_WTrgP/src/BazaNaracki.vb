@@ -1239,7 +1239,7 @@ Public Class BazaNaracki
                             ByVal Sifra_dok As String, _
                             ByVal Broj_dok As String, _
                             ByVal OpcPostoi As PodigniOpcii, _
-                            ByRef NasaGreska As Greski) As Boolean
+                            Optional ByRef NasaGreska As Greski = Nothing) As Boolean
         pSifra_oe = Sifra_OeNar
         pSifra_dok = Sifra_dok
         pBroj_dok = Broj_dok

@@ -915,7 +915,7 @@ Public MustInherit Class BazaOpstObj
         Return DODaliOK
     End Function
 
-    Public Function Podigni(ByRef Sifra As String, ByVal OpcPostoi As PodigniOpcii, Optional ByRef NasaGreska As Greski = Nothing) As Boolean
+    Public Function Podigni(ByRef Sifra As String, Optional ByVal OpcPostoi As PodigniOpcii = PodigniOpcii.Postoecki, Optional ByRef NasaGreska As Greski = Nothing) As Boolean
         ' A connection set in KonekcijaOpc takes precedence over cn. SebesiReset clears it.
         If KonekcijaOpc Is Nothing Then
             Podigni = Podigni(Sifra, OpcPostoi, NasaGreska, cn)
@@ -1097,7 +1097,7 @@ Public MustInherit Class BazaOpstObj
 
     ' --------------------------------------------------------------------------------
 
-    Public Function Podigni(ByVal SebePodigni As Boolean, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Function Podigni(ByVal SebePodigni As Boolean, Optional ByVal OpcPostoi As PodigniOpcii = PodigniOpcii.PostoiNepostoi, Optional ByRef NasaGreska As Greski = Nothing) As Boolean
         If KonekcijaOpc Is Nothing Then
             Podigni = Podigni(SebePodigni, OpcPostoi, NasaGreska, cn)
         Else

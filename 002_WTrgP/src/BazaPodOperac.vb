@@ -164,7 +164,7 @@ Public Class BazaPodOperac
         End If
         Return True
     End Function
-    Public Overloads Function Podigni(ByVal wSif_Oper As String, ByVal wSif_PodOper As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
+    Public Overloads Function Podigni(ByVal wSif_Oper As String, ByVal wSif_PodOper As String, Optional ByVal OpcPostoi As PodigniOpcii = PodigniOpcii.Postoecki, Optional ByRef NasaGreska As Greski = Nothing) As Boolean
         ' These must be set before the call below, because ParamPodigni reads them when
         ' DaliSebePodigni is False.
         pSif_Oper = wSif_Oper

@@ -24,9 +24,9 @@ Public Class MaskBrand
     Dim lblZbBrand, lblImeZbBrand As New Label
     Dim WithEvents lstZbBrand As New OpstTugaComboBox("DrgPodel1", True)
     Dim lblMinSuma As New Label
-    Dim WithEvents txtMinSuma As New NumTextBox(LBGranDec:="0+")
+    Dim WithEvents txtMinSuma As New NumTextBox("0+")
     Dim lblUces As New Label
-    Private WithEvents txtUces As New NumTextBox(LBGranDec:="0+")
+    Private WithEvents txtUces As New NumTextBox("0+")
 
 #End Region
 

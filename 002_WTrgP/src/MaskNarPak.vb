@@ -40,7 +40,7 @@ Public Class MaskNarPak
         Call DodPole("dokument", 3, lblOePak, txtOePak)
         With txtOePak
             .BorderStyle = BorderStyle.FixedSingle
-            .Font = New Font(TekProm.fontTekNum, 10, 0)
+            .Font = New Font(TekProm.fontTekNum, 10, FontStyle.Regular)
         End With
 
         '--- sifra dok
@@ -59,7 +59,7 @@ Public Class MaskNarPak
         Call DodPole("p-br_naracka", 3, lblOeNar, txtOeNar)
         With txtOeNar
             .BorderStyle = BorderStyle.FixedSingle
-            .Font = New Font(TekProm.fontTekNum, 10, 0)
+            .Font = New Font(TekProm.fontTekNum, 10, FontStyle.Regular)
         End With
         Call DodPoleDesnoBezLbl(3, txtNarNar, lblOeNar, 5)
         With txtNarNar
@@ -148,7 +148,7 @@ Public Class MaskNarPak
             .Left = lblOpisKolicNar.Left + lblOpisKolicNar.Width + 5
             .Width = 60
             .BorderStyle = BorderStyle.FixedSingle
-            .Font = New Font(TekProm.fontTekNum, 12, 0)
+            .Font = New Font(TekProm.fontTekNum, 12, FontStyle.Regular)
         End With
 
         Call DodPoleDesno("ost-za-spremanje", 10, lblOpisKolicOst, lblKolicOst)

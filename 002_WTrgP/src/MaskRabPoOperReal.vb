@@ -419,7 +419,7 @@ Public Class MaskRabPoOperReal
 		Dim TrosMesto As New BazaTrosokMesto
 		' This runs after PrasajRabPoOperReal and overwrites the cap it set with the cost-centre
 		' capacity. The division's capacity stays only as the proposed quantity.
-		TrosMesto.Podigni(txtTrosokMesto.Text.Trim, 1, New Greski(), cn) : txtKontrolKolic.Text = Konv.ObjVoStr(TrosMesto.Kapacitet)
+		TrosMesto.Podigni(txtTrosokMesto.Text.Trim, PodigniOpcii.Postoecki, New Greski(), cn) : txtKontrolKolic.Text = Konv.ObjVoStr(TrosMesto.Kapacitet)
 	End Sub
 	Private Sub MyBase_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 		MeniLevo.AktLevo()

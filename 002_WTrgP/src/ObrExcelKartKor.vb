@@ -222,7 +222,7 @@ Public Class ObrExcelKartKor
                             ' The record is reset and keyed by the card code from column E before
                             ' its fields are filled.
                             .Odnovo()
-                            .Podigni(wSifraKor.Trim)
+                            .Podigni(wSifraKor.Trim, PodigniOpcii.PostoiNepostoi)
                         End With
 
                         bazi2.Sifra_OE = "1"

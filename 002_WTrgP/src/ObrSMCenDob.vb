@@ -623,7 +623,7 @@ Public Class ObrSMCenDob
                 If TxtVoInt(txtKom.Text) > 0 Then
                     bPraka = ""
                     iCen = rRedica
-                    If BazaTenokSMCenDob.PodigniCenGlava(txtKom.Text.Trim, iCen, bGlava, bPraka) Then
+                    If BazaTenokSMCenDob.PodigniCenGlava_1(txtKom.Text.Trim, iCen, bGlava, bPraka) Then
                         txtIDCen.Text = bGlava.SmCenDobId.ToString
                         txtImeCen.Text = bGlava.SmCenDob_Ime
                         txtRokPlak.Text = bGlava.Rok_Plak.ToString

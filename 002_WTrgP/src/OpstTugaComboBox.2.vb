@@ -5,7 +5,7 @@ Partial Public Class OpstTugaComboBox
     ''' vodeckite nuli se zemaat od karakteristikite na sifrovnikot. Bez PagackiPriVlez listata se
     ''' otvora pri vlez.
     ''' </summary>
-    Public Sub New(ByVal KojSifrovnik As String, ByVal DaliSortiran As Boolean, ByVal NasTip As OpstSifrovnik.KakovSifrovnikString)
+    Public Sub New(ByVal KojSifrovnik As String, ByVal DaliSortiran As Boolean, Optional ByVal NasTip As OpstSifrovnik.KakovSifrovnikString = OpstSifrovnik.KakovSifrovnikString.SifraPaIme)
         Me.New(KojSifrovnik, DaliSortiran, NasTip, True)
     End Sub
 

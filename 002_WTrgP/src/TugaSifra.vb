@@ -63,7 +63,7 @@ Public Class TugaSifra
 
     Private bKatartE As Boolean 'privremeno vo nov konstruktor gi zimam i ovie sega
 
-    Public Sub New(ByVal KojSifr As String, ByVal opstoIme As System.Windows.Forms.Control, ByVal errProv As Windows.Forms.ErrorProvider, ByVal MozePrazna As Boolean)
+    Public Sub New(ByVal KojSifr As String, ByVal opstoIme As System.Windows.Forms.Control, Optional ByVal errProv As Windows.Forms.ErrorProvider = Nothing, Optional ByVal MozePrazna As Boolean = False)
         MyBase.New()
 
         ' CistNov reads these characteristics in its compact branch, so they must be loaded before
@@ -88,7 +88,7 @@ Public Class TugaSifra
         CistNov(KojSifr, Dolz, opstoIme, errProv, False)
     End Sub
 
-    Public Sub New(ByVal KojSifr As String, ByVal Dolz As Integer, ByVal opstoIme As System.Windows.Forms.Control, ByVal errProv As System.Windows.Forms.ErrorProvider, ByVal MozePrazna As Boolean)
+    Public Sub New(ByVal KojSifr As String, ByVal Dolz As Integer, ByVal opstoIme As System.Windows.Forms.Control, Optional ByVal errProv As System.Windows.Forms.ErrorProvider = Nothing, Optional ByVal MozePrazna As Boolean = False)
         MyBase.New()
 
         CistNov(KojSifr, Dolz, opstoIme, errProv, False)
@@ -102,6 +102,11 @@ Public Class TugaSifra
         CistNov(KojSifr, Dolz, opstoIme, errProv, False)
         ' This overwrites any AlfaSifra value CistNov took from TekParam for KatArt.
         AlfaSifra = DaliAlfaSifra
+    End Sub
+
+    ' Callers pass DaliAlfaSifra without errProv. It is Object so that Nothing in this place still reaches errProv above.
+    Public Sub New(ByVal KojSifr As String, ByVal Dolz As Integer, ByVal opstoIme As System.Windows.Forms.Control, ByVal DaliAlfaSifra As Object)
+        Me.New(KojSifr, Dolz, opstoIme, CBool(DaliAlfaSifra), Nothing)
     End Sub
 
     Public Sub New(ByVal KojSifr As String, ByVal Dolz As Integer, ByVal opstoIme As System.Windows.Forms.Control, ByVal DaliAlfaSifra As Boolean, ByVal errProv As System.Windows.Forms.ErrorProvider, ByVal MozePrazna As Boolean)

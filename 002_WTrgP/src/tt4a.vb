@@ -399,7 +399,7 @@ End Class
 
 Public Class OpstSifComboBox : Inherits OpstComboBoxSoSifra
 
-  Sub New(ByVal DaliSortiran As Boolean, ByVal NasTip As OpstSifrovnik.KakovSifrovnikString)
+  Sub New(Optional ByVal DaliSortiran As Boolean = True, Optional ByVal NasTip As OpstSifrovnik.KakovSifrovnikString = OpstSifrovnik.KakovSifrovnikString.SifraPaIme)
     MyBase.new(ComboBoxStyle.DropDown, DaliSortiran, NasTip, True, 8)
   End Sub
   Sub New(ByVal DaliSortiran As Boolean, ByVal NasTip As OpstSifrovnik.KakovSifrovnikString, ByVal wPagackiPriVlez As Boolean, ByVal wDolzSifra As Integer)
