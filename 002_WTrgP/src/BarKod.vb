@@ -18,7 +18,7 @@ Public Class BarKod
     End Function
 
     Public Shared Function NajdiSifraOdBar(ByVal ZaBarKod As String, _
-                                           ByRef wBoja As String, ByRef wGol As String) As String
+                                           Optional ByRef wBoja As String = "", Optional ByRef wGol As String = "") As String
         Return NajdiSifraOdBar(ZaBarKod, wBoja, wGol, 0)
     End Function
     Public Shared Function NajdiSifraOdBar(ByVal ZaBarKod As String, _

@@ -87,7 +87,7 @@ Inherits BazaOpstObj
         Dim AktivnoP As String = resTek.GetStrRob("nevneseno")
         Dim ObvezenoP As String = resTek.GetStrRob("pole")
         sPorOsn = ""
-        If eSostojba() = SostDataObj.Nedefiniran Then
+        If eSostojba = SostDataObj.Nedefiniran Then
             NasaGreska.Poraka = "Nedefiniran"
             Return False
         End If

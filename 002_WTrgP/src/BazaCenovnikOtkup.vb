@@ -193,7 +193,7 @@ Inherits BazaOpstObj
         Dim lCen As Integer
 
         sPorOsn = ""
-        If eSostojba() = SostDataObj.Nedefiniran Then
+        If eSostojba = SostDataObj.Nedefiniran Then
             NasaGreska.Poraka = "Nedefiniran"
             Return False
 

@@ -176,7 +176,7 @@ Public Class ObrPocNalGLK
                 If (RamDolzi <> 0) Or (RamPobar <> 0) Or (DevRamDolzi <> 0) Or (DevRamPobar <> 0) Then
                     vnesen = SrvGlk.AzStavka("999", txtBrNal.Text, DatNal, redbr, Stav(redbr).Kto_Anal, DatNal, "0", _
                                "", Stav(redbr).Sifra_OE, "", RamDolzi.ToString, RamPobar.ToString, "po~. sost.", "P", "N", _
-                               0, 0, , , Stav(redbr).KojaVal, "0", DevRamDolzi.ToString, DevRamPobar.ToString, , , Stav(redbr).Sifra_Div)
+                               0, 0, "", "", Stav(redbr).KojaVal, "0", DevRamDolzi.ToString, DevRamPobar.ToString, Nothing, "", Stav(redbr).Sifra_Div, "", "")
                     ' A failed entry does not stop the run. It is counted and its account is
                     ' listed, and the remaining rows are still posted.
                     If vnesen = SrvGlk.RezAzStavkaGlk.Zacuvano Then
@@ -367,7 +367,7 @@ Public Class ObrPlanRabPoOperVoReal
             TekstPoraki.Text = resTek.GetStrRob("m-vnesendok") & ":  " & txtOrgEd.Text & "/" _
                                   & ObjVoStr(BrDokVka)
 
-            MeniAktSite.MeniAkt("a-rab-oper-real2", txtOrgEd.Text.Trim, ObjVoStr(BrDokVka))
+            MeniAktSite.MeniAkt("a-rab-oper-real2", txtOrgEd.Text.Trim, ObjVoStr(BrDokVka), Nothing, Nothing)
 
             CistoPrezemi = True
         Catch ex As Exception

@@ -132,7 +132,7 @@ Public Class FormulaPresm
 		' Example: "A*(B+2)" gives the tokens a, "", b, 2 and "", which leaves the variables a and
 		' b. Any token other than iif that is not numeric, such as another function name, is taken
 		' as a variable.
-		aVars = F2.Split(acOperators.ToArray(GetType(Char)))
+		aVars = F2.Split(CType(acOperators.ToArray(GetType(Char)), Char()))
 		For Each stub In aVars
 			stub = stub.Trim
 			If stub <> "iif" Then

@@ -351,7 +351,7 @@ Partial Public Class IzvMater
         ' Every Pod* string used below is read with .Trim, so this call must leave them
         ' non-Nothing or printing fails with NullReferenceException.
         NajdiPodZaDok(TipPod, Convert.ToInt32(SifOrgEd), Convert.ToInt32(SifTipDok), PodNaziv, PodAdresa, PodMesto, PodSmetka, PodBanka, PodDanBr, PodTel, PodOpis1, _
-            PodOpis2, PodFusnota1, PodFusnota2, PodPotpis1, PodPotpis2, PodPotpis3, PodPotpis4, PodFont1, PodFont2, PodFont3, PodFont4, PodFont5, PodFont6, PodFont7, PodFont8, _
+            PodOpis2, PodFusnota1, PodFusnota2, PodPotpis1, PodPotpis2, PodPotpis3, PodFont1, PodFont2, PodFont3, PodFont4, PodFont5, PodFont6, PodFont7, PodFont8, _
             Koord1, Koord2, Koord3, PodBroj1, PodLevaMargina, PodOpcija1, PodPecKupuvac, PodOpcija2, PodOpcija3, PodOpcija4, PodBroj2, PodBroj3, PodPotpis4, _
             Koord4, Koord5, Koord6, Koord7, PodKomercijalist, PodOpcija5, 0, 0, PodVremePecatenje, Koord8, "", "", "", "", "", "")
 

@@ -349,7 +349,7 @@ Partial Public Class IzvMater
         ' The command is handed over only once all parameters are added. Parameters added after
         ' this point would depend on IzvPreglMater reading the command later.
         Rpt.PostTekRep(SqlCmd)
-        Rpt.ZalDveBazi(PrikazEd, IcPak, IcTez, VidCena, DalieSoDanok, SoDDV, Pom5, , KFLoc, PokazDan, IcLok, , , , , PocSoP, KNepak, KojaZ)
+        Rpt.ZalDveBazi(PrikazEd, IcPak, IcTez, VidCena, DalieSoDanok, SoDDV, Pom5, "", KFLoc, PokazDan, IcLok, "", "", "", "", PocSoP, KNepak, KojaZ)
         ' PrikZaedno switches the start to the "krt" variant.
         If KNepak = "D" Then
             Rpt.Startuvaj("krt")

@@ -76,13 +76,13 @@ Partial Public Class IzvMater
         ' procedure still gets both values separately.
         If OrgEd <> "" Then
             Dim oe As BazaOrgEd = New BazaOrgEd
-            Dim Greska As Konsolid.KonstKonsolid.Greski
+            Dim Greska As Greski
             If oe.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then
                 RasponOE = RasponOE & OrgEd & " " & oe.ImeOE & vbNewLine
             End If
         ElseIf KoiOE <> "" Then
             Dim GrOe As BazaGrOrg = New BazaGrOrg
-            Dim Greska As Konsolid.KonstKonsolid.Greski
+            Dim Greska As Greski
             If GrOe.Podigni(KoiOE, PodigniOpcii.Postoecki, Greska) Then
                 RasponOE = RasponOE & KoiOE & " " & GrOe.ImeGrOrg & vbNewLine
             End If
@@ -147,7 +147,7 @@ Partial Public Class IzvMater
 
         If OrgEd <> "" Then
             Dim oe As BazaOrgEd = New BazaOrgEd
-            Dim Greska As Konsolid.KonstKonsolid.Greski
+            Dim Greska As Greski
             If oe.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then
                 RasponOE = RasponOE & OrgEd & " " & oe.ImeOE & vbNewLine
             End If
@@ -163,7 +163,7 @@ Partial Public Class IzvMater
         ' as @Sifra_Kup.
         If SifKup <> "" Then
             Dim komit As BazaKomint = New BazaKomint
-            Dim Greska As Konsolid.KonstKonsolid.Greski
+            Dim Greska As Greski
             If komit.Podigni(SifKup, PodigniOpcii.Postoecki, Greska) Then
                 ImaParamteri = ImaParamteri & SifKup & " " & komit.ImeKup
             End If
@@ -215,7 +215,7 @@ Partial Public Class IzvMater
         ' ImaParamteri.
         If OrgEd <> "" Then
             Dim oe As BazaOrgEd = New BazaOrgEd
-            Dim Greska As Konsolid.KonstKonsolid.Greski
+            Dim Greska As Greski
             If oe.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then
                 RasponOE = OrgEd & " " & oe.ImeOE
             End If
@@ -318,7 +318,7 @@ Partial Public Class IzvMater
         ' Podigni, before the next one replaces it. If a lookup fails, its caption line is left
         ' out and the report still runs.
         Dim oe As BazaOrgEd = New BazaOrgEd
-        Dim Greska As Konsolid.KonstKonsolid.Greski
+        Dim Greska As Greski
         If oe.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then
             RasponOE = RasponOE & "Koli~ini od org.ed. " & OrgEd & " " & oe.ImeOE & vbNewLine
         End If
@@ -427,7 +427,7 @@ Partial Public Class IzvMater
         ' A unit is required. The report exits with a message before any query.
         If OrgEd = "" Then Msg.Por("VnOrgEd") : Exit Sub
         Dim Oe As BazaOrgEd = New BazaOrgEd
-        Dim Greska As Konsolid.KonstKonsolid.Greski
+        Dim Greska As Greski
         If Oe.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then
             RasponOrg = OrgEd & " " & Oe.ImeOE
         End If

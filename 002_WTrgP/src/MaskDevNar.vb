@@ -259,7 +259,7 @@ Partial Public Class MaskDevNar
                 RealizNema = True
             End If
             If RealizNema Then
-                MojaDevNar.Brisi()
+                MojaDevNar.Brisi(New Greski())
             End If
         End If
     End Sub
@@ -278,7 +278,7 @@ Partial Public Class MaskDevNar
                 RealizNema = True
             End If
             If RealizNema Then
-                MojaDevNar.Brisi()
+                MojaDevNar.Brisi(New Greski())
             End If
         End If
         Return True
@@ -1374,7 +1374,7 @@ Partial Public Class MaskDevNar
             If MojaDevNar.SostObj = SostDataObj.DefiniranNov Then
                 ' Only new documents take the rate from the rate list for the document date, and
                 ' only a non-zero rate is used. Saved documents keep their stored rate.
-                Dim wKursBrojki As Decimal = BazaKrsVaznost.DajKursZaDatum(txtSifVal.Text, txtDatDok.Value)
+                Dim wKursBrojki As Decimal = BazaKrsVaznost.DajKursZaDatum(txtSifVal.Text, txtDatDok.Value, 0, 0, 0)
                 If wKursBrojki <> 0 Then txtKurs.Text = wKursBrojki.ToString
             End If
         End If
@@ -1475,7 +1475,7 @@ Partial Public Class MaskDevNar
         MojaDevNar.KojaVal = txtSifVal.Text.Trim
         If txtSifVal.Text <> "" Then
             If MojaDevNar.SostObj = SostDataObj.DefiniranNov Then
-                Dim wKursBrojki As Decimal = BazaKrsVaznost.DajKursZaDatum(txtSifVal.Text, txtDatDok.Value)
+                Dim wKursBrojki As Decimal = BazaKrsVaznost.DajKursZaDatum(txtSifVal.Text, txtDatDok.Value, 0, 0, 0)
                 If wKursBrojki <> 0 Then txtKurs.Text = wKursBrojki.ToString
             End If
         End If
@@ -2096,7 +2096,7 @@ Partial Public Class MaskDevNar
 
 DaliTend:
         ' Tender prices are looked up for the order date as stored in the object.
-        Dim NovaCena As Decimal = UnvMater.CenaTendNajdi(wSifArt, MojaDevNar.Sifra_Kup, MojaDevNar.Datum_Nar, 0, DaliPoEdCian, EdCianTekst)
+        Dim NovaCena As Decimal = UnvMater.CenaTendNajdi(wSifArt, MojaDevNar.Sifra_Kup, MojaDevNar.Datum_Nar, 0, DaliPoEdCian, EdCianTekst, "")
         If NovaCena > 0 OrElse ImaTendTip Then
             Cena = NovaCena
             If NovaCena > 0 Then

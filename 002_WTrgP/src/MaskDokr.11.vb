@@ -306,7 +306,7 @@ Partial Public Class MaskDokr : Inherits WTrgP.MaskOpst
                 txtSifra_kup.Text = wSifra_Kup
                 lblImeKup.Text = UnvKomObj.KomDajIme(wSifra_Kup)
                 txtSifra_kup.ReadOnly = True
-                Call ZemiListaObjIDrugo(txtSifra_kup.Text, "", True, "D")
+                Call ZemiListaObjIDrugo(txtSifra_kup.Text, "", True, "D", Nothing)
             End If
         End If
 

@@ -50,7 +50,7 @@ Partial Public Class MaskLstPartic
         ' OpstiPodatociForma left it.
         Me.Width = Me.Width + 130
 
-        lstLstPartic = New NasLstEd("partic", 8, 50, 380, 420, , True, DefFontNum, DefFont)
+        lstLstPartic = New NasLstEd("partic", 8, 50, 380, 420, Nothing, True, DefFontNum, DefFont)
         With lstLstPartic
             .PocniCrtanje()
             ' The column keys must match the keys read with Pole in ProveriStavki. A mismatch

@@ -49,7 +49,7 @@ Partial Public Class MaskLstPoeniIznos
 
         ' The column keys given to DodajKolona must match the keys read back with Pole in
         ' ProveriStavki, including the lowercase "dogflag".
-        lstLstPartic = New NasLstEd("partic", 8, 50, 380, 420, , True, DefFontNum, DefFont)
+        lstLstPartic = New NasLstEd("partic", 8, 50, 380, 420, Nothing, True, DefFontNum, DefFont)
         With lstLstPartic
             .PocniCrtanje()
             .DodajKolona("Poeni_Od", modPrv.resTek.GetStrRob("iznos-od"), txtPoeni_Od, 100, False, Nothing)

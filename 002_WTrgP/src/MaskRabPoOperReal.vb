@@ -373,7 +373,7 @@ Public Class MaskRabPoOperReal
 			lstStavReal.PocniBezFokus()
 			' A user without rights for the loaded unit gets the message and the action is
 			' cancelled.
-			If Konv.ObjVoInt(MojRabPoOperReal.Sifra_OE) <> 0 AndAlso Not TekKorisnik.ProvDozvOrgTip(Konv.ObjVoStr(MojRabPoOperReal.Sifra_OE), "", "", MojRabPoOperReal.SostObj) Then
+			If Konv.ObjVoInt(MojRabPoOperReal.Sifra_OE) <> 0 AndAlso Not TekKorisnik.ProvDozvOrgTip(Konv.ObjVoStr(MojRabPoOperReal.Sifra_OE), "", "", MojRabPoOperReal.SostObj, False, "") Then
 				Korisnik.NemaPriv() : Ponisti_Akc(True)
 			End If
 		End With

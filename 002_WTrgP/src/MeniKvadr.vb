@@ -446,7 +446,7 @@ Public Class MeniKvadr
         HorOffset = 20
 
         With Me
-            .BackgroundImage = Image.FromFile(Application.StartupPath & "\bck.gif")
+            .BackgroundImage = Image.FromFile(PatekaExe & "bck.gif")
             ' KeyPreview lets the form's key handlers see keys before the focused option does.
             .KeyPreview = True
             .SendToBack()

@@ -4,7 +4,7 @@
 ''' the window give False.
 ''' </summary>
 Public Class Msg
-    Public Shared Function Norrelor(ByVal KodPoraka As String, ByVal DefDaNe As DaNe) As Boolean
+    Public Shared Function Norrelor(ByVal KodPoraka As String, Optional ByVal DefDaNe As DaNe = DaNe.Ne) As Boolean
         Return Norrelor(KodPoraka, DefDaNe, True)
     End Function
     ''' <summary>
@@ -66,7 +66,7 @@ Public Class Msg
     ''' literal text. PlusInfo1 needs PrefixDaKod to count as a resource key. An empty button key
     ''' falls back to "KopceVORED" or "KopceNE".
     ''' </summary>
-    Public Shared Function Norrelor(ByVal KodPoraka As String, ByVal PlusInfo1 As String, ByVal DefDaNe As DaNe, ByVal PrifatiEsc As Boolean, ByVal KodKopceVoRed As String, ByVal KodKopceNe As String) As Boolean
+    Public Shared Function Norrelor(ByVal KodPoraka As String, ByVal PlusInfo1 As String, ByVal DefDaNe As DaNe, ByVal PrifatiEsc As Boolean, ByVal KodKopceVoRed As String, Optional ByVal KodKopceNe As String = "") As Boolean
         'Dialogot za prasanje so dodatna informacija
         Dim msgForm As New MsgKraj(DefDaNe)
         Dim Naslov As String

@@ -19,6 +19,24 @@ Public Class NorrelorKontrBroj
     Private bTekKolic As Decimal
     Private bPreduprNeg As String
     Private bZemiSamoPrvKontr As String
+
+    Public Sub New(ByVal AktMoznost As String, ByVal wSifraOe As String, ByVal wSifraArt As String, ByVal wVlIzl As String, ByVal wOpcZnak As Integer, _
+                   ByVal wSostDok As SostDataObj, ByVal wTekKolic As Decimal, ByVal wPreduprNeg As String, ByVal wZemiSamoPrvKontr As String)
+        MyBase.New("", AktMoznost)
+
+        InitializeComponent()
+
+        ' The fields shown follow the setting: "K" number, "R" date, "2" both.
+        bPodTip = TekParam.RokKontr
+        bSifraOe = wSifraOe
+        bSifraArt = wSifraArt
+        bVlIzl = wVlIzl
+        bOpcZnak = wOpcZnak
+        bSostDok = wSostDok
+        bTekKolic = wTekKolic
+        bPreduprNeg = wPreduprNeg
+        bZemiSamoPrvKontr = wZemiSamoPrvKontr
+    End Sub
     ''' <summary>
     ''' KontrEBoja = "D" takes precedence over RokKontr, so colour mode always titles the form
     ''' "Boi".

@@ -400,7 +400,7 @@ Public Class ObrExcelNarLanleno
             If Stavki(i).STSifra_Art <> "" Then
                 ' Pricing stops at the first article with no price data and returns False for the
                 ' whole set.
-                PoStavki = UnvMater.NajdiCeniITar(wSifOe, Stavki(i).STSifra_Art, wCena, wPTar, wPopust, wSifVal, wsetmera, , , wDokCena)
+                PoStavki = UnvMater.NajdiCeniITar(wSifOe, Stavki(i).STSifra_Art, wCena, wPTar, wPopust, wSifVal, wsetmera, "", "", wDokCena)
                 If Not PoStavki Then Exit For
                 Stavki(i).STImeArt = wSifVal
                 Stavki(i).STSEdmera = wsetmera

@@ -357,7 +357,7 @@ Partial Public Class ObrImpExcelDMPredPriem
 
 
                     .Item("LAN") = acImp(iSlog).LAN
-                    If (UnvMater.NajdiCeniITar(txtSifra_oe.Text, acImp(iSlog).SifraArt, NabCenaNeto, PTar, POsn, StaroImeArt, wPomStr1, wPomStr2, , , , , SpeCena)) Then
+                    If (UnvMater.NajdiCeniITar(txtSifra_oe.Text, acImp(iSlog).SifraArt, NabCenaNeto, PTar, POsn, StaroImeArt, wPomStr1, wPomStr2, 0, 0, 0, 0, SpeCena, 0, 0, 0, 0)) Then
                         .Item("StaroImeArt") = StaroImeArt
                         acImp(iSlog).SpeCena = SpeCena : .Item("SpeCena") = acImp(iSlog).SpeCena
                         ' An article that has prices but an empty old name is still treated as

@@ -327,7 +327,7 @@ Public Class ObrKnizBlagAE
                                 RezAz = SrvGlk.AzStavka(Sifra_Nal, Broj_nal, Datum_Nal, RbrNalog, Kto, Datum_dok, Sifra_Div, RefDok, Sifra_OE, Sifra_Rab, Dolzi,
                                        Pobaruva, Opis, VidNaSt, DatKniz, Grska, BrZap, "", "",
                                        GstavkiOdDok(Gr1).KojaVal, GstavkiOdDok(Gr1).Kurs.ToString, GstavkiOdDok(Gr1).Dev_Dolzi.ToString,
-                                       GstavkiOdDok(Gr1).Dev_Pobaruva.ToString, Nothing, "", GstavkiOdDok(Gr1).Sifra_Div, "")
+                                       GstavkiOdDok(Gr1).Dev_Pobaruva.ToString, Nothing, "", GstavkiOdDok(Gr1).Sifra_Div, "", "")
 
                                 ' A line that is not saved is not reported, and the loop moves on
                                 ' to the next one.

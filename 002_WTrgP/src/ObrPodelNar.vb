@@ -599,7 +599,7 @@ Public Class ObrPodelNar
                                 End If
 
                                 If Not ObrZbMarkPrevNalog.PostaviNalog(.Sifra_oe, .Sifra_Nar, .Broj_DevN, MojNaracDev.MojaBazaNarac.Sifra_Za_Dok, MojNaracDev.MojaBazaNarac.Sifra_Za_Org, _
-                                        MojNaracDev.MojaBazaNarac.Dat_Isporaka, "", MojNaracDev.MojaBazaNarac.Sifra_Za_Prim, "", "", sqlTrans) Then
+                                        MojNaracDev.MojaBazaNarac.Dat_Isporaka, "", MojNaracDev.MojaBazaNarac.Sifra_Za_Prim, "", "", sqlTrans, Nothing) Then
                                     DaliGenerira = True
                                 End If
 
@@ -696,7 +696,7 @@ Public Class ObrPodelNar
                             End If
 
                             If Not ObrZbMarkPrevNalog.PostaviNalog(.Sifra_oe, .Sifra_Nar, .Broj_Nar, MojNarac.Sifra_Za_Dok, MojNarac.Sifra_Za_Org, _
-                                    MojNarac.Dat_Isporaka, "", MojNarac.Sifra_Za_Prim, "", "", sqlTrans) Then
+                                    MojNarac.Dat_Isporaka, "", MojNarac.Sifra_Za_Prim, "", "", sqlTrans, Nothing) Then
                                 DaliGenerira = True
                             End If
                             If j = 1 Then

@@ -68,7 +68,7 @@ Public Class ObrPromProdCena
 
     Protected Overrides Sub NacrtajEkran()
         ' The number of fixed prices decides which price rows are drawn.
-        Dim KolPosCeni As Integer = TekParam.CeniFixKolku()
+        Dim KolPosCeni As Integer = TekParam.CeniFixKolku
 
         GreskaProv.ContainerControl = Me
         'pocetok na prozorec:
@@ -107,7 +107,7 @@ Public Class ObrPromProdCena
             Call DodPoleOpisMe(PrefixNeKod & TekParam.CenaNaslov3, 8, lblCena3, txtCena3, lblStCena3, 10)
             Call DodPoleMeDesnoTxt(1, 10, lblCena3, lblMarza3)
         End If
-        Dim KolPosDodCeni As Integer = TekParam.CeniFixDod()
+        Dim KolPosDodCeni As Integer = TekParam.CeniFixDod
         If KolPosDodCeni > 0 Then
             Call DodPoleOpisMe(PrefixNeKod & TekParam.CenaNaslov4, 8, lblCena4, txtCena4, lblStCena4, 10)
             Call DodPoleMeDesnoTxt(1, 10, lblCena4, lblMarza4)

@@ -735,7 +735,7 @@ Public Class ObrVnesFaktOdLenta
             .SpecFormaPec = wSpecFormaPec
             .Sifra_Nivo = MojNar.Sifra_Nivo
             .Stavki = wStavkiDok
-            .NajdiSmestiZbirovi(.DanDokCena, .DanMagCena)
+            .NajdiSmestiZbirovi(.DanDokCena, .DanMagCena, "")
             If .Zacuvaj(wError) Then
                 .NaknadniObr(SostDataObj.DefiniranNov)
                 TekstPoraki.AppendText("Vnesen e dok." + UnvFormat.OeDokBroj(.Sifra_oe, .Sifra_dok, .Broj_dok) + vbNewLine)
@@ -971,7 +971,7 @@ Public Class ObrVnesFaktOdLenta
                         End If
                     End If
                 Next
-                UnvRabat.ZemiKolicRabat(KolicZbir, wKolicRabat)
+                UnvRabat.ZemiKolicRabat(KolicZbir, wKolicRabat, "")
                 For i = 0 To UBound(TekStavr)
                     TekStavr(i).STUcesKol = wKolicRabat * 100
                     TekStavr(i).STUces = (1 - (1 - TekStavr(i).STUcesOsn / 10000) * (1 - TekStavr(i).STUcesKol / 10000) * (1 - TekStavr(i).STUcesDod / 10000)) * 100

@@ -64,7 +64,7 @@ Public Class ObrZbFaktForm
         txtIznos.Font = fontTekNum
         txtOeNarBroj.Font = fontTekNum
 
-        MojList = New NasLstEd("MojListZbFakt", 2, 5, 820, 300, , True, fontLister, fontPanelika)
+        MojList = New NasLstEd("MojListZbFakt", 2, 5, 820, 300, Nothing, True, fontLister, fontPanelika)
         MojList.TabIndex = 0
         MojList.MozeBrisenjeRed = True
         MojList.PocniCrtanje()

@@ -132,7 +132,7 @@ Public MustInherit Class OpstComboBoxSoSifra
 
     End Function
 
-    Public Function OdberiZapis(ByVal Sifra As String, ByRef DelOdSifra As Boolean) As Boolean
+    Public Function OdberiZapis(ByVal Sifra As String, Optional ByRef DelOdSifra As Boolean = False) As Boolean
 
         ' Unlike OdberiZapisTocnaSifra, a failed search leaves the selection and text as they
         ' were.

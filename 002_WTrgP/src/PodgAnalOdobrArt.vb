@@ -168,7 +168,7 @@ Public Class PodgAnalOdobrArt
     ''' The key depends on ImeNaUserot(). For example "X" gives "XAnalOdobrArt".
     ''' </summary>
     Protected Overrides Function ImeInterno() As String
-        Return (ImeNaUserot() & "AnalOdobrArt")
+        Return (ImeNaUserot & "AnalOdobrArt")
     End Function
 
     Protected Overrides Function PregledKadeDef() As String

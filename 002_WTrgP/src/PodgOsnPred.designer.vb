@@ -1,6 +1,11 @@
 Partial Class PodgOsnPred
     Inherits WTrgP.PodgOpst
 
+    Public Sub New(ByVal KodTabela As String, ByVal AktMoznost As String)
+        MyBase.New(KodTabela, AktMoznost)
+        InitializeComponent()
+    End Sub
+
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 

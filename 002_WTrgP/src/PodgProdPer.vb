@@ -122,7 +122,7 @@ Public Class PodgProdPer
             Me.btnEkran.Checked = True
             Me.txtOrgEd.Text = "1"
 
-            Me.lstTipDok.CekirajOdLista("1")
+            Me.lstTipDok.CekirajOdLista(New String() {"1"})
 
         Else ' Odi 
             Me.btnXLS.Checked = True

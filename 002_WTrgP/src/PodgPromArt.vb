@@ -665,7 +665,7 @@ Public Class PodgPromArt
         Dim ListiOE As String()
         ' The units that the report covers come from the unit or unit group entered, filtered
         ' through DajOrgEdPrivil. This step never blocks the run.
-        DajOrgEdPrivil(ListiOE, txtOrgEd.Text, txtGOrgEd.Text)
+        DajOrgEdPrivil(ListiOE, txtOrgEd.Text, txtGOrgEd.Text, "", "", "", "")
         IzvestajotESoOrgEd = True
         SakamIzvZaOrgEd = ListiOE
 

@@ -191,7 +191,7 @@ Partial Public Class PodgVirman
         End With
 
         chPosebniV.Text = UCase(resTek.GetStrRob("p-pec_posebni_nal"))
-        chPosebniV.Font = New Drawing.Font(TekProm.fontTekNum, 10, FontStyle.Regular + FontStyle.Bold)
+        chPosebniV.Font = New Drawing.Font(TekProm.fontTekNum, 10, FontStyle.Regular Or FontStyle.Bold)
 
         ' This runs after grboxOsn moves up 20. grboxSifNacIOS sits 185 pixels in from grboxOsn's
         ' right edge and is brought to front because it overlaps it.

@@ -237,7 +237,9 @@ Partial Public Class PodgZalGrupOE
         IzvMater.GrOrgEd(KadeIzv, OrgED, OrgEdPodr, KoiArt, _
            txtArtOd.Text.Trim, txtArtDo.Text.Trim, txtKto.Text.Trim, txtGr.Text.Trim, _
               txtPodg.Text.Trim, txtLok.Text.Trim, PrikPak, KoiCeni, _
-               txtBrandOd.Text.Trim, txtSifZbiren.Text.Trim, UL, PrikLok, SoStavki, PismoPrikTez)
+               txtBrandOd.Text.Trim, txtSifZbiren.Text.Trim, UL, PrikLok, SoStavki, PismoPrikTez, _
+               DaNe.Ne, DaNe.Da, "", "", "", "", "", DaNe.Ne, 3, DaNe.Ne, "", DaNe.Ne, DaNe.Ne, DaNe.Ne, "", "", DaNe.Da, "", "", _
+               "", "", "", "", "", DaNe.Ne, DaNe.Ne, "", "", "", False, "", "", "", "", "")
 
 
     End Sub

@@ -16,7 +16,7 @@ Partial Public Class PrefDokVoDrFirma
     Private Function VnesiNivo() As Boolean
         Dim br, i, Br_pod As Integer
         Dim Obj As New BazaNivo
-        Dim W As NarizBase.Objekti.Greski
+        Dim W As Greski
 
         Dim PostoiVoOdrKat As Boolean
         Dim BrojSlogovi As String
@@ -98,7 +98,7 @@ Partial Public Class PrefDokVoDrFirma
     Private Function VnesiKDrugo1() As Boolean
         Dim br, i, Br_pod As Integer
         Dim Obj As New BazaKDrugo1
-        Dim W As NarizBase.Objekti.Greski
+        Dim W As Greski
 
         Dim PostoiVoOdrKat As Boolean
         Dim BrojSlogovi As String
@@ -166,7 +166,7 @@ Partial Public Class PrefDokVoDrFirma
     Private Function VnesiKDrugo2() As Boolean
         Dim br, i, Br_pod As Integer
         Dim Obj As New BazaKDrugo2
-        Dim W As NarizBase.Objekti.Greski
+        Dim W As Greski
 
         Dim PostoiVoOdrKat As Boolean
         Dim BrojSlogovi As String
@@ -234,7 +234,7 @@ Partial Public Class PrefDokVoDrFirma
     Private Function VnesiKDrugo3() As Boolean
         Dim br, i, Br_pod As Integer
         Dim Obj As New BazaKDrugo3
-        Dim W As NarizBase.Objekti.Greski
+        Dim W As Greski
 
         Dim PostoiVoOdrKat As Boolean
         Dim BrojSlogovi As String
@@ -302,7 +302,7 @@ Partial Public Class PrefDokVoDrFirma
     Private Function VnesiKDrugo4() As Boolean
         Dim br, i, Br_pod As Integer
         Dim Obj As New BazaKDrugo4
-        Dim W As NarizBase.Objekti.Greski
+        Dim W As Greski
 
         Dim PostoiVoOdrKat As Boolean
         Dim BrojSlogovi As String
@@ -371,7 +371,7 @@ Partial Public Class PrefDokVoDrFirma
 
         Dim br, i, Br_pod As Integer
         Dim Obj As New BazaKDrugo5
-        Dim W As NarizBase.Objekti.Greski
+        Dim W As Greski
 
         Dim PostoiVoOdrKat As Boolean
         Dim BrojSlogovi As String

@@ -98,7 +98,7 @@ Public Class UnvNarVoDokr
             ' The order is marked "Z" only after its document is saved. If the save fails, the
             ' order keeps its status.
             ObrStatNar.StaviStatusNar(MojNar.Sifra_oe, MojNar.Sifra_Nar, _
-                                      MojNar.Broj_Nar, "Z")
+                                      MojNar.Broj_Nar, "Z", "")
             Uspesno = True
             ' NovBroj is set only on success. On failure the caller's value is left as it was.
             NovBroj = MojDokr.Broj_dok

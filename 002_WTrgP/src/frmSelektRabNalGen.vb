@@ -167,7 +167,7 @@ Public Class frmSelektRabNalGen
             .DodajKolona(sPolinja(3), sImeNsl(3), txtOpis, 240)
             ' RabNalId and Sifra_PProces are returned on acceptance through OdbranRabNalId and
             ' OdbranSifProces.
-            .DodajKolona(sPolinja(4), sImeNsl(4), txtRabNalId, , True)
+            .DodajKolona(sPolinja(4), sImeNsl(4), txtRabNalId, 0, True)
             .DodajKolona(sPolinja(5), sImeNsl(5), txtSifProces, 50, True)
         End With
 

@@ -200,7 +200,7 @@ Public Class frmSelektWHMLot
             .DodajKolona(sPolinja(2), sImeNsl(2), txtLok, 100)
             .DodajKolona(sPolinja(3), sImeNsl(3), txtRokRed, 90)
             .DodajKolona(sPolinja(4), sImeNsl(4), txtZaliha, 100)
-            .DodajKolona(sPolinja(5), sImeNsl(5), txtSSCC, , True)
+            .DodajKolona(sPolinja(5), sImeNsl(5), txtSSCC, 0, True)
             ' Only when DaliSSCC is "D" does the SSCC column get PoleSetReadOnly False and a width
             ' of 155.
             If TekParam.DaliSSCC = "D" Then
