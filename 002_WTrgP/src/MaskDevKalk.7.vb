@@ -223,7 +223,7 @@ Partial Public Class MaskDevKalk
         ElseIf MojDevKalk.SostObj = SostDataObj.DefiniranOdBaza Then
             If Not Msg.Norrelor("prifati-ceni-izm", _
                 EkranOpst.PrefixDaKod & "da-stanat-tek", _
-                DaNe.Da, , "KopceDA") Then
+                DaNe.Da, True, "KopceDA") Then
                 MojDevKalk.DaliCenaSoa = "N"
             End If
         End If

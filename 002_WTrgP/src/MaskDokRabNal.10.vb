@@ -29,7 +29,7 @@ Partial Public Class MaskDokRabNal
                 End If
             End If
         Else
-            NajdiLotOdRabNal(bLotOdRabNal, wSifArtSur, wKolProiz)
+            NajdiLotOdRabNal(bLotOdRabNal, wSifArtSur, wKolProiz, wKolic)
         End If
         MojDokRabNal.BrojRabN = txtBrRabNal.Text.Trim
         ' A default phase is proposed only when the phase is empty and phases are enabled. The

@@ -36,7 +36,7 @@ Partial Public Class MaskDokrStavki
     End If
     Dim Cena As Decimal
     Dim Neto As String
-    Cena = UnvMater.CenaTendNajdi(wSifArt, wSpecTend, bVoForma.MojDokr.Datum_dok, , , Neto)
+    Cena = UnvMater.CenaTendNajdi(wSifArt, wSpecTend, bVoForma.MojDokr.Datum_dok, 0, False, Neto, "")
     If Neto <> "N" Then
       If Cena > 0 Then
         wCena = Cena
@@ -64,7 +64,7 @@ Partial Public Class MaskDokrStavki
     Dim wSpecOeTend As String
     wSpecOeTend = "900001"
     Dim Cena As Decimal
-    Cena = UnvMater.CenaTendNajdi(wSifArt, wSpecOeTend, bVoForma.MojDokr.Datum_dok, , , Neto)
+    Cena = UnvMater.CenaTendNajdi(wSifArt, wSpecOeTend, bVoForma.MojDokr.Datum_dok, 0, False, Neto, "")
     If Neto <> "N" Then
       If Cena > 0 Then
         Return Cena
@@ -183,7 +183,7 @@ Partial Public Class MaskDokrStavki
       With MojDokr.Stavki(I)
         If UnvNarVoDokr.DajNarIdPoDokr(MojDokr.DokrID, .STSifra_Art, .STKolic, iNarId) = False Then Continue For
         If iNarId <= 0 Then Continue For
-        If UnvNarVoDokr.DajSifNarZaNarId(iNarId, , cNar2, cNar1) = False Then Continue For
+        If UnvNarVoDokr.DajSifNarZaNarId(iNarId, "", cNar2, cNar1) = False Then Continue For
         .STNarVrska = cNar2.ToString & "/" & cNar1.ToString
       End With
     Next

@@ -41,4 +41,12 @@ Partial Public Class obrKniz
         Dim Sifra_oe, NabFIFO, Nabavni As String
     End Structure
 
+    ''' <summary>
+    ''' For a firm whose TWCD setting is "TW": a ledger line with no division of its own is booked
+    ''' on its org unit as division too. The code holds no other trace of this rule.
+    ''' </summary>
+    Private Shared Sub TWCD_Org_I_Drugo(ByRef GS As GStavki)
+        If GS.Sifra_Div = "" Then GS.Sifra_Div = GS.Sifra_OE
+    End Sub
+
 End Class

@@ -355,7 +355,7 @@ Namespace Global.WTrgP
                      wNarID_Povrat = wPodNaracki(i).NarID_PodNar
                      Dim NarId As Integer = wNarID_Povrat
                      Dim SO, SN, BN As String
-                     If UnvNarForm.NajdiNarPoNarID(NarId, SO, SN, BN) Then
+                     If UnvNarForm.NajdiNarPoNarID(NarId, SO, SN, BN, Nothing) Then
                         MojNaracPovrat.ForsNov = False
                         ' On a load failure this exits without resetting, so the flags keep the
                         ' values set so far.
@@ -460,8 +460,8 @@ Namespace Global.WTrgP
                         KolicPovratMagStav = 0
                      End If
                   End If
-                  MojList.DodajRedica(pStrStavr, pImeArt, pEdMera, KolicIsporac.ToString(bKolicFormat), KolicPovratNaracPov.ToString(bKolicFormat), MojaCena.ToString(bCenaFormat), _
-                                       PodUces.ToString("0.###"), pDanDokCena, KolicPovratMagStav.ToString(bKolicFormat))
+                  MojList.DodajRedica(New String() {pStrStavr, pImeArt, pEdMera, KolicIsporac.ToString(bKolicFormat), KolicPovratNaracPov.ToString(bKolicFormat), MojaCena.ToString(bCenaFormat), _
+                                       PodUces.ToString("0.###"), pDanDokCena, KolicPovratMagStav.ToString(bKolicFormat)})
                Next
             End With
             MojList.ZavrsiCrtanjeBezFokus()
