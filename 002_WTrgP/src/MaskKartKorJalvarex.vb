@@ -759,8 +759,9 @@ Public Class MaskKartKorJalvarex
     Private Sub MojTabCel_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MojTabCel.SelectedIndexChanged
 
         If MojTabCel.SelectedTab Is MojTabOsnPod Then
-            ' The key field gets focus only while it can still be edited.
-            If txtSifKor.Enabled = True AndAlso txtSifKor.ReadOnly = False Then Me.ActiveControl = txtSifKor
+            ' The key field gets focus only while it can still be edited. Mono raises this event
+            ' already when NacrtajEkran adds the first tab, before the field is on the form.
+            If txtSifKor.Enabled = True AndAlso txtSifKor.ReadOnly = False AndAlso Me.Contains(txtSifKor) Then Me.ActiveControl = txtSifKor
         End If
 
         ' Any tab change clears both grid flags, even when switching onto a grid tab, until a grid

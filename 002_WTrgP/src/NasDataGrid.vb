@@ -179,6 +179,8 @@ Public Class NasDataGrid : Inherits DataGrid
             ' field is looked up on DataGrid itself; asking the subclass type would return
             ' Nothing.
             Dim fieldInfo As System.Reflection.FieldInfo = (dummyGrid.GetType.GetField("headerFontHeight", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance))
+            ' Mono's DataGrid has no such field: its header keeps its own height there.
+            If fieldInfo Is Nothing Then Exit Sub
             currentHeadFontHeight = fieldInfo.GetValue(Me)
             ' A negative height leaves the grid's own header height in place.
             If ColumnHeaderHeight >= 0 Then

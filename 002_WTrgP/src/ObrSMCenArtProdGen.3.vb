@@ -46,6 +46,12 @@ Partial Public Class ObrSMCenArtProdGen
 
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         components = New System.ComponentModel.Container
+        ' The code fields are made here, once the name labels they fill exist.
+        txtSifArtX = New TugaSifra("KatArt", 6, txtImeArtX, Nothing)
+        txtWArt = New TugaSifra("KatArt", 6, lblWImeArt, Nothing)
+        txtArt = New TugaSifra("KatArt", 6, lblImeArt, Nothing)
+        txtSifra_LayOutX = New TugaSifra("LayOut", 4, lblImeLayOutX, False, Nothing)
+        txtSifArtTocenX = New TugaSifra("KatArt", 6, lblImeArtTocenX, Nothing, True)
     End Sub
 
     Public Sub New(ByVal AktMoznost As String, ByVal wSifraOdnadvor As String)

@@ -5,24 +5,24 @@ Partial Public Class ObrSMCenArtProdGen
 
 #Region " Windows Form Designer generated code "
 
-    Private WithEvents txtIme1 As WTrgP.OpstTextBox
-    Private WithEvents cmdIstorNabC As System.Windows.Forms.Button
+    Private WithEvents txtIme1 As New OpstTextBox
+    Private WithEvents cmdIstorNabC As New System.Windows.Forms.Button
     Private WithEvents txtArt As WTrgP.TugaSifra
-    Private WithEvents cmdSetZgolX As System.Windows.Forms.Button
-    Private WithEvents txtXVaziDo As WTrgP.DatumTextBox
+    Private WithEvents cmdSetZgolX As New System.Windows.Forms.Button
+    Private WithEvents txtXVaziDo As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
 
-    Private WithEvents txtXVaziOd As WTrgP.DatumTextBox
+    Private WithEvents txtXVaziOd As New DatumTextBox(DatumTextBox.OgranicuvanjaDatum.Nema)
     Private WithEvents txtSifra_LayOutX As WTrgP.TugaSifra
-    Private WithEvents lstSifPodgX As WTrgP.OpstTugaComboBox
+    Private WithEvents lstSifPodgX As New OpstTugaComboBox("Podgrupi", True, IIf(TekParam.AlfaPodgrupa = "D", OpstSifrovnik.KakovSifrovnikString.ImePaSifra, OpstSifrovnik.KakovSifrovnikString.SifraPaIme), False)
     Private WithEvents txtSifArtTocenX As WTrgP.TugaSifra
-    Private WithEvents optAkciskiX As WTrgP.OpstRadioButton
-    Private WithEvents optRedovenX As WTrgP.OpstRadioButton
-    Private WithEvents optAnalizaX As WTrgP.OpstRadioButton
-    Private WithEvents MojTabOtvAkc As WTrgP.OpstEdenTabPage
-    Private WithEvents MojTabPoed As WTrgP.OpstEdenTabPage
-    Private WithEvents MojTabAnaliza As WTrgP.OpstEdenTabPage
-    Private WithEvents MojTabAkc As WTrgP.OpstEdenTabPage
-    Private WithEvents cmdBrowse As System.Windows.Forms.Button
+    Private WithEvents optAkciskiX As New OpstRadioButton
+    Private WithEvents optRedovenX As New OpstRadioButton
+    Private WithEvents optAnalizaX As New OpstRadioButton
+    Private WithEvents MojTabOtvAkc As New OpstEdenTabPage("", TipoviEkrani.Obr)
+    Private WithEvents MojTabPoed As New OpstEdenTabPage("", TipoviEkrani.Obr)
+    Private WithEvents MojTabAnaliza As New OpstEdenTabPage("", TipoviEkrani.Obr)
+    Private WithEvents MojTabAkc As New OpstEdenTabPage("", TipoviEkrani.Obr)
+    Private WithEvents cmdBrowse As New System.Windows.Forms.Button
     Private WithEvents lstPerCenCeni As WTrgP.NasLstEd
 
 #End Region
@@ -67,34 +67,34 @@ Partial Public Class ObrSMCenArtProdGen
     ''' The fields below have no WithEvents, so no Handles clause can refer to them. Any event
     ''' on them has to be attached with AddHandler.
     ''' </summary>
-    Private GreskaProv As System.Windows.Forms.ErrorProvider
-    Private grboxOsn As System.Windows.Forms.GroupBox
-    Private grboxTek As System.Windows.Forms.GroupBox
-    Private grboxUslovi As System.Windows.Forms.GroupBox
-    Private grboxOsnX As System.Windows.Forms.GroupBox
-    Private grboxOptX As System.Windows.Forms.GroupBox
+    Private GreskaProv As New System.Windows.Forms.ErrorProvider
+    Private grboxOsn As New System.Windows.Forms.GroupBox
+    Private grboxTek As New System.Windows.Forms.GroupBox
+    Private grboxUslovi As New System.Windows.Forms.GroupBox
+    Private grboxOsnX As New System.Windows.Forms.GroupBox
+    Private grboxOptX As New System.Windows.Forms.GroupBox
 
-    Private lblSifArtTocenX As System.Windows.Forms.Label
+    Private lblSifArtTocenX As New System.Windows.Forms.Label
 
-    Private lblImeArtTocenX As System.Windows.Forms.Label
+    Private lblImeArtTocenX As New System.Windows.Forms.Label
 
-    Private lblSifPodgX As System.Windows.Forms.Label
-    Private lblSifra_LayOutX As System.Windows.Forms.Label
-    Private lblImeLayOutX As System.Windows.Forms.Label
+    Private lblSifPodgX As New System.Windows.Forms.Label
+    Private lblSifra_LayOutX As New System.Windows.Forms.Label
+    Private lblImeLayOutX As New System.Windows.Forms.Label
 
-    Private lblXVaziOd As System.Windows.Forms.Label
-    Private lblXVaziDo As System.Windows.Forms.Label
-    Private lblSetZgolX As System.Windows.Forms.Label
-    Private txtSetZgolX As WTrgP.NumTextBox
-    Private lblSetMarzaX As System.Windows.Forms.Label
-    Private txtSetMarzaX As WTrgP.NumTextBox
+    Private lblXVaziOd As New System.Windows.Forms.Label
+    Private lblXVaziDo As New System.Windows.Forms.Label
+    Private lblSetZgolX As New System.Windows.Forms.Label
+    Private txtSetZgolX As New NumTextBox
+    Private lblSetMarzaX As New System.Windows.Forms.Label
+    Private txtSetMarzaX As New NumTextBox
 
-    Private txtImeArtX As OpstTextBox
-    Private txtProcOsnX As NumTextBox
+    Private txtImeArtX As New OpstTextBox
+    Private txtProcOsnX As New NumTextBox
 
-    Private lblXIdAkcCen As System.Windows.Forms.Label
-    Private lblXImeAkcCen As System.Windows.Forms.Label
-    Private txtXImeAkcCen As OpstTextBox
+    Private lblXIdAkcCen As New System.Windows.Forms.Label
+    Private lblXImeAkcCen As New System.Windows.Forms.Label
+    Private txtXImeAkcCen As New OpstTextBox
 
 
     ''' <summary>
@@ -105,7 +105,7 @@ Partial Public Class ObrSMCenArtProdGen
     Private bBeseNabRX As Decimal
     Private bBeseMarzaX As Decimal
     Private bBeseCenaRX As Decimal
-    Private grWboxOsn As System.Windows.Forms.GroupBox
+    Private grWboxOsn As New System.Windows.Forms.GroupBox
     Private bTekCen_SifArt_Org_W As String
     Private bTekCen_ID_Org_W As Integer
     Private bTekCenVerif As Boolean 'Dali tekovnata cena e potvrdena
@@ -114,75 +114,75 @@ Partial Public Class ObrSMCenArtProdGen
     ''' NullReferenceException.
     ''' </summary>
     Private acSmCenArtPr_Org_W() As BazaTenokSMCenArtProd.SmCenArtPr_Org
-    Private lblWArt As System.Windows.Forms.Label
-    Private lblWImeArt As System.Windows.Forms.Label
+    Private lblWArt As New System.Windows.Forms.Label
+    Private lblWImeArt As New System.Windows.Forms.Label
 
-    Private lblIdAkcCen_W As System.Windows.Forms.Label
-    Private lbltxtIDAkcCen_W As System.Windows.Forms.Label
-    Private lblImeAkcCen_W As System.Windows.Forms.Label
+    Private lblIdAkcCen_W As New System.Windows.Forms.Label
+    Private lbltxtIDAkcCen_W As New System.Windows.Forms.Label
+    Private lblImeAkcCen_W As New System.Windows.Forms.Label
 
-    Private lblWTekNabCena As System.Windows.Forms.Label
-    Private lbltxtWTekNabCena As System.Windows.Forms.Label
-    Private lblWTekProdCena As System.Windows.Forms.Label
-    Private lbltxtWTekProdCena As System.Windows.Forms.Label
-    Private lblWTekMarzaProc As System.Windows.Forms.Label
-    Private lbltxtWTekMarzaProc As System.Windows.Forms.Label
-    Private lblWZemiVaznost As System.Windows.Forms.Label
-    Private lblTekOperac_W As System.Windows.Forms.Label
-    Private lblWVaziOd As System.Windows.Forms.Label
-    Private lblWVaziDo As System.Windows.Forms.Label
-    Private lblWNovaCenaProd As System.Windows.Forms.Label
-    Private lblWNovaMarzaProc As System.Windows.Forms.Label
-    Private lblWTekSost As System.Windows.Forms.Label
-    Private lbltxtWTekSost As System.Windows.Forms.Label
+    Private lblWTekNabCena As New System.Windows.Forms.Label
+    Private lbltxtWTekNabCena As New System.Windows.Forms.Label
+    Private lblWTekProdCena As New System.Windows.Forms.Label
+    Private lbltxtWTekProdCena As New System.Windows.Forms.Label
+    Private lblWTekMarzaProc As New System.Windows.Forms.Label
+    Private lbltxtWTekMarzaProc As New System.Windows.Forms.Label
+    Private lblWZemiVaznost As New System.Windows.Forms.Label
+    Private lblTekOperac_W As New System.Windows.Forms.Label
+    Private lblWVaziOd As New System.Windows.Forms.Label
+    Private lblWVaziDo As New System.Windows.Forms.Label
+    Private lblWNovaCenaProd As New System.Windows.Forms.Label
+    Private lblWNovaMarzaProc As New System.Windows.Forms.Label
+    Private lblWTekSost As New System.Windows.Forms.Label
+    Private lbltxtWTekSost As New System.Windows.Forms.Label
 
 
     Private bBeseProcMarza_W As Decimal
-    Private lblYIdAkcCen As System.Windows.Forms.Label
-    Private lblYImeAkcCen As System.Windows.Forms.Label
-    Private lbltxtYImeAkcCen As System.Windows.Forms.Label
-    Private lblYVaziOd As System.Windows.Forms.Label
-    Private lblYVaziDo As System.Windows.Forms.Label
-    Private lblYDefDatNabC As System.Windows.Forms.Label
-    Private lblYOdberiAkcCen As System.Windows.Forms.Label
-    Private txtYImeArt As OpstTextBox
+    Private lblYIdAkcCen As New System.Windows.Forms.Label
+    Private lblYImeAkcCen As New System.Windows.Forms.Label
+    Private lbltxtYImeAkcCen As New System.Windows.Forms.Label
+    Private lblYVaziOd As New System.Windows.Forms.Label
+    Private lblYVaziDo As New System.Windows.Forms.Label
+    Private lblYDefDatNabC As New System.Windows.Forms.Label
+    Private lblYOdberiAkcCen As New System.Windows.Forms.Label
+    Private txtYImeArt As New OpstTextBox
     Private bBeseYDatumNabC As Date
-    Private txtYTekCena As NumTextBox
-    Private txtYTekNabCena As NumTextBox
-    Private txtYMarzaSoAkc As NumTextBox
-    Private txtYId1 As OpstTextBox
-    Private txtSifArtOrigY As OpstTextBox
-    Private txtProcOsnY As NumTextBox
+    Private txtYTekCena As New NumTextBox
+    Private txtYTekNabCena As New NumTextBox
+    Private txtYMarzaSoAkc As New NumTextBox
+    Private txtYId1 As New OpstTextBox
+    Private txtSifArtOrigY As New OpstTextBox
+    Private txtProcOsnY As New NumTextBox
     Private bBeseY_Art As String
     Private bBeseNamalProc_Y As Decimal
 
-    Private lblArt As System.Windows.Forms.Label
-    Private lblImeArt As System.Windows.Forms.Label
-    Private lblIDCen As System.Windows.Forms.Label
-    Private lblImeCen As System.Windows.Forms.Label
-    Private lblVaziOd As System.Windows.Forms.Label
-    Private lblVaziDo As System.Windows.Forms.Label
-    Private lblAkciski As System.Windows.Forms.Label
-    Private lblAktiven As System.Windows.Forms.Label
-    Private lblTekOperac As System.Windows.Forms.Label
-    Private lblCenaProd As System.Windows.Forms.Label
-    Private lblRabat As System.Windows.Forms.Label
-    Private lblKask As System.Windows.Forms.Label
-    Private lblDodaj As System.Windows.Forms.Label
-    Private lblNaFakt As System.Windows.Forms.Label
-    Private lblAktivenStav As System.Windows.Forms.Label
-    Private lblCenID As System.Windows.Forms.Label
+    Private lblArt As New System.Windows.Forms.Label
+    Private lblImeArt As New System.Windows.Forms.Label
+    Private lblIDCen As New System.Windows.Forms.Label
+    Private lblImeCen As New System.Windows.Forms.Label
+    Private lblVaziOd As New System.Windows.Forms.Label
+    Private lblVaziDo As New System.Windows.Forms.Label
+    Private lblAkciski As New System.Windows.Forms.Label
+    Private lblAktiven As New System.Windows.Forms.Label
+    Private lblTekOperac As New System.Windows.Forms.Label
+    Private lblCenaProd As New System.Windows.Forms.Label
+    Private lblRabat As New System.Windows.Forms.Label
+    Private lblKask As New System.Windows.Forms.Label
+    Private lblDodaj As New System.Windows.Forms.Label
+    Private lblNaFakt As New System.Windows.Forms.Label
+    Private lblAktivenStav As New System.Windows.Forms.Label
+    Private lblCenID As New System.Windows.Forms.Label
     Private bSifraOdnadvor As String
 
-    Private lblIdAkcCen_OTV As System.Windows.Forms.Label
-    Private lblImeAkcCen_OTV As System.Windows.Forms.Label
-    Private txtImeAkcCen_OTV As OpstTextBox
-    Private grboxTek_OTV As System.Windows.Forms.GroupBox
-    Private lblVaziOd_OTV As System.Windows.Forms.Label
-    Private lblVaziDo_OTV As System.Windows.Forms.Label
-    Private lblNovAkcCen_OTV As System.Windows.Forms.Label
-    Private lblEditAkcCen_OTV As System.Windows.Forms.Label
-    Private lblTekOperac_OTV As System.Windows.Forms.Label
+    Private lblIdAkcCen_OTV As New System.Windows.Forms.Label
+    Private lblImeAkcCen_OTV As New System.Windows.Forms.Label
+    Private txtImeAkcCen_OTV As New OpstTextBox
+    Private grboxTek_OTV As New System.Windows.Forms.GroupBox
+    Private lblVaziOd_OTV As New System.Windows.Forms.Label
+    Private lblVaziDo_OTV As New System.Windows.Forms.Label
+    Private lblNovAkcCen_OTV As New System.Windows.Forms.Label
+    Private lblEditAkcCen_OTV As New System.Windows.Forms.Label
+    Private lblTekOperac_OTV As New System.Windows.Forms.Label
 
 
 #End Region

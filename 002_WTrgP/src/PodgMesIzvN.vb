@@ -524,9 +524,7 @@ Public Class PodgMesIzvN
     ''' </summary>
     Private Sub DajRabDenovi()
         Dim sKrajDatum As String = Konv.ObjVoStr(Date.DaysInMonth(txtOd.Value.Year, txtOd.Value.Month))
-        ' Convert.ToDateTime reads this string with the current culture, so it depends on that
-        ' culture putting the day first. For a 30-day month the string is "30/<month>/<year>".
-        Dim KrajDatum As Date = Konv.ObjVoDate(Convert.ToDateTime(sKrajDatum & "/" & txtOd.Value.Month & "/" & txtOd.Value.Year))
+        Dim KrajDatum As Date = New Date(txtOd.Value.Year, txtOd.Value.Month, CInt(sKrajDatum))
         txtRabDenMes.Text = Konv.ObjVoStr(BrRabDenovi(DatVre.PrvDatumMesec(txtOd.Value), KrajDatum, DaNe.Ne))
         txtRabDenTek.Text = Konv.ObjVoStr(BrRabDenovi(DatVre.PrvDatumMesec(txtOd.Value), txtOd.Value, DaNe.Ne))
     End Sub

@@ -518,10 +518,8 @@ Partial Public Class PodgSTTKomercReg
         If txtOd.Value <= txtDo.Value Then
             sSredinu = Konv.ObjVoStr(Date.DaysInMonth(txtDo.Value.Year, txtDo.Value.Month))
 
-            ' This is the last day of the To month. For a To date in a 30-day month the string is
-            ' "30/<month>/<year>". Convert.ToDateTime parses it with the current culture, so it is
-            ' read as day/month/year only under a day-first culture.
-            dpom = Konv.ObjVoDate(Convert.ToDateTime(sSredinu & "/" & Convert.ToString(txtDo.Value.Month) & "/" & Convert.ToString(txtDo.Value.Year)))
+            ' The last day of the To month.
+            dpom = New Date(txtDo.Value.Year, txtDo.Value.Month, CInt(sSredinu))
 
 
             ' Month total runs from the first to the last day of the To month. The From date plays

@@ -774,7 +774,6 @@ Public Class PodgSalesToTrade
     Private Sub DajRabDenovi()
         Dim da As String
         Dim oddo As Date
-        Dim od01 As String
         Dim iZemiGodina As Integer
 
         ' When From is after To, nothing is recalculated, and the boxes keep their previous
@@ -783,11 +782,7 @@ Public Class PodgSalesToTrade
             'posleden den vo mesecot na do datum
             iZemiGodina = txtDo.Value.Year
             da = Konv.ObjVoStr(Date.DaysInMonth(iZemiGodina, txtDo.Value.Month))
-            ' This builds a day/month/year string and parses it with the current culture. It
-            ' therefore relies on a day-first date order: under a month-first culture, day 30
-            ' would not parse as intended.
-            od01 = da & "/" & Convert.ToString(txtDo.Value.Month) & "/" & Convert.ToString(txtDo.Value.Year)
-            oddo = Konv.ObjVoDate(Convert.ToDateTime(od01))
+            oddo = New Date(iZemiGodina, txtDo.Value.Month, CInt(da))
 
             txtRabDenMes.Text = Konv.ObjVoStr(UnvFunkcii.BrRabDenovi(DatVre.PrvDatumMesec(txtDo.Value), oddo, DaNe.Ne))
             txtRabDenTek.Text = Konv.ObjVoStr(UnvFunkcii.BrRabDenovi(DatVre.PrvDatumMesec(txtDo.Value), txtDo.Value, DaNe.Ne))

@@ -1,6 +1,7 @@
 ' Stand-in for CrystalDecisions.Windows.Forms.CrystalReportViewer, the Crystal Reports WinForms
 ' viewer. It shows the ReportDocument's name, title and parameters above a grid with the rows of
-' its tables; each table of the report's DataSet is one page. A toolbar button prints the report.
+' its tables; each table of the report's DataSet is one page. Toolbar buttons print the report and
+' export it to a PDF or Excel file, as the viewer's own toolbar does.
 
 Namespace Global.CrystalDecisions.Windows.Forms
 
@@ -9,6 +10,7 @@ Namespace Global.CrystalDecisions.Windows.Forms
 
         Private ReadOnly pnlAlatki As New Panel
         Private WithEvents btnPecati As New Button
+        Private WithEvents btnIzvezi As New Button
         Private ReadOnly lblStrana As New Label
         Private ReadOnly lblZaglavie As New Label
         Private WithEvents dgRedovi As New DataGridView
@@ -25,11 +27,17 @@ Namespace Global.CrystalDecisions.Windows.Forms
                 .Location = New Point(4, 2)
                 .Size = New Size(75, 23)
             End With
+            With btnIzvezi
+                .Text = "Export"
+                .Location = New Point(84, 2)
+                .Size = New Size(75, 23)
+            End With
             With lblStrana
                 .AutoSize = True
-                .Location = New Point(90, 6)
+                .Location = New Point(170, 6)
             End With
             pnlAlatki.Controls.Add(btnPecati)
+            pnlAlatki.Controls.Add(btnIzvezi)
             pnlAlatki.Controls.Add(lblStrana)
             With lblZaglavie
                 .Dock = DockStyle.Top
@@ -53,6 +61,10 @@ Namespace Global.CrystalDecisions.Windows.Forms
         End Sub
 
         Public Property DisplayGroupTree As Boolean
+
+        ''' <summary>Kept only: the grid scrolls its rows itself, and scrolling the viewer would
+        ''' move the toolbar and the header out of sight.</summary>
+        Public Shadows Property AutoScroll As Boolean
 
         Public Property ShowPrintButton As Boolean
             Get
@@ -141,6 +153,24 @@ Namespace Global.CrystalDecisions.Windows.Forms
             Catch ex As Exception
                 MessageBox.Show(ex.Message, "Print")
             End Try
+        End Sub
+
+        Private Sub btnIzvezi_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnIzvezi.Click
+            If Izvestaj Is Nothing Then Return
+            Using sfd As New SaveFileDialog
+                sfd.Filter = "PDF (*.pdf)|*.pdf|Microsoft Excel (*.xls)|*.xls"
+                sfd.FileName = Izvestaj.Ime
+                If sfd.ShowDialog(Me) <> DialogResult.OK Then Return
+                Dim opc As CrystalDecisions.Shared.ExportOptions = Izvestaj.ExportOptions
+                opc.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
+                opc.DestinationOptions = New CrystalDecisions.Shared.DiskFileDestinationOptions With {.DiskFileName = sfd.FileName}
+                opc.ExportFormatType = If(sfd.FilterIndex = 1, CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, CrystalDecisions.Shared.ExportFormatType.Excel)
+                Try
+                    Izvestaj.Export()
+                Catch ex As Exception
+                    MessageBox.Show(ex.Message, "Export")
+                End Try
+            End Using
         End Sub
 
         ' Picture and other cells the grid cannot show stay empty instead of raising a dialog.

@@ -134,3 +134,67 @@ CREATE TABLE CustomPaper (
     Sirina DECIMAL(9,2),
     Visina DECIMAL(9,2)
 );
+
+-- Loyalty card holders (Excel import a-excel-kartkor: sp_ProveriMaticen, SP_ZacuvajKartKor): none.
+CREATE TABLE KartKor (
+    Sifra_OE INT,
+    Sifra_Kor NVARCHAR(20),
+    ImeKor NVARCHAR(100),
+    SMesto NVARCHAR(50),
+    LK NVARCHAR(20),
+    Aktiven NCHAR(1),
+    Nov_Limit DECIMAL(18,2),
+    Sifra_Kup NVARCHAR(10),
+    Sifra_TipKartKor NVARCHAR(10)
+);
+
+-- Clients (.dbf import a-prevz-od-baza: SP_ZacuvajKomint): none.
+CREATE TABLE Komint (
+    Sifra_Kup NVARCHAR(10),
+    ImeKup NVARCHAR(100),
+    Adresa NVARCHAR(100),
+    SMesto NVARCHAR(50),
+    Telefon NVARCHAR(30),
+    Danocen NVARCHAR(30)
+);
+
+-- Articles (KatArt) and document items (Stavr) for the item card a-kartart (sp_stavr_kart_art):
+-- one article with two receipts and an invoice in warehouse 1.
+CREATE TABLE KatArt (
+    Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE,
+    ImeArt NVARCHAR(100),
+    EdMera NVARCHAR(10)
+);
+INSERT INTO KatArt VALUES ('001001', 'Brasno T-400 1kg', 'kg');
+CREATE TABLE Stavr (
+    DokID INT PRIMARY KEY,
+    Sifra_OE INT,
+    Sifra_Dok NVARCHAR(10) COLLATE NOCASE,
+    Broj_Dok INT,
+    Datum_Dok DATETIME,
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Sifra_Kup NVARCHAR(10),
+    VlIzl NCHAR(1),
+    Kolic DECIMAL(18,4),
+    Cena DECIMAL(18,4)
+);
+INSERT INTO Stavr VALUES (1, 1, 'PRI', 3, '2026-11-02', '001001', NULL, 'V', 100, 38.5);
+INSERT INTO Stavr VALUES (2, 1, 'PRI', 5, '2026-11-20', '001001', NULL, 'V', 50, 39);
+INSERT INTO Stavr VALUES (3, 1, 'FAK', 17, '2026-12-01', '001001', NULL, 'I', 30, 55);
+
+-- Operators (a-operatori: SP_lkpSleden_Operatori): none.
+CREATE TABLE Operatori (
+    Sifra_Oper NVARCHAR(10) PRIMARY KEY COLLATE NOCASE,
+    Ime_Oper NVARCHAR(50)
+);
+
+-- Projects (a-proekt: SP_lkpSleden_MK): none.
+CREATE TABLE Proekt (
+    Broj_Proekt NVARCHAR(10) PRIMARY KEY COLLATE NOCASE,
+    ImeProekt NVARCHAR(100)
+);
+
+-- E-mail addresses of clients (a-mail_jalvarex reads Komint.EMail): none.
+ALTER TABLE Komint ADD COLUMN EMail NVARCHAR(100);
+-- The buyer that the import screens' lookups find (SP_lkpSleden_Komint).
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen) VALUES ('000001', 'Kupuvac', '', 'Skopje', '', '');

@@ -15,42 +15,53 @@ Public Class NajavaTests
 
     <Fact>
     Public Sub NajavaOtvoraGlavenProzorecSoMenijata()
-        Dim Menija As New List(Of String), Kopcinja As Integer, Kvadrati As Integer
-        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+        Dim Prozorci As New List(Of String), Menija As New List(Of String), Levo As New List(Of String)
+        Dim Kopcinja, Paneli As Integer
+        Dim Pred As Integer = Sql.Log().Length
+        Dim Glaven As Boolean = Sql.Zapocni("", "",
+            Sub(f)
+                Prozorci.Add(f.GetType().Name)
+                If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka") Else f.Close()
+            End Sub,
             Sub(g)
-                Menija.AddRange(g.Menu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text))
+                Menija.AddRange(g.Menu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text.Trim()))
                 Kopcinja = g.Controls.OfType(Of ToolBar)().Single().Buttons.Count
-                Kvadrati = g.MdiChildren.OfType(Of WTrgP.MeniKvadr)().Count()
+                Paneli = g.MdiChildren.OfType(Of WTrgP.MeniKvadr)().Single().Controls.Count
+                Levo.AddRange(g.pnlLevoPrv.Controls.OfType(Of LinkLabel)().Select(Function(l) l.Name))
             End Sub)
 
         Assert.True(Glaven)
+        Assert.Equal({"KorNajavi"}, Prozorci)
         Assert.NotEmpty(Menija)
-        Assert.DoesNotContain("", Menija.Select(Function(m) m.Trim()))
+        Assert.DoesNotContain("", Menija)
         Assert.True(Kopcinja > 0)
-        Assert.Equal(1, Kvadrati)
-        Dim Log As String = Sql.Log()
-        Assert.Contains("LOGIN operator database wtrg", Log)
+        Assert.True(Paneli > 0)
+        Assert.Contains("a-tekzal", Levo)
+        Dim Log As String = Sql.Log().Substring(Pred)
+        Assert.StartsWith("LOGIN operator database wtrg" & vbLf, Log.Substring(Log.IndexOf("LOGIN")))
         Assert.Contains("EXEC sp_NajdiKorisnikID @ImeNaKorisnik='operator'", Log)
     End Sub
 
     <Fact>
     Public Sub PogresnaLozinkaJaviGreskaIPraSaPovtorno()
         Dim Prozorci As New List(Of String)
-        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f)
-                                                        If TypeOf f Is WTrgP.KorNajavi Then
-                                                            Prozorci.Add("KorNajavi")
-                                                            If Prozorci.Count = 1 Then SqlStandIn.VnesiNajava(f, "operator", "pogresna") Else f.Close()
-                                                        Else
-                                                            Prozorci.Add(SqlStandIn.TekstNaPoraka(f))
-                                                            f.Close()
-                                                        End If
-                                                    End Sub)
+        Dim Pred As Integer = Sql.Log().Length
+        Dim Glaven As Boolean = Sql.Zapocni("", "",
+            Sub(f)
+                If TypeOf f Is WTrgP.KorNajavi Then
+                    Prozorci.Add("KorNajavi")
+                    If Prozorci.Count = 1 Then SqlStandIn.VnesiNajava(f, "operator", "pogresna") Else f.Close()
+                Else
+                    Prozorci.Add(SqlStandIn.TekstNaPoraka(f))
+                    f.Close()
+                End If
+            End Sub)
 
         Assert.False(Glaven)
         Assert.Equal(3, Prozorci.Count)
         Assert.Equal("KorNajavi", Prozorci(0))
-        Assert.Contains("18456", Prozorci(1))
+        Assert.Contains("Greska Broj:  18456", Prozorci(1))
         Assert.Equal("KorNajavi", Prozorci(2))
-        Assert.Contains("LOGIN operator database wtrg: login failed", Sql.Log())
+        Assert.Contains("LOGIN operator database wtrg: login failed", Sql.Log().Substring(Pred))
     End Sub
 End Class

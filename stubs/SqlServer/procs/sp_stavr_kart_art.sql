@@ -1,0 +1,14 @@
+-- Stand-in for SQL Server: procedure sp_stavr_kart_art, the item card (IzvMater.KarticaArtikal):
+-- the article's document items in @Sifra_OE (all units when null) between the optional document
+-- dates, for one partner when @Sifra_Kup is given; inputs (V) and outputs (I) with their value.
+SELECT s.Datum_Dok, s.Sifra_Dok, s.Broj_Dok, s.Sifra_OE, s.VlIzl,
+       CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE 0 END AS Vlez,
+       CASE WHEN s.VlIzl = 'I' THEN s.Kolic ELSE 0 END AS Izlez,
+       s.Cena, s.Kolic * s.Cena AS Iznos, a.ImeArt, a.EdMera
+FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art
+WHERE s.Sifra_Art = @Sifra_Art
+  AND (@Sifra_OE IS NULL OR s.Sifra_OE = @Sifra_OE)
+  AND (@Datum_Dok_Od IS NULL OR s.Datum_Dok >= @Datum_Dok_Od)
+  AND (@Datum_Dok_Do IS NULL OR s.Datum_Dok <= @Datum_Dok_Do)
+  AND (@Sifra_Kup IS NULL OR s.Sifra_Kup = @Sifra_Kup)
+ORDER BY s.Datum_Dok, s.DokID;

@@ -1,0 +1,57 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports ClosedXML.Excel
+Imports Xunit
+
+''' <summary>
+''' A report screen through IzvPreglOpst's own code: the item card (menu a-kartart, PodgKartArt)
+''' runs sp_stavr_kart_art on the SQL Server stand-in into the report, which the viewer shows and
+''' IzvPreglOpst's export routines write to PDF and Excel.
+''' </summary>
+<Collection("WTrgP")>
+Public Class IzvestajTests
+    Private ReadOnly Sql As SqlStandIn
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ' Calls a private routine of the report window (ZacuvajPDF, ZacuvajExcel).
+    Private Shared Sub Povikaj(ByVal Izv As WTrgP.IzvPreglOpst, ByVal Ime As String, ByVal Arg As Object)
+        GetType(WTrgP.IzvPreglOpst).GetMethod(Ime, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Izv, New Object() {Arg})
+    End Sub
+
+    <Fact>
+    Public Sub KarticaArtiklPokazuvaIIzvezuvaStavki()
+        Dim Pdf As String = Path.Combine(Path.GetTempPath(), "KartArt-" & Sql.Port & ".pdf")
+        Dim Xls As String = Path.Combine(Path.GetTempPath(), "KartArt-" & Sql.Port & ".xls")
+        Dim Redovi As Integer = -1
+        ' The installation's Konfig.xml, which the report window reads: no settings.
+        File.WriteAllText(Path.Combine(Path.GetTempPath(), "Konfig.xml"), "<Konfig></Konfig>")
+        SqlStandIn.Postavi("PatekaKonfig", Path.GetTempPath())
+        Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                ' As PodgKartArt runs it for article 1001 (kept as 001001), all dates, preview on screen ("E").
+                WTrgP.IzvMater.KarticaArtikal("E", "1001", "", WTrgP.DaNe.Da, WTrgP.DaNe.Ne, Nothing, Nothing, Nothing, Nothing,
+                    WTrgP.DaNe.Da, WTrgP.RastiOpagja.Opagjacki, "", "", WTrgP.DaNe.Ne, "", WTrgP.DaNe.Ne, "", WTrgP.DaNe.Da,
+                    WTrgP.DaNe.Ne, WTrgP.DaNe.Ne, WTrgP.DaNe.Da)
+                Dim Izv As WTrgP.IzvPreglMater = Application.OpenForms.OfType(Of WTrgP.IzvPreglMater)().Single()
+                Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Viewer.Controls.OfType(Of DataGridView)().Single().RowCount
+                Povikaj(Izv, "ZacuvajPDF", Pdf)
+                Povikaj(Izv, "ZacuvajExcel", Xls)
+                Izv.Close()
+            End Sub)
+
+        Assert.Equal(3, Redovi)
+        Assert.Contains("EXEC sp_stavr_kart_art", Sql.Log())
+        Assert.StartsWith("%PDF", File.ReadAllText(Pdf).Substring(0, 8))
+        ' The export writes .xlsx content also under the .xls name the program gives.
+        Using Kniga As New XLWorkbook(New MemoryStream(File.ReadAllBytes(Xls)))
+            Dim List As IXLWorksheet = Kniga.Worksheet("sp_stavr_kart_art")
+            Assert.Equal({"Datum_Dok", "Sifra_Dok", "Broj_Dok"}, List.Row(1).CellsUsed().Take(3).Select(Function(c) c.GetString()).ToArray())
+            Assert.Equal({"FAK 17", "PRI 5", "PRI 3"}, List.Rows(2, 4).Select(Function(r) r.Cell(2).GetString() & " " & r.Cell(3).GetString()).ToArray())
+        End Using
+    End Sub
+End Class

@@ -1,0 +1,201 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Text
+Imports System.Xml.Linq
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Transfers run from their menu entries against the stand-ins: the Excel import of card holders
+''' (a-excel-kartkor), the .dbf import from a scanner folder (a-prevz-od-baza) and the document
+''' transfer to the central server (wTrgSrv).
+''' </summary>
+<Collection("WTrgP")>
+Public Class PrenosTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+    Private ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-prenos-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        Directory.CreateDirectory(Papka)
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program, opens the menu code and hands its screen (of type T, the window in
+    ''' the main window) to Akcija. Message boxes are written down in Poraki and closed.
+    ''' </summary>
+    Private Sub VoEkran(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f)
+                                                        If TypeOf f Is WTrgP.KorNajavi Then
+                                                            SqlStandIn.VnesiNajava(f, "operator", "lozinka")
+                                                        Else
+                                                            Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                                            f.Close()
+                                                        End If
+                                                    End Sub,
+            Sub(g)
+                WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                Akcija(g.MdiChildren.OfType(Of T)().Single())
+            End Sub)
+        Assert.True(Glaven)
+    End Sub
+
+    ''' <summary>A control of the screen by its name (the fields are not public).</summary>
+    Private Shared Function Kontrola(ByVal Ekran As Form, ByVal Ime As String) As Control
+        Dim Tip As Type = Ekran.GetType()
+        Do
+            Dim p As PropertyInfo = Tip.GetProperty(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return CType(p.GetValue(Ekran, Nothing), Control)
+            Dim f As FieldInfo = Tip.GetField(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            If f IsNot Nothing Then Return CType(f.GetValue(Ekran), Control)
+            Tip = Tip.BaseType
+        Loop
+    End Function
+
+    <Fact>
+    Public Sub ExcelImportNaKartickiZapisuvaNoviKorisnici()
+        Dim Fajl As String = Path.Combine(Papka, "kartki.xlsx")
+        Dim Kniga As Excel.Workbook = New Excel.ApplicationClass().Workbooks.Add()
+        Dim List As Excel.Worksheet = Kniga.Worksheets(1)
+        Dim Redovi As Object()() = {New Object() {"MatBr", "Ime", "Prezime", "", "Sifra"},
+                                    New Object() {"1234567", "Ana", "Petrova", "", "000101"},
+                                    New Object() {"7654321", "Marko", "Markov", "", "000102"}}
+        For r As Integer = 0 To Redovi.Length - 1
+            For k As Integer = 0 To 4
+                List.Cells(r + 1, k + 1).Value = Redovi(r)(k)
+            Next
+        Next
+        List.SaveAs(Fajl)
+        Kniga.Close()
+        Dim Tekst As String = ""
+
+        VoEkran(Of WTrgP.ObrExcelKartKor)("a-excel-kartkor",
+            Sub(e)
+                Kontrola(e, "txtPatekaXLS").Text = Fajl
+                Kontrola(e, "txtLimit").Text = "5000"
+                Kontrola(e, "txtSifKup").Text = "000001"
+                Kontrola(e, "txtSifra_TipKartKor").Text = "008"
+                CType(Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Tekst = Kontrola(e, "TekstPoraki").Text
+            End Sub)
+
+        Assert.Empty(Poraki)
+        ' Excel gives the numeric card codes as numbers, as it does on the site.
+        Assert.Contains("Korisnik : 101..........NOV KORISNIK", Tekst)
+        Assert.Contains("Korisnik : 102..........NOV KORISNIK", Tekst)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_ProveriMaticen @MatBr='1234567', @Sifra_Kor='101'", Log)
+        Assert.Contains("@ImeKor='Marko Markov'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub DbfOdPapkaNaSkenerotSePrevzemaVoKomintenti()
+        ' The batch file the screen runs first (Shell "c:\usg1\wmark.bat") marks the scanner's data
+        ' on the site; under Mono it is the file of that name in the current folder.
+        ' (Written by an outside program, since MONO_IOMAP would turn the backslashes into folders.)
+        Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\usg1\wmark.bat")
+        Process.Start("sh", "-c ""printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "'""").WaitForExit()
+        ZapisiDbf(Path.Combine(Papka, "qw1komin.dbf"),
+                  {"Sifra_Kup", "imekup", "adresa", "posta", "smesto", "zemja", "telefon", "fax", "ziro", "danocen", "banka"},
+                  {New String() {"77", "Trgovija Dooel", "Partizanska 5", "1000", "Skopje", "MK", "02111222", "", "", "4030999", ""}})
+        Dim Status As New List(Of String)
+
+        Try
+            VoEkran(Of WTrgP.PrevzDbf)("a-prevz-od-baza",
+                Sub(e)
+                    Kontrola(e, "txtPatekaDBF").Text = Papka & Path.DirectorySeparatorChar
+                    CType(Kontrola(e, "cmdPocni"), Button).PerformClick()
+                    For Each s As ListViewItem In CType(Kontrola(e, "lvwStatus"), ListView).Items
+                        Status.Add(String.Join("|", s.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(p) p.Text)))
+                    Next
+                End Sub)
+        Finally
+            Process.Start("rm", "-f '" & Bat & "'").WaitForExit()
+        End Try
+
+        Assert.Contains(Status, Function(s) s.Contains("qw1komin"))
+        Assert.Contains("@Sifra_Kup='77'", Sql.Log())
+        Assert.Contains("@ImeKup='Trgovija Dooel'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PrenosVoCentralataGiPrakaKomintentiteNaWebServisot()
+        ' The web services stand-in on a free port; the proxy takes its address from the setting
+        ' WTrgP.WebRefSrv.wTrgSrv of the running program's .config.
+        Dim Slusa As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Slusa.Start()
+        Dim Porta As Integer = CType(Slusa.LocalEndpoint, Net.IPEndPoint).Port
+        Slusa.Stop()
+        Dim WsLog As String = Path.Combine(Papka, "ws.log")
+        ' WebServices.exe beside the tests, else in the build output of stubs/WebServices.
+        Dim Exe As String = Path.Combine(Sql.Papka, "WebServices.exe")
+        If Not File.Exists(Exe) Then Exe = Path.GetFullPath(Path.Combine(Sql.Papka, "../../../WebServices/Debug/net48/WebServices.exe"))
+        Dim Server As Process = Process.Start(New ProcessStartInfo("mono", """" & Exe & """ " & Porta & " """ & WsLog & """") With {.UseShellExecute = False})
+        Dim Konfig As String = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile
+        Dim X As XDocument = XDocument.Load(Konfig)
+        If X.Root.Element("appSettings") Is Nothing Then X.Root.Add(New XElement("appSettings"))
+        X.Root.Element("appSettings").Elements("add").Where(Function(a) CStr(a.Attribute("key")) = "WTrgP.WebRefSrv.wTrgSrv").Remove()
+        X.Root.Element("appSettings").Add(New XElement("add", New XAttribute("key", "WTrgP.WebRefSrv.wTrgSrv"), New XAttribute("value", "http://127.0.0.1:" & Porta & "/wtrgsrv/wtrgsrv.asmx")))
+        X.Save(Konfig)
+        Type.GetType("System.Configuration.ConfigurationManager, System.Configuration, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a", True).GetMethod("RefreshSection").Invoke(Nothing, New Object() {"appSettings"})
+        Dim Status As String = ""
+
+        Try
+            Threading.Thread.Sleep(1500)
+            ' The launcher of the transfer screen (no menu code reaches it) opens it as a dialog.
+            Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f)
+                                                            If TypeOf f Is WTrgP.KorNajavi Then
+                                                                SqlStandIn.VnesiNajava(f, "operator", "lozinka")
+                                                            ElseIf TypeOf f Is WTrgP.PrefDokVoDrFirma Then
+                                                                For Each Ch As String In {"chPratiDok", "chPratiNar", "chFinDok", "chPratiArt", "chPratiPodSifr"}
+                                                                    CType(Kontrola(f, Ch), CheckBox).Checked = False
+                                                                Next
+                                                                CType(Kontrola(f, "chPratiKom"), CheckBox).Checked = True
+                                                                CType(Kontrola(f, "cmdPocni"), Button).PerformClick()
+                                                                Status = Kontrola(f, "lblStatus").Text
+                                                                f.Close()
+                                                            Else
+                                                                Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                                                f.Close()
+                                                            End If
+                                                        End Sub,
+                Sub(g) GetType(WTrgP.MeniAktSite).GetMethod("PrefDokVoDrFirma", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {""}))
+            Assert.True(Glaven)
+        Finally
+            Server.Kill()
+        End Try
+
+        Assert.Equal("GOTOVO", Status)
+        Assert.Contains("EXEC sp_DajKomintZaPrenos", Sql.Log())
+        Dim Log As String = File.ReadAllText(WsLog)
+        Assert.Contains("PratiKomint", Log)
+        Assert.Contains("Kupuvac", Log)
+    End Sub
+
+    ''' <summary>Writes a dBASE III table of character fields, as the scanners' programs do.</summary>
+    Private Shared Sub ZapisiDbf(ByVal Fajl As String, ByVal Polinja As String(), ByVal Zapisi As String()())
+        Const Dolz As Integer = 30
+        Using w As New BinaryWriter(File.Create(Fajl))
+            w.Write(CByte(3)) : w.Write(New Byte() {126, 1, 1})
+            w.Write(Zapisi.Length)
+            w.Write(CShort(32 + 32 * Polinja.Length + 1))
+            w.Write(CShort(1 + Dolz * Polinja.Length))
+            w.Write(New Byte(19) {})
+            For Each p As String In Polinja
+                w.Write(Encoding.ASCII.GetBytes(p.PadRight(11, ChrW(0))))
+                w.Write(CByte(AscW("C"c))) : w.Write(New Byte(3) {})
+                w.Write(CByte(Dolz)) : w.Write(New Byte(14) {})
+            Next
+            w.Write(CByte(&HD))
+            For Each z As String() In Zapisi
+                w.Write(CByte(AscW(" "c)))
+                For Each v As String In z
+                    w.Write(Encoding.GetEncoding(1252).GetBytes(v.PadRight(Dolz)))
+                Next
+            Next
+            w.Write(CByte(&H1A))
+        End Using
+    End Sub
+
+End Class
