@@ -709,8 +709,11 @@ Partial Public Class MaskDoznaki
             grd.DataSource = Nothing
             grd.DataSource = oDS
         End If
-        ' Expand(-1) opens every row of the grid.
-        grd.Expand(-1)
+        ' Every row of the grid is opened. Mono's DataGrid takes no -1 (all rows) in Expand, so each
+        ' row is opened in turn.
+        For r As Integer = 0 To grd.BindingContext(grd.DataSource, grd.DataMember).Count - 1
+            grd.Expand(r)
+        Next
 
     End Sub
 

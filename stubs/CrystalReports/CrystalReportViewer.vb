@@ -164,7 +164,8 @@ Namespace Global.CrystalDecisions.Windows.Forms
                 Dim opc As CrystalDecisions.Shared.ExportOptions = Izvestaj.ExportOptions
                 opc.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
                 opc.DestinationOptions = New CrystalDecisions.Shared.DiskFileDestinationOptions With {.DiskFileName = sfd.FileName}
-                opc.ExportFormatType = If(sfd.FilterIndex = 1, CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, CrystalDecisions.Shared.ExportFormatType.Excel)
+                Dim ext As String = Path.GetExtension(sfd.FileName).ToLowerInvariant
+                opc.ExportFormatType = If(ext = ".xls" OrElse ext = ".xlsx", CrystalDecisions.Shared.ExportFormatType.Excel, CrystalDecisions.Shared.ExportFormatType.PortableDocFormat)
                 Try
                     Izvestaj.Export()
                 Catch ex As Exception

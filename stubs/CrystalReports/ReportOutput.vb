@@ -21,8 +21,9 @@ Namespace Global.CrystalDecisions.CrystalReports.Engine
             Dim si As SummaryInfo = rep.SummaryInfo
             redovi.Add(If(si.ReportTitle <> "", si.ReportTitle, rep.Ime))
             If rep.Ime <> "" Then redovi.Add("Report: " & rep.Ime)
-            If si.ReportComments <> "" Then redovi.Add(si.ReportComments)
-            If si.ReportAuthor <> "" Then redovi.Add(si.ReportAuthor)
+            ' Comments and author may hold several lines.
+            If si.ReportComments <> "" Then redovi.AddRange(si.ReportComments.Split({vbCrLf, vbLf}, StringSplitOptions.None))
+            If si.ReportAuthor <> "" Then redovi.AddRange(si.ReportAuthor.Split({vbCrLf, vbLf}, StringSplitOptions.None))
             Dim dd As DataDefinition = rep.DataDefinition
             For Each p As ParameterFieldDefinition In dd.ParameterFields.Lista
                 redovi.Add("  " & p.Name & " = " & ParamTekst(p))
@@ -161,8 +162,14 @@ Namespace Global.CrystalDecisions.CrystalReports.Engine
                         ' the bounds come in hundredths of an inch.
                         g.PageUnit = GraphicsUnit.Point
                         Dim mb As New RectangleF(e.MarginBounds.Left * 0.72F, e.MarginBounds.Top * 0.72F, e.MarginBounds.Width * 0.72F, e.MarginBounds.Height * 0.72F)
-                        Using f As New Font(FontFamily.GenericMonospace, CSng(GolemFont(lin, mb.Width)), GraphicsUnit.Point)
-                            Dim vis As Single = f.GetHeight(g)
+                        ' The size is corrected by what a measured run of characters takes, since
+                        ' Mono's printer graphics draw text a third larger than its point size.
+                        Dim golem As Single = CSng(GolemFont(lin, mb.Width))
+                        Using f0 As New Font(FontFamily.GenericMonospace, golem, GraphicsUnit.Point)
+                            golem *= CSng(0.6 * golem * 100 / g.MeasureString(New String("0"c, 100), f0).Width)
+                        End Using
+                        Using f As New Font(FontFamily.GenericMonospace, golem, GraphicsUnit.Point)
+                            Dim vis As Single = g.MeasureString("0", f).Height
                             Dim poStr As Integer = Math.Max(1, CInt(Math.Floor(mb.Height / vis)))
                             strana += 1
                             ' Pages before the asked first page are passed over unprinted.

@@ -198,3 +198,81 @@ CREATE TABLE Proekt (
 ALTER TABLE Komint ADD COLUMN EMail NVARCHAR(100);
 -- The buyer that the import screens' lookups find (SP_lkpSleden_Komint).
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen) VALUES ('000001', 'Kupuvac', '', 'Skopje', '', '');
+
+-- Screens of menu codes a-smeni .. a-preglprod_akcii (empty: each screen opens with no record).
+-- Shifts (MaskSmeni: SELECT MAX(Sifra_Smena), SP_lkpSleden_Smeni).
+CREATE TABLE Smeni (
+    Sifra_Smena NVARCHAR(2) PRIMARY KEY COLLATE NOCASE,
+    Ime_Smena NVARCHAR(30),
+    Aktivna NVARCHAR(1)
+);
+-- Points of sale (MaskProdMest, SP_lkpSleden_ProdMest).
+CREATE TABLE ProdMest (
+    Sifra_Mest NVARCHAR(6) PRIMARY KEY COLLATE NOCASE,
+    Opis NVARCHAR(100)
+);
+-- Types of periodic price lists (MaskTipPerCenovnik, SP_lkpSleden_TipPerCenovnik).
+CREATE TABLE TipPerCenovnik (
+    Sifra_TipC NVARCHAR(4) PRIMARY KEY COLLATE NOCASE,
+    ImeTipC NVARCHAR(100)
+);
+-- Diary of activities (MaskDnevAkt, SP_lkpSleden_Dnevnik).
+CREATE TABLE Dnevnik (
+    IdDnevnik INT PRIMARY KEY,
+    OpisAkt NVARCHAR(100)
+);
+-- Payment orders abroad (MaskDoznaki, SP_lkpSleden_Doznaki).
+CREATE TABLE Doznaki (
+    Broj_Doznaka INT PRIMARY KEY,
+    Opis NVARCHAR(100)
+);
+-- Shelf-label lists (MaskKLista: SELECT MAX(BROJ) FROM KListaD).
+CREATE TABLE KListaD (
+    Broj INT
+);
+-- Last journal number per journal type (ObrOdobrenija: SELECT Broj_Nal FROM BrNal).
+CREATE TABLE BrNal (
+    Sifra_Nal NVARCHAR(10) PRIMARY KEY COLLATE NOCASE,
+    Broj_Nal NVARCHAR(10)
+);
+-- What category lists are kept by (MaskKatAsortListi needs two letters): G groups, A articles.
+ALTER TABLE Konfig ADD COLUMN KatAsortPoSto NVARCHAR(2);
+UPDATE Konfig SET KatAsortPoSto = 'GA';
+-- Whether the diary's activity types are entered as codes ("S") or as text (MaskDnevAkt): text.
+ALTER TABLE Konfig ADD COLUMN tipdnevsifra NVARCHAR(1) DEFAULT '';
+
+-- Card types (SP_lkpSleden_TipKartKor): one.
+CREATE TABLE TipKartKor (
+    Sifra_TipKartKor NVARCHAR(10),
+    Ime_TipKartKor NVARCHAR(50)
+);
+INSERT INTO TipKartKor VALUES ('0008', 'Kartica na kupuvac');
+
+-- Transfers between sites (PrefDokVoDrFirma, PrefCentrala): which master data and which documents
+-- go from which site to which. None, so every transfer option stays open.
+CREATE TABLE KonfNasObjMatic (
+    Tabela NVARCHAR(30),
+    Izvor NVARCHAR(30),
+    PrenosVoObj NVARCHAR(200),
+    Turni NCHAR(1),
+    Vleci NCHAR(1),
+    Sinhr_Bris NCHAR(1),
+    OdmaPrenos NCHAR(1)
+);
+CREATE TABLE KonfDokPrenos (
+    Tabela NVARCHAR(30),
+    ISifra_oe INT,
+    ISifra_dok INT,
+    ISifra_Kup NVARCHAR(10),
+    ISifra_Obj INT,
+    Izvor NVARCHAR(30),
+    PrenosVoObj NVARCHAR(200),
+    Turni NCHAR(1),
+    Vleci NCHAR(1),
+    PSifra_Oe INT,
+    PSifra_Dok INT,
+    PSifra_Kup NVARCHAR(10),
+    PGolMal NCHAR(1),
+    PImeBaza NVARCHAR(50),
+    PUrl NVARCHAR(200)
+);

@@ -51,7 +51,7 @@ Public Class MeniAktTests
     <Fact>
     Public Sub SekojKodOdMeniDefOtvoraEkran()
         Dim Greski As New List(Of String), Otvoreni As Integer, Kodovi As List(Of String) = Nothing
-        Dim Dijalozi As New List(Of String), Poraki As New List(Of String), Pred As New List(Of Form)
+        Dim Dijalozi As New List(Of String), Poraki As New List(Of String), Pred As New List(Of Form), Zatvoram As Boolean
         Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Kodovi = KodoviOdMeniDef()
@@ -59,11 +59,12 @@ Public Class MeniAktTests
                 Dim Fati As Threading.ThreadExceptionEventHandler = Sub(s, e) Greska = e.Exception
                 AddHandler Application.ThreadException, Fati
                 ' Closes each window a code opens outside the main window (a dialog or a message),
-                ' also while it is modal.
+                ' also while it is modal; while its screen closes, a question is answered yes.
                 Dim Tajmer As New Timer With {.Interval = 300}
                 AddHandler Tajmer.Tick, Sub()
                                             For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(o) o.Visible AndAlso Not o.IsMdiChild AndAlso Not Pred.Contains(o)).ToList()
                                                 Dim Tekst As String = Poraka(f)
+                                                If Zatvoram AndAlso Tekst IsNot Nothing Then f.DialogResult = DialogResult.Yes : Continue For
                                                 If Tekst Is Nothing Then Dijalozi.Add(f.GetType().Name) Else Poraki.Add(Tekst)
                                                 f.Close()
                                             Next
@@ -87,10 +88,13 @@ Public Class MeniAktTests
                                    If(Greska Is Nothing, "", ": " & Greska.ToString().Split({vbLf(0)}, 3).Take(2).Aggregate(Function(a, b) a & b.Trim())) &
                                    If(Poraki.Count = 0, "", " [" & String.Join("; ", Poraki) & "]"))
                     End If
+                    Zatvoram = True
                     For Each o As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) Not Pred.Contains(f)).ToList()
                         o.Close()
+                        o.Dispose()
                     Next
                     Application.DoEvents()
+                    Zatvoram = False
                 Next
                 Tajmer.Dispose()
                 RemoveHandler Application.ThreadException, Fati

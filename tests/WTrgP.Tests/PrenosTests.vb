@@ -75,7 +75,7 @@ Public Class PrenosTests
                 Kontrola(e, "txtPatekaXLS").Text = Fajl
                 Kontrola(e, "txtLimit").Text = "5000"
                 Kontrola(e, "txtSifKup").Text = "000001"
-                Kontrola(e, "txtSifra_TipKartKor").Text = "008"
+                Kontrola(e, "txtSifra_TipKartKor").Text = "0008"
                 CType(Kontrola(e, "cmdObrabotka"), Button).PerformClick()
                 Tekst = Kontrola(e, "TekstPoraki").Text
             End Sub)
@@ -93,8 +93,11 @@ Public Class PrenosTests
     Public Sub DbfOdPapkaNaSkenerotSePrevzemaVoKomintenti()
         ' The batch file the screen runs first (Shell "c:\usg1\wmark.bat") marks the scanner's data
         ' on the site; under Mono it is the file of that name in the current folder.
-        ' (Written by an outside program, since MONO_IOMAP would turn the backslashes into folders.)
+        ' Mono's Shell looks for it through MONO_IOMAP (c:/usg1/wmark.bat) and starts the file of
+        ' the literal name, so both are written, the second by an outside program.
         Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\usg1\wmark.bat")
+        Directory.CreateDirectory(Path.GetDirectoryName(Bat))
+        File.WriteAllText(Bat, "")
         Process.Start("sh", "-c ""printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "'""").WaitForExit()
         ZapisiDbf(Path.Combine(Papka, "qw1komin.dbf"),
                   {"Sifra_Kup", "imekup", "adresa", "posta", "smesto", "zemja", "telefon", "fax", "ziro", "danocen", "banka"},
@@ -111,7 +114,7 @@ Public Class PrenosTests
                     Next
                 End Sub)
         Finally
-            Process.Start("rm", "-f '" & Bat & "'").WaitForExit()
+            Process.Start("rm", "-rf '" & Bat & "' '" & Path.Combine(Environment.CurrentDirectory, "c:") & "'").WaitForExit()
         End Try
 
         Assert.Contains(Status, Function(s) s.Contains("qw1komin"))
