@@ -36,6 +36,8 @@ Partial Public Class MaskDevKalk
     End Sub
 
     Private Sub MojTabCel_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MojTabCel.SelectedIndexChanged
+        ' Mono raises SelectedIndexChanged already when the first page is added, before its fields are on the form.
+        If Not Contains(txtSifOE) Then Exit Sub
         ' This is reset on every tab change, so F4, F5 and F7 run the copy actions until the grid
         ' becomes active again.
         bGridAktiven = False

@@ -295,7 +295,7 @@ Partial Public Class MaskDokr
     ''' Declared without WithEvents, so no Handles clause can refer to it. Any events it raises must
     ''' be wired with AddHandler.
     ''' </summary>
-    Private GreskaProv As ErrorProvider
+    Private GreskaProv As New ErrorProvider
     Private MatStavki As MaskDokrStavki
 
     ''' <summary>

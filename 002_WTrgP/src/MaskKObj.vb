@@ -737,6 +737,8 @@ Public Class MaskKObj
     ''' On the classification tab it goes to KDrugo1 when that is enabled.
     ''' </summary>
     Private Sub MojTabCel_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MojTabCel.SelectedIndexChanged
+        ' Mono raises SelectedIndexChanged already when the first page is added, before its fields are on the form.
+        If Not Contains(txtIme) Then Exit Sub
         If (MojTabCel.SelectedTab Is MojTabOsnPod) Then
             If txtIme.Enabled AndAlso Not (txtIme.ReadOnly) Then Me.ActiveControl = txtIme _
             Else If txtSifKom.Enabled Then Me.ActiveControl = txtSifKom

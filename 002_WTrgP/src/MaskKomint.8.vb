@@ -382,6 +382,8 @@ Partial Public Class MaskKomint
     End Sub
 
     Private Sub MojTabCel_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MojTabCel.SelectedIndexChanged
+        ' Mono raises SelectedIndexChanged already when the first page is added, before its fields are on the form.
+        If Not Contains(txtIme) Then Exit Sub
         ' Focus goes to the first usable field of the selected tab. On the basic tab the name
         ' comes first, and the key is used only when the name cannot be edited. If no candidate is
         ' enabled, focus stays where it was.

@@ -162,7 +162,7 @@ Partial Public Class MaskZapPrerab
     ''' An ErrorProvider shows its error icon next to each control it is given an error for, until
     ''' that error is cleared.
     ''' </summary>
-    Private GreskaProv As System.Windows.Forms.ErrorProvider
+    Private GreskaProv As New System.Windows.Forms.ErrorProvider
     Private lblSifOETros As System.Windows.Forms.Label
     Private lblSifOEProiz As System.Windows.Forms.Label
     Private lblImeOrgTros As System.Windows.Forms.Label

@@ -322,7 +322,8 @@ Public Class PodgSpecOtvSta
         txtVal.Visible = False
         ' This needs PopolniGroup to have run first, because the caption includes the selected
         ' grouping.
-        lblTopN.Text = resTek.GetStrRob("p-top") + " " + txtTopN.Text + " " + lstGroup.GetItemText(lstGroup.SelectedItem)
+        ' Mono's GetItemText throws on Nothing where .NET gives "".
+        lblTopN.Text = resTek.GetStrRob("p-top") + " " + txtTopN.Text + " " + If(lstGroup.SelectedItem Is Nothing, "", lstGroup.GetItemText(lstGroup.SelectedItem))
 
         ' Hidden until the salesperson or group handlers allow it.
         lblPrikNeplUpl.Visible = False

@@ -31,12 +31,12 @@ Partial Public Class PodgTopLista
     Protected StoricMaxSifArt As String = TekParam.StoricMaxSifArt.Trim
     Protected KojaFirma As String = TekParam.KojaFirma.Trim
     Private PocnuvaSo As String = TekParam.ZemiStr("PodgPocnuvaSo").Trim
-    Private PoNetoCeni As Boolean = TekParam.PoNetoCeni
+    Private PoNetoCeni As String = TekParam.PoNetoCeni
     ''' <summary>
     ''' Unlike the neighbouring fields, this value comes from Zemi rather than TekParam.
     ''' </summary>
     Private PrikVredn As String = Zemi.PrikVredn
-    Private KirLatGrPodg As Integer = TekParam.P_KirLatGrupi
+    Private KirLatGrPodg As String = TekParam.P_KirLatGrupi
 
     Private PrikGrKup As String = TekParam.ZemiStr("PrikgrKup").Trim
     Private PrikNPS As String = TekParam.ZemiStr("PrikNPS").Trim

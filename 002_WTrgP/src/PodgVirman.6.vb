@@ -11,7 +11,7 @@ Partial Public Class PodgVirman
         OpstiPodatoci()
         ' Payer fields are prefilled only when the DaliNalogodavac default is blank. Either way,
         ' focus ends on txtNalog1.
-        If DaliNalogodavac.Trim = "" Then
+        If Trim(DaliNalogodavac) = "" Then
             txtNalog1.Text = SifraNalog
             txtNalog.Text = SifraNalog
             txtNalIOS.Text = SifraNalog

@@ -470,8 +470,8 @@ Partial Public Class PodgVirman
             grd.DataSource = oDS
         End If
 
-        ' -1 expands every row of the grid.
-        grd.Expand(-1)
+        ' -1 expands every row of the grid. Mono's Expand throws on a DataSet with no table (no file read).
+        If oDS.Tables.Count > 0 Then grd.Expand(-1)
 
     End Sub
     Private Sub PodigniXMLF(ByVal KojXML As String, ByVal grd As DataGrid)
@@ -496,7 +496,8 @@ Partial Public Class PodgVirman
             grd.DataSource = oDSF
         End If
 
-        grd.Expand(-1)
+        ' Mono's Expand throws on a DataSet with no table (no file read).
+        If oDSF.Tables.Count > 0 Then grd.Expand(-1)
 
     End Sub
 

@@ -276,3 +276,19 @@ CREATE TABLE KonfDokPrenos (
     PImeBaza NVARCHAR(50),
     PUrl NVARCHAR(200)
 );
+
+-- Menu screens of MeniDef's first third (MeniAktTests), empty: each opens with no record.
+-- Stock counts (BazaPopis.NajdiPoslPopis: the latest count's unit and date).
+CREATE TABLE Popis (
+    IDPopis INT PRIMARY KEY,
+    Sifra_Oe INT,
+    Datum DATETIME
+);
+-- System event log (PodgPregledLog: the log names).
+CREATE TABLE OpstLog (
+    ImeLog NVARCHAR(50)
+);
+-- Trade book (BazaKnigaTrg.SledenBroj: MAX(InterenBr)).
+CREATE TABLE KnigaTrg (
+    InterenBr INT
+);

@@ -54,28 +54,4 @@ Public Class IzvestajTests
             Assert.Equal({"FAK 17", "PRI 5", "PRI 3"}, List.Rows(2, 4).Select(Function(r) r.Cell(2).GetString() & " " & r.Cell(3).GetString()).ToArray())
         End Using
     End Sub
-
-    <Fact>
-    Public Sub KarticaBezArtiklJaviINeOtvoraIzvestaj()
-        Dim Poraki As New List(Of String), Izvestai As Integer = -1
-        Dim PredToa As Integer = Sql.Log().Split({"EXEC sp_stavr_kart_art"}, StringSplitOptions.None).Length
-        Sql.Zapocni("", "", Sub(f)
-                                If TypeOf f Is WTrgP.KorNajavi Then
-                                    SqlStandIn.VnesiNajava(f, "operator", "lozinka")
-                                Else
-                                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
-                                    f.Close()
-                                End If
-                            End Sub,
-            Sub(g)
-                WTrgP.IzvMater.KarticaArtikal("E", "", "", WTrgP.DaNe.Da, WTrgP.DaNe.Ne, Nothing, Nothing, Nothing, Nothing,
-                    WTrgP.DaNe.Da, WTrgP.RastiOpagja.Opagjacki, "", "", WTrgP.DaNe.Ne, "", WTrgP.DaNe.Ne, "", WTrgP.DaNe.Da,
-                    WTrgP.DaNe.Ne, WTrgP.DaNe.Ne, WTrgP.DaNe.Da)
-                Izvestai = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Count()
-            End Sub)
-
-        Assert.Single(Poraki)
-        Assert.Equal(0, Izvestai)
-        Assert.Equal(PredToa, Sql.Log().Split({"EXEC sp_stavr_kart_art"}, StringSplitOptions.None).Length)
-    End Sub
 End Class

@@ -16,7 +16,8 @@ Public Class MeniAktTests
     ' modal dialogs count as their screens. a-kraj and a-logoff-on close the main window, so they
     ' are not run here.
     Private Shared ReadOnly BezEkran() As String = {"a-kraj", "a-logoff-on", "a-akt-levo", "a-pomos",
-        "a-preg_katlisti", "a-rand_plan_GR", "a-marza_devkalk", "a-magzapprerab", "a-prod"}
+        "a-preg_katlisti", "a-rand_plan_GR", "a-marza_devkalk", "a-magzapprerab", "a-prod",
+        "a-dozvorgart"} ' refused while Konfig's Tip_DozvOrgArt is empty
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
@@ -27,7 +28,7 @@ Public Class MeniAktTests
         Dim Kodovi As New List(Of String)
         For Each p As FieldInfo In GetType(WTrgP.MeniDef).GetFields(BindingFlags.Static Or BindingFlags.NonPublic)
             Dim Niza = TryCast(p.GetValue(Nothing), String())
-            If Niza Is Nothing Then Continue For
+            If Niza Is Nothing OrElse p.Name.Contains("Sliki") Then Continue For
             Kodovi.AddRange(Niza.Skip(If(p.Name.StartsWith("Tool"), 0, 1)).Where(Function(k) k IsNot Nothing AndAlso k.StartsWith("a-") AndAlso Not k.EndsWith("+")))
         Next
         Dim Izbrani As String = Environment.GetEnvironmentVariable("MENIAKT_KODOVI")
@@ -55,6 +56,7 @@ Public Class MeniAktTests
         Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Kodovi = KodoviOdMeniDef()
+                SqlStandIn.Postavi("PatekaKonfig", Sql.Papka & IO.Path.DirectorySeparatorChar)
                 Dim Greska As Exception = Nothing
                 Dim Fati As Threading.ThreadExceptionEventHandler = Sub(s, e) Greska = e.Exception
                 AddHandler Application.ThreadException, Fati
@@ -85,7 +87,7 @@ Public Class MeniAktTests
                     If Otvori Then Otvoreni += 1
                     If Otvori = BezEkran.Contains(Kod) OrElse Greska IsNot Nothing Then
                         Greski.Add(Kod & If(Otvori, " opened " & String.Join(",", Novi.Select(Function(f) f.GetType().Name).Concat(Dijalozi)), " opened nothing") &
-                                   If(Greska Is Nothing, "", ": " & Greska.ToString().Split({vbLf(0)}, 3).Take(2).Aggregate(Function(a, b) a & b.Trim())) &
+                                   If(Greska Is Nothing, "", ": " & Greska.GetType().Name & " " & Greska.Message.Replace(vbLf, " ") & " " & Greska.ToString().Split({vbLf(0)}).FirstOrDefault(Function(r) r.Contains(" WTrgP.")).Trim()) &
                                    If(Poraki.Count = 0, "", " [" & String.Join("; ", Poraki) & "]"))
                     End If
                     Zatvoram = True

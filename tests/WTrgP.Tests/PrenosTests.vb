@@ -22,24 +22,40 @@ Public Class PrenosTests
     End Sub
 
     ''' <summary>
-    ''' Starts the program, opens the menu code and hands its screen (of type T, the window in
-    ''' the main window) to Akcija. Message boxes are written down in Poraki and closed.
+    ''' Starts the program and runs Otvori in its main window. The screen of type T it opens (in
+    ''' the main window or as a dialog) is handed to Akcija; any other window that comes up
+    ''' meanwhile (message boxes) is written down in Poraki and closed. Each has its own timer, so
+    ''' that one keeps working while the other waits in a dialog.
     ''' </summary>
-    Private Sub VoEkran(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
-        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f)
-                                                        If TypeOf f Is WTrgP.KorNajavi Then
-                                                            SqlStandIn.VnesiNajava(f, "operator", "lozinka")
-                                                        Else
-                                                            Poraki.Add(SqlStandIn.TekstNaPoraka(f))
-                                                            f.Close()
-                                                        End If
-                                                    End Sub,
+    Private Sub VoEkran(Of T As Form)(ByVal Otvori As Action, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
-                WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
-                Akcija(g.MdiChildren.OfType(Of T)().Single())
+                Dim Videni As New List(Of Form)
+                Dim Nadvor = Function(Ekran As Boolean) Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsMdiChild AndAlso f IsNot g AndAlso Not Videni.Contains(f) AndAlso TypeOf f Is T = Ekran).ToList()
+                Using ZaEkran As New Timer With {.Interval = 200}, ZaPoraki As New Timer With {.Interval = 200}
+                    AddHandler ZaEkran.Tick, Sub() Nadvor(True).ForEach(Sub(f)
+                                                                           Videni.Add(f)
+                                                                           Akcija(CType(f, T))
+                                                                           f.Close()
+                                                                       End Sub)
+                    AddHandler ZaPoraki.Tick, Sub() Nadvor(False).ForEach(Sub(f)
+                                                                             Videni.Add(f)
+                                                                             Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                                                             f.Close()
+                                                                         End Sub)
+                    ZaEkran.Start() : ZaPoraki.Start()
+                    Otvori()
+                    Dim Vnatre As T = g.MdiChildren.OfType(Of T)().SingleOrDefault()
+                    If Vnatre IsNot Nothing Then Akcija(Vnatre)
+                End Using
             End Sub)
         Assert.True(Glaven)
     End Sub
+
+    ''' <summary>Opens a menu code as the menu does.</summary>
+    Private Shared Function Meni(ByVal Kod As String) As Action
+        Return Sub() WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+    End Function
 
     ''' <summary>A control of the screen by its name (the fields are not public).</summary>
     Private Shared Function Kontrola(ByVal Ekran As Form, ByVal Ime As String) As Control
@@ -70,7 +86,7 @@ Public Class PrenosTests
         Kniga.Close()
         Dim Tekst As String = ""
 
-        VoEkran(Of WTrgP.ObrExcelKartKor)("a-excel-kartkor",
+        VoEkran(Of WTrgP.ObrExcelKartKor)(Meni("a-excel-kartkor"),
             Sub(e)
                 Kontrola(e, "txtPatekaXLS").Text = Fajl
                 Kontrola(e, "txtLimit").Text = "5000"
@@ -92,20 +108,18 @@ Public Class PrenosTests
     <Fact>
     Public Sub DbfOdPapkaNaSkenerotSePrevzemaVoKomintenti()
         ' The batch file the screen runs first (Shell "c:\usg1\wmark.bat") marks the scanner's data
-        ' on the site; under Mono it is the file of that name in the current folder.
-        ' Mono's Shell looks for it through MONO_IOMAP (c:/usg1/wmark.bat) and starts the file of
-        ' the literal name, so both are written, the second by an outside program.
+        ' on the site. Mono's Shell looks for it through MONO_IOMAP (c:/usg1/wmark.bat) and starts
+        ' the file of the literal name, so both are written, by an outside program.
         Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\usg1\wmark.bat")
-        Directory.CreateDirectory(Path.GetDirectoryName(Bat))
-        File.WriteAllText(Bat, "")
-        Process.Start("sh", "-c ""printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "'""").WaitForExit()
+        Dim Mapa As String = Path.Combine(Environment.CurrentDirectory, "c:")
+        Process.Start("sh", "-c ""mkdir -p '" & Mapa & "/usg1' && printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "' && cp '" & Bat & "' '" & Mapa & "/usg1/wmark.bat'""").WaitForExit()
         ZapisiDbf(Path.Combine(Papka, "qw1komin.dbf"),
                   {"Sifra_Kup", "imekup", "adresa", "posta", "smesto", "zemja", "telefon", "fax", "ziro", "danocen", "banka"},
                   {New String() {"77", "Trgovija Dooel", "Partizanska 5", "1000", "Skopje", "MK", "02111222", "", "", "4030999", ""}})
         Dim Status As New List(Of String)
 
         Try
-            VoEkran(Of WTrgP.PrevzDbf)("a-prevz-od-baza",
+            VoEkran(Of WTrgP.PrevzDbf)(Meni("a-prevz-od-baza"),
                 Sub(e)
                     Kontrola(e, "txtPatekaDBF").Text = Papka & Path.DirectorySeparatorChar
                     CType(Kontrola(e, "cmdPocni"), Button).PerformClick()
@@ -114,12 +128,11 @@ Public Class PrenosTests
                     Next
                 End Sub)
         Finally
-            Process.Start("rm", "-rf '" & Bat & "' '" & Path.Combine(Environment.CurrentDirectory, "c:") & "'").WaitForExit()
+            Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "'").WaitForExit()
         End Try
 
         Assert.Contains(Status, Function(s) s.Contains("qw1komin"))
-        Assert.Contains("@Sifra_Kup='77'", Sql.Log())
-        Assert.Contains("@ImeKup='Trgovija Dooel'", Sql.Log())
+        Assert.Contains("@Sifra_Kup='000077', @ImeKup='Trgovija Dooel'", Sql.Log())
     End Sub
 
     <Fact>
@@ -135,40 +148,41 @@ Public Class PrenosTests
         Dim Exe As String = Path.Combine(Sql.Papka, "WebServices.exe")
         If Not File.Exists(Exe) Then Exe = Path.GetFullPath(Path.Combine(Sql.Papka, "../../../WebServices/Debug/net48/WebServices.exe"))
         Dim Server As Process = Process.Start(New ProcessStartInfo("mono", """" & Exe & """ " & Porta & " """ & WsLog & """") With {.UseShellExecute = False})
+        ' The setting is read once, at the first proxy; the check keeps the test from ever
+        ' reaching the address written in the proxy.
+        Dim Url As String = "http://127.0.0.1:" & Porta & "/wtrgsrv/wtrgsrv.asmx"
         Dim Konfig As String = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile
         Dim X As XDocument = XDocument.Load(Konfig)
         If X.Root.Element("appSettings") Is Nothing Then X.Root.Add(New XElement("appSettings"))
         X.Root.Element("appSettings").Elements("add").Where(Function(a) CStr(a.Attribute("key")) = "WTrgP.WebRefSrv.wTrgSrv").Remove()
-        X.Root.Element("appSettings").Add(New XElement("add", New XAttribute("key", "WTrgP.WebRefSrv.wTrgSrv"), New XAttribute("value", "http://127.0.0.1:" & Porta & "/wtrgsrv/wtrgsrv.asmx")))
+        X.Root.Element("appSettings").Add(New XElement("add", New XAttribute("key", "WTrgP.WebRefSrv.wTrgSrv"), New XAttribute("value", Url)))
         X.Save(Konfig)
-        Type.GetType("System.Configuration.ConfigurationManager, System.Configuration, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a", True).GetMethod("RefreshSection").Invoke(Nothing, New Object() {"appSettings"})
+        ' Mono's RefreshSection does nothing, so its cached copy of the .config is dropped.
+        Dim Upravuvac As Type = Type.GetType("System.Configuration.ConfigurationManager, System.Configuration, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a", True)
+        Upravuvac.GetMethod("RefreshSection").Invoke(Nothing, New Object() {"appSettings"})
+        Dim Sistem As Object = Upravuvac.GetField("configSystem", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
+        Dim Kes As FieldInfo = Sistem.GetType().GetField("cfg", BindingFlags.Instance Or BindingFlags.NonPublic)
+        If Kes IsNot Nothing Then Kes.SetValue(Sistem, Nothing)
+        Assert.Equal(Url, Configuration.ConfigurationSettings.AppSettings("WTrgP.WebRefSrv.wTrgSrv"))
         Dim Status As String = ""
 
         Try
             Threading.Thread.Sleep(1500)
             ' The launcher of the transfer screen (no menu code reaches it) opens it as a dialog.
-            Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f)
-                                                            If TypeOf f Is WTrgP.KorNajavi Then
-                                                                SqlStandIn.VnesiNajava(f, "operator", "lozinka")
-                                                            ElseIf TypeOf f Is WTrgP.PrefDokVoDrFirma Then
-                                                                For Each Ch As String In {"chPratiDok", "chPratiNar", "chFinDok", "chPratiArt", "chPratiPodSifr"}
-                                                                    CType(Kontrola(f, Ch), CheckBox).Checked = False
-                                                                Next
-                                                                CType(Kontrola(f, "chPratiKom"), CheckBox).Checked = True
-                                                                CType(Kontrola(f, "cmdPocni"), Button).PerformClick()
-                                                                Status = Kontrola(f, "lblStatus").Text
-                                                                f.Close()
-                                                            Else
-                                                                Poraki.Add(SqlStandIn.TekstNaPoraka(f))
-                                                                f.Close()
-                                                            End If
-                                                        End Sub,
-                Sub(g) GetType(WTrgP.MeniAktSite).GetMethod("PrefDokVoDrFirma", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {""}))
-            Assert.True(Glaven)
+            VoEkran(Of WTrgP.PrefDokVoDrFirma)(Sub() GetType(WTrgP.MeniAktSite).GetMethod("PrefDokVoDrFirma", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {""}),
+                Sub(f)
+                    For Each Ch As String In {"chPratiDok", "chPratiNar", "chFinDok", "chPratiArt", "chPratiPodSifr"}
+                        CType(Kontrola(f, Ch), CheckBox).Checked = False
+                    Next
+                    CType(Kontrola(f, "chPratiKom"), CheckBox).Checked = True
+                    CType(Kontrola(f, "cmdPocni"), Button).PerformClick()
+                    Status = Kontrola(f, "lblStatus").Text
+                End Sub)
         Finally
             Server.Kill()
         End Try
 
+        Assert.Empty(Poraki)
         Assert.Equal("GOTOVO", Status)
         Assert.Contains("EXEC sp_DajKomintZaPrenos", Sql.Log())
         Dim Log As String = File.ReadAllText(WsLog)

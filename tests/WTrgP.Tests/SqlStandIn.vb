@@ -122,6 +122,8 @@ Public Class SqlStandIn
     ''' main window (KorNajavi, message boxes) is passed once to Odgovor, which answers it. Once
     ''' the main window is up, VoGlaven runs on it and the main window is closed, which ends
     ''' ZapocniSe. After Sekundi every open window is closed. Returns whether the main window came.
+    ''' Odgovor and VoGlaven run inside the timer's Tick, and Mono fires no Tick while one runs: a
+    ''' window that VoGlaven opens modally needs a timer of its own to answer it.
     ''' </summary>
     Public Function Zapocni(ByVal Korisnik As String, ByVal Lozinka As String, ByVal Odgovor As Action(Of Form),
                             Optional ByVal VoGlaven As Action(Of WTrgP.mdiPrv) = Nothing, Optional ByVal Sekundi As Integer = 90) As Boolean
