@@ -27,9 +27,6 @@ Public Class IzvestajTests
         Dim Pdf As String = Path.Combine(Path.GetTempPath(), "KartArt-" & Sql.Port & ".pdf")
         Dim Xls As String = Path.Combine(Path.GetTempPath(), "KartArt-" & Sql.Port & ".xls")
         Dim Redovi As Integer = -1
-        ' The installation's Konfig.xml, which the report window reads: no settings.
-        File.WriteAllText(Path.Combine(Path.GetTempPath(), "Konfig.xml"), "<Konfig></Konfig>")
-        SqlStandIn.Postavi("PatekaKonfig", Path.GetTempPath())
         Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 ' As PodgKartArt runs it for article 1001 (kept as 001001), all dates, preview on screen ("E").

@@ -12,11 +12,11 @@ Imports Xunit
 Public Class MeniAktTests
     Private ReadOnly Sql As SqlStandIn
 
-    ' README.md, "Menu codes without a screen", less a-password, a-tekopc and a-about, whose
-    ' modal dialogs count as their screens. a-kraj and a-logoff-on close the main window, so they
-    ' are not run here.
+    ' README.md, "Menu codes without a screen", less a-password, a-tekopc, a-about and a-prod, whose
+    ' modal dialogs (a-prod: the operator's login) count as their screens. a-kraj and a-logoff-on
+    ' close the main window, so they are not run here.
     Private Shared ReadOnly BezEkran() As String = {"a-kraj", "a-logoff-on", "a-akt-levo", "a-pomos",
-        "a-preg_katlisti", "a-rand_plan_GR", "a-marza_devkalk", "a-magzapprerab", "a-prod",
+        "a-preg_katlisti", "a-rand_plan_GR", "a-marza_devkalk", "a-magzapprerab",
         "a-dozvorgart"} ' refused while Konfig's Tip_DozvOrgArt is empty
 
     Public Sub New(ByVal Fixture As SqlStandIn)
@@ -56,7 +56,6 @@ Public Class MeniAktTests
         Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Kodovi = KodoviOdMeniDef()
-                SqlStandIn.Postavi("PatekaKonfig", Sql.Papka & IO.Path.DirectorySeparatorChar)
                 Dim Greska As Exception = Nothing
                 Dim Fati As Threading.ThreadExceptionEventHandler = Sub(s, e) Greska = e.Exception
                 AddHandler Application.ThreadException, Fati

@@ -165,6 +165,17 @@ Public Class PrenosTests
         If Kes IsNot Nothing Then Kes.SetValue(Sistem, Nothing)
         Assert.Equal(Url, Configuration.ConfigurationSettings.AppSettings("WTrgP.WebRefSrv.wTrgSrv"))
         Dim Status As String = ""
+        Threading.Thread.Sleep(1500)
+        Dim W As Object = Activator.CreateInstance(GetType(WTrgP.mdiPrv).Assembly.GetType("WTrgP.WebRefSrv.wTrgSrv"))
+        Try
+            Dim KK As String = ""
+            W.OznakaKojObjSum(KK)
+        Catch ex0 As Exception
+            Dim ex As Exception = ex0
+            While ex.InnerException IsNot Nothing AndAlso Not TypeOf ex Is Net.WebException : ex = ex.InnerException : End While
+            Dim R As Net.HttpWebResponse = If(TypeOf ex Is Net.WebException, CType(CType(ex, Net.WebException).Response, Net.HttpWebResponse), Nothing)
+            Throw New Exception("DBG " & ex.GetType().Name & " " & ex.Message & " " & If(R Is Nothing, "", R.StatusCode.ToString & " " & New StreamReader(R.GetResponseStream()).ReadToEnd()) & " " & W.Url)
+        End Try
 
         Try
             Threading.Thread.Sleep(1500)

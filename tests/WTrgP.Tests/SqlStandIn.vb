@@ -135,6 +135,9 @@ Public Class SqlStandIn
                  Postavi("ImeNaUserot", Korisnik)
                  Postavi("Passwordot", Lozinka)
                  Postavi("PatekaExe", Papka & Path.DirectorySeparatorChar)
+                 Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
+                 ' Each start logs in anew, as a new process of the program would.
+                 System.Data.SqlClient.SqlConnection.ClearAllPools()
                  Dim Videni As New List(Of Form)
                  Dim Kraj As Date = Date.Now.AddSeconds(Sekundi)
                  Dim Tajmer As New System.Windows.Forms.Timer With {.Interval = 200}
