@@ -18,15 +18,27 @@ fi
 [ "$OTHER" -eq 0 ] || { echo "$ERRS" | grep -v "002_WTrgP/src/WTrgP.vbproj\]$" | head -50; echo "build failed"; exit 1; }
 XUNIT=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 PASS=0; FAIL=0
-for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
+# Each test class runs in its own Mono process, one after another. A run that ends without
+# xunit's summary (a native crash of Mono's graphics libraries) is tried once more.
+for proj in tests/*/; do
+  name=$(basename "$proj")
+  dll="$proj/bin/Debug/net48/$name.dll"
   [ -f "$dll" ] || continue
-  OUT=$(cd "$(dirname "$dll")" && xvfb-run -a mono "$XUNIT" "$(basename "$dll")" -noshadow 2>&1)
-  echo "$OUT" | tail -20
-  T=$(echo "$OUT" | grep -oE "Total: [0-9]+" | tail -1 | grep -oE "[0-9]+")
-  F=$(echo "$OUT" | grep -oE "Failed: [0-9]+" | tail -1 | grep -oE "[0-9]+")
-  E=$(echo "$OUT" | grep -oE "Errors: [0-9]+" | tail -1 | grep -oE "[0-9]+")
-  [ -n "$T" ] || { T=0; F=0; E=1; }
-  PASS=$((PASS + T - F)); FAIL=$((FAIL + F + E))
+  for cls in $(grep -ho "^Public Class [A-Za-z0-9_]*Tests\b" "$proj"*.vb | awk '{print $3}'); do
+    for try in 1 2; do
+      OUT=$(cd "$(dirname "$dll")" && timeout 1800 xvfb-run -a mono "$XUNIT" "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" 2>&1)
+      T=$(echo "$OUT" | grep -oE "Total: [0-9]+" | tail -1 | grep -oE "[0-9]+")
+      [ -n "$T" ] && break
+      echo "$OUT" | grep -v "^\s*0x" | tail -15
+      echo "$name.$cls: no summary (run $try)"
+    done
+    echo "$OUT" | grep -E "\[FAIL\]|^\s+(Assert|System\.|[0-9]+ of [0-9]+|a-)" | head -40
+    echo "$OUT" | grep -E "Total: " | tail -1
+    F=$(echo "$OUT" | grep -oE "Failed: [0-9]+" | tail -1 | grep -oE "[0-9]+")
+    E=$(echo "$OUT" | grep -oE "Errors: [0-9]+" | tail -1 | grep -oE "[0-9]+")
+    [ -n "$T" ] || { T=0; F=0; E=1; }
+    PASS=$((PASS + T - F)); FAIL=$((FAIL + F + E))
+  done
 done
 echo "$PASS passed, $FAIL failed"
 [ "$FAIL" -eq 0 ] && [ "$PASS" -gt 0 ]

@@ -34,6 +34,20 @@ Partial Public Class MaskDokr
     'It can be modified using the Windows Form Designer. 
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.txtSifra_oe = New TugaSifra("OrgEd", 3, lblImeOrg, GreskaProv)
+        Me.txtSifra_dok = New TugaSifra("TipDok", 3, lblImeDok, GreskaProv)
+        Me.txtSifra_prim = New TugaSifra("OrgEd", 3, lblImePrima, GreskaProv)
+        Me.txtSifra_kup = New TugaSifra("Komint", 6, lblImeKup, GreskaProv)
+        Me.txtSifKlient = New TugaSifra("Klienti", 6, lblImeKlient, GreskaProv)
+        Me.txtNivo = New TugaSifra("Nivo", 3, lblImeNivo, True, GreskaProv, True)
+        Me.txtSifra_Pat = New TugaSifra("Patnici", 4, lblImePat, GreskaProv)
+        Me.txtKojaSmetka = New TugaSifra("BankSmetki", 1, lblKojaSmetkaOpis, True, GreskaProv, True)
+        Me.txtKto = New TugaSifra("Anal", 10, lblImeKto, Nothing)
+        Me.txtPrev = New TugaSifra("Prevoznik", 6, lblImePrev, Nothing)
+        Me.txtProekt = New TugaSifra("Proekt", 6, lblImeBrProekt, Nothing)
+        Me.txtMest = New TugaSifra("ProdMest", 6, lblImeMest, Nothing, True)
+        Me.txtSpremac = New TugaSifra("Spremac", lblOpisSpremac, Nothing, True)
+        Me.txtSifMas = New TugaSifra("Masini", lblImeMas, GreskaProv, True)
         '
         'MaskDokr
         '

@@ -15,7 +15,7 @@ Partial Public Class MaskDokr
     ''' </summary>
     Private WithEvents txtNivo As TugaSifra
 
-    Friend WithEvents txtIdentif_br As OpstTextBox
+    Friend WithEvents txtIdentif_br As New OpstTextBox
 
     ''' <summary>
     ''' Also declared WithEvents, so events from this object can be handled with Handles. Replacing
@@ -26,22 +26,22 @@ Partial Public Class MaskDokr
     Friend WithEvents txtSifra_dok As TugaSifra
 
     Friend WithEvents txtSifra_prim As TugaSifra
-    Friend WithEvents txtBroj_dok As NumTextBox
+    Friend WithEvents txtBroj_dok As New NumTextBox
 
     ''' <summary>
     ''' Public, so code in other classes can read this box or replace it. Replacing it rewires any
     ''' Handles clauses to the new instance.
     ''' </summary>
-    Public WithEvents txtProcMarza As NumTextBox
+    Public WithEvents txtProcMarza As New NumTextBox
 
 
-    Private WithEvents lstObj As OpstSifComboBox
-    Private WithEvents cmdPrevz As System.Windows.Forms.Button
+    Private WithEvents lstObj As New OpstSifComboBox(True, OpstSifrovnik.KakovSifrovnikString.SifraPaIme)
+    Private WithEvents cmdPrevz As New System.Windows.Forms.Button
     ''' <summary>
     ''' Public like txtProcMarza above, so the same rewiring rule applies if another class assigns
     ''' this field.
     ''' </summary>
-    Public WithEvents txtKasa As NumTextBox
+    Public WithEvents txtKasa As New NumTextBox
 
     Private WithEvents txtSifKlient As TugaSifra
 
@@ -265,8 +265,8 @@ Partial Public Class MaskDokr
     ''' This label is Private while the next one is Public, so only lblMargVred can be reached from
     ''' other classes.
     ''' </summary>
-    Private lblMarg As System.Windows.Forms.Label
-    Public lblMargVred As System.Windows.Forms.Label
+    Private lblMarg As New System.Windows.Forms.Label
+    Public lblMargVred As New System.Windows.Forms.Label
     Public MagCeIzlezPredv As String
     Private bDaliPrikIspratSaldo As String
     Public MatDokEditVr As String
@@ -300,9 +300,9 @@ Partial Public Class MaskDokr
 
     ''' <summary>
     ''' Dim at class level declares a Private field. Unlike the height below, this width is a
-    ''' variable and starts at 0.
+    ''' variable: it starts at 880 (the 850 items list of MaskDokrStavki and its margins), widened in NacrtajEkran.
     ''' </summary>
-    Dim SirinaForma As Integer
+    Dim SirinaForma As Integer = 880
     ''' <summary>
     ''' A compile-time constant, so the value is fixed for every instance and cannot be changed at
     ''' run time.
@@ -312,65 +312,65 @@ Partial Public Class MaskDokr
     ''' The labels from here on are not WithEvents. A handler for any of them has to be attached
     ''' with AddHandler and removed with RemoveHandler.
     ''' </summary>
-    Private lblSifra_oe As System.Windows.Forms.Label
-    Private lblSifra_dok As System.Windows.Forms.Label
-    Private lblBroj_dok As System.Windows.Forms.Label
-    Private lblSifra_prim As System.Windows.Forms.Label
-    Private lblSifra_kup As System.Windows.Forms.Label
-    Private lblSifra_Obj As System.Windows.Forms.Label
-    Private lblSifra_Mest As System.Windows.Forms.Label
-    Private lblSifra_Reg As System.Windows.Forms.Label
-    Private lblIdentif_br As System.Windows.Forms.Label
-    Private lblIspratnica As System.Windows.Forms.Label
-    Private lblDatum_dok As System.Windows.Forms.Label
-    Private lblNivo As System.Windows.Forms.Label
-    Private lblOsnUslProd As System.Windows.Forms.Label
-    Private lblRok As System.Windows.Forms.Label
-    Private lblDatum_dosp As System.Windows.Forms.Label
-    Private lblUces As System.Windows.Forms.Label
-    Private lblKasa As System.Windows.Forms.Label
-    Private lblKasaPoDDV As System.Windows.Forms.Label
-    Private lblSifra_Pat As System.Windows.Forms.Label
-    Private lblSaldo As System.Windows.Forms.Label
-    Private lblGaranc As System.Windows.Forms.Label
-    Private lblProcMarza As System.Windows.Forms.Label
-    Private lblSpremil As System.Windows.Forms.Label
-    Private lblKto As System.Windows.Forms.Label
-    Private lblKojaSmetka As System.Windows.Forms.Label
-    Private lblPrev As System.Windows.Forms.Label
-    Private lblPTrosok As System.Windows.Forms.Label
-    Private lblKurs As System.Windows.Forms.Label
-    Private lblSoDanok As System.Windows.Forms.Label
-    Private lblMagSoDanok As System.Windows.Forms.Label
-    Private lblPlatenDDV As System.Windows.Forms.Label
-    Private lblNorrelorPredlVlezMalo As System.Windows.Forms.Label
-    Private lblNorrelorPredlVlezMarza As System.Windows.Forms.Label
-    Private lblImeDok As System.Windows.Forms.Label
-    Private lblImeOrg As System.Windows.Forms.Label
-    Private lblImeMest As System.Windows.Forms.Label
-    Private lblImePrima As System.Windows.Forms.Label
-    Private lblImeKup As System.Windows.Forms.Label
-    Private lblImePat As System.Windows.Forms.Label
-    Private lblImePrev As System.Windows.Forms.Label
-    Private lblImeKto As System.Windows.Forms.Label
-    Private lblImeNivo As System.Windows.Forms.Label
-    Private lblImeReg As System.Windows.Forms.Label
-    Private lblDogBr As System.Windows.Forms.Label
-    Private lbltxtSaldo As System.Windows.Forms.Label
-    Private lbltxtGaranc As System.Windows.Forms.Label
-    Private lblOpisSpremac As System.Windows.Forms.Label
-    Private lblSpremac As System.Windows.Forms.Label
-    Private lblKojaSmetkaOpis As System.Windows.Forms.Label
-    Private lblSifKlient As System.Windows.Forms.Label
-    Private lblImeKlient As System.Windows.Forms.Label
-    Private lblVnesPoeni As System.Windows.Forms.Label
-    Private lblSerBr As System.Windows.Forms.Label
-    Private lblSifMas As System.Windows.Forms.Label
-    Private lblImeMas As System.Windows.Forms.Label
-    Private grboxOsn As System.Windows.Forms.GroupBox
-    Private grboxEkst As System.Windows.Forms.GroupBox
-    Private lblBrProekt As System.Windows.Forms.Label
-    Private lblImeBrProekt As System.Windows.Forms.Label
+    Private lblSifra_oe As New System.Windows.Forms.Label
+    Private lblSifra_dok As New System.Windows.Forms.Label
+    Private lblBroj_dok As New System.Windows.Forms.Label
+    Private lblSifra_prim As New System.Windows.Forms.Label
+    Private lblSifra_kup As New System.Windows.Forms.Label
+    Private lblSifra_Obj As New System.Windows.Forms.Label
+    Private lblSifra_Mest As New System.Windows.Forms.Label
+    Private lblSifra_Reg As New System.Windows.Forms.Label
+    Private lblIdentif_br As New System.Windows.Forms.Label
+    Private lblIspratnica As New System.Windows.Forms.Label
+    Private lblDatum_dok As New System.Windows.Forms.Label
+    Private lblNivo As New System.Windows.Forms.Label
+    Private lblOsnUslProd As New System.Windows.Forms.Label
+    Private lblRok As New System.Windows.Forms.Label
+    Private lblDatum_dosp As New System.Windows.Forms.Label
+    Private lblUces As New System.Windows.Forms.Label
+    Private lblKasa As New System.Windows.Forms.Label
+    Private lblKasaPoDDV As New System.Windows.Forms.Label
+    Private lblSifra_Pat As New System.Windows.Forms.Label
+    Private lblSaldo As New System.Windows.Forms.Label
+    Private lblGaranc As New System.Windows.Forms.Label
+    Private lblProcMarza As New System.Windows.Forms.Label
+    Private lblSpremil As New System.Windows.Forms.Label
+    Private lblKto As New System.Windows.Forms.Label
+    Private lblKojaSmetka As New System.Windows.Forms.Label
+    Private lblPrev As New System.Windows.Forms.Label
+    Private lblPTrosok As New System.Windows.Forms.Label
+    Private lblKurs As New System.Windows.Forms.Label
+    Private lblSoDanok As New System.Windows.Forms.Label
+    Private lblMagSoDanok As New System.Windows.Forms.Label
+    Private lblPlatenDDV As New System.Windows.Forms.Label
+    Private lblNorrelorPredlVlezMalo As New System.Windows.Forms.Label
+    Private lblNorrelorPredlVlezMarza As New System.Windows.Forms.Label
+    Private lblImeDok As New System.Windows.Forms.Label
+    Private lblImeOrg As New System.Windows.Forms.Label
+    Private lblImeMest As New System.Windows.Forms.Label
+    Private lblImePrima As New System.Windows.Forms.Label
+    Private lblImeKup As New System.Windows.Forms.Label
+    Private lblImePat As New System.Windows.Forms.Label
+    Private lblImePrev As New System.Windows.Forms.Label
+    Private lblImeKto As New System.Windows.Forms.Label
+    Private lblImeNivo As New System.Windows.Forms.Label
+    Private lblImeReg As New System.Windows.Forms.Label
+    Private lblDogBr As New System.Windows.Forms.Label
+    Private lbltxtSaldo As New System.Windows.Forms.Label
+    Private lbltxtGaranc As New System.Windows.Forms.Label
+    Private lblOpisSpremac As New System.Windows.Forms.Label
+    Private lblSpremac As New System.Windows.Forms.Label
+    Private lblKojaSmetkaOpis As New System.Windows.Forms.Label
+    Private lblSifKlient As New System.Windows.Forms.Label
+    Private lblImeKlient As New System.Windows.Forms.Label
+    Private lblVnesPoeni As New System.Windows.Forms.Label
+    Private lblSerBr As New System.Windows.Forms.Label
+    Private lblSifMas As New System.Windows.Forms.Label
+    Private lblImeMas As New System.Windows.Forms.Label
+    Private grboxOsn As New System.Windows.Forms.GroupBox
+    Private grboxEkst As New System.Windows.Forms.GroupBox
+    Private lblBrProekt As New System.Windows.Forms.Label
+    Private lblImeBrProekt As New System.Windows.Forms.Label
     Private bSifKor As String
     Public SlobTekstRasiren As Boolean
     Public SlobTekstRasirenG As Boolean

@@ -7,11 +7,11 @@ Partial Public Class MaskZapPrerab
 
     Dim bPresmNabCRasur$, bPresmNCRast_ProdOdOE$
 
-    Public WithEvents chkMagSoDanokProiz, chkSoDanokProiz As OpstCheckBox
+    Public WithEvents chkMagSoDanokProiz, chkSoDanokProiz As New OpstCheckBox
 
     Private WithEvents lstStavki, lstStavki2 As NasLstEd
 
-    Public WithEvents chkMagSoDanokTros, chkSoDanokTros As OpstCheckBox
+    Public WithEvents chkMagSoDanokTros, chkSoDanokTros As New OpstCheckBox
 
     Private Structure rSostav
         Dim Sifra_Sur, ImeArt, EdMera As String

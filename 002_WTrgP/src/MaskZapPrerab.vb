@@ -126,29 +126,29 @@ Partial Public Class MaskZapPrerab
     Private WithEvents txtSifOEProiz As TugaSifra
     Private WithEvents txtPoluprTros As StrTextBox
     Private WithEvents txtSifOETros As TugaSifra
-    Private WithEvents txtBrRab As NumTextBox
+    Private WithEvents txtBrRab As New NumTextBox
     ''' <summary>
     ''' This field is Public and WithEvents, so code outside this form can swap the object. That
     ''' also changes which instance this form's handlers listen to.
     ''' </summary>
     Public WithEvents MojRabNal As BazaZapPrerab
     Private WithEvents txtSifSmena As TugaSifra
-    Private WithEvents txtBrRabNal As NumTextBox
+    Private WithEvents txtBrRabNal As New NumTextBox
     Private WithEvents txtSifra_PFaza As TugaSifra
-    Private WithEvents txtPloviSostDat2 As OpstTextBox
-    Private WithEvents txtAltKolic2 As NumTextBox
-    Private WithEvents txtKolicTopli As NumTextBox
-    Private WithEvents txtLokac2 As OpstTextBox
+    Private WithEvents txtPloviSostDat2 As New OpstTextBox
+    Private WithEvents txtAltKolic2 As New NumTextBox
+    Private WithEvents txtKolicTopli As New NumTextBox
+    Private WithEvents txtLokac2 As New OpstTextBox
     Private WithEvents txtPloviKatSts2 As TugaSifra
-    Private WithEvents txtPloviRokRed2 As OpstTextBox
-    Private WithEvents lblDPOsn2 As System.Windows.Forms.Label
-    Private WithEvents txtPloviImeSts2 As OpstTextBox
-    Private WithEvents lblDDvProc2 As System.Windows.Forms.Label
-    Private WithEvents txtLokac As OpstTextBox
+    Private WithEvents txtPloviRokRed2 As New OpstTextBox
+    Private WithEvents lblDPOsn2 As New System.Windows.Forms.Label
+    Private WithEvents txtPloviImeSts2 As New OpstTextBox
+    Private WithEvents lblDDvProc2 As New System.Windows.Forms.Label
+    Private WithEvents txtLokac As New OpstTextBox
     Private WithEvents txtSifArt As TugaSifra
-    Private WithEvents txtTokenKontr2 As OpstTextBox
-    Private WithEvents txtCena As NumTextBox
-    Public WithEvents SlobTekst As OpstTextMultBox
+    Private WithEvents txtTokenKontr2 As New OpstTextBox
+    Private WithEvents txtCena As New NumTextBox
+    Public WithEvents SlobTekst As New OpstTextMultBox("D")
 #End Region
 
 #Region "Privatni promenlivi"
@@ -163,62 +163,62 @@ Partial Public Class MaskZapPrerab
     ''' that error is cleared.
     ''' </summary>
     Private GreskaProv As New System.Windows.Forms.ErrorProvider
-    Private lblSifOETros As System.Windows.Forms.Label
-    Private lblSifOEProiz As System.Windows.Forms.Label
-    Private lblImeOrgTros As System.Windows.Forms.Label
-    Private lblImeOrgProiz As System.Windows.Forms.Label
-    Private lblSifDok As System.Windows.Forms.Label
-    Private lblImeDok As System.Windows.Forms.Label
-    Private lblBrDok As System.Windows.Forms.Label
-    Private lblBrRabNal As System.Windows.Forms.Label
-    Private lblDatDok As System.Windows.Forms.Label
-    Private lblStorno As System.Windows.Forms.Label
-    Private lblOpis As System.Windows.Forms.Label
-    Private lblBrGotovi As System.Windows.Forms.Label
-    Private lblSifNal As System.Windows.Forms.Label
-    Private lblImeNal As System.Windows.Forms.Label
-    Private lblDobav As System.Windows.Forms.Label
-    Private lblImeDobav As System.Windows.Forms.Label
-    Private lblSifSmena As System.Windows.Forms.Label
-    Private lblImeSmena As System.Windows.Forms.Label
-    Private lblBrRab As System.Windows.Forms.Label
-    Private lblAltBrRN As System.Windows.Forms.Label
-    Private lblKolicTopli As System.Windows.Forms.Label
-    Private lblSoDanok As System.Windows.Forms.Label
-    Private grboxOsn As System.Windows.Forms.GroupBox
-    Private lblAvtPecEtik As System.Windows.Forms.Label
-    Private txtImeArt As OpstTextBox
-    Private grboxDodStavki As System.Windows.Forms.GroupBox
-    Private lblSifTar As System.Windows.Forms.Label
-    Private lblImeTar As System.Windows.Forms.Label
-    Private lblpDokVr As System.Windows.Forms.Label
-    Private lblDokVr As System.Windows.Forms.Label
-    Private lblpMagVr As System.Windows.Forms.Label
-    Private lblMagVr As System.Windows.Forms.Label
-    Private lblpRazlVr As System.Windows.Forms.Label
-    Private lblRazlVr As System.Windows.Forms.Label
-    Private lblpTekSost As System.Windows.Forms.Label
-    Private lblTekSost As System.Windows.Forms.Label
-    Private lblTekSostDat2 As System.Windows.Forms.Label
-    Private lblpTekCena As System.Windows.Forms.Label
-    Private lblTekCena As System.Windows.Forms.Label
-    Private lblpTekKolic As System.Windows.Forms.Label
-    Private lblTekKolic As System.Windows.Forms.Label
-    Private lblTekCenaCinenje As System.Windows.Forms.Label
-    Private pnlStavki As System.Windows.Forms.Panel
-    Private txtImeArt2 As OpstTextBox
-    Private grboxDodStavki2 As System.Windows.Forms.GroupBox
-    Private lblSifTar2 As System.Windows.Forms.Label
-    Private lblImeTar2 As System.Windows.Forms.Label
-    Private lblpDokVr2 As System.Windows.Forms.Label
-    Private lblDokVr2 As System.Windows.Forms.Label
-    Private lblpMagVr2 As System.Windows.Forms.Label
-    Private lblMagVr2 As System.Windows.Forms.Label
-    Private lblpTekSost2 As System.Windows.Forms.Label
-    Private lblTekSost2 As System.Windows.Forms.Label
-    Private lblpTekCena2 As System.Windows.Forms.Label
-    Private lblTekCena2 As System.Windows.Forms.Label
-    Private pnlStavki2 As System.Windows.Forms.Panel
+    Private lblSifOETros As New System.Windows.Forms.Label
+    Private lblSifOEProiz As New System.Windows.Forms.Label
+    Private lblImeOrgTros As New System.Windows.Forms.Label
+    Private lblImeOrgProiz As New System.Windows.Forms.Label
+    Private lblSifDok As New System.Windows.Forms.Label
+    Private lblImeDok As New System.Windows.Forms.Label
+    Private lblBrDok As New System.Windows.Forms.Label
+    Private lblBrRabNal As New System.Windows.Forms.Label
+    Private lblDatDok As New System.Windows.Forms.Label
+    Private lblStorno As New System.Windows.Forms.Label
+    Private lblOpis As New System.Windows.Forms.Label
+    Private lblBrGotovi As New System.Windows.Forms.Label
+    Private lblSifNal As New System.Windows.Forms.Label
+    Private lblImeNal As New System.Windows.Forms.Label
+    Private lblDobav As New System.Windows.Forms.Label
+    Private lblImeDobav As New System.Windows.Forms.Label
+    Private lblSifSmena As New System.Windows.Forms.Label
+    Private lblImeSmena As New System.Windows.Forms.Label
+    Private lblBrRab As New System.Windows.Forms.Label
+    Private lblAltBrRN As New System.Windows.Forms.Label
+    Private lblKolicTopli As New System.Windows.Forms.Label
+    Private lblSoDanok As New System.Windows.Forms.Label
+    Private grboxOsn As New System.Windows.Forms.GroupBox
+    Private lblAvtPecEtik As New System.Windows.Forms.Label
+    Private txtImeArt As New OpstTextBox
+    Private grboxDodStavki As New System.Windows.Forms.GroupBox
+    Private lblSifTar As New System.Windows.Forms.Label
+    Private lblImeTar As New System.Windows.Forms.Label
+    Private lblpDokVr As New System.Windows.Forms.Label
+    Private lblDokVr As New System.Windows.Forms.Label
+    Private lblpMagVr As New System.Windows.Forms.Label
+    Private lblMagVr As New System.Windows.Forms.Label
+    Private lblpRazlVr As New System.Windows.Forms.Label
+    Private lblRazlVr As New System.Windows.Forms.Label
+    Private lblpTekSost As New System.Windows.Forms.Label
+    Private lblTekSost As New System.Windows.Forms.Label
+    Private lblTekSostDat2 As New System.Windows.Forms.Label
+    Private lblpTekCena As New System.Windows.Forms.Label
+    Private lblTekCena As New System.Windows.Forms.Label
+    Private lblpTekKolic As New System.Windows.Forms.Label
+    Private lblTekKolic As New System.Windows.Forms.Label
+    Private lblTekCenaCinenje As New System.Windows.Forms.Label
+    Private pnlStavki As New System.Windows.Forms.Panel
+    Private txtImeArt2 As New OpstTextBox
+    Private grboxDodStavki2 As New System.Windows.Forms.GroupBox
+    Private lblSifTar2 As New System.Windows.Forms.Label
+    Private lblImeTar2 As New System.Windows.Forms.Label
+    Private lblpDokVr2 As New System.Windows.Forms.Label
+    Private lblDokVr2 As New System.Windows.Forms.Label
+    Private lblpMagVr2 As New System.Windows.Forms.Label
+    Private lblMagVr2 As New System.Windows.Forms.Label
+    Private lblpTekSost2 As New System.Windows.Forms.Label
+    Private lblTekSost2 As New System.Windows.Forms.Label
+    Private lblpTekCena2 As New System.Windows.Forms.Label
+    Private lblTekCena2 As New System.Windows.Forms.Label
+    Private pnlStavki2 As New System.Windows.Forms.Panel
     Private bBeseMagSoDanokTros As Boolean
     Private bBeseMagSoDanokProiz As Boolean
     Private bPomosen As String
@@ -232,12 +232,12 @@ Partial Public Class MaskZapPrerab
 
 #Region "Web Service"
 #End Region
-    Private lblBrojRabNal As Label
-    Private lbltxtBrojRabNal As Label
-    Private lblPolupr As System.Windows.Forms.Label
-    Private lblPoluprOpis As System.Windows.Forms.Label
-    Private lblImePFazi As System.Windows.Forms.Label
-    Private lblSifra_PFaza As System.Windows.Forms.Label
+    Private lblBrojRabNal As New Label
+    Private lbltxtBrojRabNal As New Label
+    Private lblPolupr As New System.Windows.Forms.Label
+    Private lblPoluprOpis As New System.Windows.Forms.Label
+    Private lblImePFazi As New System.Windows.Forms.Label
+    Private lblSifra_PFaza As New System.Windows.Forms.Label
     Private bZapZaPrerabVredn As String
 
 End Class

@@ -35,7 +35,6 @@ Partial Public Class PodgManRep
     ''' STT specific field is added.
     ''' </summary>
     Protected Overrides Sub NacrtajEkran()
-        MsgBox("Man")
         GreskaProv.ContainerControl = Me
         OpstiPodatociForma("meni-toplist", 550, TekProm.fontTekNum, 9, 880)
         SetirajParamForma(TekProm.TipoviMaski.Gusta)

@@ -292,3 +292,20 @@ CREATE TABLE OpstLog (
 CREATE TABLE KnigaTrg (
     InterenBr INT
 );
+-- Org units, document types and journal types (BazaPrivOrgTip reads each through
+-- sp_Matic_Pregled; MaskPrivOrgTip needs at least one row of each): one of each.
+CREATE TABLE IF NOT EXISTS OrgEd (
+    Sifra_oe INT PRIMARY KEY,
+    Imeorg NVARCHAR(40)
+);
+INSERT INTO OrgEd (Sifra_oe, Imeorg) VALUES (1, 'Centrala');
+CREATE TABLE IF NOT EXISTS TipDok (
+    Sifra_dok INT PRIMARY KEY,
+    Imedok NVARCHAR(40)
+);
+INSERT INTO TipDok (Sifra_dok, Imedok) VALUES (10, 'Faktura');
+CREATE TABLE IF NOT EXISTS TipNal (
+    Sifra_nal NVARCHAR(3) PRIMARY KEY,
+    Imenal NVARCHAR(40)
+);
+INSERT INTO TipNal (Sifra_nal, Imenal) VALUES ('10', 'Nalog');

@@ -58,6 +58,12 @@ Public Class SqlStandIn
             End Try
         Loop
 
+        ' The label-template folders of an installation, which the label screens list
+        ' (PodgPecEtik2, PodgEtikWhmLok, PodgEtikABarPak); the first two are fixed in the code.
+        For Each Etiketi As String In {"C:\ib\Etiketi\", "C:\ib\wtrg\Etiketi\", Path.Combine(Papka, "Etiketi", "GS1")}
+            Directory.CreateDirectory(Etiketi)
+        Next
+
         UiNitka = New Thread(Sub()
                                  For Each a As Action In Raboti.GetConsumingEnumerable()
                                      a()
