@@ -24,9 +24,18 @@ for proj in tests/*/; do
   name=$(basename "$proj")
   dll="$proj/bin/Debug/net48/$name.dll"
   [ -f "$dll" ] || continue
+  # The runner runs beside the tests with -noappdomain, so the process's .config is its own: it
+  # gets the program's appSettings too (App.config: the web services on this machine).
+  cp "$(dirname "$XUNIT")"/*.dll "$XUNIT" "$(dirname "$dll")/"
+  python3 - "$XUNIT.config" 002_WTrgP/src/App.config > "$(dirname "$dll")/xunit.console.exe.config" <<'PY'
+import re, sys
+runner = open(sys.argv[1], encoding="utf-8-sig").read()
+settings = re.search(r"<appSettings>.*?</appSettings>", open(sys.argv[2], encoding="utf-8-sig").read(), re.S).group(0)
+print(runner.replace("</configuration>", "  " + settings + "\n</configuration>"))
+PY
   for cls in $(grep -ho "^Public Class [A-Za-z0-9_]*Tests\b" "$proj"*.vb | awk '{print $3}'); do
     for try in 1 2; do
-      OUT=$(cd "$(dirname "$dll")" && timeout 1800 xvfb-run -a mono "$XUNIT" "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" 2>&1)
+      OUT=$(cd "$(dirname "$dll")" && timeout 1800 xvfb-run -a mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" 2>&1)
       T=$(echo "$OUT" | grep -oE "Total: [0-9]+" | tail -1 | grep -oE "[0-9]+")
       [ -n "$T" ] && break
       echo "$OUT" | grep -v "^\s*0x" | tail -15

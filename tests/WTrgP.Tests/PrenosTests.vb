@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Reflection
 Imports System.Text
-Imports System.Xml.Linq
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -135,36 +134,16 @@ Public Class PrenosTests
         Assert.Contains("@Sifra_Kup='000077', @ImeKup='Trgovija Dooel'", Sql.Log())
     End Sub
 
-    <Fact(Skip:="In the xunit domain the proxy reads no appSettings written at run time (see the report)")>
+    <Fact>
     Public Sub PrenosVoCentralataGiPrakaKomintentiteNaWebServisot()
-        ' The web services stand-in on a free port; the proxy takes its address from the setting
-        ' WTrgP.WebRefSrv.wTrgSrv of the running program's .config.
-        Dim Slusa As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        Slusa.Start()
-        Dim Porta As Integer = CType(Slusa.LocalEndpoint, Net.IPEndPoint).Port
-        Slusa.Stop()
+        ' The proxy takes its address from the setting WTrgP.WebRefSrv.wTrgSrv of the .config;
+        ' the web services stand-in is started on that port of 127.0.0.1, and nothing runs unless
+        ' the setting points there (never at the address written in the proxy).
+        Dim Url As New Uri(CStr(Activator.CreateInstance(GetType(WTrgP.mdiPrv).Assembly.GetType("WTrgP.WebRefSrv.wTrgSrv")).Url))
+        Assert.Equal("127.0.0.1", Url.Host)
         Dim WsLog As String = Path.Combine(Papka, "ws.log")
-        ' WebServices.exe beside the tests, else in the build output of stubs/WebServices.
         Dim Exe As String = Path.Combine(Sql.Papka, "WebServices.exe")
-        If Not File.Exists(Exe) Then Exe = Path.GetFullPath(Path.Combine(Sql.Papka, "../../../WebServices/Debug/net48/WebServices.exe"))
-        Dim Server As Process = Process.Start(New ProcessStartInfo("mono", """" & Exe & """ " & Porta & " """ & WsLog & """") With {.UseShellExecute = False})
-        ' The setting is read at each new proxy; the check keeps the test from ever reaching the
-        ' address written in the proxy.
-        Activator.CreateInstance(GetType(WTrgP.mdiPrv).Assembly.GetType("WTrgP.WebRefSrv.wTrgSrv"))
-        Dim Url As String = "http://127.0.0.1:" & Porta & "/wtrgsrv/wtrgsrv.asmx"
-        Dim Konfig As String = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile
-        Dim X As XDocument = XDocument.Load(Konfig)
-        If X.Root.Element("appSettings") Is Nothing Then X.Root.Add(New XElement("appSettings"))
-        X.Root.Element("appSettings").Elements("add").Where(Function(a) CStr(a.Attribute("key")) = "WTrgP.WebRefSrv.wTrgSrv").Remove()
-        X.Root.Element("appSettings").Add(New XElement("add", New XAttribute("key", "WTrgP.WebRefSrv.wTrgSrv"), New XAttribute("value", Url)))
-        X.Save(Konfig)
-        ' Mono's RefreshSection does nothing, so its cached copy of the .config is dropped.
-        Dim Upravuvac As Type = Type.GetType("System.Configuration.ConfigurationManager, System.Configuration, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a", True)
-        Upravuvac.GetMethod("RefreshSection").Invoke(Nothing, New Object() {"appSettings"})
-        Dim Sistem As Object = Upravuvac.GetField("configSystem", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim Kes As FieldInfo = Sistem.GetType().GetField("cfg", BindingFlags.Instance Or BindingFlags.NonPublic)
-        If Kes IsNot Nothing Then Kes.SetValue(Sistem, Nothing)
-        Assert.Equal(Url, Activator.CreateInstance(GetType(WTrgP.mdiPrv).Assembly.GetType("WTrgP.WebRefSrv.wTrgSrv")).Url)
+        Dim Server As Process = Process.Start(New ProcessStartInfo("mono", """" & Exe & """ " & Url.Port & " """ & WsLog & """") With {.UseShellExecute = False})
         Dim Status As String = ""
 
         Try

@@ -58,6 +58,12 @@ Public Class SqlStandIn
             End Try
         Loop
 
+        ' No test may reach the addresses written in the code: the program's web services must
+        ' point at this machine through its settings.
+        For Each Ime As String In {"WTrgP.WebRefSrv.wTrgSrv", "WTrgP.WebNarac.WebShopNaracSrv", "WTrgP.WebImportZL.Service"}
+            Dim Url As String = CStr(CallByName(Activator.CreateInstance(GetType(WTrgP.mdiPrv).Assembly.GetType(Ime, True)), "Url", CallType.Get))
+            If New Uri(Url).Host <> "127.0.0.1" Then Throw New InvalidOperationException(Ime & " points at " & Url & ", not at this machine")
+        Next
         ' The label-template folders of an installation, which the label screens list
         ' (PodgPecEtik2, PodgEtikWhmLok, PodgEtikABarPak); the first two are fixed in the code.
         For Each Etiketi As String In {"C:\ib\Etiketi\", "C:\ib\wtrg\Etiketi\", Path.Combine(Papka, "Etiketi", "GS1")}
