@@ -23,14 +23,14 @@ Public Class PrenosTests
     ''' <summary>
     ''' Starts the program and runs Otvori in its main window. The screen of type T it opens (in
     ''' the main window or as a dialog) is handed to Akcija; any other window that comes up
-    ''' meanwhile (message boxes) is written down in Poraki and closed. Each has its own timer, so
+    ''' meanwhile (message boxes) is written down in Poraki and closed; report windows stay open. Each has its own timer, so
     ''' that one keeps working while the other waits in a dialog.
     ''' </summary>
     Private Sub VoEkran(Of T As Form)(ByVal Otvori As Action, ByVal Akcija As Action(Of T))
         Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Dim Videni As New List(Of Form)
-                Dim Nadvor = Function(Ekran As Boolean) Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsMdiChild AndAlso f IsNot g AndAlso Not Videni.Contains(f) AndAlso TypeOf f Is T = Ekran).ToList()
+                Dim Nadvor = Function(Ekran As Boolean) Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsMdiChild AndAlso f IsNot g AndAlso Not Videni.Contains(f) AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst AndAlso TypeOf f Is T = Ekran).ToList()
                 Using ZaEkran As New Timer With {.Interval = 200}, ZaPoraki As New Timer With {.Interval = 200}
                     AddHandler ZaEkran.Tick, Sub() Nadvor(True).ForEach(Sub(f)
                                                                            Videni.Add(f)
@@ -168,6 +168,33 @@ Public Class PrenosTests
         Dim Log As String = File.ReadAllText(WsLog)
         Assert.Contains("PratiKomint", Log)
         Assert.Contains("Kupuvac", Log)
+    End Sub
+
+    <Fact>
+    Public Sub KarticaVoTabelaSeIzvezuvaVoExcel()
+        ' The card is shown in the grid ("Ekran"), laid out by sp_stavr_kart_art.xml beside the
+        ' program; its Excel button hands the grid to Excel, which the stand-in saves into
+        ' EXCEL_FOLDER as it shows it.
+        Environment.SetEnvironmentVariable("EXCEL_FOLDER", Papka)
+
+        VoEkran(Of WTrgP.PodgKartArt)(Meni("a-kartart"),
+            Sub(p)
+                Kontrola(p, "txtArt").Text = "1001"
+                CType(Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                CType(Kontrola(Izv, "btnExcel"), Button).PerformClick()
+                Izv.Close()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Using Kniga As New ClosedXML.Excel.XLWorkbook(Directory.GetFiles(Papka, "*.xlsx").Single())
+            Dim Kelii As String() = Kniga.Worksheet(1).CellsUsed().Select(Function(c) c.GetString()).ToArray()
+            Assert.Contains("Vlez", Kelii)
+            Assert.Contains("Iznos", Kelii)
+            Assert.Equal({"17", "3", "5"}, Kelii.Where(Function(k) k = "3" OrElse k = "5" OrElse k = "17").OrderBy(Function(k) k).ToArray())
+        End Using
     End Sub
 
     ''' <summary>Writes a dBASE III table of character fields, as the scanners' programs do.</summary>
