@@ -34,6 +34,8 @@ settings = re.search(r"<appSettings>.*?</appSettings>", open(sys.argv[2], encodi
 print(runner.replace("</configuration>", "  " + settings + "\n</configuration>"))
 PY
   for cls in $(grep -ho "^Public Class [A-Za-z0-9_]*Tests\b" "$proj"*.vb | awk '{print $3}'); do
+    # TEST_KLASI="A B" runs only those test classes.
+    [ -z "${TEST_KLASI:-}" ] || [[ " $TEST_KLASI " == *" $cls "* ]] || continue
     for try in 1 2; do
       OUT=$(cd "$(dirname "$dll")" && timeout 1800 xvfb-run -a mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" 2>&1)
       T=$(echo "$OUT" | grep -oE "Total: [0-9]+" | tail -1 | grep -oE "[0-9]+")

@@ -1,8 +1,8 @@
 ' Stand-in for SQL Server: the program's database server. It listens on 127.0.0.1 at the port
 ' given on the command line and answers System.Data.SqlClient over TDS (Sesija.vb). The data
 ' live in SQLite (Mono.Data.Sqlite): the file is made anew at every start from wtrg.sql, the
-' schema and seed of the "wtrg" database. Procedures are files of SQLite statements in procs/.
-' Every request is appended to the log file.
+' schema and seed of the "wtrg" database, and the parts of the seed in seed/. Procedures are
+' files of SQLite statements in procs/. Every request is appended to the log file.
 '
 '   mono SqlServer.exe <port> <logfile> [dbfile]
 '
@@ -63,8 +63,12 @@ Module Glavna
         Using v As New SqliteConnection(VrskaString)
             v.Open()
             Using k As SqliteCommand = v.CreateCommand()
-                k.CommandText = File.ReadAllText(PatekaSema)
-                k.ExecuteNonQuery()
+                ' The schema, then each part of the seed in seed/, in the order of their names.
+                Dim Seme As String = Path.Combine(Path.GetDirectoryName(PatekaSema), "seed")
+                For Each f As String In {PatekaSema}.Concat(If(Directory.Exists(Seme), Directory.GetFiles(Seme, "*.sql"), {}).OrderBy(Function(x) x, StringComparer.Ordinal))
+                    k.CommandText = File.ReadAllText(f)
+                    k.ExecuteNonQuery()
+                Next
                 ' WAL lets one session read while another holds a transaction open.
                 k.CommandText = "PRAGMA journal_mode=WAL"
                 k.ExecuteNonQuery()

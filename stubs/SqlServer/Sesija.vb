@@ -313,9 +313,11 @@ Friend Class Sesija
             Dim Ostanati As List(Of Parametar) = Params.Skip(2).ToList()
             Zapisi(Spid, "SQL: " & Sql & If(Ostanati.Count > 0, " -- " & Prikaz(Ostanati), ""))
             Uspeh = Izvrsi(Sql, Ostanati, o, DONEINPROC, Nothing, "")
-        ElseIf Proceduri.ContainsKey(Kratko) Then
+        ElseIf NajdiProcedura(Kratko) IsNot Nothing Then
             Zapisi(Spid, "EXEC " & Ime & " " & Prikaz(Params))
-            Dim Tekst As String = File.ReadAllText(Proceduri(Kratko))
+            Dim Tekst As String = File.ReadAllText(NajdiProcedura(Kratko))
+            ' [x{@Tabela}] names a table or view by a parameter's value, as dynamic SQL would.
+            Tekst = Regex.Replace(Tekst, "\{(@\w+)\}", Function(m) Convert.ToString(Params.Find(Function(x) String.Equals(x.Ime, m.Groups(1).Value, StringComparison.OrdinalIgnoreCase))?.Vrednost).Trim().Replace("]", "]]"))
             ' A parameter the caller leaves out is NULL, as a T-SQL parameter with default NULL.
             Dim Site As New List(Of Parametar)(Params)
             For Each Ime2 As String In ImenaVo(Tekst)
@@ -361,6 +363,15 @@ Friend Class Sesija
         o.Bajti(t.m.ToArray())
         o.Done(DONEPROC, 0, 0, 0)
     End Sub
+
+    ' The file of a procedure; the per-table code lookups SP_lkpSleden_<T> and SP_lkpSleden_Ime_<T>
+    ' that have no file of their own run the generic SP_lkpSleden / SP_lkpSleden_Ime with @Tabela.
+    Private Shared Function NajdiProcedura(ByVal Kratko As String) As String
+        For Each k As String In {Kratko, If(Kratko.StartsWith("sp_lkpsleden_ime_"), "sp_lkpsleden_ime", ""), If(Kratko.StartsWith("sp_lkpsleden_"), "sp_lkpsleden", "")}
+            If Proceduri.ContainsKey(k) Then Return Proceduri(k)
+        Next
+        Return Nothing
+    End Function
 
     Private Sub TranBaranje(ByVal p As Byte())
         Dim c As New Citac(p)

@@ -20,54 +20,6 @@ Public Class PrenosTests
         Directory.CreateDirectory(Papka)
     End Sub
 
-    ''' <summary>
-    ''' Starts the program and runs Otvori in its main window. The screen of type T it opens (in
-    ''' the main window or as a dialog) is handed to Akcija; any other window that comes up
-    ''' meanwhile (message boxes) is written down in Poraki and closed; report windows stay open. Each has its own timer, so
-    ''' that one keeps working while the other waits in a dialog.
-    ''' </summary>
-    Private Sub VoEkran(Of T As Form)(ByVal Otvori As Action, ByVal Akcija As Action(Of T))
-        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
-            Sub(g)
-                Dim Videni As New List(Of Form)
-                Dim Nadvor = Function(Ekran As Boolean) Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsMdiChild AndAlso f IsNot g AndAlso Not Videni.Contains(f) AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst AndAlso TypeOf f Is T = Ekran).ToList()
-                Using ZaEkran As New Timer With {.Interval = 200}, ZaPoraki As New Timer With {.Interval = 200}
-                    AddHandler ZaEkran.Tick, Sub() Nadvor(True).ForEach(Sub(f)
-                                                                           Videni.Add(f)
-                                                                           Akcija(CType(f, T))
-                                                                           f.Close()
-                                                                       End Sub)
-                    AddHandler ZaPoraki.Tick, Sub() Nadvor(False).ForEach(Sub(f)
-                                                                             Videni.Add(f)
-                                                                             Poraki.Add(SqlStandIn.TekstNaPoraka(f))
-                                                                             f.Close()
-                                                                         End Sub)
-                    ZaEkran.Start() : ZaPoraki.Start()
-                    Otvori()
-                    Dim Vnatre As T = g.MdiChildren.OfType(Of T)().SingleOrDefault()
-                    If Vnatre IsNot Nothing Then Akcija(Vnatre)
-                End Using
-            End Sub)
-        Assert.True(Glaven)
-    End Sub
-
-    ''' <summary>Opens a menu code as the menu does.</summary>
-    Private Shared Function Meni(ByVal Kod As String) As Action
-        Return Sub() WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
-    End Function
-
-    ''' <summary>A control of the screen by its name (the fields are not public).</summary>
-    Private Shared Function Kontrola(ByVal Ekran As Form, ByVal Ime As String) As Control
-        Dim Tip As Type = Ekran.GetType()
-        Do
-            Dim p As PropertyInfo = Tip.GetProperty(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
-            If p IsNot Nothing Then Return CType(p.GetValue(Ekran, Nothing), Control)
-            Dim f As FieldInfo = Tip.GetField(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
-            If f IsNot Nothing Then Return CType(f.GetValue(Ekran), Control)
-            Tip = Tip.BaseType
-        Loop
-    End Function
-
     <Fact>
     Public Sub ExcelImportNaKartickiZapisuvaNoviKorisnici()
         Dim Fajl As String = Path.Combine(Papka, "kartki.xlsx")
@@ -85,14 +37,14 @@ Public Class PrenosTests
         Kniga.Close()
         Dim Tekst As String = ""
 
-        VoEkran(Of WTrgP.ObrExcelKartKor)(Meni("a-excel-kartkor"),
+        Sql.VoEkran(Of WTrgP.ObrExcelKartKor)(Poraki, SqlStandIn.Meni("a-excel-kartkor"),
             Sub(e)
-                Kontrola(e, "txtPatekaXLS").Text = Fajl
-                Kontrola(e, "txtLimit").Text = "5000"
-                Kontrola(e, "txtSifKup").Text = "000001"
-                Kontrola(e, "txtSifra_TipKartKor").Text = "0008"
-                CType(Kontrola(e, "cmdObrabotka"), Button).PerformClick()
-                Tekst = Kontrola(e, "TekstPoraki").Text
+                SqlStandIn.Kontrola(e, "txtPatekaXLS").Text = Fajl
+                SqlStandIn.Kontrola(e, "txtLimit").Text = "5000"
+                SqlStandIn.Kontrola(e, "txtSifKup").Text = "000001"
+                SqlStandIn.Kontrola(e, "txtSifra_TipKartKor").Text = "0008"
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text
             End Sub)
 
         Assert.Empty(Poraki)
@@ -118,11 +70,11 @@ Public Class PrenosTests
         Dim Status As New List(Of String)
 
         Try
-            VoEkran(Of WTrgP.PrevzDbf)(Meni("a-prevz-od-baza"),
+            Sql.VoEkran(Of WTrgP.PrevzDbf)(Poraki, SqlStandIn.Meni("a-prevz-od-baza"),
                 Sub(e)
-                    Kontrola(e, "txtPatekaDBF").Text = Papka & Path.DirectorySeparatorChar
-                    CType(Kontrola(e, "cmdPocni"), Button).PerformClick()
-                    For Each s As ListViewItem In CType(Kontrola(e, "lvwStatus"), ListView).Items
+                    SqlStandIn.Kontrola(e, "txtPatekaDBF").Text = Papka & Path.DirectorySeparatorChar
+                    CType(SqlStandIn.Kontrola(e, "cmdPocni"), Button).PerformClick()
+                    For Each s As ListViewItem In CType(SqlStandIn.Kontrola(e, "lvwStatus"), ListView).Items
                         Status.Add(String.Join("|", s.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(p) p.Text)))
                     Next
                 End Sub)
@@ -149,14 +101,14 @@ Public Class PrenosTests
         Try
             Threading.Thread.Sleep(1500)
             ' The launcher of the transfer screen (no menu code reaches it) opens it as a dialog.
-            VoEkran(Of WTrgP.PrefDokVoDrFirma)(Sub() GetType(WTrgP.MeniAktSite).GetMethod("PrefDokVoDrFirma", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {""}),
+            Sql.VoEkran(Of WTrgP.PrefDokVoDrFirma)(Poraki, Sub() GetType(WTrgP.MeniAktSite).GetMethod("PrefDokVoDrFirma", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {""}),
                 Sub(f)
                     For Each Ch As String In {"chPratiDok", "chPratiNar", "chFinDok", "chPratiArt", "chPratiPodSifr"}
-                        CType(Kontrola(f, Ch), CheckBox).Checked = False
+                        CType(SqlStandIn.Kontrola(f, Ch), CheckBox).Checked = False
                     Next
-                    CType(Kontrola(f, "chPratiKom"), CheckBox).Checked = True
-                    CType(Kontrola(f, "cmdPocni"), Button).PerformClick()
-                    Status = Kontrola(f, "lblStatus").Text
+                    CType(SqlStandIn.Kontrola(f, "chPratiKom"), CheckBox).Checked = True
+                    CType(SqlStandIn.Kontrola(f, "cmdPocni"), Button).PerformClick()
+                    Status = SqlStandIn.Kontrola(f, "lblStatus").Text
                 End Sub)
         Finally
             Server.Kill()
@@ -177,14 +129,14 @@ Public Class PrenosTests
         ' EXCEL_FOLDER as it shows it.
         Environment.SetEnvironmentVariable("EXCEL_FOLDER", Papka)
 
-        VoEkran(Of WTrgP.PodgKartArt)(Meni("a-kartart"),
+        Sql.VoEkran(Of WTrgP.PodgKartArt)(Poraki, SqlStandIn.Meni("a-kartart"),
             Sub(p)
-                Kontrola(p, "txtArt").Text = "1001"
-                CType(Kontrola(p, "chSite"), CheckBox).Checked = True
-                CType(Kontrola(p, "btnEkran"), RadioButton).Checked = True
-                CType(Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                SqlStandIn.Kontrola(p, "txtArt").Text = "1001"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
                 Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
-                CType(Kontrola(Izv, "btnExcel"), Button).PerformClick()
+                CType(SqlStandIn.Kontrola(Izv, "btnExcel"), Button).PerformClick()
                 Izv.Close()
             End Sub)
 

@@ -206,4 +206,52 @@ Public Class SqlStandIn
                            Where(Function(p) p.FieldType Is GetType(String)).Select(Function(p) CStr(p.GetValue(Poraka))))
     End Function
 
+    ''' <summary>
+    ''' Starts the program and runs Otvori in its main window. The screen of type T it opens (in
+    ''' the main window or as a dialog) is handed to Akcija; any other window that comes up
+    ''' meanwhile (message boxes) is written down in Poraki and closed; report windows stay open.
+    ''' Each has its own timer, so that one keeps working while the other waits in a dialog.
+    ''' </summary>
+    Public Sub VoEkran(Of T As Form)(ByVal Poraki As List(Of String), ByVal Otvori As Action, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Videni As New List(Of Form)
+                Dim Nadvor = Function(Ekran As Boolean) Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsMdiChild AndAlso f IsNot g AndAlso Not Videni.Contains(f) AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst AndAlso TypeOf f Is T = Ekran).ToList()
+                Using ZaEkran As New System.Windows.Forms.Timer With {.Interval = 200}, ZaPoraki As New System.Windows.Forms.Timer With {.Interval = 200}
+                    AddHandler ZaEkran.Tick, Sub() Nadvor(True).ForEach(Sub(f)
+                                                                           Videni.Add(f)
+                                                                           Akcija(CType(f, T))
+                                                                           f.Close()
+                                                                       End Sub)
+                    AddHandler ZaPoraki.Tick, Sub() Nadvor(False).ForEach(Sub(f)
+                                                                             Videni.Add(f)
+                                                                             Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                                                             f.Close()
+                                                                         End Sub)
+                    ZaEkran.Start() : ZaPoraki.Start()
+                    Otvori()
+                    Dim Vnatre As T = g.MdiChildren.OfType(Of T)().SingleOrDefault()
+                    If Vnatre IsNot Nothing Then Akcija(Vnatre)
+                End Using
+            End Sub)
+        Assert.True(Glaven)
+    End Sub
+
+    ''' <summary>Opens a menu code as the menu does.</summary>
+    Public Shared Function Meni(ByVal Kod As String) As Action
+        Return Sub() WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+    End Function
+
+    ''' <summary>A control of the screen by its name (the fields are not public).</summary>
+    Public Shared Function Kontrola(ByVal Ekran As Form, ByVal Ime As String) As Control
+        Dim Tip As Type = Ekran.GetType()
+        Do
+            Dim p As PropertyInfo = Tip.GetProperty(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return CType(p.GetValue(Ekran, Nothing), Control)
+            Dim f As FieldInfo = Tip.GetField(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            If f IsNot Nothing Then Return CType(f.GetValue(Ekran), Control)
+            Tip = Tip.BaseType
+        Loop
+    End Function
+
 End Class
