@@ -428,6 +428,9 @@ Friend Class Sesija
                             ByVal DoneToken As Integer, ByVal Izlezni As List(Of Parametar), ByVal Proc As String) As Boolean
         For Each Izraz As String In RazdeliIzrazi(Sql)
             If Prekinato Then Return False
+            ' T-SQL's SELECT TOP n ... is SQLite's SELECT ... LIMIT n (the lookup lists send it).
+            Dim Top As Match = Regex.Match(Izraz, "^SELECT\s+TOP\s+(\d+)\s+(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            If Top.Success Then Izraz = "SELECT " & Top.Groups(2).Value & " LIMIT " & Top.Groups(1).Value
             Try
                 Dim Iminja As New List(Of String), Deklarirani As New List(Of String), Redovi As New List(Of Object())
                 Dim Zafateni As Integer

@@ -33,11 +33,14 @@ CREATE TABLE Kor_Operacija (
 );
 INSERT INTO Kor_Operacija VALUES (1, '%', 'D', 'D', 'D', 'D', 'D');
 
--- Program settings: one row. Only the columns the start reads (ZapocniSe after
--- ZemiOdKonfigSQL, the menus, toolbar and tiles of the main window, and the single-column reads
--- TekParam.ZemiStr makes on the way), each with the value the program uses when the setting is
--- not made (TekParam.DefaultOpciiSQL). def_org '0' means no default unit; siranalkto 10 is
--- the fallback ZemiOdKonfigSQL puts for 0.
+-- Program settings: one row. The columns the start reads (ZapocniSe after ZemiOdKonfigSQL, the
+-- menus, toolbar and tiles of the main window, and the single-column reads TekParam.ZemiStr
+-- makes on the way) hold the value the program uses when the setting is not made
+-- (TekParam.DefaultOpciiSQL). def_org '0' means no default unit; siranalkto 10 is the fallback
+-- ZemiOdKonfigSQL puts for 0. Every other column the program reads (by name, or all of them in
+-- ZemiOdKonfigSQL) is NULL: ZemiOdKonfigSQL skips a NULL column, so the setting keeps the
+-- program's default, and the single-column reads (ZemiStr, ZemiStrOdReader ...) give "" or 0,
+-- as for a setting not made. An area's seed sets the ones its jobs need (UPDATE Konfig SET ...).
 CREATE TABLE Konfig (
     kojafirma NVARCHAR(50),
     posebnimaskifirma NVARCHAR(50),
@@ -58,9 +61,325 @@ CREATE TABLE Konfig (
     sifavtodel NVARCHAR(1),
     dodaj_mag_meni NVARCHAR(1),
     NajavaMetodIntegriran NVARCHAR(1),
-    Paralelna_Baza NVARCHAR(50)
+    Paralelna_Baza NVARCHAR(50),
+    AAnalNar_XML_sufiks, adresa, AkciiKolicOgr, AkciiPodelKup, akciiprodtab, akciz_art_mask,
+    akt_ctab_a, alfakatart, alfakathier, alfakatnad8, alfapodgrupa, AlkAkciza, Alt_F4_Proc,
+    Alt_Kolic_E_DevCena, alt_sif_uniq, alt_sifra_od_druga_baza, alt_sifri_kom_se_dozv,
+    AltEdmMaskArt, altime12_prvekr, altime2_opis, AltIme2Sir, AltImeSir, AltKolicAmb,
+    AltKolicZaedMag, altsifime_prvekr, AltSmrPromet, amb_vo_art, ambal_skrij, AmbalPoDok,
+    AMD_PrikDatDosp, AMD_PrikPCenaX, AN_LimitPoDiv, Anal_DrugiTros, Anal_MestoTros, Anal_VidTros,
+    AnalMatStavki, AnalWHM_TipDok, AnalZatvFinEdnaOE, ANAR_PrikImeMat, anidautoinc,
+    apt5_kaderabotam, aptfondintegr, ArhivaSoCFMA, art_aktiven, art_diviz, art_marza, art_opis_bar,
+    art_paleti, Art_Servis, Art_Surov, art_tez, art_transp, art_uces, art_uces_prevz_podat,
+    artdo_prenosceni, artsir, auto_devkalk_sysceni, auto_malcena, autoprebar, autorelax, aux5_path,
+    aviclab, avt_blok_komint, avt_f8_preview, avt_form_katpodsifra, avtaltkniz, avtkontoeprim,
+    avtkontporbr, AvtKontZaokr, avtodelpl, AvtPodelNarPoSto, az_stanaracreal, AzFinDokOEOdPat,
+    AzNPSSoKalk, AzSamoTipDokLikv, azur_dokmag_tipdok, azur_dokmagcena, backupponovo,
+    BarKod_NovRed, barvaga_dolz_sifr, barvaga_dolz_tez, barvaga_matdok, barvaga_poc_sifr,
+    barvaga_poc_tez, barvaga_prefix, blag_dat_nal_predl, Blag_Def_Grad, Blag_Def_Oe, blag_koja,
+    Blag_Kup_Vo_Lice, Blag_Saldo_Prik, BlagKIKonto, BlagKPKonto, BlankoRabN, BlankoRedoviRN,
+    Blok_SodrziEd, Bo_Dob, BrDejnost, brisi_inp, BrisiAkoNeZema, brivalin_prik, brkopii_rekap,
+    broj_obj_kom, BrRabNalVoDokr, BrStavkiNaStr, BrutoTez_MatDok, BrzaOdjava, CarAktSekogas,
+    carbr_konsign, carbroj_8_10, carprockata, cen_cist_gore, cen_kom_posusl, cen_kom_rabat,
+    cen_kom_rabat0_spec, cen_popustgot, cen_usl_rab_0_def, Cena6Art, cena_1_sodanok, cena_1_zaokr,
+    cena_2_sodanok, cena_2_zaokr, cena_3_sodanok, cena_3_zaokr, cena_4_sodanok, cena_4_zaokr,
+    cena_5_sodanok, cena_5_zaokr, cena_6_sodanok, cena_6_zaokr, Cena_Grupa_Predl,
+    cena_nab_sifrovnik, cena_naslov0, cena_naslov1, cena_naslov2, cena_naslov3, cena_naslov4,
+    cena_naslov5, cena_naslov6, cena_naslov_fakt, cena_naslov_spe, cena_od_kom, Cena_PlastAmb,
+    cena_pri_pren, cena_spe_sodanok, cendog, CenDog_Prov_Kolic, cendogvr, CenGrOrgPoOznaka,
+    ceni_fix_dod, ceni_fix_kolku, ceni_fors_ser, ceni_komint_dog, ceni_tend_neto, ceniflexrab,
+    CeniServisProiz, CenKomPodgr_KojaPodel, cenkompodgr_spec, cenovnikdomasen, CenovSamoAsort,
+    CenovZaKDrugo1, CenPoPodgr_Rabat2, CenPoPodgrTipArt, CenPoPodgrTipKup, chsamodd, cigfirma,
+    CijaDevFakt, CijaDevNarac, CijaFakt, CijaFakt_NizaOrgEd, CijaFakt_OrgEd, CijaFPonuda,
+    CijaNarac, CijaNaracBezVredn, CijaNaracK, CijaNaracWMS, CijaPDVPrij, CijaPonuda, CijaSoobr,
+    CijKontrList, CijKredit, CijProekt, CijRabNal, CijTranspNalog, cisto_meni_prom_fixc,
+    cmdPrikNarSamoNerealiz, company_code, D, DajRabat_PrevzDokOdPeriod, DajTezAmb, Dali_Paleta,
+    dali_paleti, Dali_ProcAlkoh, Dali_SodrziEd, daliavic, daliavtkont, daliboivel, DaliCenDogIznos,
+    dalidancenacenpooe, DaliDanokVoPecRabNalog, DaliDatumDoKonsolProm, dalideklart, dalidivizii,
+    DaliIspNabCeni, dalikaf, DaliKomSpecRabat, DaliLupa_PecFakt, DaliNeispArt, DaliOrgEd_ImpNar,
+    DaliOruzje, DaliPelveLin, DaliPredlogSerBr, DaliPrikIspratSaldo, dalisscc,
+    dalissccedenartpriem, dalissccpovekeartpriem, dalisscczapprerab, dalistil,
+    DaliStornoProizvodstvo, DaliVirman, dalivoizjava, DaliZatvNarSoStatus, dancenapripromena,
+    dancenavocenovnik, DatIsporPoRuti, datnal_prik, DatNarDatIspor, def_grorg, def_grupa_org,
+    def_import_tip, def_nar_broj, def_obrazec_priem, def_oe_mat, Def_Pec_Etik_Vednas,
+    Def_Pec_Kut_Vednas, def_podat_org, def_podat_tipd1, def_podat_tipd2, def_podat_tipd3,
+    def_podat_tipd4, def_posn_rabn, Def_Pren_Kart_Art, def_proc_marza, def_rokkontr, def_sema_fix,
+    def_sema_sg, Def_Val_Pak, def_vlez_vo_dok, def_vlez_vo_nalog, def_zemja_komint, DefDatNar,
+    DefDokZaExport, DefGrOrgIsporaka, DefinLotVoRabN, DefKonto, DefKontoDob, DefKopii_MarkPrevFra,
+    DefNarZaRabNal, DefOe_NarPak, DefOe_NarPriem, DefOeGotProiz, DefOEIsporaka, DefOeZaExport,
+    DefOrgKartProm, defsifbrand, DefSifNar, deftimeout, deftimeoutizv, DefTipD_NarPriem,
+    deftipnarraskn, deklart_osn, deklartpokup, delov_god, delov_god_zemjod, denakc_nab_po,
+    denakc_nab_pred, denakc_nab_pred_def, DenaMaxRabPlakOdOrg, DenZatv_Dev_Dozvoli, DepozAmb_Dali,
+    DetAMD_xml, Dev_FinDok_DDV, dev_fra_sfwift, dev_kalk_beznal, dev_kalk_detal, dev_kalk_ecd_opis,
+    dev_kalk_moze_0_suma, dev_kalk_poslnab, Dev_Kalk_Prik_ProdC, dev_kalk_tros_pred_car,
+    dev_nar_kurs_kalk, dev_opc_tros, dev_real_c, dev_real_p6, Dev_SiteKolVnes, DevDefKonto,
+    DevDefKontoDob, DevDeklTekst, devfra_altjazik, DevIzjavaTekst, DevIzjavaTekst2, DevIzjGrpBy,
+    DevK_TipD_CarFra, devk_tipd_domfra, devk_tipd_matfra, devk_tipd_strusl,
+    devkalk_marza_pazi_ist_art, devkalk_marza_prodc_zaokr, devkalk_marza_red, DevKalk_PodTip,
+    devkalk_prelevman, devkalk_prevz_profra, DevKalk_PrvaProd_Vo_MalCena, DevKalkMagCDDV,
+    DevKalkPrikDDV, DevKalkProdCFixSoDan, DevNar_Dekl, devnarac_altjazik, DevQualCert,
+    dgen_ostavi_dupl_art, dgen_zal_zbirenmag, DiskOeMoraPecFisk, Dist_UplVoKas, Div_Prik_GrDiv,
+    divizspec, DivizSpecGrid, DivOdPatZaAzur, DKRaspTrosNeto, dm5, Dobav_Katart_Stavr,
+    dobav_vo_zprerab, DobavZaOtkup, DodajVisBarArt, DodajVisMaskArt, DodajVisMaskKom, DodCeni456,
+    DodOpisNarIspor, dodpodelbi, DodRabatZaDenaMaxRabPlak, dok_car_osn, dok_fors_komerc,
+    Dok_Od_KasStav, dok_prevz_rok_uces, dok_prik_tez, Dok_Vlezi_CenaRab_Izl, Dok_Vlezi_CenaRab_Vl,
+    dok_za_nabceni, DokCenaDozvDanOpc, DokNeVoAnFin, Dokr_100_Po_Smetki, dokr_popolni_brojstavki,
+    dokr_popolni_dogovor, Dokr_Vo_KnigaDDV, dokr_zabrani_tar, dokrzb_defgrorg, Dolz_Kto_Ime,
+    dolzorg, Dom_Kalk_PoslNab, dopdok_devfakt, DopTekst_MarkTovL, dozn_preproces, dozn_slob,
+    dozv_art_unicode, dozv_brdok_7, dozv_neogr_raskn, Dozv_PreDok, dozv_prima_siteorg,
+    dozv_tipnal_kasa, dozvduplbarkod, DozvGrpKasa, DozvOegEdExpDeta, DozvPromDnevnik,
+    dozvtipdokotkup, dozvtipkupkart, DozvTipNarProd, draft_blagizv, Draft_DvaDokZaedno,
+    draft_izvdist, draft_kasaprimi, draft_preglnal, DraftSoLogo, DrBazaSifKup,
+    dva_isti_art_kons_moze, dvaistiart_javi, edb, EditNabCSifr, edm_sifri, ekrandef, eleg_konv,
+    elim_dod_pole_pgr, Eliminiraj_Iskl, EMag_DaliDatum, ET_Opis, Etik_SifArt_Barkod, EtikDekl,
+    EtikMagPoDekl, excel_exppath, excel_kako_us, Excel_Warn, exp_art_kompl, exp_art_site,
+    exp_devkalk, exp_excel_tivko, exp_napl_ios, exp_path, exp_razno, exp_skrij_mod, expnarexcel,
+    ExpVirZaBanka, f3_devnar_defjazik, f3_devnar_vredn_tipnar, f3_komdok_hrana_kopii,
+    f3_transp_kopii, f3_transp_za_vlez, f3dalipeckomint, F3DevKalk_PecCeni, F3Fakt_Malopr,
+    f3fridaliisp, f3frifri, f3friisp, f3ispvredn, f3kalkkalk, f3kalkprlist, f3konsdok, F3NarNar,
+    f3prendaliisp, f3prenfri, f3prenisp, f3prenkalk, F3PrenKalkTipd, f3prenprlist,
+    F3PrenPrListTipd, F3PriMestoPrlist, F3VozIzjava, f7_min_nab_c_koiorg, f7_opt_zal, F9_LotKgr,
+    Fakt_GrpPoArt_Opc, Fakt_Konto, fakt_od_kasa_AM, Fakt_Stil, FaktFont8, FaktPrikSopst,
+    faktsamoponar, fakturna_sifrovnik, fce_norrelor_zapisi, Filt_Status, FinIzvSys, fir_drugo5,
+    firmarpt, firmasomagr, firmaxml, fisc_comport, Fisc_DefPec, fisc_dolu_mask, fisc_dolu_opis,
+    fisc_ibtemp_folder, fisc_mkproiz, fisc_pec_br_fakt, fisc_pec_plak_vnesi, fisc_pec_popust,
+    fisc_sifart, fisc_sto_servis, fisc_swap_tipd, fisc_zbirno_opis, fisc_zbirnopotar,
+    FiscOdKtoPobar, FiscProm_DDV_Mask, FiscProm_Got_Mask, fisctrs, FiskProm_Promet, fix_c_gotov,
+    fix_cena_nar, fix_marza_fond, fix_nar_kup, fix_tros_surov, fixc_devizna, fixce_prozor,
+    FixMarkOeIsporaka, fixni_ceni_nar, fixni_ceni_vlez, FixTrosRabN, flex_pakuv_maska,
+    FLXG_FORS_POC_SOSTOJBA_KatArt, flxg_mora_refreshodbaza, FLXG_PocDat_Vgnezden_RPT, flxgakt,
+    Fond_Spec, font_mat_tocki, form_ska_kup, form_ska_limit, form_ska_org, form_ska_tipd,
+    form_stav_zapprerab, fors_ean_tocen, fors_edm, fors_lok_prazna_pecnar, fors_odma_cena_vo_prod,
+    fors_prerab_DokNeto_Proiz, fors_prerab_DokNeto_Tros, Fors_Tip_Kart, fors_zabr_neg_prevz,
+    forsbtekc, ForsPoMarza, fra_brz_dok, fra_brz_oe, fra_marza, fra_podr, fra_stil, gar_krij_nar,
+    gar_mes_art, gig_fixc_tros, gig_org_cena_tros, gig_tipd_cena_tros, gledaj_dandokmaska,
+    GledajPopustMar, GledajVoCenPrevzNar, glk_def_oe_anf, glk_nalog_f11, GlkDaliPat, GlkDanMaska,
+    GlkDevKoloni, GlkOdmaKupKontr, GlkPopolniRed, GLKPredlKurs, GlkPreduprMesGod, GlkSekogasBrDok,
+    grad_vo_org, grid2dijagram, GrOper_VlezCena_Prod, GrpPoGrad_ZbDokr, GrProdRazlC_Val,
+    grpzalnar1, grpzalnar2, grupa_dolz, GrUplatiMojaOrgEd, gs1_deczakolic, gs1_formabk,
+    gs1_lot_rokdat, hierasortkolku, IdentifKart_MagStavr, IDKart_Barkod, Ign_Vleci_Kat_Pros_Prima,
+    Ima0DDVVoKasa, imadenzatvnadevkonta, ImaNacPlakVoBlag, ImaProizKalkArt, ime2boja, Ime2MaskArt,
+    ImeBaza_PrethGod, ImeExpToken, imeovojobj, imepretorig, imp_nar_po_nom, Imp_Po_Master,
+    impifc_tipnar, ImpNar_Po_Sifra, Import_Dok, import_nar, Ios_Def_Na_Datum, IOS_Virm_OESIFBR,
+    IPret_TovList, iskl_kasa_dokr, iskl_nivo_dokr, iskl_orged_sostart, isklmarza,
+    iskluci_sifri_prim, IskluciKupProdazba, iskucikupprodazba, Ispr_Vred_E_Ska,
+    IzberiRabotenNalogProzorec, izbornematdok, izlezdozvnegzal, izmena_tuga_nar, izmfinpredupredi,
+    izmmaticpredupredi, izmmatpredupredi, izmsamodddatvnes, izv2mail, IzvAgencija, IzvBat,
+    IzvDistr_UNI, JalvarexKlubADH, KadeDogTxt, KadeOpomTxt, Kalk_Orient, kalk_podr, kalo_dev,
+    kalo_mask, KanalKupBezKolicRabat, kart_vo_broevi_akt_privil, KartKomint_PrikDat,
+    KartKomint_PrikGot, kartkor_dolz_sifra, kartkor_email_ime3, kasa_od_kom, KasaFormat, KasaPoDDV,
+    KasaPrimi_PrikKto, KasStavDetal, KasStavSo4Kluca, kata_carbr, katalbrsys, katprior_vidobj,
+    kdec, kgr_altkolic, kirlatgrupi, kirlatimeart, kirlatimekup, kirlatpodelart, KlasicniTipNar,
+    KnigaFakt_DaliPren, KnigKartArt, knizavtizvodpooe, KnizBlagPoStavki, KnizZbRazlCeni,
+    KnTrg_PecFisc, KObjZemiOdDrCen, koef_mask, Koi_TipNar_F7, KoiCeniStil, KoiDokStornoNeOdobr,
+    KojaCenaKom_Dali, KojaFirmaZennovo, KojaTara, KojTipNarMoraKatStatus, Kolic_Rabati,
+    kolicrabat_raspr, KolicRabat_Raspr_Max, KolicRabatPoVredn, kolicuslceni, kolicuslcenirok,
+    kolku_kasi_pec, kom_banki_sifr, Kom_Kasa_Dali, Kom_Mora_Grad, kom_predl_odorg, kom_vo_org,
+    KomBanki_KartIOS, komdok_hrana_odmapec, komerc_brznar, komerc_mnozi_neto, komerc_od_kom,
+    Komerc_Usl_Tip, KomercTop_ListaVrak, Komint_CALNOREL_3Kopii, Komint_DolzDogBr, komint_i_prima,
+    Komint_Kto_Kolku, komint_limit, Komint_Ne_Kasa, Komint_NePrik, Komint_PrikBarkod,
+    komint_vednas_limit, komintpat, KomintRabN, KomintVoDokRabNal, KomintZaNarTreb, KompKomintLevo,
+    Konf_Fors_DanMag, konf_i_ceni, konfpregled, kons_rabat, kons_vlez_dok, Konta2VoPromArt,
+    KontaDobVoPromArt, konto_vo_kata, kontr_e_boja, kontr_pov_nar_kup, KontrSer_PotrSur,
+    konv_zelezo, KopceZaDirPrevzVaga, kopirajuslstavki, kor_vo_dokr, Kor_Vo_Rabn_Servis, KorSoOE,
+    kredit_def_kurs, kredit_def_nacin, kredit_mes_procent, krij_c_kata, krij_fra_izl, krij_nabc,
+    kto_izramni, Kto_Mora_KartKup, ktoodgrpknizgrdok, ktosaldokup, ktotroskup, KtoVlDDV1,
+    KtoVlDDV2, Kurs_Vo_Dokr, kutija_nar, ladno_shift, Likv_Ignor_RazlTar, likvid_mag, LimitPoDiv,
+    listaj_dokr_maska, logist_skrij, LogoEtikWHM, LogoSpecForma, Lokac_Desno, Lokac_Pak_Odma_Kata,
+    lot_ist_so_specozn, lot_vo_zprerab, LotOdBrojRabNal, magce_izlez_predv, magce_skrij_izlez,
+    magce_skrij_kolona, MagOgrPakZaKG, MagSerBr, MagSt_KoiPren_MagCena, MagSt_KoiPren_MagCenaKatC,
+    MagSt_KoiPren_TekCena, magst_pren_prima, magst_pren_prima_magst, MagSt_so_tipd,
+    MagSt_TipD_MoraNar, MagSt_TipD_ZemiCeni, MagSt_VoStavr_TipD, MagStEtik_SifArt_Barkod,
+    MagStPrevzNarBezArt, malopr_grp_isticeni, malopr_org2_isticeni, malopr_org_isticeni,
+    MapArtPrerab, mapdivizproekt, MargentSecLimit, Mark_0_Vo_Pec_Dok, mark_fors_oe,
+    mark_oper_dodeli, mark_prev_tipd, MarkDokZaAvtVnIzvod, MarkEdiPrevZaGrNar, MarkEdiPrevZaGrOe,
+    MarkNarGrpTov, MarkPrevDefGrDok, MarkPrevDokPoGrp, MarkPrevOdmaPecDok, MarkPrevZaGrDok,
+    MarkPrevZaGrNar, MarkPrevZaGrNar_Nalog, MarkPrevZaGrOe, MarkPrevZaGrOe_Nalog, Marza_Izlez_NabC,
+    marzaodmatvoart, Mask_Patnik_Plata, maska_grid_pregl, Maska_Kom_Kontakt, MaskaKomDogAneks,
+    MaskaKomMojaSka, MaskCen_PrevzDodaj, MaskDokr_Pec_Treb_Norrelor, MaskMag_Dodaj_Prevz_Dok,
+    MaskMag_Moze_Prevz_1_Dok, MaskMag_Odma_Stavr_Tipd, MaskMag_Prevz_Dok_Abs,
+    MaskMag_Prevz_Fors_Lok, MaskMag_Vnes_Patn, MaskProd_PrikZal, MaskProdZatvoriPotv,
+    mat_spec_moze, MatDokEditVr, matdoksoserbr, matusl_kaj_p1, max_dni_nanapred, max_dni_nanazad,
+    max_dolz_kontrbr, Max_Etik_Pak, max_odazur_dok, max_stavki_avtpren, MaxCena_MaskProd,
+    MaxZgol_ProdC, mdsamoserbr, metod_form_dok_mag, minc_kojacena, minc_tipd, MinZgol_ProdC,
+    mnozipakuvtez, moraazsobrnal, MoraDaImaPlanCena, MoraOznPriPriemRabN, MoraSmena, moze_c0_izl,
+    moze_c0_vl, moze_c0_vlez, moze_dozvbr, moze_gorepor, moze_grp_pros, moze_k0_izl,
+    moze_pren_kom_dgen, Moze_Preth_Plat_Fra, MozeBezArtMap, MultiFaktor, nab_cena_sifrovnik,
+    nabceni_odma_presm, NabCKatArtBezDDV, NabCPrenZaCenGrOrg, nabcsifrprikneto, nacplak_kusur_ist,
+    Nagr2_PatnLokArt, Napolni_Dog_Vo_DevProd, nar_bez_vredn, nar_brz_dok, nar_brz_dok2,
+    nar_brz_komerc, nar_brz_oe, nar_form_avt_minmaxopt, nar_fors_dat, nar_fors_komerc, nar_marza,
+    nar_od_zal0, nar_po_asort_spec, nar_prevz_dandokc, nar_prevz_pren_magc, nar_prevz_rok_uces,
+    nar_prv_panel, nar_rabat_vlezi_flex, nar_samo_dat, nar_site_dodinfo, nar_zabr_cena_prevz,
+    nar_zabr_nam_cena, nar_zatv_sekogas, Narac_PecpriemVo, Narac_PrikNasiPodat, Narac_SiteBarKod,
+    narac_tovlist, narac_tovlist_odma, Narac_VlKakoIzl, NaracSo_DeklArt, NarDaliDatOcek,
+    narpolokac, NarPoLokacPrevoz, Nasa_Firma_Kom, Naslov_ZbDokr, Ne902AkoPerCen, neaz_samo_od_1,
+    NeAzurBezAvtKont, NePrevzCeniArt, NeprikOpisFakt, NeProvDivPriAzur, NeProvDozvOrgTipSkrDok,
+    NetoGotovVoCena6, nnab_mesto_katc, nom_so_pak, norm_dev_nar, norrelor_odazur_vnes,
+    norrelor_predl_vlez_malo, NorrelorPoDatRabat, NorrelorPoDatVnes, NoviKomintPodel,
+    ObrStornoNaprDokPoProd, Odb_Opis, odmavoarkakat, Odobr2Rabati, Odobr_PoUplati, odobrdefprodc,
+    OdobrDenaGolemRabat, OdobrDenaMalRabat, OdobrPoDefault, odzemi_rabat_pa_dodaj_marza,
+    odzemi_rabat_pa_dodaj_marza_fixc, oe_za_nabceni, OeFakZaOdobr, oemdali, OENabCIzlPoDat,
+    OENeVleziZapPr, OENeVleziZapTr, OENeVoAnFin, OEZaZaliha, OgrBrojDokZb, OgrBrojKasa,
+    OgrBrojRabN, OgrBrojRabNServ, OgrBrojZP, OgrPromArtIma, oocalc, opc_alt_f4, opcspoinar,
+    oper_blanko_imepwd, Opis_DokZaHrana, opis_posl_nabc, OpisiSamoSifri, Opom_Tekst2, Opom_Tekst3,
+    OpomDenoviDo, OpomPodMinZalGrOE, optim_mask_art, OptKol_PrvEkran, org_ed_so_ceni_kasa,
+    org_ed_wild, org_nabckat1, org_nabckat2, org_nabckat3, org_nabckat4, org_spec_zal1,
+    org_spec_zal2, org_vo_tipkasa, OrgEdKart, OrgEdMargento, OrgEdMoraLotovi, OrgEdPredlLotBrRN,
+    OrgEdPrenBezDepoz, OrgEdZaKalo, OrgEdZaNabCeni, OrgNezavisCenKat, OrgSoFaktKolic,
+    OrgVoPovekeGrpCeni, OrgZaPrenSkPiv, OSB_OE_Pat, osn_cen_kom, OsnCenKomBazen, OsnProc1,
+    OsnProc2, ostavi_ceni_popis_izv, ostavi_cenrab_od_nar, OstaviCenRabOdNar2, ostavicistolatinf12,
+    ostaviproblemservicepack10, ostvar_prod_vo_magcena, ostvar_prod_vo_magcena_fors,
+    Osvezi_Komerc_Usl, OtkBel_Format, OtkBel_Orient, OznObr_RabNSur, OznObr_Smenski, OznObr_VoDOk,
+    paknarsys, pakuv_art_mask, pakuv_dec, pakuv_draft, pakuv_maska, pakuv_maska_zap,
+    pakuv_opom_dec, pakuv_polni_grid, pakuv_proizv, PakuvMnoziWHM, ParcVoArt, patnik_e_komerc,
+    patnik_orged_fors, patnik_relax, pec_etik_org, pec_kalk_kako_fakt, PecAltIme, PecatiRptKopce,
+    PecatiWHMDok, PecEtik_IsklOper, pecetik_maskdokr, pecetik_maskdokr_file,
+    PecEtikImePretLANRAVAN2, PecNaracPoLok, PecZbirnaEtikImaKomerc, PerCenCeniImpExcel,
+    PerCenDaliNab, plan_c_proiz_predl, PlanCPriemMagStavr, PlanTipArt, PList_POsnPren,
+    plt2_fors_tipd, PLT_Portrait, PlusDenIspor_TovList, Pmal_dok, Pmal_fixc, Pmal_komint, Pmal_oe,
+    poc_dat_whm10, poc_oe_tend, PocDatFakZaOdob, pocdatfifo, pocsifartsoserbr,
+    PodelArtVoCenPoPodgr, podelartzarabat, podelbi_prv_ekran, podelbi_prv_ekran_kom,
+    podelbi_prv_ekran_obj, PodelbiPodgArt, podg_slob_fix, PodgPocnuvaSo, podgr_isti_ceni,
+    podgrupi_kako_tugasifra, podigni_dgen_site, PodigPodrStaNar, PodKomint1, PodKomint2,
+    podrcombopoime, PodrMatNal, PodTipKart_Dali, ponetoceni, PopisAmb_SifDokDobav,
+    PopisAmb_SifDokKupuv, PopLTekstDesno, PopLTekstLevo, popuparttip, Port_Scanp, Pos_Kto_Grupa,
+    Pos_Kto_Grupa_Dali, posfragrupa, posfratipnar, poteklo_skrij, povekesmetki, PovRabatiVoGrid,
+    PovtKnizNeAzurGlk, pozlistalok, praskomintzakart, PratiDokVoScan, pratipromcenanakasa,
+    PratiPromCenaNaKasaW, pratipromfixceni, PratiVoCen, PratiVoCenArtDo, PratiVoCenArtOd,
+    PratiVoCenSoBrojDok, predl_def_nar, Predl_Dobav_Kako, predl_kurs_tek, predl_nabc_vlez,
+    predl_od_nivo, predl_prodc_vlez, PredlCenaVlezNar, PredlKontrBrPrevzNar, PredlLotBrRN,
+    PredlLotZaLokacVoTreb, PredlNarPoOdjava, PredlOEDokVoDokr, PredlRNImeMatZaTipD, PredlStsWHM,
+    predupr_dni, predupr_dni_nanapred, predupr_dni_nanazad, predupr_mal_razl, predupr_pod_marza,
+    predupr_pod_marza_pren, predupr_prom_c_prod, predupr_prom_c_vlez, predupr_prom_katc,
+    predupr_razl_fixc, PreduprDobPriPriem, PreduprKontoVoKata, PredvCeni_0_Moze,
+    pref_art_voscanpal, pref_kom_kto_art, prefix_fors_ser, prefix_fri, prefixforssernapustiv,
+    Pregl_Grid_Patn, PreglNal_DivKakoTros, PreglNal_Tekst1, PreglNal_Tekst2, PreglNalog_VoRekap,
+    PreglNerealizirani, pregustamaska_dokr, Prelev_Edm, prelevm_vo_akciza, Pren100Fisk,
+    Prenosnica_PrenDanok, PrepakSamoStsN_Ispor, PresmOtkSamoSoMasl, PrethBaza, prevoz_dokr,
+    PrevRabNalTros, prevz_dandokcena, prevz_dat_zgol_c_dok, prevz_dat_zgol_c_dok1,
+    prevz_dat_zgol_c_mag, prevz_dekl12, prevz_dok_fra, prevz_dok_mal, prevz_fixc_mal,
+    Prevz_Mora_Prima, prevz_oe_mal, prevz_orig_usldok, prevz_orig_usldok_podat, Prevz_Pecat,
+    prevz_podat_dok, prevz_podat_dok_drbaza, prevz_podat_pros, prevz_poveke_dok, prevz_real_nar,
+    prevz_scanpal, prevz_tek_magc, prevzdok3, PrevzFriOdDrugaBazaZaKup, PrevzNarDajTendCeni,
+    PrevzNarOdDokr, prevznarvodokskaldanc, PrevzNarVoKasa, PrevzNarZalGrp, PrevzOdImeDrugaBaza,
+    PrevzOdIstSrv, prevzodpalnper, PrevzOdRabNVoDF, PrevzOdZal, PrevzRNNarLokac, PrevzStiklDef,
+    prfiscprom_kompl, Prik_Gar_Vednas, Prik_Manager, prik_saldo_vednas, prik_specrabatmask,
+    PrikAltImeKup, PrikAltKolicIspr, PrikAmbal, prikanalscan, PrikBrendKol, PrikBtnNapraviDok,
+    PrikDanocenFakt, PrikDatIspor, PrikDatZatv_RN, PrikDobav_Fakt, PrikDopOpisFakt, PrikGrArt,
+    PrikgrKup, PrikKolicKG_RN, PrikKolonaMarza, PrikKPod1Fakt, PrikLinijaBrivalin,
+    PrikMarza_FaktTrgKng, prikmkproiz, priknabcizl, PrikNabCOdKatArtVoCen, PrikNerealizArt,
+    PrikNPS, prikoerekmat, PrikOpisKup, PrikPakuv_Kalk, PrikPDA, prikpda_ime, PrikPodg_VoFakt,
+    PrikPodg_VoPriemTreb, PrikRabati3BezKU, prikrazl_matdokmaska, PrikSaldoKup, PrikTez_ZbDokr,
+    PrikTolerDenaKom, prikuservorep, PrikVol_DevNar, prikvr_matdokmaska, prikvremevorep,
+    privdozvolidokcenaizlez, privfiltoper, proc_2c, proc_4c, proc_5c, Proc_PD1, ProcedObrKnizProm,
+    ProcKD_I, ProcKD_R, ProcKD_V, ProcOdob, ProcOslPDan, prod_cena_vlez, prodavto,
+    ProdZalSporedNarac, proektpoz, proektrabn, ProektVoDokr, prof_prevz_dok, prof_prevz_oe,
+    proiz_bez_dv, proiz_kalo_trosok, proiz_org_polu, proiz_org_prima_prerab, proiz_org_proizv,
+    proiz_org_trosok, proiz_org_trosok_zap, proiz_sifart_fra, proiz_tipd_fra, proiz_tipd_izlez,
+    proiz_tipd_proizv, proiz_tipd_proizv2, proiz_tipd_trosok, proiz_tipd_zapisn, ProizLotFormatRL,
+    proizv_skrij, ProizvFixTrosUsl, proizvopcorg, Prom_CenDog_GrPgr_Avic,
+    Prom_CenDog_GrPgr_Beltebex, prom_sifra_prerab, Promc_NabC, PromCenaForsNetoCOrg,
+    PromOpisDnevnik, propty, prov_az_dokr, prov_az_dokr_devkalk, prov_az_dokr_zapprerab,
+    prov_ean_checksum, prov_maski_pri_zatv, prov_optdozv, ProvBrojDokGLK, ProvBrojDokVoPriem,
+    ProvDuplaAltSifra, proveriverzija, ProvImaPodelArt, ProvImaPodelKup, ProvKom_KartPromSka,
+    psion_path, pusti_slob_kup_nar, rabat_akt_sekogas, rabat_art, rabat_fors_komb, Rabat_Kom_Fors,
+    rabat_ne_lokac, rabat_ne_podgr, rabat_ne_tipd, rabat_od_kom, rabat_od_kom_dob, rabat_od_podgr,
+    rabat_podgr_tend, rabat_zadrzi_izm, RabatCenovEAkc, RabatKom_Dali, rabatkom_iskltip,
+    RabatPoPodelArt, Rabn_KoiCeni_Tros, RabN_Prik_Surov, rabn_slob_cena, rabn_tros_vodecki,
+    rabn_vreminja, rabnal_gen, rabnal_gen_zap, rabnal_ispr_tros, rabnal_pecetik, RabNal_So_Polupr,
+    rabnal_ucesima, RabNalCCen, RabNalCVgrMat, RabNOELotNeVlezi, RabNSamo1Art, rabotasoponudi,
+    rabpovmoz, RabStrogoProdC, rasknkasapovf, RasknKasaPovObic, RasknNorPoNNab, raspr_minus,
+    Razdrobi_Drugo, reg_br_kom_ks, region_fors, regnardo, relaxauto, restoranpazividart,
+    restoranstd, RezZalSporedTipNar, RK_Raskn_BrVrt, RK_Raskn_KoiNacPlak, RK_Raskn_SamoOdGSostav,
+    RKPreduprNegZal, RN_DolgaZabel, RN_SmenskiIzv, RN_SoPProces, RNar_Ang, RNar_Dok, rnar_oe,
+    rnar_zal, RNodStaRN, RNRazlCena, rok_gotov_tipd, rok_od_dobav, rok_od_kom, Rok_Plak_Got,
+    Rok_ROnly, RokDatPrevzNar, rokkontr, rokkontr_site_prik_pri_nov, rokkontrvlez, roktrames,
+    Saldo2VoPromArt, SaldoDobVoPromArt, samf12, Samo_BrDok, samo_potr_polinja, SamoIzlZaUtov,
+    samopodgrvocen, SamoZaDatum, scan_c_lanvenex_dogc, scan_dokbr, scan_saldo_org, scan_samo_nar,
+    scan_vlez_poslnab, scan_zal_od, scanpal_dir, scanpal_prik, scanpal_xp, scanpal_zemikomintzapat,
+    Selviria_Formula16, Selviria_Formula25, ser_ili_bar, serbrdali, SerBrDali2, SerBrIzv,
+    SerBrVoMagStavr, servis_fra_org_rabnal, Servis_Klima, servis_priem_aparat,
+    servis_vozila_ispraven_nacin, servisima, sif_grad_glaven, sif_osn_val, SifDobPrevzArt,
+    SifDobZennovo, SifDokOdob, SifGrOrgZaRezZal, sifkup_nasafirma, SifNivoZabrFK,
+    SifNivoZabrTipDok, SifNivoZabrTipNar, SifPodgVozila, sifr_tip_auto, sifra_kup_disk,
+    sifra_kup_fisc, Sifra_KupZaJalvarex, Sifra_KupZaRallaza, Sifra_Nal_Blag_Fisc, Sifra_Vo_Bar,
+    sifradenar, SifriDokZaEksport, SifriPlakZemiOdAvtIzvod, SirSekvSerBr, sistem_nar_nalozuv,
+    SkalaCenVidVoz, SkalaTekIstor, skokni_ispr_artikli, skrij_btnfix, slad_dali, slad_sk_dali,
+    sledenbrfindokdo, slednasifartdo, slednasifkordo, slednasifkupdo, slednasifoperdo,
+    SlikaKomPodigni, SlobRabatKDrugo2, SlobTGMaskDokr, SlozBlag, sm_denoviizm, sm_faktc_moze0,
+    sm_nab_max_denovi_idna_akcija, sm_nab_max_traenje_denovi_akcija,
+    sm_prod_max_denovi_idna_akcija, sm_prod_max_traenje_denovi_akcija, sm_prod_maxmarza,
+    sm_prod_minmarza, sm_prod_prvocena, sm_prodc_zaokr, SmeniCeniVoLanveNexOdCenGrOrg,
+    SmeniKomintPriAzur, smesto, SMLikvMoraProv, SmProd_Grupna, Sokrij_OptKol, sopstv_detali_kom,
+    sorandbrstavr, SostArtSiteProdMoze, Spec_Forma_Pec_FlexRabat, Spec_Forma_Pec_Koic,
+    Spec_Forma_Pec_Proc, Spec_Forma_Pec_TipD, spec_grp_cen_kom, spec_grp_cen_kom_samopren,
+    spec_grp_cen_rabat, Spec_Pop_Lista, Spec_Pop_Lista_Ime, specenasifrovnik, SpecFormaOENeTreba,
+    SpecFormaPecSpecRabatKomint, specizvprodboivel, SpecKom_DodSaldo, SpecOtvSta_SiteOdobr,
+    SpecPakuv_NaEdProizv, SpecPakuv_Presm, SpecParfim, SpecPobPrvOtvDok, SpecPobSoBanka, specrabat,
+    spectextpokom, Spremil_Dokr, SpremNarSamo, SSCCPrefix, stat_dok_fors, stavi_dog_magc,
+    stavi_opis_dk, StaviDobavVoPriem, StaviPatVoDokKup, storicmaxsifart, SufiksPecSpecDok,
+    sufix_fri, sufix_sifr_art, sufix_sifr_kom, sufix_sifr_nova, SysKolonaMarza, tar_vo_tipkasa,
+    TDZatvPodrDat, tekgrpgrsys, tekgrsys, tekregsys, tekst_kasa_anfin, TekstDolu_IzvPopis1,
+    TekstDolu_IzvPopis2, TekstG_Nar_Dali, TekstKorCen, TekstOpisCen, TekZal_PrikProd,
+    TekZal_TovList, TekzalPoslNabC, tend_ceni_mat, tend_ceni_tipd, tend_ceni_tipdVlez,
+    tend_probaj_pren, TesnaMaska, textil_ime_etik_izvedi, textil_optim, textil_optim2, tez_maska,
+    tez_transp, tezfaktor, TezPaleta, tip_85_e_prenos_od, tip_dozvorgart, TipCen, tipcenrab,
+    tipd_bezimekup, tipd_dev_fdob, tipd_dev_fkup, tipd_dev_udob, tipd_dev_ukup, TipD_EdnaLok,
+    tipd_fdob, tipd_fkup, Tipd_Gotov_Tend, tipd_imadanok, Tipd_Kurs_Paz, tipd_nabckat1,
+    tipd_nabckat2, tipd_nabckat3, tipd_nabckat4, tipd_prevz_dozv, TipD_Razdolz_Kons, TipD_Rok0,
+    tipd_udob, tipd_ukup, TipDAzurDivOdDok, TipDFiscSamoPecKnz, TipDGenMagStavr,
+    TipDLanveNexMalCenaPrenos, TipDMas, TipDNabCMagC, tipdok_fin_exp, TipDok_KList_Ceni,
+    tipdok_mat_exp, tipdok_nezbdok, TipDok_Razl_Tar_Moze, TipDokFixRabat_OdDok, TipDokFkKart,
+    TipDokKart, tipdokmesreal, tipdoknabavka, TipDokNePredlLot, TipDokPredlNNabCenaIzl,
+    TipDokPredlNNabCenaVlez, tipdokprenos, TipDokPriem, tipdokprodazba, tipdokprodvrat,
+    TipDokRasknKafNeg, TipDokRasknKafNegVlez, TipDokRasknKafPoz, TipDokRasknKafPozVlez,
+    TipDokTokenOtkup, TipDokZaLikvid, TipDokZaRabNalSoLot, TipDPrikMagCPrevzNar, TipDRaspr,
+    tipdrazlznakkolic, TipDStFSoKasa, TipDTrebuvBezDDV, TipDZaPerDan, TipDZemiPoDatOdMag,
+    TipKartKor_Jalvarex, TipKartKor_SOS, TipNalTros_KS, tipnar_nedeli_prik, tipnar_status,
+    TipNarBO, tipnarprevzmagc, TipNarPrevzUsl, TipNarSoPrevzRokZemiKonfCeni, tipnarzaavtnar,
+    TipNarZaNarTreb, TipNPrevzKolTrans, TipNPrevzPoLokac, tipwhm, TolerDenaSaldoDosp,
+    TopL_ProcUdel, TovListCrossPoArt, trajn_art, transp_nal_odmapec, TrebaBarKodPakuv,
+    trebazakolicvoabarkod, TrebSoKalo, trg_kniga_90234, TrgKniga_PoNabCenaStavr, tros_faktkolic,
+    tros_pakuv, tros_pros_cena, tros_pros_cena_rabn, tros_vo_nabcena, twcd, tx_dodorg_predl_nabc,
+    tx_dozv_prom_nabc, tx_dozv_prom_prodc, tx_grorg_predl_nabc, tx_max_razl_fixc, tx_max_razl_nabc,
+    tx_ne_pgr1, tx_ne_pgr2, tx_org_neakt_fixc, tx_org_osn_prodc, tx_org_predl_fixc,
+    tx_org_predl_nabc, tx_proc_razl_fixc, tx_tipd_predl_fixc, tx_tipd_predl_nabc,
+    tx_tipd_predl_nabc_grupa, ubl_probl_sp, uktoken, UpdLanveNexDrBaza, Upl_Odma_Dokr_Kasa, upmal,
+    upmal_art, UprosR_AzTekC, UprosR_Denovi, UprosR_KoregNabC, UprosR_SiteDef, UprosR_Vrtenja,
+    usernal_prik, Usl_Ceni_Fix_Map, usl_ceni_fix_map_dalinar, uslslobcena, vagadavaiznos,
+    Vali_Def_Kto_Blag, verdatum, VidPodelArt, Virm_OstaviNalogodavac, visoka_mat_maska,
+    vleci_car_od_carbroj, vleci_dokcena_podat_org, vleci_dokcena_podat_pren,
+    vleci_dokcena_podat_vlez, vleci_kat_pros, vm_def_nanazad, vmag_def_oe, vmag_def_pp_dodela,
+    vmag_def_pp_fakt, vnesi_proiz_tipdok_tros, VnesiCenNaDatVoCenGrOrg,
+    VnesiFinRazl_OdobrZadolz_Art, VnesiMatVoCen, VnesiUplPriTovListi, VnesKlientVoDokOdOE,
+    VnesLotIzlWHM10, Volum_Art_Mask, VozDokrAltBr, vozila_ceni, vozila_skratidetali,
+    VpjBezAkcRabat, VratiSitePodel, vrzi_dogc_org, vrzi_magc_priem, vrzi_nekojac_grupa,
+    vrzi_nekojac_grupa_kojacena, VrziOrgSoKdrugo1, VrziValutaEtik, whm, whm_4dimenzija,
+    whm_def_org, whm_star_org, whm_star_org2, whm_star_org3, whm_w_dolz, whm_x_dolz, whm_y_dolz,
+    whm_z_dolz, WHMKakovRokProiz, WHMStornoDok, wms_dozv_razl_id_bar, wms_minzal_def, WS_ExpFile,
+    WS_ExpPath, xml_excel_font, xmlrep_zbirnointeli, Y, zabel_visok_rabn, ZabelRabRokPatn,
+    zabr_fixni_ceni, zabr_neakt_art, ZabraniPromenaBrojRabNalog, ZabraniRazlDatDokNal,
+    ZabrIzmenaImaPrev, zabrminusfors, ZabrObjNula, ZabrVnesDokPoPopis, zal_prima_dolu,
+    zal_vo_kart_drill, ZalihaGrNarVoDokr, ZalNegPakSys, ZalOdDrugaBaza_Dok, ZalOdDrugaBaza_Dok2,
+    ZalOdDrugaBaza_Oe_Ovde, ZalOdDrugaBaza_Oe_Tamu, ZalOdDrugaBaza_Oe_Tamu2, ZalOdDrugaBazaPrik,
+    zaokr_dev_vo_den, zaokr_fra, zaokr_iznos, zaokr_kolic, zaokr_pcena, zaokr_pers, zaokr_stavka,
+    zap_prerab_fors_0_tros, zap_prerab_fors_ceni, zap_prerab_kartici_knig, zap_prerab_kolic_dat,
+    zap_prerab_prik_cena_cinenje, zap_tros_rokkontr, zapis_priem_tekc, zapis_prik_1_tros,
+    ZapisiVrskiGLK, zapisn_nab_vo_prod, zapisn_nab_vo_prod2, Zapisn_OgrVnsSamo1ArtProiz,
+    zapisn_presm_prod, zapisn_tipd_proiz, zapisn_tipd_tros, ZapisnDokCeNabavna, ZapisnNeVleziCena,
+    ZapPrerabProizLotOdBroj, ZapPrerabProizLotOdTros, ZapPrerabProizLotOdTrosBroj,
+    ZapPrerabZabraniIzmena, zatvfinednaoe, ZatvNar, ZatvNaracTekZal, zb_dok_prior_2,
+    zb_dok_raspr_izlez, zb_dok_raspr_pren, zb_dok_raspr_pren2, zb_dok_raspr_storno_izlez,
+    zb_dok_raspr_storno_pren, ZbFakNeNorrelor0Rabat, ZbFakPoObj, ZbFakPoPatnik, ZbFakSifDok1Kup,
+    ZbFakSifDokZbirno1Kup, ZbFakt_ZbPoArt, ZbFktPoPat, ZbGotPekPoKup, zbiren_mag, ZbirKolicZaOE,
+    ZbirnaFakt_Grp, ZbKupNaPren, ZbZemiRokOdKom, Zemi_Od_Dokr_132, ZemiArtZaKasaSamoZaOE,
+    zemiktouplodmatdok, ZemiOdCen, ZemiSamoPrvKontr, zemjod, zgol_font_ceni, ZP_OrgZVkolTopli,
+    ZPTolerRazlKolic, ZPZabraniRazlKolic, ZV_Cek_Podg, ZV_Cek_TipDokEkst, ZV_Cek_TipDokInt
 );
-INSERT INTO Konfig VALUES ('', '', '', 'MK', '', '', '', '', '', 0, '', '0', 10, '', '', 'N', '', '', 'N', '');
+INSERT INTO Konfig (kojafirma, posebnimaskifirma, imepret, drzava, unicode_fors, fors_latin, bojameni,
+    meni_sistem, specmenimagsql, sm_marza_tip_presm_spec, orgnezavis, def_org, siranalkto, fiskdrivflex,
+    itidali, autoauto, sifavtodel, dodaj_mag_meni, NajavaMetodIntegriran, Paralelna_Baza)
+VALUES ('', '', '', 'MK', '', '', '', '', '', 0, '', '0', 10, '', '', 'N', '', '', 'N', '');
 
 -- Changes to the built-in menus (SELECT * FROM KonfMeni): none.
 CREATE TABLE KonfMeni (
@@ -148,24 +467,60 @@ CREATE TABLE KartKor (
     Sifra_TipKartKor NVARCHAR(10)
 );
 
--- Clients (.dbf import a-prevz-od-baza: SP_ZacuvajKomint): none.
+-- Clients (a-komint; the .dbf import a-prevz-od-baza): every column BazaKomint.Smesti reads that
+-- the client itself holds, and the ones SP_ZacuvajKomint is sent besides. Rows: seed/10-osnovni.sql.
 CREATE TABLE Komint (
-    Sifra_Kup NVARCHAR(10),
-    ImeKup NVARCHAR(100),
-    Adresa NVARCHAR(100),
-    SMesto NVARCHAR(50),
-    Telefon NVARCHAR(30),
-    Danocen NVARCHAR(30)
+    Sifra_Kup NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeKup, ImeKup2, Adresa, Adresa2, Posta,
+    SMesto, Zemja, Ispzemja, Telefon, Tel1, Fax, EMail, AdrWeb, Ziro, Danocen, Banka, Banka2,
+    Ziro2, TipKup, Sifra_reg, Kdrugo1, Kdrugo2, Kdrugo3, Kdrugo4, Kdrugo5, Kdrugo6, Kdrugo7,
+    Kdrugo11, Kdrugo12, Sifra_Pat, Sifra_Pat2, ImaObj, ImaBanka, Uces DECIMAL DEFAULT 0,
+    Sifra_Grad, Sopstvenik, Brizjava, LK, Sopst_mat, Sifra_Nivo, Kojasmetka,
+    Rok_dosp DECIMAL DEFAULT 0, BrPoseti DECIMAL DEFAULT 0, Kasa DECIMAL DEFAULT 0, KojaCena,
+    DirDistr, ZemaOd, Kontakt, Zabeleska, Aktiven, DogovorBroj, BrProdMesta DECIMAL DEFAULT 0,
+    BrAktProdMesta DECIMAL DEFAULT 0, Alt_ImeKup, Alt_Adresa, MozeIsporaka, Garancija, Prenesen,
+    MatBr, Sopst_adr, Sopst_mesto, ForsUces, SkrOznaka, Limit_Dolzi DECIMAL DEFAULT 0,
+    Prioritet DECIMAL DEFAULT 0, Aneks1, Aneks2, God_Rabat DECIMAL DEFAULT 0,
+    Spec_Rabat DECIMAL DEFAULT 0, m2 DECIMAL DEFAULT 0, Sifra_Tip, Sifra_VPJ, Rok_Dobav,
+    Uces_Kol DECIMAL DEFAULT 0, MemoKup, Priv_Lice, TolerDena_Dosp DECIMAL DEFAULT 0, IspMesto,
+    Kto_Anal, EMail2, EMail3, Sifra_Kom_Man, Sifra_Kom_Ref, TipCenaDatum, Datum_Kom_Poc DATETIME,
+    Datum_Kom_Kr DATETIME, Sifra_Kup_Sablon, GLN, PriemPoNar, IspAdresa, IspAdresa2, IspPosta,
+    Tel2, TelMobil, Telex, Sifra_Ban, Sifra_Ban2
 );
 
 -- Articles (KatArt) and document items (Stavr) for the item card a-kartart (sp_stavr_kart_art):
 -- one article with two receipts and an invoice in warehouse 1.
+-- KatArt: every column BazaArtikl.Smesti reads that the article itself holds (the names of its
+-- linked codes come from Matic_KatArt), and Datum_Cena, the date SP_ZacuvajArtikl gets for the
+-- prices. Rows (the article 001001 of these items among them): seed/10-osnovni.sql.
 CREATE TABLE KatArt (
-    Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE,
-    ImeArt NVARCHAR(100),
-    EdMera NVARCHAR(10)
+    Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, imeart, imeart2, sifra_tar, Edmera,
+    Alt_EdMera, smatusl, MKProiz, sifra_podg, sifra_div INT, kto, lokacija, PopusMar,
+    Proc_Marza DECIMAL DEFAULT 0, sifra_drg, SMin_sost DECIMAL DEFAULT 0,
+    SMax_sost DECIMAL DEFAULT 0, SOpt_sost DECIMAL DEFAULT 0, Nom, imakomerc DECIMAL DEFAULT 0,
+    imabroevi DECIMAL DEFAULT 0, tezina DECIMAL DEFAULT 0, BTezina DECIMAL DEFAULT 0,
+    kolkudrg DECIMAL DEFAULT 0, dogcena DECIMAL DEFAULT 0, malcena DECIMAL DEFAULT 0,
+    gotcena DECIMAL DEFAULT 0, specena DECIMAL DEFAULT 0, Nabavna DECIMAL DEFAULT 0,
+    Fakturna DECIMAL DEFAULT 0, PCena4 DECIMAL DEFAULT 0, PCena5 DECIMAL DEFAULT 0,
+    PCena6 DECIMAL DEFAULT 0, Volumen DECIMAL DEFAULT 0, iskluci, Rabat_Dali, alt_sifra, alt_ime,
+    alt_ime2, SpecRabat DECIMAL DEFAULT 0, SpecRabatOd DATETIME, SpecRabatDo DATETIME, Drugo1 INT,
+    Drugo2 INT, Drugo3 INT, Drugo4 INT, Drugo5 INT, Drugo6 INT, Drugo7 INT,
+    SodrziEd DECIMAL DEFAULT 0, ProcAlk DECIMAL DEFAULT 0, RokKontrDali, Prenesen, CarBroj,
+    Aktiven, Sifra_Amb, Rok_Tra DATETIME, Uces DECIMAL DEFAULT 0, DaliSurov,
+    RokTraDen DECIMAL DEFAULT 0, ImaPaleta DECIMAL DEFAULT 0, Sif_Depoz_Amb, Sifra_KHier, Kto_Anal,
+    DeklArt, PDA_Ime, Koef DECIMAL DEFAULT 0, ProcKalo DECIMAL DEFAULT 0, VoPDA, Sifra_ATC, AvtNar,
+    Sifra_TipArtZal INT, Sifra_LayOutUnit INT, PrivLabel, KategArt, IzvorNab, SeVodiNaZaliha,
+    BlokadaPopust, Sifra_Pat_Man INT, Sifra_Pat_Ref INT, TipEtiketa, Sirina INT, Visina INT,
+    Dolzina INT, PodTipUsl, MultiFaktorNar DECIMAL DEFAULT 0, Sifra_Art_Sablon,
+    Datum_Art_Poc DATETIME, Datum_Art_Kr DATETIME, Datum_Art_MozeNar_Poc DATETIME,
+    Datum_Art_MozeNar_Kr DATETIME, StatusArt, Sezonski, Datum_Art_MozePriem_Poc DATETIME,
+    Datum_Art_MozePriem_Kr DATETIME, broj_presmgrupa DECIMAL DEFAULT 0, Promotiven,
+    CarProcKata DECIMAL DEFAULT 0, Poteklo, DenIsporaka INT, Grupa_GrOrg DECIMAL DEFAULT 0,
+    Grupa_Marza DECIMAL DEFAULT 0, Sifra_Zemja DECIMAL DEFAULT 0, Tip_Etalon,
+    Kolic_Etalon DECIMAL DEFAULT 0, DenZaRokIspor DECIMAL DEFAULT 0, Brivalin DECIMAL DEFAULT 0,
+    Paket_Dolzina DECIMAL, Paket_Sirina DECIMAL, Paket_Visina DECIMAL, Paleta_Dolzina DECIMAL,
+    Paleta_Sirina DECIMAL, Paleta_Visina DECIMAL, Proizvoditel, Ambalaza, Cena DECIMAL DEFAULT 0,
+    Sostojba DECIMAL DEFAULT 0, Datum_Cena DATETIME
 );
-INSERT INTO KatArt VALUES ('001001', 'Brasno T-400 1kg', 'kg');
 CREATE TABLE Stavr (
     DokID INT PRIMARY KEY,
     Sifra_OE INT,
@@ -194,10 +549,6 @@ CREATE TABLE Proekt (
     ImeProekt NVARCHAR(100)
 );
 
--- E-mail addresses of clients (a-mail_jalvarex reads Komint.EMail): none.
-ALTER TABLE Komint ADD COLUMN EMail NVARCHAR(100);
--- The buyer that the import screens' lookups find (SP_lkpSleden_Komint).
-INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen) VALUES ('000001', 'Kupuvac', '', 'Skopje', '', '');
 
 -- Screens of menu codes a-smeni .. a-preglprod_akcii (empty: each screen opens with no record).
 -- Shifts (MaskSmeni: SELECT MAX(Sifra_Smena), SP_lkpSleden_Smeni).
@@ -292,20 +643,108 @@ CREATE TABLE OpstLog (
 CREATE TABLE KnigaTrg (
     InterenBr INT
 );
--- Org units, document types and journal types (BazaPrivOrgTip reads each through
--- sp_Matic_Pregled; MaskPrivOrgTip needs at least one row of each): one of each.
-CREATE TABLE IF NOT EXISTS OrgEd (
-    Sifra_oe INT PRIMARY KEY,
-    Imeorg NVARCHAR(40)
+-- Code tables of the Артикли menu and the documents (schema here, rows in seed/10-osnovni.sql).
+-- Org units, document, journal and order types: every column BazaOrgEd, BazaTipDok, BazaTipNal
+-- and BazaTipNar.Smesti read (numeric codes are INT, so a code sent as '010' matches 10).
+CREATE TABLE OrgEd (
+    Sifra_OE INT PRIMARY KEY, ImeOrg, GolMal, SMatFin, CeniSoDanok, Sifra_Mark, OrgDaliFin,
+    ProcSpecPopust, OrgEdVoMark, DaliZbirenMag, DozvTipdok, ZabrTipdok, OePrva, OeVtora, NabFifo,
+    PosCena_Pri_Pren, Predupr_Neg, Nabavni, DaliRokKontr, DanDokMaska, PrikNabcDet, TipMag,
+    TipD_Izlez_Redoven, TipD_Vlez_Redoven, Tip_Randeman, OsnUslProd, KolicUslRabat, Rabati3,
+    Alt_Kolic_Dali, Dobav_Stavr, Vleci_PlanskaC, prod_cena_vlez, LotoviIma, OrgEdKons,
+    NabCenaOdLanvenex, Sifra_Reg, Sifra_LayOut, Datum_Org_Poc, Datum_Org_Kr, Status_Org,
+    Sifra_Org_Man, Sifra_Org_Ref, Sifra_LokOrg, m2_magacin, m2_prodazen, DenaMaxRabPlak,
+    DenaRabPlak, Vleci_Kat_Pros, Sifra_Kup, MestoIsporaka, Def_Patnik, Lokacija, OrgGrad, WHM_1Lok,
+    WHM_DefLok, OrgAdresa, OrgPosta, OrgTelefon, pon_od, pon_do, vto_od, vto_do, sre_od, sre_do,
+    cet_od, cet_do, pet_od, pet_do, sab_od, sab_do, ned_od, ned_do, GLN, Sifra_Oe_Whm, Sifra_Div
 );
-INSERT INTO OrgEd (Sifra_oe, Imeorg) VALUES (1, 'Centrala');
-CREATE TABLE IF NOT EXISTS TipDok (
-    Sifra_dok INT PRIMARY KEY,
-    Imedok NVARCHAR(40)
+CREATE TABLE TipDok (
+    Sifra_dok INT PRIMARY KEY, ImeDok, Sifra_Nal DECIMAL DEFAULT 0, NaslovDok, NaslovIspr,
+    NaslovPrIme, NaslovObicPr, NaslovKlist, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za,
+    Anal_Prof, DaliFin, DaliMarza, DaliFisc, Koi_FixText, ProTar, VoDDV_Knig, VoTrg_Knig, KoeKto,
+    AnalKupDob, Obrazec, TipObr, Norrelor_Tek_Ceni, Upl_Dok DECIMAL DEFAULT 0,
+    Odma_KP DECIMAL DEFAULT 0, Odma_Az, pec_BrDok, pec_Imekup, pec_ImeNase, TekstDolu1, TekstDolu2,
+    TekstDolu3, TekstDolu4, TekstDolu5, TekstDolu6, Sif_GrDok, AmbDali, MozeRasknKaf, ImaDanok,
+    Sifra_Dok_Raskn, Sifra_Dok_RasknNeg, kolku_dok_pec, predl_ispr, Prov_Limit, Disk_OE,
+    Zaokr_Suma_Dok DECIMAL DEFAULT 0, Dali_Accru, DaliStorno, Sifra_Dok_Storno, Fix_Org_Prima2,
+    ForsNetoC, DokCena_Dev, Kom_i_Prim, Ostavi_Nabc, Sifra_Kup_Tipd, Oznaka_Obrazec, Dali_CRR,
+    SamoNivel, Lokacija, Fix_Rabat DECIMAL DEFAULT 0, PrevzOdSifDok
 );
-INSERT INTO TipDok (Sifra_dok, Imedok) VALUES (10, 'Faktura');
-CREATE TABLE IF NOT EXISTS TipNal (
-    Sifra_nal NVARCHAR(3) PRIMARY KEY,
-    Imenal NVARCHAR(40)
+CREATE TABLE TipNal (
+    Sifra_Nal INT PRIMARY KEY, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok, NorrelorDanokDev,
+    PredlDatNaDok, VoDDV_KNig, KojaKnigaFakt, Kto_Blag, SimeVal_Blag, Kto_Anal_Def_Blag,
+    Dozv_Kurs_Blag, Fors_Kurs DECIMAL DEFAULT 0, Predl_Nar_Nal, Kto_Anal_Kontra_Avt
 );
-INSERT INTO TipNal (Sifra_nal, Imenal) VALUES ('10', 'Nalog');
+CREATE TABLE TipNarac (
+    Sifra_Nar INT PRIMARY KEY, ImeNar, Plus_Minus, Naslov, VlIzl, Sifra_GrNar, NacinZatv, Obrazec,
+    VleziCena, VleziCenaM, NorrelorFix, DaliDev, DaliVredn, DaliAltKolic, Dali_BO, Dozv_Neg,
+    Dali_OdZal, OdiVo_Sifra_Dok, OdiVo_Sifra_OE, Oznaka_Obrazec, Sifra_Nar_Otkaz, Dali_CRR,
+    DokCena_Dev, Kontr_Boi, Fra_Tipd_Samo, DaliKolic, VleziRabati, PodTipNar, KojaCena, Prov_Limit,
+    def3Kade, DefTekstDolu
+);
+-- Tariffs, groups, subgroups (BazaTarifi, BazaGrupi, BazaPodgrupi), units (BazaEdmeri,
+-- EdMeriList), the article's second mark (Drugo2: brand) and its barcodes (ABARKOD,
+-- BazaArtikl.PodigniSiteBarKodovi).
+CREATE TABLE Tarifi (Sifra_Tar NVARCHAR(3) PRIMARY KEY COLLATE NOCASE, ImeTar, ProcOsn DECIMAL DEFAULT 0);
+CREATE TABLE Grupi (Sifra_Gr NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, Ime_Gr, Sifra_PodOblast, Kto_Anal_Grp);
+CREATE TABLE Podgrupi (
+    Sifra_Podg NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, Ime_Podg, Ime_Podg2, Sifra_Gr,
+    Period_Nar INT DEFAULT 0, Period_Sigurno INT DEFAULT 0, Marza_Mal DECIMAL DEFAULT 0,
+    Marza_Gol DECIMAL DEFAULT 0, Planska_Cena DECIMAL DEFAULT 0, Sifra_PodgrWeb,
+    Grupa_Marza INT DEFAULT 0, Proc_MinZal DECIMAL, Proc_MaxZal DECIMAL
+);
+CREATE TABLE EdMeriList (EdMera NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeEdMera, OpisEdMera);
+CREATE TABLE Drugo2 (Sifra_2 INT PRIMARY KEY, Ime_2);
+CREATE TABLE ABARKOD (
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Nom NVARCHAR(30), Drugo2 INT,
+    ZaKolic DECIMAL DEFAULT 0, CenaPak DECIMAL DEFAULT 0, OpisPak
+);
+-- Print settings of the forms (IzvMater reads Logo WHERE LogoID = ...).
+CREATE TABLE Logo (
+    LogoID INT PRIMARY KEY, Picture BLOB, PrikPakuv, PrikKomint, AltSifArt, AltImeArt, DecKolic INT,
+    DecCena INT, Kasa, IznSoBukvi, PrikSubPoTarifi, MemoGore, MemoDolu, PresmPak, PrikNeispArt,
+    PrikKontrBr, PrikVremePec, DopTekst, PrikTezina
+);
+
+-- Code lookups (SP_lkpSleden, SP_lkpSleden_Ime and sp_podigni_sifrovnik read lkp_<table>):
+-- code, name and second name of each code table.
+CREATE VIEW lkp_KatArt AS SELECT Sifra_Art AS Sifra, ImeArt AS Ime, ImeArt2 AS Ime2 FROM KatArt;
+CREATE VIEW lkp_Komint AS SELECT Sifra_Kup AS Sifra, ImeKup AS Ime, ImeKup2 AS Ime2 FROM Komint;
+CREATE VIEW lkp_OrgEd AS SELECT Sifra_OE AS Sifra, ImeOrg AS Ime, '' AS Ime2 FROM OrgEd;
+CREATE VIEW lkp_TipDok AS SELECT Sifra_dok AS Sifra, ImeDok AS Ime, '' AS Ime2 FROM TipDok;
+CREATE VIEW lkp_TipNal AS SELECT Sifra_Nal AS Sifra, ImeNal AS Ime, '' AS Ime2 FROM TipNal;
+CREATE VIEW lkp_TipNarac AS SELECT Sifra_Nar AS Sifra, ImeNar AS Ime, '' AS Ime2 FROM TipNarac;
+CREATE VIEW lkp_Tarifi AS SELECT Sifra_Tar AS Sifra, ImeTar AS Ime, '' AS Ime2 FROM Tarifi;
+CREATE VIEW lkp_Grupi AS SELECT Sifra_Gr AS Sifra, Ime_Gr AS Ime, '' AS Ime2 FROM Grupi;
+CREATE VIEW lkp_Podgrupi AS SELECT Sifra_Podg AS Sifra, Ime_Podg AS Ime, Ime_Podg2 AS Ime2 FROM Podgrupi;
+CREATE VIEW lkp_EdMeriList AS SELECT EdMera AS Sifra, ImeEdMera AS Ime, '' AS Ime2 FROM EdMeriList;
+CREATE VIEW lkp_Drugo2 AS SELECT Sifra_2 AS Sifra, Ime_2 AS Ime, '' AS Ime2 FROM Drugo2;
+-- Database users and roles (the user-group fields of the privilege screens).
+CREATE VIEW lkp_SYSUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici
+    UNION SELECT Name, Name, '' FROM Kor_Grupa;
+
+-- Records (sp_PodigniMatic reads Matic_<table> WHERE Kluc = @Sifra): the row with the names of its
+-- linked codes.
+CREATE VIEW Matic_KatArt AS SELECT k.*, k.Sifra_Art AS Kluc, NULL AS Ime_KHier, p.Ime_Podg,
+    NULL AS Ime_Brand, d.ImeKup AS Ime_Dobav, NULL AS Ime_1, b.Ime_2, NULL AS Ime_3, NULL AS Ime_4,
+    NULL AS Ime_5, NULL AS Ime_6, NULL AS Ime_7, NULL AS ImeDiv, t.ImeTar
+    FROM KatArt k LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg LEFT JOIN Tarifi t ON t.Sifra_Tar = k.Sifra_Tar
+    LEFT JOIN Komint d ON d.Sifra_Kup = k.Kto LEFT JOIN Drugo2 b ON b.Sifra_2 = k.Drugo2;
+CREATE VIEW Matic_Komint AS SELECT m.*, m.Sifra_Kup AS Kluc, NULL AS uces_nivo, NULL AS kasa_nivo,
+    NULL AS KojaCenaNivo, NULL AS Rok_dosp_nivo, NULL AS ImeTip, NULL AS Ime_VPJ, NULL AS Ime_1K,
+    NULL AS Ime_2K, NULL AS Ime_3K, NULL AS Ime_4K, NULL AS Ime_5K, NULL AS Ime_6K, NULL AS Ime_7K,
+    NULL AS Ime_11K, NULL AS Ime_12K, NULL AS ImeNivo, NULL AS ImeRegion, NULL AS ImeGrad, NULL AS ImeTipKup
+    FROM Komint m;
+CREATE VIEW Matic_OrgEd AS SELECT *, Sifra_OE AS Kluc FROM OrgEd;
+CREATE VIEW Matic_TipDok AS SELECT *, Sifra_dok AS Kluc FROM TipDok;
+CREATE VIEW Matic_TipNal AS SELECT *, Sifra_Nal AS Kluc FROM TipNal;
+CREATE VIEW Matic_TipNarac AS SELECT *, Sifra_Nar AS Kluc FROM TipNarac;
+CREATE VIEW Matic_Tarifi AS SELECT *, Sifra_Tar AS Kluc FROM Tarifi;
+CREATE VIEW Matic_Grupi AS SELECT *, Sifra_Gr AS Kluc FROM Grupi;
+CREATE VIEW Matic_Podgrupi AS SELECT p.*, p.Sifra_Podg AS Kluc, g.Ime_Gr, NULL AS Ime_PodgrWeb
+    FROM Podgrupi p LEFT JOIN Grupi g ON g.Sifra_Gr = p.Sifra_Gr;
+
+-- The lookup lists (frmMatic, opened from the icon beside a code field) per table: title, the
+-- SELECT of the list's columns (sOpen; for KATART the list's TOP 1000 form), the code and name
+-- columns a typed filter and the order use (KIIME up to its comma, CIIME), a column prefix.
+CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen, prefix, CIIME, KIIME, KOD);
