@@ -166,21 +166,34 @@ CREATE TABLE KatArt (
     EdMera NVARCHAR(10)
 );
 INSERT INTO KatArt VALUES ('001001', 'Brasno T-400 1kg', 'kg');
+-- Document items (sp_ZacuvajStavr writes one row per item of a Dokr header, DokrID; the columns
+-- are its parameters). Kolic carries the type's sign (Plus_Minus '-' = a reversal, negative);
+-- VlIzl 'V' in, 'I' out. Cena is the document price (DokCena), as the item card reads it.
 CREATE TABLE Stavr (
-    DokID INT PRIMARY KEY,
+    DokID INTEGER PRIMARY KEY,
+    DokrID INT,
     Sifra_OE INT,
     Sifra_Dok NVARCHAR(10) COLLATE NOCASE,
     Broj_Dok INT,
+    Sifra_Prim INT,
+    Imadodatna NVARCHAR(1),
+    RBr INT,
     Datum_Dok DATETIME,
     Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     Sifra_Kup NVARCHAR(10),
     VlIzl NCHAR(1),
     Kolic DECIMAL(18,4),
-    Cena DECIMAL(18,4)
+    Cena DECIMAL(18,4),
+    DokCena DECIMAL(18,6), MagCena DECIMAL(18,6), NabCena DECIMAL(18,6), POsn DECIMAL(9,2), POsnPren DECIMAL(9,2),
+    PTar NVARCHAR(3), Uces DECIMAL(9,4), DanDokCena NVARCHAR(1), DanMagCena NVARCHAR(1), CenaIznos NVARCHAR(1),
+    Kod_Danok NVARCHAR(1), Tros NVARCHAR(1), KontrSer NVARCHAR(50), ImeMat NVARCHAR(100), EdMera NVARCHAR(10),
+    Dobav NVARCHAR(10), KaloProc DECIMAL(9,4), Sifra_CRR INT, UcesOsn INT, UcesKol INT, UcesDod INT, Proc_Rand INT,
+    Alt_Kolic DECIMAL(18,4), TrsCena DECIMAL(18,6), NabCenaZadad NVARCHAR(1), BrAmbal INT, NarID NVARCHAR(20),
+    TokenKontr NVARCHAR(50), Sifra_Art_Paket NVARCHAR(20), Kolku_Akcii INT, LotBr NVARCHAR(30)
 );
-INSERT INTO Stavr VALUES (1, 1, 'PRI', 3, '2026-11-02', '001001', NULL, 'V', 100, 38.5);
-INSERT INTO Stavr VALUES (2, 1, 'PRI', 5, '2026-11-20', '001001', NULL, 'V', 50, 39);
-INSERT INTO Stavr VALUES (3, 1, 'FAK', 17, '2026-12-01', '001001', NULL, 'I', 30, 55);
+INSERT INTO Stavr (DokID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena) VALUES (1, 1, 'PRI', 3, '2026-11-02', '001001', NULL, 'V', 100, 38.5);
+INSERT INTO Stavr (DokID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena) VALUES (2, 1, 'PRI', 5, '2026-11-20', '001001', NULL, 'V', 50, 39);
+INSERT INTO Stavr (DokID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena) VALUES (3, 1, 'FAK', 17, '2026-12-01', '001001', NULL, 'I', 30, 55);
 
 -- Operators (a-operatori: SP_lkpSleden_Operatori): none.
 CREATE TABLE Operatori (
