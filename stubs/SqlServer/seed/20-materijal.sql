@@ -63,3 +63,18 @@ CREATE TABLE KompStav (
     Broj_Komp INT, Sifra_oe INT, Sifra_dok INT, Broj_dok INT, BrojDok NVARCHAR(30), Datum_dok DATETIME,
     Dolzi DECIMAL(18,2), Pobaruva DECIMAL(18,2)
 );
+
+-- An outgoing invoice to the buyer 000001 (unit 1, type 10, number 1: 4 kg of 001002 at 60 plus
+-- 5% VAT, 252.00) and a receipt from the same client as a supplier (type 20, number 1: 10 kg at
+-- 45, 472.50), dated before today: what the print screens show and a compensation offsets.
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Identif_Br, Ispratnica, Opis, Sifra_Kup,
+    Datum_dok, Datum_Ispor, Uces, Kasa, KasaPoDDV, Rok, Kurs, Toc200, Marza, Magvr, MagvrDan, Danok1, Danok2, Pdanok1, Pdanok2,
+    PTrosok, DanDokCena, DanMagCena, CenaIznos, ProcMarza, Usluzna, Plat_PerDan, Proc_PerDan) VALUES
+    (1, 1, 10, 1, 'I', '1', 10, '', '', '', '000001', date('now', 'localtime', '-13 days'), date('now', 'localtime', '-13 days'),
+     0, 0, 0, 15, 1, 252, 0, 240, 252, 0, 12, 0, 12, 0, 'N', 'N', '', 0, 'N', 0, 0),
+    (2, 1, 20, 1, 'V', '2', 10, '17/26', '', '', '000001', date('now', 'localtime', '-12 days'), date('now', 'localtime', '-12 days'),
+     0, 0, 0, 30, 1, 472.5, 0, 450, 472.5, 0, 22.5, 0, 22.5, 0, 'N', 'N', '', 0, 'N', 0, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena,
+    NabCena, POsn, POsnPren, PTar, Uces, DanDokCena, DanMagCena, CenaIznos, Kod_Danok, UcesOsn, UcesKol, UcesDod, Proc_Rand) VALUES
+    (1, 1, '10', 1, 1, date('now', 'localtime', '-13 days'), '001002', '000001', 'I', 4, 60, 60, 60, 45, 5, 5, '002', 0, 'N', 'N', 'N', 'D', 0, 0, 0, 0),
+    (2, 1, '20', 1, 1, date('now', 'localtime', '-12 days'), '001002', '000001', 'V', 10, 45, 45, 45, 45, 5, 5, '002', 0, 'N', 'N', 'N', 'D', 0, 0, 0, 0);

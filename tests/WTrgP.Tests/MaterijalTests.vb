@@ -1,0 +1,202 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Material documents from their menu entries against the SQL Server stand-in: a document typed
+''' into a-matdok as a user types it (codes, Tab, Enter in the item grid, F8 to save), reopened,
+''' changed and deleted.
+''' </summary>
+<Collection("WTrgP")>
+Public Class MaterijalTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        Console.WriteLine("LOG " & Sql.LogPateka)
+    End Sub
+
+    ' Logs in, opens the menu code and hands its screen of type T to Akcija. The program's
+    ' questions (MsgKraj) are answered "Vo red"; other windows are written down in Poraki and closed.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
+                        Sub(f)
+                            Poraki.Add(If(TypeOf f Is WTrgP.MsgKraj, SqlStandIn.Kontrola(f, "lblPoraka").Text, SqlStandIn.TekstNaPoraka(f)))
+                            If TypeOf f Is WTrgP.MsgKraj Then CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick() Else f.Close()
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub)
+        Assert.True(Glaven)
+    End Sub
+
+    ' A setting of the installation (TekParam), as Konfig gives it.
+    Private Shared Sub TekParamPostavi(ByVal Ime As String, ByVal Vrednost As Object)
+        GetType(WTrgP.mdiPrv).Assembly.GetType("WTrgP.TekParam", True).GetField(Ime).SetValue(Nothing, Vrednost)
+    End Sub
+
+    ' The field that has the focus (inside the screen's containers).
+    Private Shared Function Aktivna(ByVal Ekran As Form) As Control
+        Dim c As Control = Ekran.ActiveControl
+        While TypeOf c Is ContainerControl AndAlso CType(c, ContainerControl).ActiveControl IsNot Nothing
+            c = CType(c, ContainerControl).ActiveControl
+        End While
+        Return c
+    End Function
+
+    ' A control the screen keeps in one of its helpers (the item grid of a document).
+    Private Shared Function Pole(ByVal Ekran As Object, ByVal ParamArray Pat() As String) As Control
+        Return CType(Objekt(Ekran, Pat), Control)
+    End Function
+
+    ' What a screen keeps in its (private) fields, along the path of names.
+    Private Shared Function Objekt(ByVal Od As Object, ByVal ParamArray Pat() As String) As Object
+        For Each Ime As String In Pat
+            Dim Tip As Type = Od.GetType()
+            Dim Najdeno As Object = Nothing
+            Do While Najdeno Is Nothing AndAlso Tip IsNot Nothing
+                Dim p = Tip.GetProperty(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Dim f = Tip.GetField(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Najdeno = If(p IsNot Nothing, p.GetValue(Od, Nothing), If(f IsNot Nothing, f.GetValue(Od), Nothing))
+                Tip = Tip.BaseType
+            Loop
+            Od = Najdeno
+        Next
+        Return Od
+    End Function
+
+    ' Keys as a user presses them: Tab moves on, Enter (or F-keys) reaches the field's KeyDown.
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Taster As Keys)
+        If Taster = Keys.Tab Then
+            Ekran.SelectNextControl(Aktivna(Ekran), True, True, True, True)
+        Else
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Aktivna(Ekran), New Object() {New KeyEventArgs(Taster)})
+        End If
+        Application.DoEvents()
+    End Sub
+
+    ' Types each value into the field that has the focus and presses Taster after it.
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Taster As Keys, ParamArray Vrednosti() As String)
+        For Each v As String In Vrednosti
+            If v IsNot Nothing Then Aktivna(Ekran).Text = v
+            Pritisni(Ekran, Taster)
+        Next
+    End Sub
+
+    ' Opens document unit/type/number in the document screen as typed in its key fields.
+    Private Shared Sub OtvoriDokument(ByVal Ekran As Form, ByVal Oe As String, ByVal Tip As String, ByVal Broj As String)
+        SqlStandIn.Kontrola(Ekran, "txtSifra_oe").Focus()
+        Vnesi(Ekran, Keys.Tab, Oe, Tip, Broj)
+    End Sub
+
+    Private Shared Function Dokument(ByVal Ekran As Form) As WTrgP.BazaDokr
+        Return CType(Objekt(Ekran, "MojDokr"), WTrgP.BazaDokr)
+    End Function
+
+    <Fact>
+    Public Sub FakturaSeVnesuvaOtvoraMenuvaIBrise()
+        Dim Broj As String = "", Kupuvac As String = "", Kolicini As String = "", PoBrisenje As String = ""
+        ' A new outgoing invoice: unit 1, type 10, the number it proposes, client 000001, two items.
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "1", "10", Nothing)
+                Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                Vnesi(e, Keys.Tab, "000001")
+                Pole(e, "MatStavki", "txtSifraArt").Focus()
+                Vnesi(e, Keys.Enter, "1001", "2", "60", "1002", "3", "50")
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=10, @Broj_Dok=" & Broj & " OUTPUT", Log)
+        Assert.Contains("@Sifra_Kup='000001'", Log)
+        Assert.Contains("@Sifra_art='001001', @Kolic=2, @DokCena=60", Log)
+        Assert.Contains("@Sifra_art='001002', @Kolic=3, @DokCena=50", Log)
+
+        ' Reopened by its number: the header and the items come back; the first quantity changes.
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                TekParamPostavi("IzmMatPredupredi", False)
+                OtvoriDokument(e, "1", "10", Broj)
+                Kupuvac = SqlStandIn.Kontrola(e, "txtSifra_kup").Text
+                Kolicini = String.Join(",", Dokument(e).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
+                Pole(e, "MatStavki", "txtSifraArt").Focus()
+                Vnesi(e, Keys.Enter, Nothing, "5", Nothing)
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Assert.Equal("000001", Kupuvac)
+        Assert.Equal("001001x2,001002x3", Kolicini)
+        Log = Sql.Log()
+        Assert.Contains("EXEC SP_IzmeniDokr @Sifra_oe=1, @Sifra_dok=10, @Broj_Dok=" & Broj, Log)
+        Assert.Contains("EXEC sp_BrisiStavr_Site @Sifra_oe=1, @Sifra_dok=10, @Broj_Dok=" & Broj, Log)
+        Assert.Contains("@Sifra_art='001001', @Kolic=5, @DokCena=60", Log)
+
+        ' Deleted (the program asks first); reopening the number then gives a new document.
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "1", "10", Broj)
+                CType(SqlStandIn.Kontrola(e, "cmdBrisi"), Button).PerformClick()
+                OtvoriDokument(e, "1", "10", Broj)
+                PoBrisenje = Dokument(e).SostObj.ToString()
+            End Sub)
+        Assert.Contains("EXEC SP_BrisiDokr @Sifra_oe=1, @Sifra_dok=10, @Broj_Dok=" & Broj, Sql.Log())
+        Assert.Equal("DefiniranNov", PoBrisenje)
+    End Sub
+
+    ' The report window the screen opened (closed after reading): the header and parameters the
+    ' viewer shows, and its rows, each as Red gives it.
+    Private Shared Function Izvestaj(ByRef Zaglavie As String, ByVal Red As Func(Of DataGridViewRow, String)) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Zaglavie = String.Join(vbLf, Viewer.Controls.OfType(Of Label)().Select(Function(l) l.Text))
+        Dim Redovi As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Red).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub IzleznaFakturaSePecatiSoKupuvacStavkiIIznosSoZborovi()
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        ' Invoice 1/10/1 (seed): 4 kg of 001002 at 60 with 5% VAT, 252.00 in all.
+        VoMaska(Of WTrgP.PodgFraKalk)("a-ispfakt",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Focus()
+                Vnesi(p, Keys.Tab, "1", "10", "1")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " x " & CDec(r.Cells("DokCena").Value).ToString("0.00"))
+            End Sub)
+        Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=1, @Sifra_Dok=10, @Broj_Dok=1", Sql.Log())
+        Assert.Contains("Kupuvac", Zaglavie)
+        Assert.Equal({"001002 4 x 60.00"}, Redovi)
+        ' The stored total of an invoice is positive: the amount in words carries no minus.
+        Assert.Contains("IznosSoBukvi = dvestapedesetidva denari", Zaglavie)
+    End Sub
+
+    <Fact>
+    Public Sub KalkulacijaNaPriemnicataSoDobavuvacotIStavkite()
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        ' Receipt 1/20/1 (seed): 10 kg of 001002 at 45 from 000001, 472.50 in all.
+        VoMaska(Of WTrgP.PodgFraKalk)("a-kalk",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Focus()
+                Vnesi(p, Keys.Tab, "1", "20", "1")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " x " & CDec(r.Cells("DokCena").Value).ToString("0.00"))
+            End Sub)
+        Console.WriteLine(Zaglavie)
+        Console.WriteLine(String.Join(vbLf, Poraki))
+        Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=1, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
+        Assert.Contains("Kupuvac", Zaglavie)
+        Assert.Equal({"001002 10 x 45.00"}, Redovi)
+    End Sub
+End Class
