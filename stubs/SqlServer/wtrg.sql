@@ -699,6 +699,15 @@ CREATE TABLE ABARKOD (
     Sifra_Art NVARCHAR(20) COLLATE NOCASE, Nom NVARCHAR(30), Drugo2 INT,
     ZaKolic DECIMAL DEFAULT 0, CenaPak DECIMAL DEFAULT 0, OpisPak
 );
+-- The article's characteristics and picture (sp_PodigniKatKarakt, sp_PodigniKatSliki).
+CREATE TABLE KatKarakt (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Karakt INT, Karakt);
+CREATE TABLE KatSliki (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, SlikaArt BLOB, ImeFile, VerSlika);
+-- Privilege concept per user (sp_KorPrivKoncept): none, so every user has the defaults.
+CREATE TABLE PrivKoncept (
+    Sifra_Kor INT, NabavniCeni, PromCena, Promet, Maticni, GlkVnes, GlkPrg, KupDobVnes, KupDobPrg,
+    Zaliha, Komerc, FiltPatnik, IzborKonto, KatCeniZal, GrOrgIzv, DozvoliDokCenaIzlez,
+    DozvoliOtvZatvRabN, ZabraniPreglTekZal
+);
 -- Print settings of the forms (IzvMater reads Logo WHERE LogoID = ...).
 CREATE TABLE Logo (
     LogoID INT PRIMARY KEY, Picture BLOB, PrikPakuv, PrikKomint, AltSifArt, AltImeArt, DecKolic INT,
@@ -743,6 +752,17 @@ CREATE VIEW Matic_Tarifi AS SELECT *, Sifra_Tar AS Kluc FROM Tarifi;
 CREATE VIEW Matic_Grupi AS SELECT *, Sifra_Gr AS Kluc FROM Grupi;
 CREATE VIEW Matic_Podgrupi AS SELECT p.*, p.Sifra_Podg AS Kluc, g.Ime_Gr, NULL AS Ime_PodgrWeb
     FROM Podgrupi p LEFT JOIN Grupi g ON g.Sifra_Gr = p.Sifra_Gr;
+
+-- SP_BrisiMatic deletes through Matic_<table>: each view's trigger deletes the stored row.
+CREATE TRIGGER Matic_KatArt_Brisi INSTEAD OF DELETE ON Matic_KatArt BEGIN DELETE FROM KatArt WHERE Sifra_Art = OLD.Kluc; END;
+CREATE TRIGGER Matic_Komint_Brisi INSTEAD OF DELETE ON Matic_Komint BEGIN DELETE FROM Komint WHERE Sifra_Kup = OLD.Kluc; END;
+CREATE TRIGGER Matic_OrgEd_Brisi INSTEAD OF DELETE ON Matic_OrgEd BEGIN DELETE FROM OrgEd WHERE Sifra_OE = OLD.Kluc; END;
+CREATE TRIGGER Matic_TipDok_Brisi INSTEAD OF DELETE ON Matic_TipDok BEGIN DELETE FROM TipDok WHERE Sifra_dok = OLD.Kluc; END;
+CREATE TRIGGER Matic_TipNal_Brisi INSTEAD OF DELETE ON Matic_TipNal BEGIN DELETE FROM TipNal WHERE Sifra_Nal = OLD.Kluc; END;
+CREATE TRIGGER Matic_TipNarac_Brisi INSTEAD OF DELETE ON Matic_TipNarac BEGIN DELETE FROM TipNarac WHERE Sifra_Nar = OLD.Kluc; END;
+CREATE TRIGGER Matic_Tarifi_Brisi INSTEAD OF DELETE ON Matic_Tarifi BEGIN DELETE FROM Tarifi WHERE Sifra_Tar = OLD.Kluc; END;
+CREATE TRIGGER Matic_Grupi_Brisi INSTEAD OF DELETE ON Matic_Grupi BEGIN DELETE FROM Grupi WHERE Sifra_Gr = OLD.Kluc; END;
+CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DELETE FROM Podgrupi WHERE Sifra_Podg = OLD.Kluc; END;
 
 -- The lookup lists (frmMatic, opened from the icon beside a code field) per table: title, the
 -- SELECT of the list's columns (sOpen; for KATART the list's TOP 1000 form), the code and name

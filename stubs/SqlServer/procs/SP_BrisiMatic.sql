@@ -1,0 +1,4 @@
+-- Stand-in for SQL Server: procedure SP_BrisiMatic @Sifra, @Tabela: the shared delete of a code
+-- table's record (BazaTarifi, BazaGrupi, BazaPodgrupi, BazaKomint ... ParamBrisi). Deletes through
+-- the view Matic_<@Tabela>, whose INSTEAD OF DELETE trigger deletes the stored row.
+DELETE FROM [Matic_{@Tabela}] WHERE Kluc = rtrim(@Sifra);
