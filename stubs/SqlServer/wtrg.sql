@@ -693,6 +693,11 @@ CREATE TABLE Podgrupi (
     Marza_Gol DECIMAL DEFAULT 0, Planska_Cena DECIMAL DEFAULT 0, Sifra_PodgrWeb,
     Grupa_Marza INT DEFAULT 0, Proc_MinZal DECIMAL, Proc_MaxZal DECIMAL
 );
+-- Divisions of articles (BazaDivizii; the article's division combo box).
+CREATE TABLE Divizii (
+    Sifra_Div INT PRIMARY KEY, ImeDiv, Sif_Prik, ImeStr, Gr_Div, ImeGrDiv, KojaSmetka, Sifra_PProces INT,
+    Sifra_Art, Sledna_Div INT, Pol, Denovi INT
+);
 CREATE TABLE EdMeriList (EdMera NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeEdMera, OpisEdMera);
 CREATE TABLE Drugo2 (Sifra_2 INT PRIMARY KEY, Ime_2);
 CREATE TABLE ABARKOD (
@@ -702,6 +707,8 @@ CREATE TABLE ABARKOD (
 -- The article's characteristics and picture (sp_PodigniKatKarakt, sp_PodigniKatSliki).
 CREATE TABLE KatKarakt (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Karakt INT, Karakt);
 CREATE TABLE KatSliki (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, SlikaArt BLOB, ImeFile, VerSlika);
+-- The clients' bank accounts (sp_PodigniKBankiSite).
+CREATE TABLE KBanki (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Ban, RbrBan INT DEFAULT 0, ZiroSka, ImeKor, IBAN);
 -- Privilege concept per user (sp_KorPrivKoncept): none, so every user has the defaults.
 CREATE TABLE PrivKoncept (
     Sifra_Kor INT, NabavniCeni, PromCena, Promet, Maticni, GlkVnes, GlkPrg, KupDobVnes, KupDobPrg,
@@ -727,6 +734,7 @@ CREATE VIEW lkp_Tarifi AS SELECT Sifra_Tar AS Sifra, ImeTar AS Ime, '' AS Ime2 F
 CREATE VIEW lkp_Grupi AS SELECT Sifra_Gr AS Sifra, Ime_Gr AS Ime, '' AS Ime2 FROM Grupi;
 CREATE VIEW lkp_Podgrupi AS SELECT Sifra_Podg AS Sifra, Ime_Podg AS Ime, Ime_Podg2 AS Ime2 FROM Podgrupi;
 CREATE VIEW lkp_EdMeriList AS SELECT EdMera AS Sifra, ImeEdMera AS Ime, '' AS Ime2 FROM EdMeriList;
+CREATE VIEW lkp_Divizii AS SELECT Sifra_Div AS Sifra, ImeDiv AS Ime, '' AS Ime2 FROM Divizii;
 CREATE VIEW lkp_Drugo2 AS SELECT Sifra_2 AS Sifra, Ime_2 AS Ime, '' AS Ime2 FROM Drugo2;
 -- Database users and roles (the user-group fields of the privilege screens).
 CREATE VIEW lkp_SYSUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici
@@ -736,9 +744,10 @@ CREATE VIEW lkp_SYSUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 
 -- linked codes.
 CREATE VIEW Matic_KatArt AS SELECT k.*, k.Sifra_Art AS Kluc, NULL AS Ime_KHier, p.Ime_Podg,
     NULL AS Ime_Brand, d.ImeKup AS Ime_Dobav, NULL AS Ime_1, b.Ime_2, NULL AS Ime_3, NULL AS Ime_4,
-    NULL AS Ime_5, NULL AS Ime_6, NULL AS Ime_7, NULL AS ImeDiv, t.ImeTar
+    NULL AS Ime_5, NULL AS Ime_6, NULL AS Ime_7, v.ImeDiv, t.ImeTar
     FROM KatArt k LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg LEFT JOIN Tarifi t ON t.Sifra_Tar = k.Sifra_Tar
-    LEFT JOIN Komint d ON d.Sifra_Kup = k.Kto LEFT JOIN Drugo2 b ON b.Sifra_2 = k.Drugo2;
+    LEFT JOIN Komint d ON d.Sifra_Kup = k.Kto LEFT JOIN Drugo2 b ON b.Sifra_2 = k.Drugo2
+    LEFT JOIN Divizii v ON v.Sifra_Div = k.Sifra_Div;
 CREATE VIEW Matic_Komint AS SELECT m.*, m.Sifra_Kup AS Kluc, NULL AS uces_nivo, NULL AS kasa_nivo,
     NULL AS KojaCenaNivo, NULL AS Rok_dosp_nivo, NULL AS ImeTip, NULL AS Ime_VPJ, NULL AS Ime_1K,
     NULL AS Ime_2K, NULL AS Ime_3K, NULL AS Ime_4K, NULL AS Ime_5K, NULL AS Ime_6K, NULL AS Ime_7K,
@@ -750,6 +759,7 @@ CREATE VIEW Matic_TipNal AS SELECT *, Sifra_Nal AS Kluc FROM TipNal;
 CREATE VIEW Matic_TipNarac AS SELECT *, Sifra_Nar AS Kluc FROM TipNarac;
 CREATE VIEW Matic_Tarifi AS SELECT *, Sifra_Tar AS Kluc FROM Tarifi;
 CREATE VIEW Matic_Grupi AS SELECT *, Sifra_Gr AS Kluc FROM Grupi;
+CREATE VIEW Matic_Divizii AS SELECT *, Sifra_Div AS Kluc FROM Divizii;
 CREATE VIEW Matic_Podgrupi AS SELECT p.*, p.Sifra_Podg AS Kluc, g.Ime_Gr, NULL AS Ime_PodgrWeb
     FROM Podgrupi p LEFT JOIN Grupi g ON g.Sifra_Gr = p.Sifra_Gr;
 
@@ -762,6 +772,7 @@ CREATE TRIGGER Matic_TipNal_Brisi INSTEAD OF DELETE ON Matic_TipNal BEGIN DELETE
 CREATE TRIGGER Matic_TipNarac_Brisi INSTEAD OF DELETE ON Matic_TipNarac BEGIN DELETE FROM TipNarac WHERE Sifra_Nar = OLD.Kluc; END;
 CREATE TRIGGER Matic_Tarifi_Brisi INSTEAD OF DELETE ON Matic_Tarifi BEGIN DELETE FROM Tarifi WHERE Sifra_Tar = OLD.Kluc; END;
 CREATE TRIGGER Matic_Grupi_Brisi INSTEAD OF DELETE ON Matic_Grupi BEGIN DELETE FROM Grupi WHERE Sifra_Gr = OLD.Kluc; END;
+CREATE TRIGGER Matic_Divizii_Brisi INSTEAD OF DELETE ON Matic_Divizii BEGIN DELETE FROM Divizii WHERE Sifra_Div = OLD.Kluc; END;
 CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DELETE FROM Podgrupi WHERE Sifra_Podg = OLD.Kluc; END;
 
 -- The lookup lists (frmMatic, opened from the icon beside a code field) per table: title, the
