@@ -466,6 +466,16 @@ CREATE TABLE KartKor (
     Sifra_Kup NVARCHAR(10),
     Sifra_TipKartKor NVARCHAR(10)
 );
+-- The holder's record (sp_PodigniMatic, BazaKartKor.Smesti): the stored columns, the others empty.
+CREATE VIEW Matic_KartKor AS SELECT k.*, Sifra_Kor AS Kluc, Sifra_OE AS Sifra_Oe_Podigni,
+    (SELECT ImeKup FROM Komint m WHERE m.Sifra_Kup = k.Sifra_Kup) AS ImeKup,
+    (SELECT Ime_TipKartKor FROM TipKartKor t WHERE t.Sifra_TipKartKor = k.Sifra_TipKartKor) AS ImeKartKor,
+    Nov_Limit AS Novi_Limi, NULL AS BracenStatus, NULL AS Datum_Rag, NULL AS Email, NULL AS Ime,
+    NULL AS ImeKor2, NULL AS ImeKor3, NULL AS MaticenBr2, NULL AS MaticenBr3, NULL AS Poc_Popust,
+    NULL AS PodTipKart, NULL AS Pol, NULL AS Prezime, NULL AS Profesija, NULL AS RegBrKor2,
+    NULL AS RegBrKor3, NULL AS RegBrLK, NULL AS Sredno_Ime, NULL AS TelMobil, NULL AS Tuzen,
+    NULL AS ZabelKart, NULL AS adresa, NULL AS posta, NULL AS tel2, NULL AS telefon
+FROM KartKor k;
 
 -- Clients (a-komint; the .dbf import a-prevz-od-baza): every column BazaKomint.Smesti reads that
 -- the client itself holds, and the ones SP_ZacuvajKomint is sent besides. Rows: seed/10-osnovni.sql.
