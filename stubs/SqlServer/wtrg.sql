@@ -466,6 +466,16 @@ CREATE TABLE KartKor (
     Sifra_Kup NVARCHAR(10),
     Sifra_TipKartKor NVARCHAR(10)
 );
+-- The holder's record (sp_PodigniMatic, BazaKartKor.Smesti): the stored columns, the others empty.
+CREATE VIEW Matic_KartKor AS SELECT k.*, Sifra_Kor AS Kluc, Sifra_OE AS Sifra_Oe_Podigni,
+    (SELECT ImeKup FROM Komint m WHERE m.Sifra_Kup = k.Sifra_Kup) AS ImeKup,
+    (SELECT Ime_TipKartKor FROM TipKartKor t WHERE t.Sifra_TipKartKor = k.Sifra_TipKartKor) AS ImeKartKor,
+    Nov_Limit AS Novi_Limi, NULL AS BracenStatus, NULL AS Datum_Rag, NULL AS Email, NULL AS Ime,
+    NULL AS ImeKor2, NULL AS ImeKor3, NULL AS MaticenBr2, NULL AS MaticenBr3, NULL AS Poc_Popust,
+    NULL AS PodTipKart, NULL AS Pol, NULL AS Prezime, NULL AS Profesija, NULL AS RegBrKor2,
+    NULL AS RegBrKor3, NULL AS RegBrLK, NULL AS Sredno_Ime, NULL AS TelMobil, NULL AS Tuzen,
+    NULL AS ZabelKart, NULL AS adresa, NULL AS posta, NULL AS tel2, NULL AS telefon
+FROM KartKor k;
 
 -- Clients (a-komint; the .dbf import a-prevz-od-baza): every column BazaKomint.Smesti reads that
 -- the client itself holds, and the ones SP_ZacuvajKomint is sent besides. Rows: seed/10-osnovni.sql.
@@ -521,21 +531,34 @@ CREATE TABLE KatArt (
     Paleta_Sirina DECIMAL, Paleta_Visina DECIMAL, Proizvoditel, Ambalaza, Cena DECIMAL DEFAULT 0,
     Sostojba DECIMAL DEFAULT 0, Datum_Cena DATETIME
 );
+-- Document items (sp_ZacuvajStavr writes one row per item of a Dokr header, DokrID; the columns
+-- are its parameters). Kolic carries the type's sign (Plus_Minus '-' = a reversal, negative);
+-- VlIzl 'V' in, 'I' out. Cena is the document price (DokCena), as the item card reads it.
 CREATE TABLE Stavr (
-    DokID INT PRIMARY KEY,
+    DokID INTEGER PRIMARY KEY,
+    DokrID INT,
     Sifra_OE INT,
     Sifra_Dok NVARCHAR(10) COLLATE NOCASE,
     Broj_Dok INT,
+    Sifra_Prim INT,
+    Imadodatna NVARCHAR(1),
+    RBr INT,
     Datum_Dok DATETIME,
     Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     Sifra_Kup NVARCHAR(10),
     VlIzl NCHAR(1),
     Kolic DECIMAL(18,4),
-    Cena DECIMAL(18,4)
+    Cena DECIMAL(18,4),
+    DokCena DECIMAL(18,6), MagCena DECIMAL(18,6), NabCena DECIMAL(18,6), POsn DECIMAL(9,2), POsnPren DECIMAL(9,2),
+    PTar NVARCHAR(3), Uces DECIMAL(9,4), DanDokCena NVARCHAR(1), DanMagCena NVARCHAR(1), CenaIznos NVARCHAR(1),
+    Kod_Danok NVARCHAR(1), Tros NVARCHAR(1), KontrSer NVARCHAR(50), ImeMat NVARCHAR(100), EdMera NVARCHAR(10),
+    Dobav NVARCHAR(10), KaloProc DECIMAL(9,4), Sifra_CRR INT, UcesOsn INT, UcesKol INT, UcesDod INT, Proc_Rand INT,
+    Alt_Kolic DECIMAL(18,4), TrsCena DECIMAL(18,6), NabCenaZadad NVARCHAR(1), BrAmbal INT, NarID NVARCHAR(20),
+    TokenKontr NVARCHAR(50), Sifra_Art_Paket NVARCHAR(20), Kolku_Akcii INT, LotBr NVARCHAR(30)
 );
-INSERT INTO Stavr VALUES (1, 1, 'PRI', 3, '2026-11-02', '001001', NULL, 'V', 100, 38.5);
-INSERT INTO Stavr VALUES (2, 1, 'PRI', 5, '2026-11-20', '001001', NULL, 'V', 50, 39);
-INSERT INTO Stavr VALUES (3, 1, 'FAK', 17, '2026-12-01', '001001', NULL, 'I', 30, 55);
+INSERT INTO Stavr (DokID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena) VALUES (1, 1, 'PRI', 3, '2026-11-02', '001001', NULL, 'V', 100, 38.5);
+INSERT INTO Stavr (DokID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena) VALUES (2, 1, 'PRI', 5, '2026-11-20', '001001', NULL, 'V', 50, 39);
+INSERT INTO Stavr (DokID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena) VALUES (3, 1, 'FAK', 17, '2026-12-01', '001001', NULL, 'I', 30, 55);
 
 -- Operators (a-operatori: SP_lkpSleden_Operatori): none.
 CREATE TABLE Operatori (
