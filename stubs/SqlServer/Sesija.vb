@@ -307,6 +307,9 @@ Friend Class Sesija
     Private Sub IzvrsiRpc(ByVal Ime As String, ByVal Params As List(Of Parametar), ByVal o As Pisuvac)
         Dim Kratko As String = Ime.Split("."c).Last().Trim("["c, "]"c).ToLowerInvariant()
         Dim Izlezni As List(Of Parametar) = Params.Where(Function(x) x.Izlezen).ToList()
+        ' A result column RETURN_VALUE sets the procedure's return status, as its RETURN would.
+        Dim Vrateno As New Parametar With {.Ime = "@RETURN_VALUE", .Vrednost = 0}
+        Izlezni.Add(Vrateno)
         Dim Uspeh As Boolean
         If Kratko = "sp_executesql" AndAlso Params.Count > 0 Then
             Dim Sql As String = Convert.ToString(Params(0).Vrednost)
@@ -338,9 +341,9 @@ Friend Class Sesija
             o.Done(DONEPROC, DONE_ERROR, 0, 0)
             Exit Sub
         End If
-        ' RETURNSTATUS 0, then a RETURNVALUE for each output parameter.
+        ' RETURNSTATUS (0 unless RETURN_VALUE set it), then a RETURNVALUE for each output parameter.
         Dim t As New Pisuvac
-        t.Bajt(&H79) : t.Cel(0)
+        t.Bajt(&H79) : t.Cel(If(TypeOf Vrateno.Vrednost Is DBNull, 0, Convert.ToInt32(Vrateno.Vrednost)))
         Try
             For i As Integer = 0 To Params.Count - 1
                 Dim pr As Parametar = Params(i)

@@ -732,6 +732,11 @@ CREATE TABLE KatKarakt (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Karakt INT,
 CREATE TABLE KatSliki (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, SlikaArt BLOB, ImeFile, VerSlika);
 -- The clients' bank accounts (sp_PodigniKBankiSite).
 CREATE TABLE KBanki (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Ban, RbrBan INT DEFAULT 0, ZiroSka, ImeKor, IBAN);
+-- Rights per user group on org units, document and journal types (sp_KorOrgTip): none.
+CREATE TABLE PrivOrgTip (
+    Sifra_GrKor NVARCHAR(128) COLLATE NOCASE, Sifra_Oe INT, Sifra_Dok INT, Sifra_prim INT, Sifra_Nal INT,
+    Gener_Moze, Vnes, Izmena, Brisenje, Pregled
+);
 -- Privilege concept per user (sp_KorPrivKoncept): none, so every user has the defaults.
 CREATE TABLE PrivKoncept (
     Sifra_Kor INT, NabavniCeni, PromCena, Promet, Maticni, GlkVnes, GlkPrg, KupDobVnes, KupDobPrg,
