@@ -46,15 +46,16 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven
 INSERT INTO Logo (LogoID, PrikPakuv, PrikKomint, AltSifArt, AltImeArt, DecKolic, DecCena, Kasa, IznSoBukvi, PrikSubPoTarifi, MemoGore, MemoDolu, PresmPak, PrikNeispArt, PrikKontrBr, PrikVremePec, DopTekst, PrikTezina)
 VALUES (0, 'N', 'D', 'N', 'N', 2, 2, 'N', 'N', 'N', '', '', 'N', 'N', 'N', 'N', '', 'N');
 
--- Lookup lists (frmMatic) of these tables.
+-- Lookup lists (frmMatic) of these tables. A typed number filters the codes from it on (KIIME >= n),
+-- so the codes kept as text with leading zeros are compared as numbers, as SQL Server compares them.
 INSERT INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
-    ('KATART', 'Artikli', 'SELECT TOP 1000 K.SIFRA_ART AS Sifra, K.IMEART AS Ime_na_artikal_________, K.EDMERA AS EdM, T.PROCOSN AS DDV_, K.DOGCENA AS Gol_cena FROM KatArt K LEFT OUTER JOIN Tarifi T ON K.Sifra_Tar = T.Sifra_Tar', '', 'K.IMEART', 'K.SIFRA_ART,', ''),
-    ('KOMINT', 'Komintenti', 'SELECT Sifra_Kup AS Sifra, ImeKup AS Ime_na_komintent________, SMesto AS Mesto_______ FROM Komint', '', 'ImeKup', 'Sifra_Kup,', ''),
+    ('KATART', 'Artikli', 'SELECT TOP 1000 K.SIFRA_ART AS Sifra, K.IMEART AS Ime_na_artikal_________, K.EDMERA AS EdM, T.PROCOSN AS DDV_, K.DOGCENA AS Gol_cena FROM KatArt K LEFT OUTER JOIN Tarifi T ON K.Sifra_Tar = T.Sifra_Tar', '', 'K.IMEART', 'CAST(K.SIFRA_ART AS INTEGER),', ''),
+    ('KOMINT', 'Komintenti', 'SELECT Sifra_Kup AS Sifra, ImeKup AS Ime_na_komintent________, SMesto AS Mesto_______ FROM Komint', '', 'ImeKup', 'CAST(Sifra_Kup AS INTEGER),', ''),
     ('ORGED', 'Organizacioni edinici', 'SELECT Sifra_OE AS Sifra, ImeOrg AS Ime_______________ FROM OrgEd', '', 'ImeOrg', 'Sifra_OE,', ''),
     ('TIPDOK', 'Tipovi dokumenti', 'SELECT Sifra_Dok AS Sifra, ImeDok AS Ime_______________ FROM TipDok', '', 'ImeDok', 'Sifra_Dok,', ''),
     ('TIPNAL', 'Tipovi nalozi', 'SELECT Sifra_Nal AS Sifra, ImeNal AS Ime_______________ FROM TipNal', '', 'ImeNal', 'Sifra_Nal,', ''),
     ('TIPNARAC', 'Tipovi naracki', 'SELECT Sifra_Nar AS Sifra, ImeNar AS Ime_______________ FROM TipNarac', '', 'ImeNar', 'Sifra_Nar,', ''),
-    ('TARIFI', 'Tarifi', 'SELECT Sifra_Tar AS Sifra, ImeTar AS Ime_______________, ProcOsn AS DDV_ FROM Tarifi', '', 'ImeTar', 'Sifra_Tar,', ''),
-    ('GRUPI', 'Grupi', 'SELECT Sifra_Gr AS Sifra, Ime_Gr AS Ime_______________ FROM Grupi', '', 'Ime_Gr', 'Sifra_Gr,', ''),
-    ('PODGRUPI', 'Podgrupi', 'SELECT Sifra_Podg AS Sifra, Ime_Podg AS Ime_______________, Sifra_Gr AS Grupa FROM Podgrupi', '', 'Ime_Podg', 'Sifra_Podg,', ''),
+    ('TARIFI', 'Tarifi', 'SELECT Sifra_Tar AS Sifra, ImeTar AS Ime_______________, ProcOsn AS DDV_ FROM Tarifi', '', 'ImeTar', 'CAST(Sifra_Tar AS INTEGER),', ''),
+    ('GRUPI', 'Grupi', 'SELECT Sifra_Gr AS Sifra, Ime_Gr AS Ime_______________ FROM Grupi', '', 'Ime_Gr', 'CAST(Sifra_Gr AS INTEGER),', ''),
+    ('PODGRUPI', 'Podgrupi', 'SELECT Sifra_Podg AS Sifra, Ime_Podg AS Ime_______________, Sifra_Gr AS Grupa FROM Podgrupi', '', 'Ime_Podg', 'CAST(Sifra_Podg AS INTEGER),', ''),
     ('EDMERILIST', 'Edinici merki', 'SELECT EdMera AS Sifra, ImeEdMera AS Ime_______________ FROM EdMeriList', '', 'ImeEdMera', 'EdMera,', '');
