@@ -709,6 +709,8 @@ CREATE TABLE TipNarac (
 -- EdMeriList), the article's second mark (Drugo2: brand) and its barcodes (ABARKOD,
 -- BazaArtikl.PodigniSiteBarKodovi).
 CREATE TABLE Tarifi (Sifra_Tar NVARCHAR(3) PRIMARY KEY COLLATE NOCASE, ImeTar, ProcOsn DECIMAL DEFAULT 0);
+-- VAT rates by the date they hold from (SP_NajdiDDVStapkiZaDatum).
+CREATE TABLE DDVStapki (Od_Datum DATETIME, Stapka1 DECIMAL, Stapka2 DECIMAL);
 CREATE TABLE Grupi (Sifra_Gr NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, Ime_Gr, Sifra_PodOblast, Kto_Anal_Grp);
 CREATE TABLE Podgrupi (
     Sifra_Podg NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, Ime_Podg, Ime_Podg2, Sifra_Gr,
