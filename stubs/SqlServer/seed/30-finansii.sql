@@ -1,0 +1,183 @@
+-- Stand-in for SQL Server, finance (issue 17): accounts, journals, postings, financial documents
+-- and their settlements, the cash book and bank statements, with the few rows the finance jobs
+-- start from. Procedures of this area: procs/ (sp_PodigniNalozi, SP_ZacuvajANFINDOK,
+-- SP_ZacuvajGStav, sp_IOS_Zatv, sp_KartIOS_Komint, sp_ZacuvajKasStav ...).
+
+-- Accounts (BazaAnal): DaliKupuv K for clients, D for suppliers; DaliOrg D for accounts kept per
+-- client. Cash 1020 and bank 1000 are the accounts of the cash book and the bank statements.
+CREATE TABLE Anal (
+    Kto_Anal NVARCHAR(10) PRIMARY KEY,
+    ImeAnal NVARCHAR(60),
+    ImeAnal2 NVARCHAR(60) DEFAULT '',
+    SImeAnal NVARCHAR(30) DEFAULT '',
+    SImeAnal2 NVARCHAR(30) DEFAULT '',
+    DaliOrg NCHAR(1) DEFAULT 'N',
+    DaliKupuv NCHAR(1) DEFAULT 'N',
+    DaliDev NCHAR(1) DEFAULT 'N',
+    OtvPrenos NCHAR(1) DEFAULT 'N',
+    MozeTrans NCHAR(1) DEFAULT 'D',
+    Kto_Sint NVARCHAR(10),
+    Prenos_PoOE NCHAR(1) DEFAULT 'N',
+    DanMaskGlk NCHAR(1) DEFAULT 'N',
+    Sufiks_Avt NVARCHAR(10) DEFAULT '',
+    DetalDiv NCHAR(1) DEFAULT 'N',
+    VoDDVPrijava NCHAR(1) DEFAULT 'N',
+    DevZatvDen NCHAR(1) DEFAULT 'N',
+    SoTrosok NCHAR(1) DEFAULT 'N',
+    DaliVidTros NCHAR(1) DEFAULT 'N',
+    DaliRazniTros NCHAR(1) DEFAULT 'N',
+    RaspPoArt NCHAR(1) DEFAULT 'N',
+    Str_Kto NVARCHAR(10) DEFAULT ''
+);
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('1000', 'Ziro smetka', '100');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('1020', 'Blagajna', '102');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint, DaliOrg, DaliKupuv) VALUES ('1200', 'Pobaruvanja od kupuvaci', '120', 'D', 'K');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint, DaliOrg, DaliKupuv) VALUES ('2200', 'Obvrski kon dobavuvaci', '220', 'D', 'D');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('7600', 'Prihodi od prodazba', '760');
+-- The code lookup (SP_lkpSleden_Anal) and the record reader (sp_PodigniMatic 'ANAL').
+CREATE VIEW lkp_Anal AS SELECT Kto_Anal AS Sifra, ImeAnal AS Ime, ImeAnal2 AS Ime2 FROM Anal;
+CREATE VIEW Matic_Anal AS SELECT Kto_Anal AS Kluc, * FROM Anal;
+
+-- Journals (BazaNalozi, BazaGKNal): Sts_Kniz D once posted; Zafaten D while a screen holds one
+-- (sp_Nal_Chk_I_Zaf, sp_Nal_Oslobodi). The current number per journal type is in BrNal.
+CREATE TABLE Nalozi (
+    Sifra_Nal INT,
+    Broj_Nal INT,
+    Datum_Nal DATETIME,
+    Sts_Kniz NCHAR(1) DEFAULT 'N',
+    Broj_Rek INT DEFAULT 0,
+    VleguvaVoRekap NCHAR(1) DEFAULT '',
+    Zafaten NCHAR(1) DEFAULT 'N',
+    PRIMARY KEY (Sifra_Nal, Broj_Nal)
+);
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (10, 1, '2026-12-01');
+INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('10', '1');
+
+-- Postings of the general ledger (BazaGStav). A posting with a client is a summary row (OdKade
+-- V, no amounts) linked through AvtVrski to the client's financial document in ANFINDOK.
+CREATE TABLE GStav (
+    GStID INTEGER PRIMARY KEY AUTOINCREMENT,
+    Sifra_Nal INT,
+    Broj_Nal INT,
+    Datum_Nal DATETIME,
+    Datum_Dok DATETIME,
+    Sifra_OE INT,
+    FDrugo1 NVARCHAR(20), FDrugo2 NVARCHAR(20), FDrugo3 NVARCHAR(20), FDrugo4 NVARCHAR(20), FDrugo5 NVARCHAR(20),
+    FGrOrg NVARCHAR(20),
+    FDr1_Kluc NVARCHAR(20), FDr2_Kluc NVARCHAR(20), FDr3_Kluc NVARCHAR(20), FDr4_Kluc NVARCHAR(20), FDr5_Kluc NVARCHAR(20),
+    FGr_Kluc NVARCHAR(20),
+    Kto_Anal NVARCHAR(10),
+    Dolzi DECIMAL(18,2) DEFAULT 0,
+    Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Dev_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Dev_Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Kurs DECIMAL(18,6) DEFAULT 0,
+    KojaVal NVARCHAR(3),
+    Str_Kto NVARCHAR(10),
+    Bazna_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Bazna_Pobaruva DECIMAL(18,2) DEFAULT 0,
+    OdKade NVARCHAR(2),
+    Sts_Kniz NCHAR(1),
+    KolkuVrski INT DEFAULT 0,
+    RbrNalog INT,
+    Opis NVARCHAR(100),
+    Opis2 NVARCHAR(100),
+    Datum_Vnes DATETIME DEFAULT CURRENT_TIMESTAMP,
+    Datum_Izm DATETIME,
+    Sifra_Oper NVARCHAR(10),
+    Sifra_OpIz NVARCHAR(10),
+    Sifra_Div NVARCHAR(10)
+);
+
+-- Financial documents (BazaFinDok): debit Dolzi or credit Pobaruva after the document type's
+-- Sifra_Za and TipDok. What is paid comes from the settlements in Zatv (view FinDok).
+CREATE TABLE ANFINDOK (
+    AnID INTEGER PRIMARY KEY AUTOINCREMENT,
+    Sifra_OE INT,
+    Sifra_Dok INT,
+    Broj_Dok INT,
+    BrojDok NVARCHAR(30) DEFAULT '',
+    Sifra_Nal INT,
+    Broj_Nal INT,
+    Datum_Nal DATETIME,
+    Kto NVARCHAR(10),
+    Kto_Kontra NVARCHAR(10),
+    Sifra_Za NCHAR(1),
+    Sifra_Kup NVARCHAR(10),
+    Dolzi DECIMAL(18,2) DEFAULT 0,
+    Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Dev_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Dev_Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Kurs DECIMAL(18,6) DEFAULT 0,
+    KojaVal NVARCHAR(3) DEFAULT '',
+    Sifra_Pat NVARCHAR(10),
+    Datum_Dok DATETIME,
+    Rok INT DEFAULT 0,
+    Sifra_Oper NVARCHAR(10),
+    Sifra_OpIz NVARCHAR(10),
+    Danok1 DECIMAL(18,2) DEFAULT 0,
+    Danok2 DECIMAL(18,2) DEFAULT 0,
+    DanokNeOdb DECIMAL(18,2) DEFAULT 0,
+    Opis NVARCHAR(100) DEFAULT '',
+    Broj_Kalk INT,
+    Sifra_DokDK NVARCHAR(10),
+    Odnadvor NVARCHAR(2) DEFAULT '',
+    TipDevKalk NVARCHAR(2) DEFAULT '',
+    Sifra_Nivo NVARCHAR(10),
+    SlobText NVARCHAR(1000) DEFAULT '',
+    Sifra_Div NVARCHAR(10),
+    DevZatvDen NCHAR(1) DEFAULT 'N'
+);
+-- Settlements: AnId1 the paying document, AnId2 the document it closes (sp_ZacuvajZatv).
+CREATE TABLE Zatv (
+    AnId1 INT,
+    AnId2 INT,
+    Iznos DECIMAL(18,2),
+    Iznos_Dev DECIMAL(18,2)
+);
+-- Links of a summary posting to its client documents (SP_ZacuvajAvtVrski).
+CREATE TABLE AvtVrski (
+    GStID INT,
+    AnID INT,
+    DokrID INT,
+    DokrZbID INT,
+    RbrNalog INT,
+    Dolzi DECIMAL(18,2) DEFAULT 0,
+    Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Dev_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Dev_Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Bazna_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Bazna_Pobaruva DECIMAL(18,2) DEFAULT 0
+);
+-- Each financial document with what it has paid or been paid (both sides of Zatv), its names
+-- and the open amount; the procedures read documents through it.
+CREATE VIEW FinDok AS
+SELECT a.*,
+       CASE WHEN a.Dolzi <> 0 THEN z.Plateno ELSE 0 END AS Plateno_Dolzi,
+       CASE WHEN a.Dolzi <> 0 THEN 0 ELSE z.Plateno END AS Plateno_Pobar,
+       CASE WHEN a.Dev_Dolzi <> 0 THEN z.PlatenoDev ELSE 0 END AS Dev_Plat_Dolzi,
+       CASE WHEN a.Dev_Dolzi <> 0 THEN 0 ELSE z.PlatenoDev END AS Dev_Plat_Pobar,
+       a.Dolzi + a.Pobaruva - z.Plateno AS Otvoreno,
+       date(a.Datum_Dok, '+' || a.Rok || ' days') AS Datum_Dosp,
+       COALESCE(k.ImeKup, '') AS ImeKup, COALESCE(o.Imeorg, '') AS ImeOrg,
+       COALESCE(t.Imedok, '') AS ImeDok, COALESCE(n.ImeAnal, '') AS ImeAnal
+FROM ANFINDOK a
+JOIN (SELECT a2.AnID,
+             COALESCE((SELECT SUM(Iznos) FROM Zatv WHERE AnId1 = a2.AnID OR AnId2 = a2.AnID), 0) AS Plateno,
+             COALESCE((SELECT SUM(Iznos_Dev) FROM Zatv WHERE AnId1 = a2.AnID OR AnId2 = a2.AnID), 0) AS PlatenoDev
+      FROM ANFINDOK a2) z ON z.AnID = a.AnID
+LEFT JOIN Komint k ON k.Sifra_Kup = a.Sifra_Kup
+LEFT JOIN OrgEd o ON o.Sifra_oe = a.Sifra_OE
+LEFT JOIN TipDok t ON t.Sifra_dok = a.Sifra_Dok
+LEFT JOIN Anal n ON n.Kto_Anal = a.Kto;
+
+-- A supplier for the supplier card and specification.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen) VALUES ('000002', 'Dobavuvac', '', 'Bitola', '', '');
+
+-- VAT rates by the date they hold from (SP_NajdiDDVStapkiZaDatum): 18 and 5 percent.
+CREATE TABLE DDVStapki (
+    Od_Datum DATETIME,
+    Stapka1 DECIMAL(5,2),
+    Stapka2 DECIMAL(5,2)
+);
+INSERT INTO DDVStapki VALUES ('2000-01-01', 18, 5);
