@@ -631,7 +631,7 @@ Public Class NasLstEd : Inherits ListView
 
         BeginUpdate()
         Dim ListRedica As ListViewItem
-        For Each ListRedica In Items
+        For Each ListRedica In New ArrayList(Items)
             ListRedica.Remove()
         Next
         EndUpdate()
@@ -644,7 +644,7 @@ Public Class NasLstEd : Inherits ListView
 
         BeginUpdate()
         Dim ListRedica As ListViewItem
-        For Each ListRedica In Items
+        For Each ListRedica In New ArrayList(Items)
             ListRedica.Remove()
         Next
         KolkuRedici = -1
