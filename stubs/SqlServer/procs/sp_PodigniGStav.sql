@@ -1,0 +1,2 @@
+-- Stand-in for SQL Server: procedure sp_PodigniGStav @GStID (BazaGStav.Smesti): one posting.
+SELECT * FROM GStav WHERE GStID = @GStID;
