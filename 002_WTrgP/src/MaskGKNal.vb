@@ -231,8 +231,8 @@ Partial Public Class MaskGKNal
     End Sub
 
     ''' <summary>
-    ''' Nalogot wTipNal/wBrojNal se otvora od druga forma: bTimer go vnesuva koga ovaa forma ke
-    ''' stane aktivna (SendKeys odi vo aktivniot prozorec).
+    ''' Nalogot wTipNal/wBrojNal se otvora od druga forma: bTimer go vnesuva otkako ovaa forma ke
+    ''' se pokaze.
     ''' </summary>
     Public Sub New(ByVal LokObj As BazaGKNal, ByVal AktMoznost As String, ByVal wTipNal As String, ByVal wBrojNal As String, ByVal wPovikanOdForm As Form)
         Me.New(LokObj, AktMoznost)
@@ -245,19 +245,21 @@ Partial Public Class MaskGKNal
     End Sub
 
     ''' <summary>
-    ''' Po otvoranjeto, vo dva cekora od po okolu 300 ms: prvo go vpisuva vidot na nalogot i pusta
-    ''' Enter (Validated na vidot go brise brojot), pa go vpisuva brojot i pusta Enter, taka sto
-    ''' nalogot se podiga kako da go vnel korisnikot.
+    ''' Po otvoranjeto, vo dva cekora od po okolu 300 ms: prvo go vpisuva vidot na nalogot i odi na
+    ''' slednoto pole kako so Enter (Validated na vidot go brise brojot), pa go vpisuva brojot i
+    ''' odi ponatamu, taka sto nalogot se podiga kako da go vnel korisnikot. Fokusot se pomestuva
+    ''' so SelectNextControl, a ne so SendKeys, koj pod Mono bez menadzer na prozorci ne stiga do
+    ''' formata.
     ''' </summary>
     Private Sub bTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bTimer.Tick
         Try
             If txtSifNal.Text.Trim <> bOdnadvorTipNal.Trim Then
                 txtSifNal.Text = bOdnadvorTipNal
-                SendKeys.Send(ChrW(13))
+                SelectNextControl(txtSifNal, True, True, True, True)
             Else
                 bTimer.Enabled = False
                 txtBrNal.Text = bOdnadvorBrNal
-                SendKeys.Send(ChrW(13))
+                SelectNextControl(txtBrNal, True, True, True, True)
             End If
         Catch ex As System.Exception
             bTimer.Enabled = False
