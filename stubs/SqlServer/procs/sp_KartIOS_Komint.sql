@@ -1,17 +1,20 @@
--- Stand-in for SQL Server: procedure sp_KartIOS_Komint, the client's open items from the stored
--- material documents up to @Datum_Dok_Do: on the customer side (@Sifra_Za '1') the documents of
--- types for customers owe us (dolzi), on the supplier side ('2') we owe (pobaruva); what earlier
--- compensations closed of each document is paid (plateno_dolzi, plateno_pobar). @Sifra_OE keeps
--- one unit.
-SELECT d.Sifra_oe AS sifra_oe, d.Sifra_dok AS sifra_dok, d.Broj_dok AS broj_dok,
-       IFNULL(NULLIF(d.Identif_Br, ''), d.Broj_dok) AS brojdok, d.Datum_dok AS datum_dok,
-       date(d.Datum_dok, '+' || IFNULL(d.Rok, 0) || ' days') AS datum_dosp, d.Sifra_Kup AS sifra_kup,
-       CASE WHEN @Sifra_Za = '1' THEN d.Toc200 ELSE 0 END AS dolzi,
-       CASE WHEN @Sifra_Za = '1' THEN 0 ELSE d.Toc200 END AS pobaruva,
-       CASE WHEN @Sifra_Za = '1' THEN IFNULL((SELECT SUM(k.Dolzi) FROM KompStav k WHERE k.Sifra_oe = d.Sifra_oe AND k.Sifra_dok = d.Sifra_dok AND k.Broj_dok = d.Broj_dok), 0) ELSE 0 END AS plateno_dolzi,
-       CASE WHEN @Sifra_Za = '1' THEN 0 ELSE IFNULL((SELECT SUM(k.Pobaruva) FROM KompStav k WHERE k.Sifra_oe = d.Sifra_oe AND k.Sifra_dok = d.Sifra_dok AND k.Broj_dok = d.Broj_dok), 0) END AS plateno_pobar
-FROM Dokr d
-WHERE d.Sifra_Kup = @Sifra_Kup AND d.Sifra_Za = @Sifra_Za
-  AND (@Datum_Dok_Od IS NULL OR d.Datum_dok >= @Datum_Dok_Od) AND (@Datum_Dok_Do IS NULL OR d.Datum_dok <= @Datum_Dok_Do)
-  AND (@Sifra_OE IS NULL OR d.Sifra_oe = @Sifra_OE)
-ORDER BY d.Datum_dok, d.DokrID;
+-- Stand-in for SQL Server: procedure sp_KartIOS_Komint (IzvFin.KartIOS: the client card a-kartkup,
+-- the supplier card a-kartdob and the statement; MaskKomp: a compensation's open items). The
+-- client's documents (view KomintDok: financial and material documents) of the buyer's side
+-- (@Sifra_Za 1) or the supplier's (2), by document, posting and due date, unit, account (of the
+-- financial documents), journal type and sales person, with what is paid of each; by date.
+SELECT Sifra_OE AS sifra_oe, Sifra_Dok AS sifra_dok, ImeDok AS imedok, Broj_Dok AS broj_dok, BrojDok AS brojdok,
+       Datum_Dok AS datum_dok, Datum_Dosp AS datum_dosp, Datum_Nal AS datum_nal, Sifra_Nal AS sifra_nal, Broj_Nal AS broj_nal,
+       Sifra_Kup AS sifra_kup, ImeKup AS imekup, Kto AS kto, Opis AS opis,
+       Dolzi AS dolzi, Pobaruva AS pobaruva, Plateno_Dolzi AS plateno_dolzi, Plateno_Pobar AS plateno_pobar,
+       Dolzi - Plateno_Dolzi - (Pobaruva - Plateno_Pobar) AS otvoreno
+FROM KomintDok
+WHERE Sifra_Kup = @Sifra_Kup AND (@Sifra_Za IS NULL OR Sifra_Za = CAST(@Sifra_Za AS TEXT))
+  AND (@Datum_Dok_Od IS NULL OR Datum_Dok >= @Datum_Dok_Od) AND (@Datum_Dok_Do IS NULL OR Datum_Dok <= @Datum_Dok_Do)
+  AND (@Datum_Nal_Od IS NULL OR Datum_Nal >= @Datum_Nal_Od) AND (@Datum_Nal_Do IS NULL OR Datum_Nal <= @Datum_Nal_Do)
+  AND (@Datum_Dosp_Od IS NULL OR Datum_Dosp >= date(@Datum_Dosp_Od)) AND (@Datum_Dosp_Do IS NULL OR Datum_Dosp <= date(@Datum_Dosp_Do))
+  AND (@Sifra_OE IS NULL OR Sifra_OE = CAST(@Sifra_OE AS INTEGER))
+  AND (@Kto IS NULL OR Izvor = 'M' OR Kto = @Kto)
+  AND (@Sifra_Nal IS NULL OR Sifra_Nal = CAST(@Sifra_Nal AS INTEGER))
+  AND (@Sifra_Pat IS NULL OR Sifra_Pat = @Sifra_Pat)
+ORDER BY Datum_Dok, Izvor, DokID;

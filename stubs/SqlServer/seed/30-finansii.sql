@@ -172,7 +172,23 @@ LEFT JOIN TipDok t ON t.Sifra_dok = a.Sifra_Dok
 LEFT JOIN Anal n ON n.Kto_Anal = a.Kto;
 
 -- A supplier for the supplier card and specification.
-INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen) VALUES ('000002', 'Dobavuvac', '', 'Bitola', '', '');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('000002', 'Dobavuvac', 'Ulica 2', 'Bitola', '', '4030000000002', 'D');
+
+-- Financial document types (BazaFinDok.ProveriTipDok): TipDok 1 an invoice, 2 a payment; Sifra_Za
+-- 1 a buyer, 2 a supplier; KoeKto the accounts a document of the type may use. 801 and 802 are
+-- also the client documents a journal posting makes (TekParam TipFkup, TipFdob), 803 and 804
+-- the payments (TipUkup, TipUdob).
+UPDATE TipDok SET KoeKto = '1200' WHERE Sifra_dok = 801;
+UPDATE TipDok SET KoeKto = '2200' WHERE Sifra_dok = 802;
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
+    (803, 'Uplata od kupuvac', 10, 'UPLATA', 'N', 'N', '+', 'V', '2', '1', 'D', 'N', 'N', 'N', '1200'),
+    (804, 'Isplata na dobavuvac', 10, 'ISPLATA', 'N', 'N', '+', 'I', '2', '2', 'D', 'N', 'N', 'N', '2200');
+-- Journal type 10 asks a client on the client and supplier accounts (MoraSubAn); the cash book
+-- (30) and the bank statements (20) are kept on their account (Kto_Blag).
+UPDATE TipNal SET MoraSubAn = 'D', NorrelorDanok = 'N', NorrelorDanokDev = 'N' WHERE Sifra_Nal = 10;
+INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok, NorrelorDanokDev, Kto_Blag, Kto_Anal_Def_Blag) VALUES
+    (20, 'Izvod ziro smetka', 'D', 'D', 'D', 'N', 'N', '1000', '1200'),
+    (30, 'Blagajna', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
 
 -- VAT rates by the date they hold from (SP_NajdiDDVStapkiZaDatum): 18 and 5 percent.
 CREATE TABLE DDVStapki (
@@ -181,3 +197,27 @@ CREATE TABLE DDVStapki (
     Stapka2 DECIMAL(5,2)
 );
 INSERT INTO DDVStapki VALUES ('2000-01-01', 18, 5);
+
+-- Every document with a client that the client and supplier cards, specifications and open-item
+-- lists count: the financial documents (what Zatv and compensations closed of them is paid) and
+-- the material documents with a client (Dokr; paid what compensations closed). Debit Dolzi, credit
+-- Pobaruva; for a material document the buyer's side (Sifra_Za 1) owes, the supplier's is owed.
+CREATE VIEW KomintDok AS
+SELECT 'F' AS Izvor, f.AnID AS DokID, f.Sifra_OE, f.Sifra_Dok, f.Broj_Dok, f.BrojDok, f.Datum_Dok, f.Datum_Nal, f.Datum_Dosp,
+       f.Kto, f.Sifra_Za, f.Sifra_Kup, f.Dolzi, f.Pobaruva,
+       f.Plateno_Dolzi + CASE WHEN f.Dolzi <> 0 THEN k.Komp ELSE 0 END AS Plateno_Dolzi,
+       f.Plateno_Pobar + CASE WHEN f.Dolzi <> 0 THEN 0 ELSE k.Komp END AS Plateno_Pobar,
+       f.Danok1, f.Danok2, f.Opis, f.Sifra_Nal, f.Broj_Nal, f.Sifra_Pat, f.Sifra_Div, f.ImeDok, f.ImeKup
+FROM FinDok f
+JOIN (SELECT a.AnID, COALESCE((SELECT SUM(s.Dolzi + s.Pobaruva) FROM KompStav s WHERE s.Sifra_oe = a.Sifra_OE AND s.Sifra_dok = a.Sifra_Dok AND s.Broj_dok = a.Broj_Dok), 0) AS Komp
+      FROM ANFINDOK a) k ON k.AnID = f.AnID
+UNION ALL
+SELECT 'M', d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, COALESCE(NULLIF(d.Identif_Br, ''), CAST(d.Broj_dok AS TEXT)), d.Datum_dok, d.Datum_dok,
+       date(d.Datum_dok, '+' || COALESCE(d.Rok, 0) || ' days'), COALESCE(d.Kto, ''), d.Sifra_Za, d.Sifra_Kup,
+       CASE WHEN d.Sifra_Za = '1' THEN d.Toc200 ELSE 0 END, CASE WHEN d.Sifra_Za = '1' THEN 0 ELSE d.Toc200 END,
+       CASE WHEN d.Sifra_Za = '1' THEN COALESCE((SELECT SUM(s.Dolzi) FROM KompStav s WHERE s.Sifra_oe = d.Sifra_oe AND s.Sifra_dok = d.Sifra_dok AND s.Broj_dok = d.Broj_dok), 0) ELSE 0 END,
+       CASE WHEN d.Sifra_Za = '1' THEN 0 ELSE COALESCE((SELECT SUM(s.Pobaruva) FROM KompStav s WHERE s.Sifra_oe = d.Sifra_oe AND s.Sifra_dok = d.Sifra_dok AND s.Broj_dok = d.Broj_dok), 0) END,
+       COALESCE(d.Danok1, 0), COALESCE(d.Danok2, 0), COALESCE(d.Opis, ''), d.Sifra_nal, d.Broj_nal, d.Sifra_Pat, d.Sifra_Div,
+       COALESCE(t.ImeDok, ''), COALESCE(m.ImeKup, '')
+FROM Dokr d LEFT JOIN TipDok t ON t.Sifra_dok = d.Sifra_dok LEFT JOIN Komint m ON m.Sifra_Kup = d.Sifra_Kup
+WHERE COALESCE(d.Sifra_Kup, '') <> '';
