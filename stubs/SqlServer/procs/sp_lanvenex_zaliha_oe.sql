@@ -1,0 +1,45 @@
+-- Stand-in for SQL Server: procedure sp_lanvenex_zaliha_oe, the current stock (a-tekzal,
+-- IzvMater.ZalihaTek) and the price list (a-cenovnik, IzvMater.Cenovnik) of unit @Sifra_OE: per
+-- article its inputs, outputs and stock (Zaliha) from the stored items (Stavr), its prices from the
+-- catalog (KatArt; the report's price formulas read Cena, DanCena, ProcOsn, ImaKomerc, Dogcena,
+-- Malcena, Gotcena, SpeCena, Nabavna, NNabCena) and the stock's value at Cena.
+-- Filters: @Koi_Artikli S non-zero, P positive, N negative, 0 zero stock; the article range, supplier
+-- (@Kto), group, subgroup, tariff, location, active flag and a part of the name; @Iskluci 'D' leaves
+-- out excluded articles; without @SiteArt 'D' only articles with items in the unit.
+-- @Tip_Podr orders: A by name, G by group, P by subgroup, L by location, otherwise by code.
+SELECT * FROM (
+  SELECT a.Sifra_Art, a.ImeArt, a.EdMera, p.Sifra_gr AS Sifra_Gr, g.Ime_Gr, a.Sifra_Podg, p.Ime_Podg,
+         a.Sifra_Tar, IFNULL(t.ProcOsn, 0) AS ProcOsn, a.Lokacija, a.Kto,
+         IFNULL(z.Vlez, 0) AS Vlez, IFNULL(z.Izlez, 0) AS Izlez, IFNULL(z.Vlez, 0) - IFNULL(z.Izlez, 0) AS Zaliha,
+         COALESCE(NULLIF(a.MalCena, 0), z.PoslCena, 0) AS Cena, 'D' AS DanCena,
+         IFNULL(NULLIF(a.ImaKomerc, 0), 1) AS ImaKomerc,
+         IFNULL(a.DogCena, 0) AS Dogcena, IFNULL(a.MalCena, 0) AS Malcena, IFNULL(a.GotCena, 0) AS Gotcena,
+         IFNULL(a.SpeCena, 0) AS SpeCena, IFNULL(a.Nabavna, 0) AS Nabavna,
+         COALESCE(z.PoslNab, a.Nabavna, 0) AS NNabCena, IFNULL(z.ProsNab, 0) AS ProsNabCena,
+         ROUND((IFNULL(z.Vlez, 0) - IFNULL(z.Izlez, 0)) * COALESCE(NULLIF(a.MalCena, 0), z.PoslCena, 0), 2) AS Vrednost,
+         z.Sifra_Art IS NOT NULL AS ImaStavki
+  FROM KatArt a
+  LEFT JOIN (SELECT s.Sifra_Art,
+                    SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE 0 END) AS Vlez,
+                    SUM(CASE WHEN s.VlIzl = 'I' THEN s.Kolic ELSE 0 END) AS Izlez,
+                    (SELECT COALESCE(s2.DokCena, s2.Cena) FROM Stavr s2 WHERE s2.Sifra_Art = s.Sifra_Art AND s2.Sifra_OE = @Sifra_OE
+                     ORDER BY s2.Datum_Dok DESC, s2.DokID DESC LIMIT 1) AS PoslCena,
+                    (SELECT COALESCE(s2.NabCena, s2.DokCena, s2.Cena) FROM Stavr s2 WHERE s2.Sifra_Art = s.Sifra_Art AND s2.Sifra_OE = @Sifra_OE
+                     AND s2.VlIzl = 'V' ORDER BY s2.Datum_Dok DESC, s2.DokID DESC LIMIT 1) AS PoslNab,
+                    SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic * COALESCE(s.NabCena, s.DokCena, s.Cena) END)
+                      / NULLIF(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic END), 0) AS ProsNab
+             FROM Stavr s WHERE s.Sifra_OE = @Sifra_OE GROUP BY s.Sifra_Art) z ON z.Sifra_Art = a.Sifra_Art
+  LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
+  LEFT JOIN Grupi g ON g.Sifra_Gr = p.Sifra_gr
+  LEFT JOIN Tarifi t ON t.Sifra_Tar = a.Sifra_Tar
+  WHERE (@Sifra_Od IS NULL OR a.Sifra_Art >= @Sifra_Od) AND (@Sifra_Do IS NULL OR a.Sifra_Art <= @Sifra_Do)
+    AND (@Kto IS NULL OR a.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_gr = @Sifra_Gr)
+    AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Tar IS NULL OR a.Sifra_Tar = @Sifra_Tar)
+    AND (@Lokacija IS NULL OR a.Lokacija = @Lokacija) AND (@Aktiven IS NULL OR IFNULL(a.Aktiven, 'D') = @Aktiven)
+    AND (@ImeArtDel IS NULL OR a.ImeArt LIKE '%' || @ImeArtDel || '%')
+    AND (@Iskluci IS NULL OR @Iskluci <> 'D' OR IFNULL(a.Iskluci, 'N') <> 'D')
+) x
+WHERE (@SiteArt = 'D' OR ImaStavki)
+  AND (@Koi_Artikli IS NULL OR (@Koi_Artikli = 'S' AND Zaliha <> 0) OR (@Koi_Artikli = 'P' AND Zaliha > 0)
+       OR (@Koi_Artikli = 'N' AND Zaliha < 0) OR (@Koi_Artikli = '0' AND Zaliha = 0))
+ORDER BY CASE @Tip_Podr WHEN 'A' THEN ImeArt WHEN 'G' THEN Sifra_Gr WHEN 'P' THEN Sifra_Podg WHEN 'L' THEN Lokacija ELSE '' END, Sifra_Art;

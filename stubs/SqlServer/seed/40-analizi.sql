@@ -1,0 +1,53 @@
+-- Stand-in for SQL Server, seed part: the reports of the Анализи menu (issue 18): the view their
+-- procedures share and the documents they are tried on.
+
+-- Each item of a stored material document (Stavr by DokrID) with its header (Dokr), article,
+-- subgroup, client and type: its value without tax (Iznos) after the item's discount (Uces), the
+-- discount (Rabat) and the tax (Danok) at the item's rate (POsn); a price with tax included
+-- (DanDokCena 'D') is taken apart. Quantities carry the document's sign. A header without items
+-- gives one row without an article.
+CREATE VIEW AnalStavr AS
+SELECT d.DokrID, d.Sifra_oe AS Sifra_OE, o.Imeorg AS ImeOrg, d.Sifra_dok AS Sifra_Dok, t.Imedok AS ImeDok,
+       d.Broj_dok AS Broj_Dok, d.Datum_dok AS Datum_Dok, d.Sifra_nal AS Sifra_Nal, d.Broj_nal AS Broj_Nal, d.VlIzl,
+       d.Sifra_Za, d.Sifra_Prim, d.Sifra_Kup, k.ImeKup, k.SMesto, d.Sifra_Obj, d.Sifra_Mest, d.Sifra_Pat, d.Spremil,
+       d.Sifra_Div, d.Sifra_Prev, d.DogBr, IFNULL(d.Pec_Fisc, 0) AS Pec_Fisc, d.Datum_Ispor, d.Sifra_Mas, d.Datum_Vnes,
+       s.DokID, s.RBr, s.Sifra_Art, a.ImeArt, a.EdMera, a.Sifra_Podg, p.Ime_Podg, p.Sifra_gr AS Sifra_Gr, s.PTar,
+       IFNULL(s.POsn, 0) AS POsn, IFNULL(s.Kolic, 0) AS Kolic, COALESCE(s.DokCena, s.Cena, 0) AS DokCena,
+       IFNULL(s.Uces, 0) AS Uces,
+       ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
+             / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END), 2) AS Iznos,
+       ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * IFNULL(s.Uces, 0) / 100.0
+             / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END), 2) AS Rabat,
+       ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
+             / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END) * IFNULL(s.POsn, 0) / 100.0, 2) AS Danok
+FROM Dokr d
+LEFT JOIN Stavr s ON s.DokrID = d.DokrID
+LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art
+LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
+LEFT JOIN Komint k ON k.Sifra_Kup = d.Sifra_Kup
+LEFT JOIN TipDok t ON t.Sifra_dok = d.Sifra_dok
+LEFT JOIN OrgEd o ON o.Sifra_oe = d.Sifra_oe;
+
+-- Retail price differences (MaskRazlProd, a-razlprod: sp_ZacuvajRazlProd writes its parameters;
+-- the item card's sp_Stavr_RazlProd reads them): an increase (VlIzl 'V') or a decrease ('I') of the
+-- stock's value at a new price, Iznos_Razl, with tax when DanVredn is 'D'.
+CREATE TABLE IF NOT EXISTS RazlProd (
+    Sifra_oe INT, Broj_RazlProd INT, VlIzl NVARCHAR(1), Iznos_Razl DECIMAL(18,4), Sifra_nal INT, Broj_nal INT,
+    Datum_Dok DATETIME, Sifra_Art NVARCHAR(20) COLLATE NOCASE, PTar NVARCHAR(3), POsn DECIMAL(9,2),
+    Kolic DECIMAL(18,4), StaraCena DECIMAL(18,4), NovaCena DECIMAL(18,4), DanVredn NVARCHAR(1)
+);
+
+-- The documents the reports are tried on, in unit 1: a receipt (type 20) of sugar and juice from
+-- the client 000001 and an invoice (type 10) of part of them to it, the juice at 10 % discount;
+-- prices without tax. Then the juice's retail price goes from 90 to 95 for the 48 l left.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (1, 20, 1, 'V', '2', 10, 1, '000001', '2026-11-10', 'N', 0), (1, 10, 1, 'I', '1', 10, 2, '000001', '2026-12-05', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.Sifra_Kup, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Nab, i.POsn, i.PTar, i.Uces, 'N'
+FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS RBr, '001002' AS Art, 100 AS Kolic, 45 AS Cena, 45 AS Nab, 5 AS POsn, '002' AS PTar, 0 AS Uces
+                  UNION ALL SELECT 20, 2, '002001', 60, 50, 50, 18, '001', 0
+                  UNION ALL SELECT 10, 1, '001002', 20, 60, 45, 5, '002', 0
+                  UNION ALL SELECT 10, 2, '002001', 12, 75, 50, 18, '001', 10) i ON i.Dok = d.Sifra_dok
+WHERE d.Sifra_oe = 1 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.Datum_dok IN ('2026-11-10', '2026-12-05');
+INSERT INTO RazlProd (Sifra_oe, Broj_RazlProd, VlIzl, Iznos_Razl, Datum_Dok, Sifra_Art, PTar, POsn, Kolic, StaraCena, NovaCena, DanVredn)
+VALUES (1, 1, 'V', 240, '2026-12-10', '002001', '001', 18, 48, 90, 95, 'D');
