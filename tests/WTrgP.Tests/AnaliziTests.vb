@@ -1,0 +1,159 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports CrystalDecisions.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The reports of the Анализи menu from their screens (SqlStandIn.Meni): filters typed, the report
+''' button pressed, the rows read back from the report viewer ("Preview") or the grid ("Ekran").
+''' The stand-in's seed (seed/40-analizi.sql) holds a receipt and an invoice of articles 001002 and
+''' 002001 in unit 1 and a price difference of 002001; wtrg.sql three items of 001001.
+''' </summary>
+<Collection("WTrgP")>
+Public Class AnaliziTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Presses the screen's report button with "Ekran" (grid) or "Preview" (viewer) chosen.</summary>
+    Private Shared Sub Prikazi(ByVal p As Form, ByVal VoTabela As Boolean)
+        CType(SqlStandIn.Kontrola(p, If(VoTabela, "btnEkran", "btnPreview")), RadioButton).Checked = True
+        CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The report window the button opened, closed after its rows are read.</summary>
+    Private Shared Function Izvestaj() As WTrgP.IzvPreglOpst
+        Return Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+    End Function
+
+    ''' <summary>The rows of the report's grid ("Ekran"), its total rows left out: the given columns, joined.</summary>
+    Private Shared Function RediciVoTabela(ByVal Izv As WTrgP.IzvPreglOpst, ParamArray Koloni() As String) As String()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().ToList()
+        Izv.Close()
+        Return Redovi.Where(Function(r) Not IsDBNull(r(Koloni(0)))).
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+    End Function
+
+    ''' <summary>The rows the viewer shows on page Strana: the given columns, joined.</summary>
+    Private Shared Function RediciVoPregled(ByVal Izv As WTrgP.IzvPreglOpst, ByVal Strana As Integer, ParamArray Koloni() As String) As String()
+        Dim Pregled As CrystalReportViewer = Izv.Controls.OfType(Of CrystalReportViewer)().Single()
+        Pregled.ShowNthPage(Strana)
+        Dim Mreza As DataGridView = Pregled.Controls.OfType(Of DataGridView)().Single()
+        Return Mreza.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r.Cells(k).Value)))).ToArray()
+    End Function
+
+    ''' <summary>How many times the stand-in has run the procedure so far.</summary>
+    Private Function Povikani(ByVal Procedura As String) As Integer
+        Return Sql.Log().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("EXEC " & Procedura & " "))
+    End Function
+
+    <Fact>
+    Public Sub TekovnaZalihaNaGrupaVoTabela()
+        Dim Redici As String() = Nothing, Odbieno As Boolean
+        Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-tekzal"),
+            Sub(p)
+                ' Without an org unit the program refuses the report with its message ("Nema
+                ' vnesena organizaciona edinica") and runs no procedure.
+                Dim Povici As Integer = Povikani("sp_lanvenex_zaliha_oe")
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = ""
+                Prikazi(p, True)
+                Odbieno = Poraki.Count = 1 AndAlso Povikani("sp_lanvenex_zaliha_oe") = Povici
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                SqlStandIn.Kontrola(p, "txtGr").Text = "002"
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_Art", "Vlez", "Izlez", "Zaliha")
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=1, @Koi_Artikli='S'", Sql.Log())
+        Assert.Equal({"002001 60 12 48"}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub CenovnikNaPodgrupaVoPregled()
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-cenovnik"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtPodg").Text = "000001"
+                Prikazi(p, False)
+                Redici = RediciVoPregled(Izvestaj(), 1, "Sifra_Art", "Malcena", "Zaliha")
+                Izvestaj().Close()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("@Sifra_Podg='000001'", Sql.Log())
+        Assert.Equal({"001001 65 120", "001002 70 80"}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaDokumentiNaKomintent()
+        Dim Dokumenti As String() = Nothing, Podgrupi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                SqlStandIn.Kontrola(p, "txtKomint").Text = "000001"
+                Prikazi(p, False)
+                Dokumenti = RediciVoPregled(Izvestaj(), 1, "Sifra_Dok", "Broj_Dok", "Iznos", "Rabat", "Danok")
+                Podgrupi = RediciVoPregled(Izvestaj(), 2, "Sifra_Podg", "Iznos")
+                Izvestaj().Close()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("@Sifra_Kup='000001'", Sql.Log())
+        ' The receipt of 11-10 (100 x 45 at 5 %, 60 x 50 at 18 %), then the invoice of 12-05 (20 x 60,
+        ' 12 x 75 less 10 %); per subgroup with tax.
+        Assert.Equal({"20 1 7500 0 765", "10 1 2010 90 205.8"}, Dokumenti)
+        Assert.Equal({"000001 5985", "000002 4495.8"}, Podgrupi)
+    End Sub
+
+    <Fact>
+    Public Sub PrometPoArtikliZaPeriodVoTabela()
+        Dim Redici As String() = Nothing, Odbieno As Boolean
+        Sql.VoEkran(Of WTrgP.PodgPromArt)(Poraki, SqlStandIn.Meni("a-promart"),
+            Sub(p)
+                ' Without an org unit or a group of units the program refuses the report.
+                Dim Povici As Integer = Povikani("sp_stavr_prom_art_n")
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = ""
+                Prikazi(p, True)
+                Odbieno = Poraki.Count = 1 AndAlso Povikani("sp_stavr_prom_art_n") = Povici
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                SqlStandIn.Kontrola(p, "txtArtOd").Text = "001002"
+                SqlStandIn.Kontrola(p, "txtArtDo").Text = "002001"
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_Art", "PocSost", "Vlez", "Izlez", "KrajSost")
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Contains("@Sifra_Art_Od='001002'", Sql.Log())
+        Assert.Equal({"001002 100 0 20 80", "002001 60 0 12 48"}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub KarticaArtiklSoRazlikiVoCeni()
+        Dim Stavki As String() = Nothing, Razliki As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKartArt)(Poraki, SqlStandIn.Meni("a-kartart"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtArt").Text = "002001"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                Prikazi(p, False)
+                Stavki = RediciVoPregled(Izvestaj(), 1, "Sifra_Dok", "Broj_Dok", "Vlez", "Izlez")
+                Razliki = RediciVoPregled(Izvestaj(), 2, "Broj_RazlProd", "Kolic", "StaraCena", "NovaCena", "Vr_Vlez")
+                Izvestaj().Close()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Stavr_RazlProd @Sifra_OE=", Sql.Log())
+        Assert.Equal({"20 1 60 0", "10 1 0 12"}, Stavki)
+        Assert.Equal({"1 48 90 95 240"}, Razliki)
+    End Sub
+
+End Class
