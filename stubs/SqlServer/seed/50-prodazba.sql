@@ -1,0 +1,102 @@
+-- Stand-in for SQL Server, seed part: sales and the register (a-prod, a-rabfisc, a-dnizv_maloprod,
+-- a-nar_prod and the order follow-up). Operators with their register login, payment methods, the
+-- register's receipts and payments, and the sales menu of the register workstation.
+
+-- Operators (a-prod's login rk_PodigniOperSoLozinka; MaskProd and a-operatori read one through
+-- sp_PodigniMatic 'Operatori'). The cashier logs in to the register as the program's user does.
+ALTER TABLE Operatori ADD COLUMN Login_Ime NVARCHAR(20) COLLATE NOCASE;
+ALTER TABLE Operatori ADD COLUMN Lozinka NVARCHAR(20);
+ALTER TABLE Operatori ADD COLUMN Sifra_OE INT;
+ALTER TABLE Operatori ADD COLUMN MaxPopust DECIMAL(9,2) DEFAULT 0;
+ALTER TABLE Operatori ADD COLUMN Sifra_GrOper NVARCHAR(4) DEFAULT '';
+ALTER TABLE Operatori ADD COLUMN Sif_GrOrg NVARCHAR(6) DEFAULT '';
+ALTER TABLE Operatori ADD COLUMN Aktiven NCHAR(1) DEFAULT 'D';
+INSERT INTO Operatori (Sifra_Oper, Ime_Oper, Login_Ime, Lozinka, Sifra_OE, MaxPopust) VALUES ('1', 'Kasier Eden', 'operator', 'lozinka', 1, 10);
+CREATE VIEW lkp_Operatori AS SELECT Sifra_Oper AS Sifra, Ime_Oper AS Ime, '' AS Ime2 FROM Operatori;
+CREATE VIEW Matic_Operatori AS SELECT o.*, '' AS ImeGrOper, o.Sifra_Oper AS Kluc FROM Operatori o;
+
+-- Payment methods (a-nacplak; the register's payment window: rk_podigni_site_nacplak, then each
+-- one through sp_PodigniMatic 'NacPlak'). Fisc_Nacin is the fiscal printer's payment code: P cash,
+-- D card; F would make the sale an invoice, X or H a sale without a fiscal receipt.
+CREATE TABLE NacPlak (
+    Sifra_Nac INT PRIMARY KEY,
+    ImeNac NVARCHAR(40),
+    Fisc_Nacin NVARCHAR(1),
+    Interna_Kart NVARCHAR(10) DEFAULT '',
+    Gotovina NVARCHAR(1) DEFAULT 'N',
+    Pec_Na_Prin NVARCHAR(1) DEFAULT 'N',
+    Kopii_Na_Prin INT DEFAULT 0,
+    Obrazec_Prin NVARCHAR(10) DEFAULT '',
+    MozePoz NVARCHAR(1) DEFAULT 'D',
+    MozeNeg NVARCHAR(1) DEFAULT 'D',
+    Poveke_Na_Ska NVARCHAR(1) DEFAULT 'D',
+    Samo_Pomalo_Ska NVARCHAR(1) DEFAULT 'N',
+    Sifra_Oe NVARCHAR(6) DEFAULT '',
+    Proc_Kamata DECIMAL(9,2) DEFAULT 0,
+    PDA_Ime NVARCHAR(20) DEFAULT '',
+    DaliKredit NVARCHAR(1) DEFAULT 'N'
+);
+INSERT INTO NacPlak (Sifra_Nac, ImeNac, Fisc_Nacin, Gotovina) VALUES (1, 'Gotovina', 'P', 'D');
+INSERT INTO NacPlak (Sifra_Nac, ImeNac, Fisc_Nacin, Samo_Pomalo_Ska) VALUES (2, 'Platezna kartica', 'D', 'D');
+CREATE VIEW lkp_NacPlak AS SELECT Sifra_Nac AS Sifra, ImeNac AS Ime, '' AS Ime2 FROM NacPlak;
+CREATE VIEW Matic_NacPlak AS SELECT n.*, '' AS Ime_Int_Kart, '' AS ImeOrg, n.Sifra_Nac AS Kluc FROM NacPlak n;
+
+-- The register's receipts (RK_ZacuvajKPromet) and their payments (RK_ZacuvajKPlkProm). A sale
+-- saved from the register (BazaDokr.ZacuvajKPromet) keeps its document type in Grp_Kasa and its
+-- document number in Departm; Broj_Ska is the receipt's own number. A payment's change is a line
+-- of its own with a negative amount.
+CREATE TABLE KPromet (
+    Sifra_oe INT,
+    Grp_Kasa INT,
+    BrKasa INT,
+    Broj_Ska INT,
+    Sifra_Oper NVARCHAR(10),
+    Rasknizen NCHAR(1),
+    Departm NVARCHAR(20),
+    Datum_Evid DATETIME,
+    DatumVreme DATETIME,
+    BrSmena INT,
+    BrMasa INT,
+    Pec_Treb INT,
+    Pec_Smetka INT,
+    Tek_Naracka INT,
+    Otvoren NCHAR(1),
+    PRIMARY KEY (Sifra_oe, Grp_Kasa, BrKasa, Broj_Ska)
+);
+CREATE TABLE KPlkProm (
+    Sifra_oe INT,
+    Grp_Kasa INT,
+    BrKasa INT,
+    Broj_Ska INT,
+    Rbr INT,
+    Sifra_Nac INT,
+    Iznos DECIMAL(18,2),
+    Sifra_Kup NVARCHAR(10),
+    Broj_Nac NVARCHAR(20),
+    Opis NVARCHAR(60),
+    Kamata DECIMAL(18,2)
+);
+
+-- The register workstation's menu: WTrgP started with OZN=KASA reads these rows
+-- (SP_Podigni_KonfMeniUser @OznPC) instead of the built-in menus. The register sale and the order
+-- follow-up are in no built-in menu; the rows make the retail menu (MeniDod57) and the order
+-- follow-up (MeniDod31) top menus of their own, with the sales screens beside them.
+INSERT INTO KonfMeniUser (Grupa_Kor, OznPC, Rbr, PodMeni, Moznost) VALUES
+    (NULL, 'KASA', 1, 'a-malopr', 'a-prod'),
+    (NULL, 'KASA', 2, 'a-malopr', 'a-nacplak'),
+    (NULL, 'KASA', 3, 'a-malopr', '-'),
+    (NULL, 'KASA', 4, 'a-malopr', 'a-dnizv_maloprod'),
+    (NULL, 'KASA', 5, 'a-malopr', 'a-rabfisc'),
+    (NULL, 'KASA', 6, 'a-malopr', 'a-zatvnal'),
+    (NULL, 'KASA', 11, 'a-sled_narac', 'a-nar_prod'),
+    (NULL, 'KASA', 12, 'a-sled_narac', 'a-podg_narac'),
+    (NULL, 'KASA', 13, 'a-sled_narac', '-'),
+    (NULL, 'KASA', 14, 'a-sled_narac', 'a-anal_narac'),
+    (NULL, 'KASA', 15, 'a-sled_narac', 'a-sost_narac'),
+    (NULL, 'KASA', 16, 'a-sled_narac', 'a-potv_narac'),
+    (NULL, 'KASA', 17, 'a-sled_narac', 'a-pregl_narac'),
+    (NULL, 'KASA', 21, 'KMeni1Kasa', 'a-prod'),
+    (NULL, 'KASA', 22, 'KMeni1Kasa', 'a-dnizv_maloprod'),
+    (NULL, 'KASA', 23, 'KMeni1Kasa', 'a-rabfisc'),
+    (NULL, 'KASA', 31, 'KMeni2Naracki', 'a-nar_prod'),
+    (NULL, 'KASA', 32, 'KMeni2Naracki', 'a-pregl_narac');
