@@ -100,3 +100,29 @@ INSERT INTO KonfMeniUser (Grupa_Kor, OznPC, Rbr, PodMeni, Moznost) VALUES
     (NULL, 'KASA', 23, 'KMeni1Kasa', 'a-rabfisc'),
     (NULL, 'KASA', 31, 'KMeni2Naracki', 'a-nar_prod'),
     (NULL, 'KASA', 32, 'KMeni2Naracki', 'a-pregl_narac');
+
+-- The register's documents (MaskProd.OdrSifDok: 100 a sale; a bill with a negative total is a
+-- return, 101: stock comes back, an output with the sign -, printed as a storno receipt) and the
+-- shop's own goods receipt (102), by which the seed puts goods on its shelves.
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
+    (101, 'Vrakanje maloprodazba', 10, 'STORNO SMETKA', 'D', 'N', '-', 'I', '1', '1', 'N', 'N', 'D', 'D', 2),
+    (102, 'Priem vo maloprodazba', 10, 'PRIEMNICA', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'D', 2);
+-- The register prints only the fiscal receipt after a sale: no invoice or delivery note
+-- (MaskProd.PecatiTekObjekt, a negative F3Fakt_Malopr).
+UPDATE Konfig SET F3Fakt_Malopr = -1;
+-- Goods on the shop's shelves (unit 1) besides the flour of wtrg.sql: juice and sugar.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200)
+VALUES (1, 102, 1, 'V', '2', '000001', '2026-12-01', 'N', 1, 4750);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena)
+SELECT DokrID, 1, '102', 1, 1, '2026-12-01', '002001', '000001', 'V', 50, 50, 50, 50, 18, '001', 'N' FROM Dokr WHERE Sifra_oe = 1 AND Sifra_dok = 102 AND Broj_dok = 1;
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena)
+SELECT DokrID, 1, '102', 1, 2, '2026-12-01', '001002', '000001', 'V', 50, 45, 45, 45, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 1 AND Sifra_dok = 102 AND Broj_dok = 1;
+
+-- A buyer's order (type 55, a-nar_prod) waiting to be delivered, for the order follow-up
+-- (a-pregl_narac): flour and juice for the seeded buyer.
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs)
+VALUES (1, 55, 1, '000001', '2026-12-10', '2026-12-20', 'N', 295, 'D', 'D', 1);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '001001', 4, 55, 55, 5, '002', 0, 'D', 'D', 'kg' FROM Naracki WHERE Sifra_oe = 1 AND Sifra_nar = 55 AND Broj_nar = 1;
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 2, '002001', 1, 75, 75, 18, '001', 0, 'D', 'D', 'l' FROM Naracki WHERE Sifra_oe = 1 AND Sifra_nar = 55 AND Broj_nar = 1;
