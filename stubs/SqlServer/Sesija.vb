@@ -36,6 +36,8 @@ Friend Class Sesija
     Private Shared SledTransakcija As Long
     ' Where the status of the last DONE written by Izvrsi sits, so a batch can mark it final.
     Private PoslednoDone As Integer
+    ' The login of this connection; procedures read it as @suser_sname (SUSER_SNAME()).
+    Private Login As String
 
     Private Const DONE As Integer = &HFD, DONEPROC As Integer = &HFE, DONEINPROC As Integer = &HFF
     Private Const DONE_MORE As Integer = 1, DONE_ERROR As Integer = 2, DONE_COUNT As Integer = &H10, DONE_ATTN As Integer = &H20
@@ -234,6 +236,7 @@ Friend Class Sesija
             Return False
         End If
         Zapisi(Spid, "LOGIN " & Korisnik & " database " & ImeBaza)
+        Login = Korisnik
         o.EnvChange(1, ImeBaza, "master")
         o.EnvChangeBajti(7, TipInfo.KolacijaBaza, New Byte() {})
         o.EnvChange(2, "us_english", "")
@@ -322,7 +325,7 @@ Friend Class Sesija
             Dim Site As New List(Of Parametar)(Params)
             For Each Ime2 As String In ImenaVo(Tekst)
                 If Not Site.Exists(Function(x) String.Equals(x.Ime, Ime2, StringComparison.OrdinalIgnoreCase)) Then
-                    Site.Add(New Parametar With {.Ime = Ime2})
+                    Site.Add(New Parametar With {.Ime = Ime2, .Vrednost = If(String.Equals(Ime2, "@suser_sname", StringComparison.OrdinalIgnoreCase), CObj(Login), DBNull.Value)})
                 End If
             Next
             Uspeh = Izvrsi(Tekst, Site, o, DONEINPROC, Izlezni, Ime)
@@ -432,7 +435,7 @@ Friend Class Sesija
                 Dim Iminja As New List(Of String), Deklarirani As New List(Of String), Redovi As New List(Of Object())
                 Dim Zafateni As Integer
                 Using k As SqliteCommand = Vrska.CreateCommand()
-                    k.CommandText = Izraz
+                    k.CommandText = Backup(Izraz, Params)
                     For Each pr As Parametar In Params
                         k.Parameters.Add(New SqliteParameter(pr.Ime, ZaSqlite(pr.Vrednost)))
                     Next
@@ -496,6 +499,23 @@ Friend Class Sesija
             End Try
         Next
         Return True
+    End Function
+
+    ' BACKUP DATABASE <db> TO DISK = <file>: a copy of the SQLite database into the file (VACUUM
+    ' INTO), overwriting it (WITH INIT). The path is on the server's side: backslashes become
+    ' folders and "c:" a folder name, under the stand-in's working folder, which must exist.
+    Private Function Backup(ByVal Izraz As String, ByVal Params As List(Of Parametar)) As String
+        Dim g As Match = Regex.Match(Izraz, "^BACKUP\s+DATABASE\s+(\S+)\s+TO\s+DISK\s*=\s*(@\w+|N?'(?:[^']|'')*')", RegexOptions.IgnoreCase)
+        If Not g.Success Then Return Izraz
+        Dim Vrednost = Function(x As String) If(x.StartsWith("@"), Convert.ToString(Params.Find(Function(p) String.Equals(p.Ime, x, StringComparison.OrdinalIgnoreCase))?.Vrednost), x.TrimStart("N"c).Trim("'"c).Replace("''", "'"))
+        Dim Baza As String = Vrednost(g.Groups(1).Value).Trim("["c, "]"c)
+        Dim Fajl As String = Vrednost(g.Groups(2).Value).Replace("\"c, "/"c)
+        Zapisi(Spid, "  backup of " & Baza & " to " & Path.GetFullPath(Fajl))
+        If Not String.Equals(Baza, ImeBaza, StringComparison.OrdinalIgnoreCase) Then Throw New IOException("Database '" & Baza & "' does not exist. Make sure that the name is entered correctly.")
+        If Not Directory.Exists(Path.GetDirectoryName(Path.GetFullPath(Fajl))) Then Throw New IOException("Cannot open backup device '" & Vrednost(g.Groups(2).Value) & "'. Operating system error 3(The system cannot find the path specified.).")
+        File.Delete(Fajl)
+        Params.Add(New Parametar With {.Ime = "@_backup_fajl", .Vrednost = Path.GetFullPath(Fajl)})
+        Return "VACUUM INTO @_backup_fajl"
     End Function
 
     ' TDS current-command codes SqlClient counts rows for.

@@ -1,0 +1,4 @@
+-- Stand-in for SQL Server: procedure SP_ZacuvajLPopis, one counted line of a count sheet.
+INSERT INTO LPopis (IDPopis, Broj, Rbr, Sifra_art, Popis, KontrSer, Sifra_Boja, Sifra_Velic, TipUred)
+VALUES (@IDPopis, @Broj, IFNULL(@Rbr, (SELECT COUNT(*) + 1 FROM LPopis WHERE IDPopis = @IDPopis AND Broj = @Broj)),
+        @Sifra_art, @Popis, @KontrSer, @Sifra_Boja, @Sifra_Velic, @TipUred);

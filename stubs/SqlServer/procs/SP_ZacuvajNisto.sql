@@ -1,0 +1,3 @@
+-- Stand-in for SQL Server: procedure SP_ZacuvajNisto, the header save of the privilege screen
+-- (BazaPriv): a role has no columns of its own, so nothing is written; its rights are saved row
+-- by row (sp_ZacuvajPrivilegija).

@@ -1,0 +1,69 @@
+-- Stand-in for SQL Server, seed part of the settings, users, inventory and service screens
+-- (menu Pocetno): privileges of the database roles, the password change, price configuration,
+-- stock counts and the system event log.
+
+-- A second login, member of the role 'prodavaci'; it has no rights of its own (no Kor_Operacija
+-- rows), so it may open only what a role's privileges (Privilegii) grant.
+INSERT INTO Korisnici (Sifra_Kor, Ime_Kor, Lozinka) VALUES (2, 'prodavac', 'prodavac');
+INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'public');
+INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'prodavaci');
+
+-- Database users and roles (sysusers) for the role field of the privilege screens.
+CREATE VIEW lkp_SYSUSERS AS
+SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici
+UNION SELECT DISTINCT Name, Name, '' FROM Kor_Grupa;
+
+-- The menu operations and their default right (SP_KOR_NAJAVA writes them, a-prevz_oper;
+-- sp_PodigniOperaciiSite reads them): none until taken over.
+CREATE TABLE Operacii (
+    Operacija NVARCHAR(50) PRIMARY KEY COLLATE NOCASE,
+    Opis NVARCHAR(100),
+    Dozv_Def NVARCHAR(1)
+);
+-- Rights of a role per operation (a-privil). Gener_Moze 'D' all, 'N' none, '' the four flags.
+CREATE TABLE Privilegii (
+    Sifra_GrKor NVARCHAR(128) NOT NULL COLLATE NOCASE,
+    Operacija NVARCHAR(50) NOT NULL COLLATE NOCASE,
+    Gener_Moze NVARCHAR(1), Vnes NVARCHAR(1), Izmena NVARCHAR(1), Brisenje NVARCHAR(1), Pregled NVARCHAR(1)
+);
+
+-- sp_password: inserting here refuses the change (SQLite raises errors only in triggers).
+CREATE TABLE sp_password_Odbieno (Login NVARCHAR(128));
+CREATE TRIGGER sp_password_Odbieno_Greska BEFORE INSERT ON sp_password_Odbieno
+BEGIN SELECT RAISE(ABORT, 'Old (current) password incorrect for user. The password was not changed.'); END;
+
+-- Which prices a document type / unit / receiving unit may use and change (a-konfceni).
+CREATE TABLE KonfCeni (
+    sifra_dok INT, sifra_oe INT, sifra_prim INT,
+    dalimoze NVARCHAR(1), kojacena NVARCHAR(10), kojacenam NVARCHAR(10), vlezicena NVARCHAR(1), vlezicena1 NVARCHAR(1)
+);
+
+-- Stock-count headers (a-popis): the columns BazaPopis reads and writes.
+ALTER TABLE Popis ADD COLUMN Opis NVARCHAR(100);
+ALTER TABLE Popis ADD COLUMN Celosen NVARCHAR(1);
+ALTER TABLE Popis ADD COLUMN Zatvoren NVARCHAR(1);
+ALTER TABLE Popis ADD COLUMN Izmenet NVARCHAR(1);
+ALTER TABLE Popis ADD COLUMN Sifra_dokK INT;
+ALTER TABLE Popis ADD COLUMN Sifra_dokV INT;
+ALTER TABLE Popis ADD COLUMN Broj_dok_k INT;
+ALTER TABLE Popis ADD COLUMN Broj_dok_v INT;
+ALTER TABLE Popis ADD COLUMN Sifra_Kup NVARCHAR(10);
+-- Count sheets (a-lpopis, a-genpop): counted quantity per article, sheet Broj of count IDPopis.
+CREATE TABLE LPopis (
+    IDPopis INT NOT NULL, Broj INT NOT NULL, Rbr INT, Sifra_art NVARCHAR(20) COLLATE NOCASE, Popis DECIMAL(18,4),
+    KontrSer NVARCHAR(30), Sifra_Boja NVARCHAR(10), Sifra_Velic NVARCHAR(10), TipUred NVARCHAR(1)
+);
+-- Document types of a count's shortage (991) and surplus (992).
+INSERT OR IGNORE INTO TipDok (Sifra_dok, Imedok) VALUES (991, 'Kusok po popis');
+INSERT OR IGNORE INTO TipDok (Sifra_dok, Imedok) VALUES (992, 'Visok po popis');
+
+-- System event log (a-log): events the server's jobs and SP_ZacuvajLog store.
+ALTER TABLE OpstLog ADD COLUMN Korisnik NVARCHAR(50);
+ALTER TABLE OpstLog ADD COLUMN Koga DATETIME;
+ALTER TABLE OpstLog ADD COLUMN Izvor NVARCHAR(50);
+ALTER TABLE OpstLog ADD COLUMN Tekst NVARCHAR(500);
+ALTER TABLE OpstLog ADD COLUMN Kod NVARCHAR(20);
+ALTER TABLE OpstLog ADD COLUMN Tip NVARCHAR(10);
+INSERT INTO OpstLog VALUES ('Prenos', 'operator', '2026-12-01 08:15:00', 'PrefDok', 'Preneseni 12 dokumenti', '0', 'INFO');
+INSERT INTO OpstLog VALUES ('Prenos', 'operator', '2026-12-01 08:16:30', 'PrefDok', 'Centralata ne odgovara', '17', 'ERR');
+INSERT INTO OpstLog VALUES ('Backup', 'operator', '2026-12-02 21:00:00', 'BackupBaza', 'Snimena bazata', '0', 'INFO');
