@@ -2,9 +2,10 @@
 -- (menu Pocetno): privileges of the database roles, the password change, price configuration,
 -- stock counts and the system event log.
 
--- A second login, member of the role 'prodavaci'; it has no rights of its own (no Kor_Operacija
--- rows), so it may open only what a role's privileges (Privilegii) grant.
+-- A second login, member of the role 'prodavaci'; of its own it may only change its password
+-- (Kor_Operacija), everything else only as a role's privileges (Privilegii) grant.
 INSERT INTO Korisnici (Sifra_Kor, Ime_Kor, Lozinka) VALUES (2, 'prodavac', 'prodavac');
+INSERT INTO Kor_Operacija VALUES (2, 'a-password', 'D', 'D', 'D', 'D', 'D');
 INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'public');
 INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'prodavaci');
 

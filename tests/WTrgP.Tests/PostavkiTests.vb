@@ -1,0 +1,120 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The jobs of menu Pocetno (password, privileges, configuration, backup, system log) and of the
+''' stock counts, run from their menu entries against the SQL Server stand-in, each with one
+''' harmless mistake that the program answers with its own message.
+''' </summary>
+<Collection("WTrgP")>
+Public Class PostavkiTests
+    Private ReadOnly Sql As SqlStandIn
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program, logs in as Korisnik with the first password of Lozinki (the next one
+    ''' when the login is refused) and opens menu code Kod: the screen of type T is handed to
+    ''' Akcija, every other window (message boxes) is written down and closed. Returns the texts
+    ''' of the messages; Nothing when the main window did not come.
+    ''' </summary>
+    Private Function Otvori(Of T As Form)(ByVal Korisnik As String, ByVal Lozinki As String(), ByVal Kod As String, ByVal Akcija As Action(Of T)) As List(Of String)
+        Dim Poraki As New List(Of String)
+        Dim Obid As Integer = 0
+        Dim Tekst = Function(f As Form) SqlStandIn.TekstNaPoraka(f) & String.Join(" ", f.Controls.OfType(Of Label)().Select(Function(l) l.Text))
+        Dim Glaven As Boolean = Sql.Zapocni("", "",
+            Sub(f)
+                If TypeOf f Is WTrgP.KorNajavi AndAlso Obid < Lozinki.Length Then
+                    Obid += 1
+                    SqlStandIn.VnesiNajava(f, Korisnik, Lozinki(Obid - 1))
+                Else
+                    Poraki.Add(Tekst(f))
+                    f.Close()
+                End If
+            End Sub,
+            Sub(g)
+                Dim Videni As New List(Of Form)
+                Dim Nadvor = Function(Ekran As Boolean) Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsMdiChild AndAlso f IsNot g AndAlso Not Videni.Contains(f) AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst AndAlso TypeOf f Is T = Ekran).ToList()
+                Using ZaEkran As New Timer With {.Interval = 200}, ZaPoraki As New Timer With {.Interval = 200}
+                    AddHandler ZaEkran.Tick, Sub() Nadvor(True).ForEach(Sub(f)
+                                                                           Videni.Add(f)
+                                                                           Akcija(CType(f, T))
+                                                                           f.Close()
+                                                                       End Sub)
+                    AddHandler ZaPoraki.Tick, Sub() Nadvor(False).ForEach(Sub(f)
+                                                                             Videni.Add(f)
+                                                                             Poraki.Add(Tekst(f))
+                                                                             f.Close()
+                                                                         End Sub)
+                    ZaEkran.Start() : ZaPoraki.Start()
+                    WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                    Dim Vnatre As T = g.MdiChildren.OfType(Of T)().SingleOrDefault()
+                    If Vnatre IsNot Nothing Then Akcija(Vnatre)
+                End Using
+            End Sub)
+        Return If(Glaven, Poraki, Nothing)
+    End Function
+
+    ''' <summary>Types Tekst into a field of the screen as a user does, leaving it so it is taken.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Pole As String, ByVal Tekst As String)
+        Dim k As Control = SqlStandIn.Kontrola(Ekran, Pole)
+        k.Focus()
+        k.Text = Tekst
+        Ekran.SelectNextControl(k, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub LozinkaSeMenuvaSamoSoTocnataStara()
+        Dim Smeni = Function(Stara As String) Otvori(Of WTrgP.PromLozinka)("prodavac", {"prodavac"}, "a-password",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtIzbor1").Text = Stara
+                SqlStandIn.Kontrola(e, "txtIzbor2").Text = "nova1"
+                SqlStandIn.Kontrola(e, "txtIzbor3").Text = "nova1"
+                Klikni(e, "KopceDA")
+            End Sub)
+
+        ' A wrong old password: the server refuses it and the program says so.
+        Dim Poraki As List(Of String) = Smeni("pogresna")
+        Assert.Contains(Poraki, Function(p) p.Contains("Old (current) password incorrect"))
+        Assert.Contains(Poraki, Function(p) p.Contains("Neuspesno"))
+        Assert.Contains(Smeni("prodavac"), Function(p) p.Contains("Uspesno"))
+        ' A new start: the old password is refused (error 18456), the new one logs in.
+        Assert.NotNull(Otvori(Of WTrgP.PromLozinka)("prodavac", {"prodavac", "nova1"}, Nothing, Nothing))
+        Assert.Contains("LOGIN prodavac database wtrg: login failed", Sql.Log())
+        Assert.EndsWith("LOGIN prodavac database wtrg", Sql.Log().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Last(Function(r) r.Contains("LOGIN prodavac")))
+    End Sub
+
+    <Fact>
+    Public Sub PravotoNaGrupataVaziZaNejziniotKorisnik()
+        ' The operator gives (and then takes away) role prodavaci the right to a-konfceni; a member
+        ' of the role finds it at the next login.
+        Dim Dodeli = Sub(Moze As Boolean) Otvori(Of WTrgP.MaskPriv)("operator", {"lozinka"}, "a-privil",
+            Sub(e)
+                Vnesi(e, "txtGrupa", "prodavaci")
+                Dim Priv As WTrgP.BazaPriv = CType(GetType(WTrgP.MaskPriv).GetField("_MoiPriv", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), WTrgP.BazaPriv)
+                Priv.SitePrivil.Where(Function(r) r IsNot Nothing).SelectMany(Function(r) r.Skip(1)).First(Function(p) p.Operacija = "a-konfceni").NaEkranPrez(1).Checked = Moze
+                Klikni(e, "cmdPotv")
+            End Sub)
+        ' The member's password may have been changed by the password's test.
+        Dim Konf = Function()
+                       Dim Otvoren As Boolean = False
+                       Dim Poraki = Otvori(Of WTrgP.MaskKonfCeni)("prodavac", {"prodavac", "nova1"}, "a-konfceni", Sub(e) Otvoren = True)
+                       Return If(Otvoren, "", String.Join(vbLf, Poraki))
+                   End Function
+
+        Assert.Contains("Nedov ovlast", Konf())
+        Dodeli(True)
+        Assert.Contains("EXEC sp_ZacuvajPrivilegija @Sifra_GrKor='prodavaci', @Operacija='a-konfceni', @Gener_moze='D'", Sql.Log())
+        Assert.Equal("", Konf())
+        Dodeli(False)
+        Assert.Contains("Nedov ovlast", Konf())
+    End Sub
+End Class
