@@ -5,3 +5,21 @@ INSERT INTO KonfMeniUser (Grupa_Kor, OznPC, Rbr, PodMeni, Moznost) VALUES
     (NULL, 'UREDI', 1, 'KMeni1Uredi', 'a-magstavr'),
     (NULL, 'UREDI', 2, 'KMeni1Uredi', 'a-pec_labeli'),
     (NULL, 'UREDI', 3, 'KMeni1Uredi', 'a-nar-odscanpal');
+
+-- Price changes (sp_IzvRazlCeni, the labels of a-pec_labeli and the price-change list): one row
+-- an article a change document, the stock it applies to (Kolic), the old and the new price.
+-- Sifra_Razl is the change's document type (902 a change of the retail price, 903, 904).
+CREATE TABLE RazlCeni (
+    RDokID INTEGER PRIMARY KEY,
+    Sifra_OE INT,
+    Sifra_Razl NVARCHAR(3),
+    Broj_Razl INT,
+    Broj_TrgKniga INT,
+    Datum_Razl DATETIME,
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Kolic DECIMAL(18,4),
+    PocetnaCena DECIMAL(18,4),
+    KrajnaCena DECIMAL(18,4)
+);
+INSERT INTO RazlCeni (Sifra_OE, Sifra_Razl, Broj_Razl, Broj_TrgKniga, Datum_Razl, Sifra_Art, Kolic, PocetnaCena, KrajnaCena)
+VALUES (1, '902', 1, 1, date('now'), '001001', 20, 55, 60);

@@ -1,0 +1,17 @@
+-- Stand-in for SQL Server: procedure sp_IzvRazlCeni, the price changes of org unit @Sifra_OE
+-- (PecEtik's labels of changed prices, ObrRazlCeniZagl's list): the RazlCeni rows of the change
+-- types named in @Sifra_Razl ("'902','903'" or "902,903,904"), on the dates @Datum_Od to
+-- @Datum_Do and for the articles @Sifra_Art_Od to @Sifra_Art_Do when given; @ZgolNam 'Z' keeps
+-- the raised prices, 'N' the lowered ones. Each row carries the article's name and barcode.
+SELECT r.RDokID, r.Sifra_Razl, r.Broj_Razl, r.Broj_TrgKniga, r.Sifra_Art, a.ImeArt, '' AS ImeArt2,
+       '' AS Nomen, r.Kolic, r.PocetnaCena, r.KrajnaCena, 0 AS DogCena, '' AS Alt_Ime, '' AS DeklArt,
+       0 AS ImaKomerc
+FROM RazlCeni r JOIN KatArt a ON a.Sifra_Art = r.Sifra_Art
+WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER)
+  AND instr(@Sifra_Razl, r.Sifra_Razl) > 0
+  AND (@Datum_Od IS NULL OR date(r.Datum_Razl) >= date(@Datum_Od))
+  AND (@Datum_Do IS NULL OR date(r.Datum_Razl) <= date(@Datum_Do))
+  AND (@Sifra_Art_Od IS NULL OR r.Sifra_Art >= @Sifra_Art_Od)
+  AND (@Sifra_Art_Do IS NULL OR r.Sifra_Art <= @Sifra_Art_Do)
+  AND (@ZgolNam IS NULL OR (@ZgolNam = 'Z' AND r.KrajnaCena > r.PocetnaCena) OR (@ZgolNam = 'N' AND r.KrajnaCena < r.PocetnaCena))
+ORDER BY r.Sifra_Art, r.RDokID;
