@@ -2,10 +2,11 @@
 -- (PecEtik's labels of changed prices, ObrRazlCeniZagl's list): the RazlCeni rows of the change
 -- types named in @Sifra_Razl ("'902','903'" or "902,903,904"), on the dates @Datum_Od to
 -- @Datum_Do and for the articles @Sifra_Art_Od to @Sifra_Art_Do when given; @ZgolNam 'Z' keeps
--- the raised prices, 'N' the lowered ones. Each row carries the article's name and barcode.
-SELECT r.RDokID, r.Sifra_Razl, r.Broj_Razl, r.Broj_TrgKniga, r.Sifra_Art, a.ImeArt, '' AS ImeArt2,
-       '' AS Nomen, r.Kolic, r.PocetnaCena, r.KrajnaCena, 0 AS DogCena, '' AS Alt_Ime, '' AS DeklArt,
-       0 AS ImaKomerc
+-- the raised prices, 'N' the lowered ones. Each row carries the article's names, barcode (Nom)
+-- and declaration.
+SELECT r.RDokID, r.Sifra_Razl, r.Broj_Razl, r.Broj_TrgKniga, r.Sifra_Art, a.ImeArt, a.ImeArt2,
+       a.Nom AS Nomen, r.Kolic, r.PocetnaCena, r.KrajnaCena, a.DogCena, a.Alt_Ime, a.DeklArt,
+       a.ImaKomerc
 FROM RazlCeni r JOIN KatArt a ON a.Sifra_Art = r.Sifra_Art
 WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER)
   AND instr(@Sifra_Razl, r.Sifra_Razl) > 0

@@ -1,0 +1,6 @@
+-- Stand-in for SQL Server: procedure sp_ZacuvajMagStavr, one warehouse item (lot, packages) of the
+-- material document @DokrId (BazaMagStavr.UnvZacuvajMagStavr): the parameters as sent.
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, SpecOzn, LotBr, Sifra_KatStatus,
+    Lokacija, Sifra_KatPak, RokRed, AltSerBr, WHMSys, Sifra_Oe_WHM, Sifra_Oper, NarID, LokacPrima, SSCC_Oznaka)
+VALUES (@DokrId, @Rbr, @Sifra_Oe, @VlIzl, @Sifra_Art, @Kolic, @Paketi, @SpecOzn, @LotBr, @Sifra_KatStatus,
+    @Lokacija, @Sifra_KatPak, @RokRed, @AltSerBr, @WHMSys, @Sifra_oe_Whm, @Sifra_Oper, @NarID, @LokacPrima, @SSCC_Oznaka);
