@@ -9,10 +9,6 @@ INSERT INTO Kor_Operacija VALUES (2, 'a-password', 'D', 'D', 'D', 'D', 'D');
 INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'public');
 INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'prodavaci');
 
--- Database users and roles (sysusers) for the role field of the privilege screens.
-CREATE VIEW lkp_SYSUSERS AS
-SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici
-UNION SELECT DISTINCT Name, Name, '' FROM Kor_Grupa;
 
 -- The menu operations and their default right (SP_KOR_NAJAVA writes them, a-prevz_oper;
 -- sp_PodigniOperaciiSite reads them): none until taken over.
