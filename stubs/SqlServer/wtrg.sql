@@ -533,7 +533,8 @@ CREATE TABLE KatArt (
 );
 -- Document items (sp_ZacuvajStavr writes one row per item of a Dokr header, DokrID; the columns
 -- are its parameters). Kolic carries the type's sign (Plus_Minus '-' = a reversal, negative);
--- VlIzl 'V' in, 'I' out. Cena is the document price (DokCena), as the item card reads it.
+-- VlIzl 'V' in, 'I' out. Cena is the document price (DokCena), as the item card reads it; the
+-- prices, rates and discounts a row does not give are 0.
 CREATE TABLE Stavr (
     DokID INTEGER PRIMARY KEY,
     DokrID INT,
@@ -549,11 +550,11 @@ CREATE TABLE Stavr (
     VlIzl NCHAR(1),
     Kolic DECIMAL(18,4),
     Cena DECIMAL(18,4),
-    DokCena DECIMAL(18,6), MagCena DECIMAL(18,6), NabCena DECIMAL(18,6), POsn DECIMAL(9,2), POsnPren DECIMAL(9,2),
-    PTar NVARCHAR(3), Uces DECIMAL(9,4), DanDokCena NVARCHAR(1), DanMagCena NVARCHAR(1), CenaIznos NVARCHAR(1),
+    DokCena DECIMAL(18,6) DEFAULT 0, MagCena DECIMAL(18,6) DEFAULT 0, NabCena DECIMAL(18,6) DEFAULT 0, POsn DECIMAL(9,2) DEFAULT 0, POsnPren DECIMAL(9,2) DEFAULT 0,
+    PTar NVARCHAR(3), Uces DECIMAL(9,4) DEFAULT 0, DanDokCena NVARCHAR(1), DanMagCena NVARCHAR(1), CenaIznos NVARCHAR(1),
     Kod_Danok NVARCHAR(1), Tros NVARCHAR(1), KontrSer NVARCHAR(50), ImeMat NVARCHAR(100), EdMera NVARCHAR(10),
-    Dobav NVARCHAR(10), KaloProc DECIMAL(9,4), Sifra_CRR INT, UcesOsn INT, UcesKol INT, UcesDod INT, Proc_Rand INT,
-    Alt_Kolic DECIMAL(18,4), TrsCena DECIMAL(18,6), NabCenaZadad NVARCHAR(1), BrAmbal INT, NarID NVARCHAR(20),
+    Dobav NVARCHAR(10), KaloProc DECIMAL(9,4) DEFAULT 0, Sifra_CRR INT, UcesOsn INT DEFAULT 0, UcesKol INT DEFAULT 0, UcesDod INT DEFAULT 0, Proc_Rand INT DEFAULT 0,
+    Alt_Kolic DECIMAL(18,4) DEFAULT 0, TrsCena DECIMAL(18,6) DEFAULT 0, NabCenaZadad NVARCHAR(1), BrAmbal INT, NarID NVARCHAR(20),
     TokenKontr NVARCHAR(50), Sifra_Art_Paket NVARCHAR(20), Kolku_Akcii INT, LotBr NVARCHAR(30)
 );
 INSERT INTO Stavr (DokID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena) VALUES (1, 1, 'PRI', 3, '2026-11-02', '001001', NULL, 'V', 100, 38.5);

@@ -13,19 +13,20 @@ Public Class MaterijalTests
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
-        Console.WriteLine("LOG " & Sql.LogPateka)
     End Sub
 
-    ' Logs in, opens the menu code and hands its screen of type T to Akcija. The program's
-    ' questions (MsgKraj) are answered "Vo red"; other windows are written down in Poraki and closed.
+    ' Logs in, opens the menu code and hands its screen of type T to Akcija. The program's own
+    ' dialogs (MsgKraj, Izbor) are answered "Vo red"; every window that comes up is written down in
+    ' Poraki, and message boxes are closed.
     Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
         Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Using Odgovor As New Timer With {.Interval = 100}
                     AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
                         Sub(f)
-                            Poraki.Add(If(TypeOf f Is WTrgP.MsgKraj, SqlStandIn.Kontrola(f, "lblPoraka").Text, SqlStandIn.TekstNaPoraka(f)))
-                            If TypeOf f Is WTrgP.MsgKraj Then CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick() Else f.Close()
+                            Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
+                            Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f))))
+                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
                         End Sub)
                     Odgovor.Start()
                     SqlStandIn.Meni(Kod)()
@@ -86,6 +87,11 @@ Public Class MaterijalTests
         Application.DoEvents()
     End Sub
 
+    ' The texts of the labels of a window (the program's own dialogs).
+    Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(k) If(TypeOf k Is Label, {k.Text}, Natpisi(k)))
+    End Function
+
     ' Types each value into the field that has the focus and presses Taster after it.
     Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Taster As Keys, ParamArray Vrednosti() As String)
         For Each v As String In Vrednosti
@@ -100,23 +106,44 @@ Public Class MaterijalTests
         Vnesi(Ekran, Keys.Tab, Oe, Tip, Broj)
     End Sub
 
+    ' Items typed into the document's grid: article, quantity and price of each, then Enter over the
+    ' row's other columns until the next row's article code.
+    Private Shared Sub VnesiStavki(ByVal Ekran As Form, ParamArray Stavki() As String)
+        Dim Sifra As Control = Pole(Ekran, "MatStavki", "txtSifraArt")
+        Sifra.Focus()
+        For i As Integer = 0 To Stavki.Length - 1 Step 3
+            Vnesi(Ekran, Keys.Enter, Stavki(i), Stavki(i + 1), Stavki(i + 2))
+            For k As Integer = 1 To 10
+                If Aktivna(Ekran) Is Sifra Then Exit For
+                Pritisni(Ekran, Keys.Enter)
+            Next
+        Next
+    End Sub
+
+    ' A new document typed into a-matdok and saved: unit 1, the type, the number it proposes, the
+    ' client and the items (article, quantity, price each). Returns the number.
+    Private Function NovDokument(ByVal Tip As String, ByVal Komint As String, ParamArray Stavki() As String) As String
+        Dim Broj As String = ""
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "1", Tip, Nothing)
+                Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                Vnesi(e, Keys.Tab, Komint)
+                VnesiStavki(e, Stavki)
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Return Broj
+    End Function
+
     Private Shared Function Dokument(ByVal Ekran As Form) As WTrgP.BazaDokr
         Return CType(Objekt(Ekran, "MojDokr"), WTrgP.BazaDokr)
     End Function
 
     <Fact>
     Public Sub FakturaSeVnesuvaOtvoraMenuvaIBrise()
-        Dim Broj As String = "", Kupuvac As String = "", Kolicini As String = "", PoBrisenje As String = ""
+        Dim Kupuvac As String = "", Kolicini As String = "", PoBrisenje As String = ""
         ' A new outgoing invoice: unit 1, type 10, the number it proposes, client 000001, two items.
-        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
-            Sub(e)
-                OtvoriDokument(e, "1", "10", Nothing)
-                Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
-                Vnesi(e, Keys.Tab, "000001")
-                Pole(e, "MatStavki", "txtSifraArt").Focus()
-                Vnesi(e, Keys.Enter, "1001", "2", "60", "1002", "3", "50")
-                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
-            End Sub)
+        Dim Broj As String = NovDokument("10", "000001", "1001", "2", "60", "1002", "3", "50")
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=10, @Broj_Dok=" & Broj & " OUTPUT", Log)
         Assert.Contains("@Sifra_Kup='000001'", Log)
@@ -126,7 +153,6 @@ Public Class MaterijalTests
         ' Reopened by its number: the header and the items come back; the first quantity changes.
         VoMaska(Of WTrgP.MaskDokr)("a-matdok",
             Sub(e)
-                TekParamPostavi("IzmMatPredupredi", False)
                 OtvoriDokument(e, "1", "10", Broj)
                 Kupuvac = SqlStandIn.Kontrola(e, "txtSifra_kup").Text
                 Kolicini = String.Join(",", Dokument(e).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
@@ -167,15 +193,16 @@ Public Class MaterijalTests
     <Fact>
     Public Sub IzleznaFakturaSePecatiSoKupuvacStavkiIIznosSoZborovi()
         Dim Zaglavie As String = "", Redovi() As String = Nothing
-        ' Invoice 1/10/1 (seed): 4 kg of 001002 at 60 with 5% VAT, 252.00 in all.
+        ' An invoice of 4 kg of 001002 at 60 plus 5% VAT, 252.00 in all, printed on the screen.
+        Dim Broj As String = NovDokument("10", "000001", "1002", "4", "60")
         VoMaska(Of WTrgP.PodgFraKalk)("a-ispfakt",
             Sub(p)
                 SqlStandIn.Kontrola(p, "txtOrgEd").Focus()
-                Vnesi(p, Keys.Tab, "1", "10", "1")
+                Vnesi(p, Keys.Tab, "1", "10", Broj)
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
                 Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " x " & CDec(r.Cells("DokCena").Value).ToString("0.00"))
             End Sub)
-        Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=1, @Sifra_Dok=10, @Broj_Dok=1", Sql.Log())
+        Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=1, @Sifra_Dok=10, @Broj_Dok=" & Broj, Sql.Log())
         Assert.Contains("Kupuvac", Zaglavie)
         Assert.Equal({"001002 4 x 60.00"}, Redovi)
         ' The stored total of an invoice is positive: the amount in words carries no minus.
@@ -183,20 +210,99 @@ Public Class MaterijalTests
     End Sub
 
     <Fact>
-    Public Sub KalkulacijaNaPriemnicataSoDobavuvacotIStavkite()
+    Public Sub PriemnicaVlegvaIKalkulacijataJaPokazuva()
         Dim Zaglavie As String = "", Redovi() As String = Nothing
-        ' Receipt 1/20/1 (seed): 10 kg of 001002 at 45 from 000001, 472.50 in all.
+        ' An incoming receipt (type 20) of 10 kg of 001002 at 45 from the supplier 000001.
+        Dim Broj As String = NovDokument("20", "000001", "1002", "10", "45")
+        Assert.Contains("@VlIzl='V', @Sifra_art='001002', @Kolic=10, @DokCena=45", Sql.Log())
         VoMaska(Of WTrgP.PodgFraKalk)("a-kalk",
             Sub(p)
                 SqlStandIn.Kontrola(p, "txtOrgEd").Focus()
-                Vnesi(p, Keys.Tab, "1", "20", "1")
+                Vnesi(p, Keys.Tab, "1", "20", Broj)
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
                 Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " x " & CDec(r.Cells("DokCena").Value).ToString("0.00"))
             End Sub)
-        Console.WriteLine(Zaglavie)
-        Console.WriteLine(String.Join(vbLf, Poraki))
-        Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=1, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
-        Assert.Contains("Kupuvac", Zaglavie)
+        Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=1, @Sifra_Dok=20, @Broj_Dok=" & Broj, Sql.Log())
+        Assert.Contains("000001 Kupuvac", Zaglavie)
         Assert.Equal({"001002 10 x 45.00"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub PotvrdiIPecatiJaZacuvuvaIPecatiFakturata()
+        Dim Broj As String = ""
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "1", "10", Nothing)
+                Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                Vnesi(e, Keys.Tab, "000001")
+                VnesiStavki(e, "2001", "1", "75")
+                CType(SqlStandIn.Kontrola(e, "cmdPotvPec"), Button).PerformClick()
+            End Sub)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("@Sifra_art='002001', @Kolic=1, @DokCena=75", Log)
+        Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=1, @Sifra_Dok=10, @Broj_Dok=" & Broj, Log)
+        Assert.Contains("EXEC sp_StavkiPoDok @Sifra_OE=1, @Sifra_Dok=10, @Broj_Dok=" & Broj, Log)
+    End Sub
+
+    <Fact>
+    Public Sub ProfakturaSeZacuvuvaIOtvora()
+        Dim Broj As String = "", Kupuvac As String = "", Stavki As String = ""
+        VoMaska(Of WTrgP.MaskNar)("a-profak",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                Vnesi(e, Keys.Tab, "1", "10", Nothing)
+                Broj = SqlStandIn.Kontrola(e, "txtBroj_nar").Text
+                Vnesi(e, Keys.Tab, "000001")
+                VnesiStavki(e, "1001", "5", "55")
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajNaracki @Sifra_oe=1, @Sifra_nar=10, @Broj_nar=" & Broj & " OUTPUT", Log)
+        Assert.Contains("@Sifra_art='001001', @Kolic=5, @DokCena=55", Log)
+        VoMaska(Of WTrgP.MaskNar)("a-profak",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                Vnesi(e, Keys.Tab, "1", "10", Broj)
+                Kupuvac = SqlStandIn.Kontrola(e, "txtSifra_kup").Text
+                Stavki = String.Join(",", CType(Objekt(e, "MojNar"), WTrgP.BazaNaracki).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
+            End Sub)
+        Assert.Equal("000001", Kupuvac)
+        Assert.Equal("001001x5", Stavki)
+    End Sub
+
+    <Fact>
+    Public Sub KompenzacijaGiPrebivaOtvoreniteStavkiIPecati()
+        ' The client 000001 owes an invoice of 252.00 and is owed a receipt of 472.50.
+        Dim Faktura As String = NovDokument("10", "000001", "1002", "4", "60")
+        Dim Priemnica As String = NovDokument("20", "000001", "1002", "10", "45")
+        Dim Broj As String = "", Stavki As String = "", Zaglavie As String = "", Redovi() As String = Nothing
+        VoMaska(Of WTrgP.MaskKomp)("a-komp_sost",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtBroj_Komp").Focus()
+                Broj = SqlStandIn.Kontrola(e, "txtBroj_Komp").Text
+                Vnesi(e, Keys.Tab, Nothing, "000001")
+                CType(SqlStandIn.Kontrola(e, "cmdRaspr"), Button).PerformClick()
+                Dim Lista = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd)
+                Stavki = String.Join("|", Lista.Items.Cast(Of ListViewItem)().Select(Function(r) r.SubItems(2).Text & " " & r.SubItems(6).Text & "/" & r.SubItems(7).Text))
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Dim Log As String = Sql.Log()
+        ' The open items come from the stored documents; the proposal closes the invoice against
+        ' as much of what is owed to the client.
+        Assert.Contains("EXEC sp_KartIOS_Komint @Sifra_Za='1', @Sifra_Kup='000001'", Log)
+        Assert.Contains(Faktura & " " & Date.Today.ToShortDateString() & "/252.00", Stavki)
+        Assert.Contains("EXEC SP_ZacuvajKompenz @Broj_komp=" & Broj & " OUTPUT", Log)
+        Assert.Contains("EXEC sp_ZacuvajKompStav @Broj_komp=" & Broj & ", @Sifra_oe='1', @Sifra_dok='10', @Broj_dok='" & Faktura & "'", Log)
+        ' a-komp_pec prints it: the client and the two sides.
+        VoMaska(Of WTrgP.PodgPecKomp)("a-komp_pec",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtBrKomp").Focus()
+                Vnesi(p, Keys.Tab, Broj)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_dok").Value & "/" & r.Cells("Broj_dok").Value & " " & CDec(r.Cells("Dolzi").Value).ToString("0.00") & " " & CDec(r.Cells("Pobaruva").Value).ToString("0.00"))
+            End Sub)
+        Assert.Contains("000001  Kupuvac", Zaglavie)
+        Assert.Equal("10/" & Faktura & " 252.00 0.00", Redovi(0))
+        Assert.EndsWith(" 0.00 252.00", Redovi(1))
     End Sub
 End Class

@@ -4,21 +4,22 @@
 
 -- Material document headers: SP_ZacuvajDokr / SP_IzmeniDokr write the parameters of
 -- BazaDokr.ParamOpst, SP_PodigniDokr reads them back (BazaDokr.Smesti). The key is unit, type and
--- number; amounts carry the type's sign (Plus_Minus '-', a reversal, stores them negative).
+-- number; amounts carry the type's sign (Plus_Minus '-', a reversal, stores them negative) and are 0
+-- when a row gives none (the rate 1).
 CREATE TABLE Dokr (
     DokrID INTEGER PRIMARY KEY AUTOINCREMENT,
     Sifra_oe INT NOT NULL, Sifra_dok INT NOT NULL, Broj_dok INT NOT NULL, Sifra_Prim INT, Imadodatna NVARCHAR(1),
     VlIzl NVARCHAR(1), Sifra_Za NVARCHAR(1), Sifra_nal INT, Broj_nal INT, Identif_Br NVARCHAR(30), Ispratnica NVARCHAR(30),
     Opis NVARCHAR(200), Sifra_Kup NVARCHAR(10), Sifra_Obj INT, Sifra_Mest INT, Datum_dok DATETIME,
-    Uces DECIMAL(9,4), Kasa DECIMAL(9,4), KasaPoDDV DECIMAL(9,4), Rok INT, Sifra_Pat NVARCHAR(10), SerBr NVARCHAR(30),
-    KojaSmetka NVARCHAR(30), Kto NVARCHAR(10), Kurs DECIMAL(18,6), KojaVal NVARCHAR(3),
-    Toc200 DECIMAL(18,4), Marza DECIMAL(18,4), Magvr DECIMAL(18,4), MagvrDan DECIMAL(18,4), Danok1 DECIMAL(18,4),
-    Danok2 DECIMAL(18,4), Pdanok1 DECIMAL(18,4), Pdanok2 DECIMAL(18,4), PTrosok DECIMAL(18,4),
-    DanDokCena NVARCHAR(1), DanMagCena NVARCHAR(1), CenaIznos NVARCHAR(1), ProcMarza DECIMAL(9,4),
+    Uces DECIMAL(9,4) DEFAULT 0, Kasa DECIMAL(9,4) DEFAULT 0, KasaPoDDV DECIMAL(9,4) DEFAULT 0, Rok INT DEFAULT 0, Sifra_Pat NVARCHAR(10), SerBr NVARCHAR(30),
+    KojaSmetka NVARCHAR(30), Kto NVARCHAR(10), Kurs DECIMAL(18,6) DEFAULT 1, KojaVal NVARCHAR(3),
+    Toc200 DECIMAL(18,4) DEFAULT 0, Marza DECIMAL(18,4) DEFAULT 0, Magvr DECIMAL(18,4) DEFAULT 0, MagvrDan DECIMAL(18,4) DEFAULT 0, Danok1 DECIMAL(18,4) DEFAULT 0,
+    Danok2 DECIMAL(18,4) DEFAULT 0, Pdanok1 DECIMAL(18,4) DEFAULT 0, Pdanok2 DECIMAL(18,4) DEFAULT 0, PTrosok DECIMAL(18,4) DEFAULT 0,
+    DanDokCena NVARCHAR(1), DanMagCena NVARCHAR(1), CenaIznos NVARCHAR(1), ProcMarza DECIMAL(9,4) DEFAULT 0,
     TekstPosle NVARCHAR(500), TekstPred NVARCHAR(500), Kod_Danok NVARCHAR(1), Sifra_Nivo NVARCHAR(10), Blokiran NVARCHAR(1),
     Sifra_OeNar NVARCHAR(10), Sifra_Nar NVARCHAR(10), Broj_Nar NVARCHAR(10), Izrab_Nar NVARCHAR(30), Spremil NVARCHAR(30),
     Usluzna NVARCHAR(1), Spec_Forma_Pec NVARCHAR(10), Sifra_Div NVARCHAR(10), DodadenNa DATETIME, Sifra_Prev NVARCHAR(10),
-    Likvid NVARCHAR(1), Plat_PerDan DECIMAL(9,4), Proc_PerDan DECIMAL(9,4), DogBr NVARCHAR(30), Sifra_Kor NVARCHAR(10),
+    Likvid NVARCHAR(1), Plat_PerDan DECIMAL(9,4) DEFAULT 0, Proc_PerDan DECIMAL(9,4) DEFAULT 0, DogBr NVARCHAR(30), Sifra_Kor NVARCHAR(10),
     Broj_Proekt NVARCHAR(10), Datum_Ispor DATETIME, AltBroj NVARCHAR(30), SSCC_Oznaka NVARCHAR(30), VoBrNal_Glk INT,
     Sifra_Mas NVARCHAR(10), DokrIDDrFirma NVARCHAR(20),
     Datum_Vnes DATETIME DEFAULT (datetime('now', 'localtime')), Prenesen NVARCHAR(1), Dokr_Stat NVARCHAR(1),
@@ -64,17 +65,3 @@ CREATE TABLE KompStav (
     Dolzi DECIMAL(18,2), Pobaruva DECIMAL(18,2)
 );
 
--- An outgoing invoice to the buyer 000001 (unit 1, type 10, number 1: 4 kg of 001002 at 60 plus
--- 5% VAT, 252.00) and a receipt from the same client as a supplier (type 20, number 1: 10 kg at
--- 45, 472.50), dated before today: what the print screens show and a compensation offsets.
-INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Identif_Br, Ispratnica, Opis, Sifra_Kup,
-    Datum_dok, Datum_Ispor, Uces, Kasa, KasaPoDDV, Rok, Kurs, Toc200, Marza, Magvr, MagvrDan, Danok1, Danok2, Pdanok1, Pdanok2,
-    PTrosok, DanDokCena, DanMagCena, CenaIznos, ProcMarza, Usluzna, Plat_PerDan, Proc_PerDan) VALUES
-    (1, 1, 10, 1, 'I', '1', 10, '', '', '', '000001', date('now', 'localtime', '-13 days'), date('now', 'localtime', '-13 days'),
-     0, 0, 0, 15, 1, 252, 0, 240, 252, 0, 12, 0, 12, 0, 'N', 'N', '', 0, 'N', 0, 0),
-    (2, 1, 20, 1, 'V', '2', 10, '17/26', '', '', '000001', date('now', 'localtime', '-12 days'), date('now', 'localtime', '-12 days'),
-     0, 0, 0, 30, 1, 472.5, 0, 450, 472.5, 0, 22.5, 0, 22.5, 0, 'N', 'N', '', 0, 'N', 0, 0);
-INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena,
-    NabCena, POsn, POsnPren, PTar, Uces, DanDokCena, DanMagCena, CenaIznos, Kod_Danok, UcesOsn, UcesKol, UcesDod, Proc_Rand) VALUES
-    (1, 1, '10', 1, 1, date('now', 'localtime', '-13 days'), '001002', '000001', 'I', 4, 60, 60, 60, 45, 5, 5, '002', 0, 'N', 'N', 'N', 'D', 0, 0, 0, 0),
-    (2, 1, '20', 1, 1, date('now', 'localtime', '-12 days'), '001002', '000001', 'V', 10, 45, 45, 45, 45, 5, 5, '002', 0, 'N', 'N', 'N', 'D', 0, 0, 0, 0);
