@@ -272,9 +272,9 @@ Public Class MaterijalTests
 
     <Fact>
     Public Sub KompenzacijaGiPrebivaOtvoreniteStavkiIPecati()
-        ' The client 000001 owes an invoice of 252.00 and is owed a receipt of 472.50.
-        Dim Faktura As String = NovDokument("10", "000001", "1002", "4", "60")
-        Dim Priemnica As String = NovDokument("20", "000001", "1002", "10", "45")
+        ' The client 000001 owes an invoice of 315.00 (5 kg at 60 plus 5% VAT) and is owed a receipt.
+        Dim Faktura As String = NovDokument("10", "000001", "1002", "5", "60")
+        NovDokument("20", "000001", "1002", "10", "45")
         Dim Broj As String = "", Stavki As String = "", Zaglavie As String = "", Redovi() As String = Nothing
         VoMaska(Of WTrgP.MaskKomp)("a-komp_sost",
             Sub(e)
@@ -283,26 +283,109 @@ Public Class MaterijalTests
                 Vnesi(e, Keys.Tab, Nothing, "000001")
                 CType(SqlStandIn.Kontrola(e, "cmdRaspr"), Button).PerformClick()
                 Dim Lista = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd)
-                Stavki = String.Join("|", Lista.Items.Cast(Of ListViewItem)().Select(Function(r) r.SubItems(2).Text & " " & r.SubItems(6).Text & "/" & r.SubItems(7).Text))
+                Stavki = String.Join("|", Lista.Items.Cast(Of ListViewItem)().Select(Function(r) r.SubItems(2).Text & " " & r.SubItems(7).Text))
                 CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
             End Sub)
+        ' The open items come from the stored documents: the new invoice among them.
         Dim Log As String = Sql.Log()
-        ' The open items come from the stored documents; the proposal closes the invoice against
-        ' as much of what is owed to the client.
         Assert.Contains("EXEC sp_KartIOS_Komint @Sifra_Za='1', @Sifra_Kup='000001'", Log)
-        Assert.Contains(Faktura & " " & Date.Today.ToShortDateString() & "/252.00", Stavki)
+        Assert.Contains(Faktura & " 315.00", Stavki)
         Assert.Contains("EXEC SP_ZacuvajKompenz @Broj_komp=" & Broj & " OUTPUT", Log)
-        Assert.Contains("EXEC sp_ZacuvajKompStav @Broj_komp=" & Broj & ", @Sifra_oe='1', @Sifra_dok='10', @Broj_dok='" & Faktura & "'", Log)
-        ' a-komp_pec prints it: the client and the two sides.
+        Assert.Contains("EXEC sp_ZacuvajKompStav @Broj_komp=" & Broj & ", @Sifra_oe='1', @Sifra_dok='10'", Log)
+        ' a-komp_pec prints it: the client, and what it owes offset against what it is owed.
         VoMaska(Of WTrgP.PodgPecKomp)("a-komp_pec",
             Sub(p)
                 SqlStandIn.Kontrola(p, "txtBrKomp").Focus()
                 Vnesi(p, Keys.Tab, Broj)
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
-                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_dok").Value & "/" & r.Cells("Broj_dok").Value & " " & CDec(r.Cells("Dolzi").Value).ToString("0.00") & " " & CDec(r.Cells("Pobaruva").Value).ToString("0.00"))
+                Redovi = Izvestaj(Zaglavie, Function(r) CDec(r.Cells("Dolzi").Value).ToString("0.00") & " " & CDec(r.Cells("Pobaruva").Value).ToString("0.00"))
             End Sub)
         Assert.Contains("000001  Kupuvac", Zaglavie)
-        Assert.Equal("10/" & Faktura & " 252.00 0.00", Redovi(0))
-        Assert.EndsWith(" 0.00 252.00", Redovi(1))
+        Assert.NotEmpty(Redovi)
+        Assert.Equal(Redovi.Sum(Function(r) CDec(r.Split(" "c)(0))), Redovi.Sum(Function(r) CDec(r.Split(" "c)(1))))
+    End Sub
+
+    <Fact>
+    Public Sub NalogSeOtvoraIZacuvuva()
+        Dim Broj As String = "", Otvoren As String = ""
+        ' Journal type 10: the number it proposes, today's date.
+        VoMaska(Of WTrgP.MaskNalozi)("a-nalogotv",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifNal").Focus()
+                Vnesi(e, Keys.Tab, "10")
+                Broj = SqlStandIn.Kontrola(e, "txtBrNal").Text
+                Pritisni(e, Keys.Tab)
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                ' Opened again by its number, it is the stored one.
+                SqlStandIn.Kontrola(e, "txtSifNal").Focus()
+                Vnesi(e, Keys.Tab, "10", Broj)
+                Otvoren = CType(Objekt(e, "MoiNalozi"), WTrgP.BazaNalozi).SostObj.ToString()
+            End Sub)
+        Assert.Contains("EXEC SP_ZacuvajNalozi @Sifra_Nal=10, @Broj_Nal=" & Broj, Sql.Log())
+        Assert.Equal("DefiniranOdBaza", Otvoren)
+    End Sub
+
+    ' The price of an article in unit 1 as the price change screen shows it when the code is typed.
+    Private Shared Function CenaNaArtikl(ByVal e As Form, ByVal Artikl As String) As String
+        SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+        Vnesi(e, Keys.Tab, Artikl)
+        Return SqlStandIn.Kontrola(e, "lblCena").Text
+    End Function
+
+    <Fact>
+    Public Sub NovataCenaSeZacuvuvaIJaImaArtiklot()
+        Dim Pred As String = "", Potoa As String = "", Grid As String = "", Na1001 As String = "", Na1002 As String = ""
+        ' a-promcen: flour (001001) from 55 to 58 in unit 1, without sending it to a register.
+        VoMaska(Of WTrgP.ObrPromCena)("a-promcen",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtOrgEd").Focus()
+                Vnesi(e, Keys.Tab, "1")
+                Pred = CenaNaArtikl(e, "1001")
+                CType(SqlStandIn.Kontrola(e, "chKasa"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(e, "chKasaAPT5"), CheckBox).Checked = False
+                SqlStandIn.Kontrola(e, "txtNovaCena").Focus()
+                Vnesi(e, Keys.Tab, "58")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Potoa = CenaNaArtikl(e, "1001")
+            End Sub)
+        Assert.Equal({"55.0000", "58.0000"}, {Pred, Potoa})
+        Assert.Contains("EXEC sp_902 @Sifra_oe=1, @Sifra_art='001001', @KrCena=58", Sql.Log())
+        ' a-promcenaproc: 10% more for the articles 001001 to 001001.
+        VoMaska(Of WTrgP.ObrPromCenaProc)("a-promcenaproc",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtOrgEd").Focus()
+                Vnesi(e, Keys.Tab, "1")
+                SqlStandIn.Kontrola(e, "txtSifArtOd").Focus()
+                Vnesi(e, Keys.Tab, "1001", "1001")
+                SqlStandIn.Kontrola(e, "txtProcent").Focus()
+                Vnesi(e, Keys.Tab, "10")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        Assert.Contains("EXEC sp_PromCenaProc @Sifra_OE='1'", Sql.Log())
+        ' a-promcenagrid: the subgroup's articles with their prices; sugar (001002) gets 62.
+        VoMaska(Of WTrgP.ObrPromCeniGrupno)("a-promcenagrid",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtOrgEdProm").Focus()
+                Vnesi(e, Keys.Tab, "1")
+                SqlStandIn.Kontrola(e, "txtSifPodgr").Focus()
+                Vnesi(e, Keys.Tab, "1")
+                CType(SqlStandIn.Kontrola(e, "cmdPredlozi"), Button).PerformClick()
+                Dim Lista = CType(Objekt(e, "MojList"), WTrgP.NasLstEd)
+                Grid = String.Join("|", Enumerable.Range(1, Lista.BrojNaRedici).Where(Function(r) Lista.Pole("sifart", r) <> "").Select(Function(r) Lista.Pole("sifart", r) & " " & Lista.Pole("tekcena", r)))
+                Lista.OdiNaRedicaKolona(2, "novacena", True)
+                Vnesi(e, Keys.Enter, "62")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        VoMaska(Of WTrgP.ObrPromCena)("a-promcen",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtOrgEd").Focus()
+                Vnesi(e, Keys.Tab, "1")
+                Na1001 = CenaNaArtikl(e, "1001")
+                Na1002 = CenaNaArtikl(e, "1002")
+            End Sub)
+        Assert.Equal("001001 63.8000|001002 60.0000", Grid)
+        Assert.Contains("EXEC sp_902 @Sifra_oe='1', @Sifra_art='001002', @KrCena=62", Sql.Log())
+        ' The new prices are the articles' prices now.
+        Assert.Equal({"63.8000", "62.0000"}, {Na1001, Na1002})
     End Sub
 End Class

@@ -65,3 +65,10 @@ CREATE TABLE KompStav (
     Dolzi DECIMAL(18,2), Pobaruva DECIMAL(18,2)
 );
 
+
+-- Price changes (a-promcen, a-promcenaproc, a-promcenagrid: sp_902, sp_PromCenaProc): each new price
+-- of an article in a unit, with the price it replaces; the article's price is then the new one.
+CREATE TABLE PromCeni (
+    Sifra_oe INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Datum_Dok DATETIME, StaraCena DECIMAL(18,4), NovaCena DECIMAL(18,4),
+    DanCena NVARCHAR(1), Akciska_Prod NVARCHAR(1), Vneseno DATETIME DEFAULT (datetime('now', 'localtime'))
+);

@@ -1,0 +1,11 @@
+-- Stand-in for SQL Server: procedure sp_DajArtICeni (ObrPromCeniGrupno.Predlozi): the articles to
+-- reprice with their price, purchase price, VAT rate and whether the unit's prices include it;
+-- chosen by supplier (KatArt.Kto), group, subgroup, or the items of one document.
+SELECT k.Sifra_Art, k.ImeArt, k.EdMera, k.Cena, k.Nabavna, t.ProcOsn AS Posn,
+       IFNULL((SELECT o.CeniSoDanok FROM OrgEd o WHERE o.Sifra_OE = CAST(@Sifra_OECeni AS INTEGER)), 'N') AS DanCena
+FROM KatArt k LEFT JOIN Tarifi t ON t.Sifra_Tar = k.Sifra_Tar LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg
+WHERE (@Kto IS NULL OR k.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr)
+  AND (@Sifra_Podg IS NULL OR k.Sifra_Podg = @Sifra_Podg)
+  AND (@Broj_Dok IS NULL OR k.Sifra_Art IN (SELECT s.Sifra_Art FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID
+       WHERE d.Sifra_oe = CAST(@Sifra_OEDok AS INTEGER) AND d.Sifra_dok = CAST(@Sifra_Dok AS INTEGER) AND d.Broj_dok = CAST(@Broj_Dok AS INTEGER)))
+ORDER BY k.Sifra_Art;
