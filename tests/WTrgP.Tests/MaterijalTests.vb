@@ -87,9 +87,9 @@ Public Class MaterijalTests
         Application.DoEvents()
     End Sub
 
-    ' The texts of the labels of a window (the program's own dialogs).
+    ' The texts of the labels and text boxes of a window (the program's own dialogs).
     Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(k) If(TypeOf k Is Label, {k.Text}, Natpisi(k)))
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(k) If(TypeOf k Is Label OrElse TypeOf k Is TextBox, {k.Text}, Natpisi(k)))
     End Function
 
     ' Types each value into the field that has the focus and presses Taster after it.
@@ -280,12 +280,16 @@ Public Class MaterijalTests
             Sub(e)
                 SqlStandIn.Kontrola(e, "txtBroj_Komp").Focus()
                 Broj = SqlStandIn.Kontrola(e, "txtBroj_Komp").Text
+                ' Proposing before the client is typed: the program asks for the client.
+                CType(SqlStandIn.Kontrola(e, "cmdRaspr"), Button).PerformClick()
+                SqlStandIn.Kontrola(e, "txtBroj_Komp").Focus()
                 Vnesi(e, Keys.Tab, Nothing, "000001")
                 CType(SqlStandIn.Kontrola(e, "cmdRaspr"), Button).PerformClick()
                 Dim Lista = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd)
                 Stavki = String.Join("|", Lista.Items.Cast(Of ListViewItem)().Select(Function(r) r.SubItems(2).Text & " " & r.SubItems(7).Text))
                 CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
             End Sub)
+        Assert.Contains("Vn komint", Poraki)
         ' The open items come from the stored documents: the new invoice among them.
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC sp_KartIOS_Komint @Sifra_Za='1', @Sifra_Kup='000001'", Log)
@@ -340,14 +344,20 @@ Public Class MaterijalTests
             Sub(e)
                 SqlStandIn.Kontrola(e, "txtOrgEd").Focus()
                 Vnesi(e, Keys.Tab, "1")
-                Pred = CenaNaArtikl(e, "1001")
                 CType(SqlStandIn.Kontrola(e, "chKasa"), CheckBox).Checked = False
                 CType(SqlStandIn.Kontrola(e, "chKasaAPT5"), CheckBox).Checked = False
+                ' A price of 0 is refused with the program's message, and nothing is written.
+                CenaNaArtikl(e, "1001")
+                SqlStandIn.Kontrola(e, "txtNovaCena").Focus()
+                Vnesi(e, Keys.Tab, "0")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Pred = CenaNaArtikl(e, "1001")
                 SqlStandIn.Kontrola(e, "txtNovaCena").Focus()
                 Vnesi(e, Keys.Tab, "58")
                 CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
                 Potoa = CenaNaArtikl(e, "1001")
             End Sub)
+        Assert.Contains(Poraki, Function(p) p.StartsWith("Nedozvolena cena 0"))
         Assert.Equal({"55.0000", "58.0000"}, {Pred, Potoa})
         Assert.Contains("EXEC sp_902 @Sifra_oe=1, @Sifra_art='001001', @KrCena=58", Sql.Log())
         ' a-promcenaproc: 10% more for the articles 001001 to 001001.
