@@ -1,0 +1,110 @@
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The devices, from the tile box the workstation UREDI gets from KonfMeniUser (WTrgP started
+''' with OZN=UREDI): the scale on a serial line (a-magstavr), labels of changed prices
+''' (a-pec_labeli), scanner orders (a-nar-odscanpal) and the OIC fiscal printer. A serial device is
+''' played on the far end of a socat pty pair whose near end is the COM port (RS232_COM&lt;n&gt;).
+''' </summary>
+<Collection("WTrgP")>
+Public Class UrediTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+    Private ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-uredi-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        Directory.CreateDirectory(Papka)
+    End Sub
+
+    ''' <summary>Opens a code of the UREDI tile box as the workstation's menu holds it.</summary>
+    Private Shared Function OdUredi(ByVal Kod As String) As Action
+        Return Sub()
+                   Dim Kvadrati = CType(GetType(WTrgP.MeniDef).GetField("MeniKvadr", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), String()())
+                   Assert.Equal({"Uredi", "a-magstavr", "a-pec_labeli", "a-nar-odscanpal"}, Kvadrati(0))
+                   SqlStandIn.Meni(Kod)()
+               End Sub
+    End Function
+
+    ''' <summary>Runs Test with the workstation mark UREDI and COM n on a socat pty pair; Igrac
+    ''' writes what the device sends.</summary>
+    Private Sub SoUred(ByVal Com As Integer, ByVal Test As Action(Of Action(Of Byte())))
+        Dim Port As String = Path.Combine(Papka, "com" & Com), Ured As String = Path.Combine(Papka, "ured" & Com)
+        Dim Socat As Process = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & Port & " pty,raw,echo=0,link=" & Ured) With {.UseShellExecute = False})
+        Try
+            For i As Integer = 1 To 50
+                If File.Exists(Port) AndAlso File.Exists(Ured) Then Exit For
+                Thread.Sleep(100)
+            Next
+            Environment.SetEnvironmentVariable("RS232_COM" & Com, Port)
+            SqlStandIn.Postavi("MeniOznPCIkona", "UREDI")
+            Using Igrac As New FileStream(Ured, FileMode.Open, FileAccess.Write)
+                Test(Sub(b)
+                         Igrac.Write(b, 0, b.Length)
+                         Igrac.Flush()
+                     End Sub)
+            End Using
+        Finally
+            SqlStandIn.Postavi("MeniOznPCIkona", "")
+            Socat.Kill()
+        End Try
+    End Sub
+
+    ''' <summary>Types into a field as a user does, so that its Validated handler runs.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Pole As String, ByVal Tekst As String, ByVal Sledno As String)
+        SqlStandIn.Kontrola(Ekran, Pole).Focus()
+        SqlStandIn.Kontrola(Ekran, Pole).Text = Tekst
+        SqlStandIn.Kontrola(Ekran, Sledno).Focus()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Cekaj(ByVal Uslov As Func(Of Boolean), ByVal Sekundi As Integer)
+        Dim Kraj As Date = Date.Now.AddSeconds(Sekundi)
+        While Not Uslov() AndAlso Date.Now < Kraj
+            Application.DoEvents()
+            Thread.Sleep(50)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub VagaNaSeriskaLinijaJaDavaKolicinataNaStavkata()
+        ' The scale (SeriskiOdVaga) sends CR-terminated lines; the weight is characters 8-15.
+        ' Once no new line comes for about five seconds the weight is stable and fills the row.
+        Dim Tezina As String = "", Kolic As String = ""
+        SoUred(1, Sub(Prati)
+                      Sql.VoEkran(Of WTrgP.NorrelorOdVaga)(Poraki,
+                          Sub()
+                              OdUredi("a-magstavr")()
+                              Dim m As WTrgP.MaskMagStavr = Application.OpenForms.OfType(Of WTrgP.MaskMagStavr)().Single()
+                              Vnesi(m, "txtSifOETros", "1", "txtSifDok")
+                              Vnesi(m, "txtSifDok", "20", "txtBrDok")
+                              SqlStandIn.Kontrola(m, "txtSifra_kup").Focus()
+                              Application.DoEvents()
+                              CType(SqlStandIn.Kontrola(m, "cmdOdVaga"), Button).PerformClick()
+                              Kolic = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).Pole("kolic", 1)
+                              CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                              CType(SqlStandIn.Kontrola(m, "cmdKraj"), Button).PerformClick()
+                          End Sub,
+                          Sub(v)
+                              Vnesi(v, "txtSifArt", "001001", "txtTara")
+                              For i As Integer = 1 To 3
+                                  Prati(Text.Encoding.ASCII.GetBytes("ST,GS,+ 0012.345kg" & vbCr))
+                              Next
+                              Cekaj(Function() SqlStandIn.Kontrola(v, "txtTezina").Text <> "", 5)
+                              Tezina = SqlStandIn.Kontrola(v, "txtTezina").Text
+                              Cekaj(Function() SqlStandIn.Kontrola(v, "txtTezina").Text = "", 15)
+                          End Sub)
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(12.345D, CDec(Tezina))
+        Assert.Equal(12.345D, CDec(Kolic))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=20", Log)
+        Assert.Matches("EXEC sp_ZacuvajMagStavr @DokrId=\d+, @Rbr=1, @Sifra_Oe='1', @VlIzl='V', @Sifra_Art='001001', @Kolic=12\.345", Log)
+    End Sub
+
+End Class
