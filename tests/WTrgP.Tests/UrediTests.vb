@@ -107,4 +107,55 @@ Public Class UrediTests
         Assert.Matches("EXEC sp_ZacuvajMagStavr @DokrId=\d+, @Rbr=1, @Sifra_Oe='1', @VlIzl='V', @Sifra_Art='001001', @Kolic=12\.345", Log)
     End Sub
 
+    <Fact>
+    Public Sub SkenerotPrakaZapisiOdKoiSePraviNaracka()
+        ' scanpal_xp 'X': after the installation's c:\scanpal\wzemi.bat, ScanRut takes the records
+        ' on COM Port_Scanp (3): "qyqy", the record, a two-character sum and CR, answered ACK; the
+        ' first record counts the others ("qkqk2"), three Chr(200) end. A record is the article's
+        ' code (6 characters) and the quantity.
+        Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\scanpal\wzemi.bat")
+        Dim Mapa As String = Path.Combine(Environment.CurrentDirectory, "c:")
+        Process.Start("sh", "-c ""mkdir -p '" & Mapa & "/scanpal' && printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "' && cp '" & Bat & "' '" & Mapa & "/scanpal/wzemi.bat'""").WaitForExit()
+        Dim Zapisi As New List(Of Byte)
+        For Each z As String In {"qkqk2", "0010015", "0010023"}
+            Dim Suma As Integer = ("qyqy" & z).Sum(Function(c) AscW(c))
+            Zapisi.AddRange(Text.Encoding.ASCII.GetBytes("qyqy" & z))
+            Zapisi.AddRange({Suma \ 256, Suma Mod 256}.Select(Function(b) CByte(If(b = 13, 14, b))))
+            Zapisi.Add(13)
+        Next
+        Zapisi.AddRange({200, 200, 200})
+        Dim Tekst As String = ""
+
+        Try
+            SoUred(3, Sub(Prati)
+                          Sql.VoEkran(Of WTrgP.ScanRut)(Poraki,
+                              Sub()
+                                  OdUredi("a-nar-odscanpal")()
+                                  Dim o As WTrgP.ObrDokOdScanpal = Application.OpenForms.OfType(Of WTrgP.ObrDokOdScanpal)().Single()
+                                  Vnesi(o, "txtSifra_kup", "000001", "txtDatum")
+                                  CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                                  Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                                  CType(SqlStandIn.Kontrola(o, "cmdKraj"), Button).PerformClick()
+                              End Sub,
+                              Sub(s)
+                                  Dim Skener As New Thread(Sub()
+                                                               Thread.Sleep(1000)
+                                                               Prati(Zapisi.ToArray())
+                                                           End Sub)
+                                  Skener.Start()
+                                  Cekaj(Function() Not s.Visible, 40)
+                                  Skener.Join()
+                              End Sub)
+                      End Sub)
+        Finally
+            Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "'").WaitForExit()
+        End Try
+
+        Assert.Contains("Prevzemeno vo dokument 1-951/1", Tekst)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajNaracki @Sifra_oe=1, @Sifra_nar=951, @Broj_nar=1 OUTPUT, @identif_br='', @Sifra_Kup='000001'", Log)
+        Assert.Contains("@Broj_nar=1, @RBr=1, @Sifra_art='001001', @Kolic=5,", Log)
+        Assert.Contains("@Broj_nar=1, @RBr=2, @Sifra_art='001002', @Kolic=3,", Log)
+    End Sub
+
 End Class

@@ -36,3 +36,10 @@ CREATE TABLE IF NOT EXISTS MagStavr (
     AltSerBr NVARCHAR(40), WHMSys NCHAR(1), Sifra_Oe_WHM INT, Sifra_Oper INT, NarID INT,
     LokacPrima NVARCHAR(20), SSCC_Oznaka NVARCHAR(40)
 );
+
+-- Scanner orders (a-nar-odscanpal, ObrDokOdScanpal): the scanner hands its records over the serial
+-- line COM3 (scanpal_xp 'X': ScanRut on Port_Scanp, after the installation's c:\scanpal\wzemi.bat),
+-- and each download is saved at once as an order of type 951 (scanpal_prik 'N').
+UPDATE Konfig SET scanpal_xp = 'X', Port_Scanp = 3, scanpal_prik = 'N';
+INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, DaliDev, Dozv_Neg) VALUES
+    (951, 'Naracka od skener', 'NARACKA', '+', 'I', 'D', 'D', 'N', 'D');
