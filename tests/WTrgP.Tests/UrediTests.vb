@@ -11,13 +11,55 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class UrediTests
+    Implements IDisposable, IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Labeli As Stampac
     Private ReadOnly Poraki As New List(Of String)
     Private ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-uredi-" & Guid.NewGuid().ToString("N"))
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    ''' <summary>
+    ''' A CUPS server of the tests' own (cupsd on a socket, CUPS_SERVER) with one queue, Labeli, whose
+    ''' jobs stay in its spool folder. It starts before the program first asks for printers, which
+    ''' Mono and CUPS then keep for the process.
+    ''' </summary>
+    Public Class Stampac
+        Implements IDisposable
+        Public ReadOnly Spool As String
+        Private ReadOnly Cupsd As Process
+
+        Public Sub New()
+            Dim D As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-cups-" & Guid.NewGuid().ToString("N"))
+            Spool = Path.Combine(D, "spool")
+            For Each p As String In {"spool", "cache", "state", "log", "tmp"}
+                Directory.CreateDirectory(Path.Combine(D, p))
+            Next
+            File.WriteAllText(Path.Combine(D, "cupsd.conf"), "Listen " & D & "/cups.sock" & vbLf & "PreserveJobFiles Yes" & vbLf &
+                              "<Policy default>" & vbLf & "<Limit All>" & vbLf & "Order deny,allow" & vbLf & "</Limit>" & vbLf & "</Policy>" & vbLf)
+            File.WriteAllText(Path.Combine(D, "cups-files.conf"), "FileDevice Yes" & vbLf & "ServerRoot " & D & vbLf & "RequestRoot " & Spool & vbLf &
+                              "CacheDir " & D & "/cache" & vbLf & "StateDir " & D & "/state" & vbLf & "TempDir " & D & "/tmp" & vbLf & "ErrorLog " & D & "/log/error_log" & vbLf)
+            Cupsd = Process.Start(New ProcessStartInfo("cupsd", "-f -c " & D & "/cupsd.conf -s " & D & "/cups-files.conf") With {.UseShellExecute = False})
+            Environment.SetEnvironmentVariable("CUPS_SERVER", D & "/cups.sock")
+            For i As Integer = 1 To 50
+                If File.Exists(D & "/cups.sock") Then Exit For
+                Thread.Sleep(100)
+            Next
+            Process.Start(New ProcessStartInfo("lpadmin", "-p Labeli -E -v file:/dev/null -m raw") With {.UseShellExecute = False}).WaitForExit()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Cupsd.Kill()
+        End Sub
+    End Class
+
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As Stampac)
         Sql = Fixture
+        Labeli = Printer
         Directory.CreateDirectory(Papka)
+        SqlStandIn.Postavi("MeniOznPCIkona", "UREDI")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        SqlStandIn.Postavi("MeniOznPCIkona", "")
     End Sub
 
     ''' <summary>Opens a code of the UREDI tile box as the workstation's menu holds it.</summary>
@@ -29,8 +71,7 @@ Public Class UrediTests
                End Sub
     End Function
 
-    ''' <summary>Runs Test with the workstation mark UREDI and COM n on a socat pty pair; Igrac
-    ''' writes what the device sends.</summary>
+    ''' <summary>Runs Test with COM n on a socat pty pair; Igrac writes what the device sends.</summary>
     Private Sub SoUred(ByVal Com As Integer, ByVal Test As Action(Of Action(Of Byte())))
         Dim Port As String = Path.Combine(Papka, "com" & Com), Ured As String = Path.Combine(Papka, "ured" & Com)
         Dim Socat As Process = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & Port & " pty,raw,echo=0,link=" & Ured) With {.UseShellExecute = False})
@@ -40,7 +81,6 @@ Public Class UrediTests
                 Thread.Sleep(100)
             Next
             Environment.SetEnvironmentVariable("RS232_COM" & Com, Port)
-            SqlStandIn.Postavi("MeniOznPCIkona", "UREDI")
             Using Igrac As New FileStream(Ured, FileMode.Open, FileAccess.Write)
                 Test(Sub(b)
                          Igrac.Write(b, 0, b.Length)
@@ -48,7 +88,6 @@ Public Class UrediTests
                      End Sub)
             End Using
         Finally
-            SqlStandIn.Postavi("MeniOznPCIkona", "")
             Socat.Kill()
         End Try
     End Sub
@@ -156,6 +195,33 @@ Public Class UrediTests
         Assert.Contains("EXEC SP_ZacuvajNaracki @Sifra_oe=1, @Sifra_nar=951, @Broj_nar=1 OUTPUT, @identif_br='', @Sifra_Kup='000001'", Log)
         Assert.Contains("@Broj_nar=1, @RBr=1, @Sifra_art='001001', @Kolic=5,", Log)
         Assert.Contains("@Broj_nar=1, @RBr=2, @Sifra_art='001002', @Kolic=3,", Log)
+    End Sub
+
+    <Fact>
+    Public Sub EtiketaNaPromenetaCenaSePecatiNaStampacot()
+        ' The label printer is Konfig.xml's Stampac (here in the test's own copy of Konfig.xml).
+        ' The printed page's text is read back with Ghostscript.
+        Sql.VoEkran(Of WTrgP.PodgPecLabeli)(Poraki,
+            Sub()
+                File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac></Konfig>"))
+                SqlStandIn.Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
+                OdUredi("a-pec_labeli")()
+            End Sub,
+            Sub(p)
+                Assert.Equal("Labeli", SqlStandIn.Kontrola(p, "lblStampac").Text)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Directory.GetFiles(Labeli.Spool, "d*").Single()) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Strana As String = Gs.StandardOutput.ReadToEnd()
+        Gs.WaitForExit()
+        Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=1, @KoiOE=NULL, @Datum_Od='" & Date.Today.ToString("yyyy-MM-dd"), Sql.Log())
+        ' Code, barcode, name and the price block (of the price 60 only its fraction and the currency
+        ' print under Mono: README).
+        Dim Redovi As String() = Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(r) r.Trim()).ToArray()
+        Assert.Equal({"001002", "5310000000029", "SECER KRISTAL 1KG"}, Redovi.Take(3))
+        Assert.Contains("den.", Redovi)
     End Sub
 
 End Class
