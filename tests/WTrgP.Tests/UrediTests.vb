@@ -71,8 +71,8 @@ Public Class UrediTests
                End Sub
     End Function
 
-    ''' <summary>Runs Test with COM n on a socat pty pair; Igrac writes what the device sends.</summary>
-    Private Sub SoUred(ByVal Com As Integer, ByVal Test As Action(Of Action(Of Byte())))
+    ''' <summary>Runs Test with COM n on a socat pty pair; Test plays the device on its far end.</summary>
+    Private Sub SoUred(ByVal Com As Integer, ByVal Test As Action(Of FileStream))
         Dim Port As String = Path.Combine(Papka, "com" & Com), Ured As String = Path.Combine(Papka, "ured" & Com)
         Dim Socat As Process = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & Port & " pty,raw,echo=0,link=" & Ured) With {.UseShellExecute = False})
         Try
@@ -81,15 +81,39 @@ Public Class UrediTests
                 Thread.Sleep(100)
             Next
             Environment.SetEnvironmentVariable("RS232_COM" & Com, Port)
-            Using Igrac As New FileStream(Ured, FileMode.Open, FileAccess.Write)
-                Test(Sub(b)
-                         Igrac.Write(b, 0, b.Length)
-                         Igrac.Flush()
-                     End Sub)
+            Using Drug As New FileStream(Ured, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
+                Test(Drug)
             End Using
         Finally
             Socat.Kill()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program and runs Otvori in its main window. A timer of the test's own hands each
+    ''' open dialog of type T to Korak at every tick, and closes any other window that comes up,
+    ''' writing its text down in Poraki. Korak must not wait: a device's dialog opens its port after a
+    ''' DoEvents in its Load, or runs its whole transfer in a tick of its own.
+    ''' </summary>
+    Private Sub VoGlaven(Of T As Form)(ByVal Otvori As Action(Of WTrgP.mdiPrv), ByVal Korak As Action(Of T))
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Tajmer As New System.Windows.Forms.Timer With {.Interval = 200}
+                    AddHandler Tajmer.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not x.IsMdiChild AndAlso x IsNot g).ToList()
+                                If TypeOf f Is T Then
+                                    Korak(CType(f, T))
+                                Else
+                                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                    f.Close()
+                                End If
+                            Next
+                        End Sub
+                    Tajmer.Start()
+                    Otvori(g)
+                End Using
+            End Sub))
     End Sub
 
     ''' <summary>Types into a field as a user does, so that its Validated handler runs.</summary>
@@ -110,32 +134,49 @@ Public Class UrediTests
 
     <Fact>
     Public Sub VagaNaSeriskaLinijaJaDavaKolicinataNaStavkata()
-        ' The scale (SeriskiOdVaga) sends CR-terminated lines; the weight is characters 8-15.
-        ' Once no new line comes for about five seconds the weight is stable and fills the row.
+        ' The scale (SeriskiOdVaga) sends CR-terminated lines, here every 250 ms; the weight is
+        ' characters 8-15. Once no line comes for about five seconds the weight is stable and fills
+        ' the row.
         Dim Tezina As String = "", Kolic As String = ""
-        SoUred(1, Sub(Prati)
-                      Sql.VoEkran(Of WTrgP.NorrelorOdVaga)(Poraki,
-                          Sub()
-                              OdUredi("a-magstavr")()
-                              Dim m As WTrgP.MaskMagStavr = Application.OpenForms.OfType(Of WTrgP.MaskMagStavr)().Single()
-                              Vnesi(m, "txtSifOETros", "1", "txtSifDok")
-                              Vnesi(m, "txtSifDok", "20", "txtBrDok")
-                              SqlStandIn.Kontrola(m, "txtSifra_kup").Focus()
-                              Application.DoEvents()
-                              CType(SqlStandIn.Kontrola(m, "cmdOdVaga"), Button).PerformClick()
-                              Kolic = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).Pole("kolic", 1)
-                              CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
-                              CType(SqlStandIn.Kontrola(m, "cmdKraj"), Button).PerformClick()
-                          End Sub,
-                          Sub(v)
-                              Vnesi(v, "txtSifArt", "001001", "txtTara")
-                              For i As Integer = 1 To 3
-                                  Prati(Text.Encoding.ASCII.GetBytes("ST,GS,+ 0012.345kg" & vbCr))
-                              Next
-                              Cekaj(Function() SqlStandIn.Kontrola(v, "txtTezina").Text <> "", 5)
-                              Tezina = SqlStandIn.Kontrola(v, "txtTezina").Text
-                              Cekaj(Function() SqlStandIn.Kontrola(v, "txtTezina").Text = "", 15)
-                          End Sub)
+        SoUred(1, Sub(Ured)
+                      Using Zapri As New ManualResetEventSlim
+                          Dim Vaga As New Thread(Sub()
+                                                     Dim Red As Byte() = Text.Encoding.ASCII.GetBytes("ST,GS,+ 0012.345kg" & vbCr)
+                                                     While Not Zapri.Wait(250)
+                                                         Ured.Write(Red, 0, Red.Length)
+                                                     End While
+                                                 End Sub)
+                          Vaga.Start()
+                          Try
+                              VoGlaven(Of WTrgP.NorrelorOdVaga)(
+                                  Sub(g)
+                                      OdUredi("a-magstavr")()
+                                      Dim m As WTrgP.MaskMagStavr = g.MdiChildren.OfType(Of WTrgP.MaskMagStavr)().Single()
+                                      Vnesi(m, "txtSifOETros", "1", "txtSifDok")
+                                      Vnesi(m, "txtSifDok", "20", "txtBrDok")
+                                      SqlStandIn.Kontrola(m, "txtSifra_kup").Focus()
+                                      Application.DoEvents()
+                                      CType(SqlStandIn.Kontrola(m, "cmdOdVaga"), Button).PerformClick()
+                                      Kolic = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).Pole("kolic", 1)
+                                      CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                                      CType(SqlStandIn.Kontrola(m, "cmdKraj"), Button).PerformClick()
+                                  End Sub,
+                                  Sub(v)
+                                      If Tezina <> "" Then
+                                          ' Stable: the row is filled and the dialog clears its weight.
+                                          If SqlStandIn.Kontrola(v, "txtTezina").Text = "" Then CType(SqlStandIn.Kontrola(v, "cmdVoRed"), Button).PerformClick()
+                                      ElseIf SqlStandIn.Kontrola(v, "txtSifArt").Text = "" Then
+                                          Vnesi(v, "txtSifArt", "001001", "txtTara")
+                                      ElseIf SqlStandIn.Kontrola(v, "txtTezina").Text <> "" Then
+                                          Tezina = SqlStandIn.Kontrola(v, "txtTezina").Text
+                                          Zapri.Set()
+                                      End If
+                                  End Sub)
+                          Finally
+                              Zapri.Set()
+                              Vaga.Join()
+                          End Try
+                      End Using
                   End Sub)
 
         Assert.Empty(Poraki)
@@ -166,30 +207,38 @@ Public Class UrediTests
         Dim Tekst As String = ""
 
         Try
-            SoUred(3, Sub(Prati)
-                          Sql.VoEkran(Of WTrgP.ScanRut)(Poraki,
-                              Sub()
+            SoUred(3, Sub(Ured)
+                          ' The scanner sends once the program asks (NAK).
+                          Dim Skener As New Thread(Sub()
+                                                       Try
+                                                           Dim Primeno As String = ""
+                                                           While Not Primeno.Contains("NAK")
+                                                               Primeno &= ChrW(Ured.ReadByte())
+                                                           End While
+                                                           Ured.Write(Zapisi.ToArray(), 0, Zapisi.Count)
+                                                       Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is ArgumentException
+                                                           ' The line went down: nothing was asked.
+                                                       End Try
+                                                   End Sub) With {.IsBackground = True}
+                          Skener.Start()
+                          VoGlaven(Of WTrgP.ScanRut)(
+                              Sub(g)
                                   OdUredi("a-nar-odscanpal")()
-                                  Dim o As WTrgP.ObrDokOdScanpal = Application.OpenForms.OfType(Of WTrgP.ObrDokOdScanpal)().Single()
+                                  Dim o As WTrgP.ObrDokOdScanpal = g.MdiChildren.OfType(Of WTrgP.ObrDokOdScanpal)().Single()
                                   Vnesi(o, "txtSifra_kup", "000001", "txtDatum")
                                   CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
                                   Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
                                   CType(SqlStandIn.Kontrola(o, "cmdKraj"), Button).PerformClick()
                               End Sub,
                               Sub(s)
-                                  Dim Skener As New Thread(Sub()
-                                                               Thread.Sleep(1000)
-                                                               Prati(Zapisi.ToArray())
-                                                           End Sub)
-                                  Skener.Start()
-                                  Cekaj(Function() Not s.Visible, 40)
-                                  Skener.Join()
                               End Sub)
                       End Sub)
         Finally
             Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "'").WaitForExit()
         End Try
 
+        ' The one window besides: how many copies to print (Izbor.Opcii), closed, so none.
+        Assert.Single(Poraki)
         Assert.Contains("Prevzemeno vo dokument 1-951/1", Tekst)
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC SP_ZacuvajNaracki @Sifra_oe=1, @Sifra_nar=951, @Broj_nar=1 OUTPUT, @identif_br='', @Sifra_Kup='000001'", Log)
