@@ -604,10 +604,12 @@ CREATE TABLE Doznaki (
 CREATE TABLE KListaD (
     Broj INT
 );
--- Last journal number per journal type (ObrOdobrenija: SELECT Broj_Nal FROM BrNal).
+-- Last journal number per journal type (ObrOdobrenija: SELECT Broj_Nal FROM BrNal) and the
+-- date it was set (ObrPromBrNal lists it).
 CREATE TABLE BrNal (
     Sifra_Nal NVARCHAR(10) PRIMARY KEY COLLATE NOCASE,
-    Broj_Nal NVARCHAR(10)
+    Broj_Nal NVARCHAR(10),
+    Datum_Nal DATETIME DEFAULT CURRENT_DATE
 );
 -- What category lists are kept by (MaskKatAsortListi needs two letters): G groups, A articles.
 ALTER TABLE Konfig ADD COLUMN KatAsortPoSto NVARCHAR(2);
