@@ -466,6 +466,16 @@ CREATE TABLE KartKor (
     Sifra_Kup NVARCHAR(10),
     Sifra_TipKartKor NVARCHAR(10)
 );
+-- The holder's record (sp_PodigniMatic, BazaKartKor.Smesti): the stored columns, the others empty.
+CREATE VIEW Matic_KartKor AS SELECT k.*, Sifra_Kor AS Kluc, Sifra_OE AS Sifra_Oe_Podigni,
+    (SELECT ImeKup FROM Komint m WHERE m.Sifra_Kup = k.Sifra_Kup) AS ImeKup,
+    (SELECT Ime_TipKartKor FROM TipKartKor t WHERE t.Sifra_TipKartKor = k.Sifra_TipKartKor) AS ImeKartKor,
+    Nov_Limit AS Novi_Limi, NULL AS BracenStatus, NULL AS Datum_Rag, NULL AS Email, NULL AS Ime,
+    NULL AS ImeKor2, NULL AS ImeKor3, NULL AS MaticenBr2, NULL AS MaticenBr3, NULL AS Poc_Popust,
+    NULL AS PodTipKart, NULL AS Pol, NULL AS Prezime, NULL AS Profesija, NULL AS RegBrKor2,
+    NULL AS RegBrKor3, NULL AS RegBrLK, NULL AS Sredno_Ime, NULL AS TelMobil, NULL AS Tuzen,
+    NULL AS ZabelKart, NULL AS adresa, NULL AS posta, NULL AS tel2, NULL AS telefon
+FROM KartKor k;
 
 -- Clients (a-komint; the .dbf import a-prevz-od-baza): every column BazaKomint.Smesti reads that
 -- the client itself holds, and the ones SP_ZacuvajKomint is sent besides. Rows: seed/10-osnovni.sql.
@@ -594,10 +604,12 @@ CREATE TABLE Doznaki (
 CREATE TABLE KListaD (
     Broj INT
 );
--- Last journal number per journal type (ObrOdobrenija: SELECT Broj_Nal FROM BrNal).
+-- Last journal number per journal type (ObrOdobrenija: SELECT Broj_Nal FROM BrNal) and the
+-- date it was set (ObrPromBrNal lists it).
 CREATE TABLE BrNal (
     Sifra_Nal NVARCHAR(10) PRIMARY KEY COLLATE NOCASE,
-    Broj_Nal NVARCHAR(10)
+    Broj_Nal NVARCHAR(10),
+    Datum_Nal DATETIME DEFAULT CURRENT_DATE
 );
 -- What category lists are kept by (MaskKatAsortListi needs two letters): G groups, A articles.
 ALTER TABLE Konfig ADD COLUMN KatAsortPoSto NVARCHAR(2);
@@ -699,6 +711,8 @@ CREATE TABLE TipNarac (
 -- EdMeriList), the article's second mark (Drugo2: brand) and its barcodes (ABARKOD,
 -- BazaArtikl.PodigniSiteBarKodovi).
 CREATE TABLE Tarifi (Sifra_Tar NVARCHAR(3) PRIMARY KEY COLLATE NOCASE, ImeTar, ProcOsn DECIMAL DEFAULT 0);
+-- VAT rates by the date they hold from (SP_NajdiDDVStapkiZaDatum).
+CREATE TABLE DDVStapki (Od_Datum DATETIME, Stapka1 DECIMAL, Stapka2 DECIMAL);
 CREATE TABLE Grupi (Sifra_Gr NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, Ime_Gr, Sifra_PodOblast, Kto_Anal_Grp);
 CREATE TABLE Podgrupi (
     Sifra_Podg NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, Ime_Podg, Ime_Podg2, Sifra_Gr,
@@ -706,11 +720,32 @@ CREATE TABLE Podgrupi (
     Marza_Gol DECIMAL DEFAULT 0, Planska_Cena DECIMAL DEFAULT 0, Sifra_PodgrWeb,
     Grupa_Marza INT DEFAULT 0, Proc_MinZal DECIMAL, Proc_MaxZal DECIMAL
 );
+-- Divisions of articles (BazaDivizii; the article's division combo box).
+CREATE TABLE Divizii (
+    Sifra_Div INT PRIMARY KEY, ImeDiv, Sif_Prik, ImeStr, Gr_Div, ImeGrDiv, KojaSmetka, Sifra_PProces INT,
+    Sifra_Art, Sledna_Div INT, Pol, Denovi INT
+);
 CREATE TABLE EdMeriList (EdMera NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeEdMera, OpisEdMera);
 CREATE TABLE Drugo2 (Sifra_2 INT PRIMARY KEY, Ime_2);
 CREATE TABLE ABARKOD (
     Sifra_Art NVARCHAR(20) COLLATE NOCASE, Nom NVARCHAR(30), Drugo2 INT,
     ZaKolic DECIMAL DEFAULT 0, CenaPak DECIMAL DEFAULT 0, OpisPak
+);
+-- The article's characteristics and picture (sp_PodigniKatKarakt, sp_PodigniKatSliki).
+CREATE TABLE KatKarakt (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Karakt INT, Karakt);
+CREATE TABLE KatSliki (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, SlikaArt BLOB, ImeFile, VerSlika);
+-- The clients' bank accounts (sp_PodigniKBankiSite).
+CREATE TABLE KBanki (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Ban, RbrBan INT DEFAULT 0, ZiroSka, ImeKor, IBAN);
+-- Rights per user group on org units, document and journal types (sp_KorOrgTip): none.
+CREATE TABLE PrivOrgTip (
+    Sifra_GrKor NVARCHAR(128) COLLATE NOCASE, Sifra_Oe INT, Sifra_Dok INT, Sifra_prim INT, Sifra_Nal INT,
+    Gener_Moze, Vnes, Izmena, Brisenje, Pregled
+);
+-- Privilege concept per user (sp_KorPrivKoncept): none, so every user has the defaults.
+CREATE TABLE PrivKoncept (
+    Sifra_Kor INT, NabavniCeni, PromCena, Promet, Maticni, GlkVnes, GlkPrg, KupDobVnes, KupDobPrg,
+    Zaliha, Komerc, FiltPatnik, IzborKonto, KatCeniZal, GrOrgIzv, DozvoliDokCenaIzlez,
+    DozvoliOtvZatvRabN, ZabraniPreglTekZal
 );
 -- Print settings of the forms (IzvMater reads Logo WHERE LogoID = ...).
 CREATE TABLE Logo (
@@ -731,6 +766,7 @@ CREATE VIEW lkp_Tarifi AS SELECT Sifra_Tar AS Sifra, ImeTar AS Ime, '' AS Ime2 F
 CREATE VIEW lkp_Grupi AS SELECT Sifra_Gr AS Sifra, Ime_Gr AS Ime, '' AS Ime2 FROM Grupi;
 CREATE VIEW lkp_Podgrupi AS SELECT Sifra_Podg AS Sifra, Ime_Podg AS Ime, Ime_Podg2 AS Ime2 FROM Podgrupi;
 CREATE VIEW lkp_EdMeriList AS SELECT EdMera AS Sifra, ImeEdMera AS Ime, '' AS Ime2 FROM EdMeriList;
+CREATE VIEW lkp_Divizii AS SELECT Sifra_Div AS Sifra, ImeDiv AS Ime, '' AS Ime2 FROM Divizii;
 CREATE VIEW lkp_Drugo2 AS SELECT Sifra_2 AS Sifra, Ime_2 AS Ime, '' AS Ime2 FROM Drugo2;
 -- Database users and roles (the user-group fields of the privilege screens).
 CREATE VIEW lkp_SYSUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici
@@ -740,9 +776,10 @@ CREATE VIEW lkp_SYSUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 
 -- linked codes.
 CREATE VIEW Matic_KatArt AS SELECT k.*, k.Sifra_Art AS Kluc, NULL AS Ime_KHier, p.Ime_Podg,
     NULL AS Ime_Brand, d.ImeKup AS Ime_Dobav, NULL AS Ime_1, b.Ime_2, NULL AS Ime_3, NULL AS Ime_4,
-    NULL AS Ime_5, NULL AS Ime_6, NULL AS Ime_7, NULL AS ImeDiv, t.ImeTar
+    NULL AS Ime_5, NULL AS Ime_6, NULL AS Ime_7, v.ImeDiv, t.ImeTar
     FROM KatArt k LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg LEFT JOIN Tarifi t ON t.Sifra_Tar = k.Sifra_Tar
-    LEFT JOIN Komint d ON d.Sifra_Kup = k.Kto LEFT JOIN Drugo2 b ON b.Sifra_2 = k.Drugo2;
+    LEFT JOIN Komint d ON d.Sifra_Kup = k.Kto LEFT JOIN Drugo2 b ON b.Sifra_2 = k.Drugo2
+    LEFT JOIN Divizii v ON v.Sifra_Div = k.Sifra_Div;
 CREATE VIEW Matic_Komint AS SELECT m.*, m.Sifra_Kup AS Kluc, NULL AS uces_nivo, NULL AS kasa_nivo,
     NULL AS KojaCenaNivo, NULL AS Rok_dosp_nivo, NULL AS ImeTip, NULL AS Ime_VPJ, NULL AS Ime_1K,
     NULL AS Ime_2K, NULL AS Ime_3K, NULL AS Ime_4K, NULL AS Ime_5K, NULL AS Ime_6K, NULL AS Ime_7K,
@@ -754,8 +791,21 @@ CREATE VIEW Matic_TipNal AS SELECT *, Sifra_Nal AS Kluc FROM TipNal;
 CREATE VIEW Matic_TipNarac AS SELECT *, Sifra_Nar AS Kluc FROM TipNarac;
 CREATE VIEW Matic_Tarifi AS SELECT *, Sifra_Tar AS Kluc FROM Tarifi;
 CREATE VIEW Matic_Grupi AS SELECT *, Sifra_Gr AS Kluc FROM Grupi;
+CREATE VIEW Matic_Divizii AS SELECT *, Sifra_Div AS Kluc FROM Divizii;
 CREATE VIEW Matic_Podgrupi AS SELECT p.*, p.Sifra_Podg AS Kluc, g.Ime_Gr, NULL AS Ime_PodgrWeb
     FROM Podgrupi p LEFT JOIN Grupi g ON g.Sifra_Gr = p.Sifra_Gr;
+
+-- SP_BrisiMatic deletes through Matic_<table>: each view's trigger deletes the stored row.
+CREATE TRIGGER Matic_KatArt_Brisi INSTEAD OF DELETE ON Matic_KatArt BEGIN DELETE FROM KatArt WHERE Sifra_Art = OLD.Kluc; END;
+CREATE TRIGGER Matic_Komint_Brisi INSTEAD OF DELETE ON Matic_Komint BEGIN DELETE FROM Komint WHERE Sifra_Kup = OLD.Kluc; END;
+CREATE TRIGGER Matic_OrgEd_Brisi INSTEAD OF DELETE ON Matic_OrgEd BEGIN DELETE FROM OrgEd WHERE Sifra_OE = OLD.Kluc; END;
+CREATE TRIGGER Matic_TipDok_Brisi INSTEAD OF DELETE ON Matic_TipDok BEGIN DELETE FROM TipDok WHERE Sifra_dok = OLD.Kluc; END;
+CREATE TRIGGER Matic_TipNal_Brisi INSTEAD OF DELETE ON Matic_TipNal BEGIN DELETE FROM TipNal WHERE Sifra_Nal = OLD.Kluc; END;
+CREATE TRIGGER Matic_TipNarac_Brisi INSTEAD OF DELETE ON Matic_TipNarac BEGIN DELETE FROM TipNarac WHERE Sifra_Nar = OLD.Kluc; END;
+CREATE TRIGGER Matic_Tarifi_Brisi INSTEAD OF DELETE ON Matic_Tarifi BEGIN DELETE FROM Tarifi WHERE Sifra_Tar = OLD.Kluc; END;
+CREATE TRIGGER Matic_Grupi_Brisi INSTEAD OF DELETE ON Matic_Grupi BEGIN DELETE FROM Grupi WHERE Sifra_Gr = OLD.Kluc; END;
+CREATE TRIGGER Matic_Divizii_Brisi INSTEAD OF DELETE ON Matic_Divizii BEGIN DELETE FROM Divizii WHERE Sifra_Div = OLD.Kluc; END;
+CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DELETE FROM Podgrupi WHERE Sifra_Podg = OLD.Kluc; END;
 
 -- The lookup lists (frmMatic, opened from the icon beside a code field) per table: title, the
 -- SELECT of the list's columns (sOpen; for KATART the list's TOP 1000 form), the code and name
