@@ -91,20 +91,18 @@ Public Class UrediTests
 
     ''' <summary>
     ''' Starts the program and runs Otvori in its main window. A timer of the test's own hands each
-    ''' open dialog of type T to Korak at every tick, and closes any other window that comes up,
-    ''' writing its text down in Poraki. Korak must not wait: a device's dialog opens its port after a
-    ''' DoEvents in its Load, or runs its whole transfer in a tick of its own.
+    ''' open window outside the main one to Korak at every tick; one that Korak does not answer (False)
+    ''' is closed and its text written down in Poraki. Korak must not wait: a device's dialog opens
+    ''' its port after a DoEvents in its Load, or runs its whole transfer in a tick of its own.
     ''' </summary>
-    Private Sub VoGlaven(Of T As Form)(ByVal Otvori As Action(Of WTrgP.mdiPrv), ByVal Korak As Action(Of T))
+    Private Sub VoGlaven(ByVal Otvori As Action(Of WTrgP.mdiPrv), ByVal Korak As Func(Of Form, Boolean))
         Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Using Tajmer As New System.Windows.Forms.Timer With {.Interval = 200}
                     AddHandler Tajmer.Tick,
                         Sub()
                             For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not x.IsMdiChild AndAlso x IsNot g).ToList()
-                                If TypeOf f Is T Then
-                                    Korak(CType(f, T))
-                                Else
+                                If Not Korak(f) Then
                                     Poraki.Add(SqlStandIn.TekstNaPoraka(f))
                                     f.Close()
                                 End If
@@ -148,7 +146,7 @@ Public Class UrediTests
                                                  End Sub)
                           Vaga.Start()
                           Try
-                              VoGlaven(Of WTrgP.NorrelorOdVaga)(
+                              VoGlaven(
                                   Sub(g)
                                       OdUredi("a-magstavr")()
                                       Dim m As WTrgP.MaskMagStavr = g.MdiChildren.OfType(Of WTrgP.MaskMagStavr)().Single()
@@ -161,8 +159,10 @@ Public Class UrediTests
                                       CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
                                       CType(SqlStandIn.Kontrola(m, "cmdKraj"), Button).PerformClick()
                                   End Sub,
-                                  Sub(v)
-                                      If Tezina <> "" Then
+                                  Function(v)
+                                      If TypeOf v IsNot WTrgP.NorrelorOdVaga Then
+                                          Return False
+                                      ElseIf Tezina <> "" Then
                                           ' Stable: the row is filled and the dialog clears its weight.
                                           If SqlStandIn.Kontrola(v, "txtTezina").Text = "" Then CType(SqlStandIn.Kontrola(v, "cmdVoRed"), Button).PerformClick()
                                       ElseIf SqlStandIn.Kontrola(v, "txtSifArt").Text = "" Then
@@ -171,7 +171,8 @@ Public Class UrediTests
                                           Tezina = SqlStandIn.Kontrola(v, "txtTezina").Text
                                           Zapri.Set()
                                       End If
-                                  End Sub)
+                                      Return True
+                                  End Function)
                           Finally
                               Zapri.Set()
                               Vaga.Join()
@@ -221,7 +222,7 @@ Public Class UrediTests
                                                        End Try
                                                    End Sub) With {.IsBackground = True}
                           Skener.Start()
-                          VoGlaven(Of WTrgP.ScanRut)(
+                          VoGlaven(
                               Sub(g)
                                   OdUredi("a-nar-odscanpal")()
                                   Dim o As WTrgP.ObrDokOdScanpal = g.MdiChildren.OfType(Of WTrgP.ObrDokOdScanpal)().Single()
@@ -230,8 +231,7 @@ Public Class UrediTests
                                   Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
                                   CType(SqlStandIn.Kontrola(o, "cmdKraj"), Button).PerformClick()
                               End Sub,
-                              Sub(s)
-                              End Sub)
+                              Function(f) TypeOf f Is WTrgP.ScanRut)
                       End Sub)
         Finally
             Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "'").WaitForExit()
@@ -244,6 +244,41 @@ Public Class UrediTests
         Assert.Contains("EXEC SP_ZacuvajNaracki @Sifra_oe=1, @Sifra_nar=951, @Broj_nar=1 OUTPUT, @identif_br='', @Sifra_Kup='000001'", Log)
         Assert.Contains("@Broj_nar=1, @RBr=1, @Sifra_art='001001', @Kolic=5,", Log)
         Assert.Contains("@Broj_nar=1, @RBr=2, @Sifra_art='001002', @Kolic=3,", Log)
+    End Sub
+
+    <Fact>
+    Public Sub ProdazbaNaKasaSePecatiNaOicFiskalniotPrinter()
+        ' Konfig.xml's FiscPrn D (set here as the start would read it) sends the register's receipt
+        ' to IzvFiscDuna, the OIC printer's driver, which reads the sale's items back.
+        Dim OicLog As String = Path.Combine(Papka, "oic.log")
+        Environment.SetEnvironmentVariable("OICFISCAL_LOG", OicLog)
+        VoGlaven(
+            Sub(g)
+                WTrgP.Zemi.FiscPrn = "D"
+                SqlStandIn.Meni("a-prod")()
+                Dim m As WTrgP.MaskProd = g.MdiChildren.OfType(Of WTrgP.MaskProd)().Single()
+                Vnesi(m, "txtSifArt", "002001", "txtKolic")
+                CType(SqlStandIn.Kontrola(m, "cmdPotvPec"), Button).PerformClick()
+                CType(SqlStandIn.Kontrola(m, "cmdKraj"), Button).PerformClick()
+            End Sub,
+            Function(f)
+                If TypeOf f Is WTrgP.KorNajavi Then
+                    SqlStandIn.VnesiNajava(f, "operator", "lozinka")
+                ElseIf TypeOf f Is WTrgP.NorrelorNacKasaGrid Then
+                    ' The whole amount in cash (F8), then confirmed.
+                    CType(SqlStandIn.Kontrola(f, "cmdPrikazi"), Button).PerformClick()
+                    CType(SqlStandIn.Kontrola(f, "btnPnlPotvrdi"), Button).PerformClick()
+                Else
+                    Return False
+                End If
+                Return True
+            End Function)
+        Assert.Empty(Poraki)
+        Assert.Matches("EXEC sp_StavkiPoDok @Sifra_OE=1, @Sifra_Dok=100, @Broj_Dok=\d+", Sql.Log())
+        Dim Smetka As String = File.ReadAllText(OicLog)
+        Assert.Contains("OpenReceipt() = True", Smetka)
+        Assert.Contains("ReceiptItem(""Sok portokal 1l"", A, 88.50, 1.00, l, 88.50) = True", Smetka)
+        Assert.Contains("CloseReceipt(88.50, 88.50, 0.00, fptIncrement) = True", Smetka)
     End Sub
 
     <Fact>
