@@ -723,6 +723,8 @@ CREATE TABLE Divizii (
     Sifra_Div INT PRIMARY KEY, ImeDiv, Sif_Prik, ImeStr, Gr_Div, ImeGrDiv, KojaSmetka, Sifra_PProces INT,
     Sifra_Art, Sledna_Div INT, Pol, Denovi INT
 );
+-- Web subgroups a subgroup is shown under (BazaPodgrWeb; the subgroup's web combo box): none.
+CREATE TABLE PodgrWeb (Sifra_PodgrWeb NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_PodgrWeb, Sifra_GrWeb);
 CREATE TABLE EdMeriList (EdMera NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeEdMera, OpisEdMera);
 CREATE TABLE Drugo2 (Sifra_2 INT PRIMARY KEY, Ime_2);
 CREATE TABLE ABARKOD (
@@ -765,6 +767,7 @@ CREATE VIEW lkp_Grupi AS SELECT Sifra_Gr AS Sifra, Ime_Gr AS Ime, '' AS Ime2 FRO
 CREATE VIEW lkp_Podgrupi AS SELECT Sifra_Podg AS Sifra, Ime_Podg AS Ime, Ime_Podg2 AS Ime2 FROM Podgrupi;
 CREATE VIEW lkp_EdMeriList AS SELECT EdMera AS Sifra, ImeEdMera AS Ime, '' AS Ime2 FROM EdMeriList;
 CREATE VIEW lkp_Divizii AS SELECT Sifra_Div AS Sifra, ImeDiv AS Ime, '' AS Ime2 FROM Divizii;
+CREATE VIEW lkp_PodgrWeb AS SELECT Sifra_PodgrWeb AS Sifra, Ime_PodgrWeb AS Ime, '' AS Ime2 FROM PodgrWeb;
 CREATE VIEW lkp_Drugo2 AS SELECT Sifra_2 AS Sifra, Ime_2 AS Ime, '' AS Ime2 FROM Drugo2;
 -- Database users and roles (the user-group fields of the privilege screens).
 CREATE VIEW lkp_SYSUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici
@@ -790,8 +793,9 @@ CREATE VIEW Matic_TipNarac AS SELECT *, Sifra_Nar AS Kluc FROM TipNarac;
 CREATE VIEW Matic_Tarifi AS SELECT *, Sifra_Tar AS Kluc FROM Tarifi;
 CREATE VIEW Matic_Grupi AS SELECT *, Sifra_Gr AS Kluc FROM Grupi;
 CREATE VIEW Matic_Divizii AS SELECT *, Sifra_Div AS Kluc FROM Divizii;
-CREATE VIEW Matic_Podgrupi AS SELECT p.*, p.Sifra_Podg AS Kluc, g.Ime_Gr, NULL AS Ime_PodgrWeb
-    FROM Podgrupi p LEFT JOIN Grupi g ON g.Sifra_Gr = p.Sifra_Gr;
+CREATE VIEW Matic_Podgrupi AS SELECT p.*, p.Sifra_Podg AS Kluc, g.Ime_Gr, w.Ime_PodgrWeb
+    FROM Podgrupi p LEFT JOIN Grupi g ON g.Sifra_Gr = p.Sifra_Gr LEFT JOIN PodgrWeb w ON w.Sifra_PodgrWeb = p.Sifra_PodgrWeb;
+CREATE VIEW Matic_PodgrWeb AS SELECT *, Sifra_PodgrWeb AS Kluc, NULL AS Ime_GrWeb FROM PodgrWeb;
 
 -- SP_BrisiMatic deletes through Matic_<table>: each view's trigger deletes the stored row.
 CREATE TRIGGER Matic_KatArt_Brisi INSTEAD OF DELETE ON Matic_KatArt BEGIN DELETE FROM KatArt WHERE Sifra_Art = OLD.Kluc; END;
@@ -802,6 +806,7 @@ CREATE TRIGGER Matic_TipNal_Brisi INSTEAD OF DELETE ON Matic_TipNal BEGIN DELETE
 CREATE TRIGGER Matic_TipNarac_Brisi INSTEAD OF DELETE ON Matic_TipNarac BEGIN DELETE FROM TipNarac WHERE Sifra_Nar = OLD.Kluc; END;
 CREATE TRIGGER Matic_Tarifi_Brisi INSTEAD OF DELETE ON Matic_Tarifi BEGIN DELETE FROM Tarifi WHERE Sifra_Tar = OLD.Kluc; END;
 CREATE TRIGGER Matic_Grupi_Brisi INSTEAD OF DELETE ON Matic_Grupi BEGIN DELETE FROM Grupi WHERE Sifra_Gr = OLD.Kluc; END;
+CREATE TRIGGER Matic_PodgrWeb_Brisi INSTEAD OF DELETE ON Matic_PodgrWeb BEGIN DELETE FROM PodgrWeb WHERE Sifra_PodgrWeb = OLD.Kluc; END;
 CREATE TRIGGER Matic_Divizii_Brisi INSTEAD OF DELETE ON Matic_Divizii BEGIN DELETE FROM Divizii WHERE Sifra_Div = OLD.Kluc; END;
 CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DELETE FROM Podgrupi WHERE Sifra_Podg = OLD.Kluc; END;
 
