@@ -1,0 +1,216 @@
+-- Stand-in for SQL Server, finance (issue 17): accounts, journals, postings, financial documents
+-- and their settlements, the cash book and bank statements, with the few rows the finance jobs
+-- start from. Procedures of this area: procs/ (sp_PodigniNalozi, SP_ZacuvajANFINDOK,
+-- SP_ZacuvajGStav, sp_IOS_Zatv, sp_KartIOS_Komint, sp_ZacuvajKasStav ...).
+
+-- Accounts (BazaAnal): DaliKupuv K for clients, D for suppliers; DaliOrg D for accounts kept per
+-- client. Cash 1020 and bank 1000 are the accounts of the cash book and the bank statements.
+CREATE TABLE Anal (
+    Kto_Anal NVARCHAR(10) PRIMARY KEY,
+    ImeAnal NVARCHAR(60),
+    ImeAnal2 NVARCHAR(60) DEFAULT '',
+    SImeAnal NVARCHAR(30) DEFAULT '',
+    SImeAnal2 NVARCHAR(30) DEFAULT '',
+    DaliOrg NCHAR(1) DEFAULT 'N',
+    DaliKupuv NCHAR(1) DEFAULT 'N',
+    DaliDev NCHAR(1) DEFAULT 'N',
+    OtvPrenos NCHAR(1) DEFAULT 'N',
+    MozeTrans NCHAR(1) DEFAULT 'D',
+    Kto_Sint NVARCHAR(10),
+    Prenos_PoOE NCHAR(1) DEFAULT 'N',
+    DanMaskGlk NCHAR(1) DEFAULT 'N',
+    Sufiks_Avt NVARCHAR(10) DEFAULT '',
+    DetalDiv NCHAR(1) DEFAULT 'N',
+    VoDDVPrijava NCHAR(1) DEFAULT 'N',
+    DevZatvDen NCHAR(1) DEFAULT 'N',
+    SoTrosok NCHAR(1) DEFAULT 'N',
+    DaliVidTros NCHAR(1) DEFAULT 'N',
+    DaliRazniTros NCHAR(1) DEFAULT 'N',
+    RaspPoArt NCHAR(1) DEFAULT 'N',
+    Str_Kto NVARCHAR(10) DEFAULT ''
+);
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('1000', 'Ziro smetka', '100');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('1020', 'Blagajna', '102');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint, DaliOrg, DaliKupuv) VALUES ('1200', 'Pobaruvanja od kupuvaci', '120', 'D', 'K');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint, DaliOrg, DaliKupuv) VALUES ('2200', 'Obvrski kon dobavuvaci', '220', 'D', 'D');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('7600', 'Prihodi od prodazba', '760');
+-- The code lookup (SP_lkpSleden_Anal) and the record reader (sp_PodigniMatic 'ANAL').
+CREATE VIEW lkp_Anal AS SELECT Kto_Anal AS Sifra, ImeAnal AS Ime, ImeAnal2 AS Ime2 FROM Anal;
+CREATE VIEW Matic_Anal AS SELECT Kto_Anal AS Kluc, * FROM Anal;
+
+-- Journals (BazaNalozi, BazaGKNal): Sts_Kniz D once posted; Zafaten D while a screen holds one
+-- (sp_Nal_Chk_I_Zaf, sp_Nal_Oslobodi). The current number per journal type is in BrNal.
+CREATE TABLE Nalozi (
+    Sifra_Nal INT,
+    Broj_Nal INT,
+    Datum_Nal DATETIME,
+    Sts_Kniz NCHAR(1) DEFAULT 'N',
+    Broj_Rek INT DEFAULT 0,
+    VleguvaVoRekap NCHAR(1) DEFAULT '',
+    Zafaten NCHAR(1) DEFAULT 'N',
+    PRIMARY KEY (Sifra_Nal, Broj_Nal)
+);
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (10, 1, '2026-12-01');
+INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('10', '1');
+
+-- Postings of the general ledger (BazaGStav). A posting with a client is a summary row (OdKade
+-- V, no amounts) linked through AvtVrski to the client's financial document in ANFINDOK.
+CREATE TABLE GStav (
+    GStID INTEGER PRIMARY KEY AUTOINCREMENT,
+    Sifra_Nal INT,
+    Broj_Nal INT,
+    Datum_Nal DATETIME,
+    Datum_Dok DATETIME,
+    Sifra_OE INT,
+    FDrugo1 NVARCHAR(20), FDrugo2 NVARCHAR(20), FDrugo3 NVARCHAR(20), FDrugo4 NVARCHAR(20), FDrugo5 NVARCHAR(20),
+    FGrOrg NVARCHAR(20),
+    FDr1_Kluc NVARCHAR(20), FDr2_Kluc NVARCHAR(20), FDr3_Kluc NVARCHAR(20), FDr4_Kluc NVARCHAR(20), FDr5_Kluc NVARCHAR(20),
+    FGr_Kluc NVARCHAR(20),
+    Kto_Anal NVARCHAR(10),
+    Dolzi DECIMAL(18,2) DEFAULT 0,
+    Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Dev_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Dev_Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Kurs DECIMAL(18,6) DEFAULT 0,
+    KojaVal NVARCHAR(3),
+    Str_Kto NVARCHAR(10),
+    Bazna_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Bazna_Pobaruva DECIMAL(18,2) DEFAULT 0,
+    OdKade NVARCHAR(2),
+    Sts_Kniz NCHAR(1),
+    KolkuVrski INT DEFAULT 0,
+    RbrNalog INT,
+    Opis NVARCHAR(100),
+    Opis2 NVARCHAR(100),
+    Datum_Vnes DATETIME DEFAULT CURRENT_TIMESTAMP,
+    Datum_Izm DATETIME,
+    Sifra_Oper NVARCHAR(10),
+    Sifra_OpIz NVARCHAR(10),
+    Sifra_Div NVARCHAR(10)
+);
+
+-- Financial documents (BazaFinDok): debit Dolzi or credit Pobaruva after the document type's
+-- Sifra_Za and TipDok. What is paid comes from the settlements in Zatv (view FinDok).
+CREATE TABLE ANFINDOK (
+    AnID INTEGER PRIMARY KEY AUTOINCREMENT,
+    Sifra_OE INT,
+    Sifra_Dok INT,
+    Broj_Dok INT,
+    BrojDok NVARCHAR(30) DEFAULT '',
+    Sifra_Nal INT,
+    Broj_Nal INT,
+    Datum_Nal DATETIME,
+    Kto NVARCHAR(10),
+    Kto_Kontra NVARCHAR(10),
+    Sifra_Za NCHAR(1),
+    Sifra_Kup NVARCHAR(10),
+    Dolzi DECIMAL(18,2) DEFAULT 0,
+    Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Dev_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Dev_Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Kurs DECIMAL(18,6) DEFAULT 0,
+    KojaVal NVARCHAR(3) DEFAULT '',
+    Sifra_Pat NVARCHAR(10),
+    Datum_Dok DATETIME,
+    Rok INT DEFAULT 0,
+    Sifra_Oper NVARCHAR(10),
+    Sifra_OpIz NVARCHAR(10),
+    Danok1 DECIMAL(18,2) DEFAULT 0,
+    Danok2 DECIMAL(18,2) DEFAULT 0,
+    DanokNeOdb DECIMAL(18,2) DEFAULT 0,
+    Opis NVARCHAR(100) DEFAULT '',
+    Broj_Kalk INT,
+    Sifra_DokDK NVARCHAR(10),
+    Odnadvor NVARCHAR(2) DEFAULT '',
+    TipDevKalk NVARCHAR(2) DEFAULT '',
+    Sifra_Nivo NVARCHAR(10),
+    SlobText NVARCHAR(1000) DEFAULT '',
+    Sifra_Div NVARCHAR(10),
+    DevZatvDen NCHAR(1) DEFAULT 'N'
+);
+-- Settlements: AnId1 the paying document, AnId2 the document it closes (sp_ZacuvajZatv).
+CREATE TABLE Zatv (
+    AnId1 INT,
+    AnId2 INT,
+    Iznos DECIMAL(18,2),
+    Iznos_Dev DECIMAL(18,2)
+);
+-- Links of a summary posting to its client documents (SP_ZacuvajAvtVrski).
+CREATE TABLE AvtVrski (
+    GStID INT,
+    AnID INT,
+    DokrID INT,
+    DokrZbID INT,
+    RbrNalog INT,
+    Dolzi DECIMAL(18,2) DEFAULT 0,
+    Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Dev_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Dev_Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Bazna_Dolzi DECIMAL(18,2) DEFAULT 0,
+    Bazna_Pobaruva DECIMAL(18,2) DEFAULT 0
+);
+-- Each financial document with what it has paid or been paid (both sides of Zatv), its names
+-- and the open amount; the procedures read documents through it.
+CREATE VIEW FinDok AS
+SELECT a.*,
+       CASE WHEN a.Dolzi <> 0 THEN z.Plateno ELSE 0 END AS Plateno_Dolzi,
+       CASE WHEN a.Dolzi <> 0 THEN 0 ELSE z.Plateno END AS Plateno_Pobar,
+       CASE WHEN a.Dev_Dolzi <> 0 THEN z.PlatenoDev ELSE 0 END AS Dev_Plat_Dolzi,
+       CASE WHEN a.Dev_Dolzi <> 0 THEN 0 ELSE z.PlatenoDev END AS Dev_Plat_Pobar,
+       a.Dolzi + a.Pobaruva - z.Plateno AS Otvoreno,
+       date(a.Datum_Dok, '+' || a.Rok || ' days') AS Datum_Dosp,
+       COALESCE(k.ImeKup, '') AS ImeKup, COALESCE(o.Imeorg, '') AS ImeOrg,
+       COALESCE(t.Imedok, '') AS ImeDok, COALESCE(n.ImeAnal, '') AS ImeAnal
+FROM ANFINDOK a
+JOIN (SELECT a2.AnID,
+             COALESCE((SELECT SUM(Iznos) FROM Zatv WHERE AnId1 = a2.AnID OR AnId2 = a2.AnID), 0) AS Plateno,
+             COALESCE((SELECT SUM(Iznos_Dev) FROM Zatv WHERE AnId1 = a2.AnID OR AnId2 = a2.AnID), 0) AS PlatenoDev
+      FROM ANFINDOK a2) z ON z.AnID = a.AnID
+LEFT JOIN Komint k ON k.Sifra_Kup = a.Sifra_Kup
+LEFT JOIN OrgEd o ON o.Sifra_oe = a.Sifra_OE
+LEFT JOIN TipDok t ON t.Sifra_dok = a.Sifra_Dok
+LEFT JOIN Anal n ON n.Kto_Anal = a.Kto;
+
+-- A supplier for the supplier card and specification.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('000002', 'Dobavuvac', 'Ulica 2', 'Bitola', '', '4030000000002', 'D');
+
+-- Financial document types (BazaFinDok.ProveriTipDok): TipDok 1 an invoice, 2 a payment; Sifra_Za
+-- 1 a buyer, 2 a supplier; KoeKto the accounts a document of the type may use. 801 and 802 are
+-- also the client documents a journal posting makes (TekParam TipFkup, TipFdob), 803 and 804
+-- the payments (TipUkup, TipUdob).
+UPDATE TipDok SET KoeKto = '1200' WHERE Sifra_dok = 801;
+UPDATE TipDok SET KoeKto = '2200' WHERE Sifra_dok = 802;
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
+    (803, 'Uplata od kupuvac', 10, 'UPLATA', 'N', 'N', '+', 'V', '2', '1', 'D', 'N', 'N', 'N', '1200'),
+    (804, 'Isplata na dobavuvac', 10, 'ISPLATA', 'N', 'N', '+', 'I', '2', '2', 'D', 'N', 'N', 'N', '2200');
+-- Journal type 10 asks a client on the client and supplier accounts (MoraSubAn); the cash book
+-- (30) and the bank statements (20) are kept on their account (Kto_Blag).
+UPDATE TipNal SET MoraSubAn = 'D', NorrelorDanok = 'N', NorrelorDanokDev = 'N' WHERE Sifra_Nal = 10;
+INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok, NorrelorDanokDev, Kto_Blag, Kto_Anal_Def_Blag) VALUES
+    (20, 'Izvod ziro smetka', 'D', 'D', 'D', 'N', 'N', '1000', '1200'),
+    (30, 'Blagajna', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
+
+
+-- Every document with a client that the client and supplier cards, specifications and open-item
+-- lists count: the financial documents (what Zatv and compensations closed of them is paid) and
+-- the material documents with a client (Dokr; paid what compensations closed). Debit Dolzi, credit
+-- Pobaruva; for a material document the buyer's side (Sifra_Za 1) owes, the supplier's is owed.
+CREATE VIEW KomintDok AS
+SELECT 'F' AS Izvor, f.AnID AS DokID, f.Sifra_OE, f.Sifra_Dok, f.Broj_Dok, f.BrojDok, f.Datum_Dok, f.Datum_Nal, f.Datum_Dosp,
+       f.Kto, f.Sifra_Za, f.Sifra_Kup, f.Dolzi, f.Pobaruva,
+       f.Plateno_Dolzi + CASE WHEN f.Dolzi <> 0 THEN k.Komp ELSE 0 END AS Plateno_Dolzi,
+       f.Plateno_Pobar + CASE WHEN f.Dolzi <> 0 THEN 0 ELSE k.Komp END AS Plateno_Pobar,
+       f.Danok1, f.Danok2, f.Opis, f.Sifra_Nal, f.Broj_Nal, f.Sifra_Pat, f.Sifra_Div, f.ImeDok, f.ImeKup
+FROM FinDok f
+JOIN (SELECT a.AnID, COALESCE((SELECT SUM(s.Dolzi + s.Pobaruva) FROM KompStav s WHERE s.Sifra_oe = a.Sifra_OE AND s.Sifra_dok = a.Sifra_Dok AND s.Broj_dok = a.Broj_Dok), 0) AS Komp
+      FROM ANFINDOK a) k ON k.AnID = f.AnID
+UNION ALL
+SELECT 'M', d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, COALESCE(NULLIF(d.Identif_Br, ''), CAST(d.Broj_dok AS TEXT)), d.Datum_dok, d.Datum_dok,
+       date(d.Datum_dok, '+' || COALESCE(d.Rok, 0) || ' days'), COALESCE(d.Kto, ''), d.Sifra_Za, d.Sifra_Kup,
+       CASE WHEN d.Sifra_Za = '1' THEN d.Toc200 ELSE 0 END, CASE WHEN d.Sifra_Za = '1' THEN 0 ELSE d.Toc200 END,
+       CASE WHEN d.Sifra_Za = '1' THEN COALESCE((SELECT SUM(s.Dolzi) FROM KompStav s WHERE s.Sifra_oe = d.Sifra_oe AND s.Sifra_dok = d.Sifra_dok AND s.Broj_dok = d.Broj_dok), 0) ELSE 0 END,
+       CASE WHEN d.Sifra_Za = '1' THEN 0 ELSE COALESCE((SELECT SUM(s.Pobaruva) FROM KompStav s WHERE s.Sifra_oe = d.Sifra_oe AND s.Sifra_dok = d.Sifra_dok AND s.Broj_dok = d.Broj_dok), 0) END,
+       COALESCE(d.Danok1, 0), COALESCE(d.Danok2, 0), COALESCE(d.Opis, ''), d.Sifra_nal, d.Broj_nal, d.Sifra_Pat, d.Sifra_Div,
+       COALESCE(t.ImeDok, ''), COALESCE(m.ImeKup, '')
+FROM Dokr d LEFT JOIN TipDok t ON t.Sifra_dok = d.Sifra_dok LEFT JOIN Komint m ON m.Sifra_Kup = d.Sifra_Kup
+WHERE COALESCE(d.Sifra_Kup, '') <> '';
