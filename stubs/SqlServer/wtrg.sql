@@ -769,9 +769,6 @@ CREATE VIEW lkp_EdMeriList AS SELECT EdMera AS Sifra, ImeEdMera AS Ime, '' AS Im
 CREATE VIEW lkp_Divizii AS SELECT Sifra_Div AS Sifra, ImeDiv AS Ime, '' AS Ime2 FROM Divizii;
 CREATE VIEW lkp_PodgrWeb AS SELECT Sifra_PodgrWeb AS Sifra, Ime_PodgrWeb AS Ime, '' AS Ime2 FROM PodgrWeb;
 CREATE VIEW lkp_Drugo2 AS SELECT Sifra_2 AS Sifra, Ime_2 AS Ime, '' AS Ime2 FROM Drugo2;
--- Database users and roles (the user-group fields of the privilege screens).
-CREATE VIEW lkp_SYSUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici
-    UNION SELECT Name, Name, '' FROM Kor_Grupa;
 
 -- Records (sp_PodigniMatic reads Matic_<table> WHERE Kluc = @Sifra): the row with the names of its
 -- linked codes.
