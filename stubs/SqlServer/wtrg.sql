@@ -604,10 +604,12 @@ CREATE TABLE Doznaki (
 CREATE TABLE KListaD (
     Broj INT
 );
--- Last journal number per journal type (ObrOdobrenija: SELECT Broj_Nal FROM BrNal).
+-- Last journal number per journal type (ObrOdobrenija: SELECT Broj_Nal FROM BrNal) and the date it
+-- was set (ObrPromBrNal lists it).
 CREATE TABLE BrNal (
     Sifra_Nal NVARCHAR(10) PRIMARY KEY COLLATE NOCASE,
-    Broj_Nal NVARCHAR(10)
+    Broj_Nal NVARCHAR(10),
+    Datum_Nal DATETIME DEFAULT CURRENT_TIMESTAMP
 );
 -- What category lists are kept by (MaskKatAsortListi needs two letters): G groups, A articles.
 ALTER TABLE Konfig ADD COLUMN KatAsortPoSto NVARCHAR(2);
@@ -726,7 +728,15 @@ CREATE TABLE Divizii (
 -- Web subgroups a subgroup is shown under (BazaPodgrWeb; the subgroup's web combo box): none.
 CREATE TABLE PodgrWeb (Sifra_PodgrWeb NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_PodgrWeb, Sifra_GrWeb);
 CREATE TABLE EdMeriList (EdMera NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeEdMera, OpisEdMera);
-CREATE TABLE Drugo2 (Sifra_2 INT PRIMARY KEY, Ime_2);
+CREATE TABLE Drugo2 (Sifra_2 INT PRIMARY KEY, Ime_2, DodOzn2, Sirina DECIMAL, Visina DECIMAL);
+-- The article's other marks (Drugo1 .. Drugo7, BazaDrugo; its combo boxes on the Podelba page), with
+-- the extra column each list has.
+CREATE TABLE Drugo1 (Sifra_1 INT PRIMARY KEY, Ime_1, CenaParam DECIMAL, CenaParam2 DECIMAL, Kompr);
+CREATE TABLE Drugo3 (Sifra_3 INT PRIMARY KEY, Ime_3, Tezina DECIMAL);
+CREATE TABLE Drugo4 (Sifra_4 INT PRIMARY KEY, Ime_4, Poraka);
+CREATE TABLE Drugo5 (Sifra_5 INT PRIMARY KEY, Ime_5);
+CREATE TABLE Drugo6 (Sifra_6 INT PRIMARY KEY, Ime_6);
+CREATE TABLE Drugo7 (Sifra_7 INT PRIMARY KEY, Ime_7, FormulaP);
 CREATE TABLE ABARKOD (
     Sifra_Art NVARCHAR(20) COLLATE NOCASE, Nom NVARCHAR(30), Drugo2 INT,
     ZaKolic DECIMAL DEFAULT 0, CenaPak DECIMAL DEFAULT 0, OpisPak
@@ -768,16 +778,25 @@ CREATE VIEW lkp_Podgrupi AS SELECT Sifra_Podg AS Sifra, Ime_Podg AS Ime, Ime_Pod
 CREATE VIEW lkp_EdMeriList AS SELECT EdMera AS Sifra, ImeEdMera AS Ime, '' AS Ime2 FROM EdMeriList;
 CREATE VIEW lkp_Divizii AS SELECT Sifra_Div AS Sifra, ImeDiv AS Ime, '' AS Ime2 FROM Divizii;
 CREATE VIEW lkp_PodgrWeb AS SELECT Sifra_PodgrWeb AS Sifra, Ime_PodgrWeb AS Ime, '' AS Ime2 FROM PodgrWeb;
+CREATE VIEW lkp_Drugo1 AS SELECT Sifra_1 AS Sifra, Ime_1 AS Ime, '' AS Ime2 FROM Drugo1;
 CREATE VIEW lkp_Drugo2 AS SELECT Sifra_2 AS Sifra, Ime_2 AS Ime, '' AS Ime2 FROM Drugo2;
+CREATE VIEW lkp_Drugo3 AS SELECT Sifra_3 AS Sifra, Ime_3 AS Ime, '' AS Ime2 FROM Drugo3;
+CREATE VIEW lkp_Drugo4 AS SELECT Sifra_4 AS Sifra, Ime_4 AS Ime, '' AS Ime2 FROM Drugo4;
+CREATE VIEW lkp_Drugo5 AS SELECT Sifra_5 AS Sifra, Ime_5 AS Ime, '' AS Ime2 FROM Drugo5;
+CREATE VIEW lkp_Drugo6 AS SELECT Sifra_6 AS Sifra, Ime_6 AS Ime, '' AS Ime2 FROM Drugo6;
+CREATE VIEW lkp_Drugo7 AS SELECT Sifra_7 AS Sifra, Ime_7 AS Ime, '' AS Ime2 FROM Drugo7;
 
 -- Records (sp_PodigniMatic reads Matic_<table> WHERE Kluc = @Sifra): the row with the names of its
 -- linked codes.
 CREATE VIEW Matic_KatArt AS SELECT k.*, k.Sifra_Art AS Kluc, NULL AS Ime_KHier, p.Ime_Podg,
-    NULL AS Ime_Brand, d.ImeKup AS Ime_Dobav, NULL AS Ime_1, b.Ime_2, NULL AS Ime_3, NULL AS Ime_4,
-    NULL AS Ime_5, NULL AS Ime_6, NULL AS Ime_7, v.ImeDiv, t.ImeTar
+    NULL AS Ime_Brand, d.ImeKup AS Ime_Dobav, d1.Ime_1, b.Ime_2, d3.Ime_3, d4.Ime_4,
+    d5.Ime_5, d6.Ime_6, d7.Ime_7, v.ImeDiv, t.ImeTar
     FROM KatArt k LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg LEFT JOIN Tarifi t ON t.Sifra_Tar = k.Sifra_Tar
     LEFT JOIN Komint d ON d.Sifra_Kup = k.Kto LEFT JOIN Drugo2 b ON b.Sifra_2 = k.Drugo2
-    LEFT JOIN Divizii v ON v.Sifra_Div = k.Sifra_Div;
+    LEFT JOIN Divizii v ON v.Sifra_Div = k.Sifra_Div LEFT JOIN Drugo1 d1 ON d1.Sifra_1 = k.Drugo1
+    LEFT JOIN Drugo3 d3 ON d3.Sifra_3 = k.Drugo3 LEFT JOIN Drugo4 d4 ON d4.Sifra_4 = k.Drugo4
+    LEFT JOIN Drugo5 d5 ON d5.Sifra_5 = k.Drugo5 LEFT JOIN Drugo6 d6 ON d6.Sifra_6 = k.Drugo6
+    LEFT JOIN Drugo7 d7 ON d7.Sifra_7 = k.Drugo7;
 CREATE VIEW Matic_Komint AS SELECT m.*, m.Sifra_Kup AS Kluc, NULL AS uces_nivo, NULL AS kasa_nivo,
     NULL AS KojaCenaNivo, NULL AS Rok_dosp_nivo, NULL AS ImeTip, NULL AS Ime_VPJ, NULL AS Ime_1K,
     NULL AS Ime_2K, NULL AS Ime_3K, NULL AS Ime_4K, NULL AS Ime_5K, NULL AS Ime_6K, NULL AS Ime_7K,
@@ -789,6 +808,13 @@ CREATE VIEW Matic_TipNal AS SELECT *, Sifra_Nal AS Kluc FROM TipNal;
 CREATE VIEW Matic_TipNarac AS SELECT *, Sifra_Nar AS Kluc FROM TipNarac;
 CREATE VIEW Matic_Tarifi AS SELECT *, Sifra_Tar AS Kluc FROM Tarifi;
 CREATE VIEW Matic_Grupi AS SELECT *, Sifra_Gr AS Kluc FROM Grupi;
+CREATE VIEW Matic_Drugo1 AS SELECT *, Sifra_1 AS Kluc FROM Drugo1;
+CREATE VIEW Matic_Drugo2 AS SELECT *, Sifra_2 AS Kluc FROM Drugo2;
+CREATE VIEW Matic_Drugo3 AS SELECT *, Sifra_3 AS Kluc FROM Drugo3;
+CREATE VIEW Matic_Drugo4 AS SELECT *, Sifra_4 AS Kluc FROM Drugo4;
+CREATE VIEW Matic_Drugo5 AS SELECT *, Sifra_5 AS Kluc FROM Drugo5;
+CREATE VIEW Matic_Drugo6 AS SELECT *, Sifra_6 AS Kluc FROM Drugo6;
+CREATE VIEW Matic_Drugo7 AS SELECT *, Sifra_7 AS Kluc FROM Drugo7;
 CREATE VIEW Matic_Divizii AS SELECT *, Sifra_Div AS Kluc FROM Divizii;
 CREATE VIEW Matic_Podgrupi AS SELECT p.*, p.Sifra_Podg AS Kluc, g.Ime_Gr, w.Ime_PodgrWeb
     FROM Podgrupi p LEFT JOIN Grupi g ON g.Sifra_Gr = p.Sifra_Gr LEFT JOIN PodgrWeb w ON w.Sifra_PodgrWeb = p.Sifra_PodgrWeb;
@@ -804,6 +830,13 @@ CREATE TRIGGER Matic_TipNarac_Brisi INSTEAD OF DELETE ON Matic_TipNarac BEGIN DE
 CREATE TRIGGER Matic_Tarifi_Brisi INSTEAD OF DELETE ON Matic_Tarifi BEGIN DELETE FROM Tarifi WHERE Sifra_Tar = OLD.Kluc; END;
 CREATE TRIGGER Matic_Grupi_Brisi INSTEAD OF DELETE ON Matic_Grupi BEGIN DELETE FROM Grupi WHERE Sifra_Gr = OLD.Kluc; END;
 CREATE TRIGGER Matic_PodgrWeb_Brisi INSTEAD OF DELETE ON Matic_PodgrWeb BEGIN DELETE FROM PodgrWeb WHERE Sifra_PodgrWeb = OLD.Kluc; END;
+CREATE TRIGGER Matic_Drugo1_Brisi INSTEAD OF DELETE ON Matic_Drugo1 BEGIN DELETE FROM Drugo1 WHERE Sifra_1 = OLD.Kluc; END;
+CREATE TRIGGER Matic_Drugo2_Brisi INSTEAD OF DELETE ON Matic_Drugo2 BEGIN DELETE FROM Drugo2 WHERE Sifra_2 = OLD.Kluc; END;
+CREATE TRIGGER Matic_Drugo3_Brisi INSTEAD OF DELETE ON Matic_Drugo3 BEGIN DELETE FROM Drugo3 WHERE Sifra_3 = OLD.Kluc; END;
+CREATE TRIGGER Matic_Drugo4_Brisi INSTEAD OF DELETE ON Matic_Drugo4 BEGIN DELETE FROM Drugo4 WHERE Sifra_4 = OLD.Kluc; END;
+CREATE TRIGGER Matic_Drugo5_Brisi INSTEAD OF DELETE ON Matic_Drugo5 BEGIN DELETE FROM Drugo5 WHERE Sifra_5 = OLD.Kluc; END;
+CREATE TRIGGER Matic_Drugo6_Brisi INSTEAD OF DELETE ON Matic_Drugo6 BEGIN DELETE FROM Drugo6 WHERE Sifra_6 = OLD.Kluc; END;
+CREATE TRIGGER Matic_Drugo7_Brisi INSTEAD OF DELETE ON Matic_Drugo7 BEGIN DELETE FROM Drugo7 WHERE Sifra_7 = OLD.Kluc; END;
 CREATE TRIGGER Matic_Divizii_Brisi INSTEAD OF DELETE ON Matic_Divizii BEGIN DELETE FROM Divizii WHERE Sifra_Div = OLD.Kluc; END;
 CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DELETE FROM Podgrupi WHERE Sifra_Podg = OLD.Kluc; END;
 

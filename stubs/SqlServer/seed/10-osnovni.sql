@@ -28,7 +28,7 @@ INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, D
 INSERT INTO Tarifi VALUES ('001', 'DDV 18% (A)', 18), ('002', 'DDV 5% (B)', 5);
 INSERT INTO DDVStapki VALUES ('2000-01-01 00:00:00', 18, 5);
 INSERT INTO EdMeriList VALUES ('kg', 'kilogram', ''), ('kom', 'parce', ''), ('l', 'litar', '');
-INSERT INTO Drugo2 VALUES (1, 'Domasno');
+INSERT INTO Drugo2 (Sifra_2, Ime_2) VALUES (1, 'Domasno');
 INSERT INTO Grupi (Sifra_Gr, Ime_Gr) VALUES ('001', 'Prehrana'), ('002', 'Pijaloci');
 INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES
     ('000001', 'Brasno i secer', '001'), ('000002', 'Sokovi', '002');
