@@ -604,12 +604,12 @@ CREATE TABLE Doznaki (
 CREATE TABLE KListaD (
     Broj INT
 );
--- Last journal number per journal type (ObrOdobrenija: SELECT Broj_Nal FROM BrNal) and the date it
--- was set (ObrPromBrNal lists it).
+-- Last journal number per journal type (ObrOdobrenija: SELECT Broj_Nal FROM BrNal) and the
+-- date it was set (ObrPromBrNal lists it).
 CREATE TABLE BrNal (
     Sifra_Nal NVARCHAR(10) PRIMARY KEY COLLATE NOCASE,
     Broj_Nal NVARCHAR(10),
-    Datum_Nal DATETIME DEFAULT CURRENT_TIMESTAMP
+    Datum_Nal DATETIME DEFAULT CURRENT_DATE
 );
 -- What category lists are kept by (MaskKatAsortListi needs two letters): G groups, A articles.
 ALTER TABLE Konfig ADD COLUMN KatAsortPoSto NVARCHAR(2);
@@ -785,6 +785,9 @@ CREATE VIEW lkp_Drugo4 AS SELECT Sifra_4 AS Sifra, Ime_4 AS Ime, '' AS Ime2 FROM
 CREATE VIEW lkp_Drugo5 AS SELECT Sifra_5 AS Sifra, Ime_5 AS Ime, '' AS Ime2 FROM Drugo5;
 CREATE VIEW lkp_Drugo6 AS SELECT Sifra_6 AS Sifra, Ime_6 AS Ime, '' AS Ime2 FROM Drugo6;
 CREATE VIEW lkp_Drugo7 AS SELECT Sifra_7 AS Sifra, Ime_7 AS Ime, '' AS Ime2 FROM Drugo7;
+-- Database users and roles (the user-group fields of the privilege screens).
+CREATE VIEW lkp_SYSUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici
+    UNION SELECT Name, Name, '' FROM Kor_Grupa;
 
 -- Records (sp_PodigniMatic reads Matic_<table> WHERE Kluc = @Sifra): the row with the names of its
 -- linked codes.
