@@ -156,6 +156,7 @@ Public Class MaskOpst
             Me.Dispose()
             PoDisposeSredi()
         End If
+        Return bTekBezUs
     End Function
 
     Public ReadOnly Property ImaIzmeni() As Boolean
