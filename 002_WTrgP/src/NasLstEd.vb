@@ -550,7 +550,7 @@ Public Class NasLstEd : Inherits ListView
         Me.BeginUpdate()
 
         Dim ListRedica As ListViewItem
-        For Each ListRedica In Me.Items
+        For Each ListRedica In New ArrayList(Me.Items)
             If ListRedica.SubItems(KolonaKriterium).Text.Trim = "" Then
                 ListRedica.Remove()
                 KolkuRedici -= 1
@@ -568,7 +568,7 @@ Public Class NasLstEd : Inherits ListView
         Me.BeginUpdate()
 
         Dim ListRedica As ListViewItem
-        For Each ListRedica In Me.Items
+        For Each ListRedica In New ArrayList(Me.Items)
             If ListRedica.SubItems(KolonaKriterium).Text.Trim = "" Then
                 ListRedica.Remove()
                 KolkuRedici -= 1
@@ -631,7 +631,7 @@ Public Class NasLstEd : Inherits ListView
 
         BeginUpdate()
         Dim ListRedica As ListViewItem
-        For Each ListRedica In Items
+        For Each ListRedica In New ArrayList(Items)
             ListRedica.Remove()
         Next
         EndUpdate()
@@ -644,7 +644,7 @@ Public Class NasLstEd : Inherits ListView
 
         BeginUpdate()
         Dim ListRedica As ListViewItem
-        For Each ListRedica In Items
+        For Each ListRedica In New ArrayList(Items)
             ListRedica.Remove()
         Next
         KolkuRedici = -1
