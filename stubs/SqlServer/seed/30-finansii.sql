@@ -221,3 +221,28 @@ SELECT 'M', d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, COALESCE(NULLIF(d.Ide
        COALESCE(t.ImeDok, ''), COALESCE(m.ImeKup, '')
 FROM Dokr d LEFT JOIN TipDok t ON t.Sifra_dok = d.Sifra_dok LEFT JOIN Komint m ON m.Sifra_Kup = d.Sifra_Kup
 WHERE COALESCE(d.Sifra_Kup, '') <> '';
+
+-- The cash book and the bank statements (BazaKasStav, MaskKasStav a-kasa): one entry per receipt
+-- (P_I P, Dolzi) or payout (I, Pobaruva) under a journal of type 30 (cash) or 20 (bank), the
+-- statement; an entry with a client keeps its financial document (AnID, types 811-814).
+CREATE TABLE KasStav (
+    KStaID INTEGER PRIMARY KEY AUTOINCREMENT,
+    Sifra_Nal INT, P_I NVARCHAR(1), Broj_Dok INT, TipBlag NVARCHAR(3) DEFAULT '', Broj_Nal INT, Dod_Datum DATETIME,
+    Kto_Anal NVARCHAR(10), Sifra_Kup NVARCHAR(10), Dolzi DECIMAL(18,2) DEFAULT 0, Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Dev_Dolzi DECIMAL(18,2) DEFAULT 0, Dev_Pobar DECIMAL(18,2) DEFAULT 0, Kurs DECIMAL(18,6) DEFAULT 0, KojaVal NVARCHAR(3),
+    Opis NVARCHAR(100), Opis2 NVARCHAR(100), Lice NVARCHAR(60), SMesto NVARCHAR(60), USG NVARCHAR(10), KasaGrupa NVARCHAR(10),
+    POsn DECIMAL(9,2) DEFAULT 0, Sifra_OE INT, Sifra_Div NVARCHAR(10), DokrId INT, Sifra_Nac NVARCHAR(10), Sifra_Pat NVARCHAR(10),
+    Danok1 DECIMAL(18,2) DEFAULT 0, Danok2 DECIMAL(18,2) DEFAULT 0, Kto_Osnovica NVARCHAR(10), AnID INT, Proknizen NVARCHAR(1) DEFAULT 'N',
+    Datum_Vnes DATETIME DEFAULT (datetime('now', 'localtime')), Datum_Izm DATETIME, Sifra_Oper NVARCHAR(10), Sifra_OpIz NVARCHAR(10)
+);
+CREATE TABLE KasStavDetal (KStaID INT, Rbr INT, Kto_Anal NVARCHAR(10), Iznos DECIMAL(18,2), Opis NVARCHAR(100));
+-- Open statements: bank 20/1 and cash 30/1.
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (20, 1, '2026-12-01'), (30, 1, '2026-12-01');
+INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('20', '1'), ('30', '1');
+-- The client documents of cash and bank entries (TekParam TipGot*): a buyer's payment in (813),
+-- a payout to a supplier (814), and their reversals (811, 812).
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
+    (811, 'Isplata na kupuvac (kasa)', 30, 'ISPLATA', 'N', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'N', '1200'),
+    (812, 'Uplata od dobavuvac (kasa)', 30, 'UPLATA', 'N', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'N', '2200'),
+    (813, 'Uplata od kupuvac (kasa)', 30, 'UPLATA', 'N', 'N', '+', 'V', '2', '1', 'D', 'N', 'N', 'N', '1200'),
+    (814, 'Isplata na dobavuvac (kasa)', 30, 'ISPLATA', 'N', 'N', '+', 'I', '2', '2', 'D', 'N', 'N', 'N', '2200');

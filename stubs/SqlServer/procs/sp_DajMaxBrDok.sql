@@ -1,0 +1,5 @@
+-- Stand-in for SQL Server: procedure sp_DajMaxBrDok @Sifra_Nal, @P_I, @DoBroj, @Broj_Dok OUTPUT
+-- (BazaKasStav.SledenBroj): the highest number of the cash or bank entries of the kind (below
+-- @DoBroj when given); the screen proposes the next one.
+SELECT COALESCE(MAX(Broj_Dok), 0) AS Broj_Dok FROM KasStav
+WHERE Sifra_Nal = CAST(@Sifra_Nal AS INTEGER) AND P_I = @P_I AND (@DoBroj IS NULL OR Broj_Dok < @DoBroj);
