@@ -1,15 +1,14 @@
 -- Stand-in for SQL Server: procedure sp_Anal_MatDok, the analytics of material documents
--- (a-analmatdok, IzvMater.AnalMatDok): one row per stored document (view AnalStavr) with its client
--- and its value without tax (Iznos), discount, tax and value with tax; @BezOdbRabat 'D?' gives the
--- value before the discount. Filters: unit (@Sifra_OE, or the list @KoiOE), type (@Sifra_Dok, or the
--- list @TipDok), journal type, number and date ranges, client, direction (@VlIzl), receiving unit,
--- object, sale place, agent, preparer, division, carrier, contract number and fiscal receipt
--- (@PecFisc 'D' printed, 'N' not).
+-- (a-analmatdok, IzvMater.AnalMatDok; a-det_preg_matdok, IzvMater.DetalenMatDok): one row per stored document (view AnalStavr)
+-- with its client, entry time (Datum_Vnes) and value without tax (Iznos), discount, tax and value with
+-- tax; @BezOdbRabat 'D?' gives the value before the discount. Filters (a null one
+-- lets everything through): unit (@Sifra_OE, or the list @KoiOE), type (@Sifra_Dok, or the list @TipDok),
+-- journal type, number and date ranges, client, direction (@VlIzl), receiving unit, object, sale place,
+-- agent, preparer, division, carrier, contract number and fiscal receipt (@PecFisc 'D' printed, 'N' not).
 SELECT Sifra_OE, ImeOrg, Sifra_Dok, ImeDok, Broj_Dok, Datum_Dok, VlIzl, Sifra_Nal, Broj_Nal, Sifra_Kup, ImeKup, SMesto,
-       SUM(Kolic) AS Kolic,
+       Spremil, Datum_Vnes, SUM(Kolic) AS Kolic,
        SUM(Iznos) + CASE WHEN @BezOdbRabat LIKE 'D%' THEN SUM(Rabat) ELSE 0 END AS Iznos,
-       SUM(Rabat) AS Rabat, SUM(Danok) AS Danok,
-       SUM(Iznos) + SUM(Danok) AS IznosSoDanok
+       SUM(Rabat) AS Rabat, SUM(Danok) AS Danok, SUM(Iznos) + SUM(Danok) AS IznosSoDanok
 FROM AnalStavr
 WHERE (@Sifra_OE IS NULL OR Sifra_OE = @Sifra_OE) AND (@KoiOE IS NULL OR ',' || @KoiOE || ',' LIKE '%,' || Sifra_OE || ',%')
   AND (@Sifra_Dok IS NULL OR Sifra_Dok = @Sifra_Dok) AND (@TipDok IS NULL OR ',' || @TipDok || ',' LIKE '%,' || Sifra_Dok || ',%')

@@ -8,8 +8,8 @@
 -- out excluded articles; without @SiteArt 'D' only articles with items in the unit.
 -- @Tip_Podr orders: A by name, G by group, P by subgroup, L by location, otherwise by code.
 SELECT * FROM (
-  SELECT a.Sifra_Art, a.ImeArt, a.EdMera, p.Sifra_gr AS Sifra_Gr, g.Ime_Gr, a.Sifra_Podg, p.Ime_Podg,
-         a.Sifra_Tar, IFNULL(t.ProcOsn, 0) AS ProcOsn, a.Lokacija, a.Kto,
+  SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, g.Ime_Gr, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg,
+         a.Sifra_Tar AS Sifra_Tar, IFNULL(t.ProcOsn, 0) AS ProcOsn, a.Lokacija AS Lokacija, a.Kto AS Kto,
          IFNULL(z.Vlez, 0) AS Vlez, IFNULL(z.Izlez, 0) AS Izlez, IFNULL(z.Vlez, 0) - IFNULL(z.Izlez, 0) AS Zaliha,
          COALESCE(NULLIF(a.MalCena, 0), z.PoslCena, 0) AS Cena, 'D' AS DanCena,
          IFNULL(NULLIF(a.ImaKomerc, 0), 1) AS ImaKomerc,

@@ -4,7 +4,7 @@
 -- stock, and their values at the items' prices (@KojaCena N or P: purchase price, otherwise the
 -- document price), with tax when @SoDDV is 'D'. Filters: article range, client, group, subgroup,
 -- location, active flag and the list of document types @TipDok.
-SELECT a.Sifra_Art, a.ImeArt, a.EdMera, p.Sifra_gr AS Sifra_Gr, a.Sifra_Podg, p.Ime_Podg,
+SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg,
        SUM(CASE WHEN x.Pred THEN x.Kol ELSE 0 END) AS PocSost,
        SUM(CASE WHEN NOT x.Pred AND x.VlIzl = 'V' THEN x.Kolic ELSE 0 END) AS Vlez,
        SUM(CASE WHEN NOT x.Pred AND x.VlIzl = 'I' THEN x.Kolic ELSE 0 END) AS Izlez,

@@ -11,9 +11,9 @@ SELECT d.DokrID, d.Sifra_oe AS Sifra_OE, o.Imeorg AS ImeOrg, d.Sifra_dok AS Sifr
        d.Broj_dok AS Broj_Dok, d.Datum_dok AS Datum_Dok, d.Sifra_nal AS Sifra_Nal, d.Broj_nal AS Broj_Nal, d.VlIzl,
        d.Sifra_Za, d.Sifra_Prim, d.Sifra_Kup, k.ImeKup, k.SMesto, d.Sifra_Obj, d.Sifra_Mest, d.Sifra_Pat, d.Spremil,
        d.Sifra_Div, d.Sifra_Prev, d.DogBr, IFNULL(d.Pec_Fisc, 0) AS Pec_Fisc, d.Datum_Ispor, d.Sifra_Mas, d.Datum_Vnes,
-       s.DokID, s.RBr, s.Sifra_Art, a.ImeArt, a.EdMera, a.Sifra_Podg, p.Ime_Podg, p.Sifra_gr AS Sifra_Gr, s.PTar,
+       s.DokID, s.RBr, s.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg, p.Sifra_gr AS Sifra_Gr, s.PTar,
        IFNULL(s.POsn, 0) AS POsn, IFNULL(s.Kolic, 0) AS Kolic, COALESCE(s.DokCena, s.Cena, 0) AS DokCena,
-       IFNULL(s.Uces, 0) AS Uces,
+       IFNULL(s.Uces, 0) AS Uces, COALESCE(s.NabCena, s.DokCena, s.Cena, 0) AS NabCena,
        ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
              / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END), 2) AS Iznos,
        ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * IFNULL(s.Uces, 0) / 100.0
