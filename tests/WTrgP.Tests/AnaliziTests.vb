@@ -70,7 +70,7 @@ Public Class AnaliziTests
 
         Assert.True(Odbieno)
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=1, @Koi_Artikli='S'", Sql.Log())
-        Assert.Equal({"002001 60 12 48"}, Redici)
+        Assert.Equal({"002001 110 12 98"}, Redici)
     End Sub
 
     <Fact>
@@ -86,7 +86,7 @@ Public Class AnaliziTests
 
         Assert.Empty(Poraki)
         Assert.Contains("@Sifra_Podg='000001'", Sql.Log())
-        Assert.Equal({"001001 65 120", "001002 70 80"}, Redici)
+        Assert.Equal({"001001 65 120", "001002 70 130"}, Redici)
     End Sub
 
     <Fact>
@@ -106,10 +106,10 @@ Public Class AnaliziTests
 
         Assert.Empty(Poraki)
         Assert.Contains("@Sifra_Kup='000001'", Sql.Log())
-        ' The receipt of 11-10 (100 x 45 at 5 %, 60 x 50 at 18 %), then the invoice of 12-05 (20 x 60,
-        ' 12 x 75 less 10 %); per subgroup with tax.
-        Assert.Equal({"20 1 7500 0 765", "10 1 2010 90 205.8"}, Dokumenti)
-        Assert.Equal({"000001 5985", "000002 4495.8"}, Podgrupi)
+        ' The receipt of 11-10 (100 x 45 at 5 %, 60 x 50 at 18 %), the shop's receipt of 12-01
+        ' (seed/50-prodazba.sql), the invoice of 12-05 (20 x 60, 12 x 75 less 10 %); per subgroup with tax.
+        Assert.Equal({"20 1 7500 0 765", "102 1 4750 0 562.5", "10 1 2010 90 205.8"}, Dokumenti)
+        Assert.Equal({"000001 8347.5", "000002 7445.8"}, Podgrupi)
     End Sub
 
     <Fact>
@@ -134,7 +134,7 @@ Public Class AnaliziTests
 
         Assert.True(Odbieno)
         Assert.Contains("@Sifra_Art_Od='001002'", Sql.Log())
-        Assert.Equal({"001002 100 0 20 80", "002001 60 0 12 48"}, Redici)
+        Assert.Equal({"001002 100 50 20 130", "002001 60 50 12 98"}, Redici)
     End Sub
 
     <Fact>
@@ -152,7 +152,7 @@ Public Class AnaliziTests
 
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_Stavr_RazlProd @Sifra_OE=", Sql.Log())
-        Assert.Equal({"20 1 60 0", "10 1 0 12"}, Stavki)
+        Assert.Equal({"20 1 60 0", "102 1 50 0", "10 1 0 12"}, Stavki)
         Assert.Equal({"1 48 90 95 240"}, Razliki)
     End Sub
 

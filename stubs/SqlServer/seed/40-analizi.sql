@@ -51,3 +51,4 @@ FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS RBr, '001002' AS Art, 100 AS Kolic, 45 
 WHERE d.Sifra_oe = 1 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.Datum_dok IN ('2026-11-10', '2026-12-05');
 INSERT INTO RazlProd (Sifra_oe, Broj_RazlProd, VlIzl, Iznos_Razl, Datum_Dok, Sifra_Art, PTar, POsn, Kolic, StaraCena, NovaCena, DanVredn)
 VALUES (1, 1, 'V', 240, '2026-12-10', '002001', '001', 18, 48, 90, 95, 'D');
+
