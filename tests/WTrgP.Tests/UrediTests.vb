@@ -1,0 +1,276 @@
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The devices, from the tile box the workstation UREDI gets from KonfMeniUser (WTrgP started
+''' with OZN=UREDI): the scale on a serial line (a-magstavr), labels of changed prices
+''' (a-pec_labeli), scanner orders (a-nar-odscanpal) and the OIC fiscal printer. A serial device is
+''' played on the far end of a socat pty pair whose near end is the COM port (RS232_COM&lt;n&gt;).
+''' </summary>
+<Collection("WTrgP")>
+Public Class UrediTests
+    Implements IDisposable, IClassFixture(Of UrediTests.Stampac)
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Labeli As Stampac
+    Private ReadOnly Poraki As New List(Of String)
+    Private ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-uredi-" & Guid.NewGuid().ToString("N"))
+
+    ''' <summary>
+    ''' A CUPS server of the tests' own (cupsd on a socket, CUPS_SERVER) with one queue, Labeli, whose
+    ''' jobs stay in its spool folder. It starts before the program first asks for printers, which
+    ''' Mono and CUPS then keep for the process.
+    ''' </summary>
+    Public Class Stampac
+        Implements IDisposable
+        Public ReadOnly Spool As String
+        Private ReadOnly Cupsd As Process
+
+        Public Sub New()
+            Dim D As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-cups-" & Guid.NewGuid().ToString("N"))
+            Spool = Path.Combine(D, "spool")
+            For Each p As String In {"spool", "cache", "state", "log", "tmp"}
+                Directory.CreateDirectory(Path.Combine(D, p))
+            Next
+            File.WriteAllText(Path.Combine(D, "cupsd.conf"), "Listen " & D & "/cups.sock" & vbLf & "PreserveJobFiles Yes" & vbLf &
+                              "<Policy default>" & vbLf & "<Limit All>" & vbLf & "Order deny,allow" & vbLf & "</Limit>" & vbLf & "</Policy>" & vbLf)
+            File.WriteAllText(Path.Combine(D, "cups-files.conf"), "FileDevice Yes" & vbLf & "ServerRoot " & D & vbLf & "RequestRoot " & Spool & vbLf &
+                              "CacheDir " & D & "/cache" & vbLf & "StateDir " & D & "/state" & vbLf & "TempDir " & D & "/tmp" & vbLf & "ErrorLog " & D & "/log/error_log" & vbLf)
+            Cupsd = Process.Start(New ProcessStartInfo("cupsd", "-f -c " & D & "/cupsd.conf -s " & D & "/cups-files.conf") With {.UseShellExecute = False})
+            Environment.SetEnvironmentVariable("CUPS_SERVER", D & "/cups.sock")
+            For i As Integer = 1 To 50
+                If File.Exists(D & "/cups.sock") Then Exit For
+                Thread.Sleep(100)
+            Next
+            Process.Start(New ProcessStartInfo("lpadmin", "-p Labeli -E -v file:/dev/null -m raw") With {.UseShellExecute = False}).WaitForExit()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Cupsd.Kill()
+        End Sub
+    End Class
+
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As Stampac)
+        Sql = Fixture
+        Labeli = Printer
+        Directory.CreateDirectory(Papka)
+        SqlStandIn.Postavi("MeniOznPCIkona", "UREDI")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        SqlStandIn.Postavi("MeniOznPCIkona", "")
+    End Sub
+
+    ''' <summary>Opens a code of the UREDI tile box as the workstation's menu holds it.</summary>
+    Private Shared Function OdUredi(ByVal Kod As String) As Action
+        Return Sub()
+                   Dim Kvadrati = CType(GetType(WTrgP.MeniDef).GetField("MeniKvadr", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), String()())
+                   Assert.Equal({"Uredi", "a-magstavr", "a-pec_labeli", "a-nar-odscanpal"}, Kvadrati(0))
+                   SqlStandIn.Meni(Kod)()
+               End Sub
+    End Function
+
+    ''' <summary>Runs Test with COM n on a socat pty pair; Test plays the device on its far end.</summary>
+    Private Sub SoUred(ByVal Com As Integer, ByVal Test As Action(Of FileStream))
+        Dim Port As String = Path.Combine(Papka, "com" & Com), Ured As String = Path.Combine(Papka, "ured" & Com)
+        Dim Socat As Process = Process.Start(New ProcessStartInfo("socat", "pty,raw,echo=0,link=" & Port & " pty,raw,echo=0,link=" & Ured) With {.UseShellExecute = False})
+        Try
+            For i As Integer = 1 To 50
+                If File.Exists(Port) AndAlso File.Exists(Ured) Then Exit For
+                Thread.Sleep(100)
+            Next
+            Environment.SetEnvironmentVariable("RS232_COM" & Com, Port)
+            Using Drug As New FileStream(Ured, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
+                Test(Drug)
+            End Using
+        Finally
+            Socat.Kill()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program and runs Otvori in its main window. A timer of the test's own hands each
+    ''' open dialog of type T to Korak at every tick, and closes any other window that comes up,
+    ''' writing its text down in Poraki. Korak must not wait: a device's dialog opens its port after a
+    ''' DoEvents in its Load, or runs its whole transfer in a tick of its own.
+    ''' </summary>
+    Private Sub VoGlaven(Of T As Form)(ByVal Otvori As Action(Of WTrgP.mdiPrv), ByVal Korak As Action(Of T))
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Tajmer As New System.Windows.Forms.Timer With {.Interval = 200}
+                    AddHandler Tajmer.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not x.IsMdiChild AndAlso x IsNot g).ToList()
+                                If TypeOf f Is T Then
+                                    Korak(CType(f, T))
+                                Else
+                                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                    f.Close()
+                                End If
+                            Next
+                        End Sub
+                    Tajmer.Start()
+                    Otvori(g)
+                End Using
+            End Sub))
+    End Sub
+
+    ''' <summary>Types into a field as a user does, so that its Validated handler runs.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Pole As String, ByVal Tekst As String, ByVal Sledno As String)
+        SqlStandIn.Kontrola(Ekran, Pole).Focus()
+        SqlStandIn.Kontrola(Ekran, Pole).Text = Tekst
+        SqlStandIn.Kontrola(Ekran, Sledno).Focus()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Cekaj(ByVal Uslov As Func(Of Boolean), ByVal Sekundi As Integer)
+        Dim Kraj As Date = Date.Now.AddSeconds(Sekundi)
+        While Not Uslov() AndAlso Date.Now < Kraj
+            Application.DoEvents()
+            Thread.Sleep(50)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub VagaNaSeriskaLinijaJaDavaKolicinataNaStavkata()
+        ' The scale (SeriskiOdVaga) sends CR-terminated lines, here every 250 ms; the weight is
+        ' characters 8-15. Once no line comes for about five seconds the weight is stable and fills
+        ' the row.
+        Dim Tezina As String = "", Kolic As String = ""
+        SoUred(1, Sub(Ured)
+                      Using Zapri As New ManualResetEventSlim
+                          Dim Vaga As New Thread(Sub()
+                                                     Dim Red As Byte() = Text.Encoding.ASCII.GetBytes("ST,GS,+ 0012.345kg" & vbCr)
+                                                     While Not Zapri.Wait(250)
+                                                         Ured.Write(Red, 0, Red.Length)
+                                                     End While
+                                                 End Sub)
+                          Vaga.Start()
+                          Try
+                              VoGlaven(Of WTrgP.NorrelorOdVaga)(
+                                  Sub(g)
+                                      OdUredi("a-magstavr")()
+                                      Dim m As WTrgP.MaskMagStavr = g.MdiChildren.OfType(Of WTrgP.MaskMagStavr)().Single()
+                                      Vnesi(m, "txtSifOETros", "1", "txtSifDok")
+                                      Vnesi(m, "txtSifDok", "20", "txtBrDok")
+                                      SqlStandIn.Kontrola(m, "txtSifra_kup").Focus()
+                                      Application.DoEvents()
+                                      CType(SqlStandIn.Kontrola(m, "cmdOdVaga"), Button).PerformClick()
+                                      Kolic = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).Pole("kolic", 1)
+                                      CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                                      CType(SqlStandIn.Kontrola(m, "cmdKraj"), Button).PerformClick()
+                                  End Sub,
+                                  Sub(v)
+                                      If Tezina <> "" Then
+                                          ' Stable: the row is filled and the dialog clears its weight.
+                                          If SqlStandIn.Kontrola(v, "txtTezina").Text = "" Then CType(SqlStandIn.Kontrola(v, "cmdVoRed"), Button).PerformClick()
+                                      ElseIf SqlStandIn.Kontrola(v, "txtSifArt").Text = "" Then
+                                          Vnesi(v, "txtSifArt", "001001", "txtTara")
+                                      ElseIf SqlStandIn.Kontrola(v, "txtTezina").Text <> "" Then
+                                          Tezina = SqlStandIn.Kontrola(v, "txtTezina").Text
+                                          Zapri.Set()
+                                      End If
+                                  End Sub)
+                          Finally
+                              Zapri.Set()
+                              Vaga.Join()
+                          End Try
+                      End Using
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(12.345D, CDec(Tezina))
+        Assert.Equal(12.345D, CDec(Kolic))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=20", Log)
+        Assert.Matches("EXEC sp_ZacuvajMagStavr @DokrId=\d+, @Rbr=1, @Sifra_Oe='1', @VlIzl='V', @Sifra_Art='001001', @Kolic=12\.345", Log)
+    End Sub
+
+    <Fact>
+    Public Sub SkenerotPrakaZapisiOdKoiSePraviNaracka()
+        ' scanpal_xp 'X': after the installation's c:\scanpal\wzemi.bat, ScanRut takes the records
+        ' on COM Port_Scanp (3): "qyqy", the record, a two-character sum and CR, answered ACK; the
+        ' first record counts the others ("qkqk2"), three Chr(200) end. A record is the article's
+        ' code (6 characters) and the quantity.
+        Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\scanpal\wzemi.bat")
+        Dim Mapa As String = Path.Combine(Environment.CurrentDirectory, "c:")
+        Process.Start("sh", "-c ""mkdir -p '" & Mapa & "/scanpal' && printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "' && cp '" & Bat & "' '" & Mapa & "/scanpal/wzemi.bat'""").WaitForExit()
+        Dim Zapisi As New List(Of Byte)
+        For Each z As String In {"qkqk2", "0010015", "0010023"}
+            Dim Suma As Integer = ("qyqy" & z).Sum(Function(c) AscW(c))
+            Zapisi.AddRange(Text.Encoding.ASCII.GetBytes("qyqy" & z))
+            Zapisi.AddRange({Suma \ 256, Suma Mod 256}.Select(Function(b) CByte(If(b = 13, 14, b))))
+            Zapisi.Add(13)
+        Next
+        Zapisi.AddRange({200, 200, 200})
+        Dim Tekst As String = ""
+
+        Try
+            SoUred(3, Sub(Ured)
+                          ' The scanner sends once the program asks (NAK).
+                          Dim Skener As New Thread(Sub()
+                                                       Try
+                                                           Dim Primeno As String = ""
+                                                           While Not Primeno.Contains("NAK")
+                                                               Primeno &= ChrW(Ured.ReadByte())
+                                                           End While
+                                                           Ured.Write(Zapisi.ToArray(), 0, Zapisi.Count)
+                                                       Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is ArgumentException
+                                                           ' The line went down: nothing was asked.
+                                                       End Try
+                                                   End Sub) With {.IsBackground = True}
+                          Skener.Start()
+                          VoGlaven(Of WTrgP.ScanRut)(
+                              Sub(g)
+                                  OdUredi("a-nar-odscanpal")()
+                                  Dim o As WTrgP.ObrDokOdScanpal = g.MdiChildren.OfType(Of WTrgP.ObrDokOdScanpal)().Single()
+                                  Vnesi(o, "txtSifra_kup", "000001", "txtDatum")
+                                  CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                                  Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                                  CType(SqlStandIn.Kontrola(o, "cmdKraj"), Button).PerformClick()
+                              End Sub,
+                              Sub(s)
+                              End Sub)
+                      End Sub)
+        Finally
+            Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "'").WaitForExit()
+        End Try
+
+        ' The one window besides: how many copies to print (Izbor.Opcii), closed, so none.
+        Assert.Single(Poraki)
+        Assert.Contains("Prevzemeno vo dokument 1-951/1", Tekst)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajNaracki @Sifra_oe=1, @Sifra_nar=951, @Broj_nar=1 OUTPUT, @identif_br='', @Sifra_Kup='000001'", Log)
+        Assert.Contains("@Broj_nar=1, @RBr=1, @Sifra_art='001001', @Kolic=5,", Log)
+        Assert.Contains("@Broj_nar=1, @RBr=2, @Sifra_art='001002', @Kolic=3,", Log)
+    End Sub
+
+    <Fact>
+    Public Sub EtiketaNaPromenetaCenaSePecatiNaStampacot()
+        ' The label printer is Konfig.xml's Stampac (here in the test's own copy of Konfig.xml).
+        ' The printed page's text is read back with Ghostscript.
+        Sql.VoEkran(Of WTrgP.PodgPecLabeli)(Poraki,
+            Sub()
+                File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac></Konfig>"))
+                SqlStandIn.Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
+                OdUredi("a-pec_labeli")()
+            End Sub,
+            Sub(p)
+                Assert.Equal("Labeli", SqlStandIn.Kontrola(p, "lblStampac").Text)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Directory.GetFiles(Labeli.Spool, "d*").Single()) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Strana As String = Gs.StandardOutput.ReadToEnd()
+        Gs.WaitForExit()
+        Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=1, @KoiOE=NULL, @Datum_Od='" & Date.Today.ToString("yyyy-MM-dd"), Sql.Log())
+        ' Code, barcode, name and the price block (of the price 60 only its fraction and the currency
+        ' print under Mono: README).
+        Dim Redovi As String() = Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(r) r.Trim()).ToArray()
+        Assert.Equal({"001002", "5310000000029", "SECER KRISTAL 1KG"}, Redovi.Take(3))
+        Assert.Contains("den.", Redovi)
+    End Sub
+
+End Class
