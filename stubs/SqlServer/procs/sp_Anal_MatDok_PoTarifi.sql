@@ -1,9 +1,13 @@
 -- Stand-in for SQL Server: procedure sp_Anal_MatDok_PoTarifi, the tax-rate part of the analytics of
 -- material documents (a-det_preg_matdok, IzvMater.DetalenMatDok) and the turnover by tax rate
 -- (a-promtar, IzvMater.PromTar): the items of the documents sp_Anal_MatDok lists (the same filters),
--- summed per tax rate (PTar, POsn): value without tax, discount, tax and value with tax.
-SELECT PTar, POsn, SUM(Kolic) AS Kolic, SUM(Iznos) AS Iznos, SUM(Rabat) AS Rabat, SUM(Danok) AS Danok,
-       SUM(Iznos) + SUM(Danok) AS IznosSoDanok
+-- summed per tax rate (PTar, POsn): value without tax, discount, tax and value with tax; for the
+-- turnover by tax rate (IzvPreglMater.FormirajTabela) also as MagIznos, MagIznosDan and Danok1, with
+-- the purchase value (NabIznos, NabVr) and its tax (PDanok1).
+SELECT PTar, POsn, POsn AS POsnPren, SUM(Kolic) AS Kolic, SUM(Iznos) AS Iznos, SUM(Rabat) AS Rabat, SUM(Danok) AS Danok,
+       SUM(Iznos) + SUM(Danok) AS IznosSoDanok, SUM(Iznos) AS MagIznos, SUM(Iznos) + SUM(Danok) AS MagIznosDan,
+       SUM(Danok) AS Danok1, 0 AS Danok2, ROUND(SUM(Kolic * NabCena), 2) AS NabIznos, ROUND(SUM(Kolic * NabCena), 2) AS NabVr,
+       ROUND(SUM(Kolic * NabCena * POsn / 100.0), 2) AS PDanok1, 0 AS PDanok2
 FROM AnalStavr
 WHERE Sifra_Art IS NOT NULL
   AND (@Sifra_OE IS NULL OR Sifra_OE = @Sifra_OE) AND (@KoiOE IS NULL OR ',' || @KoiOE || ',' LIKE '%,' || Sifra_OE || ',%')
