@@ -137,6 +137,42 @@ Public Class AnaliziTests
         Assert.Equal({"001002 100 50 20 130", "002001 60 50 12 98"}, Redici)
     End Sub
 
+    ''' <summary>
+    ''' The other reports of the menu, each from its screen for unit 1 and the dates 11-01 to 12-31
+    ''' of the seed's documents (the stock at orders has no dates): the procedure it runs and the first column of the rows the viewer
+    ''' shows (documents as type/number, articles, tax rates, orders, document types).
+    ''' </summary>
+    <Theory>
+    <InlineData("a-AMD-brz", "sp_AMD_BRZ", "Sifra_Dok", "20 102 10", True)>
+    <InlineData("a-AMD_vreme", "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "20 10 102", True)>
+    <InlineData("a-det_preg_matdok", "sp_Anal_MatDok_PoTarifi", "POsn", "18 5", True)>
+    <InlineData("a-listarabat", "sp_Anal_MatDok_Art", "Sifra_Art", "001002 002001", True)>
+    <InlineData("a-ORC_podok", "sp_Anal_MatDok_ORC_PoArt", "Sifra_Art", "001002 002001", True)>
+    <InlineData("a-promtar", "sp_PrometTarifi", "POsn", "18 5", True)>
+    <InlineData("a-anal_naracki", "sp_Pregled_Narac", "Broj_Nar", "1", True)>
+    <InlineData("a-sumpregl_podok", "sp_Pregl_Sumaren_PoDok", "Sifra_Dok", "10 20 102", True)>
+    <InlineData("a-odjava", "sp_stavr_prom_art_n", "Sifra_Art", "001001 001002 002001", True)>
+    <InlineData("a-zal_ponar", "sp_SoNar_zaliha_oe", "Sifra_Art", "001001 002001", False)>
+    Public Sub DrugiIzvestaiOdMenito(ByVal Kod As String, ByVal Procedura As String, ByVal Kolona As String, ByVal Redici As String, ByVal SoDatumi As Boolean)
+        Dim Procitani As String = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                If SoDatumi Then
+                    CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                    CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                End If
+                Prikazi(p, False)
+                Dim Izv As WTrgP.IzvPreglOpst = Izvestaj()
+                Procitani = String.Join(" ", RediciVoPregled(Izv, Izv.dsTek.Tables.IndexOf(Procedura) + 1, Kolona))
+                Izv.Close()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC " & Procedura & " ", Sql.Log())
+        Assert.Equal(Redici, Procitani)
+    End Sub
+
     <Fact>
     Public Sub KarticaArtiklSoRazlikiVoCeni()
         Dim Stavki As String() = Nothing, Razliki As String() = Nothing
