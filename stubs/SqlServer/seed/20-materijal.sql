@@ -4,21 +4,22 @@
 
 -- Material document headers: SP_ZacuvajDokr / SP_IzmeniDokr write the parameters of
 -- BazaDokr.ParamOpst, SP_PodigniDokr reads them back (BazaDokr.Smesti). The key is unit, type and
--- number; amounts carry the type's sign (Plus_Minus '-', a reversal, stores them negative).
+-- number; amounts carry the type's sign (Plus_Minus '-', a reversal, stores them negative) and are 0
+-- when a row gives none (the rate 1).
 CREATE TABLE Dokr (
     DokrID INTEGER PRIMARY KEY AUTOINCREMENT,
     Sifra_oe INT NOT NULL, Sifra_dok INT NOT NULL, Broj_dok INT NOT NULL, Sifra_Prim INT, Imadodatna NVARCHAR(1),
     VlIzl NVARCHAR(1), Sifra_Za NVARCHAR(1), Sifra_nal INT, Broj_nal INT, Identif_Br NVARCHAR(30), Ispratnica NVARCHAR(30),
     Opis NVARCHAR(200), Sifra_Kup NVARCHAR(10), Sifra_Obj INT, Sifra_Mest INT, Datum_dok DATETIME,
-    Uces DECIMAL(9,4), Kasa DECIMAL(9,4), KasaPoDDV DECIMAL(9,4), Rok INT, Sifra_Pat NVARCHAR(10), SerBr NVARCHAR(30),
-    KojaSmetka NVARCHAR(30), Kto NVARCHAR(10), Kurs DECIMAL(18,6), KojaVal NVARCHAR(3),
-    Toc200 DECIMAL(18,4), Marza DECIMAL(18,4), Magvr DECIMAL(18,4), MagvrDan DECIMAL(18,4), Danok1 DECIMAL(18,4),
-    Danok2 DECIMAL(18,4), Pdanok1 DECIMAL(18,4), Pdanok2 DECIMAL(18,4), PTrosok DECIMAL(18,4),
-    DanDokCena NVARCHAR(1), DanMagCena NVARCHAR(1), CenaIznos NVARCHAR(1), ProcMarza DECIMAL(9,4),
+    Uces DECIMAL(9,4) DEFAULT 0, Kasa DECIMAL(9,4) DEFAULT 0, KasaPoDDV DECIMAL(9,4) DEFAULT 0, Rok INT DEFAULT 0, Sifra_Pat NVARCHAR(10), SerBr NVARCHAR(30),
+    KojaSmetka NVARCHAR(30), Kto NVARCHAR(10), Kurs DECIMAL(18,6) DEFAULT 1, KojaVal NVARCHAR(3),
+    Toc200 DECIMAL(18,4) DEFAULT 0, Marza DECIMAL(18,4) DEFAULT 0, Magvr DECIMAL(18,4) DEFAULT 0, MagvrDan DECIMAL(18,4) DEFAULT 0, Danok1 DECIMAL(18,4) DEFAULT 0,
+    Danok2 DECIMAL(18,4) DEFAULT 0, Pdanok1 DECIMAL(18,4) DEFAULT 0, Pdanok2 DECIMAL(18,4) DEFAULT 0, PTrosok DECIMAL(18,4) DEFAULT 0,
+    DanDokCena NVARCHAR(1), DanMagCena NVARCHAR(1), CenaIznos NVARCHAR(1), ProcMarza DECIMAL(9,4) DEFAULT 0,
     TekstPosle NVARCHAR(500), TekstPred NVARCHAR(500), Kod_Danok NVARCHAR(1), Sifra_Nivo NVARCHAR(10), Blokiran NVARCHAR(1),
     Sifra_OeNar NVARCHAR(10), Sifra_Nar NVARCHAR(10), Broj_Nar NVARCHAR(10), Izrab_Nar NVARCHAR(30), Spremil NVARCHAR(30),
     Usluzna NVARCHAR(1), Spec_Forma_Pec NVARCHAR(10), Sifra_Div NVARCHAR(10), DodadenNa DATETIME, Sifra_Prev NVARCHAR(10),
-    Likvid NVARCHAR(1), Plat_PerDan DECIMAL(9,4), Proc_PerDan DECIMAL(9,4), DogBr NVARCHAR(30), Sifra_Kor NVARCHAR(10),
+    Likvid NVARCHAR(1), Plat_PerDan DECIMAL(9,4) DEFAULT 0, Proc_PerDan DECIMAL(9,4) DEFAULT 0, DogBr NVARCHAR(30), Sifra_Kor NVARCHAR(10),
     Broj_Proekt NVARCHAR(10), Datum_Ispor DATETIME, AltBroj NVARCHAR(30), SSCC_Oznaka NVARCHAR(30), VoBrNal_Glk INT,
     Sifra_Mas NVARCHAR(10), DokrIDDrFirma NVARCHAR(20),
     Datum_Vnes DATETIME DEFAULT (datetime('now', 'localtime')), Prenesen NVARCHAR(1), Dokr_Stat NVARCHAR(1),
@@ -63,3 +64,4 @@ CREATE TABLE KompStav (
     Broj_Komp INT, Sifra_oe INT, Sifra_dok INT, Broj_dok INT, BrojDok NVARCHAR(30), Datum_dok DATETIME,
     Dolzi DECIMAL(18,2), Pobaruva DECIMAL(18,2)
 );
+
