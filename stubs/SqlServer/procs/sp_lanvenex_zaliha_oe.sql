@@ -22,11 +22,11 @@ SELECT * FROM (
   LEFT JOIN (SELECT s.Sifra_Art,
                     SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE 0 END) AS Vlez,
                     SUM(CASE WHEN s.VlIzl = 'I' THEN s.Kolic ELSE 0 END) AS Izlez,
-                    (SELECT COALESCE(s2.DokCena, s2.Cena) FROM Stavr s2 WHERE s2.Sifra_Art = s.Sifra_Art AND s2.Sifra_OE = @Sifra_OE
+                    (SELECT COALESCE(NULLIF(s2.DokCena, 0), s2.Cena) FROM Stavr s2 WHERE s2.Sifra_Art = s.Sifra_Art AND s2.Sifra_OE = @Sifra_OE
                      ORDER BY s2.Datum_Dok DESC, s2.DokID DESC LIMIT 1) AS PoslCena,
-                    (SELECT COALESCE(s2.NabCena, s2.DokCena, s2.Cena) FROM Stavr s2 WHERE s2.Sifra_Art = s.Sifra_Art AND s2.Sifra_OE = @Sifra_OE
+                    (SELECT COALESCE(NULLIF(s2.NabCena, 0), NULLIF(s2.DokCena, 0), s2.Cena) FROM Stavr s2 WHERE s2.Sifra_Art = s.Sifra_Art AND s2.Sifra_OE = @Sifra_OE
                      AND s2.VlIzl = 'V' ORDER BY s2.Datum_Dok DESC, s2.DokID DESC LIMIT 1) AS PoslNab,
-                    SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic * COALESCE(s.NabCena, s.DokCena, s.Cena) END)
+                    SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic * COALESCE(NULLIF(s.NabCena, 0), NULLIF(s.DokCena, 0), s.Cena) END)
                       / NULLIF(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic END), 0) AS ProsNab
              FROM Stavr s WHERE s.Sifra_OE = @Sifra_OE GROUP BY s.Sifra_Art) z ON z.Sifra_Art = a.Sifra_Art
   LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg

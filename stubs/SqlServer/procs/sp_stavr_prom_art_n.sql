@@ -15,7 +15,7 @@ SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_
        ROUND(SUM(x.Kol * x.Cena), 2) AS KrajVr
 FROM (SELECT s.Sifra_Art, s.VlIzl, s.Kolic, CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END AS Kol,
              @Datum_Dok_Od IS NOT NULL AND s.Datum_Dok < date(@Datum_Dok_Od) AS Pred,
-             CASE WHEN @KojaCena IN ('N', 'P') THEN COALESCE(s.NabCena, s.DokCena, s.Cena, 0) ELSE COALESCE(s.DokCena, s.Cena, 0) END
+             CASE WHEN @KojaCena IN ('N', 'P') THEN COALESCE(NULLIF(s.NabCena, 0), NULLIF(s.DokCena, 0), s.Cena, 0) ELSE COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) END
              * CASE WHEN @SoDDV = 'D' AND IFNULL(s.DanDokCena, 'N') <> 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0
                     WHEN @SoDDV = 'N' AND s.DanDokCena = 'D' THEN 1 / (1 + IFNULL(s.POsn, 0) / 100.0) ELSE 1 END AS Cena
       FROM Stavr s

@@ -4,7 +4,8 @@
 -- Each item of a stored material document (Stavr by DokrID) with its header (Dokr), article,
 -- subgroup, client and type: its value without tax (Iznos) after the item's discount (Uces), the
 -- discount (Rabat) and the tax (Danok) at the item's rate (POsn); a price with tax included
--- (DanDokCena 'D') is taken apart. Quantities carry the document's sign. A header without items
+-- (DanDokCena 'D') is taken apart; the purchase price (NabCena) is the item's, else the catalog's.
+-- A price of 0 counts as not given. Quantities carry the document's sign. A header without items
 -- gives one row without an article.
 CREATE VIEW AnalStavr AS
 SELECT d.DokrID, d.Sifra_oe AS Sifra_OE, o.Imeorg AS ImeOrg, d.Sifra_dok AS Sifra_Dok, t.Imedok AS ImeDok,
@@ -12,13 +13,13 @@ SELECT d.DokrID, d.Sifra_oe AS Sifra_OE, o.Imeorg AS ImeOrg, d.Sifra_dok AS Sifr
        d.Sifra_Za, d.Sifra_Prim, d.Sifra_Kup, k.ImeKup, k.SMesto, d.Sifra_Obj, d.Sifra_Mest, d.Sifra_Pat, d.Spremil,
        d.Sifra_Div, d.Sifra_Prev, d.DogBr, IFNULL(d.Pec_Fisc, 0) AS Pec_Fisc, d.Datum_Ispor, d.Sifra_Mas, d.Datum_Vnes,
        s.DokID, s.RBr, s.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg, p.Sifra_gr AS Sifra_Gr, s.PTar,
-       IFNULL(s.POsn, 0) AS POsn, IFNULL(s.Kolic, 0) AS Kolic, COALESCE(s.DokCena, s.Cena, 0) AS DokCena,
-       IFNULL(s.Uces, 0) AS Uces, COALESCE(s.NabCena, s.DokCena, s.Cena, 0) AS NabCena,
-       ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
+       IFNULL(s.POsn, 0) AS POsn, IFNULL(s.Kolic, 0) AS Kolic, COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) AS DokCena,
+       IFNULL(s.Uces, 0) AS Uces, COALESCE(NULLIF(s.NabCena, 0), NULLIF(a.Nabavna, 0), NULLIF(s.DokCena, 0), s.Cena, 0) AS NabCena,
+       ROUND(IFNULL(s.Kolic, 0) * COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
              / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END), 2) AS Iznos,
-       ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * IFNULL(s.Uces, 0) / 100.0
+       ROUND(IFNULL(s.Kolic, 0) * COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) * IFNULL(s.Uces, 0) / 100.0
              / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END), 2) AS Rabat,
-       ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
+       ROUND(IFNULL(s.Kolic, 0) * COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
              / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END) * IFNULL(s.POsn, 0) / 100.0, 2) AS Danok
 FROM Dokr d
 LEFT JOIN Stavr s ON s.DokrID = d.DokrID
