@@ -90,14 +90,13 @@ Public Class AnaliziTests
     End Sub
 
     <Fact>
-    Public Sub AnalitikaNaDokumentiNaKomintent()
+    Public Sub AnalitikaNaDokumentiZaPeriod()
         Dim Dokumenti As String() = Nothing, Podgrupi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
             Sub(p)
                 CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
                 CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
                 CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
-                SqlStandIn.Kontrola(p, "txtKomint").Text = "000001"
                 Prikazi(p, False)
                 Dokumenti = RediciVoPregled(Izvestaj(), 1, "Sifra_Dok", "Broj_Dok", "Iznos", "Rabat", "Danok")
                 Podgrupi = RediciVoPregled(Izvestaj(), 2, "Sifra_Podg", "Iznos")
@@ -105,7 +104,7 @@ Public Class AnaliziTests
             End Sub)
 
         Assert.Empty(Poraki)
-        Assert.Contains("@Sifra_Kup='000001'", Sql.Log())
+        Assert.Contains("@Datum_Dok_Od='2026-11-01 00:00:00.000', @Datum_Dok_Do='2026-12-31 00:00:00.000'", Sql.Log())
         ' The receipt of 11-10 (100 x 45 at 5 %, 60 x 50 at 18 %), the shop's receipt of 12-01
         ' (seed/50-prodazba.sql), the invoice of 12-05 (20 x 60, 12 x 75 less 10 %); per subgroup with tax.
         Assert.Equal({"20 1 7500 0 765", "102 1 4750 0 562.5", "10 1 2010 90 205.8"}, Dokumenti)

@@ -38,11 +38,12 @@ CREATE TABLE IF NOT EXISTS RazlProd (
     Kolic DECIMAL(18,4), StaraCena DECIMAL(18,4), NovaCena DECIMAL(18,4), DanVredn NVARCHAR(1)
 );
 
--- The documents the reports are tried on, in unit 1: a receipt (type 20) of sugar and juice from
--- the client 000001 and an invoice (type 10) of part of them to it, the juice at 10 % discount;
--- prices without tax. Then the juice's retail price goes from 90 to 95 for the 48 l left.
-INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (1, 20, 1, 'V', '2', 10, 1, '000001', '2026-11-10', 'N', 0), (1, 10, 1, 'I', '1', 10, 2, '000001', '2026-12-05', 'N', 0);
+-- The documents the reports are tried on, in unit 1: a receipt (type 20) of sugar and juice and an
+-- invoice (type 10) of part of them, the juice at 10 % discount; prices without tax. Neither names
+-- a client, so they are no client's open items (a compensation's, a statement's). Then the juice's
+-- retail price goes from 90 to 95 for the 48 l left.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (1, 20, 1, 'V', '2', 10, 1, '2026-11-10', 'N', 0), (1, 10, 1, 'I', '1', 10, 2, '2026-12-05', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.Sifra_Kup, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Nab, i.POsn, i.PTar, i.Uces, 'N'
 FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS RBr, '001002' AS Art, 100 AS Kolic, 45 AS Cena, 45 AS Nab, 5 AS POsn, '002' AS PTar, 0 AS Uces
