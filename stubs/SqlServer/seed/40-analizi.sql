@@ -4,7 +4,8 @@
 -- Each item of a stored material document (Stavr by DokrID) with its header (Dokr), article,
 -- subgroup, client and type: its value without tax (Iznos) after the item's discount (Uces), the
 -- discount (Rabat) and the tax (Danok) at the item's rate (POsn); a price with tax included
--- (DanDokCena 'D') is taken apart. Quantities carry the document's sign. A header without items
+-- (DanDokCena 'D') is taken apart; the purchase price (NabCena) is the item's, else the catalog's.
+-- A price of 0 counts as not given. Quantities carry the document's sign. A header without items
 -- gives one row without an article.
 CREATE VIEW AnalStavr AS
 SELECT d.DokrID, d.Sifra_oe AS Sifra_OE, o.Imeorg AS ImeOrg, d.Sifra_dok AS Sifra_Dok, t.Imedok AS ImeDok,
@@ -12,13 +13,13 @@ SELECT d.DokrID, d.Sifra_oe AS Sifra_OE, o.Imeorg AS ImeOrg, d.Sifra_dok AS Sifr
        d.Sifra_Za, d.Sifra_Prim, d.Sifra_Kup, k.ImeKup, k.SMesto, d.Sifra_Obj, d.Sifra_Mest, d.Sifra_Pat, d.Spremil,
        d.Sifra_Div, d.Sifra_Prev, d.DogBr, IFNULL(d.Pec_Fisc, 0) AS Pec_Fisc, d.Datum_Ispor, d.Sifra_Mas, d.Datum_Vnes,
        s.DokID, s.RBr, s.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg, p.Sifra_gr AS Sifra_Gr, s.PTar,
-       IFNULL(s.POsn, 0) AS POsn, IFNULL(s.Kolic, 0) AS Kolic, COALESCE(s.DokCena, s.Cena, 0) AS DokCena,
-       IFNULL(s.Uces, 0) AS Uces, COALESCE(s.NabCena, s.DokCena, s.Cena, 0) AS NabCena,
-       ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
+       IFNULL(s.POsn, 0) AS POsn, IFNULL(s.Kolic, 0) AS Kolic, COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) AS DokCena,
+       IFNULL(s.Uces, 0) AS Uces, COALESCE(NULLIF(s.NabCena, 0), NULLIF(a.Nabavna, 0), NULLIF(s.DokCena, 0), s.Cena, 0) AS NabCena,
+       ROUND(IFNULL(s.Kolic, 0) * COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
              / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END), 2) AS Iznos,
-       ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * IFNULL(s.Uces, 0) / 100.0
+       ROUND(IFNULL(s.Kolic, 0) * COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) * IFNULL(s.Uces, 0) / 100.0
              / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END), 2) AS Rabat,
-       ROUND(IFNULL(s.Kolic, 0) * COALESCE(s.DokCena, s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
+       ROUND(IFNULL(s.Kolic, 0) * COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
              / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END) * IFNULL(s.POsn, 0) / 100.0, 2) AS Danok
 FROM Dokr d
 LEFT JOIN Stavr s ON s.DokrID = d.DokrID
@@ -37,11 +38,12 @@ CREATE TABLE IF NOT EXISTS RazlProd (
     Kolic DECIMAL(18,4), StaraCena DECIMAL(18,4), NovaCena DECIMAL(18,4), DanVredn NVARCHAR(1)
 );
 
--- The documents the reports are tried on, in unit 1: a receipt (type 20) of sugar and juice from
--- the client 000001 and an invoice (type 10) of part of them to it, the juice at 10 % discount;
--- prices without tax. Then the juice's retail price goes from 90 to 95 for the 48 l left.
-INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (1, 20, 1, 'V', '2', 10, 1, '000001', '2026-11-10', 'N', 0), (1, 10, 1, 'I', '1', 10, 2, '000001', '2026-12-05', 'N', 0);
+-- The documents the reports are tried on, in unit 1: a receipt (type 20) of sugar and juice and an
+-- invoice (type 10) of part of them, the juice at 10 % discount; prices without tax. Neither names
+-- a client, so they are no client's open items (a compensation's, a statement's). Then the juice's
+-- retail price goes from 90 to 95 for the 48 l left.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (1, 20, 1, 'V', '2', 10, 1, '2026-11-10', 'N', 0), (1, 10, 1, 'I', '1', 10, 2, '2026-12-05', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.Sifra_Kup, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Nab, i.POsn, i.PTar, i.Uces, 'N'
 FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS RBr, '001002' AS Art, 100 AS Kolic, 45 AS Cena, 45 AS Nab, 5 AS POsn, '002' AS PTar, 0 AS Uces
