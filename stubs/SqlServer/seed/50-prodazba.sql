@@ -15,8 +15,8 @@ INSERT INTO Operatori (Sifra_Oper, Ime_Oper, Login_Ime, Lozinka, Sifra_OE, MaxPo
 CREATE VIEW lkp_Operatori AS SELECT Sifra_Oper AS Sifra, Ime_Oper AS Ime, '' AS Ime2 FROM Operatori;
 CREATE VIEW Matic_Operatori AS SELECT o.*, '' AS ImeGrOper, o.Sifra_Oper AS Kluc FROM Operatori o;
 
--- Payment methods (a-nacplak; the register's payment window: rk_podigni_site_nacplak, then each
--- one through sp_PodigniMatic 'NacPlak'). Fisc_Nacin is the fiscal printer's payment code: P cash,
+-- Payment methods (a-nacplak: rk_ZacuvajNacPlak, rk_IzmeniNacPlak, SP_BrisiMatic; the register's
+-- payment window: rk_podigni_site_nacplak, then each one through sp_PodigniMatic 'NacPlak'). Fisc_Nacin is the fiscal printer's payment code: P cash,
 -- D card; F would make the sale an invoice, X or H a sale without a fiscal receipt.
 CREATE TABLE NacPlak (
     Sifra_Nac INT PRIMARY KEY,
@@ -40,6 +40,7 @@ INSERT INTO NacPlak (Sifra_Nac, ImeNac, Fisc_Nacin, Gotovina) VALUES (1, 'Gotovi
 INSERT INTO NacPlak (Sifra_Nac, ImeNac, Fisc_Nacin, Samo_Pomalo_Ska) VALUES (2, 'Platezna kartica', 'D', 'D');
 CREATE VIEW lkp_NacPlak AS SELECT Sifra_Nac AS Sifra, ImeNac AS Ime, '' AS Ime2 FROM NacPlak;
 CREATE VIEW Matic_NacPlak AS SELECT n.*, '' AS Ime_Int_Kart, '' AS ImeOrg, n.Sifra_Nac AS Kluc FROM NacPlak n;
+CREATE TRIGGER Matic_NacPlak_Brisi INSTEAD OF DELETE ON Matic_NacPlak BEGIN DELETE FROM NacPlak WHERE Sifra_Nac = OLD.Kluc; END;
 
 -- The register's receipts (RK_ZacuvajKPromet) and their payments (RK_ZacuvajKPlkProm). A sale
 -- saved from the register (BazaDokr.ZacuvajKPromet) keeps its document type in Grp_Kasa and its
