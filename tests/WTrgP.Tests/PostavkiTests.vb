@@ -102,11 +102,16 @@ Public Class PostavkiTests
                 Dim Priv As WTrgP.BazaPriv = CType(GetType(WTrgP.MaskPriv).GetField("_MoiPriv", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), WTrgP.BazaPriv)
                 Priv.SitePrivil.Where(Function(r) r IsNot Nothing).SelectMany(Function(r) r.Skip(1)).First(Function(p) p.Operacija = "a-konfceni").NaEkranPrez(1).Checked = Moze
                 Klikni(e, "cmdPotv")
+                Klikni(e, "cmdKraj")
             End Sub)
         ' The member's password may have been changed by the password's test.
         Dim Konf = Function()
                        Dim Otvoren As Boolean = False
-                       Dim Poraki = Otvori(Of WTrgP.MaskKonfCeni)("prodavac", {"prodavac", "nova1"}, "a-konfceni", Sub(e) Otvoren = True)
+                       Dim Ekran As Action(Of WTrgP.MaskKonfCeni) = Sub(e)
+                                                                        Otvoren = True
+                                                                        Klikni(e, "cmdKraj")
+                                                                    End Sub
+                       Dim Poraki = Otvori("prodavac", {"prodavac", "nova1"}, "a-konfceni", Ekran)
                        Return If(Otvoren, "", String.Join(vbLf, Poraki))
                    End Function
 

@@ -9,11 +9,6 @@ INSERT INTO Kor_Operacija VALUES (2, 'a-password', 'D', 'D', 'D', 'D', 'D');
 INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'public');
 INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'prodavaci');
 
--- Database users and roles (sysusers) for the role field of the privilege screens.
-CREATE VIEW lkp_SYSUSERS AS
-SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici
-UNION SELECT DISTINCT Name, Name, '' FROM Kor_Grupa;
-
 -- The menu operations and their default right (SP_KOR_NAJAVA writes them, a-prevz_oper;
 -- sp_PodigniOperaciiSite reads them): none until taken over.
 CREATE TABLE Operacii (
@@ -54,9 +49,6 @@ CREATE TABLE LPopis (
     IDPopis INT NOT NULL, Broj INT NOT NULL, Rbr INT, Sifra_art NVARCHAR(20) COLLATE NOCASE, Popis DECIMAL(18,4),
     KontrSer NVARCHAR(30), Sifra_Boja NVARCHAR(10), Sifra_Velic NVARCHAR(10), TipUred NVARCHAR(1)
 );
--- Document types of a count's shortage (991) and surplus (992).
-INSERT OR IGNORE INTO TipDok (Sifra_dok, Imedok) VALUES (991, 'Kusok po popis');
-INSERT OR IGNORE INTO TipDok (Sifra_dok, Imedok) VALUES (992, 'Visok po popis');
 
 -- System event log (a-log): events the server's jobs and SP_ZacuvajLog store.
 ALTER TABLE OpstLog ADD COLUMN Korisnik NVARCHAR(50);
