@@ -506,7 +506,8 @@ Friend Class Sesija
 
     ' BACKUP DATABASE <db> TO DISK = <file>: a copy of the SQLite database into the file (VACUUM
     ' INTO), overwriting it (WITH INIT). The path is on the server's side: backslashes become
-    ' folders and "c:" a folder name, under the stand-in's working folder, which must exist.
+    ' folders and "c:" a folder name, under the stand-in's working folder; the folder is made
+    ' when missing, as the program makes it on its side (Mono names it with the backslashes).
     Private Function Backup(ByVal Izraz As String, ByVal Params As List(Of Parametar)) As String
         Dim g As Match = Regex.Match(Izraz, "^BACKUP\s+DATABASE\s+(\S+)\s+TO\s+DISK\s*=\s*(@\w+|N?'(?:[^']|'')*')", RegexOptions.IgnoreCase)
         If Not g.Success Then Return Izraz
@@ -515,7 +516,11 @@ Friend Class Sesija
         Dim Fajl As String = Vrednost(g.Groups(2).Value).Replace("\"c, "/"c)
         Zapisi(Spid, "  backup of " & Baza & " to " & Path.GetFullPath(Fajl))
         If Not String.Equals(Baza, ImeBaza, StringComparison.OrdinalIgnoreCase) Then Throw New IOException("Database '" & Baza & "' does not exist. Make sure that the name is entered correctly.")
-        If Not Directory.Exists(Path.GetDirectoryName(Path.GetFullPath(Fajl))) Then Throw New IOException("Cannot open backup device '" & Vrednost(g.Groups(2).Value) & "'. Operating system error 3(The system cannot find the path specified.).")
+        Try
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(Fajl)))
+        Catch ex As Exception
+            Throw New IOException("Cannot open backup device '" & Vrednost(g.Groups(2).Value) & "'. Operating system error 5(" & ex.Message & ").")
+        End Try
         File.Delete(Fajl)
         Params.Add(New Parametar With {.Ime = "@_backup_fajl", .Vrednost = Path.GetFullPath(Fajl)})
         Return "VACUUM INTO @_backup_fajl"
