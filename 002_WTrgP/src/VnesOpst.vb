@@ -188,6 +188,7 @@ Public Class VnesOpst
             CloseIscisti()
             Me.Dispose()
         End If
+        Return bDaliZatvori
     End Function
 
     Public Overridable Sub CloseIscisti()
