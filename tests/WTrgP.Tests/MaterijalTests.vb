@@ -2,9 +2,12 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Material documents from their menu entries against the SQL Server stand-in: a document typed
-''' into a-matdok as a user types it (codes, Tab, Enter in the item grid, F8 to save), reopened,
-''' changed and deleted.
+''' Material documents from their menu entries against the SQL Server stand-in, typed as a user
+''' types them (codes and Tab, Enter in the item grids, the screens' buttons): an invoice entered,
+''' reopened, changed and deleted (a-matdok), saved and printed, printed on the screen (a-ispfakt),
+''' a receipt and its calculation (a-kalk), a pro-forma (a-profak), a journal (a-nalogotv), a
+''' compensation and its print (a-komp_sost, a-komp_pec) and the price changes (a-promcen,
+''' a-promcenaproc, a-promcenagrid).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class MaterijalTests
@@ -40,11 +43,6 @@ Public Class MaterijalTests
                 End Using
             End Sub)
         Assert.True(Glaven)
-    End Sub
-
-    ' A setting of the installation (TekParam), as Konfig gives it.
-    Private Shared Sub TekParamPostavi(ByVal Ime As String, ByVal Vrednost As Object)
-        GetType(WTrgP.mdiPrv).Assembly.GetType("WTrgP.TekParam", True).GetField(Ime).SetValue(Nothing, Vrednost)
     End Sub
 
     ' The field that has the focus (inside the screen's containers).
