@@ -64,11 +64,3 @@ CREATE TABLE KompStav (
     Broj_Komp INT, Sifra_oe INT, Sifra_dok INT, Broj_dok INT, BrojDok NVARCHAR(30), Datum_dok DATETIME,
     Dolzi DECIMAL(18,2), Pobaruva DECIMAL(18,2)
 );
-
-
--- Price changes (a-promcen, a-promcenaproc, a-promcenagrid: sp_902, sp_PromCenaProc): each new price
--- of an article in a unit, with the price it replaces; the article's price is then the new one.
-CREATE TABLE PromCeni (
-    Sifra_oe INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Datum_Dok DATETIME, StaraCena DECIMAL(18,4), NovaCena DECIMAL(18,4),
-    DanCena NVARCHAR(1), Akciska_Prod NVARCHAR(1), Vneseno DATETIME DEFAULT (datetime('now', 'localtime'))
-);
