@@ -90,14 +90,13 @@ Public Class AnaliziTests
     End Sub
 
     <Fact>
-    Public Sub AnalitikaNaDokumentiNaKomintent()
+    Public Sub AnalitikaNaDokumentiZaPeriod()
         Dim Dokumenti As String() = Nothing, Podgrupi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
             Sub(p)
                 CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
                 CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
                 CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
-                SqlStandIn.Kontrola(p, "txtKomint").Text = "000001"
                 Prikazi(p, False)
                 Dokumenti = RediciVoPregled(Izvestaj(), 1, "Sifra_Dok", "Broj_Dok", "Iznos", "Rabat", "Danok")
                 Podgrupi = RediciVoPregled(Izvestaj(), 2, "Sifra_Podg", "Iznos")
@@ -105,7 +104,7 @@ Public Class AnaliziTests
             End Sub)
 
         Assert.Empty(Poraki)
-        Assert.Contains("@Sifra_Kup='000001'", Sql.Log())
+        Assert.Contains("@Datum_Dok_Od='2026-11-01 00:00:00.000', @Datum_Dok_Do='2026-12-31 00:00:00.000'", Sql.Log())
         ' The receipt of 11-10 (100 x 45 at 5 %, 60 x 50 at 18 %), the shop's receipt of 12-01
         ' (seed/50-prodazba.sql), the invoice of 12-05 (20 x 60, 12 x 75 less 10 %); per subgroup with tax.
         Assert.Equal({"20 1 7500 0 765", "102 1 4750 0 562.5", "10 1 2010 90 205.8"}, Dokumenti)
@@ -135,6 +134,42 @@ Public Class AnaliziTests
         Assert.True(Odbieno)
         Assert.Contains("@Sifra_Art_Od='001002'", Sql.Log())
         Assert.Equal({"001002 100 50 20 130", "002001 60 50 12 98"}, Redici)
+    End Sub
+
+    ''' <summary>
+    ''' The other reports of the menu, each from its screen for unit 1 and the dates 11-01 to 12-31
+    ''' of the seed's documents (the stock at orders has no dates): the procedure it runs and the first column of the rows the viewer
+    ''' shows (documents as type/number, articles, tax rates, orders, document types).
+    ''' </summary>
+    <Theory>
+    <InlineData("a-AMD-brz", "sp_AMD_BRZ", "Sifra_Dok", "20 102 10", True)>
+    <InlineData("a-AMD_vreme", "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "20 10 102", True)>
+    <InlineData("a-det_preg_matdok", "sp_Anal_MatDok_PoTarifi", "POsn", "18 5", True)>
+    <InlineData("a-listarabat", "sp_Anal_MatDok_Art", "Sifra_Art", "001002 002001", True)>
+    <InlineData("a-ORC_podok", "sp_Anal_MatDok_ORC_PoArt", "Sifra_Art", "001002 002001", True)>
+    <InlineData("a-promtar", "sp_PrometTarifi", "POsn", "18 5", True)>
+    <InlineData("a-anal_naracki", "sp_Pregled_Narac", "Broj_Nar", "1", True)>
+    <InlineData("a-sumpregl_podok", "sp_Pregl_Sumaren_PoDok", "Sifra_Dok", "10 20 102", True)>
+    <InlineData("a-odjava", "sp_stavr_prom_art_n", "Sifra_Art", "001001 001002 002001", True)>
+    <InlineData("a-zal_ponar", "sp_SoNar_zaliha_oe", "Sifra_Art", "001001 002001", False)>
+    Public Sub DrugiIzvestaiOdMenito(ByVal Kod As String, ByVal Procedura As String, ByVal Kolona As String, ByVal Redici As String, ByVal SoDatumi As Boolean)
+        Dim Procitani As String = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                If SoDatumi Then
+                    CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                    CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                End If
+                Prikazi(p, False)
+                Dim Izv As WTrgP.IzvPreglOpst = Izvestaj()
+                Procitani = String.Join(" ", RediciVoPregled(Izv, Izv.dsTek.Tables.IndexOf(Procedura) + 1, Kolona))
+                Izv.Close()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC " & Procedura & " ", Sql.Log())
+        Assert.Equal(Redici, Procitani)
     End Sub
 
     <Fact>
