@@ -1,0 +1,59 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The warehouse (WHM) as its keeper sets it up under a-whmmagdef: the sections of a unit
+''' (a-sekkonf) and its storage locations (a-lokkonf) are typed into their grids, each row stored as
+''' the cursor leaves it and found again on reopening, and listed by a-prsekmag / a-prlokacmag.
+''' </summary>
+<Collection("WTrgP")>
+Public Class MagacinTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types the unit code into the header field and leaves it, which loads the unit's grid.</summary>
+    Private Shared Sub VnesiOrgEd(ByVal Ekran As Form, ByVal Sifra As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, "txtOrgEd")
+        Pole.Focus()
+        Pole.Text = Sifra
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Types a grid row cell by cell as a user does, then moves up to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstSostav"), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstSostav"), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r)))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub SekcijaSeVnesuvaVoMrezataIOstanuvaPoPovtornoOtvoranje()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskWhmSekcii)(Poraki, SqlStandIn.Meni("a-sekkonf"),
+            Sub(m)
+                VnesiOrgEd(m, "1")
+                Pred = Redovi(m, "id", "ime")
+                VnesiRed(m, 2, {"id", "ime", "barkod"}, {"txtSolsalixID", "txtSolsalixIme", "txtSolsalixBarkod"}, {"B", "Regal B", "2000000000028"})
+                VnesiOrgEd(m, "1")
+                Posle = Redovi(m, "id", "ime", "barkod")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"A|Regal A"}, Pred)
+        Assert.Equal({"A|Regal A|2000000000011", "B|Regal B|2000000000028"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajWhmSekcijaSta @Sifra_Oe='1', @Solsalix_ID='B', @Solsalix_Ime='Regal B'", Sql.Log())
+    End Sub
+End Class
