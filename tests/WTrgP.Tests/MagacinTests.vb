@@ -56,4 +56,26 @@ Public Class MagacinTests
         Assert.Equal({"A|Regal A|2000000000011", "B|Regal B|2000000000028"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajWhmSekcijaSta @Sifra_Oe='1', @Solsalix_ID='B', @Solsalix_Ime='Regal B'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub LokacijaBezBarkodNeSeZacuvuvaSoBarkodSeZacuvuva()
+        Dim Posle As String() = Nothing, Poraka As New List(Of String)
+        ' The program's own messages (MsgOpst) are read as they come up, the screen is run inside.
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-lokkonf", "", "", "", Nothing, Nothing)
+                VnesiOrgEd(m, "1")
+                Dim Polinja As String() = {"txtLokacID", "txtLokacIme", "txtSolsalixId", "txtLokacBarkod"}
+                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"A-02", "Regal A polica 2", "A", ""})
+                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"A-02", "Regal A polica 2", "A", "2100000000026"})
+                VnesiOrgEd(m, "1")
+                Posle = Redovi(m, "lokcid", "ime", "barkod", "sekcid")
+                m.Close()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        ' The first try stays in its row with the program's message and stores nothing.
+        Assert.Empty(Poraki)
+        Assert.Equal({"Vn bar kod"}, Poraka)
+        Assert.Equal({"A-01|Regal A polica 1|2100000000019|A", "A-02|Regal A polica 2|2100000000026|A"}, Posle)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajWhmLokacijaSta")))
+    End Sub
 End Class
