@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -47,14 +48,14 @@ Public Class MagacinTests
             Sub(m)
                 VnesiOrgEd(m, "1")
                 Pred = Redovi(m, "id", "ime")
-                VnesiRed(m, 2, {"id", "ime", "barkod"}, {"txtSolsalixID", "txtSolsalixIme", "txtSolsalixBarkod"}, {"B", "Regal B", "2000000000028"})
+                VnesiRed(m, 2, {"id", "ime", "barkod"}, {"txtSolsalixID", "txtSolsalixIme", "txtSolsalixBarkod"}, {"C", "Regal C", "2000000000035"})
                 VnesiOrgEd(m, "1")
                 Posle = Redovi(m, "id", "ime", "barkod")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"A|Regal A"}, Pred)
-        Assert.Equal({"A|Regal A|2000000000011", "B|Regal B|2000000000028"}, Posle)
-        Assert.Contains("EXEC sp_ZacuvajWhmSekcijaSta @Sifra_Oe='1', @Solsalix_ID='B', @Solsalix_Ime='Regal B'", Sql.Log())
+        Assert.Equal({"A|Regal A", "B|Regal B"}, Pred)
+        Assert.Equal({"A|Regal A|2000000000011", "B|Regal B|2000000000028", "C|Regal C|2000000000035"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajWhmSekcijaSta @Sifra_Oe='1', @Solsalix_ID='C', @Solsalix_Ime='Regal C'", Sql.Log())
     End Sub
 
     <Fact>
@@ -66,8 +67,8 @@ Public Class MagacinTests
                 Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-lokkonf", "", "", "", Nothing, Nothing)
                 VnesiOrgEd(m, "1")
                 Dim Polinja As String() = {"txtLokacID", "txtLokacIme", "txtSolsalixId", "txtLokacBarkod"}
-                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"A-02", "Regal A polica 2", "A", ""})
-                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"A-02", "Regal A polica 2", "A", "2100000000026"})
+                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", ""})
+                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", "2100000000026"})
                 VnesiOrgEd(m, "1")
                 Posle = Redovi(m, "lokcid", "ime", "barkod", "sekcid")
                 m.Close()
@@ -75,7 +76,45 @@ Public Class MagacinTests
         ' The first try stays in its row with the program's message and stores nothing.
         Assert.Empty(Poraki)
         Assert.Equal({"Vn bar kod"}, Poraka)
-        Assert.Equal({"A-01|Regal A polica 1|2100000000019|A", "A-02|Regal A polica 2|2100000000026|A"}, Posle)
+        Assert.Equal({"A-01|Regal A polica 1|2100000000019|A", "B-01|Regal B polica 1|2100000000026|B"}, Posle)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajWhmLokacijaSta")))
+    End Sub
+    ''' <summary>Runs a review screen on the grid ("Ekran") with the fields typed in order: its report's rows, the columns joined.</summary>
+    Private Function Pregled(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgWhmSekcii)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Dim Pole As Control = SqlStandIn.Kontrola(p, Polinja(i))
+                    Pole.Focus()
+                    Pole.Text = Vrednosti(i)
+                    p.SelectNextControl(Pole, True, True, True, True)
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PregledNaSekciiGiBroiLokaciite()
+        Dim Redovi As String() = Pregled("a-prsekmag", {"txtOrgEd"}, {"1"}, "Solsalix_ID", "Solsalix_Ime", "BrLokacii")
+        Assert.Empty(Poraki)
+        ' Section A's one location, counted; other tests of the class add to the other sections.
+        Assert.Contains("A Regal A 1", Redovi)
+        Assert.Contains("EXEC sp_Pregl_WhmSekcii @Sifra_Oe='1'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaLokaciiNaEdnaSekcija()
+        Dim Redovi As String() = Pregled("a-prlokacmag", {"txtOrgEd", "txtSolsalixID"}, {"1", "A"}, "Lokac_ID", "Solsalix_Ime")
+        Assert.Empty(Poraki)
+        Assert.Equal({"A-01 Regal A"}, Redovi.Where(Function(r) r.Trim() <> "").ToArray())
+        Assert.Contains("EXEC sp_Pregl_WhmLokacii @Sifra_Oe='1', @Solsalix_ID='A'", Sql.Log())
     End Sub
 End Class

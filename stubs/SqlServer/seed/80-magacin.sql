@@ -15,8 +15,9 @@ CREATE TABLE WhmLokacija (
     Lokac_Pick NCHAR(1),
     PRIMARY KEY (Sifra_Oe, Lokac_ID)
 );
--- The Centrala's shelf A with its first location.
-INSERT INTO WhmSekcija (Sifra_Oe, Solsalix_ID, Solsalix_Ime, Solsalix_BarKod, Solsalix_Aktiven)
-VALUES (1, 'A', 'Regal A', '2000000000011', 'D');
+-- The Centrala's shelves A (with its first location) and B.
+INSERT INTO WhmSekcija (Sifra_Oe, Solsalix_ID, Solsalix_Ime, Solsalix_BarKod, Solsalix_Aktiven) VALUES
+    (1, 'A', 'Regal A', '2000000000011', 'D'),
+    (1, 'B', 'Regal B', '2000000000028', 'D');
 INSERT INTO WhmLokacija (Sifra_Oe, Lokac_ID, Solsalix_ID, Lokac_Ime, Lokac_BarKod, Lokac_Aktiven)
 VALUES (1, 'A-01', 'A', 'Regal A polica 1', '2100000000019', 'D');
