@@ -1,0 +1,120 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The warehouse (WHM) as its keeper sets it up under a-whmmagdef: the sections of a unit
+''' (a-sekkonf) and its storage locations (a-lokkonf) are typed into their grids, each row stored as
+''' the cursor leaves it and found again on reopening, and listed by a-prsekmag / a-prlokacmag.
+''' </summary>
+<Collection("WTrgP")>
+Public Class MagacinTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types the unit code into the header field and leaves it, which loads the unit's grid.</summary>
+    Private Shared Sub VnesiOrgEd(ByVal Ekran As Form, ByVal Sifra As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, "txtOrgEd")
+        Pole.Focus()
+        Pole.Text = Sifra
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Types a grid row cell by cell as a user does, then moves up to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstSostav"), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstSostav"), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r)))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub SekcijaSeVnesuvaVoMrezataIOstanuvaPoPovtornoOtvoranje()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskWhmSekcii)(Poraki, SqlStandIn.Meni("a-sekkonf"),
+            Sub(m)
+                VnesiOrgEd(m, "1")
+                Pred = Redovi(m, "id", "ime")
+                VnesiRed(m, 2, {"id", "ime", "barkod"}, {"txtSolsalixID", "txtSolsalixIme", "txtSolsalixBarkod"}, {"C", "Regal C", "2000000000035"})
+                VnesiOrgEd(m, "1")
+                Posle = Redovi(m, "id", "ime", "barkod")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"A|Regal A", "B|Regal B"}, Pred)
+        Assert.Equal({"A|Regal A|2000000000011", "B|Regal B|2000000000028", "C|Regal C|2000000000035"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajWhmSekcijaSta @Sifra_Oe='1', @Solsalix_ID='C', @Solsalix_Ime='Regal C'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub LokacijaBezBarkodNeSeZacuvuvaSoBarkodSeZacuvuva()
+        Dim Posle As String() = Nothing, Poraka As New List(Of String)
+        ' The program's own messages (MsgOpst) are read as they come up, the screen is run inside.
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-lokkonf", "", "", "", Nothing, Nothing)
+                VnesiOrgEd(m, "1")
+                Dim Polinja As String() = {"txtLokacID", "txtLokacIme", "txtSolsalixId", "txtLokacBarkod"}
+                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", ""})
+                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", "2100000000026"})
+                VnesiOrgEd(m, "1")
+                Posle = Redovi(m, "lokcid", "ime", "barkod", "sekcid")
+                m.Close()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        ' The first try stays in its row with the program's message and stores nothing.
+        Assert.Empty(Poraki)
+        Assert.Equal({"Vn bar kod"}, Poraka)
+        Assert.Equal({"A-01|Regal A polica 1|2100000000019|A", "B-01|Regal B polica 1|2100000000026|B"}, Posle)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajWhmLokacijaSta")))
+    End Sub
+    ''' <summary>Runs a review screen on the grid ("Ekran") with the fields typed in order: its report's rows, the columns joined.</summary>
+    Private Function Pregled(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgWhmSekcii)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Dim Pole As Control = SqlStandIn.Kontrola(p, Polinja(i))
+                    Pole.Focus()
+                    Pole.Text = Vrednosti(i)
+                    p.SelectNextControl(Pole, True, True, True, True)
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PregledNaSekciiGiBroiLokaciite()
+        Dim Redovi As String() = Pregled("a-prsekmag", {"txtOrgEd"}, {"1"}, "Solsalix_ID", "Solsalix_Ime", "BrLokacii")
+        Assert.Empty(Poraki)
+        ' Section A's one location, counted; other tests of the class add to the other sections.
+        Assert.Contains("A Regal A 1", Redovi)
+        Assert.Contains("EXEC sp_Pregl_WhmSekcii @Sifra_Oe='1'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaLokaciiNaEdnaSekcija()
+        Dim Redovi As String() = Pregled("a-prlokacmag", {"txtOrgEd", "txtSolsalixID"}, {"1", "A"}, "Lokac_ID", "Solsalix_Ime")
+        Assert.Empty(Poraki)
+        Assert.Equal({"A-01 Regal A"}, Redovi.Where(Function(r) r.Trim() <> "").ToArray())
+        Assert.Contains("EXEC sp_Pregl_WhmLokacii @Sifra_Oe='1', @Solsalix_ID='A'", Sql.Log())
+    End Sub
+End Class
