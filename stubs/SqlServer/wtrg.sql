@@ -62,6 +62,7 @@ CREATE TABLE Konfig (
     dodaj_mag_meni NVARCHAR(1),
     NajavaMetodIntegriran NVARCHAR(1),
     Paralelna_Baza NVARCHAR(50),
+    kdfi_listadok, listtipnalinvest, listtipnaltros, nar_bez_nacpl, nar_brz_dat, spec_narac_kup, SpecHndBrojNar,
     AAnalNar_XML_sufiks, adresa, AkciiKolicOgr, AkciiPodelKup, akciiprodtab, akciz_art_mask,
     akt_ctab_a, alfakatart, alfakathier, alfakatnad8, alfapodgrupa, AlkAkciza, Alt_F4_Proc,
     Alt_Kolic_E_DevCena, alt_sif_uniq, alt_sifra_od_druga_baza, alt_sifri_kom_se_dozv,
@@ -728,6 +729,39 @@ CREATE TABLE Divizii (
 );
 -- Web subgroups a subgroup is shown under (BazaPodgrWeb; the subgroup's web combo box): none.
 CREATE TABLE PodgrWeb (Sifra_PodgrWeb NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_PodgrWeb, Sifra_GrWeb);
+-- The other code tables of the article and client screens' combo boxes and their records: brands and
+-- brand groups (BazaBrand, BazaZbBrand), the article hierarchy (BazaKatHier), client types, kinds of
+-- point of sale, regions, towns, price levels (BazaTipKomint, BazaVidProdObj, BazaGRegion, BazaNivo),
+-- the clients' marks KDrugo1 .. KDrugo12, the client-type groups (Gtipkup) and the groups of org units
+-- (GrOrg, BazaGrOrg): none.
+CREATE TABLE DrgPodel (Sifra_Drg INT PRIMARY KEY, Ime, Sifra_drg1, MinSuma DECIMAL, Uces DECIMAL);
+CREATE TABLE DrgPodel1 (Sifra_Drg1 NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_drg1);
+CREATE TABLE KatHier (Sifra_KHier NVARCHAR(8) PRIMARY KEY COLLATE NOCASE, Ime_KHier, Sifra_KHier_Hier, Alt_ImeKHier);
+CREATE TABLE TipKomint (Sifra_Tip NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeTip, Alt_ImeTip);
+CREATE TABLE VidProdObj (Sifra_VPJ NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_VPJ, Alt_Ime_VPJ);
+CREATE TABLE GRegion (Sifra_Reg NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeRegion);
+CREATE TABLE Grad (Sifra_Grad NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeGrad);
+CREATE TABLE Nivo (Sifra_Nivo NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeNivo, Prioritet INT DEFAULT 0, Rok_dosp INT DEFAULT 0, Kasa, Uces, KojaCena);
+CREATE TABLE GrOrg (
+    Sif_GrOrg NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, Ime_GrOrg, Edinstvena, GotovPro, Aktivna, ZaedPlanCeni,
+    DaliPogon, Oznaka, Zaokr_ZC, DanCeni, FinIzvKod INT DEFAULT 0
+);
+-- Sales representatives (a-patnik, BazaPatnici): none.
+CREATE TABLE Patnici (
+    Sifra_Pat INT PRIMARY KEY, ImePat, Adresa, Adresa2, SMesto, Posta, Zemja, Aktiven, Telefon, TelMobil, Fax, EMail,
+    LK, Sopst_Mat, ProcNagr DECIMAL DEFAULT 0, OsnovnaPlata DECIMAL DEFAULT 0, Sifra_Div, Sifra_TrosM, OE_OS, OE_REK,
+    OE_REP, Dali_Man, Kade_Rab, OE_OSB
+);
+CREATE TABLE Gtipkup (TipKup NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeTipKup);
+CREATE TABLE KDrugo1 (Sifra_1K INT PRIMARY KEY, Ime_1K);
+CREATE TABLE KDrugo2 (Sifra_2K INT PRIMARY KEY, Ime_2K);
+CREATE TABLE KDrugo3 (Sifra_3K INT PRIMARY KEY, Ime_3K);
+CREATE TABLE KDrugo4 (Sifra_4K INT PRIMARY KEY, Ime_4K);
+CREATE TABLE KDrugo5 (Sifra_5K INT PRIMARY KEY, Ime_5K);
+CREATE TABLE KDrugo6 (Sifra_6K INT PRIMARY KEY, Ime_6K);
+CREATE TABLE KDrugo7 (Sifra_7K INT PRIMARY KEY, Ime_7K);
+CREATE TABLE KDrugo11 (Sifra_11K INT PRIMARY KEY, Ime_11K);
+CREATE TABLE KDrugo12 (Sifra_12K INT PRIMARY KEY, Ime_12K);
 CREATE TABLE EdMeriList (EdMera NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeEdMera, OpisEdMera);
 CREATE TABLE Drugo2 (Sifra_2 INT PRIMARY KEY, Ime_2, DodOzn2, Sirina DECIMAL, Visina DECIMAL);
 -- The article's other marks (Drugo1 .. Drugo7, BazaDrugo; its combo boxes on the Podelba page), with
@@ -779,6 +813,26 @@ CREATE VIEW lkp_Podgrupi AS SELECT Sifra_Podg AS Sifra, Ime_Podg AS Ime, Ime_Pod
 CREATE VIEW lkp_EdMeriList AS SELECT EdMera AS Sifra, ImeEdMera AS Ime, '' AS Ime2 FROM EdMeriList;
 CREATE VIEW lkp_Divizii AS SELECT Sifra_Div AS Sifra, ImeDiv AS Ime, '' AS Ime2 FROM Divizii;
 CREATE VIEW lkp_PodgrWeb AS SELECT Sifra_PodgrWeb AS Sifra, Ime_PodgrWeb AS Ime, '' AS Ime2 FROM PodgrWeb;
+CREATE VIEW lkp_DrgPodel AS SELECT Sifra_Drg AS Sifra, Ime AS Ime, '' AS Ime2 FROM DrgPodel;
+CREATE VIEW lkp_DrgPodel1 AS SELECT Sifra_Drg1 AS Sifra, Ime_drg1 AS Ime, '' AS Ime2 FROM DrgPodel1;
+CREATE VIEW lkp_KatHier AS SELECT Sifra_KHier AS Sifra, Ime_KHier AS Ime, '' AS Ime2 FROM KatHier;
+CREATE VIEW lkp_TipKomint AS SELECT Sifra_Tip AS Sifra, ImeTip AS Ime, '' AS Ime2 FROM TipKomint;
+CREATE VIEW lkp_VidProdObj AS SELECT Sifra_VPJ AS Sifra, Ime_VPJ AS Ime, '' AS Ime2 FROM VidProdObj;
+CREATE VIEW lkp_GRegion AS SELECT Sifra_Reg AS Sifra, ImeRegion AS Ime, '' AS Ime2 FROM GRegion;
+CREATE VIEW lkp_Grad AS SELECT Sifra_Grad AS Sifra, ImeGrad AS Ime, '' AS Ime2 FROM Grad;
+CREATE VIEW lkp_Nivo AS SELECT Sifra_Nivo AS Sifra, ImeNivo AS Ime, '' AS Ime2 FROM Nivo;
+CREATE VIEW lkp_GrOrg AS SELECT Sif_GrOrg AS Sifra, Ime_GrOrg AS Ime, '' AS Ime2 FROM GrOrg;
+CREATE VIEW lkp_Patnici AS SELECT Sifra_Pat AS Sifra, ImePat AS Ime, '' AS Ime2 FROM Patnici;
+CREATE VIEW lkp_Gtipkup AS SELECT TipKup AS Sifra, ImeTipKup AS Ime, '' AS Ime2 FROM Gtipkup;
+CREATE VIEW lkp_KDrugo1 AS SELECT Sifra_1K AS Sifra, Ime_1K AS Ime, '' AS Ime2 FROM KDrugo1;
+CREATE VIEW lkp_KDrugo2 AS SELECT Sifra_2K AS Sifra, Ime_2K AS Ime, '' AS Ime2 FROM KDrugo2;
+CREATE VIEW lkp_KDrugo3 AS SELECT Sifra_3K AS Sifra, Ime_3K AS Ime, '' AS Ime2 FROM KDrugo3;
+CREATE VIEW lkp_KDrugo4 AS SELECT Sifra_4K AS Sifra, Ime_4K AS Ime, '' AS Ime2 FROM KDrugo4;
+CREATE VIEW lkp_KDrugo5 AS SELECT Sifra_5K AS Sifra, Ime_5K AS Ime, '' AS Ime2 FROM KDrugo5;
+CREATE VIEW lkp_KDrugo6 AS SELECT Sifra_6K AS Sifra, Ime_6K AS Ime, '' AS Ime2 FROM KDrugo6;
+CREATE VIEW lkp_KDrugo7 AS SELECT Sifra_7K AS Sifra, Ime_7K AS Ime, '' AS Ime2 FROM KDrugo7;
+CREATE VIEW lkp_KDrugo11 AS SELECT Sifra_11K AS Sifra, Ime_11K AS Ime, '' AS Ime2 FROM KDrugo11;
+CREATE VIEW lkp_KDrugo12 AS SELECT Sifra_12K AS Sifra, Ime_12K AS Ime, '' AS Ime2 FROM KDrugo12;
 CREATE VIEW lkp_Drugo1 AS SELECT Sifra_1 AS Sifra, Ime_1 AS Ime, '' AS Ime2 FROM Drugo1;
 CREATE VIEW lkp_Drugo2 AS SELECT Sifra_2 AS Sifra, Ime_2 AS Ime, '' AS Ime2 FROM Drugo2;
 CREATE VIEW lkp_Drugo3 AS SELECT Sifra_3 AS Sifra, Ime_3 AS Ime, '' AS Ime2 FROM Drugo3;
@@ -792,20 +846,27 @@ CREATE VIEW lkp_SYSUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 
 
 -- Records (sp_PodigniMatic reads Matic_<table> WHERE Kluc = @Sifra): the row with the names of its
 -- linked codes.
-CREATE VIEW Matic_KatArt AS SELECT k.*, k.Sifra_Art AS Kluc, NULL AS Ime_KHier, p.Ime_Podg,
-    NULL AS Ime_Brand, d.ImeKup AS Ime_Dobav, d1.Ime_1, b.Ime_2, d3.Ime_3, d4.Ime_4,
+CREATE VIEW Matic_KatArt AS SELECT k.*, k.Sifra_Art AS Kluc, hi.Ime_KHier, p.Ime_Podg,
+    br.Ime AS Ime_Brand, d.ImeKup AS Ime_Dobav, d1.Ime_1, b.Ime_2, d3.Ime_3, d4.Ime_4,
     d5.Ime_5, d6.Ime_6, d7.Ime_7, v.ImeDiv, t.ImeTar
     FROM KatArt k LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg LEFT JOIN Tarifi t ON t.Sifra_Tar = k.Sifra_Tar
     LEFT JOIN Komint d ON d.Sifra_Kup = k.Kto LEFT JOIN Drugo2 b ON b.Sifra_2 = k.Drugo2
     LEFT JOIN Divizii v ON v.Sifra_Div = k.Sifra_Div LEFT JOIN Drugo1 d1 ON d1.Sifra_1 = k.Drugo1
     LEFT JOIN Drugo3 d3 ON d3.Sifra_3 = k.Drugo3 LEFT JOIN Drugo4 d4 ON d4.Sifra_4 = k.Drugo4
     LEFT JOIN Drugo5 d5 ON d5.Sifra_5 = k.Drugo5 LEFT JOIN Drugo6 d6 ON d6.Sifra_6 = k.Drugo6
-    LEFT JOIN Drugo7 d7 ON d7.Sifra_7 = k.Drugo7;
-CREATE VIEW Matic_Komint AS SELECT m.*, m.Sifra_Kup AS Kluc, NULL AS uces_nivo, NULL AS kasa_nivo,
-    NULL AS KojaCenaNivo, NULL AS Rok_dosp_nivo, NULL AS ImeTip, NULL AS Ime_VPJ, NULL AS Ime_1K,
-    NULL AS Ime_2K, NULL AS Ime_3K, NULL AS Ime_4K, NULL AS Ime_5K, NULL AS Ime_6K, NULL AS Ime_7K,
-    NULL AS Ime_11K, NULL AS Ime_12K, NULL AS ImeNivo, NULL AS ImeRegion, NULL AS ImeGrad, NULL AS ImeTipKup
-    FROM Komint m;
+    LEFT JOIN Drugo7 d7 ON d7.Sifra_7 = k.Drugo7 LEFT JOIN KatHier hi ON hi.Sifra_KHier = k.Sifra_KHier
+    LEFT JOIN DrgPodel br ON br.Sifra_Drg = k.Sifra_drg;
+CREATE VIEW Matic_Komint AS SELECT m.*, m.Sifra_Kup AS Kluc, n.Uces AS uces_nivo, n.Kasa AS kasa_nivo,
+    n.KojaCena AS KojaCenaNivo, n.Rok_dosp AS Rok_dosp_nivo, t.ImeTip, v.Ime_VPJ,
+    (SELECT Ime_1K FROM KDrugo1 WHERE Sifra_1K = m.Kdrugo1) AS Ime_1K, (SELECT Ime_2K FROM KDrugo2 WHERE Sifra_2K = m.Kdrugo2) AS Ime_2K,
+    (SELECT Ime_3K FROM KDrugo3 WHERE Sifra_3K = m.Kdrugo3) AS Ime_3K, (SELECT Ime_4K FROM KDrugo4 WHERE Sifra_4K = m.Kdrugo4) AS Ime_4K,
+    (SELECT Ime_5K FROM KDrugo5 WHERE Sifra_5K = m.Kdrugo5) AS Ime_5K, (SELECT Ime_6K FROM KDrugo6 WHERE Sifra_6K = m.Kdrugo6) AS Ime_6K,
+    (SELECT Ime_7K FROM KDrugo7 WHERE Sifra_7K = m.Kdrugo7) AS Ime_7K, (SELECT Ime_11K FROM KDrugo11 WHERE Sifra_11K = m.Kdrugo11) AS Ime_11K,
+    (SELECT Ime_12K FROM KDrugo12 WHERE Sifra_12K = m.Kdrugo12) AS Ime_12K, n.ImeNivo, r.ImeRegion, g.ImeGrad,
+    (SELECT ImeTipKup FROM Gtipkup WHERE TipKup = m.TipKup) AS ImeTipKup
+    FROM Komint m LEFT JOIN Nivo n ON n.Sifra_Nivo = m.Sifra_Nivo LEFT JOIN TipKomint t ON t.Sifra_Tip = m.Sifra_Tip
+    LEFT JOIN VidProdObj v ON v.Sifra_VPJ = m.Sifra_VPJ LEFT JOIN GRegion r ON r.Sifra_Reg = m.Sifra_reg
+    LEFT JOIN Grad g ON g.Sifra_Grad = m.Sifra_Grad;
 CREATE VIEW Matic_OrgEd AS SELECT *, Sifra_OE AS Kluc FROM OrgEd;
 CREATE VIEW Matic_TipDok AS SELECT *, Sifra_dok AS Kluc FROM TipDok;
 CREATE VIEW Matic_TipNal AS SELECT *, Sifra_Nal AS Kluc FROM TipNal;
@@ -819,6 +880,24 @@ CREATE VIEW Matic_Drugo4 AS SELECT *, Sifra_4 AS Kluc FROM Drugo4;
 CREATE VIEW Matic_Drugo5 AS SELECT *, Sifra_5 AS Kluc FROM Drugo5;
 CREATE VIEW Matic_Drugo6 AS SELECT *, Sifra_6 AS Kluc FROM Drugo6;
 CREATE VIEW Matic_Drugo7 AS SELECT *, Sifra_7 AS Kluc FROM Drugo7;
+CREATE VIEW Matic_DrgPodel AS SELECT d.*, d.Sifra_Drg AS Kluc, g.Ime_Drg1 FROM DrgPodel d LEFT JOIN DrgPodel1 g ON g.Sifra_Drg1 = d.Sifra_drg1;
+CREATE VIEW Matic_DrgPodel1 AS SELECT *, Sifra_Drg1 AS Kluc FROM DrgPodel1;
+CREATE VIEW Matic_KatHier AS SELECT h.*, h.Sifra_KHier AS Kluc, n.Ime_KHier AS Ime_KHier_Hier FROM KatHier h LEFT JOIN KatHier n ON n.Sifra_KHier = h.Sifra_KHier_Hier;
+CREATE VIEW Matic_TipKomint AS SELECT *, Sifra_Tip AS Kluc FROM TipKomint;
+CREATE VIEW Matic_VidProdObj AS SELECT *, Sifra_VPJ AS Kluc FROM VidProdObj;
+CREATE VIEW Matic_GRegion AS SELECT *, Sifra_Reg AS Kluc FROM GRegion;
+CREATE VIEW Matic_Nivo AS SELECT *, Sifra_Nivo AS Kluc FROM Nivo;
+CREATE VIEW Matic_GrOrg AS SELECT *, Sif_GrOrg AS Kluc FROM GrOrg;
+CREATE VIEW Matic_KDrugo1 AS SELECT *, Sifra_1K AS Kluc FROM KDrugo1;
+CREATE VIEW Matic_KDrugo2 AS SELECT *, Sifra_2K AS Kluc FROM KDrugo2;
+CREATE VIEW Matic_KDrugo3 AS SELECT *, Sifra_3K AS Kluc FROM KDrugo3;
+CREATE VIEW Matic_KDrugo4 AS SELECT *, Sifra_4K AS Kluc FROM KDrugo4;
+CREATE VIEW Matic_KDrugo5 AS SELECT *, Sifra_5K AS Kluc FROM KDrugo5;
+CREATE VIEW Matic_KDrugo6 AS SELECT *, Sifra_6K AS Kluc FROM KDrugo6;
+CREATE VIEW Matic_KDrugo7 AS SELECT *, Sifra_7K AS Kluc FROM KDrugo7;
+CREATE VIEW Matic_KDrugo11 AS SELECT *, Sifra_11K AS Kluc FROM KDrugo11;
+CREATE VIEW Matic_KDrugo12 AS SELECT *, Sifra_12K AS Kluc FROM KDrugo12;
+CREATE VIEW Matic_Patnici AS SELECT *, Sifra_Pat AS Kluc FROM Patnici;
 CREATE VIEW Matic_Divizii AS SELECT *, Sifra_Div AS Kluc FROM Divizii;
 CREATE VIEW Matic_Podgrupi AS SELECT p.*, p.Sifra_Podg AS Kluc, g.Ime_Gr, w.Ime_PodgrWeb
     FROM Podgrupi p LEFT JOIN Grupi g ON g.Sifra_Gr = p.Sifra_Gr LEFT JOIN PodgrWeb w ON w.Sifra_PodgrWeb = p.Sifra_PodgrWeb;
@@ -841,6 +920,24 @@ CREATE TRIGGER Matic_Drugo4_Brisi INSTEAD OF DELETE ON Matic_Drugo4 BEGIN DELETE
 CREATE TRIGGER Matic_Drugo5_Brisi INSTEAD OF DELETE ON Matic_Drugo5 BEGIN DELETE FROM Drugo5 WHERE Sifra_5 = OLD.Kluc; END;
 CREATE TRIGGER Matic_Drugo6_Brisi INSTEAD OF DELETE ON Matic_Drugo6 BEGIN DELETE FROM Drugo6 WHERE Sifra_6 = OLD.Kluc; END;
 CREATE TRIGGER Matic_Drugo7_Brisi INSTEAD OF DELETE ON Matic_Drugo7 BEGIN DELETE FROM Drugo7 WHERE Sifra_7 = OLD.Kluc; END;
+CREATE TRIGGER Matic_DrgPodel_Brisi INSTEAD OF DELETE ON Matic_DrgPodel BEGIN DELETE FROM DrgPodel WHERE Sifra_Drg = OLD.Kluc; END;
+CREATE TRIGGER Matic_DrgPodel1_Brisi INSTEAD OF DELETE ON Matic_DrgPodel1 BEGIN DELETE FROM DrgPodel1 WHERE Sifra_Drg1 = OLD.Kluc; END;
+CREATE TRIGGER Matic_KatHier_Brisi INSTEAD OF DELETE ON Matic_KatHier BEGIN DELETE FROM KatHier WHERE Sifra_KHier = OLD.Kluc; END;
+CREATE TRIGGER Matic_TipKomint_Brisi INSTEAD OF DELETE ON Matic_TipKomint BEGIN DELETE FROM TipKomint WHERE Sifra_Tip = OLD.Kluc; END;
+CREATE TRIGGER Matic_VidProdObj_Brisi INSTEAD OF DELETE ON Matic_VidProdObj BEGIN DELETE FROM VidProdObj WHERE Sifra_VPJ = OLD.Kluc; END;
+CREATE TRIGGER Matic_GRegion_Brisi INSTEAD OF DELETE ON Matic_GRegion BEGIN DELETE FROM GRegion WHERE Sifra_Reg = OLD.Kluc; END;
+CREATE TRIGGER Matic_Nivo_Brisi INSTEAD OF DELETE ON Matic_Nivo BEGIN DELETE FROM Nivo WHERE Sifra_Nivo = OLD.Kluc; END;
+CREATE TRIGGER Matic_GrOrg_Brisi INSTEAD OF DELETE ON Matic_GrOrg BEGIN DELETE FROM GrOrg WHERE Sif_GrOrg = OLD.Kluc; END;
+CREATE TRIGGER Matic_KDrugo1_Brisi INSTEAD OF DELETE ON Matic_KDrugo1 BEGIN DELETE FROM KDrugo1 WHERE Sifra_1K = OLD.Kluc; END;
+CREATE TRIGGER Matic_KDrugo2_Brisi INSTEAD OF DELETE ON Matic_KDrugo2 BEGIN DELETE FROM KDrugo2 WHERE Sifra_2K = OLD.Kluc; END;
+CREATE TRIGGER Matic_KDrugo3_Brisi INSTEAD OF DELETE ON Matic_KDrugo3 BEGIN DELETE FROM KDrugo3 WHERE Sifra_3K = OLD.Kluc; END;
+CREATE TRIGGER Matic_KDrugo4_Brisi INSTEAD OF DELETE ON Matic_KDrugo4 BEGIN DELETE FROM KDrugo4 WHERE Sifra_4K = OLD.Kluc; END;
+CREATE TRIGGER Matic_KDrugo5_Brisi INSTEAD OF DELETE ON Matic_KDrugo5 BEGIN DELETE FROM KDrugo5 WHERE Sifra_5K = OLD.Kluc; END;
+CREATE TRIGGER Matic_KDrugo6_Brisi INSTEAD OF DELETE ON Matic_KDrugo6 BEGIN DELETE FROM KDrugo6 WHERE Sifra_6K = OLD.Kluc; END;
+CREATE TRIGGER Matic_KDrugo7_Brisi INSTEAD OF DELETE ON Matic_KDrugo7 BEGIN DELETE FROM KDrugo7 WHERE Sifra_7K = OLD.Kluc; END;
+CREATE TRIGGER Matic_KDrugo11_Brisi INSTEAD OF DELETE ON Matic_KDrugo11 BEGIN DELETE FROM KDrugo11 WHERE Sifra_11K = OLD.Kluc; END;
+CREATE TRIGGER Matic_KDrugo12_Brisi INSTEAD OF DELETE ON Matic_KDrugo12 BEGIN DELETE FROM KDrugo12 WHERE Sifra_12K = OLD.Kluc; END;
+CREATE TRIGGER Matic_Patnici_Brisi INSTEAD OF DELETE ON Matic_Patnici BEGIN DELETE FROM Patnici WHERE Sifra_Pat = OLD.Kluc; END;
 CREATE TRIGGER Matic_Divizii_Brisi INSTEAD OF DELETE ON Matic_Divizii BEGIN DELETE FROM Divizii WHERE Sifra_Div = OLD.Kluc; END;
 CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DELETE FROM Podgrupi WHERE Sifra_Podg = OLD.Kluc; END;
 
