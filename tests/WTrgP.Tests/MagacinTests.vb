@@ -68,7 +68,7 @@ Public Class MagacinTests
                 VnesiOrgEd(m, "1")
                 Dim Polinja As String() = {"txtLokacID", "txtLokacIme", "txtSolsalixId", "txtLokacBarkod"}
                 VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", ""})
-                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", "2100000000026"})
+                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", "2100000000033"})
                 VnesiOrgEd(m, "1")
                 Posle = Redovi(m, "lokcid", "ime", "barkod", "sekcid")
                 m.Close()
@@ -76,13 +76,13 @@ Public Class MagacinTests
         ' The first try stays in its row with the program's message and stores nothing.
         Assert.Empty(Poraki)
         Assert.Equal({"Vn bar kod"}, Poraka)
-        Assert.Equal({"A-01|Regal A polica 1|2100000000019|A", "B-01|Regal B polica 1|2100000000026|B"}, Posle)
+        Assert.Equal({"A-01|Regal A polica 1|2100000000019|A", "A-02|Regal A polica 2|2100000000026|A", "B-01|Regal B polica 1|2100000000033|B"}, Posle)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajWhmLokacijaSta")))
     End Sub
     ''' <summary>Runs a review screen on the grid ("Ekran") with the fields typed in order: its report's rows, the columns joined.</summary>
-    Private Function Pregled(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
+    Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
         Dim Redovi As String() = Nothing
-        Sql.VoEkran(Of WTrgP.PodgWhmSekcii)(Poraki, SqlStandIn.Meni(Kod),
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
             Sub(p)
                 For i As Integer = 0 To Polinja.Length - 1
                     Dim Pole As Control = SqlStandIn.Kontrola(p, Polinja(i))
@@ -103,18 +103,28 @@ Public Class MagacinTests
 
     <Fact>
     Public Sub PregledNaSekciiGiBroiLokaciite()
-        Dim Redovi As String() = Pregled("a-prsekmag", {"txtOrgEd"}, {"1"}, "Solsalix_ID", "Solsalix_Ime", "BrLokacii")
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWhmSekcii)("a-prsekmag", {"txtOrgEd"}, {"1"}, "Solsalix_ID", "Solsalix_Ime", "BrLokacii")
         Assert.Empty(Poraki)
-        ' Section A's one location, counted; other tests of the class add to the other sections.
-        Assert.Contains("A Regal A 1", Redovi)
+        ' Section A's two locations, counted; other tests of the class add to the other sections.
+        Assert.Contains("A Regal A 2", Redovi)
         Assert.Contains("EXEC sp_Pregl_WhmSekcii @Sifra_Oe='1'", Sql.Log())
     End Sub
 
     <Fact>
     Public Sub PregledNaLokaciiNaEdnaSekcija()
-        Dim Redovi As String() = Pregled("a-prlokacmag", {"txtOrgEd", "txtSolsalixID"}, {"1", "A"}, "Lokac_ID", "Solsalix_Ime")
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWhmSekcii)("a-prlokacmag", {"txtOrgEd", "txtSolsalixID"}, {"1", "A"}, "Lokac_ID", "Solsalix_Ime")
         Assert.Empty(Poraki)
-        Assert.Equal({"A-01 Regal A"}, Redovi.Where(Function(r) r.Trim() <> "").ToArray())
+        Assert.Equal({"A-01 Regal A", "A-02 Regal A"}, Redovi.Where(Function(r) r.Trim() <> "").ToArray())
         Assert.Contains("EXEC sp_Pregl_WhmLokacii @Sifra_Oe='1', @Solsalix_ID='A'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ZalihaPoLokacijaGiSobiraVlezotIIzlezot()
+        ' A-01 got 60 kg of the lot with the receipt and gave 20 to the invoice.
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-mag_sost", {"txtOrgEd", "txtLok"}, {"1", "A-01"}, "Sifra_Art", "LotBr", "Lokacija", "Kolic")
+        Assert.Empty(Poraki)
+        Assert.Equal("001002 L-2611 A-01 40", Redovi(0).Replace(".0000", ""))
+        Assert.Equal(1, Redovi.Count(Function(r) r.Trim() <> "" AndAlso Not r.StartsWith(" ")))
+        Assert.Contains("EXEC sp_SostojbaMag_po_Lotovi_Lokacii @LotBr=NULL", Sql.Log())
     End Sub
 End Class

@@ -15,9 +15,25 @@ CREATE TABLE WhmLokacija (
     Lokac_Pick NCHAR(1),
     PRIMARY KEY (Sifra_Oe, Lokac_ID)
 );
+-- The location lookup (a location field of the stock screens, SP_lkpSleden_WhmLokacija): a code
+-- the same in several units is listed once.
+CREATE VIEW lkp_WhmLokacija AS
+    SELECT Lokac_ID AS Sifra, MIN(Lokac_Ime) AS Ime, '' AS Ime2 FROM WhmLokacija GROUP BY Lokac_ID;
 -- The Centrala's shelves A (with its first location) and B.
 INSERT INTO WhmSekcija (Sifra_Oe, Solsalix_ID, Solsalix_Ime, Solsalix_BarKod, Solsalix_Aktiven) VALUES
     (1, 'A', 'Regal A', '2000000000011', 'D'),
     (1, 'B', 'Regal B', '2000000000028', 'D');
 INSERT INTO WhmLokacija (Sifra_Oe, Lokac_ID, Solsalix_ID, Lokac_Ime, Lokac_BarKod, Lokac_Aktiven)
 VALUES (1, 'A-01', 'A', 'Regal A polica 1', '2100000000019', 'D');
+INSERT INTO WhmLokacija (Sifra_Oe, Lokac_ID, Solsalix_ID, Lokac_Ime, Lokac_BarKod, Lokac_Aktiven)
+VALUES (1, 'A-02', 'A', 'Regal A polica 2', '2100000000026', 'D');
+
+-- Where the goods of two documents of 40-analizi lie (a-magstavr's warehouse items, MagStavr of
+-- 70-uredi): the receipt 20/1 put its 100 kg of sugar 001002, lot L-2611, 60 on A-01 and 40 on
+-- A-02; the invoice 10/1 took its 20 kg from A-01. The stock by location (a-mag_sost) sums them.
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
+SELECT d.DokrID, m.Rbr, 1, d.VlIzl, '001002', m.Kolic, m.Paketi, 'L-2611', m.Lok, '2027-11-01', 'D', 1
+FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, 60 AS Kolic, 6 AS Paketi, 'A-01' AS Lok
+                  UNION ALL SELECT 20, 2, 40, 4, 'A-02'
+                  UNION ALL SELECT 10, 1, -20, -2, 'A-01') m ON m.Dok = d.Sifra_dok
+WHERE d.Sifra_oe = 1 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.Datum_dok IN ('2026-11-10', '2026-12-05');
