@@ -127,4 +127,33 @@ Public Class MagacinTests
         Assert.Equal(1, Redovi.Count(Function(r) r.Trim() <> "" AndAlso Not r.StartsWith(" ")))
         Assert.Contains("EXEC sp_SostojbaMag_po_Lotovi_Lokacii @LotBr=NULL", Sql.Log())
     End Sub
+
+    ''' <summary>Types Tekst into a field of a code-table screen and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    <Fact>
+    Public Sub StatusSeZacuvuvaIPovtornoOtvora()
+        Dim Vrednosti As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MaskKatStatus)(Poraki, SqlStandIn.Meni("a-katstatus"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "2")
+                Vnesi(m, "txtMozeProdazba", "N")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtIme", "Osteteno")
+                Vnesi(m, "txtNivo_Cena", "2")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra", "2")
+                Vrednosti.Add(SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtMozeProdazba").Text & "|" & SqlStandIn.Kontrola(m, "txtNivo_Cena").Text)
+            End Sub)
+        ' The first save, without a name, is refused with the program's message: not entered, field, name.
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Assert.Equal({String.Concat({"nevneseno", "pole", "Ime"}.Select(Function(k) CStr(CallByName(Res, "GetStrRob", CallType.Method, k))))}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"Osteteno|N|2"}, Vrednosti)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKatStatus")))
+    End Sub
 End Class

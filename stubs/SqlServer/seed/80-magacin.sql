@@ -37,3 +37,14 @@ FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, 60 AS Kolic, 6 AS Paketi, 'A-01' A
                   UNION ALL SELECT 20, 2, 40, 4, 'A-02'
                   UNION ALL SELECT 10, 1, -20, -2, 'A-01') m ON m.Dok = d.Sifra_dok
 WHERE d.Sifra_oe = 1 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.Datum_dok IN ('2026-11-10', '2026-12-05');
+
+-- Statuses of the goods in the warehouse (a-katstatus, BazaKatStatus through the shared
+-- sp_PodigniMatic / SP_BrisiMatic): whether goods of the status may be sold, and at which price
+-- level. A warehouse item names its status in MagStavr.Sifra_KatStatus.
+CREATE TABLE KatStatus (
+    Sifra_KatStatus INT PRIMARY KEY, ImeKatStatus NVARCHAR(30), MozeProdazba NCHAR(1), Nivo_Cena NVARCHAR(5)
+);
+INSERT INTO KatStatus (Sifra_KatStatus, ImeKatStatus, MozeProdazba, Nivo_Cena) VALUES (1, 'Ispravno', 'D', '1');
+CREATE VIEW lkp_KatStatus AS SELECT Sifra_KatStatus AS Sifra, ImeKatStatus AS Ime, '' AS Ime2 FROM KatStatus;
+CREATE VIEW Matic_KatStatus AS SELECT *, Sifra_KatStatus AS Kluc FROM KatStatus;
+CREATE TRIGGER Matic_KatStatus_Brisi INSTEAD OF DELETE ON Matic_KatStatus BEGIN DELETE FROM KatStatus WHERE Sifra_KatStatus = OLD.Kluc; END;
