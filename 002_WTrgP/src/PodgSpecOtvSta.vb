@@ -734,7 +734,7 @@ Public Class PodgSpecOtvSta
             grboxPoSto.Visible = True
             lblTopN.Visible = True
             txtTopN.Visible = True
-            lblTopN.Text = resTek.GetStrRob("p-top") + " " + txtTopN.Text + " " + lstGroup.GetItemText(lstGroup.SelectedItem)
+            lblTopN.Text = resTek.GetStrRob("p-top") + " " + txtTopN.Text + " " + If(lstGroup.SelectedItem Is Nothing, "", lstGroup.GetItemText(lstGroup.SelectedItem))
             chDevSpec.Visible = True
         End If
     End Sub
@@ -788,7 +788,7 @@ Public Class PodgSpecOtvSta
     ''' chDevSpec, and empty text shows it again.
     ''' </summary>
     Private Sub txtTopN_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtTopN.TextChanged
-        lblTopN.Text = resTek.GetStrRob("p-top") + " " + txtTopN.Text + " " + lstGroup.GetItemText(lstGroup.SelectedItem)
+        lblTopN.Text = resTek.GetStrRob("p-top") + " " + txtTopN.Text + " " + If(lstGroup.SelectedItem Is Nothing, "", lstGroup.GetItemText(lstGroup.SelectedItem))
         If txtTopN.Text = "" Then
             chDevSpec.Visible = True
             lblVal.Visible = True

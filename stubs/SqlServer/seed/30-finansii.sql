@@ -246,3 +246,19 @@ INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plu
     (812, 'Uplata od dobavuvac (kasa)', 30, 'UPLATA', 'N', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'N', '2200'),
     (813, 'Uplata od kupuvac (kasa)', 30, 'UPLATA', 'N', 'N', '+', 'V', '2', '1', 'D', 'N', 'N', 'N', '1200'),
     (814, 'Isplata na dobavuvac (kasa)', 30, 'ISPLATA', 'N', 'N', '+', 'I', '2', '2', 'D', 'N', 'N', 'N', '2200');
+
+-- The documents the cards, specifications, analytics and open items show from the start: an
+-- invoice to the buyer (F-100, 1180 with 180 VAT, due in 30 days), 500 of it paid by the buyer's
+-- payment, and a supplier's invoice (D-7, 590), all in journal 10/1.
+INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis) VALUES
+    (1, 1, 801, 1, 'F-100', 10, 1, '2026-12-01', '1200', '1', '000001', 1180, 0, '2026-12-01', 30, 180, 'Faktura za uslugi'),
+    (2, 1, 803, 1, '', 10, 1, '2026-12-01', '1200', '1', '000001', 0, 500, '2026-12-05', 0, 0, 'Uplata po F-100'),
+    (3, 1, 802, 1, 'D-7', 10, 1, '2026-12-01', '2200', '2', '000002', 0, 590, '2026-12-02', 15, 90, 'Faktura od dobavuvac');
+INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev) VALUES (2, 1, 500, 500);
+-- The invoice came from journal 10/1 (Odnadvor F): its summary posting on 1200 linked to it, and
+-- the income posting on 7600.
+UPDATE ANFINDOK SET Odnadvor = 'F' WHERE AnID = 1;
+INSERT INTO GStav (GStID, Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, OdKade, Sts_Kniz, KolkuVrski, RbrNalog, Opis, Opis2) VALUES
+    (1, 10, 1, '2026-12-01', '2026-12-01', 1, '1200', 0, 0, 'V', 'N', 1, 0, '', 'F-100'),
+    (2, 10, 1, '2026-12-01', '2026-12-01', NULL, '7600', 0, 1180, 'S', 'N', 0, 2, 'Prihod od uslugi', '');
+INSERT INTO AvtVrski (GStID, AnID, RbrNalog, Dolzi) VALUES (1, 1, 1, 1180);

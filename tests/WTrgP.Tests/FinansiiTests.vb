@@ -1,0 +1,330 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The finance jobs from their menu codes against the SQL Server stand-in (stubs/SqlServer, seed
+''' 30-finansii.sql: invoice F-100 of buyer 000001 with its payment, from journal 10/1, and the
+''' supplier's invoice D-7 of 000002): fields typed and left as a user does, the screen's own
+''' buttons pressed, the result read from the stand-in's log, the reopened record or the report
+''' window, and one harmless mistake per job answered by the program's own message.
+''' </summary>
+<Collection("WTrgP")>
+Public Class FinansiiTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program and runs Akcija in its main window. Each dialog the program opens
+    ''' meanwhile is written down in Poraki (its texts) and answered Yes when its text holds one of
+    ''' Da, otherwise No (which closes a message).
+    ''' </summary>
+    Private Sub VoProgram(ByVal Akcija As Action(Of WTrgP.mdiPrv), ParamArray Da() As String)
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Odgovoreni As New HashSet(Of Form)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not TypeOf x Is WTrgP.mdiPrv AndAlso Not Odgovoreni.Contains(x)).ToList()
+                                Odgovoreni.Add(f)
+                                Dim Tekst As String = SqlStandIn.TekstNaPoraka(f) & vbLf & String.Join(vbLf, Kontroli(f).Select(Function(c) c.Text))
+                                Poraki.Add(Tekst)
+                                f.DialogResult = If(Da.Any(Function(d) Tekst.Contains(d)), DialogResult.Yes, DialogResult.No)
+                            Next
+                        End Sub
+                    Odgovor.Start()
+                    Akcija(g)
+                    ' The screens close while their questions are still answered (Yes: leave the entry).
+                    Da = Da.Concat({"Ponisti vns"}).ToArray()
+                    For Each f As Form In g.MdiChildren
+                        f.Close()
+                        Application.DoEvents()
+                    Next
+                End Using
+            End Sub))
+    End Sub
+
+    Private Shared Function Kontroli(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Kontroli(x)))
+    End Function
+
+    ''' <summary>Opens a menu code as the menu does; returns its screen.</summary>
+    Private Shared Function Otvori(Of T As Form)(ByVal g As WTrgP.mdiPrv, ByVal Kod As String) As T
+        SqlStandIn.Meni(Kod)()
+        Application.DoEvents()
+        Return g.MdiChildren.OfType(Of T)().Last()
+    End Function
+
+    ''' <summary>Types Vrednost (Nothing: leaves the text) into the field and leaves it with Tab.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Pole As String, ByVal Vrednost As String)
+        Dim c As Control = SqlStandIn.Kontrola(Ekran, Pole)
+        c.Focus()
+        If Vrednost IsNot Nothing Then c.Text = Vrednost
+        Ekran.SelectNextControl(c, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>In a grid the current cell's editor takes each value (Nothing: as it is) and Enter moves on.</summary>
+    Private Shared Sub Kelii(ByVal Ekran As Form, ParamArray Vrednosti() As String)
+        For Each v As String In Vrednosti
+            Dim c As Control = Ekran.ActiveControl
+            If v IsNot Nothing Then c.Text = v
+            GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {New KeyEventArgs(Keys.Enter)})
+            Application.DoEvents()
+        Next
+    End Sub
+
+    Private Shared Sub Kopce(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Grid(ByVal Ekran As Form, ByVal Ime As String) As WTrgP.NasLstEd
+        Return CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.NasLstEd)
+    End Function
+
+    ''' <summary>The rows the newest report window shows in its viewer, cells joined by "|"; the window is closed.</summary>
+    Private Shared Function Izvestaj() As List(Of String)
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Tabela As DataGridView = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().Single()
+        Dim Redovi As List(Of String) = Tabela.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value)))).ToList()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub FinDokSeZacuvuvaOtvaraMenuvaIBrise()
+        Dim Otvoreni As New List(Of String)
+        Dim ExtBrDok As String = "", Iznos As String = ""
+        VoProgram(Sub(g)
+                      Dim e As WTrgP.MaskFinDok = Otvori(Of WTrgP.MaskFinDok)(g, "a-findok")
+                      ' A buyer's invoice 1-801/50 of 2360 with 360 VAT, saved.
+                      For Each p As String() In {({"txtSifOE", "1"}), ({"txtSifDok", "801"}), ({"txtBrDok", "50"}), ({"txtSifKom", "1"}), ({"txtExtBrDok", "F-200"}),
+                                                  ({"txtRok", "30"}), ({"txtIznos", "2360"}), ({"txtDDV1", "360"}), ({"txtOpis", "Faktura 200"})}
+                          Vnesi(e, p(0), p(1))
+                      Next
+                      Kopce(e, "cmdPotv")
+                      ' Reopened, its description changed and saved.
+                      Vnesi(e, "txtSifOE", "1") : Vnesi(e, "txtSifDok", "801") : Vnesi(e, "txtBrDok", "50")
+                      ExtBrDok = SqlStandIn.Kontrola(e, "txtExtBrDok").Text : Iznos = SqlStandIn.Kontrola(e, "txtIznos").Text
+                      Vnesi(e, "txtOpis", "Faktura 200 za uslugi")
+                      Kopce(e, "cmdPotv")
+                      ' A payment of the buyer lists its open invoices.
+                      Vnesi(e, "txtSifOE", "1") : Vnesi(e, "txtSifDok", "803") : Vnesi(e, "txtBrDok", "50") : Vnesi(e, "txtSifKom", "1")
+                      Dim l As WTrgP.NasLstEd = Grid(e, "lstStavki")
+                      For r As Integer = 1 To l.BrojNaRedici
+                          Otvoreni.Add(l.Pole("brdok", r) & "|" & l.Pole("nezatv", r))
+                      Next
+                      ' The mistake: the payment saved without its buyer.
+                      Vnesi(e, "txtSifKom", "") : Vnesi(e, "txtIznos", "100")
+                      Kopce(e, "cmdPotv")
+                      Kopce(e, "cmdPonisti")
+                      ' The invoice is deleted.
+                      Vnesi(e, "txtSifOE", "1") : Vnesi(e, "txtSifDok", "801") : Vnesi(e, "txtBrDok", "50")
+                      Kopce(e, "cmdBrisi")
+                  End Sub, "Prodolzi", "Dali moze")
+
+        Assert.Equal("F-200", ExtBrDok)
+        Assert.Equal("2360.00", Iznos)
+        Assert.Contains(Otvoreni, Function(s) s.StartsWith("F-200   (1-801/50)|2360"))
+        Assert.Contains(Otvoreni, Function(s) s.StartsWith("F-100   (1-801/1)|680"))
+        Assert.Contains(Poraki, Function(p) p.Contains("1-803/50: "))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajANFINDOK @Sifra_oe=1, @Sifra_dok=801, @Broj_Dok=50 OUTPUT, @BrojDok='F-200', @Sifra_nal=10", Log)
+        Assert.Contains("@Dolzi=2360, @Pobaruva=0", Log)
+        Assert.Contains("@Opis='Faktura 200 za uslugi'", Log)
+        Assert.Contains("EXEC sp_BrisiANFINDOK @Sifra_OE=1, @Sifra_Dok=801, @Broj_Dok='50'", Log)
+        Assert.DoesNotContain("SP_ZacuvajANFINDOK @Sifra_oe=1, @Sifra_dok=803", Log)
+    End Sub
+
+    <Fact>
+    Public Sub GKNalSoKomintentSeZacuvuvaIOtvora()
+        Dim Redovi As New List(Of String)
+        VoProgram(Sub(g)
+                      Dim e As WTrgP.MaskGKNal = Otvori(Of WTrgP.MaskGKNal)(g, "a-gknal")
+                      ' Journal type 10 proposes its next journal, 2.
+                      Vnesi(e, "txtSifNal", "10") : Vnesi(e, "txtBrNal", Nothing)
+                      Grid(e, "lstStavki").OdiNaRedicaKolona(1, "kto")
+                      ' The buyer's invoice on 1200 (date, unit, buyer, term, number, debit, credit,
+                      ' description), then the income on 7600 (date, debit, credit, description).
+                      Kelii(e, "1200", Nothing, "1", "1", Nothing, "F-300", "2360", Nothing, "Faktura 300")
+                      Kelii(e, "7600", Nothing, Nothing, "2360", "Prihod od uslugi")
+                      ' The mistake: a posting on the buyers' account without its buyer.
+                      Kelii(e, "1200", Nothing, "1", "", Nothing, Nothing, "100", Nothing, "Bez kupuvac")
+                      Kopce(e, "cmdPonisti")
+                      ' Journal 10/2 reopened.
+                      Vnesi(e, "txtSifNal", "10") : Vnesi(e, "txtBrNal", "2")
+                      Dim l As WTrgP.NasLstEd = Grid(e, "lstStavki")
+                      For r As Integer = 1 To l.BrojNaRedici
+                          Redovi.Add(String.Join("|", {"kto", "sifoe", "sifkup", "brdok", "dolzi", "pobar", "opis"}.Select(Function(k) l.Pole(k, r))))
+                      Next
+                  End Sub, "Dali moze")
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn komint"))
+        Assert.Equal("1200|1|000001|F-300|2360.00|0.00|Faktura 300", Redovi(0))
+        Assert.Equal("7600||||0.00|2360.00|Prihod od uslugi", Redovi(1))
+        Dim Log As String = Sql.Log()
+        ' The posting with a buyer is a summary posting with no amounts of its own; the amount, its
+        ' number and description go to the buyer's document of type 801 in the row's unit.
+        Assert.Contains("@Sifra_OE='1', @FDrugo1=NULL, @FDrugo2=NULL, @FDrugo3=NULL, @Kto_Anal='1200', @Dolzi=0, @Pobaruva=0", Log)
+        Assert.Contains("@Sifra_dok=801, @Broj_Dok=1 OUTPUT, @BrojDok='F-300', @Sifra_nal=10, @Broj_nal=2", Log)
+        Assert.Contains("@Opis='Faktura 300', @Broj_Kalk=NULL, @Sifra_DokDK=NULL, @Odnadvor='F'", Log)
+        Assert.Contains("@Kto_Anal='7600', @Dolzi=0, @Pobaruva=2360", Log)
+        Assert.Contains("@Opis='Prihod od uslugi'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub PreglNaloziOtvoraNalogVoGKNal()
+        Dim Nalozi As New List(Of String)
+        Dim Stavki As New List(Of String)
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgPreglNalozi = Otvori(Of WTrgP.PodgPreglNalozi)(g, "a-pregl_nalozi")
+                      Kopce(p, "cmdPrikazi")
+                      Dim Izv As WTrgP.IzvPreglNal = Application.OpenForms.OfType(Of WTrgP.IzvPreglNal)().Last()
+                      Dim Tabela As DataTable = CType(GetType(WTrgP.IzvPreglOpst).GetProperty("gTabelata", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Izv, Nothing), DataTable)
+                      For Each r As DataRow In Tabela.Rows
+                          Nalozi.Add(String.Join("|", {"Sifra_Nal", "Broj_Nal", "ImeNal", "BrStavki", "Dolzi", "Pobaruva"}.Select(Function(k) Convert.ToString(r(k)))))
+                      Next
+                      ' A double-click on the journal 10/1 (its row), answered "x-azur", opens it in
+                      ' the journal screen, whose bTimer types its type and number.
+                      Dim Izberi As MethodInfo = GetType(WTrgP.IzvPreglOpst).GetMethod("TojNestoIzbra", BindingFlags.Instance Or BindingFlags.NonPublic)
+                      Izberi.Invoke(Izv, New Object() {Nalozi.FindIndex(Function(n) n.StartsWith("10|1|")), "Broj_Nal"})
+                      Dim e As WTrgP.MaskGKNal = g.MdiChildren.OfType(Of WTrgP.MaskGKNal)().Single()
+                      Dim l As WTrgP.NasLstEd = Grid(e, "lstStavki")
+                      Dim Kraj As Date = Date.Now.AddSeconds(10)
+                      Do While l.Pole("kto", 1) = "" AndAlso Date.Now < Kraj
+                          Application.DoEvents()
+                          Threading.Thread.Sleep(50)
+                      Loop
+                      For r As Integer = 1 To l.BrojNaRedici
+                          Stavki.Add(l.Pole("kto", r) & "|" & l.Pole("dolzi", r) & "|" & l.Pole("pobar", r))
+                      Next
+                      Izv.Close()
+                  End Sub, "Izberi")
+
+        Assert.Contains("10|1|Nalog za knizenje|2|1180|1180", Nalozi)
+        Assert.Contains("1200|1180.00|0.00", Stavki)
+        Assert.Contains("7600|0.00|1180.00", Stavki)
+        Assert.Contains("EXEC sp_PodigniSiteGStavOdGkNal @Sifra_Nal=10, @Broj_Nal='1'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KarticaNaKupuvacIDobavuvac()
+        Dim Kup As List(Of String) = Nothing, Dob As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgKartIOS = Otvori(Of WTrgP.PodgKartIOS)(g, "a-kartkup")
+                      ' The mistake: the card asked for without a buyer.
+                      Kopce(p, "cmdPrikazi")
+                      Vnesi(p, "txtKomint", "1") : Kopce(p, "cmdPrikazi") : Kup = Izvestaj()
+                      Dim d As WTrgP.PodgKartIOS = Otvori(Of WTrgP.PodgKartIOS)(g, "a-kartdob")
+                      Vnesi(d, "txtKomint", "2") : Kopce(d, "cmdPrikazi") : Dob = Izvestaj()
+                  End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn komint"))
+        Assert.Contains(Kup, Function(r) r.StartsWith("1|801|Faktura kon kupuvac|1|F-100|") AndAlso r.EndsWith("|Faktura za uslugi|1180|0|500|0|680"))
+        Assert.Contains(Kup, Function(r) r.StartsWith("1|803|Uplata od kupuvac|1||") AndAlso r.EndsWith("|Uplata po F-100|0|500|0|500|0"))
+        Assert.Contains(Dob, Function(r) r.StartsWith("1|802|Faktura od dobavuvac|1|D-7|") AndAlso r.Contains("|Faktura od dobavuvac|0|590|"))
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaNaKupuvaciIDobavuvaci()
+        Dim Kup As List(Of String) = Nothing, Dob As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgSpecKom = Otvori(Of WTrgP.PodgSpecKom)(g, "a-specifkup")
+                      ' The mistake: both the document and the posting dates bound; the program says
+                      ' so and shows the specification within both.
+                      CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                      CType(SqlStandIn.Kontrola(p, "chSite1"), CheckBox).Checked = False
+                      Kopce(p, "cmdPrikazi") : Kup = Izvestaj()
+                      Dim d As WTrgP.PodgSpecKom = Otvori(Of WTrgP.PodgSpecKom)(g, "a-specifdob")
+                      Kopce(d, "cmdPrikazi") : Dob = Izvestaj()
+                  End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Ne dat nal dat dok") OrElse p.Contains("NeDatNalDatDok"))
+        Assert.Contains(Kup, Function(r) r.StartsWith("000001|Kupuvac|"))
+        Assert.Contains(Dob, Function(r) r.StartsWith("000002|Dobavuvac|"))
+        Assert.Contains("EXEC sp_Specif_Komint @Sifra_Za='2'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaFinDokumenti()
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgAnalFinDok = Otvori(Of WTrgP.PodgAnalFinDok)(g, "a-analfindok")
+                      Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+
+        Assert.Contains(Redovi, Function(r) r.StartsWith("1|Centrala|801|Faktura kon kupuvac|1|F-100|") AndAlso r.Contains("|000001|Kupuvac|1200|Faktura za uslugi|"))
+        Assert.Contains(Redovi, Function(r) r.StartsWith("1|Centrala|802|Faktura od dobavuvac|1|D-7|") AndAlso r.Contains("|000002|Dobavuvac|2200|Faktura od dobavuvac|"))
+    End Sub
+
+    <Fact>
+    Public Sub OtvoreniStavkiNaKupuvaci()
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgSpecOtvSta = Otvori(Of WTrgP.PodgSpecOtvSta)(g, "a-kup")
+                      ' The mistake: a top-N list longer than the program takes.
+                      Vnesi(p, "txtTopN", "40000") : Kopce(p, "cmdPrikazi")
+                      Vnesi(p, "txtTopN", "") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn1do30000"))
+        Assert.Contains(Redovi, Function(r) r.StartsWith("000001|Kupuvac|1|801|Faktura kon kupuvac|1|F-100|") AndAlso r.Contains("|1200|1180|0|500|680|"))
+    End Sub
+
+    <Fact>
+    Public Sub BlagajnaZapisVoBlagajnickiIzvestaj()
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                      ' A receipt of the cash book 30 in its statement 1.
+                      Vnesi(k, "txtSifNal", "30") : Vnesi(k, "txtPI", "P") : Vnesi(k, "txtBrDok", Nothing) : Vnesi(k, "txtBrNal", "1")
+                      ' The mistake: a buyer's receipt without its amount.
+                      Vnesi(k, "txtKto", "1200") : Vnesi(k, "txtSifKom", "1") : Kopce(k, "cmdPotv")
+                      ' A cash sale of 300 on the income account.
+                      Vnesi(k, "txtSifKom", "") : Vnesi(k, "txtKto", "7600") : Vnesi(k, "txtIznos", "300") : Vnesi(k, "txtOpis", "Gotovinska prodazba")
+                      Kopce(k, "cmdPotv")
+                      Dim b As WTrgP.PodgBlagajna = Otvori(Of WTrgP.PodgBlagajna)(g, "a-blag_izv")
+                      Vnesi(b, "txtTipNal", "30") : Vnesi(b, "txtBrNal", "1") : Kopce(b, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Izbrisi go komintentot - iznosot e 0"))
+        Assert.Contains("EXEC sp_ZacuvajKasStav @Sifra_Nal=30, @P_I='P', @Broj_Dok=1, @broj_Nal=1", Sql.Log())
+        Assert.Contains(Redovi, Function(r) r.StartsWith("1|P|1|") AndAlso r.Contains("|7600||||Gotovinska prodazba||300"))
+    End Sub
+
+    <Fact>
+    Public Sub IzvodIsplataNaDobavuvac()
+        Dim Redovi As List(Of String) = Nothing
+        Dim Otvoreni As New List(Of String)
+        VoProgram(Sub(g)
+                      Dim b As WTrgP.PodgBlagajna = Otvori(Of WTrgP.PodgBlagajna)(g, "a-blag_izv")
+                      ' The mistake: the statement asked for without its type.
+                      Kopce(b, "cmdPrikazi")
+                      Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                      ' A payout to the supplier from the bank account (type 20), in statement 1.
+                      Vnesi(k, "txtSifNal", "20") : Vnesi(k, "txtPI", "I") : Vnesi(k, "txtBrDok", Nothing) : Vnesi(k, "txtBrNal", "1")
+                      Vnesi(k, "txtIznos", "590") : Vnesi(k, "txtOpis", "Isplata D-7") : Vnesi(k, "txtKto", "2200") : Vnesi(k, "txtSifKom", "2")
+                      Dim l As WTrgP.NasLstEd = Grid(k, "lstStavki")
+                      For r As Integer = 1 To l.BrojNaRedici
+                          Otvoreni.Add(l.Pole("brdok", r) & "|" & l.Pole("nezatv", r))
+                      Next
+                      Kopce(k, "cmdPotv")
+                      Vnesi(b, "txtTipNal", "20") : Vnesi(b, "txtBrNal", "1") : Kopce(b, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena priznanicata"))
+        Assert.Contains(Otvoreni, Function(s) s.StartsWith("D-7   (1-802/1)|590"))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_ZacuvajKasStav @Sifra_Nal=20, @P_I='I', @Broj_Dok=1, @broj_Nal=1", Log)
+        Assert.Contains("EXEC SP_ZacuvajANFINDOK @Sifra_oe=1, @Sifra_dok=814", Log)
+        Assert.Contains(Redovi, Function(r) r.StartsWith("1|I|1|") AndAlso r.Contains("|2200|000002|Dobavuvac||Isplata D-7||0") AndAlso r.Contains("|590"))
+    End Sub
+
+End Class
