@@ -190,13 +190,6 @@ INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok,
     (20, 'Izvod ziro smetka', 'D', 'D', 'D', 'N', 'N', '1000', '1200'),
     (30, 'Blagajna', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
 
--- VAT rates by the date they hold from (SP_NajdiDDVStapkiZaDatum): 18 and 5 percent.
-CREATE TABLE DDVStapki (
-    Od_Datum DATETIME,
-    Stapka1 DECIMAL(5,2),
-    Stapka2 DECIMAL(5,2)
-);
-INSERT INTO DDVStapki VALUES ('2000-01-01', 18, 5);
 
 -- Every document with a client that the client and supplier cards, specifications and open-item
 -- lists count: the financial documents (what Zatv and compensations closed of them is paid) and
