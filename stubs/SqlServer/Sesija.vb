@@ -434,6 +434,8 @@ Friend Class Sesija
             ' T-SQL's SELECT TOP n ... is SQLite's SELECT ... LIMIT n (the lookup lists send it).
             Dim Top As Match = Regex.Match(Izraz, "^SELECT\s+TOP\s+(\d+)\s+(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Top.Success Then Izraz = "SELECT " & Top.Groups(2).Value & " LIMIT " & Top.Groups(1).Value
+            ' T-SQL's temporary tables #t and ##t are SQLite names only in brackets: [##t].
+            Izraz = Regex.Replace(Izraz, "'(?:[^']|'')*'|\[[^\]]*\]|(#{1,2}[A-Za-z_]\w*)", Function(m) If(m.Groups(1).Success, "[" & m.Value & "]", m.Value))
             Try
                 Dim Iminja As New List(Of String), Deklarirani As New List(Of String), Redovi As New List(Of Object())
                 Dim Zafateni As Integer

@@ -25,7 +25,7 @@ Public Class PostavkiTests
     Private Function Otvori(Of T As Form)(ByVal Korisnik As String, ByVal Lozinki As String(), ByVal Kod As String, ByVal Akcija As Action(Of T)) As List(Of String)
         Dim Poraki As New List(Of String)
         Dim Obid As Integer = 0
-        Dim Tekst = Function(f As Form) SqlStandIn.TekstNaPoraka(f) & String.Join(" ", f.Controls.OfType(Of Label)().Select(Function(l) l.Text))
+        Dim Tekst = Function(f As Form) SqlStandIn.TekstNaPoraka(f) & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(l) l.Text))
         Dim Glaven As Boolean = Sql.Zapocni("", "",
             Sub(f)
                 If TypeOf f Is WTrgP.KorNajavi AndAlso Obid < Lozinki.Length Then
@@ -53,7 +53,13 @@ Public Class PostavkiTests
                     ZaEkran.Start() : ZaPoraki.Start()
                     WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
                     Dim Vnatre As T = g.MdiChildren.OfType(Of T)().SingleOrDefault()
-                    If Vnatre IsNot Nothing Then Akcija(Vnatre)
+                    ' A screen left open (after a failure) would ask its question while the main
+                    ' window closes, where nothing answers it.
+                    Try
+                        If Vnatre IsNot Nothing Then Akcija(Vnatre)
+                    Finally
+                        If Vnatre IsNot Nothing AndAlso Not Vnatre.IsDisposed Then Vnatre.Dispose()
+                    End Try
                 End Using
             End Sub)
         Return If(Glaven, Poraki, Nothing)
@@ -65,6 +71,31 @@ Public Class PostavkiTests
         k.Focus()
         k.Text = Tekst
         Ekran.SelectNextControl(k, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Stikliraj(ByVal Ekran As Form, ByVal Pole As String)
+        Dim k As CheckBox = CType(SqlStandIn.Kontrola(Ekran, Pole), CheckBox)
+        k.Focus()
+        k.Checked = True
+        Ekran.SelectNextControl(k, True, True, True, True)
+    End Sub
+
+    ''' <summary>The rows of the report window the screen opened, which is then closed.</summary>
+    Private Shared Function RedoviVoIzvestaj() As Integer
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+        Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        RedoviVoIzvestaj = Viewer.Controls.OfType(Of DataGridView)().Single().RowCount
+        Izv.Close()
+    End Function
+
+    ''' <summary>
+    ''' Writes Konfig.xml anew. Zemi.ZemiKonfig leaves its reader open when it finds the element,
+    ''' and Mono then empties a file it is asked to overwrite, so the new file replaces it.
+    ''' </summary>
+    Private Shared Sub ZapisiKonfig(ByVal Konfig As String, ByVal Tekst As String)
+        File.WriteAllText(Konfig & ".nov", Tekst)
+        File.Delete(Konfig)
+        File.Move(Konfig & ".nov", Konfig)
     End Sub
 
     Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Kopce As String)
@@ -121,5 +152,81 @@ Public Class PostavkiTests
         Assert.Equal("", Konf())
         Dodeli(False)
         Assert.Contains("Nedov ovlast", Konf())
+    End Sub
+
+    <Fact>
+    Public Sub KonfiguracijaNaCeniSeZacuvuvaIPovtornoSeCita()
+        Dim Procitano As Boolean
+        Otvori(Of WTrgP.MaskKonfCeni)("operator", {"lozinka"}, "a-konfceni",
+            Sub(e)
+                Vnesi(e, "txtSifDok", "10")
+                Vnesi(e, "txtSifOe", "1")
+                Stikliraj(e, "chkDaliMoze")
+                Klikni(e, "cmdPotv")
+                ' The screen starts anew; the same key brings the stored row back.
+                Vnesi(e, "txtSifDok", "10")
+                Vnesi(e, "txtSifOe", "1")
+                Procitano = CType(SqlStandIn.Kontrola(e, "chkDaliMoze"), CheckBox).Checked
+                Klikni(e, "cmdPonisti")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC SP_ZacuvajKonfCeni @sifra_dok=10, @sifra_oe=1, @sifra_prim=0, @DaliMoze='D'", Sql.Log())
+        Assert.True(Procitano)
+    End Sub
+
+    <Fact>
+    Public Sub BackupZapisuvaKopijaNaBazata()
+        ' The stand-in runs in the tests' folder, where "C:\BckP\" (the default folder) is made.
+        Dim Fajl As String = Path.Combine(Environment.CurrentDirectory, "C:", "BckP", "pbckwtrg.bak")
+        Dim Konfig As String = Path.Combine(Sql.Papka, "Konfig.xml")
+        Dim Original As String = File.ReadAllText(Konfig)
+        Dim Tekst As String = ""
+        Dim Zapisi = Function() Otvori(Of WTrgP.ObrBackupBaza)("operator", {"lozinka"}, "a-backupbaza",
+            Sub(e)
+                Klikni(e, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Try
+            Assert.Empty(Zapisi())
+            Assert.Equal("Uspesno", Tekst)
+            Assert.Equal("SQLite format 3", Text.Encoding.ASCII.GetString(File.ReadAllBytes(Fajl), 0, 15))
+            ' A backup folder (Konfig.xml PatekaBackup) the server cannot write to.
+            ZapisiKonfig(Konfig, Original.Replace("</Konfig>", "<PatekaBackup>/proc/nema/</PatekaBackup></Konfig>"))
+            Assert.Contains(Zapisi(), Function(p) p.Contains("Cannot open backup device '/proc/nema/pbckwtrg.bak'"))
+            Assert.Equal("Neuspesno", Tekst)
+        Finally
+            ZapisiKonfig(Konfig, Original)
+            If File.Exists(Fajl) Then Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(Fajl)), True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LogotGiPokazuvaZapisaniteNastani()
+        Dim Denovi As New List(Of String)
+        Dim Redovi As Integer
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.PodgPregledLog)("operator", {"lozinka"}, "a-log",
+            Sub(e)
+                ' No log chosen: the program asks for its name.
+                Klikni(e, "cmdPrikazi")
+                SqlStandIn.Kontrola(e, "cboImeLog").Text = "Prenos"
+                Klikni(e, "cmdLog")
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "lstStavki")
+                For i As Integer = 1 To Lista.BrojNaRedici
+                    Denovi.Add(Lista.Pole("Ime", i) & " " & Lista.Pole("Datum", i))
+                Next
+                ' Back in the name field, the report prints that log's events of the chosen days.
+                SqlStandIn.Kontrola(e, "cboImeLog").Focus()
+                Klikni(e, "cmdPrikazi")
+                Redovi = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn ime"))
+        Assert.Contains("Prenos " & Date.Today.ToString("yyyy-MM-dd"), Denovi)
+        Assert.Contains("EXEC sp_Pregl_Log @ImeLog='Prenos'", Sql.Log())
+        Assert.Equal(2, Redovi)
     End Sub
 End Class

@@ -57,6 +57,14 @@ ALTER TABLE OpstLog ADD COLUMN Izvor NVARCHAR(50);
 ALTER TABLE OpstLog ADD COLUMN Tekst NVARCHAR(500);
 ALTER TABLE OpstLog ADD COLUMN Kod NVARCHAR(20);
 ALTER TABLE OpstLog ADD COLUMN Tip NVARCHAR(10);
-INSERT INTO OpstLog VALUES ('Prenos', 'operator', '2026-12-01 08:15:00', 'PrefDok', 'Preneseni 12 dokumenti', '0', 'INFO');
-INSERT INTO OpstLog VALUES ('Prenos', 'operator', '2026-12-01 08:16:30', 'PrefDok', 'Centralata ne odgovara', '17', 'ERR');
-INSERT INTO OpstLog VALUES ('Backup', 'operator', '2026-12-02 21:00:00', 'BackupBaza', 'Snimena bazata', '0', 'INFO');
+-- Three events of today (the screen shows the current year up to today).
+INSERT INTO OpstLog VALUES ('Prenos', 'operator', datetime('now', 'localtime', 'start of day', '+8 hours'), 'PrefDok', 'Preneseni 12 dokumenti', '0', 'INFO');
+INSERT INTO OpstLog VALUES ('Prenos', 'operator', datetime('now', 'localtime', 'start of day', '+8 hours', '+90 seconds'), 'PrefDok', 'Centralata ne odgovara', '17', 'ERR');
+INSERT INTO OpstLog VALUES ('Backup', 'operator', datetime('now', 'localtime', 'start of day', '+7 hours'), 'BackupBaza', 'Snimena bazata', '0', 'INFO');
+
+-- Two stock counts of unit 1: one with a counted sheet (sheet 1, two articles), and one still
+-- without sheets, which a-genpop fills from the stock.
+INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, Broj_dok_k, Broj_dok_v)
+VALUES (1, 1, '2026-11-30', 'Popis na krajot na mesecot', 'D', 'N', 'N', 0, 0),
+       (2, 1, '2026-12-10', 'Vonreden popis', 'D', 'N', 'N', 0, 0);
+INSERT INTO LPopis (IDPopis, Broj, Rbr, Sifra_art, Popis) VALUES (1, 1, 1, '001001', 118), (1, 1, 2, '001002', 40);
