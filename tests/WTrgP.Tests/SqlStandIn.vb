@@ -43,8 +43,13 @@ Public Class SqlStandIn
         If Not Path.GetFileName(Mono).StartsWith("mono") Then Mono = "mono"
         Dim Info As New ProcessStartInfo(Mono, """" & Path.Combine(Papka, "SqlServer.exe") & """ " & Port & " """ & LogPateka & """ """ & Path.Combine(Path.GetTempPath(), "WTrgP.Tests-" & Port & ".sqlite") & """")
         Info.UseShellExecute = False
+        ' Its output goes to this process, not to the runner's: a server left behind by a test
+        ' process that ended abruptly then holds no pipe of the runner open.
         Info.RedirectStandardOutput = True
+        Info.RedirectStandardError = True
         Server = Process.Start(Info)
+        Server.BeginOutputReadLine()
+        Server.BeginErrorReadLine()
         ' Ready once it accepts a connection.
         Dim Kraj As Date = Date.Now.AddSeconds(30)
         Do
