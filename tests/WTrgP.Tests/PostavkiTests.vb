@@ -73,6 +73,13 @@ Public Class PostavkiTests
         Ekran.SelectNextControl(k, True, True, True, True)
     End Sub
 
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Pole As String, ByVal Datum As Date)
+        Dim k As DateTimePicker = CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker)
+        k.Focus()
+        k.Value = Datum
+        Ekran.SelectNextControl(k, True, True, True, True)
+    End Sub
+
     Private Shared Sub Stikliraj(ByVal Ekran As Form, ByVal Pole As String)
         Dim k As CheckBox = CType(SqlStandIn.Kontrola(Ekran, Pole), CheckBox)
         k.Focus()
@@ -228,5 +235,113 @@ Public Class PostavkiTests
         Assert.Contains("Prenos " & Date.Today.ToString("yyyy-MM-dd"), Denovi)
         Assert.Contains("EXEC sp_Pregl_Log @ImeLog='Prenos'", Sql.Log())
         Assert.Equal(2, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub PopisSeZacuvuvaSoTipoviteNaKusokIVisok()
+        Dim Opis As String = ""
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskPopis)("operator", {"lozinka"}, "a-popis",
+            Sub(e)
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 12, 20))
+                Vnesi(e, "txtOpis", "Godisen popis")
+                Vnesi(e, "txtCelosen", "D")
+                ' The surplus type (992, in) given for the shortage: the program refuses it.
+                Vnesi(e, "txtSifDokK", "992")
+                Vnesi(e, "txtSifDokV", "992")
+                Klikni(e, "cmdPotv")
+                Vnesi(e, "txtSifDokK", "991")
+                Klikni(e, "cmdPotv")
+                ' The same unit and day bring the stored count back.
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 12, 20))
+                Opis = SqlStandIn.Kontrola(e, "txtOpis").Text & " " & SqlStandIn.Kontrola(e, "txtSifDokK").Text
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("992 Trebaneg"))
+        Assert.Contains("EXEC SP_ZacuvajPopis @Sifra_OE='1', @Datum='2026-12-20 00:00:00.000', @Opis='Godisen popis', @Celosen='D', @Zatvoren='N', @Izmenet='', @Sifra_dokK=991, @Sifra_dokV=992", Sql.Log())
+        Assert.Equal("Godisen popis 991", Opis)
+    End Sub
+
+    <Fact>
+    Public Sub PopisnaListaSeZacuvuvaCitaIPecati()
+        Dim Redovi As New List(Of String)
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskLPopis)("operator", {"lozinka"}, "a-lpopis",
+            Sub(e)
+                ' Sheet 2 of the count of unit 1 on 30.11.2026, one article counted.
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 11, 30))
+                Vnesi(e, "txtBrLPopis", "2")
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "lstLPopis")
+                Lista.Stavi("art", 1, "002001")
+                Lista.Stavi("kol", 1, "9")
+                Klikni(e, "cmdPotv")
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 11, 30))
+                Vnesi(e, "txtBrLPopis", "2")
+                For i As Integer = 1 To Lista.BrojNaRedici
+                    Redovi.Add(Lista.Pole("art", i) & " " & Lista.Pole("imeart", i) & " " & Lista.Pole("edm", i) & " " & Lista.Pole("kol", i))
+                Next
+                ' F3: saved again and printed.
+                Klikni(e, "cmdPotvPec")
+                ' A new sheet numbered 1001 to 9999 is not allowed.
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 11, 30))
+                Vnesi(e, "txtBrLPopis", "1500")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("002001 Sok portokal 1l l 9.0000", Redovi)
+        Assert.Contains("EXEC sp_Pregled_LPopisArt @Sifra_OE=1, @Datum='2026-11-30 00:00:00.000', @BrojLista=2, @SoCeni='D'", Sql.Log())
+        Assert.Contains(Poraki, Function(p) p.Contains("Dozv br pop L"))
+    End Sub
+
+    <Fact>
+    Public Sub PopisniListiSeGeneriraatOdZalihata()
+        Dim Tekst As New List(Of String)
+        Dim Generiraj = Sub(Datum As Date) Otvori(Of WTrgP.ObrGenPopis)("operator", {"lozinka"}, "a-genpop",
+            Sub(e)
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", Datum)
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        ' The count of 30.11.2026 has its sheets already: the program generates nothing.
+        Generiraj(New Date(2026, 11, 30))
+        Generiraj(New Date(2026, 12, 10))
+        Assert.Equal({"Postoilpop", "Uspesno"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajLPopis @IDPopis=2, @Broj=1, @Sifra_art='001001', @Popis=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SporedbaNaPopisiIBlankoPopisnaLista()
+        Dim Sporedba, Lista As Integer
+        Otvori(Of WTrgP.PodgSporPopisi)("operator", {"lozinka"}, "a-spor_popisi",
+            Sub(e)
+                Vnesi(e, "txtOrgEd", "1")
+                Stikliraj(e, "chSite")
+                Klikni(e, "cmdPrikazi")
+                Sporedba = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.PodgBlanPopLista)("operator", {"lozinka"}, "a-blan_pop_lista",
+            Sub(e)
+                ' No unit: the program asks for one.
+                Vnesi(e, "txtOrgEd", "")
+                Klikni(e, "cmdPrikazi")
+                Vnesi(e, "txtOrgEd", "1")
+                Klikni(e, "cmdPrikazi")
+                Lista = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        ' The seeded count's two articles, with their book stock (sp_PopisiSporedba), at least.
+        Assert.True(Sporedba >= 2)
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
+        Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=1", Sql.Log())
+        Assert.True(Lista > 0)
     End Sub
 End Class
