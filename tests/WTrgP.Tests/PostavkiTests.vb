@@ -344,4 +344,46 @@ Public Class PostavkiTests
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=1", Sql.Log())
         Assert.True(Lista > 0)
     End Sub
+
+    <Fact>
+    Public Sub SlednotoBrojNaDokumentSeZapisuvaIGoPredlagaNoviotDokument()
+        Dim Tekst As String = "", Sleden As String = ""
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrSledenBrDok)("operator", {"lozinka"}, "a-sledenbrdok",
+            Sub(e)
+                ' No unit given: the program asks for it.
+                Klikni(e, "cmdObrabotka")
+                Vnesi(e, "txtSifra_Oe", "1")
+                Vnesi(e, "txtSifra_Dok", "992")
+                Klikni(e, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                ' The number a new financial document of the unit and type is offered.
+                Dim FinDok As New WTrgP.BazaFinDok With {.Sifra_OE = "1", .Sifra_Dok = "992"}
+                Sleden = FinDok.SledenBroj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Vnesete Organizaciona edinica"))
+        Assert.Contains("1-992    Broj 2.", Tekst)
+        Assert.Equal("3", Sleden)
+    End Sub
+
+    <Fact>
+    Public Sub BrojotNaNalogotSePrenesuvaVoMaterijalniotDokument()
+        Dim Tekst As String = ""
+        Dim Postavi = Function() Otvori(Of WTrgP.ObrBrisiAnFinDok)("operator", {"lozinka"}, "a-postav-brnal",
+            Sub(e)
+                Vnesi(e, "txtSifra_Oe", "1")
+                Vnesi(e, "txtSifra_Dok", "992")
+                Vnesi(e, "txtBroj_Dok", "1")
+                Klikni(e, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Empty(Postavi())
+        Assert.Equal("Dokumentot 1-992/1 e ispraven", Tekst.Trim())
+        Assert.Contains("SQL: Update Dokr Set Broj_Nal = @Broj_Nal WHERE Sifra_Oe = @Sifra_Oe And Sifra_dok = @Sifra_dok And Broj_Dok = @Broj_Dok -- @Broj_Nal=5", Sql.Log())
+        ' Once the document has its journal, the program refuses to set it again.
+        Assert.Contains(Postavi(), Function(p) p.Contains("Dokumentot e proknizan vo nalog"))
+    End Sub
 End Class

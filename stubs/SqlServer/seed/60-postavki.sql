@@ -68,3 +68,23 @@ INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, B
 VALUES (1, 1, '2026-11-30', 'Popis na krajot na mesecot', 'D', 'N', 'N', 0, 0),
        (2, 1, '2026-12-10', 'Vonreden popis', 'D', 'N', 'N', 0, 0);
 INSERT INTO LPopis (IDPopis, Broj, Rbr, Sifra_art, Popis) VALUES (1, 1, 1, '001001', 118), (1, 1, 2, '001002', 40);
+
+-- Document counters (BrDok): the last number per unit and document type, kept up as documents
+-- (Dokr, ANFINDOK) are stored; a-sledenbrdok sets one, sp_PodigniBrDok proposes the next.
+CREATE TABLE BrDok (Sifra_OE INT NOT NULL, Sifra_Dok INT NOT NULL, Broj_Dok INT, PRIMARY KEY (Sifra_OE, Sifra_Dok));
+INSERT INTO BrDok SELECT Oe, Dok, MAX(Br) FROM (SELECT Sifra_oe AS Oe, Sifra_dok AS Dok, Broj_dok AS Br FROM Dokr
+    UNION ALL SELECT Sifra_OE, Sifra_Dok, Broj_Dok FROM ANFINDOK) GROUP BY Oe, Dok;
+CREATE TRIGGER BrDok_Dokr AFTER INSERT ON Dokr BEGIN
+    INSERT OR IGNORE INTO BrDok VALUES (NEW.Sifra_oe, NEW.Sifra_dok, 0);
+    UPDATE BrDok SET Broj_Dok = NEW.Broj_dok WHERE Sifra_OE = NEW.Sifra_oe AND Sifra_Dok = NEW.Sifra_dok AND IFNULL(Broj_Dok, 0) < NEW.Broj_dok;
+END;
+CREATE TRIGGER BrDok_ANFINDOK AFTER INSERT ON ANFINDOK BEGIN
+    INSERT OR IGNORE INTO BrDok VALUES (NEW.Sifra_OE, NEW.Sifra_Dok, 0);
+    UPDATE BrDok SET Broj_Dok = NEW.Broj_Dok WHERE Sifra_OE = NEW.Sifra_OE AND Sifra_Dok = NEW.Sifra_Dok AND IFNULL(Broj_Dok, 0) < NEW.Broj_Dok;
+END;
+-- The surplus document 992/1 of unit 1's count, not yet posted, and its financial document,
+-- posted in journal 10/5 (a-postav-brnal copies the journal number to the goods document).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Opis, DanDokCena, Pec_Fisc)
+VALUES (1, 992, 1, 'V', '2', '2026-11-30', 'Visok po popis', 'N', 0);
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, Sifra_Nal, Broj_Nal, Datum_Nal, Sifra_Za, Datum_Dok, Opis)
+VALUES (1, 992, 1, 10, 5, '2026-11-30', '2', '2026-11-30', 'Visok po popis');
