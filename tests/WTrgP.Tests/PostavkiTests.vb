@@ -386,4 +386,72 @@ Public Class PostavkiTests
         ' Once the document has its journal, the program refuses to set it again.
         Assert.Contains(Postavi(), Function(p) p.Contains("Dokumentot e proknizan vo nalog"))
     End Sub
+
+    ''' <summary>
+    ''' Logs in as the member of role prodavaci (with the password the password's test may have
+    ''' given) and runs Akcija in the main window with the user's rights read as the program reads
+    ''' them (modPrv.TekKorisnik).
+    ''' </summary>
+    Private Sub KakoProdavac(ByVal Akcija As Action(Of WTrgP.Korisnik))
+        Dim Lozinki As New Queue(Of String)({"prodavac", "nova1"})
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "prodavac", Lozinki.Dequeue()) Else f.Close(),
+                                Sub(g) Akcija(CType(SqlStandIn.ModPrv.GetField("TekKorisnik").GetValue(Nothing), WTrgP.Korisnik))))
+    End Sub
+
+    <Fact>
+    Public Sub DozvolenitePraviNaTipoviDokumentiVazatZaKorisnikotNaGrupata()
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskPrivOrgTip)("operator", {"lozinka"}, "a-privorgtip",
+            Sub(e)
+                Vnesi(e, "txtGrupa", "prodavaci")
+                Dim Priv As WTrgP.BazaPrivOrgTip = CType(GetType(WTrgP.MaskPrivOrgTip).GetField("_MoiPriv", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), WTrgP.BazaPrivOrgTip)
+                ' Document type 10 only; the tabs of units and journals stay all alike, which the
+                ' program points out as it saves.
+                Priv.SitePrivil(1).First(Function(p) p.Sifra = "10").NaEkranPrez(0).Checked = True
+                Klikni(e, "cmdPotv")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Dim Dozvoleni As New List(Of Boolean)
+        KakoProdavac(Sub(k)
+                         Dozvoleni.Add(k.ProvDozvOrgTip("1", "10", "", WTrgP.SostDataObj.DefiniranNov, False, ""))
+                         Dozvoleni.Add(k.ProvDozvOrgTip("1", "20", "", WTrgP.SostDataObj.DefiniranNov, False, ""))
+                     End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Priv se dozv"))
+        Assert.Contains("EXEC sp_ZacuvajPrivOrgTip @Sifra_GrKor='prodavaci', @Sifra_oe=NULL, @Sifra_dok=10", Sql.Log())
+        Assert.Equal({True, False}, Dozvoleni.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub KonceptotNaGrupataVaziZaNejziniotKorisnik()
+        Otvori(Of WTrgP.MaskPrivKoncept)("operator", {"lozinka"}, "a-priv-koncept",
+            Sub(e)
+                Vnesi(e, "txtGrupa", "prodavaci")
+                ' No purchase prices for the role, but the document price of goods out.
+                Stikliraj(e, "chkNabavniCeni")
+                CType(SqlStandIn.Kontrola(e, "chkNabavniCeni"), CheckBox).Checked = False
+                Stikliraj(e, "chkDozvoliDokCenaIzlez")
+                Klikni(e, "cmdPotv")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Dim Koncept As String = ""
+        KakoProdavac(Sub(k) Koncept = k.ProvPrivKoncept(WTrgP.Korisnik.PrivKoncept.NabavniCeni) & k.ProvPrivKoncept(WTrgP.Korisnik.PrivKoncept.DozvoliDokCenaIzlez))
+
+        Assert.Contains("EXEC SP_ZacuvajPrivKoncept @Sifra_GrKor='prodavaci', @NabavniCeni='N'", Sql.Log())
+        Assert.Equal("ND", Koncept)
+    End Sub
+
+    <Fact>
+    Public Sub KorisniciPoGrupi()
+        Dim Redovi As Integer
+        Otvori(Of WTrgP.PodgPrGrOrgEd)("operator", {"lozinka"}, "a-kor_po_grupi",
+            Sub(e)
+                Klikni(e, "cmdPrikazi")
+                Redovi = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        ' operator in public and db_owner, prodavac in public and prodavaci.
+        Assert.True(Redovi >= 4)
+        Assert.Contains("EXEC sp_KorVoGrupi", Sql.Log())
+    End Sub
 End Class

@@ -88,3 +88,13 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Opi
 VALUES (1, 992, 1, 'V', '2', '2026-11-30', 'Visok po popis', 'N', 0);
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, Sifra_Nal, Broj_Nal, Datum_Nal, Sifra_Za, Datum_Dok, Opis)
 VALUES (1, 992, 1, 10, 5, '2026-11-30', '2', '2026-11-30', 'Visok po popis');
+
+-- Privilege concepts (a-priv-koncept) are kept per role as well.
+ALTER TABLE PrivKoncept ADD COLUMN Sifra_GrKor NVARCHAR(128) COLLATE NOCASE;
+ALTER TABLE PrivKoncept ADD COLUMN GrOrgF12Art;
+-- Filter privileges of a user (a-privfilt_oper) by type, subtype and menu option; the types the
+-- program knows (PrivKor.TipoviPrivil) and the logins to give them to.
+ALTER TABLE Priv_User ADD COLUMN PodTipPrivil NVARCHAR(20);
+ALTER TABLE Priv_User ADD COLUMN OpcMeni NVARCHAR(30);
+CREATE VIEW lkp_PrivFiltTipPrivil AS SELECT 'MeniSistem' AS Sifra, 'Meni na sistemot' AS Ime, '' AS Ime2;
+CREATE VIEW lkp_DBUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici;
