@@ -454,4 +454,31 @@ Public Class PostavkiTests
         Assert.True(Redovi >= 4)
         Assert.Contains("EXEC sp_KorVoGrupi", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub FilterPrivilegijaNaKorisnikSeZacuvuvaICita()
+        Dim Procitano As String = ""
+        Otvori(Of WTrgP.MaskPrivFiltOper)("operator", {"lozinka"}, "a-privfilt_oper",
+            Sub(e)
+                Dim Kluc = Sub()
+                               Vnesi(e, "txtNIme_User", "prodavac")
+                               Dim Tip As ComboBox = CType(SqlStandIn.Kontrola(e, "lstTipPrivil"), ComboBox)
+                               Tip.Focus()
+                               Tip.SelectedIndex = Tip.FindString("(MeniSistem)")
+                               e.SelectNextControl(Tip, True, True, True, True)
+                               Vnesi(e, "txtOpcMeni", "")
+                           End Sub
+                Kluc()
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "lstPrivFiltOper")
+                Lista.Stavi("imeprivil", 1, "Meni")
+                Lista.Stavi("privilsodrz", 1, "M1")
+                Klikni(e, "cmdPotv")
+                Kluc()
+                Procitano = Lista.Pole("imeprivil", 1) & " " & Lista.Pole("privilsodrz", 1)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_ZacuvajPrivFiltOper @NIme_User='prodavac', @TipPrivil='MeniSistem', @PodTipPrivil='', @OpcMeni='', @ImePrivil='Meni', @PrivilSodrz='M1'", Sql.Log())
+        Assert.Equal("Meni M1", Procitano)
+    End Sub
 End Class
