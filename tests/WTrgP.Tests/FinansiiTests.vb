@@ -173,7 +173,7 @@ Public Class FinansiiTests
         ' The posting with a buyer is a summary posting with no amounts of its own; the amount, its
         ' number and description go to the buyer's document of type 801 in the row's unit.
         Assert.Contains("@Sifra_OE='1', @FDrugo1=NULL, @FDrugo2=NULL, @FDrugo3=NULL, @Kto_Anal='1200', @Dolzi=0, @Pobaruva=0", Log)
-        Assert.Contains("@Sifra_dok=801, @Broj_Dok=1 OUTPUT, @BrojDok='F-300', @Sifra_nal=10, @Broj_nal=2", Log)
+        Assert.Contains("@Sifra_dok=801, @Broj_Dok=2 OUTPUT, @BrojDok='F-300', @Sifra_nal=10, @Broj_nal=2", Log)
         Assert.Contains("@Opis='Faktura 300', @Broj_Kalk=NULL, @Sifra_DokDK=NULL, @Odnadvor='F'", Log)
         Assert.Contains("@Kto_Anal='7600', @Dolzi=0, @Pobaruva=2360", Log)
         Assert.Contains("@Opis='Prihod od uslugi'", Log)
