@@ -82,12 +82,13 @@ CREATE TRIGGER BrDok_ANFINDOK AFTER INSERT ON ANFINDOK BEGIN
     INSERT OR IGNORE INTO BrDok VALUES (NEW.Sifra_OE, NEW.Sifra_Dok, 0);
     UPDATE BrDok SET Broj_Dok = NEW.Broj_Dok WHERE Sifra_OE = NEW.Sifra_OE AND Sifra_Dok = NEW.Sifra_Dok AND IFNULL(Broj_Dok, 0) < NEW.Broj_Dok;
 END;
--- The surplus document 992/1 of unit 1's count, not yet posted, and its financial document,
--- posted in journal 10/5 (a-postav-brnal copies the journal number to the goods document).
+-- The surplus document 992/1 of unit 1's count of last year, not yet posted, and its financial
+-- document, posted in journal 10/5 (a-postav-brnal copies the journal number to the goods
+-- document). Dated before the other areas' documents, so their analyses of this year leave it out.
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Opis, DanDokCena, Pec_Fisc)
-VALUES (1, 992, 1, 'V', '2', '2026-11-30', 'Visok po popis', 'N', 0);
+VALUES (1, 992, 1, 'V', '2', '2025-12-31', 'Visok po popis', 'N', 0);
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, Sifra_Nal, Broj_Nal, Datum_Nal, Sifra_Za, Datum_Dok, Opis)
-VALUES (1, 992, 1, 10, 5, '2026-11-30', '2', '2026-11-30', 'Visok po popis');
+VALUES (1, 992, 1, 10, 5, '2025-12-31', '2', '2025-12-31', 'Visok po popis');
 
 -- Privilege concepts (a-priv-koncept) are kept per role as well.
 ALTER TABLE PrivKoncept ADD COLUMN Sifra_GrKor NVARCHAR(128) COLLATE NOCASE;
