@@ -73,6 +73,13 @@ Public Class PostavkiTests
         Ekran.SelectNextControl(k, True, True, True, True)
     End Sub
 
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Pole As String, ByVal Datum As Date)
+        Dim k As DateTimePicker = CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker)
+        k.Focus()
+        k.Value = Datum
+        Ekran.SelectNextControl(k, True, True, True, True)
+    End Sub
+
     Private Shared Sub Stikliraj(ByVal Ekran As Form, ByVal Pole As String)
         Dim k As CheckBox = CType(SqlStandIn.Kontrola(Ekran, Pole), CheckBox)
         k.Focus()
@@ -228,5 +235,250 @@ Public Class PostavkiTests
         Assert.Contains("Prenos " & Date.Today.ToString("yyyy-MM-dd"), Denovi)
         Assert.Contains("EXEC sp_Pregl_Log @ImeLog='Prenos'", Sql.Log())
         Assert.Equal(2, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub PopisSeZacuvuvaSoTipoviteNaKusokIVisok()
+        Dim Opis As String = ""
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskPopis)("operator", {"lozinka"}, "a-popis",
+            Sub(e)
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 12, 20))
+                Vnesi(e, "txtOpis", "Godisen popis")
+                Vnesi(e, "txtCelosen", "D")
+                ' The surplus type (992, in) given for the shortage: the program refuses it.
+                Vnesi(e, "txtSifDokK", "992")
+                Vnesi(e, "txtSifDokV", "992")
+                Klikni(e, "cmdPotv")
+                Vnesi(e, "txtSifDokK", "991")
+                Klikni(e, "cmdPotv")
+                ' The same unit and day bring the stored count back.
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 12, 20))
+                Opis = SqlStandIn.Kontrola(e, "txtOpis").Text & " " & SqlStandIn.Kontrola(e, "txtSifDokK").Text
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("992 Trebaneg"))
+        Assert.Contains("EXEC SP_ZacuvajPopis @Sifra_OE='1', @Datum='2026-12-20 00:00:00.000', @Opis='Godisen popis', @Celosen='D', @Zatvoren='N', @Izmenet='', @Sifra_dokK=991, @Sifra_dokV=992", Sql.Log())
+        Assert.Equal("Godisen popis 991", Opis)
+    End Sub
+
+    <Fact>
+    Public Sub PopisnaListaSeZacuvuvaCitaIPecati()
+        Dim Redovi As New List(Of String)
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskLPopis)("operator", {"lozinka"}, "a-lpopis",
+            Sub(e)
+                ' Sheet 2 of the count of unit 1 on 30.11.2026, one article counted.
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 11, 30))
+                Vnesi(e, "txtBrLPopis", "2")
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "lstLPopis")
+                Lista.Stavi("art", 1, "002001")
+                Lista.Stavi("kol", 1, "9")
+                Klikni(e, "cmdPotv")
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 11, 30))
+                Vnesi(e, "txtBrLPopis", "2")
+                For i As Integer = 1 To Lista.BrojNaRedici
+                    Redovi.Add(Lista.Pole("art", i) & " " & Lista.Pole("imeart", i) & " " & Lista.Pole("edm", i) & " " & Lista.Pole("kol", i))
+                Next
+                ' F3: saved again and printed.
+                Klikni(e, "cmdPotvPec")
+                ' A new sheet numbered 1001 to 9999 is not allowed.
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", New Date(2026, 11, 30))
+                Vnesi(e, "txtBrLPopis", "1500")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("002001 Sok portokal 1l l 9.0000", Redovi)
+        Assert.Contains("EXEC sp_Pregled_LPopisArt @Sifra_OE=1, @Datum='2026-11-30 00:00:00.000', @BrojLista=2, @SoCeni='D'", Sql.Log())
+        Assert.Contains(Poraki, Function(p) p.Contains("Dozv br pop L"))
+    End Sub
+
+    <Fact>
+    Public Sub PopisniListiSeGeneriraatOdZalihata()
+        Dim Tekst As New List(Of String)
+        Dim Generiraj = Sub(Datum As Date) Otvori(Of WTrgP.ObrGenPopis)("operator", {"lozinka"}, "a-genpop",
+            Sub(e)
+                Vnesi(e, "txtSifOE", "1")
+                VnesiDatum(e, "txtDatum", Datum)
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        ' The count of 30.11.2026 has its sheets already: the program generates nothing.
+        Generiraj(New Date(2026, 11, 30))
+        Generiraj(New Date(2026, 12, 10))
+        Assert.Equal({"Postoilpop", "Uspesno"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajLPopis @IDPopis=2, @Broj=1, @Sifra_art='001001', @Popis=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SporedbaNaPopisiIBlankoPopisnaLista()
+        Dim Sporedba, Lista As Integer
+        Otvori(Of WTrgP.PodgSporPopisi)("operator", {"lozinka"}, "a-spor_popisi",
+            Sub(e)
+                Vnesi(e, "txtOrgEd", "1")
+                Stikliraj(e, "chSite")
+                Klikni(e, "cmdPrikazi")
+                Sporedba = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.PodgBlanPopLista)("operator", {"lozinka"}, "a-blan_pop_lista",
+            Sub(e)
+                ' No unit: the program asks for one.
+                Vnesi(e, "txtOrgEd", "")
+                Klikni(e, "cmdPrikazi")
+                Vnesi(e, "txtOrgEd", "1")
+                Klikni(e, "cmdPrikazi")
+                Lista = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        ' The seeded count's two articles, with their book stock (sp_PopisiSporedba), at least.
+        Assert.True(Sporedba >= 2)
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
+        Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=1", Sql.Log())
+        Assert.True(Lista > 0)
+    End Sub
+
+    <Fact>
+    Public Sub SlednotoBrojNaDokumentSeZapisuvaIGoPredlagaNoviotDokument()
+        Dim Tekst As String = "", Sleden As String = ""
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrSledenBrDok)("operator", {"lozinka"}, "a-sledenbrdok",
+            Sub(e)
+                ' No unit given: the program asks for it.
+                Klikni(e, "cmdObrabotka")
+                Vnesi(e, "txtSifra_Oe", "1")
+                Vnesi(e, "txtSifra_Dok", "992")
+                Klikni(e, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                ' The number a new financial document of the unit and type is offered.
+                Dim FinDok As New WTrgP.BazaFinDok With {.Sifra_OE = "1", .Sifra_Dok = "992"}
+                Sleden = FinDok.SledenBroj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Vnesete Organizaciona edinica"))
+        Assert.Contains("1-992    Broj 2.", Tekst)
+        Assert.Equal("3", Sleden)
+    End Sub
+
+    <Fact>
+    Public Sub BrojotNaNalogotSePrenesuvaVoMaterijalniotDokument()
+        Dim Tekst As String = ""
+        Dim Postavi = Function() Otvori(Of WTrgP.ObrBrisiAnFinDok)("operator", {"lozinka"}, "a-postav-brnal",
+            Sub(e)
+                Vnesi(e, "txtSifra_Oe", "1")
+                Vnesi(e, "txtSifra_Dok", "992")
+                Vnesi(e, "txtBroj_Dok", "1")
+                Klikni(e, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Empty(Postavi())
+        Assert.Equal("Dokumentot 1-992/1 e ispraven", Tekst.Trim())
+        Assert.Contains("SQL: Update Dokr Set Broj_Nal = @Broj_Nal WHERE Sifra_Oe = @Sifra_Oe And Sifra_dok = @Sifra_dok And Broj_Dok = @Broj_Dok -- @Broj_Nal=5", Sql.Log())
+        ' Once the document has its journal, the program refuses to set it again.
+        Assert.Contains(Postavi(), Function(p) p.Contains("Dokumentot e proknizan vo nalog"))
+    End Sub
+
+    ''' <summary>
+    ''' Logs in as the member of role prodavaci (with the password the password's test may have
+    ''' given) and runs Akcija in the main window with the user's rights read as the program reads
+    ''' them (modPrv.TekKorisnik).
+    ''' </summary>
+    Private Sub KakoProdavac(ByVal Akcija As Action(Of WTrgP.Korisnik))
+        Dim Lozinki As New Queue(Of String)({"prodavac", "nova1"})
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "prodavac", Lozinki.Dequeue()) Else f.Close(),
+                                Sub(g) Akcija(CType(SqlStandIn.ModPrv.GetField("TekKorisnik").GetValue(Nothing), WTrgP.Korisnik))))
+    End Sub
+
+    <Fact>
+    Public Sub DozvolenitePraviNaTipoviDokumentiVazatZaKorisnikotNaGrupata()
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskPrivOrgTip)("operator", {"lozinka"}, "a-privorgtip",
+            Sub(e)
+                Vnesi(e, "txtGrupa", "prodavaci")
+                Dim Priv As WTrgP.BazaPrivOrgTip = CType(GetType(WTrgP.MaskPrivOrgTip).GetField("_MoiPriv", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), WTrgP.BazaPrivOrgTip)
+                ' Document type 10 only; the tabs of units and journals stay all alike, which the
+                ' program points out as it saves.
+                Priv.SitePrivil(1).First(Function(p) p.Sifra = "10").NaEkranPrez(0).Checked = True
+                Klikni(e, "cmdPotv")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Dim Dozvoleni As New List(Of Boolean)
+        KakoProdavac(Sub(k)
+                         Dozvoleni.Add(k.ProvDozvOrgTip("1", "10", "", WTrgP.SostDataObj.DefiniranNov, False, ""))
+                         Dozvoleni.Add(k.ProvDozvOrgTip("1", "20", "", WTrgP.SostDataObj.DefiniranNov, False, ""))
+                     End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Priv se dozv"))
+        Assert.Contains("EXEC sp_ZacuvajPrivOrgTip @Sifra_GrKor='prodavaci', @Sifra_oe=NULL, @Sifra_dok=10", Sql.Log())
+        Assert.Equal({True, False}, Dozvoleni.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub KonceptotNaGrupataVaziZaNejziniotKorisnik()
+        Otvori(Of WTrgP.MaskPrivKoncept)("operator", {"lozinka"}, "a-priv-koncept",
+            Sub(e)
+                Vnesi(e, "txtGrupa", "prodavaci")
+                ' No purchase prices for the role, but the document price of goods out.
+                Stikliraj(e, "chkNabavniCeni")
+                CType(SqlStandIn.Kontrola(e, "chkNabavniCeni"), CheckBox).Checked = False
+                Stikliraj(e, "chkDozvoliDokCenaIzlez")
+                Klikni(e, "cmdPotv")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Dim Koncept As String = ""
+        KakoProdavac(Sub(k) Koncept = k.ProvPrivKoncept(WTrgP.Korisnik.PrivKoncept.NabavniCeni) & k.ProvPrivKoncept(WTrgP.Korisnik.PrivKoncept.DozvoliDokCenaIzlez))
+
+        Assert.Contains("EXEC SP_ZacuvajPrivKoncept @Sifra_GrKor='prodavaci', @NabavniCeni='N'", Sql.Log())
+        Assert.Equal("ND", Koncept)
+    End Sub
+
+    <Fact>
+    Public Sub KorisniciPoGrupi()
+        Dim Redovi As Integer
+        Otvori(Of WTrgP.PodgPrGrOrgEd)("operator", {"lozinka"}, "a-kor_po_grupi",
+            Sub(e)
+                Klikni(e, "cmdPrikazi")
+                Redovi = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        ' operator in public and db_owner, prodavac in public and prodavaci.
+        Assert.True(Redovi >= 4)
+        Assert.Contains("EXEC sp_KorVoGrupi", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub FilterPrivilegijaNaKorisnikSeZacuvuvaICita()
+        Dim Procitano As String = ""
+        Otvori(Of WTrgP.MaskPrivFiltOper)("operator", {"lozinka"}, "a-privfilt_oper",
+            Sub(e)
+                Dim Kluc = Sub()
+                               Vnesi(e, "txtNIme_User", "prodavac")
+                               Dim Tip As ComboBox = CType(SqlStandIn.Kontrola(e, "lstTipPrivil"), ComboBox)
+                               Tip.Focus()
+                               Tip.SelectedIndex = Tip.FindString("(MeniSistem)")
+                               e.SelectNextControl(Tip, True, True, True, True)
+                               Vnesi(e, "txtOpcMeni", "")
+                           End Sub
+                Kluc()
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "lstPrivFiltOper")
+                Lista.Stavi("imeprivil", 1, "Meni")
+                Lista.Stavi("privilsodrz", 1, "M1")
+                Klikni(e, "cmdPotv")
+                Kluc()
+                Procitano = Lista.Pole("imeprivil", 1) & " " & Lista.Pole("privilsodrz", 1)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_ZacuvajPrivFiltOper @NIme_User='prodavac', @TipPrivil='MeniSistem', @PodTipPrivil='', @OpcMeni='', @ImePrivil='Meni', @PrivilSodrz='M1'", Sql.Log())
+        Assert.Equal("Meni M1", Procitano)
     End Sub
 End Class

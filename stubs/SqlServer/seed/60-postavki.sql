@@ -68,3 +68,34 @@ INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, B
 VALUES (1, 1, '2026-11-30', 'Popis na krajot na mesecot', 'D', 'N', 'N', 0, 0),
        (2, 1, '2026-12-10', 'Vonreden popis', 'D', 'N', 'N', 0, 0);
 INSERT INTO LPopis (IDPopis, Broj, Rbr, Sifra_art, Popis) VALUES (1, 1, 1, '001001', 118), (1, 1, 2, '001002', 40);
+
+-- Document counters (BrDok): the last number per unit and document type, kept up as documents
+-- (Dokr, ANFINDOK) are stored; a-sledenbrdok sets one, sp_PodigniBrDok proposes the next.
+CREATE TABLE BrDok (Sifra_OE INT NOT NULL, Sifra_Dok INT NOT NULL, Broj_Dok INT, PRIMARY KEY (Sifra_OE, Sifra_Dok));
+INSERT INTO BrDok SELECT Oe, Dok, MAX(Br) FROM (SELECT Sifra_oe AS Oe, Sifra_dok AS Dok, Broj_dok AS Br FROM Dokr
+    UNION ALL SELECT Sifra_OE, Sifra_Dok, Broj_Dok FROM ANFINDOK) GROUP BY Oe, Dok;
+CREATE TRIGGER BrDok_Dokr AFTER INSERT ON Dokr BEGIN
+    INSERT OR IGNORE INTO BrDok VALUES (NEW.Sifra_oe, NEW.Sifra_dok, 0);
+    UPDATE BrDok SET Broj_Dok = NEW.Broj_dok WHERE Sifra_OE = NEW.Sifra_oe AND Sifra_Dok = NEW.Sifra_dok AND IFNULL(Broj_Dok, 0) < NEW.Broj_dok;
+END;
+CREATE TRIGGER BrDok_ANFINDOK AFTER INSERT ON ANFINDOK BEGIN
+    INSERT OR IGNORE INTO BrDok VALUES (NEW.Sifra_OE, NEW.Sifra_Dok, 0);
+    UPDATE BrDok SET Broj_Dok = NEW.Broj_Dok WHERE Sifra_OE = NEW.Sifra_OE AND Sifra_Dok = NEW.Sifra_Dok AND IFNULL(Broj_Dok, 0) < NEW.Broj_Dok;
+END;
+-- The surplus document 992/1 of unit 1's count of last year, not yet posted, and its financial
+-- document, posted in journal 10/5 (a-postav-brnal copies the journal number to the goods
+-- document). Dated before the other areas' documents, so their analyses of this year leave it out.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Opis, DanDokCena, Pec_Fisc)
+VALUES (1, 992, 1, 'V', '2', '2025-12-31', 'Visok po popis', 'N', 0);
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, Sifra_Nal, Broj_Nal, Datum_Nal, Sifra_Za, Datum_Dok, Opis)
+VALUES (1, 992, 1, 10, 5, '2025-12-31', '2', '2025-12-31', 'Visok po popis');
+
+-- Privilege concepts (a-priv-koncept) are kept per role as well.
+ALTER TABLE PrivKoncept ADD COLUMN Sifra_GrKor NVARCHAR(128) COLLATE NOCASE;
+ALTER TABLE PrivKoncept ADD COLUMN GrOrgF12Art;
+-- Filter privileges of a user (a-privfilt_oper) by type, subtype and menu option; the types the
+-- program knows (PrivKor.TipoviPrivil) and the logins to give them to.
+ALTER TABLE Priv_User ADD COLUMN PodTipPrivil NVARCHAR(20);
+ALTER TABLE Priv_User ADD COLUMN OpcMeni NVARCHAR(30);
+CREATE VIEW lkp_PrivFiltTipPrivil AS SELECT 'MeniSistem' AS Sifra, 'Meni na sistemot' AS Ime, '' AS Ime2;
+CREATE VIEW lkp_DBUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici;
