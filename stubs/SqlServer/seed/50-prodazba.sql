@@ -127,3 +127,9 @@ INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PT
 SELECT NarID, 1, '001001', 4, 55, 55, 5, '002', 0, 'D', 'D', 'kg' FROM Naracki WHERE Sifra_oe = 1 AND Sifra_nar = 55 AND Broj_nar = 1;
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
 SELECT NarID, 2, '002001', 1, 75, 75, 18, '001', 0, 'D', 'D', 'l' FROM Naracki WHERE Sifra_oe = 1 AND Sifra_nar = 55 AND Broj_nar = 1;
+
+-- The sales analyses (Продажба: a-nulaprod, a-prod_po_dob, a-brand_pomes, …) group by the articles'
+-- supplier (KatArt.Kto) and brand (KatArt.Sifra_drg, DrgPodel): the flour and the sugar are
+-- the supplier's cereals, the juice its fruit.
+INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (1, 'Zitarki'), (2, 'Ovosje');
+UPDATE KatArt SET Kto = '000002', Sifra_drg = CASE WHEN Sifra_Art LIKE '001%' THEN 1 ELSE 2 END WHERE Sifra_Art IN ('001001', '001002', '002001');
