@@ -133,3 +133,9 @@ SELECT NarID, 2, '002001', 1, 75, 75, 18, '001', 0, 'D', 'D', 'l' FROM Naracki W
 -- the supplier's cereals, the juice its fruit.
 INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (1, 'Zitarki'), (2, 'Ovosje');
 UPDATE KatArt SET Kto = '000002', Sifra_drg = CASE WHEN Sifra_Art LIKE '001%' THEN 1 ELSE 2 END WHERE Sifra_Art IN ('001001', '001002', '002001');
+
+-- Orders to suppliers (a-sost_narac composes one from sp_AnalizaNaNaracki, a-potv_narac confirms
+-- it): type 50 in unit 1 (Konfig rnar_oe, RNar_Dok), stock and sales of unit 1 (rnar_zal).
+INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, Dozv_Neg, Dali_OdZal)
+VALUES (50, 'Naracka do dobavuvac', 'NARACKA', '+', 'V', 'D', 'D', 'N', 'N');
+UPDATE Konfig SET rnar_oe = '1', RNar_Dok = '50', rnar_zal = '1';
