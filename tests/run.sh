@@ -26,12 +26,15 @@ for proj in tests/*/; do
   dll="$proj/bin/Debug/net48/$name.dll"
   [ -f "$dll" ] || continue
   # The runner runs beside the tests with -noappdomain, so the process's .config is its own: it
-  # gets the program's appSettings too (App.config: the web services on this machine).
+  # gets the program's appSettings too (App.config: the web services on this machine), and an
+  # exception on Mono's finalizer thread (its GDI+ failing to lay out a finalized owner form) no
+  # longer ends the process.
   cp "$(dirname "$XUNIT")"/*.dll "$XUNIT" "$(dirname "$dll")/"
   python3 - "$XUNIT.config" 002_WTrgP/src/App.config > "$(dirname "$dll")/xunit.console.exe.config" <<'PY'
 import re, sys
 runner = open(sys.argv[1], encoding="utf-8-sig").read()
 settings = re.search(r"<appSettings>.*?</appSettings>", open(sys.argv[2], encoding="utf-8-sig").read(), re.S).group(0)
+runner = runner.replace("<runtime>", "<runtime>\n    <legacyUnhandledExceptionPolicy enabled=\"1\" />")
 print(runner.replace("</configuration>", "  " + settings + "\n</configuration>"))
 PY
   for cls in $(grep -ho "^Public Class [A-Za-z0-9_]*Tests\b" "$proj"*.vb | awk '{print $3}'); do
