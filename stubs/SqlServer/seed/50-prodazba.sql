@@ -139,3 +139,15 @@ UPDATE KatArt SET Kto = '000002', Sifra_drg = CASE WHEN Sifra_Art LIKE '001%' TH
 INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, Dozv_Neg, Dali_OdZal)
 VALUES (50, 'Naracka do dobavuvac', 'NARACKA', '+', 'V', 'D', 'D', 'N', 'N');
 UPDATE Konfig SET rnar_oe = '1', RNar_Dok = '50', rnar_zal = '1';
+
+-- Loyalty cards (a-vnes_kor: SP_ZacuvajKartKor, SP_IzmeniKartKor, sp_PodigniKartKor,
+-- sp_BrisiKartKor; the holder's card type is read through sp_PodigniMatic 'TipKartKor'): the card
+-- type's terms.
+ALTER TABLE TipKartKor ADD COLUMN DaliKredit NCHAR(1) DEFAULT 'N';
+ALTER TABLE TipKartKor ADD COLUMN Sifra_CeniKartKor INT;
+ALTER TABLE TipKartKor ADD COLUMN Fix_Popust DECIMAL(9,2) DEFAULT 0;
+ALTER TABLE TipKartKor ADD COLUMN DaliPersDetali NCHAR(1) DEFAULT 'N';
+ALTER TABLE TipKartKor ADD COLUMN PrefixKod NVARCHAR(10) DEFAULT '';
+-- A club card keeps the holder's personal details (the club screens a-vnes_kor_jalvarex, MaskKartKor1).
+INSERT INTO TipKartKor (Sifra_TipKartKor, Ime_TipKartKor, DaliPersDetali) VALUES ('0009', 'Klub karticka', 'D');
+CREATE VIEW Matic_TipKartKor AS SELECT t.*, t.Ime_TipKartKor AS ImeKartKor, t.Sifra_TipKartKor AS Kluc FROM TipKartKor t;
