@@ -151,3 +151,6 @@ ALTER TABLE TipKartKor ADD COLUMN PrefixKod NVARCHAR(10) DEFAULT '';
 -- A club card keeps the holder's personal details (the club screens a-vnes_kor_jalvarex, MaskKartKor1).
 INSERT INTO TipKartKor (Sifra_TipKartKor, Ime_TipKartKor, DaliPersDetali) VALUES ('0009', 'Klub karticka', 'D');
 CREATE VIEW Matic_TipKartKor AS SELECT t.*, t.Ime_TipKartKor AS ImeKartKor, t.Sifra_TipKartKor AS Kluc FROM TipKartKor t;
+-- A card holder of the seeded buyer.
+INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
+VALUES (1, '00000001', 'Ana Petrova', 'Skopje', '0101990455001', 'D', 5000, '000001', '0008');
