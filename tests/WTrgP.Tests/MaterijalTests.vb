@@ -139,11 +139,13 @@ Public Class MaterijalTests
 
     <Fact>
     Public Sub FakturaSeVnesuvaOtvoraMenuvaIBrise()
-        Dim Kupuvac As String = "", Kolicini As String = "", PoBrisenje As String = ""
-        ' A new outgoing invoice: unit 1, type 10, the number it proposes, client 000001, two items.
+        Dim Kupuvac As String = "", Kolicini As String = "", Iznos As Decimal, PoBrisenje As String = ""
+        ' A new outgoing invoice: unit 1, type 10, the number it proposes, client 000001, two items
+        ' (270.00 plus 5% VAT: 283.50, kept to the type's two decimals).
         Dim Broj As String = NovDokument("10", "000001", "1001", "2", "60", "1002", "3", "50")
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=10, @Broj_Dok=" & Broj & " OUTPUT", Log)
+        Assert.Contains("@Toc200=283.50,", Log)
         Assert.Contains("@Sifra_Kup='000001'", Log)
         Assert.Contains("@Sifra_art='001001', @Kolic=2, @DokCena=60", Log)
         Assert.Contains("@Sifra_art='001002', @Kolic=3, @DokCena=50", Log)
@@ -153,12 +155,14 @@ Public Class MaterijalTests
             Sub(e)
                 OtvoriDokument(e, "1", "10", Broj)
                 Kupuvac = SqlStandIn.Kontrola(e, "txtSifra_kup").Text
+                Iznos = Dokument(e).Toc200
                 Kolicini = String.Join(",", Dokument(e).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
                 Pole(e, "MatStavki", "txtSifraArt").Focus()
                 Vnesi(e, Keys.Enter, Nothing, "5", Nothing)
                 CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
             End Sub)
         Assert.Equal("000001", Kupuvac)
+        Assert.Equal(283.5D, Iznos)
         Assert.Equal("001001x2,001002x3", Kolicini)
         Log = Sql.Log()
         Assert.Contains("EXEC SP_IzmeniDokr @Sifra_oe=1, @Sifra_dok=10, @Broj_Dok=" & Broj, Log)
@@ -191,20 +195,30 @@ Public Class MaterijalTests
     <Fact>
     Public Sub IzleznaFakturaSePecatiSoKupuvacStavkiIIznosSoZborovi()
         Dim Zaglavie As String = "", Redovi() As String = Nothing
-        ' An invoice of 4 kg of 001002 at 60 plus 5% VAT, 252.00 in all, printed on the screen.
-        Dim Broj As String = NovDokument("10", "000001", "1002", "4", "60")
+        ' An invoice of 4.5 kg of 001002 at 100 plus 5% VAT, 472.50 in all, printed on the screen.
+        Dim Broj As String = NovDokument("10", "000001", "1002", "4.5", "100")
+        Dim Prozorci As Integer
         VoMaska(Of WTrgP.PodgFraKalk)("a-ispfakt",
             Sub(p)
+                ' A number with no document: the program says so and opens no report.
                 SqlStandIn.Kontrola(p, "txtOrgEd").Focus()
-                Vnesi(p, Keys.Tab, "1", "10", Broj)
+                Vnesi(p, Keys.Tab, "1", "10", "9" & Broj)
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
-                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " x " & CDec(r.Cells("DokCena").Value).ToString("0.00"))
+                Prozorci = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Count()
+                SqlStandIn.Kontrola(p, "txtBrDok").Focus()
+                Vnesi(p, Keys.Tab, Broj)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0.0") & " x " & CDec(r.Cells("DokCena").Value).ToString("0.00"))
             End Sub)
+        Assert.Contains("Nema dok", Poraki)
+        Assert.Equal(0, Prozorci)
         Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=1, @Sifra_Dok=10, @Broj_Dok=" & Broj, Sql.Log())
         Assert.Contains("Kupuvac", Zaglavie)
-        Assert.Equal({"001002 4 x 60.00"}, Redovi)
-        ' The stored total of an invoice is positive: the amount in words carries no minus.
-        Assert.Contains("IznosSoBukvi = dvestapedesetidva denari", Zaglavie)
+        Assert.Equal({"001002 4.5 x 100.00"}, Redovi)
+        ' The stored total with its decimals, positive for an invoice: the amount in words carries
+        ' no minus.
+        Assert.Contains("Toc200 = 472.5000", Zaglavie)
+        Assert.Contains("IznosSoBukvi = ~etiristotinisedumdesetidva i 50/100 denari", Zaglavie)
     End Sub
 
     <Fact>
@@ -215,11 +229,16 @@ Public Class MaterijalTests
         Assert.Contains("@VlIzl='V', @Sifra_art='001002', @Kolic=10, @DokCena=45", Sql.Log())
         VoMaska(Of WTrgP.PodgFraKalk)("a-kalk",
             Sub(p)
+                ' A calculation of an invoice (type 10, a buyer's document): the program refuses it.
                 SqlStandIn.Kontrola(p, "txtOrgEd").Focus()
-                Vnesi(p, Keys.Tab, "1", "20", Broj)
+                Vnesi(p, Keys.Tab, "1", "10", Broj)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                SqlStandIn.Kontrola(p, "txtSifraDok").Focus()
+                Vnesi(p, Keys.Tab, "20", Broj)
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
                 Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " x " & CDec(r.Cells("DokCena").Value).ToString("0.00"))
             End Sub)
+        Assert.Contains("Ne priemn kalk", Poraki)
         Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=1, @Sifra_Dok=20, @Broj_Dok=" & Broj, Sql.Log())
         Assert.Contains("000001 Kupuvac", Zaglavie)
         Assert.Equal({"001002 10 x 45.00"}, Redovi)
@@ -358,9 +377,10 @@ Public Class MaterijalTests
         Assert.Contains(Poraki, Function(p) p.StartsWith("Nedozvolena cena 0"))
         Assert.Equal({"55.0000", "58.0000"}, {Pred, Potoa})
         Assert.Contains("EXEC sp_902 @Sifra_oe=1, @Sifra_art='001001', @KrCena=58", Sql.Log())
-        ' a-promcenaproc: 10% more for the articles 001001 to 001001.
+        ' a-promcenaproc: 10% more for the articles 001001 to 001001 (run first without a unit).
         VoMaska(Of WTrgP.ObrPromCenaProc)("a-promcenaproc",
             Sub(e)
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
                 SqlStandIn.Kontrola(e, "txtOrgEd").Focus()
                 Vnesi(e, Keys.Tab, "1")
                 SqlStandIn.Kontrola(e, "txtSifArtOd").Focus()
@@ -370,9 +390,11 @@ Public Class MaterijalTests
                 CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
             End Sub)
         Assert.Contains("EXEC sp_PromCenaProc @Sifra_OE='1'", Sql.Log())
-        ' a-promcenagrid: the subgroup's articles with their prices; sugar (001002) gets 62.
+        ' a-promcenagrid: the subgroup's articles with their prices (proposed first without a
+        ' unit); sugar (001002) gets 62.
         VoMaska(Of WTrgP.ObrPromCeniGrupno)("a-promcenagrid",
             Sub(e)
+                CType(SqlStandIn.Kontrola(e, "cmdPredlozi"), Button).PerformClick()
                 SqlStandIn.Kontrola(e, "txtOrgEdProm").Focus()
                 Vnesi(e, Keys.Tab, "1")
                 SqlStandIn.Kontrola(e, "txtSifPodgr").Focus()
@@ -392,8 +414,96 @@ Public Class MaterijalTests
                 Na1002 = CenaNaArtikl(e, "1002")
             End Sub)
         Assert.Equal("001001 63.8000|001002 60.0000", Grid)
+        ' Without a unit both are refused with the program's messages.
+        Assert.Contains("Vn org ed GOrg ed", Poraki)
+        Assert.Contains("Mora org ili gr org", Poraki)
         Assert.Contains("EXEC sp_902 @Sifra_oe='1', @Sifra_art='001002', @KrCena=62", Sql.Log())
         ' The new prices are the articles' prices now.
         Assert.Equal({"63.8000", "62.0000"}, {Na1001, Na1002})
+    End Sub
+
+    ' What the screen's error provider says beside a field (an unknown code: "Nepostoi").
+    Private Shared Function GreskaNa(ByVal Ekran As Form, ByVal Pole As String) As String
+        Return CType(Objekt(Ekran, "GreskaProv"), ErrorProvider).GetError(SqlStandIn.Kontrola(Ekran, Pole))
+    End Function
+
+    ' How many times the stand-in has run the procedure so far.
+    Private Function Povici(ByVal Procedura As String) As Integer
+        Return Sql.Log().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("EXEC " & Procedura & " "))
+    End Function
+
+    <Fact>
+    Public Sub GreskiPriVnesotGiKazuvaProgramata()
+        Dim Klient As String = "", Nalog As String = "", Dokumenti As Integer = Povici("SP_ZacuvajDokr"), Naracki As Integer = Povici("SP_ZacuvajNaracki")
+        ' a-matdok: an unknown client code is marked beside the field; saved without a client, the
+        ' invoice is refused with the program's message.
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "1", "10", Nothing)
+                Vnesi(e, Keys.Tab, "999999")
+                Klient = GreskaNa(e, "txtSifra_kup")
+                SqlStandIn.Kontrola(e, "txtSifra_kup").Text = ""
+                VnesiStavki(e, "1001", "1", "55")
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        ' a-profak: a pro-forma without a client.
+        VoMaska(Of WTrgP.MaskNar)("a-profak",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                Vnesi(e, Keys.Tab, "1", "10", Nothing)
+                VnesiStavki(e, "1001", "5", "55")
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        ' a-nalogotv: a journal type that does not exist.
+        VoMaska(Of WTrgP.MaskNalozi)("a-nalogotv",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifNal").Focus()
+                Vnesi(e, Keys.Tab, "77")
+                Nalog = GreskaNa(e, "txtSifNal")
+                SqlStandIn.Kontrola(e, "txtSifNal").Text = "10"
+            End Sub)
+        Assert.Equal("Nepostoi", Klient)
+        Assert.Contains("Nevnesen Sifra kup", Poraki)
+        Assert.Contains("Ne vnesen kup ", Poraki)
+        Assert.Equal("Nepostoi", Nalog)
+        Assert.Equal({Dokumenti, Naracki}, {Povici("SP_ZacuvajDokr"), Povici("SP_ZacuvajNaracki")})
+    End Sub
+
+    ' The stock of an article in unit 1 as a-tekzal shows it in its preview.
+    Private Function Zaliha(ByVal Artikl As String) As Decimal
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        VoMaska(Of WTrgP.PodgZalPoOE)("a-tekzal",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Zaliha").Value).ToString("0.####"))
+            End Sub)
+        Return CDec(Redovi.Single(Function(r) r.StartsWith(Artikl & " ")).Split(" "c)(1))
+    End Function
+
+    <Fact>
+    Public Sub KarticataITekovnataZalihaGiPokazuvaatZacuvaniteDokumenti()
+        Dim Pred As Decimal = Zaliha("002001"), Nepoznat As String = "", Redovi() As String = Nothing, Zaglavie As String = ""
+        ' A receipt of 20 l of juice (002001) and an invoice of 5 l, saved in a-matdok.
+        Dim Priemnica As String = NovDokument("20", "000001", "2001", "20", "50")
+        Dim Faktura As String = NovDokument("10", "000001", "2001", "5", "75")
+        Assert.Equal(Pred + 15, Zaliha("002001"))
+        ' a-kartart: an unknown article is marked beside the field; the juice's card lists both.
+        VoMaska(Of WTrgP.PodgKartArt)("a-kartart",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtArt").Focus()
+                Vnesi(p, Keys.Tab, "9999")
+                Nepoznat = GreskaNa(p, "txtArt")
+                SqlStandIn.Kontrola(p, "txtArt").Focus()
+                Vnesi(p, Keys.Tab, "2001")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & CDec(r.Cells("Vlez").Value).ToString("0.##") & " " & CDec(r.Cells("Izlez").Value).ToString("0.##"))
+            End Sub)
+        Assert.Equal("Nepostoi", Nepoznat)
+        Assert.Contains("20/" & Priemnica & " 20 0", Redovi)
+        Assert.Contains("10/" & Faktura & " 0 5", Redovi)
     End Sub
 End Class
