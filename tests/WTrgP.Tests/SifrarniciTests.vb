@@ -150,4 +150,64 @@ Public Class SifrarniciTests
         Assert.DoesNotContain("SP_ZacuvajArtikl @Sifra_Art='009002'", Sql.Log())
     End Sub
 
+    ''' <summary>
+    ''' The other code tables of the Артикли and Комитенти menus: a code typed with its fields (Name=value,
+    ''' joined by |) is saved, typed again to find its stored values, its name changed and found again.
+    ''' </summary>
+    <Theory>
+    <InlineData("a-grad", "7", "txtIme=Kumanovo|txtOddal=40.00|txtBrZiteli=25000")>
+    <InlineData("a-grnar", "3", "txtIme=Izvoz|txtVlIzlNar=I|txtSifNarZatv=55")>
+    <InlineData("a-karakt", "4", "txtIme=Sirina|txtSkrOzn=sirina_cm|txtMaxDec=2|txtDefVredn=1.5")>
+    <InlineData("a-tipprodmesto", "2", "txtImeTipProdM=Market")>
+    <InlineData("a-golprodmesto", "2", "ImeGolemina=Golemo")>
+    <InlineData("a-fixtekst", "5", "txtIme=Pozdrav|txtFixTekst=Vi blagodarime")>
+    <InlineData("a-fixtekst-n", "105", "txtIme=Grupa pozdravi|txtFixTekst=Prijaten den")>
+    <InlineData("a-kdr1", "6", "txtIme=Objekt A|txtKompr=D")>
+    <InlineData("a-kdr2", "6", "txtIme=Grupa B")>
+    <InlineData("a-kdr3", "6", "txtIme=Oznaka C")>
+    <InlineData("a-podel4", "6", "txtIme=Rok 30")>
+    <InlineData("a-podel5", "6", "txtIme=Podelba 5")>
+    <InlineData("a-podel6", "6", "txtIme=Podelba 6")>
+    <InlineData("a-podel7", "6", "txtIme=Podelba 7")>
+    Public Sub SifrarnikSeZacuvuvaINaogjaIMenuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String)
+        Dim Pola = Polinja.Split("|"c).Select(Function(p) p.Split("="c)).ToArray()
+        Dim Procitani As String = Nothing, Izmeneto As String = Nothing
+        VoMaska(Kod, Sub(m)
+                         Vnesi(m, "txtSifra", Sifra)
+                         For Each p In Pola
+                             Vnesi(m, p(0), p(1))
+                         Next
+                         Pritisni(m, "cmdPotv")
+                         Vnesi(m, "txtSifra", Sifra)
+                         Procitani = String.Join("|", Pola.Select(Function(p) p(0) & "=" & SqlStandIn.Kontrola(m, p(0)).Text))
+                         Vnesi(m, Pola(0)(0), "Izmeneto")
+                         Pritisni(m, "cmdPotv")
+                         Vnesi(m, "txtSifra", Sifra)
+                         Izmeneto = SqlStandIn.Kontrola(m, Pola(0)(0)).Text
+                     End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal(Polinja, Procitani)
+        Assert.Equal("Izmeneto", Izmeneto)
+    End Sub
+
+    <Fact>
+    Public Sub SifrarnikSoPogresnaSifraIliBezImeNeSeZacuvuva()
+        ' A group of fiscal texts (a-fixtekst-n) takes codes from 100 on; a town (a-grad) needs its name.
+        VoMaska("a-fixtekst-n", Sub(m)
+                                    Vnesi(m, "txtSifra", "5")
+                                    Vnesi(m, "txtIme", "Mala sifra")
+                                    Pritisni(m, "cmdPotv")
+                                End Sub)
+        VoMaska("a-grad", Sub(m)
+                              Vnesi(m, "txtSifra", "8")
+                              Vnesi(m, "txtOddal", "15")
+                              Pritisni(m, "cmdPotv")
+                          End Sub)
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Dim ImeGrad As String = String.Concat({"nevneseno", "pole", "ImeGrad"}.Select(Function(k) CStr(CallByName(Res, "GetStrRob", CallType.Method, k))))
+        Assert.Equal({"Sifrata ne smee da e pomala od 100", ImeGrad}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.DoesNotContain("SP_ZacuvajFixTekstN @Sifra_FixTekst=5,", Sql.Log())
+        Assert.DoesNotContain("SP_ZacuvajGrad @Sifra_Grad=8,", Sql.Log())
+    End Sub
+
 End Class

@@ -60,3 +60,45 @@ INSERT INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
     ('GRUPI', 'Grupi', 'SELECT Sifra_Gr AS Sifra, Ime_Gr AS Ime_______________ FROM Grupi', '', 'Ime_Gr', 'CAST(Sifra_Gr AS INTEGER),', ''),
     ('PODGRUPI', 'Podgrupi', 'SELECT Sifra_Podg AS Sifra, Ime_Podg AS Ime_______________, Sifra_Gr AS Grupa FROM Podgrupi', '', 'Ime_Podg', 'CAST(Sifra_Podg AS INTEGER),', ''),
     ('EDMERILIST', 'Edinici merki', 'SELECT EdMera AS Sifra, ImeEdMera AS Ime_______________ FROM EdMeriList', '', 'ImeEdMera', 'EdMera,', '');
+
+-- Code tables of the Артикли and Комитенти menus kept by their screens (a-grad, a-grnar, a-karakt,
+-- a-tipprodmesto, a-golprodmesto, a-fixtekst, a-fixtekst-n): the columns their Baza*.Smesti read,
+-- written by SP_Zacuvaj<T> / SP_Izmeni<T>, read by sp_PodigniMatic through Matic_<T>, deleted by
+-- SP_BrisiMatic through its trigger, looked up through lkp_<T>. A town keeps its distance and
+-- population too. Fiscal texts: codes below 100 in FixTekst, their groups from 100 in FixTekstN.
+ALTER TABLE Grad ADD COLUMN Oddalecenost DECIMAL(18,2) DEFAULT 0;
+ALTER TABLE Grad ADD COLUMN BrZiteli INT DEFAULT 0;
+CREATE TABLE GrNar (Sifra_GrNar INT PRIMARY KEY, ImeGrNar NVARCHAR(50), VlIzlNar NVARCHAR(2), SifNarZatv NVARCHAR(10));
+CREATE TABLE Karakterist (Sifra_Karakt INT PRIMARY KEY, ImeKarakt NVARCHAR(50), SkrOzn NVARCHAR(30), MaxDec INT DEFAULT 0, DefVredn DECIMAL(18,4) DEFAULT 0);
+CREATE TABLE TipProdMesto (Sif_TipProdM INT PRIMARY KEY, ImeTipProdM NVARCHAR(50));
+CREATE TABLE FrizGolemina (Sifra_Golemina INT PRIMARY KEY, ImeGolemina NVARCHAR(50));
+CREATE TABLE FixTekst (Sifra_FixTekst INT PRIMARY KEY, Ime_FixTekst NVARCHAR(50), Fix_Tekst NVARCHAR(2000));
+CREATE TABLE FixTekstN (Sifra_FixTekst INT PRIMARY KEY, Ime_FixTekst NVARCHAR(50), Fix_Tekst NVARCHAR(2000));
+CREATE VIEW Matic_Grad AS SELECT *, Sifra_Grad AS Kluc FROM Grad;
+CREATE VIEW Matic_GrNar AS SELECT *, Sifra_GrNar AS Kluc FROM GrNar;
+CREATE VIEW Matic_Karakterist AS SELECT *, Sifra_Karakt AS Kluc FROM Karakterist;
+CREATE VIEW Matic_TipProdMesto AS SELECT *, Sif_TipProdM AS Kluc FROM TipProdMesto;
+CREATE VIEW Matic_FrizGolemina AS SELECT *, Sifra_Golemina AS Kluc FROM FrizGolemina;
+CREATE VIEW Matic_FixTekst AS SELECT *, Sifra_FixTekst AS Kluc FROM FixTekst;
+CREATE VIEW Matic_FixTekstN AS SELECT *, Sifra_FixTekst AS Kluc FROM FixTekstN;
+CREATE TRIGGER Matic_Grad_Brisi INSTEAD OF DELETE ON Matic_Grad BEGIN DELETE FROM Grad WHERE Sifra_Grad = OLD.Kluc; END;
+CREATE TRIGGER Matic_GrNar_Brisi INSTEAD OF DELETE ON Matic_GrNar BEGIN DELETE FROM GrNar WHERE Sifra_GrNar = OLD.Kluc; END;
+CREATE TRIGGER Matic_Karakterist_Brisi INSTEAD OF DELETE ON Matic_Karakterist BEGIN DELETE FROM Karakterist WHERE Sifra_Karakt = OLD.Kluc; END;
+CREATE TRIGGER Matic_TipProdMesto_Brisi INSTEAD OF DELETE ON Matic_TipProdMesto BEGIN DELETE FROM TipProdMesto WHERE Sif_TipProdM = OLD.Kluc; END;
+CREATE TRIGGER Matic_FrizGolemina_Brisi INSTEAD OF DELETE ON Matic_FrizGolemina BEGIN DELETE FROM FrizGolemina WHERE Sifra_Golemina = OLD.Kluc; END;
+CREATE TRIGGER Matic_FixTekst_Brisi INSTEAD OF DELETE ON Matic_FixTekst BEGIN DELETE FROM FixTekst WHERE Sifra_FixTekst = OLD.Kluc; END;
+CREATE TRIGGER Matic_FixTekstN_Brisi INSTEAD OF DELETE ON Matic_FixTekstN BEGIN DELETE FROM FixTekstN WHERE Sifra_FixTekst = OLD.Kluc; END;
+CREATE VIEW lkp_GrNar AS SELECT Sifra_GrNar AS Sifra, ImeGrNar AS Ime, '' AS Ime2 FROM GrNar;
+CREATE VIEW lkp_Karakterist AS SELECT Sifra_Karakt AS Sifra, ImeKarakt AS Ime, '' AS Ime2 FROM Karakterist;
+CREATE VIEW lkp_TipProdMesto AS SELECT Sif_TipProdM AS Sifra, ImeTipProdM AS Ime, '' AS Ime2 FROM TipProdMesto;
+CREATE VIEW lkp_FrizGolemina AS SELECT Sifra_Golemina AS Sifra, ImeGolemina AS Ime, '' AS Ime2 FROM FrizGolemina;
+CREATE VIEW lkp_FixTekst AS SELECT Sifra_FixTekst AS Sifra, Ime_FixTekst AS Ime, '' AS Ime2 FROM FixTekst;
+CREATE VIEW lkp_FixTekstN AS SELECT Sifra_FixTekst AS Sifra, Ime_FixTekst AS Ime, '' AS Ime2 FROM FixTekstN;
+
+-- Client marks KDrugo1..7 (a-kdr1, a-kdr2, a-kdr3, a-podel4 .. a-podel7, saved by SP_ZacuvajKDrugo<n>
+-- / SP_IzmeniKDrugo<n>): the extra columns their Baza*.Smesti read.
+ALTER TABLE KDrugo1 ADD COLUMN Kompr NVARCHAR(10);
+ALTER TABLE KDrugo1 ADD COLUMN Cena DECIMAL(18,4) DEFAULT 0;
+ALTER TABLE KDrugo2 ADD COLUMN SlobRabat NVARCHAR(1);
+ALTER TABLE KDrugo4 ADD COLUMN Denovi DECIMAL(18,4) DEFAULT 0;
+ALTER TABLE KDrugo4 ADD COLUMN Uces DECIMAL(18,4) DEFAULT 0;
