@@ -191,4 +191,46 @@ Public Class AnaliziTests
         Assert.Equal({"1 48 90 95 240"}, Razliki)
     End Sub
 
+    <Fact>
+    Public Sub PromenaNaCeniVoTabela()
+        Dim Redici As String() = Nothing, Odbieno As Boolean
+        Sql.VoEkran(Of WTrgP.PodgIzvPromCena)(Poraki, SqlStandIn.Meni("a-izv_prom_ceni"),
+            Sub(p)
+                ' Neither raised nor lowered prices asked for: the program refuses with its message.
+                Dim Povici As Integer = Povikani("sp_IzvRazlCeni")
+                CType(SqlStandIn.Kontrola(p, "chZgol"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "chNamal"), CheckBox).Checked = False
+                Prikazi(p, True)
+                Odbieno = Poraki.Count = 1 AndAlso Povikani("sp_IzvRazlCeni") = Povici
+                CType(SqlStandIn.Kontrola(p, "chZgol"), CheckBox).Checked = True
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_Art", "PocetnaCena", "KrajnaCena", "Razlika")
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=1, ", Sql.Log())
+        ' Today's change of sugar from 55 to 60 for the 20 kg in stock (seed/70-uredi.sql).
+        Assert.Equal({"001002 55.0000 60.0000 100"}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub PromenaNaFiksniCeniVoTabela()
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregFixceni)(Poraki, SqlStandIn.Meni("a-prom_fix_ceni"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "chNamal"), CheckBox).Checked = False
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_Art", "Tip", "Stara_Cena", "Nova_Cena")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("@Datum_Od='2026-11-01 00:00:00.000', @Datum_Do='2027-01-01 00:00:00.000'", Sql.Log())
+        Assert.Contains("@ZgolNam='Z'", Sql.Log())
+        ' The juice's first price raised from 70 to 75 on 12-01 (seed/40-analizi.sql).
+        Assert.Equal({"002001 1 70.0000 75.0000"}, Redici)
+    End Sub
+
 End Class

@@ -3,12 +3,15 @@
 -- types named in @Sifra_Razl ("'902','903'" or "902,903,904"), on the dates @Datum_Od to
 -- @Datum_Do and for the articles @Sifra_Art_Od to @Sifra_Art_Do when given; @ZgolNam 'Z' keeps
 -- the raised prices, 'N' the lowered ones. Each row carries the article's names, barcode (Nom)
--- and declaration.
+-- and declaration. The price-change report (a-izv_prom_ceni, IzvMater.IzvRazlCeni) also gives the
+-- units @KoiOE ("1,2") instead of one, the group and subgroup, and reads the date and the change
+-- of the stock's value (Razlika).
 SELECT r.RDokID, r.Sifra_Razl, r.Broj_Razl, r.Broj_TrgKniga, r.Sifra_Art, a.ImeArt, a.ImeArt2,
        a.Nom AS Nomen, r.Kolic, r.PocetnaCena, r.KrajnaCena, a.DogCena, a.Alt_Ime, a.DeklArt,
-       a.ImaKomerc
-FROM RazlCeni r JOIN KatArt a ON a.Sifra_Art = r.Sifra_Art
-WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER)
+       a.ImaKomerc, r.Datum_Razl, ROUND(r.Kolic * (r.KrajnaCena - r.PocetnaCena), 2) AS Razlika
+FROM RazlCeni r JOIN KatArt a ON a.Sifra_Art = r.Sifra_Art LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
+WHERE (r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) OR (@Sifra_OE IS NULL AND ',' || @KoiOE || ',' LIKE '%,' || r.Sifra_OE || ',%'))
+  AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg)
   AND instr(@Sifra_Razl, r.Sifra_Razl) > 0
   AND (@Datum_Od IS NULL OR date(r.Datum_Razl) >= date(@Datum_Od))
   AND (@Datum_Do IS NULL OR date(r.Datum_Razl) <= date(@Datum_Do))

@@ -54,3 +54,13 @@ WHERE d.Sifra_oe = 1 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.Datum_
 INSERT INTO RazlProd (Sifra_oe, Broj_RazlProd, VlIzl, Iznos_Razl, Datum_Dok, Sifra_Art, PTar, POsn, Kolic, StaraCena, NovaCena, DanVredn)
 VALUES (1, 1, 'V', 240, '2026-12-10', '002001', '001', 18, 48, 90, 95, 'D');
 
+
+-- Changes of an article's fixed prices (ObrPromFixCArt, a-promfixcart: sp_PromRazlFixArt; the
+-- report a-prom_fix_ceni: sp_PreglRazlFix): the price (TIP 1, 2, 3 the catalog's first three
+-- prices, 7 the special one), its old and new value and the date it holds from. The juice's first
+-- price went from 70 to 75 on 12-01.
+CREATE TABLE RazlFix (
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Datum_VaziOd DATETIME, TIP NVARCHAR(1), Stara_Cena DECIMAL(18,4),
+    Nova_Cena DECIMAL(18,4), SmeniTekCena NVARCHAR(1)
+);
+INSERT INTO RazlFix VALUES ('002001', '2026-12-01', '1', 70, 75, 'D');
