@@ -233,4 +233,24 @@ Public Class AnaliziTests
         Assert.Equal({"002001 1 70.0000 75.0000"}, Redici)
     End Sub
 
+    <Fact>
+    Public Sub AktivnostiPoDenoviVoTabela()
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAktivnosti)(Poraki, SqlStandIn.Meni("a-aktivnosti"),
+            Sub(p)
+                ' The screen sends its dates as text that Konv.ObjVoDate reads day first, so the
+                ' start is a day after the 12th (the tests' culture writes the month first).
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 15)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_OE", "Datum", "BrDok", "Prodazba", "Naplata")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PreglAktivnosti @Sifra_OE=1, @KoiOE=NULL, @Datum_Od='2026-11-15 00:00:00.000', @Datum_Do='2026-12-31 23:59:59.000'", Sql.Log())
+        ' The invoice of 12-05 (2010 and 205.8 tax) and the buyer's payment of 500 that day (seed/30-finansii.sql).
+        Assert.Equal({"1 2026-12-05 1 2215.8 500"}, Redici)
+    End Sub
+
 End Class
