@@ -253,4 +253,28 @@ Public Class AnaliziTests
         Assert.Equal({"1 2026-12-05 1 2215.8 500"}, Redici)
     End Sub
 
+    ''' <summary>
+    ''' The documents in a currency of unit 2 (seed/40-analizi.sql) from their screens for October, in the
+    ''' grid: the export invoice (20 kg at 1.20 EUR at 61.6) and the import calculation (50 kg at 0.60
+    ''' EUR at 61.5 and 246 den. of costs).
+    ''' </summary>
+    <Theory>
+    <InlineData("a-anal_devfakt", "Sifra_OE Broj_Dok KojaVal DevIznos Iznos", "2 1 EUR 24 1478.4")>
+    <InlineData("a-anal_devkalk", "Sifra_OE Broj_Dok KojaVal DevIznos Iznos NabVrednost", "2 1 EUR 30 1845 2091")>
+    Public Sub DevizniDokumentiVoTabela(ByVal Kod As String, ByVal Koloni As String, ByVal Redica As String)
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "2"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 10, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 10, 31)
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), Koloni.Split(" "c))
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal({Redica}, Redici)
+    End Sub
+
 End Class

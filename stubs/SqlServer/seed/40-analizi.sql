@@ -64,3 +64,16 @@ CREATE TABLE RazlFix (
     Nova_Cena DECIMAL(18,4), SmeniTekCena NVARCHAR(1)
 );
 INSERT INTO RazlFix VALUES ('002001', '2026-12-01', '1', 70, 75, 'D');
+
+-- Unit 2 trades in foreign currency (a-anal_devkalk, a-anal_devfakt): an import receipt of flour
+-- on 10-20, 50 kg at 0.60 EUR at the rate 61.5 with 246 den. of costs, and an export invoice on
+-- 10-25, 20 kg at 1.20 EUR at the rate 61.6; prices in the currency, without tax. The unit and the
+-- month keep them out of unit 1's stock and the other analyses' periods.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (2, 'Uvoz-izvoz', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc, KojaVal, Kurs, PTrosok)
+VALUES (2, 20, 1, 'V', '2', 10, 3, '2026-10-20', 'N', 0, 'EUR', 61.5, 246), (2, 10, 1, 'I', '1', 10, 4, '2026-10-25', 'N', 0, 'EUR', 61.6, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '001001', d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 20 AS Dok, 50 AS Kolic, 0.6 AS Cena UNION ALL SELECT 10, 20, 1.2) i ON i.Dok = d.Sifra_dok
+WHERE d.Sifra_oe = 2 AND d.Broj_dok = 1 AND d.KojaVal = 'EUR';
