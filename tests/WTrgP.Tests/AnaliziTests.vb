@@ -277,4 +277,53 @@ Public Class AnaliziTests
         Assert.Equal({Redica}, Redici)
     End Sub
 
+    ''' <summary>
+    ''' The trade book of unit 1 (a-trg_kniga) and of a discount store (a-trg_kniga_disk) from 11-01 to
+    ''' 12-10, opened on 01-01, in the viewer: the row carried over, then the receipt of 11-10, the shop's
+    ''' receipt of 12-01 and the invoice of 12-05 with their values with tax. Without a unit the program
+    ''' refuses with its message.
+    ''' </summary>
+    <Theory>
+    <InlineData("a-trg_kniga", "sp_KnigaTrg")>
+    <InlineData("a-trg_kniga_disk", "sp_KnigaTrg_Diskont")>
+    Public Sub TrgovskaKnigaVoPregled(ByVal Kod As String, ByVal Procedura As String)
+        Dim Redici As String() = Nothing, Odbieno As Boolean
+        Sql.VoEkran(Of WTrgP.PodgIzvTrgKniga)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Dim Povici As Integer = Povikani(Procedura)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = ""
+                Prikazi(p, False)
+                Odbieno = Poraki.Count = 1 AndAlso Povikani(Procedura) = Povici
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "txtOtv"), DateTimePicker).Value = New Date(2026, 1, 1)
+                CType(SqlStandIn.Kontrola(p, "txtPoc"), DateTimePicker).Value = New Date(2026, 11, 1)
+                CType(SqlStandIn.Kontrola(p, "txtKraj"), DateTimePicker).Value = New Date(2026, 12, 10)
+                Prikazi(p, False)
+                Redici = RediciVoPregled(Izvestaj(), 1, "Opis", "Zadolzuvanje", "Razdolzuvanje")
+                Izvestaj().Close()
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Contains("EXEC " & Procedura & " ", Sql.Log())
+        Assert.Equal({"Prenos 0 0", "Priemnica 8265 0", "Priem vo maloprodazba 5312.5 0", "Faktura 0 2215.8"}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaTrgovskaKnigaVoTabela()
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAnalKnigaTrg)(Poraki, SqlStandIn.Meni("a-anal_knigatrg"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "InterenBr", "Broj", "ProdVredn", "VkalkDan")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PregledKnigaTrg @Sifra_OE=1, @Datum_Od='2026-11-01 00:00:00.000'", Sql.Log())
+        ' The goods taken over on 11-03, typed into the book by hand (seed/40-analizi.sql).
+        Assert.Equal({"1 P-15 1200.00 183.05"}, Redici)
+    End Sub
+
 End Class

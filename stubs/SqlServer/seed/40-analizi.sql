@@ -77,3 +77,41 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '001001', d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
 FROM Dokr d JOIN (SELECT 20 AS Dok, 50 AS Kolic, 0.6 AS Cena UNION ALL SELECT 10, 20, 1.2) i ON i.Dok = d.Sifra_dok
 WHERE d.Sifra_oe = 2 AND d.Broj_dok = 1 AND d.KojaVal = 'EUR';
+
+-- The trade book's entries (a-trg_kniga: sp_KnigaTrg, a-trg_kniga_disk: sp_KnigaTrg_Diskont): one a
+-- stored material document of a unit with its value with tax taken in (Zadolzuvanje, its tax
+-- VkalkDanok) or given out (Razdolzuvanje, its tax ObvrskaDanok, its purchase value NabVrednost,
+-- the part printed on the fiscal printer Fiskalno), and one a price change (RazlCeni, seed/70-uredi.sql)
+-- of the stock's value: a raise taken in, a cut given out.
+CREATE VIEW TrgKnigaStavki AS
+SELECT a.Sifra_OE, date(a.Datum_Dok) AS Datum, a.Sifra_Dok, a.Broj_Dok, MIN(a.ImeDok) AS Opis, '' AS Sifra_Razl,
+       SUM(CASE WHEN a.VlIzl = 'V' THEN a.Iznos + a.Danok ELSE 0 END) AS Zadolzuvanje,
+       SUM(CASE WHEN a.VlIzl = 'V' THEN a.Danok ELSE 0 END) AS VkalkDanok,
+       SUM(CASE WHEN a.VlIzl = 'I' THEN a.Danok ELSE 0 END) AS ObvrskaDanok,
+       SUM(CASE WHEN a.VlIzl = 'I' THEN a.Iznos + a.Danok ELSE 0 END) AS Razdolzuvanje,
+       ROUND(SUM(CASE WHEN a.VlIzl = 'I' THEN a.Kolic * a.NabCena ELSE 0 END), 2) AS NabVrednost,
+       SUM(CASE WHEN a.VlIzl = 'I' AND a.Pec_Fisc <> 0 THEN a.Iznos + a.Danok ELSE 0 END) AS Fiskalno
+FROM AnalStavr a WHERE a.Sifra_Art IS NOT NULL GROUP BY a.DokrID
+UNION ALL
+SELECT r.Sifra_OE, date(r.Datum_Razl), r.Sifra_Razl, r.Broj_Razl, 'Promena na ceni', r.Sifra_Razl,
+       ROUND(SUM(CASE WHEN r.KrajnaCena > r.PocetnaCena THEN r.Kolic * (r.KrajnaCena - r.PocetnaCena) ELSE 0 END), 2), 0, 0,
+       ROUND(SUM(CASE WHEN r.KrajnaCena < r.PocetnaCena THEN r.Kolic * (r.PocetnaCena - r.KrajnaCena) ELSE 0 END), 2), 0, 0
+FROM RazlCeni r GROUP BY r.Sifra_OE, r.Sifra_Razl, r.Broj_Razl, date(r.Datum_Razl);
+
+-- Entries typed into the trade book by hand (MaskKnigaTrg, a-trg_knigavn: SP_ZacuvajKnigaTrg,
+-- SP_IzmeniKnigaTrg, sp_PodigniKnigaTrg, sp_BrisiKnigaTrg; listed by a-anal_knigatrg's
+-- sp_PregledKnigaTrg) by internal number: unit 1's goods taken over on 11-03 at 1200 den. with
+-- 183.05 tax in it.
+-- The table is in wtrg.sql with its number only.
+ALTER TABLE KnigaTrg ADD COLUMN Sifra_OE INT;
+ALTER TABLE KnigaTrg ADD COLUMN Datum_Dok DATETIME;
+ALTER TABLE KnigaTrg ADD COLUMN Datum_knz DATETIME;
+ALTER TABLE KnigaTrg ADD COLUMN Broj NVARCHAR(30);
+ALTER TABLE KnigaTrg ADD COLUMN Opis NVARCHAR(200);
+ALTER TABLE KnigaTrg ADD COLUMN ProdVredn DECIMAL(18,2) DEFAULT 0;
+ALTER TABLE KnigaTrg ADD COLUMN VkalkDan DECIMAL(18,2) DEFAULT 0;
+ALTER TABLE KnigaTrg ADD COLUMN ObvrskaDan DECIMAL(18,2) DEFAULT 0;
+ALTER TABLE KnigaTrg ADD COLUMN VrednProd DECIMAL(18,2) DEFAULT 0;
+ALTER TABLE KnigaTrg ADD COLUMN NabVred DECIMAL(18,2) DEFAULT 0;
+ALTER TABLE KnigaTrg ADD COLUMN Uplata_DR DECIMAL(18,2) DEFAULT 0;
+INSERT INTO KnigaTrg (InterenBr, Sifra_OE, Datum_Dok, Datum_knz, Broj, Opis, ProdVredn, VkalkDan, ObvrskaDan, VrednProd, NabVred, Uplata_DR) VALUES (1, 1, '2026-11-03', '2026-11-03', 'P-15', 'Prezemena stoka', 1200, 183.05, 0, 0, 0, 0);

@@ -1,0 +1,3 @@
+-- Stand-in for SQL Server: procedure SP_ZacuvajKnigaTrg (BazaKnigaTrg, a-trg_knigavn): a new entry of the trade book.
+INSERT INTO KnigaTrg (InterenBr, Sifra_OE, Datum_Dok, Datum_knz, Broj, Opis, ProdVredn, VkalkDan, ObvrskaDan, VrednProd, NabVred, Uplata_DR)
+VALUES (@InterenBr, @Sifra_OE, @Datum_Dok, @Datum_knz, @Broj, @Opis, @ProdVredn, @VkalkDan, @ObvrskaDan, @VrednProd, @NabVred, @Uplata_DR);
