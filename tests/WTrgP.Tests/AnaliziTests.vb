@@ -326,4 +326,58 @@ Public Class AnaliziTests
         Assert.Equal({"1 P-15 1200.00 183.05"}, Redici)
     End Sub
 
+    ''' <summary>
+    ''' The stock against its levels (a-zal_mmo) and the requisition (a-mmo-1) of unit 1 in the grid: the
+    ''' juice's 98 l against its minimum 100, and the 202 l that bring it up to its maximum 300
+    ''' (seed/40-analizi.sql). Without a unit the program refuses with its message.
+    ''' </summary>
+    <Theory>
+    <InlineData("a-zal_mmo", "sp_ZalihaMinMaxOpt", "Sifra_Art Zaliha Nivo Razlika", "002001 98 100 -2")>
+    <InlineData("a-mmo-1", "sp_TrebovanjeMinMaxOpt", "Sifra_Art Zaliha Nivo ZaTrebuvanje", "002001 98 100 202")>
+    Public Sub ZalihaSporedNivoaVoTabela(ByVal Kod As String, ByVal Procedura As String, ByVal Koloni As String, ByVal Redica As String)
+        Dim Redici As String() = Nothing, Odbieno As Boolean
+        Sql.VoEkran(Of WTrgP.PodgZalMMO)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Dim Povici As Integer = Povikani(Procedura)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = ""
+                Prikazi(p, True)
+                Odbieno = Poraki.Count = 1 AndAlso Povikani(Procedura) = Povici
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), Koloni.Split(" "c))
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Equal({Redica}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub NivoaNaZalihaPoOeSePostavuvaatIPregleduvaat()
+        Dim Odbieno As Boolean, Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrPromOptZalPoOe)(Poraki, SqlStandIn.Meni("a-optzal_oe_oe"),
+            Sub(o)
+                ' Without a unit the program refuses with its message.
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                Odbieno = Poraki.Count = 1
+                SqlStandIn.Kontrola(o, "txtOrgEd").Text = "1"
+                SqlStandIn.Kontrola(o, "txtSifArtOd").Text = "001001"
+                SqlStandIn.Kontrola(o, "txtSifArtDo").Text = "001002"
+                SqlStandIn.Kontrola(o, "txtMinZal").Text = "10"
+                SqlStandIn.Kontrola(o, "txtMaxZal").Text = "50"
+                SqlStandIn.Kontrola(o, "txtOptZal").Text = "30"
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgPrSostav)(Poraki, SqlStandIn.Meni("a-pregoptzal_oe"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_Art", "MinZal", "MaxZal", "OptZal", "Zaliha")
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Single(Poraki)
+        Assert.Contains("EXEC sp_PromOptZalPoOe @Sifra_OE=1, ", Sql.Log())
+        Assert.Equal({"001001 10 50 30 120", "001002 10 50 30 130", "002001 100 300 200 98"}, Redici)
+    End Sub
+
 End Class

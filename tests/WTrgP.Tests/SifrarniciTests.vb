@@ -210,4 +210,23 @@ Public Class SifrarniciTests
         Assert.DoesNotContain("SP_ZacuvajGrad @Sifra_Grad=8,", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub NivoaNaZalihaNaArtiklSeZacuvuvaat()
+        ' a-optzal_oe: the article, then a row of its levels in unit 2 (unit, name, allowed, minimum,
+        ' maximum, optimal, compulsory), saved and found again.
+        Dim Red As String = Nothing
+        VoMaska("a-optzal_oe", Sub(m)
+                                   Vnesi(m, "txtSifArt", "001002")
+                                   Dim Lista = CType(SqlStandIn.Kontrola(m, "lstOptZalOE"), WTrgP.NasLstEd)
+                                   Lista.DodajRedica({"2", "", "D", "20", "80", "40", "5"})
+                                   Pritisni(m, "cmdPotv")
+                                   Vnesi(m, "txtSifArt", "001002")
+                                   Dim i As Integer = Enumerable.Range(1, Lista.BrojNaRedici).First(Function(r) Lista.Pole("oe", r).Trim() = "2")
+                                   Red = String.Join(" ", {"oe", "dozv", "min", "max", "opt", "MustStock"}.Select(Function(k) Lista.Pole(k, i).Trim()))
+                               End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_ZacuvajOptZalPoOe @Sifra_Art='001002', @Sifra_OE='2', @Dozvoleno='D'", Sql.Log())
+        Assert.Equal("2 D 20.0000 80.0000 40.0000 5.0000", Red)
+    End Sub
+
 End Class

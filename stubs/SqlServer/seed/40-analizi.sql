@@ -115,3 +115,30 @@ ALTER TABLE KnigaTrg ADD COLUMN VrednProd DECIMAL(18,2) DEFAULT 0;
 ALTER TABLE KnigaTrg ADD COLUMN NabVred DECIMAL(18,2) DEFAULT 0;
 ALTER TABLE KnigaTrg ADD COLUMN Uplata_DR DECIMAL(18,2) DEFAULT 0;
 INSERT INTO KnigaTrg (InterenBr, Sifra_OE, Datum_Dok, Datum_knz, Broj, Opis, ProdVredn, VkalkDan, ObvrskaDan, VrednProd, NabVred, Uplata_DR) VALUES (1, 1, '2026-11-03', '2026-11-03', 'P-15', 'Prezemena stoka', 1200, 183.05, 0, 0, 0, 0);
+
+-- Stock levels of an article in a unit (a-optzal_oe, MaskOptZalOe: sp_ZacuvajOptZalPoOe,
+-- sp_PodigniOptZalPoOe, sp_BrisiOptZalPoOe; set for many articles by a-optzal_oe_oe's
+-- sp_PromOptZalPoOe; read by the reports of the stock levels): minimum, maximum, optimal and
+-- compulsory stock and whether the unit may keep it (Dozvoleno). The juice in unit 1 should stay
+-- between 100 and 300 l, best 200.
+CREATE TABLE OptZalPoOe (
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_OE INT, Dozvoleno NVARCHAR(1), MinZal DECIMAL(18,4) DEFAULT 0,
+    MaxZal DECIMAL(18,4) DEFAULT 0, OptZal DECIMAL(18,4) DEFAULT 0, MustStock DECIMAL(18,4) DEFAULT 0
+);
+INSERT INTO OptZalPoOe VALUES ('002001', 1, 'D', 100, 300, 200, 0);
+
+-- The stock of each article in each unit from the stored items (Vlez in, Izlez out), with the
+-- unit's levels of it (OptZalPoOe) when it has them: the stock-level reports read it.
+CREATE VIEW ZalihaNivoa AS
+SELECT z.Sifra_OE, o.ImeOrg, z.Sifra_Art, a.ImeArt, a.EdMera, a.Kto, a.Sifra_Podg, p.Sifra_gr AS Sifra_Gr, a.Lokacija,
+       z.Vlez, z.Izlez, z.Vlez - z.Izlez AS Zaliha, n.Dozvoleno, IFNULL(n.MinZal, 0) AS MinZal, IFNULL(n.MaxZal, 0) AS MaxZal,
+       IFNULL(n.OptZal, 0) AS OptZal, IFNULL(n.MustStock, 0) AS MustStock, n.Sifra_Art IS NOT NULL AS ImaNivoa
+FROM (SELECT u.Sifra_OE, u.Sifra_Art, SUM(u.Vlez) AS Vlez, SUM(u.Izlez) AS Izlez
+      FROM (SELECT Sifra_OE, Sifra_Art, CASE WHEN VlIzl = 'V' THEN Kolic ELSE 0 END AS Vlez, CASE WHEN VlIzl = 'I' THEN Kolic ELSE 0 END AS Izlez
+            FROM Stavr WHERE Sifra_Art IS NOT NULL
+            UNION ALL SELECT Sifra_OE, Sifra_Art, 0, 0 FROM OptZalPoOe) u
+      GROUP BY u.Sifra_OE, u.Sifra_Art) z
+JOIN KatArt a ON a.Sifra_Art = z.Sifra_Art
+LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
+LEFT JOIN OrgEd o ON o.Sifra_OE = z.Sifra_OE
+LEFT JOIN OptZalPoOe n ON n.Sifra_Art = z.Sifra_Art AND n.Sifra_OE = z.Sifra_OE;
