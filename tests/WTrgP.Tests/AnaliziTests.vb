@@ -191,4 +191,193 @@ Public Class AnaliziTests
         Assert.Equal({"1 48 90 95 240"}, Razliki)
     End Sub
 
+    <Fact>
+    Public Sub PromenaNaCeniVoTabela()
+        Dim Redici As String() = Nothing, Odbieno As Boolean
+        Sql.VoEkran(Of WTrgP.PodgIzvPromCena)(Poraki, SqlStandIn.Meni("a-izv_prom_ceni"),
+            Sub(p)
+                ' Neither raised nor lowered prices asked for: the program refuses with its message.
+                Dim Povici As Integer = Povikani("sp_IzvRazlCeni")
+                CType(SqlStandIn.Kontrola(p, "chZgol"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "chNamal"), CheckBox).Checked = False
+                Prikazi(p, True)
+                Odbieno = Poraki.Count = 1 AndAlso Povikani("sp_IzvRazlCeni") = Povici
+                CType(SqlStandIn.Kontrola(p, "chZgol"), CheckBox).Checked = True
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_Art", "PocetnaCena", "KrajnaCena", "Razlika")
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=1, ", Sql.Log())
+        ' Today's change of sugar from 55 to 60 for the 20 kg in stock (seed/70-uredi.sql).
+        Assert.Equal({"001002 55.0000 60.0000 100"}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub PromenaNaFiksniCeniVoTabela()
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregFixceni)(Poraki, SqlStandIn.Meni("a-prom_fix_ceni"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "chNamal"), CheckBox).Checked = False
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_Art", "Tip", "Stara_Cena", "Nova_Cena")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("@Datum_Od='2026-11-01 00:00:00.000', @Datum_Do='2027-01-01 00:00:00.000'", Sql.Log())
+        Assert.Contains("@ZgolNam='Z'", Sql.Log())
+        ' The juice's first price raised from 70 to 75 on 12-01 (seed/40-analizi.sql).
+        Assert.Equal({"002001 1 70.0000 75.0000"}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub AktivnostiPoDenoviVoTabela()
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAktivnosti)(Poraki, SqlStandIn.Meni("a-aktivnosti"),
+            Sub(p)
+                ' The screen sends its dates as text that Konv.ObjVoDate reads day first, so the
+                ' start is a day after the 12th (the tests' culture writes the month first).
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 15)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_OE", "Datum", "BrDok", "Prodazba", "Naplata")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PreglAktivnosti @Sifra_OE=1, @KoiOE=NULL, @Datum_Od='2026-11-15 00:00:00.000', @Datum_Do='2026-12-31 23:59:59.000'", Sql.Log())
+        ' The invoice of 12-05 (2010 and 205.8 tax) and the buyer's payment of 500 that day (seed/30-finansii.sql).
+        Assert.Equal({"1 2026-12-05 1 2215.8 500"}, Redici)
+    End Sub
+
+    ''' <summary>
+    ''' The documents in a currency of unit 2 (seed/40-analizi.sql) from their screens for October, in the
+    ''' grid: the export invoice (20 kg at 1.20 EUR at 61.6) and the import calculation (50 kg at 0.60
+    ''' EUR at 61.5 and 246 den. of costs).
+    ''' </summary>
+    <Theory>
+    <InlineData("a-anal_devfakt", "Sifra_OE Broj_Dok KojaVal DevIznos Iznos", "2 1 EUR 24 1478.4")>
+    <InlineData("a-anal_devkalk", "Sifra_OE Broj_Dok KojaVal DevIznos Iznos NabVrednost", "2 1 EUR 30 1845 2091")>
+    Public Sub DevizniDokumentiVoTabela(ByVal Kod As String, ByVal Koloni As String, ByVal Redica As String)
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "2"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 10, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 10, 31)
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), Koloni.Split(" "c))
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal({Redica}, Redici)
+    End Sub
+
+    ''' <summary>
+    ''' The trade book of unit 1 (a-trg_kniga) and of a discount store (a-trg_kniga_disk) from 11-01 to
+    ''' 12-10, opened on 01-01, in the viewer: the row carried over, then the receipt of 11-10, the shop's
+    ''' receipt of 12-01 and the invoice of 12-05 with their values with tax. Without a unit the program
+    ''' refuses with its message.
+    ''' </summary>
+    <Theory>
+    <InlineData("a-trg_kniga", "sp_KnigaTrg")>
+    <InlineData("a-trg_kniga_disk", "sp_KnigaTrg_Diskont")>
+    Public Sub TrgovskaKnigaVoPregled(ByVal Kod As String, ByVal Procedura As String)
+        Dim Redici As String() = Nothing, Odbieno As Boolean
+        Sql.VoEkran(Of WTrgP.PodgIzvTrgKniga)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Dim Povici As Integer = Povikani(Procedura)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = ""
+                Prikazi(p, False)
+                Odbieno = Poraki.Count = 1 AndAlso Povikani(Procedura) = Povici
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "txtOtv"), DateTimePicker).Value = New Date(2026, 1, 1)
+                CType(SqlStandIn.Kontrola(p, "txtPoc"), DateTimePicker).Value = New Date(2026, 11, 1)
+                CType(SqlStandIn.Kontrola(p, "txtKraj"), DateTimePicker).Value = New Date(2026, 12, 10)
+                Prikazi(p, False)
+                Redici = RediciVoPregled(Izvestaj(), 1, "Opis", "Zadolzuvanje", "Razdolzuvanje")
+                Izvestaj().Close()
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Contains("EXEC " & Procedura & " ", Sql.Log())
+        Assert.Equal({"Prenos 0 0", "Priemnica 8265 0", "Priem vo maloprodazba 5312.5 0", "Faktura 0 2215.8"}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaTrgovskaKnigaVoTabela()
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAnalKnigaTrg)(Poraki, SqlStandIn.Meni("a-anal_knigatrg"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "InterenBr", "Broj", "ProdVredn", "VkalkDan")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PregledKnigaTrg @Sifra_OE=1, @Datum_Od='2026-11-01 00:00:00.000'", Sql.Log())
+        ' The goods taken over on 11-03, typed into the book by hand (seed/40-analizi.sql).
+        Assert.Equal({"1 P-15 1200.00 183.05"}, Redici)
+    End Sub
+
+    ''' <summary>
+    ''' The stock against its levels (a-zal_mmo) and the requisition (a-mmo-1) of unit 1 in the grid: the
+    ''' juice's 98 l against its minimum 100, and the 202 l that bring it up to its maximum 300
+    ''' (seed/40-analizi.sql). Without a unit the program refuses with its message.
+    ''' </summary>
+    <Theory>
+    <InlineData("a-zal_mmo", "sp_ZalihaMinMaxOpt", "Sifra_Art Zaliha Nivo Razlika", "002001 98 100 -2")>
+    <InlineData("a-mmo-1", "sp_TrebovanjeMinMaxOpt", "Sifra_Art Zaliha Nivo ZaTrebuvanje", "002001 98 100 202")>
+    Public Sub ZalihaSporedNivoaVoTabela(ByVal Kod As String, ByVal Procedura As String, ByVal Koloni As String, ByVal Redica As String)
+        Dim Redici As String() = Nothing, Odbieno As Boolean
+        Sql.VoEkran(Of WTrgP.PodgZalMMO)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Dim Povici As Integer = Povikani(Procedura)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = ""
+                Prikazi(p, True)
+                Odbieno = Poraki.Count = 1 AndAlso Povikani(Procedura) = Povici
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), Koloni.Split(" "c))
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Equal({Redica}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub NivoaNaZalihaPoOeSePostavuvaatIPregleduvaat()
+        Dim Odbieno As Boolean, Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrPromOptZalPoOe)(Poraki, SqlStandIn.Meni("a-optzal_oe_oe"),
+            Sub(o)
+                ' Without a unit the program refuses with its message.
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                Odbieno = Poraki.Count = 1
+                SqlStandIn.Kontrola(o, "txtOrgEd").Text = "1"
+                SqlStandIn.Kontrola(o, "txtSifArtOd").Text = "001001"
+                SqlStandIn.Kontrola(o, "txtSifArtDo").Text = "001002"
+                SqlStandIn.Kontrola(o, "txtMinZal").Text = "10"
+                SqlStandIn.Kontrola(o, "txtMaxZal").Text = "50"
+                SqlStandIn.Kontrola(o, "txtOptZal").Text = "30"
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgPrSostav)(Poraki, SqlStandIn.Meni("a-pregoptzal_oe"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_Art", "MinZal", "MaxZal", "OptZal", "Zaliha")
+            End Sub)
+
+        Assert.True(Odbieno)
+        Assert.Single(Poraki)
+        Assert.Contains("EXEC sp_PromOptZalPoOe @Sifra_OE=1, ", Sql.Log())
+        Assert.Equal({"001001 10 50 30 120", "001002 10 50 30 130", "002001 100 300 200 98"}, Redici)
+    End Sub
+
 End Class
