@@ -23,7 +23,7 @@ Public Class PostavkiTests
     ''' of the messages; Nothing when the main window did not come.
     ''' </summary>
     Private Function Otvori(Of T As Form)(ByVal Korisnik As String, ByVal Lozinki As String(), ByVal Kod As String, ByVal Akcija As Action(Of T)) As List(Of String)
-        Dim Poraki As New List(Of String)
+        Dim Poraki As New List(Of String), Zatvoreni As New List(Of Form)
         Dim Obid As Integer = 0
         Dim Tekst = Function(f As Form) SqlStandIn.TekstNaPoraka(f) & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(l) l.Text))
         Dim Glaven As Boolean = Sql.Zapocni("", "",
@@ -33,6 +33,7 @@ Public Class PostavkiTests
                     SqlStandIn.VnesiNajava(f, Korisnik, Lozinki(Obid - 1))
                 Else
                     Poraki.Add(Tekst(f))
+                    Zatvoreni.Add(f)
                     f.Close()
                 End If
             End Sub,
@@ -47,6 +48,7 @@ Public Class PostavkiTests
                                                                        End Sub)
                     AddHandler ZaPoraki.Tick, Sub() Nadvor(False).ForEach(Sub(f)
                                                                              Videni.Add(f)
+                                                                             Zatvoreni.Add(f)
                                                                              Poraki.Add(Tekst(f))
                                                                              f.Close()
                                                                          End Sub)
@@ -59,6 +61,9 @@ Public Class PostavkiTests
                         If Vnatre IsNot Nothing Then Akcija(Vnatre)
                     Finally
                         If Vnatre IsNot Nothing AndAlso Not Vnatre.IsDisposed Then Vnatre.Dispose()
+                        ' A message shown modally is only hidden by Close: disposed here, where
+                        ' no finalizer does it later (Mono's fails there and ends the process).
+                        Zatvoreni.Where(Function(f) Not f.IsDisposed).ToList().ForEach(Sub(f) f.Dispose())
                     End Try
                 End Using
             End Sub)
@@ -480,5 +485,130 @@ Public Class PostavkiTests
 
         Assert.Contains("EXEC sp_ZacuvajPrivFiltOper @NIme_User='prodavac', @TipPrivil='MeniSistem', @PodTipPrivil='', @OpcMeni='', @ImePrivil='Meni', @PrivilSodrz='M1'", Sql.Log())
         Assert.Equal("Meni M1", Procitano)
+    End Sub
+
+    ''' <summary>A value read through the program's own connection (modPrv.cn).</summary>
+    Private Shared Function Procitaj(ByVal Upit As String) As Object
+        Dim cn As SqlClient.SqlConnection = CType(SqlStandIn.ModPrv.GetField("cn").GetValue(Nothing), SqlClient.SqlConnection)
+        Using k As New SqlClient.SqlCommand(Upit, cn)
+            Return k.ExecuteScalar()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ServisniProceduriSeIzvrsuvaatSamoSoPotvrda()
+        ' a-truncatelog and a-site1sif run only with "D" (offered) typed; the code tables without a
+        ' lookup list (Grad) get one.
+        Dim Tekst As New List(Of String)
+        Dim Potvrdi = Sub(e As Form)
+                          Vnesi(e, "txtZapocni", "N")
+                          Klikni(e, "cmdObrabotka")
+                          Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                          Vnesi(e, "txtZapocni", "D")
+                          Klikni(e, "cmdObrabotka")
+                          Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                          Klikni(e, "cmdKraj")
+                      End Sub
+        Dim Lista As Object = Nothing
+        Otvori(Of WTrgP.ObrTruncateLog)("operator", {"lozinka"}, "a-truncatelog", Sub(e) Potvrdi(e))
+        Otvori(Of WTrgP.ObrPolniSite1Sif)("operator", {"lozinka"}, "a-site1sif",
+            Sub(e)
+                Potvrdi(e)
+                Lista = Procitaj("SELECT sOpen FROM SITE1SIF WHERE KIME = 'GRAD'")
+            End Sub)
+
+        Assert.Equal({"", "Gotovo", "", "Gotovo"}, Tekst.ToArray())
+        Assert.Contains("EXEC sp_tlk_Truncate_Log @Baza='wtrg'", Sql.Log())
+        Assert.Equal("SELECT Sifra, Ime AS Ime_______________ FROM lkp_Grad", Lista)
+    End Sub
+
+    <Fact>
+    Public Sub PodesuvanjetoSeZapisuvaVoKonfig()
+        Dim Procitano As String = ""
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrKonfigIzm)("operator", {"lozinka"}, "a-konfigizm",
+            Sub(e)
+                ' The type offered (char) asks for a size.
+                Vnesi(e, "txtPole", "imepret")
+                Vnesi(e, "txtGolemina", "100")
+                Vnesi(e, "txtVrednost", "Trgovija DOO")
+                Vnesi(e, "txtAkcija", "D")
+                Klikni(e, "cmdObrabotka")
+                ' The field typed again shows the stored value.
+                Vnesi(e, "txtPole", "imepret")
+                Procitano = SqlStandIn.Kontrola(e, "txtVrednost").Text
+                ' A setting Konfig has no column for is refused.
+                Vnesi(e, "txtPole", "nemaTakvo")
+                Vnesi(e, "txtGolemina", "1")
+                Vnesi(e, "txtVrednost", "1")
+                Vnesi(e, "txtAkcija", "D")
+                Klikni(e, "cmdObrabotka")
+                Procitano &= " " & SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_Konfig @Pole='imepret', @DataType='char', @Golemina='100', @Vrednost='''Trgovija DOO''', @Akcija='D'", Sql.Log())
+        Assert.Equal("Trgovija DOO Neuspesno", Procitano)
+        Assert.Contains(Poraki, Function(p) p.Contains("Invalid column name 'nemaTakvo'"))
+    End Sub
+
+    <Fact>
+    Public Sub OgranicuvanjataNaDatumiVazatZaDokumentite()
+        Dim Tekst As String = "", Greska As String = ""
+        Otvori(Of WTrgP.ObrKonfDat)("operator", {"lozinka"}, "a-konfdat",
+            Sub(e)
+                VnesiDatum(e, "txtZatvoreno_Do", New Date(2025, 12, 31))
+                Vnesi(e, "txtIdni_Denovi_Dok", "5")
+                Klikni(e, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                ' A goods document of the closed year is refused from now on.
+                Try
+                    Procitaj("INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, Datum_dok) VALUES (1, 10, 901, '2025-12-30')")
+                Catch ex As SqlClient.SqlException
+                    Greska = ex.Message
+                End Try
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_ZacuvajKonfDat @Delov_God=", Sql.Log())
+        Assert.Contains("@Zatvoreno_Do='2025-12-31 00:00:00.000', @Idni_Denovi_Nal=0, @Idni_Denovi_Dok=5", Sql.Log())
+        Assert.Equal("Uspesno", Tekst.Trim())
+        Assert.Contains("CK_Dokr_Zatvoreno_Do", Greska)
+    End Sub
+
+    <Fact>
+    Public Sub NalogotSePrenumeriraSoNegovitePromeni()
+        Dim Smeni = Function(Od As String, Vo As String) Otvori(Of WTrgP.ObrSmeniBrNal)("operator", {"lozinka"}, "a-smenibrnal",
+            Sub(e)
+                Vnesi(e, "txtSifNal", "10")
+                Vnesi(e, "txtBrNal", Od)
+                Vnesi(e, "txtSifNalVo", "10")
+                If Vo <> "" Then Vnesi(e, "txtBrNalVo", Vo)
+                Klikni(e, "cmdObrabotka")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        ' No new number: the program asks for it.
+        Dim Poraki As List(Of String) = Smeni("1", "")
+        Assert.Empty(Smeni("1", "7"))
+        Assert.Contains("EXEC sp_SmeniBrNal @Sifra_NalOd='10', @Sifra_NalVo='10', @BrOd='1', @BrVo='7'", Sql.Log())
+        ' Journal 10/7 now has the postings: nothing more may move into it.
+        Poraki.AddRange(Smeni("5", "7"))
+        Assert.Equal({"Vnbrpref", "Navimastavki"}, Poraki.Select(Function(p) p.Split({" Vo red"}, StringSplitOptions.None)(0).Trim()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub NeazuriraniteDokumentiSePrikazuvaat()
+        Dim Redovi As Integer
+        Otvori(Of WTrgP.PodgNeazDok)("operator", {"lozinka"}, "a-neazur_dok",
+            Sub(e)
+                Vnesi(e, "txtOrgEd", "1")
+                Klikni(e, "cmdPrikazi")
+                Redovi = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        ' Of unit 1's documents only the register's return 102/1 is in no journal and has an amount.
+        Assert.Contains("EXEC sp_PreglNeazurDok @Sifra_OE=1, @KoiOE=NULL, @Sifra_Dok=NULL, @Sifra_Nal=NULL, @Datum_Od=NULL, @Datum_Do=NULL, @Sifra_Kup=NULL, @Toc200RazlNula='D'", Sql.Log())
+        Assert.Equal(1, Redovi)
     End Sub
 End Class

@@ -99,3 +99,11 @@ ALTER TABLE Priv_User ADD COLUMN PodTipPrivil NVARCHAR(20);
 ALTER TABLE Priv_User ADD COLUMN OpcMeni NVARCHAR(30);
 CREATE VIEW lkp_PrivFiltTipPrivil AS SELECT 'MeniSistem' AS Sifra, 'Meni na sistemot' AS Ime, '' AS Ime2;
 CREATE VIEW lkp_DBUSERS AS SELECT Ime_Kor AS Sifra, Ime_Kor AS Ime, '' AS Ime2 FROM Korisnici;
+
+-- Limits of entering documents (a-konfdat, sp_ZacuvajKonfDat): one row. Once sp_Kreiraj_Constraints
+-- has put them in force (Ogranicuva 'D'), a goods document dated up to the closing date is refused.
+CREATE TABLE KonfDat (Delov_God INT, Zatvoreno_Do DATETIME, Idni_Denovi_Nal INT, Idni_Denovi_Dok INT,
+    Idni_Denovi_Nar INT, MestoIsporaka NVARCHAR(100), Ogranicuva NVARCHAR(1));
+CREATE TRIGGER KonfDat_Dokr BEFORE INSERT ON Dokr
+WHEN EXISTS (SELECT 1 FROM KonfDat WHERE Ogranicuva = 'D' AND date(NEW.Datum_dok) <= date(Zatvoreno_Do))
+BEGIN SELECT RAISE(ABORT, 'The INSERT statement conflicted with the CHECK constraint "CK_Dokr_Zatvoreno_Do".'); END;

@@ -1,0 +1,6 @@
+-- Stand-in for SQL Server: procedure sp_Konfig @Pole, @DataType, @Golemina, @Vrednost, @Akcija
+-- (ObrKonfigIzm, a-konfigizm): with @Akcija 'D', sets the program setting @Pole (a column of
+-- Konfig) to @Vrednost, which the screen quotes ('...') when it is not a whole number. A setting
+-- Konfig has no column for is refused (SQLite cannot add a column only when it is missing).
+UPDATE Konfig SET [{@Pole}] = CASE WHEN @Vrednost LIKE '''%''' THEN substr(@Vrednost, 2, length(@Vrednost) - 2) ELSE @Vrednost END
+WHERE @Akcija = 'D';
