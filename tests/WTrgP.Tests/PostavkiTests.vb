@@ -611,4 +611,52 @@ Public Class PostavkiTests
         Assert.Contains("EXEC sp_PreglNeazurDok @Sifra_OE=1, @KoiOE=NULL, @Sifra_Dok=NULL, @Sifra_Nal=NULL, @Datum_Od=NULL, @Datum_Do=NULL, @Sifra_Kup=NULL, @Toc200RazlNula='D'", Sql.Log())
         Assert.Equal(1, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub MaterijalniotNalogSePrikazuvaSoStavkite()
+        Dim Redovi As Integer
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.PodgPrMatNal)("operator", {"lozinka"}, "a-pregmatnal",
+            Sub(e)
+                ' No journal given: the program asks for its type and number.
+                Klikni(e, "cmdPrikazi")
+                Vnesi(e, "txtTipNal", "10")
+                Vnesi(e, "txtBrNal", "2")
+                Vnesi(e, "txtOrgEd", "1")
+                Vnesi(e, "txtVlIz", "I")
+                Klikni(e, "cmdPrikazi")
+                Redovi = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn sif br nalog"))
+        Assert.Contains("EXEC sp_Pregled_MatNal @Sifra_Nal=10, @Broj_Nal=2, @Sifra_OE=1", Sql.Log())
+        ' The invoice 10/1 posted in journal 10/2: its two items (sugar, juice).
+        Assert.Equal(2, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikaciiNaNaloziteSoDokumentite()
+        Dim Redovi As New List(Of Integer)
+        Otvori(Of WTrgP.PodgSpecNal)("operator", {"lozinka"}, "a-specnal",
+            Sub(e)
+                Vnesi(e, "txtTipKomint", "1")
+                Vnesi(e, "txtTipNal", "10")
+                Klikni(e, "cmdPrikazi")
+                Redovi.Add(RedoviVoIzvestaj())
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Otvori(Of WTrgP.PodgSpecMatNal)("operator", {"lozinka"}, "a-specmatnal",
+            Sub(e)
+                Vnesi(e, "txtVlIz", "I")
+                Vnesi(e, "txtTipNal", "10")
+                Klikni(e, "cmdPrikazi")
+                Redovi.Add(RedoviVoIzvestaj())
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_Specif_Nal @Sifra_Nal=10", Sql.Log())
+        Assert.Contains("EXEC sp_SpecifMatNal @Sifra_Nal=10", Sql.Log())
+        ' Buyer 000001's invoice F-100 and payment in journal 10; the goods invoice 10/1 out.
+        Assert.Equal({2, 1}, Redovi.ToArray())
+    End Sub
 End Class
