@@ -659,4 +659,47 @@ Public Class PostavkiTests
         ' Buyer 000001's invoice F-100 and payment in journal 10; the goods invoice 10/1 out.
         Assert.Equal({2, 1}, Redovi.ToArray())
     End Sub
+
+    <Fact>
+    Public Sub FinansiskiotNalogSePrikazuvaSoDokumentite()
+        Dim Redovi As Integer
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.PodgFinNal)("operator", {"lozinka"}, "a-nalog",
+            Sub(e)
+                ' No journal type: the program asks for it.
+                Klikni(e, "cmdPrikazi")
+                Vnesi(e, "txtTipNal", "10")
+                Vnesi(e, "txtBrNal", "5")
+                Klikni(e, "cmdPrikazi")
+                Redovi = RedoviVoIzvestaj()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena"))
+        Assert.Contains("@Sifra_Za='', @Broj_Nal=5, @Sifra_OE=NULL, @DaliDev=NULL OUTPUT", Sql.Log())
+        ' The count's surplus document 992/1 posted in journal 10/5.
+        Assert.Equal(1, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub DokumentotSeNaogaPoNadvoresniotBroj()
+        Dim Najdeno As String = ""
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.PodgBarajDok)("operator", {"lozinka"}, "a-barajdok",
+            Sub(e)
+                CType(SqlStandIn.Kontrola(e, "rbFin"), RadioButton).Checked = True
+                ' Letters in the internal number: the program refuses them.
+                Vnesi(e, "txtBIntBr", "x1")
+                Klikni(e, "cmdPrik")
+                Vnesi(e, "txtBIntBr", "")
+                Vnesi(e, "txtExtBr", "F-100")
+                Klikni(e, "cmdPrik")
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "lstStavDok")
+                Najdeno = Lista.Pole("extbr", 1) & " " & Lista.Pole("dolzi", 1) & " " & Lista.Pole("extbr", 2)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Vo Interen broj moze da se vnesuva samo broevi"))
+        Assert.Contains("EXEC sp_BarajDok @Mat_Fin='F', @ExtBr='F-100'", Sql.Log())
+        ' The buyer's invoice, alone.
+        Assert.Equal("F-100 1180.00 ", Najdeno)
+    End Sub
 End Class
