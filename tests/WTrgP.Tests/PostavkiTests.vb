@@ -702,4 +702,47 @@ Public Class PostavkiTests
         ' The buyer's invoice, alone.
         Assert.Equal("F-100 1180.00 ", Najdeno)
     End Sub
+
+    <Fact>
+    Public Sub VremetoZaCekanjeNaServerotSePostavuva()
+        Dim Cekanje As New List(Of Integer)
+        For Each Sekundi As String In {"5", "90"}
+            Otvori(Of WTrgP.PromTekOpcii)("operator", {"lozinka"}, "a-tekopc",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtTimeOutIzv").Text = Sekundi
+                    Klikni(e, "KopceDA")
+                    ' The reports' commands wait this long (TekOpc.TimeOutStd).
+                    Cekanje.Add(WTrgP.TekOpc.TimeOutStd())
+                End Sub)
+        Next
+
+        ' Under 10 seconds is refused (the program only beeps), the setting stays.
+        Assert.Equal({60, 90}, Cekanje.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ZatvoranjataNaFinansiskiotDokumentSeOtvoraat()
+        Dim Tekst As New List(Of String)
+        Otvori(Of WTrgP.ObrOtvFinZatv)("operator", {"lozinka"}, "a-finotv",
+            Sub(e)
+                ' No document given: the program asks for one.
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                Dim Dokument = Sub()
+                                   Vnesi(e, "txtOrgEd", "1")
+                                   Vnesi(e, "txtSifDok", "803")
+                                   Vnesi(e, "txtBrDok", "1")
+                                   Tekst.Add(SqlStandIn.Kontrola(e, "lblZatvIzn").Text)
+                               End Sub
+                ' The payment 803/1 settles 500 of the invoice F-100.
+                Dokument()
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                Dokument()
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_BrisiZatv", Sql.Log())
+        Assert.Equal({"Vnesidok", "500.00", "Uspesno", ".00"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+    End Sub
 End Class
