@@ -745,4 +745,32 @@ Public Class PostavkiTests
         Assert.Contains("EXEC sp_BrisiZatv", Sql.Log())
         Assert.Equal({"Vnesidok", "500.00", "Uspesno", ".00"}, Tekst.Select(Function(t) t.Trim()).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub KniziraniotDokumentSeIspravuva()
+        Dim Tekst As New List(Of String)
+        Otvori(Of WTrgP.ObrPromKnizDok)("operator", {"lozinka"}, "a-promkniz",
+            Sub(e)
+                Dim Dokument = Sub(Sifra_Dok As String)
+                                   Vnesi(e, "txtOrgEd", "1")
+                                   Vnesi(e, "txtSifDok", Sifra_Dok)
+                                   Vnesi(e, "txtBrDok", "1")
+                               End Sub
+                ' The register's return 102/1 is in no journal: the program says so.
+                Dokument("102")
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                ' The invoice 10/1, posted in journal 10/2, gets 15 days to pay.
+                Dokument("10")
+                Vnesi(e, "txtRok", "15")
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                Dokument("10")
+                Tekst.Add(SqlStandIn.Kontrola(e, "txtRok").Text)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_IzmeniKnizenDok @Sifra_OE='1', @Sifra_Dok='10', @Broj_Dok='1'", Sql.Log())
+        Assert.Equal({"Dokneazur", "Uspesno", "15"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+    End Sub
 End Class
