@@ -65,4 +65,31 @@ Public Class ProizvodstvoTests
         Assert.DoesNotContain("@Sifra_sur='003001'", Sql.Log())
         Assert.Contains("EXEC SP_ZacuvajSostav @Sifra_art='003001', @Sifra_sur='002001', @Ima_Kolic=0.05, @Cena=50", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub RabotenNalogSeOtvoraZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = "", Posle As String() = Nothing, Opis As String = ""
+        Dim Polinja As String() = {"txtSifArt", "txtKolic", "txtCena"}
+        Sql.VoEkran(Of WTrgP.MaskRabN)(Poraki, SqlStandIn.Meni("a-otv-rabnal"),
+            Sub(m)
+                ' Unit 1; entering the number field proposes the next one (order 1/1 is seeded).
+                Vnesi(m, "txtSifOETros", "1")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                Broj = Pole.Text
+                m.SelectNextControl(Pole, True, True, True, True)
+                Vnesi(m, "txtOpis", "Leb za praznici")
+                VnesiRed(m, "lstStavki", 1, {"sifart", "kolic", "cena"}, Polinja, {"003001", "50", "20"})
+                ' The same bread again in row 2: the program's warning, the row stays.
+                VnesiRed(m, "lstStavki", 2, {"sifart", "kolic", "cena"}, Polinja, {"003001", "10", "20"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtBrRabNal", Broj)
+                Opis = SqlStandIn.Kontrola(m, "txtOpis").Text
+                Posle = Redovi(m, "lstStavki", "sifart", "imeart", "kolic")
+            End Sub)
+        Assert.Equal("2", Broj)
+        Assert.Contains("Artiklot go ima na poveke stavki: 003001: Linija 1", Assert.Single(Poraki))
+        Assert.Equal("Leb za praznici", Opis)
+        Assert.Equal({"003001|Leb bel 0.5kg|50.0000", "003001|Leb bel 0.5kg|10.0000"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=1, @Broj_RabN=2 OUTPUT", Sql.Log())
+    End Sub
 End Class

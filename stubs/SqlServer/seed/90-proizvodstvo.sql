@@ -12,3 +12,35 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, M
 INSERT INTO Sostav (Sifra_Art, Sifra_Sur, Ima_Kolic, Cena, VkCena, VodeckiArtikal, KolicZbir, FiraProc, Za_Kolku, Sifra_Formula) VALUES
     ('003001', '001001', 0.4, 38.5, 16.3, 'N', 'N', 0, 1, NULL),
     ('003001', '001002', 0.02, 45, 16.3, 'N', 'N', 0, 1, NULL);
+-- Work orders (a-otv-rabnal, MaskRabN / BazaRabN): the header by cost unit and number, its items
+-- (the products to make), and the material documents tied to an order (a-treb-proiz requisitions,
+-- a-priem-proiz receipts: a Dokr row plus its DokRabNal link).
+CREATE TABLE RabNal (
+    RabNalID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oeRab INT, Broj_RabN INT, Datum_Otv DATETIME,
+    Datum_Zatv DATETIME, Datum_Dog DATETIME, Datum_Rok DATETIME, Opis NVARCHAR(100), Alt_BrojRN, Dogovor,
+    Sifra_Kup NVARCHAR(6), Zabel NVARCHAR(200), Sifra_OePrim INT, Dat_Ocek_Zatv DATETIME, Pomosen NCHAR(1),
+    Sema_Fix INT, Sema_Surov_Gotov NCHAR(1), Datum_Poc_Proiz DATETIME, Datum_Kr_Proiz DATETIME,
+    Stat_RabNal, Opis_RabN, Kolic_Energ_Aktuel DECIMAL, Kolic_Energ_Alt_Aktuel DECIMAL,
+    Kolic_Skart_Aktuel DECIMAL, Potros_EdVreme DECIMAL, Proc_Skart_Plan DECIMAL, Sifra_Rab, Garancija,
+    PonudaBr, ImeKlient, Tip_RabNal, ImaDDV NCHAR(1), FixTrosoci DECIMAL, Pom_Km INT, Broj_Proekt,
+    TekstPosle, Sifra_Kor, Sifra_Art_Sur NVARCHAR(20), Lot, LotOdBrojRabNal NCHAR(1), Sifra_Proiz NVARCHAR(20),
+    Datum_Poc_Serv DATETIME, Datum_Izdav DATETIME, Sifra_Rab_2, Tip_Operacija, AltSerBr1, AltSerBr2,
+    RNPpole1, RNPpole2, RNPpole3, RNPpole4, RNPpole5, RNPpole6, RNPpole7, RNPpole8, RNPpole9, RNPpole10,
+    RNStikl1, RNStikl2, RNStikl3, RNStikl4, RNStikl5, RNStikl6, RNStikl7, RNStikl8, RNStikl9, RNStikl10,
+    Sifra_OePolu INT, Sifra_PProces INT, Sifra_Linija, PlanBrivalinLinija DECIMAL
+);
+CREATE TABLE StaRabNal (
+    SRNID INTEGER PRIMARY KEY AUTOINCREMENT, RabNalID INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Kolic DECIMAL, Cena DECIMAL, KontrSer, Kolic_Repro DECIMAL, Proizv_EdVreme DECIMAL,
+    Potros_EdVreme DECIMAL, Sir_Hilz DECIMAL, Opis_StaRab, Proc_Proiz_Od_Repro DECIMAL,
+    Proc_Skart_Plan DECIMAL, Kolic_Energ_Aktuel DECIMAL, Kolic_Energ_Alt_Aktuel DECIMAL,
+    Kolic_Skart_Aktuel DECIMAL, Ozn_Dekl, Alt_Kolic DECIMAL
+);
+-- Order 1/1: 100 loaves of bread in unit 1, open.
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
+    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Sifra_Proiz, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan)
+VALUES (1, 1, '2026-12-01 00:00:00', '2026-12-01 00:00:00', '2026-12-20 00:00:00', 'Leb za dekemvri', '', 1, '2026-12-20 00:00:00',
+    'N', 'N', 0, 0, NULL, 0, 0, 0, 0, 0);
+INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, Proizv_EdVreme, Potros_EdVreme, Sir_Hilz, Opis_StaRab,
+    Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
+VALUES (1, '003001', 100, 20, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0);
