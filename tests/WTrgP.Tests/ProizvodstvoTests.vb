@@ -39,6 +39,28 @@ Public Class ProizvodstvoTests
         Lista.OdiNaRedicaKolona(1, Koloni(0))
     End Sub
 
+    ''' <summary>Clicks the screen's save button as a user does: the button takes the focus first.</summary>
+    Private Shared Sub Zacuvaj(ByVal Ekran As Form)
+        Dim Kopce As Button = CType(SqlStandIn.Kontrola(Ekran, "cmdPotv"), Button)
+        Kopce.Focus()
+        Application.DoEvents()
+        Kopce.PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Opens a requisition or receipt screen from its menu code and runs Akcija in it. The program's
+    ''' question on reopening a stored document (MsgKraj, go on changing it?) is answered "Vo red";
+    ''' other messages go to Poraki.
+    ''' </summary>
+    Private Sub VoDokument(ByVal Kod As String, ByVal Akcija As Action(Of WTrgP.MaskDokRabNal))
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As WTrgP.MaskDokRabNal = CType(WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing), WTrgP.MaskDokRabNal)
+                Akcija(m)
+                m.Close()
+            End Sub, Sub(k) CType(SqlStandIn.Kontrola(k, "KopceDA"), Button).PerformClick())
+    End Sub
+
     <Fact>
     Public Sub SostavSeDopolnuvaZacuvuvaIPovtornoOtvora()
         Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String)
@@ -51,9 +73,9 @@ Public Class ProizvodstvoTests
                 Pred = Redovi(m, "lstSostav", "sur", "imesur", "kol")
                 ' The bread as its own material: the program's message, nothing saved.
                 VnesiRed(m, "lstSostav", 3, {"sur", "kol", "cena"}, Polinja, {"003001", "1", "20"})
-                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Zacuvaj(m)
                 VnesiRed(m, "lstSostav", 3, {"sur", "kol", "cena"}, Polinja, {"002001", "0.05", "50"})
-                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Zacuvaj(m)
                 Vnesi(m, "txtSifArt", "003001")
                 Posle = Redovi(m, "lstSostav", "sur", "imesur", "kol", "cena")
                 m.Close()
@@ -80,16 +102,86 @@ Public Class ProizvodstvoTests
                 VnesiRed(m, "lstStavki", 1, {"sifart", "kolic", "cena"}, Polinja, {"003001", "50", "20"})
                 ' The same bread again in row 2: the program's warning, the row stays.
                 VnesiRed(m, "lstStavki", 2, {"sifart", "kolic", "cena"}, Polinja, {"003001", "10", "20"})
-                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Zacuvaj(m)
                 Vnesi(m, "txtSifOETros", "1")
                 Vnesi(m, "txtBrRabNal", Broj)
                 Opis = SqlStandIn.Kontrola(m, "txtOpis").Text
                 Posle = Redovi(m, "lstStavki", "sifart", "imeart", "kolic")
             End Sub)
         Assert.Equal("2", Broj)
-        Assert.Contains("Artiklot go ima na poveke stavki: 003001: Linija 1", Assert.Single(Poraki))
+        ' The warning comes for each of the two rows as it is left.
+        Assert.Equal(2, Poraki.Count)
+        Assert.All(Poraki, Sub(p) Assert.Contains("Artiklot go ima na poveke stavki: 003001", p))
         Assert.Equal("Leb za praznici", Opis)
         Assert.Equal({"003001|Leb bel 0.5kg|50.0000", "003001|Leb bel 0.5kg|10.0000"}, Posle)
         Assert.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=1, @Broj_RabN=2 OUTPUT", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub TrebovanjeZaRabotenNalogSeZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = "", Nalog As String = "", Posle As String() = Nothing
+        VoDokument("a-treb-proiz",
+            Sub(m)
+                ' Unit 1, requisition type 50, the number it proposes.
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtSifDok", "50")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrDok")
+                Pole.Focus()
+                Broj = Pole.Text
+                m.SelectNextControl(Pole, True, True, True, True)
+                ' Order 9 is not open: the program's message, nothing saved; then order 1/1.
+                Pole = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                Pole.Text = "9"
+                Pole.Focus()
+                m.SelectNextControl(Pole, True, True, True, True)
+                VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic", "cena"}, {"txtSifArt2", "txtKolic2", "txtCena2"}, {"001001", "40", "38.5"})
+                Zacuvaj(m)
+                Pole.Focus()
+                Pole.Text = "1"
+                m.SelectNextControl(Pole, True, True, True, True)
+                Zacuvaj(m)
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtSifDok", "50")
+                Vnesi(m, "txtBrDok", Broj)
+                Nalog = SqlStandIn.Kontrola(m, "txtBrRabNal").Text
+                Posle = Redovi(m, "lstStavki2", "sifart", "imeart", "kolic")
+            End Sub)
+        Assert.Equal("1", Broj)
+        Assert.Contains("Ne e otvoren rabotniot nalog", Assert.Single(Poraki))
+        Assert.Equal("1", Nalog)
+        Assert.Equal({"001001|Brasno T-400 1kg|40"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajDokRabNal @DokrID=", Sql.Log())
+        Assert.Contains("@RabNalID=1, @Sifra_Oe='1', @Datum_Dok=", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PriemOdProizvodstvoSeZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = "", Nalog As String = "", Posle As String() = Nothing
+        VoDokument("a-priem-proiz",
+            Sub(m)
+                ' Type 50 is a requisition, not a receipt: the program's message; then type 60.
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtSifDok", "50")
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtSifDok", "60")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrDok")
+                Pole.Focus()
+                Broj = Pole.Text
+                m.SelectNextControl(Pole, True, True, True, True)
+                ' Order 1 of the receiving unit 1, the bread it made.
+                Pole = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                Pole.Text = "1"
+                Pole.Focus()
+                m.SelectNextControl(Pole, True, True, True, True)
+                VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic"}, {"txtSifArt2", "txtKolic2"}, {"003001", "100"})
+                Zacuvaj(m)
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtSifDok", "60")
+                Vnesi(m, "txtBrDok", Broj)
+                Nalog = SqlStandIn.Kontrola(m, "txtBrRabNal").Text
+                Posle = Redovi(m, "lstStavki2", "sifart", "imeart", "kolic")
+            End Sub)
+        Assert.Contains("Nesoodveten tip na dokument", Assert.Single(Poraki))
+        Assert.Equal("1", Nalog)
+        Assert.Equal({"003001|Leb bel 0.5kg|100"}, Posle)
+        Assert.Contains("@Tip_RabStav='P'", Sql.Log())
     End Sub
 End Class

@@ -44,3 +44,14 @@ VALUES (1, 1, '2026-12-01 00:00:00', '2026-12-01 00:00:00', '2026-12-20 00:00:00
 INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, Proizv_EdVreme, Potros_EdVreme, Sir_Hilz, Opis_StaRab,
     Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
 VALUES (1, '003001', 100, 20, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0);
+-- Document types of production: a requisition of materials for a work order (Sifra_Za 1, out of the
+-- store) and a receipt of products from production (Sifra_Za 2, into the store).
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
+    (50, 'Trebovanje za proizvodstvo', 10, 'TREBOVANJE', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'N', 'N', 2),
+    (60, 'Priem od proizvodstvo', 10, 'PRIEMNICA OD PROIZVODSTVO', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 2);
+-- The work-order link of a requisition or receipt (BazaDokRabNal: sp_ZacuvajDokRabNal and the rest).
+CREATE TABLE DokRabNal (
+    DokrID INTEGER PRIMARY KEY, RabNalID INT, Sifra_Oe INT, Datum_Dok DATETIME, Tip_RabStav NCHAR(1),
+    Grupa_DokRab INT, Opis NVARCHAR(100), Sifra_Rab, Sifra_Mas, Sifra_Smena INT, Kolic_Topli DECIMAL,
+    PoluprDali NCHAR(1), RabnalID_Zap INT, CasRabLinija DECIMAL, Sifra_PFaza INT
+);
