@@ -1,0 +1,22 @@
+-- Stand-in seed of issue 23 (prices and conditions, credit limits, collective invoices and
+-- deliveries, packaging deposit, consignment, points of sale): the tables those screens keep and
+-- the few rows they need beyond 10-osnovni.sql.
+
+-- A client's price list (MaskCenovnik, a-vnes_cenpokomint): one row per client and article, read
+-- back by sp_PreglCenovnik and by the documents' price lookup SP_PodigniCenovnik.
+CREATE TABLE Cenovnik (
+    Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Cena DECIMAL DEFAULT 0, SpeCena DECIMAL DEFAULT 0, Popust DECIMAL DEFAULT 0,
+    SpePopust DECIMAL DEFAULT 0, PocDatum DATETIME, KrajDatum DATETIME, KojCenovnik, Aktiven,
+    SImeVal, PopustGot DECIMAL DEFAULT 0, DanCeni, PRIMARY KEY (Sifra_Kup, Sifra_Art));
+-- Changes of a stored price (SP_ZacuvajCenovnikH): the new and the old values, when and by whom.
+CREATE TABLE CenovnikH (
+    Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Cena DECIMAL, StaraCena DECIMAL, SpeCena DECIMAL, StaraSpeCena DECIMAL, Popust DECIMAL,
+    StarPopust DECIMAL, SpePopust DECIMAL, StarSpePopust DECIMAL, PocDatum DATETIME,
+    KrajDatum DATETIME, KojCenovnik, Aktiven, SImeVal, StarSImeVal, PopustGot DECIMAL,
+    StarPopustGot DECIMAL, DanCeni, StarDanCeni, Datum DATETIME, Korisnik);
+
+-- The buyer's agreed price of sugar: 58 instead of the catalogue's 60, 2 % off.
+INSERT INTO Cenovnik (Sifra_Kup, Sifra_Art, Cena, SpeCena, Popust, SpePopust, KojCenovnik, Aktiven, PopustGot, DanCeni)
+VALUES ('000001', '001002', 58, 0, 2, 0, '', 'D', 0, 'N');
