@@ -310,7 +310,7 @@ Partial Public Class PodgCenPoKomint
         ' After confirmation, focus returns to the first customer field and the comparison grid is
         ' reset to one empty row.
         ActiveControl = txtKom
-        CistiLstKom()
+        If sKojIzv = "P" Then CistiLstKom()
     End Sub
 
     Private Sub CistiLstKom()

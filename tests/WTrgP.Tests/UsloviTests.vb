@@ -62,4 +62,41 @@ Public Class UsloviTests
         Assert.Equal(3D, Rabat)
         Assert.Contains("EXEC SP_ZacuvajCenovnik @Sifra_Kup='000001', @Sifra_art='001001'", Sql.Log())
     End Sub
+
+    ''' <summary>Runs a review screen on the grid ("Ekran") with the fields typed in order: its report's rows, the columns joined.</summary>
+    Private Function Pregled(Of T As Form)(ByVal Otvori As Action, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, Otvori,
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Vnesi(p, Polinja(i), Vrednosti(i))
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "").Replace(",0000", "")))).
+                    Where(Function(r) r.Trim() <> "").ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PregledNaCenovniciGoPrikazuvaCenovnikotNaKomintentot()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgCenPoKomint)(SqlStandIn.Meni("a-preg_cenpokomint"), {"txtKom", "txtArtOd"}, {"000001", "001002"}, "Sifra_Kup", "Sifra_art", "Cena", "Popust", "KatCena")
+        Assert.Empty(Poraki)
+        ' From sugar on: the seeded 58 against the catalogue's 60 (other tests add other articles).
+        Assert.Equal("000001 001002 58 2 60", Redovi(0))
+        Assert.Contains("EXEC sp_PreglCenovnik @KojCenovnik=NULL, @Sifra_Kup='000001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaNaCenovniciPoKomintenti()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgCenPoKomint)(SqlStandIn.Meni("a-spec_cenpokomint"), {"txtKom", "txtKomDo"}, {"000001", "000001"}, "Sifra_Kup", "ImeKup", "Sifra_art", "Cena")
+        Assert.Empty(Poraki)
+        Assert.Contains("000001 Kupuvac 001002 58", Redovi)
+        Assert.Contains("EXEC sp_PreglKupPoCenovnik @KojCenovnik=NULL, @Sifra_Kup_Od='000001', @Sifra_Kup_Do='000001'", Sql.Log())
+    End Sub
 End Class
