@@ -99,4 +99,47 @@ Public Class UsloviTests
         Assert.Contains("000001 Kupuvac 001002 58", Redovi)
         Assert.Contains("EXEC sp_PreglKupPoCenovnik @KojCenovnik=NULL, @Sifra_Kup_Od='000001', @Sifra_Kup_Do='000001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub LimitiPoDiviziiSeZacuvuvaatAkoNeJaNadminuvaatLimitotNaKomintentot()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String)
+        ' The program's own messages (MsgOpst) are read as they come up, the screen is run inside.
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-komlimitdiv", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifra_Kup", "000071")
+                Pred = Redovi(m, "lstStavki", "div", "iznos")
+                ' 6000 + 5000 is more than the client's limit of 10000: the program says so and saves nothing.
+                VnesiRed(m, "lstStavki", 2, {"div", "iznos"}, {"txtSifra_Div", "txtIznos"}, {"72", "5000"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                VnesiRed(m, "lstStavki", 2, {"iznos"}, {"txtIznos"}, {"4000"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra_Kup", "000071")
+                Posle = Redovi(m, "lstStavki", "div", "ImeDiv", "iznos")
+                m.Close()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({"71|6000"}, Pred.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Single(Poraka)
+        Assert.StartsWith("Zbirlimiti 10000", Poraka(0))
+        Assert.Equal({"71|Prodazba Sever|6000", "72|Prodazba Jug|4000"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKomlimitDiv @Sifra_Kup='000071', @Sifra_Div=72")))
+        Assert.Contains("EXEC sp_ZacuvajKomLimitDivArh @Sifra_Kup='000071', @Sifra_Div=72, @Iznos=4000, @Kod='I'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaLimitiPoDivizii()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPreglKomLimitDiv)(SqlStandIn.Meni("a-preglkomlimitdiv"), {"txtSifra_Kup", "txtDivizija"}, {"000071", "71"}, "Sifra_Kup", "Limit_Dolzi", "ImeDiv", "Iznos")
+        Assert.Empty(Poraki)
+        Assert.Equal("000071 10000 Prodazba Sever 6000", Redovi(0))
+        Assert.Contains("EXEC sp_ListKomLimitDiv @Sifra_kup='000071', @Sifra_Div=71", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaPromeniNaLimitite()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPreglKomLimitDivArh)(SqlStandIn.Meni("a-preglkomlimitdivarh"), {"txtSifra_Kup"}, {"000071"}, "Sifra_Kup", "Sifra_Div", "Iznos", "Kod")
+        Assert.Empty(Poraki)
+        Assert.Equal("000071 71 6000 V", Redovi(0))
+        Assert.Contains("EXEC sp_ListKomLimitDivArh @Sifra_kup='000071'", Sql.Log())
+    End Sub
 End Class

@@ -20,3 +20,17 @@ CREATE TABLE CenovnikH (
 -- The buyer's agreed price of sugar: 58 instead of the catalogue's 60, 2 % off.
 INSERT INTO Cenovnik (Sifra_Kup, Sifra_Art, Cena, SpeCena, Popust, SpePopust, KojCenovnik, Aktiven, PopustGot, DanCeni)
 VALUES ('000001', '001002', 58, 0, 2, 0, '', 'D', 0, 'N');
+
+-- Credit limits of a client per division (MaskKomLimitDiv, a-komlimitdiv) and every change of them
+-- (sp_ZacuvajKomLimitDivArh: V new, I changed, B deleted).
+CREATE TABLE KomLimitDiv (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Div INT, Iznos DECIMAL DEFAULT 0,
+    PRIMARY KEY (Sifra_Kup, Sifra_Div));
+CREATE TABLE KomLimitDivArh (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Div INT, Iznos DECIMAL, Kod,
+    Datum DATETIME, Korisnik);
+-- Two sales divisions and a client with a credit limit of 10000 (Komint.Limit_Dolzi), which the
+-- division limits may not exceed together.
+INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (71, 'Prodazba Sever'), (72, 'Prodazba Jug');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, Limit_Dolzi) VALUES
+    ('000071', 'Kupuvac so limit', 'Ulica 71', 'Bitola', '', '4030000000071', 'D', '1', 10000);
+INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('000071', 71, 6000);
+INSERT INTO KomLimitDivArh (Sifra_Kup, Sifra_Div, Iznos, Kod, Datum, Korisnik) VALUES ('000071', 71, 6000, 'V', '2026-12-01 09:00:00', 'operator');
