@@ -142,4 +142,32 @@ Public Class UsloviTests
         Assert.Equal("000071 71 6000 V", Redovi(0))
         Assert.Contains("EXEC sp_ListKomLimitDivArh @Sifra_kup='000071'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PromenaNaMagCeniGiPresmetuvaIzlezniteStavkiOdPriemite()
+        Dim Poraka As String = "", MagCena As Object = Nothing
+        Sql.VoEkran(Of WTrgP.ObrSmeniMagCena)(Poraki, SqlStandIn.Meni("a-prommagcena"),
+            Sub(e)
+                Vnesi(e, "txtSifOE", "1")
+                For Each Pole As String In {"txtDatOd", "txtDatDo"}
+                    Dim k As DateTimePicker = CType(SqlStandIn.Kontrola(e, Pole), DateTimePicker)
+                    k.Focus()
+                    k.Value = New Date(2026, 12, 1)
+                    e.SelectNextControl(k, True, True, True, True)
+                Next
+                Vnesi(e, "txtArtOd", "001001")
+                Vnesi(e, "txtArtDo", "001001")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                ' The flour invoice of 12-01 as the stock reports read it.
+                Using k As New System.Data.SqlClient.SqlCommand("SELECT MagCena FROM Stavr WHERE Sifra_Dok = 'FAK' AND Broj_Dok = 17", CType(SqlStandIn.ModPrv.GetField("cn").GetValue(Nothing), System.Data.SqlClient.SqlConnection))
+                    MagCena = k.ExecuteScalar()
+                End Using
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.DoesNotContain("Greska", Poraka)
+        ' The receipts of 100 at 38.5 and 50 at 39 before it.
+        Assert.Equal(38.6667D, Math.Round(Convert.ToDecimal(MagCena), 4))
+        Assert.Contains("EXEC sp_SmeniMagCena @Sifra_OE='1', @Sifra_Dok=NULL, @Broj_Dok=NULL, @Datum_Dok='2026-12-01", Sql.Log())
+    End Sub
 End Class
