@@ -170,4 +170,26 @@ Public Class UsloviTests
         Assert.Equal(38.6667D, Math.Round(Convert.ToDecimal(MagCena), 4))
         Assert.Contains("EXEC sp_SmeniMagCena @Sifra_OE='1', @Sifra_Dok=NULL, @Broj_Dok=NULL, @Datum_Dok='2026-12-01", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub DogovorenCenovnikSeZacuvuvaIPovtornoOtvora()
+        Dim Zaglavie As String = "", Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskCenovnikDog)(Poraki, SqlStandIn.Meni("a-vnes_cenpokomint_dog"),
+            Sub(m)
+                Vnesi(m, "txtDogBr", "D-26/1")
+                Vnesi(m, "txtKom", "000001")
+                VnesiRed(m, "lstStavki", 1, {"art", "cena", "kolic"}, {"txtArt", "txtCena", "txtKolic"}, {"002001", "72", "500"})
+                Vnesi(m, "txtTip_Cenovnik", "I")
+                Vnesi(m, "txtRok_Dosp", "30")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtDogBr", "D-26/1")
+                Vnesi(m, "txtKom", "000001")
+                Zaglavie = SqlStandIn.Kontrola(m, "txtTip_Cenovnik").Text & "|" & SqlStandIn.Kontrola(m, "txtRok_Dosp").Text
+                Posle = Redovi(m, "lstStavki", "art", "imeart", "cena", "kolic")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("I|30", Zaglavie)
+        Assert.Equal({"002001|Sok portokal 1l|72|500"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajCenDogSta @Sifra_Kup='000001', @TipKup='ALL', @DogBr='D-26/1', @Rbr=0, @Sifra_art='002001', @Cena=72", Sql.Log())
+    End Sub
 End Class

@@ -34,3 +34,14 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven
     ('000071', 'Kupuvac so limit', 'Ulica 71', 'Bitola', '', '4030000000071', 'D', '1', 10000);
 INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('000071', 71, 6000);
 INSERT INTO KomLimitDivArh (Sifra_Kup, Sifra_Div, Iznos, Kod, Datum, Korisnik) VALUES ('000071', 71, 6000, 'V', '2026-12-01 09:00:00', 'operator');
+
+-- Contract price lists (MaskCenovnikDog, a-vnes_cenpokomint_dog): a contract of a client (or of a
+-- client type; the other one is 999000 / ALL) with its period and terms, and its articles.
+CREATE TABLE CenDog (
+    Sifra_Kup NVARCHAR(10) COLLATE NOCASE, TipKup NVARCHAR(11) COLLATE NOCASE, DogBr NVARCHAR(20) COLLATE NOCASE,
+    Tip_Cenovnik, PocDatum DATETIME, KrajDatum DATETIME, Rok_Dosp INT, Prioritet INT, Aktiven, NaslovDok,
+    OpisDog, Sifra_Pat INT, IznosDog DECIMAL, PRIMARY KEY (Sifra_Kup, TipKup, DogBr));
+CREATE TABLE CenDogSta (
+    Sifra_Kup NVARCHAR(10) COLLATE NOCASE, TipKup NVARCHAR(11) COLLATE NOCASE, DogBr NVARCHAR(20) COLLATE NOCASE,
+    Rbr INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Cena DECIMAL, DanCena, Uces DECIMAL, Kolic_Dog DECIMAL,
+    AktivenSta, Opis_Cena);
