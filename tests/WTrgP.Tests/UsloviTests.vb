@@ -192,4 +192,29 @@ Public Class UsloviTests
         Assert.Equal({"002001|Sok portokal 1l|72|500"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
         Assert.Contains("EXEC SP_ZacuvajCenDogSta @Sifra_Kup='000001', @TipKup='ALL', @DogBr='D-26/1', @Rbr=0, @Sifra_art='002001', @Cena=72", Sql.Log())
     End Sub
+
+    ''' <summary>The contract price lists' reviews with "all dates" ticked: client, contract and the review's columns.</summary>
+    Private Function PregledDogovor(ByVal Kod As String, ParamArray Koloni As String()) As String()
+        Return Pregled(Of WTrgP.PodgCenDog)(Sub()
+                                                 Dim p As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                                                 CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                                             End Sub, {"txtKom", "txtDogBr"}, {"000001", "D-26/0"}, Koloni)
+    End Function
+
+    <Fact>
+    Public Sub SpecifikacijaNaDogovoreniCenovnici()
+        Dim Redovi As String() = PregledDogovor("a-spec_cenpokomint_dog", "DogBr", "Sifra_Kup", "Rok_Dosp", "BrArtikli")
+        Assert.Empty(Poraki)
+        Assert.Equal({"D-26/0 000001 30 1"}, Redovi)
+        Assert.Contains("EXEC sp_SpecCenDog @Sifra_Kup='000001', @TipKup=NULL, @TipCenovnik=NULL, @Aktiven='D', @DogBr='D-26/0'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AnalizaNaDogovoreniCenovniciSoRealizacija()
+        ' Nothing went out to the buyer under the contract yet: realised 0.
+        Dim Redovi As String() = PregledDogovor("a-preg_cenpokomint_dog", "DogBr", "Sifra_Art", "Cena", "Kolic_Dog", "Realizirano")
+        Assert.Empty(Poraki)
+        Assert.Equal({"D-26/0 002001 73 1000 0"}, Redovi)
+        Assert.Contains("EXEC sp_SpecCenDogSta @Sifra_Kup='000001'", Sql.Log())
+    End Sub
 End Class

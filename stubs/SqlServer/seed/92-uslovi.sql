@@ -45,3 +45,8 @@ CREATE TABLE CenDogSta (
     Sifra_Kup NVARCHAR(10) COLLATE NOCASE, TipKup NVARCHAR(11) COLLATE NOCASE, DogBr NVARCHAR(20) COLLATE NOCASE,
     Rbr INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Cena DECIMAL, DanCena, Uces DECIMAL, Kolic_Dog DECIMAL,
     AktivenSta, Opis_Cena);
+-- The buyer's contract of the year: juice at 73 up to 1000 l, payment in 30 days.
+INSERT INTO CenDog (Sifra_Kup, TipKup, DogBr, Tip_Cenovnik, PocDatum, KrajDatum, Rok_Dosp, Prioritet, Aktiven, NaslovDok, OpisDog)
+VALUES ('000001', 'ALL', 'D-26/0', 'I', '2026-01-01', '2026-12-31', 30, 1, 'D', 'Dogovor 2026', '');
+INSERT INTO CenDogSta (Sifra_Kup, TipKup, DogBr, Rbr, Sifra_Art, Cena, DanCena, Uces, Kolic_Dog, AktivenSta, Opis_Cena)
+VALUES ('000001', 'ALL', 'D-26/0', 0, '002001', 73, 'N', 0, 1000, 'D', '');
