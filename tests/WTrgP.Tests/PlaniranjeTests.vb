@@ -1,0 +1,134 @@
+Imports System.Data
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Planning (issue 22): the article plans of a unit by month (a-plan-az) and for the year
+''' (a-plan-az-god) typed into their grids, saved, found again by their key, and shown by the plan
+''' review (a-plan_pomes) from the stored items.
+''' </summary>
+<Collection("WTrgP")>
+Public Class PlaniranjeTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>The table behind the screen's edit grid (what the user types into its cells).</summary>
+    Private Shared Function Tabela(ByVal Ekran As Form) As DataTable
+        Return CType(Ekran.GetType().GetField("TekTabela", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Ekran), DataTable)
+    End Function
+
+    ''' <summary>The grid's rows with an article, the given columns joined by "|".</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal ParamArray Koloni As String()) As String()
+        Return Tabela(Ekran).Rows.Cast(Of DataRow)().Where(Function(r) Convert.ToString(r("Sifra_Art")).Trim() <> "").
+            Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+    End Function
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub MesecenPlanSeZacuvuvaIPovtornoOtvora()
+        Dim Postoecki As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanAz)(Poraki, SqlStandIn.Meni("a-plan-az"),
+            Sub(m)
+                ' The seeded sales plan opens with its months and the year's total.
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtImePlan", "PRODAZBA")
+                Vnesi(m, "txtGodina", "2026")
+                Postoecki = Redovi(m, "Sifra_Art", "ImeArt", "VkupKol", "Plan1", "Plan4")
+                ' A new plan: the same article twice is refused with the program's message.
+                Klikni(m, "cmdPonisti")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtImePlan", "NABAVKA")
+                Vnesi(m, "txtGodina", "2027")
+                Dim t As DataTable = Tabela(m)
+                t.Rows.Clear()
+                t.Rows.Add("002001", "", 0, 10, 20)
+                t.Rows.Add("002001", "", 0, 5)
+                Klikni(m, "cmdPotv")
+                t.Rows(1)("Sifra_Art") = "001001"
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtImePlan", "NABAVKA")
+                Vnesi(m, "txtGodina", "2027")
+                Posle = Redovi(m, "Sifra_Art", "ImeArt", "VkupKol", "Plan1", "Plan2")
+            End Sub)
+        Assert.Equal({"001002|Secer kristal 1kg|300|100|0"}, Postoecki)
+        Assert.Equal({"Ima dva isti artikli 002001"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"002001|Sok portokal 1l|30|10|20", "001001|Brasno T-400 1kg|5|5|0"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajPlanAzSta @Sifra_OE=1, @ImePlan='NABAVKA', @Godina=2027, @PlanGodMes='M', @Rbr=1, @Sifra_Art='002001', @Mesec=2, @Kolic=20", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GodisenPlanSeMenuvaIPovtornoOtvora()
+        Dim Prv As String() = Nothing, Vtor As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanAzGod)(Poraki, SqlStandIn.Meni("a-plan-az-god"),
+            Sub(m)
+                Dim Kluc = Sub()
+                               Vnesi(m, "txtOrgEd", "1")
+                               Vnesi(m, "txtImePlan", "GODISEN")
+                               Vnesi(m, "txtGodina", "2027")
+                           End Sub
+                Kluc()
+                Tabela(m).Rows.Clear()
+                Tabela(m).Rows.Add("001002", "", 1200, 72000)
+                Klikni(m, "cmdPotv")
+                Kluc()
+                Prv = Redovi(m, "Sifra_Art", "ImeArt", "PlanKol", "PlanVred")
+                ' A change replaces the plan's items.
+                Tabela(m).Rows(0)("PlanKol") = 1500
+                Klikni(m, "cmdPotv")
+                Kluc()
+                Vtor = Redovi(m, "Sifra_Art", "PlanKol", "PlanVred")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001002|Secer kristal 1kg|1200|72000"}, Prv)
+        Assert.Equal({"001002|1500|72000"}, Vtor)
+        Assert.Contains("EXEC sp_ZacuvajPlanAz @Sifra_OE=1, @ImePlan='GODISEN', @Godina=2027, @PlanGodMes='G'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PlanPoMeseciGoPrikazuvaZacuvaniotPlan()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        ' The program's own messages (MsgOpst) are read as they come up, the screen is run inside.
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-plan_pomes", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                ' Without a plan name the review refuses with the program's message.
+                Vnesi(p, "txtOrgEd", "1")
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtImePlan", "PRODAZBA")
+                Dim Meseci = CType(SqlStandIn.Kontrola(p, "lstMesec"), CheckedListBox)
+                Meseci.SetItemChecked(0, True)
+                Meseci.SetItemChecked(3, True)
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "Mes1", "Mes4", "Kolic"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnImePlan")}, Poraka)
+        ' Months 1 and 4 of the seeded sales plan: 100 and 0.
+        Assert.Equal({"001002|100|0|100"}, Redovi)
+        Assert.Contains("EXEC sp_Plan @KoiOE='1', @Sifra_Art=NULL, @Godina=2026, @Mesec='1, 4', @Podred='P', @ImePlan='PRODAZBA'", Sql.Log())
+    End Sub
+End Class
