@@ -131,4 +131,66 @@ Public Class PlaniranjeTests
         Assert.Equal({"001002|100|0|100"}, Redovi)
         Assert.Contains("EXEC sp_Plan @KoiOE='1', @Sifra_Art=NULL, @Godina=2026, @Mesec='1, 4', @Podred='P', @ImePlan='PRODAZBA'", Sql.Log())
     End Sub
+
+    ''' <summary>Types a row of a NasLstEd grid cell by cell, as MagacinTests does, then leaves the row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Lista As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            l.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        ' Leaving the row stores it.
+        l.OdiNaRedicaKolona(If(Red = 1, 2, 1), Koloni(0))
+    End Sub
+
+    <Fact>
+    Public Sub GeneralenPlanSeZacuvuvaIPovtornoOtvora()
+        Dim Predlozen As String = Nothing, Posle As String() = Nothing, Ime As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanProdProiz)(Poraki, SqlStandIn.Meni("a-planprodproiz"),
+            Sub(m)
+                ' The next plan number is proposed; a plan for January 2027.
+                Predlozen = SqlStandIn.Kontrola(m, "txtBrojPlan").Text
+                Vnesi(m, "txtBrojPlan", Predlozen)
+                Vnesi(m, "txtGodina", "2027")
+                Vnesi(m, "txtMesec", "1")
+                Vnesi(m, "txtImePlan", "Zima")
+                Vnesi(m, "txtOrgEd", "1")
+                VnesiRed(m, "lstPlanProdProiz", 1, {"Sif_PodelArt", "kolic", "Vrednost"}, {"txtSifra_Art", "txtKolic", "txtVrednost"}, {"002001", "40", "3000"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtBrojPlan", Predlozen)
+                Vnesi(m, "txtGodina", "2027")
+                Vnesi(m, "txtMesec", "1")
+                Ime = SqlStandIn.Kontrola(m, "txtImePlan").Text
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstPlanProdProiz"), WTrgP.NasLstEd)
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"Sif_PodelArt", "imeArt", "kolic", "Vrednost"}.Select(Function(k) l.Pole(k, r)))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("2", Predlozen)
+        Assert.Equal("Zima", Ime)
+        Assert.Equal({"002001|Sok portokal 1l|40|3000"}, Posle.Select(Function(x) x.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajPlanGenerStavki @Sifra_Plan='2', @Godina='2027', @Mesec='1', @Sif_PodelArt='002001', @Kolic=40", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub RealizacijaNaPlanotOdProdazbata()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgIzvPlanRealiz)(Poraki, SqlStandIn.Meni("a-izv-plan-real"),
+            Sub(p)
+                Vnesi(p, "txtPlanOd", "1")
+                Vnesi(p, "txtPlanDo", "1")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sif_PodelArt")) <> "").
+                    Select(Function(r) String.Join("|", {"Mesec", "Sif_PodelArt", "PlanKolic", "RealKolic", "ProcKolic", "RealVrednost"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The plan's 50 kg of sugar in December against the invoice's 20 kg at 60.
+        Assert.Equal({"12|001002|50|20|40|1200"}, Redovi)
+    End Sub
 End Class

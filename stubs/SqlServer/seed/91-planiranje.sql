@@ -16,3 +16,21 @@ INSERT INTO PlanAzSta (Sifra_OE, ImePlan, Godina, PlanGodMes, Rbr, Sifra_Art, Me
 SELECT 1, 'PRODAZBA', 2026, 'M', 1, '001002', m, CASE WHEN m <= 3 THEN 100 ELSE 0 END, 0, 0, 0
 FROM (SELECT 1 AS m UNION ALL SELECT 2 UNION ALL SELECT 3 UNION ALL SELECT 4 UNION ALL SELECT 5 UNION ALL SELECT 6
       UNION ALL SELECT 7 UNION ALL SELECT 8 UNION ALL SELECT 9 UNION ALL SELECT 10 UNION ALL SELECT 11 UNION ALL SELECT 12);
+
+-- The general (sales) plans of a-planprodproiz (BazaPlanProdProiz): a plan number with its name,
+-- unit and grouping, and its items (articles, or whatever VidPodelArt groups by) per year and month.
+-- Reviewed against the sales of the month by a-pregl-plan-real / a-izv-plan-real.
+CREATE TABLE PlanGener (
+    Sifra_Plan INT PRIMARY KEY, ImePlan NVARCHAR(30), Sifra_Oe INT, Sif_GrOrg NVARCHAR(6), VidPodelKup NVARCHAR(2),
+    Sif_PodelKup NVARCHAR(10), Sifra_Obj INT, VidPodelArt NVARCHAR(2), VredSoDDV NCHAR(1), Datum_Plan DATETIME
+);
+CREATE TABLE PlanGenerStavki (
+    Sifra_Plan INT, Godina INT, Mesec INT, Sif_PodelArt NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL, Vrednost DECIMAL, Rabat DECIMAL
+);
+-- Plan 1: unit 1 sells 50 kg of sugar 001002 for 3000 in December 2026 (the invoice 10/1 of
+-- 40-analizi sold 20 kg at 60).
+INSERT INTO PlanGener (Sifra_Plan, ImePlan, Sifra_Oe, VidPodelKup, VidPodelArt, VredSoDDV, Datum_Plan)
+VALUES (1, 'Prodazba 2026', 1, 'K', '', 'N', '2026-01-05');
+INSERT INTO PlanGenerStavki VALUES (1, 2026, 12, '001002', 50, 3000, 0);
+-- The plan lookup (the plan fields of a-izv-plan-real, SP_lkpSleden_PlanGener).
+CREATE VIEW lkp_PlanGener AS SELECT Sifra_Plan AS Sifra, ImePlan AS Ime, '' AS Ime2 FROM PlanGener;
