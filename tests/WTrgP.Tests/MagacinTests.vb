@@ -79,13 +79,17 @@ Public Class MagacinTests
         Assert.Equal({"A-01|Regal A polica 1|2100000000019|A", "A-02|Regal A polica 2|2100000000026|A", "B-01|Regal B polica 1|2100000000033|B"}, Posle)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajWhmLokacijaSta")))
     End Sub
-    ''' <summary>Runs a review screen on the grid ("Ekran") with the fields typed in order: its report's rows, the columns joined.</summary>
+    ''' <summary>Runs a review screen on the grid ("Ekran") with the fields typed in order (a check box ticked by "D"): its report's rows, the columns joined.</summary>
     Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
             Sub(p)
                 For i As Integer = 0 To Polinja.Length - 1
                     Dim Pole As Control = SqlStandIn.Kontrola(p, Polinja(i))
+                    If TypeOf Pole Is CheckBox Then
+                        CType(Pole, CheckBox).Checked = (Vrednosti(i) = "D")
+                        Continue For
+                    End If
                     Pole.Focus()
                     Pole.Text = Vrednosti(i)
                     p.SelectNextControl(Pole, True, True, True, True)
@@ -155,5 +159,32 @@ Public Class MagacinTests
         Assert.Equal({String.Concat({"nevneseno", "pole", "Ime"}.Select(Function(k) CStr(CallByName(Res, "GetStrRob", CallType.Method, k))))}, Poraki.Select(Function(p) p.Trim()).ToArray())
         Assert.Equal({"Osteteno|N|2"}, Vrednosti)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKatStatus")))
+    End Sub
+
+    <Fact>
+    Public Sub KarticaNaArtiklotPoLotoviILokacii()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-mag_kartart", {"txtOrgEd", "txtSifArt", "chSite"}, {"1", "001002", "D"}, "Sifra_Dok", "Broj_Dok", "LotBr", "Lokacija", "Vlez", "Izlez")
+        Assert.Empty(Poraki)
+        ' The receipt put the lot on A-01 and A-02, the invoice took 20 from A-01.
+        Assert.Equal({"20 1 L-2611 A-01 60 0", "20 1 L-2611 A-02 40 0", "10 1 L-2611 A-01 0 20"},
+                     Redovi.Where(Function(r) Not r.StartsWith(" ")).Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_Kartica_Artikal_SoLotBroj @Sifra_OE=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SporedbaNaDokumentiteSoMagacinot()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-mag_sporedba", {"txtOrgEd", "chSite", "chPoArt", "chSamoRazl"}, {"1", "D", "D", "D"}, "Sifra_Dok", "Broj_Dok", "Sifra_Art", "KolMat", "KolMag", "Razlika")
+        Assert.Empty(Poraki)
+        ' The receipt's juice has no warehouse items; its sugar lies on the two locations.
+        Assert.Contains("20 1 002001 60 0 60", Redovi.Select(Function(r) r.Replace(".0000", "")))
+        Assert.DoesNotContain(Redovi, Function(r) r.StartsWith("20 1 001002 "))
+    End Sub
+
+    <Fact>
+    Public Sub SporedbaNaZalihataSoMagacinot()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-spor_magmat_zal", {"txtOrgEd", "chSamoArtSoMag"}, {"1", "D"}, "Sifra_Art", "ZalMag")
+        Assert.Empty(Poraki)
+        ' Only the sugar has warehouse items: 100 in, 20 out.
+        Assert.Equal({"001002 80"}, Redovi.Where(Function(r) Not r.StartsWith(" ")).Select(Function(r) r.Replace(".0000", "")).ToArray())
     End Sub
 End Class
