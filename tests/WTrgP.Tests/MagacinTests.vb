@@ -187,4 +187,45 @@ Public Class MagacinTests
         ' Only the sugar has warehouse items: 100 in, 20 out.
         Assert.Equal({"001002 80"}, Redovi.Where(Function(r) Not r.StartsWith(" ")).Select(Function(r) r.Replace(".0000", "")).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub KarticaPoKontrolenBrojBaraArtikl()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-kartart_kontrbr", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                ' Without an article the card refuses with the program's message.
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Vnesi(p, "txtArtOd", "001002")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join(" ", {"Sifra_Dok", "LotBr", "Vlez", "Izlez"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnArtikl")}, Poraka)
+        Assert.Equal({"20 L-2611 60 0", "20 L-2611 40 0", "10 L-2611 0 20"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub ZalihaPoKontrolenBroj()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgEvKontrBr)("a-zalart_kontrbr", {"txtOrgEd", "chTekZal"}, {"1", "D"}, "Sifra_Art", "LotBr", "Kolic")
+        Assert.Empty(Poraki)
+        Assert.Equal({"001002 L-2611 80"}, Redovi.Where(Function(r) Not r.StartsWith(" ")).Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_Zaliha_Datum_SoLotBroj @Sifra_OE=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SporedbaNaZalihataPoLotoviSoDokumentite()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgSporZalMatLot)("a-spor_zal_lot_mat", {"txtOrgEd", "txtArtOd", "txtArtDo"}, {"1", "001002", "002001"}, "Sifra_Art", "KolLot")
+        Assert.Empty(Poraki)
+        ' The sugar's lot items hold its 80; the juice has none.
+        Assert.Equal({"001002 80", "002001 0"}, Redovi.Where(Function(r) Not r.StartsWith(" ")).Select(Function(r) r.Replace(".0000", "")).ToArray())
+    End Sub
 End Class
