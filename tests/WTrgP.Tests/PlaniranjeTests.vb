@@ -193,4 +193,27 @@ Public Class PlaniranjeTests
         ' The plan's 50 kg of sugar in December against the invoice's 20 kg at 60.
         Assert.Equal({"12|001002|50|20|40|1200"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub BudzetPoGrupiNaKontaSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanBudzet)(Poraki, SqlStandIn.Meni("a-plan-budzet_granal"),
+            Sub(m)
+                Vnesi(m, "txtGodina", "2027")
+                Dim t As DataTable = Tabela(m)
+                t.Rows.Clear()
+                t.Rows.Add("100", "", 1000, 2000)
+                t.Rows.Add("100", "", 0, 0, 500)
+                ' The same account group twice is refused with the program's message.
+                Klikni(m, "cmdPotv")
+                t.Rows(1)("Sifra") = "200"
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtGodina", "2027")
+                Posle = Tabela(m).Rows.Cast(Of DataRow)().Where(Function(r) Convert.ToString(r("Sifra")).Trim() <> "").
+                    Select(Function(r) String.Join("|", {"Sifra", "Ime", "Plan1", "Plan2", "Plan3"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+            End Sub)
+        Assert.Equal({"Ima dve isti sifri 100"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"100|Prihodi od prodazba|1000|2000|0", "200|Trosoci za materijal|0|0|500"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajPlanBudzetSta @KojSifr='GRANAL', @Godina=2027, @Rbr=2, @Sifra='200', @Mesec=3, @Iznos=500", Sql.Log())
+    End Sub
 End Class

@@ -34,3 +34,14 @@ VALUES (1, 'Prodazba 2026', 1, 'K', '', 'N', '2026-01-05');
 INSERT INTO PlanGenerStavki VALUES (1, 2026, 12, '001002', 50, 3000, 0);
 -- The plan lookup (the plan fields of a-izv-plan-real, SP_lkpSleden_PlanGener).
 CREATE VIEW lkp_PlanGener AS SELECT Sifra_Plan AS Sifra, ImePlan AS Ime, '' AS Ime2 FROM PlanGener;
+
+-- Groups of analytical accounts for the budget (a-grupikonta's GrAnalPlan) and the budget plans
+-- by division, account or account group (MaskPlanBudzet, a-plan-budzet_granal; BazaPlanBudzet):
+-- one header per code kind (KojSifr DIV / ANAL / GRANAL) and year, one amount per code and month.
+CREATE TABLE GrAnalPlan (
+    Sif_GrAnalPlan NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_GrAnalPlan NVARCHAR(40), Subtotal1 NVARCHAR(10), Subtotal2 NVARCHAR(10)
+);
+INSERT INTO GrAnalPlan (Sif_GrAnalPlan, Ime_GrAnalPlan) VALUES ('100', 'Prihodi od prodazba'), ('200', 'Trosoci za materijal');
+CREATE VIEW lkp_GrAnalPlan AS SELECT Sif_GrAnalPlan AS Sifra, Ime_GrAnalPlan AS Ime, '' AS Ime2 FROM GrAnalPlan;
+CREATE TABLE PlanBudzet (KojSifr NVARCHAR(10), Godina INT, PRIMARY KEY (KojSifr, Godina));
+CREATE TABLE PlanBudzetSta (KojSifr NVARCHAR(10), Godina INT, Rbr INT, Sifra NVARCHAR(20) COLLATE NOCASE, Mesec INT, Iznos DECIMAL);
