@@ -216,4 +216,35 @@ Public Class PlaniranjeTests
         Assert.Equal({"100|Prihodi od prodazba|1000|2000|0", "200|Trosoci za materijal|0|0|500"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajPlanBudzetSta @KojSifr='GRANAL', @Godina=2027, @Rbr=2, @Sifra='200', @Mesec=3, @Iznos=500", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PlanSporedProdazbataIRabatot()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-planrabat", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                ' Year 0 is refused with the program's message.
+                Vnesi(p, "txtGodina", "0")
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtGodina", "2026")
+                Vnesi(p, "txtImePlan", "PRODAZBA")
+                CType(SqlStandIn.Kontrola(p, "txtDatOd"), DateTimePicker).Value = New Date(2026, 1, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDatDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) = "001002").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "PlanKol", "RealKol", "ProcReal"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnGodina")}, Poraka)
+        ' The sales plan's 300 kg of sugar; the year's invoices sold 20 of it.
+        Assert.Single(Redovi)
+        Assert.StartsWith("001002|300|", Redovi(0))
+        Assert.Contains("EXEC sp_Plan_Realiz_Rabat", Sql.Log())
+    End Sub
 End Class
