@@ -247,4 +247,60 @@ Public Class PlaniranjeTests
         Assert.StartsWith("001002|300|", Redovi(0))
         Assert.Contains("EXEC sp_Plan_Realiz_Rabat", Sql.Log())
     End Sub
+
+    ''' <summary>Sets a date field as a user picks it and moves on.</summary>
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Ime As String, ByVal Datum As Date)
+        Dim Pole = CType(SqlStandIn.Kontrola(Ekran, Ime), DateTimePicker)
+        Pole.Focus()
+        Pole.Value = Datum
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    <Fact>
+    Public Sub PlanskiCeniNaGrupaSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Posle As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-ceniplanski", "", "", "", Nothing, Nothing)
+                ' The warehouses' group keeps no common planned prices: the program's message.
+                Vnesi(m, "txtSifGrOrg", "MG")
+                Vnesi(m, "txtSifGrOrg", "PL")
+                VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
+                VnesiRed(m, "lstCenGrOrg", 1, {"art", "cena"}, {"txtSifArt", "txtCena"}, {"002001", "80"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifGrOrg", "PL")
+                VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstCenGrOrg"), WTrgP.NasLstEd)
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("art", r) & "|" & l.Pole("imeart", r) & "|" & l.Pole("cena", r)).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+                m.Close()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("GrOrgZaedCeni")}, Poraka)
+        Assert.Equal({"002001|Sok portokal 1l|80"}, Posle.Select(Function(x) x.Replace(".0000", "").Replace(".00", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajCeniPlanski @Sif_GrOrg='PL', @Vazi_Od='2027-01-01 00:00:00.000', @Sifra_Art='002001', @Cena=80", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaPlanskiCeniNaEdinicata()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPlanC)(Poraki, SqlStandIn.Meni("a-pregceniplan"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                CType(SqlStandIn.Kontrola(p, "chDanok"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "chIzmNaDat"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sif_GrOrg", "Sifra_Art", "Cena"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Unit 1 is in the shops' group, whose list of 1 January holds the sugar at 62.
+        Assert.Contains("PL|001002|62", Redovi)
+        Assert.Contains("EXEC sp_PreglPlanCeni @Sifra_OE=1", Sql.Log())
+    End Sub
 End Class

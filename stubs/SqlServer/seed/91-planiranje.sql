@@ -45,3 +45,15 @@ INSERT INTO GrAnalPlan (Sif_GrAnalPlan, Ime_GrAnalPlan) VALUES ('100', 'Prihodi 
 CREATE VIEW lkp_GrAnalPlan AS SELECT Sif_GrAnalPlan AS Sifra, Ime_GrAnalPlan AS Ime, '' AS Ime2 FROM GrAnalPlan;
 CREATE TABLE PlanBudzet (KojSifr NVARCHAR(10), Godina INT, PRIMARY KEY (KojSifr, Godina));
 CREATE TABLE PlanBudzetSta (KojSifr NVARCHAR(10), Godina INT, Rbr INT, Sifra NVARCHAR(20) COLLATE NOCASE, Mesec INT, Iznos DECIMAL);
+
+-- Planned prices (a-ceniplanski, BazaCeniPlanski) of a group of org units from a date, one price an
+-- article; reviewed by a-pregceniplan / a-anal_plancen. The groups: PL (shops, one planned price
+-- list, ZaedPlanCeni 'D') with unit 1, and MG (warehouses, 'N': refused by a-ceniplanski). The
+-- members table SGrOrg is made only if no other part made it.
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, ZaedPlanCeni) VALUES ('PL', 'Prodavnici', 'D', 'D'), ('MG', 'Magacini', 'D', 'N');
+CREATE TABLE IF NOT EXISTS SGrOrg (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_OE INT);
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('PL', 1);
+CREATE TABLE CeniPlanski (
+    Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Vazi_Od DATETIME, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Cena DECIMAL, DanCena NCHAR(1)
+);
+INSERT INTO CeniPlanski VALUES ('PL', '2026-01-01 00:00:00', '001002', 62, 'N');
