@@ -4,9 +4,9 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Planning (issue 22): the article plans of a unit by month (a-plan-az) and for the year
-''' (a-plan-az-god) typed into their grids, saved, found again by their key, and shown by the plan
-''' review (a-plan_pomes) from the stored items.
+''' Planning and costing (issue 22): article plans by month and year, general plans, budgets and
+''' planned prices typed into their grids, saved and found again by their key, and the reviews that
+''' compute from them; also the livestock breeds and the kinds of packaging material.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class PlaniranjeTests
@@ -302,5 +302,42 @@ Public Class PlaniranjeTests
         ' Unit 1 is in the shops' group, whose list of 1 January holds the sugar at 62.
         Assert.Contains("PL|001002|62", Redovi)
         Assert.Contains("EXEC sp_PreglPlanCeni @Sifra_OE=1", Sql.Log())
+    End Sub
+
+    ''' <summary>A code table's screen: a new code saved without its name (the program's message), then with it, and reopened by its code.</summary>
+    Private Function SifrarnikBezIPotoaSoIme(Of T As Form)(ByVal Kod As String, ByVal Sifra As String, ByVal Ime As String, ByVal ParamArray Drugi As String()) As String
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(m)
+                Vnesi(m, "txtSifra", Sifra)
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtIme", Ime)
+                For i As Integer = 0 To Drugi.Length - 1 Step 2
+                    Vnesi(m, Drugi(i), Drugi(i + 1))
+                Next
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", Sifra)
+                Procitano = String.Join("|", {"txtIme"}.Concat(Enumerable.Range(0, Drugi.Length \ 2).Select(Function(i) Drugi(2 * i))).Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+            End Sub)
+        Return Procitano
+    End Function
+
+    Private Shared Function NevnesenoPole(ByVal Pole As String) As String
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Return String.Concat({"nevneseno", "pole", Pole}.Select(Function(k) CStr(CallByName(Res, "GetStrRob", CallType.Method, k))))
+    End Function
+
+    <Fact>
+    Public Sub RasaSeZacuvuvaIPovtornoOtvora()
+        Assert.Equal("Simental", SifrarnikBezIPotoaSoIme(Of WTrgP.MaskRasa)("a-rasa", "2", "Simental"))
+        Assert.Equal({NevnesenoPole("ImeRasa")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajRasa @Sif_Rasa=2, @ImeRasa='Simental'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub VidNaAmbalazaSeZacuvuvaIPovtornoOtvora()
+        Assert.Equal("Paleta|D", SifrarnikBezIPotoaSoIme(Of WTrgP.MaskKatSpecTipMat)("a-vid-mat-pak", "2", "Paleta", "txtPovr", "D"))
+        Assert.Equal({NevnesenoPole("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajKatSpecTipMat @Sifra_TipMat=2, @ImeTipMat='Paleta', @Povratna='D'", Sql.Log())
     End Sub
 End Class

@@ -57,3 +57,16 @@ CREATE TABLE CeniPlanski (
     Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Vazi_Od DATETIME, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Cena DECIMAL, DanCena NCHAR(1)
 );
 INSERT INTO CeniPlanski VALUES ('PL', '2026-01-01 00:00:00', '001002', 62, 'N');
+
+-- Livestock (a-stocarstvo): the breeds of animals (a-rasa, BazaRasa).
+CREATE TABLE Rasa (Sif_Rasa INT PRIMARY KEY, ImeRasa NVARCHAR(50));
+INSERT INTO Rasa (Sif_Rasa, ImeRasa) VALUES (1, 'Holstajn');
+CREATE VIEW lkp_Rasa AS SELECT Sif_Rasa AS Sifra, ImeRasa AS Ime, '' AS Ime2 FROM Rasa;
+
+-- Packaging materials (a-spec-mat-amb): the kinds of packaging material (a-vid-mat-pak,
+-- BazaKatSpecTipMat), returnable or not.
+CREATE TABLE KatSpecTipMat (
+    Sifra_TipMat INT PRIMARY KEY, ImeTipMat NVARCHAR(40), Povratna NCHAR(1), Param1 DECIMAL, Param2 DECIMAL, Aktiven NCHAR(1), Tip NVARCHAR(5)
+);
+INSERT INTO KatSpecTipMat VALUES (1, 'Karton', 'N', 0, 0, 'D', '');
+CREATE VIEW lkp_KatSpecTipMat AS SELECT Sifra_TipMat AS Sifra, ImeTipMat AS Ime, '' AS Ime2 FROM KatSpecTipMat;

@@ -1,0 +1,2 @@
+-- Stand-in for SQL Server: procedure sp_PodigniRasa, a breed by its code (a-rasa, BazaRasa).
+SELECT Sif_Rasa, ImeRasa FROM Rasa WHERE Sif_Rasa = @Sif_Rasa;
