@@ -50,4 +50,50 @@ Public Class ServisTests
         Assert.Equal("Kombe", Ime)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajVidVozila")))
     End Sub
+    ''' <summary>Types a grid row cell by cell as a user does, then moves up to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>The grid's filled rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub CekoviSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskCekovi)(Poraki, SqlStandIn.Meni("a-vnes_cekovi"),
+            Sub(m)
+                Dim Den As New Date(2026, 12, 2)
+                Dim Otvori = Sub()
+                                 Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatum_Vnes"), DateTimePicker)
+                                 Datum.Focus()
+                                 Datum.Value = Den
+                                 m.SelectNextControl(Datum, True, True, True, True)
+                                 Vnesi(m, "txtKojaSmetka", "1")
+                             End Sub
+                Otvori()
+                Dim Polinja As String() = {"txtBr_Cek", "txtBr_Tekovna", "txtIznos", "txtBanka", "txtOpis"}
+                Dim Koloni As String() = {"br_cek", "br_tekovna", "iznos", "banka", "opis"}
+                VnesiRed(m, "lstStavki", 1, Koloni, Polinja, {"2001", "300-111", "1500", "300", "Kupuvac 000001"})
+                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"2001", "210-222", "800", "210", "Kupuvac 000002"})
+                Pritisni(m, "cmdPotv")
+                VnesiRed(m, "lstStavki", 2, {"br_cek"}, {"txtBr_Cek"}, {"2002"})
+                Pritisni(m, "cmdPotv")
+                Otvori()
+                Posle = Redovi(m, "lstStavki", "br_cek", "br_tekovna", "iznos", "banka", "imebanka")
+            End Sub)
+        ' Two cheques with one number: the program's own message, and the entry stays unsaved.
+        Assert.Equal({"Ima dva isti broevi na cekovi 2001"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"2001|300-111|1500|300|Komercijalna banka", "2002|210-222|800|210|NLB banka"}, Posle.Select(Function(r) r.Replace(".00", "")).ToArray())
+        Assert.Equal(2, Sql.Log().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("EXEC sp_ZacuvajCekovi")))
+    End Sub
 End Class
