@@ -96,4 +96,23 @@ Public Class ServisTests
         Assert.Equal({"2001|300-111|1500|300|Komercijalna banka", "2002|210-222|800|210|NLB banka"}, Posle.Select(Function(r) r.Replace(".00", "")).ToArray())
         Assert.Equal(2, Sql.Log().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("EXEC sp_ZacuvajCekovi")))
     End Sub
+
+    <Fact>
+    Public Sub PodelbaNaArtikliSeZacuvuvaIPovtornoOtvora()
+        Dim Vrednosti As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskDrugoX)(Poraki, SqlStandIn.Meni("a-podel_art1"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "5")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtIme", "Akciski")
+                Vnesi(m, "txtKompr", "D")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "5")
+                Vrednosti = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtKompr").Text
+            End Sub)
+        ' The first layer of the articles' marks; every layer goes through the same screen.
+        Assert.Equal({Nevneseno("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Akciski|D", Vrednosti)
+        Assert.Contains("EXEC SP_ZacuvajDrugo1 @Sifra=5, @Ime='Akciski', @CenaParam=0, @CenaParam2=0, @Kompr='D'", Sql.Log())
+    End Sub
 End Class

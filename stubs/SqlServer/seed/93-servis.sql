@@ -25,3 +25,9 @@ CREATE TABLE Cekovi (
     Dat_Dosp DATETIME, Iznos DECIMAL(18,2), Sifra_Ban INT, Opis NVARCHAR(100)
 );
 INSERT INTO Cekovi VALUES ('2026-12-01', '1', '1001', '210-00001', '2026-12-31 00:00:00', 1200, '210', 'Kupuvac 000001');
+
+-- The characteristics of a seventh mark of articles (a-podel_art7, BazaDrugoX list 7), removed
+-- through sp_BrisiMatic 'TIPKARAKT' by the mark's code before they are written again.
+CREATE TABLE TipKarakt (Sifra_7 INT, Sifra_Karakt INT);
+CREATE VIEW Matic_TIPKARAKT AS SELECT *, Sifra_7 AS Kluc FROM TipKarakt;
+CREATE TRIGGER Matic_TIPKARAKT_Brisi INSTEAD OF DELETE ON Matic_TIPKARAKT BEGIN DELETE FROM TipKarakt WHERE Sifra_7 = OLD.Kluc; END;
