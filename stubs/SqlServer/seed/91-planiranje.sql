@@ -1,0 +1,72 @@
+-- Seed of the planning area (issue 22, planning and costing): the article plans of an org unit
+-- (a-plan-az by month, a-plan-az-god for the year; BazaPlanAz), one header per unit, plan name,
+-- year and kind (PlanGodMes 'M' monthly, 'G' yearly) and one item per article and month (month 0
+-- in a yearly plan).
+CREATE TABLE PlanAz (
+    Sifra_OE INT, ImePlan NVARCHAR(30) COLLATE NOCASE, Godina INT, PlanGodMes NCHAR(1),
+    PRIMARY KEY (Sifra_OE, ImePlan, Godina, PlanGodMes)
+);
+CREATE TABLE PlanAzSta (
+    Sifra_OE INT, ImePlan NVARCHAR(30) COLLATE NOCASE, Godina INT, PlanGodMes NCHAR(1), Rbr INT,
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Mesec INT, Kolic DECIMAL, Vred DECIMAL, Proc DECIMAL, Cena DECIMAL
+);
+-- Unit 1's monthly sales plan for 2026: sugar 001002, 100 kg a month in the first quarter.
+INSERT INTO PlanAz VALUES (1, 'PRODAZBA', 2026, 'M');
+INSERT INTO PlanAzSta (Sifra_OE, ImePlan, Godina, PlanGodMes, Rbr, Sifra_Art, Mesec, Kolic, Vred, Proc, Cena)
+SELECT 1, 'PRODAZBA', 2026, 'M', 1, '001002', m, CASE WHEN m <= 3 THEN 100 ELSE 0 END, 0, 0, 0
+FROM (SELECT 1 AS m UNION ALL SELECT 2 UNION ALL SELECT 3 UNION ALL SELECT 4 UNION ALL SELECT 5 UNION ALL SELECT 6
+      UNION ALL SELECT 7 UNION ALL SELECT 8 UNION ALL SELECT 9 UNION ALL SELECT 10 UNION ALL SELECT 11 UNION ALL SELECT 12);
+
+-- The general (sales) plans of a-planprodproiz (BazaPlanProdProiz): a plan number with its name,
+-- unit and grouping, and its items (articles, or whatever VidPodelArt groups by) per year and month.
+-- Reviewed against the sales of the month by a-pregl-plan-real / a-izv-plan-real.
+CREATE TABLE PlanGener (
+    Sifra_Plan INT PRIMARY KEY, ImePlan NVARCHAR(30), Sifra_Oe INT, Sif_GrOrg NVARCHAR(6), VidPodelKup NVARCHAR(2),
+    Sif_PodelKup NVARCHAR(10), Sifra_Obj INT, VidPodelArt NVARCHAR(2), VredSoDDV NCHAR(1), Datum_Plan DATETIME
+);
+CREATE TABLE PlanGenerStavki (
+    Sifra_Plan INT, Godina INT, Mesec INT, Sif_PodelArt NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL, Vrednost DECIMAL, Rabat DECIMAL
+);
+-- Plan 1: unit 1 sells 50 kg of sugar 001002 for 3000 in December 2026 (the invoice 10/1 of
+-- 40-analizi sold 20 kg at 60).
+INSERT INTO PlanGener (Sifra_Plan, ImePlan, Sifra_Oe, VidPodelKup, VidPodelArt, VredSoDDV, Datum_Plan)
+VALUES (1, 'Prodazba 2026', 1, 'K', '', 'N', '2026-01-05');
+INSERT INTO PlanGenerStavki VALUES (1, 2026, 12, '001002', 50, 3000, 0);
+-- The plan lookup (the plan fields of a-izv-plan-real, SP_lkpSleden_PlanGener).
+CREATE VIEW lkp_PlanGener AS SELECT Sifra_Plan AS Sifra, ImePlan AS Ime, '' AS Ime2 FROM PlanGener;
+
+-- Groups of analytical accounts for the budget (a-grupikonta's GrAnalPlan) and the budget plans
+-- by division, account or account group (MaskPlanBudzet, a-plan-budzet_granal; BazaPlanBudzet):
+-- one header per code kind (KojSifr DIV / ANAL / GRANAL) and year, one amount per code and month.
+CREATE TABLE GrAnalPlan (
+    Sif_GrAnalPlan NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_GrAnalPlan NVARCHAR(40), Subtotal1 NVARCHAR(10), Subtotal2 NVARCHAR(10)
+);
+INSERT INTO GrAnalPlan (Sif_GrAnalPlan, Ime_GrAnalPlan) VALUES ('100', 'Prihodi od prodazba'), ('200', 'Trosoci za materijal');
+CREATE VIEW lkp_GrAnalPlan AS SELECT Sif_GrAnalPlan AS Sifra, Ime_GrAnalPlan AS Ime, '' AS Ime2 FROM GrAnalPlan;
+CREATE TABLE PlanBudzet (KojSifr NVARCHAR(10), Godina INT, PRIMARY KEY (KojSifr, Godina));
+CREATE TABLE PlanBudzetSta (KojSifr NVARCHAR(10), Godina INT, Rbr INT, Sifra NVARCHAR(20) COLLATE NOCASE, Mesec INT, Iznos DECIMAL);
+
+-- Planned prices (a-ceniplanski, BazaCeniPlanski) of a group of org units from a date, one price an
+-- article; reviewed by a-pregceniplan / a-anal_plancen. The groups: PL (shops, one planned price
+-- list, ZaedPlanCeni 'D') with unit 1, and MG (warehouses, 'N': refused by a-ceniplanski). The
+-- members table SGrOrg is made only if no other part made it.
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, ZaedPlanCeni) VALUES ('PL', 'Prodavnici', 'D', 'D'), ('MG', 'Magacini', 'D', 'N');
+CREATE TABLE IF NOT EXISTS SGrOrg (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_OE INT);
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('PL', 1);
+CREATE TABLE CeniPlanski (
+    Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Vazi_Od DATETIME, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Cena DECIMAL, DanCena NCHAR(1)
+);
+INSERT INTO CeniPlanski VALUES ('PL', '2026-01-01 00:00:00', '001002', 62, 'N');
+
+-- Livestock (a-stocarstvo): the breeds of animals (a-rasa, BazaRasa).
+CREATE TABLE Rasa (Sif_Rasa INT PRIMARY KEY, ImeRasa NVARCHAR(50));
+INSERT INTO Rasa (Sif_Rasa, ImeRasa) VALUES (1, 'Holstajn');
+CREATE VIEW lkp_Rasa AS SELECT Sif_Rasa AS Sifra, ImeRasa AS Ime, '' AS Ime2 FROM Rasa;
+
+-- Packaging materials (a-spec-mat-amb): the kinds of packaging material (a-vid-mat-pak,
+-- BazaKatSpecTipMat), returnable or not.
+CREATE TABLE KatSpecTipMat (
+    Sifra_TipMat INT PRIMARY KEY, ImeTipMat NVARCHAR(40), Povratna NCHAR(1), Param1 DECIMAL, Param2 DECIMAL, Aktiven NCHAR(1), Tip NVARCHAR(5)
+);
+INSERT INTO KatSpecTipMat VALUES (1, 'Karton', 'N', 0, 0, 'D', '');
+CREATE VIEW lkp_KatSpecTipMat AS SELECT Sifra_TipMat AS Sifra, ImeTipMat AS Ime, '' AS Ime2 FROM KatSpecTipMat;
