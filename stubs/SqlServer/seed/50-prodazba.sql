@@ -154,3 +154,4 @@ CREATE VIEW Matic_TipKartKor AS SELECT t.*, t.Ime_TipKartKor AS ImeKartKor, t.Si
 -- A card holder of the seeded buyer.
 INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
 VALUES (1, '00000001', 'Ana Petrova', 'Skopje', '0101990455001', 'D', 5000, '000001', '0008');
+CREATE TRIGGER Matic_TipKartKor_Brisi INSTEAD OF DELETE ON Matic_TipKartKor BEGIN DELETE FROM TipKartKor WHERE Sifra_TipKartKor = OLD.Kluc; END;
