@@ -155,3 +155,19 @@ CREATE VIEW Matic_TipKartKor AS SELECT t.*, t.Ime_TipKartKor AS ImeKartKor, t.Si
 INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
 VALUES (1, '00000001', 'Ana Petrova', 'Skopje', '0101990455001', 'D', 5000, '000001', '0008');
 CREATE TRIGGER Matic_TipKartKor_Brisi INSTEAD OF DELETE ON Matic_TipKartKor BEGIN DELETE FROM TipKartKor WHERE Sifra_TipKartKor = OLD.Kluc; END;
+-- The holder's personal details a club card keeps (MaskKartKorJalvarex, a-vnes_kor_jalvarex):
+-- Matic_KartKor shows these stored columns ahead of its empty ones of the same names.
+ALTER TABLE KartKor ADD COLUMN Adresa NVARCHAR(100);
+ALTER TABLE KartKor ADD COLUMN Posta NVARCHAR(10);
+ALTER TABLE KartKor ADD COLUMN Telefon NVARCHAR(30);
+ALTER TABLE KartKor ADD COLUMN Ime NVARCHAR(40);
+ALTER TABLE KartKor ADD COLUMN Sredno_Ime NVARCHAR(40);
+ALTER TABLE KartKor ADD COLUMN Prezime NVARCHAR(40);
+ALTER TABLE KartKor ADD COLUMN Datum_Rag DATETIME;
+ALTER TABLE KartKor ADD COLUMN EMail NVARCHAR(60);
+ALTER TABLE KartKor ADD COLUMN Pol NVARCHAR(2);
+ALTER TABLE KartKor ADD COLUMN Profesija NVARCHAR(40);
+ALTER TABLE KartKor ADD COLUMN BracenStatus NVARCHAR(2);
+ALTER TABLE KartKor ADD COLUMN Tel2 NVARCHAR(30);
+ALTER TABLE KartKor ADD COLUMN TelMobil NVARCHAR(30);
+ALTER TABLE KartKor ADD COLUMN ZabelKart NVARCHAR(200);
