@@ -41,7 +41,8 @@ Public Class IzvestajTests
                 Izv.Close()
             End Sub)
 
-        Assert.Equal(3, Redovi)
+        ' Unit 1's invoice and two receipts, unit 2's receipt and invoice in a currency.
+        Assert.Equal(5, Redovi)
         Assert.Contains("EXEC sp_stavr_kart_art", Sql.Log())
         Assert.StartsWith("%PDF", File.ReadAllText(Pdf).Substring(0, 8))
         ' The export writes .xlsx content also under the .xls name the program gives.

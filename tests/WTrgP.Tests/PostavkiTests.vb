@@ -656,8 +656,8 @@ Public Class PostavkiTests
 
         Assert.Contains("EXEC sp_Specif_Nal @Sifra_Nal=10", Sql.Log())
         Assert.Contains("EXEC sp_SpecifMatNal @Sifra_Nal=10", Sql.Log())
-        ' Buyer 000001's invoice F-100 and payment in journal 10; the goods invoice 10/1 out.
-        Assert.Equal({2, 1}, Redovi.ToArray())
+        ' Buyer 000001's invoice F-100 and payment in journal 10; the goods invoices 10/1 of units 1 and 2 out.
+        Assert.Equal({2, 2}, Redovi.ToArray())
     End Sub
 
     <Fact>
