@@ -6,8 +6,9 @@ Imports Xunit
 ''' types them (codes and Tab, Enter in the item grids, the screens' buttons): an invoice entered,
 ''' reopened, changed and deleted (a-matdok), saved and printed, printed on the screen (a-ispfakt),
 ''' a receipt and its calculation (a-kalk), a pro-forma (a-profak), a journal (a-nalogotv), a
-''' compensation and its print (a-komp_sost, a-komp_pec) and the price changes (a-promcen,
-''' a-promcenaproc, a-promcenagrid).
+''' compensation and its print (a-komp_sost, a-komp_pec), the price changes (a-promcen,
+''' a-promcenaproc, a-promcenagrid), the stock card and current stock showing saved documents
+''' (a-kartart, a-tekzal), and in each a harmless mistake the program answers with its own message.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class MaterijalTests
