@@ -55,3 +55,7 @@ CREATE TABLE DokRabNal (
     Grupa_DokRab INT, Opis NVARCHAR(100), Sifra_Rab, Sifra_Mas, Sifra_Smena INT, Kolic_Topli DECIMAL,
     PoluprDali NCHAR(1), RabnalID_Zap INT, CasRabLinija DECIMAL, Sifra_PFaza INT
 );
+
+-- The installation's production units (Konfig proiz_org_proizv, proiz_org_polu): unit 1. A work
+-- order's unit fields take them when entered; 0 names no unit, and the unit lookup refuses it.
+UPDATE Konfig SET proiz_org_proizv = 1, proiz_org_polu = 1;
