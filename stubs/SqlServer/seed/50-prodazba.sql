@@ -171,3 +171,5 @@ ALTER TABLE KartKor ADD COLUMN BracenStatus NVARCHAR(2);
 ALTER TABLE KartKor ADD COLUMN Tel2 NVARCHAR(30);
 ALTER TABLE KartKor ADD COLUMN TelMobil NVARCHAR(30);
 ALTER TABLE KartKor ADD COLUMN ZabelKart NVARCHAR(200);
+-- The card code fields' lookup (TugaSifra "KartKor": the group changes a-prom_kartkor_jalvarex).
+CREATE VIEW lkp_KartKor AS SELECT Sifra_Kor AS Sifra, ImeKor AS Ime, '' AS Ime2 FROM KartKor;
