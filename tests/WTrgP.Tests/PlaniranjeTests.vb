@@ -340,4 +340,26 @@ Public Class PlaniranjeTests
         Assert.Equal({NevnesenoPole("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
         Assert.Contains("EXEC SP_ZacuvajKatSpecTipMat @Sifra_TipMat=2, @ImeTipMat='Paleta', @Povratna='D'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ProdadeniCeniSporedPlanskite()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSporPlanCeni)(Poraki, SqlStandIn.Meni("a-sporplanceni"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                VnesiDatum(p, "txtOd", New Date(2026, 12, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Dok", "Broj_Dok", "Sifra_Art", "Cena", "PlanCena", "Razlika"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The invoice of 5 December sold the sugar at 60; the shops' planned price is 62.
+        Assert.Contains("10|1|001002|60|62|-2", Redovi)
+    End Sub
 End Class
