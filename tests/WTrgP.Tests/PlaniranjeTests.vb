@@ -362,4 +362,23 @@ Public Class PlaniranjeTests
         ' The invoice of 5 December sold the sugar at 60; the shops' planned price is 62.
         Assert.Contains("10|1|001002|60|62|-2", Redovi)
     End Sub
+
+    <Fact>
+    Public Sub AmbalazaNaArtiklSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKatSpecPakuv)(Poraki, SqlStandIn.Meni("a-def-mat-pak"),
+            Sub(m)
+                Vnesi(m, "txtArt", "001001")
+                VnesiRed(m, "lstStavki", 1, {"vid", "tip", "opis", "tez"}, {"txtVidPak", "txtTipMat", "txtOpis", "txtTezina"}, {"2", "1", "Kutija", "0.2"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtArt", "001001")
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"vid", "tip", "ime", "opis", "tez"}.Select(Function(k) l.Pole(k, r)))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The carton's kind of material comes with its name.
+        Assert.Equal({"2|1|Karton|Kutija|0.2"}, Posle.Select(Function(x) x.Replace("0.2000", "0.2")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajKatSpecPakuv @Sifra_art='001001', @Opis_Komp='Kutija', @Tezina=0.2", Sql.Log())
+    End Sub
 End Class

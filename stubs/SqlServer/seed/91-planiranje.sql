@@ -70,3 +70,8 @@ CREATE TABLE KatSpecTipMat (
 );
 INSERT INTO KatSpecTipMat VALUES (1, 'Karton', 'N', 0, 0, 'D', '');
 CREATE VIEW lkp_KatSpecTipMat AS SELECT Sifra_TipMat AS Sifra, ImeTipMat AS Ime, '' AS Ime2 FROM KatSpecTipMat;
+-- The packaging of an article (a-def-mat-pak, BazaKatSpecPakuv): its packaging components, each
+-- of a kind of material, with the weight, from a date.
+CREATE TABLE KatSpecPakuv (
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Opis_Komp NVARCHAR(60), Tezina DECIMAL, Sifra_TipMat INT, Vid_Pakuv NVARCHAR(1), Datum DATETIME
+);
