@@ -127,3 +127,30 @@ INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PT
 SELECT NarID, 1, '001001', 4, 55, 55, 5, '002', 0, 'D', 'D', 'kg' FROM Naracki WHERE Sifra_oe = 1 AND Sifra_nar = 55 AND Broj_nar = 1;
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
 SELECT NarID, 2, '002001', 1, 75, 75, 18, '001', 0, 'D', 'D', 'l' FROM Naracki WHERE Sifra_oe = 1 AND Sifra_nar = 55 AND Broj_nar = 1;
+
+-- The sales analyses (Продажба: a-nulaprod, a-prod_po_dob, a-brand_pomes, …) group by the articles'
+-- supplier (KatArt.Kto) and brand (KatArt.Sifra_drg, DrgPodel): the flour and the sugar are
+-- the supplier's cereals, the juice its fruit.
+INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (1, 'Zitarki'), (2, 'Ovosje');
+UPDATE KatArt SET Kto = '000002', Sifra_drg = CASE WHEN Sifra_Art LIKE '001%' THEN 1 ELSE 2 END WHERE Sifra_Art IN ('001001', '001002', '002001');
+
+-- Orders to suppliers (a-sost_narac composes one from sp_AnalizaNaNaracki, a-potv_narac confirms
+-- it): type 50 in unit 1 (Konfig rnar_oe, RNar_Dok), stock and sales of unit 1 (rnar_zal).
+INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, Dozv_Neg, Dali_OdZal)
+VALUES (50, 'Naracka do dobavuvac', 'NARACKA', '+', 'V', 'D', 'D', 'N', 'N');
+UPDATE Konfig SET rnar_oe = '1', RNar_Dok = '50', rnar_zal = '1';
+
+-- Loyalty cards (a-vnes_kor: SP_ZacuvajKartKor, SP_IzmeniKartKor, sp_PodigniKartKor,
+-- sp_BrisiKartKor; the holder's card type is read through sp_PodigniMatic 'TipKartKor'): the card
+-- type's terms.
+ALTER TABLE TipKartKor ADD COLUMN DaliKredit NCHAR(1) DEFAULT 'N';
+ALTER TABLE TipKartKor ADD COLUMN Sifra_CeniKartKor INT;
+ALTER TABLE TipKartKor ADD COLUMN Fix_Popust DECIMAL(9,2) DEFAULT 0;
+ALTER TABLE TipKartKor ADD COLUMN DaliPersDetali NCHAR(1) DEFAULT 'N';
+ALTER TABLE TipKartKor ADD COLUMN PrefixKod NVARCHAR(10) DEFAULT '';
+-- A club card keeps the holder's personal details (the club screens a-vnes_kor_jalvarex, MaskKartKor1).
+INSERT INTO TipKartKor (Sifra_TipKartKor, Ime_TipKartKor, DaliPersDetali) VALUES ('0009', 'Klub karticka', 'D');
+CREATE VIEW Matic_TipKartKor AS SELECT t.*, t.Ime_TipKartKor AS ImeKartKor, t.Sifra_TipKartKor AS Kluc FROM TipKartKor t;
+-- A card holder of the seeded buyer.
+INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
+VALUES (1, '00000001', 'Ana Petrova', 'Skopje', '0101990455001', 'D', 5000, '000001', '0008');
