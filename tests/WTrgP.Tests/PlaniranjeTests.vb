@@ -381,4 +381,24 @@ Public Class PlaniranjeTests
         Assert.Equal({"2|1|Karton|Kutija|0.2"}, Posle.Select(Function(x) x.Replace("0.2000", "0.2")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajKatSpecPakuv @Sifra_art='001001', @Opis_Komp='Kutija', @Tezina=0.2", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PregledNaAmbalazataPoArtikli()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPrKatSpecPakuv)(Poraki, SqlStandIn.Meni("a-proizv_spec_pak"),
+            Sub(p)
+                Vnesi(p, "txtArtOd", "001002")
+                Vnesi(p, "txtArtDo", "001002")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "ImeTipMat", "Opis_Komp"}.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001002|Karton|Kesa"}, Redovi)
+    End Sub
 End Class

@@ -75,3 +75,5 @@ CREATE VIEW lkp_KatSpecTipMat AS SELECT Sifra_TipMat AS Sifra, ImeTipMat AS Ime,
 CREATE TABLE KatSpecPakuv (
     Sifra_Art NVARCHAR(20) COLLATE NOCASE, Opis_Komp NVARCHAR(60), Tezina DECIMAL, Sifra_TipMat INT, Vid_Pakuv NVARCHAR(1), Datum DATETIME
 );
+-- Sugar 001002 comes in a 1 kg paper bag of the carton kind.
+INSERT INTO KatSpecPakuv (Sifra_Art, Opis_Komp, Tezina, Sifra_TipMat, Vid_Pakuv, Datum) VALUES ('001002', 'Kesa', 0.01, 1, '2', '2026-01-01');
