@@ -77,3 +77,10 @@ CREATE TABLE KatSpecPakuv (
 );
 -- Sugar 001002 comes in a 1 kg paper bag of the carton kind.
 INSERT INTO KatSpecPakuv (Sifra_Art, Opis_Komp, Tezina, Sifra_TipMat, Vid_Pakuv, Datum) VALUES ('001002', 'Kesa', 0.01, 1, '2', '2026-01-01');
+
+-- The cost price of finished products by month (a-nabcena_gotproiz, BazaCenNabPoArt): per article,
+-- year and month the parts for raw materials, energy, depreciation, wages and other.
+CREATE TABLE CenNabPoArt (
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Godina INT, Mesec INT, Cena_Surovini DECIMAL, Cena_Energ DECIMAL,
+    Cena_Amort DECIMAL, Cena_Plata DECIMAL, Cena_Dr DECIMAL
+);
