@@ -423,4 +423,25 @@ Public Class PlaniranjeTests
         Assert.Equal({"001001|Brasno T-400 1kg|30|2|4"}, Posle.Select(Function(x) x.Replace(".0000", "").Replace(".00", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajCenNabPoArt @Sifra_Art='001001', @Godina=2026, @Mesec=11, @Cena_Surovini=30", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PregledNaNabavniteCeni()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgCenNabPoArt)(Poraki, SqlStandIn.Meni("a-pregl_nab_ceni"),
+            Sub(p)
+                Vnesi(p, "txtGodina", "2026")
+                Vnesi(p, "txtMesec", "10")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "Cena_Surovini", "Vkupno"}.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' October's flour: 28 raw materials of 35.5 in all.
+        Assert.Equal({"001001|28|35.5"}, Redovi.Select(Function(x) x.Replace(".0000", "").Replace("35.5000", "35.5")).ToArray())
+    End Sub
 End Class

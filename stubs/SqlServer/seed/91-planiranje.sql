@@ -84,3 +84,5 @@ CREATE TABLE CenNabPoArt (
     Sifra_Art NVARCHAR(20) COLLATE NOCASE, Godina INT, Mesec INT, Cena_Surovini DECIMAL, Cena_Energ DECIMAL,
     Cena_Amort DECIMAL, Cena_Plata DECIMAL, Cena_Dr DECIMAL
 );
+-- Flour 001001's cost price for October 2026.
+INSERT INTO CenNabPoArt VALUES ('001001', 2026, 10, 28, 2, 1, 4, 0.5);
