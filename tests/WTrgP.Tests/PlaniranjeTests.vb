@@ -444,4 +444,40 @@ Public Class PlaniranjeTests
         ' October's flour: 28 raw materials of 35.5 in all.
         Assert.Equal({"001001|28|35.5"}, Redovi.Select(Function(x) x.Replace(".0000", "").Replace("35.5000", "35.5")).ToArray())
     End Sub
+
+    ''' <summary>Ticks the item with the code Kod in a code check list, as a user clicks it.</summary>
+    Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String)
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
+        l.SetItemChecked(i, True)
+    End Sub
+
+    <Fact>
+    Public Sub ProdazbaPoMeseciEksternoInterno()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-prodZV_ekst_int", "", "", "", Nothing, Nothing)
+                Vnesi(p, "txtOrgEd", "1")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                ' Without the document types the report refuses with the program's message.
+                Klikni(p, "cmdPrikazi")
+                Cekiraj(p, "lstTipDokEkst", "10")
+                Cekiraj(p, "lstTipDokInt", "100")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) = "001002").
+                    Select(Function(r) String.Join("|", {"Mesec", "KolEkst", "KolInt"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnTipDok")}, Poraka)
+        ' The sugar's invoice (type 10) of December.
+        Assert.Contains(Redovi, Function(r) r.StartsWith("12|20|"))
+    End Sub
 End Class
