@@ -317,11 +317,11 @@ Partial Public Class MeniAktSite
     End Sub
 
     ''' <summary>
-    ''' This uses the same form as PregCeniPlan with no mode property set. The two entries differ
-    ''' only in the AktMoznost passed in.
+    ''' This uses the same form as PregCeniPlan in its analytics mode ("ANAL").
     ''' </summary>
     Private Shared Sub AnalPlanCen(ByVal AktMoznost As String)
         Dim frm = New PodgPlanC(AktMoznost)
+        frm.KojIzv = "ANAL"
         frm.MdiParent = oForm
         frm.Show()
         PoslForm = frm

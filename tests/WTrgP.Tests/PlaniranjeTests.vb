@@ -480,4 +480,26 @@ Public Class PlaniranjeTests
         ' The sugar's invoice (type 10) of December.
         Assert.Contains(Redovi, Function(r) r.StartsWith("12|20|"))
     End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaPlanskiteCenovnici()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPlanC)(Poraki, SqlStandIn.Meni("a-anal_plancen"),
+            Sub(p)
+                Vnesi(p, "txtGOrgEd", "PL")
+                CType(SqlStandIn.Kontrola(p, "chIzmNaDat"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) = "001002").
+                    Select(Function(r) String.Join("|", {"PretCena", "Cena", "Razlika"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The sugar's planned price went from 58 to 62 with the list of 1 January.
+        Assert.Equal({"|58|58", "58|62|4"}, Redovi)
+        Assert.Contains("EXEC sp_Analitika_PlanCeni @Sifra_OE=NULL, @Koi_OE='PL'", Sql.Log())
+    End Sub
 End Class

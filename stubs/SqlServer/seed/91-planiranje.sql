@@ -86,3 +86,5 @@ CREATE TABLE CenNabPoArt (
 );
 -- Flour 001001's cost price for October 2026.
 INSERT INTO CenNabPoArt VALUES ('001001', 2026, 10, 28, 2, 1, 4, 0.5);
+-- The shops' earlier list of 1 June 2025: sugar at 58.
+INSERT INTO CeniPlanski VALUES ('PL', '2025-06-01 00:00:00', '001002', 58, 'N');
