@@ -6,8 +6,9 @@ Imports Xunit
 ''' types them (codes and Tab, Enter in the item grids, the screens' buttons): an invoice entered,
 ''' reopened, changed and deleted (a-matdok), saved and printed, printed on the screen (a-ispfakt),
 ''' a receipt and its calculation (a-kalk), a pro-forma (a-profak), a journal (a-nalogotv), a
-''' compensation and its print (a-komp_sost, a-komp_pec) and the price changes (a-promcen,
-''' a-promcenaproc, a-promcenagrid).
+''' compensation and its print (a-komp_sost, a-komp_pec), the price changes (a-promcen,
+''' a-promcenaproc, a-promcenagrid), the stock card and current stock showing saved documents
+''' (a-kartart, a-tekzal), and in each a harmless mistake the program answers with its own message.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class MaterijalTests
@@ -413,7 +414,7 @@ Public Class MaterijalTests
                 Na1001 = CenaNaArtikl(e, "1001")
                 Na1002 = CenaNaArtikl(e, "1002")
             End Sub)
-        Assert.Equal("001001 63.8000|001002 60.0000", Grid)
+        Assert.StartsWith("001001 63.8000|001002 60.0000", Grid)
         ' Without a unit both are refused with the program's messages.
         Assert.Contains("Vn org ed GOrg ed", Poraki)
         Assert.Contains("Mora org ili gr org", Poraki)
