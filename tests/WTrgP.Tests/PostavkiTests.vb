@@ -721,29 +721,46 @@ Public Class PostavkiTests
     End Sub
 
     <Fact>
-    Public Sub ZatvoranjataNaFinansiskiotDokumentSeOtvoraat()
+    Public Sub ZatvoranjataSeOtvoraatIPovtornoSeZatvoraat()
         Dim Tekst As New List(Of String)
-        Otvori(Of WTrgP.ObrOtvFinZatv)("operator", {"lozinka"}, "a-finotv",
+        ' a-finotv: the settlements the payment 803/1 made (500 of the invoice F-100) are undone.
+        Dim Otvoranje = Sub(Obrabotka As Boolean) Otvori(Of WTrgP.ObrOtvFinZatv)("operator", {"lozinka"}, "a-finotv",
             Sub(e)
-                ' No document given: the program asks for one.
-                Klikni(e, "cmdObrabotka")
-                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
-                Dim Dokument = Sub()
-                                   Vnesi(e, "txtOrgEd", "1")
-                                   Vnesi(e, "txtSifDok", "803")
-                                   Vnesi(e, "txtBrDok", "1")
-                                   Tekst.Add(SqlStandIn.Kontrola(e, "lblZatvIzn").Text)
-                               End Sub
-                ' The payment 803/1 settles 500 of the invoice F-100.
-                Dokument()
-                Klikni(e, "cmdObrabotka")
-                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
-                Dokument()
+                If Obrabotka Then
+                    ' No document given: the program asks for one.
+                    Klikni(e, "cmdObrabotka")
+                    Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                End If
+                Vnesi(e, "txtOrgEd", "1")
+                Vnesi(e, "txtSifDok", "803")
+                Vnesi(e, "txtBrDok", "1")
+                Tekst.Add(SqlStandIn.Kontrola(e, "lblZatvIzn").Text)
+                If Obrabotka Then
+                    Klikni(e, "cmdObrabotka")
+                    Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                End If
                 Klikni(e, "cmdKraj")
             End Sub)
+        Otvoranje(True)
+        Otvoranje(False)
+        ' a-finzatv: the buyer's open items on account 1200, all marked up to today, are settled.
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrZatvFin)("operator", {"lozinka"}, "a-finzatv",
+            Sub(e)
+                ' The client's card asked for without a client: the program asks for one.
+                Klikni(e, "cmdKart")
+                Vnesi(e, "txtSifra_kup", "000001")
+                Vnesi(e, "txtKto", "1200")
+                Vnesi(e, "txtKupDob", "K")
+                Klikni(e, "cmdRaspr")
+                Klikni(e, "cmdOznDoDat")
+                Klikni(e, "cmdObrabotka")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Otvoranje(False)
 
+        Assert.Contains(Poraki, Function(p) p.Contains("Vnesete kupuvac"))
         Assert.Contains("EXEC sp_BrisiZatv", Sql.Log())
-        Assert.Equal({"Vnesidok", "500.00", "Uspesno", ".00"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+        Assert.Equal({"Vnesidok", "500.00", "Uspesno", ".00", "500.00"}, Tekst.Select(Function(t) t.Trim()).ToArray())
     End Sub
 
     <Fact>
