@@ -649,6 +649,8 @@ Public Class PostavkiTests
             Sub(e)
                 Vnesi(e, "txtVlIz", "I")
                 Vnesi(e, "txtTipNal", "10")
+                Vnesi(e, "txtBrNalOd", "2")
+                Vnesi(e, "txtBrNalDo", "2")
                 Klikni(e, "cmdPrikazi")
                 Redovi.Add(RedoviVoIzvestaj())
                 Klikni(e, "cmdKraj")
@@ -656,7 +658,7 @@ Public Class PostavkiTests
 
         Assert.Contains("EXEC sp_Specif_Nal @Sifra_Nal=10", Sql.Log())
         Assert.Contains("EXEC sp_SpecifMatNal @Sifra_Nal=10", Sql.Log())
-        ' Buyer 000001's invoice F-100 and payment in journal 10; the goods invoice 10/1 out.
+        ' Buyer 000001's invoice F-100 and payment in journal 10; the goods invoice 10/1 out, in 10/2.
         Assert.Equal({2, 1}, Redovi.ToArray())
     End Sub
 
@@ -789,5 +791,22 @@ Public Class PostavkiTests
 
         Assert.Contains("EXEC sp_IzmeniKnizenDok @Sifra_OE='1', @Sifra_Dok='10', @Broj_Dok='1'", Sql.Log())
         Assert.Equal({"Dokneazur", "Uspesno", "15"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub LeviotMeniSeSkrivaIPovtornoSeVkluciva()
+        Dim Sostojbi As New List(Of String)
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka") Else f.Close(),
+            Sub(g)
+                Dim Levo As Control = SqlStandIn.Kontrola(g, "pnlLevoPrv")
+                For i As Integer = 0 To 2
+                    If i > 0 Then WTrgP.MeniAktSite.MeniAkt("a-akt-levo", "", "", "", Nothing, Nothing)
+                    Sostojbi.Add(Levo.Visible & " " & (Levo.Controls.Count > 0))
+                Next
+            End Sub))
+
+        ' The left menu's panel goes with its entries, and comes back (empty until the next screen
+        ' fills it).
+        Assert.Equal({"True True", "False False", "True False"}, Sostojbi.ToArray())
     End Sub
 End Class
