@@ -809,4 +809,39 @@ Public Class PostavkiTests
         ' fills it).
         Assert.Equal({"True True", "False False", "True False"}, Sostojbi.ToArray())
     End Sub
+
+    <Fact>
+    Public Sub DozvoleniteGrupiArtikliNaGrupataOrganizacioniEdinici()
+        Dim Redovi As New List(Of String)
+        Dim Grupa = Sub(e As WTrgP.MaskDozvOrgArt) Vnesi(e, "txtSifGrOrg", "PL")
+        ' Without Konfig's tip_dozvorgart the program refuses the screen.
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskDozvOrgArt)("operator", {"lozinka"}, "a-dozvorgart", Sub(e) Redovi.Add("otvoreno"))
+        ' The setting (by article groups) given through a-konfigizm; the next login reads it.
+        Otvori(Of WTrgP.ObrKonfigIzm)("operator", {"lozinka"}, "a-konfigizm",
+            Sub(e)
+                Vnesi(e, "txtPole", "tip_dozvorgart")
+                Vnesi(e, "txtGolemina", "10")
+                Vnesi(e, "txtVrednost", "GR")
+                Vnesi(e, "txtAkcija", "D")
+                Klikni(e, "cmdObrabotka")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Otvori(Of WTrgP.MaskDozvOrgArt)("operator", {"lozinka"}, "a-dozvorgart",
+            Sub(e)
+                ' The shops' group may work with group 002 (drinks) only.
+                Grupa(e)
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "lstDozvOrgArt")
+                Lista.Stavi("dozv", 2, "D")
+                Klikni(e, "cmdPotv")
+                Grupa(e)
+                For i As Integer = 1 To 2
+                    Redovi.Add(Lista.Pole("gr", i) & " " & Lista.Pole("dozv", i))
+                Next
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Nedov ovlast"))
+        Assert.Contains("EXEC SP_ZacuvajDozvOrgArt @Sif_GrOrg='PL', @Sifra_Gr='002'", Sql.Log())
+        Assert.Equal({"001 N", "002 D"}, Redovi.ToArray())
+    End Sub
 End Class

@@ -107,3 +107,8 @@ CREATE TABLE KonfDat (Delov_God INT, Zatvoreno_Do DATETIME, Idni_Denovi_Nal INT,
 CREATE TRIGGER KonfDat_Dokr BEFORE INSERT ON Dokr
 WHEN EXISTS (SELECT 1 FROM KonfDat WHERE Ogranicuva = 'D' AND date(NEW.Datum_dok) <= date(Zatvoreno_Do))
 BEGIN SELECT RAISE(ABORT, 'The INSERT statement conflicted with the CHECK constraint "CK_Dokr_Zatvoreno_Do".'); END;
+
+-- Articles a group of units may work with (a-dozvorgart), by the kind Konfig tip_dozvorgart names:
+-- groups (GR), subgroups (PODG), a division (DR1-DR5, Tuga_Sini) or code ranges (SIF).
+CREATE TABLE DozvOrgArt (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_Gr NVARCHAR(10), Sifra_Podg NVARCHAR(10),
+    Tuga_Sini NVARCHAR(10), Sifra_Od NVARCHAR(20), Sifra_Do NVARCHAR(20));
