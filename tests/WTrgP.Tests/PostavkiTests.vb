@@ -844,4 +844,30 @@ Public Class PostavkiTests
         Assert.Contains("EXEC SP_ZacuvajDozvOrgArt @Sif_GrOrg='PL', @Sifra_Gr='002'", Sql.Log())
         Assert.Equal({"001 N", "002 D"}, Redovi.ToArray())
     End Sub
+
+    <Fact>
+    Public Sub TekovniotBrojNaNalogotSeMenuva()
+        Dim Tekst As String = "", Broj As String = "", Datum As Date
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrPromBrNal)("operator", {"lozinka"}, "a-prombrnal",
+            Sub(e)
+                ' Type 10's row: a journal not entered is refused, 10/5 is taken with its date.
+                Vnesi(e, "txtBrNal", "9")
+                Vnesi(e, "txtBrNal", "5")
+                Klikni(e, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Otvori(Of WTrgP.ObrPromBrNal)("operator", {"lozinka"}, "a-prombrnal",
+            Sub(e)
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "MojList")
+                Broj = Lista.Pole("sifnal", 1) & "/" & Lista.Pole("brnal", 1)
+                Datum = Lista.PoleDatum("datnal", 1)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("OVOJ NALOG NE POSTOI"))
+        Assert.Contains("Vkupno vneseni promeni 1", Tekst)
+        Assert.Equal("10/5", Broj)
+        Assert.Equal(New Date(2025, 12, 31), Datum)
+    End Sub
 End Class

@@ -112,3 +112,9 @@ BEGIN SELECT RAISE(ABORT, 'The INSERT statement conflicted with the CHECK constr
 -- groups (GR), subgroups (PODG), a division (DR1-DR5, Tuga_Sini) or code ranges (SIF).
 CREATE TABLE DozvOrgArt (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_Gr NVARCHAR(10), Sifra_Podg NVARCHAR(10),
     Tuga_Sini NVARCHAR(10), Sifra_Od NVARCHAR(20), Sifra_Do NVARCHAR(20));
+-- Journal 10/5, where the count's surplus document is posted (a-prombrnal may make it the current one).
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (10, 5, '2025-12-31');
+-- ObrPromBrNal sets BrNal.Datum_Nal from text 'MM/dd/yyyy' (Konv.VoSqlDat), which SQL Server turns
+-- into a date as it stores it; so here.
+CREATE TRIGGER BrNal_Datum AFTER UPDATE OF Datum_Nal ON BrNal WHEN NEW.Datum_Nal LIKE '__/__/____'
+BEGIN UPDATE BrNal SET Datum_Nal = substr(NEW.Datum_Nal, 7, 4) || '-' || substr(NEW.Datum_Nal, 1, 2) || '-' || substr(NEW.Datum_Nal, 4, 2) WHERE Sifra_Nal = NEW.Sifra_Nal; END;
