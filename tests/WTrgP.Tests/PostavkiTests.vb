@@ -870,4 +870,16 @@ Public Class PostavkiTests
         Assert.Equal("10/5", Broj)
         Assert.Equal(New Date(2025, 12, 31), Datum)
     End Sub
+
+    <Fact>
+    Public Sub KrajGoZatvoraProgramot()
+        Dim Zatvoren As Boolean
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka") Else f.Close(),
+            Sub(g)
+                WTrgP.MeniAktSite.MeniAkt("a-kraj", "", "", "", Nothing, Nothing)
+                Zatvoren = g.IsDisposed OrElse Not g.Visible
+            End Sub))
+
+        Assert.True(Zatvoren)
+    End Sub
 End Class
