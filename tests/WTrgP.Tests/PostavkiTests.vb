@@ -4,9 +4,10 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The jobs of menu Pocetno (password, privileges, configuration, backup, system log) and of the
+''' The jobs of menus Pocetno (password, privileges, configuration, settings, backup, system log),
+''' Podesuvanja (journals), Drugi raboti (postings, settlements) and Servisni proc. and of the
 ''' stock counts, run from their menu entries against the SQL Server stand-in, each with one
-''' harmless mistake that the program answers with its own message.
+''' harmless mistake that the program answers with its own message where it has one.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class PostavkiTests
@@ -881,5 +882,29 @@ Public Class PostavkiTests
             End Sub))
 
         Assert.True(Zatvoren)
+    End Sub
+
+    <Fact>
+    Public Sub KnizenjetoNaDokumentotSeOtvora()
+        Dim Tekst As New List(Of String)
+        Dim Nalog As Object = Nothing
+        Otvori(Of WTrgP.ObrOtvKniz)("operator", {"lozinka"}, "a-otvkniz",
+            Sub(e)
+                ' No document: the program asks for one.
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                ' The goods receipt 20/1, posted in journal 10/1 (10/7 once renumbered).
+                Vnesi(e, "txtOrgEd", "1")
+                Vnesi(e, "txtSifDok", "20")
+                Vnesi(e, "txtBrDokOd", "1")
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)(0))
+                Nalog = Procitaj("SELECT Broj_nal FROM Dokr WHERE Sifra_oe = 1 AND Sifra_dok = 20 AND Broj_dok = 1")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("SQL: UPDATE DOKR SET Broj_nal = NULL, VoRekap = NULL WHERE SIFRA_OE = 1 AND SIFRA_DOK = 20 AND BROJ_DOK = 1", Sql.Log())
+        Assert.Equal({"Vnesidok", "Otvoren 1-20/1"}, Tekst.ToArray())
+        Assert.Equal(DBNull.Value, Nalog)
     End Sub
 End Class

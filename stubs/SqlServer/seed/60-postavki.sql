@@ -118,3 +118,6 @@ INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (10, 5, '2025-12-31')
 -- into a date as it stores it; so here.
 CREATE TRIGGER BrNal_Datum AFTER UPDATE OF Datum_Nal ON BrNal WHEN NEW.Datum_Nal LIKE '__/__/____'
 BEGIN UPDATE BrNal SET Datum_Nal = substr(NEW.Datum_Nal, 7, 4) || '-' || substr(NEW.Datum_Nal, 1, 2) || '-' || substr(NEW.Datum_Nal, 4, 2) WHERE Sifra_Nal = NEW.Sifra_Nal; END;
+-- Whether a goods document went into a recapitulation journal; reopening its posting
+-- (a-otvkniz) clears it with the journal number.
+ALTER TABLE Dokr ADD COLUMN VoRekap NVARCHAR(1);
