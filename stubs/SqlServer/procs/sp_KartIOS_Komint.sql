@@ -6,10 +6,10 @@
 -- settling of open items (ObrZatvFin, a-finzatv) also reads the days to pay, the rate and AnID.
 SELECT Sifra_OE AS sifra_oe, Sifra_Dok AS sifra_dok, ImeDok AS imedok, Broj_Dok AS broj_dok, BrojDok AS brojdok,
        Datum_Dok AS datum_dok, Datum_Dosp AS datum_dosp, Datum_Nal AS datum_nal, Sifra_Nal AS sifra_nal, Broj_Nal AS broj_nal,
-       Sifra_Kup AS sifra_kup, ImeKup AS imekup, Kto AS kto, Opis AS opis,
+       Sifra_Kup AS sifra_kup, ImeKup AS imekup, Kto AS kto,
+       CAST(julianday(Datum_Dosp) - julianday(date(Datum_Dok)) AS INTEGER) AS rok, 0 AS kurs, CASE WHEN Izvor = 'F' THEN DokID END AS anid, Opis AS opis,
        Dolzi AS dolzi, Pobaruva AS pobaruva, Plateno_Dolzi AS plateno_dolzi, Plateno_Pobar AS plateno_pobar,
-       Dolzi - Plateno_Dolzi - (Pobaruva - Plateno_Pobar) AS otvoreno,
-       CAST(julianday(Datum_Dosp) - julianday(date(Datum_Dok)) AS INTEGER) AS rok, 0 AS kurs, CASE WHEN Izvor = 'F' THEN DokID END AS anid
+       Dolzi - Plateno_Dolzi - (Pobaruva - Plateno_Pobar) AS otvoreno
 FROM KomintDok
 WHERE Sifra_Kup = @Sifra_Kup AND (@Sifra_Za IS NULL OR Sifra_Za = CAST(@Sifra_Za AS TEXT))
   AND (@Datum_Dok_Od IS NULL OR Datum_Dok >= @Datum_Dok_Od) AND (@Datum_Dok_Do IS NULL OR Datum_Dok <= @Datum_Dok_Do)
