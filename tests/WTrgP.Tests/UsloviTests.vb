@@ -217,4 +217,30 @@ Public Class UsloviTests
         Assert.Equal({"D-26/0 002001 73 1000 0"}, Redovi)
         Assert.Contains("EXEC sp_SpecCenDogSta @Sifra_Kup='000001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ProdaznoMestoSeZacuvuvaSoSopstvenSerijskiBroj()
+        Dim Vrednosti As String = "", Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-prodmest", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifra", "100002")
+                Vnesi(m, "txtOpis", "Frizider 200 l")
+                Vnesi(m, "txtLitri", "200")
+                ' The seeded refrigerator 100001 already has this serial number: refused with the program's message.
+                Vnesi(m, "txtBrMotor", "M-1001")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtBrMotor", "M-1002")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra", "100002")
+                Vrednosti = String.Join("|", {"txtOpis", "txtLitri", "txtBrMotor"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                ' The reopened record counts as touched, so closing would ask whether to drop the changes.
+                m.Dispose()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Single(Poraka)
+        Assert.EndsWith(" 100001", Poraka(0))
+        Assert.Equal("Frizider 200 l|200|M-1002", Vrednosti)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajProdMest @Sifra_Mest='100002'")))
+    End Sub
 End Class

@@ -50,3 +50,30 @@ INSERT INTO CenDog (Sifra_Kup, TipKup, DogBr, Tip_Cenovnik, PocDatum, KrajDatum,
 VALUES ('000001', 'ALL', 'D-26/0', 'I', '2026-01-01', '2026-12-31', 30, 1, 'D', 'Dogovor 2026', '');
 INSERT INTO CenDogSta (Sifra_Kup, TipKup, DogBr, Rbr, Sifra_Art, Cena, DanCena, Uces, Kolic_Dog, AktivenSta, Opis_Cena)
 VALUES ('000001', 'ALL', 'D-26/0', 0, '002001', 73, 'N', 0, 1000, 'D', '');
+
+-- Points of sale (MaskProdMest, a-prodmest): the columns BazaProdMest keeps beside the code and
+-- name of wtrg.sql's ProdMest, and its record view; a refrigerator placed with the buyer.
+ALTER TABLE ProdMest ADD COLUMN Opis2 NVARCHAR(100);
+ALTER TABLE ProdMest ADD COLUMN Sifra_Kup NVARCHAR(10);
+ALTER TABLE ProdMest ADD COLUMN Sifra_Obj NVARCHAR(10);
+ALTER TABLE ProdMest ADD COLUMN DaliAktiven NVARCHAR(1) DEFAULT 'D';
+ALTER TABLE ProdMest ADD COLUMN DaliSporen NVARCHAR(1) DEFAULT 'N';
+ALTER TABLE ProdMest ADD COLUMN Posrednik NVARCHAR(10);
+ALTER TABLE ProdMest ADD COLUMN Litri INT DEFAULT 0;
+ALTER TABLE ProdMest ADD COLUMN BarKod NVARCHAR(50);
+ALTER TABLE ProdMest ADD COLUMN BrMotor NVARCHAR(50);
+ALTER TABLE ProdMest ADD COLUMN Sif_TipProdM INT;
+ALTER TABLE ProdMest ADD COLUMN Sifra_Golemina INT;
+ALTER TABLE ProdMest ADD COLUMN Proizv NVARCHAR(10);
+ALTER TABLE ProdMest ADD COLUMN Godina INT;
+ALTER TABLE ProdMest ADD COLUMN Dimenzii NVARCHAR(50);
+ALTER TABLE ProdMest ADD COLUMN Led NVARCHAR(1);
+ALTER TABLE ProdMest ADD COLUMN Zabel NVARCHAR(2000);
+ALTER TABLE ProdMest ADD COLUMN Sifra_Pat INT;
+ALTER TABLE ProdMest ADD COLUMN Sifra_Pat_Zaliha NVARCHAR(10);
+-- The names of the kind and size come from their own code tables when the record reader asks for
+-- them (ImeTugaSifra); BazaProdMest fills them otherwise.
+CREATE VIEW Matic_ProdMest AS SELECT *, NULL AS ImeTipProdM, NULL AS ImeGolemina, Sifra_Mest AS Kluc FROM ProdMest;
+CREATE TRIGGER Matic_ProdMest_Brisi INSTEAD OF DELETE ON Matic_ProdMest BEGIN DELETE FROM ProdMest WHERE Sifra_Mest = OLD.Kluc; END;
+INSERT INTO ProdMest (Sifra_Mest, Opis, Sifra_Kup, Litri, BarKod, BrMotor, Godina, Led)
+VALUES ('100001', 'Frizider 300 l', '000001', 300, '2900000100016', 'M-1001', 2024, 'N');
