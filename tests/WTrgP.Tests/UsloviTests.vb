@@ -243,4 +243,31 @@ Public Class UsloviTests
         Assert.Equal("Frizider 200 l|200|M-1002", Vrednosti)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajProdMest @Sifra_Mest='100002'")))
     End Sub
+
+    <Fact>
+    Public Sub ZadolzuvanjeNaProdaznoMestoGoPostavuvaKajKomintentot()
+        Dim Poraka As New List(Of String), Kupuvac As String = ""
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-vnes_prodmest", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtBrojDok", "")
+                Vnesi(m, "txtVlIzlPros", "I")
+                Vnesi(m, "txtSifra_Mest", "100003")
+                Vnesi(m, "txtSifra_Kup", "000001")
+                ' Placing it with a client needs the representative: the program says so and saves nothing.
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra_Pat", "71")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                ' The point of sale as the program reads it now.
+                Dim Mesto As New WTrgP.BazaProdMest()
+                Dim Gr As WTrgP.Greski
+                If Mesto.Podigni("100003", WTrgP.PodigniOpcii.Postoecki, Gr) Then Kupuvac = Mesto.Sifra_Kup
+                ' The screen starts the next document at once; closing it would ask whether to drop it.
+                m.Dispose()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({"Vnesete patnik"}, Poraka)
+        Assert.Equal("000001", Kupuvac.Trim())
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajStaProdMest @Broj_Dok=2 OUTPUT, @Sifra_Mest='100003'")))
+    End Sub
 End Class

@@ -77,3 +77,16 @@ CREATE VIEW Matic_ProdMest AS SELECT *, NULL AS ImeTipProdM, NULL AS ImeGolemina
 CREATE TRIGGER Matic_ProdMest_Brisi INSTEAD OF DELETE ON Matic_ProdMest BEGIN DELETE FROM ProdMest WHERE Sifra_Mest = OLD.Kluc; END;
 INSERT INTO ProdMest (Sifra_Mest, Opis, Sifra_Kup, Litri, BarKod, BrMotor, Godina, Led)
 VALUES ('100001', 'Frizider 300 l', '000001', 300, '2900000100016', 'M-1001', 2024, 'N');
+-- A second refrigerator still in the warehouse and a sales representative who places them.
+INSERT INTO ProdMest (Sifra_Mest, Opis, Litri, BrMotor, Led) VALUES ('100003', 'Frizider 150 l', 150, 'M-1003', 'N');
+INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (71, 'Patnik Sever', 'D');
+
+-- Movements of the points of sale (MaskStaProd, a-vnes_prodmest; BazaStaProd): numbered documents
+-- (VlIzlPros I placed with a client, V returned, O written off, A active again, P disputed,
+-- E no longer disputed, Z given to a representative's stock, R taken back from it).
+CREATE TABLE StaProdMest (
+    Broj_Dok INT PRIMARY KEY, Sifra_Mest NVARCHAR(6) COLLATE NOCASE, Datum_Dok DATETIME, Opis, Sifra_Kup NVARCHAR(10),
+    Sifra_Obj, Sifra_Ser, VlIzlPros NVARCHAR(1), Iznos DECIMAL DEFAULT 0, identif_br, Sifra_Pat INT, Sifra_Pat_Zaliha,
+    Korisnik, Vreme DATETIME);
+INSERT INTO StaProdMest (Broj_Dok, Sifra_Mest, Datum_Dok, Opis, Sifra_Kup, VlIzlPros, Iznos, Sifra_Pat, Korisnik)
+VALUES (1, '100001', '2026-11-03', 'Postaven kaj kupuvacot', '000001', 'I', 0, 71, 'operator');
