@@ -270,4 +270,13 @@ Public Class UsloviTests
         Assert.Equal("000001", Kupuvac.Trim())
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajStaProdMest @Broj_Dok=2 OUTPUT, @Sifra_Mest='100003'")))
     End Sub
+
+    <Fact>
+    Public Sub PregledNaProdazniMestaKajKomintentot()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPregProdMest)(SqlStandIn.Meni("a-preg_prodmest"), {"txtKom"}, {"000001"}, "Sifra_Mest", "Sifra_Kup", "Litri", "BrMotor")
+        Assert.Empty(Poraki)
+        ' The seeded refrigerator; the placement test of this class may add 100003.
+        Assert.Equal("100001 000001 300 M-1001", Redovi(0))
+        Assert.Contains("EXEC sp_PregledProdMest @Sifra_Mest=NULL, @Sifra_Kup='000001'", Sql.Log())
+    End Sub
 End Class
