@@ -279,4 +279,15 @@ Public Class UsloviTests
         Assert.Equal("100001 000001 300 M-1001", Redovi(0))
         Assert.Contains("EXEC sp_PregledProdMest @Sifra_Mest=NULL, @Sifra_Kup='000001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KarticaNaProdaznoMesto()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPregProdMest)(Sub()
+                                                                      Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-kart_prodmest", "", "", "", Nothing, Nothing)
+                                                                      CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                                                                  End Sub, {"txtSifMest"}, {"100001"}, "Sifra_Mest", "Broj_Dok", "VlIzlPros", "Sifra_Kup", "ImePat")
+        Assert.Empty(Poraki)
+        Assert.Equal("100001 1 I 000001 Patnik Sever", Redovi(0))
+        Assert.Contains("EXEC sp_AnalProdMest @Sifra_Mest=100001", Sql.Log())
+    End Sub
 End Class
