@@ -71,9 +71,9 @@ ALTER TABLE ProdMest ADD COLUMN Led NVARCHAR(1);
 ALTER TABLE ProdMest ADD COLUMN Zabel NVARCHAR(2000);
 ALTER TABLE ProdMest ADD COLUMN Sifra_Pat INT;
 ALTER TABLE ProdMest ADD COLUMN Sifra_Pat_Zaliha NVARCHAR(10);
--- The names of the kind and size come from their own code tables when the record reader asks for
--- them (ImeTugaSifra); BazaProdMest fills them otherwise.
-CREATE VIEW Matic_ProdMest AS SELECT *, NULL AS ImeTipProdM, NULL AS ImeGolemina, Sifra_Mest AS Kluc FROM ProdMest;
+-- The names of the kind and size from their code tables (10-osnovni.sql).
+CREATE VIEW Matic_ProdMest AS SELECT m.*, t.ImeTipProdM, g.ImeGolemina, m.Sifra_Mest AS Kluc FROM ProdMest m
+    LEFT JOIN TipProdMesto t ON t.Sif_TipProdM = m.Sif_TipProdM LEFT JOIN FrizGolemina g ON g.Sifra_Golemina = m.Sifra_Golemina;
 CREATE TRIGGER Matic_ProdMest_Brisi INSTEAD OF DELETE ON Matic_ProdMest BEGIN DELETE FROM ProdMest WHERE Sifra_Mest = OLD.Kluc; END;
 INSERT INTO ProdMest (Sifra_Mest, Opis, Sifra_Kup, Litri, BarKod, BrMotor, Godina, Led)
 VALUES ('100001', 'Frizider 300 l', '000001', 300, '2900000100016', 'M-1001', 2024, 'N');
