@@ -290,4 +290,25 @@ Public Class UsloviTests
         Assert.Equal("100001 1 I 000001 Patnik Sever", Redovi(0))
         Assert.Contains("EXEC sp_AnalProdMest @Sifra_Mest=100001", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PromenaNaFiksnaCenaJaMenuvaCenataNaArtiklot()
+        Dim Poraka As String = "", Cena As Decimal
+        Sql.VoEkran(Of WTrgP.ObrPromFixCArt)(Poraki, SqlStandIn.Meni("a-promfixcart"),
+            Sub(e)
+                Vnesi(e, "txtSifArt", "001001")
+                ' Flour's first price, 55 in the catalogue.
+                Vnesi(e, "txtCena1", "57")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Dim Art As New WTrgP.BazaArtikl()
+                Dim Gr As WTrgP.Greski
+                If Art.Podigni("001001", WTrgP.PodigniOpcii.Postoecki, Gr) Then Cena = Art.Dogcena
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.DoesNotContain("Greska", Poraka)
+        Assert.Equal(57D, Cena)
+        Assert.Contains("EXEC sp_PromRazlFixArt @Sifra_art='001001', @Datum_VaziOd=", Sql.Log())
+        Assert.Contains("@StaraCena=55.0000, @NovaCena=57, @KojaCena='1', @SmeniTekCena='D'", Sql.Log())
+    End Sub
 End Class
