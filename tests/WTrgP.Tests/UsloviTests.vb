@@ -311,4 +311,25 @@ Public Class UsloviTests
         Assert.Contains("EXEC sp_PromRazlFixArt @Sifra_art='001001', @Datum_VaziOd=", Sql.Log())
         Assert.Contains("@StaraCena=55.0000, @NovaCena=57, @KojaCena='1', @SmeniTekCena='D'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub RabatiNaPodgrupaPoTipKupuvacSeZacuvuvaat()
+        Dim Posle As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-cenpodgr", "", "", "", Nothing, Nothing)
+                ' Subgroup 000001: wholesale (71) has 3 % stored, retail (72) none yet.
+                Vnesi(m, "txtKluc", "000001")
+                VnesiRed(m, "lstStavki", 2, {"uces"}, {"txtUces"}, {"7"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtKluc", "000001")
+                Posle = Redovi(m, "lstStavki", "sifra", "uces")
+                ' The reopened grid counts as touched, so closing would ask whether to drop the changes.
+                m.Dispose()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Empty(Poraka)
+        Assert.Equal({"71|3", "72|7"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Sifra_podelba='000001', @TipKup='72', @Cena=0, @Uces=7", Sql.Log())
+    End Sub
 End Class

@@ -90,3 +90,10 @@ CREATE TABLE StaProdMest (
     Korisnik, Vreme DATETIME);
 INSERT INTO StaProdMest (Broj_Dok, Sifra_Mest, Datum_Dok, Opis, Sifra_Kup, VlIzlPros, Iznos, Sifra_Pat, Korisnik)
 VALUES (1, '100001', '2026-11-03', 'Postaven kaj kupuvacot', '000001', 'I', 0, 71, 'operator');
+
+-- Discounts of a subgroup's articles by client type (MaskCenPodgr, a-cenpodgr; Tip_Podelba P a
+-- subgroup, B a brand) and two client types to give them to.
+CREATE TABLE CenPoPodgr (Sifra_Podelba NVARCHAR(6) COLLATE NOCASE, TipKup NVARCHAR(10) COLLATE NOCASE, Tip_Podelba NVARCHAR(1),
+    Cena DECIMAL DEFAULT 0, Uces DECIMAL DEFAULT 0, Uces2 DECIMAL DEFAULT 0, PRIMARY KEY (Sifra_Podelba, TipKup, Tip_Podelba));
+INSERT INTO TipKomint (Sifra_Tip, ImeTip, Alt_ImeTip) VALUES ('71', 'Golemoprodazba', ''), ('72', 'Maloprodazba', '');
+INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000001', '71', 'P', 3, 0);
