@@ -332,4 +332,12 @@ Public Class UsloviTests
         Assert.Equal({"71|3", "72|7"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Sifra_podelba='000001', @TipKup='72', @Cena=0, @Uces=7", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PecatenjeNaDogovorenCenovnik()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgCenDog)(SqlStandIn.Meni("a-pec_cenpokomint_dog"), {"txtKom", "txtDogBr"}, {"000001", "D-26/0"}, "DogBr", "Sifra_Art", "Cena", "Kolic_Dog")
+        Assert.Empty(Poraki)
+        Assert.Equal({"D-26/0 002001 73 1000"}, Redovi)
+        Assert.Contains("EXEC sp_PecSpecCenDog @Sifra_Kup='000001', @TipKup=NULL, @DogBr='D-26/0'", Sql.Log())
+    End Sub
 End Class
