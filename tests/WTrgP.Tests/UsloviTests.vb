@@ -340,4 +340,32 @@ Public Class UsloviTests
         Assert.Equal({"D-26/0 002001 73 1000"}, Redovi)
         Assert.Contains("EXEC sp_PecSpecCenDog @Sifra_Kup='000001', @TipKup=NULL, @DogBr='D-26/0'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub OdobrenieSePecatiOdZacuvaniotFinansiskiDokument()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String), PoTip10 As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-odob_zadol", "", "", "", Nothing, Nothing)
+                ' An invoice (type 10) is a stock document: the program refuses to print it as a note.
+                Vnesi(p, "txtOrgEd", "1") : Vnesi(p, "txtSifraDok", "10") : Vnesi(p, "txtBrDok", "1")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                PoTip10 = Poraka.ToArray() : Poraka.Clear()
+                ' The stored financial invoice 1/801/1 to client 000001: 1180 with 180 VAT.
+                Vnesi(p, "txtSifraDok", "801")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join(" ", {"Sifra_Kup", "ImeKup", "Iznos", "Danok"}.Select(Function(k) Convert.ToString(r.Cells(k).Value)))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({"Ne moze zadol"}, PoTip10)
+        Assert.Empty(Poraka)
+        Assert.Equal({"000001 Kupuvac 1180 180.00"}, Redovi)
+        Assert.Contains("EXEC sp_Odobrenie @Sifra_OE=1, @Sifra_Dok=801, @Broj_Dok=1", Sql.Log())
+        Assert.DoesNotContain("EXEC sp_Odobrenie @Sifra_OE=1, @Sifra_Dok=10,", Sql.Log())
+    End Sub
 End Class
