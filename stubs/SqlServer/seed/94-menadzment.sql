@@ -1,0 +1,33 @@
+-- Stand-in seed for the foreign-currency documents (a-devkalk: BazaDevKalk) and the management
+-- reports of issue 23: the currency calculation's header (DevKalk, keyed by unit, type, number)
+-- and its items in the currency with the costs spread on them (DevStavk). The calculation's
+-- material document is the ordinary Dokr/Stavr one the screen stores beside it (SP_ZacuvajDokr).
+CREATE TABLE DevKalk (
+    DevKalkID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oe INT, Sifra_Dok INT, Broj_kalk INT, Storno, Datum_dok DATETIME,
+    ECD, Opis, KojaVal, Kurs DECIMAL DEFAULT 0, Sifra_nal INT, Broj_nal INT, Broj_dok INT, TrosVoMatFak,
+    NeFaktTros DECIMAL DEFAULT 0, NeFaktDanok1 DECIMAL DEFAULT 0, NeFaktDanok2 DECIMAL DEFAULT 0,
+    Danok1Opc DECIMAL DEFAULT 0, Danok2Opc DECIMAL DEFAULT 0, Prelevman DECIMAL DEFAULT 0, Prevoz DECIMAL DEFAULT 0,
+    Osiguruv DECIMAL DEFAULT 0, Spedicija DECIMAL DEFAULT 0, BProvizija DECIMAL DEFAULT 0, Carina DECIMAL DEFAULT 0,
+    Drugo DECIMAL DEFAULT 0, PrevozPoTez, Kalo DECIMAL DEFAULT 0, Kasa DECIMAL DEFAULT 0, Akciza DECIMAL DEFAULT 0
+);
+CREATE TABLE DevStavk (
+    Sifra_oe INT, Sifra_Dok INT, Broj_kalk INT, RBr INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Kolic DECIMAL, DevCena DECIMAL, Uces DECIMAL, CenaIznos, PTar, POsn DECIMAL, CarBroj, CarProc DECIMAL,
+    Prelevman DECIMAL, TrPredCar DECIMAL, TrPoCar DECIMAL, ProdCena DECIMAL, DanProdCena, NabCena DECIMAL,
+    EdPlatDan DECIMAL, EdTrosok DECIMAL, KaloProc DECIMAL, EdPrelevman DECIMAL, EdSpedicija DECIMAL,
+    EdBankProviz DECIMAL, EdKalo DECIMAL, DrugiTros DECIMAL, Carina DECIMAL, KontrSer, FaktKolic DECIMAL,
+    Alt_Kolic DECIMAL, SpecCena DECIMAL
+);
+-- Document type 132, the currency calculation (an incoming material document in a currency).
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
+SELECT 132, 'Dev.kalkulacija', 10, 'DEVIZNA KALKULACIJA', 'D', 'D', '+', 'V', '1', '2', 'N', 'N', 'N', 'D', 12
+WHERE NOT EXISTS (SELECT 1 FROM TipDok WHERE Sifra_dok = 132);
+-- The currencies (KrsLista, a-valuti's BazaValuti: code, short name, bank code, country, factor)
+-- with their lookup and record views, and the exchange list (KrsVaznost: the rates that hold
+-- from a date; sp_DajKursZaDatum gives the middle rate a document's date falls under).
+CREATE TABLE KrsLista (SImeVal INT PRIMARY KEY, ImeVal, BankKod, Zemja, Faktor INT DEFAULT 1);
+INSERT INTO KrsLista VALUES (978, 'EUR', 'EUR', 'EU', 1), (840, 'USD', 'USD', 'US', 1);
+CREATE VIEW lkp_KrsLista AS SELECT SImeVal AS Sifra, ImeVal AS Ime, '' AS Ime2 FROM KrsLista;
+CREATE VIEW Matic_KrsLista AS SELECT k.*, k.SImeVal AS Kluc FROM KrsLista k;
+CREATE TABLE KrsVaznost (Datum DATETIME, SImeVal INT, KursKupoven DECIMAL, KursProdazen DECIMAL, KursSreden DECIMAL, KursPazaren DECIMAL);
+INSERT INTO KrsVaznost VALUES ('2026-10-01', 978, 61.3, 61.7, 61.5, 61.5), ('2026-10-01', 840, 56.8, 57.2, 57.0, 57.0);

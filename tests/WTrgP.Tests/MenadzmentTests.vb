@@ -1,0 +1,165 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The foreign-currency documents (a-devkalk) and the management reports of issue 23 from their
+''' menu entries against the SQL Server stand-in, typed as a user types them.
+''' </summary>
+<Collection("WTrgP")>
+Public Class MenadzmentTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ' Logs in, opens the menu code and hands its screen of type T to Akcija. The program's own
+    ' dialogs (MsgKraj, Izbor) are answered "Vo red"; every window that comes up is written down in
+    ' Poraki, and message boxes are closed.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
+                        Sub(f)
+                            Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
+                            Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f))))
+                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub)
+        Assert.True(Glaven)
+    End Sub
+
+    ' The field that has the focus (inside the screen's containers).
+    Private Shared Function Aktivna(ByVal Ekran As Form) As Control
+        Dim c As Control = Ekran.ActiveControl
+        While TypeOf c Is ContainerControl AndAlso CType(c, ContainerControl).ActiveControl IsNot Nothing
+            c = CType(c, ContainerControl).ActiveControl
+        End While
+        Return c
+    End Function
+
+    ' A control the screen keeps in one of its helpers (the item grid of a document).
+    Private Shared Function Pole(ByVal Ekran As Object, ByVal ParamArray Pat() As String) As Control
+        Return CType(Objekt(Ekran, Pat), Control)
+    End Function
+
+    ' What a screen keeps in its (private) fields, along the path of names.
+    Private Shared Function Objekt(ByVal Od As Object, ByVal ParamArray Pat() As String) As Object
+        For Each Ime As String In Pat
+            Dim Tip As Type = Od.GetType()
+            Dim Najdeno As Object = Nothing
+            Do While Najdeno Is Nothing AndAlso Tip IsNot Nothing
+                Dim p = Tip.GetProperty(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Dim f = Tip.GetField(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Najdeno = If(p IsNot Nothing, p.GetValue(Od, Nothing), If(f IsNot Nothing, f.GetValue(Od), Nothing))
+                Tip = Tip.BaseType
+            Loop
+            Od = Najdeno
+        Next
+        Return Od
+    End Function
+
+    ' Keys as a user presses them: Tab moves on, Enter (or F-keys) reaches the field's KeyDown.
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Taster As Keys)
+        If Taster = Keys.Tab Then
+            Ekran.SelectNextControl(Aktivna(Ekran), True, True, True, True)
+        Else
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Aktivna(Ekran), New Object() {New KeyEventArgs(Taster)})
+        End If
+        Application.DoEvents()
+    End Sub
+
+    ' The texts of the labels and text boxes of a window (the program's own dialogs).
+    Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(k) If(TypeOf k Is Label OrElse TypeOf k Is TextBox, {k.Text}, Natpisi(k)))
+    End Function
+
+    ' Types each value into the field that has the focus and presses Taster after it.
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Taster As Keys, ParamArray Vrednosti() As String)
+        For Each v As String In Vrednosti
+            If v IsNot Nothing Then Aktivna(Ekran).Text = v
+            Pritisni(Ekran, Taster)
+        Next
+    End Sub
+
+    ' Opens document unit/type/number in the document screen as typed in its key fields.
+    Private Shared Sub OtvoriDokument(ByVal Ekran As Form, ByVal Oe As String, ByVal Tip As String, ByVal Broj As String)
+        SqlStandIn.Kontrola(Ekran, "txtSifra_oe").Focus()
+        Vnesi(Ekran, Keys.Tab, Oe, Tip, Broj)
+    End Sub
+
+    ' Items typed into the document's grid: article, quantity and price of each, then Enter over the
+    ' row's other columns until the next row's article code.
+    Private Shared Sub VnesiStavki(ByVal Ekran As Form, ParamArray Stavki() As String)
+        Dim Sifra As Control = Pole(Ekran, "MatStavki", "txtSifraArt")
+        Sifra.Focus()
+        For i As Integer = 0 To Stavki.Length - 1 Step 3
+            Vnesi(Ekran, Keys.Enter, Stavki(i), Stavki(i + 1), Stavki(i + 2))
+            For k As Integer = 1 To 10
+                If Aktivna(Ekran) Is Sifra Then Exit For
+                Pritisni(Ekran, Keys.Enter)
+            Next
+        Next
+    End Sub
+
+    ' A new document typed into a-matdok and saved: unit 1, the type, the number it proposes, the
+    ' client and the items (article, quantity, price each). Returns the number.
+    Private Function NovDokument(ByVal Tip As String, ByVal Komint As String, ParamArray Stavki() As String) As String
+        Dim Broj As String = ""
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "1", Tip, Nothing)
+                Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                Vnesi(e, Keys.Tab, Komint)
+                VnesiStavki(e, Stavki)
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Return Broj
+    End Function
+
+    Private Shared Function Dokument(ByVal Ekran As Form) As WTrgP.BazaDokr
+        Return CType(Objekt(Ekran, "MojDokr"), WTrgP.BazaDokr)
+    End Function
+
+    <Fact>
+    Public Sub DeviznaKalkulacijaSeZacuvuvaIOtvora()
+        Dim Broj As String = "", Otvorena As String = ""
+        ' A new calculation of unit 2 (type 132 as the screen proposes, its next number): currency
+        ' EUR by its name, its rate from the exchange list, 50 kg of 001001 at 0.60 EUR.
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", Nothing, Nothing, Nothing, Nothing, "uvoz", Nothing, Nothing, Nothing, "EUR")
+                Broj = SqlStandIn.Kontrola(e, "txtBrKalk").Text
+                SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+                Vnesi(e, Keys.Enter, "1001", "50", "0.6", Nothing)
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_DajKursZaDatum @KojaVal='978'", Log)
+        Assert.Contains("EXEC SP_ZacuvajDevKalk1 @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj & " OUTPUT", Log)
+        Assert.Contains("@Opis='uvoz', @KojaVal='978', @Kurs=61.500000,", Log)
+        ' The purchase price in denars is the currency price at the rate: 0.60 x 61.5 = 36.90.
+        Assert.Contains("@Sifra_Art='001001', @Kolic=50, @DevCena=0.6,", Log)
+        Assert.Contains("@Sifra_art='001001', @Kolic=50, @DokCena=36.9000,", Log)
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", Nothing, Broj, Nothing)
+                Dim k As WTrgP.BazaDevKalk = e.MojDevKalk
+                Otvorena = k.Opis & " " & k.KojaVal & " " & k.Kurs.ToString("0.00") & " " & String.Join(",", k.MatDevStavki.Select(Function(st) st.StSifra_Art & "x" & st.StKolic.ToString("0") & "@" & st.StDevCena.ToString("0.00")))
+            End Sub)
+        Assert.Contains("EXEC sp_MatStavkiOdDevKalk @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
+        Assert.Equal("uvoz 978 61.50 001001x50@0.60", Otvorena)
+    End Sub
+End Class
