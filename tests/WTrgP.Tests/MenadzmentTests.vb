@@ -137,14 +137,15 @@ Public Class MenadzmentTests
     Public Sub DeviznaKalkulacijaSeZacuvuvaIOtvora()
         Dim Broj As String = "", Otvorena As String = ""
         ' A new calculation of unit 2 (type 132 as the screen proposes, its next number): currency
-        ' EUR by its name, its rate from the exchange list, 50 kg of 001001 at 0.60 EUR.
+        ' EUR by its name, its rate from the exchange list, 50 kg of 001001 at 0.60 EUR; saved and
+        ' printed (one copy; with no CUPS printer the program says so after reading it).
         VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
             Sub(e)
                 Vnesi(e, Keys.Tab, "2", Nothing, Nothing, Nothing, Nothing, "uvoz", Nothing, Nothing, Nothing, "EUR")
                 Broj = SqlStandIn.Kontrola(e, "txtBrKalk").Text
                 SqlStandIn.Kontrola(e, "txtSifArt").Focus()
                 Vnesi(e, Keys.Enter, "1001", "50", "0.6", Nothing)
-                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                CType(SqlStandIn.Kontrola(e, "cmdPotvPec"), Button).PerformClick()
             End Sub)
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC sp_DajKursZaDatum @KojaVal='978'", Log)
@@ -153,6 +154,8 @@ Public Class MenadzmentTests
         ' The purchase price in denars is the currency price at the rate: 0.60 x 61.5 = 36.90.
         Assert.Contains("@Sifra_Art='001001', @Kolic=50, @DevCena=0.6,", Log)
         Assert.Contains("@Sifra_art='001001', @Kolic=50, @DokCena=36.9000,", Log)
+        Assert.Contains("EXEC sp_MatStavkiOdDevKalk @Sifra_OE=2, @Broj_Kalk=" & Broj & ", @Sifra_Dok=132", Log)
+        Assert.Contains(Poraki, Function(p) p.StartsWith("No printers are installed"))
         VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
             Sub(e)
                 Vnesi(e, Keys.Tab, "2", Nothing, Broj, Nothing)
