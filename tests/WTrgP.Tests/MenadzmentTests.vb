@@ -165,4 +165,35 @@ Public Class MenadzmentTests
         Assert.Contains("EXEC sp_MatStavkiOdDevKalk @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
         Assert.Equal("uvoz 978 61.50 001001x50@0.60", Otvorena)
     End Sub
+    <Fact>
+    Public Sub DeviznaFakturaSeZacuvuvaIOtvora()
+        Dim Broj As String = "", Otvorena As String = ""
+        ' A denar invoice type (10) is refused with the program's message; then a new currency
+        ' invoice of unit 2, type 110, to buyer 000001 in EUR at the listed rate: 20 kg of 001001
+        ' at 1.20 EUR.
+        VoMaska(Of WTrgP.MaskDevFra)("a-devfri",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", "10")
+                SqlStandIn.Kontrola(e, "txtSifDok").Focus()
+                Vnesi(e, Keys.Tab, "110", Nothing, Nothing, "000001", Nothing, "EUR", Nothing, Nothing)
+                Broj = SqlStandIn.Kontrola(e, "txtBrDevF").Text
+                SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+                Vnesi(e, Keys.Enter, "1001", "20", "1.2", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Assert.Contains("Tipdoknesodv", Poraki)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajDevFra @Sifra_oe=2, @Sifra_Dok=110, @Broj_DevF=" & Broj & " OUTPUT", Log)
+        Assert.Contains("@KojaVal='978', @Kurs=61.5", Log)
+        Assert.Contains("@Sifra_kup='000001', @Kto='1200',", Log)
+        Assert.Contains("@Sifra_Art='001001', @Kolic=20, @DevCena=1.2,", Log)
+        Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=2, @Sifra_dok=110, @Broj_Dok=" & Broj & " OUTPUT", Log)
+        VoMaska(Of WTrgP.MaskDevFra)("a-devfri",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", "110", Broj, Nothing)
+                Dim f As WTrgP.BazaDevFra = e.MojDevFra
+                Otvorena = f.Sifra_Kup & " " & f.KojaVal & " " & f.Kurs.ToString("0.00") & " " & String.Join(",", f.MatDevFraStavki.Select(Function(st) st.StSifra_Art & "x" & st.StKolic.ToString("0") & "@" & st.StDevCena.ToString("0.00")))
+            End Sub)
+        Assert.Equal("000001 978 61.50 001001x20@1.20", Otvorena)
+    End Sub
 End Class

@@ -31,3 +31,23 @@ CREATE VIEW lkp_KrsLista AS SELECT SImeVal AS Sifra, ImeVal AS Ime, '' AS Ime2 F
 CREATE VIEW Matic_KrsLista AS SELECT k.*, k.SImeVal AS Kluc FROM KrsLista k;
 CREATE TABLE KrsVaznost (Datum DATETIME, SImeVal INT, KursKupoven DECIMAL, KursProdazen DECIMAL, KursSreden DECIMAL, KursPazaren DECIMAL);
 INSERT INTO KrsVaznost VALUES ('2026-10-01', 978, 61.3, 61.7, 61.5, 61.5), ('2026-10-01', 840, 56.8, 57.2, 57.0, 57.0);
+-- The foreign-currency invoice (a-devfri: BazaDevFra): its header (DevFra, keyed by unit, type,
+-- number and by DevFraID) and items in the currency (DevFraStavk); its material document is the
+-- ordinary outgoing Dokr/Stavr one the screen stores beside it.
+CREATE TABLE DevFra (
+    DevFraID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oe INT, Sifra_dok INT, Broj_DevF INT, Storno, Identif_Br, Datum_dok DATETIME,
+    ECD, Opis, KojaVal, Kurs DECIMAL DEFAULT 0, Sifra_Kup NVARCHAR(20) COLLATE NOCASE, Kto, Sifra_nal INT, Broj_nal INT, Broj_Dok INT,
+    Swift, Ispratnica, Banka, Vozilo, KojaSmetka, TekstPosle, Koleti, Bruto DECIMAL, Neto DECIMAL, Rok_Dosp, DevIznos DECIMAL,
+    Paleti, TekstPred, Usluzna, DenLogo, Paritet, Izn_Prevoz DECIMAL, Sifra_Pat, Sifra_OeNar, Sifra_Nar, Broj_Nar, Sifra_Obj INT
+);
+CREATE TABLE DevFraStavk (
+    DevFraID INT, RBr INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL, DevCena DECIMAL,
+    Uces DECIMAL, UcesOsn DECIMAL, UcesDod DECIMAL, UcesKol DECIMAL, CenaIznos, PTar, POsn DECIMAL, DenCena DECIMAL, ImeMat,
+    KontrSer, MagCena DECIMAL, Paleti, Alt_Kolic DECIMAL, Dobav, DaliVoIzjava, EdmSto
+);
+-- Document type 110, the foreign-currency invoice: a buyer's outgoing material document in a
+-- currency (MaskDevFra takes only types with Dev 'D', Sifra_Za '1', TipDok '1', Vl_Izl 'I'), on the
+-- buyers' account 1200.
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok, KoeKto)
+SELECT 110, 'Dev.faktura', 10, 'INVOICE', 'D', 'D', '+', 'I', '1', '1', 'N', 'N', 'N', 'N', 12, '1200'
+WHERE NOT EXISTS (SELECT 1 FROM TipDok WHERE Sifra_dok = 110);
