@@ -70,3 +70,21 @@ CREATE TABLE KatSpecTipMat (
 );
 INSERT INTO KatSpecTipMat VALUES (1, 'Karton', 'N', 0, 0, 'D', '');
 CREATE VIEW lkp_KatSpecTipMat AS SELECT Sifra_TipMat AS Sifra, ImeTipMat AS Ime, '' AS Ime2 FROM KatSpecTipMat;
+-- The packaging of an article (a-def-mat-pak, BazaKatSpecPakuv): its packaging components, each
+-- of a kind of material, with the weight, from a date.
+CREATE TABLE KatSpecPakuv (
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Opis_Komp NVARCHAR(60), Tezina DECIMAL, Sifra_TipMat INT, Vid_Pakuv NVARCHAR(1), Datum DATETIME
+);
+-- Sugar 001002 comes in a 1 kg paper bag of the carton kind.
+INSERT INTO KatSpecPakuv (Sifra_Art, Opis_Komp, Tezina, Sifra_TipMat, Vid_Pakuv, Datum) VALUES ('001002', 'Kesa', 0.01, 1, '2', '2026-01-01');
+
+-- The cost price of finished products by month (a-nabcena_gotproiz, BazaCenNabPoArt): per article,
+-- year and month the parts for raw materials, energy, depreciation, wages and other.
+CREATE TABLE CenNabPoArt (
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Godina INT, Mesec INT, Cena_Surovini DECIMAL, Cena_Energ DECIMAL,
+    Cena_Amort DECIMAL, Cena_Plata DECIMAL, Cena_Dr DECIMAL
+);
+-- Flour 001001's cost price for October 2026.
+INSERT INTO CenNabPoArt VALUES ('001001', 2026, 10, 28, 2, 1, 4, 0.5);
+-- The shops' earlier list of 1 June 2025: sugar at 58.
+INSERT INTO CeniPlanski VALUES ('PL', '2025-06-01 00:00:00', '001002', 58, 'N');
