@@ -196,4 +196,33 @@ Public Class MenadzmentTests
             End Sub)
         Assert.Equal("000001 978 61.50 001001x20@1.20", Otvorena)
     End Sub
+    <Fact>
+    Public Sub DeviznaNarackaSeZacuvuvaIOtvora()
+        Dim Broj As String = "", Otvorena As String = ""
+        ' A denar order type (10) is refused with the program's message; then a new currency order
+        ' of unit 2, type 60, from buyer 000001 in EUR: 5 kg of 001001 at 2.00 EUR.
+        VoMaska(Of WTrgP.MaskDevNar)("a-devnar",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", "10")
+                SqlStandIn.Kontrola(e, "txtSifOE").Focus()
+                Vnesi(e, Keys.Tab, "2", "60", Nothing, Nothing, "000001", Nothing, "EUR", Nothing, Nothing)
+                Broj = SqlStandIn.Kontrola(e, "txtBrDevF").Text
+                SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+                Vnesi(e, Keys.Enter, "1001", "5", "2", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        IO.File.WriteAllText("/tmp/h16b-probe.txt", String.Join("|", Poraki) & vbLf & Sql.Log())
+        Assert.Contains(Poraki, Function(p) p.StartsWith("Tipot na naracka ne e devizen"))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajDevNar @Sifra_oe=2, @Sifra_Nar=60, @Broj_DevN=" & Broj & " OUTPUT", Log)
+        Assert.Contains("@KojaVal='978', @Kurs=61.5", Log)
+        Assert.Contains("@Sifra_Art='001001', @Kolic=5, @DevCena=2,", Log)
+        VoMaska(Of WTrgP.MaskDevNar)("a-devnar",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", "60", Broj, Nothing)
+                Dim n As WTrgP.BazaDevNar = e.MojaDevNar
+                Otvorena = n.Sifra_Kup & " " & n.KojaVal & " " & n.Kurs.ToString("0.00") & " " & String.Join(",", n.MatDevNarStavki.Select(Function(st) st.StSifra_Art & "x" & st.StKolic.ToString("0") & "@" & st.StDevCena.ToString("0.00")))
+            End Sub)
+        Assert.Equal("000001 978 61.50 001001x5@2.00", Otvorena)
+    End Sub
 End Class

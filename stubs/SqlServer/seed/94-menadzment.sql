@@ -51,3 +51,18 @@ CREATE TABLE DevFraStavk (
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok, KoeKto)
 SELECT 110, 'Dev.faktura', 10, 'INVOICE', 'D', 'D', '+', 'I', '1', '1', 'N', 'N', 'N', 'N', 12, '1200'
 WHERE NOT EXISTS (SELECT 1 FROM TipDok WHERE Sifra_dok = 110);
+-- The foreign-currency order (a-devnar: BazaDevNar): its header (DevNar, keyed by unit, order
+-- type, number and by DevNarId) and items in the currency (DevNarStavk).
+CREATE TABLE DevNar (
+    DevNarId INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oe INT, Sifra_Nar INT, Broj_DevN INT, Storno, Identif_Br, Datum_Nar DATETIME,
+    ECD, Opis, KojaVal, Kurs DECIMAL DEFAULT 0, Sifra_Kup NVARCHAR(20) COLLATE NOCASE, Kto, Sifra_nal INT, Broj_nal INT, Broj_Nar INT,
+    Swift, Ispratnica, Banka, Vozilo, KojaSmetka, TekstPosle, Koleti, Bruto DECIMAL, Neto DECIMAL, Rok_Dosp, DevIznos DECIMAL,
+    Paleti, TekstPred, Usluzna, Sifra_Pat, Paritet, Izn_Prevoz DECIMAL, Usl_Plakanje
+);
+CREATE TABLE DevNarStavk (
+    DevNarId INT, RBr INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL, DevCena DECIMAL,
+    Uces DECIMAL, UcesOsn DECIMAL, UcesDod DECIMAL, UcesKol DECIMAL, CenaIznos, PTar, POsn DECIMAL, DenCena DECIMAL, ImeMat, KolicOdZal DECIMAL
+);
+-- Order type 60, a buyer's order in a currency (MaskDevNar takes only types with DaliDev 'D').
+INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, DaliDev, Dozv_Neg)
+SELECT 60, 'Devizna naracka', 'ORDER', '+', 'I', 'D', 'D', 'D', 'D' WHERE NOT EXISTS (SELECT 1 FROM TipNarac WHERE Sifra_Nar = 60);

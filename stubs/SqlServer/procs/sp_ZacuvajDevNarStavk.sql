@@ -1,0 +1,4 @@
+-- Stand-in for SQL Server: procedure sp_ZacuvajDevNarStavk (BazaDevNar, a-devnar): one item of a
+-- foreign-currency order stored in DevNarStavk (its price in the currency and in denars).
+INSERT INTO DevNarStavk (DevNarId, Sifra_Art, Kolic, DevCena, Uces, UcesOsn, UcesDod, UcesKol, CenaIznos, PTar, POsn, DenCena, ImeMat, KolicOdZal)
+VALUES (@DevNarId, @Sifra_Art, @Kolic, @DevCena, @Uces, @UcesOsn, @UcesDod, @UcesKol, @CenaIznos, @PTar, @POsn, @DenCena, @ImeMat, @KolicOdZal);
