@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The foreign-currency documents (a-devkalk) and the management reports of issue 23 from their
+''' The foreign-currency documents (a-devkalk, a-devfri, a-devnar) and the management reports of issue 23 from their
 ''' menu entries against the SQL Server stand-in, typed as a user types them.
 ''' </summary>
 <Collection("WTrgP")>
@@ -211,12 +211,13 @@ Public Class MenadzmentTests
                 Vnesi(e, Keys.Enter, "1001", "5", "2", Nothing, Nothing)
                 CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
             End Sub)
-        IO.File.WriteAllText("/tmp/h16b-probe.txt", String.Join("|", Poraki) & vbLf & Sql.Log())
         Assert.Contains(Poraki, Function(p) p.StartsWith("Tipot na naracka ne e devizen"))
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC SP_ZacuvajDevNar @Sifra_oe=2, @Sifra_Nar=60, @Broj_DevN=" & Broj & " OUTPUT", Log)
         Assert.Contains("@KojaVal='978', @Kurs=61.5", Log)
         Assert.Contains("@Sifra_Art='001001', @Kolic=5, @DevCena=2,", Log)
+        ' The order kept beside it has the denar price at the rate: 2.00 x 61.5 = 123.
+        Assert.Contains("@Sifra_art='001001', @Kolic=5, @DokCena=123.000000,", Log)
         VoMaska(Of WTrgP.MaskDevNar)("a-devnar",
             Sub(e)
                 Vnesi(e, Keys.Tab, "2", "60", Broj, Nothing)
