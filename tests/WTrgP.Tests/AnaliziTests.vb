@@ -380,4 +380,24 @@ Public Class AnaliziTests
         Assert.Equal({"001001 10 50 30 120", "001002 10 50 30 130", "002001 100 300 200 98"}, Redici)
     End Sub
 
+    <Fact>
+    Public Sub AnalitikaNaRabotniNaloziVoTabela()
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAnalRabNal)(Poraki, SqlStandIn.Meni("a-anal_rabnal"),
+            Sub(p)
+                ' The dates go as text that Konv.ObjVoDate reads day first: the start is after the 12th.
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 15)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                Prikazi(p, True)
+                Redici = RediciVoTabela(Izvestaj(), "Sifra_oeRab", "Broj_RabN", "Status", "Kolic", "Vrednost")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Anal_RabNal @Sifra_OERab=1, @Datum_Od='2026-11-15 00:00:00.000'", Sql.Log())
+        ' The open work order 1 of 12-01 for 100 loaves at 20 (seed/90-proizvodstvo.sql).
+        Assert.Equal({"1 1 O 100 2000"}, Redici)
+    End Sub
+
 End Class
