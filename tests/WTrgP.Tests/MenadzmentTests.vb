@@ -226,4 +226,34 @@ Public Class MenadzmentTests
             End Sub)
         Assert.Equal("000001 978 61.50 001001x5@2.00", Otvorena)
     End Sub
+
+    ' The report window the screen opened (closed after reading): the header and parameters the
+    ' viewer shows, and its rows, each as Red gives it.
+    Private Shared Function Izvestaj(ByRef Zaglavie As String, ByVal Red As Func(Of DataGridViewRow, String)) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Zaglavie = String.Join(vbLf, Viewer.Controls.OfType(Of Label)().Select(Function(l) l.Text))
+        Dim Redovi As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Red).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub ProdazbataPoPatnikGiPokazuvaZacuvaniteFakturi()
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        ' Sales to trade of unit 94: first without a salesman (the program asks for one), then of
+        ' salesman 71, whose one invoice holds two articles for buyer 000001.
+        VoMaska(Of WTrgP.PodgManRep)("a-man_SalesToTrade",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "94"
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                SqlStandIn.Kontrola(p, "txtPat").Focus()
+                Vnesi(p, Keys.Tab, "71")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " " & CDec(r.Cells("Iznos").Value).ToString("0.00"))
+            End Sub)
+        Assert.Contains("Vn par", Poraki)
+        Assert.Contains("EXEC sp_ProdPoPatnik @Sifra_OE=94,", Sql.Log())
+        Assert.Equal({"000001 001001 10 500.00", "000001 001002 4 180.00"}, Redovi)
+    End Sub
 End Class
