@@ -239,14 +239,15 @@ Public Class MenadzmentTests
     End Function
 
     <Fact>
-    Public Sub ProdazbataPoPatnikGiPokazuvaZacuvaniteFakturi()
+    Public Sub ProdazbataPoPatnikIKupuvacGiPokazuvaZacuvaniteFakturi()
         Dim Zaglavie As String = "", Redovi() As String = Nothing
         ' Sales to trade of unit 94: first without a salesman (the program asks for one), then of
-        ' salesman 71, whose one invoice holds two articles for buyer 000001.
+        ' salesman 71 over all dates, whose one invoice sold buyer 000001 10 kg of 001001 at 50.
         VoMaska(Of WTrgP.PodgManRep)("a-man_SalesToTrade",
             Sub(p)
                 SqlStandIn.Kontrola(p, "txtOrgEd").Text = "94"
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
                 SqlStandIn.Kontrola(p, "txtPat").Focus()
                 Vnesi(p, Keys.Tab, "71")
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
@@ -254,6 +255,15 @@ Public Class MenadzmentTests
             End Sub)
         Assert.Contains("Vn par", Poraki)
         Assert.Contains("EXEC sp_ProdPoPatnik @Sifra_OE=94,", Sql.Log())
-        Assert.Equal({"000001 001001 10 500.00", "000001 001002 4 180.00"}, Redovi)
+        Assert.Equal({"000001 001001 10 500.00"}, Redovi)
+        ' The top customers of unit 94 (a-man_TopCustRep, the same screen): one buyer, 500.00.
+        VoMaska(Of WTrgP.PodgManRep)("a-man_TopCustRep",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "94"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Kup").Value & " " & CDec(r.Cells("Iznos").Value).ToString("0.00"))
+            End Sub)
+        Assert.Equal({"000001 500.00"}, Redovi)
     End Sub
 End Class

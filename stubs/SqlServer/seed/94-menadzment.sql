@@ -66,14 +66,15 @@ CREATE TABLE DevNarStavk (
 -- Order type 60, a buyer's order in a currency (MaskDevNar takes only types with DaliDev 'D').
 INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, DaliDev, Dozv_Neg)
 SELECT 60, 'Devizna naracka', 'ORDER', '+', 'I', 'D', 'D', 'D', 'D' WHERE NOT EXISTS (SELECT 1 FROM TipNarac WHERE Sifra_Nar = 60);
--- Management reports (a-manag_rep): unit 94 sold on 09-15 through salesman 71 (seed/92-uslovi.sql)
--- to buyer 000001 10 kg of 001001 at 50 and 4 kg of 001002 at 45 (type 10, no tax in the price);
--- the unit and the month keep it out of the other areas' units and periods.
+-- Management reports (a-manag_rep): unit 94 sold on 2025-09-15 through salesman 71 (seed/92-uslovi.sql)
+-- to buyer 000001 10 kg of 001001 at 50 (type 10, no tax in the price),
+-- received on 2025-09-01 from supplier 000001 (type 20) so the unit's stock stays nil; the unit and the
+-- year keep it out of the other areas' units and periods.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (94, 'Menadzment', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (94, 10, 1, 'I', '1', '000001', 71, 10, 1, '2026-09-15', 'N', 0);
+VALUES (94, 10, 1, 'I', '1', '000001', 71, 10, 1, '2025-09-15', 'N', 0), (94, 20, 1, 'V', '2', '000001', NULL, 10, 2, '2025-09-01', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
-SELECT d.DokrID, 94, 10, 1, i.RBr, d.Datum_dok, i.Art, 'I', i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
-FROM Dokr d JOIN (SELECT 1 AS RBr, '001001' AS Art, 10 AS Kolic, 50 AS Cena UNION ALL SELECT 2, '001002', 4, 45) i
-WHERE d.Sifra_oe = 94 AND d.Sifra_dok = 10 AND d.Broj_dok = 1;
+SELECT d.DokrID, 94, d.Sifra_dok, 1, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 1 AS RBr, '001001' AS Art, 10 AS Kolic, 50 AS Cena) i
+WHERE d.Sifra_oe = 94 AND d.Sifra_dok IN (10, 20) AND d.Broj_dok = 1;
