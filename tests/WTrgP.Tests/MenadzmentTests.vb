@@ -185,7 +185,7 @@ Public Class MenadzmentTests
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC SP_ZacuvajDevFra @Sifra_oe=2, @Sifra_Dok=110, @Broj_DevF=" & Broj & " OUTPUT", Log)
         Assert.Contains("@KojaVal='978', @Kurs=61.5", Log)
-        Assert.Contains("@Sifra_kup='000001', @Kto='1200',", Log)
+        Assert.Contains("@Sifra_kup='000001', @Kto='1210',", Log)
         Assert.Contains("@Sifra_Art='001001', @Kolic=20, @DevCena=1.2,", Log)
         Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=2, @Sifra_dok=110, @Broj_Dok=" & Broj & " OUTPUT", Log)
         VoMaska(Of WTrgP.MaskDevFra)("a-devfri",
@@ -242,7 +242,7 @@ Public Class MenadzmentTests
     Public Sub ProdazbataPoPatnikIKupuvacGiPokazuvaZacuvaniteFakturi()
         Dim Zaglavie As String = "", Redovi() As String = Nothing
         ' Sales to trade of unit 94: first without a salesman (the program asks for one), then of
-        ' salesman 71 over all dates, whose one invoice sold buyer 000001 10 kg of 001001 at 50.
+        ' salesman 71 over all dates, whose one invoice sold client 000002 10 l of 002001 at 50.
         VoMaska(Of WTrgP.PodgManRep)("a-man_SalesToTrade",
             Sub(p)
                 SqlStandIn.Kontrola(p, "txtOrgEd").Text = "94"
@@ -255,7 +255,7 @@ Public Class MenadzmentTests
             End Sub)
         Assert.Contains("Vn par", Poraki)
         Assert.Contains("EXEC sp_ProdPoPatnik @Sifra_OE=94,", Sql.Log())
-        Assert.Equal({"000001 001001 10 500.00"}, Redovi)
+        Assert.Equal({"000002 002001 10 500.00"}, Redovi)
         ' The top customers of unit 94 (a-man_TopCustRep, the same screen): one buyer, 500.00.
         VoMaska(Of WTrgP.PodgManRep)("a-man_TopCustRep",
             Sub(p)
@@ -264,6 +264,6 @@ Public Class MenadzmentTests
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
                 Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Kup").Value & " " & CDec(r.Cells("Iznos").Value).ToString("0.00"))
             End Sub)
-        Assert.Equal({"000001 500.00"}, Redovi)
+        Assert.Equal({"000002 500.00"}, Redovi)
     End Sub
 End Class

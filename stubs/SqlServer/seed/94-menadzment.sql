@@ -47,9 +47,9 @@ CREATE TABLE DevFraStavk (
 );
 -- Document type 110, the foreign-currency invoice: a buyer's outgoing material document in a
 -- currency (MaskDevFra takes only types with Dev 'D', Sifra_Za '1', TipDok '1', Vl_Izl 'I'), on the
--- buyers' account 1200.
+-- foreign buyers' account 1210.
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok, KoeKto)
-SELECT 110, 'Dev.faktura', 10, 'INVOICE', 'D', 'D', '+', 'I', '1', '1', 'N', 'N', 'N', 'N', 12, '1200'
+SELECT 110, 'Dev.faktura', 10, 'INVOICE', 'D', 'D', '+', 'I', '1', '1', 'N', 'N', 'N', 'N', 12, '1210'
 WHERE NOT EXISTS (SELECT 1 FROM TipDok WHERE Sifra_dok = 110);
 -- The foreign-currency order (a-devnar: BazaDevNar): its header (DevNar, keyed by unit, order
 -- type, number and by DevNarId) and items in the currency (DevNarStavk).
@@ -67,14 +67,14 @@ CREATE TABLE DevNarStavk (
 INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, DaliDev, Dozv_Neg)
 SELECT 60, 'Devizna naracka', 'ORDER', '+', 'I', 'D', 'D', 'D', 'D' WHERE NOT EXISTS (SELECT 1 FROM TipNarac WHERE Sifra_Nar = 60);
 -- Management reports (a-manag_rep): unit 94 sold on 2025-09-15 through salesman 71 (seed/92-uslovi.sql)
--- to buyer 000001 10 kg of 001001 at 50 (type 10, no tax in the price),
--- received on 2025-09-01 from supplier 000001 (type 20) so the unit's stock stays nil; the unit and the
--- year keep it out of the other areas' units and periods.
+-- to client 000002 10 l of 002001 at 50 (type 110, no tax in the price),
+-- received on 2025-09-01 from it (type 132) so the unit's stock stays nil; the unit,
+-- the year and the two types, which make no open items, keep it out of the other areas' rows.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (94, 'Menadzment', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (94, 10, 1, 'I', '1', '000001', 71, 10, 1, '2025-09-15', 'N', 0), (94, 20, 1, 'V', '2', '000001', NULL, 10, 2, '2025-09-01', 'N', 0);
+VALUES (94, 110, 1, 'I', '1', '000002', 71, 10, 1, '2025-09-15', 'N', 0), (94, 132, 1, 'V', '2', '000002', NULL, 10, 2, '2025-09-01', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, 94, d.Sifra_dok, 1, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
-FROM Dokr d JOIN (SELECT 1 AS RBr, '001001' AS Art, 10 AS Kolic, 50 AS Cena) i
-WHERE d.Sifra_oe = 94 AND d.Sifra_dok IN (10, 20) AND d.Broj_dok = 1;
+FROM Dokr d JOIN (SELECT 1 AS RBr, '002001' AS Art, 10 AS Kolic, 50 AS Cena) i
+WHERE d.Sifra_oe = 94 AND d.Sifra_dok IN (110, 132) AND d.Broj_dok = 1;
