@@ -115,4 +115,39 @@ Public Class ServisTests
         Assert.Equal("Akciski|D", Vrednosti)
         Assert.Contains("EXEC SP_ZacuvajDrugo1 @Sifra=5, @Ime='Akciski', @CenaParam=0, @CenaParam2=0, @Kompr='D'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KreditSoRatiSeZacuvuvaIPovtornoOtvora()
+        Dim Rati As String() = Nothing, Kor As String = Nothing, Prasanja As Integer = 0
+        ' The loan screen asks on closing whether to drop what it holds (MsgKraj): the test says yes.
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-kredit", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBroj_Kredit", "1")
+                Vnesi(m, "txtSifra_Kor", "10000001")
+                Vnesi(m, "txtVkupnaGlavnica", "12000")
+                Vnesi(m, "txtPlatenoVednas", "2000")
+                Vnesi(m, "txtProcQualerex", "1.5")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtBroj_rati", "6")
+                Pritisni(m, "cmdKreirajRati")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBroj_Kredit", "1")
+                Kor = SqlStandIn.Kontrola(m, "txtSifra_Kor").Text & "|" & SqlStandIn.Kontrola(m, "txtVkupnaKamata").Text
+                Rati = Redovi(m, "lstRati", "rbr", "iznos")
+                m.Close()
+            End Sub, Sub(q)
+                         Prasanja += 1
+                         q.DialogResult = DialogResult.Yes
+                     End Sub)
+        ' Saved without the number of instalments: the program's own message.
+        Assert.Equal({Nevneseno("m-brrati")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal(1, Prasanja)
+        ' 10000 financed at 1.5 % a month over 5 months: 750 interest, 10750 in five instalments.
+        Assert.Equal("10000001|750", Kor.Replace(".00", "").Replace(",00", ""))
+        Assert.Equal({"1|2000", "2|2150", "3|2150", "4|2150", "5|2150", "6|2150"}, Rati.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajKredit @Sifra_oe='1', @Broj_kredit=1, @Sifra_kor='10000001'", Sql.Log())
+    End Sub
 End Class

@@ -31,3 +31,29 @@ INSERT INTO Cekovi VALUES ('2026-12-01', '1', '1001', '210-00001', '2026-12-31 0
 CREATE TABLE TipKarakt (Sifra_7 INT, Sifra_Karakt INT);
 CREATE VIEW Matic_TIPKARAKT AS SELECT *, Sifra_7 AS Kluc FROM TipKarakt;
 CREATE TRIGGER Matic_TIPKARAKT_Brisi INSTEAD OF DELETE ON Matic_TIPKARAKT BEGIN DELETE FROM TipKarakt WHERE Sifra_7 = OLD.Kluc; END;
+
+-- Loans to card holders (a-kredit, MaskKredit / BazaKredit): the loan by unit and number, the
+-- articles bought on it and its instalments (KreditTransakc). Its holders are the loyalty card
+-- holders (KartKor, wtrg.sql), looked up by code. Loan statuses and kinds of reminder are code
+-- tables of their own (a-kreditstatus, a-kredittipopomena).
+CREATE VIEW lkp_KartKor AS SELECT Sifra_Kor AS Sifra, ImeKor AS Ime, '' AS Ime2 FROM KartKor;
+INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, Aktiven, Nov_Limit, Sifra_Kup) VALUES (1, '10000001', 'Petar Petrovski', 'Skopje', 'D', 60000, '000001');
+CREATE TABLE KreditStatus (Sifra_Status NVARCHAR(2) PRIMARY KEY COLLATE NOCASE, ImeStatusKredit NVARCHAR(30), DaliZatvoren NCHAR(1));
+CREATE TABLE KreditTipOpomena (Tip_Opomena NVARCHAR(2) PRIMARY KEY COLLATE NOCASE, ImeTipOpomena NVARCHAR(30));
+CREATE TABLE Kredit (
+    Sifra_oe INT, Broj_kredit INT, Sifra_Kor NVARCHAR(20), Datum_Kredit DATETIME, DatumPoc_Kredit DATETIME,
+    Broj_rati INT, VkupenProcQualerex DECIMAL(9,4), Nacin_presm INT, VkupnaGlavnica DECIMAL(18,2),
+    VkupnaKamata DECIMAL(18,2), PlatenoVednas DECIMAL(18,2), Kurs DECIMAL(18,4), OpisKredit NVARCHAR(100),
+    Status_kredit NVARCHAR(2), Datum_Sud DATETIME, Datum_posl_opomena DATETIME, Datum_Status DATETIME,
+    Tip_posl_Opomena NVARCHAR(2), Datum_odzemeno DATETIME, ProcQualerex DECIMAL(9,4),
+    PRIMARY KEY (Sifra_oe, Broj_kredit)
+);
+CREATE TABLE KreditStavki (
+    Sifra_oe INT, Broj_kredit INT, Rbr_KredArt INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL(18,4),
+    DokCena DECIMAL(18,4), POsnPren DECIMAL(9,2), Sifra_Oe_Dokr INT, Sifra_Dok_Dokr INT, Broj_Dok_Dokr INT
+);
+CREATE TABLE KreditTransakc (
+    Sifra_oe INT, Broj_kredit INT, Rbr_KreditTrans INT, Dolzi DECIMAL(18,2), Pobaruva DECIMAL(18,2),
+    Kurs DECIMAL(18,4), Datum_Dosp DATETIME, Datum_Kontra DATETIME, Plateno_Dolzi DECIMAL(18,2),
+    Plateno_Pobaruva DECIMAL(18,2)
+);
