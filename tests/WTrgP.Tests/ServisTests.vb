@@ -150,4 +150,32 @@ Public Class ServisTests
         Assert.Equal({"1|2000", "2|2150", "3|2150", "4|2150", "5|2150", "6|2150"}, Rati.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajKredit @Sifra_oe='1', @Broj_kredit=1, @Sifra_kor='10000001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ServisnaNarackaSePrimaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-servis_rn_priem", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOETros", "1")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                Pole.Focus()
+                Dim Broj As String = Pole.Text
+                m.SelectNextControl(Pole, True, True, True, True)
+                Vnesi(m, "txtSifKup", "000001")
+                Vnesi(m, "txtImeKlient", "Marko")
+                Vnesi(m, "txtOpis", "Ne pali")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifProiz", "002001")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtBrRabNal", Broj)
+                Procitano = Broj & "|" & SqlStandIn.Kontrola(m, "txtSifKup").Text & "|" & SqlStandIn.Kontrola(m, "txtImeKlient").Text & "|" & SqlStandIn.Kontrola(m, "txtOpis").Text & "|" & SqlStandIn.Kontrola(m, "txtSifProiz").Text
+                m.Close()
+            End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
+        ' Saved without the serviced article: the program's own message.
+        Assert.Equal({"Ne e vnesena sifra na artikl"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("2|000001|Marko|Ne pali|002001", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=1, @Broj_RabN=2 OUTPUT", Sql.Log())
+    End Sub
 End Class
