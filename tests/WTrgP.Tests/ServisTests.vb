@@ -152,15 +152,16 @@ Public Class ServisTests
     End Sub
 
     <Fact>
-    Public Sub ServisnaNarackaSePrimaIPovtornoOtvora()
-        Dim Procitano As String = Nothing
+    Public Sub ServisnaNarackaSePrimaIZatvora()
+        Dim Procitano As String = Nothing, Broj As String = Nothing
         Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
             Sub()
+                ' Intake (a-servis_rn_priem): the unit proposes the next number.
                 Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-servis_rn_priem", "", "", "", Nothing, Nothing)
                 Vnesi(m, "txtSifOETros", "1")
                 Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
                 Pole.Focus()
-                Dim Broj As String = Pole.Text
+                Broj = Pole.Text
                 m.SelectNextControl(Pole, True, True, True, True)
                 Vnesi(m, "txtSifKup", "000001")
                 Vnesi(m, "txtImeKlient", "Marko")
@@ -170,12 +171,23 @@ Public Class ServisTests
                 Pritisni(m, "cmdPotv")
                 Vnesi(m, "txtSifOETros", "1")
                 Vnesi(m, "txtBrRabNal", Broj)
-                Procitano = Broj & "|" & SqlStandIn.Kontrola(m, "txtSifKup").Text & "|" & SqlStandIn.Kontrola(m, "txtImeKlient").Text & "|" & SqlStandIn.Kontrola(m, "txtOpis").Text & "|" & SqlStandIn.Kontrola(m, "txtSifProiz").Text
+                Procitano = SqlStandIn.Kontrola(m, "txtSifKup").Text & "|" & SqlStandIn.Kontrola(m, "txtImeKlient").Text & "|" & SqlStandIn.Kontrola(m, "txtOpis").Text & "|" & SqlStandIn.Kontrola(m, "txtSifProiz").Text
+                m.Close()
+                ' Closing (a-servis_rn_zatv): a number never taken in is refused, the one taken in is closed.
+                m = WTrgP.MeniAktSite.MeniAkt("a-servis_rn_zatv", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtBrRabNal", "77")
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtBrRabNal", Broj)
+                Pritisni(m, "cmdPotv")
                 m.Close()
             End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
-        ' Saved without the serviced article: the program's own message.
-        Assert.Equal({"Ne e vnesena sifra na artikl"}, Poraki.Select(Function(p) p.Trim()).ToArray())
-        Assert.Equal("2|000001|Marko|Ne pali|002001", Procitano)
+        ' Saved without the serviced article, then a closing of an order never opened: the program's own messages.
+        Assert.Equal({"Ne e vnesena sifra na artikl", "Rabotniot nalog ne e otvoren"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("2", Broj)
+        Assert.Equal("000001|Marko|Ne pali|002001", Procitano)
         Assert.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=1, @Broj_RabN=2 OUTPUT", Sql.Log())
+        Dim Zatvori As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_IzmeniRabNal @Sifra_oeRab=1, @Broj_RabN=2"))
+        Assert.Contains("@Datum_Zatv='" & Date.Today.ToString("yyyy-MM-dd"), Zatvori)
     End Sub
 End Class
