@@ -190,4 +190,30 @@ Public Class ServisTests
         Dim Zatvori As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_IzmeniRabNal @Sifra_oeRab=1, @Broj_RabN=2"))
         Assert.Contains("@Datum_Zatv='" & Date.Today.ToString("yyyy-MM-dd"), Zatvori)
     End Sub
+
+    <Fact>
+    Public Sub VoziloSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-vozila", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifra_Art", "009101")
+                Vnesi(m, "txtImeArt", "Kombe Ford Transit")
+                Vnesi(m, "txtBrSasija", "WF0XXXTTGXAA12345")
+                Vnesi(m, "txtGodProiz", "2019")
+                ' The subgroup is on the second page of the screen.
+                CType(SqlStandIn.Kontrola(m, "MojTabCel"), TabControl).SelectedIndex = 1
+                Dim Lista As ComboBox = CType(SqlStandIn.Kontrola(m, "lstSifPodg"), ComboBox)
+                Lista.Focus()
+                Lista.SelectedItem = Lista.Items.Cast(Of WTrgP.OpstSifrovnik)().First(Function(p) p.Sifra.Trim() = "000002")
+                m.SelectNextControl(Lista, True, True, True, True)
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Art", "009101")
+                Procitano = SqlStandIn.Kontrola(m, "txtImeArt").Text & "|" & SqlStandIn.Kontrola(m, "txtBrSasija").Text & "|" & SqlStandIn.Kontrola(m, "txtGodProiz").Text
+                m.Close()
+            End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
+        Assert.Empty(Poraki)
+        Assert.Equal("Kombe Ford Transit|WF0XXXTTGXAA12345|2019", Procitano)
+        Assert.Contains("EXEC sp_ZacuvajVozila @Sifra_Art='009101'", Sql.Log())
+    End Sub
 End Class

@@ -57,3 +57,10 @@ CREATE TABLE KreditTransakc (
     Kurs DECIMAL(18,4), Datum_Dosp DATETIME, Datum_Kontra DATETIME, Plateno_Dolzi DECIMAL(18,2),
     Plateno_Pobaruva DECIMAL(18,2)
 );
+
+-- Vehicles (a-vozila, MaskVozila / BazaVozila): a vehicle is an article of the catalogue (KatArt,
+-- saved through the article procedures) with its vehicle columns in Vozila.
+CREATE TABLE Vozila (
+    Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, KomOznaka, VarijIzvedba, Kateg_ESE, Kateg_MKS, BrSasija, BrMotor, GodProiz, GodModel, SilaMotor, KubiciMotor, Nosivost, MasaKgr, Dolzina, Sirina, Visina, Rastoj_Oski, Optovar_Oski1, Optovar_Oski2, BrojOskiPrikl, MaxMasaPrikl1, MaxMasaPrikl2, DozvPnevm1, DozvPnevm2, MestaSedenje, MestaStoenje, MestaLezenje, MaxBrzina, Registracija, TehnOznaka, BrojVrati, Sopstvenik, Adresa, Telefon, Datum_Garanc, OznakaOdobr, PotvrdaSoobr, DozvPnevm, TipMotor, VrteziMin, VrteziBucava, Bucava, Sila_Masa, CO2, Poc_KM, Poteklo, Sifra_Kup
+);
+CREATE VIEW lkp_Vozila AS SELECT v.Sifra_Art AS Sifra, k.ImeArt AS Ime, v.Registracija AS Ime2 FROM Vozila v JOIN KatArt k ON k.Sifra_Art = v.Sifra_Art;
