@@ -84,7 +84,7 @@ Public Class ServisTests
                 Dim Polinja As String() = {"txtBr_Cek", "txtBr_Tekovna", "txtIznos", "txtBanka", "txtOpis"}
                 Dim Koloni As String() = {"br_cek", "br_tekovna", "iznos", "banka", "opis"}
                 VnesiRed(m, "lstStavki", 1, Koloni, Polinja, {"2001", "300-111", "1500", "300", "Kupuvac 000001"})
-                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"2001", "210-222", "800", "210", "Kupuvac 000002"})
+                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"2001", "210-222", "800", "300", "Kupuvac 000002"})
                 Pritisni(m, "cmdPotv")
                 VnesiRed(m, "lstStavki", 2, {"br_cek"}, {"txtBr_Cek"}, {"2002"})
                 Pritisni(m, "cmdPotv")
@@ -93,7 +93,7 @@ Public Class ServisTests
             End Sub)
         ' Two cheques with one number: the program's own message, and the entry stays unsaved.
         Assert.Equal({"Ima dva isti broevi na cekovi 2001"}, Poraki.Select(Function(p) p.Trim()).ToArray())
-        Assert.Equal({"2001|300-111|1500|300|Komercijalna banka", "2002|210-222|800|210|NLB banka"}, Posle.Select(Function(r) r.Replace(".00", "")).ToArray())
+        Assert.Equal({"2001|300-111|1500|300|Komercijalna banka", "2002|210-222|800|300|Komercijalna banka"}, Posle.Select(Function(r) r.Replace(".00", "")).ToArray())
         Assert.Equal(2, Sql.Log().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("EXEC sp_ZacuvajCekovi")))
     End Sub
 
@@ -215,5 +215,27 @@ Public Class ServisTests
         Assert.Empty(Poraki)
         Assert.Equal("Kombe Ford Transit|WF0XXXTTGXAA12345|2019", Procitano)
         Assert.Contains("EXEC sp_ZacuvajVozila @Sifra_Art='009101'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaNaCekoviPoBankaIDatum()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSpecCekovi)(Poraki, SqlStandIn.Meni("a-spec_cekovi"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chSite1"), CheckBox).Checked = True
+                Vnesi(p, "txtBanka", "210")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Select(Function(r) String.Join(" ", {"Br_Cek", "ImeBanka", "Iznos"}.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Every date: the one cheque at NLB banka, the seeded one.
+        Assert.Equal({"1001 NLB banka 1200"}, Redovi.Select(Function(r) r.Replace(".00", "").Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_SpecifikacijaNaCekovi @KojaSmetka=NULL, @Sifra_Ban=", Sql.Log())
     End Sub
 End Class
