@@ -153,7 +153,7 @@ Public Class ServisTests
 
     <Fact>
     Public Sub ServisnaNarackaSePrimaIZatvora()
-        Dim Procitano As String = Nothing, Broj As String = Nothing
+        Dim Procitano As String = Nothing, Broj As String = Nothing, Delovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
             Sub()
                 ' Intake (a-servis_rn_priem): the unit proposes the next number.
@@ -168,10 +168,15 @@ Public Class ServisTests
                 Vnesi(m, "txtOpis", "Ne pali")
                 Pritisni(m, "cmdPotv")
                 Vnesi(m, "txtSifProiz", "002001")
+                ' The parts used, in the items panel.
+                Pritisni(m, "btnTrosoci")
+                VnesiRed(m, "lstStavki", 1, {"sifart", "kolic", "cena"}, {"txtSifArt", "txtKolic", "txtCena"}, {"001002", "2", "55"})
+                VnesiRed(m, "lstStavki", 2, {"sifart"}, {"txtSifArt"}, {""})
                 Pritisni(m, "cmdPotv")
                 Vnesi(m, "txtSifOETros", "1")
                 Vnesi(m, "txtBrRabNal", Broj)
                 Procitano = SqlStandIn.Kontrola(m, "txtSifKup").Text & "|" & SqlStandIn.Kontrola(m, "txtImeKlient").Text & "|" & SqlStandIn.Kontrola(m, "txtOpis").Text & "|" & SqlStandIn.Kontrola(m, "txtSifProiz").Text
+                Delovi = Redovi(m, "lstStavki", "sifart", "kolic", "cena")
                 m.Close()
                 ' Closing (a-servis_rn_zatv): a number never taken in is refused, the one taken in is closed.
                 m = WTrgP.MeniAktSite.MeniAkt("a-servis_rn_zatv", "", "", "", Nothing, Nothing)
@@ -186,6 +191,9 @@ Public Class ServisTests
         Assert.Equal({"Ne e vnesena sifra na artikl", "Rabotniot nalog ne e otvoren"}, Poraki.Select(Function(p) p.Trim()).ToArray())
         Assert.Equal("2", Broj)
         Assert.Equal("000001|Marko|Ne pali|002001", Procitano)
+        ' Its parts, kept as the order's cost document 50/2 of unit 1, come back with it.
+        Assert.Equal({"001002|2|55"}, Delovi.Select(Function(r) r.Replace(".000000", "").Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajStavr @Sifra_oe=1, @Sifra_dok=50, @Broj_Dok=2", Sql.Log())
         Assert.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=1, @Broj_RabN=2 OUTPUT", Sql.Log())
         Dim Zatvori As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_IzmeniRabNal @Sifra_oeRab=1, @Broj_RabN=2"))
         Assert.Contains("@Datum_Zatv='" & Date.Today.ToString("yyyy-MM-dd"), Zatvori)

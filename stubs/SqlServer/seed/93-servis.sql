@@ -64,3 +64,9 @@ CREATE TABLE Vozila (
     Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, KomOznaka, VarijIzvedba, Kateg_ESE, Kateg_MKS, BrSasija, BrMotor, GodProiz, GodModel, SilaMotor, KubiciMotor, Nosivost, MasaKgr, Dolzina, Sirina, Visina, Rastoj_Oski, Optovar_Oski1, Optovar_Oski2, BrojOskiPrikl, MaxMasaPrikl1, MaxMasaPrikl2, DozvPnevm1, DozvPnevm2, MestaSedenje, MestaStoenje, MestaLezenje, MaxBrzina, Registracija, TehnOznaka, BrojVrati, Sopstvenik, Adresa, Telefon, Datum_Garanc, OznakaOdobr, PotvrdaSoobr, DozvPnevm, TipMotor, VrteziMin, VrteziBucava, Bucava, Sila_Masa, CO2, Poc_KM, Poteklo, Sifra_Kup
 );
 CREATE VIEW lkp_Vozila AS SELECT v.Sifra_Art AS Sifra, k.ImeArt AS Ime, v.Registracija AS Ime2 FROM Vozila v JOIN KatArt k ON k.Sifra_Art = v.Sifra_Art;
+
+-- Service work orders (a-servis_rn_priem / a-servis_rn_zatv, MaskRabNServis on the work orders of
+-- 90-proizvodstvo.sql): the parts used on an order are kept as a cost document of the order,
+-- numbered as the order, of type proiz_tipd_trosok in unit proiz_org_trosok (the requisition type 50
+-- of production, unit 1).
+UPDATE Konfig SET proiz_tipd_trosok = 50, proiz_org_trosok = 1;
