@@ -246,4 +246,26 @@ Public Class ServisTests
         Assert.Equal({"1001 NLB banka 1200"}, Redovi.Select(Function(r) r.Replace(".00", "").Replace(".0000", "")).ToArray())
         Assert.Contains("EXEC sp_SpecifikacijaNaCekovi @KojaSmetka=NULL, @Sifra_Ban=", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ProektSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-proekt", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifra", "12")
+                Vnesi(m, "txtIme", "Renoviranje magacin")
+                Vnesi(m, "txtImeKontakt", "Ana")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Kup", "000001")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "12")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtSifra_Kup").Text & "|" & SqlStandIn.Kontrola(m, "txtImeKontakt").Text
+                m.Close()
+            End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
+        ' Saved without the client first: the program's own message.
+        Assert.Equal({Nevneseno("m-komint")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Renoviranje magacin|000001|Ana", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajProekt @Broj_Proekt='12', @ImeProekt='Renoviranje magacin', @Sifra_Kup='000001'", Sql.Log())
+    End Sub
 End Class

@@ -70,3 +70,20 @@ CREATE VIEW lkp_Vozila AS SELECT v.Sifra_Art AS Sifra, k.ImeArt AS Ime, v.Regist
 -- numbered as the order, of type proiz_tipd_trosok in unit proiz_org_trosok (the requisition type 50
 -- of production, unit 1).
 UPDATE Konfig SET proiz_tipd_trosok = 50, proiz_org_trosok = 1;
+
+-- Projects (a-proekt, MaskProekt / BazaProekt; the table is in wtrg.sql with its code and name):
+-- their clients, contact, dates and subject, read through sp_PodigniMatic 'Proekt'.
+ALTER TABLE Proekt ADD COLUMN Sifra_Kup NVARCHAR(10);
+ALTER TABLE Proekt ADD COLUMN Sifra_Kup2 NVARCHAR(10);
+ALTER TABLE Proekt ADD COLUMN ImeKontakt NVARCHAR(50);
+ALTER TABLE Proekt ADD COLUMN Datum_Otv DATETIME;
+ALTER TABLE Proekt ADD COLUMN Datum_Ocek_Zatv DATETIME;
+ALTER TABLE Proekt ADD COLUMN OpisPredmet NVARCHAR(200);
+ALTER TABLE Proekt ADD COLUMN Datum_Zavrseno DATETIME;
+ALTER TABLE Proekt ADD COLUMN Zatvoreno NCHAR(1);
+CREATE VIEW lkp_Proekt AS SELECT Broj_Proekt AS Sifra, ImeProekt AS Ime, '' AS Ime2 FROM Proekt;
+CREATE VIEW Matic_Proekt AS SELECT p.*, p.Broj_Proekt AS Kluc,
+    (SELECT ImeKup FROM Komint k WHERE k.Sifra_Kup = p.Sifra_Kup) AS ImeKup,
+    (SELECT ImeKup FROM Komint k WHERE k.Sifra_Kup = p.Sifra_Kup2) AS ImeKup2
+FROM Proekt p;
+CREATE TRIGGER Matic_Proekt_Brisi INSTEAD OF DELETE ON Matic_Proekt BEGIN DELETE FROM Proekt WHERE Broj_Proekt = OLD.Kluc; END;
