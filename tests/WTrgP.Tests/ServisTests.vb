@@ -268,4 +268,23 @@ Public Class ServisTests
         Assert.Equal("Renoviranje magacin|000001|Ana", Procitano)
         Assert.Contains("EXEC SP_ZacuvajProekt @Broj_Proekt='12', @ImeProekt='Renoviranje magacin', @Sifra_Kup='000001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub StatusNaKreditSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKreditStatus)(Poraki, SqlStandIn.Meni("a-kreditstatus"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "3")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtIme", "Utuzen")
+                Vnesi(m, "txtDaliZatvoren", "N")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "3")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtDaliZatvoren").Text
+            End Sub)
+        ' Saved without a name first: the program's own message.
+        Assert.Equal({Nevneseno("m-ImeGr")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Utuzen|N", Procitano)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKreditStatus")))
+    End Sub
 End Class

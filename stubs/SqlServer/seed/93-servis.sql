@@ -38,14 +38,21 @@ CREATE TRIGGER Matic_TIPKARAKT_Brisi INSTEAD OF DELETE ON Matic_TIPKARAKT BEGIN 
 -- tables of their own (a-kreditstatus, a-kredittipopomena).
 CREATE VIEW lkp_KartKor AS SELECT Sifra_Kor AS Sifra, ImeKor AS Ime, '' AS Ime2 FROM KartKor;
 INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, Aktiven, Nov_Limit, Sifra_Kup) VALUES (1, '10000001', 'Petar Petrovski', 'Skopje', 'D', 60000, '000001');
-CREATE TABLE KreditStatus (Sifra_Status NVARCHAR(2) PRIMARY KEY COLLATE NOCASE, ImeStatusKredit NVARCHAR(30), DaliZatvoren NCHAR(1));
-CREATE TABLE KreditTipOpomena (Tip_Opomena NVARCHAR(2) PRIMARY KEY COLLATE NOCASE, ImeTipOpomena NVARCHAR(30));
+CREATE TABLE KreditStatus (Status_Kredit INT PRIMARY KEY, ImeStatusKredit NVARCHAR(30), DaliZatvoren NCHAR(1));
+CREATE VIEW lkp_KreditStatus AS SELECT Status_Kredit AS Sifra, ImeStatusKredit AS Ime, '' AS Ime2 FROM KreditStatus;
+CREATE VIEW Matic_KreditStatus AS SELECT *, Status_Kredit AS Kluc FROM KreditStatus;
+CREATE TRIGGER Matic_KreditStatus_Brisi INSTEAD OF DELETE ON Matic_KreditStatus BEGIN DELETE FROM KreditStatus WHERE Status_Kredit = OLD.Kluc; END;
+CREATE TABLE KreditTipOpomena (Tip_Opomena INT PRIMARY KEY, ImeTipOpomena NVARCHAR(30));
+CREATE VIEW lkp_KreditTipOpomena AS SELECT Tip_Opomena AS Sifra, ImeTipOpomena AS Ime, '' AS Ime2 FROM KreditTipOpomena;
+CREATE VIEW Matic_KreditTipOpomena AS SELECT *, Tip_Opomena AS Kluc FROM KreditTipOpomena;
+CREATE TRIGGER Matic_KreditTipOpomena_Brisi INSTEAD OF DELETE ON Matic_KreditTipOpomena BEGIN DELETE FROM KreditTipOpomena WHERE Tip_Opomena = OLD.Kluc; END;
+INSERT INTO KreditStatus VALUES (1, 'Redovno', 'N'), (9, 'Zatvoren', 'D');
 CREATE TABLE Kredit (
     Sifra_oe INT, Broj_kredit INT, Sifra_Kor NVARCHAR(20), Datum_Kredit DATETIME, DatumPoc_Kredit DATETIME,
     Broj_rati INT, VkupenProcQualerex DECIMAL(9,4), Nacin_presm INT, VkupnaGlavnica DECIMAL(18,2),
     VkupnaKamata DECIMAL(18,2), PlatenoVednas DECIMAL(18,2), Kurs DECIMAL(18,4), OpisKredit NVARCHAR(100),
-    Status_kredit NVARCHAR(2), Datum_Sud DATETIME, Datum_posl_opomena DATETIME, Datum_Status DATETIME,
-    Tip_posl_Opomena NVARCHAR(2), Datum_odzemeno DATETIME, ProcQualerex DECIMAL(9,4),
+    Status_kredit INT, Datum_Sud DATETIME, Datum_posl_opomena DATETIME, Datum_Status DATETIME,
+    Tip_posl_Opomena INT, Datum_odzemeno DATETIME, ProcQualerex DECIMAL(9,4),
     PRIMARY KEY (Sifra_oe, Broj_kredit)
 );
 CREATE TABLE KreditStavki (
