@@ -340,4 +340,166 @@ Public Class PlaniranjeTests
         Assert.Equal({NevnesenoPole("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
         Assert.Contains("EXEC SP_ZacuvajKatSpecTipMat @Sifra_TipMat=2, @ImeTipMat='Paleta', @Povratna='D'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ProdadeniCeniSporedPlanskite()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSporPlanCeni)(Poraki, SqlStandIn.Meni("a-sporplanceni"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                VnesiDatum(p, "txtOd", New Date(2026, 12, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Dok", "Broj_Dok", "Sifra_Art", "Cena", "PlanCena", "Razlika"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The invoice of 5 December sold the sugar at 60; the shops' planned price is 62.
+        Assert.Contains("10|1|001002|60|62|-2", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub AmbalazaNaArtiklSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKatSpecPakuv)(Poraki, SqlStandIn.Meni("a-def-mat-pak"),
+            Sub(m)
+                Vnesi(m, "txtArt", "001001")
+                VnesiRed(m, "lstStavki", 1, {"vid", "tip", "opis", "tez"}, {"txtVidPak", "txtTipMat", "txtOpis", "txtTezina"}, {"2", "1", "Kutija", "0.2"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtArt", "001001")
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"vid", "tip", "ime", "opis", "tez"}.Select(Function(k) l.Pole(k, r)))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The carton's kind of material comes with its name.
+        Assert.Equal({"2|1|Karton|Kutija|0.2"}, Posle.Select(Function(x) x.Replace("0.2000", "0.2")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajKatSpecPakuv @Sifra_art='001001', @Opis_Komp='Kutija', @Tezina=0.2", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaAmbalazataPoArtikli()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPrKatSpecPakuv)(Poraki, SqlStandIn.Meni("a-proizv_spec_pak"),
+            Sub(p)
+                Vnesi(p, "txtArtOd", "001002")
+                Vnesi(p, "txtArtDo", "001002")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "ImeTipMat", "Opis_Komp"}.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001002|Karton|Kesa"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub NabavniCeniNaGotovProizvodSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskCenNabPoArt)(Poraki, SqlStandIn.Meni("a-nabcena_gotproiz"),
+            Sub(m)
+                ' A year far off is refused with the program's message.
+                Vnesi(m, "txtGodina", "2019")
+                Vnesi(m, "txtGodina", "2026")
+                Vnesi(m, "txtMesec", "11")
+                VnesiRed(m, "lstCeniPoArt", 1, {"sifra", "surovini", "energ", "plata"}, {"txtSifra_Art", "txtCena_Surovini", "txtCena_Energ", "txtCena_Plata"}, {"001001", "30", "2", "4"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtGodina", "2026")
+                Vnesi(m, "txtMesec", "11")
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstCeniPoArt"), WTrgP.NasLstEd)
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"sifra", "ime", "surovini", "energ", "plata"}.Select(Function(k) l.Pole(k, r)))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+            End Sub)
+        Assert.Equal({"Proveri ja godinata"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"001001|Brasno T-400 1kg|30|2|4"}, Posle.Select(Function(x) x.Replace(".0000", "").Replace(".00", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajCenNabPoArt @Sifra_Art='001001', @Godina=2026, @Mesec=11, @Cena_Surovini=30", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaNabavniteCeni()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgCenNabPoArt)(Poraki, SqlStandIn.Meni("a-pregl_nab_ceni"),
+            Sub(p)
+                Vnesi(p, "txtGodina", "2026")
+                Vnesi(p, "txtMesec", "10")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "Cena_Surovini", "Vkupno"}.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' October's flour: 28 raw materials of 35.5 in all.
+        Assert.Equal({"001001|28|35.5"}, Redovi.Select(Function(x) x.Replace(".0000", "").Replace("35.5000", "35.5")).ToArray())
+    End Sub
+
+    ''' <summary>Ticks the item with the code Kod in a code check list, as a user clicks it.</summary>
+    Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String)
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
+        l.SetItemChecked(i, True)
+    End Sub
+
+    <Fact>
+    Public Sub ProdazbaPoMeseciEksternoInterno()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-prodZV_ekst_int", "", "", "", Nothing, Nothing)
+                Vnesi(p, "txtOrgEd", "1")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                ' Without the document types the report refuses with the program's message.
+                Klikni(p, "cmdPrikazi")
+                Cekiraj(p, "lstTipDokEkst", "10")
+                Cekiraj(p, "lstTipDokInt", "100")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) = "001002").
+                    Select(Function(r) String.Join("|", {"Mesec", "KolEkst", "KolInt"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnTipDok")}, Poraka)
+        ' The sugar's invoice (type 10) of December.
+        Assert.Contains(Redovi, Function(r) r.StartsWith("12|20|"))
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaPlanskiteCenovnici()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPlanC)(Poraki, SqlStandIn.Meni("a-anal_plancen"),
+            Sub(p)
+                Vnesi(p, "txtGOrgEd", "PL")
+                CType(SqlStandIn.Kontrola(p, "chIzmNaDat"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) = "001002").
+                    Select(Function(r) String.Join("|", {"PretCena", "Cena", "Razlika"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The sugar's planned price went from 58 to 62 with the list of 1 January.
+        Assert.Equal({"|58|58", "58|62|4"}, Redovi)
+        Assert.Contains("EXEC sp_Analitika_PlanCeni @Sifra_OE=NULL, @Koi_OE='PL'", Sql.Log())
+    End Sub
 End Class

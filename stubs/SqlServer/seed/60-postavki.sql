@@ -107,3 +107,17 @@ CREATE TABLE KonfDat (Delov_God INT, Zatvoreno_Do DATETIME, Idni_Denovi_Nal INT,
 CREATE TRIGGER KonfDat_Dokr BEFORE INSERT ON Dokr
 WHEN EXISTS (SELECT 1 FROM KonfDat WHERE Ogranicuva = 'D' AND date(NEW.Datum_dok) <= date(Zatvoreno_Do))
 BEGIN SELECT RAISE(ABORT, 'The INSERT statement conflicted with the CHECK constraint "CK_Dokr_Zatvoreno_Do".'); END;
+
+-- Articles a group of units may work with (a-dozvorgart), by the kind Konfig tip_dozvorgart names:
+-- groups (GR), subgroups (PODG), a division (DR1-DR5, Tuga_Sini) or code ranges (SIF).
+CREATE TABLE DozvOrgArt (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_Gr NVARCHAR(10), Sifra_Podg NVARCHAR(10),
+    Tuga_Sini NVARCHAR(10), Sifra_Od NVARCHAR(20), Sifra_Do NVARCHAR(20));
+-- Journal 10/5, where the count's surplus document is posted (a-prombrnal may make it the current one).
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (10, 5, '2025-12-31');
+-- ObrPromBrNal sets BrNal.Datum_Nal from text 'MM/dd/yyyy' (Konv.VoSqlDat), which SQL Server turns
+-- into a date as it stores it; so here.
+CREATE TRIGGER BrNal_Datum AFTER UPDATE OF Datum_Nal ON BrNal WHEN NEW.Datum_Nal LIKE '__/__/____'
+BEGIN UPDATE BrNal SET Datum_Nal = substr(NEW.Datum_Nal, 7, 4) || '-' || substr(NEW.Datum_Nal, 1, 2) || '-' || substr(NEW.Datum_Nal, 4, 2) WHERE Sifra_Nal = NEW.Sifra_Nal; END;
+-- Whether a goods document went into a recapitulation journal; reopening its posting
+-- (a-otvkniz) clears it with the journal number.
+ALTER TABLE Dokr ADD COLUMN VoRekap NVARCHAR(1);
