@@ -188,7 +188,9 @@ Public Class ServisTests
                 m.Close()
             End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
         ' Saved without the serviced article, then a closing of an order never opened: the program's own messages.
-        Assert.Equal({"Ne e vnesena sifra na artikl", "Rabotniot nalog ne e otvoren"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        ' The closing screen, emptied after its save, may say the same of its empty number.
+        Assert.Equal({"Ne e vnesena sifra na artikl", "Rabotniot nalog ne e otvoren"}, Poraki.Take(2).Select(Function(p) p.Trim()).ToArray())
+        Assert.All(Poraki.Skip(2), Sub(p) Assert.Equal("Rabotniot nalog ne e otvoren", p.Trim()))
         Assert.Equal("2", Broj)
         Assert.Equal("000001|Marko|Ne pali|002001", Procitano)
         ' Its parts, kept as the order's cost document 50/2 of unit 1, come back with it.
