@@ -289,4 +289,27 @@ Public Class ServisTests
         Assert.Equal("Utuzen|N", Procitano)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKreditStatus")))
     End Sub
+
+    <Fact>
+    Public Sub KamatnaStapkaSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKStapki)(Poraki, SqlStandIn.Meni("a-kstapki"),
+            Sub(m)
+                Dim Otvori = Sub(Den As Date)
+                                 Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatum"), DateTimePicker)
+                                 Datum.Focus()
+                                 Datum.Value = Den
+                                 m.SelectNextControl(Datum, True, True, True, True)
+                             End Sub
+                Otvori(New Date(2026, 7, 7))
+                Vnesi(m, "txtGReal", "9.75")
+                Pritisni(m, "cmdPotv")
+                Otvori(New Date(2026, 1, 1))
+                Otvori(New Date(2026, 7, 7))
+                Procitano = SqlStandIn.Kontrola(m, "txtGReal").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("9.75", Procitano.TrimEnd("0"c))
+        Assert.Contains("EXEC SP_ZacuvajKStapki @Datum_Od='2026-07-07", Sql.Log())
+    End Sub
 End Class

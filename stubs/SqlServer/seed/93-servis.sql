@@ -94,3 +94,7 @@ CREATE VIEW Matic_Proekt AS SELECT p.*, p.Broj_Proekt AS Kluc,
     (SELECT ImeKup FROM Komint k WHERE k.Sifra_Kup = p.Sifra_Kup2) AS ImeKup2
 FROM Proekt p;
 CREATE TRIGGER Matic_Proekt_Brisi INSTEAD OF DELETE ON Matic_Proekt BEGIN DELETE FROM Proekt WHERE Broj_Proekt = OLD.Kluc; END;
+
+-- Interest rates (a-kstapki, MaskKStapki / BazaKStapki): the yearly rates valid from a date.
+CREATE TABLE KStapki (Datum_Od DATE PRIMARY KEY, God_Real_St DECIMAL(9,4), God_Reval_St DECIMAL(9,4));
+INSERT INTO KStapki VALUES ('2026-01-01', 10.5, 0);
