@@ -312,4 +312,21 @@ Public Class ServisTests
         Assert.Equal("9.75", Procitano.TrimEnd("0"c))
         Assert.Contains("EXEC SP_ZacuvajKStapki @Datum_Od='2026-07-07", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub NastanVoDnevnikSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskDnevAkt)(Poraki, SqlStandIn.Meni("a-vnes_dnev"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "5")
+                Vnesi(m, "txtKomint", "000001")
+                Vnesi(m, "txtOpisAkt", "Poseta kaj kupuvacot")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "5")
+                Procitano = SqlStandIn.Kontrola(m, "txtKomint").Text & "|" & SqlStandIn.Kontrola(m, "txtOpisAkt").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("000001|Poseta kaj kupuvacot", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajDnevnik @IdDnevnik=5, @Sifra_Kup='000001'", Sql.Log())
+    End Sub
 End Class

@@ -98,3 +98,14 @@ CREATE TRIGGER Matic_Proekt_Brisi INSTEAD OF DELETE ON Matic_Proekt BEGIN DELETE
 -- Interest rates (a-kstapki, MaskKStapki / BazaKStapki): the yearly rates valid from a date.
 CREATE TABLE KStapki (Datum_Od DATE PRIMARY KEY, God_Real_St DECIMAL(9,4), God_Reval_St DECIMAL(9,4));
 INSERT INTO KStapki VALUES ('2026-01-01', 10.5, 0);
+
+-- Journal of events (a-vnes_dnev, MaskDnevAkt / BazaDnevAkt; the table is in wtrg.sql with its
+-- number and text, which SP_lkpSleden_Dnevnik lists): the client, the event and the next one.
+ALTER TABLE Dnevnik ADD COLUMN Sifra_Kup NVARCHAR(10);
+ALTER TABLE Dnevnik ADD COLUMN Datum_Akt DATETIME;
+ALTER TABLE Dnevnik ADD COLUMN Datum_SlAkt DATETIME;
+ALTER TABLE Dnevnik ADD COLUMN Tip_Akt NVARCHAR(10);
+ALTER TABLE Dnevnik ADD COLUMN Tip_SlAkt NVARCHAR(10);
+ALTER TABLE Dnevnik ADD COLUMN Opis_Akt NVARCHAR(500);
+ALTER TABLE Dnevnik ADD COLUMN Opis_SlAkt NVARCHAR(500);
+ALTER TABLE Dnevnik ADD COLUMN DodadenOd NVARCHAR(30);
