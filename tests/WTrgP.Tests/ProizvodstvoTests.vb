@@ -184,4 +184,33 @@ Public Class ProizvodstvoTests
         Assert.Equal({"003001|Leb bel 0.5kg|100"}, Posle)
         Assert.Contains("@Tip_RabStav='P'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ZastojSeDopolnuvaZacuvuvaIPovtornoOtvora()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Dim Koloni As String() = {"Sifra_Mas", "Sifra_Op", "Sifra_PZ", "Sifra_Linija", "Casovi"}
+        Sql.VoEkran(Of WTrgP.MaskZastoi)(Poraki, SqlStandIn.Meni("a-zastoi"),
+            Sub(m)
+                ' Unit 1 on 10.12.2026, shift 1, worker 1, work order 1: the stored power cut.
+                Dim Kluc = Sub(Nalog As String)
+                               Vnesi(m, "txtOrgEd", "1")
+                               Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox)
+                               Datum.Focus()
+                               Datum.Value = New Date(2026, 12, 10)
+                               m.SelectNextControl(Datum, True, True, True, True)
+                               Vnesi(m, "txtSmena", "1")
+                               Vnesi(m, "txtRab", "1")
+                               Vnesi(m, "txtBrRabNal", Nalog)
+                           End Sub
+                Kluc("1")
+                Pred = Redovi(m, "lst", Koloni)
+                VnesiRed(m, "lst", 2, Koloni, {"txtMas", "txtOp", "txtPZ", "txtLinija", "txtCasovi"}, {"M2", "MES", "DEFEKT", "L1", "0.5"})
+                Zacuvaj(m)
+                Kluc("1")
+                Posle = Redovi(m, "lst", "Sifra_Mas", "ImeMas", "ImePZ", "Casovi")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"M1|PEC|STRUJA|L1|1.5000"}, Pred)
+        Assert.Equal({"M1|Pecka 1|Nema struja|1.5000", "M2|Mesalka|Defekt na masina|0.5000"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajZastoi @Sifra_OE=1, @Datum_Vreme='2026-12-10 00:00:00.000', @Sifra_Smena=1, @Sifra_Rab=1, @Br_RabNal=1, @Sifra_Mas='M2'", Sql.Log())
+    End Sub
 End Class

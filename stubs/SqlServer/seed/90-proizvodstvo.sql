@@ -55,3 +55,35 @@ CREATE TABLE DokRabNal (
     Grupa_DokRab INT, Opis NVARCHAR(100), Sifra_Rab, Sifra_Mas, Sifra_Smena INT, Kolic_Topli DECIMAL,
     PoluprDali NCHAR(1), RabnalID_Zap INT, CasRabLinija DECIMAL, Sifra_PFaza INT
 );
+-- Production lines, machines, machine operations and downtime reasons (a-sifr-linii, a-sifr-mas,
+-- a-opermas, a-pricini-zastoj), the workers and shifts a downtime is booked on, with their code
+-- lookups (lkp_<T>: Sifra, Ime, Ime2).
+CREATE TABLE Linii (Sifra_Linija NVARCHAR(15) PRIMARY KEY COLLATE NOCASE, ImeLinija NVARCHAR(40), Sifra_Oe INT);
+CREATE TABLE Masini (
+    Sifra_Mas NVARCHAR(15) PRIMARY KEY COLLATE NOCASE, ImeMas NVARCHAR(40), Linija NVARCHAR(15), Sifra_Oe INT,
+    Sifra_MasVid INT, Inv_Broj NVARCHAR(20)
+);
+CREATE TABLE OperaciiNaMasini (Sifra_Op NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, ImeOp NVARCHAR(40));
+CREATE TABLE PriciniZaZastoj (Sifra_PZ NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, ImePZ NVARCHAR(40));
+CREATE TABLE Rabotnik (Sifra_Rab INT PRIMARY KEY, ImeRab NVARCHAR(40), Sifra_Oe INT);
+CREATE VIEW lkp_Linii AS SELECT Sifra_Linija AS Sifra, ImeLinija AS Ime, '' AS Ime2 FROM Linii;
+CREATE VIEW lkp_Masini AS SELECT Sifra_Mas AS Sifra, ImeMas AS Ime, '' AS Ime2 FROM Masini;
+CREATE VIEW lkp_OperaciiNaMasini AS SELECT Sifra_Op AS Sifra, ImeOp AS Ime, '' AS Ime2 FROM OperaciiNaMasini;
+CREATE VIEW lkp_PriciniZaZastoj AS SELECT Sifra_PZ AS Sifra, ImePZ AS Ime, '' AS Ime2 FROM PriciniZaZastoj;
+CREATE VIEW lkp_Rabotnik AS SELECT Sifra_Rab AS Sifra, ImeRab AS Ime, '' AS Ime2 FROM Rabotnik;
+CREATE VIEW lkp_Smeni AS SELECT CAST(Sifra_Smena AS INT) AS Sifra, Ime_Smena AS Ime, '' AS Ime2 FROM Smeni;
+INSERT INTO Linii VALUES ('L1', 'Linija za leb', 1);
+INSERT INTO Masini VALUES ('M1', 'Pecka 1', 'L1', 1, NULL, 'INV-001'), ('M2', 'Mesalka', 'L1', 1, NULL, 'INV-002');
+INSERT INTO OperaciiNaMasini VALUES ('PEC', 'Pecenje'), ('MES', 'Mesenje');
+INSERT INTO PriciniZaZastoj VALUES ('STRUJA', 'Nema struja'), ('DEFEKT', 'Defekt na masina');
+INSERT INTO Rabotnik VALUES (1, 'Petar Petrovski', 1), (2, 'Marija Markovska', 1);
+INSERT INTO Smeni (Sifra_Smena, Ime_Smena, Aktivna) VALUES ('1', 'Prva smena', 'D'), ('2', 'Vtora smena', 'D');
+-- Downtime (a-zastoi, MaskZastoi / BazaZastoi): by unit, day, shift, worker and work order, one row
+-- per machine, operation and reason with the hours lost; a-izvzastoi and a-analiza-zastoi report it.
+CREATE TABLE Zastoi (
+    ZastojID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_OE INT, Datum_Vreme DATETIME, Sifra_Smena INT, Sifra_Rab INT,
+    Br_RabNal INT, Sifra_Mas NVARCHAR(15), Sifra_Op NVARCHAR(20), Sifra_PZ NVARCHAR(20), Sifra_Linija NVARCHAR(15),
+    Casovi DECIMAL, Komentar NVARCHAR(200)
+);
+INSERT INTO Zastoi (Sifra_OE, Datum_Vreme, Sifra_Smena, Sifra_Rab, Br_RabNal, Sifra_Mas, Sifra_Op, Sifra_PZ, Sifra_Linija, Casovi, Komentar)
+VALUES (1, '2026-12-10 00:00:00', 1, 1, 1, 'M1', 'PEC', 'STRUJA', 'L1', 1.5, 'Izgore osiguruvac');
