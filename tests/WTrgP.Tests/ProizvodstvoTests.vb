@@ -213,4 +213,30 @@ Public Class ProizvodstvoTests
         Assert.Equal({"M1|Pecka 1|Nema struja|1.5000", "M2|Mesalka|Defekt na masina|0.5000"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajZastoi @Sifra_OE=1, @Datum_Vreme='2026-12-10 00:00:00.000', @Sifra_Smena=1, @Sifra_Rab=1, @Br_RabNal=1, @Sifra_Mas='M2'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub IzvestajZaZastoiGiPokazuvaZastoiteVoPeriodot()
+        Dim Redovi As String() = Nothing, Pricini As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregIzvZastoi)(Poraki, SqlStandIn.Meni("a-izvzastoi"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Pregled = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Dim Citaj = Function(Strana As Integer, Koloni As String()) As String()
+                                Pregled.ShowNthPage(Strana)
+                                Return Pregled.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                                    Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r.Cells(k).Value)))).ToArray()
+                            End Function
+                Redovi = Citaj(1, {"Datum", "ImeRab", "ImeMas", "ImePZ", "Casovi"})
+                Pricini = Citaj(2, {"ImePZ", "Casovi"})
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("2026-12-10|Petar Petrovski|Pecka 1|Nema struja|1.5000", Redovi)
+        Assert.Contains("Nema struja|1.5", Pricini)
+        Assert.Contains("EXEC sp_IzvestajZastoi @Sifra_OE=1, @Datum_Od='2026-12-01 00:00:00.000', @Datum_Do='2026-12-31 00:00:00.000'", Sql.Log())
+    End Sub
 End Class
