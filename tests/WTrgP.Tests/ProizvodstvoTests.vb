@@ -239,4 +239,23 @@ Public Class ProizvodstvoTests
         Assert.Contains("Nema struja|1.5", Pricini)
         Assert.Contains("EXEC sp_IzvestajZastoi @Sifra_OE=1, @Datum_Od='2026-12-01 00:00:00.000', @Datum_Do='2026-12-31 00:00:00.000'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub AnalizaNaZastoiPoMasinaIPricinaVoTabela()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregAnalizaZastoi)(Poraki, SqlStandIn.Meni("a-analiza-zastoi"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Where(Function(r) Not IsDBNull(r("Sifra_Mas"))).Select(Function(r) String.Join("|", {"Sifra_Mas", "ImePZ", "Casovi"}.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("M1|Nema struja|1.5", Redovi)
+        Assert.Contains("EXEC sp_IzvestajAnalizaZastoi @Sifra_OE=1", Sql.Log())
+    End Sub
 End Class
