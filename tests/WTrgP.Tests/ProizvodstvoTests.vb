@@ -203,13 +203,13 @@ Public Class ProizvodstvoTests
                            End Sub
                 Kluc("1")
                 Pred = Redovi(m, "lst", Koloni)
-                VnesiRed(m, "lst", 2, Koloni, {"txtMas", "txtOp", "txtPZ", "txtLinija", "txtCasovi"}, {"M2", "MES", "DEFEKT", "L1", "0.5"})
+                VnesiRed(m, "lst", 2, Koloni, {"txtMas", "txtOp", "txtPZ", "txtLinija", "txtCasovi"}, {"M2", "MES", "DEFEKT", "1", "0.5"})
                 Zacuvaj(m)
                 Kluc("1")
                 Posle = Redovi(m, "lst", "Sifra_Mas", "ImeMas", "ImePZ", "Casovi")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"M1|PEC|STRUJA|L1|1.5000"}, Pred)
+        Assert.Equal({"M1|PEC|STRUJA|1|1.5000"}, Pred)
         Assert.Equal({"M1|Pecka 1|Nema struja|1.5000", "M2|Mesalka|Defekt na masina|0.5000"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajZastoi @Sifra_OE=1, @Datum_Vreme='2026-12-10 00:00:00.000', @Sifra_Smena=1, @Sifra_Rab=1, @Br_RabNal=1, @Sifra_Mas='M2'", Sql.Log())
     End Sub
@@ -257,5 +257,25 @@ Public Class ProizvodstvoTests
         Assert.Empty(Poraki)
         Assert.Contains("M1|Nema struja|1.5", Redovi)
         Assert.Contains("EXEC sp_IzvestajAnalizaZastoi @Sifra_OE=1", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub MasinaSeZacuvuvaIPovtornoOtvora()
+        Dim Ime As String = "", Linija As String = ""
+        Sql.VoEkran(Of WTrgP.MaskMasini)(Poraki, SqlStandIn.Meni("a-sifr-mas"),
+            Sub(m)
+                ' A new machine M3 without its name: the program's message, nothing saved.
+                Vnesi(m, "txtSifra", "M3")
+                Vnesi(m, "txtLinija", "1")
+                Zacuvaj(m)
+                Vnesi(m, "txtImeMas", "Pecka 2")
+                Zacuvaj(m)
+                Vnesi(m, "txtSifra", "M3")
+                Ime = SqlStandIn.Kontrola(m, "txtImeMas").Text
+                Linija = SqlStandIn.Kontrola(m, "txtLinija").Text
+            End Sub)
+        Assert.Equal({"NevnesenoPoleIme amb"}, Poraki)
+        Assert.Equal("Pecka 2", Ime)
+        Assert.Equal("1", Linija)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajMasini @Sifra_Mas='M3', @ImeMas='Pecka 2'")))
     End Sub
 End Class

@@ -58,7 +58,7 @@ CREATE TABLE DokRabNal (
 -- Production lines, machines, machine operations and downtime reasons (a-sifr-linii, a-sifr-mas,
 -- a-opermas, a-pricini-zastoj), the workers and shifts a downtime is booked on, with their code
 -- lookups (lkp_<T>: Sifra, Ime, Ime2).
-CREATE TABLE Linii (Sifra_Linija NVARCHAR(15) PRIMARY KEY COLLATE NOCASE, ImeLinija NVARCHAR(40), Sifra_Oe INT);
+CREATE TABLE Linii (Sifra_Linija INT PRIMARY KEY, ImeLinija NVARCHAR(40), Sifra_Oe INT);
 CREATE TABLE Masini (
     Sifra_Mas NVARCHAR(15) PRIMARY KEY COLLATE NOCASE, ImeMas NVARCHAR(40), Linija NVARCHAR(15), Sifra_Oe INT,
     Sifra_MasVid INT, Inv_Broj NVARCHAR(20)
@@ -72,8 +72,8 @@ CREATE VIEW lkp_OperaciiNaMasini AS SELECT Sifra_Op AS Sifra, ImeOp AS Ime, '' A
 CREATE VIEW lkp_PriciniZaZastoj AS SELECT Sifra_PZ AS Sifra, ImePZ AS Ime, '' AS Ime2 FROM PriciniZaZastoj;
 CREATE VIEW lkp_Rabotnik AS SELECT Sifra_Rab AS Sifra, ImeRab AS Ime, '' AS Ime2 FROM Rabotnik;
 CREATE VIEW lkp_Smeni AS SELECT CAST(Sifra_Smena AS INT) AS Sifra, Ime_Smena AS Ime, '' AS Ime2 FROM Smeni;
-INSERT INTO Linii VALUES ('L1', 'Linija za leb', 1);
-INSERT INTO Masini VALUES ('M1', 'Pecka 1', 'L1', 1, NULL, 'INV-001'), ('M2', 'Mesalka', 'L1', 1, NULL, 'INV-002');
+INSERT INTO Linii VALUES (1, 'Linija za leb', 1);
+INSERT INTO Masini VALUES ('M1', 'Pecka 1', '1', 1, NULL, 'INV-001'), ('M2', 'Mesalka', '1', 1, NULL, 'INV-002');
 INSERT INTO OperaciiNaMasini VALUES ('PEC', 'Pecenje'), ('MES', 'Mesenje');
 INSERT INTO PriciniZaZastoj VALUES ('STRUJA', 'Nema struja'), ('DEFEKT', 'Defekt na masina');
 INSERT INTO Rabotnik VALUES (1, 'Petar Petrovski', 1), (2, 'Marija Markovska', 1);
@@ -86,4 +86,4 @@ CREATE TABLE Zastoi (
     Casovi DECIMAL, Komentar NVARCHAR(200)
 );
 INSERT INTO Zastoi (Sifra_OE, Datum_Vreme, Sifra_Smena, Sifra_Rab, Br_RabNal, Sifra_Mas, Sifra_Op, Sifra_PZ, Sifra_Linija, Casovi, Komentar)
-VALUES (1, '2026-12-10 00:00:00', 1, 1, 1, 'M1', 'PEC', 'STRUJA', 'L1', 1.5, 'Izgore osiguruvac');
+VALUES (1, '2026-12-10 00:00:00', 1, 1, 1, 'M1', 'PEC', 'STRUJA', '1', 1.5, 'Izgore osiguruvac');

@@ -1,0 +1,2 @@
+-- Stand-in for SQL Server: procedure sp_PodigniOperaciiNaMasini, one machine operation (a-opermas, BazaOperMas) by its code (OperaciiNaMasini).
+SELECT * FROM OperaciiNaMasini WHERE Sifra_Op = @Sifra_Op;
