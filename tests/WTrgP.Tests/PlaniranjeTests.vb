@@ -1,0 +1,343 @@
+Imports System.Data
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Planning and costing (issue 22): article plans by month and year, general plans, budgets and
+''' planned prices typed into their grids, saved and found again by their key, and the reviews that
+''' compute from them; also the livestock breeds and the kinds of packaging material.
+''' </summary>
+<Collection("WTrgP")>
+Public Class PlaniranjeTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>The table behind the screen's edit grid (what the user types into its cells).</summary>
+    Private Shared Function Tabela(ByVal Ekran As Form) As DataTable
+        Return CType(Ekran.GetType().GetField("TekTabela", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Ekran), DataTable)
+    End Function
+
+    ''' <summary>The grid's rows with an article, the given columns joined by "|".</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal ParamArray Koloni As String()) As String()
+        Return Tabela(Ekran).Rows.Cast(Of DataRow)().Where(Function(r) Convert.ToString(r("Sifra_Art")).Trim() <> "").
+            Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+    End Function
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub MesecenPlanSeZacuvuvaIPovtornoOtvora()
+        Dim Postoecki As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanAz)(Poraki, SqlStandIn.Meni("a-plan-az"),
+            Sub(m)
+                ' The seeded sales plan opens with its months and the year's total.
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtImePlan", "PRODAZBA")
+                Vnesi(m, "txtGodina", "2026")
+                Postoecki = Redovi(m, "Sifra_Art", "ImeArt", "VkupKol", "Plan1", "Plan4")
+                ' A new plan: the same article twice is refused with the program's message.
+                Klikni(m, "cmdPonisti")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtImePlan", "NABAVKA")
+                Vnesi(m, "txtGodina", "2027")
+                Dim t As DataTable = Tabela(m)
+                t.Rows.Clear()
+                t.Rows.Add("002001", "", 0, 10, 20)
+                t.Rows.Add("002001", "", 0, 5)
+                Klikni(m, "cmdPotv")
+                t.Rows(1)("Sifra_Art") = "001001"
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtImePlan", "NABAVKA")
+                Vnesi(m, "txtGodina", "2027")
+                Posle = Redovi(m, "Sifra_Art", "ImeArt", "VkupKol", "Plan1", "Plan2")
+            End Sub)
+        Assert.Equal({"001002|Secer kristal 1kg|300|100|0"}, Postoecki)
+        Assert.Equal({"Ima dva isti artikli 002001"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"002001|Sok portokal 1l|30|10|20", "001001|Brasno T-400 1kg|5|5|0"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajPlanAzSta @Sifra_OE=1, @ImePlan='NABAVKA', @Godina=2027, @PlanGodMes='M', @Rbr=1, @Sifra_Art='002001', @Mesec=2, @Kolic=20", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GodisenPlanSeMenuvaIPovtornoOtvora()
+        Dim Prv As String() = Nothing, Vtor As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanAzGod)(Poraki, SqlStandIn.Meni("a-plan-az-god"),
+            Sub(m)
+                Dim Kluc = Sub()
+                               Vnesi(m, "txtOrgEd", "1")
+                               Vnesi(m, "txtImePlan", "GODISEN")
+                               Vnesi(m, "txtGodina", "2027")
+                           End Sub
+                Kluc()
+                Tabela(m).Rows.Clear()
+                Tabela(m).Rows.Add("001002", "", 1200, 72000)
+                Klikni(m, "cmdPotv")
+                Kluc()
+                Prv = Redovi(m, "Sifra_Art", "ImeArt", "PlanKol", "PlanVred")
+                ' A change replaces the plan's items.
+                Tabela(m).Rows(0)("PlanKol") = 1500
+                Klikni(m, "cmdPotv")
+                Kluc()
+                Vtor = Redovi(m, "Sifra_Art", "PlanKol", "PlanVred")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001002|Secer kristal 1kg|1200|72000"}, Prv)
+        Assert.Equal({"001002|1500|72000"}, Vtor)
+        Assert.Contains("EXEC sp_ZacuvajPlanAz @Sifra_OE=1, @ImePlan='GODISEN', @Godina=2027, @PlanGodMes='G'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PlanPoMeseciGoPrikazuvaZacuvaniotPlan()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        ' The program's own messages (MsgOpst) are read as they come up, the screen is run inside.
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-plan_pomes", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                ' Without a plan name the review refuses with the program's message.
+                Vnesi(p, "txtOrgEd", "1")
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtImePlan", "PRODAZBA")
+                Dim Meseci = CType(SqlStandIn.Kontrola(p, "lstMesec"), CheckedListBox)
+                Meseci.SetItemChecked(0, True)
+                Meseci.SetItemChecked(3, True)
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "Mes1", "Mes4", "Kolic"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnImePlan")}, Poraka)
+        ' Months 1 and 4 of the seeded sales plan: 100 and 0.
+        Assert.Equal({"001002|100|0|100"}, Redovi)
+        Assert.Contains("EXEC sp_Plan @KoiOE='1', @Sifra_Art=NULL, @Godina=2026, @Mesec='1, 4', @Podred='P', @ImePlan='PRODAZBA'", Sql.Log())
+    End Sub
+
+    ''' <summary>Types a row of a NasLstEd grid cell by cell, as MagacinTests does, then leaves the row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Lista As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            l.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        ' Leaving the row stores it.
+        l.OdiNaRedicaKolona(If(Red = 1, 2, 1), Koloni(0))
+    End Sub
+
+    <Fact>
+    Public Sub GeneralenPlanSeZacuvuvaIPovtornoOtvora()
+        Dim Predlozen As String = Nothing, Posle As String() = Nothing, Ime As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanProdProiz)(Poraki, SqlStandIn.Meni("a-planprodproiz"),
+            Sub(m)
+                ' The next plan number is proposed; a plan for January 2027.
+                Predlozen = SqlStandIn.Kontrola(m, "txtBrojPlan").Text
+                Vnesi(m, "txtBrojPlan", Predlozen)
+                Vnesi(m, "txtGodina", "2027")
+                Vnesi(m, "txtMesec", "1")
+                Vnesi(m, "txtImePlan", "Zima")
+                Vnesi(m, "txtOrgEd", "1")
+                VnesiRed(m, "lstPlanProdProiz", 1, {"Sif_PodelArt", "kolic", "Vrednost"}, {"txtSifra_Art", "txtKolic", "txtVrednost"}, {"002001", "40", "3000"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtBrojPlan", Predlozen)
+                Vnesi(m, "txtGodina", "2027")
+                Vnesi(m, "txtMesec", "1")
+                Ime = SqlStandIn.Kontrola(m, "txtImePlan").Text
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstPlanProdProiz"), WTrgP.NasLstEd)
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"Sif_PodelArt", "imeArt", "kolic", "Vrednost"}.Select(Function(k) l.Pole(k, r)))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("2", Predlozen)
+        Assert.Equal("Zima", Ime)
+        Assert.Equal({"002001|Sok portokal 1l|40|3000"}, Posle.Select(Function(x) x.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajPlanGenerStavki @Sifra_Plan='2', @Godina='2027', @Mesec='1', @Sif_PodelArt='002001', @Kolic=40", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub RealizacijaNaPlanotOdProdazbata()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgIzvPlanRealiz)(Poraki, SqlStandIn.Meni("a-izv-plan-real"),
+            Sub(p)
+                Vnesi(p, "txtPlanOd", "1")
+                Vnesi(p, "txtPlanDo", "1")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sif_PodelArt")) <> "").
+                    Select(Function(r) String.Join("|", {"Mesec", "Sif_PodelArt", "PlanKolic", "RealKolic", "ProcKolic", "RealVrednost"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The plan's 50 kg of sugar in December against the invoice's 20 kg at 60.
+        Assert.Equal({"12|001002|50|20|40|1200"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub BudzetPoGrupiNaKontaSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanBudzet)(Poraki, SqlStandIn.Meni("a-plan-budzet_granal"),
+            Sub(m)
+                Vnesi(m, "txtGodina", "2027")
+                Dim t As DataTable = Tabela(m)
+                t.Rows.Clear()
+                t.Rows.Add("100", "", 1000, 2000)
+                t.Rows.Add("100", "", 0, 0, 500)
+                ' The same account group twice is refused with the program's message.
+                Klikni(m, "cmdPotv")
+                t.Rows(1)("Sifra") = "200"
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtGodina", "2027")
+                Posle = Tabela(m).Rows.Cast(Of DataRow)().Where(Function(r) Convert.ToString(r("Sifra")).Trim() <> "").
+                    Select(Function(r) String.Join("|", {"Sifra", "Ime", "Plan1", "Plan2", "Plan3"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+            End Sub)
+        Assert.Equal({"Ima dve isti sifri 100"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"100|Prihodi od prodazba|1000|2000|0", "200|Trosoci za materijal|0|0|500"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajPlanBudzetSta @KojSifr='GRANAL', @Godina=2027, @Rbr=2, @Sifra='200', @Mesec=3, @Iznos=500", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PlanSporedProdazbataIRabatot()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-planrabat", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                ' Year 0 is refused with the program's message.
+                Vnesi(p, "txtGodina", "0")
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtGodina", "2026")
+                Vnesi(p, "txtImePlan", "PRODAZBA")
+                CType(SqlStandIn.Kontrola(p, "txtDatOd"), DateTimePicker).Value = New Date(2026, 1, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDatDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) = "001002").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "PlanKol", "RealKol", "ProcReal"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnGodina")}, Poraka)
+        ' The sales plan's 300 kg of sugar; the year's invoices sold 20 of it.
+        Assert.Single(Redovi)
+        Assert.StartsWith("001002|300|", Redovi(0))
+        Assert.Contains("EXEC sp_Plan_Realiz_Rabat", Sql.Log())
+    End Sub
+
+    ''' <summary>Sets a date field as a user picks it and moves on.</summary>
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Ime As String, ByVal Datum As Date)
+        Dim Pole = CType(SqlStandIn.Kontrola(Ekran, Ime), DateTimePicker)
+        Pole.Focus()
+        Pole.Value = Datum
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    <Fact>
+    Public Sub PlanskiCeniNaGrupaSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Posle As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-ceniplanski", "", "", "", Nothing, Nothing)
+                ' The warehouses' group keeps no common planned prices: the program's message.
+                Vnesi(m, "txtSifGrOrg", "MG")
+                Vnesi(m, "txtSifGrOrg", "PL")
+                VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
+                VnesiRed(m, "lstCenGrOrg", 1, {"art", "cena"}, {"txtSifArt", "txtCena"}, {"002001", "80"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifGrOrg", "PL")
+                VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstCenGrOrg"), WTrgP.NasLstEd)
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("art", r) & "|" & l.Pole("imeart", r) & "|" & l.Pole("cena", r)).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+                m.Close()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("GrOrgZaedCeni")}, Poraka)
+        Assert.Equal({"002001|Sok portokal 1l|80"}, Posle.Select(Function(x) x.Replace(".0000", "").Replace(".00", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajCeniPlanski @Sif_GrOrg='PL', @Vazi_Od='2027-01-01 00:00:00.000', @Sifra_Art='002001', @Cena=80", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaPlanskiCeniNaEdinicata()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPlanC)(Poraki, SqlStandIn.Meni("a-pregceniplan"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                CType(SqlStandIn.Kontrola(p, "chDanok"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "chIzmNaDat"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join("|", {"Sif_GrOrg", "Sifra_Art", "Cena"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Unit 1 is in the shops' group, whose list of 1 January holds the sugar at 62.
+        Assert.Contains("PL|001002|62", Redovi)
+        Assert.Contains("EXEC sp_PreglPlanCeni @Sifra_OE=1", Sql.Log())
+    End Sub
+
+    ''' <summary>A code table's screen: a new code saved without its name (the program's message), then with it, and reopened by its code.</summary>
+    Private Function SifrarnikBezIPotoaSoIme(Of T As Form)(ByVal Kod As String, ByVal Sifra As String, ByVal Ime As String, ByVal ParamArray Drugi As String()) As String
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(m)
+                Vnesi(m, "txtSifra", Sifra)
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtIme", Ime)
+                For i As Integer = 0 To Drugi.Length - 1 Step 2
+                    Vnesi(m, Drugi(i), Drugi(i + 1))
+                Next
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", Sifra)
+                Procitano = String.Join("|", {"txtIme"}.Concat(Enumerable.Range(0, Drugi.Length \ 2).Select(Function(i) Drugi(2 * i))).Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+            End Sub)
+        Return Procitano
+    End Function
+
+    Private Shared Function NevnesenoPole(ByVal Pole As String) As String
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Return String.Concat({"nevneseno", "pole", Pole}.Select(Function(k) CStr(CallByName(Res, "GetStrRob", CallType.Method, k))))
+    End Function
+
+    <Fact>
+    Public Sub RasaSeZacuvuvaIPovtornoOtvora()
+        Assert.Equal("Simental", SifrarnikBezIPotoaSoIme(Of WTrgP.MaskRasa)("a-rasa", "2", "Simental"))
+        Assert.Equal({NevnesenoPole("ImeRasa")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajRasa @Sif_Rasa=2, @ImeRasa='Simental'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub VidNaAmbalazaSeZacuvuvaIPovtornoOtvora()
+        Assert.Equal("Paleta|D", SifrarnikBezIPotoaSoIme(Of WTrgP.MaskKatSpecTipMat)("a-vid-mat-pak", "2", "Paleta", "txtPovr", "D"))
+        Assert.Equal({NevnesenoPole("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajKatSpecTipMat @Sifra_TipMat=2, @ImeTipMat='Paleta', @Povratna='D'", Sql.Log())
+    End Sub
+End Class
