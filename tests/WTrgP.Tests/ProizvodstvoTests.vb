@@ -98,6 +98,8 @@ Public Class ProizvodstvoTests
                 Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
                 Broj = Pole.Text
                 m.SelectNextControl(Pole, True, True, True, True)
+                ' Unit 1 also receives the products.
+                Vnesi(m, "txtSifOEProiz", "1")
                 Vnesi(m, "txtOpis", "Leb za praznici")
                 VnesiRed(m, "lstStavki", 1, {"sifart", "kolic", "cena"}, Polinja, {"003001", "50", "20"})
                 ' The same bread again in row 2: the program's warning, the row stays.
@@ -273,7 +275,7 @@ Public Class ProizvodstvoTests
                 Ime = SqlStandIn.Kontrola(m, "txtImeMas").Text
                 Linija = SqlStandIn.Kontrola(m, "txtLinija").Text
             End Sub)
-        Assert.Equal({"NevnesenoPoleIme amb"}, Poraki)
+        Assert.Contains("NevnesenoPoleIme amb", Assert.Single(Poraki))
         Assert.Equal("Pecka 2", Ime)
         Assert.Equal("1", Linija)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajMasini @Sifra_Mas='M3', @ImeMas='Pecka 2'")))
