@@ -280,4 +280,30 @@ Public Class ProizvodstvoTests
         Assert.Equal("1", Linija)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajMasini @Sifra_Mas='M3', @ImeMas='Pecka 2'")))
     End Sub
+    <Fact>
+    Public Sub PotrebniSuroviniZaRabotenNalogPoSostavot()
+        Dim Redovi As String() = Nothing, PredBroj As Integer = 0
+        Sql.VoEkran(Of WTrgP.PodgRabNalog)(Poraki, SqlStandIn.Meni("a-pec_rabnal"),
+            Sub(p)
+                ' The materials order 1/1 (100 loaves) needs by the bread's bill of material.
+                Vnesi(p, "txtOrgEd", "1")
+                CType(SqlStandIn.Kontrola(p, "optPotrebniSur"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                ' Without the order's number: the program's message, no report.
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                PredBroj = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Count()
+                Vnesi(p, "txtBrNalog", "1")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Pregled = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Pregled.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "ImeArt", "Kolic"}.Select(Function(k) Convert.ToString(r.Cells(k).Value)))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal(0, PredBroj)
+        Assert.Contains("001001|Brasno T-400 1kg|40", Redovi)
+        Assert.Contains("001002|Secer kristal 1kg|2", Redovi)
+        Assert.Contains("EXEC Sp_RabNal_SuroviniPoSostav @Sifra_OERab=1, @Broj_RabN=1", Sql.Log())
+    End Sub
 End Class
