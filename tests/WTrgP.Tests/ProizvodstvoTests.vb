@@ -306,4 +306,24 @@ Public Class ProizvodstvoTests
         Assert.Contains("001002|Secer kristal 1kg|2", Redovi)
         Assert.Contains("EXEC Sp_RabNal_SuroviniPoSostav @Sifra_OERab=1, @Broj_RabN=1", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub NormiNaMasinaSeDopolnuvaatIPovtornoOtvoraat()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskDefNormi)(Poraki, SqlStandIn.Meni("a-vnes-def-normi"),
+            Sub(m)
+                ' Oven M1 baking (PEC): the stored norm of 120 loaves; the flour's norm added.
+                Vnesi(m, "txtSifMasina", "M1")
+                Vnesi(m, "txtSifOperacija", "PEC")
+                Pred = Redovi(m, "lstDefNormi", "sifArt", "imeArt", "brivalin")
+                VnesiRed(m, "lstDefNormi", 2, {"sifArt", "brivalin"}, {"txtSifArt", "txtBrivalin"}, {"001001", "300"})
+                Zacuvaj(m)
+                Vnesi(m, "txtSifMasina", "M1")
+                Vnesi(m, "txtSifOperacija", "PEC")
+                Posle = Redovi(m, "lstDefNormi", "sifArt", "imeArt", "brivalin")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"003001|Leb bel 0.5kg|120"}, Pred)
+        Assert.Equal({"003001|Leb bel 0.5kg|120", "001001|Brasno T-400 1kg|300"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajDefNormi @Sifra_Mas='M1', @Sifra_Op='PEC', @Sifra_Art='001001', @Brivalin=300", Sql.Log())
+    End Sub
 End Class

@@ -87,3 +87,7 @@ CREATE TABLE Zastoi (
 );
 INSERT INTO Zastoi (Sifra_OE, Datum_Vreme, Sifra_Smena, Sifra_Rab, Br_RabNal, Sifra_Mas, Sifra_Op, Sifra_PZ, Sifra_Linija, Casovi, Komentar)
 VALUES (1, '2026-12-10 00:00:00', 1, 1, 1, 'M1', 'PEC', 'STRUJA', '1', 1.5, 'Izgore osiguruvac');
+-- Norms (a-vnes-def-normi, MaskDefNormi / BazaDefNormi): how many of an article a machine makes in
+-- one operation's unit of time (Brivalin).
+CREATE TABLE DefNormi (Sifra_Mas NVARCHAR(15) COLLATE NOCASE, Sifra_Op NVARCHAR(20) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Brivalin INT);
+INSERT INTO DefNormi VALUES ('M1', 'PEC', '003001', 120);
