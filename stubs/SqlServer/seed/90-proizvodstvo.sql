@@ -91,3 +91,7 @@ VALUES (1, '2026-12-10 00:00:00', 1, 1, 1, 'M1', 'PEC', 'STRUJA', '1', 1.5, 'Izg
 -- one operation's unit of time (Brivalin).
 CREATE TABLE DefNormi (Sifra_Mas NVARCHAR(15) COLLATE NOCASE, Sifra_Op NVARCHAR(20) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Brivalin INT);
 INSERT INTO DefNormi VALUES ('M1', 'PEC', '003001', 120);
+
+-- The installation's production units (Konfig proiz_org_proizv, proiz_org_polu): unit 1. A work
+-- order's unit fields take them when entered; 0 names no unit, and the unit lookup refuses it.
+UPDATE Konfig SET proiz_org_proizv = 1, proiz_org_polu = 1;
