@@ -4,9 +4,10 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The jobs of menu Pocetno (password, privileges, configuration, backup, system log) and of the
+''' The jobs of menus Pocetno (password, privileges, configuration, settings, backup, system log),
+''' Podesuvanja (journals), Drugi raboti (postings, settlements) and Servisni proc. and of the
 ''' stock counts, run from their menu entries against the SQL Server stand-in, each with one
-''' harmless mistake that the program answers with its own message.
+''' harmless mistake that the program answers with its own message where it has one.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class PostavkiTests
@@ -649,6 +650,8 @@ Public Class PostavkiTests
             Sub(e)
                 Vnesi(e, "txtVlIz", "I")
                 Vnesi(e, "txtTipNal", "10")
+                Vnesi(e, "txtBrNalOd", "2")
+                Vnesi(e, "txtBrNalDo", "2")
                 Klikni(e, "cmdPrikazi")
                 Redovi.Add(RedoviVoIzvestaj())
                 Klikni(e, "cmdKraj")
@@ -656,8 +659,8 @@ Public Class PostavkiTests
 
         Assert.Contains("EXEC sp_Specif_Nal @Sifra_Nal=10", Sql.Log())
         Assert.Contains("EXEC sp_SpecifMatNal @Sifra_Nal=10", Sql.Log())
-        ' Buyer 000001's invoice F-100 and payment in journal 10; the goods invoices 10/1 of units 1 and 2 out.
-        Assert.Equal({2, 2}, Redovi.ToArray())
+        ' Buyer 000001's invoice F-100 and payment in journal 10; the goods invoice 10/1 out, in 10/2.
+        Assert.Equal({2, 1}, Redovi.ToArray())
     End Sub
 
     <Fact>
@@ -721,29 +724,46 @@ Public Class PostavkiTests
     End Sub
 
     <Fact>
-    Public Sub ZatvoranjataNaFinansiskiotDokumentSeOtvoraat()
+    Public Sub ZatvoranjataSeOtvoraatIPovtornoSeZatvoraat()
         Dim Tekst As New List(Of String)
-        Otvori(Of WTrgP.ObrOtvFinZatv)("operator", {"lozinka"}, "a-finotv",
+        ' a-finotv: the settlements the payment 803/1 made (500 of the invoice F-100) are undone.
+        Dim Otvoranje = Sub(Obrabotka As Boolean) Otvori(Of WTrgP.ObrOtvFinZatv)("operator", {"lozinka"}, "a-finotv",
             Sub(e)
-                ' No document given: the program asks for one.
-                Klikni(e, "cmdObrabotka")
-                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
-                Dim Dokument = Sub()
-                                   Vnesi(e, "txtOrgEd", "1")
-                                   Vnesi(e, "txtSifDok", "803")
-                                   Vnesi(e, "txtBrDok", "1")
-                                   Tekst.Add(SqlStandIn.Kontrola(e, "lblZatvIzn").Text)
-                               End Sub
-                ' The payment 803/1 settles 500 of the invoice F-100.
-                Dokument()
-                Klikni(e, "cmdObrabotka")
-                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
-                Dokument()
+                If Obrabotka Then
+                    ' No document given: the program asks for one.
+                    Klikni(e, "cmdObrabotka")
+                    Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                End If
+                Vnesi(e, "txtOrgEd", "1")
+                Vnesi(e, "txtSifDok", "803")
+                Vnesi(e, "txtBrDok", "1")
+                Tekst.Add(SqlStandIn.Kontrola(e, "lblZatvIzn").Text)
+                If Obrabotka Then
+                    Klikni(e, "cmdObrabotka")
+                    Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                End If
                 Klikni(e, "cmdKraj")
             End Sub)
+        Otvoranje(True)
+        Otvoranje(False)
+        ' a-finzatv: the buyer's open items on account 1200, all marked up to today, are settled.
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrZatvFin)("operator", {"lozinka"}, "a-finzatv",
+            Sub(e)
+                ' The client's card asked for without a client: the program asks for one.
+                Klikni(e, "cmdKart")
+                Vnesi(e, "txtSifra_kup", "000001")
+                Vnesi(e, "txtKto", "1200")
+                Vnesi(e, "txtKupDob", "K")
+                Klikni(e, "cmdRaspr")
+                Klikni(e, "cmdOznDoDat")
+                Klikni(e, "cmdObrabotka")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Otvoranje(False)
 
+        Assert.Contains(Poraki, Function(p) p.Contains("Vnesete kupuvac"))
         Assert.Contains("EXEC sp_BrisiZatv", Sql.Log())
-        Assert.Equal({"Vnesidok", "500.00", "Uspesno", ".00"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+        Assert.Equal({"Vnesidok", "500.00", "Uspesno", ".00", "500.00"}, Tekst.Select(Function(t) t.Trim()).ToArray())
     End Sub
 
     <Fact>
@@ -772,5 +792,119 @@ Public Class PostavkiTests
 
         Assert.Contains("EXEC sp_IzmeniKnizenDok @Sifra_OE='1', @Sifra_Dok='10', @Broj_Dok='1'", Sql.Log())
         Assert.Equal({"Dokneazur", "Uspesno", "15"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub LeviotMeniSeSkrivaIPovtornoSeVkluciva()
+        Dim Sostojbi As New List(Of String)
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka") Else f.Close(),
+            Sub(g)
+                Dim Levo As Control = SqlStandIn.Kontrola(g, "pnlLevoPrv")
+                For i As Integer = 0 To 2
+                    If i > 0 Then WTrgP.MeniAktSite.MeniAkt("a-akt-levo", "", "", "", Nothing, Nothing)
+                    Sostojbi.Add(Levo.Visible & " " & (Levo.Controls.Count > 0))
+                Next
+            End Sub))
+
+        ' The left menu's panel goes with its entries, and comes back (empty until the next screen
+        ' fills it).
+        Assert.Equal({"True True", "False False", "True False"}, Sostojbi.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub DozvoleniteGrupiArtikliNaGrupataOrganizacioniEdinici()
+        Dim Redovi As New List(Of String)
+        Dim Grupa = Sub(e As WTrgP.MaskDozvOrgArt) Vnesi(e, "txtSifGrOrg", "PL")
+        ' Without Konfig's tip_dozvorgart the program refuses the screen.
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskDozvOrgArt)("operator", {"lozinka"}, "a-dozvorgart", Sub(e) Redovi.Add("otvoreno"))
+        ' The setting (by article groups) given through a-konfigizm; the next login reads it.
+        Otvori(Of WTrgP.ObrKonfigIzm)("operator", {"lozinka"}, "a-konfigizm",
+            Sub(e)
+                Vnesi(e, "txtPole", "tip_dozvorgart")
+                Vnesi(e, "txtGolemina", "10")
+                Vnesi(e, "txtVrednost", "GR")
+                Vnesi(e, "txtAkcija", "D")
+                Klikni(e, "cmdObrabotka")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Otvori(Of WTrgP.MaskDozvOrgArt)("operator", {"lozinka"}, "a-dozvorgart",
+            Sub(e)
+                ' The shops' group may work with group 002 (drinks) only.
+                Grupa(e)
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "lstDozvOrgArt")
+                Lista.Stavi("dozv", 2, "D")
+                Klikni(e, "cmdPotv")
+                Grupa(e)
+                For i As Integer = 1 To 2
+                    Redovi.Add(Lista.Pole("gr", i) & " " & Lista.Pole("dozv", i))
+                Next
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Nedov ovlast"))
+        Assert.Contains("EXEC SP_ZacuvajDozvOrgArt @Sif_GrOrg='PL', @Sifra_Gr='002'", Sql.Log())
+        Assert.Equal({"001 N", "002 D"}, Redovi.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TekovniotBrojNaNalogotSeMenuva()
+        Dim Tekst As String = "", Broj As String = "", Datum As Date
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrPromBrNal)("operator", {"lozinka"}, "a-prombrnal",
+            Sub(e)
+                ' Type 10's row: a journal not entered is refused, 10/5 is taken with its date.
+                Vnesi(e, "txtBrNal", "9")
+                Vnesi(e, "txtBrNal", "5")
+                Klikni(e, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Otvori(Of WTrgP.ObrPromBrNal)("operator", {"lozinka"}, "a-prombrnal",
+            Sub(e)
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "MojList")
+                Broj = Lista.Pole("sifnal", 1) & "/" & Lista.Pole("brnal", 1)
+                Datum = Lista.PoleDatum("datnal", 1)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("OVOJ NALOG NE POSTOI"))
+        Assert.Contains("Vkupno vneseni promeni 1", Tekst)
+        Assert.Equal("10/5", Broj)
+        Assert.Equal(New Date(2025, 12, 31), Datum)
+    End Sub
+
+    <Fact>
+    Public Sub KrajGoZatvoraProgramot()
+        Dim Zatvoren As Boolean
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka") Else f.Close(),
+            Sub(g)
+                WTrgP.MeniAktSite.MeniAkt("a-kraj", "", "", "", Nothing, Nothing)
+                Zatvoren = g.IsDisposed OrElse Not g.Visible
+            End Sub))
+
+        Assert.True(Zatvoren)
+    End Sub
+
+    <Fact>
+    Public Sub KnizenjetoNaDokumentotSeOtvora()
+        Dim Tekst As New List(Of String)
+        Dim Nalog As Object = Nothing
+        Otvori(Of WTrgP.ObrOtvKniz)("operator", {"lozinka"}, "a-otvkniz",
+            Sub(e)
+                ' No document: the program asks for one.
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                ' The goods receipt 20/1, posted in journal 10/1 (10/7 once renumbered).
+                Vnesi(e, "txtOrgEd", "1")
+                Vnesi(e, "txtSifDok", "20")
+                Vnesi(e, "txtBrDokOd", "1")
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)(0))
+                Nalog = Procitaj("SELECT Broj_nal FROM Dokr WHERE Sifra_oe = 1 AND Sifra_dok = 20 AND Broj_dok = 1")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("SQL: UPDATE DOKR SET Broj_nal = NULL, VoRekap = NULL WHERE SIFRA_OE = 1 AND SIFRA_DOK = 20 AND BROJ_DOK = 1", Sql.Log())
+        Assert.Equal({"Vnesidok", "Otvoren 1-20/1"}, Tekst.ToArray())
+        Assert.Equal(DBNull.Value, Nalog)
     End Sub
 End Class

@@ -217,4 +217,127 @@ Public Class UsloviTests
         Assert.Equal({"D-26/0 002001 73 1000 0"}, Redovi)
         Assert.Contains("EXEC sp_SpecCenDogSta @Sifra_Kup='000001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ProdaznoMestoSeZacuvuvaSoSopstvenSerijskiBroj()
+        Dim Vrednosti As String = "", Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-prodmest", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifra", "100002")
+                Vnesi(m, "txtOpis", "Frizider 200 l")
+                Vnesi(m, "txtLitri", "200")
+                ' The seeded refrigerator 100001 already has this serial number: refused with the program's message.
+                Vnesi(m, "txtBrMotor", "M-1001")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtBrMotor", "M-1002")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra", "100002")
+                Vrednosti = String.Join("|", {"txtOpis", "txtLitri", "txtBrMotor"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                ' The reopened record counts as touched, so closing would ask whether to drop the changes.
+                m.Dispose()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Single(Poraka)
+        Assert.EndsWith(" 100001", Poraka(0))
+        Assert.Equal("Frizider 200 l|200|M-1002", Vrednosti)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajProdMest @Sifra_Mest='100002'")))
+    End Sub
+
+    <Fact>
+    Public Sub ZadolzuvanjeNaProdaznoMestoGoPostavuvaKajKomintentot()
+        Dim Poraka As New List(Of String), Kupuvac As String = ""
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-vnes_prodmest", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtBrojDok", "")
+                Vnesi(m, "txtVlIzlPros", "I")
+                Vnesi(m, "txtSifra_Mest", "100003")
+                Vnesi(m, "txtSifra_Kup", "000001")
+                ' Placing it with a client needs the representative: the program says so and saves nothing.
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra_Pat", "71")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                ' The point of sale as the program reads it now.
+                Dim Mesto As New WTrgP.BazaProdMest()
+                Dim Gr As WTrgP.Greski
+                If Mesto.Podigni("100003", WTrgP.PodigniOpcii.Postoecki, Gr) Then Kupuvac = Mesto.Sifra_Kup
+                ' The screen starts the next document at once; closing it would ask whether to drop it.
+                m.Dispose()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({"Vnesete patnik"}, Poraka)
+        Assert.Equal("000001", Kupuvac.Trim())
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajStaProdMest @Broj_Dok=2 OUTPUT, @Sifra_Mest='100003'")))
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaProdazniMestaKajKomintentot()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPregProdMest)(SqlStandIn.Meni("a-preg_prodmest"), {"txtKom"}, {"000001"}, "Sifra_Mest", "Sifra_Kup", "Litri", "BrMotor")
+        Assert.Empty(Poraki)
+        ' The seeded refrigerator; the placement test of this class may add 100003.
+        Assert.Equal("100001 000001 300 M-1001", Redovi(0))
+        Assert.Contains("EXEC sp_PregledProdMest @Sifra_Mest=NULL, @Sifra_Kup='000001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KarticaNaProdaznoMesto()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPregProdMest)(Sub()
+                                                                      Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-kart_prodmest", "", "", "", Nothing, Nothing)
+                                                                      CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                                                                  End Sub, {"txtSifMest"}, {"100001"}, "Sifra_Mest", "Broj_Dok", "VlIzlPros", "Sifra_Kup", "ImePat")
+        Assert.Empty(Poraki)
+        Assert.Equal("100001 1 I 000001 Patnik Sever", Redovi(0))
+        Assert.Contains("EXEC sp_AnalProdMest @Sifra_Mest=100001", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PromenaNaFiksnaCenaJaMenuvaCenataNaArtiklot()
+        Dim Poraka As String = "", Cena As Decimal
+        Sql.VoEkran(Of WTrgP.ObrPromFixCArt)(Poraki, SqlStandIn.Meni("a-promfixcart"),
+            Sub(e)
+                Vnesi(e, "txtSifArt", "001001")
+                ' Flour's first price, 55 in the catalogue.
+                Vnesi(e, "txtCena1", "57")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Dim Art As New WTrgP.BazaArtikl()
+                Dim Gr As WTrgP.Greski
+                If Art.Podigni("001001", WTrgP.PodigniOpcii.Postoecki, Gr) Then Cena = Art.Dogcena
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.DoesNotContain("Greska", Poraka)
+        Assert.Equal(57D, Cena)
+        Assert.Contains("EXEC sp_PromRazlFixArt @Sifra_art='001001', @Datum_VaziOd=", Sql.Log())
+        Assert.Contains("@StaraCena=55.0000, @NovaCena=57, @KojaCena='1', @SmeniTekCena='D'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub RabatiNaPodgrupaPoTipKupuvacSeZacuvuvaat()
+        Dim Posle As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-cenpodgr", "", "", "", Nothing, Nothing)
+                ' Subgroup 000001: wholesale (71) has 3 % stored, retail (72) none yet.
+                Vnesi(m, "txtKluc", "000001")
+                VnesiRed(m, "lstStavki", 2, {"uces"}, {"txtUces"}, {"7"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtKluc", "000001")
+                Posle = Redovi(m, "lstStavki", "sifra", "uces")
+                ' The reopened grid counts as touched, so closing would ask whether to drop the changes.
+                m.Dispose()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Empty(Poraka)
+        Assert.Equal({"71|3", "72|7"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Sifra_podelba='000001', @TipKup='72', @Cena=0, @Uces=7", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PecatenjeNaDogovorenCenovnik()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgCenDog)(SqlStandIn.Meni("a-pec_cenpokomint_dog"), {"txtKom", "txtDogBr"}, {"000001", "D-26/0"}, "DogBr", "Sifra_Art", "Cena", "Kolic_Dog")
+        Assert.Empty(Poraki)
+        Assert.Equal({"D-26/0 002001 73 1000"}, Redovi)
+        Assert.Contains("EXEC sp_PecSpecCenDog @Sifra_Kup='000001', @TipKup=NULL, @DogBr='D-26/0'", Sql.Log())
+    End Sub
 End Class
