@@ -502,4 +502,33 @@ Public Class PlaniranjeTests
         Assert.Equal({"|58|58", "58|62|4"}, Redovi)
         Assert.Contains("EXEC sp_Analitika_PlanCeni @Sifra_OE=NULL, @Koi_OE='PL'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub GrupaNaKontaSeZacuvuvaIPovtornoOtvora()
+        Dim Postoecka As String() = Nothing, Posle As String() = Nothing, Ime As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskGrAnalPlan)(Poraki, SqlStandIn.Meni("a-grupikonta"),
+            Sub(m)
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstKomint"), WTrgP.NasLstEd)
+                Dim Konta = Function() Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"sif", "imeanal", "dp"}.Select(Function(k) l.Pole(k, r)))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+                ' The seeded group 100 opens with its sales account on the credit side (2).
+                Vnesi(m, "txtSifra", "100")
+                Postoecka = Konta()
+                ' A new group without its name is refused with the program's message, then saved with it.
+                Klikni(m, "cmdPonisti")
+                Vnesi(m, "txtSifra", "300")
+                VnesiRed(m, "lstKomint", 1, {"sif", "dp"}, {"txtKtoAnal", "txtDP"}, {"1000", "3"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtIme", "Paricni sredstva")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "300")
+                Ime = SqlStandIn.Kontrola(m, "txtIme").Text
+                Posle = Konta()
+            End Sub)
+        Assert.Equal({"7600|Prihodi od prodazba|2"}, Postoecka)
+        Assert.Equal({NevnesenoPole("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Paricni sredstva", Ime)
+        Assert.Equal({"1000|Ziro smetka|3"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajGrAnalPlanSt @Sif_GrAnalPlan='300', @Kto_anal='1000', @D_P_SD_SP='SD'", Sql.Log())
+    End Sub
 End Class

@@ -88,3 +88,8 @@ CREATE TABLE CenNabPoArt (
 INSERT INTO CenNabPoArt VALUES ('001001', 2026, 10, 28, 2, 1, 4, 0.5);
 -- The shops' earlier list of 1 June 2025: sugar at 58.
 INSERT INTO CeniPlanski VALUES ('PL', '2025-06-01 00:00:00', '001002', 58, 'N');
+
+-- The analytical accounts of a group of a-grupikonta (BazaGrAnalPlan's account list): each with
+-- its side (D_P_SD_SP: D debit, P credit, SD / SP debit / credit balance, or NULL).
+CREATE TABLE GrAnalPlanSt (Sif_GrAnalPlan NVARCHAR(10) COLLATE NOCASE, Kto_anal NVARCHAR(10), D_P_SD_SP NVARCHAR(2));
+INSERT INTO GrAnalPlanSt VALUES ('100', '7600', 'P');
