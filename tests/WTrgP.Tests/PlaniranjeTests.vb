@@ -531,4 +531,25 @@ Public Class PlaniranjeTests
         Assert.Equal({"1000|Ziro smetka|3"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajGrAnalPlanSt @Sif_GrAnalPlan='300', @Kto_anal='1000', @D_P_SD_SP='SD'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub BudzetSporedKnizenjataPoGrupiNaKonta()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPreglPlanBudzet)(Poraki, SqlStandIn.Meni("a-pregl_budzet_granal"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 11, 1)
+                CType(SqlStandIn.Kontrola(p, "txtGodMesDo"), DateTimePicker).Value = New Date(2026, 12, 1)
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra", "Ime", "Plan", "Ostvareno", "Razlika"}.Select(Function(k) Convert.ToString(r(k)).Replace(".00", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Group 100 (account 7600, credit side) planned 1000 in December; 1180 was posted there.
+        Assert.Equal({"100|Prihodi od prodazba|1000|1180|180", "200|Trosoci za materijal|300|0|-300"}, Redovi)
+        Assert.Contains("EXEC sp_Budzet_Plan_Ostvareno @Godina=2026, @Mesec_Od=11, @Mesec_Do=12, @Kurs=1, @Godina_Do=2026, @KojaPodel='GRANAL'", Sql.Log())
+    End Sub
 End Class

@@ -93,3 +93,7 @@ INSERT INTO CeniPlanski VALUES ('PL', '2025-06-01 00:00:00', '001002', 58, 'N');
 -- its side (D_P_SD_SP: D debit, P credit, SD / SP debit / credit balance, or NULL).
 CREATE TABLE GrAnalPlanSt (Sif_GrAnalPlan NVARCHAR(10) COLLATE NOCASE, Kto_anal NVARCHAR(10), D_P_SD_SP NVARCHAR(2));
 INSERT INTO GrAnalPlanSt VALUES ('100', '7600', 'P');
+-- The budget of 2026 by account group (a-pregl_budzet_granal reviews it against the postings of
+-- 30-finansii): sales revenue group 100, 1000 in December; materials group 200, 300 in November.
+INSERT INTO PlanBudzet VALUES ('GRANAL', 2026);
+INSERT INTO PlanBudzetSta VALUES ('GRANAL', 2026, 1, '100', 12, 1000), ('GRANAL', 2026, 2, '200', 11, 300);
