@@ -552,4 +552,32 @@ Public Class PlaniranjeTests
         Assert.Equal({"100|Prihodi od prodazba|1000|1180|180", "200|Trosoci za materijal|300|0|-300"}, Redovi)
         Assert.Contains("EXEC sp_Budzet_Plan_Ostvareno @Godina=2026, @Mesec_Od=11, @Mesec_Do=12, @Kurs=1, @Godina_Do=2026, @KojaPodel='GRANAL'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ZalihaPoMeseciNaEdinicata()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-zv_zalpomes", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "optArt"), RadioButton).Checked = True
+                ' Without a unit or a group of units the report refuses with the program's message.
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtOrgEd", "1")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra")) = "001002").
+                    Select(Function(r) String.Join("|", {"Sifra", "M10", "M11", "M12"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnOrgEd")}, Poraka)
+        ' Unit 1 took in 100 kg of sugar in November, 50 more in December and sold 20.
+        Assert.Equal({"001002|0|100|130"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_ZalihaPoMeseci @Godina='2026', @Sifra_OE=1", Sql.Log())
+    End Sub
 End Class
