@@ -580,4 +580,35 @@ Public Class PlaniranjeTests
         Assert.Equal({"001002|0|100|130"}, Redovi)
         Assert.Contains("EXEC sp_ZV_ZalihaPoMeseci @Godina='2026', @Sifra_OE=1", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub RealizacijaNaMesecotEksternoInterno()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-zv_realizacija", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                ' Without the document types, then without a unit, the report refuses with the program's messages.
+                Klikni(p, "cmdPrikazi")
+                Cekiraj(p, "lstTipDokEkst", "10")
+                Cekiraj(p, "lstTipDokInt", "100")
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtOrgEd", "1")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) = "001002").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "KolEkst", "VredEkst", "KolInt", "KumKolEkst"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Dim Res = WTrgP.ResNasi.ResPorDaj()
+        Assert.Equal({Res.GetStrRob("VnTipDok"), Res.GetStrRob("VnOrgEd")}, Poraka)
+        ' The sugar's December invoice (type 10): 20 kg at 60.
+        Assert.Equal({"001002|20|1200|0|20"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_Realizacija @TipDokProdInt='100', @TipDokProdExt='10', @Mesec='12', @Godina='2026', @Sifra_OE=1", Sql.Log())
+    End Sub
 End Class
