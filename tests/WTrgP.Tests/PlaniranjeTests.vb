@@ -611,4 +611,30 @@ Public Class PlaniranjeTests
         Assert.Equal({"001002|20|1200|0|20"}, Redovi)
         Assert.Contains("EXEC sp_ZV_Realizacija @TipDokProdInt='100', @TipDokProdExt='10', @Mesec='12', @Godina='2026', @Sifra_OE=1", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub InternaRealizacijaNaMesecotPoPodgrupi()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-intreal_mes", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                Cekiraj(p, "lstTipDokInt", "10")
+                Vnesi(p, "txtOrgEd", "1")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra")) = "000001").
+                    Select(Function(r) String.Join("|", {"Sifra", "Ime", "Kolic", "Vrednost"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "").Replace(".00", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Empty(Poraka)
+        ' The sugar's December invoice (type 10) in its subgroup: 20 kg at 60, with 5% tax.
+        Assert.Equal({"000001|Brasno i secer|20|1260"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_InternaRealizacija_Mesecna @TipDokProdInt='10', @SoDDV='D', @VratiSto='P', @Mesec='12', @Godina='2026', @Sifra_OE=1", Sql.Log())
+    End Sub
 End Class
