@@ -502,4 +502,139 @@ Public Class PlaniranjeTests
         Assert.Equal({"|58|58", "58|62|4"}, Redovi)
         Assert.Contains("EXEC sp_Analitika_PlanCeni @Sifra_OE=NULL, @Koi_OE='PL'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub GrupaNaKontaSeZacuvuvaIPovtornoOtvora()
+        Dim Postoecka As String() = Nothing, Posle As String() = Nothing, Ime As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskGrAnalPlan)(Poraki, SqlStandIn.Meni("a-grupikonta"),
+            Sub(m)
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstKomint"), WTrgP.NasLstEd)
+                Dim Konta = Function() Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"sif", "imeanal", "dp"}.Select(Function(k) l.Pole(k, r)))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+                ' The seeded group 100 opens with its sales account on the credit side (2).
+                Vnesi(m, "txtSifra", "100")
+                Postoecka = Konta()
+                ' A new group without its name is refused with the program's message, then saved with it.
+                Klikni(m, "cmdPonisti")
+                Vnesi(m, "txtSifra", "300")
+                VnesiRed(m, "lstKomint", 1, {"sif", "dp"}, {"txtKtoAnal", "txtDP"}, {"1000", "3"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtIme", "Paricni sredstva")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "300")
+                Ime = SqlStandIn.Kontrola(m, "txtIme").Text
+                Posle = Konta()
+            End Sub)
+        Assert.Equal({"7600|Prihodi od prodazba|2"}, Postoecka)
+        Assert.Equal({NevnesenoPole("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Paricni sredstva", Ime)
+        Assert.Equal({"1000|Ziro smetka|3"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajGrAnalPlanSt @Sif_GrAnalPlan='300', @Kto_anal='1000', @D_P_SD_SP='SD'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub BudzetSporedKnizenjataPoGrupiNaKonta()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPreglPlanBudzet)(Poraki, SqlStandIn.Meni("a-pregl_budzet_granal"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 11, 1)
+                CType(SqlStandIn.Kontrola(p, "txtGodMesDo"), DateTimePicker).Value = New Date(2026, 12, 1)
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra", "Ime", "Plan", "Ostvareno", "Razlika"}.Select(Function(k) Convert.ToString(r(k)).Replace(".00", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Group 100 (account 7600, credit side) planned 1000 in December; 1180 was posted there.
+        Assert.Equal({"100|Prihodi od prodazba|1000|1180|180", "200|Trosoci za materijal|300|0|-300"}, Redovi)
+        Assert.Contains("EXEC sp_Budzet_Plan_Ostvareno @Godina=2026, @Mesec_Od=11, @Mesec_Do=12, @Kurs=1, @Godina_Do=2026, @KojaPodel='GRANAL'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ZalihaPoMeseciNaEdinicata()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-zv_zalpomes", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "optArt"), RadioButton).Checked = True
+                ' Without a unit or a group of units the report refuses with the program's message.
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtOrgEd", "1")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra")) = "001002").
+                    Select(Function(r) String.Join("|", {"Sifra", "M10", "M11", "M12"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnOrgEd")}, Poraka)
+        ' Unit 1 took in 100 kg of sugar in November, 50 more in December and sold 20.
+        Assert.Equal({"001002|0|100|130"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_ZalihaPoMeseci @Godina='2026', @Sifra_OE=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub RealizacijaNaMesecotEksternoInterno()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-zv_realizacija", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                ' Without the document types, then without a unit, the report refuses with the program's messages.
+                Klikni(p, "cmdPrikazi")
+                Cekiraj(p, "lstTipDokEkst", "10")
+                Cekiraj(p, "lstTipDokInt", "100")
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtOrgEd", "1")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) = "001002").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "KolEkst", "VredEkst", "KolInt", "KumKolEkst"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Dim Res = WTrgP.ResNasi.ResPorDaj()
+        Assert.Equal({Res.GetStrRob("VnTipDok"), Res.GetStrRob("VnOrgEd")}, Poraka)
+        ' The sugar's December invoice (type 10): 20 kg at 60.
+        Assert.Equal({"001002|20|1200|0|20"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_Realizacija @TipDokProdInt='100', @TipDokProdExt='10', @Mesec='12', @Godina='2026', @Sifra_OE=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub InternaRealizacijaNaMesecotPoPodgrupi()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-intreal_mes", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                Cekiraj(p, "lstTipDokInt", "10")
+                Vnesi(p, "txtOrgEd", "1")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra")) = "000001").
+                    Select(Function(r) String.Join("|", {"Sifra", "Ime", "Kolic", "Vrednost"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "").Replace(".00", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Empty(Poraka)
+        ' The sugar's December invoice (type 10) in its subgroup: 20 kg at 60, with 5% tax.
+        Assert.Equal({"000001|Brasno i secer|20|1260"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_InternaRealizacija_Mesecna @TipDokProdInt='10', @SoDDV='D', @VratiSto='P', @Mesec='12', @Godina='2026', @Sifra_OE=1", Sql.Log())
+    End Sub
 End Class

@@ -98,6 +98,8 @@ Public Class ProizvodstvoTests
                 Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
                 Broj = Pole.Text
                 m.SelectNextControl(Pole, True, True, True, True)
+                ' Unit 1 also receives the products.
+                Vnesi(m, "txtSifOEProiz", "1")
                 Vnesi(m, "txtOpis", "Leb za praznici")
                 VnesiRed(m, "lstStavki", 1, {"sifart", "kolic", "cena"}, Polinja, {"003001", "50", "20"})
                 ' The same bread again in row 2: the program's warning, the row stays.
@@ -183,5 +185,145 @@ Public Class ProizvodstvoTests
         Assert.Equal("1", Nalog)
         Assert.Equal({"003001|Leb bel 0.5kg|100"}, Posle)
         Assert.Contains("@Tip_RabStav='P'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub ZastojSeDopolnuvaZacuvuvaIPovtornoOtvora()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Dim Koloni As String() = {"Sifra_Mas", "Sifra_Op", "Sifra_PZ", "Sifra_Linija", "Casovi"}
+        Sql.VoEkran(Of WTrgP.MaskZastoi)(Poraki, SqlStandIn.Meni("a-zastoi"),
+            Sub(m)
+                ' Unit 1 on 10.12.2026, shift 1, worker 1, work order 1: the stored power cut.
+                Dim Kluc = Sub(Nalog As String)
+                               Vnesi(m, "txtOrgEd", "1")
+                               Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox)
+                               Datum.Focus()
+                               Datum.Value = New Date(2026, 12, 10)
+                               m.SelectNextControl(Datum, True, True, True, True)
+                               Vnesi(m, "txtSmena", "1")
+                               Vnesi(m, "txtRab", "1")
+                               Vnesi(m, "txtBrRabNal", Nalog)
+                           End Sub
+                Kluc("1")
+                Pred = Redovi(m, "lst", Koloni)
+                VnesiRed(m, "lst", 2, Koloni, {"txtMas", "txtOp", "txtPZ", "txtLinija", "txtCasovi"}, {"M2", "MES", "DEFEKT", "1", "0.5"})
+                Zacuvaj(m)
+                Kluc("1")
+                Posle = Redovi(m, "lst", "Sifra_Mas", "ImeMas", "ImePZ", "Casovi")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"M1|PEC|STRUJA|1|1.5000"}, Pred)
+        Assert.Equal({"M1|Pecka 1|Nema struja|1.5000", "M2|Mesalka|Defekt na masina|0.5000"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajZastoi @Sifra_OE=1, @Datum_Vreme='2026-12-10 00:00:00.000', @Sifra_Smena=1, @Sifra_Rab=1, @Br_RabNal=1, @Sifra_Mas='M2'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub IzvestajZaZastoiGiPokazuvaZastoiteVoPeriodot()
+        Dim Redovi As String() = Nothing, Pricini As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregIzvZastoi)(Poraki, SqlStandIn.Meni("a-izvzastoi"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Pregled = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Dim Citaj = Function(Strana As Integer, Koloni As String()) As String()
+                                Pregled.ShowNthPage(Strana)
+                                Return Pregled.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                                    Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r.Cells(k).Value)))).ToArray()
+                            End Function
+                Redovi = Citaj(1, {"Datum", "ImeRab", "ImeMas", "ImePZ", "Casovi"})
+                Pricini = Citaj(2, {"ImePZ", "Casovi"})
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("2026-12-10|Petar Petrovski|Pecka 1|Nema struja|1.5000", Redovi)
+        Assert.Contains("Nema struja|1.5", Pricini)
+        Assert.Contains("EXEC sp_IzvestajZastoi @Sifra_OE=1, @Datum_Od='2026-12-01 00:00:00.000', @Datum_Do='2026-12-31 00:00:00.000'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub AnalizaNaZastoiPoMasinaIPricinaVoTabela()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregAnalizaZastoi)(Poraki, SqlStandIn.Meni("a-analiza-zastoi"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Where(Function(r) Not IsDBNull(r("Sifra_Mas"))).Select(Function(r) String.Join("|", {"Sifra_Mas", "ImePZ", "Casovi"}.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("M1|Nema struja|1.5", Redovi)
+        Assert.Contains("EXEC sp_IzvestajAnalizaZastoi @Sifra_OE=1", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub MasinaSeZacuvuvaIPovtornoOtvora()
+        Dim Ime As String = "", Linija As String = ""
+        Sql.VoEkran(Of WTrgP.MaskMasini)(Poraki, SqlStandIn.Meni("a-sifr-mas"),
+            Sub(m)
+                ' A new machine M3 without its name: the program's message, nothing saved.
+                Vnesi(m, "txtSifra", "M3")
+                Vnesi(m, "txtLinija", "1")
+                Zacuvaj(m)
+                Vnesi(m, "txtImeMas", "Pecka 2")
+                Zacuvaj(m)
+                Vnesi(m, "txtSifra", "M3")
+                Ime = SqlStandIn.Kontrola(m, "txtImeMas").Text
+                Linija = SqlStandIn.Kontrola(m, "txtLinija").Text
+            End Sub)
+        Assert.Contains("NevnesenoPoleIme amb", Assert.Single(Poraki))
+        Assert.Equal("Pecka 2", Ime)
+        Assert.Equal("1", Linija)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajMasini @Sifra_Mas='M3', @ImeMas='Pecka 2'")))
+    End Sub
+    <Fact>
+    Public Sub PotrebniSuroviniZaRabotenNalogPoSostavot()
+        Dim Redovi As String() = Nothing, PredBroj As Integer = 0
+        Sql.VoEkran(Of WTrgP.PodgRabNalog)(Poraki, SqlStandIn.Meni("a-pec_rabnal"),
+            Sub(p)
+                ' The materials order 1/1 (100 loaves) needs by the bread's bill of material.
+                Vnesi(p, "txtOrgEd", "1")
+                CType(SqlStandIn.Kontrola(p, "optPotrebniSur"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                ' Without the order's number: the program's message, no report.
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                PredBroj = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Count()
+                Vnesi(p, "txtBrNalog", "1")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Pregled = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Pregled.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "ImeArt", "Kolic"}.Select(Function(k) Convert.ToString(r.Cells(k).Value)))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal(0, PredBroj)
+        Assert.Contains("001001|Brasno T-400 1kg|40", Redovi)
+        Assert.Contains("001002|Secer kristal 1kg|2", Redovi)
+        Assert.Contains("EXEC Sp_RabNal_SuroviniPoSostav @Sifra_OERab=1, @Broj_RabN=1", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub NormiNaMasinaSeDopolnuvaatIPovtornoOtvoraat()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskDefNormi)(Poraki, SqlStandIn.Meni("a-vnes-def-normi"),
+            Sub(m)
+                ' Oven M1 baking (PEC): the stored norm of 120 loaves; the flour's norm added.
+                Vnesi(m, "txtSifMasina", "M1")
+                Vnesi(m, "txtSifOperacija", "PEC")
+                Pred = Redovi(m, "lstDefNormi", "sifArt", "imeArt", "brivalin")
+                VnesiRed(m, "lstDefNormi", 2, {"sifArt", "brivalin"}, {"txtSifArt", "txtBrivalin"}, {"001001", "300"})
+                Zacuvaj(m)
+                Vnesi(m, "txtSifMasina", "M1")
+                Vnesi(m, "txtSifOperacija", "PEC")
+                Posle = Redovi(m, "lstDefNormi", "sifArt", "imeArt", "brivalin")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"003001|Leb bel 0.5kg|120"}, Pred)
+        Assert.Equal({"003001|Leb bel 0.5kg|120", "001001|Brasno T-400 1kg|300"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajDefNormi @Sifra_Mas='M1', @Sifra_Op='PEC', @Sifra_Art='001001', @Brivalin=300", Sql.Log())
     End Sub
 End Class

@@ -50,3 +50,50 @@ INSERT INTO CenDog (Sifra_Kup, TipKup, DogBr, Tip_Cenovnik, PocDatum, KrajDatum,
 VALUES ('000001', 'ALL', 'D-26/0', 'I', '2026-01-01', '2026-12-31', 30, 1, 'D', 'Dogovor 2026', '');
 INSERT INTO CenDogSta (Sifra_Kup, TipKup, DogBr, Rbr, Sifra_Art, Cena, DanCena, Uces, Kolic_Dog, AktivenSta, Opis_Cena)
 VALUES ('000001', 'ALL', 'D-26/0', 0, '002001', 73, 'N', 0, 1000, 'D', '');
+
+-- Points of sale (MaskProdMest, a-prodmest): the columns BazaProdMest keeps beside the code and
+-- name of wtrg.sql's ProdMest, and its record view; a refrigerator placed with the buyer.
+ALTER TABLE ProdMest ADD COLUMN Opis2 NVARCHAR(100);
+ALTER TABLE ProdMest ADD COLUMN Sifra_Kup NVARCHAR(10);
+ALTER TABLE ProdMest ADD COLUMN Sifra_Obj NVARCHAR(10);
+ALTER TABLE ProdMest ADD COLUMN DaliAktiven NVARCHAR(1) DEFAULT 'D';
+ALTER TABLE ProdMest ADD COLUMN DaliSporen NVARCHAR(1) DEFAULT 'N';
+ALTER TABLE ProdMest ADD COLUMN Posrednik NVARCHAR(10);
+ALTER TABLE ProdMest ADD COLUMN Litri INT DEFAULT 0;
+ALTER TABLE ProdMest ADD COLUMN BarKod NVARCHAR(50);
+ALTER TABLE ProdMest ADD COLUMN BrMotor NVARCHAR(50);
+ALTER TABLE ProdMest ADD COLUMN Sif_TipProdM INT;
+ALTER TABLE ProdMest ADD COLUMN Sifra_Golemina INT;
+ALTER TABLE ProdMest ADD COLUMN Proizv NVARCHAR(10);
+ALTER TABLE ProdMest ADD COLUMN Godina INT;
+ALTER TABLE ProdMest ADD COLUMN Dimenzii NVARCHAR(50);
+ALTER TABLE ProdMest ADD COLUMN Led NVARCHAR(1);
+ALTER TABLE ProdMest ADD COLUMN Zabel NVARCHAR(2000);
+ALTER TABLE ProdMest ADD COLUMN Sifra_Pat INT;
+ALTER TABLE ProdMest ADD COLUMN Sifra_Pat_Zaliha NVARCHAR(10);
+-- The names of the kind and size from their code tables (10-osnovni.sql).
+CREATE VIEW Matic_ProdMest AS SELECT m.*, t.ImeTipProdM, g.ImeGolemina, m.Sifra_Mest AS Kluc FROM ProdMest m
+    LEFT JOIN TipProdMesto t ON t.Sif_TipProdM = m.Sif_TipProdM LEFT JOIN FrizGolemina g ON g.Sifra_Golemina = m.Sifra_Golemina;
+CREATE TRIGGER Matic_ProdMest_Brisi INSTEAD OF DELETE ON Matic_ProdMest BEGIN DELETE FROM ProdMest WHERE Sifra_Mest = OLD.Kluc; END;
+INSERT INTO ProdMest (Sifra_Mest, Opis, Sifra_Kup, Litri, BarKod, BrMotor, Godina, Led)
+VALUES ('100001', 'Frizider 300 l', '000001', 300, '2900000100016', 'M-1001', 2024, 'N');
+-- A second refrigerator still in the warehouse and a sales representative who places them.
+INSERT INTO ProdMest (Sifra_Mest, Opis, Litri, BrMotor, Led) VALUES ('100003', 'Frizider 150 l', 150, 'M-1003', 'N');
+INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (71, 'Patnik Sever', 'D');
+
+-- Movements of the points of sale (MaskStaProd, a-vnes_prodmest; BazaStaProd): numbered documents
+-- (VlIzlPros I placed with a client, V returned, O written off, A active again, P disputed,
+-- E no longer disputed, Z given to a representative's stock, R taken back from it).
+CREATE TABLE StaProdMest (
+    Broj_Dok INT PRIMARY KEY, Sifra_Mest NVARCHAR(6) COLLATE NOCASE, Datum_Dok DATETIME, Opis, Sifra_Kup NVARCHAR(10),
+    Sifra_Obj, Sifra_Ser, VlIzlPros NVARCHAR(1), Iznos DECIMAL DEFAULT 0, identif_br, Sifra_Pat INT, Sifra_Pat_Zaliha,
+    Korisnik, Vreme DATETIME);
+INSERT INTO StaProdMest (Broj_Dok, Sifra_Mest, Datum_Dok, Opis, Sifra_Kup, VlIzlPros, Iznos, Sifra_Pat, Korisnik)
+VALUES (1, '100001', '2026-11-03', 'Postaven kaj kupuvacot', '000001', 'I', 0, 71, 'operator');
+
+-- Discounts of a subgroup's articles by client type (MaskCenPodgr, a-cenpodgr; Tip_Podelba P a
+-- subgroup, B a brand) and two client types to give them to.
+CREATE TABLE CenPoPodgr (Sifra_Podelba NVARCHAR(6) COLLATE NOCASE, TipKup NVARCHAR(10) COLLATE NOCASE, Tip_Podelba NVARCHAR(1),
+    Cena DECIMAL DEFAULT 0, Uces DECIMAL DEFAULT 0, Uces2 DECIMAL DEFAULT 0, PRIMARY KEY (Sifra_Podelba, TipKup, Tip_Podelba));
+INSERT INTO TipKomint (Sifra_Tip, ImeTip, Alt_ImeTip) VALUES ('71', 'Golemoprodazba', ''), ('72', 'Maloprodazba', '');
+INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000001', '71', 'P', 3, 0);
