@@ -125,7 +125,7 @@ Public Class ServisTests
                 Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-kredit", "", "", "", Nothing, Nothing)
                 Vnesi(m, "txtSifOE", "1")
                 Vnesi(m, "txtBroj_Kredit", "1")
-                Vnesi(m, "txtSifra_Kor", "10000001")
+                Vnesi(m, "txtSifra_Kor", "00000001")
                 Vnesi(m, "txtVkupnaGlavnica", "12000")
                 Vnesi(m, "txtPlatenoVednas", "2000")
                 Vnesi(m, "txtProcQualerex", "1.5")
@@ -146,9 +146,9 @@ Public Class ServisTests
         Assert.Equal({Nevneseno("m-brrati")}, Poraki.Select(Function(p) p.Trim()).ToArray())
         Assert.Equal(1, Prasanja)
         ' 10000 financed at 1.5 % a month over 5 months: 750 interest, 10750 in five instalments.
-        Assert.Equal("10000001|750", Kor.Replace(".00", "").Replace(",00", ""))
+        Assert.Equal("00000001|750", Kor.Replace(".00", "").Replace(",00", ""))
         Assert.Equal({"1|2000", "2|2150", "3|2150", "4|2150", "5|2150", "6|2150"}, Rati.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
-        Assert.Contains("EXEC sp_ZacuvajKredit @Sifra_oe='1', @Broj_kredit=1, @Sifra_kor='10000001'", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajKredit @Sifra_oe='1', @Broj_kredit=1, @Sifra_kor='00000001'", Sql.Log())
     End Sub
 
     <Fact>

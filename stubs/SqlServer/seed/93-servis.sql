@@ -34,10 +34,8 @@ CREATE TRIGGER Matic_TIPKARAKT_Brisi INSTEAD OF DELETE ON Matic_TIPKARAKT BEGIN 
 
 -- Loans to card holders (a-kredit, MaskKredit / BazaKredit): the loan by unit and number, the
 -- articles bought on it and its instalments (KreditTransakc). Its holders are the loyalty card
--- holders (KartKor, wtrg.sql), looked up by code. Loan statuses and kinds of reminder are code
--- tables of their own (a-kreditstatus, a-kredittipopomena).
-CREATE VIEW lkp_KartKor AS SELECT Sifra_Kor AS Sifra, ImeKor AS Ime, '' AS Ime2 FROM KartKor;
-INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, Aktiven, Nov_Limit, Sifra_Kup) VALUES (1, '10000001', 'Petar Petrovski', 'Skopje', 'D', 60000, '000001');
+-- holders (KartKor, wtrg.sql; holder 00000001 and lkp_KartKor in 50-prodazba.sql). Loan statuses
+-- and kinds of reminder are code tables of their own (a-kreditstatus, a-kredittipopomena).
 CREATE TABLE KreditStatus (Status_Kredit INT PRIMARY KEY, ImeStatusKredit NVARCHAR(30), DaliZatvoren NCHAR(1));
 CREATE VIEW lkp_KreditStatus AS SELECT Status_Kredit AS Sifra, ImeStatusKredit AS Ime, '' AS Ime2 FROM KreditStatus;
 CREATE VIEW Matic_KreditStatus AS SELECT *, Status_Kredit AS Kluc FROM KreditStatus;
