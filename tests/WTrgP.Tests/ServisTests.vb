@@ -84,7 +84,7 @@ Public Class ServisTests
                 Dim Polinja As String() = {"txtBr_Cek", "txtBr_Tekovna", "txtIznos", "txtBanka", "txtOpis"}
                 Dim Koloni As String() = {"br_cek", "br_tekovna", "iznos", "banka", "opis"}
                 VnesiRed(m, "lstStavki", 1, Koloni, Polinja, {"2001", "300-111", "1500", "300", "Kupuvac 000001"})
-                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"2001", "210-222", "800", "210", "Kupuvac 000002"})
+                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"2001", "210-222", "800", "300", "Kupuvac 000002"})
                 Pritisni(m, "cmdPotv")
                 VnesiRed(m, "lstStavki", 2, {"br_cek"}, {"txtBr_Cek"}, {"2002"})
                 Pritisni(m, "cmdPotv")
@@ -93,7 +93,7 @@ Public Class ServisTests
             End Sub)
         ' Two cheques with one number: the program's own message, and the entry stays unsaved.
         Assert.Equal({"Ima dva isti broevi na cekovi 2001"}, Poraki.Select(Function(p) p.Trim()).ToArray())
-        Assert.Equal({"2001|300-111|1500|300|Komercijalna banka", "2002|210-222|800|210|NLB banka"}, Posle.Select(Function(r) r.Replace(".00", "")).ToArray())
+        Assert.Equal({"2001|300-111|1500|300|Komercijalna banka", "2002|210-222|800|300|Komercijalna banka"}, Posle.Select(Function(r) r.Replace(".00", "")).ToArray())
         Assert.Equal(2, Sql.Log().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("EXEC sp_ZacuvajCekovi")))
     End Sub
 
@@ -114,5 +114,219 @@ Public Class ServisTests
         Assert.Equal({Nevneseno("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
         Assert.Equal("Akciski|D", Vrednosti)
         Assert.Contains("EXEC SP_ZacuvajDrugo1 @Sifra=5, @Ime='Akciski', @CenaParam=0, @CenaParam2=0, @Kompr='D'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KreditSoRatiSeZacuvuvaIPovtornoOtvora()
+        Dim Rati As String() = Nothing, Kor As String = Nothing, Prasanja As Integer = 0
+        ' The loan screen asks on closing whether to drop what it holds (MsgKraj): the test says yes.
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-kredit", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBroj_Kredit", "1")
+                Vnesi(m, "txtSifra_Kor", "00000001")
+                Vnesi(m, "txtVkupnaGlavnica", "12000")
+                Vnesi(m, "txtPlatenoVednas", "2000")
+                Vnesi(m, "txtProcQualerex", "1.5")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtBroj_rati", "6")
+                Pritisni(m, "cmdKreirajRati")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBroj_Kredit", "1")
+                Kor = SqlStandIn.Kontrola(m, "txtSifra_Kor").Text & "|" & SqlStandIn.Kontrola(m, "txtVkupnaKamata").Text
+                Rati = Redovi(m, "lstRati", "rbr", "iznos")
+                m.Close()
+            End Sub, Sub(q)
+                         Prasanja += 1
+                         q.DialogResult = DialogResult.Yes
+                     End Sub)
+        ' Saved without the number of instalments: the program's own message.
+        Assert.Equal({Nevneseno("m-brrati")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal(1, Prasanja)
+        ' 10000 financed at 1.5 % a month over 5 months: 750 interest, 10750 in five instalments.
+        Assert.Equal("00000001|750", Kor.Replace(".00", "").Replace(",00", ""))
+        Assert.Equal({"1|2000", "2|2150", "3|2150", "4|2150", "5|2150", "6|2150"}, Rati.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajKredit @Sifra_oe='1', @Broj_kredit=1, @Sifra_kor='00000001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ServisnaNarackaSePrimaIZatvora()
+        Dim Procitano As String = Nothing, Broj As String = Nothing, Delovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                ' Intake (a-servis_rn_priem): the unit proposes the next number.
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-servis_rn_priem", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOETros", "1")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                Pole.Focus()
+                Broj = Pole.Text
+                m.SelectNextControl(Pole, True, True, True, True)
+                Vnesi(m, "txtSifKup", "000001")
+                Vnesi(m, "txtImeKlient", "Marko")
+                Vnesi(m, "txtOpis", "Ne pali")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifProiz", "002001")
+                ' The parts used, in the items panel.
+                Pritisni(m, "btnTrosoci")
+                VnesiRed(m, "lstStavki", 1, {"sifart", "kolic", "cena"}, {"txtSifArt", "txtKolic", "txtCena"}, {"001002", "2", "55"})
+                VnesiRed(m, "lstStavki", 2, {"sifart"}, {"txtSifArt"}, {""})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtBrRabNal", Broj)
+                Procitano = SqlStandIn.Kontrola(m, "txtSifKup").Text & "|" & SqlStandIn.Kontrola(m, "txtImeKlient").Text & "|" & SqlStandIn.Kontrola(m, "txtOpis").Text & "|" & SqlStandIn.Kontrola(m, "txtSifProiz").Text
+                Delovi = Redovi(m, "lstStavki", "sifart", "kolic", "cena")
+                m.Close()
+                ' Closing (a-servis_rn_zatv): a number never taken in is refused, the one taken in is closed.
+                m = WTrgP.MeniAktSite.MeniAkt("a-servis_rn_zatv", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtBrRabNal", "77")
+                Vnesi(m, "txtSifOETros", "1")
+                Vnesi(m, "txtBrRabNal", Broj)
+                Pritisni(m, "cmdPotv")
+                m.Close()
+            End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
+        ' Saved without the serviced article, then a closing of an order never opened: the program's own messages.
+        ' The closing screen, emptied after its save, may say the same of its empty number.
+        Assert.Equal({"Ne e vnesena sifra na artikl", "Rabotniot nalog ne e otvoren"}, Poraki.Take(2).Select(Function(p) p.Trim()).ToArray())
+        Assert.All(Poraki.Skip(2), Sub(p) Assert.Equal("Rabotniot nalog ne e otvoren", p.Trim()))
+        Assert.Equal("2", Broj)
+        Assert.Equal("000001|Marko|Ne pali|002001", Procitano)
+        ' Its parts, kept as the order's cost document 50/2 of unit 1, come back with it.
+        Assert.Equal({"001002|2|55"}, Delovi.Select(Function(r) r.Replace(".000000", "").Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajStavr @Sifra_oe=1, @Sifra_dok=50, @Broj_Dok=2", Sql.Log())
+        Assert.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=1, @Broj_RabN=2 OUTPUT", Sql.Log())
+        Dim Zatvori As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_IzmeniRabNal @Sifra_oeRab=1, @Broj_RabN=2"))
+        Assert.Contains("@Datum_Zatv='" & Date.Today.ToString("yyyy-MM-dd"), Zatvori)
+    End Sub
+
+    <Fact>
+    Public Sub VoziloSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-vozila", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifra_Art", "009101")
+                Vnesi(m, "txtImeArt", "Kombe Ford Transit")
+                Vnesi(m, "txtBrSasija", "WF0XXXTTGXAA12345")
+                Vnesi(m, "txtGodProiz", "2019")
+                ' The subgroup is on the second page of the screen.
+                CType(SqlStandIn.Kontrola(m, "MojTabCel"), TabControl).SelectedIndex = 1
+                Dim Lista As ComboBox = CType(SqlStandIn.Kontrola(m, "lstSifPodg"), ComboBox)
+                Lista.Focus()
+                Lista.SelectedItem = Lista.Items.Cast(Of WTrgP.OpstSifrovnik)().First(Function(p) p.Sifra.Trim() = "000002")
+                m.SelectNextControl(Lista, True, True, True, True)
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Art", "009101")
+                Procitano = SqlStandIn.Kontrola(m, "txtImeArt").Text & "|" & SqlStandIn.Kontrola(m, "txtBrSasija").Text & "|" & SqlStandIn.Kontrola(m, "txtGodProiz").Text
+                m.Close()
+            End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
+        Assert.Empty(Poraki)
+        Assert.Equal("Kombe Ford Transit|WF0XXXTTGXAA12345|2019", Procitano)
+        Assert.Contains("EXEC sp_ZacuvajVozila @Sifra_Art='009101'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaNaCekoviPoBankaIDatum()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSpecCekovi)(Poraki, SqlStandIn.Meni("a-spec_cekovi"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chSite1"), CheckBox).Checked = True
+                Vnesi(p, "txtBanka", "210")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Select(Function(r) String.Join(" ", {"Br_Cek", "ImeBanka", "Iznos"}.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Every date: the one cheque at NLB banka, the seeded one.
+        Assert.Equal({"1001 NLB banka 1200"}, Redovi.Select(Function(r) r.Replace(".00", "").Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_SpecifikacijaNaCekovi @KojaSmetka=NULL, @Sifra_Ban=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ProektSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-proekt", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifra", "12")
+                Vnesi(m, "txtIme", "Renoviranje magacin")
+                Vnesi(m, "txtImeKontakt", "Ana")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Kup", "000001")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "12")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtSifra_Kup").Text & "|" & SqlStandIn.Kontrola(m, "txtImeKontakt").Text
+                m.Close()
+            End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
+        ' Saved without the client first: the program's own message.
+        Assert.Equal({Nevneseno("m-komint")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Renoviranje magacin|000001|Ana", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajProekt @Broj_Proekt='12', @ImeProekt='Renoviranje magacin', @Sifra_Kup='000001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub StatusNaKreditSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKreditStatus)(Poraki, SqlStandIn.Meni("a-kreditstatus"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "3")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtIme", "Utuzen")
+                Vnesi(m, "txtDaliZatvoren", "N")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "3")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtDaliZatvoren").Text
+            End Sub)
+        ' Saved without a name first: the program's own message.
+        Assert.Equal({Nevneseno("m-ImeGr")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Utuzen|N", Procitano)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKreditStatus")))
+    End Sub
+
+    <Fact>
+    Public Sub KamatnaStapkaSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKStapki)(Poraki, SqlStandIn.Meni("a-kstapki"),
+            Sub(m)
+                Dim Otvori = Sub(Den As Date)
+                                 Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatum"), DateTimePicker)
+                                 Datum.Focus()
+                                 Datum.Value = Den
+                                 m.SelectNextControl(Datum, True, True, True, True)
+                             End Sub
+                Otvori(New Date(2026, 7, 7))
+                Vnesi(m, "txtGReal", "9.75")
+                Pritisni(m, "cmdPotv")
+                Otvori(New Date(2026, 1, 1))
+                Otvori(New Date(2026, 7, 7))
+                Procitano = SqlStandIn.Kontrola(m, "txtGReal").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("9.75", Procitano.TrimEnd("0"c))
+        Assert.Contains("EXEC SP_ZacuvajKStapki @Datum_Od='2026-07-07", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub NastanVoDnevnikSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskDnevAkt)(Poraki, SqlStandIn.Meni("a-vnes_dnev"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "5")
+                Vnesi(m, "txtKomint", "000001")
+                Vnesi(m, "txtOpisAkt", "Poseta kaj kupuvacot")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "5")
+                Procitano = SqlStandIn.Kontrola(m, "txtKomint").Text & "|" & SqlStandIn.Kontrola(m, "txtOpisAkt").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("000001|Poseta kaj kupuvacot", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajDnevnik @IdDnevnik=5, @Sifra_Kup='000001'", Sql.Log())
     End Sub
 End Class

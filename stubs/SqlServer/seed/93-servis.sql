@@ -31,3 +31,79 @@ INSERT INTO Cekovi VALUES ('2026-12-01', '1', '1001', '210-00001', '2026-12-31 0
 CREATE TABLE TipKarakt (Sifra_7 INT, Sifra_Karakt INT);
 CREATE VIEW Matic_TIPKARAKT AS SELECT *, Sifra_7 AS Kluc FROM TipKarakt;
 CREATE TRIGGER Matic_TIPKARAKT_Brisi INSTEAD OF DELETE ON Matic_TIPKARAKT BEGIN DELETE FROM TipKarakt WHERE Sifra_7 = OLD.Kluc; END;
+
+-- Loans to card holders (a-kredit, MaskKredit / BazaKredit): the loan by unit and number, the
+-- articles bought on it and its instalments (KreditTransakc). Its holders are the loyalty card
+-- holders (KartKor, wtrg.sql; holder 00000001 and lkp_KartKor in 50-prodazba.sql). Loan statuses
+-- and kinds of reminder are code tables of their own (a-kreditstatus, a-kredittipopomena).
+CREATE TABLE KreditStatus (Status_Kredit INT PRIMARY KEY, ImeStatusKredit NVARCHAR(30), DaliZatvoren NCHAR(1));
+CREATE VIEW lkp_KreditStatus AS SELECT Status_Kredit AS Sifra, ImeStatusKredit AS Ime, '' AS Ime2 FROM KreditStatus;
+CREATE VIEW Matic_KreditStatus AS SELECT *, Status_Kredit AS Kluc FROM KreditStatus;
+CREATE TRIGGER Matic_KreditStatus_Brisi INSTEAD OF DELETE ON Matic_KreditStatus BEGIN DELETE FROM KreditStatus WHERE Status_Kredit = OLD.Kluc; END;
+CREATE TABLE KreditTipOpomena (Tip_Opomena INT PRIMARY KEY, ImeTipOpomena NVARCHAR(30));
+CREATE VIEW lkp_KreditTipOpomena AS SELECT Tip_Opomena AS Sifra, ImeTipOpomena AS Ime, '' AS Ime2 FROM KreditTipOpomena;
+CREATE VIEW Matic_KreditTipOpomena AS SELECT *, Tip_Opomena AS Kluc FROM KreditTipOpomena;
+CREATE TRIGGER Matic_KreditTipOpomena_Brisi INSTEAD OF DELETE ON Matic_KreditTipOpomena BEGIN DELETE FROM KreditTipOpomena WHERE Tip_Opomena = OLD.Kluc; END;
+INSERT INTO KreditStatus VALUES (1, 'Redovno', 'N'), (9, 'Zatvoren', 'D');
+CREATE TABLE Kredit (
+    Sifra_oe INT, Broj_kredit INT, Sifra_Kor NVARCHAR(20), Datum_Kredit DATETIME, DatumPoc_Kredit DATETIME,
+    Broj_rati INT, VkupenProcQualerex DECIMAL(9,4), Nacin_presm INT, VkupnaGlavnica DECIMAL(18,2),
+    VkupnaKamata DECIMAL(18,2), PlatenoVednas DECIMAL(18,2), Kurs DECIMAL(18,4), OpisKredit NVARCHAR(100),
+    Status_kredit INT, Datum_Sud DATETIME, Datum_posl_opomena DATETIME, Datum_Status DATETIME,
+    Tip_posl_Opomena INT, Datum_odzemeno DATETIME, ProcQualerex DECIMAL(9,4),
+    PRIMARY KEY (Sifra_oe, Broj_kredit)
+);
+CREATE TABLE KreditStavki (
+    Sifra_oe INT, Broj_kredit INT, Rbr_KredArt INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL(18,4),
+    DokCena DECIMAL(18,4), POsnPren DECIMAL(9,2), Sifra_Oe_Dokr INT, Sifra_Dok_Dokr INT, Broj_Dok_Dokr INT
+);
+CREATE TABLE KreditTransakc (
+    Sifra_oe INT, Broj_kredit INT, Rbr_KreditTrans INT, Dolzi DECIMAL(18,2), Pobaruva DECIMAL(18,2),
+    Kurs DECIMAL(18,4), Datum_Dosp DATETIME, Datum_Kontra DATETIME, Plateno_Dolzi DECIMAL(18,2),
+    Plateno_Pobaruva DECIMAL(18,2)
+);
+
+-- Vehicles (a-vozila, MaskVozila / BazaVozila): a vehicle is an article of the catalogue (KatArt,
+-- saved through the article procedures) with its vehicle columns in Vozila.
+CREATE TABLE Vozila (
+    Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, KomOznaka, VarijIzvedba, Kateg_ESE, Kateg_MKS, BrSasija, BrMotor, GodProiz, GodModel, SilaMotor, KubiciMotor, Nosivost, MasaKgr, Dolzina, Sirina, Visina, Rastoj_Oski, Optovar_Oski1, Optovar_Oski2, BrojOskiPrikl, MaxMasaPrikl1, MaxMasaPrikl2, DozvPnevm1, DozvPnevm2, MestaSedenje, MestaStoenje, MestaLezenje, MaxBrzina, Registracija, TehnOznaka, BrojVrati, Sopstvenik, Adresa, Telefon, Datum_Garanc, OznakaOdobr, PotvrdaSoobr, DozvPnevm, TipMotor, VrteziMin, VrteziBucava, Bucava, Sila_Masa, CO2, Poc_KM, Poteklo, Sifra_Kup
+);
+CREATE VIEW lkp_Vozila AS SELECT v.Sifra_Art AS Sifra, k.ImeArt AS Ime, v.Registracija AS Ime2 FROM Vozila v JOIN KatArt k ON k.Sifra_Art = v.Sifra_Art;
+
+-- Service work orders (a-servis_rn_priem / a-servis_rn_zatv, MaskRabNServis on the work orders of
+-- 90-proizvodstvo.sql): the parts used on an order are kept as a cost document of the order,
+-- numbered as the order, of type proiz_tipd_trosok in unit proiz_org_trosok (the requisition type 50
+-- of production, unit 1).
+UPDATE Konfig SET proiz_tipd_trosok = 50, proiz_org_trosok = 1;
+
+-- Projects (a-proekt, MaskProekt / BazaProekt; the table is in wtrg.sql with its code and name):
+-- their clients, contact, dates and subject, read through sp_PodigniMatic 'Proekt'.
+ALTER TABLE Proekt ADD COLUMN Sifra_Kup NVARCHAR(10);
+ALTER TABLE Proekt ADD COLUMN Sifra_Kup2 NVARCHAR(10);
+ALTER TABLE Proekt ADD COLUMN ImeKontakt NVARCHAR(50);
+ALTER TABLE Proekt ADD COLUMN Datum_Otv DATETIME;
+ALTER TABLE Proekt ADD COLUMN Datum_Ocek_Zatv DATETIME;
+ALTER TABLE Proekt ADD COLUMN OpisPredmet NVARCHAR(200);
+ALTER TABLE Proekt ADD COLUMN Datum_Zavrseno DATETIME;
+ALTER TABLE Proekt ADD COLUMN Zatvoreno NCHAR(1);
+CREATE VIEW lkp_Proekt AS SELECT Broj_Proekt AS Sifra, ImeProekt AS Ime, '' AS Ime2 FROM Proekt;
+CREATE VIEW Matic_Proekt AS SELECT p.*, p.Broj_Proekt AS Kluc,
+    (SELECT ImeKup FROM Komint k WHERE k.Sifra_Kup = p.Sifra_Kup) AS ImeKup,
+    (SELECT ImeKup FROM Komint k WHERE k.Sifra_Kup = p.Sifra_Kup2) AS ImeKup2
+FROM Proekt p;
+CREATE TRIGGER Matic_Proekt_Brisi INSTEAD OF DELETE ON Matic_Proekt BEGIN DELETE FROM Proekt WHERE Broj_Proekt = OLD.Kluc; END;
+
+-- Interest rates (a-kstapki, MaskKStapki / BazaKStapki): the yearly rates valid from a date.
+CREATE TABLE KStapki (Datum_Od DATE PRIMARY KEY, God_Real_St DECIMAL(9,4), God_Reval_St DECIMAL(9,4));
+INSERT INTO KStapki VALUES ('2026-01-01', 10.5, 0);
+
+-- Journal of events (a-vnes_dnev, MaskDnevAkt / BazaDnevAkt; the table is in wtrg.sql with its
+-- number and text, which SP_lkpSleden_Dnevnik lists): the client, the event and the next one.
+ALTER TABLE Dnevnik ADD COLUMN Sifra_Kup NVARCHAR(10);
+ALTER TABLE Dnevnik ADD COLUMN Datum_Akt DATETIME;
+ALTER TABLE Dnevnik ADD COLUMN Datum_SlAkt DATETIME;
+ALTER TABLE Dnevnik ADD COLUMN Tip_Akt NVARCHAR(10);
+ALTER TABLE Dnevnik ADD COLUMN Tip_SlAkt NVARCHAR(10);
+ALTER TABLE Dnevnik ADD COLUMN Opis_Akt NVARCHAR(500);
+ALTER TABLE Dnevnik ADD COLUMN Opis_SlAkt NVARCHAR(500);
+ALTER TABLE Dnevnik ADD COLUMN DodadenOd NVARCHAR(30);
