@@ -229,4 +229,21 @@ Public Class SifrarniciTests
         Assert.Equal("2 D 20.0000 80.0000 40.0000 5.0000", Red)
     End Sub
 
+    <Fact>
+    Public Sub DoznakaVoStranstvoSeZacuvuvaIOtvoraBezGreska()
+        ' a-1450: a new payment order abroad is saved, the screen starts afresh (no "GrOdPoc") and
+        ' the order is found again by its number.
+        Dim Opis As String = Nothing
+        VoMaska("a-1450", Sub(m)
+                              Vnesi(m, "txtBrDozn", "777")
+                              Vnesi(m, "txtNalOpis", "Uplata za usluga")
+                              Pritisni(m, "cmdPotv")
+                              Vnesi(m, "txtBrDozn", "777")
+                              Opis = SqlStandIn.Kontrola(m, "txtNalOpis").Text
+                          End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Uplata za usluga", Opis)
+        Assert.Contains("EXEC SP_ZacuvajDoznaka @Broj_Doznaka=777,", Sql.Log())
+    End Sub
+
 End Class
