@@ -246,4 +246,27 @@ Public Class SifrarniciTests
         Assert.Contains("EXEC SP_ZacuvajDoznaka @Broj_Doznaka=777,", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub AnalitikaNaDoznakiOdZacuvaniteZaNalogodavac()
+        ' a-anal_1450 previewed: the stored orders of ordering client 000001, all entry and due dates.
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-anal_1450"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtNal").Text = "000001"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chSiteVal"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Pregled As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Pregled.ShowNthPage(1)
+                Redici = Pregled.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join(" ", {"Broj_Doznaka", "Vo_Korist", "Iznos"}.Select(Function(k) Convert.ToString(r.Cells(k).Value)))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Anal_1450_1451 ", Sql.Log())
+        Assert.Equal({"901 Partner GmbH 1250"}, Redici)
+    End Sub
+
 End Class

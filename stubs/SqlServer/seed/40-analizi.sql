@@ -142,3 +142,9 @@ JOIN KatArt a ON a.Sifra_Art = z.Sifra_Art
 LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
 LEFT JOIN OrgEd o ON o.Sifra_OE = z.Sifra_OE
 LEFT JOIN OptZalPoOe n ON n.Sifra_Art = z.Sifra_Art AND n.Sifra_OE = z.Sifra_OE;
+
+-- Two stored payment orders abroad for their review (a-anal_1450, sp_Anal_1450_1451), from two
+-- ordering clients.
+INSERT INTO Doznaki (Broj_Doznaka, Datum, Dat_Dosp, Sif_Nalogodav, Sif_Banka, Vo_Korist, KojaVal, Nalog_Opis, Izn_Val1, Izn_Val2) VALUES
+ (901, '2026-12-01 00:00:00', '2026-12-20 00:00:00', '000001', '000002', 'Partner GmbH', 'EUR', 'Uvoz masini', 1000, 250),
+ (902, '2026-12-02 00:00:00', '2026-12-22 00:00:00', '000002', '000002', 'Trade Ltd', 'USD', 'Licenca', 300, NULL);
