@@ -3,7 +3,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Production from its menu entries against the SQL Server stand-in (seed/90-proizvodstvo.sql):
-''' the bill of material of a finished article (a-sostav) typed, saved and reopened.
+''' the bill of material of a finished article (a-sostav) typed, saved and reopened; work orders,
+''' requisitions, receipts, downtime and its reports, machines, lines, operations, reasons and norms.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ProizvodstvoTests
@@ -325,5 +326,28 @@ Public Class ProizvodstvoTests
         Assert.Equal({"003001|Leb bel 0.5kg|120"}, Pred)
         Assert.Equal({"003001|Leb bel 0.5kg|120", "001001|Brasno T-400 1kg|300"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajDefNormi @Sifra_Mas='M1', @Sifra_Op='PEC', @Sifra_Art='001001', @Brivalin=300", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub LinijaOperacijaIPricinaSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Iminja As New List(Of String)
+        ' Each code table from its menu entry: a new code with its name saved (the save button, as F8), then reopened.
+        For Each Ekran In {({"a-sifr-linii", "2", "txtSifra", "txtImeLinija", "Linija za kolaci"}),
+                           ({"a-opermas", "SEC", "txtSifra_Op", "txtImeoP", "Secenje"}),
+                           ({"a-pricini-zastoj", "MATER", "txtSifra", "txtImePZ", "Nema materijal"})}
+            Dim E As String() = Ekran
+            Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni(E(0)),
+                Sub(m)
+                    Vnesi(m, E(2), E(1))
+                    Vnesi(m, E(3), E(4))
+                    Zacuvaj(m)
+                    Vnesi(m, E(2), E(1))
+                    Iminja.Add(SqlStandIn.Kontrola(m, E(3)).Text)
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"Linija za kolaci", "Secenje", "Nema materijal"}, Iminja)
+        Assert.Contains("EXEC sp_ZacuvajLinii @Sifra_Linija='2', @ImeLinija='Linija za kolaci'", Sql.Log())
+        Assert.Contains("EXEC SP_ZacuvajOperaciiNaMasini @Sifra_Op='SEC', @ImeOp='Secenje'", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajPricinaZaZastoj @Sifra_PZ='MATER', @ImePZ='Nema materijal'", Sql.Log())
     End Sub
 End Class
