@@ -350,4 +350,30 @@ Public Class ProizvodstvoTests
         Assert.Contains("EXEC SP_ZacuvajOperaciiNaMasini @Sifra_Op='SEC', @ImeOp='Secenje'", Sql.Log())
         Assert.Contains("EXEC sp_ZacuvajPricinaZaZastoj @Sifra_PZ='MATER', @ImePZ='Nema materijal'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub OtkupNaMlekoSeZacuvuvaIPovtornoOtvora()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrOtkupMleko)(Poraki, SqlStandIn.Meni("a-otkupmleko"),
+            Sub(m)
+                ' Unit 1, article 001001 on 11.12.2026: no receipt yet; supplier 000002 brings 120.
+                Dim Prikazi = Function() As String()
+                                  Vnesi(m, "txtOrgEd", "1")
+                                  Vnesi(m, "txtSifraArt", "001001")
+                                  CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 11)
+                                  CType(SqlStandIn.Kontrola(m, "cmdPrik"), Button).PerformClick()
+                                  Return Redovi(m, "lstStavki", "sifkup", "imekup", "kol", "brdok")
+                              End Function
+                Pred = Prikazi()
+                VnesiRed(m, "lstStavki", 1, {"sifkup", "kol"}, {"txtSifraKup", "txtKolicina"}, {"000002", "120"})
+                Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdObrabotka"), Button)
+                Kopce.Focus()
+                Application.DoEvents()
+                Kopce.PerformClick()
+                Posle = Prikazi()
+            End Sub)
+        Assert.Empty(Pred)
+        Assert.Contains("Vneseni se 1 dok.", Assert.Single(Poraki))
+        Assert.Equal({"000002|Dobavuvac|120.0000|1"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=88, @Broj_Dok=1 OUTPUT", Sql.Log())
+    End Sub
 End Class

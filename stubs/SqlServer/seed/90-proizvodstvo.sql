@@ -95,3 +95,8 @@ INSERT INTO DefNormi VALUES ('M1', 'PEC', '003001', 120);
 -- The installation's production units (Konfig proiz_org_proizv, proiz_org_polu): unit 1. A work
 -- order's unit fields take them when entered; 0 names no unit, and the unit lookup refuses it.
 UPDATE Konfig SET proiz_org_proizv = 1, proiz_org_polu = 1;
+
+-- Milk intake (a-otkupmleko): document type 88, one receipt a supplier a day, written by the
+-- program's own document save; sp_DajKomintZaOtkup lists the day's receipts of the article.
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
+    (88, 'Otkup mleko', 10, 'OTKUP', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', '2200');
