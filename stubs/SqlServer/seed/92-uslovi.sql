@@ -97,3 +97,12 @@ CREATE TABLE CenPoPodgr (Sifra_Podelba NVARCHAR(6) COLLATE NOCASE, TipKup NVARCH
     Cena DECIMAL DEFAULT 0, Uces DECIMAL DEFAULT 0, Uces2 DECIMAL DEFAULT 0, PRIMARY KEY (Sifra_Podelba, TipKup, Tip_Podelba));
 INSERT INTO TipKomint (Sifra_Tip, ImeTip, Alt_ImeTip) VALUES ('71', 'Golemoprodazba', ''), ('72', 'Maloprodazba', '');
 INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000001', '71', 'P', 3, 0);
+
+-- Financial (price) differences of a unit (MaskFinRazl, a-vnes_finrazl): one row per item of a
+-- document (unit, number), V entry or I exit amount, with the article's tariff and base; read back
+-- by SP_PodigniRazlFin and reviewed by sp_PodigniRazlFinDat (a-pregl_finrazl).
+CREATE TABLE RazlFin (Sifra_oe INT, Broj_RazlFin INT, VlIzl, Iznos_Razl DECIMAL DEFAULT 0, Sifra_nal,
+    Broj_nal INT, Datum_Dok DATETIME, Sifra_Art NVARCHAR(20) COLLATE NOCASE, PTar, POsn DECIMAL DEFAULT 0);
+-- A stored difference 1/3: juice written down by 40 on exit.
+INSERT INTO RazlFin (Sifra_oe, Broj_RazlFin, VlIzl, Iznos_Razl, Datum_Dok, Sifra_Art, PTar, POsn)
+VALUES (1, 3, 'I', 40, '2026-12-01', '002001', '', 0);
