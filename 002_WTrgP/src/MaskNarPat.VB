@@ -14,7 +14,7 @@ Partial Public Class MaskNarPat
 	Private NarBezNacPl As String = TekParam.ZemiStr("nar_bez_nacpl").Trim
 
 	Private GreskaProv As New ErrorProvider
-	Private bMozeDaSeRaboti As Boolean
+	Private bMozeDaSeRaboti As Boolean = True
 
 	Private Const SirinaForma As Integer = 920
 	Private Const VisinaForma As Integer = 610
