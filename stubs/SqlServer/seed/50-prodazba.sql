@@ -175,16 +175,16 @@ ALTER TABLE KartKor ADD COLUMN ZabelKart NVARCHAR(200);
 CREATE VIEW lkp_KartKor AS SELECT Sifra_Kor AS Sifra, ImeKor AS Ime, '' AS Ime2 FROM KartKor;
 
 -- The top list of buyers (a-toplistakup: sp_Kup_TopLista) reads the buyer of each item
--- (Stavr.Sifra_Kup, which sp_ZacuvajStavr copies from its document): unit 50 sold buyer 000001
--- 6 kg of flour 001001 at 40 on 2025-11-20 (type 110) and had them in on 2025-11-10 (type 132),
+-- (Stavr.Sifra_Kup, which sp_ZacuvajStavr copies from its document): unit 50 sold client 000002
+-- 6 l of juice 002001 at 40 on 2025-11-20 (type 110) and had them in on 2025-11-10 (type 132),
 -- so its stock stays nil; the unit, the year and the two types (no open items) keep it out of the
 -- other areas' rows.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (50, 'Prodazba Jug', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (50, 110, 1, 'I', '1', '000001', 10, 1, '2025-11-20', 'N', 0), (50, 132, 1, 'V', '2', NULL, 10, 2, '2025-11-10', 'N', 0);
+VALUES (50, 110, 1, 'I', '1', '000002', 10, 1, '2025-11-20', 'N', 0), (50, 132, 1, 'V', '2', NULL, 10, 2, '2025-11-10', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
-SELECT DokrID, 50, Sifra_dok, 1, 1, Datum_dok, '001001', Sifra_Kup, VlIzl, 6, 40, 40, 40, 40, 5, '002', 0, 'N'
+SELECT DokrID, 50, Sifra_dok, 1, 1, Datum_dok, '002001', Sifra_Kup, VlIzl, 6, 40, 40, 40, 40, 18, '001', 0, 'N'
 FROM Dokr WHERE Sifra_oe = 50 AND Sifra_dok IN (110, 132) AND Broj_dok = 1;
 
 -- Orders of a sales representative (a-nar_pat, MaskNarPat) are taken in unit 1 as type 55
