@@ -229,4 +229,44 @@ Public Class SifrarniciTests
         Assert.Equal("2 D 20.0000 80.0000 40.0000 5.0000", Red)
     End Sub
 
+    <Fact>
+    Public Sub DoznakaVoStranstvoSeZacuvuvaIOtvoraBezGreska()
+        ' a-1450: a new payment order abroad is saved, the screen starts afresh (no "GrOdPoc") and
+        ' the order is found again by its number.
+        Dim Opis As String = Nothing
+        VoMaska("a-1450", Sub(m)
+                              Vnesi(m, "txtBrDozn", "777")
+                              Vnesi(m, "txtNalOpis", "Uplata za usluga")
+                              Pritisni(m, "cmdPotv")
+                              Vnesi(m, "txtBrDozn", "777")
+                              Opis = SqlStandIn.Kontrola(m, "txtNalOpis").Text
+                          End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Uplata za usluga", Opis)
+        Assert.Contains("EXEC SP_ZacuvajDoznaka @Broj_Doznaka=777,", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaDoznakiOdZacuvaniteZaNalogodavac()
+        ' a-anal_1450 previewed: the stored orders of ordering client 000001, all entry and due dates.
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-anal_1450"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtNal").Text = "000001"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chSiteVal"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Pregled As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Pregled.ShowNthPage(1)
+                Redici = Pregled.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join(" ", {"Broj_Doznaka", "Vo_Korist", "Iznos"}.Select(Function(k) Convert.ToString(r.Cells(k).Value)))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Anal_1450_1451 ", Sql.Log())
+        Assert.Equal({"901 Partner GmbH 1250"}, Redici)
+    End Sub
+
 End Class
