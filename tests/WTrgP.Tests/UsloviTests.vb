@@ -368,4 +368,28 @@ Public Class UsloviTests
         Assert.Contains("EXEC sp_Odobrenie @Sifra_OE=1, @Sifra_Dok=801, @Broj_Dok=1", Sql.Log())
         Assert.DoesNotContain("EXEC sp_Odobrenie @Sifra_OE=1, @Sifra_Dok=10,", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub FinansiskaRazlikaSeZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = "", Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskFinRazl)(Poraki, SqlStandIn.Meni("a-vnes_finrazl"),
+            Sub(m)
+                Vnesi(m, "txtSifOE", "1")
+                Broj = SqlStandIn.Kontrola(m, "txtBrDok").Text
+                Vnesi(m, "txtBrDok", Broj)
+                ' The item typed as a user does: each field focused, typed and left.
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For Each kp In {({"sifart", "txtSifArt", "002001"}), ({"vlez", "txtVlez", "25"})}
+                    Lista.OdiNaRedicaKolona(1, kp(0))
+                    Vnesi(m, kp(1), kp(2))
+                Next
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBrDok", Broj)
+                Posle = Redovi(m, "lstStavki", "sifart", "vlez", "izlez")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_ZacuvajRazlFin @Sifra_oe=1, @Broj_RazlFin=" & Broj, Sql.Log())
+        Assert.Equal({"002001|25|0"}, Posle.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
+    End Sub
 End Class
