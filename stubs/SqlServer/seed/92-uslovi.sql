@@ -100,7 +100,7 @@ INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES 
 
 -- Financial (price) differences of a unit (MaskFinRazl, a-vnes_finrazl): one row per item of a
 -- document (unit, number), V entry or I exit amount, with the article's tariff and base; read back
--- by SP_PodigniRazlFin and reviewed by sp_PodigniRazlFinDat (a-pregl_finrazl).
+-- by SP_PodigniRazlFin.
 CREATE TABLE RazlFin (Sifra_oe INT, Broj_RazlFin INT, VlIzl, Iznos_Razl DECIMAL DEFAULT 0, Sifra_nal,
     Broj_nal INT, Datum_Dok DATETIME, Sifra_Art NVARCHAR(20) COLLATE NOCASE, PTar, POsn DECIMAL DEFAULT 0);
 -- A stored difference 1/3: juice written down by 40 on exit.
