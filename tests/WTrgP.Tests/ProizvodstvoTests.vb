@@ -376,4 +376,32 @@ Public Class ProizvodstvoTests
         Assert.Equal({"000002|Dobavuvac|120.0000|1"}, Posle)
         Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=88, @Broj_Dok=1 OUTPUT", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub MerenjeZaArtiklSeZacuvuvaIPovtornoOtvora()
+        Dim Vrednosti As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MaskMerenjaZaArt)(Poraki, SqlStandIn.Meni("a-merenjazaart"),
+            Sub(m)
+                ' Supplier 000002, a day and article 001001: the fat and protein boxes show what is stored.
+                Dim Otvori = Sub(Den As Integer)
+                                 Vnesi(m, "txtSifra_Kup", "000002")
+                                 Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox)
+                                 Datum.Focus()
+                                 Datum.Value = New Date(2026, 12, Den)
+                                 m.SelectNextControl(Datum, True, True, True, True)
+                                 Vnesi(m, "txtSifra_Art", "001001")
+                                 Vrednosti.Add(SqlStandIn.Kontrola(m, "txtVrednost").Text & "|" & SqlStandIn.Kontrola(m, "txtProteini").Text)
+                             End Sub
+                ' 10.12 is seeded; 11.12 is new: fat 4.1, protein 3.3 typed and saved; both days opened again.
+                Otvori(10)
+                Otvori(11)
+                Vnesi(m, "txtVrednost", "4.1")
+                Vnesi(m, "txtProteini", "3.3")
+                Zacuvaj(m)
+                Otvori(10)
+                Otvori(11)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"3.6000|3.1000", "0|0", "3.6000|3.1000", "4.1000|3.3000"}, Vrednosti)
+        Assert.Contains("EXEC SP_ZacuvajMerenjaZaArt @Sifra_Kup='000002', @Datum='2026-12-11 00:00:00.000', @Sifra_Art='001001', @Vrednost=4.1, @Proteini=3.3", Sql.Log())
+    End Sub
 End Class

@@ -100,3 +100,8 @@ UPDATE Konfig SET proiz_org_proizv = 1, proiz_org_polu = 1;
 -- program's own document save; sp_DajKomintZaOtkup lists the day's receipts of the article.
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
     (88, 'Otkup mleko', 10, 'OTKUP', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', '2200');
+-- Measurements for the milk payout (a-merenjazaart, BazaMerenjaZaArt): fat and protein of one
+-- supplier's article on one day; one stored for supplier 000002 on 10.12.2026.
+CREATE TABLE MerenjaZaArt (Sifra_Kup NVARCHAR(20), Datum DATE, Sifra_Art NVARCHAR(20), Vrednost DECIMAL(18,4), Proteini DECIMAL(18,4),
+    PRIMARY KEY (Sifra_Kup, Datum, Sifra_Art));
+INSERT INTO MerenjaZaArt VALUES ('000002', '2026-12-10', '001001', 3.6, 3.1);
