@@ -20,7 +20,8 @@ XUNIT=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.conso
 PASS=0; FAIL=0
 # Each test class runs in its own Mono process, one after another. A run that ends without
 # xunit's summary (a native crash of Mono's graphics libraries) is tried once more; a process
-# still running after 15 minutes (one that hangs on exit after its summary) is ended.
+# still running after 5 minutes (one that hangs on exit after its summary, or in Mono's graphics
+# code) is ended and tried once more; no class takes more than two minutes.
 for proj in tests/*/; do
   name=$(basename "$proj")
   dll="$proj/bin/Debug/net48/$name.dll"
@@ -41,7 +42,7 @@ PY
     # TEST_KLASI="A B" runs only those test classes.
     [ -z "${TEST_KLASI:-}" ] || [[ " $TEST_KLASI " == *" $cls "* ]] || continue
     for try in 1 2; do
-      OUT=$(cd "$(dirname "$dll")" && xvfb-run -a timeout -k 10 900 mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" 2>&1)
+      OUT=$(cd "$(dirname "$dll")" && xvfb-run -a timeout -k 10 300 mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" 2>&1)
       T=$(echo "$OUT" | grep -oE "Total: [0-9]+" | tail -1 | grep -oE "[0-9]+")
       [ -n "$T" ] && break
       echo "$OUT" | grep -v "^\s*0x" | tail -15
