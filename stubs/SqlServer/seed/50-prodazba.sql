@@ -209,3 +209,20 @@ FROM Dokr d JOIN (SELECT 20 AS Dok, 2 AS Br, 1 AS RBr, '002001' AS Art, 8 AS Kol
                   UNION ALL SELECT 110, 3, 1, '001002', 6, 60, 45, 5, '002'
                   UNION ALL SELECT 110, 3, 2, '002001', 3, 75, 50, 18, '001') i ON i.Dok = d.Sifra_dok AND i.Br = d.Broj_dok
 WHERE d.Sifra_oe = 50 AND d.Datum_dok LIKE '2024-06%';
+
+-- Posting the register's sales (a-raskn, ObrRasknKasa): the markets' sales (PRODAZBA, one row per
+-- market, register, article, day and price; RKOLIC the quantity already posted), the table the
+-- registers' files are loaded into (TmpProd, by BULK INSERT on the server: sp_Citaj_BulkPromet,
+-- which the stand-in cannot run) and the units' own prices (Lanvenex). The files are taken from
+-- every WProm*.txt of the transfer folder (Konfig RasknKasaPovF, without the batch file
+-- wrkasa.bat). Market 50 is unit 50; on 20 May 2024 its register 1 sold 3 kg of sugar at 63 and
+-- register 2's 3 kg posted before were taken back. The program compares the days with
+-- 'MM/dd/yyyy' literals (VoSqlDat), so they are kept in that form.
+CREATE TABLE PRODAZBA (SIFRA_MARK INT, SIFRA_ART NVARCHAR(20) COLLATE NOCASE, BRKASA INT, DATUM, RDATUM,
+                       CENA DECIMAL(18,4), KOLIC DECIMAL(18,4), RKOLIC DECIMAL(18,4) DEFAULT 0);
+CREATE TABLE TmpProd (SIFRA_MARK INT, SIFRA_ART NVARCHAR(20) COLLATE NOCASE, BRKASA INT, DATUM, RDATUM,
+                      CENA DECIMAL(18,4), KOLIC DECIMAL(18,4), RKOLIC DECIMAL(18,4) DEFAULT 0);
+CREATE TABLE Lanvenex (Sifra_OE NVARCHAR(6), Sifra_Art NVARCHAR(20) COLLATE NOCASE, Cena DECIMAL(18,4), DanCena NVARCHAR(1));
+UPDATE OrgEd SET Sifra_Mark = 50 WHERE Sifra_OE = 50;
+UPDATE Konfig SET RasknKasaPovF = 'D';
+INSERT INTO PRODAZBA VALUES (50, '001002', 1, '05/20/2024', '05/20/2024', 63, 3, 0), (50, '001002', 2, '05/20/2024', '05/20/2024', 63, 0, 3);
