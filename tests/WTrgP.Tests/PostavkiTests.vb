@@ -907,4 +907,25 @@ Public Class PostavkiTests
         Assert.Equal({"Vnesidok", "Otvoren 1-20/1"}, Tekst.ToArray())
         Assert.Equal(DBNull.Value, Nalog)
     End Sub
+
+    <Fact>
+    Public Sub PromeniteNaLokacijataNaArtikliteSePrikazuvaat()
+        Dim Redovi As New List(Of Integer)
+        Otvori(Of WTrgP.PodgPreglLokProm)("operator", {"lozinka"}, "a-art_promlok",
+            Sub(e)
+                ' The changes to location B-02, then those of the articles 001001-001999 only.
+                Vnesi(e, "txtLok", "B-02")
+                Klikni(e, "cmdPrikazi")
+                Redovi.Add(RedoviVoIzvestaj())
+                Vnesi(e, "txtArtOd", "001001")
+                Vnesi(e, "txtArtDo", "001999")
+                Klikni(e, "cmdPrikazi")
+                Redovi.Add(RedoviVoIzvestaj())
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_PreglKatLokProm @Datum_Od=NULL, @Datum_Do=NULL, @Sif_Art_Od='001001', @Sif_Art_Do='001999'", Sql.Log())
+        ' The seeded moves of 001001 and 002001 to B-02; of them only 001001's in the range.
+        Assert.Equal({2, 1}, Redovi.ToArray())
+    End Sub
 End Class

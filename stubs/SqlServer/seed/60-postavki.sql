@@ -121,3 +121,50 @@ BEGIN UPDATE BrNal SET Datum_Nal = substr(NEW.Datum_Nal, 7, 4) || '-' || substr(
 -- Whether a goods document went into a recapitulation journal; reopening its posting
 -- (a-otvkniz) clears it with the journal number.
 ALTER TABLE Dokr ADD COLUMN VoRekap NVARCHAR(1);
+
+-- Changes of an article's location (a-art_promlok, sp_PreglKatLokProm): old and new location, when,
+-- on which document or why, and the partner of that document.
+CREATE TABLE KatLokProm (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Stara_Lok NVARCHAR(20), Nova_Lok NVARCHAR(20),
+    Datum DATETIME, Opis_Dok NVARCHAR(50), Sifra_Kup NVARCHAR(10));
+INSERT INTO KatLokProm VALUES ('001001', '', 'A-01', '2026-03-02', 'priem 10/1', '000001'),
+    ('001001', 'A-01', 'B-02', '2026-11-20', 'promena', NULL),
+    ('002001', 'A-01', 'B-02', '2026-11-21', 'promena', NULL);
+
+-- Letterhead and print layout per form type, unit and document type (a-prom_logo; 0 = any): the
+-- columns BazaIzmLogo writes and reads besides those of the forms' print settings.
+ALTER TABLE Logo ADD COLUMN TipObr; ALTER TABLE Logo ADD COLUMN Sifra_OE INT;
+ALTER TABLE Logo ADD COLUMN Sifra_Dok INT; ALTER TABLE Logo ADD COLUMN ImeFile;
+ALTER TABLE Logo ADD COLUMN SirinaLogo; ALTER TABLE Logo ADD COLUMN VisinaLogo;
+ALTER TABLE Logo ADD COLUMN LeftLogo; ALTER TABLE Logo ADD COLUMN TopLogo;
+ALTER TABLE Logo ADD COLUMN Telefon; ALTER TABLE Logo ADD COLUMN ImePret; ALTER TABLE Logo ADD COLUMN Banka;
+ALTER TABLE Logo ADD COLUMN Mesto; ALTER TABLE Logo ADD COLUMN Adresa; ALTER TABLE Logo ADD COLUMN Ziro;
+ALTER TABLE Logo ADD COLUMN DDVBroj; ALTER TABLE Logo ADD COLUMN EMail; ALTER TABLE Logo ADD COLUMN LeftOff;
+ALTER TABLE Logo ADD COLUMN TextDolu1; ALTER TABLE Logo ADD COLUMN TextDolu2;
+ALTER TABLE Logo ADD COLUMN TextDolu3; ALTER TABLE Logo ADD COLUMN SpecFormaTekst;
+ALTER TABLE Logo ADD COLUMN TextDolu4; ALTER TABLE Logo ADD COLUMN TextDolu5;
+ALTER TABLE Logo ADD COLUMN TextDolu6; ALTER TABLE Logo ADD COLUMN TextDolu7;
+ALTER TABLE Logo ADD COLUMN FontI_ImePret; ALTER TABLE Logo ADD COLUMN FontSi_ImePret;
+ALTER TABLE Logo ADD COLUMN FontSt_ImePret; ALTER TABLE Logo ADD COLUMN FontI_Nsl;
+ALTER TABLE Logo ADD COLUMN FontSi_Nsl; ALTER TABLE Logo ADD COLUMN FontSt_Nsl;
+ALTER TABLE Logo ADD COLUMN FontI_EMail; ALTER TABLE Logo ADD COLUMN FontSi_EMail;
+ALTER TABLE Logo ADD COLUMN FontSt_EMail; ALTER TABLE Logo ADD COLUMN FontI_Komint;
+ALTER TABLE Logo ADD COLUMN FontSi_Komint; ALTER TABLE Logo ADD COLUMN FontSt_Komint;
+ALTER TABLE Logo ADD COLUMN TopKomint; ALTER TABLE Logo ADD COLUMN LeftKomint;
+ALTER TABLE Logo ADD COLUMN SirinaKomint; ALTER TABLE Logo ADD COLUMN VisinaKomint;
+ALTER TABLE Logo ADD COLUMN FontI_SlTekst; ALTER TABLE Logo ADD COLUMN FontSi_SlTekst;
+ALTER TABLE Logo ADD COLUMN FontSt_SlTekst; ALTER TABLE Logo ADD COLUMN TopSlTekst;
+ALTER TABLE Logo ADD COLUMN LeftSlTekst; ALTER TABLE Logo ADD COLUMN SirinaSlTekst;
+ALTER TABLE Logo ADD COLUMN VisinaSlTekst; ALTER TABLE Logo ADD COLUMN FontI_Dospeva;
+ALTER TABLE Logo ADD COLUMN FontSi_Dospeva; ALTER TABLE Logo ADD COLUMN FontSt_Dospeva;
+ALTER TABLE Logo ADD COLUMN FontI_Dolu1; ALTER TABLE Logo ADD COLUMN FontSi_Dolu1;
+ALTER TABLE Logo ADD COLUMN FontSt_Dolu1; ALTER TABLE Logo ADD COLUMN FontI_Dolu2;
+ALTER TABLE Logo ADD COLUMN FontSi_Dolu2; ALTER TABLE Logo ADD COLUMN FontSt_Dolu2;
+ALTER TABLE Logo ADD COLUMN LeftDolu4; ALTER TABLE Logo ADD COLUMN TopDolu4;
+ALTER TABLE Logo ADD COLUMN LeftDolu5; ALTER TABLE Logo ADD COLUMN TopDolu5;
+ALTER TABLE Logo ADD COLUMN LeftDolu6; ALTER TABLE Logo ADD COLUMN TopDolu6;
+ALTER TABLE Logo ADD COLUMN LeftDolu7; ALTER TABLE Logo ADD COLUMN TopDolu7;
+ALTER TABLE Logo ADD COLUMN PatnikDaNe; ALTER TABLE Logo ADD COLUMN PrikBarKod;
+ALTER TABLE Logo ADD COLUMN VisMemoGore; ALTER TABLE Logo ADD COLUMN VisMemoDolu;
+ALTER TABLE Logo ADD COLUMN LeftDopTxt; ALTER TABLE Logo ADD COLUMN TopDopTxt;
+ALTER TABLE Logo ADD COLUMN Podr; ALTER TABLE Logo ADD COLUMN PrikAltImeKup;
+ALTER TABLE Logo ADD COLUMN PaperSize;
