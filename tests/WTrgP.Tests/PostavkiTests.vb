@@ -928,4 +928,42 @@ Public Class PostavkiTests
         ' The seeded moves of 001001 and 002001 to B-02; of them only 001001's in the range.
         Assert.Equal({2, 1}, Redovi.ToArray())
     End Sub
+
+    <Fact>
+    Public Sub ZaglavjetoNaFakturataSoLogotoSeZacuvuvaIPovtornoSeCita()
+        Dim Procitano As New List(Of String)
+        Dim Slika As Boolean
+        Dim Kluc = Sub(e As Form)
+                       ' The invoice (FA) of unit 1, document type 10.
+                       Dim Tip As CheckedListBox = CType(SqlStandIn.Kontrola(e, "lstTipObr"), CheckedListBox)
+                       Tip.Focus()
+                       Tip.SetItemChecked(0, True)
+                       e.SelectNextControl(Tip, True, True, True, True)
+                       Vnesi(e, "txtSifOe", "1")
+                       Vnesi(e, "txtSifDok", "10")
+                   End Sub
+        Otvori(Of WTrgP.MaskIzmLogo)("operator", {"lozinka"}, "a-prom_logo",
+            Sub(e)
+                Kluc(e)
+                Vnesi(e, "txtImePret", "Trgovija DOOEL")
+                Vnesi(e, "txtAdresa", "Partizanska 5, 1000 Skopje")
+                ' The logo the file dialog of btnBrowse would give: its bytes in the record.
+                Using b As New Drawing.Bitmap(4, 4), ms As New MemoryStream()
+                    b.Save(ms, Drawing.Imaging.ImageFormat.Bmp)
+                    CType(GetType(WTrgP.MaskIzmLogo).GetField("_MoiIzmLogo", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), WTrgP.BazaIzmLogo).Picture = ms.ToArray()
+                End Using
+                Klikni(e, "cmdPotv")
+                ' The screen starts anew; the same key brings the stored letterhead back.
+                Kluc(e)
+                Procitano.Add(SqlStandIn.Kontrola(e, "txtImePret").Text)
+                Procitano.Add(SqlStandIn.Kontrola(e, "txtAdresa").Text)
+                Slika = CType(GetType(WTrgP.MaskIzmLogo).GetField("_picboxSave", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), PictureBox).Image IsNot Nothing
+                Klikni(e, "cmdPonisti")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC SP_ZacuvajLogo @TipObr='FA', @Sifra_OE=1, @Sifra_Dok=10", Sql.Log())
+        Assert.Equal({"Trgovija DOOEL", "Partizanska 5, 1000 Skopje"}, Procitano.ToArray())
+        Assert.True(Slika)
+    End Sub
 End Class
