@@ -35,6 +35,7 @@ Module Glavna
         Dim PatekaBaza As String = If(args.Length > 2, args(2), Path.Combine(Path.GetTempPath(), ImeBaza & "-" & Port & ".sqlite"))
 
         Dnevnik = New StreamWriter(args(1), True) With {.AutoFlush = True}
+        SqliteFunction.RegisterFunction(GetType(GetDate))
         KreirajBaza(PatekaBaza, Path.Combine(Papka, ImeBaza & ".sql"))
         For Each f As String In Directory.GetFiles(Path.Combine(Papka, "procs"), "*.sql")
             Proceduri(Path.GetFileNameWithoutExtension(f).ToLowerInvariant()) = f
@@ -84,3 +85,13 @@ Module Glavna
     End Sub
 
 End Module
+
+' T-SQL's GETDATE() in SQL text the program sends: the server's local time, as dates are stored.
+<SqliteFunction(Name:="getdate", Arguments:=0, FuncType:=FunctionType.Scalar)>
+Public Class GetDate
+    Inherits SqliteFunction
+
+    Public Overrides Function Invoke(ByVal args() As Object) As Object
+        Return Date.Now.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+    End Function
+End Class

@@ -966,4 +966,39 @@ Public Class PostavkiTests
         Assert.Equal({"Trgovija DOOEL", "Partizanska 5, 1000 Skopje"}, Procitano.ToArray())
         Assert.True(Slika)
     End Sub
+
+    <Fact>
+    Public Sub DokumentotSeAzuriraVoTekovniotNalog()
+        Dim Tekst As New List(Of String)
+        Dim Nalog, Pobaruva As Object
+        Dim Tekoven As Integer
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.obrKniz)("operator", {"lozinka"}, "a-azurdok",
+            Sub(e)
+                ' The invoices (10) have no account to post to: the program says so.
+                Vnesi(e, "txtOrgEd", "1")
+                Vnesi(e, "txtSifDok", "10")
+                Klikni(e, "cmdObrabotka")
+                ' Unit 2's receipt 20/2 of last year into the current journal of type 10, then the
+                ' same once more.
+                Tekoven = Convert.ToInt32(Procitaj("SELECT Broj_Nal FROM BrNal WHERE Sifra_Nal = 10"))
+                Vnesi(e, "txtOrgEd", "2")
+                Vnesi(e, "txtSifDok", "20")
+                Vnesi(e, "txtBrDokOd", "2")
+                VnesiDatum(e, "txtDatOd", New Date(2025, 1, 1))
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim())
+                Klikni(e, "cmdObrabotka")
+                Nalog = Procitaj("SELECT Sifra_nal * 100 + Broj_nal FROM Dokr WHERE Sifra_oe = 2 AND Sifra_dok = 20 AND Broj_dok = 2")
+                Pobaruva = Procitaj("SELECT Pobaruva FROM ANFINDOK WHERE Sifra_OE = 2 AND Sifra_Dok = 20 AND Broj_Dok = 2 AND Kto = '2200' AND Sifra_Kup = '000002'")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Nedefktozatd"))
+        ' Posted once: the second run finds it posted already.
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.EndsWith("SQL: UPDATE DOKR SET Broj_nal = " & Tekoven & ", Sifra_Nal = 10 WHERE SIFRA_OE = 2 AND SIFRA_DOK = 20 AND BROJ_DOK = 2")))
+        Assert.Equal({"A`urirano za dokument 2/20 - 1 dokumenti vo nalog 10/" & Tekoven}, Tekst.ToArray())
+        ' Posted in that journal, its financial document owed to the supplier on account 2200.
+        Assert.Equal(1000L + Tekoven, Convert.ToInt64(Nalog))
+        Assert.Equal(1180D, Convert.ToDecimal(Pobaruva))
+    End Sub
 End Class

@@ -168,3 +168,13 @@ ALTER TABLE Logo ADD COLUMN VisMemoGore; ALTER TABLE Logo ADD COLUMN VisMemoDolu
 ALTER TABLE Logo ADD COLUMN LeftDopTxt; ALTER TABLE Logo ADD COLUMN TopDopTxt;
 ALTER TABLE Logo ADD COLUMN Podr; ALTER TABLE Logo ADD COLUMN PrikAltImeKup;
 ALTER TABLE Logo ADD COLUMN PaperSize;
+
+-- The posting of documents (a-azurdok) takes the VAT rates in force today by their period.
+ALTER TABLE DDVStapki ADD COLUMN Datum_Od DATETIME; ALTER TABLE DDVStapki ADD COLUMN Datum_Do DATETIME;
+UPDATE DDVStapki SET Datum_Od = Od_Datum, Datum_Do = '9999-12-31';
+-- A goods receipt of unit 2 from a supplier not yet posted (a-azurdok posts it into the current
+-- journal of its type and makes its financial document on the supplier account 2200); dated last
+-- year like the count's documents, so the analyses of this year leave it out.
+UPDATE TipDok SET KoeKto = '2200' WHERE Sifra_dok = 20;
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (2, 20, 2, 'V', '2', '000002', '2025-12-20', 'Priem od dobavuvac', 'N', 1180, 180, 15);
