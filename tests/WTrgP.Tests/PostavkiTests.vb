@@ -942,8 +942,14 @@ Public Class PostavkiTests
                        Vnesi(e, "txtSifOe", "1")
                        Vnesi(e, "txtSifDok", "10")
                    End Sub
-        Otvori(Of WTrgP.MaskIzmLogo)("operator", {"lozinka"}, "a-prom_logo",
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskIzmLogo)("operator", {"lozinka"}, "a-prom_logo",
             Sub(e)
+                ' Two form types at once: the program takes only one.
+                Dim Tip As CheckedListBox = CType(SqlStandIn.Kontrola(e, "lstTipObr"), CheckedListBox)
+                Tip.Focus()
+                Tip.SetItemChecked(0, True)
+                Tip.SetItemChecked(2, True)
+                e.SelectNextControl(Tip, True, True, True, True)
                 Kluc(e)
                 Vnesi(e, "txtImePret", "Trgovija DOOEL")
                 Vnesi(e, "txtAdresa", "Partizanska 5, 1000 Skopje")
@@ -962,6 +968,7 @@ Public Class PostavkiTests
                 Klikni(e, "cmdKraj")
             End Sub)
 
+        Assert.Contains(Poraki, Function(p) p.Contains("Eden tip obr"))
         Assert.Contains("EXEC SP_ZacuvajLogo @TipObr='FA', @Sifra_OE=1, @Sifra_Dok=10", Sql.Log())
         Assert.Equal({"Trgovija DOOEL", "Partizanska 5, 1000 Skopje"}, Procitano.ToArray())
         Assert.True(Slika)
