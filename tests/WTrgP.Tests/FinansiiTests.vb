@@ -327,4 +327,21 @@ Public Class FinansiiTests
         Assert.Contains(Redovi, Function(r) r.StartsWith("1|I|1|") AndAlso r.Contains("|2200|000002|Dobavuvac||Isplata D-7||0") AndAlso r.Contains("|590"))
     End Sub
 
+    <Fact>
+    Public Sub PreglNaFinRazlPokazuvaStavki()
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgPrMatNal = Otvori(Of WTrgP.PodgPrMatNal)(g, "a-pregl_finrazl")
+                      ' The mistake: the review asked for without the document's number.
+                      Vnesi(p, "txtOrgEd", "1") : Kopce(p, "cmdPrikazi")
+                      ' The stored difference 1/3.
+                      Vnesi(p, "txtBrNal", "3") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("VnOrgEdBrDok") OrElse p.Contains("Vn org ed br dok"))
+        Assert.Contains("EXEC sp_PodigniRazlFinDat @Sifra_OE=1, @Broj_RazlFin=3", Sql.Log())
+        ' Juice written down by 40 on exit.
+        Assert.Equal({"002001|Sok portokal 1l|l|0|40||0.0000"}, Redovi)
+    End Sub
+
 End Class

@@ -1,0 +1,10 @@
+-- Stand-in for SQL Server: procedure sp_PodigniRazlFinDat, the review of one financial-difference
+-- document (IzvFin.PreglFinRazl, a-pregl_finrazl): its items with the article's name and unit, the
+-- amount in (V) or out (I), and the document's date as output @Datum_Dok (the report's header).
+SELECT r.Sifra_Art, IFNULL(k.ImeArt, '') AS ImeArt, IFNULL(k.EdMera, '') AS EdMera,
+       CASE WHEN r.VlIzl = 'V' THEN r.Iznos_Razl ELSE 0 END AS Vlez,
+       CASE WHEN r.VlIzl = 'I' THEN r.Iznos_Razl ELSE 0 END AS Izlez, r.PTar, r.POsn
+FROM RazlFin r LEFT JOIN KatArt k ON k.Sifra_Art = r.Sifra_Art
+WHERE r.Sifra_oe = @Sifra_OE AND r.Broj_RazlFin = @Broj_RazlFin
+ORDER BY r.rowid;
+SELECT MAX(Datum_Dok) AS Datum_Dok FROM RazlFin WHERE Sifra_oe = @Sifra_OE AND Broj_RazlFin = @Broj_RazlFin;
