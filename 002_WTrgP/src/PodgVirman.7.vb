@@ -470,8 +470,11 @@ Partial Public Class PodgVirman
             grd.DataSource = oDS
         End If
 
-        ' -1 expands every row of the grid. Mono's Expand throws on a DataSet with no table (no file read).
-        If oDS.Tables.Count > 0 Then grd.Expand(-1)
+        ' -1 expands every row of the grid. Mono's Expand(-1) throws (it reads row -1); the tables then stay collapsed.
+        Try
+            grd.Expand(-1)
+        Catch ex As IndexOutOfRangeException
+        End Try
 
     End Sub
     Private Sub PodigniXMLF(ByVal KojXML As String, ByVal grd As DataGrid)
@@ -496,8 +499,11 @@ Partial Public Class PodgVirman
             grd.DataSource = oDSF
         End If
 
-        ' Mono's Expand throws on a DataSet with no table (no file read).
-        If oDSF.Tables.Count > 0 Then grd.Expand(-1)
+        ' Mono's Expand(-1) throws (it reads row -1); the tables then stay collapsed.
+        Try
+            grd.Expand(-1)
+        Catch ex As IndexOutOfRangeException
+        End Try
 
     End Sub
 

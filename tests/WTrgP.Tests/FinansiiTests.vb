@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
@@ -11,11 +12,15 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class FinansiiTests
+    Implements IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Stampac As UrediTests.Stampac
     Private ReadOnly Poraki As New List(Of String)
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
         Sql = Fixture
+        Stampac = Printer
     End Sub
 
     ''' <summary>
@@ -342,6 +347,53 @@ Public Class FinansiiTests
         Assert.Contains("EXEC sp_PodigniRazlFinDat @Sifra_OE=1, @Broj_RazlFin=3", Sql.Log())
         ' Juice written down by 40 on exit.
         Assert.Equal({"002001|Sok portokal 1l|l|0|40||0.0000"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub VirmanSeZacuvuvaOtvoraIPecati()
+        ' The installation's slip settings beside the program: Pret.xml the printer and the ordering
+        ' party 000001, Virmani.xml the layout of the four forms (PP10, PP30, PP40, PP50).
+        Dim Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-virman-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Papka)
+        File.WriteAllText(Path.Combine(Papka, "Pret.xml"), "<NewDataSet><Pret><DaliNalogodavac></DaliNalogodavac><Sifra>000001</Sifra><Mesto>Skopje</Mesto>" &
+                          "<Stampac>Labeli</Stampac><DecSep>.</DecSep><ThouSep>,</ThouSep></Pret></NewDataSet>")
+        File.WriteAllText(Path.Combine(Papka, "Virmani.xml"), "<NewDataSet>" & String.Concat(Enumerable.Repeat("<Virman><FontGolem>10</FontGolem>" &
+                          "<FontLat>DejaVu Sans</FontLat><FontKir>DejaVu Sans</FontKir><SirinaVirman>52</SirinaVirman><VisinaVirman>25</VisinaVirman>" &
+                          "<ImePrimX>10</ImePrimX><ImePrimY>10</ImePrimY><DenariX>30</DenariX><DenariY>20</DenariY></Virman>", 4)) & "</NewDataSet>")
+        Dim Pred As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
+        Dim Otvoreno As String = ""
+        SqlStandIn.Postavi("PatekaVirmani", Papka & "/")
+        VoProgram(Sub(g)
+                      Dim v As WTrgP.PodgVirman = Otvori(Of WTrgP.PodgVirman)(g, "a-virman")
+                      Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(v, "MojTabCel"), TabControl)
+                      Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabOsnoven"), TabPage)
+                      Application.DoEvents()
+                      ' The mistake: the order saved without its ordering party.
+                      Vnesi(v, "txtNalog", "")
+                      CType(SqlStandIn.Kontrola(v, "chSamoSave"), CheckBox).Checked = True
+                      Kopce(v, "cmdPrikazi")
+                      ' An order PP30 of 000001 to the supplier 000002 for its invoice D-7, only saved.
+                      Vnesi(v, "txtNalog", "1") : Vnesi(v, "txtPrimac", "2") : Vnesi(v, "txtIznos", "590")
+                      Vnesi(v, "txtPovPrim", "D-7") : Vnesi(v, "txtCel", "Plakanje po faktura D-7") : Vnesi(v, "txtSifra", "290")
+                      CType(SqlStandIn.Kontrola(v, "chSamoSave"), CheckBox).Checked = True
+                      Kopce(v, "cmdPrikazi")
+                      ' Reopened by its number 1 on the list's tab: loaded into the first tab and printed.
+                      Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabIzv"), TabPage)
+                      Application.DoEvents()
+                      Vnesi(v, "txtIDOd", "1")
+                      Kopce(v, "cmdPrikazi")
+                      Otvoreno = String.Join("|", {"txtNalog", "txtPrimac", "txtIznos", "txtPovPrim", "txtCel"}.Select(Function(k) SqlStandIn.Kontrola(v, k).Text))
+                  End Sub)
+        SqlStandIn.Postavi("PatekaVirmani", AppDomain.CurrentDomain.BaseDirectory)
+        Directory.Delete(Papka, True)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("VnNalogPrim") OrElse p.Contains("Vn nalog"))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_ZacuvajVirmani @Sifra_Virman='PP30', @Sifra_Nal='000001', @Sifra_Ban_Nal='1', @Sifra_Prim='000002', @Sifra_Ban_Prim='1', @Pov_Nal='', @Pov_Prim='D-7', @Banka_Nal='Komercijalna banka', @Banka_Prim='Stopanska banka', @Ska_Nal='300000000001111', @Ska_Prim='210000000002222', @Iznos=590.00", Log)
+        Assert.Contains("EXEC sp_IzmeniVirmani @VirID=1", Log)
+        Assert.Equal("000001|000002|590.00|D-7|Plakanje po faktura D-7", Otvoreno)
+        ' The reopened order went to the printer.
+        Assert.Equal(Pred + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
     End Sub
 
 End Class

@@ -255,3 +255,17 @@ INSERT INTO GStav (GStID, Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, K
     (1, 10, 1, '2026-12-01', '2026-12-01', 1, '1200', 0, 0, 'V', 'N', 1, 0, '', 'F-100'),
     (2, 10, 1, '2026-12-01', '2026-12-01', NULL, '7600', 0, 1180, 'S', 'N', 0, 2, 'Prihod od uslugi', '');
 INSERT INTO AvtVrski (GStID, AnID, RbrNalog, Dolzi) VALUES (1, 1, 1, 1180);
+
+-- Payment orders (PodgVirman a-virman, IzvVirmani.PP): one row per order saved or printed, with
+-- the ordering party's and the recipient's names of bank and accounts as they were printed. The
+-- clients' first accounts (Ziro, Banka) are what an order takes by default.
+CREATE TABLE Virmani (
+    VirID INTEGER PRIMARY KEY AUTOINCREMENT,
+    Sifra_Virman NVARCHAR(4), Sifra_Nal NVARCHAR(10), Sifra_Ban_Nal NVARCHAR(10), Sifra_Prim NVARCHAR(10), Sifra_Ban_Prim NVARCHAR(10),
+    Pov_Nal NVARCHAR(30), Pov_Prim NVARCHAR(30), Banka_Nal NVARCHAR(60), Banka_Prim NVARCHAR(60), Ska_Nal NVARCHAR(30), Ska_Prim NVARCHAR(30),
+    Iznos DECIMAL(18,2) DEFAULT 0, Cel NVARCHAR(100), Sifra NVARCHAR(3), Nacin NVARCHAR(2), Dat_Pec DATETIME, Dat_Dok DATETIME,
+    Dat_Upl DATETIME, Dat_Val DATETIME, Broj_Db_Lk NVARCHAR(15), Budzet NVARCHAR(15), Uplatna NVARCHAR(11), Prihodna NVARCHAR(8),
+    Sifra_Oe INT, Sifra_Dok INT, Broj_Dok INT, Prioritet NVARCHAR(2) DEFAULT ''
+);
+UPDATE Komint SET Ziro = '300-0000000011-11', Banka = 'Komercijalna banka' WHERE Sifra_Kup = '000001';
+UPDATE Komint SET Ziro = '210-0000000022-22', Banka = 'Stopanska banka' WHERE Sifra_Kup = '000002';
