@@ -396,4 +396,41 @@ Public Class FinansiiTests
         Assert.Equal(Pred + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
     End Sub
 
+    <Fact>
+    Public Sub KursniRazlikiSePresmetuvaatIKniziraat()
+        Dim Pred As List(Of String) = Nothing, Posle As List(Of String) = Nothing
+        Dim Poraka As String = "", Rezultat As String = ""
+        VoProgram(Sub(g)
+                      Dim o As WTrgP.ObrKursniRazl = Otvori(Of WTrgP.ObrKursniRazl)(g, "a-kursnirazl")
+                      ' The mistake: the processing started without the currency.
+                      Kopce(o, "cmdObrabotka")
+                      Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                      ' Unit 1 in EUR up to today: the differences listed, then posted and listed again.
+                      Vnesi(o, "txtSifVal", "978") : Vnesi(o, "txtOrgEd", "1")
+                      Kopce(o, "cmdPrik") : Pred = RedoviKurs(o)
+                      Kopce(o, "cmdObrabotka")
+                      Rezultat = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                      Kopce(o, "cmdPrik") : Posle = RedoviKurs(o)
+                  End Sub)
+
+        Assert.Equal("Vnesi Val", Poraka)
+        ' The export invoice of 100 EUR posted at 61.3 is worth 6150 at today's 61.5.
+        Assert.Contains("000003|Partner GmbH|K|1200|100|6130|6150|20", Pred)
+        Assert.Contains("VNESENI SE 1 DOKUMENTI", Rezultat)
+        Assert.Contains("@Sifra_Za='1', @Sifra_Kup='000003', @Dolzi=20, @Pobaruva=0", Sql.Log())
+        Assert.Contains("EXEC SP_ZacuvajANFINDOK @Sifra_oe=1, @Sifra_dok=809", Sql.Log())
+        Assert.Contains("000003|Partner GmbH|K|1200|100|6150|6150|0", Posle)
+    End Sub
+
+    ''' <summary>The exchange-difference list's rows with a client, cells joined by "|" (amounts without trailing decimals).</summary>
+    Private Shared Function RedoviKurs(ByVal o As Form) As List(Of String)
+        Dim l As WTrgP.NasLstEd = Grid(o, "lstStavki")
+        Dim Redovi As New List(Of String)
+        For r As Integer = 1 To l.BrojNaRedici
+            If l.Pole("sifkup", r) <> "" Then Redovi.Add(String.Join("|", {"sifkup", "imekup", "kd", "kto", "sdev", "sden", "sdenkurs", "krsrazl"}.
+                Select(Function(k) Text.RegularExpressions.Regex.Replace(l.Pole(k, r), "\.0+$", ""))))
+        Next
+        Return Redovi
+    End Function
+
 End Class

@@ -269,3 +269,15 @@ CREATE TABLE Virmani (
 );
 UPDATE Komint SET Ziro = '300-0000000011-11', Banka = 'Komercijalna banka' WHERE Sifra_Kup = '000001';
 UPDATE Komint SET Ziro = '210-0000000022-22', Banka = 'Stopanska banka' WHERE Sifra_Kup = '000002';
+
+-- Exchange differences (ObrKursniRazl a-kursnirazl): the foreign buyer 000003 with an export
+-- invoice of 100 EUR (currency 978) at the rate 61.3, 6130 den. on 1200; at the exchange list's
+-- 61.5 (KrsVaznost, seed/94) it is worth 6150. The differences are documents of the types 809
+-- (buyers) and 810 (suppliers), in currency, outside the stock.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('000003', 'Partner GmbH', 'Hauptstrasse 1', 'Wien', '', '', 'D');
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
+    (805, 'Izvozna faktura', 10, 'FAKTURA', 'N', 'D', '+', 'I', '1', '1', 'D', 'N', 'N', 'N', '1200'),
+    (809, 'Kursni razliki kupuvaci', 10, 'KURSNI RAZLIKI', 'N', 'D', '+', 'I', '1', '1', 'D', 'N', 'N', 'N', '1200'),
+    (810, 'Kursni razliki dobavuvaci', 10, 'KURSNI RAZLIKI', 'N', 'D', '+', 'V', '1', '2', 'D', 'N', 'N', 'N', '2200');
+INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Kurs, KojaVal, Datum_Dok, Rok, Opis) VALUES
+    (20, 1, 805, 1, 'E-1', 10, 1, '2026-12-01', '1200', '1', '000003', 6130, 0, 100, 61.3, '978', '2026-11-20', 30, 'Izvoz');
