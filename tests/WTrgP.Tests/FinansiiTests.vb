@@ -433,4 +433,38 @@ Public Class FinansiiTests
         Return Redovi
     End Function
 
+    <Fact>
+    Public Sub FinOdobrenijaSeGenerirajatIOtvoraat()
+        Dim Poraka As String = "", Rezultat As String = "", Otvoreno As String = "", Stavki As New List(Of String)
+        VoProgram(Sub(g)
+                      Dim o As WTrgP.ObrOdobrenija = Otvori(Of WTrgP.ObrOdobrenija)(g, "a-vnes_finodb")
+                      ' Payments of December; not printed.
+                      CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                      Vnesi(o, "txtPecOdob", "N")
+                      ' The mistake: the processing started without the account.
+                      Vnesi(o, "txtKto", "") : Kopce(o, "cmdObrabotka")
+                      Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                      Vnesi(o, "txtKto", "1200") : Kopce(o, "cmdObrabotka")
+                      Rezultat = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                      ' The approval 1-311/1 reopened on the single approval's screen.
+                      Dim m As WTrgP.MaskFinOdobr = Otvori(Of WTrgP.MaskFinOdobr)(g, "a-poed-vnes_finodb")
+                      Vnesi(m, "txtSifOE", "1") : Vnesi(m, "txtSifDok", "311") : Vnesi(m, "txtBrDok", "1")
+                      Otvoreno = String.Join("|", {"txtSifKom", "txtKto", "txtIznos", "txtDDV1"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                      Dim l As WTrgP.NasLstEd = Grid(m, "lstStavki")
+                      For r As Integer = 1 To l.BrojNaRedici
+                          If l.Pole("brdok", r) <> "" Then Stavki.Add(l.Pole("brdok", r) & "|" & l.Pole("izndok", r) & "|" & l.Pole("nezatv", r))
+                      Next
+                  End Sub, "Prodolzi")
+
+        Assert.Equal("MORA DA SE VNESE KONTO", Poraka)
+        Assert.Contains("VNESENI SE 1 STAVKI", Rezultat)
+        Dim Log As String = Sql.Log()
+        ' Buyer 000003's 5% of the invoice F-190 of 1180 paid within its term: 59 with 9 VAT.
+        Assert.Contains("EXEC SP_ZacuvajANFINDOK @Sifra_oe=1, @Sifra_dok=311, @Broj_Dok=1 OUTPUT", Log)
+        Assert.Contains("@Sifra_Kup='000003', @Dolzi=-59, @Pobaruva=0", Log)
+        Assert.Contains("@AnID_Fak=21, @POsn=18, @Proc_Odobr=5, @Iznos_Fra=1180.00, @AnID_Upl=22", Log)
+        Assert.Equal("000003|1200|-59.00|-9.00", Otvoreno)
+        Assert.Equal({"1-801/90|1180|1180"}, Stavki.Select(Function(s) s.Replace(".00", "")).ToArray())
+    End Sub
+
 End Class
