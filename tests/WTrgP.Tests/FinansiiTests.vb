@@ -464,7 +464,7 @@ Public Class FinansiiTests
         Assert.Contains("@Sifra_Kup='000003', @Dolzi=-59, @Pobaruva=0", Log)
         Assert.Contains("@AnID_Fak=21, @POsn=18, @Proc_Odobr=5, @Iznos_Fra=1180.00, @AnID_Upl=22", Log)
         Assert.Equal("000003|1200|-59.00|-9.00", Otvoreno)
-        Assert.Equal({"1-801/90|1180|1180"}, Stavki.Select(Function(s) s.Replace(".00", "")).ToArray())
+        Assert.Equal({"2-801/90|1180|1180"}, Stavki.Select(Function(s) s.Replace(".00", "")).ToArray())
     End Sub
 
 End Class

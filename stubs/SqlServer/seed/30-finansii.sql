@@ -285,13 +285,14 @@ INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, B
 -- Financial approvals (ObrOdobrenija a-vnes_finodb, MaskFinOdobr a-poed-vnes_finodb): a credit of
 -- the client's percentage (Komint.Uces) on an invoice paid in full within its term, as a document
 -- of type 311 (SifDokOdob's default) whose items (StaOdobr) name the invoices it is given for.
--- Buyer 000003 takes 5%: invoice F-190 of 1180 (180 VAT) of 12-01 due in 30 days, paid on 12-10.
+-- Buyer 000003 takes 5%: invoice F-190 of 1180 (180 VAT) of 12-01 due in 30 days, paid on 12-10,
+-- both of unit 2 (so unit 1's next document numbers stay as the other jobs expect).
 UPDATE Komint SET Uces = 5 WHERE Sifra_Kup = '000003';
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
     (311, 'Finansisko odobrenie', 10, 'FINANSISKO ODOBRENIE', 'N', 'N', '-', 'V', '1', '1', 'D', 'N', 'N', 'D', '1200');
 INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis) VALUES
-    (21, 1, 801, 90, 'F-190', 10, 1, '2026-12-01', '1200', '1', '000003', 1180, 0, '2026-12-01', 30, 180, 'Faktura 190'),
-    (22, 1, 803, 90, '', 10, 1, '2026-12-01', '1200', '1', '000003', 0, 1180, '2026-12-10', 0, 0, 'Uplata po F-190');
+    (21, 2, 801, 90, 'F-190', 10, 1, '2026-12-01', '1200', '1', '000003', 1180, 0, '2026-12-01', 30, 180, 'Faktura 190'),
+    (22, 2, 803, 90, '', 10, 1, '2026-12-01', '1200', '1', '000003', 0, 1180, '2026-12-10', 0, 0, 'Uplata po F-190');
 INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev) VALUES (22, 21, 1180, 1180);
 CREATE TABLE StaOdobr (AnID_Odob INT, AnID_Fak INT, POsn DECIMAL(9,2) DEFAULT 0, Proc_Odobr DECIMAL(9,2) DEFAULT 0,
     Iznos_Fra DECIMAL(18,2) DEFAULT 0, AnID_Upl INT);
