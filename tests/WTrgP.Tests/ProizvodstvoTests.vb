@@ -404,4 +404,69 @@ Public Class ProizvodstvoTests
         Assert.Equal({"3.6000|3.1000", "0|0", "3.6000|3.1000", "4.1000|3.3000"}, Vrednosti)
         Assert.Contains("EXEC SP_ZacuvajMerenjaZaArt @Sifra_Kup='000002', @Datum='2026-12-11 00:00:00.000', @Sifra_Art='001001', @Vrednost=4.1, @Proteini=3.3", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub RecepturaSeZacuvuvaIPovtornoOtvora()
+        Dim R1 As String() = Nothing, Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskSostavKontr)(Poraki, SqlStandIn.Meni("a-recepturi"),
+            Sub(m)
+                Dim Otvori = Function(Recept As String) As String()
+                                 Vnesi(m, "txtSifArt", "003001")
+                                 Vnesi(m, "txtKontrSer", Recept)
+                                 Return Redovi(m, "lstSostav", "sur", "imesur", "kol", "nosecki")
+                             End Function
+                ' The bread's stored recipe R1; a new recipe r2 (kept upper case) of flour and sugar.
+                R1 = Otvori("R1")
+                Pred = Otvori("r2")
+                Vnesi(m, "txtZa_Kolku", "50")
+                VnesiRed(m, "lstSostav", 1, {"sur", "kol", "nosecki"}, {"txtSifSur", "txtKolicina", "txtVodeckiArtikl"}, {"001001", "32", "D"})
+                VnesiRed(m, "lstSostav", 2, {"sur", "kol"}, {"txtSifSur", "txtKolicina"}, {"001002", "1.5"})
+                Zacuvaj(m)
+                Posle = Otvori("R2")
+                Posle = Posle.Concat({SqlStandIn.Kontrola(m, "txtZa_Kolku").Text}).ToArray()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001|Brasno T-400 1kg|60.000000|D", "001002|Secer kristal 1kg|2.000000|N"}, R1)
+        Assert.Empty(Pred)
+        Assert.Equal({"001001|Brasno T-400 1kg|32.000000|D", "001002|Secer kristal 1kg|1.500000|", "50.0000"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajSostavKontr @Sifra_Art='003001', @KontrSer='R2'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PlanSoPotrebniSuroviniPoReceptSeZacuvuvaIPovtornoOtvora()
+        Dim Gotovi As String() = Nothing, Surovini As String() = Nothing, PosleG As String() = Nothing, PosleS As String() = Nothing
+        ' Typing the article asks for its recipe (frmOpstSel): the first one listed, R1, is taken. The
+        ' installation keeps control numbers (Konfig rokkontr K), which carry the recipe code.
+        Sql.VoEkran(Of WTrgP.frmOpstSel)(Poraki,
+            Sub()
+                WTrgP.TekParam.RokKontr = "K"
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-plan-pro-tre", "", "", "", Nothing, Nothing)
+                Dim Kluc = Sub()
+                               Vnesi(m, "txtSifGrOrg", "GRADSK")
+                               Vnesi(m, "txtSifNar", "1")
+                               Vnesi(m, "txtBrPlan", "7")
+                           End Sub
+                Kluc()
+                ' 250 loaves by recipe R1 (60 flour and 2 sugar a batch of 100): the button fills the materials.
+                VnesiRed(m, "lstStavki", 1, {"sifart", "kolic"}, {"txtSifArt", "txtKolic"}, {"003001", "250"})
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "sifart")
+                CType(SqlStandIn.Kontrola(m, "cmdPoRecept"), Button).PerformClick()
+                Gotovi = Redovi(m, "lstStavki", "sifart", "kontrser", "kolic")
+                Surovini = Redovi(m, "lstStavki2", "sifart", "imeart", "potrebno", "koefic")
+                VnesiRed(m, "lstStavki2", 1, {"kolic"}, {"txtKolic2"}, {"150"})
+                Zacuvaj(m)
+                Kluc()
+                PosleG = Redovi(m, "lstStavki", "sifart", "kontrser", "kolic")
+                PosleS = Redovi(m, "lstStavki2", "sifart", "koefic", "kolic")
+                m.Close()
+            End Sub,
+            Sub(d)
+                Dim Lista = SqlStandIn.Kontrola(d, "lsvMatic")
+                Lista.GetType().GetMethod("JaviPrifateno", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Lista, Nothing)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"003001|R1|250"}, Gotovi)
+        Assert.Equal({"001001|Brasno T-400 1kg|150|60", "001002|Secer kristal 1kg|5|2"}, Surovini)
+        Assert.Equal({"003001|R1|250.0000"}, PosleG)
+        Assert.Equal({"001001|60.000000|150.0000", "001002|2.000000|0.0000"}, PosleS)
+        Assert.Contains("EXEC sp_ZacuvajPlanProSta @Sif_GrOrg='GRADSK', @Sifra_nar=1, @Broj_Plan='7', @Sifra_art='003001', @KontrSer='R1'", Sql.Log())
+    End Sub
 End Class

@@ -105,3 +105,30 @@ INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plu
 CREATE TABLE MerenjaZaArt (Sifra_Kup NVARCHAR(20), Datum DATE, Sifra_Art NVARCHAR(20), Vrednost DECIMAL(18,4), Proteini DECIMAL(18,4),
     PRIMARY KEY (Sifra_Kup, Datum, Sifra_Art));
 INSERT INTO MerenjaZaArt VALUES ('000002', '2026-12-10', '001001', 3.6, 3.1);
+
+-- Recipes (a-recepturi, MaskSostavKontr / BazaSostavKontr): a finished article's materials by recipe
+-- code (KontrSer), with the batch it is for (Za_Kolku) and its date. Recipe R1 of the bread: a
+-- 100 kg batch of flour 60 and sugar 2.
+CREATE TABLE SostavKontr (
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, KontrSer NVARCHAR(25) COLLATE NOCASE, Sifra_Sur NVARCHAR(20) COLLATE NOCASE,
+    Ima_Kolic DECIMAL(18,6), VodeckiArtikal NVARCHAR(1), Za_Kolku DECIMAL(18,4), Datum_Sostav DATETIME
+);
+INSERT INTO SostavKontr VALUES ('003001', 'R1', '001001', 60, 'D', 100, '2026-12-01 00:00:00'),
+    ('003001', 'R1', '001002', 2, 'N', 100, '2026-12-01 00:00:00');
+-- Production plans (a-plan-pro-tre, MaskPlanPro / BazaPlanPro): by plant (Sif_GrOrg, the screen's
+-- default GRADSK), plan type and number; the items are the finished articles to make (GotovSur 'G',
+-- with their recipe) and the materials they need (GotovSur 'S').
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GRADSK', 'Gradsko proizvodstvo', 'D');
+CREATE TABLE PlanPro (
+    Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_nar INT, Broj_Plan NVARCHAR(10) COLLATE NOCASE, Datum_Plan DATETIME,
+    Za_Datum_Od DATETIME, Za_Datum_Do DATETIME, Sifra_Pat NVARCHAR(10), ZabelPlan NVARCHAR(100), Varij_Plan NVARCHAR(10),
+    Status_Plan NVARCHAR(10)
+);
+CREATE TABLE PlanProSta (
+    Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_nar INT, Broj_Plan NVARCHAR(10) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    KontrSer NVARCHAR(25), Rbr INT, Kolic DECIMAL(18,4), Zaliha DECIMAL(18,4), GotovSur NVARCHAR(1), Koefic DECIMAL(18,6),
+    Presm_Kolic DECIMAL(18,4)
+);
+-- Plan type 1 (the screen's default): the plan of the production of the day.
+INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, DaliDev, Dozv_Neg) VALUES
+    (1, 'Plan na proizvodstvo', 'PLAN', '+', 'V', 'N', 'D', 'N', 'D');
