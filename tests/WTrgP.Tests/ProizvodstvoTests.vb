@@ -62,6 +62,16 @@ Public Class ProizvodstvoTests
             End Sub, Sub(k) CType(SqlStandIn.Kontrola(k, "KopceDA"), Button).PerformClick())
     End Sub
 
+    ''' <summary>The rows of the report grid that a report button opened ("col1|col2|..." where Kluc is not empty); the window is closed.</summary>
+    Private Shared Function Tabela(ByVal Kluc As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Rez = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Where(Function(r) Not IsDBNull(r(Kluc))).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+        Izv.Close()
+        Return Rez
+    End Function
+
     <Fact>
     Public Sub SostavSeDopolnuvaZacuvuvaIPovtornoOtvora()
         Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String)
@@ -468,5 +478,21 @@ Public Class ProizvodstvoTests
         Assert.Equal({"003001|R1|250.0000"}, PosleG)
         Assert.Equal({"001001|60.000000|150.0000", "001002|2.000000|0.0000"}, PosleS)
         Assert.Contains("EXEC sp_ZacuvajPlanProSta @Sif_GrOrg='GRADSK', @Sifra_nar=1, @Broj_Plan='7', @Sifra_art='003001', @KontrSer='R1'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub IsplatnaListaGoPokazuvaOtkupotNaDobavuvacot()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgIspListi)(Poraki, SqlStandIn.Meni("a-isplatni_listi"),
+            Sub(p)
+                ' 30.11 to 31.12.2026 (days above 12: the program parses the boxes' text, which then reads
+                ' one way only), by article (the default): supplier 000002's collective note 301/2/1.
+                CType(SqlStandIn.Kontrola(p, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2026, 11, 30)
+                CType(SqlStandIn.Kontrola(p, "txtDatumDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Tabela("Sifra_Kup", "Sifra_Kup", "ImeKup", "Sifra_Art", "Kolic", "Mast", "Cena", "Iznos", "Nadomestok", "ZaIsplata")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"000002|Dobavuvac|004001|100|3.8|30|3000|150|3150"}, Redovi)
+        Assert.Contains("EXEC sp_IsplListaOtkup_PoArt @Sifra_Oe=301, @Sifra_Dok=2, @Datum_OD='2026-11-30 00:00:00.000', @Datum_Do='2026-12-31 00:00:00.000'", Sql.Log())
     End Sub
 End Class
