@@ -1,0 +1,59 @@
+-- Stand-in for SQL Server: seed of deliveries and collective invoices (issue 23: a-zb-fakt,
+-- a-uprav-ispor, a-uprav-ispor-ispor, a-uprav-narac, a-nar_pvoisp), packaging deposit (a-ambalaza,
+-- a-pregledi_amb) and consignment stock (a-izv_kons). Unit 95 (Isporaka) in group IS keeps
+-- delivery notes of type 140 to buyer 000001; a collective invoice of type 145 gathers them.
+
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (95, 'Isporaka', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, ZaedPlanCeni) VALUES ('IS', 'Isporaka', 'D', 'N');
+CREATE TABLE IF NOT EXISTS SGrOrg (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_OE INT);
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('IS', 95);
+
+-- Delivery note (140, out to a buyer) and collective invoice (145, Dali_Accru 'D', account 1200).
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok, Dali_Accru, KoeKto) VALUES
+    (140, 'Ispratnica', 10, 'ISPRATNICA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'N', 'D', 12, 'N', ''),
+    (145, 'Zbirna faktura', 10, 'ZBIRNA FAKTURA', 'N', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 12, 'D', '1200 Kupuvaci');
+
+-- Carriers (Prevoznik, BazaPrevoznik; lookup TugaSifra "Prevoznik").
+CREATE TABLE Prevoznik (
+    Sifra_Prev NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImePrev NVARCHAR(50), Adresa NVARCHAR(50), SMesto NVARCHAR(30),
+    Posta NVARCHAR(10), Telefon NVARCHAR(30), Sifra_Kup NVARCHAR(10), Kto NVARCHAR(10), Sifra_Nal NVARCHAR(10),
+    Sifra_OE NVARCHAR(10), Vozilo NVARCHAR(30), Registracija NVARCHAR(20), Opis NVARCHAR(100), VidVozilo NVARCHAR(10),
+    Identif_Br NVARCHAR(30)
+);
+INSERT INTO Prevoznik (Sifra_Prev, ImePrev, SMesto, Vozilo, Registracija) VALUES
+    ('000001', 'Brz prevoz', 'Skopje', 'Kamion', 'SK-100-AB'), ('000002', 'Kombi prevoz', 'Bitola', 'Kombi', 'BT-200-CD');
+CREATE VIEW lkp_Prevoznik AS SELECT Sifra_Prev AS Sifra, ImePrev AS Ime, '' AS Ime2 FROM Prevoznik;
+CREATE VIEW Matic_Prevoznik AS SELECT *, Sifra_Prev AS Kluc FROM Prevoznik;
+
+-- Which collective invoice a delivery note goes into (sp_PodigniKonfAccr, ObrZbPrevForm).
+CREATE TABLE KonfAccr (Sifra_OE INT, Sifra_Dok INT, Sifra_OE_Acc INT, Sifra_Dok_Acc INT);
+INSERT INTO KonfAccr VALUES (95, 140, 95, 145);
+
+-- Collective invoices (BazaDokrZb) and the delivery notes (DokrID) each gathers.
+CREATE TABLE DokrZb (
+    DokrZbID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_OE INT, Sifra_Dok INT, Broj_Dok INT, Datum_Dok DATETIME, Rok_Dosp INT,
+    Sifra_Kup NVARCHAR(10), Sifra_Obj INT, Sifra_Pat NVARCHAR(10), Kasa DECIMAL(9,4), Kto NVARCHAR(10), Toc200 DECIMAL(18,4),
+    Danok1 DECIMAL(18,4), Danok2 DECIMAL(18,4), Identif_Br NVARCHAR(30), Opis NVARCHAR(200), KojaSmetka NVARCHAR(30),
+    SpecFormaPec NVARCHAR(10), Sifra_Prev NVARCHAR(6), Datum_Ispor DATETIME, Sifra_Nal INT, Broj_Nal INT DEFAULT 0
+);
+CREATE TABLE DokrZbSta (Sifra_OE INT, Sifra_Dok INT, Broj_Dok INT, Rbr INT, DokrID INT);
+
+-- Delivery notes of sugar to buyer 000001 (10 kg at 60 a number, tax B 5 % in the price): 1 and 2
+-- without a carrier (a-zb-mark-prev), 3 and 4 carried by 000002 and not yet invoiced
+-- (a-zb-prev-form), 5 carried by 000002 and gathered into the stored collective invoice 95/145/1.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Prev, Datum_dok, DanDokCena, Kurs, Toc200, Danok2, Rok, Opis, Pec_Fisc)
+VALUES (95, 140, 1, 'I', '1', '000001', NULL, '2026-12-10', 'D', 1, 600, 28.57, 15, 'Ispratnica 1', 0),
+       (95, 140, 2, 'I', '1', '000001', NULL, '2026-12-11', 'D', 1, 1200, 57.14, 15, 'Ispratnica 2', 0),
+       (95, 140, 3, 'I', '1', '000001', '000002', '2026-12-12', 'D', 1, 1800, 85.71, 15, 'Ispratnica 3', 0),
+       (95, 140, 4, 'I', '1', '000001', '000002', '2026-12-13', 'D', 1, 2400, 114.29, 15, 'Ispratnica 4', 0),
+       (95, 140, 5, 'I', '1', '000001', '000002', '2026-11-20', 'D', 1, 3000, 142.86, 15, 'Ispratnica 5', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT DokrID, 95, '140', Broj_dok, 1, Datum_dok, '001002', '000001', 'I', Broj_dok * 10, 60, 60, 60, 45, 5, '002', 0, 'D'
+FROM Dokr WHERE Sifra_oe = 95 AND Sifra_dok = 140;
+INSERT INTO DokrZb (Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Rok_Dosp, Sifra_Kup, Kasa, Kto, Toc200, Danok1, Danok2, Sifra_Prev, Datum_Ispor)
+VALUES (95, 145, 1, '2026-11-20', 15, '000001', 0, '1200', 3000, 0, 142.86, '000002', '2026-11-21');
+INSERT INTO DokrZbSta (Sifra_OE, Sifra_Dok, Broj_Dok, Rbr, DokrID)
+SELECT 95, 145, 1, 1, DokrID FROM Dokr WHERE Sifra_oe = 95 AND Sifra_dok = 140 AND Broj_dok = 5;
+UPDATE Dokr SET DokrZbId = (SELECT DokrZbID FROM DokrZb WHERE Sifra_OE = 95 AND Sifra_Dok = 145 AND Broj_Dok = 1)
+WHERE Sifra_oe = 95 AND Sifra_dok = 140 AND Broj_dok = 5;

@@ -1,0 +1,145 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Deliveries and collective invoices (issue 23, seed 95-isporaki.sql): carriers put on the
+''' delivery notes of unit 95, collective invoices formed from them, reviewed and taken apart.
+''' </summary>
+<Collection("WTrgP")>
+Public Class IsporakiTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Period(ByVal Ekran As Form, ByVal Od As String, ByVal Do_ As String, ByVal OdDatum As Date, ByVal DoDatum As Date)
+        CType(SqlStandIn.Kontrola(Ekran, Od), DateTimePicker).Value = OdDatum
+        CType(SqlStandIn.Kontrola(Ekran, Do_), DateTimePicker).Value = DoDatum
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ''' <summary>The rows of the report window the screen opened in the viewer (closed after reading).</summary>
+    Private Shared Function Izvestaj(ByVal Red As Func(Of DataGridViewRow, String)) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Red).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    <Fact>
+    Public Sub PrevoznikotSeStavaNaIspratniciteIGiNaogjaOznaceni()
+        Dim BezPrev As String() = Nothing, Oznaceni As String() = Nothing, Ostanati As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrZbMarkPrev)(Poraki, SqlStandIn.Meni("a-zb-mark-prev"),
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifOe").Text = "95"
+                Vnesi(e, "txtSifDok", "140")
+                Period(e, "txtDatumPrev", "txtDatPrevDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Klikni(e, "cmdRaspr")
+                BezPrev = Redovi(e, "MojList", "oedokbroj", "sifprev", "iznos")
+                Vnesi(e, "txtSifraPrevStavi", "000001")
+                ' "+" on each row puts the carrier typed above on it.
+                Dim Lista = CType(SqlStandIn.Kontrola(e, "MojList"), WTrgP.NasLstEd)
+                For r As Integer = 1 To 2
+                    Lista.OdiNaRedicaKolona(r, "sifprev")
+                    SqlStandIn.Kontrola(e, "txtSifPrev").Text = "000001"
+                    Lista.OdiNaRedicaKolona(r, "plus")
+                    SqlStandIn.Kontrola(e, "txtPlus").Text = "+"
+                Next
+                Lista.OdiNaRedicaKolona(1, "plus")
+                Klikni(e, "cmdObrabotka")
+                Ostanati = Redovi(e, "MojList", "oedokbroj")
+                ' Reopened: the marked ones with their carrier.
+                Klikni(e, "cmdSiteMarkirani")
+                Oznaceni = Redovi(e, "MojList", "oedokbroj", "sifprev", "imeprev")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal(2, BezPrev.Length)
+        Assert.All(BezPrev, Sub(r) Assert.Contains("||", r))
+        Assert.Empty(Ostanati)
+        Assert.Equal(2, Oznaceni.Length)
+        Assert.All(Oznaceni, Sub(r) Assert.EndsWith("|000001|Brz prevoz", r))
+        Assert.Contains("EXEC SP_ZapisiPrevoznik @Sifra_Oe='95', @Sifra_Dok='140', @Broj_Dok='1'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ZbirnaFakturaSeFormiraOdIspratniciteNaPrevoznikot()
+        Dim Predlog As String() = Nothing, Posle As String() = Nothing, Pregled As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrZbPrevForm)(Poraki, SqlStandIn.Meni("a-zb-prev-form"),
+            Sub(e)
+                Vnesi(e, "txtSifGOe", "IS")
+                Vnesi(e, "txtSifraPrev", "000002")
+                Period(e, "txtDatumOd", "txtDatumDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Klikni(e, "cmdRaspr")
+                Predlog = Redovi(e, "MojList", "oedokbroj", "iznos", "imekup")
+                Klikni(e, "cmdSite")
+                Klikni(e, "cmdObrabotka")
+                ' The list is proposed again at the end: the invoiced notes are gone from it.
+                Posle = Redovi(e, "MojList", "oedokbroj")
+                ' Closing validates the empty second type box, which the screen refuses with its message.
+                e.Close()
+            End Sub)
+        Assert.Equal(2, Predlog.Length)
+        Assert.All(Predlog, Sub(r) Assert.EndsWith("|Kupuvac", r))
+        Assert.Empty(Posle)
+        ' The number follows the highest stored one (the seeded 1, which another test may take apart).
+        Dim Zacuvana As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Last(Function(l) l.Contains("EXEC sp_ZacuvajDokrZb @"))
+        Assert.Contains("@Sifra_Kup='000001'", Zacuvana)
+        Assert.Contains("@Toc200=4200", Zacuvana)
+        Assert.Contains("@Sifra_Prev='000002'", Zacuvana)
+        Assert.Contains("EXEC sp_ZacuvajDokrZbSta @Sifra_OE='95', @Sifra_Dok='145', @Broj_Dok=", Sql.Log())
+        ' a-pregl-zbdok: the stored invoice with its two notes, 1800 + 2400.
+        Poraki.Clear()
+        Sql.VoEkran(Of WTrgP.PodgPregZbDokr)(Poraki, SqlStandIn.Meni("a-pregl-zbdok"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "95")
+                Vnesi(p, "txtTipDok", "145")
+                Period(p, "txtOd", "txtDo", New Date(2026, 12, 1), Date.Today.AddDays(1))
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Pregled = Izvestaj(Function(r) r.Cells("Broj_Dok").Value & " " & r.Cells("Dokument").Value & " " & CDec(r.Cells("Toc200").Value).ToString("0"))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"95/140/3 4200", "95/140/4 4200"}, Pregled.Select(Function(r) r.Substring(r.IndexOf(" ") + 1)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ZbirnaFakturaSeOtvoraIIspratnicataSeOslobodiva()
+        Dim Prv As String = "", Vtor As String = ""
+        Sql.VoEkran(Of WTrgP.ObrOtvZbFra)(Poraki, SqlStandIn.Meni("a-otvzbfra"),
+            Sub(e)
+                Dim Otvori = Function() As String
+                                 Vnesi(e, "txtSifOe", "95")
+                                 Vnesi(e, "txtSifDok", "145")
+                                 Vnesi(e, "txtBrDok", "1")
+                                 Klikni(e, "cmdObrabotka")
+                                 Return SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                             End Function
+                Prv = Otvori()
+                Vtor = Otvori()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.NotEqual(Prv, Vtor)
+        Assert.Contains("EXEC sp_BrisiDokrZb @Sifra_OE='95', @Sifra_Dok='145', @Broj_Dok=1", Sql.Log())
+    End Sub
+End Class
