@@ -142,4 +142,96 @@ Public Class IsporakiTests
         Assert.NotEqual(Prv, Vtor)
         Assert.Contains("EXEC sp_BrisiDokrZb @Sifra_OE='95', @Sifra_Dok='145', @Broj_Dok=1", Sql.Log())
     End Sub
+    ''' <summary>Opens an order or invoice status screen (ObrStatNar, ObrStatFra), proposes unit 95's
+    ''' documents of the type in December and, when Oznaci, marks the first row and confirms.
+    ''' Returns the proposed rows (mark, number).</summary>
+    Private Function Status(Of T As Form)(ByVal Kod As String, ByVal Tip As String, ByVal Tabela As String, ByVal Oznaci As Boolean) As String()
+        Dim Rezultat As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifra_Oe").Text = "95"
+                SqlStandIn.Kontrola(e, If(Tabela = "lstFra", "txtSifra_Dok", "txtSifra_Nar")).Text = Tip
+                Period(e, "txtDatOd", "txtDatDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Klikni(e, "cmdPredlozi")
+                Rezultat = Redovi(e, Tabela, "oklst", "celbrlst")
+                If Oznaci Then
+                    Dim Lista = CType(SqlStandIn.Kontrola(e, Tabela), WTrgP.NasLstEd)
+                    Lista.OdiNaRedicaKolona(1, "oklst")
+                    SqlStandIn.Kontrola(e, "txtOk").Text = "+"
+                    Lista.OdiNaRedicaKolona(2, "oklst")
+                    Klikni(e, "cmdObrabotka")
+                End If
+            End Sub)
+        Return Rezultat
+    End Function
+
+    <Fact>
+    Public Sub NarackataSeIspratiNaSpremanjeIPovikuvaNazad()
+        Dim Pred As String() = Status(Of WTrgP.ObrStatNar)("a-obrspremnar", "55", "lstNaracki", True)
+        Dim Pregled As String() = Status(Of WTrgP.ObrStatNar)("a-preglnar", "55", "lstNaracki", False)
+        Dim Otpovik As String() = Status(Of WTrgP.ObrStatNar)("a-obrotspremnar", "55", "lstNaracki", True)
+        Dim Posle As String() = Status(Of WTrgP.ObrStatNar)("a-obrspremnar", "55", "lstNaracki", False)
+        Assert.Empty(Poraki)
+        Assert.Equal({"|95-55/1"}, Pred)
+        ' The review marks the orders sent for preparation; the recall lists only those.
+        Assert.Equal({"+|95-55/1"}, Pregled)
+        Assert.Equal({"|95-55/1"}, Otpovik)
+        Assert.Equal({"|95-55/1"}, Posle)
+        Assert.Contains("EXEC sp_Stavi_StatusNar @Sifra_OE='95', @Sifra_Nar='55', @Broj_Nar='1', @Stat_Dok_Nar='N'", Sql.Log())
+        Assert.Contains("EXEC sp_Stavi_StatusNar @Sifra_OE='95', @Sifra_Nar='55', @Broj_Nar='1', @Stat_Dok_Nar='I'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub FakturataSeZatvoraZaIsporaka()
+        Dim Pred As String() = Status(Of WTrgP.ObrStatFra)("a-obrzatvfri", "10", "lstFra", True)
+        Dim Pregled As String() = Status(Of WTrgP.ObrStatFra)("a-preglfri", "10", "lstFra", False)
+        Dim Otvoreni As String() = Status(Of WTrgP.ObrStatFra)("a-obrzatvfri", "10", "lstFra", False)
+        Assert.Empty(Poraki)
+        Assert.Equal({"|95-10/1"}, Pred)
+        Assert.Equal({"+|95-10/1"}, Pregled)
+        Assert.Empty(Otvoreni)
+        Assert.Contains("EXEC sp_Stavi_StatusDok @Sifra_OE='95', @Sifra_Dok='10', @Broj_Dok='1', @Dokr_Stat='K'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub NarackaOdPrometotNaKupuvacot()
+        Dim Poraka As String = "", BezPromet As String = ""
+        Sql.VoEkran(Of WTrgP.ObrNaracKup)(Poraki, SqlStandIn.Meni("a-obr-narac-kup"),
+            Sub(e)
+                Vnesi(e, "txtOrgEd", "95")
+                Vnesi(e, "txtKomint", "000001")
+                CType(SqlStandIn.Kontrola(e, "txtDatNar"), DateTimePicker).Value = New Date(2026, 12, 15)
+                Period(e, "txtPromOd", "txtPromDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Klikni(e, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                ' A buyer the unit sold nothing to gets no order.
+                Vnesi(e, "txtKomint", "000002")
+                Klikni(e, "cmdObrabotka")
+                BezPromet = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+            End Sub)
+        ' Reopened: the order of type 10 is among the unit's orders.
+        Dim Naracki As String() = Status(Of WTrgP.ObrStatNar)("a-preglnar", "10", "lstNaracki", False)
+        Assert.Empty(Poraki)
+        Assert.EndsWith("95-10/1", Poraka)
+        Assert.Equal("Nema promet za kupuvacot.", BezPromet)
+        Assert.Equal({"|95-10/1"}, Naracki)
+        ' Delivery notes 1 to 4 (10 + 20 + 30 + 40 kg of sugar) in December.
+        Assert.Contains("EXEC sp_NaracKup @Sifra_OE='95', @Sifra_Nar='10', @Sifra_Kup='000001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub NarackiSoOdlozenaIsporaka()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgNaracOdloz)(Poraki, SqlStandIn.Meni("a-pnar_odloz_ispor"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "95")
+                Vnesi(p, "txtTipNar", "55")
+                Period(p, "txtOd", "txtDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Izvestaj(Function(r) r.Cells("Broj_Nar").Value & " " & r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0.##") & " " & CDate(r.Cells("Dat_Isporaka").Value).ToString("dd.MM"))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 001002 25 20.12"}, Redovi)
+        Assert.Contains("EXEC sp_Pregl_Narac_Odlozeno @Sifra_Nar=55, @Sifra_OE=95", Sql.Log())
+    End Sub
 End Class

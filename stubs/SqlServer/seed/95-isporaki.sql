@@ -57,3 +57,13 @@ INSERT INTO DokrZbSta (Sifra_OE, Sifra_Dok, Broj_Dok, Rbr, DokrID)
 SELECT 95, 145, 1, 1, DokrID FROM Dokr WHERE Sifra_oe = 95 AND Sifra_dok = 140 AND Broj_dok = 5;
 UPDATE Dokr SET DokrZbId = (SELECT DokrZbID FROM DokrZb WHERE Sifra_OE = 95 AND Sifra_Dok = 145 AND Broj_Dok = 1)
 WHERE Sifra_oe = 95 AND Sifra_dok = 140 AND Broj_dok = 5;
+
+-- Buyer 000001's order 95/55/1 of 25 kg of sugar, taken 14.12.2026 for delivery on 20.12.2026
+-- (a-obrspremnar sends it for preparation, a-pnar_odloz_ispor lists it as deferred), and the invoice
+-- 95/10/1 still open for delivery (a-obrzatvfri closes it).
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Dat_Isporaka, Toc200, DanDokCena, DanMagCena, Kurs)
+VALUES (95, 55, 1, '000001', '2026-12-14', '2026-12-20', '2026-12-20', 1500, 'D', 'N', 1);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '001002', 25, 60, 60, 5, '002', 0, 'D', 'N', 'kg' FROM Naracki WHERE Sifra_oe = 95 AND Sifra_nar = 55 AND Broj_nar = 1;
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis, Pec_Fisc)
+VALUES (95, 10, 1, 'I', '1', '000001', '2026-12-14', 'D', 1, 900, 'Faktura za isporaka', 0);
