@@ -234,4 +234,69 @@ Public Class IsporakiTests
         Assert.Equal({"1 001002 25 20.12"}, Redovi)
         Assert.Contains("EXEC sp_Pregl_Narac_Odlozeno @Sifra_Nar=55, @Sifra_OE=95", Sql.Log())
     End Sub
+    ''' <summary>Runs a report screen in the viewer with the fields typed in order (a DateTimePicker
+    ''' takes a date as yyyy-MM-dd): the rows as Red gives them.</summary>
+    Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ByVal Red As Func(Of DataGridViewRow, String)) As String()
+        Dim Rezultat As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Dim Pole As Control = SqlStandIn.Kontrola(p, Polinja(i))
+                    If TypeOf Pole Is DateTimePicker Then CType(Pole, DateTimePicker).Value = Date.Parse(Vrednosti(i)) Else Vnesi(p, Polinja(i), Vrednosti(i))
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Rezultat = Izvestaj(Red)
+            End Sub)
+        Return Rezultat
+    End Function
+
+    Private Shared Function Broj(ByVal r As DataGridViewRow, ByVal Kolona As String) As String
+        Return CDec(r.Cells(Kolona).Value).ToString("0.##")
+    End Function
+
+    <Fact>
+    Public Sub AmbalazataKajKupuvacot()
+        Dim Sost As String() = Pregled(Of WTrgP.PodgKartArt)("a-sost_ambalaza", {"txtArt", "txtKomint", "txtOd", "txtDo"}, {"009001", "000095", "2026-12-01", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Broj(r, "Izdadeno") & " " & Broj(r, "Vrateno") & " " & Broj(r, "Saldo"))
+        Dim Spec As String() = Pregled(Of WTrgP.PodgKartArt)("a-spec_sostamb", {"txtOrgEd", "txtArt", "txtOd", "txtDo"}, {"95", "009001", "2026-12-01", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Oe").Value & " " & r.Cells("Sifra_Kup").Value & " " & Broj(r, "Saldo"))
+        Dim Kup As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-sost_ambkup", {"txtKom", "txtAmb", "txtOd"}, {"000095", "009001", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Amb").Value & " " & Broj(r, "Izlez") & " " & Broj(r, "Vlez") & " " & Broj(r, "SostAmb"))
+        Assert.Empty(Poraki)
+        ' 10 crates out on 5.12, 4 back on 9.12.
+        Assert.Equal({"000095 009001 10 4 6"}, Sost)
+        Assert.Equal({"95 000095 6"}, Spec)
+        Assert.Equal({"000095 009001 10 4 6"}, Kup)
+        Assert.Contains("EXEC sp_Pregl_Ambalaza_KupDob @Sifra_Kup='000095'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ArtiklotShtoNeEAmbalazaSeOdbiva()
+        Dim Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-sost_ambalaza", "", "", "", Nothing, Nothing)
+                Vnesi(p, "txtArt", "001002")
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Single(Poraka)
+        Assert.Empty(Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)())
+    End Sub
+
+    <Fact>
+    Public Sub KonsignacionaZalihaNaKupuvacot()
+        Dim Sost As String() = Pregled(Of WTrgP.PodgSostKons)("a-sost_kons", {"txtSifraOd", "txtOrgEd", "txtOd", "txtDo"}, {"000095", "95", "2026-12-01", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez") & " " & Broj(r, "Sostojba") & " " & Broj(r, "Vrednost"))
+        Dim Kart As String() = Pregled(Of WTrgP.PodgSostKons)("a-kart_kons", {"txtArt", "txtSifraOd", "txtOd", "txtDo"}, {"002001", "000095", "2026-12-10", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez") & " " & Broj(r, "PrethVlKol"))
+        Assert.Empty(Poraki)
+        ' 50 l of juice in on 3.12, 8 back on 12.12: 42 left at 75 + 18 % tax.
+        Assert.Equal({"002001 50 8 42 3717"}, Sost)
+        Assert.Equal({"149/1 0 8 50"}, Kart)
+        Assert.Contains("EXEC sp_KarticaNaKosignacija @Sifra_Art='002001', @Sifra_Kup='000095'", Sql.Log())
+    End Sub
 End Class

@@ -67,3 +67,33 @@ INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PT
 SELECT NarID, 1, '001002', 25, 60, 60, 5, '002', 0, 'D', 'N', 'kg' FROM Naracki WHERE Sifra_oe = 95 AND Sifra_nar = 55 AND Broj_nar = 1;
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis, Pec_Fisc)
 VALUES (95, 10, 1, 'I', '1', '000001', '2026-12-14', 'D', 1, 900, 'Faktura za isporaka', 0);
+
+-- Packaging deposit (a-ambalaza, a-pregledi_amb) and consignment stock (a-izv_kons) of buyer 000095:
+-- crates 009001 (a packaging article: Drugo5 2) issued on type 146 and returned on type 147;
+-- juice 002001 sent into the buyer's consignment store on type 148 and returned on type 149
+-- (TipDok 'S', the consignment store).
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena) VALUES
+    ('000095', 'Market Centar', 'Ulica 95', 'Skopje', '', '4030000000095', 'D', '1');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Drugo5) VALUES
+    ('009001', 'Gajba plasticna', 'kom', '001', '000002', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, 2);
+-- The packaging catalogue (KatAmb, BazaAmbal): the crate under its article's code, returnable.
+CREATE TABLE KatAmb (
+    Sifra_Amb NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, ImeAmb NVARCHAR(50), SodrziArt DECIMAL DEFAULT 0, VoGAmb DECIMAL DEFAULT 0,
+    Sifra_GAmb NVARCHAR(20), Povratna NCHAR(1), DaliPlastika NCHAR(1), Tezina_Amb DECIMAL DEFAULT 0
+);
+INSERT INTO KatAmb (Sifra_Amb, ImeAmb, SodrziArt, VoGAmb, Povratna, DaliPlastika, Tezina_Amb) VALUES ('009001', 'Gajba plasticna', 0, 0, 'D', 'D', 1.5);
+CREATE VIEW lkp_KatAmb AS SELECT Sifra_Amb AS Sifra, ImeAmb AS Ime, '' AS Ime2 FROM KatAmb;
+CREATE VIEW Matic_KatAmb AS SELECT *, Sifra_Amb AS Kluc FROM KatAmb;
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok, AmbDali) VALUES
+    (146, 'Ambalaza izdadena', 10, 'AMBALAZA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'N', 'D', 12, 'D'),
+    (147, 'Ambalaza vratena', 10, 'AMBALAZA', 'D', 'N', '+', 'V', '1', '1', 'N', 'N', 'N', 'D', 12, 'D'),
+    (148, 'Vo konsignacija', 10, 'KONSIGNACIJA', 'D', 'N', '+', 'I', 'S', '1', 'N', 'N', 'N', 'D', 12, 'N'),
+    (149, 'Od konsignacija', 10, 'KONSIGNACIJA', 'D', 'N', '+', 'V', 'S', '1', 'N', 'N', 'N', 'D', 12, 'N');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Pec_Fisc) VALUES
+    (95, 146, 1, 'I', '1', '000095', '2026-12-05', 'D', 1, 1000, 0), (95, 147, 1, 'V', '1', '000095', '2026-12-09', 'D', 1, 400, 0),
+    (95, 148, 1, 'I', '1', '000095', '2026-12-03', 'D', 1, 3750, 0), (95, 149, 1, 'V', '1', '000095', '2026-12-12', 'D', 1, 600, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 95, d.Sifra_dok, 1, 1, d.Datum_dok, i.Art, '000095', d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 18, '001', 0, 'D'
+FROM Dokr d JOIN (SELECT 146 AS Dok, '009001' AS Art, 10 AS Kolic, 100 AS Cena UNION ALL SELECT 147, '009001', 4, 100
+                  UNION ALL SELECT 148, '002001', 50, 75 UNION ALL SELECT 149, '002001', 8, 75) i ON i.Dok = d.Sifra_dok
+WHERE d.Sifra_oe = 95 AND d.Broj_dok = 1;
