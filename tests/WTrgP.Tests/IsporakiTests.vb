@@ -1,0 +1,302 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Deliveries and collective invoices (issue 23, seed 95-isporaki.sql): carriers put on the
+''' delivery notes of unit 95, collective invoices formed from them, reviewed and taken apart.
+''' </summary>
+<Collection("WTrgP")>
+Public Class IsporakiTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Period(ByVal Ekran As Form, ByVal Od As String, ByVal Do_ As String, ByVal OdDatum As Date, ByVal DoDatum As Date)
+        CType(SqlStandIn.Kontrola(Ekran, Od), DateTimePicker).Value = OdDatum
+        CType(SqlStandIn.Kontrola(Ekran, Do_), DateTimePicker).Value = DoDatum
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ''' <summary>The rows of the report window the screen opened in the viewer (closed after reading).</summary>
+    Private Shared Function Izvestaj(ByVal Red As Func(Of DataGridViewRow, String)) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Red).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    <Fact>
+    Public Sub PrevoznikotSeStavaNaIspratniciteIGiNaogjaOznaceni()
+        Dim BezPrev As String() = Nothing, Oznaceni As String() = Nothing, Ostanati As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrZbMarkPrev)(Poraki, SqlStandIn.Meni("a-zb-mark-prev"),
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifOe").Text = "95"
+                Vnesi(e, "txtSifDok", "140")
+                Period(e, "txtDatumPrev", "txtDatPrevDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Klikni(e, "cmdRaspr")
+                BezPrev = Redovi(e, "MojList", "oedokbroj", "sifprev", "iznos")
+                Vnesi(e, "txtSifraPrevStavi", "000001")
+                ' "+" on each row puts the carrier typed above on it.
+                Dim Lista = CType(SqlStandIn.Kontrola(e, "MojList"), WTrgP.NasLstEd)
+                For r As Integer = 1 To 2
+                    Lista.OdiNaRedicaKolona(r, "sifprev")
+                    SqlStandIn.Kontrola(e, "txtSifPrev").Text = "000001"
+                    Lista.OdiNaRedicaKolona(r, "plus")
+                    SqlStandIn.Kontrola(e, "txtPlus").Text = "+"
+                Next
+                Lista.OdiNaRedicaKolona(1, "plus")
+                Klikni(e, "cmdObrabotka")
+                Ostanati = Redovi(e, "MojList", "oedokbroj")
+                ' Reopened: the marked ones with their carrier.
+                Klikni(e, "cmdSiteMarkirani")
+                Oznaceni = Redovi(e, "MojList", "oedokbroj", "sifprev", "imeprev")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal(2, BezPrev.Length)
+        Assert.All(BezPrev, Sub(r) Assert.Contains("||", r))
+        Assert.Empty(Ostanati)
+        Assert.Equal(2, Oznaceni.Length)
+        Assert.All(Oznaceni, Sub(r) Assert.EndsWith("|000001|Brz prevoz", r))
+        Assert.Contains("EXEC SP_ZapisiPrevoznik @Sifra_Oe='95', @Sifra_Dok='140', @Broj_Dok='1'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ZbirnaFakturaSeFormiraOdIspratniciteNaPrevoznikot()
+        Dim Predlog As String() = Nothing, Posle As String() = Nothing, Pregled As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrZbPrevForm)(Poraki, SqlStandIn.Meni("a-zb-prev-form"),
+            Sub(e)
+                Vnesi(e, "txtSifGOe", "IS")
+                Vnesi(e, "txtSifraPrev", "000002")
+                Period(e, "txtDatumOd", "txtDatumDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Klikni(e, "cmdRaspr")
+                Predlog = Redovi(e, "MojList", "oedokbroj", "iznos", "imekup")
+                Klikni(e, "cmdSite")
+                Klikni(e, "cmdObrabotka")
+                ' The list is proposed again at the end: the invoiced notes are gone from it.
+                Posle = Redovi(e, "MojList", "oedokbroj")
+                ' Closing validates the empty second type box, which the screen refuses with its message.
+                e.Close()
+            End Sub)
+        Assert.Equal(2, Predlog.Length)
+        Assert.All(Predlog, Sub(r) Assert.EndsWith("|Kupuvac", r))
+        Assert.Empty(Posle)
+        ' The number follows the highest stored one (the seeded 1, which another test may take apart).
+        Dim Zacuvana As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Last(Function(l) l.Contains("EXEC sp_ZacuvajDokrZb @"))
+        Assert.Contains("@Sifra_Kup='000001'", Zacuvana)
+        Assert.Contains("@Toc200=4200", Zacuvana)
+        Assert.Contains("@Sifra_Prev='000002'", Zacuvana)
+        Assert.Contains("EXEC sp_ZacuvajDokrZbSta @Sifra_OE='95', @Sifra_Dok='145', @Broj_Dok=", Sql.Log())
+        ' a-pregl-zbdok: the stored invoice with its two notes, 1800 + 2400.
+        Poraki.Clear()
+        Sql.VoEkran(Of WTrgP.PodgPregZbDokr)(Poraki, SqlStandIn.Meni("a-pregl-zbdok"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "95")
+                Vnesi(p, "txtTipDok", "145")
+                Period(p, "txtOd", "txtDo", New Date(2026, 12, 1), Date.Today.AddDays(1))
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Pregled = Izvestaj(Function(r) r.Cells("Broj_Dok").Value & " " & r.Cells("Dokument").Value & " " & CDec(r.Cells("Toc200").Value).ToString("0"))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"95/140/3 4200", "95/140/4 4200"}, Pregled.Select(Function(r) r.Substring(r.IndexOf(" ") + 1)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ZbirnaFakturaSeOtvoraIIspratnicataSeOslobodiva()
+        Dim Prv As String = "", Vtor As String = ""
+        Sql.VoEkran(Of WTrgP.ObrOtvZbFra)(Poraki, SqlStandIn.Meni("a-otvzbfra"),
+            Sub(e)
+                Dim Otvori = Function() As String
+                                 Vnesi(e, "txtSifOe", "95")
+                                 Vnesi(e, "txtSifDok", "145")
+                                 Vnesi(e, "txtBrDok", "1")
+                                 Klikni(e, "cmdObrabotka")
+                                 Return SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                             End Function
+                Prv = Otvori()
+                Vtor = Otvori()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.NotEqual(Prv, Vtor)
+        Assert.Contains("EXEC sp_BrisiDokrZb @Sifra_OE='95', @Sifra_Dok='145', @Broj_Dok=1", Sql.Log())
+    End Sub
+    ''' <summary>Opens an order or invoice status screen (ObrStatNar, ObrStatFra), proposes unit 95's
+    ''' documents of the type in December and, when Oznaci, marks the first row and confirms.
+    ''' Returns the proposed rows (mark, number).</summary>
+    Private Function Status(Of T As Form)(ByVal Kod As String, ByVal Tip As String, ByVal Tabela As String, ByVal Oznaci As Boolean) As String()
+        Dim Rezultat As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifra_Oe").Text = "95"
+                SqlStandIn.Kontrola(e, If(Tabela = "lstFra", "txtSifra_Dok", "txtSifra_Nar")).Text = Tip
+                Period(e, "txtDatOd", "txtDatDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Klikni(e, "cmdPredlozi")
+                Rezultat = Redovi(e, Tabela, "oklst", "celbrlst")
+                If Oznaci Then
+                    Dim Lista = CType(SqlStandIn.Kontrola(e, Tabela), WTrgP.NasLstEd)
+                    Lista.OdiNaRedicaKolona(1, "oklst")
+                    SqlStandIn.Kontrola(e, "txtOk").Text = "+"
+                    Lista.OdiNaRedicaKolona(2, "oklst")
+                    Klikni(e, "cmdObrabotka")
+                End If
+            End Sub)
+        Return Rezultat
+    End Function
+
+    <Fact>
+    Public Sub NarackataSeIspratiNaSpremanjeIPovikuvaNazad()
+        Dim Pred As String() = Status(Of WTrgP.ObrStatNar)("a-obrspremnar", "55", "lstNaracki", True)
+        Dim Pregled As String() = Status(Of WTrgP.ObrStatNar)("a-preglnar", "55", "lstNaracki", False)
+        Dim Otpovik As String() = Status(Of WTrgP.ObrStatNar)("a-obrotspremnar", "55", "lstNaracki", True)
+        Dim Posle As String() = Status(Of WTrgP.ObrStatNar)("a-obrspremnar", "55", "lstNaracki", False)
+        Assert.Empty(Poraki)
+        Assert.Equal({"|95-55/1"}, Pred)
+        ' The review marks the orders sent for preparation; the recall lists only those.
+        Assert.Equal({"+|95-55/1"}, Pregled)
+        Assert.Equal({"|95-55/1"}, Otpovik)
+        Assert.Equal({"|95-55/1"}, Posle)
+        Assert.Contains("EXEC sp_Stavi_StatusNar @Sifra_OE='95', @Sifra_Nar='55', @Broj_Nar='1', @Stat_Dok_Nar='N'", Sql.Log())
+        Assert.Contains("EXEC sp_Stavi_StatusNar @Sifra_OE='95', @Sifra_Nar='55', @Broj_Nar='1', @Stat_Dok_Nar='I'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub FakturataSeZatvoraZaIsporaka()
+        Dim Pred As String() = Status(Of WTrgP.ObrStatFra)("a-obrzatvfri", "10", "lstFra", True)
+        Dim Pregled As String() = Status(Of WTrgP.ObrStatFra)("a-preglfri", "10", "lstFra", False)
+        Dim Otvoreni As String() = Status(Of WTrgP.ObrStatFra)("a-obrzatvfri", "10", "lstFra", False)
+        Assert.Empty(Poraki)
+        Assert.Equal({"|95-10/1"}, Pred)
+        Assert.Equal({"+|95-10/1"}, Pregled)
+        Assert.Empty(Otvoreni)
+        Assert.Contains("EXEC sp_Stavi_StatusDok @Sifra_OE='95', @Sifra_Dok='10', @Broj_Dok='1', @Dokr_Stat='K'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub NarackaOdPrometotNaKupuvacot()
+        Dim Poraka As String = "", BezPromet As String = ""
+        Sql.VoEkran(Of WTrgP.ObrNaracKup)(Poraki, SqlStandIn.Meni("a-obr-narac-kup"),
+            Sub(e)
+                Vnesi(e, "txtOrgEd", "95")
+                Vnesi(e, "txtKomint", "000001")
+                CType(SqlStandIn.Kontrola(e, "txtDatNar"), DateTimePicker).Value = New Date(2026, 12, 15)
+                Period(e, "txtPromOd", "txtPromDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Klikni(e, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                ' A buyer the unit sold nothing to gets no order.
+                Vnesi(e, "txtKomint", "000002")
+                Klikni(e, "cmdObrabotka")
+                BezPromet = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+            End Sub)
+        ' Reopened: the order of type 10 is among the unit's orders.
+        Dim Naracki As String() = Status(Of WTrgP.ObrStatNar)("a-preglnar", "10", "lstNaracki", False)
+        Assert.Empty(Poraki)
+        Assert.EndsWith("95-10/1", Poraka)
+        Assert.Equal("Nema promet za kupuvacot.", BezPromet)
+        Assert.Equal({"|95-10/1"}, Naracki)
+        ' Delivery notes 1 to 4 (10 + 20 + 30 + 40 kg of sugar) in December.
+        Assert.Contains("EXEC sp_NaracKup @Sifra_OE='95', @Sifra_Nar='10', @Sifra_Kup='000001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub NarackiSoOdlozenaIsporaka()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgNaracOdloz)(Poraki, SqlStandIn.Meni("a-pnar_odloz_ispor"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "95")
+                Vnesi(p, "txtTipNar", "55")
+                Period(p, "txtOd", "txtDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Izvestaj(Function(r) r.Cells("Broj_Nar").Value & " " & r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0.##") & " " & CDate(r.Cells("Dat_Isporaka").Value).ToString("dd.MM"))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 001002 25 20.12"}, Redovi)
+        Assert.Contains("EXEC sp_Pregl_Narac_Odlozeno @Sifra_Nar=55, @Sifra_OE=95", Sql.Log())
+    End Sub
+    ''' <summary>Runs a report screen in the viewer with the fields typed in order (a DateTimePicker
+    ''' takes a date as yyyy-MM-dd): the rows as Red gives them.</summary>
+    Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ByVal Red As Func(Of DataGridViewRow, String)) As String()
+        Dim Rezultat As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Dim Pole As Control = SqlStandIn.Kontrola(p, Polinja(i))
+                    If TypeOf Pole Is DateTimePicker Then CType(Pole, DateTimePicker).Value = Date.Parse(Vrednosti(i)) Else Vnesi(p, Polinja(i), Vrednosti(i))
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Rezultat = Izvestaj(Red)
+            End Sub)
+        Return Rezultat
+    End Function
+
+    Private Shared Function Broj(ByVal r As DataGridViewRow, ByVal Kolona As String) As String
+        Return CDec(r.Cells(Kolona).Value).ToString("0.##")
+    End Function
+
+    <Fact>
+    Public Sub AmbalazataKajKupuvacot()
+        Dim Sost As String() = Pregled(Of WTrgP.PodgKartArt)("a-sost_ambalaza", {"txtArt", "txtKomint", "txtOd", "txtDo"}, {"009001", "000095", "2026-12-01", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Broj(r, "Izdadeno") & " " & Broj(r, "Vrateno") & " " & Broj(r, "Saldo"))
+        Dim Spec As String() = Pregled(Of WTrgP.PodgKartArt)("a-spec_sostamb", {"txtOrgEd", "txtArt", "txtOd", "txtDo"}, {"95", "009001", "2026-12-01", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Oe").Value & " " & r.Cells("Sifra_Kup").Value & " " & Broj(r, "Saldo"))
+        Dim Kup As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-sost_ambkup", {"txtKom", "txtAmb", "txtOd"}, {"000095", "009001", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Amb").Value & " " & Broj(r, "Izlez") & " " & Broj(r, "Vlez") & " " & Broj(r, "SostAmb"))
+        Assert.Empty(Poraki)
+        ' 10 crates out on 5.12, 4 back on 9.12.
+        Assert.Equal({"000095 009001 10 4 6"}, Sost)
+        Assert.Equal({"95 000095 6"}, Spec)
+        Assert.Equal({"000095 009001 10 4 6"}, Kup)
+        Assert.Contains("EXEC sp_Pregl_Ambalaza_KupDob @Sifra_Kup='000095'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ArtiklotShtoNeEAmbalazaSeOdbiva()
+        Dim Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-sost_ambalaza", "", "", "", Nothing, Nothing)
+                Vnesi(p, "txtArt", "001002")
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Single(Poraka)
+        Assert.Empty(Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)())
+    End Sub
+
+    <Fact>
+    Public Sub KonsignacionaZalihaNaKupuvacot()
+        Dim Sost As String() = Pregled(Of WTrgP.PodgSostKons)("a-sost_kons", {"txtSifraOd", "txtOrgEd", "txtOd", "txtDo"}, {"000095", "95", "2026-12-01", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez") & " " & Broj(r, "Sostojba") & " " & Broj(r, "Vrednost"))
+        Dim Kart As String() = Pregled(Of WTrgP.PodgSostKons)("a-kart_kons", {"txtArt", "txtSifraOd", "txtOd", "txtDo"}, {"002001", "000095", "2026-12-10", "2026-12-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez") & " " & Broj(r, "PrethVlKol"))
+        Assert.Empty(Poraki)
+        ' 50 l of juice in on 3.12, 8 back on 12.12: 42 left at 75 + 18 % tax.
+        Assert.Equal({"002001 50 8 42 3717"}, Sost)
+        Assert.Equal({"149/1 0 8 50"}, Kart)
+        Assert.Contains("EXEC sp_KarticaNaKosignacija @Sifra_Art='002001', @Sifra_Kup='000095'", Sql.Log())
+    End Sub
+End Class
