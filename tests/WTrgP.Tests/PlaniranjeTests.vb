@@ -637,4 +637,60 @@ Public Class PlaniranjeTests
         Assert.Equal({"000001|Brasno i secer|20|1260"}, Redovi)
         Assert.Contains("EXEC sp_ZV_InternaRealizacija_Mesecna @TipDokProdInt='10', @SoDDV='D', @VratiSto='P', @Mesec='12', @Godina='2026', @Sifra_OE=1", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub DokumentZaStocarstvoSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing, Zaglavje As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskDokrStocar)(Poraki, SqlStandIn.Meni("a-vnes-dokr-stocar"),
+            Sub(m)
+                Dim Kluc = Sub()
+                               Vnesi(m, "txtOrgEd", "1")
+                               Vnesi(m, "txtSifraDok", "75")
+                               Vnesi(m, "txtBrDok", "2")
+                           End Sub
+                ' Calves born on the north farm (cost centre 1) in the calves' division 81: type R.
+                Kluc()
+                VnesiDatum(m, "txtDatumDok", New Date(2026, 12, 10))
+                Vnesi(m, "txtTrosMesto", "1")
+                Vnesi(m, "txtDivizija", "81")
+                Vnesi(m, "txtTip", "R")
+                VnesiRed(m, "lst", 1, {"br-markica", "br-grla", "tezina", "cena", "sif-rasa"}, {"txtBrMarkica", "txtBrGrla", "txtTezina", "txtCena", "txtRasa"}, {"T-1003", "1", "38", "260", "1"})
+                Klikni(m, "cmdPotv")
+                Kluc()
+                Zaglavje = String.Join("|", {"txtTrosMesto", "txtDivizija", "txtTip"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                Dim l = CType(SqlStandIn.Kontrola(m, "lst"), WTrgP.NasLstEd)
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"br-markica", "br-grla", "tezina", "cena", "ime-rasa"}.Select(Function(k) l.Pole(k, r)))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+                ' Reading the lines back marks the document changed (their setters), so closing would
+                ' ask whether to drop the changes: Ponisti leaves it first.
+                Klikni(m, "cmdPonisti")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("1|81|R", Zaglavje)
+        Assert.Equal({"T-1003|1|38|260|Holstajn"}, Posle.Select(Function(x) x.Replace(".0000", "").Replace(".00", "")).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajDokrStocar", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaDokumentiteZaStocarstvo()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAnalDokStocar)(Poraki, SqlStandIn.Meni("a-anal-dok-stocar"),
+            Sub(p)
+                Vnesi(p, "txtOrged", "1")
+                Vnesi(p, "txtSifDok", "75")
+                Vnesi(p, "txtBrDokOd", "1")
+                Vnesi(p, "txtBrDokDo", "1")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("BrMarkica")) <> "").
+                    Select(Function(r) String.Join("|", {"Broj_Dok", "ImeTrosM", "ImeDiv", "BrMarkica", "Tezina", "Iznos", "ImeRasa"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The two calves of document 75/1 at 250 a kg.
+        Assert.Equal({"1|Farma Sever|Telinja|T-1001|40|10000|Holstajn", "1|Farma Sever|Telinja|T-1002|35|8750|Holstajn"}, Redovi)
+        Assert.Contains("EXEC sp_Anal_Dok_Stocar @Sifra_Oe='1'", Sql.Log())
+    End Sub
 End Class

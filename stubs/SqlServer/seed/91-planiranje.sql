@@ -97,3 +97,35 @@ INSERT INTO GrAnalPlanSt VALUES ('100', '7600', 'P');
 -- 30-finansii): sales revenue group 100, 1000 in December; materials group 200, 300 in November.
 INSERT INTO PlanBudzet VALUES ('GRANAL', 2026);
 INSERT INTO PlanBudzetSta VALUES ('GRANAL', 2026, 1, '100', 12, 1000), ('GRANAL', 2026, 2, '200', 11, 300);
+
+-- Livestock documents (a-vnes-dokr-stocar, MaskDokrStocar / BazaDokrStocar): a goods document of
+-- a unit whose lines are animals by ear tag (DokrStocar: head count, weight, price, breed, parents,
+-- birth date) in a cost centre (a farm, TrosokMesto, a-trosokmesto) and a division (the animals'
+-- category, whose article carries the document's one summary item, and the category they move on
+-- to). Document type 75 takes animals in (born or bought), 76 takes them out.
+CREATE TABLE TrosokMesto (
+    Sifra_TrosM INT PRIMARY KEY, ImeTrosM NVARCHAR(40), Sifra_OE INT, Kapacitet DECIMAL, EdMera NVARCHAR(5), Vid INT, Navodnuvanje NVARCHAR(1)
+);
+INSERT INTO TrosokMesto (Sifra_TrosM, ImeTrosM, Sifra_OE, Kapacitet, EdMera, Vid) VALUES (1, 'Farma Sever', 1, 200, 'grl', 0);
+CREATE VIEW lkp_TrosokMesto AS SELECT Sifra_TrosM AS Sifra, ImeTrosM AS Ime, '' AS Ime2 FROM TrosokMesto;
+CREATE VIEW Matic_TrosokMesto AS SELECT *, Sifra_TrosM AS Kluc FROM TrosokMesto;
+CREATE TRIGGER Matic_TrosokMesto_Brisi INSTEAD OF DELETE ON Matic_TrosokMesto BEGIN DELETE FROM TrosokMesto WHERE Sifra_TrosM = OLD.Kluc; END;
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('004001', 'Telinja zivi', 'kg', '002', '000001', 'M', 'D', 'D', 1, 0, 0, 0, 0, 0, 0);
+INSERT INTO Divizii (Sifra_Div, ImeDiv, Sifra_Art, Sledna_Div) VALUES (81, 'Telinja', '004001', 82), (82, 'Junci', '004001', NULL);
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
+    (75, 'Priplod', 10, 'PRIPLOD', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 12),
+    (76, 'Izlez grla', 10, 'IZLEZ GRLA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'N', 'N', 12);
+CREATE TABLE DokrStocar (
+    DokrID INT, Tip NVARCHAR(1), VlIzl NVARCHAR(1), Sifra_TrosM INT, Sifra_Div INT, Rbr INT,
+    BrMarkica NVARCHAR(20) COLLATE NOCASE, Broj INT, Tezina DECIMAL, Cena DECIMAL, Sif_Rasa INT,
+    BrMarkicaMajka NVARCHAR(20), BrMarkicaTatko NVARCHAR(20), Datum DATETIME
+);
+-- Unit 1's calves born on the north farm on 1 December 2026 (document 75/1): tags T-1001 (40 kg)
+-- and T-1002 (35 kg), Holstein, mother M-501, at 250 a kg.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Sifra_Div, DanDokCena, DanMagCena)
+VALUES (1, 75, 1, 'V', '2', '2026-12-01', '81', 'N', 'N');
+INSERT INTO DokrStocar (DokrID, Tip, VlIzl, Sifra_TrosM, Sifra_Div, Rbr, BrMarkica, Broj, Tezina, Cena, Sif_Rasa, BrMarkicaMajka, Datum)
+SELECT d.DokrID, 'R', 'V', 1, 81, r.Rbr, r.Tag, 1, r.Kg, 250, 1, 'M-501', '2026-12-01'
+FROM Dokr d, (SELECT 1 AS Rbr, 'T-1001' AS Tag, 40 AS Kg UNION ALL SELECT 2, 'T-1002', 35) r
+WHERE d.Sifra_oe = 1 AND d.Sifra_dok = 75 AND d.Broj_dok = 1;
