@@ -392,4 +392,73 @@ Public Class UsloviTests
         Assert.Contains("EXEC sp_ZacuvajRazlFin @Sifra_oe=1, @Broj_RazlFin=" & Broj, Sql.Log())
         Assert.Equal({"002001|25|0"}, Posle.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
     End Sub
+
+    ''' <summary>Types a date into a date field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Pole As String, ByVal Datum As Date)
+        Dim k As DateTimePicker = CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker)
+        k.Focus()
+        k.Value = Datum
+        Ekran.SelectNextControl(k, True, True, True, True)
+    End Sub
+
+    ''' <summary>A grid value without the trailing zeros of its decimals.</summary>
+    Private Shared Function Cisto(ByVal Red As String) As String
+        Return Red.Replace(".0000", "").Replace(",0000", "").Replace(".00", "").Replace(",00", "")
+    End Function
+
+    <Fact>
+    Public Sub OpstiUsloviPoArtiklOdDatumSeZacuvuvaatIVazatOdTojDatum()
+        Dim Posle As String() = Nothing, Pred15 As String() = Nothing, Na10 As String() = Nothing
+        ' The three articles of 10-osnovni.sql (other seeds add more).
+        Dim Nasi = Function(r As String()) r.Where(Function(x) x.StartsWith("001001|") OrElse x.StartsWith("001002|") OrElse x.StartsWith("002001|")).Select(Function(x) Cisto(x)).ToArray()
+        Sql.VoEkran(Of WTrgP.MaskUslKomercPer)(Poraki, SqlStandIn.Meni("a-uslkomper2cart"),
+            Sub(m)
+                ' Flour has 54 / 64 from 12-01: the 15th shows it, the others have none yet.
+                VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                Pred15 = Redovi(m, "lstStavki", "sifra", "cena", "malcena")
+                VnesiRed(m, "lstStavki", 3, {"cena", "malcena"}, {"txtCena", "txtMalCena"}, {"74", "88"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                Posle = Redovi(m, "lstStavki", "sifra", "ime", "cena", "malcena")
+                VnesiDatum(m, "txtDatOd", New Date(2026, 12, 10))
+                Na10 = Redovi(m, "lstStavki", "sifra", "cena", "malcena")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001|54|64", "001002|0|0", "002001|0|0"}, Nasi(Pred15))
+        Assert.Equal({"001001|Brasno T-400 1kg|54|64", "001002|Secer kristal 1kg|0|0", "002001|Sok portokal 1l|74|88"}, Nasi(Posle))
+        ' The juice's new price holds from the 15th only.
+        Assert.Equal({"001001|54|64", "001002|0|0", "002001|0|0"}, Nasi(Na10))
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajUsl_Komerc_Per ")))
+        Assert.Contains("@Tip_Sif_Art='A', @Sif_Art_Gen='002001', @Rok_Dosp=0, @Datum_Do=NULL, @Uces=0, @Dod_Uces=0, @Cena=74, @MalCena=88", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub UsloviNaKomintentPoPodgrupaIPoDobavuvac()
+        Dim Podgr As String() = Nothing, Dob As String() = Nothing
+        For Each Kod As String In {"a-uslkomperkupkomb", "a-uslkomperkupdob"}
+            Sql.VoEkran(Of WTrgP.MaskUslKomercPer)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(m)
+                    Vnesi(m, "txtKup", "000001")
+                    VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                    If Kod = "a-uslkomperkupkomb" Then
+                        ' Juices (subgroup 000002) at 80, 5 % off for the buyer.
+                        VnesiRed(m, "lstStavki", 2, {"cena", "uces"}, {"txtCena", "txtUces"}, {"80", "5"})
+                    Else
+                        ' The supplier's goods: 4 % from 12-01, now 6 %.
+                        VnesiRed(m, "lstStavki", 1, {"uces"}, {"txtUces"}, {"6"})
+                        CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "uces")
+                    End If
+                    CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                    Vnesi(m, "txtKup", "000001")
+                    VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                    If Kod = "a-uslkomperkupkomb" Then Podgr = Redovi(m, "lstStavki", "sifra", "ime", "cena", "uces") Else Dob = Redovi(m, "lstStavki", "sifra", "ime", "uces")
+                    m.Dispose()
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"000001|Brasno i secer|0|0", "000002|Sokovi|80|5"}, Podgr.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Equal({"000002|Dobavuvac|6"}, Dob.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Contains("EXEC sp_PodigniUsl_Komerc_Per @VlIzl='I', @Tip_Sif_Kup='K', @Sif_Kup_Gen='000001'", Sql.Log())
+    End Sub
 End Class

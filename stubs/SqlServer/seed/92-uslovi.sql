@@ -106,3 +106,20 @@ CREATE TABLE RazlFin (Sifra_oe INT, Broj_RazlFin INT, VlIzl, Iznos_Razl DECIMAL 
 -- A stored difference 1/3: juice written down by 40 on exit.
 INSERT INTO RazlFin (Sifra_oe, Broj_RazlFin, VlIzl, Iznos_Razl, Datum_Dok, Sifra_Art, PTar, POsn)
 VALUES (1, 3, 'I', 40, '2026-12-01', '002001', '', 0);
+
+-- Commercial conditions by date (MaskUslKomercPer: a-uslkomper2cart general by article,
+-- a-uslkomperkupkomb by client and subgroup, a-uslkomperkupdob by client and supplier; BazaUslKomercPer):
+-- one row per direction (VlIzl), kind and code of buyer (Tip_Sif_Kup '' general, K client),
+-- kind and code of the article side (Tip_Sif_Art A article, D supplier, other subgroup), valid
+-- from Datum_Od; read back by sp_PodigniUsl_Komerc_Per and the price reviews sp_Cenovnik_NaDatum,
+-- sp_Cenovnici_Istorija.
+CREATE TABLE Usl_Komerc_Per (
+    VlIzl NVARCHAR(1), Tip_Sif_Kup NVARCHAR(1) COLLATE NOCASE, Sif_Kup_Gen NVARCHAR(10) COLLATE NOCASE,
+    Tip_Sif_Art NVARCHAR(1) COLLATE NOCASE, Sif_Art_Gen NVARCHAR(20) COLLATE NOCASE, Datum_Od DATETIME,
+    Datum_Do DATETIME, Rok_Dosp INT DEFAULT 0, Uces DECIMAL DEFAULT 0, Dod_Uces DECIMAL DEFAULT 0,
+    Cena DECIMAL DEFAULT 0, MalCena DECIMAL DEFAULT 0, DanCena, DanMalCena, Korisnik, Vreme DATETIME);
+-- Flour's general price from December: 54, retail 64; the buyer's 4 % on the supplier's goods.
+INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Cena, MalCena, DanCena, DanMalCena)
+VALUES ('I', '', '', 'A', '001001', '2026-12-01 00:00:00', 54, 64, 'N', 'N');
+INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Uces, DanCena, DanMalCena)
+VALUES ('I', 'K', '000001', 'D', '000002', '2026-12-01 00:00:00', 4, 'N', 'N');
