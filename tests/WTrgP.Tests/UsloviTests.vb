@@ -461,4 +461,31 @@ Public Class UsloviTests
         Assert.Equal({"000002|Dobavuvac|6"}, Dob.Select(Function(r) Cisto(r)).ToArray())
         Assert.Contains("EXEC sp_PodigniUsl_Komerc_Per @VlIzl='I', @Tip_Sif_Kup='K', @Sif_Kup_Gen='000001'", Sql.Log())
     End Sub
+
+    ''' <summary>The review of prices by date (a-pregl_cenartper, or with history a-cenartper_ist) from Od to Do for the article typed.</summary>
+    Private Function PregledCeni(ByVal Kod As String, ByVal Od As Date, ByVal DoDat As Date, ByVal Art As String) As String()
+        Return Pregled(Of WTrgP.PodgCenArtKomPer)(Sub()
+                                                      Dim p As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                                                      VnesiDatum(p, "txtOd", Od)
+                                                      VnesiDatum(p, "txtDo", DoDat)
+                                                  End Sub, {"txtArtOd", "txtArtDo"}, {Art, Art}, "Sifra_Art", "Datum_Od", "Datum_Do", "Cena", "MalCena")
+    End Function
+
+    <Fact>
+    Public Sub PregledNaCeniNaDatumIIstorijatNaCeni()
+        ' Flour: 52 / 62 from 11-01, 54 / 64 from 12-01.
+        Dim NaDatum As String() = PregledCeni("a-pregl_cenartper", New Date(2026, 11, 20), New Date(2026, 11, 20), "001001")
+        Dim Istorija As String() = PregledCeni("a-cenartper_ist", New Date(2026, 10, 1), New Date(2026, 12, 31), "001001")
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001 2026-11-01 2026-11-30 52 62"}, NaDatum.Select(Function(r) Datumi(r)).ToArray())
+        Assert.Equal({"001001 2026-11-01 2026-11-30 52 62", "001001 2026-12-01  54 64"}, Istorija.Select(Function(r) Datumi(r)).ToArray())
+        Assert.Contains("EXEC sp_Cenovnik_NaDatum @Tip_Sif_Kup=' ', @Sif_Kup_Gen=''", Sql.Log())
+        Assert.Contains("EXEC sp_Cenovnici_Istorija @Tip_Sif_Kup=' ', @Sif_Kup_Gen='', @Datum_Do='2026-12-31", Sql.Log())
+    End Sub
+
+    ''' <summary>A report row with its dates as yyyy-MM-dd and without the trailing zeros of its prices.</summary>
+    Private Shared Function Datumi(ByVal Red As String) As String
+        Red = System.Text.RegularExpressions.Regex.Replace(Red, "(\d\d)/(\d\d)/(\d{4}) 00:00:00", "$3-$1-$2")
+        Return System.Text.RegularExpressions.Regex.Replace(Red, "(\d{4}-\d\d-\d\d) 00:00:00", "$1").Replace(".00", "").Replace(",00", "")
+    End Function
 End Class

@@ -118,8 +118,9 @@ CREATE TABLE Usl_Komerc_Per (
     Tip_Sif_Art NVARCHAR(1) COLLATE NOCASE, Sif_Art_Gen NVARCHAR(20) COLLATE NOCASE, Datum_Od DATETIME,
     Datum_Do DATETIME, Rok_Dosp INT DEFAULT 0, Uces DECIMAL DEFAULT 0, Dod_Uces DECIMAL DEFAULT 0,
     Cena DECIMAL DEFAULT 0, MalCena DECIMAL DEFAULT 0, DanCena, DanMalCena, Korisnik, Vreme DATETIME);
--- Flour's general price from December: 54, retail 64; the buyer's 4 % on the supplier's goods.
+-- Flour's general price: 52, retail 62 from November, 54 / 64 from December; the buyer's 4 % on
+-- the supplier's goods.
 INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Cena, MalCena, DanCena, DanMalCena)
-VALUES ('I', '', '', 'A', '001001', '2026-12-01 00:00:00', 54, 64, 'N', 'N');
+VALUES ('I', '', '', 'A', '001001', '2026-11-01 00:00:00', 52, 62, 'N', 'N'), ('I', '', '', 'A', '001001', '2026-12-01 00:00:00', 54, 64, 'N', 'N');
 INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Uces, DanCena, DanMalCena)
 VALUES ('I', 'K', '000001', 'D', '000002', '2026-12-01 00:00:00', 4, 'N', 'N');
