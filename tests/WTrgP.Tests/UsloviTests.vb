@@ -488,4 +488,26 @@ Public Class UsloviTests
         Red = System.Text.RegularExpressions.Regex.Replace(Red, "(\d\d)/(\d\d)/(\d{4}) 00:00:00", "$3-$1-$2")
         Return System.Text.RegularExpressions.Regex.Replace(Red, "(\d{4}-\d\d-\d\d) 00:00:00", "$1").Replace(".00", "").Replace(",00", "")
     End Function
+
+    <Fact>
+    Public Sub NadomestokPoVidVozilaSeZacuvuvaIPovtornoOtvora()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskCenVidVoz)(Poraki, SqlStandIn.Meni("a-cen_vidvozila"),
+            Sub(m)
+                ' The lorry: 1500 up to 100 km, 4000 up to 300 km.
+                Vnesi(m, "txtSifra_Vid_Voz", "KAM")
+                Pred = Redovi(m, "lstStavki", "km", "cena")
+                VnesiRed(m, "lstStavki", 2, {"cena"}, {"txtCena"}, {"4200"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra_Vid_Voz", "KAM")
+                Posle = Redovi(m, "lstStavki", "km", "cena")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"100|1500", "300|4000"}, Pred.Select(Function(r) Cisto(r)).ToArray())
+        ' Saved over the stored rows, not added beside them.
+        Assert.Equal({"100|1500", "300|4200"}, Posle.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Contains("EXEC sp_PodigniNisto", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiCenVidVozila @Sifra_Vid_Voz='KAM'", Sql.Log())
+    End Sub
 End Class
