@@ -329,4 +329,75 @@ Public Class ServisTests
         Assert.Equal("000001|Poseta kaj kupuvacot", Procitano)
         Assert.Contains("EXEC SP_ZacuvajDnevnik @IdDnevnik=5, @Sifra_Kup='000001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PlanNaRutaSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskRutiPlan)(Poraki, SqlStandIn.Meni("a-rutiplan"),
+            Sub(m)
+                ' Salesman 71's Monday (1) from today: two clients in visiting order.
+                Vnesi(m, "txtSifra_Pat", "71")
+                Vnesi(m, "txtDenOdNedela", "1")
+                VnesiRed(m, "lstRutiPlan", 1, {"sifkup"}, {"txtSifra_Kup"}, {"000002"})
+                VnesiRed(m, "lstRutiPlan", 2, {"sifkup"}, {"txtSifra_Kup"}, {"000001"})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Pat", "71")
+                Vnesi(m, "txtDenOdNedela", "1")
+                Posle = Redovi(m, "lstRutiPlan", "rbr", "sifkup", "imekup", "adresa")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|000002|Dobavuvac|Ulica 2", "2|000001|Kupuvac|Ulica 1"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajRutiPlan @Sifra_Pat='71', @Datum_Od='" & Date.Today.ToString("yyyy-MM-dd"), Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KomintentiNaPatnikSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKomintPat)(Poraki, SqlStandIn.Meni("a-komintpat"),
+            Sub(m)
+                Vnesi(m, "txtSifPat", "71")
+                VnesiRed(m, "lstKupObj", 1, {"komint"}, {"txtSifKup"}, {"000001"})
+                VnesiRed(m, "lstKupObj", 2, {"komint"}, {"txtSifKup"}, {"000002"})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifPat", "71")
+                Posle = Redovi(m, "lstKupObj", "komint", "imekomint")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"000001|Kupuvac", "000002|Dobavuvac"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajKomintPat @Sifra_Pat='71', @Sifra_Kup='000002'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub MerchandisingPozicijaIVrednostNaLista()
+        Dim Pozicija As String = Nothing, Lista As String = Nothing
+        ' A new position (2, a number up to 10), then a value of the seeded list position 1.
+        Sql.VoEkran(Of WTrgP.MaskMCKatPoz)(Poraki, SqlStandIn.Meni("a-mcpozicii"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "2")
+                Vnesi(m, "txtImeMCPoz", "Facing")
+                Vnesi(m, "txtSkrMCPoz", "FAC")
+                Vnesi(m, "txtTip", "I")
+                Vnesi(m, "txtDozvVredDo", "10")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "2")
+                Pozicija = String.Join("|", {"txtImeMCPoz", "txtSkrMCPoz", "txtTip", "txtDozvVredDo"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+            End Sub)
+        Sql.VoEkran(Of WTrgP.MaskMCLista)(Poraki, SqlStandIn.Meni("a-mclisti"),
+            Sub(m)
+                Vnesi(m, "txtSif_MCPozicija", "1")
+                Vnesi(m, "txtBrMCLista", "3")
+                Vnesi(m, "txtImeMCLista", "Vo visina na oci")
+                Vnesi(m, "txtSkrImeMCLista", "OCI")
+                Vnesi(m, "txtAktiven", "D")
+                Vnesi(m, "txtRbr", "1")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSif_MCPozicija", "1")
+                Vnesi(m, "txtBrMCLista", "3")
+                Lista = String.Join("|", {"txtImeMCLista", "txtRbr", "txtAktiven"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Facing|FAC|I|10.00", Pozicija)
+        Assert.Equal("Vo visina na oci|1|D", Lista)
+        Assert.Contains("EXEC sp_ZacuvajMCLista @Sif_MCPozicija='1', @Br_MCLista=3", Sql.Log())
+    End Sub
 End Class

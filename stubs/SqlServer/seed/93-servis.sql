@@ -107,3 +107,19 @@ ALTER TABLE Dnevnik ADD COLUMN Tip_SlAkt NVARCHAR(10);
 ALTER TABLE Dnevnik ADD COLUMN Opis_Akt NVARCHAR(500);
 ALTER TABLE Dnevnik ADD COLUMN Opis_SlAkt NVARCHAR(500);
 ALTER TABLE Dnevnik ADD COLUMN DodadenOd NVARCHAR(30);
+
+-- Route plans (a-rutiplan, MaskRutiPlan / BazaRutiPlan): a salesman's clients in visiting order
+-- for a weekday (1-7), valid from a date.
+CREATE TABLE RutiPlan (Sifra_Pat NVARCHAR(10), Datum_Od DATE, DenOdNedela NVARCHAR(1), Rbr INT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT);
+
+-- Clients given to salesmen (a-komintpat, MaskKomintPat / BazaKomintPat), with an object of the
+-- client where one is named.
+CREATE TABLE KomintPat (Sifra_Pat NVARCHAR(10), Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT);
+
+-- Merchandising (a-merchandise): the positions a merchandiser records at a client's shop
+-- (a-mcpozicii, MaskMCKatPoz / BazaMCKatPoz; kind I a number within limits, C a value of its
+-- list) and each position's list of values (a-mclisti, MaskMCLista / BazaMCLista).
+CREATE TABLE MCKatPozicija (Sif_MCPozicija INT PRIMARY KEY, ImeMCPozicija NVARCHAR(50), SkrImeMCPozicija NVARCHAR(10), Tip NCHAR(1), DozvVredC NVARCHAR(300), DozvVredNOd DECIMAL(18,2), DozvVredNDo DECIMAL(18,2));
+CREATE VIEW lkp_MCKatPozicija AS SELECT Sif_MCPozicija AS Sifra, ImeMCPozicija AS Ime, SkrImeMCPozicija AS Ime2 FROM MCKatPozicija;
+CREATE TABLE MCLista (Sif_MCPozicija INT, Br_MCLista INT, ImeMCLista NVARCHAR(50), SkrImeMCLista NVARCHAR(10), Rbr INT, Aktiven NCHAR(1), PRIMARY KEY (Sif_MCPozicija, Br_MCLista));
+INSERT INTO MCKatPozicija VALUES (1, 'Polica', 'POL', 'C', '', 0, 0);
