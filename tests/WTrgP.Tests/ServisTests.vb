@@ -400,4 +400,40 @@ Public Class ServisTests
         Assert.Equal("Vo visina na oci|1|D", Lista)
         Assert.Contains("EXEC sp_ZacuvajMCLista @Sif_MCPozicija='1', @Br_MCLista=3", Sql.Log())
     End Sub
+
+    ''' <summary>
+    ''' A code table's screen as a user keeps it: the code and fields typed and saved (add), the
+    ''' code typed again to find it, fields changed and saved (change), found once more; returns
+    ''' the fields as found last, joined by "|".
+    ''' </summary>
+    Private Function DodajNajdiIzmeni(Of T As Form)(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String(), ByVal Novi As String(), ByVal Izmeneti As String()) As String
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(m)
+                For Each Vrednosti As String() In {Novi, Izmeneti}
+                    Vnesi(m, "txtSifra", Sifra)
+                    For i As Integer = 0 To Polinja.Length - 1
+                        If Vrednosti(i) IsNot Nothing Then Vnesi(m, Polinja(i), Vrednosti(i))
+                    Next
+                    Pritisni(m, "cmdPotv")
+                Next
+                Vnesi(m, "txtSifra", Sifra)
+                Procitano = String.Join("|", Polinja.Select(Function(p) SqlStandIn.Kontrola(m, p).Text))
+            End Sub)
+        Return Procitano
+    End Function
+
+    <Fact>
+    Public Sub PodelbaNaKomintentiDodajNajdiIzmeni()
+        ' a-podel_komint: client-type groups, kinds of point of sale, sales channels.
+        Assert.Equal("Golemoprodazba", DodajNajdiIzmeni(Of WTrgP.MaskTipKup)("a-gtipkup", "G1", {"txtIme"}, {"Veleprodazba"}, {"Golemoprodazba"}))
+        Assert.Equal("Market|Supermarket", DodajNajdiIzmeni(Of WTrgP.MaskVidProdObj)("a-vidprodobj", "3", {"txtIme", "txtAltIme"}, {"Market", "Market"}, {Nothing, "Supermarket"}))
+        Assert.Equal("Horeca|Hotels", DodajNajdiIzmeni(Of WTrgP.MaskTipKomint)("a-kanalprod", "4", {"txtIme", "txtAltIme"}, {"Horeka", "Hotels"}, {"Horeca", Nothing}))
+        Assert.Empty(Poraki)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajGTipKup @TipKup='G1', @ImeTipKup='Veleprodazba'", Log)
+        Assert.Contains("EXEC SP_IzmeniGTipKup @TipKup='G1', @ImeTipKup='Golemoprodazba'", Log)
+        Assert.Contains("EXEC SP_IzmeniVidProdObj @Sifra_VPJ='3', @Ime_VPJ='Market', @Alt_Ime_VPJ='Supermarket'", Log)
+        Assert.Contains("EXEC SP_IzmeniTipKomint @Sifra_Tip='4', @ImeTip='Horeca', @Alt_ImeTip='Hotels'", Log)
+    End Sub
 End Class

@@ -123,3 +123,8 @@ CREATE TABLE MCKatPozicija (Sif_MCPozicija INT PRIMARY KEY, ImeMCPozicija NVARCH
 CREATE VIEW lkp_MCKatPozicija AS SELECT Sif_MCPozicija AS Sifra, ImeMCPozicija AS Ime, SkrImeMCPozicija AS Ime2 FROM MCKatPozicija;
 CREATE TABLE MCLista (Sif_MCPozicija INT, Br_MCLista INT, ImeMCLista NVARCHAR(50), SkrImeMCLista NVARCHAR(10), Rbr INT, Aktiven NCHAR(1), PRIMARY KEY (Sif_MCPozicija, Br_MCLista));
 INSERT INTO MCKatPozicija VALUES (1, 'Polica', 'POL', 'C', '', 0, 0);
+
+-- Client-type groups (a-gtipkup, MaskTipKup / BazaGTipKup; the table and its lookup are in
+-- wtrg.sql): the record view sp_PodigniMatic 'GTipKup' reads, and its delete.
+CREATE VIEW Matic_Gtipkup AS SELECT *, TipKup AS Kluc FROM Gtipkup;
+CREATE TRIGGER Matic_Gtipkup_Brisi INSTEAD OF DELETE ON Matic_Gtipkup BEGIN DELETE FROM Gtipkup WHERE TipKup = OLD.Kluc; END;
