@@ -436,4 +436,31 @@ Public Class ServisTests
         Assert.Contains("EXEC SP_IzmeniVidProdObj @Sifra_VPJ='3', @Ime_VPJ='Market', @Alt_Ime_VPJ='Supermarket'", Log)
         Assert.Contains("EXEC SP_IzmeniTipKomint @Sifra_Tip='4', @ImeTip='Horeca', @Alt_ImeTip='Hotels'", Log)
     End Sub
+
+    <Fact>
+    Public Sub PomosniTabeliNaArtikliDodajNajdiIzmeni()
+        ' a-sm-artpom: an assortment, an area, a kind of article by how it is kept.
+        Assert.Equal("Pijaloci", DodajNajdiIzmeni(Of WTrgP.MaskAsortiman)("a-asortiman", "7", {"txtIme"}, {"Pijalok"}, {"Pijaloci"}))
+        Assert.Equal("Sokovi i vodi", DodajNajdiIzmeni(Of WTrgP.MaskOblast)("a-oblast", "8", {"txtIme"}, {"Sokovi"}, {"Sokovi i vodi"}))
+        Assert.Equal("Usluga|N|D|N", DodajNajdiIzmeni(Of WTrgP.MaskTipArtZal)("a-tipartzal", "3", {"txtIme", "txtImaNabCena", "txtImaProdCena", "txtSeVodiZalihaMag"}, {"Usluga", "N", "D", "D"}, {Nothing, Nothing, Nothing, "N"}))
+        Assert.Empty(Poraki)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_IzmeniAsortiman @Sifra_Asort='7', @Ime_Asort='Pijaloci'", Log)
+        Assert.Contains("EXEC sp_IzmeniOblast @Sifra_Oblast='8', @Ime_Oblast='Sokovi i vodi'", Log)
+        Assert.Contains("EXEC sp_IzmeniTipArtZal @Sifra_TipArtZal=3, @Ime_TipArtZal='Usluga', @ImaNabCena='N', @ImaProdCena='D', @SeVodiZalihaMag='N'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub TrosociDodajNajdiIzmeni()
+        ' a-trosok: a cost centre (its unit and capacity are on the screen only in the agriculture
+        ' setup), a kind of cost (its type only in one firm's setup), a fourth kind of cost.
+        Assert.Equal("Magacin", DodajNajdiIzmeni(Of WTrgP.MaskTrosokMesto)("a-trosokmesto", "5", {"txtImeTrosM"}, {"Prodavnica"}, {"Magacin"}))
+        Assert.Equal("Gorivo", DodajNajdiIzmeni(Of WTrgP.MaskTrosokvid)("a-trosokvid", "6", {"txtImeTrosV"}, {"Goriva"}, {"Gorivo"}))
+        Assert.Equal("Rezija", DodajNajdiIzmeni(Of WTrgP.MaskTrosok4Tip)("a-trosok4tip", "9", {"txtIme4Tros"}, {"Rezii"}, {"Rezija"}))
+        Assert.Empty(Poraki)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_IzmeniTrosokMesto @Sifra_TrosM=5, @ImeTrosM='Magacin'", Log)
+        Assert.Contains("EXEC SP_IzmeniTrosokVid @Sifra_TrosV=6, @ImeTrosV='Gorivo'", Log)
+        Assert.Contains("EXEC SP_IzmeniTrosok4Tip @Sifra_4Tros=9, @Ime4Tros='Rezija'", Log)
+    End Sub
 End Class

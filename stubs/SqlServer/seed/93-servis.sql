@@ -128,3 +128,32 @@ INSERT INTO MCKatPozicija VALUES (1, 'Polica', 'POL', 'C', '', 0, 0);
 -- wtrg.sql): the record view sp_PodigniMatic 'GTipKup' reads, and its delete.
 CREATE VIEW Matic_Gtipkup AS SELECT *, TipKup AS Kluc FROM Gtipkup;
 CREATE TRIGGER Matic_Gtipkup_Brisi INSTEAD OF DELETE ON Matic_Gtipkup BEGIN DELETE FROM Gtipkup WHERE TipKup = OLD.Kluc; END;
+
+-- The articles' hierarchy above the groups (a-sm-artpom): assortments (a-asortiman, BazaAsortiman)
+-- and their areas (a-oblast, BazaOblast), and the kinds of article by how they are kept
+-- (a-tipartzal, BazaTipArtZal; KatArt.Sifra_TipArtZal).
+CREATE TABLE Asortiman (Sifra_Asort INT PRIMARY KEY, Ime_Asort NVARCHAR(100));
+CREATE VIEW lkp_Asortiman AS SELECT Sifra_Asort AS Sifra, Ime_Asort AS Ime, '' AS Ime2 FROM Asortiman;
+CREATE TABLE Oblast (Sifra_Oblast INT PRIMARY KEY, Ime_Oblast NVARCHAR(100), Sifra_Asort INT);
+CREATE VIEW lkp_Oblast AS SELECT Sifra_Oblast AS Sifra, Ime_Oblast AS Ime, '' AS Ime2 FROM Oblast;
+CREATE TABLE TipArtZal (
+    Sifra_TipArtZal INT PRIMARY KEY, Ime_TipArtZal NVARCHAR(20), ImaNabCena NCHAR(1), ImaProdCena NCHAR(1),
+    SeVodiZalihaMag NCHAR(1), SeVodiZalihaProd NCHAR(1), SeVodiZalihaRez1 NCHAR(1), SeVodiZalihaRez2 NCHAR(1)
+);
+CREATE VIEW lkp_TipArtZal AS SELECT Sifra_TipArtZal AS Sifra, Ime_TipArtZal AS Ime, '' AS Ime2 FROM TipArtZal;
+
+-- Cost code tables (a-trosok): cost centres (a-trosokmesto, BazaTrosokMesto), kinds of cost
+-- (a-trosokvid, BazaTrosokVid) and the fourth kinds (a-trosok4tip, BazaTrosok4Tip), read through
+-- sp_PodigniMatic and removed through SP_BrisiMatic.
+CREATE TABLE TrosokMesto (Sifra_TrosM INT PRIMARY KEY, ImeTrosM NVARCHAR(30), Sifra_OE INT, Kapacitet DECIMAL(18,2), EdMera NVARCHAR(10), Vid INT, Navodnuvanje NVARCHAR(1));
+CREATE VIEW lkp_TrosokMesto AS SELECT Sifra_TrosM AS Sifra, ImeTrosM AS Ime, '' AS Ime2 FROM TrosokMesto;
+CREATE VIEW Matic_TrosokMesto AS SELECT *, Sifra_TrosM AS Kluc FROM TrosokMesto;
+CREATE TRIGGER Matic_TrosokMesto_Brisi INSTEAD OF DELETE ON Matic_TrosokMesto BEGIN DELETE FROM TrosokMesto WHERE Sifra_TrosM = OLD.Kluc; END;
+CREATE TABLE TrosokVid (Sifra_TrosV INT PRIMARY KEY, ImeTrosV NVARCHAR(30), Tip NCHAR(1));
+CREATE VIEW lkp_TrosokVid AS SELECT Sifra_TrosV AS Sifra, ImeTrosV AS Ime, '' AS Ime2 FROM TrosokVid;
+CREATE VIEW Matic_TrosokVid AS SELECT *, Sifra_TrosV AS Kluc FROM TrosokVid;
+CREATE TRIGGER Matic_TrosokVid_Brisi INSTEAD OF DELETE ON Matic_TrosokVid BEGIN DELETE FROM TrosokVid WHERE Sifra_TrosV = OLD.Kluc; END;
+CREATE TABLE Trosok4Tip (Sifra_4Tros INT PRIMARY KEY, Ime4Tros NVARCHAR(50));
+CREATE VIEW lkp_Trosok4Tip AS SELECT Sifra_4Tros AS Sifra, Ime4Tros AS Ime, '' AS Ime2 FROM Trosok4Tip;
+CREATE VIEW Matic_Trosok4Tip AS SELECT *, Sifra_4Tros AS Kluc FROM Trosok4Tip;
+CREATE TRIGGER Matic_Trosok4Tip_Brisi INSTEAD OF DELETE ON Matic_Trosok4Tip BEGIN DELETE FROM Trosok4Tip WHERE Sifra_4Tros = OLD.Kluc; END;
