@@ -463,4 +463,21 @@ Public Class ServisTests
         Assert.Contains("EXEC SP_IzmeniTrosokVid @Sifra_TrosV=6, @ImeTrosV='Gorivo'", Log)
         Assert.Contains("EXEC SP_IzmeniTrosok4Tip @Sifra_4Tros=9, @Ime4Tros='Rezija'", Log)
     End Sub
+
+    <Fact>
+    Public Sub RegionNaKomintentiDodajNajdiIzmeni()
+        ' a-sm-kompom: a region of clients (its towns, a-grad, are kept already).
+        Assert.Equal("Istocen region", DodajNajdiIzmeni(Of WTrgP.MaskRegion)("a-gregion", "4", {"txtIme"}, {"Istok"}, {"Istocen region"}))
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_ZacuvajGRegion @Sifra_Reg='4', @ImeRegion='Istok'", Sql.Log())
+        Assert.Contains("EXEC SP_IzmeniGRegion @Sifra_Reg='4', @ImeRegion='Istocen region'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub LokacijaNaProdazbaDodajNajdiIzmeni()
+        ' a-sm-orgpom: a location of sale of the org units, with its group.
+        Assert.Equal("Trgovski centar|TC", DodajNajdiIzmeni(Of WTrgP.MaskLokOrg)("a-lokorg", "2", {"txtIme", "txtGrpLokOrg"}, {"Centar", "TC"}, {"Trgovski centar", Nothing}))
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_IzmeniLokOrg @Sifra_LokOrg=2, @ImeLokOrg='Trgovski centar', @GrpLokOrg='TC'", Sql.Log())
+    End Sub
 End Class

@@ -157,3 +157,7 @@ CREATE TABLE Trosok4Tip (Sifra_4Tros INT PRIMARY KEY, Ime4Tros NVARCHAR(50));
 CREATE VIEW lkp_Trosok4Tip AS SELECT Sifra_4Tros AS Sifra, Ime4Tros AS Ime, '' AS Ime2 FROM Trosok4Tip;
 CREATE VIEW Matic_Trosok4Tip AS SELECT *, Sifra_4Tros AS Kluc FROM Trosok4Tip;
 CREATE TRIGGER Matic_Trosok4Tip_Brisi INSTEAD OF DELETE ON Matic_Trosok4Tip BEGIN DELETE FROM Trosok4Tip WHERE Sifra_4Tros = OLD.Kluc; END;
+
+-- Locations of sale of the org units (a-lokorg, MaskLokOrg / BazaLokOrg; OrgEd.Sifra_LokOrg).
+CREATE TABLE LokOrg (Sifra_LokOrg INT PRIMARY KEY, ImeLokOrg NVARCHAR(100), GrpLokOrg NVARCHAR(20));
+CREATE VIEW lkp_LokOrg AS SELECT Sifra_LokOrg AS Sifra, ImeLokOrg AS Ime, GrpLokOrg AS Ime2 FROM LokOrg;
