@@ -266,4 +266,27 @@ Public Class MenadzmentTests
             End Sub)
         Assert.Equal({"000002 500.00"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub CallSheetNaKupuvacotGoPokazuvaKupenoto()
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        ' Unit 94, first without a client (the program asks for one), then client 000002 over all
+        ' dates: the unit's one invoice sold it 10 l of 002001 at 50 through salesman 71.
+        VoMaska(Of WTrgP.PodgManRep)("a-man_CallSheet",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "94"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                SqlStandIn.Kontrola(p, "txtKup").Focus()
+                Vnesi(p, Keys.Tab, "000002")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " " & CDec(r.Cells("Iznos").Value).ToString("0.00") & " " & r.Cells("PoslDatum").Value)
+            End Sub)
+        Assert.Equal({"Vn komint"}, Poraki)
+        Assert.Contains("EXEC sp_ProdPo_Komint_Obj @Sifra_Obj=NULL, @Sifra_Kup='000002'", Sql.Log())
+        Assert.Equal({"002001 10 500.00 2025-09-15"}, Redovi)
+        ' The header names the client, its salesman and its address.
+        Assert.Contains("000002 Dobavuvac", Zaglavie)
+        Assert.Contains("Patnik Sever", Zaglavie)
+    End Sub
 End Class
