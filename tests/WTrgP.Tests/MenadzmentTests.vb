@@ -289,4 +289,21 @@ Public Class MenadzmentTests
         Assert.Contains("000002 Dobavuvac", Zaglavie)
         Assert.Contains("Patnik Sever", Zaglavie)
     End Sub
+
+    <Fact>
+    Public Sub ProdazbaPoPeriodPoArtikliOdZacuvaniteFakturi()
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        ' a-izvestai_pp, sales in a period (a-prod_period) of unit 94 over all dates: its one
+        ' invoice, 10 l of 002001 at 50 with 5 % tax.
+        VoMaska(Of WTrgP.PodgProdArt)("a-prod_period",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "94"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " " & CDec(r.Cells("Iznos").Value).ToString("0.00") & " " & CDec(r.Cells("IznosSoDanok").Value).ToString("0.00"))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_ProdPoArt @Sifra_OE=94,", Sql.Log())
+        Assert.Equal({"002001 10 500.00 525.00"}, Redovi)
+    End Sub
 End Class
