@@ -306,4 +306,21 @@ Public Class MenadzmentTests
         Assert.Contains("EXEC sp_ProdPoArt @Sifra_OE=94,", Sql.Log())
         Assert.Equal({"002001 10 500.00 525.00"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub SostavNaGotoviJadenjaOdZacuvaniteNormativi()
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        ' a-kafana, composition of ready meals (a-pr_sostav) of article 003001: its stored bill,
+        ' 0.4 of flour 001001 and 0.02 of sugar 001002 for one piece.
+        VoMaska(Of WTrgP.PodgPrSostav)("a-pr_sostav",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtArtOd").Focus()
+                Vnesi(p, Keys.Tab, "003001")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & r.Cells("Sifra_Sur").Value & " " & CDec(r.Cells("Ima_Kolic").Value).ToString("0.00") & " " & CDec(r.Cells("Cena").Value).ToString("0.00") & " " & CDec(r.Cells("Vrednost").Value).ToString("0.00"))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PregledSostavGSostav @Sifra_Oe=NULL, @Artikal_Od='003001', @Artikal_Do='003001'", Sql.Log())
+        Assert.Equal({"003001 001001 0.40 38.50 15.40", "003001 001002 0.02 45.00 0.90"}, Redovi)
+    End Sub
 End Class
