@@ -480,4 +480,38 @@ Public Class ServisTests
         Assert.Empty(Poraki)
         Assert.Contains("EXEC SP_IzmeniLokOrg @Sifra_LokOrg=2, @ImeLokOrg='Trgovski centar', @GrpLokOrg='TC'", Sql.Log())
     End Sub
+
+    ''' <summary>The review grid the screen opened, its rows as the given columns joined by " " (closed after reading).</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub AvtoServisPregledNaNaloziPoFaza()
+        Dim Otvoreni As String() = Nothing, Zatvoreni As String() = Nothing
+        ' The car service toolbar's intake (a-autoauto) lists unit 94's open orders; its closing
+        ' (a-servis_auto-zatv), with closed orders only, the closed one.
+        For Each Kod As String In {"a-autoauto", "a-servis_auto-zatv"}
+            Sql.VoEkran(Of WTrgP.PodgAutoInter)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "94")
+                    If Kod = "a-servis_auto-zatv" Then
+                        CType(SqlStandIn.Kontrola(p, "chOtvoreni"), CheckBox).Checked = False
+                        CType(SqlStandIn.Kontrola(p, "chZatvoreni"), CheckBox).Checked = True
+                    End If
+                    Pritisni(p, "cmdPrikazi")
+                    Dim Redovi As String() = RedoviNaPregled("Broj_RabN", "Sifra_Kup", "ImeKlient", "Sifra_Proiz", "Garancija")
+                    If Kod = "a-autoauto" Then Otvoreni = Redovi Else Zatvoreni = Redovi
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 000001 Marko 002001 N"}, Otvoreni)
+        Assert.Equal({"2 000001 Ana 002001 D"}, Zatvoreni)
+        Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=94, @DatumOtv_Od=NULL, @DatumOtv_Do=NULL, @Sifra_Kup=NULL, @PodGarancija='S', @Otv_Zatv='Z'", Sql.Log())
+    End Sub
 End Class

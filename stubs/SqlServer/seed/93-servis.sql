@@ -161,3 +161,10 @@ CREATE TRIGGER Matic_Trosok4Tip_Brisi INSTEAD OF DELETE ON Matic_Trosok4Tip BEGI
 -- Locations of sale of the org units (a-lokorg, MaskLokOrg / BazaLokOrg; OrgEd.Sifra_LokOrg).
 CREATE TABLE LokOrg (Sifra_LokOrg INT PRIMARY KEY, ImeLokOrg NVARCHAR(100), GrpLokOrg NVARCHAR(20));
 CREATE VIEW lkp_LokOrg AS SELECT Sifra_LokOrg AS Sifra, ImeLokOrg AS Ime, GrpLokOrg AS Ime2 FROM LokOrg;
+
+-- Service work orders of unit 94 (seed/94-menadzment.sql) for the car service toolbar's review
+-- (a-autoauto .. a-servis_auto-zatv, sp_Pregl_RabNal_Servis): 94/1 a car of client 000001 taken in
+-- and still open, 94/2 one under guarantee, closed.
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Zatv, Opis, Sifra_Kup, ImeKlient, Garancija, Sifra_Proiz, Pomosen)
+VALUES (94, 1, '2026-12-03 00:00:00', NULL, 'Zamena na kocnici', '000001', 'Marko', 'N', '002001', 'N'),
+       (94, 2, '2026-12-04 00:00:00', '2026-12-05 00:00:00', 'Servis po garancija', '000001', 'Ana', 'D', '002001', 'N');
