@@ -329,4 +329,189 @@ Public Class ServisTests
         Assert.Equal("000001|Poseta kaj kupuvacot", Procitano)
         Assert.Contains("EXEC SP_ZacuvajDnevnik @IdDnevnik=5, @Sifra_Kup='000001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PlanNaRutaSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskRutiPlan)(Poraki, SqlStandIn.Meni("a-rutiplan"),
+            Sub(m)
+                ' Salesman 71's Monday (1) from today: two clients in visiting order.
+                Vnesi(m, "txtSifra_Pat", "71")
+                Vnesi(m, "txtDenOdNedela", "1")
+                VnesiRed(m, "lstRutiPlan", 1, {"sifkup"}, {"txtSifra_Kup"}, {"000002"})
+                VnesiRed(m, "lstRutiPlan", 2, {"sifkup"}, {"txtSifra_Kup"}, {"000001"})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Pat", "71")
+                Vnesi(m, "txtDenOdNedela", "1")
+                Posle = Redovi(m, "lstRutiPlan", "rbr", "sifkup", "imekup", "adresa")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|000002|Dobavuvac|Ulica 2", "2|000001|Kupuvac|Ulica 1"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajRutiPlan @Sifra_Pat='71', @Datum_Od='" & Date.Today.ToString("yyyy-MM-dd"), Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KomintentiNaPatnikSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKomintPat)(Poraki, SqlStandIn.Meni("a-komintpat"),
+            Sub(m)
+                Vnesi(m, "txtSifPat", "71")
+                VnesiRed(m, "lstKupObj", 1, {"komint"}, {"txtSifKup"}, {"000001"})
+                VnesiRed(m, "lstKupObj", 2, {"komint"}, {"txtSifKup"}, {"000002"})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifPat", "71")
+                Posle = Redovi(m, "lstKupObj", "komint", "imekomint")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"000001|Kupuvac", "000002|Dobavuvac"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajKomintPat @Sifra_Pat='71', @Sifra_Kup='000002'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub MerchandisingPozicijaIVrednostNaLista()
+        Dim Pozicija As String = Nothing, Lista As String = Nothing
+        ' A new position (2, a number up to 10), then a value of the seeded list position 1.
+        Sql.VoEkran(Of WTrgP.MaskMCKatPoz)(Poraki, SqlStandIn.Meni("a-mcpozicii"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "2")
+                Vnesi(m, "txtImeMCPoz", "Facing")
+                Vnesi(m, "txtSkrMCPoz", "FAC")
+                Vnesi(m, "txtTip", "I")
+                Vnesi(m, "txtDozvVredDo", "10")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "2")
+                Pozicija = String.Join("|", {"txtImeMCPoz", "txtSkrMCPoz", "txtTip", "txtDozvVredDo"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+            End Sub)
+        Sql.VoEkran(Of WTrgP.MaskMCLista)(Poraki, SqlStandIn.Meni("a-mclisti"),
+            Sub(m)
+                Vnesi(m, "txtSif_MCPozicija", "1")
+                Vnesi(m, "txtBrMCLista", "3")
+                Vnesi(m, "txtImeMCLista", "Vo visina na oci")
+                Vnesi(m, "txtSkrImeMCLista", "OCI")
+                Vnesi(m, "txtAktiven", "D")
+                Vnesi(m, "txtRbr", "1")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSif_MCPozicija", "1")
+                Vnesi(m, "txtBrMCLista", "3")
+                Lista = String.Join("|", {"txtImeMCLista", "txtRbr", "txtAktiven"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Facing|FAC|I|10.00", Pozicija)
+        Assert.Equal("Vo visina na oci|1|D", Lista)
+        Assert.Contains("EXEC sp_ZacuvajMCLista @Sif_MCPozicija='1', @Br_MCLista=3", Sql.Log())
+    End Sub
+
+    ''' <summary>
+    ''' A code table's screen as a user keeps it: the code and fields typed and saved (add), the
+    ''' code typed again to find it, fields changed and saved (change), found once more; returns
+    ''' the fields as found last, joined by "|".
+    ''' </summary>
+    Private Function DodajNajdiIzmeni(Of T As Form)(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String(), ByVal Novi As String(), ByVal Izmeneti As String()) As String
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(m)
+                For Each Vrednosti As String() In {Novi, Izmeneti}
+                    Vnesi(m, "txtSifra", Sifra)
+                    For i As Integer = 0 To Polinja.Length - 1
+                        If Vrednosti(i) IsNot Nothing Then Vnesi(m, Polinja(i), Vrednosti(i))
+                    Next
+                    Pritisni(m, "cmdPotv")
+                Next
+                Vnesi(m, "txtSifra", Sifra)
+                Procitano = String.Join("|", Polinja.Select(Function(p) SqlStandIn.Kontrola(m, p).Text))
+            End Sub)
+        Return Procitano
+    End Function
+
+    <Fact>
+    Public Sub PodelbaNaKomintentiDodajNajdiIzmeni()
+        ' a-podel_komint: client-type groups, kinds of point of sale, sales channels.
+        Assert.Equal("Golemoprodazba", DodajNajdiIzmeni(Of WTrgP.MaskTipKup)("a-gtipkup", "G1", {"txtIme"}, {"Veleprodazba"}, {"Golemoprodazba"}))
+        Assert.Equal("Market|Supermarket", DodajNajdiIzmeni(Of WTrgP.MaskVidProdObj)("a-vidprodobj", "3", {"txtIme", "txtAltIme"}, {"Market", "Market"}, {Nothing, "Supermarket"}))
+        Assert.Equal("Horeca|Hotels", DodajNajdiIzmeni(Of WTrgP.MaskTipKomint)("a-kanalprod", "4", {"txtIme", "txtAltIme"}, {"Horeka", "Hotels"}, {"Horeca", Nothing}))
+        Assert.Empty(Poraki)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_ZacuvajGTipKup @TipKup='G1', @ImeTipKup='Veleprodazba'", Log)
+        Assert.Contains("EXEC SP_IzmeniGTipKup @TipKup='G1', @ImeTipKup='Golemoprodazba'", Log)
+        Assert.Contains("EXEC SP_IzmeniVidProdObj @Sifra_VPJ='3', @Ime_VPJ='Market', @Alt_Ime_VPJ='Supermarket'", Log)
+        Assert.Contains("EXEC SP_IzmeniTipKomint @Sifra_Tip='4', @ImeTip='Horeca', @Alt_ImeTip='Hotels'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub PomosniTabeliNaArtikliDodajNajdiIzmeni()
+        ' a-sm-artpom: an assortment, an area, a kind of article by how it is kept.
+        Assert.Equal("Pijaloci", DodajNajdiIzmeni(Of WTrgP.MaskAsortiman)("a-asortiman", "7", {"txtIme"}, {"Pijalok"}, {"Pijaloci"}))
+        Assert.Equal("Sokovi i vodi", DodajNajdiIzmeni(Of WTrgP.MaskOblast)("a-oblast", "8", {"txtIme"}, {"Sokovi"}, {"Sokovi i vodi"}))
+        Assert.Equal("Usluga|N|D|N", DodajNajdiIzmeni(Of WTrgP.MaskTipArtZal)("a-tipartzal", "3", {"txtIme", "txtImaNabCena", "txtImaProdCena", "txtSeVodiZalihaMag"}, {"Usluga", "N", "D", "D"}, {Nothing, Nothing, Nothing, "N"}))
+        Assert.Empty(Poraki)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_IzmeniAsortiman @Sifra_Asort='7', @Ime_Asort='Pijaloci'", Log)
+        Assert.Contains("EXEC sp_IzmeniOblast @Sifra_Oblast='8', @Ime_Oblast='Sokovi i vodi'", Log)
+        Assert.Contains("EXEC sp_IzmeniTipArtZal @Sifra_TipArtZal=3, @Ime_TipArtZal='Usluga', @ImaNabCena='N', @ImaProdCena='D', @SeVodiZalihaMag='N'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub TrosociDodajNajdiIzmeni()
+        ' a-trosok: a cost centre (its unit and capacity are on the screen only in the agriculture
+        ' setup), a kind of cost (its type only in one firm's setup), a fourth kind of cost.
+        Assert.Equal("Magacin", DodajNajdiIzmeni(Of WTrgP.MaskTrosokMesto)("a-trosokmesto", "5", {"txtImeTrosM"}, {"Prodavnica"}, {"Magacin"}))
+        Assert.Equal("Gorivo", DodajNajdiIzmeni(Of WTrgP.MaskTrosokvid)("a-trosokvid", "6", {"txtImeTrosV"}, {"Goriva"}, {"Gorivo"}))
+        Assert.Equal("Rezija", DodajNajdiIzmeni(Of WTrgP.MaskTrosok4Tip)("a-trosok4tip", "9", {"txtIme4Tros"}, {"Rezii"}, {"Rezija"}))
+        Assert.Empty(Poraki)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_IzmeniTrosokMesto @Sifra_TrosM=5, @ImeTrosM='Magacin'", Log)
+        Assert.Contains("EXEC SP_IzmeniTrosokVid @Sifra_TrosV=6, @ImeTrosV='Gorivo'", Log)
+        Assert.Contains("EXEC SP_IzmeniTrosok4Tip @Sifra_4Tros=9, @Ime4Tros='Rezija'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub RegionNaKomintentiDodajNajdiIzmeni()
+        ' a-sm-kompom: a region of clients (its towns, a-grad, are kept already).
+        Assert.Equal("Istocen region", DodajNajdiIzmeni(Of WTrgP.MaskRegion)("a-gregion", "4", {"txtIme"}, {"Istok"}, {"Istocen region"}))
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_ZacuvajGRegion @Sifra_Reg='4', @ImeRegion='Istok'", Sql.Log())
+        Assert.Contains("EXEC SP_IzmeniGRegion @Sifra_Reg='4', @ImeRegion='Istocen region'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub LokacijaNaProdazbaDodajNajdiIzmeni()
+        ' a-sm-orgpom: a location of sale of the org units, with its group.
+        Assert.Equal("Trgovski centar|TC", DodajNajdiIzmeni(Of WTrgP.MaskLokOrg)("a-lokorg", "2", {"txtIme", "txtGrpLokOrg"}, {"Centar", "TC"}, {"Trgovski centar", Nothing}))
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_IzmeniLokOrg @Sifra_LokOrg=2, @ImeLokOrg='Trgovski centar', @GrpLokOrg='TC'", Sql.Log())
+    End Sub
+
+    ''' <summary>The review grid the screen opened, its rows as the given columns joined by " " (closed after reading).</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub AvtoServisPregledNaNaloziPoFaza()
+        Dim Otvoreni As String() = Nothing, Zatvoreni As String() = Nothing
+        ' The car service toolbar's intake (a-autoauto) lists unit 94's open orders; its closing
+        ' (a-servis_auto-zatv), with closed orders only, the closed one.
+        For Each Kod As String In {"a-autoauto", "a-servis_auto-zatv"}
+            Sql.VoEkran(Of WTrgP.PodgAutoInter)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "94")
+                    If Kod = "a-servis_auto-zatv" Then
+                        CType(SqlStandIn.Kontrola(p, "chOtvoreni"), CheckBox).Checked = False
+                        CType(SqlStandIn.Kontrola(p, "chZatvoreni"), CheckBox).Checked = True
+                    End If
+                    Pritisni(p, "cmdPrikazi")
+                    Dim Redovi As String() = RedoviNaPregled("Broj_RabN", "Sifra_Kup", "ImeKlient", "Sifra_Proiz", "Garancija")
+                    If Kod = "a-autoauto" Then Otvoreni = Redovi Else Zatvoreni = Redovi
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 000001 Marko 002001 N"}, Otvoreni)
+        Assert.Equal({"2 000001 Ana 002001 D"}, Zatvoreni)
+        Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=94, @DatumOtv_Od=NULL, @DatumOtv_Do=NULL, @Sifra_Kup=NULL, @PodGarancija='S', @Otv_Zatv='Z'", Sql.Log())
+    End Sub
 End Class

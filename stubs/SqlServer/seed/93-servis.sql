@@ -107,3 +107,64 @@ ALTER TABLE Dnevnik ADD COLUMN Tip_SlAkt NVARCHAR(10);
 ALTER TABLE Dnevnik ADD COLUMN Opis_Akt NVARCHAR(500);
 ALTER TABLE Dnevnik ADD COLUMN Opis_SlAkt NVARCHAR(500);
 ALTER TABLE Dnevnik ADD COLUMN DodadenOd NVARCHAR(30);
+
+-- Route plans (a-rutiplan, MaskRutiPlan / BazaRutiPlan): a salesman's clients in visiting order
+-- for a weekday (1-7), valid from a date.
+CREATE TABLE RutiPlan (Sifra_Pat NVARCHAR(10), Datum_Od DATE, DenOdNedela NVARCHAR(1), Rbr INT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT);
+
+-- Clients given to salesmen (a-komintpat, MaskKomintPat / BazaKomintPat), with an object of the
+-- client where one is named.
+CREATE TABLE KomintPat (Sifra_Pat NVARCHAR(10), Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT);
+
+-- Merchandising (a-merchandise): the positions a merchandiser records at a client's shop
+-- (a-mcpozicii, MaskMCKatPoz / BazaMCKatPoz; kind I a number within limits, C a value of its
+-- list) and each position's list of values (a-mclisti, MaskMCLista / BazaMCLista).
+CREATE TABLE MCKatPozicija (Sif_MCPozicija INT PRIMARY KEY, ImeMCPozicija NVARCHAR(50), SkrImeMCPozicija NVARCHAR(10), Tip NCHAR(1), DozvVredC NVARCHAR(300), DozvVredNOd DECIMAL(18,2), DozvVredNDo DECIMAL(18,2));
+CREATE VIEW lkp_MCKatPozicija AS SELECT Sif_MCPozicija AS Sifra, ImeMCPozicija AS Ime, SkrImeMCPozicija AS Ime2 FROM MCKatPozicija;
+CREATE TABLE MCLista (Sif_MCPozicija INT, Br_MCLista INT, ImeMCLista NVARCHAR(50), SkrImeMCLista NVARCHAR(10), Rbr INT, Aktiven NCHAR(1), PRIMARY KEY (Sif_MCPozicija, Br_MCLista));
+INSERT INTO MCKatPozicija VALUES (1, 'Polica', 'POL', 'C', '', 0, 0);
+
+-- Client-type groups (a-gtipkup, MaskTipKup / BazaGTipKup; the table and its lookup are in
+-- wtrg.sql): the record view sp_PodigniMatic 'GTipKup' reads, and its delete.
+CREATE VIEW Matic_Gtipkup AS SELECT *, TipKup AS Kluc FROM Gtipkup;
+CREATE TRIGGER Matic_Gtipkup_Brisi INSTEAD OF DELETE ON Matic_Gtipkup BEGIN DELETE FROM Gtipkup WHERE TipKup = OLD.Kluc; END;
+
+-- The articles' hierarchy above the groups (a-sm-artpom): assortments (a-asortiman, BazaAsortiman)
+-- and their areas (a-oblast, BazaOblast), and the kinds of article by how they are kept
+-- (a-tipartzal, BazaTipArtZal; KatArt.Sifra_TipArtZal).
+CREATE TABLE Asortiman (Sifra_Asort INT PRIMARY KEY, Ime_Asort NVARCHAR(100));
+CREATE VIEW lkp_Asortiman AS SELECT Sifra_Asort AS Sifra, Ime_Asort AS Ime, '' AS Ime2 FROM Asortiman;
+CREATE TABLE Oblast (Sifra_Oblast INT PRIMARY KEY, Ime_Oblast NVARCHAR(100), Sifra_Asort INT);
+CREATE VIEW lkp_Oblast AS SELECT Sifra_Oblast AS Sifra, Ime_Oblast AS Ime, '' AS Ime2 FROM Oblast;
+CREATE TABLE TipArtZal (
+    Sifra_TipArtZal INT PRIMARY KEY, Ime_TipArtZal NVARCHAR(20), ImaNabCena NCHAR(1), ImaProdCena NCHAR(1),
+    SeVodiZalihaMag NCHAR(1), SeVodiZalihaProd NCHAR(1), SeVodiZalihaRez1 NCHAR(1), SeVodiZalihaRez2 NCHAR(1)
+);
+CREATE VIEW lkp_TipArtZal AS SELECT Sifra_TipArtZal AS Sifra, Ime_TipArtZal AS Ime, '' AS Ime2 FROM TipArtZal;
+
+-- Cost code tables (a-trosok): cost centres (a-trosokmesto, BazaTrosokMesto), kinds of cost
+-- (a-trosokvid, BazaTrosokVid) and the fourth kinds (a-trosok4tip, BazaTrosok4Tip), read through
+-- sp_PodigniMatic and removed through SP_BrisiMatic.
+CREATE TABLE TrosokMesto (Sifra_TrosM INT PRIMARY KEY, ImeTrosM NVARCHAR(30), Sifra_OE INT, Kapacitet DECIMAL(18,2), EdMera NVARCHAR(10), Vid INT, Navodnuvanje NVARCHAR(1));
+CREATE VIEW lkp_TrosokMesto AS SELECT Sifra_TrosM AS Sifra, ImeTrosM AS Ime, '' AS Ime2 FROM TrosokMesto;
+CREATE VIEW Matic_TrosokMesto AS SELECT *, Sifra_TrosM AS Kluc FROM TrosokMesto;
+CREATE TRIGGER Matic_TrosokMesto_Brisi INSTEAD OF DELETE ON Matic_TrosokMesto BEGIN DELETE FROM TrosokMesto WHERE Sifra_TrosM = OLD.Kluc; END;
+CREATE TABLE TrosokVid (Sifra_TrosV INT PRIMARY KEY, ImeTrosV NVARCHAR(30), Tip NCHAR(1));
+CREATE VIEW lkp_TrosokVid AS SELECT Sifra_TrosV AS Sifra, ImeTrosV AS Ime, '' AS Ime2 FROM TrosokVid;
+CREATE VIEW Matic_TrosokVid AS SELECT *, Sifra_TrosV AS Kluc FROM TrosokVid;
+CREATE TRIGGER Matic_TrosokVid_Brisi INSTEAD OF DELETE ON Matic_TrosokVid BEGIN DELETE FROM TrosokVid WHERE Sifra_TrosV = OLD.Kluc; END;
+CREATE TABLE Trosok4Tip (Sifra_4Tros INT PRIMARY KEY, Ime4Tros NVARCHAR(50));
+CREATE VIEW lkp_Trosok4Tip AS SELECT Sifra_4Tros AS Sifra, Ime4Tros AS Ime, '' AS Ime2 FROM Trosok4Tip;
+CREATE VIEW Matic_Trosok4Tip AS SELECT *, Sifra_4Tros AS Kluc FROM Trosok4Tip;
+CREATE TRIGGER Matic_Trosok4Tip_Brisi INSTEAD OF DELETE ON Matic_Trosok4Tip BEGIN DELETE FROM Trosok4Tip WHERE Sifra_4Tros = OLD.Kluc; END;
+
+-- Locations of sale of the org units (a-lokorg, MaskLokOrg / BazaLokOrg; OrgEd.Sifra_LokOrg).
+CREATE TABLE LokOrg (Sifra_LokOrg INT PRIMARY KEY, ImeLokOrg NVARCHAR(100), GrpLokOrg NVARCHAR(20));
+CREATE VIEW lkp_LokOrg AS SELECT Sifra_LokOrg AS Sifra, ImeLokOrg AS Ime, GrpLokOrg AS Ime2 FROM LokOrg;
+
+-- Service work orders of unit 94 (seed/94-menadzment.sql) for the car service toolbar's review
+-- (a-autoauto .. a-servis_auto-zatv, sp_Pregl_RabNal_Servis): 94/1 a car of client 000001 taken in
+-- and still open, 94/2 one under guarantee, closed.
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Zatv, Opis, Sifra_Kup, ImeKlient, Garancija, Sifra_Proiz, Pomosen)
+VALUES (94, 1, '2026-12-03 00:00:00', NULL, 'Zamena na kocnici', '000001', 'Marko', 'N', '002001', 'N'),
+       (94, 2, '2026-12-04 00:00:00', '2026-12-05 00:00:00', 'Servis po garancija', '000001', 'Ana', 'D', '002001', 'N');
