@@ -111,8 +111,8 @@ CREATE VIEW lkp_TrosokMesto AS SELECT Sifra_TrosM AS Sifra, ImeTrosM AS Ime, '' 
 CREATE VIEW Matic_TrosokMesto AS SELECT *, Sifra_TrosM AS Kluc FROM TrosokMesto;
 CREATE TRIGGER Matic_TrosokMesto_Brisi INSTEAD OF DELETE ON Matic_TrosokMesto BEGIN DELETE FROM TrosokMesto WHERE Sifra_TrosM = OLD.Kluc; END;
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
-    ('004001', 'Telinja zivi', 'kg', '002', '000001', 'M', 'D', 'D', 1, 0, 0, 0, 0, 0, 0);
-INSERT INTO Divizii (Sifra_Div, ImeDiv, Sifra_Art, Sledna_Div) VALUES (81, 'Telinja', '004001', 82), (82, 'Junci', '004001', NULL);
+    ('007001', 'Telinja zivi', 'kg', '002', '000001', 'M', 'D', 'D', 1, 0, 0, 0, 0, 0, 0);
+INSERT INTO Divizii (Sifra_Div, ImeDiv, Sifra_Art, Sledna_Div) VALUES (81, 'Telinja', '007001', 82), (82, 'Junci', '007001', NULL);
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
     (75, 'Priplod', 10, 'PRIPLOD', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 12),
     (76, 'Izlez grla', 10, 'IZLEZ GRLA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'N', 'N', 12);

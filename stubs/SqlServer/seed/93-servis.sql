@@ -145,10 +145,7 @@ CREATE VIEW lkp_TipArtZal AS SELECT Sifra_TipArtZal AS Sifra, Ime_TipArtZal AS I
 -- Cost code tables (a-trosok): cost centres (a-trosokmesto, BazaTrosokMesto), kinds of cost
 -- (a-trosokvid, BazaTrosokVid) and the fourth kinds (a-trosok4tip, BazaTrosok4Tip), read through
 -- sp_PodigniMatic and removed through SP_BrisiMatic.
-CREATE TABLE TrosokMesto (Sifra_TrosM INT PRIMARY KEY, ImeTrosM NVARCHAR(30), Sifra_OE INT, Kapacitet DECIMAL(18,2), EdMera NVARCHAR(10), Vid INT, Navodnuvanje NVARCHAR(1));
-CREATE VIEW lkp_TrosokMesto AS SELECT Sifra_TrosM AS Sifra, ImeTrosM AS Ime, '' AS Ime2 FROM TrosokMesto;
-CREATE VIEW Matic_TrosokMesto AS SELECT *, Sifra_TrosM AS Kluc FROM TrosokMesto;
-CREATE TRIGGER Matic_TrosokMesto_Brisi INSTEAD OF DELETE ON Matic_TrosokMesto BEGIN DELETE FROM TrosokMesto WHERE Sifra_TrosM = OLD.Kluc; END;
+-- TrosokMesto with its lookup and Matic_ views: 91-planiranje.sql.
 CREATE TABLE TrosokVid (Sifra_TrosV INT PRIMARY KEY, ImeTrosV NVARCHAR(30), Tip NCHAR(1));
 CREATE VIEW lkp_TrosokVid AS SELECT Sifra_TrosV AS Sifra, ImeTrosV AS Ime, '' AS Ime2 FROM TrosokVid;
 CREATE VIEW Matic_TrosokVid AS SELECT *, Sifra_TrosV AS Kluc FROM TrosokVid;
