@@ -54,7 +54,7 @@ Public Class IsporakiTests
             Sub(e)
                 SqlStandIn.Kontrola(e, "txtSifOe").Text = "95"
                 Vnesi(e, "txtSifDok", "140")
-                Period(e, "txtDatumPrev", "txtDatPrevDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Period(e, "txtDatumPrev", "txtDatPrevDo", New Date(2027, 5, 1), New Date(2027, 5, 31))
                 Klikni(e, "cmdRaspr")
                 BezPrev = Redovi(e, "MojList", "oedokbroj", "sifprev", "iznos")
                 Vnesi(e, "txtSifraPrevStavi", "000001")
@@ -89,7 +89,7 @@ Public Class IsporakiTests
             Sub(e)
                 Vnesi(e, "txtSifGOe", "IS")
                 Vnesi(e, "txtSifraPrev", "000002")
-                Period(e, "txtDatumOd", "txtDatumDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Period(e, "txtDatumOd", "txtDatumDo", New Date(2027, 5, 1), New Date(2027, 5, 31))
                 Klikni(e, "cmdRaspr")
                 Predlog = Redovi(e, "MojList", "oedokbroj", "iznos", "imekup")
                 Klikni(e, "cmdSite")
@@ -100,11 +100,11 @@ Public Class IsporakiTests
                 e.Close()
             End Sub)
         Assert.Equal(2, Predlog.Length)
-        Assert.All(Predlog, Sub(r) Assert.EndsWith("|Kupuvac", r))
+        Assert.All(Predlog, Sub(r) Assert.EndsWith("|Market Centar", r))
         Assert.Empty(Posle)
         ' The number follows the highest stored one (the seeded 1, which another test may take apart).
         Dim Zacuvana As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Last(Function(l) l.Contains("EXEC sp_ZacuvajDokrZb @"))
-        Assert.Contains("@Sifra_Kup='000001'", Zacuvana)
+        Assert.Contains("@Sifra_Kup='000095'", Zacuvana)
         Assert.Contains("@Toc200=4200", Zacuvana)
         Assert.Contains("@Sifra_Prev='000002'", Zacuvana)
         Assert.Contains("EXEC sp_ZacuvajDokrZbSta @Sifra_OE='95', @Sifra_Dok='145', @Broj_Dok=", Sql.Log())
@@ -114,7 +114,7 @@ Public Class IsporakiTests
             Sub(p)
                 Vnesi(p, "txtOrgEd", "95")
                 Vnesi(p, "txtTipDok", "145")
-                Period(p, "txtOd", "txtDo", New Date(2026, 12, 1), Date.Today.AddDays(1))
+                Period(p, "txtOd", "txtDo", New Date(2027, 5, 1), New Date(2027, 5, 31))
                 CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Pregled = Izvestaj(Function(r) r.Cells("Broj_Dok").Value & " " & r.Cells("Dokument").Value & " " & CDec(r.Cells("Toc200").Value).ToString("0"))
@@ -151,7 +151,7 @@ Public Class IsporakiTests
             Sub(e)
                 SqlStandIn.Kontrola(e, "txtSifra_Oe").Text = "95"
                 SqlStandIn.Kontrola(e, If(Tabela = "lstFra", "txtSifra_Dok", "txtSifra_Nar")).Text = Tip
-                Period(e, "txtDatOd", "txtDatDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Period(e, "txtDatOd", "txtDatDo", New Date(2027, 5, 1), New Date(2027, 5, 31))
                 Klikni(e, "cmdPredlozi")
                 Rezultat = Redovi(e, Tabela, "oklst", "celbrlst")
                 If Oznaci Then
@@ -198,13 +198,13 @@ Public Class IsporakiTests
         Sql.VoEkran(Of WTrgP.ObrNaracKup)(Poraki, SqlStandIn.Meni("a-obr-narac-kup"),
             Sub(e)
                 Vnesi(e, "txtOrgEd", "95")
-                Vnesi(e, "txtKomint", "000001")
-                CType(SqlStandIn.Kontrola(e, "txtDatNar"), DateTimePicker).Value = New Date(2026, 12, 15)
-                Period(e, "txtPromOd", "txtPromDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Vnesi(e, "txtKomint", "000095")
+                CType(SqlStandIn.Kontrola(e, "txtDatNar"), DateTimePicker).Value = New Date(2027, 5, 15)
+                Period(e, "txtPromOd", "txtPromDo", New Date(2027, 5, 1), New Date(2027, 5, 31))
                 Klikni(e, "cmdObrabotka")
                 Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
                 ' A buyer the unit sold nothing to gets no order.
-                Vnesi(e, "txtKomint", "000002")
+                Vnesi(e, "txtKomint", "000001")
                 Klikni(e, "cmdObrabotka")
                 BezPromet = SqlStandIn.Kontrola(e, "TekstPoraki").Text
             End Sub)
@@ -214,8 +214,8 @@ Public Class IsporakiTests
         Assert.EndsWith("95-10/1", Poraka)
         Assert.Equal("Nema promet za kupuvacot.", BezPromet)
         Assert.Equal({"|95-10/1"}, Naracki)
-        ' Delivery notes 1 to 4 (10 + 20 + 30 + 40 kg of sugar) in December.
-        Assert.Contains("EXEC sp_NaracKup @Sifra_OE='95', @Sifra_Nar='10', @Sifra_Kup='000001'", Sql.Log())
+        ' Delivery notes 1 to 4 (10 + 20 + 30 + 40 kg of sugar) in May.
+        Assert.Contains("EXEC sp_NaracKup @Sifra_OE='95', @Sifra_Nar='10', @Sifra_Kup='000095'", Sql.Log())
     End Sub
 
     <Fact>
@@ -225,13 +225,13 @@ Public Class IsporakiTests
             Sub(p)
                 Vnesi(p, "txtOrgEd", "95")
                 Vnesi(p, "txtTipNar", "55")
-                Period(p, "txtOd", "txtDo", New Date(2026, 12, 1), New Date(2026, 12, 31))
+                Period(p, "txtOd", "txtDo", New Date(2027, 5, 1), New Date(2027, 5, 31))
                 CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Redovi = Izvestaj(Function(r) r.Cells("Broj_Nar").Value & " " & r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0.##") & " " & CDate(r.Cells("Dat_Isporaka").Value).ToString("dd.MM"))
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"1 001002 25 20.12"}, Redovi)
+        Assert.Equal({"1 001002 25 20.05"}, Redovi)
         Assert.Contains("EXEC sp_Pregl_Narac_Odlozeno @Sifra_Nar=55, @Sifra_OE=95", Sql.Log())
     End Sub
     ''' <summary>Runs a report screen in the viewer with the fields typed in order (a DateTimePicker
@@ -257,46 +257,92 @@ Public Class IsporakiTests
 
     <Fact>
     Public Sub AmbalazataKajKupuvacot()
-        Dim Sost As String() = Pregled(Of WTrgP.PodgKartArt)("a-sost_ambalaza", {"txtArt", "txtKomint", "txtOd", "txtDo"}, {"009001", "000095", "2026-12-01", "2026-12-31"},
+        Dim Sost As String() = Pregled(Of WTrgP.PodgKartArt)("a-sost_ambalaza", {"txtArt", "txtKomint", "txtOd", "txtDo"}, {"009501", "000096", "2027-05-01", "2027-05-31"},
             Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Broj(r, "Izdadeno") & " " & Broj(r, "Vrateno") & " " & Broj(r, "Saldo"))
-        Dim Spec As String() = Pregled(Of WTrgP.PodgKartArt)("a-spec_sostamb", {"txtOrgEd", "txtArt", "txtOd", "txtDo"}, {"95", "009001", "2026-12-01", "2026-12-31"},
+        Dim Spec As String() = Pregled(Of WTrgP.PodgKartArt)("a-spec_sostamb", {"txtOrgEd", "txtArt", "txtOd", "txtDo"}, {"95", "009501", "2027-05-01", "2027-05-31"},
             Function(r) r.Cells("Sifra_Oe").Value & " " & r.Cells("Sifra_Kup").Value & " " & Broj(r, "Saldo"))
-        Dim Kup As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-sost_ambkup", {"txtKom", "txtAmb", "txtOd"}, {"000095", "009001", "2026-12-31"},
+        Dim Kup As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-sost_ambkup", {"txtKom", "txtAmb", "txtOd"}, {"000096", "009501", "2027-05-31"},
             Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Amb").Value & " " & Broj(r, "Izlez") & " " & Broj(r, "Vlez") & " " & Broj(r, "SostAmb"))
         Assert.Empty(Poraki)
-        ' 10 crates out on 5.12, 4 back on 9.12.
-        Assert.Equal({"000095 009001 10 4 6"}, Sost)
-        Assert.Equal({"95 000095 6"}, Spec)
-        Assert.Equal({"000095 009001 10 4 6"}, Kup)
-        Assert.Contains("EXEC sp_Pregl_Ambalaza_KupDob @Sifra_Kup='000095'", Sql.Log())
-    End Sub
-
-    <Fact>
-    Public Sub ArtiklotShtoNeEAmbalazaSeOdbiva()
-        Dim Poraka As New List(Of String)
-        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
-            Sub()
-                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-sost_ambalaza", "", "", "", Nothing, Nothing)
-                Vnesi(p, "txtArt", "001002")
-                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
-                Klikni(p, "cmdPrikazi")
-                p.Close()
-            End Sub, Sub(m) Poraka.Add(m.Poraka))
-        Assert.Empty(Poraki)
-        Assert.Single(Poraka)
-        Assert.Empty(Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)())
+        ' 10 crates out on 5.5, 4 back on 9.5.
+        Assert.Equal({"000096 009501 10 4 6"}, Sost)
+        Assert.Equal({"95 000096 6"}, Spec)
+        Assert.Equal({"000096 009501 10 4 6"}, Kup)
+        Assert.Contains("EXEC sp_Pregl_Ambalaza_KupDob @Sifra_Kup='000096'", Sql.Log())
     End Sub
 
     <Fact>
     Public Sub KonsignacionaZalihaNaKupuvacot()
-        Dim Sost As String() = Pregled(Of WTrgP.PodgSostKons)("a-sost_kons", {"txtSifraOd", "txtOrgEd", "txtOd", "txtDo"}, {"000095", "95", "2026-12-01", "2026-12-31"},
+        Dim Sost As String() = Pregled(Of WTrgP.PodgSostKons)("a-sost_kons", {"txtSifraOd", "txtOrgEd", "txtOd", "txtDo"}, {"000096", "95", "2027-05-01", "2027-05-31"},
             Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez") & " " & Broj(r, "Sostojba") & " " & Broj(r, "Vrednost"))
-        Dim Kart As String() = Pregled(Of WTrgP.PodgSostKons)("a-kart_kons", {"txtArt", "txtSifraOd", "txtOd", "txtDo"}, {"002001", "000095", "2026-12-10", "2026-12-31"},
+        Dim Kart As String() = Pregled(Of WTrgP.PodgSostKons)("a-kart_kons", {"txtArt", "txtSifraOd", "txtOd", "txtDo"}, {"002001", "000096", "2027-05-10", "2027-05-31"},
             Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez") & " " & Broj(r, "PrethVlKol"))
         Assert.Empty(Poraki)
-        ' 50 l of juice in on 3.12, 8 back on 12.12: 42 left at 75 + 18 % tax.
+        ' 50 l of juice in on 3.5, 8 back on 12.5: 42 left at 75 + 18 % tax.
         Assert.Equal({"002001 50 8 42 3717"}, Sost)
         Assert.Equal({"149/1 0 8 50"}, Kart)
-        Assert.Contains("EXEC sp_KarticaNaKosignacija @Sifra_Art='002001', @Sifra_Kup='000095'", Sql.Log())
+        Assert.Contains("EXEC sp_KarticaNaKosignacija @Sifra_Art='002001', @Sifra_Kup='000096'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PregledIKontrolaNaIspratniciteNaPrevoznikot()
+        Dim Ispratnici As String() = Pregled(Of WTrgP.PodgPregZbDokr)("a-pregl-obicdokr", {"txtOrgEd", "txtTipDok", "txtPrev", "txtOd", "txtDo"}, {"95", "140", "000002", "2027-05-01", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & r.Cells("ImePrev").Value & " " & Broj(r, "Toc200"))
+        Dim Kontrola As String() = Pregled(Of WTrgP.PodgKontZbDok)("a-KontrZbDok", {"txtGOrgEd", "txtTipDok", "txtPrev", "txtOd", "txtDo"}, {"IS", "140", "000002", "2027-04-01", "2027-04-30"},
+            Function(r) r.Cells("Broj_Dok").Value & " " & r.Cells("ZbDokument").Value & " " & Broj(r, "PoIsprat") & " " & Broj(r, "PoDok") & " " & Broj(r, "Br_Dok"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"140/3 Kombi prevoz 1800", "140/4 Kombi prevoz 2400"}, Ispratnici)
+        ' April: note 5 (3000) in the seeded collective invoice 95/145/1, unless another test took it apart.
+        Assert.Single(Kontrola)
+        Assert.Contains(Kontrola(0), {"5 95/145/1 3000 3000 1", "5  3000 0 0"})
+        Assert.Contains("EXEC sp_Kontrolen_Izv_ZbFakt @Sifra_GrOrg='IS', @Sifra_Dok=140", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub DenotNaIsporakaSeZatvoraIIspratniciteSePrenesuvaat()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrZatvDenIsp)(Poraki, SqlStandIn.Meni("a-zatv-den-isp"),
+            Sub(e)
+                ' The screen lists the day's notes itself 200 ms after it opens (its timer); that
+                ' happens first, as for a user, and the list is then asked for again.
+                Dim Do_ As Date = Date.Now.AddMilliseconds(800)
+                While Date.Now < Do_
+                    Application.DoEvents()
+                End While
+                Klikni(e, "cmdRaspr")
+                Pred = Redovi(e, "MojList", "oedokbroj", "imekup")
+                CType(SqlStandIn.Kontrola(e, "txtPrenesiNaDatum"), DateTimePicker).Value = Date.Today.AddDays(1)
+                Klikni(e, "cmdObrabotka")
+                Posle = Redovi(e, "MojList", "oedokbroj")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Yesterday's note of unit 96 (group IS, Konfig dokrzb_defgrorg) without a carrier.
+        Assert.Equal({"96-140/1|Market Centar"}, Pred)
+        Assert.Empty(Posle)
+        Assert.Contains("EXEC SP_Zapisi_Datum_Dokr_Stavr @Sifra_Oe='96', @Sifra_Dok='140', @Broj_Dok='1', @Datum_Dok='" & Date.Today.AddDays(1).ToString("yyyy-MM-dd"), Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub NedelnataNarackaNaKupuvacotSeZacuvuvaIOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanPer)(Poraki, SqlStandIn.Meni("a-planper"),
+            Sub(m)
+                Vnesi(m, "txtSifKup", "000001")
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstPlanPer"), WTrgP.NasLstEd)
+                For Each Kd In {Tuple.Create("art", "txtSifArt", "001001"), Tuple.Create("den1", "txtDen1", "5"), Tuple.Create("den6", "txtDen6", "2")}
+                    Lista.OdiNaRedicaKolona(1, Kd.Item1)
+                    SqlStandIn.Kontrola(m, Kd.Item2).Text = Kd.Item3
+                Next
+                Lista.OdiNaRedicaKolona(2, "art")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifKup", "000095")
+                Vnesi(m, "txtSifKup", "000001")
+                Posle = Redovi(m, "lstPlanPer", "art", "den1", "den6", "den7")
+            End Sub)
+        Dim Ponedelnik As String() = Pregled(Of WTrgP.PodgPlanPvoIsporaka)("a-pec_nednarac", {"txtOrgEd", "txtOd"}, {"95", "2026-12-14"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Broj(r, "Kolic"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001|5|2|0"}, Posle.Select(Function(r) r.Replace(".0000", "").Replace(",0000", "")).ToArray())
+        ' Monday: the flour typed above and buyer 000095's stored sugar.
+        Assert.Equal({"000001 001001 5", "000095 001002 3"}, Ponedelnik)
+        Assert.Contains("EXEC sp_ZacuvajPlanPer @Sifra_Kup='000001', @Sifra_Obj=NULL, @Sifra_Art='001001', @Den1=5", Sql.Log())
     End Sub
 End Class

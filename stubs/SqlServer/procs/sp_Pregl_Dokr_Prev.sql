@@ -5,7 +5,7 @@
 -- @Sifra_Pat and @Smena narrow them further. Weight and volume from the items' articles.
 SELECT d.DokrID AS DokrId, d.Sifra_oe, d.Sifra_dok AS Sifra_Dok, d.Broj_dok AS Broj_Dok, d.Datum_dok AS Datum_Dok,
        d.Toc200, d.Sifra_Kup, d.Sifra_Obj, k.ImeKup, '' AS ImeObj, IFNULL(g.ImeGrad, k.SMesto) AS ImeGrad,
-       k.Adresa, d.Sifra_Pat, IFNULL(k1.Ime_1K, '') AS Ime_1K, d.Sifra_Prev, p.ImePrev, IFNULL(d.Opis, '') AS Opis,
+       k.Adresa, d.Sifra_Pat, IFNULL(k1.Ime_1K, '') AS Ime_1K, IFNULL(d.Broj_nal, 0) AS Broj_Nal, d.Sifra_Prev, p.ImePrev, IFNULL(d.Opis, '') AS Opis,
        IFNULL((SELECT SUM(s.Kolic * IFNULL(a.tezina, 0)) FROM Stavr s LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art WHERE s.DokrID = d.DokrID), 0) AS Tezina,
        IFNULL((SELECT SUM(s.Kolic * IFNULL(a.Volumen, 0)) FROM Stavr s LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art WHERE s.DokrID = d.DokrID), 0) AS Volumen
 FROM Dokr d
