@@ -214,7 +214,7 @@ Public Class IsporakiTests
         Assert.EndsWith("95-10/1", Poraka)
         Assert.Equal("Nema promet za kupuvacot.", BezPromet)
         Assert.Equal({"|95-10/1"}, Naracki)
-        ' Delivery notes 1 to 4 (10 + 20 + 30 + 40 kg of sugar) in May.
+        ' Delivery notes 1 to 4 (10 + 20 + 30 + 40 loaves) in May.
         Assert.Contains("EXEC sp_NaracKup @Sifra_OE='95', @Sifra_Nar='10', @Sifra_Kup='000095'", Sql.Log())
     End Sub
 
@@ -231,7 +231,7 @@ Public Class IsporakiTests
                 Redovi = Izvestaj(Function(r) r.Cells("Broj_Nar").Value & " " & r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0.##") & " " & CDate(r.Cells("Dat_Isporaka").Value).ToString("dd.MM"))
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"1 001002 25 20.05"}, Redovi)
+        Assert.Equal({"1 009502 25 20.05"}, Redovi)
         Assert.Contains("EXEC sp_Pregl_Narac_Odlozeno @Sifra_Nar=55, @Sifra_OE=95", Sql.Log())
     End Sub
     ''' <summary>Runs a report screen in the viewer with the fields typed in order (a DateTimePicker
@@ -275,13 +275,13 @@ Public Class IsporakiTests
     Public Sub KonsignacionaZalihaNaKupuvacot()
         Dim Sost As String() = Pregled(Of WTrgP.PodgSostKons)("a-sost_kons", {"txtSifraOd", "txtOrgEd", "txtOd", "txtDo"}, {"000096", "95", "2027-05-01", "2027-05-31"},
             Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez") & " " & Broj(r, "Sostojba") & " " & Broj(r, "Vrednost"))
-        Dim Kart As String() = Pregled(Of WTrgP.PodgSostKons)("a-kart_kons", {"txtArt", "txtSifraOd", "txtOd", "txtDo"}, {"002001", "000096", "2027-05-10", "2027-05-31"},
+        Dim Kart As String() = Pregled(Of WTrgP.PodgSostKons)("a-kart_kons", {"txtArt", "txtSifraOd", "txtOd", "txtDo"}, {"009503", "000096", "2027-05-10", "2027-05-31"},
             Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez") & " " & Broj(r, "PrethVlKol"))
         Assert.Empty(Poraki)
-        ' 50 l of juice in on 3.5, 8 back on 12.5: 42 left at 75 + 18 % tax.
-        Assert.Equal({"002001 50 8 42 3717"}, Sost)
+        ' 50 l of apple juice in on 3.5, 8 back on 12.5: 42 left at 75 + 18 % tax.
+        Assert.Equal({"009503 50 8 42 3717"}, Sost)
         Assert.Equal({"149/1 0 8 50"}, Kart)
-        Assert.Contains("EXEC sp_KarticaNaKosignacija @Sifra_Art='002001', @Sifra_Kup='000096'", Sql.Log())
+        Assert.Contains("EXEC sp_KarticaNaKosignacija @Sifra_Art='009503', @Sifra_Kup='000096'", Sql.Log())
     End Sub
     <Fact>
     Public Sub PregledIKontrolaNaIspratniciteNaPrevoznikot()
@@ -341,8 +341,8 @@ Public Class IsporakiTests
             Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Broj(r, "Kolic"))
         Assert.Empty(Poraki)
         Assert.Equal({"001001|5|2|0"}, Posle.Select(Function(r) r.Replace(".0000", "").Replace(",0000", "")).ToArray())
-        ' Monday: the flour typed above and buyer 000095's stored sugar.
-        Assert.Equal({"000001 001001 5", "000095 001002 3"}, Ponedelnik)
+        ' Monday: the flour typed above and buyer 000095's stored bread.
+        Assert.Equal({"000001 001001 5", "000095 009502 3"}, Ponedelnik)
         Assert.Contains("EXEC sp_ZacuvajPlanPer @Sifra_Kup='000001', @Sifra_Obj=NULL, @Sifra_Art='001001', @Den1=5", Sql.Log())
     End Sub
 End Class

@@ -9,6 +9,11 @@ VALUES (95, 'Isporaka', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena) VALUES
     ('000095', 'Market Centar', 'Ulica 95', 'Skopje', '', '4030000000095', 'D', '1'),
     ('000096', 'Market Sever', 'Ulica 96', 'Skopje', '', '4030000000096', 'D', '1');
+-- The articles of this part (kept out of the other areas' stock and sales): bread 009502 and apple
+-- juice 009503.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('009502', 'Leb beli 500g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 45, 45, 60, 60, 60, 60),
+    ('009503', 'Sok jabolko 1l', 'l', '001', '000002', 'M', 'D', 'D', 1, 50, 50, 75, 75, 75, 75);
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, ZaedPlanCeni) VALUES ('IS', 'Isporaka', 'D', 'N');
 CREATE TABLE IF NOT EXISTS SGrOrg (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_OE INT);
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('IS', 95);
@@ -43,7 +48,7 @@ CREATE TABLE DokrZb (
 );
 CREATE TABLE DokrZbSta (Sifra_OE INT, Sifra_Dok INT, Broj_Dok INT, Rbr INT, DokrID INT);
 
--- Delivery notes of sugar to buyer 000095 (10 kg at 60 a number, tax B 5 % in the price), dated
+-- Delivery notes of bread 009502 to buyer 000095 (10 loaves at 60 a number, tax B 5 % in the price), dated
 -- April and May 2027, a period no other part sells in: 1 and 2
 -- without a carrier (a-zb-mark-prev), 3 and 4 carried by 000002 and not yet invoiced
 -- (a-zb-prev-form), 5 carried by 000002 and gathered into the stored collective invoice 95/145/1.
@@ -54,7 +59,7 @@ VALUES (95, 140, 1, 'I', '1', '000095', NULL, '2027-05-10', 'D', 1, 600, 28.57, 
        (95, 140, 4, 'I', '1', '000095', '000002', '2027-05-14', 'D', 1, 2400, 114.29, 15, 'Ispratnica 4', 0),
        (95, 140, 5, 'I', '1', '000095', '000002', '2027-04-20', 'D', 1, 3000, 142.86, 15, 'Ispratnica 5', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
-SELECT DokrID, 95, '140', Broj_dok, 1, Datum_dok, '001002', '000095', 'I', Broj_dok * 10, 60, 60, 60, 45, 5, '002', 0, 'D'
+SELECT DokrID, 95, '140', Broj_dok, 1, Datum_dok, '009502', '000095', 'I', Broj_dok * 10, 60, 60, 60, 45, 5, '002', 0, 'D'
 FROM Dokr WHERE Sifra_oe = 95 AND Sifra_dok = 140;
 INSERT INTO DokrZb (Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Rok_Dosp, Sifra_Kup, Kasa, Kto, Toc200, Danok1, Danok2, Sifra_Prev, Datum_Ispor)
 VALUES (95, 145, 1, '2027-04-20', 15, '000095', 0, '1200', 3000, 0, 142.86, '000002', '2027-04-21');
@@ -63,19 +68,19 @@ SELECT 95, 145, 1, 1, DokrID FROM Dokr WHERE Sifra_oe = 95 AND Sifra_dok = 140 A
 UPDATE Dokr SET DokrZbId = (SELECT DokrZbID FROM DokrZb WHERE Sifra_OE = 95 AND Sifra_Dok = 145 AND Broj_Dok = 1)
 WHERE Sifra_oe = 95 AND Sifra_dok = 140 AND Broj_dok = 5;
 
--- Buyer 000095's order 95/55/1 of 25 kg of sugar, taken 14.5.2027 for delivery on 20.5.2027
+-- Buyer 000095's order 95/55/1 of 25 loaves of bread, taken 14.5.2027 for delivery on 20.5.2027
 -- (a-obrspremnar sends it for preparation, a-pnar_odloz_ispor lists it as deferred), and the invoice
 -- 95/10/1 still open for delivery (a-obrzatvfri closes it).
 INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Dat_Isporaka, Toc200, DanDokCena, DanMagCena, Kurs)
 VALUES (95, 55, 1, '000095', '2027-05-14', '2027-05-20', '2027-05-20', 1500, 'D', 'N', 1);
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
-SELECT NarID, 1, '001002', 25, 60, 60, 5, '002', 0, 'D', 'N', 'kg' FROM Naracki WHERE Sifra_oe = 95 AND Sifra_nar = 55 AND Broj_nar = 1;
+SELECT NarID, 1, '009502', 25, 60, 60, 5, '002', 0, 'D', 'N', 'kg' FROM Naracki WHERE Sifra_oe = 95 AND Sifra_nar = 55 AND Broj_nar = 1;
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis, Pec_Fisc)
 VALUES (95, 10, 1, 'I', '1', '000095', '2027-05-14', 'D', 1, 900, 'Faktura za isporaka', 0);
 
 -- Packaging deposit (a-ambalaza, a-pregledi_amb) and consignment stock (a-izv_kons) of buyer 000096:
 -- crates 009501 (a packaging article: Drugo5 2) issued on type 146 and returned on type 147;
--- juice 002001 sent into the buyer's consignment store on type 148 and returned on type 149
+-- apple juice 009503 sent into the buyer's consignment store on type 148 and returned on type 149
 -- (TipDok 'S', the consignment store).
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Drugo5) VALUES
     ('009501', 'Gajba plasticna', 'kom', '001', '000002', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, 2);
@@ -98,7 +103,7 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Dat
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, 95, d.Sifra_dok, 1, 1, d.Datum_dok, i.Art, '000096', d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 18, '001', 0, 'D'
 FROM Dokr d JOIN (SELECT 146 AS Dok, '009501' AS Art, 10 AS Kolic, 100 AS Cena UNION ALL SELECT 147, '009501', 4, 100
-                  UNION ALL SELECT 148, '002001', 50, 75 UNION ALL SELECT 149, '002001', 8, 75) i ON i.Dok = d.Sifra_dok
+                  UNION ALL SELECT 148, '009503', 50, 75 UNION ALL SELECT 149, '009503', 8, 75) i ON i.Dok = d.Sifra_dok
 WHERE d.Sifra_oe = 95 AND d.Broj_dok = 1;
 
 -- Closing the delivery day (a-zatv-den-isp): unit 96 of group IS keeps a delivery note without a
@@ -113,11 +118,11 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Dat
 VALUES (96, 140, 1, 'I', '1', '000095', date('now', 'localtime', '-1 day'), 'D', 1, 120, 'Ispratnica na denot', 0);
 
 -- Standing weekly orders (a-planper, BazaPlanPer): a buyer's (and its outlet's) quantities of an
--- article for each day of the week (Den1 Monday ... Den7 Sunday). Buyer 000095 takes 3 kg of
--- sugar on Mondays and Thursdays.
+-- article for each day of the week (Den1 Monday ... Den7 Sunday). Buyer 000095 takes 3 loaves of
+-- bread on Mondays and Thursdays.
 CREATE TABLE PlanPer (
     Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     Den1 DECIMAL DEFAULT 0, Den2 DECIMAL DEFAULT 0, Den3 DECIMAL DEFAULT 0, Den4 DECIMAL DEFAULT 0, Den5 DECIMAL DEFAULT 0,
     Den6 DECIMAL DEFAULT 0, Den7 DECIMAL DEFAULT 0, Den8 DECIMAL DEFAULT 0, Den9 DECIMAL DEFAULT 0, Den10 DECIMAL DEFAULT 0
 );
-INSERT INTO PlanPer (Sifra_Kup, Sifra_Obj, Sifra_Art, Den1, Den4) VALUES ('000095', NULL, '001002', 3, 3);
+INSERT INTO PlanPer (Sifra_Kup, Sifra_Obj, Sifra_Art, Den1, Den4) VALUES ('000095', NULL, '009502', 3, 3);
