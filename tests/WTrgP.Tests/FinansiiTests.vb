@@ -436,10 +436,11 @@ Public Class FinansiiTests
     <Fact>
     Public Sub FinOdobrenijaSeGenerirajatIOtvoraat()
         Dim Poraka As String = "", Rezultat As String = "", Otvoreno As String = "", Stavki As New List(Of String)
+        Dim Pecateno As List(Of String) = Nothing, Analitika As List(Of String) = Nothing
         VoProgram(Sub(g)
                       Dim o As WTrgP.ObrOdobrenija = Otvori(Of WTrgP.ObrOdobrenija)(g, "a-vnes_finodb")
-                      ' Payments of December; not printed.
-                      CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                      ' Payments from November on; not printed.
+                      CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 11, 1)
                       Vnesi(o, "txtPecOdob", "N")
                       ' The mistake: the processing started without the account.
                       Vnesi(o, "txtKto", "") : Kopce(o, "cmdObrabotka")
@@ -454,6 +455,11 @@ Public Class FinansiiTests
                       For r As Integer = 1 To l.BrojNaRedici
                           If l.Pole("brdok", r) <> "" Then Stavki.Add(l.Pole("brdok", r) & "|" & l.Pole("izndok", r) & "|" & l.Pole("nezatv", r))
                       Next
+                      ' Printed on the screen (a-pec_finodb) and in the approvals' analytics of this year (a-anal_finodb).
+                      Dim p As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-pec_finodb")
+                      Vnesi(p, "txtOrgEd", "1") : Vnesi(p, "txtSifraDok", "311") : Vnesi(p, "txtBrDok", "1") : Kopce(p, "cmdPrikazi") : Pecateno = Izvestaj()
+                      Dim a As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-anal_finodb")
+                      Kopce(a, "cmdPrikazi") : Analitika = Izvestaj()
                   End Sub, "Prodolzi")
 
         Assert.Equal("MORA DA SE VNESE KONTO", Poraka)
@@ -465,6 +471,9 @@ Public Class FinansiiTests
         Assert.Contains("@AnID_Fak=21, @POsn=18, @Proc_Odobr=5, @Iznos_Fra=1180.00, @AnID_Upl=22", Log)
         Assert.Equal("000003|1200|-59.00|-9.00", Otvoreno)
         Assert.Equal({"2-801/90|1180|1180"}, Stavki.Select(Function(s) s.Replace(".00", "")).ToArray())
+        ' The printed approval: the invoice 2-801/90 of 1180 at 18% VAT, 5% of it 59 with 9 VAT.
+        Assert.Equal({"1|311|1|F-190|2|801|90|11/02/2026 00:00:00|1180.00|18.00|5.00|59|9"}, Pecateno)
+        Assert.Equal({"000003|Partner GmbH|1|311|1|12/15/2026 00:00:00|-59|-9|2|801|90|F-190|1180.00|5.00"}, Analitika)
     End Sub
 
 End Class

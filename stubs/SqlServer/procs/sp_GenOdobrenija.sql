@@ -6,7 +6,7 @@
 -- the buyer's percentage (Spec_Rabat), sorted by buyer.
 SELECT f.Sifra_Kup, p.AnID AS AnID_Upl, f.AnID AS AnID_Fak, f.Sifra_OE AS Sifra_OEF, f.Sifra_Dok AS Sifra_DokF,
        f.Broj_Dok AS Broj_DokF, p.Datum_Dok AS Datum_Upl, f.Datum_Dok AS Datum_Fak, f.Rok, f.Dolzi AS Iznos_Fak,
-       CASE WHEN f.Danok1 <> 0 AND f.Dolzi <> f.Danok1 THEN ROUND(f.Danok1 * 100 / (f.Dolzi - f.Danok1), 2) ELSE 0 END AS POsn1,
+       CASE WHEN f.Danok1 <> 0 AND f.Dolzi <> f.Danok1 THEN ROUND(f.Danok1 * 100.0 / (f.Dolzi - f.Danok1), 2) ELSE 0 END AS POsn1,
        0 AS POsn2, f.Dolzi AS Osn1, 0 AS Osn2, IFNULL(k.Uces, 0) AS Spec_Rabat, IFNULL(k.Uces, 0) AS ProcOdobr,
        f.Plateno_Dolzi AS Izn_Plat
 FROM FinDok f

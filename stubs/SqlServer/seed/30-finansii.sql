@@ -273,26 +273,30 @@ UPDATE Komint SET Ziro = '210-0000000022-22', Banka = 'Stopanska banka' WHERE Si
 -- Exchange differences (ObrKursniRazl a-kursnirazl): the foreign buyer 000003 with an export
 -- invoice of 100 EUR (currency 978) at the rate 61.3, 6130 den. on 1200; at the exchange list's
 -- 61.5 (KrsVaznost, seed/94) it is worth 6150. The differences are documents of the types 809
--- (buyers) and 810 (suppliers), in currency, outside the stock.
+-- (buyers) and 810 (suppliers), in currency, outside the stock. The documents of 000003 are of
+-- November, in a journal type of their own (40), so December's lists and journal 10 stay as they were.
+INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal) VALUES (40, 'Nalog za izvoz', 'D', 'N');
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (40, 1, '2026-11-01');
+INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('40', '1');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('000003', 'Partner GmbH', 'Hauptstrasse 1', 'Wien', '', '', 'D');
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
     (805, 'Izvozna faktura', 10, 'FAKTURA', 'N', 'D', '+', 'I', '1', '1', 'D', 'N', 'N', 'N', '1200'),
     (809, 'Kursni razliki kupuvaci', 10, 'KURSNI RAZLIKI', 'N', 'D', '+', 'I', '1', '1', 'D', 'N', 'N', 'N', '1200'),
     (810, 'Kursni razliki dobavuvaci', 10, 'KURSNI RAZLIKI', 'N', 'D', '+', 'V', '1', '2', 'D', 'N', 'N', 'N', '2200');
 INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Kurs, KojaVal, Datum_Dok, Rok, Opis) VALUES
-    (20, 1, 805, 1, 'E-1', 10, 1, '2026-12-01', '1200', '1', '000003', 6130, 0, 100, 61.3, '978', '2026-11-20', 30, 'Izvoz');
+    (20, 1, 805, 1, 'E-1', 40, 1, '2026-11-01', '1200', '1', '000003', 6130, 0, 100, 61.3, '978', '2026-11-20', 30, 'Izvoz');
 
 -- Financial approvals (ObrOdobrenija a-vnes_finodb, MaskFinOdobr a-poed-vnes_finodb): a credit of
 -- the client's percentage (Komint.Uces) on an invoice paid in full within its term, as a document
 -- of type 311 (SifDokOdob's default) whose items (StaOdobr) name the invoices it is given for.
--- Buyer 000003 takes 5%: invoice F-190 of 1180 (180 VAT) of 12-01 due in 30 days, paid on 12-10,
+-- Buyer 000003 takes 5%: invoice F-190 of 1180 (180 VAT) of 11-02 due in 30 days, paid on 11-20,
 -- both of unit 2 (so unit 1's next document numbers stay as the other jobs expect).
 UPDATE Komint SET Uces = 5 WHERE Sifra_Kup = '000003';
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
     (311, 'Finansisko odobrenie', 10, 'FINANSISKO ODOBRENIE', 'N', 'N', '-', 'V', '1', '1', 'D', 'N', 'N', 'D', '1200');
 INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis) VALUES
-    (21, 2, 801, 90, 'F-190', 10, 1, '2026-12-01', '1200', '1', '000003', 1180, 0, '2026-12-01', 30, 180, 'Faktura 190'),
-    (22, 2, 803, 90, '', 10, 1, '2026-12-01', '1200', '1', '000003', 0, 1180, '2026-12-10', 0, 0, 'Uplata po F-190');
+    (21, 2, 801, 90, 'F-190', 40, 1, '2026-11-01', '1200', '1', '000003', 1180, 0, '2026-11-02', 30, 180, 'Faktura 190'),
+    (22, 2, 803, 90, '', 40, 1, '2026-11-01', '1200', '1', '000003', 0, 1180, '2026-11-20', 0, 0, 'Uplata po F-190');
 INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev) VALUES (22, 21, 1180, 1180);
 CREATE TABLE StaOdobr (AnID_Odob INT, AnID_Fak INT, POsn DECIMAL(9,2) DEFAULT 0, Proc_Odobr DECIMAL(9,2) DEFAULT 0,
     Iznos_Fra DECIMAL(18,2) DEFAULT 0, AnID_Upl INT);
