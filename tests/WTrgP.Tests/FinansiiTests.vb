@@ -361,7 +361,7 @@ Public Class FinansiiTests
                           "<FontLat>DejaVu Sans</FontLat><FontKir>DejaVu Sans</FontKir><SirinaVirman>52</SirinaVirman><VisinaVirman>25</VisinaVirman>" &
                           "<ImePrimX>10</ImePrimX><ImePrimY>10</ImePrimY><DenariX>30</DenariX><DenariY>20</DenariY></Virman>", 4)) & "</NewDataSet>")
         Dim Pred As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
-        Dim Otvoreno As String = ""
+        Dim Otvoreno As String = "", Lista As New List(Of String)
         SqlStandIn.Postavi("PatekaVirmani", Papka & "/")
         VoProgram(Sub(g)
                       Dim v As WTrgP.PodgVirman = Otvori(Of WTrgP.PodgVirman)(g, "a-virman")
@@ -377,12 +377,21 @@ Public Class FinansiiTests
                       Vnesi(v, "txtPovPrim", "D-7") : Vnesi(v, "txtCel", "Plakanje po faktura D-7") : Vnesi(v, "txtSifra", "290")
                       CType(SqlStandIn.Kontrola(v, "chSamoSave"), CheckBox).Checked = True
                       Kopce(v, "cmdPrikazi")
-                      ' Reopened by its number 1 on the list's tab: loaded into the first tab and printed.
+                      ' The list's tab lists the stored orders; a double-click on the order reopens it
+                      ' in the first tab, where it is printed.
                       Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabIzv"), TabPage)
                       Application.DoEvents()
-                      Vnesi(v, "txtIDOd", "1")
                       Kopce(v, "cmdPrikazi")
+                      Dim Izv As WTrgP.IzvPreglExcel = Application.OpenForms.OfType(Of WTrgP.IzvPreglExcel)().Last()
+                      Dim Tabela As DataTable = CType(GetType(WTrgP.IzvPreglOpst).GetProperty("gTabelata", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Izv, Nothing), DataTable)
+                      For Each r As DataRow In Tabela.Rows.Cast(Of DataRow)().Where(Function(x) Convert.ToString(x("VirID")) <> "")
+                          Lista.Add(String.Join("|", {"VirID", "Sifra_Virman", "ImeNal", "ImePrim", "Iznos", "Pov_Prim"}.Select(Function(k) Convert.ToString(r(k)))))
+                      Next
+                      GetType(WTrgP.IzvPreglOpst).GetMethod("TojNestoIzbra", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Izv, New Object() {0, "VirID"})
+                      Application.DoEvents()
                       Otvoreno = String.Join("|", {"txtNalog", "txtPrimac", "txtIznos", "txtPovPrim", "txtCel"}.Select(Function(k) SqlStandIn.Kontrola(v, k).Text))
+                      Kopce(v, "cmdPrikazi")
+                      If Izv.Visible Then Izv.Close()
                   End Sub)
         SqlStandIn.Postavi("PatekaVirmani", AppDomain.CurrentDomain.BaseDirectory)
         Directory.Delete(Papka, True)
@@ -390,6 +399,7 @@ Public Class FinansiiTests
         Assert.Contains(Poraki, Function(p) p.Contains("VnNalogPrim") OrElse p.Contains("Vn nalog"))
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC sp_ZacuvajVirmani @Sifra_Virman='PP30', @Sifra_Nal='000001', @Sifra_Ban_Nal='1', @Sifra_Prim='000002', @Sifra_Ban_Prim='1', @Pov_Nal='', @Pov_Prim='D-7', @Banka_Nal='Komercijalna banka', @Banka_Prim='Stopanska banka', @Ska_Nal='300000000001111', @Ska_Prim='210000000002222', @Iznos=590.00", Log)
+        Assert.Equal({"1|PP30|Kupuvac|Dobavuvac|590|D-7"}, Lista.Select(Function(r) r.Replace(".00", "")).ToArray())
         Assert.Contains("EXEC sp_IzmeniVirmani @VirID=1", Log)
         Assert.Equal("000001|000002|590.00|D-7|Plakanje po faktura D-7", Otvoreno)
         ' The reopened order went to the printer.
