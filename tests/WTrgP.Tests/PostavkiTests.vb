@@ -930,17 +930,15 @@ Public Class PostavkiTests
     End Sub
 
     <Fact>
-    Public Sub ZaglavjetoNaFakturataSoLogotoSeZacuvuvaIPovtornoSeCita()
+    Public Sub ZaglavjetoNaOpomenataSeZacuvuvaIJaPokazuvaKarticata()
         Dim Procitano As New List(Of String)
         Dim Slika As Boolean
         Dim Kluc = Sub(e As Form)
-                       ' The invoice (FA) of unit 1, document type 10.
+                       ' The reminder (OP), for every unit and document type.
                        Dim Tip As CheckedListBox = CType(SqlStandIn.Kontrola(e, "lstTipObr"), CheckedListBox)
                        Tip.Focus()
-                       Tip.SetItemChecked(0, True)
+                       Tip.SetItemChecked(9, True)
                        e.SelectNextControl(Tip, True, True, True, True)
-                       Vnesi(e, "txtSifOe", "1")
-                       Vnesi(e, "txtSifDok", "10")
                    End Sub
         Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskIzmLogo)("operator", {"lozinka"}, "a-prom_logo",
             Sub(e)
@@ -952,7 +950,13 @@ Public Class PostavkiTests
                 e.SelectNextControl(Tip, True, True, True, True)
                 Kluc(e)
                 Vnesi(e, "txtImePret", "Trgovija DOOEL")
-                Vnesi(e, "txtAdresa", "Partizanska 5, 1000 Skopje")
+                ' The footer's texts are on a tab of their own.
+                Dim Tab As Control = SqlStandIn.Kontrola(e, "txtText2")
+                Do Until TypeOf Tab Is TabPage
+                    Tab = Tab.Parent
+                Loop
+                CType(Tab.Parent, TabControl).SelectedTab = CType(Tab, TabPage)
+                Vnesi(e, "txtText2", "Ve molime da go platite dolgot.")
                 ' The logo the file dialog of btnBrowse would give: its bytes in the record.
                 Using b As New Drawing.Bitmap(4, 4), ms As New MemoryStream()
                     b.Save(ms, Drawing.Imaging.ImageFormat.Bmp)
@@ -962,15 +966,20 @@ Public Class PostavkiTests
                 ' The screen starts anew; the same key brings the stored letterhead back.
                 Kluc(e)
                 Procitano.Add(SqlStandIn.Kontrola(e, "txtImePret").Text)
-                Procitano.Add(SqlStandIn.Kontrola(e, "txtAdresa").Text)
                 Slika = CType(GetType(WTrgP.MaskIzmLogo).GetField("_picboxSave", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), PictureBox).Image IsNot Nothing
                 Klikni(e, "cmdPonisti")
                 Klikni(e, "cmdKraj")
             End Sub)
+        ' The buyer's card prepares its reminder with the stored text (sp_NajdiLogo).
+        Otvori(Of WTrgP.PodgKartIOS)("operator", {"lozinka"}, "a-kartkup",
+            Sub(e)
+                Procitano.Add(SqlStandIn.Kontrola(e, "txtTekstGore").Text)
+                Klikni(e, "cmdKraj")
+            End Sub)
 
         Assert.Contains(Poraki, Function(p) p.Contains("Eden tip obr"))
-        Assert.Contains("EXEC SP_ZacuvajLogo @TipObr='FA', @Sifra_OE=1, @Sifra_Dok=10", Sql.Log())
-        Assert.Equal({"Trgovija DOOEL", "Partizanska 5, 1000 Skopje"}, Procitano.ToArray())
+        Assert.Contains("EXEC SP_ZacuvajLogo @TipObr='OP', @Sifra_OE=0, @Sifra_Dok=0", Sql.Log())
+        Assert.Equal({"Trgovija DOOEL", "Ve molime da go platite dolgot."}, Procitano.ToArray())
         Assert.True(Slika)
     End Sub
 

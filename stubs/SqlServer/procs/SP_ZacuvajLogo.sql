@@ -1,7 +1,8 @@
 -- Stand-in for SQL Server: procedure SP_ZacuvajLogo, the letterhead and print layout of a form
--- type @TipObr for unit @Sifra_OE and document type @Sifra_Dok (0 = any), a new row of Logo.
+-- type @TipObr for unit @Sifra_OE and document type @Sifra_Dok (0 = any), a new row of Logo under
+-- the next LogoID (the printed form finds its picture by it).
 INSERT INTO Logo (
-    TipObr, Sifra_OE, Sifra_Dok, ImeFile, Picture, SirinaLogo, VisinaLogo, LeftLogo, TopLogo, Telefon,
+    LogoID, TipObr, Sifra_OE, Sifra_Dok, ImeFile, Picture, SirinaLogo, VisinaLogo, LeftLogo, TopLogo, Telefon,
     ImePret, Banka, Mesto, Adresa, Ziro, DDVBroj, EMail, LeftOff, TextDolu1, TextDolu2, TextDolu3,
     SpecFormaTekst, TextDolu4, TextDolu5, TextDolu6, TextDolu7, FontI_ImePret, FontSi_ImePret,
     FontSt_ImePret, FontI_Nsl, FontSi_Nsl, FontSt_Nsl, FontI_EMail, FontSi_EMail, FontSt_EMail,
@@ -14,7 +15,7 @@ INSERT INTO Logo (
     MemoGore, VisMemoGore, MemoDolu, VisMemoDolu, DopTekst, LeftDopTxt, TopDopTxt, Podr, PrikAltImeKup,
     PaperSize)
 VALUES (
-    @TipObr, @Sifra_OE, @Sifra_Dok, @ImeFile, @Picture, @SirinaLogo, @VisinaLogo, @LeftLogo, @TopLogo,
+    (SELECT IFNULL(MAX(LogoID), 0) + 1 FROM Logo), @TipObr, @Sifra_OE, @Sifra_Dok, @ImeFile, @Picture, @SirinaLogo, @VisinaLogo, @LeftLogo, @TopLogo,
     @Telefon, @ImePret, @Banka, @Mesto, @Adresa, @Ziro, @DDVBroj, @EMail, @LeftOff, @TextDolu1, @TextDolu2,
     @TextDolu3, @SpecFormaTekst, @TextDolu4, @TextDolu5, @TextDolu6, @TextDolu7, @FontI_ImePret,
     @FontSi_ImePret, @FontSt_ImePret, @FontI_Nsl, @FontSi_Nsl, @FontSt_Nsl, @FontI_EMail, @FontSi_EMail,
