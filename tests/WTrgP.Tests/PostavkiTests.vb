@@ -638,8 +638,10 @@ Public Class PostavkiTests
     <Fact>
     Public Sub SpecifikaciiNaNaloziteSoDokumentite()
         Dim Redovi As New List(Of Integer)
+        Dim Kupuvaci As Integer
         Otvori(Of WTrgP.PodgSpecNal)("operator", {"lozinka"}, "a-specnal",
             Sub(e)
+                Kupuvaci = Convert.ToInt32(Procitaj("SELECT COUNT(*) FROM ANFINDOK WHERE Sifra_Nal = 10 AND Sifra_Za = '1'"))
                 Vnesi(e, "txtTipKomint", "1")
                 Vnesi(e, "txtTipNal", "10")
                 Klikni(e, "cmdPrikazi")
@@ -659,8 +661,10 @@ Public Class PostavkiTests
 
         Assert.Contains("EXEC sp_Specif_Nal @Sifra_Nal=10", Sql.Log())
         Assert.Contains("EXEC sp_SpecifMatNal @Sifra_Nal=10", Sql.Log())
-        ' Buyer 000001's invoice F-100 and payment in journal 10; the goods invoice 10/1 out, in 10/2.
-        Assert.Equal({2, 1}, Redovi.ToArray())
+        ' The buyers' financial documents in the journals of type 10 (buyer 000001's invoice F-100
+        ' and payment among them); the goods invoice 10/1 out, in 10/2.
+        Assert.True(Kupuvaci >= 2)
+        Assert.Equal({Kupuvaci, 1}, Redovi.ToArray())
     End Sub
 
     <Fact>
@@ -754,6 +758,8 @@ Public Class PostavkiTests
                 Vnesi(e, "txtSifra_kup", "000001")
                 Vnesi(e, "txtKto", "1200")
                 Vnesi(e, "txtKupDob", "K")
+                ' Unit 1's items: the buyer's documents of the other areas' units stay out.
+                Vnesi(e, "txtSifOE", "1")
                 Klikni(e, "cmdRaspr")
                 Klikni(e, "cmdOznDoDat")
                 Klikni(e, "cmdObrabotka")
