@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
@@ -11,11 +12,15 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class FinansiiTests
+    Implements IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Stampac As UrediTests.Stampac
     Private ReadOnly Poraki As New List(Of String)
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
         Sql = Fixture
+        Stampac = Printer
     End Sub
 
     ''' <summary>
@@ -325,6 +330,141 @@ Public Class FinansiiTests
         Assert.Contains("EXEC sp_ZacuvajKasStav @Sifra_Nal=20, @P_I='I', @Broj_Dok=1, @broj_Nal=1", Log)
         Assert.Contains("EXEC SP_ZacuvajANFINDOK @Sifra_oe=1, @Sifra_dok=814", Log)
         Assert.Contains(Redovi, Function(r) r.StartsWith("1|I|1|") AndAlso r.Contains("|2200|000002|Dobavuvac||Isplata D-7||0") AndAlso r.Contains("|590"))
+    End Sub
+
+    <Fact>
+    Public Sub PreglNaFinRazlPokazuvaStavki()
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgPrMatNal = Otvori(Of WTrgP.PodgPrMatNal)(g, "a-pregl_finrazl")
+                      ' The mistake: the review asked for without the document's number.
+                      Vnesi(p, "txtOrgEd", "1") : Kopce(p, "cmdPrikazi")
+                      ' The stored difference 1/3.
+                      Vnesi(p, "txtBrNal", "3") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("VnOrgEdBrDok") OrElse p.Contains("Vn org ed br dok"))
+        Assert.Contains("EXEC sp_PodigniRazlFinDat @Sifra_OE=1, @Broj_RazlFin=3", Sql.Log())
+        ' Juice written down by 40 on exit.
+        Assert.Equal({"002001|Sok portokal 1l|l|0|40||0.0000"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub VirmanSeZacuvuvaOtvoraIPecati()
+        ' The installation's slip settings beside the program: Pret.xml the printer and the ordering
+        ' party 000001, Virmani.xml the layout of the four forms (PP10, PP30, PP40, PP50).
+        Dim Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-virman-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Papka)
+        File.WriteAllText(Path.Combine(Papka, "Pret.xml"), "<NewDataSet><Pret><DaliNalogodavac></DaliNalogodavac><Sifra>000001</Sifra><Mesto>Skopje</Mesto>" &
+                          "<Stampac>Labeli</Stampac><DecSep>.</DecSep><ThouSep>,</ThouSep></Pret></NewDataSet>")
+        File.WriteAllText(Path.Combine(Papka, "Virmani.xml"), "<NewDataSet>" & String.Concat(Enumerable.Repeat("<Virman><FontGolem>10</FontGolem>" &
+                          "<FontLat>DejaVu Sans</FontLat><FontKir>DejaVu Sans</FontKir><SirinaVirman>52</SirinaVirman><VisinaVirman>25</VisinaVirman>" &
+                          "<ImePrimX>10</ImePrimX><ImePrimY>10</ImePrimY><DenariX>30</DenariX><DenariY>20</DenariY></Virman>", 4)) & "</NewDataSet>")
+        Dim Pred As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
+        Dim Otvoreno As String = ""
+        SqlStandIn.Postavi("PatekaVirmani", Papka & "/")
+        VoProgram(Sub(g)
+                      Dim v As WTrgP.PodgVirman = Otvori(Of WTrgP.PodgVirman)(g, "a-virman")
+                      Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(v, "MojTabCel"), TabControl)
+                      Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabOsnoven"), TabPage)
+                      Application.DoEvents()
+                      ' The mistake: the order saved without its ordering party.
+                      Vnesi(v, "txtNalog", "")
+                      CType(SqlStandIn.Kontrola(v, "chSamoSave"), CheckBox).Checked = True
+                      Kopce(v, "cmdPrikazi")
+                      ' An order PP30 of 000001 to the supplier 000002 for its invoice D-7, only saved.
+                      Vnesi(v, "txtNalog", "1") : Vnesi(v, "txtPrimac", "2") : Vnesi(v, "txtIznos", "590")
+                      Vnesi(v, "txtPovPrim", "D-7") : Vnesi(v, "txtCel", "Plakanje po faktura D-7") : Vnesi(v, "txtSifra", "290")
+                      CType(SqlStandIn.Kontrola(v, "chSamoSave"), CheckBox).Checked = True
+                      Kopce(v, "cmdPrikazi")
+                      ' Reopened by its number 1 on the list's tab: loaded into the first tab and printed.
+                      Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabIzv"), TabPage)
+                      Application.DoEvents()
+                      Vnesi(v, "txtIDOd", "1")
+                      Kopce(v, "cmdPrikazi")
+                      Otvoreno = String.Join("|", {"txtNalog", "txtPrimac", "txtIznos", "txtPovPrim", "txtCel"}.Select(Function(k) SqlStandIn.Kontrola(v, k).Text))
+                  End Sub)
+        SqlStandIn.Postavi("PatekaVirmani", AppDomain.CurrentDomain.BaseDirectory)
+        Directory.Delete(Papka, True)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("VnNalogPrim") OrElse p.Contains("Vn nalog"))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_ZacuvajVirmani @Sifra_Virman='PP30', @Sifra_Nal='000001', @Sifra_Ban_Nal='1', @Sifra_Prim='000002', @Sifra_Ban_Prim='1', @Pov_Nal='', @Pov_Prim='D-7', @Banka_Nal='Komercijalna banka', @Banka_Prim='Stopanska banka', @Ska_Nal='300000000001111', @Ska_Prim='210000000002222', @Iznos=590.00", Log)
+        Assert.Contains("EXEC sp_IzmeniVirmani @VirID=1", Log)
+        Assert.Equal("000001|000002|590.00|D-7|Plakanje po faktura D-7", Otvoreno)
+        ' The reopened order went to the printer.
+        Assert.Equal(Pred + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
+    End Sub
+
+    <Fact>
+    Public Sub KursniRazlikiSePresmetuvaatIKniziraat()
+        Dim Pred As List(Of String) = Nothing, Posle As List(Of String) = Nothing
+        Dim Poraka As String = "", Rezultat As String = ""
+        VoProgram(Sub(g)
+                      Dim o As WTrgP.ObrKursniRazl = Otvori(Of WTrgP.ObrKursniRazl)(g, "a-kursnirazl")
+                      ' The mistake: the processing started without the currency.
+                      Kopce(o, "cmdObrabotka")
+                      Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                      ' Unit 1 in EUR up to today: the differences listed, then posted and listed again.
+                      Vnesi(o, "txtSifVal", "978") : Vnesi(o, "txtOrgEd", "1")
+                      Kopce(o, "cmdPrik") : Pred = RedoviKurs(o)
+                      Kopce(o, "cmdObrabotka")
+                      Rezultat = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                      Kopce(o, "cmdPrik") : Posle = RedoviKurs(o)
+                  End Sub)
+
+        Assert.Equal("Vnesi Val", Poraka)
+        ' The export invoice of 100 EUR posted at 61.3 is worth 6150 at today's 61.5.
+        Assert.Contains("000003|Partner GmbH|K|1200|100|6130|6150|20", Pred)
+        Assert.Contains("VNESENI SE 1 DOKUMENTI", Rezultat)
+        Assert.Contains("@Sifra_Za='1', @Sifra_Kup='000003', @Dolzi=20, @Pobaruva=0", Sql.Log())
+        Assert.Contains("EXEC SP_ZacuvajANFINDOK @Sifra_oe=1, @Sifra_dok=809", Sql.Log())
+        Assert.Contains("000003|Partner GmbH|K|1200|100|6150|6150|0", Posle)
+    End Sub
+
+    ''' <summary>The exchange-difference list's rows with a client, cells joined by "|" (amounts without trailing decimals).</summary>
+    Private Shared Function RedoviKurs(ByVal o As Form) As List(Of String)
+        Dim l As WTrgP.NasLstEd = Grid(o, "lstStavki")
+        Dim Redovi As New List(Of String)
+        For r As Integer = 1 To l.BrojNaRedici
+            If l.Pole("sifkup", r) <> "" Then Redovi.Add(String.Join("|", {"sifkup", "imekup", "kd", "kto", "sdev", "sden", "sdenkurs", "krsrazl"}.
+                Select(Function(k) Text.RegularExpressions.Regex.Replace(l.Pole(k, r), "\.0+$", ""))))
+        Next
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub FinOdobrenijaSeGenerirajatIOtvoraat()
+        Dim Poraka As String = "", Rezultat As String = "", Otvoreno As String = "", Stavki As New List(Of String)
+        VoProgram(Sub(g)
+                      Dim o As WTrgP.ObrOdobrenija = Otvori(Of WTrgP.ObrOdobrenija)(g, "a-vnes_finodb")
+                      ' Payments of December; not printed.
+                      CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                      Vnesi(o, "txtPecOdob", "N")
+                      ' The mistake: the processing started without the account.
+                      Vnesi(o, "txtKto", "") : Kopce(o, "cmdObrabotka")
+                      Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                      Vnesi(o, "txtKto", "1200") : Kopce(o, "cmdObrabotka")
+                      Rezultat = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                      ' The approval 1-311/1 reopened on the single approval's screen.
+                      Dim m As WTrgP.MaskFinOdobr = Otvori(Of WTrgP.MaskFinOdobr)(g, "a-poed-vnes_finodb")
+                      Vnesi(m, "txtSifOE", "1") : Vnesi(m, "txtSifDok", "311") : Vnesi(m, "txtBrDok", "1")
+                      Otvoreno = String.Join("|", {"txtSifKom", "txtKto", "txtIznos", "txtDDV1"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                      Dim l As WTrgP.NasLstEd = Grid(m, "lstStavki")
+                      For r As Integer = 1 To l.BrojNaRedici
+                          If l.Pole("brdok", r) <> "" Then Stavki.Add(l.Pole("brdok", r) & "|" & l.Pole("izndok", r) & "|" & l.Pole("nezatv", r))
+                      Next
+                  End Sub, "Prodolzi")
+
+        Assert.Equal("MORA DA SE VNESE KONTO", Poraka)
+        Assert.Contains("VNESENI SE 1 STAVKI", Rezultat)
+        Dim Log As String = Sql.Log()
+        ' Buyer 000003's 5% of the invoice F-190 of 1180 paid within its term: 59 with 9 VAT.
+        Assert.Contains("EXEC SP_ZacuvajANFINDOK @Sifra_oe=1, @Sifra_dok=311, @Broj_Dok=1 OUTPUT", Log)
+        Assert.Contains("@Sifra_Kup='000003', @Dolzi=-59, @Pobaruva=0", Log)
+        Assert.Contains("@AnID_Fak=21, @POsn=18, @Proc_Odobr=5, @Iznos_Fra=1180.00, @AnID_Upl=22", Log)
+        Assert.Equal("000003|1200|-59.00|-9.00", Otvoreno)
+        Assert.Equal({"2-801/90|1180|1180"}, Stavki.Select(Function(s) s.Replace(".00", "")).ToArray())
     End Sub
 
 End Class

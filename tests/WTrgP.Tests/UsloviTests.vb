@@ -392,4 +392,122 @@ Public Class UsloviTests
         Assert.Contains("EXEC sp_ZacuvajRazlFin @Sifra_oe=1, @Broj_RazlFin=" & Broj, Sql.Log())
         Assert.Equal({"002001|25|0"}, Posle.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
     End Sub
+
+    ''' <summary>Types a date into a date field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Pole As String, ByVal Datum As Date)
+        Dim k As DateTimePicker = CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker)
+        k.Focus()
+        k.Value = Datum
+        Ekran.SelectNextControl(k, True, True, True, True)
+    End Sub
+
+    ''' <summary>A grid value without the trailing zeros of its decimals.</summary>
+    Private Shared Function Cisto(ByVal Red As String) As String
+        Return Red.Replace(".0000", "").Replace(",0000", "").Replace(".00", "").Replace(",00", "")
+    End Function
+
+    <Fact>
+    Public Sub OpstiUsloviPoArtiklOdDatumSeZacuvuvaatIVazatOdTojDatum()
+        Dim Posle As String() = Nothing, Pred15 As String() = Nothing, Na10 As String() = Nothing
+        ' The three articles of 10-osnovni.sql (other seeds add more).
+        Dim Nasi = Function(r As String()) r.Where(Function(x) x.StartsWith("001001|") OrElse x.StartsWith("001002|") OrElse x.StartsWith("002001|")).Select(Function(x) Cisto(x)).ToArray()
+        Sql.VoEkran(Of WTrgP.MaskUslKomercPer)(Poraki, SqlStandIn.Meni("a-uslkomper2cart"),
+            Sub(m)
+                ' Flour has 54 / 64 from 12-01: the 15th shows it, the others have none yet.
+                VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                Pred15 = Redovi(m, "lstStavki", "sifra", "cena", "malcena")
+                VnesiRed(m, "lstStavki", 3, {"cena", "malcena"}, {"txtCena", "txtMalCena"}, {"74", "88"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                Posle = Redovi(m, "lstStavki", "sifra", "ime", "cena", "malcena")
+                VnesiDatum(m, "txtDatOd", New Date(2026, 12, 10))
+                Na10 = Redovi(m, "lstStavki", "sifra", "cena", "malcena")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001|54|64", "001002|0|0", "002001|0|0"}, Nasi(Pred15))
+        Assert.Equal({"001001|Brasno T-400 1kg|54|64", "001002|Secer kristal 1kg|0|0", "002001|Sok portokal 1l|74|88"}, Nasi(Posle))
+        ' The juice's new price holds from the 15th only.
+        Assert.Equal({"001001|54|64", "001002|0|0", "002001|0|0"}, Nasi(Na10))
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajUsl_Komerc_Per ")))
+        Assert.Contains("@Tip_Sif_Art='A', @Sif_Art_Gen='002001', @Rok_Dosp=0, @Datum_Do=NULL, @Uces=0, @Dod_Uces=0, @Cena=74, @MalCena=88", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub UsloviNaKomintentPoPodgrupaIPoDobavuvac()
+        Dim Podgr As String() = Nothing, Dob As String() = Nothing
+        For Each Kod As String In {"a-uslkomperkupkomb", "a-uslkomperkupdob"}
+            Sql.VoEkran(Of WTrgP.MaskUslKomercPer)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(m)
+                    Vnesi(m, "txtKup", "000001")
+                    VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                    If Kod = "a-uslkomperkupkomb" Then
+                        ' Juices (subgroup 000002) at 80, 5 % off for the buyer.
+                        VnesiRed(m, "lstStavki", 2, {"cena", "uces"}, {"txtCena", "txtUces"}, {"80", "5"})
+                    Else
+                        ' The supplier's goods: 4 % from 12-01, now 6 %.
+                        VnesiRed(m, "lstStavki", 1, {"uces"}, {"txtUces"}, {"6"})
+                        CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "uces")
+                    End If
+                    CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                    Vnesi(m, "txtKup", "000001")
+                    VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                    If Kod = "a-uslkomperkupkomb" Then Podgr = Redovi(m, "lstStavki", "sifra", "ime", "cena", "uces") Else Dob = Redovi(m, "lstStavki", "sifra", "ime", "uces")
+                    m.Dispose()
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"000001|Brasno i secer|0|0", "000002|Sokovi|80|5"}, Podgr.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Equal({"000002|Dobavuvac|6"}, Dob.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Contains("EXEC sp_PodigniUsl_Komerc_Per @VlIzl='I', @Tip_Sif_Kup='K', @Sif_Kup_Gen='000001'", Sql.Log())
+    End Sub
+
+    ''' <summary>The review of prices by date (a-pregl_cenartper, or with history a-cenartper_ist) from Od to Do for the article typed.</summary>
+    Private Function PregledCeni(ByVal Kod As String, ByVal Od As Date, ByVal DoDat As Date, ByVal Art As String) As String()
+        Return Pregled(Of WTrgP.PodgCenArtKomPer)(Sub()
+                                                      Dim p As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                                                      VnesiDatum(p, "txtOd", Od)
+                                                      VnesiDatum(p, "txtDo", DoDat)
+                                                  End Sub, {"txtArtOd", "txtArtDo"}, {Art, Art}, "Sifra_Art", "Datum_Od", "Datum_Do", "Cena", "MalCena")
+    End Function
+
+    <Fact>
+    Public Sub PregledNaCeniNaDatumIIstorijatNaCeni()
+        ' Flour: 52 / 62 from 11-01, 54 / 64 from 12-01.
+        Dim NaDatum As String() = PregledCeni("a-pregl_cenartper", New Date(2026, 11, 20), New Date(2026, 11, 20), "001001")
+        Dim Istorija As String() = PregledCeni("a-cenartper_ist", New Date(2026, 10, 1), New Date(2026, 12, 31), "001001")
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001 2026-11-01 2026-11-30 52 62"}, NaDatum.Select(Function(r) Datumi(r)).ToArray())
+        Assert.Equal({"001001 2026-11-01 2026-11-30 52 62", "001001 2026-12-01  54 64"}, Istorija.Select(Function(r) Datumi(r)).ToArray())
+        Assert.Contains("EXEC sp_Cenovnik_NaDatum @Tip_Sif_Kup=' ', @Sif_Kup_Gen=''", Sql.Log())
+        Assert.Contains("EXEC sp_Cenovnici_Istorija @Tip_Sif_Kup=' ', @Sif_Kup_Gen='', @Datum_Do='2026-12-31", Sql.Log())
+    End Sub
+
+    ''' <summary>A report row with its dates as yyyy-MM-dd and without the trailing zeros of its prices.</summary>
+    Private Shared Function Datumi(ByVal Red As String) As String
+        Red = System.Text.RegularExpressions.Regex.Replace(Red, "(\d\d)/(\d\d)/(\d{4}) 00:00:00", "$3-$1-$2")
+        Return System.Text.RegularExpressions.Regex.Replace(Red, "(\d{4}-\d\d-\d\d) 00:00:00", "$1").Replace(".00", "").Replace(",00", "")
+    End Function
+
+    <Fact>
+    Public Sub NadomestokPoVidVozilaSeZacuvuvaIPovtornoOtvora()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskCenVidVoz)(Poraki, SqlStandIn.Meni("a-cen_vidvozila"),
+            Sub(m)
+                ' The lorry: 1500 up to 100 km, 4000 up to 300 km.
+                Vnesi(m, "txtSifra_Vid_Voz", "KAM")
+                Pred = Redovi(m, "lstStavki", "km", "cena")
+                VnesiRed(m, "lstStavki", 2, {"cena"}, {"txtCena"}, {"4200"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra_Vid_Voz", "KAM")
+                Posle = Redovi(m, "lstStavki", "km", "cena")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"100|1500", "300|4000"}, Pred.Select(Function(r) Cisto(r)).ToArray())
+        ' Saved over the stored rows, not added beside them.
+        Assert.Equal({"100|1500", "300|4200"}, Posle.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Contains("EXEC sp_PodigniNisto", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiCenVidVozila @Sifra_Vid_Voz='KAM'", Sql.Log())
+    End Sub
 End Class
