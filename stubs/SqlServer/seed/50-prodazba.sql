@@ -218,7 +218,8 @@ WHERE d.Sifra_oe = 50 AND d.Datum_dok LIKE '2024-06%';
 -- every WProm*.txt of the transfer folder (Konfig RasknKasaPovF, without the batch file
 -- wrkasa.bat). Market 50 is unit 50; on 20 May 2024 its register 1 sold 3 kg of sugar at 63 and
 -- register 2's 3 kg posted before were taken back. The program compares the days with
--- 'MM/dd/yyyy' literals (VoSqlDat), so they are kept in that form.
+-- 'MM/dd/yyyy' literals (VoSqlDat) and the stand-in compares text, so they are kept in that form,
+-- in columns of no type (a DATETIME column would send them as dates, which that text is not).
 CREATE TABLE PRODAZBA (SIFRA_MARK INT, SIFRA_ART NVARCHAR(20) COLLATE NOCASE, BRKASA INT, DATUM, RDATUM,
                        CENA DECIMAL(18,4), KOLIC DECIMAL(18,4), RKOLIC DECIMAL(18,4) DEFAULT 0);
 CREATE TABLE TmpProd (SIFRA_MARK INT, SIFRA_ART NVARCHAR(20) COLLATE NOCASE, BRKASA INT, DATUM, RDATUM,
