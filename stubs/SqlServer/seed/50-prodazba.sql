@@ -197,10 +197,9 @@ UPDATE Konfig SET nar_brz_oe = 1, nar_brz_dok = 55;
 -- purchase price, and 4 kg of sugar at 60 on the 10th, and buyer 000002 6 kg of sugar at 60 and
 -- 3 l of juice at 75 on the 12th (type 110, prices without tax), so its stock stays nil; the unit
 -- and the year keep them out of the other areas' rows. The buyers are on the items only, so the
--- documents are no open items of the buyers' cards (KomintDok).
-INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (50, 20, 2, 'V', '2', 10, 3, '2024-06-01', 'N', 0), (50, 110, 2, 'I', '1', 10, 4, '2024-06-10', 'N', 0),
-       (50, 110, 3, 'I', '1', 10, 5, '2024-06-12', 'N', 0);
+-- documents are no open items of the buyers' cards (KomintDok), and they are in no journal.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (50, 20, 2, 'V', '2', '2024-06-01', 'N', 0), (50, 110, 2, 'I', '1', '2024-06-10', 'N', 0), (50, 110, 3, 'I', '1', '2024-06-12', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, 50, d.Sifra_dok, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, i.Kup, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Nab, i.POsn, i.PTar, 0, 'N'
 FROM Dokr d JOIN (SELECT 20 AS Dok, 2 AS Br, 1 AS RBr, '002001' AS Art, 8 AS Kolic, 50 AS Cena, 50 AS Nab, 18 AS POsn, '001' AS PTar, '000002' AS Kup
