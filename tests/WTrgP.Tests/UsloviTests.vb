@@ -510,4 +510,63 @@ Public Class UsloviTests
         Assert.Contains("EXEC sp_PodigniNisto", Sql.Log())
         Assert.Contains("EXEC sp_BrisiCenVidVozila @Sifra_Vid_Voz='KAM'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PecatenjeNaDokumentZaProdaznoMesto()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPregProdMest)(SqlStandIn.Meni("a-pecdok_prodmest"), {"txtBrDok"}, {"1"}, "Broj_Dok", "Sifra_Mest", "VlIzlPros", "Sifra_Kup", "OpisOdStaPrMest")
+        Assert.Empty(Poraki)
+        ' Document 1: the refrigerator 100001 placed with the buyer.
+        Assert.Equal({"1 100001 I 000001 Postaven kaj kupuvacot"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniStaProdMest @Broj_Dok=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub TipNaPeriodicenCenovnikSeZacuvuvaSoOrganizacioniteEdinici()
+        Dim Zaglavie As String = "", Posle As String() = Nothing, Pred As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskTipPerCenovnik)(Poraki, SqlStandIn.Meni("a-tippercen"),
+            Sub(m)
+                ' The seeded retail type holds for Centrala; it is to hold for the import unit (2) too.
+                Vnesi(m, "txtSifra", "1")
+                Pred = Redovi(m, "lstStavki", "orged", "imeorg")
+                Vnesi(m, "txtIme", "Malo Centrala i Uvoz")
+                VnesiRed(m, "lstStavki", 2, {"orged"}, {"txtOrgEd"}, {"2"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra", "1")
+                Zaglavie = String.Join("|", {"txtIme", "txtPrioritet", "txtTipCen", "txtDanCena"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                Posle = Redovi(m, "lstStavki", "orged", "imeorg")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|Centrala"}, Pred)
+        Assert.Equal("Malo Centrala i Uvoz|1|1|D", Zaglavie)
+        Assert.Equal({"1|Centrala", "2|Uvoz-izvoz"}, Posle)
+        Assert.Contains("EXEC SP_IzmeniTipPerCenovnik @Sifra_TipC='1', @ImeTipC='Malo Centrala i Uvoz'", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajTipPerCenVaziZa @Sifra_TipC='1', @Sif_GrOrg=NULL, @Sifra_OE='2'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KomercijalniUsloviNaKomintentSeZacuvuvaat()
+        Dim Datum As Date, Posle As String = "", Uslovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrKomercUsl)(Poraki, SqlStandIn.Meni("a-komercuslkup"),
+            Sub(e)
+                ' The client's conditions by date start on 11-15 (3 % within 30 days).
+                Vnesi(e, "txtSifraKup", "000071")
+                Datum = CType(SqlStandIn.Kontrola(e, "txtDatumOpstiUslovi"), DateTimePicker).Value
+                ' The conditions of that date, as the button opens them.
+                CType(SqlStandIn.Kontrola(e, "cmdOpsti"), Button).PerformClick()
+                Dim m As Form = Application.OpenForms.OfType(Of WTrgP.MaskUslKomercPer)().Single()
+                Uslovi = Redovi(m, "lstStavki", "rok", "uces")
+                m.Dispose()
+                Vnesi(e, "txtDogovorBroj", "D-71")
+                Vnesi(e, "txtUces_Kol", "2.5")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Vnesi(e, "txtSifraKup", "000071")
+                Posle = SqlStandIn.Kontrola(e, "txtDogovorBroj").Text & "|" & SqlStandIn.Kontrola(e, "txtUces_Kol").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal(New Date(2026, 11, 15), Datum.Date)
+        Assert.Equal({"30|3"}, Uslovi.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Equal("D-71|2.5", Posle.Replace(",", ".").TrimEnd("0"c))
+        Assert.Contains("EXEC sp_DajMaxDatumUslKomerc @Sifra_Kup='000071'", Sql.Log())
+    End Sub
 End Class

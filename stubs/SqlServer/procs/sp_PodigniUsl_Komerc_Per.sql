@@ -1,7 +1,7 @@
 -- Stand-in for SQL Server: procedure sp_PodigniUsl_Komerc_Per (BazaUslKomercPer.PodigniPoBaranje),
 -- the rows of MaskUslKomercPer: every code of the article side @Tip_Sif_Art (A the articles, by
 -- the filters @Sifra_Gr, @Sifra_Podg, @Sifra_Drg; D the suppliers of the articles, KatArt.Kto;
--- any other the subgroups) with its conditions for the buyer (@VlIzl, @Tip_Sif_Kup, @Sif_Kup_Gen)
+-- '' all goods, one row per payment term, ObrKomercUsl; any other the subgroups) with its conditions for the buyer (@VlIzl, @Tip_Sif_Kup, @Sif_Kup_Gen)
 -- valid on @Datum_Od: the row of that date, or with @ZemiOdPrethCen 'D' the latest one before it.
 -- @DajSamoArt 'D' gives only the codes that have conditions.
 SELECT g.Sif_Art_Gen, g.ImeArt, COALESCE(u.Rok_Dosp, 0) AS Rok_Dosp, u.Datum_Do, COALESCE(u.Uces, 0) AS Uces,
@@ -14,9 +14,11 @@ FROM (SELECT a.Sifra_Art AS Sif_Art_Gen, a.ImeArt FROM KatArt a LEFT JOIN Podgru
       UNION ALL
       SELECT k.Sifra_Kup, k.ImeKup FROM Komint k WHERE @Tip_Sif_Art = 'D' AND k.Sifra_Kup IN (SELECT Kto FROM KatArt)
       UNION ALL
-      SELECT p.Sifra_Podg, p.Ime_Podg FROM Podgrupi p WHERE @Tip_Sif_Art NOT IN ('A', 'D')) g
+      SELECT '', '' WHERE COALESCE(@Tip_Sif_Art, '') = ''
+      UNION ALL
+      SELECT p.Sifra_Podg, p.Ime_Podg FROM Podgrupi p WHERE @Tip_Sif_Art NOT IN ('A', 'D', '')) g
 LEFT JOIN Usl_Komerc_Per u ON u.VlIzl = @VlIzl AND u.Tip_Sif_Kup = trim(@Tip_Sif_Kup) AND u.Sif_Kup_Gen = trim(@Sif_Kup_Gen)
-      AND u.Tip_Sif_Art = @Tip_Sif_Art AND u.Sif_Art_Gen = g.Sif_Art_Gen
+      AND u.Tip_Sif_Art = COALESCE(@Tip_Sif_Art, '') AND u.Sif_Art_Gen = g.Sif_Art_Gen
       AND u.Datum_Od = (SELECT MAX(x.Datum_Od) FROM Usl_Komerc_Per x
                         WHERE x.VlIzl = u.VlIzl AND x.Tip_Sif_Kup = u.Tip_Sif_Kup AND x.Sif_Kup_Gen = u.Sif_Kup_Gen
                           AND x.Tip_Sif_Art = u.Tip_Sif_Art AND x.Sif_Art_Gen = u.Sif_Art_Gen

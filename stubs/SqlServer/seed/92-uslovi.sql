@@ -110,7 +110,8 @@ VALUES (1, 3, 'I', 40, '2026-12-01', '002001', '', 0);
 -- Commercial conditions by date (MaskUslKomercPer: a-uslkomper2cart general by article,
 -- a-uslkomperkupkomb by client and subgroup, a-uslkomperkupdob by client and supplier; BazaUslKomercPer):
 -- one row per direction (VlIzl), kind and code of buyer (Tip_Sif_Kup '' general, K client),
--- kind and code of the article side (Tip_Sif_Art A article, D supplier, other subgroup), valid
+-- kind and code of the article side (Tip_Sif_Art A article, D supplier, '' all goods by payment
+-- term, other subgroup), valid
 -- from Datum_Od; read back by sp_PodigniUsl_Komerc_Per and the price reviews sp_Cenovnik_NaDatum,
 -- sp_Cenovnici_Istorija.
 CREATE TABLE Usl_Komerc_Per (
@@ -124,3 +125,20 @@ INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Ar
 VALUES ('I', '', '', 'A', '001001', '2026-11-01 00:00:00', 52, 62, 'N', 'N'), ('I', '', '', 'A', '001001', '2026-12-01 00:00:00', 54, 64, 'N', 'N');
 INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Uces, DanCena, DanMalCena)
 VALUES ('I', 'K', '000001', 'D', '000002', '2026-12-01 00:00:00', 4, 'N', 'N');
+-- The client with a credit limit: 3 % on all goods paid within 30 days, from 11-15 (a-komercuslkup).
+INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Rok_Dosp, Uces, DanCena, DanMalCena)
+VALUES ('I', 'K', '000071', '', '', '2026-11-15 00:00:00', 30, 3, 'N', 'N');
+
+-- Types of periodic price lists (MaskTipPerCenovnik, a-tippercen; BazaTipPerCenovnik): the columns
+-- kept beside wtrg.sql's code and name, read by sp_PodigniMatic 'TIPPERCENOVNIK', and the units
+-- (or a group of units) each type holds for (sp_*TipPerCenVaziZa). A retail type of Centrala.
+ALTER TABLE TipPerCenovnik ADD COLUMN Prioritet INT DEFAULT 0;
+ALTER TABLE TipPerCenovnik ADD COLUMN TipCen NVARCHAR(1);
+ALTER TABLE TipPerCenovnik ADD COLUMN DanCeni NVARCHAR(1);
+ALTER TABLE TipPerCenovnik ADD COLUMN Zaokr_ZC NVARCHAR(1);
+CREATE VIEW lkp_TipPerCenovnik AS SELECT Sifra_TipC AS Sifra, ImeTipC AS Ime, '' AS Ime2 FROM TipPerCenovnik;
+CREATE VIEW Matic_TipPerCenovnik AS SELECT *, Sifra_TipC AS Kluc FROM TipPerCenovnik;
+CREATE TRIGGER Matic_TipPerCenovnik_Brisi INSTEAD OF DELETE ON Matic_TipPerCenovnik BEGIN DELETE FROM TipPerCenovnik WHERE Sifra_TipC = OLD.Kluc; END;
+CREATE TABLE TipPerCenVaziZa (Sifra_TipC NVARCHAR(4) COLLATE NOCASE, Sif_GrOrg NVARCHAR(6), Sifra_OE INT);
+INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zaokr_ZC) VALUES ('1', 'Malo Centrala', 1, '1', 'D', '0');
+INSERT INTO TipPerCenVaziZa (Sifra_TipC, Sif_GrOrg, Sifra_OE) VALUES ('1', NULL, 1);
