@@ -266,4 +266,61 @@ Public Class MenadzmentTests
             End Sub)
         Assert.Equal({"000002 500.00"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub CallSheetNaKupuvacotGoPokazuvaKupenoto()
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        ' Unit 94, first without a client (the program asks for one), then client 000002 over all
+        ' dates: the unit's one invoice sold it 10 l of 002001 at 50 through salesman 71.
+        VoMaska(Of WTrgP.PodgManRep)("a-man_CallSheet",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "94"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                SqlStandIn.Kontrola(p, "txtKup").Focus()
+                Vnesi(p, Keys.Tab, "000002")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " " & CDec(r.Cells("Iznos").Value).ToString("0.00") & " " & r.Cells("PoslDatum").Value)
+            End Sub)
+        Assert.Equal({"Vn komint"}, Poraki)
+        Assert.Contains("EXEC sp_ProdPo_Komint_Obj @Sifra_Obj=NULL, @Sifra_Kup='000002'", Sql.Log())
+        Assert.Equal({"002001 10 500.00 2025-09-15"}, Redovi)
+        ' The header names the client, its salesman and its address.
+        Assert.Contains("000002 Dobavuvac", Zaglavie)
+        Assert.Contains("Patnik Sever", Zaglavie)
+    End Sub
+
+    <Fact>
+    Public Sub ProdazbaPoPeriodPoArtikliOdZacuvaniteFakturi()
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        ' a-izvestai_pp, sales in a period (a-prod_period) of unit 94 over all dates: its one
+        ' invoice, 10 l of 002001 at 50 with 5 % tax.
+        VoMaska(Of WTrgP.PodgProdArt)("a-prod_period",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "94"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " " & CDec(r.Cells("Iznos").Value).ToString("0.00") & " " & CDec(r.Cells("IznosSoDanok").Value).ToString("0.00"))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_ProdPoArt @Sifra_OE=94,", Sql.Log())
+        Assert.Equal({"002001 10 500.00 525.00"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub SostavNaGotoviJadenjaOdZacuvaniteNormativi()
+        Dim Zaglavie As String = "", Redovi() As String = Nothing
+        ' a-kafana, composition of ready meals (a-pr_sostav) of article 003001: its stored bill,
+        ' 0.4 of flour 001001 and 0.02 of sugar 001002 for one piece.
+        VoMaska(Of WTrgP.PodgPrSostav)("a-pr_sostav",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtArtOd").Focus()
+                Vnesi(p, Keys.Tab, "003001")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & r.Cells("Sifra_Sur").Value & " " & CDec(r.Cells("Ima_Kolic").Value).ToString("0.00") & " " & CDec(r.Cells("Cena").Value).ToString("0.00") & " " & CDec(r.Cells("Vrednost").Value).ToString("0.00"))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PregledSostavGSostav @Sifra_Oe=NULL, @Artikal_Od='003001', @Artikal_Do='003001'", Sql.Log())
+        Assert.Equal({"003001 001001 0.40 38.50 15.40", "003001 001002 0.02 45.00 0.90"}, Redovi)
+    End Sub
 End Class
