@@ -569,4 +569,29 @@ Public Class UsloviTests
         Assert.Equal("D-71|2.5", Posle.Replace(",", ".").TrimEnd("0"c))
         Assert.Contains("EXEC sp_DajMaxDatumUslKomerc @Sifra_Kup='000071'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PromotivnaAkcijaSeZacuvuvaIPovtornoOtvora()
+        Dim Zaglavie As String = "", Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskAkciiPromo)(Poraki, SqlStandIn.Meni("a-vnes_akciipromo"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "AK1")
+                Vnesi(m, "txtAktivna", "D")
+                VnesiDatum(m, "txtDatumPoc", New Date(2026, 12, 1))
+                VnesiDatum(m, "txtDatumKraj", New Date(2026, 12, 31))
+                Vnesi(m, "txtOpis", "Zimska akcija")
+                VnesiRed(m, "lstStavki", 1, {"osn", "kol", "cena", "rab"}, {"txtSifArtOsn", "txtKolicina", "txtCena", "txtRabat"}, {"001001", "10", "50", "5"})
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "osn")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra", "AK1")
+                Zaglavie = String.Join("|", {"txtAktivna", "txtOpis"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text)) & "|" &
+                    CType(SqlStandIn.Kontrola(m, "txtDatumKraj"), DateTimePicker).Value.ToString("yyyy-MM-dd")
+                Posle = Redovi(m, "lstStavki", "osn", "imeosn", "kol", "cena", "rab")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("D|Zimska akcija|2026-12-31", Zaglavie)
+        Assert.Equal({"001001|Brasno T-400 1kg|10|50|5"}, Posle.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajAkcijaPromo @Ozn_Akcija='AK1', @Opis_Akcija='Zimska akcija', @Aktivna='D'", Sql.Log())
+    End Sub
 End Class

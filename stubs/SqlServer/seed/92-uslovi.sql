@@ -142,3 +142,21 @@ CREATE TRIGGER Matic_TipPerCenovnik_Brisi INSTEAD OF DELETE ON Matic_TipPerCenov
 CREATE TABLE TipPerCenVaziZa (Sifra_TipC NVARCHAR(4) COLLATE NOCASE, Sif_GrOrg NVARCHAR(6), Sifra_OE INT);
 INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zaokr_ZC) VALUES ('1', 'Malo Centrala', 1, '1', 'D', '0');
 INSERT INTO TipPerCenVaziZa (Sifra_TipC, Sif_GrOrg, Sifra_OE) VALUES ('1', NULL, 1);
+
+-- Promotions (MaskAkciiPromo, a-vnes_akciipromo; BazaAkciiPromo): a promotion with its period,
+-- representatives' group and client division (Ime_1k, KDrugo1), its articles (the base article,
+-- the package it comes in, quantity, price, discount) and the packages' planned and delivered
+-- quantities; read through sp_PodigniMatic 'AkciiPromo' / 'AkciiPromoSta', deleted through
+-- SP_BrisiMatic.
+CREATE TABLE AkciiPromo (Ozn_Akcija NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Opis_Akcija NVARCHAR(500), Aktivna NVARCHAR(1),
+    Datum_Poc DATETIME, Datum_Kr DATETIME, Sif_GrPat NVARCHAR(6), Sifra_Podelba INT);
+CREATE TABLE AkciiPromoSta (Ozn_Akcija NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Osnoven NVARCHAR(20) COLLATE NOCASE,
+    Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE, Kolicina DECIMAL DEFAULT 0, Cena DECIMAL DEFAULT 0, Rabat DECIMAL DEFAULT 0);
+CREATE TABLE AkciiKolic (Ozn_Akcija NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE,
+    Kolic_Plan DECIMAL DEFAULT 0, Kolic_Ispor DECIMAL DEFAULT 0);
+CREATE VIEW lkp_AkciiPromo AS SELECT Ozn_Akcija AS Sifra, Opis_Akcija AS Ime, '' AS Ime2 FROM AkciiPromo;
+CREATE VIEW Matic_AkciiPromo AS SELECT a.*, k.Ime_1K AS Ime_1k, a.Ozn_Akcija AS Kluc FROM AkciiPromo a LEFT JOIN KDrugo1 k ON k.Sifra_1K = a.Sifra_Podelba;
+CREATE TRIGGER Matic_AkciiPromo_Brisi INSTEAD OF DELETE ON Matic_AkciiPromo BEGIN DELETE FROM AkciiPromo WHERE Ozn_Akcija = OLD.Kluc; END;
+CREATE VIEW Matic_AkciiPromoSta AS SELECT s.*, a.ImeArt AS ImeArtOsn, p.ImeArt AS ImeArtPak, s.Ozn_Akcija AS Kluc
+    FROM AkciiPromoSta s LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art_Osnoven LEFT JOIN KatArt p ON p.Sifra_Art = s.Sifra_Art_Paket;
+CREATE TRIGGER Matic_AkciiPromoSta_Brisi INSTEAD OF DELETE ON Matic_AkciiPromoSta BEGIN DELETE FROM AkciiPromoSta WHERE Ozn_Akcija = OLD.Kluc; END;
