@@ -594,4 +594,18 @@ Public Class UsloviTests
         Assert.Equal({"001001|Brasno T-400 1kg|10|50|5"}, Posle.Select(Function(r) Cisto(r)).ToArray())
         Assert.Contains("EXEC SP_ZacuvajAkcijaPromo @Ozn_Akcija='AK1', @Opis_Akcija='Zimska akcija', @Aktivna='D'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PregledNaOpstiUsloviPoKomintenti()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgCenArtKomPer)(Sub()
+                                                                       Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-opst_usl_kom", "", "", "", Nothing, Nothing)
+                                                                       VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                                                                       VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                                                                   End Sub, {"txtSifKup"}, {"000071"}, "Sif_Kup_Gen", "ImeKup", "Datum_Od", "Rok_Dosp", "Uces")
+        Assert.Empty(Poraki)
+        ' The client's 3 % on all goods paid within 30 days, from 11-15.
+        Assert.Equal({"000071 Kupuvac so limit 2026-11-15 30 3"}, Redovi.Select(Function(r) Datumi(r)).ToArray())
+        Assert.Contains("EXEC sp_Cenovnici_Istorija @Datum_Do='2026-12-31", Sql.Log())
+        Assert.Contains("@Tip_Sif_Art='', @Sif_Kup_Gen='000071', @Tip_Sif_Kup='K'", Sql.Log())
+    End Sub
 End Class
