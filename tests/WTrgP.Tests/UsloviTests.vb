@@ -608,4 +608,40 @@ Public Class UsloviTests
         Assert.Contains("EXEC sp_Cenovnici_Istorija @Datum_Do='2026-12-31", Sql.Log())
         Assert.Contains("@Tip_Sif_Art='', @Sif_Kup_Gen='000071', @Tip_Sif_Kup='K'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PeriodicenCenovnikSeZacuvuvaAkoArtiklotNeEVoDrugCenovnik()
+        Dim Poraka As New List(Of String), Posle As String() = Nothing, Period As String = ""
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = Nothing
+                Dim Otvori = Sub()
+                                 m = WTrgP.MeniAktSite.MeniAkt("a-percenceni", "", "", "", Nothing, Nothing)
+                                 Vnesi(m, "txtTipPerCen", "1")
+                                 VnesiDatum(m, "txtDatumOd", New Date(2026, 12, 20))
+                             End Sub
+                Otvori()
+                VnesiDatum(m, "txtDatumDo", New Date(2026, 12, 31))
+                ' Flour is at 63 in type 2 for the same unit through December: the program refuses it.
+                VnesiRed(m, "lstPerCenCeni", 1, {"art", "cena"}, {"txtSifArt", "txtCena"}, {"001001", "60"})
+                CType(SqlStandIn.Kontrola(m, "lstPerCenCeni"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "art")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                VnesiRed(m, "lstPerCenCeni", 1, {"art", "cena"}, {"txtSifArt", "txtCena"}, {"001002", "69"})
+                CType(SqlStandIn.Kontrola(m, "lstPerCenCeni"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "art")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                ' Reopened in a new screen: leaving the grid for the type field marks the emptied screen as changed.
+                m.Dispose()
+                Otvori()
+                Period = CType(SqlStandIn.Kontrola(m, "txtDatumDo"), DateTimePicker).Value.ToString("yyyy-MM-dd")
+                Posle = Redovi(m, "lstPerCenCeni", "art", "imeart", "cena", "tekcena")
+                m.Dispose()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Single(Poraka)
+        Assert.Contains("001001", Poraka(0))
+        Assert.Equal("2026-12-31", Period)
+        ' The new price beside the catalogue's current retail price.
+        Assert.Equal({"001002|Secer kristal 1kg|69|70"}, Posle.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajPerCenCeni @Sifra_TipC='1'")))
+    End Sub
 End Class

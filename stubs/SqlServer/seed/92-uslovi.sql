@@ -160,3 +160,14 @@ CREATE TRIGGER Matic_AkciiPromo_Brisi INSTEAD OF DELETE ON Matic_AkciiPromo BEGI
 CREATE VIEW Matic_AkciiPromoSta AS SELECT s.*, a.ImeArt AS ImeArtOsn, p.ImeArt AS ImeArtPak, s.Ozn_Akcija AS Kluc
     FROM AkciiPromoSta s LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art_Osnoven LEFT JOIN KatArt p ON p.Sifra_Art = s.Sifra_Art_Paket;
 CREATE TRIGGER Matic_AkciiPromoSta_Brisi INSTEAD OF DELETE ON Matic_AkciiPromoSta BEGIN DELETE FROM AkciiPromoSta WHERE Ozn_Akcija = OLD.Kluc; END;
+
+-- Prices of the periodic price lists (MaskPerCenCeni, a-percenceni; BazaPerCenCeni): per type of
+-- periodic price list (TipPerCenovnik) and start date, each article's price (and new purchase
+-- price) up to Datum_Do, for a unit or for the type's units (Sifra_OE NULL).
+CREATE TABLE PerCenCeni (Sifra_TipC NVARCHAR(4) COLLATE NOCASE, Datum_Od DATETIME, Datum_Do DATETIME,
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Cena DECIMAL DEFAULT 0, Sifra_OE INT, NabCena DECIMAL DEFAULT 0);
+-- A second retail type for Centrala with flour at 63 through December.
+INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zaokr_ZC) VALUES ('2', 'Akciski ceni Centrala', 2, '1', 'D', '0');
+INSERT INTO TipPerCenVaziZa (Sifra_TipC, Sif_GrOrg, Sifra_OE) VALUES ('2', NULL, 1);
+INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
+VALUES ('2', '2026-12-01 00:00:00', '2026-12-31 00:00:00', '001001', 63, NULL, 0);
