@@ -107,13 +107,12 @@ CREATE TABLE RazlFin (Sifra_oe INT, Broj_RazlFin INT, VlIzl, Iznos_Razl DECIMAL 
 INSERT INTO RazlFin (Sifra_oe, Broj_RazlFin, VlIzl, Iznos_Razl, Datum_Dok, Sifra_Art, PTar, POsn)
 VALUES (1, 3, 'I', 40, '2026-12-01', '002001', '', 0);
 
--- Commercial conditions by date (MaskUslKomercPer: a-uslkomper2cart general by article,
--- a-uslkomperkupkomb by client and subgroup, a-uslkomperkupdob by client and supplier; BazaUslKomercPer):
--- one row per direction (VlIzl), kind and code of buyer (Tip_Sif_Kup '' general, K client),
--- kind and code of the article side (Tip_Sif_Art A article, D supplier, '' all goods by payment
--- term, other subgroup), valid
--- from Datum_Od; read back by sp_PodigniUsl_Komerc_Per and the price reviews sp_Cenovnik_NaDatum,
--- sp_Cenovnici_Istorija.
+-- Commercial conditions by date (MaskUslKomercPer, BazaUslKomercPer: a-uslkomper2cart general by
+-- article, a-uslkomperkupkomb by client and subgroup, a-uslkomperkupdob by client and supplier,
+-- a-komercuslkup by client and payment term): one row per direction (VlIzl), kind and code of
+-- buyer (Tip_Sif_Kup '' general, K client), kind and code of the article side (Tip_Sif_Art A
+-- article, D supplier, '' all goods by payment term, other subgroup) and start (Datum_Od); read
+-- back by sp_PodigniUsl_Komerc_Per and the reviews sp_Cenovnik_NaDatum, sp_Cenovnici_Istorija.
 CREATE TABLE Usl_Komerc_Per (
     VlIzl NVARCHAR(1), Tip_Sif_Kup NVARCHAR(1) COLLATE NOCASE, Sif_Kup_Gen NVARCHAR(10) COLLATE NOCASE,
     Tip_Sif_Art NVARCHAR(1) COLLATE NOCASE, Sif_Art_Gen NVARCHAR(20) COLLATE NOCASE, Datum_Od DATETIME,
