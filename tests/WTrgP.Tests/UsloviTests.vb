@@ -435,28 +435,36 @@ Public Class UsloviTests
 
     <Fact>
     Public Sub UsloviNaKomintentPoPodgrupaIPoDobavuvac()
-        Dim Podgr As String() = Nothing, Dob As String() = Nothing
+        Dim Podgr As String() = Nothing, Dob As String() = Nothing, Poraka As New List(Of String)
         For Each Kod As String In {"a-uslkomperkupkomb", "a-uslkomperkupdob"}
-            Sql.VoEkran(Of WTrgP.MaskUslKomercPer)(Poraki, SqlStandIn.Meni(Kod),
-                Sub(m)
+            Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
                     Vnesi(m, "txtKup", "000001")
                     VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
                     If Kod = "a-uslkomperkupkomb" Then
+                        ' A discount over 100 %: the program says so and keeps the cell.
+                        Lista.OdiNaRedicaKolona(2, "uces")
+                        SqlStandIn.Kontrola(m, "txtUces").Text = "150"
+                        Lista.OdiNaRedicaKolona(1, "uces")
                         ' Juices (subgroup 000002) at 80, 5 % off for the buyer.
-                        VnesiRed(m, "lstStavki", 2, {"cena", "uces"}, {"txtCena", "txtUces"}, {"80", "5"})
+                        SqlStandIn.Kontrola(m, "txtUces").Text = "5"
+                        VnesiRed(m, "lstStavki", 2, {"cena"}, {"txtCena"}, {"80"})
                     Else
                         ' The supplier's goods: 4 % from 12-01, now 6 %.
                         VnesiRed(m, "lstStavki", 1, {"uces"}, {"txtUces"}, {"6"})
-                        CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "uces")
+                        Lista.OdiNaRedicaKolona(2, "uces")
                     End If
                     CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
                     Vnesi(m, "txtKup", "000001")
                     VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
                     If Kod = "a-uslkomperkupkomb" Then Podgr = Redovi(m, "lstStavki", "sifra", "ime", "cena", "uces") Else Dob = Redovi(m, "lstStavki", "sifra", "ime", "uces")
                     m.Dispose()
-                End Sub)
+                End Sub, Sub(p) Poraka.Add(p.Poraka & "|" & p.Poraka2))
         Next
         Assert.Empty(Poraki)
+        Assert.Equal({"Nedozv rabat|"}, Poraka)
         Assert.Equal({"000001|Brasno i secer|0|0", "000002|Sokovi|80|5"}, Podgr.Select(Function(r) Cisto(r)).ToArray())
         Assert.Equal({"000002|Dobavuvac|6"}, Dob.Select(Function(r) Cisto(r)).ToArray())
         Assert.Contains("EXEC sp_PodigniUsl_Komerc_Per @VlIzl='I', @Tip_Sif_Kup='K', @Sif_Kup_Gen='000001'", Sql.Log())
