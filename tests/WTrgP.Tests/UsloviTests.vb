@@ -652,4 +652,18 @@ Public Class UsloviTests
         Assert.Equal({"001002|Secer kristal 1kg|69|70"}, Posle.Select(Function(r) Cisto(r)).ToArray())
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajPerCenCeni @Sifra_TipC='1'")))
     End Sub
+
+    <Fact>
+    Public Sub PregledNaPeriodicniCenovnici()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPreglPerCen)(Sub()
+                                                                      Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-pregl_percen", "", "", "", Nothing, Nothing)
+                                                                      VnesiDatum(p, "txtOd", New Date(2026, 12, 12))
+                                                                      VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                                                                  End Sub, {"txtTipPerCen"}, {"2"}, "Sifra_TipC", "Datum_Od", "Datum_Do", "Sifra_Art", "Cena", "KatCena")
+        Assert.Empty(Poraki)
+        ' Type 2: flour at 63 through December, against the catalogue's 65. (The review takes its
+        ' dates back from their text, read day first: 12-12 reads the same either way.)
+        Assert.Equal({"2 2026-12-01 2026-12-31 001001 63 65"}, Redovi.Select(Function(r) Datumi(r)).ToArray())
+        Assert.Contains("EXEC sp_PregledPerCenCeni @Sifra_TipC=2, @Datum_Od='2026-12-12", Sql.Log())
+    End Sub
 End Class
