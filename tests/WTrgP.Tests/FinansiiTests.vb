@@ -5,8 +5,9 @@ Imports Xunit
 
 ''' <summary>
 ''' The finance jobs from their menu codes against the SQL Server stand-in (stubs/SqlServer, seed
-''' 30-finansii.sql: invoice F-100 of buyer 000001 with its payment, from journal 10/1, and the
-''' supplier's invoice D-7 of 000002): fields typed and left as a user does, the screen's own
+''' 30-finansii.sql: invoice F-100 of buyer 000001 with its payment, from journal 10/1, the
+''' supplier's invoice D-7 of 000002, and the foreign buyer 000003's EUR invoice and paid invoice
+''' F-190 of November): fields typed and left as a user does, the screen's own
 ''' buttons pressed, the result read from the stand-in's log, the reopened record or the report
 ''' window, and one harmless mistake per job answered by the program's own message.
 ''' </summary>
@@ -361,7 +362,7 @@ Public Class FinansiiTests
                           "<FontLat>DejaVu Sans</FontLat><FontKir>DejaVu Sans</FontKir><SirinaVirman>52</SirinaVirman><VisinaVirman>25</VisinaVirman>" &
                           "<ImePrimX>10</ImePrimX><ImePrimY>10</ImePrimY><DenariX>30</DenariX><DenariY>20</DenariY></Virman>", 4)) & "</NewDataSet>")
         Dim Pred As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
-        Dim Otvoreno As String = ""
+        Dim Otvoreno As String = "", Lista As New List(Of String)
         SqlStandIn.Postavi("PatekaVirmani", Papka & "/")
         VoProgram(Sub(g)
                       Dim v As WTrgP.PodgVirman = Otvori(Of WTrgP.PodgVirman)(g, "a-virman")
@@ -377,12 +378,21 @@ Public Class FinansiiTests
                       Vnesi(v, "txtPovPrim", "D-7") : Vnesi(v, "txtCel", "Plakanje po faktura D-7") : Vnesi(v, "txtSifra", "290")
                       CType(SqlStandIn.Kontrola(v, "chSamoSave"), CheckBox).Checked = True
                       Kopce(v, "cmdPrikazi")
-                      ' Reopened by its number 1 on the list's tab: loaded into the first tab and printed.
+                      ' The list's tab lists the stored orders; a double-click on the order reopens it
+                      ' in the first tab, where it is printed.
                       Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabIzv"), TabPage)
                       Application.DoEvents()
-                      Vnesi(v, "txtIDOd", "1")
                       Kopce(v, "cmdPrikazi")
+                      Dim Izv As WTrgP.IzvPreglExcel = Application.OpenForms.OfType(Of WTrgP.IzvPreglExcel)().Last()
+                      Dim Tabela As DataTable = CType(GetType(WTrgP.IzvPreglOpst).GetProperty("gTabelata", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Izv, Nothing), DataTable)
+                      For Each r As DataRow In Tabela.Rows.Cast(Of DataRow)().Where(Function(x) Convert.ToString(x("VirID")) <> "")
+                          Lista.Add(String.Join("|", {"VirID", "Sifra_Virman", "ImeNal", "ImePrim", "Iznos", "Pov_Prim"}.Select(Function(k) Convert.ToString(r(k)))))
+                      Next
+                      GetType(WTrgP.IzvPreglOpst).GetMethod("TojNestoIzbra", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Izv, New Object() {0, "VirID"})
+                      Application.DoEvents()
                       Otvoreno = String.Join("|", {"txtNalog", "txtPrimac", "txtIznos", "txtPovPrim", "txtCel"}.Select(Function(k) SqlStandIn.Kontrola(v, k).Text))
+                      Kopce(v, "cmdPrikazi")
+                      If Izv.Visible Then Izv.Close()
                   End Sub)
         SqlStandIn.Postavi("PatekaVirmani", AppDomain.CurrentDomain.BaseDirectory)
         Directory.Delete(Papka, True)
@@ -390,6 +400,7 @@ Public Class FinansiiTests
         Assert.Contains(Poraki, Function(p) p.Contains("VnNalogPrim") OrElse p.Contains("Vn nalog"))
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC sp_ZacuvajVirmani @Sifra_Virman='PP30', @Sifra_Nal='000001', @Sifra_Ban_Nal='1', @Sifra_Prim='000002', @Sifra_Ban_Prim='1', @Pov_Nal='', @Pov_Prim='D-7', @Banka_Nal='Komercijalna banka', @Banka_Prim='Stopanska banka', @Ska_Nal='300000000001111', @Ska_Prim='210000000002222', @Iznos=590.00", Log)
+        Assert.Equal({"1|PP30|Kupuvac|Dobavuvac|590|D-7"}, Lista.Select(Function(r) r.Replace(".00", "")).ToArray())
         Assert.Contains("EXEC sp_IzmeniVirmani @VirID=1", Log)
         Assert.Equal("000001|000002|590.00|D-7|Plakanje po faktura D-7", Otvoreno)
         ' The reopened order went to the printer.
@@ -436,10 +447,11 @@ Public Class FinansiiTests
     <Fact>
     Public Sub FinOdobrenijaSeGenerirajatIOtvoraat()
         Dim Poraka As String = "", Rezultat As String = "", Otvoreno As String = "", Stavki As New List(Of String)
+        Dim Pecateno As List(Of String) = Nothing, Analitika As List(Of String) = Nothing
         VoProgram(Sub(g)
                       Dim o As WTrgP.ObrOdobrenija = Otvori(Of WTrgP.ObrOdobrenija)(g, "a-vnes_finodb")
-                      ' Payments of December; not printed.
-                      CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                      ' Payments from November on; not printed.
+                      CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 11, 1)
                       Vnesi(o, "txtPecOdob", "N")
                       ' The mistake: the processing started without the account.
                       Vnesi(o, "txtKto", "") : Kopce(o, "cmdObrabotka")
@@ -454,6 +466,11 @@ Public Class FinansiiTests
                       For r As Integer = 1 To l.BrojNaRedici
                           If l.Pole("brdok", r) <> "" Then Stavki.Add(l.Pole("brdok", r) & "|" & l.Pole("izndok", r) & "|" & l.Pole("nezatv", r))
                       Next
+                      ' Printed on the screen (a-pec_finodb) and in the approvals' analytics of this year (a-anal_finodb).
+                      Dim p As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-pec_finodb")
+                      Vnesi(p, "txtOrgEd", "1") : Vnesi(p, "txtSifraDok", "311") : Vnesi(p, "txtBrDok", "1") : Kopce(p, "cmdPrikazi") : Pecateno = Izvestaj()
+                      Dim a As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-anal_finodb")
+                      Kopce(a, "cmdPrikazi") : Analitika = Izvestaj()
                   End Sub, "Prodolzi")
 
         Assert.Equal("MORA DA SE VNESE KONTO", Poraka)
@@ -465,6 +482,13 @@ Public Class FinansiiTests
         Assert.Contains("@AnID_Fak=21, @POsn=18, @Proc_Odobr=5, @Iznos_Fra=1180.00, @AnID_Upl=22", Log)
         Assert.Equal("000003|1200|-59.00|-9.00", Otvoreno)
         Assert.Equal({"2-801/90|1180|1180"}, Stavki.Select(Function(s) s.Replace(".00", "")).ToArray())
+        ' The printed approval: the invoice 2-801/90 of 1180 at 18% VAT, 5% of it 59 with 9 VAT.
+        Assert.Equal(1, Pecateno.Count)
+        Assert.StartsWith("1|311|1|F-190|2|801|90|", Pecateno(0))
+        Assert.EndsWith("|1180.00|18.00|5.00|59|9", Pecateno(0))
+        Assert.Equal(1, Analitika.Count)
+        Assert.StartsWith("000003|Partner GmbH|1|311|1|", Analitika(0))
+        Assert.EndsWith("|-59|-9|2|801|90|F-190|1180.00|5.00", Analitika(0))
     End Sub
 
 End Class
