@@ -435,28 +435,36 @@ Public Class UsloviTests
 
     <Fact>
     Public Sub UsloviNaKomintentPoPodgrupaIPoDobavuvac()
-        Dim Podgr As String() = Nothing, Dob As String() = Nothing
+        Dim Podgr As String() = Nothing, Dob As String() = Nothing, Poraka As New List(Of String)
         For Each Kod As String In {"a-uslkomperkupkomb", "a-uslkomperkupdob"}
-            Sql.VoEkran(Of WTrgP.MaskUslKomercPer)(Poraki, SqlStandIn.Meni(Kod),
-                Sub(m)
+            Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
                     Vnesi(m, "txtKup", "000001")
                     VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
+                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
                     If Kod = "a-uslkomperkupkomb" Then
+                        ' A discount over 100 %: the program says so and keeps the cell.
+                        Lista.OdiNaRedicaKolona(2, "uces")
+                        SqlStandIn.Kontrola(m, "txtUces").Text = "150"
+                        Lista.OdiNaRedicaKolona(1, "uces")
                         ' Juices (subgroup 000002) at 80, 5 % off for the buyer.
-                        VnesiRed(m, "lstStavki", 2, {"cena", "uces"}, {"txtCena", "txtUces"}, {"80", "5"})
+                        SqlStandIn.Kontrola(m, "txtUces").Text = "5"
+                        VnesiRed(m, "lstStavki", 2, {"cena"}, {"txtCena"}, {"80"})
                     Else
                         ' The supplier's goods: 4 % from 12-01, now 6 %.
                         VnesiRed(m, "lstStavki", 1, {"uces"}, {"txtUces"}, {"6"})
-                        CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "uces")
+                        Lista.OdiNaRedicaKolona(2, "uces")
                     End If
                     CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
                     Vnesi(m, "txtKup", "000001")
                     VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
                     If Kod = "a-uslkomperkupkomb" Then Podgr = Redovi(m, "lstStavki", "sifra", "ime", "cena", "uces") Else Dob = Redovi(m, "lstStavki", "sifra", "ime", "uces")
                     m.Dispose()
-                End Sub)
+                End Sub, Sub(p) Poraka.Add(p.Poraka & "|" & p.Poraka2))
         Next
         Assert.Empty(Poraki)
+        Assert.Equal({"Nedozv rabat|"}, Poraka)
         Assert.Equal({"000001|Brasno i secer|0|0", "000002|Sokovi|80|5"}, Podgr.Select(Function(r) Cisto(r)).ToArray())
         Assert.Equal({"000002|Dobavuvac|6"}, Dob.Select(Function(r) Cisto(r)).ToArray())
         Assert.Contains("EXEC sp_PodigniUsl_Komerc_Per @VlIzl='I', @Tip_Sif_Kup='K', @Sif_Kup_Gen='000001'", Sql.Log())
@@ -509,5 +517,153 @@ Public Class UsloviTests
         Assert.Equal({"100|1500", "300|4200"}, Posle.Select(Function(r) Cisto(r)).ToArray())
         Assert.Contains("EXEC sp_PodigniNisto", Sql.Log())
         Assert.Contains("EXEC sp_BrisiCenVidVozila @Sifra_Vid_Voz='KAM'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PecatenjeNaDokumentZaProdaznoMesto()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPregProdMest)(SqlStandIn.Meni("a-pecdok_prodmest"), {"txtBrDok"}, {"1"}, "Broj_Dok", "Sifra_Mest", "VlIzlPros", "Sifra_Kup", "OpisOdStaPrMest")
+        Assert.Empty(Poraki)
+        ' Document 1: the refrigerator 100001 placed with the buyer.
+        Assert.Equal({"1 100001 I 000001 Postaven kaj kupuvacot"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniStaProdMest @Broj_Dok=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub TipNaPeriodicenCenovnikSeZacuvuvaSoOrganizacioniteEdinici()
+        Dim Zaglavie As String = "", Posle As String() = Nothing, Pred As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskTipPerCenovnik)(Poraki, SqlStandIn.Meni("a-tippercen"),
+            Sub(m)
+                ' The seeded retail type holds for Centrala; it is to hold for the import unit (2) too.
+                Vnesi(m, "txtSifra", "1")
+                Pred = Redovi(m, "lstStavki", "orged", "imeorg")
+                Vnesi(m, "txtIme", "Malo Centrala i Uvoz")
+                VnesiRed(m, "lstStavki", 2, {"orged"}, {"txtOrgEd"}, {"2"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra", "1")
+                Zaglavie = String.Join("|", {"txtIme", "txtPrioritet", "txtTipCen", "txtDanCena"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                Posle = Redovi(m, "lstStavki", "orged", "imeorg")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|Centrala"}, Pred)
+        Assert.Equal("Malo Centrala i Uvoz|1|1|D", Zaglavie)
+        Assert.Equal({"1|Centrala", "2|Uvoz-izvoz"}, Posle)
+        Assert.Contains("EXEC SP_IzmeniTipPerCenovnik @Sifra_TipC='1', @ImeTipC='Malo Centrala i Uvoz'", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajTipPerCenVaziZa @Sifra_TipC='1', @Sif_GrOrg=NULL, @Sifra_OE='2'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KomercijalniUsloviNaKomintentSeZacuvuvaat()
+        Dim Datum As Date, Posle As String = "", Uslovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrKomercUsl)(Poraki, SqlStandIn.Meni("a-komercuslkup"),
+            Sub(e)
+                ' The client's conditions by date start on 11-15 (3 % within 30 days).
+                Vnesi(e, "txtSifraKup", "000071")
+                Datum = CType(SqlStandIn.Kontrola(e, "txtDatumOpstiUslovi"), DateTimePicker).Value
+                ' The conditions of that date, as the button opens them.
+                CType(SqlStandIn.Kontrola(e, "cmdOpsti"), Button).PerformClick()
+                Dim m As Form = Application.OpenForms.OfType(Of WTrgP.MaskUslKomercPer)().Single()
+                Uslovi = Redovi(m, "lstStavki", "rok", "uces")
+                m.Dispose()
+                Vnesi(e, "txtDogovorBroj", "D-71")
+                Vnesi(e, "txtUces_Kol", "2.5")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Vnesi(e, "txtSifraKup", "000071")
+                Posle = SqlStandIn.Kontrola(e, "txtDogovorBroj").Text & "|" & SqlStandIn.Kontrola(e, "txtUces_Kol").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal(New Date(2026, 11, 15), Datum.Date)
+        Assert.Equal({"30|3"}, Uslovi.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Equal("D-71|2.5", Posle.Replace(",", ".").TrimEnd("0"c))
+        Assert.Contains("EXEC sp_DajMaxDatumUslKomerc @Sifra_Kup='000071'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PromotivnaAkcijaSeZacuvuvaIPovtornoOtvora()
+        Dim Zaglavie As String = "", Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskAkciiPromo)(Poraki, SqlStandIn.Meni("a-vnes_akciipromo"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "AK1")
+                Vnesi(m, "txtAktivna", "D")
+                VnesiDatum(m, "txtDatumPoc", New Date(2026, 12, 1))
+                VnesiDatum(m, "txtDatumKraj", New Date(2026, 12, 31))
+                Vnesi(m, "txtOpis", "Zimska akcija")
+                VnesiRed(m, "lstStavki", 1, {"osn", "kol", "cena", "rab"}, {"txtSifArtOsn", "txtKolicina", "txtCena", "txtRabat"}, {"001001", "10", "50", "5"})
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "osn")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra", "AK1")
+                Zaglavie = String.Join("|", {"txtAktivna", "txtOpis"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text)) & "|" &
+                    CType(SqlStandIn.Kontrola(m, "txtDatumKraj"), DateTimePicker).Value.ToString("yyyy-MM-dd")
+                Posle = Redovi(m, "lstStavki", "osn", "imeosn", "kol", "cena", "rab")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("D|Zimska akcija|2026-12-31", Zaglavie)
+        Assert.Equal({"001001|Brasno T-400 1kg|10|50|5"}, Posle.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajAkcijaPromo @Ozn_Akcija='AK1', @Opis_Akcija='Zimska akcija', @Aktivna='D'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaOpstiUsloviPoKomintenti()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgCenArtKomPer)(Sub()
+                                                                       Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-opst_usl_kom", "", "", "", Nothing, Nothing)
+                                                                       VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                                                                       VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                                                                   End Sub, {"txtSifKup"}, {"000071"}, "Sif_Kup_Gen", "ImeKup", "Datum_Od", "Rok_Dosp", "Uces")
+        Assert.Empty(Poraki)
+        ' The client's 3 % on all goods paid within 30 days, from 11-15.
+        Assert.Equal({"000071 Kupuvac so limit 2026-11-15 30 3"}, Redovi.Select(Function(r) Datumi(r)).ToArray())
+        Assert.Contains("EXEC sp_Cenovnici_Istorija @Datum_Do='2026-12-31", Sql.Log())
+        Assert.Contains("@Tip_Sif_Art='', @Sif_Kup_Gen='000071', @Tip_Sif_Kup='K'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PeriodicenCenovnikSeZacuvuvaAkoArtiklotNeEVoDrugCenovnik()
+        Dim Poraka As New List(Of String), Posle As String() = Nothing, Period As String = ""
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = Nothing
+                Dim Otvori = Sub()
+                                 m = WTrgP.MeniAktSite.MeniAkt("a-percenceni", "", "", "", Nothing, Nothing)
+                                 Vnesi(m, "txtTipPerCen", "1")
+                                 VnesiDatum(m, "txtDatumOd", New Date(2026, 12, 20))
+                             End Sub
+                Otvori()
+                VnesiDatum(m, "txtDatumDo", New Date(2026, 12, 31))
+                ' Flour is at 63 in type 2 for the same unit through December: the program refuses it.
+                VnesiRed(m, "lstPerCenCeni", 1, {"art", "cena"}, {"txtSifArt", "txtCena"}, {"001001", "60"})
+                CType(SqlStandIn.Kontrola(m, "lstPerCenCeni"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "art")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                VnesiRed(m, "lstPerCenCeni", 1, {"art", "cena"}, {"txtSifArt", "txtCena"}, {"001002", "69"})
+                CType(SqlStandIn.Kontrola(m, "lstPerCenCeni"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "art")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                ' Reopened in a new screen: leaving the grid for the type field marks the emptied screen as changed.
+                m.Dispose()
+                Otvori()
+                Period = CType(SqlStandIn.Kontrola(m, "txtDatumDo"), DateTimePicker).Value.ToString("yyyy-MM-dd")
+                Posle = Redovi(m, "lstPerCenCeni", "art", "imeart", "cena", "tekcena")
+                m.Dispose()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Single(Poraka)
+        Assert.Contains("001001", Poraka(0))
+        Assert.Equal("2026-12-31", Period)
+        ' The new price beside the catalogue's current retail price.
+        Assert.Equal({"001002|Secer kristal 1kg|69|70"}, Posle.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajPerCenCeni @Sifra_TipC='1'")))
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaPeriodicniCenovnici()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPreglPerCen)(Sub()
+                                                                      Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-pregl_percen", "", "", "", Nothing, Nothing)
+                                                                      VnesiDatum(p, "txtOd", New Date(2026, 12, 12))
+                                                                      VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                                                                  End Sub, {"txtTipPerCen"}, {"2"}, "Sifra_TipC", "Datum_Od", "Datum_Do", "Sifra_Art", "Cena", "KatCena")
+        Assert.Empty(Poraki)
+        ' Type 2: flour at 63 through December, against the catalogue's 65. (The review takes its
+        ' dates back from their text, read day first: 12-12 reads the same either way.)
+        Assert.Equal({"2 2026-12-01 2026-12-31 001001 63 65"}, Redovi.Select(Function(r) Datumi(r)).ToArray())
+        Assert.Contains("EXEC sp_PregledPerCenCeni @Sifra_TipC=2, @Datum_Od='2026-12-12", Sql.Log())
     End Sub
 End Class
