@@ -323,4 +323,24 @@ Public Class MenadzmentTests
         Assert.Contains("EXEC sp_PregledSostavGSostav @Sifra_Oe=NULL, @Artikal_Od='003001', @Artikal_Do='003001'", Sql.Log())
         Assert.Equal({"003001 001001 0.40 38.50 15.40", "003001 001002 0.02 45.00 0.90"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub PregledNaPodelbiNaKomintentiIArtikli()
+        Dim Zaglavie As String = "", Tipovi() As String = Nothing, Oznaki() As String = Nothing
+        ' The review of client-type groups (a-pregtipkup under a-pregl_podkom) and of the articles'
+        ' second marks (a-pod_art2 under a-pregl_podart): each stored code with its name.
+        For Each Kod As String In {"a-pregtipkup", "a-pod_art2"}
+            VoMaska(Of WTrgP.PodgBezParam)(Kod,
+                Sub(p)
+                    CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                    CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                    Dim Redovi As String() = Izvestaj(Zaglavie, Function(r) r.Cells(0).Value & " " & r.Cells(1).Value)
+                    If Kod = "a-pregtipkup" Then Tipovi = Redovi Else Oznaki = Redovi
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"M Maloprodazba"}, Tipovi)
+        Assert.Equal({"1 Domasno"}, Oznaki)
+        Assert.Contains("EXEC sp_Matic_Pregled @Tabela='Drugo2", Sql.Log())
+    End Sub
 End Class

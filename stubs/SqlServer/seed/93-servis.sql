@@ -168,3 +168,18 @@ CREATE VIEW lkp_LokOrg AS SELECT Sifra_LokOrg AS Sifra, ImeLokOrg AS Ime, GrpLok
 INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Zatv, Opis, Sifra_Kup, ImeKlient, Garancija, Sifra_Proiz, Pomosen)
 VALUES (94, 1, '2026-12-03 00:00:00', NULL, 'Zamena na kocnici', '000001', 'Marko', 'N', '002001', 'N'),
        (94, 2, '2026-12-04 00:00:00', '2026-12-05 00:00:00', 'Servis po garancija', '000001', 'Ana', 'D', '002001', 'N');
+
+-- The reviews of the divisions of clients (a-pregl_podkom: client-type groups, marks KDrugo1-7)
+-- and of articles (a-pregl_podart: marks Drugo1-7), PodgBezParam through sp_Matic_Pregled: each
+-- table's code and name. One client-type group to review.
+CREATE VIEW MaticPregled_Podelbi AS
+SELECT 'Gtipkup' AS Tabela, Sifra, Ime FROM lkp_Gtipkup
+UNION ALL SELECT 'KDrugo1', Sifra, Ime FROM lkp_KDrugo1 UNION ALL SELECT 'KDrugo2', Sifra, Ime FROM lkp_KDrugo2
+UNION ALL SELECT 'KDrugo3', Sifra, Ime FROM lkp_KDrugo3 UNION ALL SELECT 'KDrugo4', Sifra, Ime FROM lkp_KDrugo4
+UNION ALL SELECT 'KDrugo5', Sifra, Ime FROM lkp_KDrugo5 UNION ALL SELECT 'KDrugo6', Sifra, Ime FROM lkp_KDrugo6
+UNION ALL SELECT 'KDrugo7', Sifra, Ime FROM lkp_KDrugo7
+UNION ALL SELECT 'Drugo1', Sifra, Ime FROM lkp_Drugo1 UNION ALL SELECT 'Drugo2', Sifra, Ime FROM lkp_Drugo2
+UNION ALL SELECT 'Drugo3', Sifra, Ime FROM lkp_Drugo3 UNION ALL SELECT 'Drugo4', Sifra, Ime FROM lkp_Drugo4
+UNION ALL SELECT 'Drugo5', Sifra, Ime FROM lkp_Drugo5 UNION ALL SELECT 'Drugo6', Sifra, Ime FROM lkp_Drugo6
+UNION ALL SELECT 'Drugo7', Sifra, Ime FROM lkp_Drugo7;
+INSERT INTO Gtipkup (TipKup, ImeTipKup) VALUES ('M', 'Maloprodazba');
