@@ -514,4 +514,38 @@ Public Class ServisTests
         Assert.Equal({"2 000001 Ana 002001 D"}, Zatvoreni)
         Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=94, @DatumOtv_Od=NULL, @DatumOtv_Do=NULL, @Sifra_Kup=NULL, @PodGarancija='S', @Otv_Zatv='Z'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub FinansiskaTabelaSeZacuvuvaIDefinicijataSePregleduva()
+        Dim Stavki As String() = Nothing, Konta As String() = Nothing, Pregled As String() = Nothing
+        ' a-fittab: table 1 (a-fitab) with a row of revenue taken from account 7600, saved and
+        ' reopened; then its definition reviewed (a-pregl_def_fitab).
+        Sql.VoEkran(Of WTrgP.MaskFiTab)(Poraki, SqlStandIn.Meni("a-fitab"),
+            Sub(m)
+                Vnesi(m, "txtFiId", "1")
+                Vnesi(m, "txtIme", "Prihodi")
+                VnesiRed(m, "lstStavki", 1, {"opis", "odkade", "znak"}, {"txtOpis", "txtOdKade", "txtZnak"}, {"Prihodi od prodazba", "K", "+"})
+                ' Down to the next row and back, as a user moves: the row takes its number.
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "opis")
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(1, "odkade")
+                VnesiRed(m, "lstKonta", 1, {"kto", "znak"}, {"txtKto", "txtZnakK"}, {"7600", "+"})
+                CType(SqlStandIn.Kontrola(m, "lstKonta"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "kto")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtFiId", "1")
+                Stavki = Redovi(m, "lstStavki", "rbr", "opis", "odkade", "znak")
+                Konta = Redovi(m, "lstKonta", "kto", "egzak", "tpv", "dp", "znak")
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgFiTabela)(Poraki, SqlStandIn.Meni("a-pregl_def_fitab"),
+            Sub(p)
+                Vnesi(p, "txtFiTabela", "1")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Pregled = RedoviNaPregled("RbrFi", "Opis", "OdKade", "Kto_Anal", "D_P_SD_SP")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|Prihodi od prodazba|K|+"}, Stavki)
+        Assert.Equal({"7600|D|V|SD|+"}, Konta)
+        Assert.Equal({"1 Prihodi od prodazba K 7600 SD"}, Pregled)
+        Assert.Contains("EXEC sp_ZacuvajFiKonta @FiId=1, @RbrFi=1, @Kto_Anal='7600'", Sql.Log())
+    End Sub
 End Class

@@ -183,3 +183,15 @@ UNION ALL SELECT 'Drugo3', Sifra, Ime FROM lkp_Drugo3 UNION ALL SELECT 'Drugo4',
 UNION ALL SELECT 'Drugo5', Sifra, Ime FROM lkp_Drugo5 UNION ALL SELECT 'Drugo6', Sifra, Ime FROM lkp_Drugo6
 UNION ALL SELECT 'Drugo7', Sifra, Ime FROM lkp_Drugo7;
 INSERT INTO Gtipkup (TipKup, ImeTipKup) VALUES ('M', 'Maloprodazba');
+
+-- User-defined financial tables (a-fittab: the definition a-fitab, MaskFiTab / BazaFiTab, and its
+-- review a-pregl_def_fitab): the header, its rows, the accounts a row takes its amount from and the
+-- rows a sum row adds.
+CREATE TABLE FiTabela (FiID INT PRIMARY KEY, Ime NVARCHAR(40), Ime2 NVARCHAR(40), Kto_Anal_Raspr NVARCHAR(10), Egzaktno_KtoRaspr NCHAR(1));
+CREATE VIEW lkp_FiTabela AS SELECT FiID AS Sifra, Ime AS Ime, Ime2 AS Ime2 FROM FiTabela;
+CREATE TABLE FiStavki (FiID INT, RbrFi INT, Opis NVARCHAR(100), Sifra_OE INT, Sifra_GrOrg NVARCHAR(6), OdKade NVARCHAR(10), Znak NCHAR(1), Sifra NVARCHAR(20));
+CREATE TABLE FiKonta (
+    FiID INT, RbrFi INT, Kto_Anal NVARCHAR(10), Egzaktno_Kto NCHAR(1), TekPocVk NCHAR(1), D_P_SD_SP NVARCHAR(2), Raspredelba NCHAR(1),
+    Znak NCHAR(1), Sifra_Div INT, Sifra_TrosM INT, Sifra_FiRsp NVARCHAR(10), Procent DECIMAL(9,2)
+);
+CREATE TABLE FiZbir (FiID INT, RbrFi INT, OdRbrFi INT, Znak NCHAR(1));
