@@ -516,10 +516,11 @@ Public Class ServisTests
     End Sub
 
     <Fact>
-    Public Sub FinansiskaTabelaSeZacuvuvaIDefinicijataSePregleduva()
-        Dim Stavki As String() = Nothing, Konta As String() = Nothing, Pregled As String() = Nothing
-        ' a-fittab: table 1 (a-fitab) with a row of revenue taken from account 7600, saved and
-        ' reopened; then its definition reviewed (a-pregl_def_fitab).
+    Public Sub FinansiskaTabelaSeZacuvuvaPregleduvaIPresmetuva()
+        Dim Stavki As String() = Nothing, Konta As String() = Nothing, Pregled As String() = Nothing, Presmetano As String() = Nothing
+        ' a-fittab: table 1 (a-fitab) with a row of revenue taken from account 7600's credit
+        ' balance, saved and reopened; its definition reviewed (a-pregl_def_fitab); the table
+        ' computed (a-pregl_fitab).
         Sql.VoEkran(Of WTrgP.MaskFiTab)(Poraki, SqlStandIn.Meni("a-fitab"),
             Sub(m)
                 Vnesi(m, "txtFiId", "1")
@@ -528,7 +529,7 @@ Public Class ServisTests
                 ' Down to the next row and back, as a user moves: the row takes its number.
                 CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "opis")
                 CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(1, "odkade")
-                VnesiRed(m, "lstKonta", 1, {"kto", "znak"}, {"txtKto", "txtZnakK"}, {"7600", "+"})
+                VnesiRed(m, "lstKonta", 1, {"kto", "dp", "znak"}, {"txtKto", "txtDP", "txtZnakK"}, {"7600", "SP", "+"})
                 CType(SqlStandIn.Kontrola(m, "lstKonta"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "kto")
                 Pritisni(m, "cmdPotv")
                 Vnesi(m, "txtFiId", "1")
@@ -542,10 +543,21 @@ Public Class ServisTests
                 Pritisni(p, "cmdPrikazi")
                 Pregled = RedoviNaPregled("RbrFi", "Opis", "OdKade", "Kto_Anal", "D_P_SD_SP")
             End Sub)
+        Sql.VoEkran(Of WTrgP.PodgFiTabela)(Poraki, SqlStandIn.Meni("a-pregl_fitab"),
+            Sub(p)
+                Vnesi(p, "txtFiTabela", "1")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Presmetano = RedoviNaPregled("RbrFi", "Opis", "Iznos")
+            End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"1|Prihodi od prodazba|K|+"}, Stavki)
-        Assert.Equal({"7600|D|V|SD|+"}, Konta)
-        Assert.Equal({"1 Prihodi od prodazba K 7600 SD"}, Pregled)
+        Assert.Equal({"7600|D|V|SP|+"}, Konta)
+        Assert.Equal({"1 Prihodi od prodazba K 7600 SP"}, Pregled)
+        ' The table computed (a-pregl_fitab): the credit balance of 7600 up to today, the 1180 of
+        ' income posted in journal 10/1.
+        Assert.Equal({"1 Prihodi od prodazba 1180"}, Presmetano)
+        Assert.Contains("EXEC sp_OdFiTabela @FiID=1, @Za_GrOrgEd=NULL, @Datum_Od='2026-01-01", Sql.Log())
         Assert.Contains("EXEC sp_ZacuvajFiKonta @FiId=1, @RbrFi=1, @Kto_Anal='7600'", Sql.Log())
     End Sub
 End Class
