@@ -557,7 +557,7 @@ Public Class ServisTests
         ' The table computed (a-pregl_fitab): the credit balance of 7600 up to today, the 1180 of
         ' income posted in journal 10/1.
         Assert.Equal({"1 Prihodi od prodazba 1180"}, Presmetano)
-        Assert.Contains("EXEC sp_OdFiTabela @FiID=1, @Za_GrOrgEd=NULL, @Datum_Od='2026-01-01", Sql.Log())
+        Assert.Contains("EXEC sp_OdFiTabela @FiID=1, @Za_GrOrgEd=NULL, @Datum_Od='" & Date.Today.Year & "-01-01", Sql.Log())
         Assert.Contains("EXEC sp_ZacuvajFiKonta @FiId=1, @RbrFi=1, @Kto_Anal='7600'", Sql.Log())
     End Sub
 End Class
