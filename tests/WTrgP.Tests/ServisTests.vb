@@ -345,8 +345,18 @@ Public Class ServisTests
                 Vnesi(m, "txtDenOdNedela", "1")
                 Posle = Redovi(m, "lstRutiPlan", "rbr", "sifkup", "imekup", "adresa")
             End Sub)
+        ' The plans valid today (a-preglrutiplan, compact as the screen proposes) of salesman 71.
+        Dim Pregled As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgRuti)(Poraki, SqlStandIn.Meni("a-preglrutiplan"),
+            Sub(p)
+                Vnesi(p, "txtSifra_Pat", "71")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Pregled = RedoviNaPregled("DenOdNedela", "Rbr", "Sifra_Kup", "SMesto")
+            End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"1|000002|Dobavuvac|Ulica 2", "2|000001|Kupuvac|Ulica 1"}, Posle)
+        Assert.Equal({"1 1 000002 Bitola", "1 2 000001 Skopje"}, Pregled)
         Assert.Contains("EXEC sp_ZacuvajRutiPlan @Sifra_Pat='71', @Datum_Od='" & Date.Today.ToString("yyyy-MM-dd"), Sql.Log())
     End Sub
 
