@@ -570,4 +570,14 @@ Public Class ServisTests
         Assert.Contains("EXEC sp_OdFiTabela @FiID=1, @Za_GrOrgEd=NULL, @Datum_Od='" & Date.Today.Year & "-01-01", Sql.Log())
         Assert.Contains("EXEC sp_ZacuvajFiKonta @FiId=1, @RbrFi=1, @Kto_Anal='7600'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KlasaISintetickoKontoDodajNajdiIzmeni()
+        ' a-sm-drgpom: a class of the chart of accounts and a synthetic account in it.
+        Assert.Equal("Prihodi|PRIH", DodajNajdiIzmeni(Of WTrgP.MaskKlas)("a-klas", "7", {"txtIme", "txtSIme"}, {"Prihod", "PR"}, {"Prihodi", "PRIH"}))
+        Assert.Equal("Prihodi od prodazba na stoki", DodajNajdiIzmeni(Of WTrgP.MaskSint)("a-sint", "761", {"txtIme"}, {"Prihodi od stoki"}, {"Prihodi od prodazba na stoki"}))
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_IzmeniKlas @Kto_Klas='7', @ImeKlasa='Prihodi'", Sql.Log())
+        Assert.Contains("EXEC SP_IzmeniSint @Kto_Sint='761', @ImeSint='Prihodi od prodazba na stoki'", Sql.Log())
+    End Sub
 End Class

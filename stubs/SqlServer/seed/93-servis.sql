@@ -192,3 +192,14 @@ CREATE TABLE FiKonta (
     Znak NCHAR(1), Sifra_Div INT, Sifra_TrosM INT, Sifra_FiRsp NVARCHAR(10), Procent DECIMAL(9,2)
 );
 CREATE TABLE FiZbir (FiID INT, RbrFi INT, OdRbrFi INT, Znak NCHAR(1));
+
+-- The chart of accounts above the analytic accounts (a-sm-drgpom): classes (a-klas, BazaKlas) and
+-- synthetic accounts (a-sint, BazaSint; Anal.Kto_Sint), read through sp_PodigniMatic.
+CREATE TABLE Klas (Kto_Klas NVARCHAR(1) PRIMARY KEY COLLATE NOCASE, ImeKlasa NVARCHAR(100), ImeKlasa2 NVARCHAR(40), SImeKlasa NVARCHAR(40), SImeKlasa2 NVARCHAR(40), Str_Kto NVARCHAR(10));
+CREATE VIEW lkp_Klas AS SELECT Kto_Klas AS Sifra, ImeKlasa AS Ime, ImeKlasa2 AS Ime2 FROM Klas;
+CREATE VIEW Matic_Klas AS SELECT *, Kto_Klas AS Kluc FROM Klas;
+CREATE TRIGGER Matic_Klas_Brisi INSTEAD OF DELETE ON Matic_Klas BEGIN DELETE FROM Klas WHERE Kto_Klas = OLD.Kluc; END;
+CREATE TABLE Sint (Kto_Sint NVARCHAR(3) PRIMARY KEY COLLATE NOCASE, ImeSint NVARCHAR(100), ImeSint2 NVARCHAR(40), SImeSint NVARCHAR(40), SImeSint2 NVARCHAR(40), Str_Kto NVARCHAR(10));
+CREATE VIEW lkp_Sint AS SELECT Kto_Sint AS Sifra, ImeSint AS Ime, ImeSint2 AS Ime2 FROM Sint;
+CREATE VIEW Matic_Sint AS SELECT *, Kto_Sint AS Kluc FROM Sint;
+CREATE TRIGGER Matic_Sint_Brisi INSTEAD OF DELETE ON Matic_Sint BEGIN DELETE FROM Sint WHERE Kto_Sint = OLD.Kluc; END;
