@@ -372,8 +372,28 @@ Public Class ServisTests
                 Vnesi(m, "txtSifPat", "71")
                 Posle = Redovi(m, "lstKupObj", "komint", "imekomint")
             End Sub)
+        ' The review of salesman 71's clients (a-pregl-komintpat), then the clients 000001-000003
+        ' given to no salesman (a-komint-bez-komintpat).
+        Dim Pregled As String() = Nothing, BezPatnik As String() = Nothing
+        For Each Kod As String In {"a-pregl-komintpat", "a-komint-bez-komintpat"}
+            Sql.VoEkran(Of WTrgP.PodgKomintPat)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(p)
+                    If Kod = "a-pregl-komintpat" Then
+                        Vnesi(p, "txtPat", "71")
+                        Pritisni(p, "cmdPrikazi")
+                        Pregled = RedoviNaPregled("Sifra_Pat", "Sifra_Kup", "SMesto")
+                    Else
+                        Vnesi(p, "txtKom", "000001")
+                        Vnesi(p, "txtKomDo", "000003")
+                        Pritisni(p, "cmdPrikazi")
+                        BezPatnik = RedoviNaPregled("Sifra_Kup", "ImeKup")
+                    End If
+                End Sub)
+        Next
         Assert.Empty(Poraki)
         Assert.Equal({"000001|Kupuvac", "000002|Dobavuvac"}, Posle)
+        Assert.Equal({"71 000001 Skopje", "71 000002 Bitola"}, Pregled)
+        Assert.Equal({"000003 Partner GmbH"}, BezPatnik)
         Assert.Contains("EXEC sp_ZacuvajKomintPat @Sifra_Pat='71', @Sifra_Kup='000002'", Sql.Log())
     End Sub
 
