@@ -425,7 +425,27 @@ Public Class ServisTests
                 Vnesi(m, "txtBrMCLista", "3")
                 Lista = String.Join("|", {"txtImeMCLista", "txtRbr", "txtAktiven"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
             End Sub)
+        ' The merchandisers' records of client 000001 over all dates (a-mcpregtrans), and the
+        ' state at its shop on 2026-12-12 (a-mcsostdat): its last record, of 2026-12-08.
+        Dim Zapisi As String() = Nothing, Sostojba As String() = Nothing
+        For Each Kod As String In {"a-mcpregtrans", "a-mcsostdat"}
+            Sql.VoEkran(Of WTrgP.PodgPregTrans)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(p)
+                    Vnesi(p, "txtKomint", "000001")
+                    If Kod = "a-mcpregtrans" Then
+                        CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                    Else
+                        CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 12, 12)
+                    End If
+                    CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                    Pritisni(p, "cmdPrikazi")
+                    Dim Redovi As String() = RedoviNaPregled("Datum", "Sifra_Kup", "ImeMCPozicija", "Vrednost")
+                    If Kod = "a-mcpregtrans" Then Zapisi = Redovi Else Sostojba = Redovi
+                End Sub)
+        Next
         Assert.Empty(Poraki)
+        Assert.Equal({"2026-12-01 000001 Polica Dolu", "2026-12-08 000001 Polica Na visina na oci"}, Zapisi)
+        Assert.Equal({"2026-12-08 000001 Polica Na visina na oci"}, Sostojba)
         Assert.Equal("Facing|FAC|I|10.00", Pozicija)
         Assert.Equal("Vo visina na oci|1|D", Lista)
         Assert.Contains("EXEC sp_ZacuvajMCLista @Sif_MCPozicija='1', @Br_MCLista=3", Sql.Log())

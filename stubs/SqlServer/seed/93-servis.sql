@@ -203,3 +203,8 @@ CREATE TABLE Sint (Kto_Sint NVARCHAR(3) PRIMARY KEY COLLATE NOCASE, ImeSint NVAR
 CREATE VIEW lkp_Sint AS SELECT Kto_Sint AS Sifra, ImeSint AS Ime, ImeSint2 AS Ime2 FROM Sint;
 CREATE VIEW Matic_Sint AS SELECT *, Kto_Sint AS Kluc FROM Sint;
 CREATE TRIGGER Matic_Sint_Brisi INSTEAD OF DELETE ON Matic_Sint BEGIN DELETE FROM Sint WHERE Kto_Sint = OLD.Kluc; END;
+-- The merchandisers' records at the clients' shops (a-mcpregtrans, a-mcsostdat): salesman 71 found
+-- client 000001's shelf (position 1) low on 2026-12-01 and at eye level on 2026-12-08.
+CREATE TABLE MCStavki (Datum DATETIME, Sifra_Pat INT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sif_MCPozicija INT, Br_MCLista INT, Vrednost DECIMAL(18,2));
+INSERT INTO MCLista VALUES (1, 1, 'Dolu', 'DOL', 1, 'D'), (1, 2, 'Na visina na oci', 'OCI', 2, 'D');
+INSERT INTO MCStavki VALUES ('2026-12-01 00:00:00', 71, '000001', 1, 1, NULL), ('2026-12-08 00:00:00', 71, '000001', 1, 2, NULL);
