@@ -544,12 +544,13 @@ Public Class ServisTests
     <Fact>
     Public Sub AvtoServisPregledNaNaloziPoFaza()
         Dim Otvoreni As String() = Nothing, Zatvoreni As String() = Nothing
-        ' The car service toolbar's intake (a-autoauto) lists unit 94's open orders; its closing
-        ' (a-servis_auto-zatv), with closed orders only, the closed one.
+        ' The car service toolbar's intake (a-autoauto) lists unit 94's open orders of client
+        ' 000001; its closing (a-servis_auto-zatv), with closed orders only, the closed one.
         For Each Kod As String In {"a-autoauto", "a-servis_auto-zatv"}
             Sql.VoEkran(Of WTrgP.PodgAutoInter)(Poraki, SqlStandIn.Meni(Kod),
                 Sub(p)
                     Vnesi(p, "txtOrgEd", "94")
+                    Vnesi(p, "txtKomint", "000001")
                     If Kod = "a-servis_auto-zatv" Then
                         CType(SqlStandIn.Kontrola(p, "chOtvoreni"), CheckBox).Checked = False
                         CType(SqlStandIn.Kontrola(p, "chZatvoreni"), CheckBox).Checked = True
@@ -562,7 +563,7 @@ Public Class ServisTests
         Assert.Empty(Poraki)
         Assert.Equal({"1 000001 Marko 002001 N"}, Otvoreni)
         Assert.Equal({"2 000001 Ana 002001 D"}, Zatvoreni)
-        Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=94, @DatumOtv_Od=NULL, @DatumOtv_Do=NULL, @Sifra_Kup=NULL, @PodGarancija='S', @Otv_Zatv='Z'", Sql.Log())
+        Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=94, @DatumOtv_Od=NULL, @DatumOtv_Do=NULL, @Sifra_Kup='000001', @PodGarancija='S', @Otv_Zatv='Z'", Sql.Log())
     End Sub
 
     <Fact>
@@ -619,5 +620,39 @@ Public Class ServisTests
         Assert.Empty(Poraki)
         Assert.Contains("EXEC SP_IzmeniKlas @Kto_Klas='7', @ImeKlasa='Prihodi'", Sql.Log())
         Assert.Contains("EXEC SP_IzmeniSint @Kto_Sint='761', @ImeSint='Prihodi od prodazba na stoki'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ServisZemjodNarackaZaMontazaSePrimaIPovtornoOtvora()
+        Dim Broj As String = Nothing, Procitano As String = Nothing, Montaza As Boolean
+        ' a-servis-zemjod's intake (a-servis_rn_priem_zik): an air-conditioning order of unit 94,
+        ' the mounting option chosen; saved and reopened.
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-servis_rn_priem_zik", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOETros", "94")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                Pole.Focus()
+                Broj = Pole.Text
+                m.SelectNextControl(Pole, True, True, True, True)
+                Vnesi(m, "txtSifKup", "000002")
+                Vnesi(m, "txtImeKlient", "Petar")
+                Vnesi(m, "txtOpis", "Montaza na klima")
+                Vnesi(m, "txtSifProiz", "002001")
+                CType(SqlStandIn.Kontrola(m, "optAltMont"), RadioButton).Checked = True
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifOETros", "94")
+                Vnesi(m, "txtBrRabNal", Broj)
+                Procitano = SqlStandIn.Kontrola(m, "txtSifKup").Text & "|" & SqlStandIn.Kontrola(m, "txtImeKlient").Text & "|" & SqlStandIn.Kontrola(m, "txtOpis").Text
+                Montaza = CType(SqlStandIn.Kontrola(m, "optAltMont"), RadioButton).Checked
+                m.Close()
+            End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
+        Assert.Empty(Poraki)
+        ' Unit 94 holds orders 1 and 2 (seed/93-servis.sql).
+        Assert.Equal("3", Broj)
+        Assert.Equal("000002|Petar|Montaza na klima", Procitano)
+        Assert.True(Montaza)
+        Dim Zacuvaj As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=94, @Broj_RabN=3 OUTPUT"))
+        Assert.Contains("@Tip_Operacija='M'", Zacuvaj)
     End Sub
 End Class
