@@ -345,8 +345,18 @@ Public Class ServisTests
                 Vnesi(m, "txtDenOdNedela", "1")
                 Posle = Redovi(m, "lstRutiPlan", "rbr", "sifkup", "imekup", "adresa")
             End Sub)
+        ' The plans valid today (a-preglrutiplan, compact as the screen proposes) of salesman 71.
+        Dim Pregled As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgRuti)(Poraki, SqlStandIn.Meni("a-preglrutiplan"),
+            Sub(p)
+                Vnesi(p, "txtSifra_Pat", "71")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Pregled = RedoviNaPregled("DenOdNedela", "Rbr", "Sifra_Kup", "SMesto")
+            End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"1|000002|Dobavuvac|Ulica 2", "2|000001|Kupuvac|Ulica 1"}, Posle)
+        Assert.Equal({"1 1 000002 Bitola", "1 2 000001 Skopje"}, Pregled)
         Assert.Contains("EXEC sp_ZacuvajRutiPlan @Sifra_Pat='71', @Datum_Od='" & Date.Today.ToString("yyyy-MM-dd"), Sql.Log())
     End Sub
 
@@ -362,8 +372,28 @@ Public Class ServisTests
                 Vnesi(m, "txtSifPat", "71")
                 Posle = Redovi(m, "lstKupObj", "komint", "imekomint")
             End Sub)
+        ' The review of salesman 71's clients (a-pregl-komintpat), then the clients 000001-000003
+        ' given to no salesman (a-komint-bez-komintpat).
+        Dim Pregled As String() = Nothing, BezPatnik As String() = Nothing
+        For Each Kod As String In {"a-pregl-komintpat", "a-komint-bez-komintpat"}
+            Sql.VoEkran(Of WTrgP.PodgKomintPat)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(p)
+                    If Kod = "a-pregl-komintpat" Then
+                        Vnesi(p, "txtPat", "71")
+                        Pritisni(p, "cmdPrikazi")
+                        Pregled = RedoviNaPregled("Sifra_Pat", "Sifra_Kup", "SMesto")
+                    Else
+                        Vnesi(p, "txtKom", "000001")
+                        Vnesi(p, "txtKomDo", "000003")
+                        Pritisni(p, "cmdPrikazi")
+                        BezPatnik = RedoviNaPregled("Sifra_Kup", "ImeKup")
+                    End If
+                End Sub)
+        Next
         Assert.Empty(Poraki)
         Assert.Equal({"000001|Kupuvac", "000002|Dobavuvac"}, Posle)
+        Assert.Equal({"71 000001 Skopje", "71 000002 Bitola"}, Pregled)
+        Assert.Equal({"000003 Partner GmbH"}, BezPatnik)
         Assert.Contains("EXEC sp_ZacuvajKomintPat @Sifra_Pat='71', @Sifra_Kup='000002'", Sql.Log())
     End Sub
 
@@ -395,7 +425,27 @@ Public Class ServisTests
                 Vnesi(m, "txtBrMCLista", "3")
                 Lista = String.Join("|", {"txtImeMCLista", "txtRbr", "txtAktiven"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
             End Sub)
+        ' The merchandisers' records of client 000001 over all dates (a-mcpregtrans), and the
+        ' state at its shop on 2026-12-12 (a-mcsostdat): its last record, of 2026-12-08.
+        Dim Zapisi As String() = Nothing, Sostojba As String() = Nothing
+        For Each Kod As String In {"a-mcpregtrans", "a-mcsostdat"}
+            Sql.VoEkran(Of WTrgP.PodgPregTrans)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(p)
+                    Vnesi(p, "txtKomint", "000001")
+                    If Kod = "a-mcpregtrans" Then
+                        CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                    Else
+                        CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 12, 12)
+                    End If
+                    CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                    Pritisni(p, "cmdPrikazi")
+                    Dim Redovi As String() = RedoviNaPregled("Datum", "Sifra_Kup", "ImeMCPozicija", "Vrednost")
+                    If Kod = "a-mcpregtrans" Then Zapisi = Redovi Else Sostojba = Redovi
+                End Sub)
+        Next
         Assert.Empty(Poraki)
+        Assert.Equal({"2026-12-01 000001 Polica Dolu", "2026-12-08 000001 Polica Na visina na oci"}, Zapisi)
+        Assert.Equal({"2026-12-08 000001 Polica Na visina na oci"}, Sostojba)
         Assert.Equal("Facing|FAC|I|10.00", Pozicija)
         Assert.Equal("Vo visina na oci|1|D", Lista)
         Assert.Contains("EXEC sp_ZacuvajMCLista @Sif_MCPozicija='1', @Br_MCLista=3", Sql.Log())
@@ -494,12 +544,13 @@ Public Class ServisTests
     <Fact>
     Public Sub AvtoServisPregledNaNaloziPoFaza()
         Dim Otvoreni As String() = Nothing, Zatvoreni As String() = Nothing
-        ' The car service toolbar's intake (a-autoauto) lists unit 94's open orders; its closing
-        ' (a-servis_auto-zatv), with closed orders only, the closed one.
+        ' The car service toolbar's intake (a-autoauto) lists unit 94's open orders of client
+        ' 000001; its closing (a-servis_auto-zatv), with closed orders only, the closed one.
         For Each Kod As String In {"a-autoauto", "a-servis_auto-zatv"}
             Sql.VoEkran(Of WTrgP.PodgAutoInter)(Poraki, SqlStandIn.Meni(Kod),
                 Sub(p)
                     Vnesi(p, "txtOrgEd", "94")
+                    Vnesi(p, "txtKomint", "000001")
                     If Kod = "a-servis_auto-zatv" Then
                         CType(SqlStandIn.Kontrola(p, "chOtvoreni"), CheckBox).Checked = False
                         CType(SqlStandIn.Kontrola(p, "chZatvoreni"), CheckBox).Checked = True
@@ -512,6 +563,96 @@ Public Class ServisTests
         Assert.Empty(Poraki)
         Assert.Equal({"1 000001 Marko 002001 N"}, Otvoreni)
         Assert.Equal({"2 000001 Ana 002001 D"}, Zatvoreni)
-        Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=94, @DatumOtv_Od=NULL, @DatumOtv_Do=NULL, @Sifra_Kup=NULL, @PodGarancija='S', @Otv_Zatv='Z'", Sql.Log())
+        Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=94, @DatumOtv_Od=NULL, @DatumOtv_Do=NULL, @Sifra_Kup='000001', @PodGarancija='S', @Otv_Zatv='Z'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub FinansiskaTabelaSeZacuvuvaPregleduvaIPresmetuva()
+        Dim Stavki As String() = Nothing, Konta As String() = Nothing, Pregled As String() = Nothing, Presmetano As String() = Nothing
+        ' a-fittab: table 1 (a-fitab) with a row of revenue taken from account 7600's credit
+        ' balance, saved and reopened; its definition reviewed (a-pregl_def_fitab); the table
+        ' computed (a-pregl_fitab).
+        Sql.VoEkran(Of WTrgP.MaskFiTab)(Poraki, SqlStandIn.Meni("a-fitab"),
+            Sub(m)
+                Vnesi(m, "txtFiId", "1")
+                Vnesi(m, "txtIme", "Prihodi")
+                VnesiRed(m, "lstStavki", 1, {"opis", "odkade", "znak"}, {"txtOpis", "txtOdKade", "txtZnak"}, {"Prihodi od prodazba", "K", "+"})
+                ' Down to the next row and back, as a user moves: the row takes its number.
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "opis")
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(1, "odkade")
+                VnesiRed(m, "lstKonta", 1, {"kto", "dp", "znak"}, {"txtKto", "txtDP", "txtZnakK"}, {"7600", "SP", "+"})
+                CType(SqlStandIn.Kontrola(m, "lstKonta"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "kto")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtFiId", "1")
+                Stavki = Redovi(m, "lstStavki", "rbr", "opis", "odkade", "znak")
+                Konta = Redovi(m, "lstKonta", "kto", "egzak", "tpv", "dp", "znak")
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgFiTabela)(Poraki, SqlStandIn.Meni("a-pregl_def_fitab"),
+            Sub(p)
+                Vnesi(p, "txtFiTabela", "1")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Pregled = RedoviNaPregled("RbrFi", "Opis", "OdKade", "Kto_Anal", "D_P_SD_SP")
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgFiTabela)(Poraki, SqlStandIn.Meni("a-pregl_fitab"),
+            Sub(p)
+                Vnesi(p, "txtFiTabela", "1")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Presmetano = RedoviNaPregled("RbrFi", "Opis", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|Prihodi od prodazba|K|+"}, Stavki)
+        Assert.Equal({"7600|D|V|SP|+"}, Konta)
+        Assert.Equal({"1 Prihodi od prodazba K 7600 SP"}, Pregled)
+        ' The table computed (a-pregl_fitab): the credit balance of 7600 up to today, the 1180 of
+        ' income posted in journal 10/1.
+        Assert.Equal({"1 Prihodi od prodazba 1180"}, Presmetano)
+        Assert.Contains("EXEC sp_OdFiTabela @FiID=1, @Za_GrOrgEd=NULL, @Datum_Od='" & Date.Today.Year & "-01-01", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajFiKonta @FiId=1, @RbrFi=1, @Kto_Anal='7600'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KlasaISintetickoKontoDodajNajdiIzmeni()
+        ' a-sm-drgpom: a class of the chart of accounts and a synthetic account in it.
+        Assert.Equal("Prihodi|PRIH", DodajNajdiIzmeni(Of WTrgP.MaskKlas)("a-klas", "7", {"txtIme", "txtSIme"}, {"Prihod", "PR"}, {"Prihodi", "PRIH"}))
+        Assert.Equal("Prihodi od prodazba na stoki", DodajNajdiIzmeni(Of WTrgP.MaskSint)("a-sint", "761", {"txtIme"}, {"Prihodi od stoki"}, {"Prihodi od prodazba na stoki"}))
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_IzmeniKlas @Kto_Klas='7', @ImeKlasa='Prihodi'", Sql.Log())
+        Assert.Contains("EXEC SP_IzmeniSint @Kto_Sint='761', @ImeSint='Prihodi od prodazba na stoki'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ServisZemjodNarackaZaMontazaSePrimaIPovtornoOtvora()
+        Dim Broj As String = Nothing, Procitano As String = Nothing, Montaza As Boolean
+        ' a-servis-zemjod's intake (a-servis_rn_priem_zik): an air-conditioning order of unit 94,
+        ' the mounting option chosen; saved and reopened.
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-servis_rn_priem_zik", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOETros", "94")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                Pole.Focus()
+                Broj = Pole.Text
+                m.SelectNextControl(Pole, True, True, True, True)
+                Vnesi(m, "txtSifKup", "000002")
+                Vnesi(m, "txtImeKlient", "Petar")
+                Vnesi(m, "txtOpis", "Montaza na klima")
+                Vnesi(m, "txtSifProiz", "002001")
+                CType(SqlStandIn.Kontrola(m, "optAltMont"), RadioButton).Checked = True
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifOETros", "94")
+                Vnesi(m, "txtBrRabNal", Broj)
+                Procitano = SqlStandIn.Kontrola(m, "txtSifKup").Text & "|" & SqlStandIn.Kontrola(m, "txtImeKlient").Text & "|" & SqlStandIn.Kontrola(m, "txtOpis").Text
+                Montaza = CType(SqlStandIn.Kontrola(m, "optAltMont"), RadioButton).Checked
+                m.Close()
+            End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
+        Assert.Empty(Poraki)
+        ' Unit 94 holds orders 1 and 2 (seed/93-servis.sql).
+        Assert.Equal("3", Broj)
+        Assert.Equal("000002|Petar|Montaza na klima", Procitano)
+        Assert.True(Montaza)
+        Dim Zacuvaj As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=94, @Broj_RabN=3 OUTPUT"))
+        Assert.Contains("@Tip_Operacija='M'", Zacuvaj)
     End Sub
 End Class

@@ -165,3 +165,46 @@ CREATE VIEW lkp_LokOrg AS SELECT Sifra_LokOrg AS Sifra, ImeLokOrg AS Ime, GrpLok
 INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Zatv, Opis, Sifra_Kup, ImeKlient, Garancija, Sifra_Proiz, Pomosen)
 VALUES (94, 1, '2026-12-03 00:00:00', NULL, 'Zamena na kocnici', '000001', 'Marko', 'N', '002001', 'N'),
        (94, 2, '2026-12-04 00:00:00', '2026-12-05 00:00:00', 'Servis po garancija', '000001', 'Ana', 'D', '002001', 'N');
+
+-- The reviews of the divisions of clients (a-pregl_podkom: client-type groups, marks KDrugo1-7)
+-- and of articles (a-pregl_podart: marks Drugo1-7), PodgBezParam through sp_Matic_Pregled: each
+-- table's code and name. One client-type group to review.
+CREATE VIEW MaticPregled_Podelbi AS
+SELECT 'Gtipkup' AS Tabela, Sifra, Ime FROM lkp_Gtipkup
+UNION ALL SELECT 'KDrugo1', Sifra, Ime FROM lkp_KDrugo1 UNION ALL SELECT 'KDrugo2', Sifra, Ime FROM lkp_KDrugo2
+UNION ALL SELECT 'KDrugo3', Sifra, Ime FROM lkp_KDrugo3 UNION ALL SELECT 'KDrugo4', Sifra, Ime FROM lkp_KDrugo4
+UNION ALL SELECT 'KDrugo5', Sifra, Ime FROM lkp_KDrugo5 UNION ALL SELECT 'KDrugo6', Sifra, Ime FROM lkp_KDrugo6
+UNION ALL SELECT 'KDrugo7', Sifra, Ime FROM lkp_KDrugo7
+UNION ALL SELECT 'Drugo1', Sifra, Ime FROM lkp_Drugo1 UNION ALL SELECT 'Drugo2', Sifra, Ime FROM lkp_Drugo2
+UNION ALL SELECT 'Drugo3', Sifra, Ime FROM lkp_Drugo3 UNION ALL SELECT 'Drugo4', Sifra, Ime FROM lkp_Drugo4
+UNION ALL SELECT 'Drugo5', Sifra, Ime FROM lkp_Drugo5 UNION ALL SELECT 'Drugo6', Sifra, Ime FROM lkp_Drugo6
+UNION ALL SELECT 'Drugo7', Sifra, Ime FROM lkp_Drugo7;
+INSERT INTO Gtipkup (TipKup, ImeTipKup) VALUES ('M', 'Maloprodazba');
+
+-- User-defined financial tables (a-fittab: the definition a-fitab, MaskFiTab / BazaFiTab, and its
+-- review a-pregl_def_fitab): the header, its rows, the accounts a row takes its amount from and the
+-- rows a sum row adds.
+CREATE TABLE FiTabela (FiID INT PRIMARY KEY, Ime NVARCHAR(40), Ime2 NVARCHAR(40), Kto_Anal_Raspr NVARCHAR(10), Egzaktno_KtoRaspr NCHAR(1));
+CREATE VIEW lkp_FiTabela AS SELECT FiID AS Sifra, Ime AS Ime, Ime2 AS Ime2 FROM FiTabela;
+CREATE TABLE FiStavki (FiID INT, RbrFi INT, Opis NVARCHAR(100), Sifra_OE INT, Sifra_GrOrg NVARCHAR(6), OdKade NVARCHAR(10), Znak NCHAR(1), Sifra NVARCHAR(20));
+CREATE TABLE FiKonta (
+    FiID INT, RbrFi INT, Kto_Anal NVARCHAR(10), Egzaktno_Kto NCHAR(1), TekPocVk NCHAR(1), D_P_SD_SP NVARCHAR(2), Raspredelba NCHAR(1),
+    Znak NCHAR(1), Sifra_Div INT, Sifra_TrosM INT, Sifra_FiRsp NVARCHAR(10), Procent DECIMAL(9,2)
+);
+CREATE TABLE FiZbir (FiID INT, RbrFi INT, OdRbrFi INT, Znak NCHAR(1));
+
+-- The chart of accounts above the analytic accounts (a-sm-drgpom): classes (a-klas, BazaKlas) and
+-- synthetic accounts (a-sint, BazaSint; Anal.Kto_Sint), read through sp_PodigniMatic.
+CREATE TABLE Klas (Kto_Klas NVARCHAR(1) PRIMARY KEY COLLATE NOCASE, ImeKlasa NVARCHAR(100), ImeKlasa2 NVARCHAR(40), SImeKlasa NVARCHAR(40), SImeKlasa2 NVARCHAR(40), Str_Kto NVARCHAR(10));
+CREATE VIEW lkp_Klas AS SELECT Kto_Klas AS Sifra, ImeKlasa AS Ime, ImeKlasa2 AS Ime2 FROM Klas;
+CREATE VIEW Matic_Klas AS SELECT *, Kto_Klas AS Kluc FROM Klas;
+CREATE TRIGGER Matic_Klas_Brisi INSTEAD OF DELETE ON Matic_Klas BEGIN DELETE FROM Klas WHERE Kto_Klas = OLD.Kluc; END;
+CREATE TABLE Sint (Kto_Sint NVARCHAR(3) PRIMARY KEY COLLATE NOCASE, ImeSint NVARCHAR(100), ImeSint2 NVARCHAR(40), SImeSint NVARCHAR(40), SImeSint2 NVARCHAR(40), Str_Kto NVARCHAR(10));
+CREATE VIEW lkp_Sint AS SELECT Kto_Sint AS Sifra, ImeSint AS Ime, ImeSint2 AS Ime2 FROM Sint;
+CREATE VIEW Matic_Sint AS SELECT *, Kto_Sint AS Kluc FROM Sint;
+CREATE TRIGGER Matic_Sint_Brisi INSTEAD OF DELETE ON Matic_Sint BEGIN DELETE FROM Sint WHERE Kto_Sint = OLD.Kluc; END;
+-- The merchandisers' records at the clients' shops (a-mcpregtrans, a-mcsostdat): salesman 71 found
+-- client 000001's shelf (position 1) low on 2026-12-01 and at eye level on 2026-12-08.
+CREATE TABLE MCStavki (Datum DATETIME, Sifra_Pat INT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sif_MCPozicija INT, Br_MCLista INT, Vrednost DECIMAL(18,2));
+INSERT INTO MCLista VALUES (1, 1, 'Dolu', 'DOL', 1, 'D'), (1, 2, 'Na visina na oci', 'OCI', 2, 'D');
+INSERT INTO MCStavki VALUES ('2026-12-01 00:00:00', 71, '000001', 1, 1, NULL), ('2026-12-08 00:00:00', 71, '000001', 1, 2, NULL);
