@@ -693,4 +693,38 @@ Public Class PlaniranjeTests
         Assert.Equal({"1|Farma Sever|Telinja|T-1001|40|10000|Holstajn", "1|Farma Sever|Telinja|T-1002|35|8750|Holstajn"}, Redovi)
         Assert.Contains("EXEC sp_Anal_Dok_Stocar @Sifra_Oe='1'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub VidNaMasinaSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskMasinaVid)(Poraki, SqlStandIn.Meni("a-vid-mas"),
+            Sub(m)
+                Vnesi(m, "txtSifra_MasVid", "2")
+                Vnesi(m, "txtImeMasVid", "Kombajni")
+                Vnesi(m, "txtSkrImeMasVid", "KOMB")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_MasVid", "2")
+                Procitano = SqlStandIn.Kontrola(m, "txtImeMasVid").Text & "|" & SqlStandIn.Kontrola(m, "txtSkrImeMasVid").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Kombajni|KOMB", Procitano)
+        Assert.Contains("EXEC sp_ZacuvajMasinaVid @Sifra_MasVid=2, @ImeMasVid='Kombajni', @SkrImeMasVid='KOMB'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub VidNaTrosokSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskTrosokvid)(Poraki, SqlStandIn.Meni("a-trosokvid"),
+            Sub(m)
+                ' Without a name the program refuses with its message.
+                Vnesi(m, "txtSifra", "2")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtImeTrosV", "Elektricna energija")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "2")
+                Procitano = SqlStandIn.Kontrola(m, "txtImeTrosV").Text
+            End Sub)
+        Assert.Equal({NevnesenoPole("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Elektricna energija", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajTrosokVid @Sifra_TrosV=2, @ImeTrosV='Elektricna energija'", Sql.Log())
+    End Sub
 End Class

@@ -129,3 +129,14 @@ INSERT INTO DokrStocar (DokrID, Tip, VlIzl, Sifra_TrosM, Sifra_Div, Rbr, BrMarki
 SELECT d.DokrID, 'R', 'V', 1, 81, r.Rbr, r.Tag, 1, r.Kg, 250, 1, 'M-501', '2026-12-01'
 FROM Dokr d, (SELECT 1 AS Rbr, 'T-1001' AS Tag, 40 AS Kg UNION ALL SELECT 2, 'T-1002', 35) r
 WHERE d.Sifra_oe = 1 AND d.Sifra_dok = 75 AND d.Broj_dok = 1;
+
+-- Kinds of machines (a-vid-mas, BazaMasinaVid: a code, a name and a short name) and kinds of
+-- cost (a-trosokvid, BazaTrosokVid through the shared sp_PodigniMatic / SP_BrisiMatic: a code,
+-- a name and the kind's type P, D, S or Z).
+CREATE TABLE MasinaVid (Sifra_MasVid INT PRIMARY KEY, ImeMasVid NVARCHAR(40), SkrImeMasVid NVARCHAR(10));
+INSERT INTO MasinaVid VALUES (1, 'Traktori', 'TRAK');
+CREATE TABLE TrosokVid (Sifra_TrosV INT PRIMARY KEY, ImeTrosV NVARCHAR(40), Tip NVARCHAR(1));
+INSERT INTO TrosokVid VALUES (1, 'Gorivo', 'P');
+CREATE VIEW lkp_TrosokVid AS SELECT Sifra_TrosV AS Sifra, ImeTrosV AS Ime, '' AS Ime2 FROM TrosokVid;
+CREATE VIEW Matic_TrosokVid AS SELECT *, Sifra_TrosV AS Kluc FROM TrosokVid;
+CREATE TRIGGER Matic_TrosokVid_Brisi INSTEAD OF DELETE ON Matic_TrosokVid BEGIN DELETE FROM TrosokVid WHERE Sifra_TrosV = OLD.Kluc; END;
