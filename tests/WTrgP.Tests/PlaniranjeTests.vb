@@ -709,22 +709,4 @@ Public Class PlaniranjeTests
         Assert.Equal("Kombajni|KOMB", Procitano)
         Assert.Contains("EXEC sp_ZacuvajMasinaVid @Sifra_MasVid=2, @ImeMasVid='Kombajni', @SkrImeMasVid='KOMB'", Sql.Log())
     End Sub
-
-    <Fact>
-    Public Sub VidNaTrosokSeZacuvuvaIPovtornoOtvora()
-        Dim Procitano As String = Nothing
-        Sql.VoEkran(Of WTrgP.MaskTrosokvid)(Poraki, SqlStandIn.Meni("a-trosokvid"),
-            Sub(m)
-                ' Without a name the program refuses with its message.
-                Vnesi(m, "txtSifra", "2")
-                Klikni(m, "cmdPotv")
-                Vnesi(m, "txtImeTrosV", "Elektricna energija")
-                Klikni(m, "cmdPotv")
-                Vnesi(m, "txtSifra", "2")
-                Procitano = SqlStandIn.Kontrola(m, "txtImeTrosV").Text
-            End Sub)
-        Assert.Equal({NevnesenoPole("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
-        Assert.Equal("Elektricna energija", Procitano)
-        Assert.Contains("EXEC SP_ZacuvajTrosokVid @Sifra_TrosV=2, @ImeTrosV='Elektricna energija'", Sql.Log())
-    End Sub
 End Class

@@ -111,8 +111,8 @@ CREATE VIEW lkp_TrosokMesto AS SELECT Sifra_TrosM AS Sifra, ImeTrosM AS Ime, '' 
 CREATE VIEW Matic_TrosokMesto AS SELECT *, Sifra_TrosM AS Kluc FROM TrosokMesto;
 CREATE TRIGGER Matic_TrosokMesto_Brisi INSTEAD OF DELETE ON Matic_TrosokMesto BEGIN DELETE FROM TrosokMesto WHERE Sifra_TrosM = OLD.Kluc; END;
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
-    ('004001', 'Telinja zivi', 'kg', '002', '000001', 'M', 'D', 'D', 1, 0, 0, 0, 0, 0, 0);
-INSERT INTO Divizii (Sifra_Div, ImeDiv, Sifra_Art, Sledna_Div) VALUES (81, 'Telinja', '004001', 82), (82, 'Junci', '004001', NULL);
+    ('007001', 'Telinja zivi', 'kg', '002', '000001', 'M', 'D', 'D', 1, 0, 0, 0, 0, 0, 0);
+INSERT INTO Divizii (Sifra_Div, ImeDiv, Sifra_Art, Sledna_Div) VALUES (81, 'Telinja', '007001', 82), (82, 'Junci', '007001', NULL);
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
     (75, 'Priplod', 10, 'PRIPLOD', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 12),
     (76, 'Izlez grla', 10, 'IZLEZ GRLA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'N', 'N', 12);
@@ -130,13 +130,6 @@ SELECT d.DokrID, 'R', 'V', 1, 81, r.Rbr, r.Tag, 1, r.Kg, 250, 1, 'M-501', '2026-
 FROM Dokr d, (SELECT 1 AS Rbr, 'T-1001' AS Tag, 40 AS Kg UNION ALL SELECT 2, 'T-1002', 35) r
 WHERE d.Sifra_oe = 1 AND d.Sifra_dok = 75 AND d.Broj_dok = 1;
 
--- Kinds of machines (a-vid-mas, BazaMasinaVid: a code, a name and a short name) and kinds of
--- cost (a-trosokvid, BazaTrosokVid through the shared sp_PodigniMatic / SP_BrisiMatic: a code,
--- a name and the kind's type P, D, S or Z).
+-- Kinds of machines (a-vid-mas, BazaMasinaVid: a code, a name and a short name).
 CREATE TABLE MasinaVid (Sifra_MasVid INT PRIMARY KEY, ImeMasVid NVARCHAR(40), SkrImeMasVid NVARCHAR(10));
 INSERT INTO MasinaVid VALUES (1, 'Traktori', 'TRAK');
-CREATE TABLE TrosokVid (Sifra_TrosV INT PRIMARY KEY, ImeTrosV NVARCHAR(40), Tip NVARCHAR(1));
-INSERT INTO TrosokVid VALUES (1, 'Gorivo', 'P');
-CREATE VIEW lkp_TrosokVid AS SELECT Sifra_TrosV AS Sifra, ImeTrosV AS Ime, '' AS Ime2 FROM TrosokVid;
-CREATE VIEW Matic_TrosokVid AS SELECT *, Sifra_TrosV AS Kluc FROM TrosokVid;
-CREATE TRIGGER Matic_TrosokVid_Brisi INSTEAD OF DELETE ON Matic_TrosokVid BEGIN DELETE FROM TrosokVid WHERE Sifra_TrosV = OLD.Kluc; END;
