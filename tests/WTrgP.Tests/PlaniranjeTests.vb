@@ -709,4 +709,25 @@ Public Class PlaniranjeTests
         Assert.Equal("Kombajni|KOMB", Procitano)
         Assert.Contains("EXEC sp_ZacuvajMasinaVid @Sifra_MasVid=2, @ImeMasVid='Kombajni', @SkrImeMasVid='KOMB'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ProizvodstvoPoMeseci()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgZVProd)(Poraki, SqlStandIn.Meni("a-zv_proizpomes"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "optArt"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra", "M11", "M12", "Vkupno"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The production unit's receipt of 10 December: 500 loaves of bread, the only finished product.
+        Assert.Equal({"003001|0|500|500"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_ProizvodstvoPoMeseci @Godina='2026', @Sifra_OE=NULL", Sql.Log())
+    End Sub
 End Class
