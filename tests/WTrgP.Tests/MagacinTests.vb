@@ -228,4 +228,27 @@ Public Class MagacinTests
         ' The sugar's lot items hold its 80; the juice has none.
         Assert.Equal({"001002 80", "002001 0"}, Redovi.Where(Function(r) Not r.StartsWith(" ")).Select(Function(r) r.Replace(".0000", "")).ToArray())
     End Sub
+    <Fact>
+    Public Sub PopisGiIzramnuvaSostojbiteNaMagacinot()
+        Dim Prv As String = Nothing, Vtor As String = Nothing
+        Sql.VoEkran(Of WTrgP.ObrPopisWHM)(Poraki, SqlStandIn.Meni("a-popis-whm"),
+            Sub(e)
+                Vnesi(e, "txtOrgEd", "2")
+                Dim Datum = CType(SqlStandIn.Kontrola(e, "txtDatum"), DateTimePicker)
+                Datum.Focus()
+                Datum.Value = New Date(2026, 10, 31)
+                e.SelectNextControl(Datum, True, True, True, True)
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Prv = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                ' Once levelled, the same count finds nothing to level.
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Vtor = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Unit 2's 30 of flour on U-01 are written off by a type-861 document.
+        Assert.Contains("Zapi{an dokument", Prv)
+        Assert.Contains("EXEC sp_ZacuvajMagStavr @DokrId=", Sql.Log())
+        Assert.Contains("@Sifra_Art='001001', @Kolic=-30", Sql.Log())
+        Assert.Contains("Nema niedna stavka za izramnuvawe.", Vtor)
+    End Sub
 End Class

@@ -48,3 +48,12 @@ INSERT INTO KatStatus (Sifra_KatStatus, ImeKatStatus, MozeProdazba, Nivo_Cena) V
 CREATE VIEW lkp_KatStatus AS SELECT Sifra_KatStatus AS Sifra, ImeKatStatus AS Ime, '' AS Ime2 FROM KatStatus;
 CREATE VIEW Matic_KatStatus AS SELECT *, Sifra_KatStatus AS Kluc FROM KatStatus;
 CREATE TRIGGER Matic_KatStatus_Brisi INSTEAD OF DELETE ON Matic_KatStatus BEGIN DELETE FROM KatStatus WHERE Sifra_KatStatus = OLD.Kluc; END;
+
+-- Unit 2's flour 001001 in the warehouse: the October import receipt 20/1 of 40-analizi put its 50
+-- on location U-01 (lot L-2610), the invoice 10/1 took 20 from there. The WMS count (a-popis-whm,
+-- ObrPopisWHM) levels such balances to zero with a warehouse document of type 861.
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
+SELECT d.DokrID, 1, 2, d.VlIzl, '001001', CASE WHEN d.Sifra_dok = 20 THEN 50 ELSE -20 END, 0, 'L-2610', 'U-01', '2027-10-01', 'D', 2
+FROM Dokr d WHERE d.Sifra_oe = 2 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.KojaVal = 'EUR';
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
+VALUES (861, 'Izramnuvanje WMS', 10, 'IZRAMNUVANJE', 'N', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 2);

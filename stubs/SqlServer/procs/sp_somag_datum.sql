@@ -1,0 +1,17 @@
+-- Stand-in for SQL Server: procedure sp_somag_datum, the warehouse stock of a unit on a date
+-- (a-popis-whm, ObrPopisWHM): per article, lot, location, package, status, use-by date and SSCC the
+-- balance (Sostojba) of the warehouse items (MagStavr, signed quantities) of the unit's documents
+-- up to @Datum, filtered by article range, subgroup, group and location; @Koi_Artikli 'P' keeps
+-- the positive balances, 'N' the negative ones.
+SELECT m.Sifra_Art, m.LotBr, m.Lokacija, m.Sifra_KatPak, m.Sifra_KatStatus, m.RokRed, m.SSCC_Oznaka,
+       SUM(m.Kolic) AS Sostojba, 0 AS ImaKomerc
+FROM MagStavr m JOIN Dokr d ON d.DokrID = m.DokrID
+JOIN KatArt a ON a.Sifra_Art = m.Sifra_Art LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
+WHERE d.Sifra_oe = @Sifra_oe AND d.Datum_dok <= @Datum
+  AND (@Sifra_Od IS NULL OR m.Sifra_Art >= @Sifra_Od) AND (@Sifra_Do IS NULL OR m.Sifra_Art <= @Sifra_Do)
+  AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg)
+  AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr)
+  AND (@Lokacija IS NULL OR m.Lokacija = @Lokacija)
+GROUP BY m.Sifra_Art, m.LotBr, m.Lokacija, m.Sifra_KatPak, m.Sifra_KatStatus, m.RokRed, m.SSCC_Oznaka
+HAVING (@Koi_Artikli IS NULL OR (@Koi_Artikli = 'P' AND SUM(m.Kolic) > 0) OR (@Koi_Artikli = 'N' AND SUM(m.Kolic) < 0))
+ORDER BY m.Sifra_Art, m.LotBr, m.Lokacija;
