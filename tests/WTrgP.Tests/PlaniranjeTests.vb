@@ -730,4 +730,31 @@ Public Class PlaniranjeTests
         Assert.Equal({"003001|0|500|500"}, Redovi)
         Assert.Contains("EXEC sp_ZV_ProizvodstvoPoMeseci @Godina='2026', @Sifra_OE=NULL", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub IntegriranaRealizacijaPoArtikli()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgMesecIzvReal)(Poraki, SqlStandIn.Meni("a-mes_izv_real"),
+            Sub(p)
+                VnesiDatum(p, "txtOd", New Date(2026, 12, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                Dim Tipovi = CType(SqlStandIn.Kontrola(p, "lstTipDokProd"), CheckedListBox)
+                For i As Integer = 0 To Tipovi.Items.Count - 1
+                    Tipovi.SetItemChecked(i, False)
+                Next
+                Cekiraj(p, "lstTipDokProd", "10")
+                CType(SqlStandIn.Kontrola(p, "optArtikal"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra")) = "001002").
+                    Select(Function(r) String.Join("|", {"Sifra", "Kolic", "Iznos", "IznosEUR"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The December invoice (type 10) sold 20 kg of sugar at 60: 1200, at the proposed 61.5 a euro.
+        Assert.Equal({"001002|20|1200|19.51"}, Redovi)
+        Assert.Contains("EXEC sp_MesecIzvReal", Sql.Log())
+    End Sub
 End Class
