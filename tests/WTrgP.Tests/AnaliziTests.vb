@@ -98,7 +98,9 @@ Public Class AnaliziTests
                 CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
                 CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
                 Prikazi(p, False)
-                Dokumenti = RediciVoPregled(Izvestaj(), 1, "Sifra_Dok", "Broj_Dok", "Iznos", "Rabat", "Danok")
+                ' The seed's documents of these types (other areas add unit 1's documents of other types).
+                Dokumenti = RediciVoPregled(Izvestaj(), 1, "Sifra_Dok", "Broj_Dok", "Iznos", "Rabat", "Danok").
+                    Where(Function(r) {"20", "102", "10"}.Contains(r.Split(" "c)(0))).ToArray()
                 Podgrupi = RediciVoPregled(Izvestaj(), 2, "Sifra_Podg", "Iznos")
                 Izvestaj().Close()
             End Sub)
@@ -163,7 +165,10 @@ Public Class AnaliziTests
                 End If
                 Prikazi(p, False)
                 Dim Izv As WTrgP.IzvPreglOpst = Izvestaj()
-                Procitani = String.Join(" ", RediciVoPregled(Izv, Izv.dsTek.Tables.IndexOf(Procedura) + 1, Kolona))
+                ' The rows of the seed's own values, in the report's order (other areas add unit 1's
+                ' documents of other types, e.g. the livestock type 75 without tax).
+                Procitani = String.Join(" ", RediciVoPregled(Izv, Izv.dsTek.Tables.IndexOf(Procedura) + 1, Kolona).
+                    Where(Function(r) Redici.Split(" "c).Contains(r)))
                 Izv.Close()
             End Sub)
 

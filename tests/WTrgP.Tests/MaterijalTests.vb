@@ -301,17 +301,21 @@ Public Class MaterijalTests
                 ' Proposing before the client is typed: the program asks for the client.
                 CType(SqlStandIn.Kontrola(e, "cmdRaspr"), Button).PerformClick()
                 SqlStandIn.Kontrola(e, "txtBroj_Komp").Focus()
-                Vnesi(e, Keys.Tab, Nothing, "000001")
+                ' The client and the screen's unit 1 (other areas' units hold other documents of 000001).
+                Vnesi(e, Keys.Tab, Nothing, "000001", "1")
                 CType(SqlStandIn.Kontrola(e, "cmdRaspr"), Button).PerformClick()
                 Dim Lista = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd)
-                Stavki = String.Join("|", Lista.Items.Cast(Of ListViewItem)().Select(Function(r) r.SubItems(2).Text & " " & r.SubItems(7).Text))
+                ' Each item as unit-type/number and its amount (the proposal may cut the offset column).
+                Stavki = String.Join("|", Lista.Items.Cast(Of ListViewItem)().Select(Function(r) r.SubItems(3).Text & " " & r.SubItems(4).Text))
                 CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
             End Sub)
         Assert.Contains("Vn komint", Poraki)
         ' The open items come from the stored documents: the new invoice among them.
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC sp_KartIOS_Komint @Sifra_Za='1', @Sifra_Kup='000001'", Log)
-        Assert.Contains(Faktura & " 315.00", Stavki)
+        Assert.Contains("@Sifra_OE='1'", Log)
+        Assert.Contains("1-10/" & Faktura & " 315.00", Stavki)
+        Assert.DoesNotContain("95-", Stavki)
         Assert.Contains("EXEC SP_ZacuvajKompenz @Broj_komp=" & Broj & " OUTPUT", Log)
         Assert.Contains("EXEC sp_ZacuvajKompStav @Broj_komp=" & Broj & ", @Sifra_oe='1', @Sifra_dok='10'", Log)
         ' a-komp_pec prints it: the client, and what it owes offset against what it is owed.
