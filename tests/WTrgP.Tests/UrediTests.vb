@@ -281,29 +281,56 @@ Public Class UrediTests
         Assert.Contains("CloseReceipt(88.50, 88.50, 0.00, fptIncrement) = True", Smetka)
     End Sub
 
-    <Fact>
-    Public Sub EtiketaNaPromenetaCenaSePecatiNaStampacot()
-        ' The label printer is Konfig.xml's Stampac (here in the test's own copy of Konfig.xml).
-        ' The printed page's text is read back with Ghostscript.
-        Sql.VoEkran(Of WTrgP.PodgPecLabeli)(Poraki,
+    ''' <summary>
+    ''' Runs Pecati on a label screen that Otvori opens, with Konfig.xml's Stampac set to the test's queue
+    ''' Labeli; the text of the page it printed (the new job in the spool), read with Ghostscript, as lines.
+    ''' </summary>
+    Private Function PecatiEtiketi(Of T As Form)(ByVal Otvori As Action, ByVal Popolni As Action(Of T)) As String()
+        Dim Pred As String() = Directory.GetFiles(Labeli.Spool, "d*")
+        Sql.VoEkran(Of T)(Poraki,
             Sub()
                 File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac></Konfig>"))
                 SqlStandIn.Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
-                OdUredi("a-pec_labeli")()
+                Otvori()
             End Sub,
             Sub(p)
-                Assert.Equal("Labeli", SqlStandIn.Kontrola(p, "lblStampac").Text)
+                Popolni(p)
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
             End Sub)
-
-        Assert.Empty(Poraki)
-        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Directory.GetFiles(Labeli.Spool, "d*").Single()) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Rabota As String = Directory.GetFiles(Labeli.Spool, "d*").Except(Pred).Single()
+        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Rabota) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim Strana As String = Gs.StandardOutput.ReadToEnd()
         Gs.WaitForExit()
+        Return Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(r) r.Trim()).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub EtiketiNaIzbraniArtikliSePecatat()
+        ' a-pec_lab_tekzal, articles by choice: unit 1, juice 002001 typed in the grid, one label each.
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPecLabeli)(SqlStandIn.Meni("a-pec_lab_tekzal"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "chPoIzbor"), CheckBox).Checked = True
+                Dim Lista = CType(SqlStandIn.Kontrola(p, "lstArt"), WTrgP.NasLstEd)
+                Lista.OdiNaRedicaKolona(1, "Sifra")
+                SqlStandIn.Kontrola(p, "txtSifArt").Text = "002001"
+                Lista.OdiNaRedicaKolona(2, "Sifra")
+                SqlStandIn.Kontrola(p, "txtBrEtik").Text = "1"
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_EtiketiArt @Sifra_OE=1, @Sifra_Art='002001'", Sql.Log())
+        Assert.Equal({"002001", "5310000000036", "SOK PORTOKAL 1L"}, Redovi.Take(3))
+    End Sub
+
+    <Fact>
+    Public Sub EtiketaNaPromenetaCenaSePecatiNaStampacot()
+        ' The label printer is Konfig.xml's Stampac (here in the test's own copy of Konfig.xml).
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPecLabeli)(OdUredi("a-pec_labeli"),
+            Sub(p) Assert.Equal("Labeli", SqlStandIn.Kontrola(p, "lblStampac").Text))
+        Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=1, @KoiOE=NULL, @Datum_Od='" & Date.Today.ToString("yyyy-MM-dd"), Sql.Log())
         ' Code, barcode, name and the price block (of the price 60 only its fraction and the currency
         ' print under Mono: README).
-        Dim Redovi As String() = Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(r) r.Trim()).ToArray()
         Assert.Equal({"001002", "5310000000029", "SECER KRISTAL 1KG"}, Redovi.Take(3))
         Assert.Contains("den.", Redovi)
     End Sub
