@@ -283,13 +283,14 @@ Public Class UrediTests
 
     ''' <summary>
     ''' Runs Pecati on a label screen that Otvori opens, with Konfig.xml's Stampac set to the test's queue
+    ''' (one label a page: BrEtikHor, BrEtikVert; otherwise the labels overprint one another)
     ''' Labeli; the text of the page it printed (the new job in the spool), read with Ghostscript, as lines.
     ''' </summary>
     Private Function PecatiEtiketi(Of T As Form)(ByVal Otvori As Action, ByVal Popolni As Action(Of T)) As String()
         Dim Pred As String() = Directory.GetFiles(Labeli.Spool, "d*")
         Sql.VoEkran(Of T)(Poraki,
             Sub()
-                File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac></Konfig>"))
+                File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac><BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert></Konfig>"))
                 SqlStandIn.Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
                 Otvori()
             End Sub,
@@ -320,6 +321,22 @@ Public Class UrediTests
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_EtiketiArt @Sifra_OE=1, @Sifra_Art='002001'", Sql.Log())
         Assert.Equal({"002001", "5310000000036", "SOK PORTOKAL 1L"}, Redovi.Take(3))
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaNarackaSePecatat()
+        ' a-pec_lab_ponar: order 55/1 of unit 1 (flour 001001 x 4, juice 002001 x 1), one label an item.
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPecLabeli)(SqlStandIn.Meni("a-pec_lab_ponar"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                SqlStandIn.Kontrola(p, "txtTipNar").Text = "55"
+                SqlStandIn.Kontrola(p, "txtBrDok").Text = "1"
+                SqlStandIn.Kontrola(p, "txtBrEtik").Text = "1"
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Pregled_Narac_Art @Sifra_Nar=55, @Sifra_OE=1, @KoiOE=NULL, @Broj_Nar_Od=1, @Broj_Nar_Do=1", Sql.Log())
+        Assert.Equal({"001001", "5310000000012", "BRASNO T-400 1KG"}, Redovi.Take(3))
+        Assert.Contains("SOK PORTOKAL 1L", Redovi)
     End Sub
 
     <Fact>
