@@ -340,6 +340,22 @@ Public Class UrediTests
     End Sub
 
     <Fact>
+    Public Sub EtiketiNaDokumentSePecatat()
+        ' a-pec_lab_prdok: the receipt 20/1 of unit 1 (sugar 001002, juice 002001), one label an item.
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPecLabeli)(SqlStandIn.Meni("a-pec_lab_prdok"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                SqlStandIn.Kontrola(p, "txtSifraDok").Text = "20"
+                SqlStandIn.Kontrola(p, "txtBrDok").Text = "1"
+                SqlStandIn.Kontrola(p, "txtBrEtik").Text = "1"
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_StavkiPoDok @Sifra_OE=1, @Sifra_Dok=20, @Broj_Dok=1,", Sql.Log())
+        Assert.Equal({"001002", "5310000000029", "SECER KRISTAL 1KG"}, Redovi.Take(3))
+        Assert.Contains("SOK PORTOKAL 1L", Redovi)
+    End Sub
+
+    <Fact>
     Public Sub EtiketaNaPromenetaCenaSePecatiNaStampacot()
         ' The label printer is Konfig.xml's Stampac (here in the test's own copy of Konfig.xml).
         Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPecLabeli)(OdUredi("a-pec_labeli"),
