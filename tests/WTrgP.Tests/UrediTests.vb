@@ -283,14 +283,16 @@ Public Class UrediTests
 
     ''' <summary>
     ''' Runs Pecati on a label screen that Otvori opens, with Konfig.xml's Stampac set to the test's queue
-    ''' (one label a page: BrEtikHor, BrEtikVert; otherwise the labels overprint one another)
+    ''' (one label a page: BrEtikHor, BrEtikVert; otherwise the labels overprint one another; the
+    ''' client labels' K settings: without a font size GDI+ refuses to draw the name)
     ''' Labeli; the text of the page it printed (the new job in the spool), read with Ghostscript, as lines.
     ''' </summary>
     Private Function PecatiEtiketi(Of T As Form)(ByVal Otvori As Action, ByVal Popolni As Action(Of T)) As String()
         Dim Pred As String() = Directory.GetFiles(Labeli.Spool, "d*")
         Sql.VoEkran(Of T)(Poraki,
             Sub()
-                File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac><BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert></Konfig>"))
+                File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac><BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert>" &
+                    "<BrEtikHorK>1</BrEtikHorK><BrEtikVertK>1</BrEtikVertK><SirImeKom>300</SirImeKom><VisImeKom>30</VisImeKom><SifKomY>40</SifKomY><FontImeKom>DejaVu Sans</FontImeKom><GolFontImeKom>10</GolFontImeKom></Konfig>"))
                 SqlStandIn.Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
                 Otvori()
             End Sub,
@@ -298,7 +300,9 @@ Public Class UrediTests
                 Popolni(p)
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
             End Sub)
-        Dim Rabota As String = Directory.GetFiles(Labeli.Spool, "d*").Except(Pred).Single()
+        Dim Novi As String() = Directory.GetFiles(Labeli.Spool, "d*").Except(Pred).ToArray()
+        Assert.True(Novi.Length = 1, "Printed jobs: " & Novi.Length & "; " & String.Join(" | ", Poraki) & " | " & String.Join(" | ", Sql.Log().Split(CChar(vbLf)).Where(Function(l) l.Contains("rror") OrElse l.Contains("Komint"))))
+        Dim Rabota As String = Novi(0)
         Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Rabota) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim Strana As String = Gs.StandardOutput.ReadToEnd()
         Gs.WaitForExit()
@@ -353,6 +357,21 @@ Public Class UrediTests
         Assert.Contains("EXEC sp_StavkiPoDok @Sifra_OE=1, @Sifra_Dok=20, @Broj_Dok=1,", Sql.Log())
         Assert.Equal({"001002", "5310000000029", "SECER KRISTAL 1KG"}, Redovi.Take(3))
         Assert.Contains("SOK PORTOKAL 1L", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaKomintentiSePecatat()
+        ' a-etik_komint: the labels of the clients 000001 to 000001, one each.
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPregKomint)(SqlStandIn.Meni("a-etik_komint"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtKomintOd").Text = "000001"
+                SqlStandIn.Kontrola(p, "txtKomintDo").Text = "000001"
+                SqlStandIn.Kontrola(p, "txtBrEtik").Text = "1"
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PregledKomintObj @Komint_Od='000001', @Komint_Do='000001'", Sql.Log())
+        ' The name over the barcode of the code (with its digits).
+        Assert.Equal({"Kupuvac", "000001"}, Redovi)
     End Sub
 
     <Fact>
