@@ -107,12 +107,12 @@ CREATE TABLE RazlFin (Sifra_oe INT, Broj_RazlFin INT, VlIzl, Iznos_Razl DECIMAL 
 INSERT INTO RazlFin (Sifra_oe, Broj_RazlFin, VlIzl, Iznos_Razl, Datum_Dok, Sifra_Art, PTar, POsn)
 VALUES (1, 3, 'I', 40, '2026-12-01', '002001', '', 0);
 
--- Commercial conditions by date (MaskUslKomercPer: a-uslkomper2cart general by article,
--- a-uslkomperkupkomb by client and subgroup, a-uslkomperkupdob by client and supplier; BazaUslKomercPer):
--- one row per direction (VlIzl), kind and code of buyer (Tip_Sif_Kup '' general, K client),
--- kind and code of the article side (Tip_Sif_Art A article, D supplier, other subgroup), valid
--- from Datum_Od; read back by sp_PodigniUsl_Komerc_Per and the price reviews sp_Cenovnik_NaDatum,
--- sp_Cenovnici_Istorija.
+-- Commercial conditions by date (MaskUslKomercPer, BazaUslKomercPer: a-uslkomper2cart general by
+-- article, a-uslkomperkupkomb by client and subgroup, a-uslkomperkupdob by client and supplier,
+-- a-komercuslkup by client and payment term): one row per direction (VlIzl), kind and code of
+-- buyer (Tip_Sif_Kup '' general, K client), kind and code of the article side (Tip_Sif_Art A
+-- article, D supplier, '' all goods by payment term, other subgroup) and start (Datum_Od); read
+-- back by sp_PodigniUsl_Komerc_Per and the reviews sp_Cenovnik_NaDatum, sp_Cenovnici_Istorija.
 CREATE TABLE Usl_Komerc_Per (
     VlIzl NVARCHAR(1), Tip_Sif_Kup NVARCHAR(1) COLLATE NOCASE, Sif_Kup_Gen NVARCHAR(10) COLLATE NOCASE,
     Tip_Sif_Art NVARCHAR(1) COLLATE NOCASE, Sif_Art_Gen NVARCHAR(20) COLLATE NOCASE, Datum_Od DATETIME,
@@ -124,3 +124,49 @@ INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Ar
 VALUES ('I', '', '', 'A', '001001', '2026-11-01 00:00:00', 52, 62, 'N', 'N'), ('I', '', '', 'A', '001001', '2026-12-01 00:00:00', 54, 64, 'N', 'N');
 INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Uces, DanCena, DanMalCena)
 VALUES ('I', 'K', '000001', 'D', '000002', '2026-12-01 00:00:00', 4, 'N', 'N');
+-- The client with a credit limit: 3 % on all goods paid within 30 days, from 11-15 (a-komercuslkup).
+INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Rok_Dosp, Uces, DanCena, DanMalCena)
+VALUES ('I', 'K', '000071', '', '', '2026-11-15 00:00:00', 30, 3, 'N', 'N');
+
+-- Types of periodic price lists (MaskTipPerCenovnik, a-tippercen; BazaTipPerCenovnik): the columns
+-- kept beside wtrg.sql's code and name, read by sp_PodigniMatic 'TIPPERCENOVNIK', and the units
+-- (or a group of units) each type holds for (sp_*TipPerCenVaziZa). A retail type of Centrala.
+ALTER TABLE TipPerCenovnik ADD COLUMN Prioritet INT DEFAULT 0;
+ALTER TABLE TipPerCenovnik ADD COLUMN TipCen NVARCHAR(1);
+ALTER TABLE TipPerCenovnik ADD COLUMN DanCeni NVARCHAR(1);
+ALTER TABLE TipPerCenovnik ADD COLUMN Zaokr_ZC NVARCHAR(1);
+CREATE VIEW lkp_TipPerCenovnik AS SELECT Sifra_TipC AS Sifra, ImeTipC AS Ime, '' AS Ime2 FROM TipPerCenovnik;
+CREATE VIEW Matic_TipPerCenovnik AS SELECT *, Sifra_TipC AS Kluc FROM TipPerCenovnik;
+CREATE TRIGGER Matic_TipPerCenovnik_Brisi INSTEAD OF DELETE ON Matic_TipPerCenovnik BEGIN DELETE FROM TipPerCenovnik WHERE Sifra_TipC = OLD.Kluc; END;
+CREATE TABLE TipPerCenVaziZa (Sifra_TipC NVARCHAR(4) COLLATE NOCASE, Sif_GrOrg NVARCHAR(6), Sifra_OE INT);
+INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zaokr_ZC) VALUES ('1', 'Malo Centrala', 1, '1', 'D', '0');
+INSERT INTO TipPerCenVaziZa (Sifra_TipC, Sif_GrOrg, Sifra_OE) VALUES ('1', NULL, 1);
+
+-- Promotions (MaskAkciiPromo, a-vnes_akciipromo; BazaAkciiPromo): a promotion with its period,
+-- representatives' group and client division (Ime_1k, KDrugo1), its articles (the base article,
+-- the package it comes in, quantity, price, discount) and the packages' planned and delivered
+-- quantities; read through sp_PodigniMatic 'AkciiPromo' / 'AkciiPromoSta', deleted through
+-- SP_BrisiMatic.
+CREATE TABLE AkciiPromo (Ozn_Akcija NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Opis_Akcija NVARCHAR(500), Aktivna NVARCHAR(1),
+    Datum_Poc DATETIME, Datum_Kr DATETIME, Sif_GrPat NVARCHAR(6), Sifra_Podelba INT);
+CREATE TABLE AkciiPromoSta (Ozn_Akcija NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Osnoven NVARCHAR(20) COLLATE NOCASE,
+    Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE, Kolicina DECIMAL DEFAULT 0, Cena DECIMAL DEFAULT 0, Rabat DECIMAL DEFAULT 0);
+CREATE TABLE AkciiKolic (Ozn_Akcija NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE,
+    Kolic_Plan DECIMAL DEFAULT 0, Kolic_Ispor DECIMAL DEFAULT 0);
+CREATE VIEW lkp_AkciiPromo AS SELECT Ozn_Akcija AS Sifra, Opis_Akcija AS Ime, '' AS Ime2 FROM AkciiPromo;
+CREATE VIEW Matic_AkciiPromo AS SELECT a.*, k.Ime_1K AS Ime_1k, a.Ozn_Akcija AS Kluc FROM AkciiPromo a LEFT JOIN KDrugo1 k ON k.Sifra_1K = a.Sifra_Podelba;
+CREATE TRIGGER Matic_AkciiPromo_Brisi INSTEAD OF DELETE ON Matic_AkciiPromo BEGIN DELETE FROM AkciiPromo WHERE Ozn_Akcija = OLD.Kluc; END;
+CREATE VIEW Matic_AkciiPromoSta AS SELECT s.*, a.ImeArt AS ImeArtOsn, p.ImeArt AS ImeArtPak, s.Ozn_Akcija AS Kluc
+    FROM AkciiPromoSta s LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art_Osnoven LEFT JOIN KatArt p ON p.Sifra_Art = s.Sifra_Art_Paket;
+CREATE TRIGGER Matic_AkciiPromoSta_Brisi INSTEAD OF DELETE ON Matic_AkciiPromoSta BEGIN DELETE FROM AkciiPromoSta WHERE Ozn_Akcija = OLD.Kluc; END;
+
+-- Prices of the periodic price lists (MaskPerCenCeni, a-percenceni; BazaPerCenCeni): per type of
+-- periodic price list (TipPerCenovnik) and start date, each article's price (and new purchase
+-- price) up to Datum_Do, for a unit or for the type's units (Sifra_OE NULL).
+CREATE TABLE PerCenCeni (Sifra_TipC NVARCHAR(4) COLLATE NOCASE, Datum_Od DATETIME, Datum_Do DATETIME,
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Cena DECIMAL DEFAULT 0, Sifra_OE INT, NabCena DECIMAL DEFAULT 0);
+-- A second retail type for Centrala with flour at 63 through December.
+INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zaokr_ZC) VALUES ('2', 'Akciski ceni Centrala', 2, '1', 'D', '0');
+INSERT INTO TipPerCenVaziZa (Sifra_TipC, Sif_GrOrg, Sifra_OE) VALUES ('2', NULL, 1);
+INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
+VALUES ('2', '2026-12-01 00:00:00', '2026-12-31 00:00:00', '001001', 63, NULL, 0);
