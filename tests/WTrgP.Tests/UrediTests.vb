@@ -281,29 +281,108 @@ Public Class UrediTests
         Assert.Contains("CloseReceipt(88.50, 88.50, 0.00, fptIncrement) = True", Smetka)
     End Sub
 
+    ''' <summary>
+    ''' Runs Pecati on a label screen that Otvori opens, with Konfig.xml's Stampac set to the test's queue
+    ''' (one label a page: BrEtikHor, BrEtikVert; otherwise the labels overprint one another; the
+    ''' client labels' K settings: without a font size GDI+ refuses to draw the name)
+    ''' Labeli; the text of the page it printed (the new job in the spool), read with Ghostscript, as lines.
+    ''' </summary>
+    Private Function PecatiEtiketi(Of T As Form)(ByVal Otvori As Action, ByVal Popolni As Action(Of T)) As String()
+        Dim Pred As String() = Directory.GetFiles(Labeli.Spool, "d*")
+        Sql.VoEkran(Of T)(Poraki,
+            Sub()
+                File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac><BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert>" &
+                    "<BrEtikHorK>1</BrEtikHorK><BrEtikVertK>1</BrEtikVertK><SirImeKom>300</SirImeKom><VisImeKom>30</VisImeKom><SifKomY>40</SifKomY><FontImeKom>DejaVu Sans</FontImeKom><GolFontImeKom>10</GolFontImeKom></Konfig>"))
+                SqlStandIn.Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
+                Otvori()
+            End Sub,
+            Sub(p)
+                Popolni(p)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Dim Novi As String() = Directory.GetFiles(Labeli.Spool, "d*").Except(Pred).ToArray()
+        Assert.True(Novi.Length = 1, "Printed jobs: " & Novi.Length & "; " & String.Join(" | ", Poraki) & " | " & String.Join(" | ", Sql.Log().Split(CChar(vbLf)).Where(Function(l) l.Contains("rror") OrElse l.Contains("Komint"))))
+        Dim Rabota As String = Novi(0)
+        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Rabota) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Strana As String = Gs.StandardOutput.ReadToEnd()
+        Gs.WaitForExit()
+        Return Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(r) r.Trim()).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub EtiketiNaIzbraniArtikliSePecatat()
+        ' a-pec_lab_tekzal, articles by choice: unit 1, juice 002001 typed in the grid, one label each.
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPecLabeli)(SqlStandIn.Meni("a-pec_lab_tekzal"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "chPoIzbor"), CheckBox).Checked = True
+                Dim Lista = CType(SqlStandIn.Kontrola(p, "lstArt"), WTrgP.NasLstEd)
+                Lista.OdiNaRedicaKolona(1, "Sifra")
+                SqlStandIn.Kontrola(p, "txtSifArt").Text = "002001"
+                Lista.OdiNaRedicaKolona(2, "Sifra")
+                SqlStandIn.Kontrola(p, "txtBrEtik").Text = "1"
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_EtiketiArt @Sifra_OE=1, @Sifra_Art='002001'", Sql.Log())
+        Assert.Equal({"002001", "5310000000036", "SOK PORTOKAL 1L"}, Redovi.Take(3))
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaNarackaSePecatat()
+        ' a-pec_lab_ponar: order 55/1 of unit 1 (flour 001001 x 4, juice 002001 x 1), one label an item.
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPecLabeli)(SqlStandIn.Meni("a-pec_lab_ponar"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                SqlStandIn.Kontrola(p, "txtTipNar").Text = "55"
+                SqlStandIn.Kontrola(p, "txtBrDok").Text = "1"
+                SqlStandIn.Kontrola(p, "txtBrEtik").Text = "1"
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Pregled_Narac_Art @Sifra_Nar=55, @Sifra_OE=1, @KoiOE=NULL, @Broj_Nar_Od=1, @Broj_Nar_Do=1", Sql.Log())
+        Assert.Equal({"001001", "5310000000012", "BRASNO T-400 1KG"}, Redovi.Take(3))
+        Assert.Contains("SOK PORTOKAL 1L", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaDokumentSePecatat()
+        ' a-pec_lab_prdok: the receipt 20/1 of unit 1 (sugar 001002, juice 002001), one label an item.
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPecLabeli)(SqlStandIn.Meni("a-pec_lab_prdok"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                SqlStandIn.Kontrola(p, "txtSifraDok").Text = "20"
+                SqlStandIn.Kontrola(p, "txtBrDok").Text = "1"
+                SqlStandIn.Kontrola(p, "txtBrEtik").Text = "1"
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_StavkiPoDok @Sifra_OE=1, @Sifra_Dok=20, @Broj_Dok=1,", Sql.Log())
+        Assert.Equal({"001002", "5310000000029", "SECER KRISTAL 1KG"}, Redovi.Take(3))
+        Assert.Contains("SOK PORTOKAL 1L", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaKomintentiSePecatat()
+        ' a-etik_komint: the labels of the clients 000001 to 000001, one each.
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPregKomint)(SqlStandIn.Meni("a-etik_komint"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtKomintOd").Text = "000001"
+                SqlStandIn.Kontrola(p, "txtKomintDo").Text = "000001"
+                SqlStandIn.Kontrola(p, "txtBrEtik").Text = "1"
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PregledKomintObj @Komint_Od='000001', @Komint_Do='000001'", Sql.Log())
+        ' The name over the barcode of the code (with its digits).
+        Assert.Equal({"Kupuvac", "000001"}, Redovi)
+    End Sub
+
     <Fact>
     Public Sub EtiketaNaPromenetaCenaSePecatiNaStampacot()
         ' The label printer is Konfig.xml's Stampac (here in the test's own copy of Konfig.xml).
-        ' The printed page's text is read back with Ghostscript.
-        Sql.VoEkran(Of WTrgP.PodgPecLabeli)(Poraki,
-            Sub()
-                File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac></Konfig>"))
-                SqlStandIn.Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
-                OdUredi("a-pec_labeli")()
-            End Sub,
-            Sub(p)
-                Assert.Equal("Labeli", SqlStandIn.Kontrola(p, "lblStampac").Text)
-                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
-            End Sub)
-
+        Dim Redovi As String() = PecatiEtiketi(Of WTrgP.PodgPecLabeli)(OdUredi("a-pec_labeli"),
+            Sub(p) Assert.Equal("Labeli", SqlStandIn.Kontrola(p, "lblStampac").Text))
         Assert.Empty(Poraki)
-        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Directory.GetFiles(Labeli.Spool, "d*").Single()) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Dim Strana As String = Gs.StandardOutput.ReadToEnd()
-        Gs.WaitForExit()
         Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=1, @KoiOE=NULL, @Datum_Od='" & Date.Today.ToString("yyyy-MM-dd"), Sql.Log())
         ' Code, barcode, name and the price block (of the price 60 only its fraction and the currency
         ' print under Mono: README).
-        Dim Redovi As String() = Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(r) r.Trim()).ToArray()
         Assert.Equal({"001002", "5310000000029", "SECER KRISTAL 1KG"}, Redovi.Take(3))
         Assert.Contains("den.", Redovi)
     End Sub
