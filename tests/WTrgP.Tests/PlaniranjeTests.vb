@@ -757,4 +757,34 @@ Public Class PlaniranjeTests
         Assert.Equal({"001002|20|1200|19.51"}, Redovi)
         Assert.Contains("EXEC sp_MesecIzvReal", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PlanSporedProdazbataPoNedeli()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-plan_real_period", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "txtGodina"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtGodina2"), DateTimePicker).Value = New Date(2026, 12, 1)
+                Vnesi(p, "txtPOrgEd", "1")
+                Vnesi(p, "txtOrgEd", "1")
+                ' Without a plan name the report refuses with the program's message.
+                Klikni(p, "cmdPrikazi")
+                SqlStandIn.Kontrola(p, "txtImePlan").Text = "MESECEN"
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) = "001002").
+                    Select(Function(r) String.Join("|", {"Sifra_Art", "PlanKolic", "Per1", "Per4", "RealKolic", "Proc"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnImePlan")}, Poraka)
+        ' The plan's 40 kg of sugar in December against the 20 kg sold on 5 December, in the first week.
+        Assert.Equal({"001002|40|20|0|20|50"}, Redovi)
+        Assert.Contains("EXEC sp_PlanPoMes @Datum_Od='2026-12-01", Sql.Log())
+        Assert.Contains("@Period=7, @BrPeriodi=4, @KoiOE='1', @Sifra_OEPlan=1", Sql.Log())
+    End Sub
 End Class

@@ -133,3 +133,9 @@ WHERE d.Sifra_oe = 1 AND d.Sifra_dok = 75 AND d.Broj_dok = 1;
 -- Kinds of machines (a-vid-mas, BazaMasinaVid: a code, a name and a short name).
 CREATE TABLE MasinaVid (Sifra_MasVid INT PRIMARY KEY, ImeMasVid NVARCHAR(40), SkrImeMasVid NVARCHAR(10));
 INSERT INTO MasinaVid VALUES (1, 'Traktori', 'TRAK');
+
+-- Unit 1's monthly plan MESECEN for December 2026 (a-plan_real_period sets it against the sales of
+-- the month by weeks): 40 kg of sugar 001002.
+INSERT INTO PlanAz VALUES (1, 'MESECEN', 2026, 'M');
+INSERT INTO PlanAzSta (Sifra_OE, ImePlan, Godina, PlanGodMes, Rbr, Sifra_Art, Mesec, Kolic, Vred, Proc, Cena)
+VALUES (1, 'MESECEN', 2026, 'M', 1, '001002', 12, 40, 0, 0, 0);
