@@ -787,4 +787,61 @@ Public Class PlaniranjeTests
         Assert.Contains("EXEC sp_PlanPoMes @Datum_Od='2026-12-01", Sql.Log())
         Assert.Contains("@Period=7, @BrPeriodi=4, @KoiOE='1', @Sifra_OEPlan=1", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub MesecenFinansiskiIzvestajNaGrupata()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-zv_perfinizv", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                For Each Ime In {"lstTipDokEkst", "lstTipDokInt"}
+                    Dim l = CType(SqlStandIn.Kontrola(p, Ime), CheckedListBox)
+                    For i As Integer = 0 To l.Items.Count - 1
+                        l.SetItemChecked(i, False)
+                    Next
+                Next
+                Cekiraj(p, "lstTipDokEkst", "10")
+                Cekiraj(p, "lstTipDokInt", "100")
+                SqlStandIn.Kontrola(p, "txtBrVrab").Text = "4"
+                ' Without a group of units the report refuses with the program's message.
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtGOrgEd", "PL")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Uloga")) <> "").
+                    Select(Function(r) String.Join("|", {"Uloga", "Sif_GrOrg", "PrihEkst", "PrihInt", "NabVred", "PoVraboten"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnGOrgEd")}, Poraka)
+        ' Unit 1 of the shops PL invoiced (type 10) 20 kg of sugar at 60 and 12 l of juice at 75 less 10%
+        ' in December: 2010, costing 20 x 45 + 12 x 50; 2010 over 4 employees.
+        Assert.Equal({"ORG|PL|2010|0|1500|502.5"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_FinansiskiIzvestaj @KoiOE='PL', @KoiOEMenza=NULL", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub OpstiTrosociNaGrupata()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgZVProd1)(Poraki, SqlStandIn.Meni("a-zv_opstitros"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                SqlStandIn.Kontrola(p, "txtBrVrab").Text = "4"
+                Vnesi(p, "txtGOrgEd", "PL")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Uloga")) <> "").
+                    Select(Function(r) String.Join("|", {"Uloga", "Sif_GrOrg", "Kto_Anal", "Mesec", "Kumulativ", "PoVraboten"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "").Replace(".00", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Unit 1's electricity: 300 in December, 550 with November's 250; 300 over 4 employees.
+        Assert.Equal({"ORG|PL|4100|300|550|75"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_OpstiTrosoci @KoiOE='PL', @BrVrab=4, @Mesec=12, @Godina=2026", Sql.Log())
+    End Sub
 End Class

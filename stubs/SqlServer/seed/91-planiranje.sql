@@ -139,3 +139,12 @@ INSERT INTO MasinaVid VALUES (1, 'Traktori', 'TRAK');
 INSERT INTO PlanAz VALUES (1, 'MESECEN', 2026, 'M');
 INSERT INTO PlanAzSta (Sifra_OE, ImePlan, Godina, PlanGodMes, Rbr, Sifra_Art, Mesec, Kolic, Vred, Proc, Cena)
 VALUES (1, 'MESECEN', 2026, 'M', 1, '001002', 12, 40, 0, 0, 0);
+
+-- The general costs of a-zv_opstitros: unit 1's electricity, 250 in November and 300 in December
+-- 2026, on cost account 4100 against the utility's account 2290 (journal 91/1, 91/2).
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('4100', 'Elektricna energija', '410'), ('2290', 'Obvrski za struja', '229');
+INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, OdKade, Sts_Kniz, KolkuVrski, RbrNalog, Opis) VALUES
+    (91, 1, '2026-11-30', '2026-11-30', 1, '4100', 250, 0, 'S', 'N', 0, 1, 'Struja'),
+    (91, 1, '2026-11-30', '2026-11-30', 1, '2290', 0, 250, 'S', 'N', 0, 2, 'Struja'),
+    (91, 2, '2026-12-31', '2026-12-31', 1, '4100', 300, 0, 'S', 'N', 0, 1, 'Struja'),
+    (91, 2, '2026-12-31', '2026-12-31', 1, '2290', 0, 300, 'S', 'N', 0, 2, 'Struja');
