@@ -844,4 +844,30 @@ Public Class PlaniranjeTests
         Assert.Equal({"ORG|PL|4100|300|550|75"}, Redovi)
         Assert.Contains("EXEC sp_ZV_OpstiTrosoci @KoiOE='PL', @BrVrab=4, @Mesec=12, @Godina=2026", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub SporedbaPlaniranoOstvareno()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgMesecIzvReal)(Poraki, SqlStandIn.Meni("a-spor_plan_ost"),
+            Sub(p)
+                VnesiDatum(p, "txtOd", New Date(2026, 12, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
+                Dim Tipovi = CType(SqlStandIn.Kontrola(p, "lstTipDokProd"), CheckedListBox)
+                For i As Integer = 0 To Tipovi.Items.Count - 1
+                    Tipovi.SetItemChecked(i, False)
+                Next
+                Cekiraj(p, "lstTipDokProd", "10")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra")) = "001002").
+                    Select(Function(r) String.Join("|", {"Sifra", "PlanKolic", "PlanVrednost", "OstKolic", "OstVrednost", "Proc", "OstVrednostEUR"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' General plan 1's 50 kg of sugar for 3000 in December against the invoice's 20 kg at 60.
+        Assert.Equal({"001002|50|3000|20|1200|40|19.51"}, Redovi)
+        Assert.Contains("@Sif_GrPat=NULL, @Dev='N', @Kurs_EUR=61.5, @TipDokProd='10'", Sql.Log())
+    End Sub
 End Class
