@@ -870,4 +870,20 @@ Public Class PlaniranjeTests
         Assert.Equal({"001002|50|3000|20|1200|40|19.51"}, Redovi)
         Assert.Contains("@Sif_GrPat=NULL, @Dev='N', @Kurs_EUR=61.5, @TipDokProd='10'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub RabotnikSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskRabotnik)(Poraki, SqlStandIn.Meni("a-rabotnik"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "3")
+                Vnesi(m, "txtIme", "Ivan Ivanov")
+                Vnesi(m, "txtTelefon", "070111222")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "3")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtTelefon").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Ivan Ivanov|070111222", Procitano)
+        Assert.Contains("EXEC sp_ZacuvajRabotnik @Sifra_Rab='3', @ImeRab='Ivan Ivanov', @Telefon='070111222'", Sql.Log())
+    End Sub
 End Class

@@ -148,3 +148,13 @@ INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal
     (91, 1, '2026-11-30', '2026-11-30', 1, '2290', 0, 250, 'S', 'N', 0, 2, 'Struja'),
     (91, 2, '2026-12-31', '2026-12-31', 1, '4100', 300, 0, 'S', 'N', 0, 1, 'Struja'),
     (91, 2, '2026-12-31', '2026-12-31', 1, '2290', 0, 300, 'S', 'N', 0, 2, 'Struja');
+
+-- The workers (a-rabotnik, BazaRabotnik; the table is seed/90's): the contact columns the record
+-- reader takes, and the record view of sp_PodigniMatic.
+ALTER TABLE Rabotnik ADD COLUMN Telefon NVARCHAR(20);
+ALTER TABLE Rabotnik ADD COLUMN Telefon_Mob NVARCHAR(20);
+ALTER TABLE Rabotnik ADD COLUMN Adresa NVARCHAR(30);
+ALTER TABLE Rabotnik ADD COLUMN email_adr NVARCHAR(30);
+ALTER TABLE Rabotnik ADD COLUMN RabMesto NVARCHAR(15);
+CREATE VIEW Matic_Rabotnik AS SELECT *, Sifra_Rab AS Kluc FROM Rabotnik;
+CREATE TRIGGER Matic_Rabotnik_Brisi INSTEAD OF DELETE ON Matic_Rabotnik BEGIN DELETE FROM Rabotnik WHERE Sifra_Rab = OLD.Kluc; END;
