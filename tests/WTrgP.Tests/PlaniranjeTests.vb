@@ -886,4 +886,19 @@ Public Class PlaniranjeTests
         Assert.Equal("Ivan Ivanov|070111222", Procitano)
         Assert.Contains("EXEC sp_ZacuvajRabotnik @Sifra_Rab='3', @ImeRab='Ivan Ivanov', @Telefon='070111222'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub DivizijaSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskDivizii)(Poraki, SqlStandIn.Meni("a-divizii"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "83")
+                Vnesi(m, "txtIme", "Kravi")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "83")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Kravi", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajDivizii @Sifra_Div=83, @ImeDiv='Kravi', @Sif_Prik=NULL", Sql.Log())
+    End Sub
 End Class
