@@ -666,4 +666,33 @@ Public Class UsloviTests
         Assert.Equal({"2 2026-12-01 2026-12-31 001001 63 65"}, Redovi.Select(Function(r) Datumi(r)).ToArray())
         Assert.Contains("EXEC sp_PregledPerCenCeni @Sifra_TipC=2, @Datum_Od='2026-12-12", Sql.Log())
     End Sub
+
+    ''' <summary>Runs a report screen to the preview with the fields typed in order: the viewer's rows, the given columns joined.</summary>
+    Private Function Pecati(Of T As Form)(ByVal Otvori As Action, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, Otvori,
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Vnesi(p, Polinja(i), Vrednosti(i))
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As Form = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Any())
+                Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r.Cells(k).Value).Replace(".0000", "").Replace(",0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PregledNaTipoviPeriodicniCenovnici()
+        ' a-pregl_tippercen: the stored types of periodic price lists, code and name.
+        Dim Redovi As String() = Pecati(Of WTrgP.PodgBezParam)(SqlStandIn.Meni("a-pregl_tippercen"), {}, {}, "Sifra_oe", "Imeorg")
+        Assert.Empty(Poraki)
+        Assert.Contains("1 Malo Centrala", Redovi)
+        Assert.Contains("2 Akciski ceni Centrala", Redovi)
+        Assert.Contains("EXEC sp_Matic_Pregled @Tabela='TipPerCenovnik'", Sql.Log())
+    End Sub
 End Class
