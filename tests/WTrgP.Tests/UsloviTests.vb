@@ -695,4 +695,13 @@ Public Class UsloviTests
         Assert.Contains("2 Akciski ceni Centrala", Redovi)
         Assert.Contains("EXEC sp_Matic_Pregled @Tabela='TipPerCenovnik'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PregledNaDefiniraniAkcii()
+        ' a-pregl_akcii of the seeded promotion AK9: its article with quantity, price and discount.
+        Dim Redovi As String() = Pecati(Of WTrgP.PodgPreglAkcii)(SqlStandIn.Meni("a-pregl_akcii"), {"txtImeAkc"}, {"AK9"}, "Ozn_Akcija", "Sifra_Art_Osnoven", "ImeArtOsn", "Kolicina", "Cena", "Rabat")
+        Assert.Empty(Poraki)
+        Assert.Equal({"AK9 001002 Secer kristal 1kg 20 55 2"}, Redovi)
+        Assert.Contains("EXEC sp_Pregl_AkciiPromo @Sifra_Art_Paket=NULL, @Ozn_Akcija='AK9'", Sql.Log())
+    End Sub
 End Class
