@@ -704,4 +704,40 @@ Public Class UsloviTests
         Assert.Equal({"AK9 001002 Secer kristal 1kg 20 55 2"}, Redovi)
         Assert.Contains("EXEC sp_Pregl_AkciiPromo @Sifra_Art_Paket=NULL, @Ozn_Akcija='AK9'", Sql.Log())
     End Sub
+
+    ''' <summary>Picks a code in a code list box (as the user picks it from the list) and moves on.</summary>
+    Private Shared Sub Odberi(ByVal Ekran As Form, ByVal Ime As String, ByVal Sifra As String)
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.OpstComboBoxSoSifra)
+        Lista.Focus()
+        Lista.OdberiZapisTocnaSifra(Sifra)
+        Ekran.SelectNextControl(Lista, True, True, True, True)
+    End Sub
+
+    <Fact>
+    Public Sub UsloviPoKanalNaProdazbaSeZacuvuvaat()
+        Dim Uslovi As String() = Nothing
+        ' a-komercusltip: channel 71's conditions (none yet) open from the button; 4 % within 20
+        ' days is saved and found again on reopening.
+        Sql.VoEkran(Of WTrgP.ObrKomercUslTip)(Poraki, SqlStandIn.Meni("a-komercusltip"),
+            Sub(e)
+                Odberi(e, "lstKanalProd", "71")
+                CType(SqlStandIn.Kontrola(e, "cmdOpsti"), Button).PerformClick()
+                Dim m As Form = Application.OpenForms.OfType(Of WTrgP.MaskUslKomercPer)().Single()
+                ' The mask opens with confirming off; F5 (or the label beside it) loads the conditions again and allows it.
+                Dim Podigni = SqlStandIn.Kontrola(m, "lblPodigni")
+                Podigni.GetType().GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Podigni, {EventArgs.Empty})
+                VnesiRed(m, "lstStavki", 1, {"rok", "uces"}, {"txtRok", "txtUces"}, {"20", "4"})
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "uces")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                m.Dispose()
+                Odberi(e, "lstKanalProd", "71")
+                CType(SqlStandIn.Kontrola(e, "cmdOpsti"), Button).PerformClick()
+                m = Application.OpenForms.OfType(Of WTrgP.MaskUslKomercPer)().Single()
+                Uslovi = Redovi(m, "lstStavki", "rok", "uces")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"20|4"}, Uslovi.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Contains("@Tip_Sif_Kup='T', @Sif_Kup_Gen='71'", Sql.Log())
+    End Sub
 End Class
