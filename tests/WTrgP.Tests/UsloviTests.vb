@@ -740,4 +740,13 @@ Public Class UsloviTests
         Assert.Equal({"20|4"}, Uslovi.Select(Function(r) Cisto(r)).ToArray())
         Assert.Contains("@Tip_Sif_Kup='T', @Sif_Kup_Gen='71'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub CeniPoGrupiNaOrganizacioniEdinici()
+        ' a-ceni_po_grorged of the shops (PL): sugar at 61, 35.56 % over its purchase price of 45.
+        Dim Redovi As String() = Pecati(Of WTrgP.PodgCeniPoGOE)(SqlStandIn.Meni("a-ceni_po_grorged"), {"txtGOrgEd", "txtArtOd", "txtArtDo"}, {"PL", "001002", "001002"}, "Sif_GrOrg", "Sifra_Art", "ImeArt", "Cena", "Marza")
+        Assert.Empty(Poraki)
+        Assert.Equal({"PL 001002 Secer kristal 1kg 61 35.56"}, Redovi.Select(Function(r) r.Replace(",", ".")).ToArray())
+        Assert.Contains("EXEC sp_Pregl_CenGrOrg @Sif_GrOrg='PL'", Sql.Log())
+    End Sub
 End Class

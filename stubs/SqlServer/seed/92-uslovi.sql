@@ -174,3 +174,11 @@ VALUES ('2', '2026-12-01 00:00:00', '2026-12-31 00:00:00', '001001', 63, NULL, 0
 -- A stored promotion for its review (a-pregl_akcii): sugar at 55, 2 % off, in December.
 INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK9', 'Dekemvriska akcija', 'D', '2026-12-01', '2026-12-31');
 INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES ('AK9', '001002', '001002', 20, 55, 2);
+
+-- Prices per group of organizational units (MaskCenGrOrg a-CenGrOrg, BazaCenGrOrg: sp_lkpCenGrOrg /
+-- sp_ZacuvajCenGrOrg; reviewed by a-ceni_po_grorged, sp_Pregl_CenGrOrg): an article's price in a
+-- group (GrOrg PL and MG of seed/91-planiranje.sql), allowed or not (Dozv), and its round price.
+CREATE TABLE CenGrOrg (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Cena DECIMAL DEFAULT 0,
+    Dozv NVARCHAR(1), CenaR DECIMAL DEFAULT 0, Ispraten NVARCHAR(1), PRIMARY KEY (Sifra_Art, Sif_GrOrg));
+-- Sugar at 61 in the shops and 58 in the warehouses.
+INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('001002', 'PL', 61, 'D', 0, ''), ('001002', 'MG', 58, 'D', 0, '');
