@@ -1,0 +1,65 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Issue 23's leftovers: the code tables of the Други мат.ознаки menu (a-drugimat), saved, found
+''' again and changed through the screens' own code against the SQL stand-in (seed 96-razno.sql).
+''' </summary>
+<Collection("WTrgP")>
+Public Class RaznoTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+    End Sub
+
+    ''' <summary>Runs Rabota on the screen of the menu code; every window the program shows is written down in Poraki.</summary>
+    Private Sub VoMaska(ByVal Kod As String, ByVal Rabota As Action(Of Form))
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki, Sub()
+                                                  Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                                                  Rabota(Maska)
+                                                  Maska.Close()
+                                              End Sub, Sub(m) Pritisni(m, "KopceDA"))
+    End Sub
+
+    ''' <summary>
+    ''' A code typed with its fields (Name=value, joined by |) is saved, typed again to find its
+    ''' stored values, its first field changed, saved and found again.
+    ''' </summary>
+    <Theory>
+    <InlineData("a-nivo", "7", "txtIme=Veleprodazba|txtPrioritet=2|txtRok_Dosp=30")>
+    <InlineData("a-tip_narac", "77", "txtIme=Naracka od kupuvac|txtVlIzl=I")>
+    Public Sub SifrarnikSeZacuvuvaINaogjaIMenuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String)
+        Dim Pola = Polinja.Split("|"c).Select(Function(p) p.Split("="c)).ToArray()
+        Dim Procitani As String = Nothing, Izmeneto As String = Nothing
+        VoMaska(Kod, Sub(m)
+                         Vnesi(m, "txtSifra", Sifra)
+                         For Each p In Pola
+                             Vnesi(m, p(0), p(1))
+                         Next
+                         Pritisni(m, "cmdPotv")
+                         Vnesi(m, "txtSifra", Sifra)
+                         Procitani = String.Join("|", Pola.Select(Function(p) p(0) & "=" & SqlStandIn.Kontrola(m, p(0)).Text))
+                         Vnesi(m, Pola(0)(0), "Izmeneto")
+                         Pritisni(m, "cmdPotv")
+                         Vnesi(m, "txtSifra", Sifra)
+                         Izmeneto = SqlStandIn.Kontrola(m, Pola(0)(0)).Text
+                     End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal(Polinja, Procitani)
+        Assert.Equal("Izmeneto", Izmeneto)
+    End Sub
+End Class
