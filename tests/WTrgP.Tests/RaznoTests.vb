@@ -42,6 +42,11 @@ Public Class RaznoTests
     <Theory>
     <InlineData("a-nivo", "7", "txtIme=Veleprodazba|txtPrioritet=2|txtRok_Dosp=30")>
     <InlineData("a-tip_narac", "77", "txtIme=Naracka od kupuvac|txtVlIzl=I")>
+    <InlineData("a-klas", "8", "txtIme=Rashodi|txtSIme=Rash")>
+    <InlineData("a-sint", "880", "txtIme=Rashodi za usluga|txtSIme=Rash usl")>
+    <InlineData("a-mark", "000007", "txtIme=Market Centar|txtImeBaza=wtrg_mc|txtBrVrab=12|txtMKvadr=300")>
+    <InlineData("a-ambal", "009002", "txtIme=Paleta|txtSodrziArt=40.0000|txtPovratna=D")>
+    <InlineData("a-prevoznik", "000007", "txtIme=Brz Prevoz|txtAdresa=Ilindenska 5|txtSMesto=Tetovo|txtTelefon=044 123 456")>
     Public Sub SifrarnikSeZacuvuvaINaogjaIMenuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String)
         Dim Pola = Polinja.Split("|"c).Select(Function(p) p.Split("="c)).ToArray()
         Dim Procitani As String = Nothing, Izmeneto As String = Nothing

@@ -1,0 +1,2 @@
+-- Stand-in for SQL Server: procedure SP_IzmeniSint (BazaSint, a-sint): a changed synthetic account.
+UPDATE Sint SET ImeSint = @ImeSint, ImeSint2 = @ImeSint2, SImeSint = @SImeSint, SImeSint2 = @SImeSint2, Str_Kto = @Str_Kto WHERE Kto_Sint = @Kto_Sint;
