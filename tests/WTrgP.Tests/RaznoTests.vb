@@ -46,6 +46,10 @@ Public Class RaznoTests
     <InlineData("a-sint", "880", "txtIme=Rashodi za usluga|txtSIme=Rash usl")>
     <InlineData("a-mark", "000007", "txtIme=Market Centar|txtImeBaza=wtrg_mc|txtBrVrab=12|txtMKvadr=300")>
     <InlineData("a-ambal", "009002", "txtIme=Paleta|txtSodrziArt=40.0000|txtPovratna=D")>
+    <InlineData("a-divizii", "0077", "txtIme=Divizija Jug")>
+    <InlineData("a-kurs_lista", "826", "txtImeVal=GBP|txtBankKod=GBP|txtZemja=GB|txtFaktor=1")>
+    <InlineData("a-grupaweb", "007", "txtIme=Pijaloci")>
+    <InlineData("a-crrkodovi", "000007", "txtIme=Zabraneto|txtTip=A|txtNivo=1")>
     <InlineData("a-prevoznik", "000007", "txtIme=Brz Prevoz|txtAdresa=Ilindenska 5|txtSMesto=Tetovo|txtTelefon=044 123 456")>
     Public Sub SifrarnikSeZacuvuvaINaogjaIMenuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String)
         Dim Pola = Polinja.Split("|"c).Select(Function(p) p.Split("="c)).ToArray()

@@ -19,3 +19,10 @@ CREATE TABLE Marketi (
 );
 CREATE VIEW Matic_Marketi AS SELECT *, Sifra_Mark AS Kluc FROM Marketi;
 CREATE TRIGGER Matic_Marketi_Brisi INSTEAD OF DELETE ON Matic_Marketi BEGIN DELETE FROM Marketi WHERE Sifra_Mark = OLD.Kluc; END;
+-- The web shop's groups (a-grupaweb) and the black codes (a-crrkodovi), empty.
+CREATE TABLE GrupaWeb (Sifra_GrWeb NVARCHAR(3) PRIMARY KEY COLLATE NOCASE, Ime_GrWeb NVARCHAR(50));
+CREATE VIEW Matic_GrupaWeb AS SELECT *, Sifra_GrWeb AS Kluc FROM GrupaWeb;
+CREATE TRIGGER Matic_GrupaWeb_Brisi INSTEAD OF DELETE ON Matic_GrupaWeb BEGIN DELETE FROM GrupaWeb WHERE Sifra_GrWeb = OLD.Kluc; END;
+CREATE TABLE CRRKodovi (Sifra_Crr NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeCrr NVARCHAR(50), Tip_Crr NVARCHAR(10), Nivo_Crr NVARCHAR(10));
+CREATE VIEW Matic_CRRKodovi AS SELECT *, Sifra_Crr AS Kluc FROM CRRKodovi;
+CREATE TRIGGER Matic_CRRKodovi_Brisi INSTEAD OF DELETE ON Matic_CRRKodovi BEGIN DELETE FROM CRRKodovi WHERE Sifra_Crr = OLD.Kluc; END;
