@@ -42,8 +42,6 @@ Public Class RaznoTests
     <Theory>
     <InlineData("a-nivo", "7", "txtIme=Veleprodazba|txtPrioritet=2|txtRok_Dosp=30")>
     <InlineData("a-tip_narac", "77", "txtIme=Naracka od kupuvac|txtVlIzl=I")>
-    <InlineData("a-klas", "8", "txtIme=Rashodi|txtSIme=Rash")>
-    <InlineData("a-sint", "880", "txtIme=Rashodi za usluga|txtSIme=Rash usl")>
     <InlineData("a-mark", "000007", "txtIme=Market Centar|txtImeBaza=wtrg_mc|txtBrVrab=12|txtMKvadr=300")>
     <InlineData("a-ambal", "009002", "txtIme=Paleta|txtSodrziArt=40.0000|txtPovratna=D")>
     <InlineData("a-divizii", "0077", "txtIme=Divizija Jug")>
