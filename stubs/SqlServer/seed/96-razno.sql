@@ -13,3 +13,7 @@ CREATE TRIGGER Matic_GrupaWeb_Brisi INSTEAD OF DELETE ON Matic_GrupaWeb BEGIN DE
 CREATE TABLE CRRKodovi (Sifra_Crr NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeCrr NVARCHAR(50), Tip_Crr NVARCHAR(10), Nivo_Crr NVARCHAR(10));
 CREATE VIEW Matic_CRRKodovi AS SELECT *, Sifra_Crr AS Kluc FROM CRRKodovi;
 CREATE TRIGGER Matic_CRRKodovi_Brisi INSTEAD OF DELETE ON Matic_CRRKodovi BEGIN DELETE FROM CRRKodovi WHERE Sifra_Crr = OLD.Kluc; END;
+-- The card price levels (a-nivocenikartkor; TipKartKor.Sifra_CeniKartKor names one), empty.
+CREATE TABLE NivoCeniKartKor (Sifra_CeniKartKor INT PRIMARY KEY, ImeCeniKartKor NVARCHAR(30));
+CREATE VIEW Matic_NivoCeniKartKor AS SELECT *, Sifra_CeniKartKor AS Kluc FROM NivoCeniKartKor;
+CREATE TRIGGER Matic_NivoCeniKartKor_Brisi INSTEAD OF DELETE ON Matic_NivoCeniKartKor BEGIN DELETE FROM NivoCeniKartKor WHERE Sifra_CeniKartKor = OLD.Kluc; END;
