@@ -70,4 +70,40 @@ Public Class RaznoTests
         Assert.Equal(Polinja, Procitani)
         Assert.Equal("Izmeneto", Izmeneto)
     End Sub
+
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Ime As String, ByVal Datum As Date)
+        Dim Pole = CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.DatumTextBox)
+        Pole.Focus()
+        Pole.Value = Datum
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub TrosociZaPatuvanjeSeZacuvuvaatIPovtornoSeOtvoraat()
+        ' a-trospatn: unit 1 from 1 to 30 November 2026, a fuel cost of 1500 on the 15th at 120500 km, its date typed
+        ' as the grid takes it (the culture's short date); saved, the same unit and range typed again
+        ' shows it (the reloaded grid writes dates as dd/MM/yyyy).
+        Dim Posle As String() = Nothing
+        Dim Kluc = Sub(m As Form)
+                       VnesiDatum(m, "txtPocDat", New Date(2026, 11, 1))
+                       VnesiDatum(m, "txtKrDat", New Date(2026, 11, 30))
+                       Vnesi(m, "txtSifra_oe", "1")
+                   End Sub
+        VoMaska("a-trospatn", Sub(m)
+                                  Kluc(m)
+                                  CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).DodajRedica({"1", "Gorivo Skopje-Bitola", New Date(2026, 11, 15).ToShortDateString(), "1500", "120500"})
+                                  Pritisni(m, "cmdPotv")
+                                  Kluc(m)
+                                  Posle = Redovi(m, "lstStavki", "sifTros", "opis", "datum", "iznos", "krkm")
+                              End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|Gorivo Skopje-Bitola|15/11/2026|1500|120500"}, Posle.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajTrosPatn @Sifra_Oe='1', @Iznos=1500", Sql.Log())
+    End Sub
 End Class

@@ -17,3 +17,8 @@ CREATE TRIGGER Matic_CRRKodovi_Brisi INSTEAD OF DELETE ON Matic_CRRKodovi BEGIN 
 CREATE TABLE NivoCeniKartKor (Sifra_CeniKartKor INT PRIMARY KEY, ImeCeniKartKor NVARCHAR(30));
 CREATE VIEW Matic_NivoCeniKartKor AS SELECT *, Sifra_CeniKartKor AS Kluc FROM NivoCeniKartKor;
 CREATE TRIGGER Matic_NivoCeniKartKor_Brisi INSTEAD OF DELETE ON Matic_NivoCeniKartKor BEGIN DELETE FROM NivoCeniKartKor WHERE Sifra_CeniKartKor = OLD.Kluc; END;
+-- The travel costs of a unit (a-trospatn, BazaTrosPatn): one row a cost, empty.
+CREATE TABLE TrosPatn (
+    TrosPatnID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_Oe INT, Datum_Dok DATETIME, Sif_Tros NVARCHAR(1),
+    Opis NVARCHAR(100), Iznos DECIMAL(18,2) DEFAULT 0, Poc_KM NVARCHAR(20), Kr_KM NVARCHAR(20)
+);
