@@ -85,11 +85,11 @@ Public Class RaznoTests
     End Function
 
     <Fact>
-    Public Sub TrosociZaPatuvanjeSeZacuvuvaatIPovtornoSeOtvoraat()
+    Public Sub TrosociZaPatuvanjeSeZacuvuvaatIGiListaPregledot()
         ' a-trospatn: unit 1 from 1 to 30 November 2026, a fuel cost of 1500 on the 15th at 120500 km, its date typed
         ' as the grid takes it (the culture's short date); saved, the same unit and range typed again
         ' shows it (the reloaded grid writes dates as dd/MM/yyyy).
-        Dim Posle As String() = Nothing
+        Dim Posle As String() = Nothing, Pregled As String() = Nothing
         Dim Kluc = Sub(m As Form)
                        VnesiDatum(m, "txtPocDat", New Date(2026, 11, 1))
                        VnesiDatum(m, "txtKrDat", New Date(2026, 11, 30))
@@ -105,5 +105,23 @@ Public Class RaznoTests
         Assert.Empty(Poraki)
         Assert.Equal({"1|Gorivo Skopje-Bitola|15/11/2026|1500|120500"}, Posle.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
         Assert.Contains("EXEC SP_ZacuvajTrosPatn @Sifra_Oe='1', @Iznos=1500", Sql.Log())
+        ' a-preg_doktros lists the stored cost for unit 1 in November, with its total.
+        Sql.VoEkran(Of WTrgP.PodgIzvNaplata)(Poraki, SqlStandIn.Meni("a-preg_doktros"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                VnesiDatum(p, "txtDatOd", New Date(2026, 11, 1))
+                VnesiDatum(p, "txtDatDo", New Date(2026, 11, 30))
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Pregled = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Select(Function(r) String.Join(" ", {"Sifra_Oe", "Sif_Tros", "Opis", "Iznos"}.Select(Function(k) Convert.ToString(r(k)).Trim()))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The row, then the grid's group and grand total rows (grouped by date).
+        Assert.Equal("1 1 Gorivo Skopje-Bitola 1500.00", Pregled.First())
+        Assert.Equal("1500.00", Pregled.Last().Trim())
     End Sub
 End Class
