@@ -124,4 +124,34 @@ Public Class RaznoTests
         Assert.Equal("1 1 Gorivo Skopje-Bitola 1500.00", Pregled.First())
         Assert.Equal("1500.00", Pregled.Last().Trim())
     End Sub
+
+    ''' <summary>The rows of the first page of the report window (the stand-in's report viewer), cells joined by |.</summary>
+    Private Shared Function StranaRedovi() As String()
+        Dim Kraj As Date = Date.Now.AddSeconds(10)
+        Do While Not Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Any() AndAlso Date.Now < Kraj
+            Application.DoEvents()
+        Loop
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+        Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Viewer.ShowNthPage(1)
+        Dim Grid As DataGridView = Viewer.Controls.OfType(Of DataGridView)().Single()
+        Dim Rez = Grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value)))).ToArray()
+        Izv.Close()
+        Return Rez
+    End Function
+
+    <Fact>
+    Public Sub PregledNaKlubKartickiGiListaImateliteNaKarticki()
+        ' a-preglkor_jalvarex (Преглед на трошок по клиент): the seeded card holder of unit 1.
+        Dim Rez As String() = {}
+        Sql.VoEkran(Of WTrgP.PodgKorisnici)(Poraki, SqlStandIn.Meni("a-preglkor_jalvarex"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Rez = StranaRedovi()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains(Rez, Function(r) r.Contains("00000001|Ana Petrova|Skopje"))
+        Assert.Contains("EXEC sp_PreglKorJalvarexStand", Sql.Log())
+    End Sub
 End Class
