@@ -49,6 +49,7 @@ Public Class RaznoTests
     <InlineData("a-grupaweb", "007", "txtIme=Pijaloci")>
     <InlineData("a-crrkodovi", "000007", "txtIme=Zabraneto|txtTip=A|txtNivo=1")>
     <InlineData("a-nivocenikartkor", "7", "txtIme=Zlatni karticki")>
+    <InlineData("a-cbroevi", "2009120000", "txtIme=Sokovi od portokal|txtStapka=15.00")>
     <InlineData("a-prevoznik", "000007", "txtIme=Brz Prevoz|txtAdresa=Ilindenska 5|txtSMesto=Tetovo|txtTelefon=044 123 456")>
     Public Sub SifrarnikSeZacuvuvaINaogjaIMenuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String)
         Dim Pola = Polinja.Split("|"c).Select(Function(p) p.Split("="c)).ToArray()
