@@ -155,4 +155,23 @@ Public Class RaznoTests
         Assert.Contains(Rez, Function(r) r.Contains("00000001|Ana Petrova|Skopje"))
         Assert.Contains("EXEC sp_PreglKorJalvarexStand", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KategoriskaListaSeZacuvuvaIPovtornoSeOtvora()
+        ' a-katlisti: list 5's grid cleared, group 001 with article 001001 its first row; saved, list 5 typed
+        ' again shows the row with the stored names.
+        Dim Posle As String() = Nothing
+        VoMaska("a-katlisti", Sub(m)
+                                  Vnesi(m, "txtBrojLista", "5")
+                                  Dim Lista = CType(SqlStandIn.Kontrola(m, "lstKatListi"), WTrgP.NasLstEd)
+                                  Lista.BrisiLista()
+                                  Lista.DodajRedica({"001", "", "001001", "", "1"})
+                                  Pritisni(m, "cmdPotv")
+                                  Vnesi(m, "txtBrojLista", "5")
+                                  Posle = Redovi(m, "lstKatListi", "sif1", "ime1", "sif2", "ime2", "rbr")
+                              End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001|Prehrana|001001|Brasno T-400 1kg|1"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajKatAsortListi @Broj_ALista=5, @Sifra1='001', @Sifra2='001001', @Reden_broj=1", Sql.Log())
+    End Sub
 End Class

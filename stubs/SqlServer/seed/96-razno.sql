@@ -26,3 +26,6 @@ CREATE TABLE TrosPatn (
 CREATE TABLE CBroevi (CarBroj NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime NVARCHAR(50), Ime2 NVARCHAR(50), Stapka DECIMAL(9,2) DEFAULT 0, SpecProc DECIMAL(9,2) DEFAULT 0);
 CREATE VIEW Matic_CBroevi AS SELECT *, CarBroj AS Kluc FROM CBroevi;
 CREATE TRIGGER Matic_CBroevi_Brisi INSTEAD OF DELETE ON Matic_CBroevi BEGIN DELETE FROM CBroevi WHERE CarBroj = OLD.Kluc; END;
+-- The category lists (a-katlisti, BazaKatAsortListi): a list's rows, each a group (Sifra1) and an
+-- article (Sifra2) by Konfig.KatAsortPoSto 'GA', in their order; empty.
+CREATE TABLE KatAsortListi (Broj_ALista INT, Sifra1 NVARCHAR(20), Sifra2 NVARCHAR(20), Reden_broj INT);
