@@ -174,4 +174,31 @@ Public Class RaznoTests
         Assert.Equal({"001|Prehrana|001001|Brasno T-400 1kg|1"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajKatAsortListi @Broj_ALista=5, @Sifra1='001', @Sifra2='001001', @Reden_broj=1", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ZiroSmetkaNaKomintentSeZacuvuvaIMenuva()
+        ' a-kbanki: client 000001's account no. 7 at bank 300 is saved, typed again, its account
+        ' number changed and found again.
+        Dim Procitani As String = Nothing, Izmeneto As String = Nothing
+        Dim Kluc = Sub(m As Form)
+                       Vnesi(m, "txtSifKom", "000001")
+                       Vnesi(m, "txtRbrBan", "7")
+                   End Sub
+        VoMaska("a-kbanki", Sub(m)
+                                Kluc(m)
+                                Vnesi(m, "txtSifBanka", "300")
+                                Vnesi(m, "txtZiroSka", "300000000012345")
+                                Vnesi(m, "txtIBAN", "MK07300000000012345")
+                                Pritisni(m, "cmdPotv")
+                                Kluc(m)
+                                Procitani = String.Join("|", {"txtSifBanka", "txtZiroSka", "txtIBAN"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                                Vnesi(m, "txtZiroSka", "300000000099999")
+                                Pritisni(m, "cmdPotv")
+                                Kluc(m)
+                                Izmeneto = SqlStandIn.Kontrola(m, "txtZiroSka").Text
+                            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("300|300000000012345|MK07300000000012345", Procitani)
+        Assert.Equal("300000000099999", Izmeneto)
+    End Sub
 End Class
