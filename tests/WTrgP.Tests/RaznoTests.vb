@@ -201,4 +201,32 @@ Public Class RaznoTests
         Assert.Equal("300|300000000012345|MK07300000000012345", Procitani)
         Assert.Equal("300000000099999", Izmeneto)
     End Sub
+
+    <Fact>
+    Public Sub GrupaNaOrgEdiniciSeZacuvuvaSoEdinicite()
+        ' a-grorg: group GRTEST with unit 1 ticked is saved; typed again it shows its name and unit,
+        ' renamed and found again.
+        Dim Procitani As String = Nothing, Izmeneto As String = Nothing
+        VoMaska("a-grorg", Sub(m)
+                               Vnesi(m, "txtSifra", "GRTEST")
+                               Vnesi(m, "txtIme", "Grupa test")
+                               Dim Lista = CType(SqlStandIn.Kontrola(m, "lstOrgEd"), CheckedListBox)
+                               Lista.Focus()
+                               For i As Integer = 0 To Lista.Items.Count - 1
+                                   If CStr(CObj(Lista.Items(i)).getKod).Trim() = "1" Then Lista.SetItemChecked(i, True)
+                               Next
+                               m.SelectNextControl(Lista, True, True, True, True)
+                               Pritisni(m, "cmdPotv")
+                               Vnesi(m, "txtSifra", "GRTEST")
+                               Procitani = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & String.Join(",", Lista.CheckedItems.Cast(Of Object)().Select(Function(o) CStr(o.getKod).Trim()))
+                               Vnesi(m, "txtIme", "Izmeneto")
+                               Pritisni(m, "cmdPotv")
+                               Vnesi(m, "txtSifra", "GRTEST")
+                               Izmeneto = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & String.Join(",", Lista.CheckedItems.Cast(Of Object)().Select(Function(o) CStr(o.getKod).Trim()))
+                           End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Grupa test|1", Procitani)
+        Assert.Equal("Izmeneto|1", Izmeneto)
+        Assert.Contains("EXEC sp_ZacuvajSGrOrg @Sif_grorg='GRTEST', @Sifra_oe=1", Sql.Log())
+    End Sub
 End Class

@@ -29,3 +29,6 @@ CREATE TRIGGER Matic_CBroevi_Brisi INSTEAD OF DELETE ON Matic_CBroevi BEGIN DELE
 -- The category lists (a-katlisti, BazaKatAsortListi): a list's rows, each a group (Sifra1) and an
 -- article (Sifra2) by Konfig.KatAsortPoSto 'GA', in their order; empty.
 CREATE TABLE KatAsortListi (Broj_ALista INT, Sifra1 NVARCHAR(20), Sifra2 NVARCHAR(20), Reden_broj INT);
+-- A unit group's units (SGrOrg, seed/90-proizvodstvo.sql) deleted by group through SP_BrisiMatic 'SGRORG' (a-grorg).
+CREATE VIEW Matic_SGrOrg AS SELECT *, Sif_GrOrg AS Kluc FROM SGrOrg;
+CREATE TRIGGER Matic_SGrOrg_Brisi INSTEAD OF DELETE ON Matic_SGrOrg BEGIN DELETE FROM SGrOrg WHERE Sif_GrOrg = OLD.Kluc; END;
