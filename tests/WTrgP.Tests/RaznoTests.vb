@@ -229,4 +229,29 @@ Public Class RaznoTests
         Assert.Equal("Izmeneto|1", Izmeneto)
         Assert.Contains("EXEC sp_ZacuvajSGrOrg @Sif_grorg='GRTEST', @Sifra_oe=1", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PodgrupaZaWebSeZacuvuvaVoGrupa()
+        ' a-podgrweb: subgroup 000007 in web group 001 is saved, typed again with its group, renamed
+        ' and found again.
+        Dim Procitani As String = Nothing, Izmeneto As String = Nothing
+        VoMaska("a-podgrweb", Sub(m)
+                                  Vnesi(m, "txtSifra", "000007")
+                                  Vnesi(m, "txtIme", "Ovosje")
+                                  Dim Lista As ComboBox = CType(SqlStandIn.Kontrola(m, "lstSifGrWeb"), ComboBox)
+                                  Lista.Focus()
+                                  Lista.SelectedItem = Lista.Items.Cast(Of WTrgP.OpstSifrovnik)().First(Function(s) s.Sifra.Trim() = "001")
+                                  m.SelectNextControl(Lista, True, True, True, True)
+                                  Pritisni(m, "cmdPotv")
+                                  Vnesi(m, "txtSifra", "000007")
+                                  Procitani = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & Lista.Text
+                                  Vnesi(m, "txtIme", "Izmeneto")
+                                  Pritisni(m, "cmdPotv")
+                                  Vnesi(m, "txtSifra", "000007")
+                                  Izmeneto = SqlStandIn.Kontrola(m, "txtIme").Text
+                              End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Ovosje|(001)  Hrana", Procitani)
+        Assert.Equal("Izmeneto", Izmeneto)
+    End Sub
 End Class

@@ -32,3 +32,6 @@ CREATE TABLE KatAsortListi (Broj_ALista INT, Sifra1 NVARCHAR(20), Sifra2 NVARCHA
 -- A unit group's units (SGrOrg, seed/90-proizvodstvo.sql) deleted by group through SP_BrisiMatic 'SGRORG' (a-grorg).
 CREATE VIEW Matic_SGrOrg AS SELECT *, Sif_GrOrg AS Kluc FROM SGrOrg;
 CREATE TRIGGER Matic_SGrOrg_Brisi INSTEAD OF DELETE ON Matic_SGrOrg BEGIN DELETE FROM SGrOrg WHERE Sif_GrOrg = OLD.Kluc; END;
+-- The web shop's subgroups (a-podgrweb; PodgrWeb in wtrg.sql) each sit in a web group: one to choose.
+INSERT INTO GrupaWeb (Sifra_GrWeb, Ime_GrWeb) VALUES ('001', 'Hrana');
+CREATE VIEW lkp_GrupaWeb AS SELECT Sifra_GrWeb AS Sifra, Ime_GrWeb AS Ime, '' AS Ime2 FROM GrupaWeb;
