@@ -35,3 +35,10 @@ CREATE TRIGGER Matic_SGrOrg_Brisi INSTEAD OF DELETE ON Matic_SGrOrg BEGIN DELETE
 -- The web shop's subgroups (a-podgrweb; PodgrWeb in wtrg.sql) each sit in a web group: one to choose.
 INSERT INTO GrupaWeb (Sifra_GrWeb, Ime_GrWeb) VALUES ('001', 'Hrana');
 CREATE VIEW lkp_GrupaWeb AS SELECT Sifra_GrWeb AS Sifra, Ime_GrWeb AS Ime, '' AS Ime2 FROM GrupaWeb;
+-- The banks (Banki, seed/93-servis.sql) as a-banki keeps them: their giro account at the central
+-- bank, a note and their tax number; Matic_Banki for sp_PodigniMatic and SP_BrisiMatic.
+ALTER TABLE Banki ADD COLUMN ZiroSkaNBRM NVARCHAR(20);
+ALTER TABLE Banki ADD COLUMN Zabeleska NVARCHAR(30);
+ALTER TABLE Banki ADD COLUMN DanocenBr NVARCHAR(13);
+CREATE VIEW Matic_Banki AS SELECT *, Sifra_Ban AS Kluc FROM Banki;
+CREATE TRIGGER Matic_Banki_Brisi INSTEAD OF DELETE ON Matic_Banki BEGIN DELETE FROM Banki WHERE Sifra_Ban = OLD.Kluc; END;
