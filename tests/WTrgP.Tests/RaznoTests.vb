@@ -51,6 +51,7 @@ Public Class RaznoTests
     <InlineData("a-nivocenikartkor", "7", "txtIme=Zlatni karticki")>
     <InlineData("a-cbroevi", "2009120000", "txtIme=Sokovi od portokal|txtStapka=15.00")>
     <InlineData("a-banki", "500", "txtIme=Stopanska banka|txtZiro=100000000050012|txtDBr=4030000000005")>
+    <InlineData("a-granal", "12", "txtIme=Kupuvaci vo zemjata|txtSIme=Kup zemja")>
     <InlineData("a-prevoznik", "000007", "txtIme=Brz Prevoz|txtAdresa=Ilindenska 5|txtSMesto=Tetovo|txtTelefon=044 123 456")>
     Public Sub SifrarnikSeZacuvuvaINaogjaIMenuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String)
         Dim Pola = Polinja.Split("|"c).Select(Function(p) p.Split("="c)).ToArray()
