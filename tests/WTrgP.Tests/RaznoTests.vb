@@ -256,4 +256,23 @@ Public Class RaznoTests
         Assert.Equal("Ovosje|(001)  Hrana", Procitani)
         Assert.Equal("Izmeneto", Izmeneto)
     End Sub
+
+    <Fact>
+    Public Sub SifriNaArtikliKajKomintentotSeZacuvuvaat()
+        ' a-komart_altsif: client 000001 calls article 001001 "BR-400", shown on invoices; saved, the
+        ' client typed again shows the row with the article's name.
+        Dim Posle As String() = Nothing
+        VoMaska("a-komart_altsif", Sub(m)
+                                       Vnesi(m, "txtKom", "000001")
+                                       Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                                       Lista.BrisiLista()
+                                       Lista.DodajRedica({"001001", "", "BR-400", "D"})
+                                       Pritisni(m, "cmdPotv")
+                                       Vnesi(m, "txtKom", "000001")
+                                       Posle = Redovi(m, "lstStavki", "art", "imeart", "altsif", "prik")
+                                   End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001|Brasno T-400 1kg|BR-400|D"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajSifKupArt @Sifra_Kup='000001', @Sifra_art='001001', @Sifra_art_Kup='BR-400', @Prik_Fakt='D'", Sql.Log())
+    End Sub
 End Class

@@ -46,3 +46,5 @@ CREATE TRIGGER Matic_Banki_Brisi INSTEAD OF DELETE ON Matic_Banki BEGIN DELETE F
 CREATE TABLE GrAnal (Kto_GrAn NVARCHAR(2) PRIMARY KEY COLLATE NOCASE, ImeGrAn NVARCHAR(40), ImeGrAn2 NVARCHAR(40), SImeGrAn NVARCHAR(40), SImeGrAn2 NVARCHAR(40));
 CREATE VIEW Matic_GrAnal AS SELECT *, Kto_GrAn AS Kluc FROM GrAnal;
 CREATE TRIGGER Matic_GrAnal_Brisi INSTEAD OF DELETE ON Matic_GrAnal BEGIN DELETE FROM GrAnal WHERE Kto_GrAn = OLD.Kluc; END;
+-- A client's own codes of the articles (a-komart_altsif, BazaAltSifArt), empty.
+CREATE TABLE SifKupArt (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_art NVARCHAR(20), Sifra_Art_Kup NVARCHAR(30), Prik_Fakt NVARCHAR(1));
