@@ -275,4 +275,23 @@ Public Class RaznoTests
         Assert.Equal({"001001|Brasno T-400 1kg|BR-400|D"}, Posle)
         Assert.Contains("EXEC SP_ZacuvajSifKupArt @Sifra_Kup='000001', @Sifra_art='001001', @Sifra_art_Kup='BR-400', @Prik_Fakt='D'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub CeniZaKartickiSeZacuvuvaatPoNivo()
+        ' a-cenkartkor: card price level 1 gets article 001001 at 55 less 2%; saved, the level typed
+        ' again shows the price with the article's name.
+        Dim Posle As String() = Nothing
+        VoMaska("a-cenkartkor", Sub(m)
+                                    Vnesi(m, "txtSifCenKartKor", "1")
+                                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                                    Lista.BrisiLista()
+                                    Lista.DodajRedica({"001001", "", "", "", "55", "2"})
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifCenKartKor", "1")
+                                    Posle = Redovi(m, "lstStavki", "art", "imeart", "cena", "pop")
+                                End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001|Brasno T-400 1kg|55|2"}, Posle.Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajCenKartKor @Sifra_CeniKartKor='1', @Sifra_art='001001', @Cena=55, @Popust=2", Sql.Log())
+    End Sub
 End Class

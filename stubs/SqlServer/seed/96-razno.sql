@@ -48,3 +48,7 @@ CREATE VIEW Matic_GrAnal AS SELECT *, Kto_GrAn AS Kluc FROM GrAnal;
 CREATE TRIGGER Matic_GrAnal_Brisi INSTEAD OF DELETE ON Matic_GrAnal BEGIN DELETE FROM GrAnal WHERE Kto_GrAn = OLD.Kluc; END;
 -- A client's own codes of the articles (a-komart_altsif, BazaAltSifArt), empty.
 CREATE TABLE SifKupArt (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_art NVARCHAR(20), Sifra_Art_Kup NVARCHAR(30), Prik_Fakt NVARCHAR(1));
+-- The card price level 1 and its article prices (a-cenkartkor, BazaCenKartKor), no prices.
+INSERT INTO NivoCeniKartKor (Sifra_CeniKartKor, ImeCeniKartKor) VALUES (1, 'Osnovni karticki');
+CREATE VIEW lkp_NivoCeniKartKor AS SELECT Sifra_CeniKartKor AS Sifra, ImeCeniKartKor AS Ime, '' AS Ime2 FROM NivoCeniKartKor;
+CREATE TABLE CenKartKor (Sifra_CeniKartKor INT, Sifra_art NVARCHAR(20), Cena DECIMAL(18,4) DEFAULT 0, Popust DECIMAL(9,2) DEFAULT 0);
