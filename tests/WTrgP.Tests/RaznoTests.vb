@@ -2,8 +2,10 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 23's leftovers: the code tables of the Други мат.ознаки menu (a-drugimat), saved, found
-''' again and changed through the screens' own code against the SQL stand-in (seed 96-razno.sql).
+''' Issue 23's leftovers: the code tables of the Други мат.ознаки menu (a-drugimat), the travel costs
+''' (a-trospatn, a-preg_doktros) and the customer cards' code lists and review (a-nivocenikartkor,
+''' a-cenkartkor, a-preglkor_jalvarex), saved, found again and changed through the screens' own code
+''' against the SQL stand-in (seed 96-razno.sql).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class RaznoTests
