@@ -28,7 +28,7 @@ Partial Class PodgRandGR
     Private GreskaProv As New ErrorProvider
     Private lblOrgEd As Label = New Label
     Private lblImeGOrgEd As Label = New Label
-    Private WithEvents txtGOrgEd As New TugaSifra("GrOrg", 6, lblImeGOrgEd, , )
+    Private WithEvents txtGOrgEd As New TugaSifra("GrOrg", 6, lblImeGOrgEd, True, Nothing)
     Private lblOd As Label = New Label
     Private lblDo As Label = New Label
     Private WithEvents txtOd As New DatumTextBox

@@ -495,4 +495,24 @@ Public Class ProizvodstvoTests
         Assert.Equal({"000002|Dobavuvac|004001|100|3.8|30|3000|150|3150"}, Redovi)
         Assert.Contains("EXEC sp_IsplListaOtkup_PoArt @Sifra_Oe=301, @Sifra_Dok=2, @Datum_OD='2026-11-30 00:00:00.000', @Datum_Do='2026-12-31 00:00:00.000'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub RandmanPoReceptZaPogonot()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgRandGR)(Poraki, SqlStandIn.Meni("a-rand_GR"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 11, 30)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                ' PL is no production plant: the program's message, no report; then the plant GRADSK.
+                Vnesi(p, "txtGOrgEd", "PL")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Vnesi(p, "txtGOrgEd", "GRADSK")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Tabela("Sifra_Sur", "Sifra_Art", "KontrSer", "Kolic", "Sifra_Sur", "Udel", "Potrebno")
+            End Sub)
+        Assert.Contains(WTrgP.ResNasi.ResPorDaj().GetStrRob("VnPogon"), Assert.Single(Poraki))
+        ' Unit 90's receipt of 500 loaves by recipe R1 (60 flour and 2 sugar for 100).
+        Assert.Equal({"003001|R1|500|001001|96.77|300", "003001|R1|500|001002|3.23|10"}, Redovi)
+        Assert.Contains("EXEC sp_RandemanPoSostavKontr @KoiOEPogon='GRADSK'", Sql.Log())
+    End Sub
 End Class
