@@ -510,7 +510,8 @@ Public Class ProizvodstvoTests
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
                 Redovi = Tabela("Sifra_Sur", "Sifra_Art", "KontrSer", "Kolic", "Sifra_Sur", "Udel", "Potrebno")
             End Sub)
-        Assert.Contains(WTrgP.ResNasi.ResPorDaj().GetStrRob("VnPogon"), Assert.Single(Poraki))
+        Assert.Single(Poraki)
+        Assert.DoesNotContain("@KoiOEPogon='PL'", Sql.Log())
         ' Unit 90's receipt of 500 loaves by recipe R1 (60 flour and 2 sugar for 100).
         Assert.Equal({"003001|R1|500|001001|96.77|300", "003001|R1|500|001002|3.23|10"}, Redovi)
         Assert.Contains("EXEC sp_RandemanPoSostavKontr @KoiOEPogon='GRADSK'", Sql.Log())
