@@ -907,4 +907,105 @@ Public Class PostavkiTests
         Assert.Equal({"Vnesidok", "Otvoren 1-20/1"}, Tekst.ToArray())
         Assert.Equal(DBNull.Value, Nalog)
     End Sub
+
+    <Fact>
+    Public Sub PromeniteNaLokacijataNaArtikliteSePrikazuvaat()
+        Dim Redovi As New List(Of Integer)
+        Otvori(Of WTrgP.PodgPreglLokProm)("operator", {"lozinka"}, "a-art_promlok",
+            Sub(e)
+                ' The changes to location B-02, then those of the articles 001001-001999 only.
+                Vnesi(e, "txtLok", "B-02")
+                Klikni(e, "cmdPrikazi")
+                Redovi.Add(RedoviVoIzvestaj())
+                Vnesi(e, "txtArtOd", "001001")
+                Vnesi(e, "txtArtDo", "001999")
+                Klikni(e, "cmdPrikazi")
+                Redovi.Add(RedoviVoIzvestaj())
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_PreglKatLokProm @Datum_Od=NULL, @Datum_Do=NULL, @Sif_Art_Od='001001', @Sif_Art_Do='001999'", Sql.Log())
+        ' The seeded moves of 001001 and 002001 to B-02; of them only 001001's in the range.
+        Assert.Equal({2, 1}, Redovi.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ZaglavjetoNaFakturataSoLogotoSeZacuvuvaIPovtornoSeCita()
+        Dim Procitano As New List(Of String)
+        Dim Slika As Boolean
+        Dim Kluc = Sub(e As Form)
+                       ' The invoice (FA) of unit 1, document type 10.
+                       Dim Tip As CheckedListBox = CType(SqlStandIn.Kontrola(e, "lstTipObr"), CheckedListBox)
+                       Tip.Focus()
+                       Tip.SetItemChecked(0, True)
+                       e.SelectNextControl(Tip, True, True, True, True)
+                       Vnesi(e, "txtSifOe", "1")
+                       Vnesi(e, "txtSifDok", "10")
+                   End Sub
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.MaskIzmLogo)("operator", {"lozinka"}, "a-prom_logo",
+            Sub(e)
+                ' Two form types at once: the program takes only one.
+                Dim Tip As CheckedListBox = CType(SqlStandIn.Kontrola(e, "lstTipObr"), CheckedListBox)
+                Tip.Focus()
+                Tip.SetItemChecked(0, True)
+                Tip.SetItemChecked(2, True)
+                e.SelectNextControl(Tip, True, True, True, True)
+                Kluc(e)
+                Vnesi(e, "txtImePret", "Trgovija DOOEL")
+                Vnesi(e, "txtAdresa", "Partizanska 5, 1000 Skopje")
+                ' The logo the file dialog of btnBrowse would give: its bytes in the record.
+                Using b As New Drawing.Bitmap(4, 4), ms As New MemoryStream()
+                    b.Save(ms, Drawing.Imaging.ImageFormat.Bmp)
+                    CType(GetType(WTrgP.MaskIzmLogo).GetField("_MoiIzmLogo", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), WTrgP.BazaIzmLogo).Picture = ms.ToArray()
+                End Using
+                Klikni(e, "cmdPotv")
+                ' The screen starts anew; the same key brings the stored letterhead back.
+                Kluc(e)
+                Procitano.Add(SqlStandIn.Kontrola(e, "txtImePret").Text)
+                Procitano.Add(SqlStandIn.Kontrola(e, "txtAdresa").Text)
+                Slika = CType(GetType(WTrgP.MaskIzmLogo).GetField("_picboxSave", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), PictureBox).Image IsNot Nothing
+                Klikni(e, "cmdPonisti")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Eden tip obr"))
+        Assert.Contains("EXEC SP_ZacuvajLogo @TipObr='FA', @Sifra_OE=1, @Sifra_Dok=10", Sql.Log())
+        Assert.Equal({"Trgovija DOOEL", "Partizanska 5, 1000 Skopje"}, Procitano.ToArray())
+        Assert.True(Slika)
+    End Sub
+
+    <Fact>
+    Public Sub DokumentotSeAzuriraVoTekovniotNalog()
+        Dim Tekst As New List(Of String)
+        Dim Nalog, Pobaruva As Object
+        Dim Tekoven As Integer
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.obrKniz)("operator", {"lozinka"}, "a-azurdok",
+            Sub(e)
+                ' The invoices (10) have no account to post to: the program says so.
+                Vnesi(e, "txtOrgEd", "1")
+                Vnesi(e, "txtSifDok", "10")
+                Klikni(e, "cmdObrabotka")
+                ' Unit 2's receipt 20/2 of last year into the current journal of type 10, then the
+                ' same once more.
+                Tekoven = Convert.ToInt32(Procitaj("SELECT Broj_Nal FROM BrNal WHERE Sifra_Nal = 10"))
+                Vnesi(e, "txtOrgEd", "2")
+                Vnesi(e, "txtSifDok", "20")
+                Vnesi(e, "txtBrDokOd", "2")
+                VnesiDatum(e, "txtDatOd", New Date(2025, 1, 1))
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim())
+                Klikni(e, "cmdObrabotka")
+                Nalog = Procitaj("SELECT Sifra_nal * 100 + Broj_nal FROM Dokr WHERE Sifra_oe = 2 AND Sifra_dok = 20 AND Broj_dok = 2")
+                Pobaruva = Procitaj("SELECT Pobaruva FROM ANFINDOK WHERE Sifra_OE = 2 AND Sifra_Dok = 20 AND Broj_Dok = 2 AND Kto = '2200' AND Sifra_Kup = '000002'")
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Nedefktozatd"))
+        ' Posted once: the second run finds it posted already.
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.EndsWith("SQL: UPDATE DOKR SET Broj_nal = " & Tekoven & ", Sifra_Nal = 10 WHERE SIFRA_OE = 2 AND SIFRA_DOK = 20 AND BROJ_DOK = 2")))
+        Assert.Equal({"A`urirano za dokument 2/20 - 1 dokumenti vo nalog 10/" & Tekoven}, Tekst.ToArray())
+        ' Posted in that journal, its financial document owed to the supplier on account 2200.
+        Assert.Equal(1000L + Tekoven, Convert.ToInt64(Nalog))
+        Assert.Equal(1180D, Convert.ToDecimal(Pobaruva))
+    End Sub
 End Class

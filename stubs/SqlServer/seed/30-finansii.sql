@@ -255,3 +255,44 @@ INSERT INTO GStav (GStID, Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, K
     (1, 10, 1, '2026-12-01', '2026-12-01', 1, '1200', 0, 0, 'V', 'N', 1, 0, '', 'F-100'),
     (2, 10, 1, '2026-12-01', '2026-12-01', NULL, '7600', 0, 1180, 'S', 'N', 0, 2, 'Prihod od uslugi', '');
 INSERT INTO AvtVrski (GStID, AnID, RbrNalog, Dolzi) VALUES (1, 1, 1, 1180);
+
+-- Payment orders (PodgVirman a-virman, IzvVirmani.PP): one row per order saved or printed, with
+-- the ordering party's and the recipient's names of bank and accounts as they were printed. The
+-- clients' first accounts (Ziro, Banka) are what an order takes by default.
+CREATE TABLE Virmani (
+    VirID INTEGER PRIMARY KEY AUTOINCREMENT,
+    Sifra_Virman NVARCHAR(4), Sifra_Nal NVARCHAR(10), Sifra_Ban_Nal NVARCHAR(10), Sifra_Prim NVARCHAR(10), Sifra_Ban_Prim NVARCHAR(10),
+    Pov_Nal NVARCHAR(30), Pov_Prim NVARCHAR(30), Banka_Nal NVARCHAR(60), Banka_Prim NVARCHAR(60), Ska_Nal NVARCHAR(30), Ska_Prim NVARCHAR(30),
+    Iznos DECIMAL(18,2) DEFAULT 0, Cel NVARCHAR(100), Sifra NVARCHAR(3), Nacin NVARCHAR(2), Dat_Pec DATETIME, Dat_Dok DATETIME,
+    Dat_Upl DATETIME, Dat_Val DATETIME, Broj_Db_Lk NVARCHAR(15), Budzet NVARCHAR(15), Uplatna NVARCHAR(11), Prihodna NVARCHAR(8),
+    Sifra_Oe INT, Sifra_Dok INT, Broj_Dok INT, Prioritet NVARCHAR(2) DEFAULT ''
+);
+UPDATE Komint SET Ziro = '300-0000000011-11', Banka = 'Komercijalna banka' WHERE Sifra_Kup = '000001';
+UPDATE Komint SET Ziro = '210-0000000022-22', Banka = 'Stopanska banka' WHERE Sifra_Kup = '000002';
+
+-- Exchange differences (ObrKursniRazl a-kursnirazl): the foreign buyer 000003 with an export
+-- invoice of 100 EUR (currency 978) at the rate 61.3, 6130 den. on 1200; at the exchange list's
+-- 61.5 (KrsVaznost, seed/94) it is worth 6150. The differences are documents of the types 809
+-- (buyers) and 810 (suppliers), in currency, outside the stock.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('000003', 'Partner GmbH', 'Hauptstrasse 1', 'Wien', '', '', 'D');
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
+    (805, 'Izvozna faktura', 10, 'FAKTURA', 'N', 'D', '+', 'I', '1', '1', 'D', 'N', 'N', 'N', '1200'),
+    (809, 'Kursni razliki kupuvaci', 10, 'KURSNI RAZLIKI', 'N', 'D', '+', 'I', '1', '1', 'D', 'N', 'N', 'N', '1200'),
+    (810, 'Kursni razliki dobavuvaci', 10, 'KURSNI RAZLIKI', 'N', 'D', '+', 'V', '1', '2', 'D', 'N', 'N', 'N', '2200');
+INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Kurs, KojaVal, Datum_Dok, Rok, Opis) VALUES
+    (20, 1, 805, 1, 'E-1', 10, 1, '2026-12-01', '1200', '1', '000003', 6130, 0, 100, 61.3, '978', '2026-11-20', 30, 'Izvoz');
+
+-- Financial approvals (ObrOdobrenija a-vnes_finodb, MaskFinOdobr a-poed-vnes_finodb): a credit of
+-- the client's percentage (Komint.Uces) on an invoice paid in full within its term, as a document
+-- of type 311 (SifDokOdob's default) whose items (StaOdobr) name the invoices it is given for.
+-- Buyer 000003 takes 5%: invoice F-190 of 1180 (180 VAT) of 12-01 due in 30 days, paid on 12-10,
+-- both of unit 2 (so unit 1's next document numbers stay as the other jobs expect).
+UPDATE Komint SET Uces = 5 WHERE Sifra_Kup = '000003';
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
+    (311, 'Finansisko odobrenie', 10, 'FINANSISKO ODOBRENIE', 'N', 'N', '-', 'V', '1', '1', 'D', 'N', 'N', 'D', '1200');
+INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis) VALUES
+    (21, 2, 801, 90, 'F-190', 10, 1, '2026-12-01', '1200', '1', '000003', 1180, 0, '2026-12-01', 30, 180, 'Faktura 190'),
+    (22, 2, 803, 90, '', 10, 1, '2026-12-01', '1200', '1', '000003', 0, 1180, '2026-12-10', 0, 0, 'Uplata po F-190');
+INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev) VALUES (22, 21, 1180, 1180);
+CREATE TABLE StaOdobr (AnID_Odob INT, AnID_Fak INT, POsn DECIMAL(9,2) DEFAULT 0, Proc_Odobr DECIMAL(9,2) DEFAULT 0,
+    Iznos_Fra DECIMAL(18,2) DEFAULT 0, AnID_Upl INT);
