@@ -370,15 +370,18 @@ Public Class ProizvodstvoTests
                                   Vnesi(m, "txtOrgEd", "1")
                                   Vnesi(m, "txtSifraArt", "001001")
                                   CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 11)
-                                  CType(SqlStandIn.Kontrola(m, "cmdPrik"), Button).PerformClick()
+                                  Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdPrik"), Button)
+                                  Kopce.Focus()
+                                  Application.DoEvents()
+                                  Kopce.PerformClick()
                                   Return Redovi(m, "lstStavki", "sifkup", "imekup", "kol", "brdok")
                               End Function
                 Pred = Prikazi()
                 VnesiRed(m, "lstStavki", 1, {"sifkup", "kol"}, {"txtSifraKup", "txtKolicina"}, {"000002", "120"})
-                Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdObrabotka"), Button)
-                Kopce.Focus()
+                Dim Obrabotka As Button = CType(SqlStandIn.Kontrola(m, "cmdObrabotka"), Button)
+                Obrabotka.Focus()
                 Application.DoEvents()
-                Kopce.PerformClick()
+                Obrabotka.PerformClick()
                 Posle = Prikazi()
             End Sub)
         Assert.Empty(Pred)
@@ -515,5 +518,60 @@ Public Class ProizvodstvoTests
         ' Unit 90's receipt of 500 loaves by recipe R1 (60 flour and 2 sugar for 100).
         Assert.Equal({"003001|R1|500|001001|96.77|300", "003001|R1|500|001002|3.23|10"}, Redovi)
         Assert.Contains("EXEC sp_RandemanPoSostavKontr @KoiOEPogon='GRADSK'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub VlezZaRandmanSeZacuvuvaIPovtornoOtvora()
+        Dim Priemi As String() = Nothing, Pred As String() = Nothing, Posle As String() = Nothing, Primeno As String = ""
+        Sql.VoEkran(Of WTrgP.ObrVlezPoRandeman)(Poraki, SqlStandIn.Meni("a-vlezporand"),
+            Sub(m)
+                ' Plant DISTM (the default), supplier 000002: its receipts of live animals in unit 503, the first marked.
+                Vnesi(m, "txtSifKup", "000002")
+                CType(SqlStandIn.Kontrola(m, "txtDatOdSur"), WTrgP.DatumTextBox).Value = New Date(2026, 11, 30)
+                CType(SqlStandIn.Kontrola(m, "txtDatDoSur"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(m, "cmdPrikVlez"), Button).PerformClick()
+                Priemi = Redovi(m, "lstSur", "sifoe", "sifdok", "brdok")
+                VnesiRed(m, "lstSur", 1, {"ok"}, {"txtOK"}, {"+"})
+                ' The meat delivered on 10.12.2026; its yield 78 % gives the live weight; saved, shown again.
+                Dim Prikazi = Function() As String()
+                                  CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 10)
+                                  Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdPrik"), Button)
+                                  Kopce.Focus()
+                                  Application.DoEvents()
+                                  Kopce.PerformClick()
+                                  Return Redovi(m, "MojList", "sifart", "ispbr", "isptez", "procrand", "tezziva")
+                              End Function
+                Pred = Prikazi()
+                Primeno = SqlStandIn.Kontrola(m, "txtPrimBr").Text & "|" & SqlStandIn.Kontrola(m, "txtPrimTez").Text
+                VnesiRed(m, "MojList", 1, {"procrand"}, {"txtProcRand"}, {"78"})
+                Dim Obrabotka As Button = CType(SqlStandIn.Kontrola(m, "cmdObrabotka"), Button)
+                Obrabotka.Focus()
+                Application.DoEvents()
+                Obrabotka.PerformClick()
+                Posle = Prikazi()
+            End Sub)
+        Assert.Equal({"503|16|1"}, Priemi)
+        Assert.Equal({"005002|20|780|0|0"}, Pred)
+        Assert.Equal("10.00|1000.00", Primeno)
+        Assert.Contains("VNESEN E % RANDEMAN", Assert.Single(Poraki))
+        Assert.Equal({"005002|20|780|78|1000"}, Posle)
+        Assert.Contains("EXEC sp_IzmeniStavrProcRand @Sifra_Art='005002', @Sif_GrOrg='DISTM', @Datum='2026-12-10 00:00:00.000', @Proc_Rand=7800", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub RandmanNaMesoPoArtikl()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgMeso)(Poraki, SqlStandIn.Meni("a-rand-meso"),
+            Sub(p)
+                ' Plant DISTM, 30.11 to 31.12.2026, in the grid: the meat delivered with its yield and live weight.
+                Vnesi(p, "txtGOrgEd", "DISTM")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 11, 30)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Tabela("Sifra_Art", "Sifra_Art", "Alt_Kolic", "Kolic", "ProcRand", "ZivaMera")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Single(Redovi)
+        Assert.StartsWith("005002|20|780|", Redovi(0))
+        Assert.Contains("EXEC sp_Randeman_Meso @Koi_OE='DISTM', @Datum_Od='2026-11-30 00:00:00.000'", Sql.Log())
     End Sub
 End Class

@@ -1,11 +1,11 @@
 -- Stand-in for SQL Server: procedure sp_Anal_MatDok_SoVreme, the analytics of material documents with
 -- the time they were entered (a-AMD_vreme, IzvMater.AMDVreme): one row per stored document (view AnalStavr)
--- with its client, entry time (Datum_Vnes) and value without tax (Iznos), discount, tax and value with
+-- with its id (DokrID, which a-vlezporand marks), client, entry time (Datum_Vnes) and value without tax (Iznos), discount, tax and value with
 -- tax; @BezOdbRabat 'D?' gives the value before the discount. Filters (a null one
 -- lets everything through): unit (@Sifra_OE, or the list @KoiOE), type (@Sifra_Dok, or the list @TipDok),
 -- journal type, number and date ranges, client, direction (@VlIzl), receiving unit, object, sale place,
 -- agent, preparer, division, carrier, contract number and fiscal receipt (@PecFisc 'D' printed, 'N' not).
-SELECT Sifra_OE, ImeOrg, Sifra_Dok, ImeDok, Broj_Dok, Datum_Dok, VlIzl, Sifra_Nal, Broj_Nal, Sifra_Kup, ImeKup, SMesto,
+SELECT DokrID, Sifra_OE, ImeOrg, Sifra_Dok, ImeDok, Broj_Dok, Datum_Dok, VlIzl, Sifra_Nal, Broj_Nal, Sifra_Kup, ImeKup, SMesto,
        Spremil, Datum_Vnes, SUM(Kolic) AS Kolic,
        SUM(Iznos) + CASE WHEN @BezOdbRabat LIKE 'D%' THEN SUM(Rabat) ELSE 0 END AS Iznos,
        SUM(Rabat) AS Rabat, SUM(Danok) AS Danok, SUM(Iznos) + SUM(Danok) AS IznosSoDanok
