@@ -487,24 +487,24 @@ Public Class ProizvodstvoTests
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgIspListi)(Poraki, SqlStandIn.Meni("a-isplatni_listi"),
             Sub(p)
-                ' 30.11 to 31.12.2026 (days above 12: the program parses the boxes' text, which then reads
+                ' 13.11 to 30.11.2025 (days above 12: the program parses the boxes' text, which then reads
                 ' one way only), by article (the default): supplier 000002's collective note 301/2/1.
-                CType(SqlStandIn.Kontrola(p, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2026, 11, 30)
-                CType(SqlStandIn.Kontrola(p, "txtDatumDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDatumDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 30)
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
                 Redovi = Tabela("Sifra_Kup", "Sifra_Kup", "ImeKup", "Sifra_Art", "Kolic", "Mast", "Cena", "Iznos", "Nadomestok", "ZaIsplata")
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"000002|Dobavuvac|004001|100|3.8|30|3000|150|3150"}, Redovi)
-        Assert.Contains("EXEC sp_IsplListaOtkup_PoArt @Sifra_Oe=301, @Sifra_Dok=2, @Datum_OD='2026-11-30 00:00:00.000', @Datum_Do='2026-12-31 00:00:00.000'", Sql.Log())
+        Assert.Contains("EXEC sp_IsplListaOtkup_PoArt @Sifra_Oe=301, @Sifra_Dok=2, @Datum_OD='2025-11-13 00:00:00.000', @Datum_Do='2025-11-30 00:00:00.000'", Sql.Log())
     End Sub
     <Fact>
     Public Sub RandmanPoReceptZaPogonot()
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgRandGR)(Poraki, SqlStandIn.Meni("a-rand_GR"),
             Sub(p)
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 11, 30)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 30)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 ' PL is no production plant: the program's message, no report; then the plant GRADSK.
                 Vnesi(p, "txtGOrgEd", "PL")
@@ -526,14 +526,14 @@ Public Class ProizvodstvoTests
             Sub(m)
                 ' Plant DISTM (the default), supplier 000002: its receipts of live animals in unit 503, the first marked.
                 Vnesi(m, "txtSifKup", "000002")
-                CType(SqlStandIn.Kontrola(m, "txtDatOdSur"), WTrgP.DatumTextBox).Value = New Date(2026, 11, 30)
-                CType(SqlStandIn.Kontrola(m, "txtDatDoSur"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(m, "txtDatOdSur"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 13)
+                CType(SqlStandIn.Kontrola(m, "txtDatDoSur"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 30)
                 CType(SqlStandIn.Kontrola(m, "cmdPrikVlez"), Button).PerformClick()
                 Priemi = Redovi(m, "lstSur", "sifoe", "sifdok", "brdok")
                 VnesiRed(m, "lstSur", 1, {"ok"}, {"txtOK"}, {"+"})
-                ' The meat delivered on 10.12.2026; its yield 78 % gives the live weight; saved, shown again.
+                ' The meat delivered on 20.11.2025; its yield 78 % gives the live weight; saved, shown again.
                 Dim Prikazi = Function() As String()
-                                  CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 10)
+                                  CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 20)
                                   Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdPrik"), Button)
                                   Kopce.Focus()
                                   Application.DoEvents()
@@ -554,17 +554,17 @@ Public Class ProizvodstvoTests
         Assert.Equal("10.00|1000.00", Primeno)
         Assert.Contains("VNESEN E % RANDEMAN", Assert.Single(Poraki))
         Assert.Equal({"005002|20|780|78|1000"}, Posle)
-        Assert.Contains("EXEC sp_IzmeniStavrProcRand @Sifra_Art='005002', @Sif_GrOrg='DISTM', @Datum='2026-12-10 00:00:00.000', @Proc_Rand=7800", Sql.Log())
+        Assert.Contains("EXEC sp_IzmeniStavrProcRand @Sifra_Art='005002', @Sif_GrOrg='DISTM', @Datum='2025-11-20 00:00:00.000', @Proc_Rand=7800", Sql.Log())
     End Sub
     <Fact>
     Public Sub RandmanNaMesoPoArtikl()
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgMeso)(Poraki, SqlStandIn.Meni("a-rand-meso"),
             Sub(p)
-                ' Plant DISTM, 30.11 to 31.12.2026, in the grid: the meat delivered with its yield and live weight.
+                ' Plant DISTM, 13.11 to 30.11.2025, in the grid: the meat delivered with its yield and live weight.
                 Vnesi(p, "txtGOrgEd", "DISTM")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 11, 30)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 30)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
                 Redovi = Tabela("Sifra_Art", "Sifra_Art", "Alt_Kolic", "Kolic", "ProcRand", "ZivaMera")
@@ -572,6 +572,6 @@ Public Class ProizvodstvoTests
         Assert.Empty(Poraki)
         Assert.Single(Redovi)
         Assert.StartsWith("005002|20|780|", Redovi(0))
-        Assert.Contains("EXEC sp_Randeman_Meso @Koi_OE='DISTM', @Datum_Od='2026-11-30 00:00:00.000'", Sql.Log())
+        Assert.Contains("EXEC sp_Randeman_Meso @Koi_OE='DISTM', @Datum_Od='2025-11-13 00:00:00.000'", Sql.Log())
     End Sub
 End Class

@@ -133,21 +133,22 @@ CREATE TABLE PlanProSta (
 INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, DaliDev, Dozv_Neg) VALUES
     (1, 'Plan na proizvodstvo', 'PLAN', '+', 'V', 'N', 'D', 'N', 'D');
 
--- Milk payout lists (a-isplatni_listi, PodgIspListi / IzvOtkup.IsplatniListi): they read the
+-- The documents seeded below are of November 2025, so that the other areas' reports of 2026 do not
+-- count them. Milk payout lists (a-isplatni_listi, PodgIspListi / IzvOtkup.IsplatniListi): they read the
 -- collective purchase notes that a-obrzbpri (ObrZbPri) makes of the intake receipts (type 88), one a
 -- supplier, in the system unit 301 as document type 2 (the intake receipt keeps the collective
--- note's id in DokrZbId). Stored: supplier 000002's intake of 10.12.2026 (100 l of raw milk 004001,
+-- note's id in DokrZbId). Stored: supplier 000002's intake of 20.11.2025 (100 l of raw milk 004001,
 -- whose fat 3.8 is measured that day) and its collective note 301/2/1 at 30 a litre, 5 % flat rate.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (301, 'Otkup (sistemska)', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, MKProiz, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
     ('004001', 'Mleko surovo', 'l', '002', '000001', 'M', 'S', 'D', 'D', 1, 30, 30, 30, 30, 30, 30);
-INSERT INTO MerenjaZaArt VALUES ('000002', '2026-12-10', '004001', 3.8, 3.2);
+INSERT INTO MerenjaZaArt VALUES ('000002', '2025-11-20', '004001', 3.8, 3.2);
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto) VALUES
     (2, 'Otkupna beleska zbirna', 10, 'OTKUPNA BELESKA', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', '2200');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (301, 2, 1, 'V', '2', 10, 0, '000002', '2026-12-10', 'N', 0),
-       (301, 88, 1, 'V', '2', 10, 0, '000002', '2026-12-10', 'N', 0);
+VALUES (301, 2, 1, 'V', '2', 10, 0, '000002', '2025-11-20', 'N', 0),
+       (301, 88, 1, 'V', '2', 10, 0, '000002', '2025-11-20', 'N', 0);
 UPDATE Dokr SET DokrZbId = (SELECT z.DokrID FROM Dokr z WHERE z.Sifra_oe = 301 AND z.Sifra_dok = 2 AND z.Broj_dok = 1)
 WHERE Sifra_oe = 301 AND Sifra_dok = 88 AND Broj_dok = 1;
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
@@ -155,7 +156,7 @@ SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '004001', 
 FROM Dokr d WHERE d.Sifra_oe = 301 AND d.Sifra_dok IN (2, 88) AND d.Broj_dok = 1;
 
 -- Yield by recipe (a-rand_GR, PodgRandGR / IzvProizvodstvo.RandemanGR): the plant GRADSK is a
--- production plant (DaliPogon) of unit 90, whose receipt from production 90/60/1 of 10.12.2026
+-- production plant (DaliPogon) of unit 90, whose receipt from production 90/60/1 of 20.11.2025
 -- took in 500 loaves of bread by recipe R1 (the item's control number).
 UPDATE GrOrg SET DaliPogon = 'D' WHERE Sif_GrOrg = 'GRADSK';
 CREATE TABLE IF NOT EXISTS SGrOrg (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_OE INT);
@@ -163,15 +164,15 @@ INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, 
 VALUES (90, 'Pogon leb', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GRADSK', 90);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (90, 60, 1, 'V', '2', 10, 0, '2026-12-10', 'N', 0);
+VALUES (90, 60, 1, 'V', '2', 10, 0, '2025-11-20', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, KontrSer)
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '003001', 'V', 500, 20, 20, 20, 20, 5, '002', 0, 'N', 'R1'
 FROM Dokr d WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 60 AND d.Broj_dok = 1;
 
 -- Meat processing (a-vlezporand, a-rand-meso): the plant DISTM (DaliPogon) of unit 503, which the
 -- intake screen takes live animals into (type 16) and delivers the meat from (types 81 to 87).
--- Supplier 000002 brought 10 pigs of 1000 kg on 09.12.2026 (503/16/1); on 10.12.2026 503/81/1 gave
--- 20 half carcasses of 780 kg to client 000001, with no yield percentage yet.
+-- Supplier 000002 brought 10 pigs of 1000 kg on 19.11.2025 (503/16/1); on 20.11.2025 503/81/1 gave
+-- 20 half carcasses of 780 kg to the shops, with no yield percentage yet.
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, DaliPogon) VALUES ('DISTM', 'Distribucija meso', 'D', 'D');
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (503, 'Klanica', 'G', 'M', 'N', 'N', 'Skopje');
@@ -183,7 +184,7 @@ INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plu
     (16, 'Priem ziv dobitok', 10, 'PRIEMNICA', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 2),
     (81, 'Isporaka meso', 10, 'ISPRATNICA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'N', 'N', 2);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (503, 16, 1, 'V', '2', 10, 0, '000002', '2026-12-09', 'N', 0), (503, 81, 1, 'I', '1', 10, 0, '000001', '2026-12-10', 'N', 0);
+VALUES (503, 16, 1, 'V', '2', 10, 0, '000002', '2025-11-19', 'N', 0), (503, 81, 1, 'I', '1', 10, 0, NULL, '2025-11-20', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Alt_Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, Proc_Rand)
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, CASE d.Sifra_dok WHEN 16 THEN '005001' ELSE '005002' END, d.Sifra_Kup, d.VlIzl,
     CASE d.Sifra_dok WHEN 16 THEN 1000 ELSE 780 END, CASE d.Sifra_dok WHEN 16 THEN 10 ELSE 20 END,
