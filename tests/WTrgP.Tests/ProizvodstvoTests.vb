@@ -574,4 +574,31 @@ Public Class ProizvodstvoTests
         Assert.StartsWith("005002|20|780|", Redovi(0))
         Assert.Contains("EXEC sp_Randeman_Meso @Koi_OE='DISTM', @Datum_Od='2025-11-13 00:00:00.000'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PotrosenoIProizvedenoPoRabotniNalozi()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPvoPoRabNal)(Poraki, SqlStandIn.Meni("a-potr_sur"),
+            Sub(p)
+                ' Without Konfig's proiz_org_* and proiz_tipd_* the fields come up as "0", which no lookup
+                ' takes: the units and types are typed, the second product type cleared; 13.11 to 30.11.2025, both
+                ' sides (S).
+                Vnesi(p, "txtOrgEd", "90")
+                Vnesi(p, "txtOrgEdPvo", "90")
+                Vnesi(p, "txtTipDokTros", "50")
+                Vnesi(p, "txtTipDok", "60")
+                Vnesi(p, "txtTDPvo2", "")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 30)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Dim Kopce As Button = CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button)
+                Kopce.Focus()
+                Application.DoEvents()
+                Kopce.PerformClick()
+                Redovi = Tabela("Sifra_Art", "Broj_RabN", "Tip_RabStav", "Sifra_dok", "Broj_dok", "Sifra_Art", "Kolic")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Work order 90/1 took in the receipt 90/60/1 of 500 loaves.
+        Assert.Equal({"1|P|60|1|003001|500.0000"}, Redovi)
+        Assert.Contains("EXEC sp_PotrosSurovini @Sifra_Oe_Tros=90, @Sifra_Oe_Pvo=90, @Sifra_Dok_Tros=50, @Sifra_Dok_Pvo=60, @Broj_DokOd=NULL, @Broj_DokDo=NULL, @Datum_Od='2025-11-13 00:00:00.000'", Sql.Log())
+    End Sub
 End Class

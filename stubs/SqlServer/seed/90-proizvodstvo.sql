@@ -190,3 +190,16 @@ SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, CASE d.Sif
     CASE d.Sifra_dok WHEN 16 THEN 1000 ELSE 780 END, CASE d.Sifra_dok WHEN 16 THEN 10 ELSE 20 END,
     CASE d.Sifra_dok WHEN 16 THEN 90 ELSE 170 END, 0, 0, 0, 5, '002', 0, 'N', 0
 FROM Dokr d WHERE d.Sifra_oe = 503 AND d.Sifra_dok IN (16, 81) AND d.Broj_dok = 1;
+
+-- Materials and products of work orders (a-potr_sur, PodgPvoPoRabNal "PotrSur"): unit 90's work
+-- order 90/1 took in the receipt 90/60/1 (500 loaves), tied to it as its product ('P').
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
+    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan)
+VALUES (90, 1, '2025-11-19 00:00:00', '2025-11-19 00:00:00', '2025-11-20 00:00:00', 'Leb za 20.11', '', 90, '2025-11-20 00:00:00',
+    'N', 'N', 0, 0, 0, 0, 0, 0, 0);
+INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, Proizv_EdVreme, Potros_EdVreme, Sir_Hilz, Opis_StaRab,
+    Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
+SELECT RabNalID, '003001', 500, 20, 'R1', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 90 AND Broj_RabN = 1;
+INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
+SELECT d.DokrID, r.RabNalID, 90, d.Datum_dok, 'P' FROM Dokr d, RabNal r
+WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 60 AND d.Broj_dok = 1 AND r.Sifra_oeRab = 90 AND r.Broj_RabN = 1;
