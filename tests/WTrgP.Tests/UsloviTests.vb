@@ -749,4 +749,26 @@ Public Class UsloviTests
         Assert.Equal({"PL 001002 Secer kristal 1kg 61 35.56"}, Redovi.Select(Function(r) r.Replace(",", ".")).ToArray())
         Assert.Contains("EXEC sp_Pregl_CenGrOrg @Sif_GrOrg='PL'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub CenaPoGrupaNaOrganizacioniEdiniciSeZacuvuva()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        ' a-CenGrOrg: juice has no group prices yet; 80 typed in the warehouses' group (MG) is saved.
+        Sql.VoEkran(Of WTrgP.MaskCenGrOrg)(Poraki, SqlStandIn.Meni("a-CenGrOrg"),
+            Sub(m)
+                Vnesi(m, "txtSifArt", "002001")
+                Pred = Redovi(m, "lstCenGrOrg", "grorg", "cena")
+                Dim Red As Integer = Array.FindIndex(Pred, Function(r) r.StartsWith("MG|")) + 1
+                VnesiRed(m, "lstCenGrOrg", Red, {"cena"}, {"txtCena"}, {"80"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifArt", "002001")
+                Posle = Redovi(m, "lstCenGrOrg", "grorg", "imegr", "cena")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("MG|0", Pred.Select(Function(r) Cisto(r)))
+        Assert.Contains("MG|Magacini|80", Posle.Select(Function(r) Cisto(r)))
+        Assert.Contains("PL|Prodavnici|0", Posle.Select(Function(r) Cisto(r)))
+        Assert.Contains("EXEC sp_ZacuvajCenGrOrg @Sifra_Art='002001', @Sif_GrOrg='MG', @Cena=80", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiCenGrOrg @Sifra_art='002001'", Sql.Log())
+    End Sub
 End Class
