@@ -771,4 +771,21 @@ Public Class UsloviTests
         Assert.Contains("EXEC sp_ZacuvajCenGrOrg @Sifra_Art='002001', @Sif_GrOrg='MG', @Cena=80", Sql.Log())
         Assert.Contains("EXEC sp_BrisiCenGrOrg @Sifra_art='002001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PeriodicenCenovnikSePrefrlaVoCeniteNaGrupa()
+        ' a-percen-grorg: type 2's prices of 12-15 (flour at 63) become the warehouses' (MG) prices,
+        ' which a-ceni_po_grorged then shows.
+        Sql.VoEkran(Of WTrgP.ObrPerCenGrOrg)(Poraki, SqlStandIn.Meni("a-percen-grorg"),
+            Sub(o)
+                Vnesi(o, "txtTipPerCen", "2")
+                VnesiDatum(o, "txtDatum", New Date(2026, 12, 15))
+                Vnesi(o, "txtVaziZaGrOrg", "MG")
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        Dim Redovi As String() = Pecati(Of WTrgP.PodgCeniPoGOE)(SqlStandIn.Meni("a-ceni_po_grorged"), {"txtGOrgEd", "txtArtOd", "txtArtDo"}, {"MG", "001001", "001001"}, "Sif_GrOrg", "Sifra_Art", "Cena")
+        Assert.Empty(Poraki)
+        Assert.Equal({"MG 001001 63"}, Redovi)
+        Assert.Contains("EXEC sp_PerCenGrOrg @Sifra_TipC='2', @Datum='2026-12-15", Sql.Log())
+    End Sub
 End Class
