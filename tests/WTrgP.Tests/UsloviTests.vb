@@ -788,4 +788,27 @@ Public Class UsloviTests
         Assert.Equal({"MG 001001 63"}, Redovi)
         Assert.Contains("EXEC sp_PerCenGrOrg @Sifra_TipC='2', @Datum='2026-12-15", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub GrupnaMarzaSeZacuvuvaPoGrupiNaOrganizacioniEdinici()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Ime As String = ""
+        ' a-grpmarza: margin group 5 (15 % in the shops, PL) gets 20 % in the warehouses (MG).
+        Sql.VoEkran(Of WTrgP.MaskGrpMarza)(Poraki, SqlStandIn.Meni("a-grpmarza"),
+            Sub(m)
+                Vnesi(m, "txtGrupa_Marza", "5")
+                Pred = Redovi(m, "lstMarzi", "grorg", "marza")
+                Dim Red As Integer = Array.FindIndex(Pred, Function(r) r.StartsWith("MG|")) + 1
+                VnesiRed(m, "lstMarzi", Red, {"marza"}, {"txtMarza"}, {"20"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtGrupa_Marza", "5")
+                Ime = SqlStandIn.Kontrola(m, "txtIme_GrM").Text
+                Posle = Redovi(m, "lstMarzi", "grorg", "marza")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Pijalaci", Ime)
+        Assert.Contains("MG|0", Pred.Select(Function(r) Cisto(r)))
+        Assert.Contains("MG|20", Posle.Select(Function(r) Cisto(r)))
+        Assert.Contains("PL|15", Posle.Select(Function(r) Cisto(r)))
+        Assert.Contains("EXEC sp_ZacuvajGrpMarza @Grupa_Marza='5', @Ime_GrM='Pijalaci', @Sif_GrOrg='MG', @Proc_Marza=20", Sql.Log())
+    End Sub
 End Class

@@ -182,3 +182,10 @@ CREATE TABLE CenGrOrg (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sif_GrOrg NVARCHAR
     Dozv NVARCHAR(1), CenaR DECIMAL DEFAULT 0, Ispraten NVARCHAR(1), PRIMARY KEY (Sifra_Art, Sif_GrOrg));
 -- Sugar at 61 in the shops and 58 in the warehouses.
 INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('001002', 'PL', 61, 'D', 0, ''), ('001002', 'MG', 58, 'D', 0, '');
+
+-- Margin groups per group of organizational units (MaskGrpMarza a-grpmarza, BazaGrpMarza): a margin
+-- group's name and its margin in each group of units (the articles' KatArt.Grupa_Marza).
+CREATE TABLE GrpMarza (Grupa_Marza INT, Ime_GrM NVARCHAR(100), Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Proc_Marza DECIMAL DEFAULT 0,
+    PRIMARY KEY (Grupa_Marza, Sif_GrOrg));
+-- Margin group 5, drinks: 15 % in the shops (PL).
+INSERT INTO GrpMarza (Grupa_Marza, Ime_GrM, Sif_GrOrg, Proc_Marza) VALUES (5, 'Pijalaci', 'PL', 15);
