@@ -688,11 +688,11 @@ Public Class UsloviTests
 
     <Fact>
     Public Sub PregledNaTipoviPeriodicniCenovnici()
-        ' a-pregl_tippercen: the stored types of periodic price lists, code and name.
+        ' a-pregl_tippercen: the stored types of periodic price lists, code and name (type 1's name
+        ' another test changes).
         Dim Redovi As String() = Pecati(Of WTrgP.PodgBezParam)(SqlStandIn.Meni("a-pregl_tippercen"), {}, {}, "Sifra_oe", "Imeorg")
         Assert.Empty(Poraki)
-        Assert.Contains("1 Malo Centrala", Redovi)
-        Assert.Contains("2 Akciski ceni Centrala", Redovi)
+        Assert.Equal({"1", "2 Akciski ceni Centrala"}, Redovi.Select(Function(r) If(r.StartsWith("1 "), "1", r)).ToArray())
         Assert.Contains("EXEC sp_Matic_Pregled @Tabela='TipPerCenovnik'", Sql.Log())
     End Sub
 
