@@ -715,20 +715,20 @@ Public Class PlaniranjeTests
         Sql.VoEkran(Of WTrgP.PodgZVProd)(Poraki, SqlStandIn.Meni("a-zv_proizpomes"),
             Sub(p)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
-                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2025, 11, 1)
                 CType(SqlStandIn.Kontrola(p, "optArt"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
                 Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
                 Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
                     Where(Function(r) Convert.ToString(r("Sifra")) <> "").
-                    Select(Function(r) String.Join("|", {"Sifra", "M11", "M12", "Vkupno"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                    Select(Function(r) String.Join("|", {"Sifra", "M10", "M11", "Vkupno"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
                 Izv.Close()
             End Sub)
         Assert.Empty(Poraki)
-        ' The production unit's receipt of 10 December: 500 loaves of bread, the only finished product.
+        ' The production unit's receipt of 20 November 2025: 500 loaves of bread, the only finished product.
         Assert.Equal({"003001|0|500|500"}, Redovi)
-        Assert.Contains("EXEC sp_ZV_ProizvodstvoPoMeseci @Godina='2026', @Sifra_OE=NULL", Sql.Log())
+        Assert.Contains("EXEC sp_ZV_ProizvodstvoPoMeseci @Godina='2025', @Sifra_OE=NULL", Sql.Log())
     End Sub
     <Fact>
     Public Sub IntegriranaRealizacijaPoArtikli()
@@ -900,5 +900,26 @@ Public Class PlaniranjeTests
         Assert.Empty(Poraki)
         Assert.Equal("Kravi", Procitano)
         Assert.Contains("EXEC SP_ZacuvajDivizii @Sifra_Div=83, @ImeDiv='Kravi', @Sif_Prik=NULL", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub GrupaNaDiviziiSeMenuvaIPovtornoOtvora()
+        Dim Prv As String = Nothing, Vtor As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskGrDiviz)(Poraki, SqlStandIn.Meni("a-maskgrdiviz"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "SVI")
+                Vnesi(m, "txtIme", "Svinjarstvo")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "SVI")
+                Prv = SqlStandIn.Kontrola(m, "txtIme").Text
+                ' A change of the name is kept.
+                Vnesi(m, "txtIme", "Svinjarstvo i ovci")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "SVI")
+                Vtor = SqlStandIn.Kontrola(m, "txtIme").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Svinjarstvo", Prv)
+        Assert.Equal("Svinjarstvo i ovci", Vtor)
+        Assert.Contains("EXEC SP_IzmeniGrDiviz @Gr_Div='SVI', @ImeGrDiv='Svinjarstvo i ovci'", Sql.Log())
     End Sub
 End Class

@@ -158,3 +158,10 @@ ALTER TABLE Rabotnik ADD COLUMN email_adr NVARCHAR(30);
 ALTER TABLE Rabotnik ADD COLUMN RabMesto NVARCHAR(15);
 CREATE VIEW Matic_Rabotnik AS SELECT *, Sifra_Rab AS Kluc FROM Rabotnik;
 CREATE TRIGGER Matic_Rabotnik_Brisi INSTEAD OF DELETE ON Matic_Rabotnik BEGIN DELETE FROM Rabotnik WHERE Sifra_Rab = OLD.Kluc; END;
+
+-- Groups of divisions (a-maskgrdiviz, BazaGrDiviz): a code and a name.
+CREATE TABLE GrDiviz (Gr_Div NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeGrDiv NVARCHAR(30));
+INSERT INTO GrDiviz VALUES ('GOV', 'Govedarstvo');
+CREATE VIEW lkp_GrDiviz AS SELECT Gr_Div AS Sifra, ImeGrDiv AS Ime, '' AS Ime2 FROM GrDiviz;
+CREATE VIEW Matic_GrDiviz AS SELECT *, Gr_Div AS Kluc FROM GrDiviz;
+CREATE TRIGGER Matic_GrDiviz_Brisi INSTEAD OF DELETE ON Matic_GrDiviz BEGIN DELETE FROM GrDiviz WHERE Gr_Div = OLD.Kluc; END;
