@@ -922,4 +922,19 @@ Public Class PlaniranjeTests
         Assert.Equal("Svinjarstvo i ovci", Vtor)
         Assert.Contains("EXEC SP_IzmeniGrDiviz @Gr_Div='SVI', @ImeGrDiv='Svinjarstvo i ovci'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub GrupaNaOperaciiSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskOperacGr)(Poraki, SqlStandIn.Meni("a-operac-gr"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "ORA")
+                Vnesi(m, "txtIme", "Oranje")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "ORA")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Oranje", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajOperacGr @Sif_OperGr='ORA', @ImeOperGr='Oranje'", Sql.Log())
+    End Sub
 End Class

@@ -165,3 +165,9 @@ INSERT INTO GrDiviz VALUES ('GOV', 'Govedarstvo');
 CREATE VIEW lkp_GrDiviz AS SELECT Gr_Div AS Sifra, ImeGrDiv AS Ime, '' AS Ime2 FROM GrDiviz;
 CREATE VIEW Matic_GrDiviz AS SELECT *, Gr_Div AS Kluc FROM GrDiviz;
 CREATE TRIGGER Matic_GrDiviz_Brisi INSTEAD OF DELETE ON Matic_GrDiviz BEGIN DELETE FROM GrDiviz WHERE Gr_Div = OLD.Kluc; END;
+
+-- Groups of operations (a-operac-gr, BazaOperacGr): a code and a name.
+CREATE TABLE OperacGr (Sif_OperGr NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeOperGr NVARCHAR(30));
+CREATE VIEW lkp_OperacGr AS SELECT Sif_OperGr AS Sifra, ImeOperGr AS Ime, '' AS Ime2 FROM OperacGr;
+CREATE VIEW Matic_OperacGr AS SELECT *, Sif_OperGr AS Kluc FROM OperacGr;
+CREATE TRIGGER Matic_OperacGr_Brisi INSTEAD OF DELETE ON Matic_OperacGr BEGIN DELETE FROM OperacGr WHERE Sif_OperGr = OLD.Kluc; END;
