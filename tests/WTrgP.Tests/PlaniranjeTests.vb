@@ -937,4 +937,20 @@ Public Class PlaniranjeTests
         Assert.Equal("Oranje", Procitano)
         Assert.Contains("EXEC SP_ZacuvajOperacGr @Sif_OperGr='ORA', @ImeOperGr='Oranje'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub OperacijaSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskOperac)(Poraki, SqlStandIn.Meni("a-operac"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "OR1")
+                Vnesi(m, "txtIme", "Dlabocko oranje")
+                Vnesi(m, "txtSifOperGr", "1")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "OR1")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtSifOperGr").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Dlabocko oranje|000001", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajOperac @Sif_Oper='OR1', @ImeOper='Dlabocko oranje', @Sif_OperGr='000001'", Sql.Log())
+    End Sub
 End Class

@@ -171,3 +171,10 @@ CREATE TABLE OperacGr (Sif_OperGr NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeOpe
 CREATE VIEW lkp_OperacGr AS SELECT Sif_OperGr AS Sifra, ImeOperGr AS Ime, '' AS Ime2 FROM OperacGr;
 CREATE VIEW Matic_OperacGr AS SELECT *, Sif_OperGr AS Kluc FROM OperacGr;
 CREATE TRIGGER Matic_OperacGr_Brisi INSTEAD OF DELETE ON Matic_OperacGr BEGIN DELETE FROM OperacGr WHERE Sif_OperGr = OLD.Kluc; END;
+
+-- Operations (a-operac, BazaOperac): a code, a name and the group of operations it belongs to;
+-- group 000001 (field work) is stored.
+INSERT INTO OperacGr VALUES ('000001', 'Raboti na pole');
+CREATE TABLE Operac (Sif_Oper NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeOper NVARCHAR(30), Sif_OperGr NVARCHAR(6) COLLATE NOCASE);
+CREATE VIEW lkp_Operac AS SELECT Sif_Oper AS Sifra, ImeOper AS Ime, '' AS Ime2 FROM Operac;
+CREATE VIEW Matic_Operac AS SELECT *, Sif_Oper AS Kluc FROM Operac;
