@@ -953,4 +953,21 @@ Public Class PlaniranjeTests
         Assert.Equal("Dlabocko oranje|000001", Procitano)
         Assert.Contains("EXEC SP_ZacuvajOperac @Sif_Oper='OR1', @ImeOper='Dlabocko oranje', @Sif_OperGr='000001'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PodoperacijaSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPodOperac)(Poraki, SqlStandIn.Meni("a-podoperac"),
+            Sub(m)
+                Vnesi(m, "txtOperac", "1")
+                Vnesi(m, "txtPodOperac", "2")
+                Vnesi(m, "txtIme", "Vtoro oranje")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtOperac", "1")
+                Vnesi(m, "txtPodOperac", "2")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Vtoro oranje", Procitano)
+        Assert.Contains("EXEC sp_ZacuvajPodOperac @Sif_Oper=1, @Sif_PodOper=2, @ImePodOper='Vtoro oranje'", Sql.Log())
+    End Sub
 End Class

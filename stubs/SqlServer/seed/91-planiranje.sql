@@ -178,3 +178,8 @@ INSERT INTO OperacGr VALUES ('000001', 'Raboti na pole');
 CREATE TABLE Operac (Sif_Oper NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeOper NVARCHAR(30), Sif_OperGr NVARCHAR(6) COLLATE NOCASE);
 CREATE VIEW lkp_Operac AS SELECT Sif_Oper AS Sifra, ImeOper AS Ime, '' AS Ime2 FROM Operac;
 CREATE VIEW Matic_Operac AS SELECT *, Sif_Oper AS Kluc FROM Operac;
+
+-- Sub-operations (a-podoperac, BazaPodOperac): numbered within an operation (the program sends
+-- both codes as numbers); operation 000001 (ploughing) of group 000001 is stored.
+INSERT INTO Operac VALUES ('000001', 'Oranje', '000001');
+CREATE TABLE PodOperac (Sif_Oper INT, Sif_PodOper INT, ImePodOper NVARCHAR(100), PRIMARY KEY (Sif_Oper, Sif_PodOper));
