@@ -970,4 +970,19 @@ Public Class PlaniranjeTests
         Assert.Equal("Vtoro oranje", Procitano)
         Assert.Contains("EXEC sp_ZacuvajPodOperac @Sif_Oper=1, @Sif_PodOper=2, @ImePodOper='Vtoro oranje'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ProizvodenProcesSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskProizProces)(Poraki, SqlStandIn.Meni("a-proizproces"),
+            Sub(m)
+                Vnesi(m, "txtSifra_PProces", "1")
+                Vnesi(m, "txtIme_PProces", "Molzenje")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_PProces", "1")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme_PProces").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Molzenje", Procitano)
+        Assert.Contains("EXEC sp_ZacuvajProizProces @Sifra_PProces=1, @Ime_PProces='Molzenje'", Sql.Log())
+    End Sub
 End Class

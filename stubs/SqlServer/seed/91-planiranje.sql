@@ -183,3 +183,7 @@ CREATE VIEW Matic_Operac AS SELECT *, Sif_Oper AS Kluc FROM Operac;
 -- both codes as numbers); operation 000001 (ploughing) of group 000001 is stored.
 INSERT INTO Operac VALUES ('000001', 'Oranje', '000001');
 CREATE TABLE PodOperac (Sif_Oper INT, Sif_PodOper INT, ImePodOper NVARCHAR(100), PRIMARY KEY (Sif_Oper, Sif_PodOper));
+
+-- Production processes (a-proizproces, BazaProizProces): a number and a name.
+CREATE TABLE ProizProces (Sifra_PProces INT PRIMARY KEY, Ime_PProces NVARCHAR(40));
+CREATE VIEW lkp_ProizProces AS SELECT Sifra_PProces AS Sifra, Ime_PProces AS Ime, '' AS Ime2 FROM ProizProces;
