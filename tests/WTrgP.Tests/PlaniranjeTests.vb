@@ -715,7 +715,7 @@ Public Class PlaniranjeTests
         Sql.VoEkran(Of WTrgP.PodgZVProd)(Poraki, SqlStandIn.Meni("a-zv_proizpomes"),
             Sub(p)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
-                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtGodMes"), DateTimePicker).Value = New Date(2025, 11, 1)
                 CType(SqlStandIn.Kontrola(p, "optArt"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
@@ -726,9 +726,9 @@ Public Class PlaniranjeTests
                 Izv.Close()
             End Sub)
         Assert.Empty(Poraki)
-        ' The production unit's receipt of 10 December: 500 loaves of bread, the only finished product.
-        Assert.Equal({"003001|0|500|500"}, Redovi)
-        Assert.Contains("EXEC sp_ZV_ProizvodstvoPoMeseci @Godina='2026', @Sifra_OE=NULL", Sql.Log())
+        ' The production unit's receipt of 20 November 2025: 500 loaves of bread, the only finished product.
+        Assert.Equal({"003001|500|0|500"}, Redovi)
+        Assert.Contains("EXEC sp_ZV_ProizvodstvoPoMeseci @Godina='2025', @Sifra_OE=NULL", Sql.Log())
     End Sub
     <Fact>
     Public Sub IntegriranaRealizacijaPoArtikli()
