@@ -1023,4 +1023,46 @@ Public Class PostavkiTests
         Assert.Equal(1000L + Tekoven, Convert.ToInt64(Nalog))
         Assert.Equal(1180D, Convert.ToDecimal(Pobaruva))
     End Sub
+    <Fact>
+    Public Sub AvtomatskotoKontiranjeKniziUramnotezeniStavki()
+        Dim Tekst As String = "", Stavki As Object = Nothing, Saldo As Object = Nothing
+        Dim Tekoven As Integer
+        ' The setting through a-konfigizm; the next login reads it.
+        Dim Avtomatsko = Sub(Vrednost As String) Otvori(Of WTrgP.ObrKonfigIzm)("operator", {"lozinka"}, "a-konfigizm",
+            Sub(e)
+                Vnesi(e, "txtPole", "daliavtkont")
+                Vnesi(e, "txtGolemina", "1")
+                Vnesi(e, "txtVrednost", Vrednost)
+                Vnesi(e, "txtAkcija", "D")
+                Klikni(e, "cmdObrabotka")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Avtomatsko("D")
+        Try
+            Otvori(Of WTrgP.obrKniz)("operator", {"lozinka"}, "a-azurdok",
+                Sub(e)
+                    ' Unit 2's receipt 20/3 (10 pieces at 100, VAT 18%) by the rules of group KNIZ.
+                    Tekoven = Convert.ToInt32(Procitaj("SELECT Broj_Nal FROM BrNal WHERE Sifra_Nal = 10"))
+                    Vnesi(e, "txtOrgEd", "2")
+                    Vnesi(e, "txtSifDok", "20")
+                    Vnesi(e, "txtBrDokOd", "3")
+                    VnesiDatum(e, "txtDatOd", New Date(2025, 1, 1))
+                    Klikni(e, "cmdObrabotka")
+                    Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                    Dim Dok As String = "(SELECT DokrID FROM Dokr WHERE Sifra_oe = 2 AND Sifra_dok = 20 AND Broj_dok = 3)"
+                    Stavki = Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || v.Dolzi || '/' || v.Pobaruva || ':' || g.Sifra_Nal || '/' || g.Broj_Nal AS r " &
+                                      "FROM AvtVrski v JOIN GStav g ON g.GStID = v.GStID WHERE v.DokrID = " & Dok & " ORDER BY v.RbrNalog)")
+                    Saldo = Procitaj("SELECT SUM(Dolzi - Pobaruva) FROM AvtVrski WHERE DokrID = " & Dok)
+                    Klikni(e, "cmdKraj")
+                End Sub)
+        Finally
+            Avtomatsko("N")
+        End Try
+
+        Assert.Equal("A`urirano za dokument 2/20 - 1 dokumenti vo nalog 10/" & Tekoven, Tekst)
+        Assert.Contains("EXEC sp_IznPoTarPoDok @DokrID=", Sql.Log())
+        ' Goods and input VAT owed, the supplier credited with the total, in the current journal.
+        Assert.Equal(String.Format("6600:1000/0:10/{0} 1300:180/0:10/{0} 2200:0/1180:10/{0}", Tekoven), Convert.ToString(Stavki))
+        Assert.Equal(0D, Convert.ToDecimal(Saldo))
+    End Sub
 End Class

@@ -178,3 +178,31 @@ UPDATE DDVStapki SET Datum_Od = Od_Datum, Datum_Do = '9999-12-31';
 UPDATE TipDok SET KoeKto = '2200' WHERE Sifra_dok = 20;
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
 VALUES (2, 20, 2, 'V', '2', '000002', '2025-12-20', 'Priem od dobavuvac', 'N', 1180, 180, 15);
+
+-- Automatic accounting (Konfig daliavtkont D, a-azurdok): the rules of a document group (TipDok
+-- Sif_GrDok) for a group of units (GrOrg/SGrOrg), optionally by receiving group: each rule posts
+-- one amount of the document (KojIznos) on an account, debit (DP D) or credit (P), into journal
+-- type Sifra_Nal; whether the account is a client's (DaliKupuv), per unit (DaliOrg) or by division
+-- is the account's own (Anal). The receipts (20) of group KNIZ (unit 2): goods 6600 and input VAT
+-- 1300 owed, the supplier's account of the document (Kto_OdDok D) credited with its total.
+CREATE TABLE AvtKont (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sif_GrDok NVARCHAR(10) COLLATE NOCASE,
+    Sif_GrOrg_Prima NVARCHAR(6) COLLATE NOCASE, Rbr INT, Sifra_Nal INT, Kto_Anal NVARCHAR(10), DP NCHAR(1),
+    Kumul NCHAR(1) DEFAULT 'N', FillRazl NCHAR(1) DEFAULT 'N', POsn DECIMAL(9,2) DEFAULT 0, KojIznos NVARCHAR(30),
+    Plus_Minus NCHAR(1) DEFAULT '+', OrgEd_OdPrima NCHAR(1) DEFAULT 'N', Kto_OdDok NCHAR(1) DEFAULT 'N', Knizi_VoOE NVARCHAR(10),
+    Po_Art_Kto NCHAR(1) DEFAULT 'N');
+-- Accounts of articles mapped to posting accounts per rule account (none).
+CREATE TABLE AvtKontArtMap (Kto_Anal_OdAvtKont NVARCHAR(10), Kto_Anal_Art NVARCHAR(10), Kto_Anal_Kniz NVARCHAR(10));
+CREATE TABLE IF NOT EXISTS SGrOrg (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_OE INT);
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('KNIZ', 'Knizenje magacin', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('KNIZ', 2);
+UPDATE TipDok SET Sif_GrDok = 'PRIEM' WHERE Sifra_dok = 20;
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('1300', 'DDV vo vleznite fakturi', '130'), ('6600', 'Stoki vo magacin', '660');
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok) VALUES
+    ('KNIZ', 'PRIEM', 1, 10, '6600', 'D', 'dok-netobezddv', 'N'),
+    ('KNIZ', 'PRIEM', 2, 10, '1300', 'D', 'dok-ddv', 'N'),
+    ('KNIZ', 'PRIEM', 3, 10, '2200', 'P', 'fin-iznos', 'D');
+-- Receipt 20/3 of unit 2: 10 pieces at 100 without VAT, 18% (1000 + 180).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (2, 20, 3, 'V', '2', '000002', '2200', '2025-12-21', 'Priem so avt. kontiranje', 'N', 1180, 180, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, DanDokCena, DanMagCena)
+SELECT DokrID, 2, '20', 3, 1, '2025-12-21', '001001', 'V', 10, 100, 100, 100, 100, 18, 'N', 'N' FROM Dokr WHERE Sifra_oe = 2 AND Sifra_dok = 20 AND Broj_dok = 3;

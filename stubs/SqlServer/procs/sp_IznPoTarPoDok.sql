@@ -1,0 +1,22 @@
+-- Stand-in for SQL Server: procedure sp_IznPoTarPoDok @DokrID, @ImaDanok (obrKniz.NapraviGStav):
+-- the amounts of a goods document per tax rate (POsn) that its automatic accounting rules post:
+-- at the document's price its value without tax (net of discount, prices with tax when
+-- DanDokCena D), tax (none for a type without tax, @ImaDanok N), discount and value before it, the
+-- tax by the tariff (DokDDV_Malo); at the stock price (DanMagCena) its value, tax and value with
+-- tax; at the purchase price its value.
+SELECT POsn, ROUND(SUM(Neto), 2) AS Dok_NetoBezDDV,
+       CASE WHEN @ImaDanok = 'N' THEN 0 ELSE ROUND(SUM(Neto * POsn / 100.0), 2) END AS Dok_DDV,
+       ROUND(SUM(Rabat), 2) AS Dok_Rabat, ROUND(SUM(Neto + Rabat), 2) AS DokNeto_PredRabat,
+       ROUND(SUM(Neto * POsn / 100.0), 2) AS DokDDV_Malo,
+       ROUND(SUM(Mag), 2) AS Mag_Neto, ROUND(SUM(Mag * POsn / 100.0), 2) AS Mag_DDV,
+       ROUND(SUM(Mag), 2) + ROUND(SUM(Mag * POsn / 100.0), 2) AS Mag_SoDDV, ROUND(SUM(Nab), 2) AS Mag_Nab
+FROM (SELECT IFNULL(s.POsn, 0) AS POsn,
+             IFNULL(s.Kolic, 0) * COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
+                 / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END) AS Neto,
+             IFNULL(s.Kolic, 0) * COALESCE(NULLIF(s.DokCena, 0), s.Cena, 0) * IFNULL(s.Uces, 0) / 100.0
+                 / (CASE WHEN s.DanDokCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END) AS Rabat,
+             IFNULL(s.Kolic, 0) * IFNULL(s.MagCena, 0) / (CASE WHEN s.DanMagCena = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END) AS Mag,
+             IFNULL(s.Kolic, 0) * IFNULL(s.NabCena, 0) AS Nab
+      FROM Stavr s WHERE s.DokrID = @DokrID)
+GROUP BY POsn
+ORDER BY POsn DESC;
