@@ -31,11 +31,21 @@ Public Class PregledTests
         Return Redovi
     End Function
 
-    ' Currencies (seed 94), order types (seed 10) and packaging (seed 95), each a table of its own.
+    ' Currencies (seed 94), order types (seed 10), packaging (seed 95) and the codes of seed 97:
+    ' client levels, cities, regions, account classes, synthetic accounts, account groups, markets
+    ' and customs tariff numbers, each a table of its own.
     <Theory>
     <InlineData("a-preg_krslista", "KrsLista", "978 EUR", "840 USD")>
     <InlineData("a-preg_tipnar", "TipNarac", "10 Profaktura", "55 Naracka od kupuvac")>
     <InlineData("a-pr_ambal", "KatAmb", "009501 Gajba plasticna")>
+    <InlineData("a-pr_nivo", "Nivo", "97 Maloprodazba")>
+    <InlineData("a-preg_grad", "Grad", "9700 Skopje")>
+    <InlineData("a-pregregion", "Gregion", "97 Skopski region")>
+    <InlineData("a-preg_klas", "Klas", "9 Vonbilansna evidencija")>
+    <InlineData("a-preg_sint", "Sint", "970 Vonbilansni sredstva")>
+    <InlineData("a-preg_granal", "GrAnal", "97 Vonbilansni")>
+    <InlineData("a-pregmark", "Marketi", "000097 Market Karpos")>
+    <InlineData("a-preg_cbroevi", "CBroevi", "2201100000 Mineralna voda")>
     Public Sub ListataGiPokazuvaZacuvaniteSifri(ByVal Kod As String, ByVal Tabela As String, ByVal ParamArray Sifri As String())
         Dim Redovi As String() = Pregled(Kod)
         Assert.Empty(Poraki)
