@@ -170,3 +170,22 @@ INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zao
 INSERT INTO TipPerCenVaziZa (Sifra_TipC, Sif_GrOrg, Sifra_OE) VALUES ('2', NULL, 1);
 INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
 VALUES ('2', '2026-12-01 00:00:00', '2026-12-31 00:00:00', '001001', 63, NULL, 0);
+
+-- A stored promotion for its review (a-pregl_akcii): sugar at 55, 2 % off, in December.
+INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK9', 'Dekemvriska akcija', 'D', '2026-12-01', '2026-12-31');
+INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES ('AK9', '001002', '001002', 20, 55, 2);
+
+-- Prices per group of organizational units (MaskCenGrOrg a-CenGrOrg, BazaCenGrOrg: sp_lkpCenGrOrg /
+-- sp_ZacuvajCenGrOrg; reviewed by a-ceni_po_grorged, sp_Pregl_CenGrOrg): an article's price in a
+-- group (GrOrg PL and MG of seed/91-planiranje.sql), allowed or not (Dozv), and its round price.
+CREATE TABLE CenGrOrg (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Cena DECIMAL DEFAULT 0,
+    Dozv NVARCHAR(1), CenaR DECIMAL DEFAULT 0, Ispraten NVARCHAR(1), PRIMARY KEY (Sifra_Art, Sif_GrOrg));
+-- Sugar at 61 in the shops and 58 in the warehouses.
+INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('001002', 'PL', 61, 'D', 0, ''), ('001002', 'MG', 58, 'D', 0, '');
+
+-- Margin groups per group of organizational units (MaskGrpMarza a-grpmarza, BazaGrpMarza): a margin
+-- group's name and its margin in each group of units (the articles' KatArt.Grupa_Marza).
+CREATE TABLE GrpMarza (Grupa_Marza INT, Ime_GrM NVARCHAR(100), Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Proc_Marza DECIMAL DEFAULT 0,
+    PRIMARY KEY (Grupa_Marza, Sif_GrOrg));
+-- Margin group 5, drinks: 15 % in the shops (PL).
+INSERT INTO GrpMarza (Grupa_Marza, Ime_GrM, Sif_GrOrg, Proc_Marza) VALUES (5, 'Pijalaci', 'PL', 15);
