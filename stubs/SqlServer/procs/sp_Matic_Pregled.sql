@@ -2,7 +2,7 @@
 -- @Tabela (code and name columns as the table has them). Holds OrgEd, TipDok and TipNal, the
 -- types of periodic price lists (TipPerCenovnik), the divisions of clients and articles (view
 -- MaticPregled_Podelbi, seed/93-servis.sql) as code and name
--- in the first two columns (which every reader takes, as text); any other table gives no rows.
+-- in the first two columns (which every reader takes, as text); other code tables as below.
 -- Any other code table (a-pdrugimat's lists: Nivo, Grad, Klas, Sint, KrsLista, TipNarac, KatAmb ...)
 -- answers its stored rows through its lookup view lkp_<T> (code and name in the first two columns);
 -- a table without one gets an empty lkp_<T> first, so it gives no rows and no error.
