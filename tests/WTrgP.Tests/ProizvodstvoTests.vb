@@ -601,4 +601,27 @@ Public Class ProizvodstvoTests
         Assert.Equal({"1|P|60|1|003001|500.0000"}, Redovi)
         Assert.Contains("EXEC sp_PotrosSurovini @Sifra_Oe_Tros=90, @Sifra_Oe_Pvo=90, @Sifra_Dok_Tros=50, @Sifra_Dok_Pvo=60, @Broj_DokOd=NULL, @Broj_DokDo=NULL, @Datum_Od='2025-11-13 00:00:00.000'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ZbirnaBeleskaOdOtkupotSeGledaVoIsplatnataLista()
+        Dim Tekst As String = "", Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrZbPri)(Poraki, SqlStandIn.Meni("a-obrzbpri"),
+            Sub(o)
+                ' Up to 11.11.2025: supplier 000002's intake 301/88/2 (150 l at 32) becomes note 301/2/2.
+                CType(SqlStandIn.Kontrola(o, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgIspListi)(Poraki, SqlStandIn.Meni("a-isplatni_listi"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "txtDatumDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Tabela("Sifra_Kup", "Sifra_Kup", "Sifra_Art", "Kolic", "Cena", "Iznos", "Nadomestok", "ZaIsplata")
+            End Sub)
+        ' The one question, print the documents?, answered no.
+        Assert.Single(Poraki)
+        Assert.Contains(" 2" & vbCrLf, Tekst)
+        Assert.Equal({"000002|004001|150|32|4800|240|5040"}, Redovi)
+        Assert.Contains("EXEC sp_ZacuvajDokrVoZbirni @DokrID_Orig=", Sql.Log())
+    End Sub
 End Class

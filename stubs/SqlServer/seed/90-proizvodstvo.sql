@@ -203,3 +203,12 @@ SELECT RabNalID, '003001', 500, 20, 'R1', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 F
 INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 90, d.Datum_dok, 'P' FROM Dokr d, RabNal r
 WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 60 AND d.Broj_dok = 1 AND r.Sifra_oeRab = 90 AND r.Broj_RabN = 1;
+
+-- Collective purchase notes (a-obrzbpri, ObrZbPri): supplier 000002's intake receipt 301/88/2 of
+-- 11.11.2025 (150 l of raw milk at 32), not yet in a collective note; a run up to 11.11.2025 makes
+-- it one (301/2/2).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (301, 88, 2, 'V', '2', 10, 0, '000002', '2025-11-11', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '004001', d.Sifra_Kup, 'V', 150, 32, 32, 32, 32, 5, '002', 0, 'N'
+FROM Dokr d WHERE d.Sifra_oe = 301 AND d.Sifra_dok = 88 AND d.Broj_dok = 2;

@@ -1,0 +1,3 @@
+-- Stand-in for SQL Server: procedure sp_ZacuvajDokrVoZbirni, an intake receipt @DokrID_Orig put into
+-- the collective purchase note @DokrID_Zb (a-obrzbpri, ObrZbPri): the receipt keeps the note's id.
+UPDATE Dokr SET DokrZbId = @DokrID_Zb WHERE DokrID = @DokrID_Orig;
