@@ -624,4 +624,40 @@ Public Class ProizvodstvoTests
         Assert.Equal({"000002|004001|150|32|4800|240|5040"}, Redovi)
         Assert.Contains("EXEC sp_ZacuvajDokrVoZbirni @DokrID_Orig=", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ProizvodstvoVoTekPokazuvaNedovrsenNalog()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPvoPoRabNal)(Poraki, SqlStandIn.Meni("a-proizv_votek"),
+            Sub(p)
+                ' Unit 90's orders from 11.11.2025, its stock; the default: items with 10 % or more still to make.
+                Vnesi(p, "txtOrgEdZal", "90")
+                Vnesi(p, "txtOrgEd", "90")
+                Vnesi(p, "txtOrgEdPvo", "90")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Tabela("Sifra_Art", "Grupa", "Broj_RabN", "Sifra_Art", "Planirano", "Proizvedeno", "Ostanuva", "ProcOstanuva", "Zaliha")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Order 90/2: 50 of 200 loaves made; order 90/1 is made in full and left out.
+        Assert.Equal({"003|2|003001|200.0000|50|150|75|550"}, Redovi)
+        Assert.Contains("EXEC sp_ProizvodstvoVoTek @NedProd='N', @ProcZaPrik=10, @KolkuMesta=3, @Sifra_OE_Tros=90, @Sifra_OE_Pvo=90, @Sifra_OE_Zal=90", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub ProdazbaPoBoiIGolemini()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgEvidF)(Poraki, SqlStandIn.Meni("a-prod_poboigol"),
+            Sub(p)
+                ' Shop 302 on 11.11.2025: the T-shirts sold, by colour and size (the items' lots).
+                Vnesi(p, "txtOrgEd", "302")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Tabela("Sifra_Art", "Sifra_Art", "Boja", "Golemina", "Kolic", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"006001|CRVENA|L|2|600", "006001|CRVENA|M|7|2100"}, Redovi)
+        Assert.Contains("EXEC sp_Prodazba_Boi_Golemini @Sifra_OE=302, @Koi_OE=NULL", Sql.Log())
+    End Sub
 End Class
