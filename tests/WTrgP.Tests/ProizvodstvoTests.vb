@@ -660,4 +660,31 @@ Public Class ProizvodstvoTests
         Assert.Equal({"006001|CRVENA|L|2|600", "006001|CRVENA|M|7|2100"}, Redovi)
         Assert.Contains("EXEC sp_Prodazba_Boi_Golemini @Sifra_OE=302, @Koi_OE=NULL", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub SemaNaFiksniTrosociSeZacuvuvaIPovtornoOtvora()
+        Dim Sema1 As String() = Nothing, Posle As String() = Nothing, Prasanja As Integer = 0
+        ' A question on closing (MsgKraj: drop the changes?) would be counted and answered yes.
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                SqlStandIn.Meni("a-semi_fix")()
+                Dim m As WTrgP.MaskSemiFix = Application.OpenForms.OfType(Of WTrgP.MaskSemiFix)().Single()
+                ' The stored scheme 1; a new scheme 2 of the oven's work 008002 at 4 by the leading article.
+                Vnesi(m, "txtProizSema", "1")
+                Sema1 = Redovi(m, "lstSostav", "sifart", "imesur", "cena", "nosecki")
+                Vnesi(m, "txtProizSema", "2")
+                VnesiRed(m, "lstSostav", 1, {"sifart", "cena", "nosecki"}, {"txtSifSur", "txtCena", "txtVodeckiArtikl"}, {"008002", "4", "D"})
+                Zacuvaj(m)
+                Vnesi(m, "txtProizSema", "2")
+                Posle = Redovi(m, "lstSostav", "sifart", "imesur", "cena", "nosecki")
+                m.Close()
+            End Sub, Sub(k)
+                         Prasanja += 1
+                         CType(SqlStandIn.Kontrola(k, "KopceDA"), Button).PerformClick()
+                     End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal(0, Prasanja)
+        Assert.Equal({"008001|Struja vo proizvodstvo|2.5000|N"}, Sema1)
+        Assert.Equal({"008002|Rabota na pecka|4.0000|D"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajProizvTrosFix @Proiz_Sema='2', @Sifra_art='008002', @Cena=4, @PoVodeckiArtikal='D'", Sql.Log())
+    End Sub
 End Class

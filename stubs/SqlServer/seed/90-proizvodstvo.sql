@@ -245,3 +245,12 @@ SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, v.RBr, d.Datum_dok, '00600
 FROM Dokr d, (SELECT 1 AS RBr, 3 AS Kolic, '006001 CRVENA:M' AS Lot UNION ALL SELECT 2, 2, '006001 CRVENA:L'
     UNION ALL SELECT 3, 4, '006001 CRVENA:M') v
 WHERE d.Sifra_oe = 302 AND d.Sifra_dok = 10 AND d.Broj_dok = 1;
+
+-- Semi-fixed costs (a-semi_fix, MaskSemiFix / BazaSemiFix): a scheme's cost articles (services) with
+-- their price a unit and whether it goes by the leading article; scheme 1: electricity 008001 at 2.5.
+CREATE TABLE ProizvTrosFix (Proiz_Sema NVARCHAR(10) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Cena DECIMAL(18,4),
+    PoVodeckiArtikal NVARCHAR(1));
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, MKProiz, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('008001', 'Struja vo proizvodstvo', 'kWh', '002', '000001', 'U', '', 'D', 'N', 1, 0, 0, 0, 0, 0, 0),
+    ('008002', 'Rabota na pecka', 'cas', '002', '000001', 'U', '', 'D', 'N', 1, 0, 0, 0, 0, 0, 0);
+INSERT INTO ProizvTrosFix VALUES ('1', '008001', 2.5, 'N');
