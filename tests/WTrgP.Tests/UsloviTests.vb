@@ -666,4 +666,149 @@ Public Class UsloviTests
         Assert.Equal({"2 2026-12-01 2026-12-31 001001 63 65"}, Redovi.Select(Function(r) Datumi(r)).ToArray())
         Assert.Contains("EXEC sp_PregledPerCenCeni @Sifra_TipC=2, @Datum_Od='2026-12-12", Sql.Log())
     End Sub
+
+    ''' <summary>Runs a report screen to the preview with the fields typed in order: the viewer's rows, the given columns joined.</summary>
+    Private Function Pecati(Of T As Form)(ByVal Otvori As Action, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, Otvori,
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Vnesi(p, Polinja(i), Vrednosti(i))
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As Form = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Any())
+                Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r.Cells(k).Value).Replace(".0000", "").Replace(",0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PregledNaTipoviPeriodicniCenovnici()
+        ' a-pregl_tippercen: the stored types of periodic price lists, code and name (type 1's name
+        ' another test changes).
+        Dim Redovi As String() = Pecati(Of WTrgP.PodgBezParam)(SqlStandIn.Meni("a-pregl_tippercen"), {}, {}, "Sifra_oe", "Imeorg")
+        Assert.Empty(Poraki)
+        Assert.Equal({"1", "2 Akciski ceni Centrala"}, Redovi.Select(Function(r) If(r.StartsWith("1 "), "1", r)).ToArray())
+        Assert.Contains("EXEC sp_Matic_Pregled @Tabela='TipPerCenovnik'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaDefiniraniAkcii()
+        ' a-pregl_akcii of the seeded promotion AK9: its article with quantity, price and discount.
+        Dim Redovi As String() = Pecati(Of WTrgP.PodgPreglAkcii)(SqlStandIn.Meni("a-pregl_akcii"), {"txtImeAkc"}, {"AK9"}, "Ozn_Akcija", "Sifra_Art_Osnoven", "ImeArtOsn", "Kolicina", "Cena", "Rabat")
+        Assert.Empty(Poraki)
+        Assert.Equal({"AK9 001002 Secer kristal 1kg 20 55 2"}, Redovi)
+        Assert.Contains("EXEC sp_Pregl_AkciiPromo @Sifra_Art_Paket=NULL, @Ozn_Akcija='AK9'", Sql.Log())
+    End Sub
+
+    ''' <summary>Picks a code in a code list box (as the user picks it from the list) and moves on.</summary>
+    Private Shared Sub Odberi(ByVal Ekran As Form, ByVal Ime As String, ByVal Sifra As String)
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.OpstComboBoxSoSifra)
+        Lista.Focus()
+        Lista.OdberiZapisTocnaSifra(Sifra)
+        Ekran.SelectNextControl(Lista, True, True, True, True)
+    End Sub
+
+    <Fact>
+    Public Sub UsloviPoKanalNaProdazbaSeZacuvuvaat()
+        Dim Uslovi As String() = Nothing
+        ' a-komercusltip: channel 71's conditions (none yet) open from the button; 4 % within 20
+        ' days is saved and found again on reopening.
+        Sql.VoEkran(Of WTrgP.ObrKomercUslTip)(Poraki, SqlStandIn.Meni("a-komercusltip"),
+            Sub(e)
+                Odberi(e, "lstKanalProd", "71")
+                CType(SqlStandIn.Kontrola(e, "cmdOpsti"), Button).PerformClick()
+                Dim m As Form = Application.OpenForms.OfType(Of WTrgP.MaskUslKomercPer)().Single()
+                ' The mask opens with confirming off; F5 (or the label beside it) loads the conditions again and allows it.
+                Dim Podigni = SqlStandIn.Kontrola(m, "lblPodigni")
+                Podigni.GetType().GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Podigni, {EventArgs.Empty})
+                VnesiRed(m, "lstStavki", 1, {"rok", "uces"}, {"txtRok", "txtUces"}, {"20", "4"})
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "uces")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                m.Dispose()
+                Odberi(e, "lstKanalProd", "71")
+                CType(SqlStandIn.Kontrola(e, "cmdOpsti"), Button).PerformClick()
+                m = Application.OpenForms.OfType(Of WTrgP.MaskUslKomercPer)().Single()
+                Uslovi = Redovi(m, "lstStavki", "rok", "uces")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"20|4"}, Uslovi.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Contains("@Tip_Sif_Kup='T', @Sif_Kup_Gen='71'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub CeniPoGrupiNaOrganizacioniEdinici()
+        ' a-ceni_po_grorged of the shops (PL): sugar at 61, 35.56 % over its purchase price of 45.
+        Dim Redovi As String() = Pecati(Of WTrgP.PodgCeniPoGOE)(SqlStandIn.Meni("a-ceni_po_grorged"), {"txtGOrgEd", "txtArtOd", "txtArtDo"}, {"PL", "001002", "001002"}, "Sif_GrOrg", "Sifra_Art", "ImeArt", "Cena", "Marza")
+        Assert.Empty(Poraki)
+        Assert.Equal({"PL 001002 Secer kristal 1kg 61 35.56"}, Redovi.Select(Function(r) r.Replace(",", ".")).ToArray())
+        Assert.Contains("EXEC sp_Pregl_CenGrOrg @Sif_GrOrg='PL'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub CenaPoGrupaNaOrganizacioniEdiniciSeZacuvuva()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        ' a-CenGrOrg: juice has no group prices yet; 80 typed in the warehouses' group (MG) is saved.
+        Sql.VoEkran(Of WTrgP.MaskCenGrOrg)(Poraki, SqlStandIn.Meni("a-CenGrOrg"),
+            Sub(m)
+                Vnesi(m, "txtSifArt", "002001")
+                Pred = Redovi(m, "lstCenGrOrg", "grorg", "cena")
+                Dim Red As Integer = Array.FindIndex(Pred, Function(r) r.StartsWith("MG|")) + 1
+                VnesiRed(m, "lstCenGrOrg", Red, {"cena"}, {"txtCena"}, {"80"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifArt", "002001")
+                Posle = Redovi(m, "lstCenGrOrg", "grorg", "imegr", "cena")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("MG|0", Pred.Select(Function(r) Cisto(r)))
+        Assert.Contains("MG|Magacini|80", Posle.Select(Function(r) Cisto(r)))
+        Assert.Contains("PL|Prodavnici|0", Posle.Select(Function(r) Cisto(r)))
+        Assert.Contains("EXEC sp_ZacuvajCenGrOrg @Sifra_Art='002001', @Sif_GrOrg='MG', @Cena=80", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiCenGrOrg @Sifra_art='002001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PeriodicenCenovnikSePrefrlaVoCeniteNaGrupa()
+        ' a-percen-grorg: type 2's prices of 12-15 (flour at 63) become the warehouses' (MG) prices,
+        ' which a-ceni_po_grorged then shows.
+        Sql.VoEkran(Of WTrgP.ObrPerCenGrOrg)(Poraki, SqlStandIn.Meni("a-percen-grorg"),
+            Sub(o)
+                Vnesi(o, "txtTipPerCen", "2")
+                VnesiDatum(o, "txtDatum", New Date(2026, 12, 15))
+                Vnesi(o, "txtVaziZaGrOrg", "MG")
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        Dim Redovi As String() = Pecati(Of WTrgP.PodgCeniPoGOE)(SqlStandIn.Meni("a-ceni_po_grorged"), {"txtGOrgEd", "txtArtOd", "txtArtDo"}, {"MG", "001001", "001001"}, "Sif_GrOrg", "Sifra_Art", "Cena")
+        Assert.Empty(Poraki)
+        Assert.Equal({"MG 001001 63"}, Redovi)
+        Assert.Contains("EXEC sp_PerCenGrOrg @Sifra_TipC='2', @Datum='2026-12-15", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GrupnaMarzaSeZacuvuvaPoGrupiNaOrganizacioniEdinici()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Ime As String = ""
+        ' a-grpmarza: margin group 5 (15 % in the shops, PL) gets 20 % in the warehouses (MG).
+        Sql.VoEkran(Of WTrgP.MaskGrpMarza)(Poraki, SqlStandIn.Meni("a-grpmarza"),
+            Sub(m)
+                Vnesi(m, "txtGrupa_Marza", "5")
+                Pred = Redovi(m, "lstMarzi", "grorg", "marza")
+                Dim Red As Integer = Array.FindIndex(Pred, Function(r) r.StartsWith("MG|")) + 1
+                VnesiRed(m, "lstMarzi", Red, {"marza"}, {"txtMarza"}, {"20"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtGrupa_Marza", "5")
+                Ime = SqlStandIn.Kontrola(m, "txtIme_GrM").Text
+                Posle = Redovi(m, "lstMarzi", "grorg", "marza")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Pijalaci", Ime)
+        Assert.Contains("MG|0", Pred.Select(Function(r) Cisto(r)))
+        Assert.Contains("MG|20", Posle.Select(Function(r) Cisto(r)))
+        Assert.Contains("PL|15", Posle.Select(Function(r) Cisto(r)))
+        Assert.Contains("EXEC sp_ZacuvajGrpMarza @Grupa_Marza='5', @Ime_GrM='Pijalaci', @Sif_GrOrg='MG', @Proc_Marza=20", Sql.Log())
+    End Sub
 End Class
