@@ -639,8 +639,8 @@ Public Class ProizvodstvoTests
                 Redovi = Tabela("Sifra_Art", "Grupa", "Broj_RabN", "Sifra_Art", "Planirano", "Proizvedeno", "Ostanuva", "ProcOstanuva", "Zaliha")
             End Sub)
         Assert.Empty(Poraki)
-        ' Order 90/2: 50 of 200 loaves made; order 90/1 is made in full and left out.
-        Assert.Equal({"003|2|003001|200.0000|50|150|75|550"}, Redovi)
+        ' Order 90/2: none of its 200 loaves made yet; order 90/1 is made in full and left out.
+        Assert.Equal({"003|2|003001|200.0000|0|200|100|500"}, Redovi)
         Assert.Contains("EXEC sp_ProizvodstvoVoTek @NedProd='N', @ProcZaPrik=10, @KolkuMesta=3, @Sifra_OE_Tros=90, @Sifra_OE_Pvo=90, @Sifra_OE_Zal=90", Sql.Log())
     End Sub
     <Fact>

@@ -214,8 +214,7 @@ SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '004001', 
 FROM Dokr d WHERE d.Sifra_oe = 301 AND d.Sifra_dok = 88 AND d.Broj_dok = 2;
 
 -- Production in progress (a-proizv_votek, PodgPvoPoRabNal "TekPvo"): unit 90's work order 90/2 of
--- 11.11.2025 for 200 loaves, of which the receipt 90/60/2 of the same day took in 50 (75 % still to
--- make); order 90/1 is made in full.
+-- 11.11.2025 for 200 loaves, none made yet; order 90/1 is made in full (its receipt 90/60/1).
 INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
     Pomosen, ImaDDV, FixTrosoci, Pom_Km, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan)
 VALUES (90, 2, '2025-11-11 00:00:00', '2025-11-11 00:00:00', '2025-11-12 00:00:00', 'Leb za 12.11', '', 90, '2025-11-12 00:00:00',
@@ -223,28 +222,21 @@ VALUES (90, 2, '2025-11-11 00:00:00', '2025-11-11 00:00:00', '2025-11-12 00:00:0
 INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, Proizv_EdVreme, Potros_EdVreme, Sir_Hilz, Opis_StaRab,
     Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
 SELECT RabNalID, '003001', 200, 20, 'R1', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 90 AND Broj_RabN = 2;
-INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (90, 60, 2, 'V', '2', 10, 0, '2025-11-11', 'N', 0);
-INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, KontrSer)
-SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '003001', 'V', 50, 20, 20, 20, 20, 5, '002', 0, 'N', 'R1'
-FROM Dokr d WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 60 AND d.Broj_dok = 2;
-INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
-SELECT d.DokrID, r.RabNalID, 90, d.Datum_dok, 'P' FROM Dokr d, RabNal r
-WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 60 AND d.Broj_dok = 2 AND r.Sifra_oeRab = 90 AND r.Broj_RabN = 2;
 
 -- Sales by colour and size (a-prod_poboigol, PodgEvidF "PROD"): the shop 302 sold T-shirts 006001
--- on invoice 302/10/1 of 11.11.2025; an item's colour and size are in its lot ("article colour:size").
+-- on the retail bill 302/100/1 of 11.11.2025 (no client); an item's colour and size are in its lot
+-- ("article colour:size").
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (302, 'Prodavnica konfekcija', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, MKProiz, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
     ('006001', 'Maica pamuk', 'kom', '002', '000001', 'M', 'T', 'D', 'D', 1, 200, 300, 300, 350, 350, 300);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (302, 10, 1, 'I', '1', 10, 0, '000001', '2025-11-11', 'N', 0);
+VALUES (302, 100, 1, 'I', '1', 10, 0, NULL, '2025-11-11', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, LotBr)
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, v.RBr, d.Datum_dok, '006001', d.Sifra_Kup, 'I', v.Kolic, 300, 300, 200, 200, 18, '002', 0, 'N', v.Lot
 FROM Dokr d, (SELECT 1 AS RBr, 3 AS Kolic, '006001 CRVENA:M' AS Lot UNION ALL SELECT 2, 2, '006001 CRVENA:L'
     UNION ALL SELECT 3, 4, '006001 CRVENA:M') v
-WHERE d.Sifra_oe = 302 AND d.Sifra_dok = 10 AND d.Broj_dok = 1;
+WHERE d.Sifra_oe = 302 AND d.Sifra_dok = 100 AND d.Broj_dok = 1;
 
 -- Semi-fixed costs (a-semi_fix, MaskSemiFix / BazaSemiFix): a scheme's cost articles (services) with
 -- their price a unit and whether it goes by the leading article; scheme 1: electricity 008001 at 2.5.
