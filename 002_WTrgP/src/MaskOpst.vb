@@ -141,7 +141,7 @@ Public Class MaskOpst
 
         ' The user is asked only when the standard confirm exists and the record has changes. The
         ' wording differs for a loaded record and a new one.
-        If bImaKopcePotv_STD AndAlso MojObj.CepnatObj Then
+        If bImaKopcePotv_STD AndAlso ImaIzmeni Then
             If MojObj.SostObj = SostDataObj.DefiniranOdBaza Then
                 bTekBezUs = Msg.Norrelor("ponisti-izm", DaNe.Ne)
             Else

@@ -107,6 +107,7 @@ Public Class MaskWhmSekcija
         ' them.
         txtSolsalixIme.Text = MojaSekcija.Solsalix_Ime.Trim
         txtSolsalixBarkod.Text = MojaSekcija.Solsalix_Barkod
+        If MojaSekcija.SostObj = SostDataObj.DefiniranOdBaza Then sBarKOd = MojaSekcija.Solsalix_Barkod
         txtSolsalixOpis.Text = MojaSekcija.Solsalix_Opis
         txtAktiven.Text = MojaSekcija.Solsalix_Akt
         txtXMax.Text = MojaSekcija.X_Max
@@ -225,9 +226,10 @@ Public Class MaskWhmSekcija
     End Sub
 
     Private Sub txtSolsalixBarkod_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSolsalixBarkod.Validated
-        ' The last validated barcode is also kept for the BarKod property.
-        sBarKOd = txtSolsalixBarkod.Text.Trim
-        MojaSekcija.Solsalix_Barkod = sBarKOd
+        ' The last validated barcode is also kept for the BarKod property, but not the empty field
+        ' of a screen reset after a save (Mono validates every field on closing).
+        If MojaSekcija.SostObj <> SostDataObj.Nedefiniran Then sBarKOd = txtSolsalixBarkod.Text.Trim
+        MojaSekcija.Solsalix_Barkod = txtSolsalixBarkod.Text.Trim
     End Sub
 
     Private Sub txtSolsalixOpis_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSolsalixOpis.Validated

@@ -79,6 +79,52 @@ Public Class MagacinTests
         Assert.Equal({"A-01|Regal A polica 1|2100000000019|A", "A-02|Regal A polica 2|2100000000026|A", "B-01|Regal B polica 1|2100000000033|B"}, Posle)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajWhmLokacijaSta")))
     End Sub
+    ''' <summary>
+    ''' Opens the grid of unit 1 (a-sekkonf / a-lokkonf), types D in the edit column of the first row
+    ''' and leaves the cell: the detail editor comes up as a dialog, where the new barcode and
+    ''' description are typed and saved (cmdPotv, focused first as a click does) and the dialog is
+    ''' closed. Returns the grid's rows after reloading the unit.
+    ''' </summary>
+    Private Function UrediPrvRed(Of T As Form)(ByVal Kod As String, ByVal Kolona As String, ByVal Barkod As String, ParamArray Koloni As String()) As String()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                VnesiOrgEd(m, "1")
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd)
+                Lista.OdiNaRedicaKolona(1, "edit")
+                SqlStandIn.Kontrola(m, "txtEdit").Text = "D"
+                Lista.OdiNaRedicaKolona(1, Kolona)
+                VnesiOrgEd(m, "1")
+                Posle = Redovi(m, Koloni)
+                m.Close()
+            End Sub,
+            Sub(d)
+                Vnesi(d, If(Kod = "a-sekkonf", "txtSolsalixBarkod", "txtLokacBarkod"), Barkod)
+                Vnesi(d, If(Kod = "a-sekkonf", "txtSolsalixOpis", "txtLokacOpis"), "Ladilnik")
+                d.ActiveControl = SqlStandIn.Kontrola(d, "cmdPotv")
+                CType(SqlStandIn.Kontrola(d, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Return Posle
+    End Function
+
+    <Fact>
+    Public Sub SekcijaSeUreduvaVoDetalniotEkran()
+        Dim Redovi As String() = UrediPrvRed(Of WTrgP.MaskWhmSekcija)("a-sekkonf", "id", "2000000000097", "id", "ime", "barkod")
+        ' The editor stores the section, closes, and its barcode goes back into the grid's row.
+        Assert.Empty(Poraki)
+        Assert.Contains("A|Regal A|2000000000097", Redovi)
+        Assert.Contains("EXEC sp_IzmeniWhmSekcija @Sifra_Oe='1', @Solsalix_ID='A', @Solsalix_Ime='Regal A', @Solsalix_BarKod='2000000000097', @Solsalix_Opis='Ladilnik'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub LokacijaSeUreduvaVoDetalniotEkran()
+        Dim Redovi As String() = UrediPrvRed(Of WTrgP.MaskWhmLokacija)("a-lokkonf", "lokcid", "2100000000095", "lokcid", "barkod", "sekcid")
+        Assert.Empty(Poraki)
+        Assert.Contains("A-01|2100000000095|A", Redovi)
+        Assert.Contains("@Lokac_Opis='Ladilnik'", Sql.Log())
+    End Sub
+
     ''' <summary>Runs a review screen on the grid ("Ekran") with the fields typed in order (a check box ticked by "D"): its report's rows, the columns joined.</summary>
     Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
         Dim Redovi As String() = Nothing

@@ -57,3 +57,7 @@ SELECT d.DokrID, 1, 2, d.VlIzl, '001001', CASE WHEN d.Sifra_dok = 20 THEN 50 ELS
 FROM Dokr d WHERE d.Sifra_oe = 2 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.KojaVal = 'EUR';
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
 VALUES (861, 'Izramnuvanje WMS', 10, 'IZRAMNUVANJE', 'N', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 2);
+
+-- The location editor (MaskWhmLokacija) stores a barcode other than the location's ID, as the
+-- locations above have.
+UPDATE Konfig SET wms_dozv_razl_id_bar = 'D';
