@@ -722,12 +722,12 @@ Public Class PlaniranjeTests
                 Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
                 Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
                     Where(Function(r) Convert.ToString(r("Sifra")) <> "").
-                    Select(Function(r) String.Join("|", {"Sifra", "M10", "M11", "Vkupno"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                    Select(Function(r) String.Join("|", {"Sifra", "M11", "M12", "Vkupno"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
                 Izv.Close()
             End Sub)
         Assert.Empty(Poraki)
         ' The production unit's receipt of 20 November 2025: 500 loaves of bread, the only finished product.
-        Assert.Equal({"003001|0|500|500"}, Redovi)
+        Assert.Equal({"003001|500|0|500"}, Redovi)
         Assert.Contains("EXEC sp_ZV_ProizvodstvoPoMeseci @Godina='2025', @Sifra_OE=NULL", Sql.Log())
     End Sub
     <Fact>
