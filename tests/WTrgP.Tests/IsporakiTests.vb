@@ -345,4 +345,63 @@ Public Class IsporakiTests
         Assert.Equal({"000001 001001 5", "000095 009502 3"}, Ponedelnik)
         Assert.Contains("EXEC sp_ZacuvajPlanPer @Sifra_Kup='000001', @Sifra_Obj=NULL, @Sifra_Art='001001', @Den1=5", Sql.Log())
     End Sub
+    ''' <summary>a-blok-komint: types the buyer, reads its stored state (the option checked) and
+    ''' saves Opcija when given.</summary>
+    Private Function Blokada(ByVal Kup As String, ByVal Opcija As String) As String
+        Dim Bese As String = ""
+        Sql.VoEkran(Of WTrgP.ObrBlok_1_Kom)(Poraki, SqlStandIn.Meni("a-blok-komint"),
+            Sub(e)
+                Vnesi(e, "txtSifraKup", Kup)
+                Bese = {"optMozeTek", "optMozeTrajno", "optBlokTek", "optBlokTrajno"}.First(Function(o) CType(SqlStandIn.Kontrola(e, o), RadioButton).Checked)
+                If Opcija <> "" Then
+                    CType(SqlStandIn.Kontrola(e, Opcija), RadioButton).Checked = True
+                    Klikni(e, "cmdObrabotka")
+                End If
+            End Sub)
+        Return Bese
+    End Function
+
+    <Fact>
+    Public Sub KupuvacotSeBlokiraIOdblokira()
+        Blokada("000095", "optBlokTrajno")
+        Dim Blokiran As String = Blokada("000095", "optMozeTek")
+        Dim Odblokiran As String = Blokada("000095", "")
+        ' Saving without a buyer: the screen's own message.
+        Sql.VoEkran(Of WTrgP.ObrBlok_1_Kom)(Poraki, SqlStandIn.Meni("a-blok-komint"), Sub(e) Klikni(e, "cmdObrabotka"))
+        Assert.Equal("optBlokTrajno", Blokiran)
+        Assert.Equal("optMozeTek", Odblokiran)
+        Assert.Equal({"Vnesete komintent"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Contains("EXEC sp_Blokiraj_1_Komint @Sifra_Kup='000095', @MozeIsporaka='N'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AvtomatskoBlokiranjeNaDolznikot()
+        Sql.VoEkran(Of WTrgP.ObrBlokKom)(Poraki, SqlStandIn.Meni("a-blok-kom-avt"),
+            Sub(e)
+                Vnesi(e, "txtSifraKup", "000095")
+                Vnesi(e, "txtSifraKupDo", "000096")
+                Klikni(e, "cmdObrabotka")
+            End Sub)
+        ' 000096 owes 1000 above its limit of 100: blocked for now; 000095 owes nothing.
+        Dim Dolznik As String = Blokada("000096", "")
+        Dim Drug As String = Blokada("000095", "")
+        Assert.Empty(Poraki)
+        Assert.Equal("optBlokTek", Dolznik)
+        Assert.Equal("optMozeTek", Drug)
+        Assert.Contains("EXEC sp_Blokiraj_Komint @Sifra_Kup_Od='000095', @Sifra_Kup_Do='000096'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaBlokiranjataNaKupuvacot()
+        Blokada("000095", "optBlokTek")
+        Blokada("000095", "optMozeTek")
+        Dim Denes As String = Date.Today.ToString("yyyy-MM-dd")
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgBlokKom)("a-anal_blokkom", {"txtOd", "txtDo", "txtSifraOd", "txtSifraDo"}, {Denes, Denes, "000095", "000095"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Bese").Value & ">" & r.Cells("MozeIsporaka").Value & " " & r.Cells("Avtomatski").Value)
+        Assert.Empty(Poraki)
+        ' The last two changes of the buyer, in the order made (other tests may have changed it before).
+        Assert.EndsWith(">B N", Redovi(Redovi.Length - 2))
+        Assert.Equal("000095 B>D N", Redovi.Last())
+        Assert.Contains("EXEC sp_Pregled_IstorijaBlokKom @Datum_Od='" & Denes, Sql.Log())
+    End Sub
 End Class
