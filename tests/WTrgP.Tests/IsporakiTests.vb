@@ -404,4 +404,56 @@ Public Class IsporakiTests
         Assert.Equal("000095 B>D N", Redovi.Last())
         Assert.Contains("EXEC sp_Pregled_IstorijaBlokKom @Datum_Od='" & Denes, Sql.Log())
     End Sub
+    ''' <summary>a-transnal: unit 95's order 1 of carrier 000001 carrying the first two proposed documents
+    ''' of May 2027, saved; reopened, the documents it carries (type/number).</summary>
+    Private Function TransportenNalog() As String()
+        Dim Nosi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskTransNal)(Poraki, SqlStandIn.Meni("a-transnal"),
+            Sub(m)
+                Dim Datum = Sub(Ime As String, d As Date)
+                                Dim Pole = CType(SqlStandIn.Kontrola(m, Ime), DateTimePicker)
+                                Pole.Focus()
+                                Pole.Value = d
+                                m.SelectNextControl(Pole, True, True, True, True)
+                            End Sub
+                Vnesi(m, "txtSifOE", "95")
+                Vnesi(m, "txtBroj_Trans", "1")
+                Datum("txtDatOd", New Date(2027, 5, 1))
+                Datum("txtDatDo", New Date(2027, 5, 31))
+                Klikni(m, "cmdPredl")
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For r As Integer = 1 To 2
+                    Lista.OdiNaRedicaKolona(r, "ok")
+                    SqlStandIn.Kontrola(m, "txtOK").Text = "+"
+                Next
+                Lista.OdiNaRedicaKolona(3, "ok")
+                Vnesi(m, "txtSifra_Prev", "000001")
+                Vnesi(m, "txtVozac", "Petko")
+                Datum("txtDatum_TransNal", New Date(2027, 5, 20))
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifOE", "95")
+                Vnesi(m, "txtBroj_Trans", "1")
+                Nosi = Redovi(m, "lstStavki", "ok", "sifdok", "brdok").Where(Function(r) r.StartsWith("+")).ToArray()
+            End Sub)
+        Return Nosi
+    End Function
+
+    <Fact>
+    Public Sub TransportniotNalogSeZacuvuvaIOtvora()
+        Dim Nosi As String() = TransportenNalog()
+        Assert.Empty(Poraki)
+        ' Order 1 carries the first two documents proposed on its first save: invoice 10/1 and delivery note 140/1.
+        Assert.Equal({"+|10|1", "+|140|1"}, Nosi)
+        Assert.Contains("EXEC sp_ZacuvajTransNalStav @Sifra_OE=95, @Broj_Trans=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaTransportniteNalozi()
+        TransportenNalog()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgTranspNal)("a-pregl_transpnal", {"txtOrgEd", "txtPrev", "txtDatNalOd", "txtDatNalDo"}, {"95", "000001", "2027-05-01", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & r.Cells("ImePrev").Value & " " & r.Cells("Vozac").Value & " " & Broj(r, "Toc200"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"10/1 Brz prevoz Petko 900", "140/1 Brz prevoz Petko 600"}, Redovi.Take(2).ToArray())
+        Assert.Contains("EXEC sp_PregledTransNal @Sifra_OE=95", Sql.Log())
+    End Sub
 End Class

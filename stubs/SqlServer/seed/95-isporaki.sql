@@ -138,3 +138,12 @@ CREATE TABLE IstorijaBlokKom (
 UPDATE Komint SET Limit_Dolzi = 100 WHERE Sifra_Kup = '000096';
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis)
 VALUES (95, 145, 2, 'Z-2', 10, 1, '2027-05-05', '1200', '1', '000096', 1000, 0, '2027-05-05', 15, 'Zbirna faktura');
+
+-- Transport orders (a-transnal, BazaTransNal; a-pregl_transpnal): a unit's numbered order of a
+-- carrier, vehicle and driver and the documents (DokrID) it carries.
+CREATE TABLE TransNal (
+    Sifra_OE INT, Broj_Trans INT, Vozilo NVARCHAR(30), Sifra_Vid_Voz NVARCHAR(20), Vozac NVARCHAR(50), Sifra_Prev NVARCHAR(6),
+    Datum_TransNal DATETIME, Oddalecenost INT DEFAULT 0, Krajna_Dest NVARCHAR(50), Br_istov_Mesta INT DEFAULT 0,
+    PRIMARY KEY (Sifra_OE, Broj_Trans)
+);
+CREATE TABLE TransNalStav (Sifra_OE INT, Broj_Trans INT, DokrID INT, Opis NVARCHAR(100));
