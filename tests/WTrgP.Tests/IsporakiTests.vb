@@ -456,4 +456,22 @@ Public Class IsporakiTests
         Assert.Equal({"10/1 Brz prevoz Petko 900", "140/1 Brz prevoz Petko 600"}, Redovi.Take(2).ToArray())
         Assert.Contains("EXEC sp_PregledTransNal @Sifra_OE=95", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub KarticaNaAmbalazataNaKupuvacot()
+        Dim Kart As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-kart_ambkup", {"txtKom", "txtAmb", "txtOd", "txtDo"}, {"000096", "009501", "2027-05-06", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & Broj(r, "Zadolz") & " " & Broj(r, "Razdolz") & " " & Broj(r, "PrethZadolz"))
+        Assert.Empty(Poraki)
+        ' 4 crates back on 9.5; the 10 out on 5.5 are before the period.
+        Assert.Equal({"147/1 0 4 10"}, Kart)
+        Assert.Contains("EXEC sp_Kart_Ambalaza @Sifra_Kup='000096'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AmbalazataPoOrganizacioniEdinici()
+        Dim Oe As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-zbpr_amboe", {"txtOrgEd", "txtAmb", "txtOd"}, {"95", "009501", "2027-05-31"},
+            Function(r) r.Cells("Sifra_OE").Value & " " & r.Cells("Sifra_Amb").Value & " " & Broj(r, "Izlez") & " " & Broj(r, "Vlez") & " " & Broj(r, "SostAmb"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"95 009501 10 4 6"}, Oe)
+        Assert.Contains("EXEC sp_Pregl_Ambalaza_OE", Sql.Log())
+    End Sub
 End Class
