@@ -474,4 +474,13 @@ Public Class IsporakiTests
         Assert.Equal({"95 009501 10 4 6"}, Oe)
         Assert.Contains("EXEC sp_Pregl_Ambalaza_OE", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub AmbalaznaKarticaNaKupuvacite()
+        Dim Kart As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-ambalkartkom_PP", {"txtKom", "txtOd", "txtDo"}, {"000096", "2027-05-06", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Amb").Value & " " & r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & Broj(r, "Zadolz") & " " & Broj(r, "Razdolz") & " " & Broj(r, "PrethSaldo"))
+        Assert.Empty(Poraki)
+        ' The 10 crates out on 5.5 are the balance before the period; 4 came back on 9.5.
+        Assert.Equal({"009501 147/1 0 4 10"}, Kart)
+        Assert.Contains("EXEC sp_AmbalazaPoKup @KupDob='K', @Sifra_Kup='000096'", Sql.Log())
+    End Sub
 End Class
