@@ -483,4 +483,12 @@ Public Class IsporakiTests
         Assert.Equal({"009501 147/1 0 4 10"}, Kart)
         Assert.Contains("EXEC sp_AmbalazaPoKup @KupDob='K', @Sifra_Kup='000096'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub KarticaNaAmbalazata()
+        Dim Kart As String() = Pregled(Of WTrgP.PodgKartArt)("a-kart_ambalaza", {"txtOrgEd", "txtArt", "txtKomint", "txtOd", "txtDo"}, {"95", "009501", "000096", "2027-05-01", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & r.Cells("Sifra_Kup").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"146/1 000096 0 10", "147/1 000096 4 0"}, Kart)
+        Assert.Contains("EXEC sp_stavr_kartart_kup", Sql.Log())
+    End Sub
 End Class
