@@ -491,4 +491,19 @@ Public Class IsporakiTests
         Assert.Equal({"146/1 000096 0 10", "147/1 000096 4 0"}, Kart)
         Assert.Contains("EXEC sp_stavr_kartart_kup", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub NarackaOdKomercijataZaDenot()
+        Dim Ponedelnik As String() = Pregled(Of WTrgP.PodgPlanPvoIsporaka)("a-narac_komerc", {"txtArt", "txtOd"}, {"009502", "2027-05-17"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Broj(r, "Kolic"))
+        ' Without an article the screen says so.
+        Sql.VoEkran(Of WTrgP.PodgPlanPvoIsporaka)(Poraki, SqlStandIn.Meni("a-narac_komerc"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+            End Sub)
+        ' Monday 17.5.2027: buyer 000095's standing 3 loaves of bread.
+        Assert.Equal({"000095 009502 3"}, Ponedelnik)
+        Assert.Single(Poraki)
+        Assert.Contains("EXEC sp_Nalog_Pvo @Den=1, @Sifra_art='009502'", Sql.Log())
+    End Sub
 End Class

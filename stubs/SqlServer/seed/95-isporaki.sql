@@ -147,3 +147,5 @@ CREATE TABLE TransNal (
     PRIMARY KEY (Sifra_OE, Broj_Trans)
 );
 CREATE TABLE TransNalStav (Sifra_OE INT, Broj_Trans INT, DokrID INT, Opis NVARCHAR(100));
+-- Buyer 000095 is served by direct distribution (Komint.DirDistr; a-narac_komerc asks for those).
+UPDATE Komint SET DirDistr = 'D' WHERE Sifra_Kup = '000095';
