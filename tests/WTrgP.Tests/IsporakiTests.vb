@@ -506,4 +506,13 @@ Public Class IsporakiTests
         Assert.Single(Poraki)
         Assert.Contains("EXEC sp_Nalog_Pvo @Den=1, @Sifra_art='009502'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub NalogZaIsporakaNaDenot()
+        Dim Nalog As String() = Pregled(Of WTrgP.PodgPlanPvoIsporaka)("a-plan_isp", {"txtOrgEd", "txtOd"}, {"95", "2027-05-20"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Broj(r, "Kolic"))
+        Assert.Empty(Poraki)
+        ' Order 95/55/1: 25 loaves of bread for delivery on 20.5.2027.
+        Assert.Equal({"000095 009502 25"}, Nalog)
+        Assert.Contains("EXEC sp_Nalog_Relacija @KojaFirma=", Sql.Log())
+    End Sub
 End Class
