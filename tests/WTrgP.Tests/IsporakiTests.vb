@@ -515,4 +515,14 @@ Public Class IsporakiTests
         Assert.Equal({"000095 009502 25"}, Nalog)
         Assert.Contains("EXEC sp_Nalog_Relacija @KojaFirma=", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub NalogZaProizvodstvoNaDenot()
+        Dim Nalog As String() = Pregled(Of WTrgP.PodgPlanPvoIsporaka)("a-plan_pvo", {"txtOd", "txtDate1", "txtDate2"}, {"2027-05-20", "2027-05-19 19:00", "2027-05-20 07:00"},
+            Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "PoPlan") & " " & Broj(r, "PoNarac") & " " & Broj(r, "Kolic"))
+        Assert.Empty(Poraki)
+        ' Thursday: buyer 000095's standing 3 loaves (beside what a-planper's test stored); order
+        ' 95/55/1 was not entered in the window.
+        Assert.Contains("009502 3 0 3", Nalog)
+        Assert.Contains("EXEC sp_Nalog_Proizvodstvo @Den=4", Sql.Log())
+    End Sub
 End Class
