@@ -525,4 +525,13 @@ Public Class IsporakiTests
         Assert.Contains("009502 3 0 3", Nalog)
         Assert.Contains("EXEC sp_Nalog_Proizvodstvo @Den=4", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PregledNaNedelniteNaracki()
+        Dim Naracki As String() = Pregled(Of WTrgP.PodgPrNedNarac)("a-pregl_nednar", {"txtKom"}, {"000095"},
+            Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "Den1") & " " & Broj(r, "Den4") & " " & Broj(r, "Vkupno"))
+        Assert.Empty(Poraki)
+        ' Buyer 000095: 3 loaves on Mondays and Thursdays.
+        Assert.Equal({"009502 3 3 6"}, Naracki)
+        Assert.Contains("EXEC sp_PregledPlanNarac", Sql.Log())
+    End Sub
 End Class
