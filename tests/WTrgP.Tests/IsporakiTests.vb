@@ -534,4 +534,17 @@ Public Class IsporakiTests
         Assert.Equal({"009502 3 3 6"}, Naracki)
         Assert.Contains("EXEC sp_PregledPlanNarac", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub SporedbaNaNarackiteSoIzvrsuvanjeto()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgProdVratZito)("a-spor_pvo_narac", {"txtGOrgEd", "txtArtOd", "txtArtDo", "txtOd", "txtDo"}, {"IS", "009502", "009502", "2027-05-01", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "Naraceno") & " " & Broj(r, "Izvrseno"))
+        Assert.Empty(Poraki)
+        ' Delivery notes 1 to 4 of May sent out 10 + 20 + 30 + 40 loaves; order 95/55/1 asked for 25 (and
+        ' a-obr-narac-kup's test may have added its order).
+        Assert.Single(Redovi)
+        Assert.StartsWith("009502 ", Redovi(0))
+        Assert.EndsWith(" 100", Redovi(0))
+        Assert.True(CDec(Redovi(0).Split(" "c)(1)) >= 25)
+        Assert.Contains("EXEC sp_Sporedba_Proiz_Narac @KoiOE='95, 96'", Sql.Log())
+    End Sub
 End Class
