@@ -130,14 +130,15 @@ INSERT INTO PlanPer (Sifra_Kup, Sifra_Obj, Sifra_Art, Den1, Den4) VALUES ('00009
 -- Blocking of deliveries to a buyer (Komint.MozeIsporaka: D may take deliveries, B blocked for now,
 -- N blocked for good, F never blocked automatically): each change is kept in IstorijaBlokKom
 -- (a-blok-komint, a-blok-kom-avt write it, a-anal_blokkom reviews it). Buyer 000096 owes 1000 on an
--- invoice of May 2027 above its debt limit of 100, so the automatic blocking blocks it.
+-- invoice of May 2027 above its debt limit of 100, so the automatic blocking blocks it (posted on
+-- ledger order type 95, which no other part's reports count).
 CREATE TABLE IstorijaBlokKom (
     IstID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Datum DATETIME,
     Bese NVARCHAR(1), MozeIsporaka NVARCHAR(1), Avtomatski NCHAR(1)
 );
 UPDATE Komint SET Limit_Dolzi = 100 WHERE Sifra_Kup = '000096';
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis)
-VALUES (95, 145, 2, 'Z-2', 10, 1, '2027-05-05', '1200', '1', '000096', 1000, 0, '2027-05-05', 15, 'Zbirna faktura');
+VALUES (95, 145, 2, 'Z-2', 95, 1, '2027-05-05', '1200', '1', '000096', 1000, 0, '2027-05-05', 15, 'Zbirna faktura');
 
 -- Transport orders (a-transnal, BazaTransNal; a-pregl_transpnal): a unit's numbered order of a
 -- carrier, vehicle and driver and the documents (DokrID) it carries.
