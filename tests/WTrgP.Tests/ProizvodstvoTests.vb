@@ -601,4 +601,90 @@ Public Class ProizvodstvoTests
         Assert.Equal({"1|P|60|1|003001|500.0000"}, Redovi)
         Assert.Contains("EXEC sp_PotrosSurovini @Sifra_Oe_Tros=90, @Sifra_Oe_Pvo=90, @Sifra_Dok_Tros=50, @Sifra_Dok_Pvo=60, @Broj_DokOd=NULL, @Broj_DokDo=NULL, @Datum_Od='2025-11-13 00:00:00.000'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ZbirnaBeleskaOdOtkupotSeGledaVoIsplatnataLista()
+        Dim Tekst As String = "", Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrZbPri)(Poraki, SqlStandIn.Meni("a-obrzbpri"),
+            Sub(o)
+                ' Up to 11.11.2025: supplier 000002's intake 301/88/2 (150 l at 32) becomes note 301/2/2.
+                CType(SqlStandIn.Kontrola(o, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgIspListi)(Poraki, SqlStandIn.Meni("a-isplatni_listi"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "txtDatumDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Tabela("Sifra_Kup", "Sifra_Kup", "Sifra_Art", "Kolic", "Cena", "Iznos", "Nadomestok", "ZaIsplata")
+            End Sub)
+        ' The one question, print the documents?, answered no.
+        Assert.Single(Poraki)
+        Assert.Contains(" 2" & vbCrLf, Tekst)
+        Assert.Equal({"000002|004001|150|32|4800|240|5040"}, Redovi)
+        Assert.Contains("EXEC sp_ZacuvajDokrVoZbirni @DokrID_Orig=", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub ProizvodstvoVoTekPokazuvaNedovrsenNalog()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPvoPoRabNal)(Poraki, SqlStandIn.Meni("a-proizv_votek"),
+            Sub(p)
+                ' Unit 90's orders from 11.11.2025, its stock; the default: items with 10 % or more still to make.
+                Vnesi(p, "txtOrgEdZal", "90")
+                Vnesi(p, "txtOrgEd", "90")
+                Vnesi(p, "txtOrgEdPvo", "90")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Tabela("Sifra_Art", "Grupa", "Broj_RabN", "Sifra_Art", "Planirano", "Proizvedeno", "Ostanuva", "ProcOstanuva", "Zaliha")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Order 90/2: none of its 200 loaves made yet; order 90/1 is made in full and left out.
+        Assert.Equal({"003|2|003001|200.0000|0|200|100|500"}, Redovi)
+        Assert.Contains("EXEC sp_ProizvodstvoVoTek @NedProd='N', @ProcZaPrik=10, @KolkuMesta=3, @Sifra_OE_Tros=90, @Sifra_OE_Pvo=90, @Sifra_OE_Zal=90", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub ProdazbaPoBoiIGolemini()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgEvidF)(Poraki, SqlStandIn.Meni("a-prod_poboigol"),
+            Sub(p)
+                ' Shop 302 on 11.11.2025: the T-shirts sold, by colour and size (the items' lots).
+                Vnesi(p, "txtOrgEd", "302")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 11)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Tabela("Sifra_Art", "Sifra_Art", "Boja", "Golemina", "Kolic", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"006001|CRVENA|L|2|600", "006001|CRVENA|M|7|2100"}, Redovi)
+        Assert.Contains("EXEC sp_Prodazba_Boi_Golemini @Sifra_OE=302, @Koi_OE=NULL", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub SemaNaFiksniTrosociSeZacuvuvaIPovtornoOtvora()
+        Dim Sema1 As String() = Nothing, Posle As String() = Nothing, Prasanja As Integer = 0
+        ' A question on closing (MsgKraj: drop the changes?) would be counted and answered yes.
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                SqlStandIn.Meni("a-semi_fix")()
+                Dim m As WTrgP.MaskSemiFix = Application.OpenForms.OfType(Of WTrgP.MaskSemiFix)().Single()
+                ' The stored scheme 1; a new scheme 2 of the oven's work 008002 at 4 by the leading article.
+                Vnesi(m, "txtProizSema", "1")
+                Sema1 = Redovi(m, "lstSostav", "sifart", "imesur", "cena", "nosecki")
+                Vnesi(m, "txtProizSema", "2")
+                VnesiRed(m, "lstSostav", 1, {"sifart", "cena", "nosecki"}, {"txtSifSur", "txtCena", "txtVodeckiArtikl"}, {"008002", "4", "D"})
+                Zacuvaj(m)
+                Vnesi(m, "txtProizSema", "2")
+                Posle = Redovi(m, "lstSostav", "sifart", "imesur", "cena", "nosecki")
+                m.Close()
+            End Sub, Sub(k)
+                         Prasanja += 1
+                         CType(SqlStandIn.Kontrola(k, "KopceDA"), Button).PerformClick()
+                     End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal(0, Prasanja)
+        Assert.Equal({"008001|Struja vo proizvodstvo|2.5000|N"}, Sema1)
+        Assert.Equal({"008002|Rabota na pecka|4.0000|D"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajProizvTrosFix @Proiz_Sema='2', @Sifra_art='008002', @Cena=4, @PoVodeckiArtikal='D'", Sql.Log())
+    End Sub
 End Class
