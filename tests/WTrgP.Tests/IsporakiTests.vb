@@ -345,4 +345,206 @@ Public Class IsporakiTests
         Assert.Equal({"000001 001001 5", "000095 009502 3"}, Ponedelnik)
         Assert.Contains("EXEC sp_ZacuvajPlanPer @Sifra_Kup='000001', @Sifra_Obj=NULL, @Sifra_Art='001001', @Den1=5", Sql.Log())
     End Sub
+    ''' <summary>a-blok-komint: types the buyer, reads its stored state (the option checked) and
+    ''' saves Opcija when given.</summary>
+    Private Function Blokada(ByVal Kup As String, ByVal Opcija As String) As String
+        Dim Bese As String = ""
+        Sql.VoEkran(Of WTrgP.ObrBlok_1_Kom)(Poraki, SqlStandIn.Meni("a-blok-komint"),
+            Sub(e)
+                Vnesi(e, "txtSifraKup", Kup)
+                Bese = {"optMozeTek", "optMozeTrajno", "optBlokTek", "optBlokTrajno"}.First(Function(o) CType(SqlStandIn.Kontrola(e, o), RadioButton).Checked)
+                If Opcija <> "" Then
+                    CType(SqlStandIn.Kontrola(e, Opcija), RadioButton).Checked = True
+                    Klikni(e, "cmdObrabotka")
+                End If
+            End Sub)
+        Return Bese
+    End Function
+
+    <Fact>
+    Public Sub KupuvacotSeBlokiraIOdblokira()
+        Blokada("000095", "optBlokTrajno")
+        Dim Blokiran As String = Blokada("000095", "optMozeTek")
+        Dim Odblokiran As String = Blokada("000095", "")
+        ' Saving without a buyer: the screen's own message.
+        Sql.VoEkran(Of WTrgP.ObrBlok_1_Kom)(Poraki, SqlStandIn.Meni("a-blok-komint"), Sub(e) Klikni(e, "cmdObrabotka"))
+        Assert.Equal("optBlokTrajno", Blokiran)
+        Assert.Equal("optMozeTek", Odblokiran)
+        Assert.Equal({"Vnesete komintent"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Contains("EXEC sp_Blokiraj_1_Komint @Sifra_Kup='000095', @MozeIsporaka='N'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AvtomatskoBlokiranjeNaDolznikot()
+        Sql.VoEkran(Of WTrgP.ObrBlokKom)(Poraki, SqlStandIn.Meni("a-blok-kom-avt"),
+            Sub(e)
+                Vnesi(e, "txtSifraKup", "000095")
+                Vnesi(e, "txtSifraKupDo", "000096")
+                Klikni(e, "cmdObrabotka")
+            End Sub)
+        ' 000096 owes 1000 above its limit of 100: blocked for now; 000095 owes nothing.
+        Dim Dolznik As String = Blokada("000096", "")
+        Dim Drug As String = Blokada("000095", "")
+        Assert.Empty(Poraki)
+        Assert.Equal("optBlokTek", Dolznik)
+        Assert.Equal("optMozeTek", Drug)
+        Assert.Contains("EXEC sp_Blokiraj_Komint @Sifra_Kup_Od='000095', @Sifra_Kup_Do='000096'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaBlokiranjataNaKupuvacot()
+        Blokada("000095", "optBlokTek")
+        Blokada("000095", "optMozeTek")
+        Dim Denes As String = Date.Today.ToString("yyyy-MM-dd")
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgBlokKom)("a-anal_blokkom", {"txtOd", "txtDo", "txtSifraOd", "txtSifraDo"}, {Denes, Denes, "000095", "000095"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Bese").Value & ">" & r.Cells("MozeIsporaka").Value & " " & r.Cells("Avtomatski").Value)
+        Assert.Empty(Poraki)
+        ' The last two changes of the buyer, in the order made (other tests may have changed it before).
+        Assert.EndsWith(">B N", Redovi(Redovi.Length - 2))
+        Assert.Equal("000095 B>D N", Redovi.Last())
+        Assert.Contains("EXEC sp_Pregled_IstorijaBlokKom @Datum_Od='" & Denes, Sql.Log())
+    End Sub
+    ''' <summary>a-transnal: unit 95's order 1 of carrier 000001 carrying the first two proposed documents
+    ''' of May 2027, saved; reopened, the documents it carries (type/number).</summary>
+    Private Function TransportenNalog() As String()
+        Dim Nosi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskTransNal)(Poraki, SqlStandIn.Meni("a-transnal"),
+            Sub(m)
+                Dim Datum = Sub(Ime As String, d As Date)
+                                Dim Pole = CType(SqlStandIn.Kontrola(m, Ime), DateTimePicker)
+                                Pole.Focus()
+                                Pole.Value = d
+                                m.SelectNextControl(Pole, True, True, True, True)
+                            End Sub
+                Vnesi(m, "txtSifOE", "95")
+                Vnesi(m, "txtBroj_Trans", "1")
+                Datum("txtDatOd", New Date(2027, 5, 1))
+                Datum("txtDatDo", New Date(2027, 5, 31))
+                Klikni(m, "cmdPredl")
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For r As Integer = 1 To 2
+                    Lista.OdiNaRedicaKolona(r, "ok")
+                    SqlStandIn.Kontrola(m, "txtOK").Text = "+"
+                Next
+                Lista.OdiNaRedicaKolona(3, "ok")
+                Vnesi(m, "txtSifra_Prev", "000001")
+                Vnesi(m, "txtVozac", "Petko")
+                Datum("txtDatum_TransNal", New Date(2027, 5, 20))
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifOE", "95")
+                Vnesi(m, "txtBroj_Trans", "1")
+                Nosi = Redovi(m, "lstStavki", "ok", "sifdok", "brdok").Where(Function(r) r.StartsWith("+")).ToArray()
+            End Sub)
+        Return Nosi
+    End Function
+
+    <Fact>
+    Public Sub TransportniotNalogSeZacuvuvaIOtvora()
+        Dim Nosi As String() = TransportenNalog()
+        Assert.Empty(Poraki)
+        ' Order 1 carries the first two documents proposed on its first save: invoice 10/1 and delivery note 140/1.
+        Assert.Equal({"+|10|1", "+|140|1"}, Nosi)
+        Assert.Contains("EXEC sp_ZacuvajTransNalStav @Sifra_OE=95, @Broj_Trans=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaTransportniteNalozi()
+        TransportenNalog()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgTranspNal)("a-pregl_transpnal", {"txtOrgEd", "txtPrev", "txtDatNalOd", "txtDatNalDo"}, {"95", "000001", "2027-05-01", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & r.Cells("ImePrev").Value & " " & r.Cells("Vozac").Value & " " & Broj(r, "Toc200"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"10/1 Brz prevoz Petko 900", "140/1 Brz prevoz Petko 600"}, Redovi.Take(2).ToArray())
+        Assert.Contains("EXEC sp_PregledTransNal @Sifra_OE=95", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub KarticaNaAmbalazataNaKupuvacot()
+        Dim Kart As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-kart_ambkup", {"txtKom", "txtAmb", "txtOd", "txtDo"}, {"000096", "009501", "2027-05-06", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & Broj(r, "Zadolz") & " " & Broj(r, "Razdolz") & " " & Broj(r, "PrethZadolz"))
+        Assert.Empty(Poraki)
+        ' 4 crates back on 9.5; the 10 out on 5.5 are before the period.
+        Assert.Equal({"147/1 0 4 10"}, Kart)
+        Assert.Contains("EXEC sp_Kart_Ambalaza @Sifra_Kup='000096'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AmbalazataPoOrganizacioniEdinici()
+        Dim Oe As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-zbpr_amboe", {"txtOrgEd", "txtAmb", "txtOd"}, {"95", "009501", "2027-05-31"},
+            Function(r) r.Cells("Sifra_OE").Value & " " & r.Cells("Sifra_Amb").Value & " " & Broj(r, "Izlez") & " " & Broj(r, "Vlez") & " " & Broj(r, "SostAmb"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"95 009501 10 4 6"}, Oe)
+        Assert.Contains("EXEC sp_Pregl_Ambalaza_OE", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub AmbalaznaKarticaNaKupuvacite()
+        Dim Kart As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-ambalkartkom_PP", {"txtKom", "txtOd", "txtDo"}, {"000096", "2027-05-06", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Amb").Value & " " & r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & Broj(r, "Zadolz") & " " & Broj(r, "Razdolz") & " " & Broj(r, "PrethSaldo"))
+        Assert.Empty(Poraki)
+        ' The 10 crates out on 5.5 are the balance before the period; 4 came back on 9.5.
+        Assert.Equal({"009501 147/1 0 4 10"}, Kart)
+        Assert.Contains("EXEC sp_AmbalazaPoKup @KupDob='K', @Sifra_Kup='000096'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub KarticaNaAmbalazata()
+        Dim Kart As String() = Pregled(Of WTrgP.PodgKartArt)("a-kart_ambalaza", {"txtOrgEd", "txtArt", "txtKomint", "txtOd", "txtDo"}, {"95", "009501", "000096", "2027-05-01", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & r.Cells("Sifra_Kup").Value & " " & Broj(r, "Vlez") & " " & Broj(r, "Izlez"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"146/1 000096 0 10", "147/1 000096 4 0"}, Kart)
+        Assert.Contains("EXEC sp_stavr_kartart_kup", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub NarackaOdKomercijataZaDenot()
+        Dim Ponedelnik As String() = Pregled(Of WTrgP.PodgPlanPvoIsporaka)("a-narac_komerc", {"txtArt", "txtOd"}, {"009502", "2027-05-17"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Broj(r, "Kolic"))
+        ' Without an article the screen says so.
+        Sql.VoEkran(Of WTrgP.PodgPlanPvoIsporaka)(Poraki, SqlStandIn.Meni("a-narac_komerc"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+            End Sub)
+        ' Monday 17.5.2027: buyer 000095's standing 3 loaves of bread.
+        Assert.Equal({"000095 009502 3"}, Ponedelnik)
+        Assert.Single(Poraki)
+        Assert.Contains("EXEC sp_Nalog_Pvo @Den=1, @Sifra_art='009502'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub NalogZaIsporakaNaDenot()
+        Dim Nalog As String() = Pregled(Of WTrgP.PodgPlanPvoIsporaka)("a-plan_isp", {"txtOrgEd", "txtOd"}, {"95", "2027-05-20"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Broj(r, "Kolic"))
+        Assert.Empty(Poraki)
+        ' Order 95/55/1: 25 loaves of bread for delivery on 20.5.2027.
+        Assert.Equal({"000095 009502 25"}, Nalog)
+        Assert.Contains("EXEC sp_Nalog_Relacija @KojaFirma=", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub NalogZaProizvodstvoNaDenot()
+        Dim Nalog As String() = Pregled(Of WTrgP.PodgPlanPvoIsporaka)("a-plan_pvo", {"txtOd", "txtDate1", "txtDate2"}, {"2027-05-20", "2027-05-19 19:00", "2027-05-20 07:00"},
+            Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "PoPlan") & " " & Broj(r, "PoNarac") & " " & Broj(r, "Kolic"))
+        Assert.Empty(Poraki)
+        ' Thursday: buyer 000095's standing 3 loaves (beside what a-planper's test stored); order
+        ' 95/55/1 was not entered in the window.
+        Assert.Contains("009502 3 0 3", Nalog)
+        Assert.Contains("EXEC sp_Nalog_Proizvodstvo @Den=4", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PregledNaNedelniteNaracki()
+        Dim Naracki As String() = Pregled(Of WTrgP.PodgPrNedNarac)("a-pregl_nednar", {"txtKom"}, {"000095"},
+            Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "Den1") & " " & Broj(r, "Den4") & " " & Broj(r, "Vkupno"))
+        Assert.Empty(Poraki)
+        ' Buyer 000095: 3 loaves on Mondays and Thursdays.
+        Assert.Equal({"009502 3 3 6"}, Naracki)
+        Assert.Contains("EXEC sp_PregledPlanNarac", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub SporedbaNaNarackiteSoIzvrsuvanjeto()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgProdVratZito)("a-spor_pvo_narac", {"txtGOrgEd", "txtArtOd", "txtArtDo", "txtOd", "txtDo"}, {"IS", "009502", "009502", "2027-05-01", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Art").Value & " " & Broj(r, "Naraceno") & " " & Broj(r, "Izvrseno"))
+        Assert.Empty(Poraki)
+        ' Delivery notes 1 to 4 of May sent out 10 + 20 + 30 + 40 loaves; order 95/55/1 asked for 25 (and
+        ' a-obr-narac-kup's test may have added its order).
+        Assert.Single(Redovi)
+        Assert.StartsWith("009502 ", Redovi(0))
+        Assert.EndsWith(" 100", Redovi(0))
+        Assert.True(CDec(Redovi(0).Split(" "c)(1)) >= 25)
+        Assert.Contains("EXEC sp_Sporedba_Proiz_Narac @KoiOE='95, 96'", Sql.Log())
+    End Sub
 End Class
