@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -225,6 +225,68 @@ Public Class MenadzmentTests
                 Otvorena = n.Sifra_Kup & " " & n.KojaVal & " " & n.Kurs.ToString("0.00") & " " & String.Join(",", n.MatDevNarStavki.Select(Function(st) st.StSifra_Art & "x" & st.StKolic.ToString("0") & "@" & st.StDevCena.ToString("0.00")))
             End Sub)
         Assert.Equal("000001 978 61.50 001001x5@2.00", Otvorena)
+    End Sub
+
+    <Fact>
+    Public Sub DeviznaFakturaSePecati()
+        Dim Zaglavie As String = "", Redovi As String() = Nothing
+        ' The currency invoice 94/110/1 (seed/94-menadzment.sql) printed on the screen from
+        ' a-pec_dev_fra; first number 2, which unit 94 does not have (the program says so).
+        VoMaska(Of WTrgP.PodgDevFra)("a-pec_dev_fra",
+            Sub(p)
+                Vnesi(p, Keys.Tab, "94", "110", "2")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                SqlStandIn.Kontrola(p, "txtBrDok").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " " & CDec(r.Cells("DevCena").Value).ToString("0.00") & " " & CDec(r.Cells("DevIznos").Value).ToString("0.00"))
+            End Sub)
+        Assert.Contains("Nema dok", Poraki)
+        Assert.Contains("EXEC sp_StavkiPoDevFDok @Sifra_OE=94, @Broj_DevF=1, @Sifra_Dok=110, @Sifra_Kup='000002'", Sql.Log())
+        Assert.Equal({"002001 10 0.80 8.00", "002001 4 1.50 5.40"}, Redovi)
+        ' The header: the type's title, the buyer, the salesman and the due date 30 days on.
+        Assert.Contains("INVOICE", Zaglavie)
+        Assert.Contains("Sales person: 71  Patnik Sever", Zaglavie)
+        Assert.Contains("Due on: 15.10.2025", Zaglavie)
+    End Sub
+
+    <Fact>
+    Public Sub DeviznaProfakturaSePecati()
+        Dim Zaglavie As String = "", Redovi As String() = Nothing
+        ' The currency order 94/60/1 (seed/94-menadzment.sql) printed as a pro-forma from
+        ' a-pec_devprofakt: its lines in EUR, the buyer, the date and the rate.
+        VoMaska(Of WTrgP.PodgDevFra)("a-pec_devprofakt",
+            Sub(p)
+                Vnesi(p, Keys.Tab, "94", "60", "1")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " " & CDec(r.Cells("DevIznos").Value).ToString("0.00"))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_StavkiPoDevNar @Sifra_OE=94, @Broj_DevN=1, @Sifra_Nar=60", Sql.Log())
+        Assert.Equal({"002001 5 10.00"}, Redovi)
+        Assert.Contains("Date: 10/09/2025", Zaglavie)
+        Assert.Contains("1 EUR = 61.5000 DEN", Zaglavie)
+        Assert.Contains("Contact person: 71  Patnik Sever", Zaglavie)
+    End Sub
+
+    <Fact>
+    Public Sub DeviznaKalkulacijaSePecati()
+        Dim Zaglavie As String = "", Redovi As String() = Nothing
+        ' The currency calculation 94/132/1 (seed/94-menadzment.sql) printed from a-pr_dev_kalk:
+        ' first number 2, which unit 94 does not have (the program says so); the items are the
+        ' report's second page.
+        VoMaska(Of WTrgP.PodgFraKalk)("a-pr_dev_kalk",
+            Sub(p)
+                Vnesi(p, Keys.Tab, "94", "132", "2")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                SqlStandIn.Kontrola(p, "txtBrDok").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last().Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Viewer.ShowNthPage(2)
+                Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Art").Value & " " & CDec(r.Cells("Kolic").Value).ToString("0") & " " & CDec(r.Cells("DevCena").Value).ToString("0.00") & " " & CDec(r.Cells("iznos").Value).ToString("0.00"))
+            End Sub)
+        Assert.Contains(Poraki, Function(p) p.StartsWith("NE POSTOI DEVIZNA KALKULACIJA ZA"))
+        Assert.StartsWith("DEVIZNA KALKULACIJA", Zaglavie)
+        Assert.Equal({"002001 10 0.80 8.00"}, Redovi)
     End Sub
 
     ' The report window the screen opened (closed after reading): the header and parameters the

@@ -78,3 +78,23 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT d.DokrID, 94, d.Sifra_dok, 1, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
 FROM Dokr d JOIN (SELECT 1 AS RBr, '002001' AS Art, 10 AS Kolic, 50 AS Cena) i
 WHERE d.Sifra_oe = 94 AND d.Sifra_dok IN (110, 132) AND d.Broj_dok = 1;
+-- A foreign-currency invoice of unit 94 to print (a-pec_dev_fra): type 110 number 1 of 2025-09-15 to
+-- buyer 000002 in EUR through salesman 71, due in 30 days: 10 of 002001 at 0.80 EUR and 4 of
+-- 002001 at 1.50 EUR less 10 %.
+INSERT INTO DevFra (Sifra_oe, Sifra_dok, Broj_DevF, Datum_dok, Opis, KojaVal, Kurs, Sifra_Kup, Kto, Rok_Dosp, DevIznos, Sifra_Pat)
+VALUES (94, 110, 1, '2025-09-15', 'izvoz', '978', 61.5, '000002', '1210', 30, 13.4, 71);
+INSERT INTO DevFraStavk (DevFraID, Sifra_Art, Kolic, DevCena, Uces)
+SELECT DevFraID, '002001', 10, 0.8, 0 FROM DevFra WHERE Sifra_oe = 94 AND Broj_DevF = 1
+UNION ALL SELECT DevFraID, '002001', 4, 1.5, 10 FROM DevFra WHERE Sifra_oe = 94 AND Broj_DevF = 1;
+-- A foreign-currency order of unit 94 to print as a pro-forma (a-pec_devprofakt): type 60 number 1
+-- of 2025-09-10 from buyer 000002 in EUR, 5 of 002001 at 2.00 EUR.
+INSERT INTO DevNar (Sifra_oe, Sifra_Nar, Broj_DevN, Datum_Nar, Opis, KojaVal, Kurs, Sifra_Kup, Rok_Dosp, DevIznos, Sifra_Pat)
+VALUES (94, 60, 1, '2025-09-10', 'ponuda', '978', 61.5, '000002', 15, 10, 71);
+INSERT INTO DevNarStavk (DevNarId, Sifra_Art, Kolic, DevCena, Uces)
+SELECT DevNarId, '002001', 5, 2, 0 FROM DevNar WHERE Sifra_oe = 94 AND Broj_DevN = 1;
+-- The currency calculation of unit 94's receipt above, to print (a-pr_dev_kalk): type 132 number 1,
+-- 10 of 002001 at 0.80 EUR at 61.5.
+INSERT INTO DevKalk (Sifra_oe, Sifra_Dok, Broj_kalk, Datum_dok, Opis, KojaVal, Kurs, Sifra_nal, Broj_nal, Broj_dok)
+VALUES (94, 132, 1, '2025-09-01', 'uvoz', '978', 61.5, 10, 2, 1);
+INSERT INTO DevStavk (Sifra_oe, Sifra_Dok, Broj_kalk, Sifra_Art, Kolic, DevCena, Uces, POsn, NabCena, FaktKolic)
+VALUES (94, 132, 1, '002001', 10, 0.8, 0, 5, 49.2, 10);
