@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
@@ -348,6 +348,20 @@ Public Class FinansiiTests
         Assert.Contains("EXEC sp_PodigniRazlFinDat @Sifra_OE=1, @Broj_RazlFin=3", Sql.Log())
         ' Juice written down by 40 on exit.
         Assert.Equal({"002001|Sok portokal 1l|l|0|40||0.0000"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub PreglNaRazlProdPokazuvaStavki()
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgPrMatNal = Otvori(Of WTrgP.PodgPrMatNal)(g, "a-pregl_razlprod")
+                      ' The stored retail price difference 1/1 (seed/40-analizi.sql).
+                      Vnesi(p, "txtOrgEd", "1") : Vnesi(p, "txtBrNal", "1") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PodigniRazlProdDat @Sifra_OE=1, @Broj_RazlProd=1", Sql.Log())
+        ' The juice's 48 l from 90 to 95: 240 in.
+        Assert.Equal("002001|Sok portokal 1l|l|48.0000|90.0000|95.0000|240|0|001|18.00", Redovi.Single())
     End Sub
 
     <Fact>

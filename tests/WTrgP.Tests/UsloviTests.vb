@@ -1,4 +1,4 @@
-Imports System.Data
+﻿Imports System.Data
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -391,6 +391,69 @@ Public Class UsloviTests
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_ZacuvajRazlFin @Sifra_oe=1, @Broj_RazlFin=" & Broj, Sql.Log())
         Assert.Equal({"002001|25|0"}, Posle.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub RazlikaVoProdazbaSeZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = "", Posle As String() = Nothing
+        ' Unit 94's retail price of 002001 goes from 50 to 55 for 10 l: the difference is the
+        ' quantity times the price change.
+        Sql.VoEkran(Of WTrgP.MaskRazlProd)(Poraki, SqlStandIn.Meni("a-vnes_razlprod"),
+            Sub(m)
+                Vnesi(m, "txtSifOE", "94")
+                Broj = SqlStandIn.Kontrola(m, "txtBrDok").Text
+                Vnesi(m, "txtBrDok", Broj)
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For Each kp In {({"sifart", "txtSifArt", "002001"}), ({"kolic", "txtKolic", "10"}), ({"staracena", "txtStaraCena", "50"}), ({"novacena", "txtNovaCena", "55"})}
+                    Lista.OdiNaRedicaKolona(1, kp(0))
+                    Vnesi(m, kp(1), kp(2))
+                Next
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifOE", "94")
+                Vnesi(m, "txtBrDok", Broj)
+                Posle = Redovi(m, "lstStavki", "sifart", "kolic", "staracena", "novacena", "vlez").Select(Function(r) Cisto(r)).ToArray()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_ZacuvajRazlProd @Sifra_oe=94, @Broj_RazlProd=" & Broj & ", @VlIzl='V', @Iznos_Razl=50", Sql.Log())
+        Assert.Equal({"002001|10|50|55|50"}, Posle)
+        ' The same item in the financial-only screen with both an increase and a decrease is
+        ' refused with the program's message, and nothing is written.
+        Sql.VoEkran(Of WTrgP.MaskRazlProd)(Poraki, SqlStandIn.Meni("a-vnes_razlprod_fin"),
+            Sub(m)
+                Vnesi(m, "txtSifOE", "94")
+                Vnesi(m, "txtBrDok", SqlStandIn.Kontrola(m, "txtBrDok").Text)
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For Each kp In {({"sifart", "txtSifArt", "002001"}), ({"vlez", "txtVlez", "5"}), ({"izlez", "txtIzlez", "3"})}
+                    Lista.OdiNaRedicaKolona(1, kp(0))
+                    Vnesi(m, kp(1), kp(2))
+                Next
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Assert.Contains(Poraki, Function(p) p.StartsWith("Ne moze istovremeno da se knizi na VLEZ i IZLEZ"))
+        Assert.DoesNotContain("@VlIzl='I', @Iznos_Razl=3", Sql.Log())
+    End Sub
+
+    ' The analytics of the stored differences of unit 1, one document by its number: the retail
+    ' price difference 1 (seed/40-analizi.sql) and the financial difference 3 (seed/92-uslovi.sql).
+    <Theory>
+    <InlineData("a-anal_razlprod", "1", "Broj_RazlProd Sifra_Art Kolic StaraCena NovaCena Vlez Izlez", "1 002001 48 90 95 240 0")>
+    <InlineData("a-anal_finrazl", "3", "Broj_RazlFin Sifra_Art Vlez Izlez", "3 002001 0 40")>
+    Public Sub AnalitikaNaRazliki(ByVal Kod As String, ByVal Broj As String, ByVal Koloni As String, ByVal Red As String)
+        Dim Rezultat As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgFinRazl)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                Vnesi(p, "txtBrOd", Broj)
+                Vnesi(p, "txtBrDo", Broj)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGridView = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().Single()
+                Rezultat = Mreza.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join(" ", Koloni.Split(" "c).Select(Function(k) If(TypeOf r.Cells(k).Value Is Decimal, CDec(r.Cells(k).Value).ToString("0.##"), Convert.ToString(r.Cells(k).Value))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({Red}, Rezultat)
     End Sub
 
     ''' <summary>Types a date into a date field and moves on, so that its Validated handler takes it.</summary>
