@@ -365,6 +365,21 @@ Public Class FinansiiTests
     End Sub
 
     <Fact>
+    Public Sub PreglNaPocetniNabavniCeni()
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgPecKonsig = Otvori(Of WTrgP.PodgPecKonsig)(g, "a-pregpoc_nabC")
+                      ' The mistake: the review asked for without a unit.
+                      Kopce(p, "cmdPrikazi")
+                      ' Unit 94's opening purchase prices (seed/92-uslovi.sql).
+                      Vnesi(p, "txtOrgEd", "94") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
+        Assert.Contains("EXEC sp_PreglPocNabCeni @Sifra_OE=94", Sql.Log())
+        Assert.Contains("94|001001|Brasno T-400 1kg|kg|30.0000|12/01/2026 00:00:00", Redovi)
+    End Sub
+
+    <Fact>
     Public Sub VirmanSeZacuvuvaOtvoraIPecati()
         ' The installation's slip settings beside the program: Pret.xml the printer and the ordering
         ' party 000001, Virmani.xml the layout of the four forms (PP10, PP30, PP40, PP50).

@@ -456,6 +456,25 @@ Public Class UsloviTests
         Assert.Equal({Red}, Rezultat)
     End Sub
 
+    <Fact>
+    Public Sub PocetnaNabavnaCenaSeZacuvuvaIOtvora()
+        Dim Otvorena As String = ""
+        ' Unit 94's opening purchase price of 002001: 48, saved and found again on reopening.
+        Sql.VoEkran(Of WTrgP.MaskPocNabCeni)(Poraki, SqlStandIn.Meni("a-pocnabceni"),
+            Sub(m)
+                Vnesi(m, "txtSifra_Oe", "94")
+                Vnesi(m, "txtSifra_Art", "002001")
+                Vnesi(m, "txtNabCena", "48")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra_Oe", "94")
+                Vnesi(m, "txtSifra_Art", "002001")
+                Otvorena = SqlStandIn.Kontrola(m, "txtNabCena").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_ZacuvajPocNabCeni @Sifra_Oe='94', @Sifra_Art='002001', @NabCena=48", Sql.Log())
+        Assert.Equal("48", Cisto(Otvorena))
+    End Sub
+
     ''' <summary>Types a date into a date field and moves on, so that its Validated handler takes it.</summary>
     Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Pole As String, ByVal Datum As Date)
         Dim k As DateTimePicker = CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker)

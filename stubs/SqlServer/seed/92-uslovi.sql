@@ -189,3 +189,9 @@ CREATE TABLE GrpMarza (Grupa_Marza INT, Ime_GrM NVARCHAR(100), Sif_GrOrg NVARCHA
     PRIMARY KEY (Grupa_Marza, Sif_GrOrg));
 -- Margin group 5, drinks: 15 % in the shops (PL).
 INSERT INTO GrpMarza (Grupa_Marza, Ime_GrM, Sif_GrOrg, Proc_Marza) VALUES (5, 'Pijalaci', 'PL', 15);
+
+-- Opening purchase prices per unit and article (MaskPocNabCeni, a-pocnabceni; the review
+-- a-pregpoc_nabC: sp_PreglPocNabCeni): the price and the date it was set.
+CREATE TABLE PocNabCeni (Sifra_Oe INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, NabCena DECIMAL DEFAULT 0, Datum_Dok DATETIME,
+    PRIMARY KEY (Sifra_Oe, Sifra_Art));
+INSERT INTO PocNabCeni VALUES (94, '001001', 30, '2026-12-01');
