@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
@@ -1023,6 +1023,39 @@ Public Class PostavkiTests
         Assert.Equal(1000L + Tekoven, Convert.ToInt64(Nalog))
         Assert.Equal(1180D, Convert.ToDecimal(Pobaruva))
     End Sub
+    <Fact>
+    Public Sub FinansiskiteRazlikiSeKniziIOtvoraat()
+        Dim Tekst As New List(Of String), Stavki As Object = Nothing, PoOtvoranje As Object = Nothing
+        Dim Tekoven As Integer
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrKnizRazlFin)("operator", {"lozinka"}, "a-obr-kniz-razl-fin",
+            Sub(e)
+                ' Opening the differences of more than one month is refused with the program's message.
+                VnesiDatum(e, "txtDatOd", New Date(2026, 11, 1))
+                VnesiDatum(e, "txtDatDo", New Date(2026, 12, 31))
+                Vnesi(e, "txtOrgEd", "2")
+                Klikni(e, "cmdOtv")
+                ' Unit 2's difference 2/5 (seed/92-uslovi.sql) into December's journal of type 10,
+                ' then once more: nothing is left to post.
+                VnesiDatum(e, "txtDatOd", New Date(2026, 12, 1))
+                Tekoven = Convert.ToInt32(Procitaj("SELECT MAX(Broj_Nal) FROM Nalozi WHERE Sifra_Nal = 10 AND Datum_Nal LIKE '2026-12%'"))
+                Vnesi(e, "txtBrNal", Tekoven.ToString())
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim())
+                Stavki = Procitaj("SELECT GROUP_CONCAT(Kto_Anal || ':' || Dolzi || '/' || Pobaruva || ':' || Sifra_Nal || '/' || Broj_Nal, ' ') FROM GStav WHERE Opis = '2/5'")
+                Klikni(e, "cmdObrabotka")
+                Tekst.Add(Convert.ToString(Procitaj("SELECT COUNT(*) FROM GStav WHERE Opis = '2/5'")))
+                ' Opened again: its journal lines are taken out and it can be posted anew.
+                Klikni(e, "cmdOtv")
+                PoOtvoranje = Procitaj("SELECT COUNT(*) FROM GStav WHERE Opis = '2/5'")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("NE MOZE DA SE OTVARAAT RAZLIKI ZA POVEKE OD 1 MESEC"))
+        Assert.Equal("A`urirano za org. 2 -  vo nalog 10/" & Tekoven, Tekst(0))
+        Assert.Equal("6600:120/0:10/" & Tekoven & " 6690:0/120:10/" & Tekoven, Convert.ToString(Stavki))
+        Assert.Equal("2", Tekst(1))
+        Assert.Equal(0L, Convert.ToInt64(PoOtvoranje))
+    End Sub
+
     <Fact>
     Public Sub AvtomatskotoKontiranjeKniziUramnotezeniStavki()
         Dim Tekst As String = "", Stavki As Object = Nothing, Saldo As Object = Nothing

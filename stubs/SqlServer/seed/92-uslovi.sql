@@ -195,3 +195,13 @@ INSERT INTO GrpMarza (Grupa_Marza, Ime_GrM, Sif_GrOrg, Proc_Marza) VALUES (5, 'P
 CREATE TABLE PocNabCeni (Sifra_Oe INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, NabCena DECIMAL DEFAULT 0, Datum_Dok DATETIME,
     PRIMARY KEY (Sifra_Oe, Sifra_Art));
 INSERT INTO PocNabCeni VALUES (94, '001001', 30, '2026-12-01');
+
+-- Posting the financial differences (a-obr-kniz-razl-fin, ObrKnizRazlFin: the rules of document
+-- group DFF): the goods account 6600 debited and the price-difference account 6690 credited with
+-- a document's total, for the units of group KNIZ (unit 2). Unit 2's difference 2/5 of 2026-12-10:
+-- flour written up by 120.
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('6690', 'Razliki vo cena na stoki', '669');
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos) VALUES
+    ('KNIZ', 'DFF', 1, 10, '6600', 'D', 'razl'), ('KNIZ', 'DFF', 2, 10, '6690', 'P', 'razl');
+INSERT INTO RazlFin (Sifra_oe, Broj_RazlFin, VlIzl, Iznos_Razl, Datum_Dok, Sifra_Art, PTar, POsn)
+VALUES (2, 5, 'V', 120, '2026-12-10', '001001', '002', 5);
