@@ -475,6 +475,29 @@ Public Class UsloviTests
         Assert.Equal("48", Cisto(Otvorena))
     End Sub
 
+    <Fact>
+    Public Sub ProsecnaCenaDavaFinansiskaRazlika()
+        Dim Stavki As String() = Nothing
+        ' Unit 92's November 2024 (seed/92-uslovi.sql): 001002 came in at 40 and 50 and went out at
+        ' 40; at the average of 45 the goods sent out cost 50 more, which the program hands to a new
+        ' financial difference (a-vnes_finrazl) as an exit.
+        Sql.VoEkran(Of WTrgP.ObrFinRazl)(Poraki, SqlStandIn.Meni("a-upr_kart"),
+            Sub(o)
+                Vnesi(o, "txtOrgEd", "92")
+                VnesiDatum(o, "txtPocDat", New Date(2024, 11, 1))
+                VnesiDatum(o, "txtKrDat", New Date(2024, 11, 30))
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                Dim m As WTrgP.MaskFinRazl = o.MdiParent.MdiChildren.OfType(Of WTrgP.MaskFinRazl)().Single()
+                Vnesi(m, "txtSifOE", "92")
+                Vnesi(m, "txtBrDok", SqlStandIn.Kontrola(m, "txtBrDok").Text)
+                Stavki = Redovi(m, "lstStavki", "sifart", "vlez", "izlez").Select(Function(r) Cisto(r)).ToArray()
+                m.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_NajdiFinRazl @Sifra_Oe='92', @Sifra_Art_Od=NULL, @Sifra_Art_Do=NULL, @Datum_Poc=NULL, @Datum_Od='2024-11-01", Sql.Log())
+        Assert.Equal({"001002|0|50"}, Stavki)
+    End Sub
+
     ''' <summary>Types a date into a date field and moves on, so that its Validated handler takes it.</summary>
     Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Pole As String, ByVal Datum As Date)
         Dim k As DateTimePicker = CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker)

@@ -205,3 +205,16 @@ INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIzno
     ('KNIZ', 'DFF', 1, 10, '6600', 'D', 'razl'), ('KNIZ', 'DFF', 2, 10, '6690', 'P', 'razl');
 INSERT INTO RazlFin (Sifra_oe, Broj_RazlFin, VlIzl, Iznos_Razl, Datum_Dok, Sifra_Art, PTar, POsn)
 VALUES (2, 5, 'V', 120, '2026-12-10', '001001', '002', 5);
+
+-- The average purchase price over a period (ObrFinRazl, a-upr_kart: SP_NajdiFinRazl): unit 92
+-- received 10 kg of 001002 at 40 and 10 at 50 in November 2024 and sent out 10 at 40, so the goods
+-- sent out cost 50 more at the average of 45.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (92, 'Prosecni ceni', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (92, 20, 1, 'V', '2', 10, 1, '2024-11-02', 'N', 0), (92, 20, 2, 'V', '2', 10, 1, '2024-11-05', 'N', 0),
+       (92, 10, 1, 'I', '1', 10, 1, '2024-11-10', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT DokrID, 92, Sifra_dok, Broj_dok, 1, Datum_dok, '001002', VlIzl, 10, CASE Broj_dok WHEN 2 THEN 50 ELSE 40 END,
+       CASE Broj_dok WHEN 2 THEN 50 ELSE 40 END, CASE Broj_dok WHEN 2 THEN 50 ELSE 40 END, CASE Broj_dok WHEN 2 THEN 50 ELSE 40 END, 5, '002', 0, 'N'
+FROM Dokr WHERE Sifra_oe = 92;
