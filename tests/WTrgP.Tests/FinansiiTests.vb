@@ -306,6 +306,28 @@ Public Class FinansiiTests
     End Sub
 
     <Fact>
+    Public Sub IsplatnicaIZbirenKasovPregled()
+        Dim Isplatnica As List(Of String) = Nothing, Zbiren As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                      ' A payout of the cash book 30 in its statement 1: goods bought for 250 in cash.
+                      Vnesi(k, "txtSifNal", "30") : Vnesi(k, "txtPI", "I") : Vnesi(k, "txtBrDok", Nothing) : Vnesi(k, "txtBrNal", "1")
+                      Dim Broj As String = SqlStandIn.Kontrola(k, "txtBrDok").Text
+                      Vnesi(k, "txtKto", "6600") : Vnesi(k, "txtIznos", "250") : Vnesi(k, "txtOpis", "Kupena stoka") : Kopce(k, "cmdPotv")
+                      ' Its payout slip (a-kasa_primi): first without the number (the program asks for it).
+                      Dim p As WTrgP.PodgBlagajna = Otvori(Of WTrgP.PodgBlagajna)(g, "a-kasa_primi")
+                      Vnesi(p, "txtTipNal", "30") : Vnesi(p, "txtkasa", "I") : Kopce(p, "cmdPrikazi")
+                      Vnesi(p, "txtBrNal", Broj) : Vnesi(p, "txtBrNalDo", Broj) : Kopce(p, "cmdPrikazi") : Isplatnica = Izvestaj()
+                      ' The summary of the cash statement 30/1 (a-zb_kaspregl) on the goods account.
+                      Dim z As WTrgP.PodgBlagajna = Otvori(Of WTrgP.PodgBlagajna)(g, "a-zb_kaspregl")
+                      Vnesi(z, "txtTipNal", "30") : Vnesi(z, "txtBrNal", "1") : Vnesi(z, "txtKto", "6600") : Kopce(z, "cmdPrikazi") : Zbiren = Izvestaj()
+                  End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vneseno broj na dokument"))
+        Assert.Contains(Isplatnica, Function(r) r.Contains("|I|") AndAlso r.Contains("|6600|") AndAlso r.Contains("Kupena stoka") AndAlso r.EndsWith("|250"))
+        Assert.Equal({"6600|Stoki vo magacin|0|250|1|1"}, Zbiren.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub IzvodIsplataNaDobavuvac()
         Dim Redovi As List(Of String) = Nothing
         Dim Otvoreni As New List(Of String)
