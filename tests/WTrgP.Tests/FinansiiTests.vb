@@ -306,8 +306,8 @@ Public Class FinansiiTests
     End Sub
 
     <Fact>
-    Public Sub IsplatnicaIZbirenKasovPregled()
-        Dim Isplatnica As List(Of String) = Nothing, Zbiren As List(Of String) = Nothing
+    Public Sub IsplatnicaZbirenKasovPregledIAnaliza()
+        Dim Isplatnica As List(Of String) = Nothing, Zbiren As List(Of String) = Nothing, Analiza As List(Of String) = Nothing
         VoProgram(Sub(g)
                       Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
                       ' A payout of the cash book 30 in its statement 1: goods bought for 250 in cash.
@@ -321,10 +321,17 @@ Public Class FinansiiTests
                       ' The summary of the cash statement 30/1 (a-zb_kaspregl) on the goods account.
                       Dim z As WTrgP.PodgBlagajna = Otvori(Of WTrgP.PodgBlagajna)(g, "a-zb_kaspregl")
                       Vnesi(z, "txtTipNal", "30") : Vnesi(z, "txtBrNal", "1") : Vnesi(z, "txtKto", "6600") : Kopce(z, "cmdPrikazi") : Zbiren = Izvestaj()
+                      ' The analytics of the cash book (a-anal_kasovi) on that account, grouped by account.
+                      Dim a As WTrgP.PodgAnalKasovi = Otvori(Of WTrgP.PodgAnalKasovi)(g, "a-anal_kasovi")
+                      Vnesi(a, "txtTipNal", "30") : Vnesi(a, "txtKto", "6600")
+                      CType(SqlStandIn.Kontrola(a, "optPoKonto"), RadioButton).Checked = True
+                      CType(SqlStandIn.Kontrola(a, "chGrup"), CheckBox).Checked = True
+                      Kopce(a, "cmdPrikazi") : Analiza = Izvestaj()
                   End Sub)
         Assert.Contains(Poraki, Function(p) p.Contains("Nema vneseno broj na dokument"))
         Assert.Contains(Isplatnica, Function(r) r.Contains("|I|") AndAlso r.Contains("|6600|") AndAlso r.Contains("Kupena stoka") AndAlso r.EndsWith("|250"))
         Assert.Equal({"6600|Stoki vo magacin|0|250|1|1"}, Zbiren.ToArray())
+        Assert.Equal({"6600||||||6600|||||0|250"}, Analiza.ToArray())
     End Sub
 
     <Fact>
