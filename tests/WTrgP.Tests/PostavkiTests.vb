@@ -1057,6 +1057,30 @@ Public Class PostavkiTests
     End Sub
 
     <Fact>
+    Public Sub BlagajnickiotIzvestajSeKniziVoGlavnataKniga()
+        Dim Tekst As String = "", Povtorno As String = "", Stavki As Object = Nothing, Zatvoren As Object = Nothing
+        ' The cash statement 31/1 (seed/30-finansii.sql) posted: the buyer's account credited, the
+        ' goods account debited and the cash account 1020 with both sums; the statement is closed.
+        ' The same once more: the statement is closed already (the program says so).
+        Otvori(Of WTrgP.ObrKnizBlag)("operator", {"lozinka"}, "a-knzblag",
+            Sub(e)
+                Vnesi(e, "txtSifNal", "31")
+                Vnesi(e, "txtBrNal", "1")
+                Klikni(e, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                Stavki = Procitaj("SELECT GROUP_CONCAT(Kto_Anal || ':' || Dolzi || '/' || Pobaruva, ' ') FROM (SELECT * FROM GStav WHERE Sifra_Nal = 31 AND Broj_Nal = 1 ORDER BY RbrNalog)")
+                Zatvoren = Procitaj("SELECT Sts_Kniz FROM Nalozi WHERE Sifra_Nal = 31 AND Broj_Nal = 1")
+                Klikni(e, "cmdObrabotka")
+                Povtorno = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Assert.StartsWith("Vneseni 3 stavki vo nalog 31/1", Tekst)
+        Assert.Equal("1200:0/500 6600:200/0 1020:500/200", Convert.ToString(Stavki))
+        Assert.Equal("D", Convert.ToString(Zatvoren))
+        Assert.Equal("Proknal", Povtorno)
+    End Sub
+
+    <Fact>
     Public Sub AvtomatskotoKontiranjeKniziUramnotezeniStavki()
         Dim Tekst As String = "", Stavki As Object = Nothing, Saldo As Object = Nothing
         Dim Tekoven As Integer

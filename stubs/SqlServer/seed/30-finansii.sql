@@ -300,3 +300,12 @@ INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, B
 INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev) VALUES (22, 21, 1180, 1180);
 CREATE TABLE StaOdobr (AnID_Odob INT, AnID_Fak INT, POsn DECIMAL(9,2) DEFAULT 0, Proc_Odobr DECIMAL(9,2) DEFAULT 0,
     Iznos_Fra DECIMAL(18,2) DEFAULT 0, AnID_Upl INT);
+
+-- A second cash book (31) whose statement 31/1 of 2026-12-02 is posted into the general ledger
+-- (a-knzblag, ObrKnizBlag): buyer 000001 paid in 500 on its account 1200, goods for 200 were paid
+-- out on 6600.
+INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok, NorrelorDanokDev, Kto_Blag, Kto_Anal_Def_Blag)
+VALUES (31, 'Blagajna 2', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (31, 1, '2026-12-02');
+INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, Broj_Nal, Dod_Datum, Kto_Anal, Sifra_Kup, Dolzi, Pobaruva, Opis, Sifra_OE)
+VALUES (31, 'P', 1, 1, '2026-12-02', '1200', '000001', 500, 0, 'Uplata', 1), (31, 'I', 2, 1, '2026-12-02', '6600', NULL, 0, 200, 'Stoka', 1);
