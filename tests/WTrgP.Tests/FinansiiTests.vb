@@ -335,6 +335,26 @@ Public Class FinansiiTests
     End Sub
 
     <Fact>
+    Public Sub DeviznaBlagajnaZapis()
+        Dim Kurs As String = "", Denari As String = ""
+        VoProgram(Sub(g)
+                      Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-devkasa")
+                      ' A payout from the cash book 30 in its statement 1 for a price difference; the mistake: saved
+                      ' without the currency. Then 10 EUR at the listed rate.
+                      Vnesi(k, "txtSifNal", "30") : Vnesi(k, "txtPI", "I") : Vnesi(k, "txtBrDok", Nothing) : Vnesi(k, "txtBrNal", "1")
+                      Vnesi(k, "txtKto", "6690") : Vnesi(k, "txtOpis", "Razlika vo EUR")
+                      Kopce(k, "cmdPotv")
+                      Vnesi(k, "txtSifVal", "978") : Vnesi(k, "txtIznos", "10")
+                      Kurs = SqlStandIn.Kontrola(k, "txtKurs").Text : Denari = SqlStandIn.Kontrola(k, "txtIznDenZaDevDok").Text
+                      Kopce(k, "cmdPotv")
+                  End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn valuta"))
+        ' The rate of the day against the base currency, and the denars at it.
+        Assert.Equal({"61.5", "615"}, {Kurs, Denari})
+        Assert.Contains("@Kto_Anal='6690', @Sifra_Kup=NULL, @Dolzi=0, @Pobaruva=615, @Dev_Dolzi=0, @Dev_Pobar=10, @Kurs=61.5, @KojaVal='978'", Sql.Log())
+    End Sub
+
+    <Fact>
     Public Sub IzvodIsplataNaDobavuvac()
         Dim Redovi As List(Of String) = Nothing
         Dim Otvoreni As New List(Of String)

@@ -31,6 +31,8 @@ CREATE VIEW lkp_KrsLista AS SELECT SImeVal AS Sifra, ImeVal AS Ime, '' AS Ime2 F
 CREATE VIEW Matic_KrsLista AS SELECT k.*, k.SImeVal AS Kluc FROM KrsLista k;
 CREATE TABLE KrsVaznost (Datum DATETIME, SImeVal INT, KursKupoven DECIMAL, KursProdazen DECIMAL, KursSreden DECIMAL, KursPazaren DECIMAL);
 INSERT INTO KrsVaznost VALUES ('2026-10-01', 978, 61.3, 61.7, 61.5, 61.5), ('2026-10-01', 840, 56.8, 57.2, 57.0, 57.0);
+-- The base currency of the cash books' records (Konfig sif_osn_val, by default 001, the denar) at 1.
+INSERT INTO KrsVaznost VALUES ('2026-01-01', 1, 1, 1, 1, 1);
 -- The foreign-currency invoice (a-devfri: BazaDevFra): its header (DevFra, keyed by unit, type,
 -- number and by DevFraID) and items in the currency (DevFraStavk); its material document is the
 -- ordinary outgoing Dokr/Stavr one the screen stores beside it.
