@@ -1,0 +1,28 @@
+-- Stand-in for SQL Server: procedure sp_Pregled_RPopis (a-kusok_visok_popis, a-zaliha_popis,
+-- the shortage / surplus documents of a-zpopis): the processed count of a unit (@Sifra_OE, or the
+-- units of group @Grupa_OrgEd) on day @Datum, per article counted and book quantity, the price,
+-- the values and the difference. @KusokVisok keeps K short, V over, T equal rows (any of the
+-- letters given; NULL or blank all); articles @Sifra_art_Od..@Sifra_art_Do, group, subgroup.
+SELECT c.*, c.Popis - c.KnigSost AS Razlika,
+       CASE WHEN c.Popis < c.KnigSost THEN c.KnigSost - c.Popis ELSE 0 END AS Kusok,
+       CASE WHEN c.Popis > c.KnigSost THEN c.Popis - c.KnigSost ELSE 0 END AS Visok,
+       round(c.Popis * c.Cena, 2) AS VrPopis, round(c.KnigSost * c.Cena, 2) AS VrZaliha,
+       CASE WHEN c.Popis < c.KnigSost THEN round((c.KnigSost - c.Popis) * c.Cena, 2) ELSE 0 END AS VrKusok,
+       CASE WHEN c.Popis > c.KnigSost THEN round((c.Popis - c.KnigSost) * c.Cena, 2) ELSE 0 END AS VrVisok
+FROM (
+    SELECT p.IDPopis, p.Sifra_Oe AS Sifra_OE, IFNULL(o.ImeOrg, '') AS ImeOrg, p.Datum, r.Sifra_art AS Sifra_Art,
+           IFNULL(k.ImeArt, '') AS ImeArt, IFNULL(k.EdMera, '') AS EdMera, k.Sifra_Podg, g.Sifra_Gr,
+           r.Popis, r.KnigSost, r.Cena, IFNULL(r.DanCena, 'N') AS DanCena, IFNULL(r.POsn, 0) AS POsn,
+           IFNULL(r.Sifra_Tar, '') AS Sifra_Tar, r.KontrSer, r.Sifra_Boja, r.Sifra_Velic
+    FROM RPopis r JOIN Popis p ON p.IDPopis = r.IDPopis
+         LEFT JOIN KatArt k ON k.Sifra_Art = r.Sifra_art LEFT JOIN Podgrupi g ON g.Sifra_Podg = k.Sifra_Podg
+         LEFT JOIN OrgEd o ON o.Sifra_OE = p.Sifra_Oe
+    WHERE (p.Sifra_Oe = @Sifra_OE OR (@Sifra_OE IS NULL AND p.Sifra_Oe IN (SELECT Sifra_OE FROM SGrOrg WHERE Sif_GrOrg = @Grupa_OrgEd)))
+      AND date(p.Datum) = date(@Datum)
+      AND (@Sifra_art_Od IS NULL OR r.Sifra_art >= @Sifra_art_Od) AND (@Sifra_art_Do IS NULL OR r.Sifra_art <= @Sifra_art_Do)
+      AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR k.Sifra_Podg = @Sifra_Podg)
+) c
+WHERE trim(IFNULL(@KusokVisok, '')) = ''
+   OR (c.Popis < c.KnigSost AND instr(@KusokVisok, 'K') > 0) OR (c.Popis > c.KnigSost AND instr(@KusokVisok, 'V') > 0)
+   OR (c.Popis = c.KnigSost AND instr(@KusokVisok, 'T') > 0)
+ORDER BY c.Sifra_OE, c.Sifra_Art;

@@ -1,0 +1,212 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The stock-count jobs of menu Попис (issue 20) from their menu codes against the SQL Server
+''' stand-in (seed 98a-popis.sql: unit 37 with 90 kg flour and 50 kg sugar in stock; count 37 of
+''' 31.03.2025, processed: flour 85, sugar 52, juice 4; count 38 of 30.06.2025, its sheet changed
+''' since: flour 88, juice 3): processing, closing and reopening a count, and the count reports,
+''' each with one harmless mistake answered by the program's own message.
+''' </summary>
+<Collection("WTrgP")>
+Public Class PopisTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program and runs Akcija in its main window; each dialog the program opens
+    ''' meanwhile is written down in Poraki (its texts) and closed.
+    ''' </summary>
+    Private Sub VoProgram(ByVal Akcija As Action(Of WTrgP.mdiPrv))
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Odgovoreni As New HashSet(Of Form)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not TypeOf x Is WTrgP.mdiPrv AndAlso Not Odgovoreni.Contains(x)).ToList()
+                                Odgovoreni.Add(f)
+                                Poraki.Add(SqlStandIn.TekstNaPoraka(f) & vbLf & String.Join(vbLf, Kontroli(f).Select(Function(c) c.Text)))
+                                f.DialogResult = DialogResult.No
+                            Next
+                        End Sub
+                    Odgovor.Start()
+                    Akcija(g)
+                    For Each f As Form In g.MdiChildren
+                        f.Close()
+                        Application.DoEvents()
+                    Next
+                End Using
+            End Sub))
+    End Sub
+
+    Private Shared Function Kontroli(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Kontroli(x)))
+    End Function
+
+    ''' <summary>Opens a menu code as the menu does; returns its screen.</summary>
+    Private Shared Function Otvori(Of T As Form)(ByVal g As WTrgP.mdiPrv, ByVal Kod As String) As T
+        SqlStandIn.Meni(Kod)()
+        Application.DoEvents()
+        Return g.MdiChildren.OfType(Of T)().Last()
+    End Function
+
+    ''' <summary>Types Vrednost into the field (a date into a date field) and leaves it with Tab.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Pole As String, ByVal Vrednost As Object)
+        Dim c As Control = SqlStandIn.Kontrola(Ekran, Pole)
+        c.Focus()
+        If TypeOf Vrednost Is Date Then CType(c, DateTimePicker).Value = CDate(Vrednost) Else c.Text = CStr(Vrednost)
+        Ekran.SelectNextControl(c, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Kopce(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The rows the newest report window shows in its viewer, cells joined by "|"; the window is closed.</summary>
+    Private Shared Function Izvestaj() As List(Of String)
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().LastOrDefault()
+        If Izv Is Nothing Then Return New List(Of String)
+        Dim Tabela As DataGridView = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().Single()
+        Dim Redovi As List(Of String) = Tabela.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Broj(c.Value)))).ToList()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ''' <summary>A cell's value as text, numbers without trailing zeros and dates as yyyy-MM-dd.</summary>
+    Private Shared Function Broj(ByVal v As Object) As String
+        If TypeOf v Is Date Then Return CDate(v).ToString("yyyy-MM-dd")
+        If TypeOf v Is Decimal OrElse TypeOf v Is Double Then Return Convert.ToDecimal(v).ToString("0.##", Globalization.CultureInfo.InvariantCulture)
+        Return Convert.ToString(v)
+    End Function
+
+    Private Shared Function Procitaj(ByVal Upit As String) As Object
+        Dim cn As SqlClient.SqlConnection = CType(SqlStandIn.ModPrv.GetField("cn").GetValue(Nothing), SqlClient.SqlConnection)
+        Using k As New SqlClient.SqlCommand(Upit, cn)
+            Return k.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Runs count report Kod (PodgPopis) twice: first with the fields of Greska (a mistake), then
+    ''' with those of Polinja; returns the second run's rows.
+    ''' </summary>
+    Private Function Pregled(ByVal Kod As String, ByVal Greska As Object(), ByVal Polinja As Object()) As List(Of String)
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgPopis = Otvori(Of WTrgP.PodgPopis)(g, Kod)
+                      For Each Vnes As Object() In {Greska, Polinja}
+                          For i As Integer = 0 To Vnes.Length - 1 Step 2
+                              Vnesi(p, CStr(Vnes(i)), Vnes(i + 1))
+                          Next
+                          Kopce(p, "cmdPrikazi")
+                          Redovi = Izvestaj()
+                      Next
+                  End Sub)
+        Return Redovi
+    End Function
+
+    ''' <summary>The columns Koloni of a report row, joined by "|".</summary>
+    Private Shared Function Koloni(ByVal Red As String, ParamArray Broevi() As Integer) As String
+        Dim Celii As String() = Red.Split("|"c)
+        Return String.Join("|", Broevi.Select(Function(k) Celii(k)))
+    End Function
+
+    Private Shared ReadOnly Mart As New Date(2025, 3, 31)
+
+    <Fact>
+    Public Sub ObrabotkaNaPopisot()
+        Dim Tekst As New List(Of String), Redovi As List(Of String) = Nothing, Izmenet As Object = Nothing
+        VoProgram(Sub(g)
+                      Dim o As WTrgP.ObrKnizPopis = Otvori(Of WTrgP.ObrKnizPopis)(g, "a-rpopis")
+                      ' A day without a count of the unit, then count 38 against the stock of its day.
+                      For Each Den As Date In {New Date(2025, 5, 31), New Date(2025, 6, 30)}
+                          Vnesi(o, "txtSifOE", "37")
+                          Vnesi(o, "txtDatum", Den)
+                          CType(SqlStandIn.Kontrola(o, "btnZalDat"), RadioButton).Checked = True
+                          Vnesi(o, "txtDatSost", Den)
+                          Kopce(o, "cmdObrabotka")
+                          Tekst.Add(SqlStandIn.Kontrola(o, "TekstPoraki").Text)
+                      Next
+                      Izmenet = Procitaj("SELECT Izmenet FROM Popis WHERE IDPopis = 38")
+                      ' The processed count as a-kusok_visok_popis shows it.
+                      Dim p As WTrgP.PodgPopis = Otvori(Of WTrgP.PodgPopis)(g, "a-kusok_visok_popis")
+                      Vnesi(p, "txtOrgEd", "37")
+                      Vnesi(p, "txtOd", New Date(2025, 6, 30))
+                      Kopce(p, "cmdPrikazi")
+                      Redovi = Izvestaj()
+                  End Sub)
+        Assert.Equal({"Nemapopis", "Uspesno"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajRPopis @IDPopis=38, @Sifra_art='001001', @Popis=88, @KnigSost=90, @Cena=55", Sql.Log())
+        ' Flour 88 counted against 90 in stock: 2 short (110); juice 3 over (225).
+        Assert.Equal({"001001|88|90|-2|2|0|110|0", "002001|3|0|3|0|3|0|225"}, Redovi.Select(Function(r) Koloni(r, 4, 9, 10, 18, 19, 20, 23, 24)).ToArray())
+        Assert.Equal("N", Izmenet)
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaPopisi()
+        ' A day without a count shows nothing; 31.03.2025 the count with its 2 sheets and 3 lines.
+        Dim Redovi = Pregled("a-preg_popisi", {"txtOrgEd", "37", "txtOd", New Date(2025, 5, 31)}, {"txtOrgEd", "37", "txtOd", Mart})
+        Assert.Equal({"37|37|Popis magacin|2025-03-31|Popis prv kvartal|N|N|N|2|3|991|0|992|0"}, Redovi)
+        Assert.Contains("EXEC sp_PregledPopis @Sifra_OE=37, @Datum='2025-03-31 00:00:00.000'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ListaNaPopisniListi()
+        ' January has no count; the year the three sheets of the two counts, lines and quantity.
+        Dim Redovi = Pregled("a-lista_popis", {"txtOrgEd", "37", "txtOd", New Date(2025, 1, 1), "txtDo", New Date(2025, 2, 1)},
+                             {"txtOrgEd", "37", "txtOd", New Date(2025, 1, 1), "txtDo", New Date(2025, 12, 31)})
+        Assert.Equal({"37|1|2|137", "37|2|1|4", "38|1|2|91"}, Redovi.Select(Function(r) Koloni(r, 0, 5, 6, 7)).ToArray())
+        Assert.Contains("EXEC sp_Pregled_LPopis @Sifra_OE=37, @Datum='2025-01-01 00:00:00.000', @Datum_Do='2025-12-31 00:00:00.000'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ArtikliNaPopisnaLista()
+        ' No sheet number: the program asks for one.
+        Dim Redovi = Pregled("a-art_popis", {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", ""}, {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", "1"})
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn br pop lst"))
+        Assert.Equal({"1|001001|85", "1|001002|52"}, Redovi.Select(Function(r) Koloni(r, 3, 4, 7)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub KusokVisokPoPopis()
+        ' No unit: the program asks for one. Shortage 5 kg flour (275), surplus 2 kg sugar and 4 l juice.
+        Dim Redovi = Pregled("a-kusok_visok_popis", {"txtOrgEd", "", "txtOd", Mart}, {"txtOrgEd", "37", "txtOd", Mart})
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
+        Assert.Equal({"001001|5|0|275|0", "001002|0|2|0|120", "002001|0|4|0|300"}, Redovi.Select(Function(r) Koloni(r, 4, 19, 20, 23, 24)).ToArray())
+        Assert.Contains("@KusokVisok='KV'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ZalihaPoPopis()
+        ' The counted and the book stock with their values at the count's prices.
+        Dim Redovi = Pregled("a-zaliha_popis", {"txtOrgEd", "", "txtOd", Mart}, {"txtOrgEd", "37", "txtOd", Mart})
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
+        Assert.Equal({"001001|85|90|4675|4950", "001002|52|50|3120|3000", "002001|4|0|300|0"}, Redovi.Select(Function(r) Koloni(r, 4, 9, 10, 21, 22)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub KusokVisokPoCeni()
+        ' Price, articles, quantity and value short and over, per price.
+        Dim Redovi = Pregled("a-manjak_poceni", {"txtOrgEd", "", "txtOd", Mart}, {"txtOrgEd", "37", "txtOd", Mart})
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
+        Assert.Equal({"75|1|0|4|0|300", "60|1|0|2|0|120", "55|1|5|0|275|0"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub ArtiklVoPopisniListi()
+        ' An article not counted shows nothing; flour, counted on sheet 1, line 1.
+        Dim Redovi = Pregled("a-art_vo_popis", {"txtOrgEd", "37", "txtOd", Mart, "txtArtOd", "001009"}, {"txtOrgEd", "37", "txtOd", Mart, "txtArtOd", "001001"})
+        Assert.Equal({"37|Popis magacin|2025-03-31|1|1|001001|Brasno T-400 1kg|kg|85"}, Redovi)
+        Assert.Contains("EXEC sp_Art_VoPopis @Sifra_OE=37, @Datum='2025-03-31 00:00:00.000', @Sifra_Art='001001'", Sql.Log())
+    End Sub
+End Class
