@@ -152,6 +152,42 @@ Public Class PopisTests
         Assert.Equal("N", Izmenet)
     End Sub
 
+    ''' <summary>Runs processing screen T of menu code Kod on unit 37's count of Den; returns its message.</summary>
+    Private Shared Function Obrabotka(Of T As Form)(ByVal g As WTrgP.mdiPrv, ByVal Kod As String, ByVal Den As Date) As String
+        Dim o As T = Otvori(Of T)(g, Kod)
+        Vnesi(o, "txtSifOE", "37")
+        Vnesi(o, "txtDatum", Den)
+        If TypeOf o Is WTrgP.ObrZatvPopis Then Vnesi(o, "txtDatDok", Den)
+        Kopce(o, "cmdObrabotka")
+        Obrabotka = SqlStandIn.Kontrola(o, "TekstPoraki").Text.Trim()
+        o.Close()
+    End Function
+
+    <Fact>
+    Public Sub ZatvoranjeIOtvoranjeNaPopisot()
+        Dim Tekst As New List(Of String), Zatvoren As String = "", Otvoren As String = ""
+        Dim Stanje = Function() String.Join("|", Procitaj("SELECT Zatvoren || '|' || Broj_dok_k || '|' || Broj_dok_v FROM Popis WHERE IDPopis = 37"),
+                                            Procitaj("SELECT group_concat(Sifra_Dok || '/' || Broj_Dok || ' ' || Sifra_Art || ' ' || VlIzl || ' ' || CAST(Kolic AS INT), ', ') FROM Stavr WHERE Sifra_OE = 37 AND Sifra_Dok IN ('991', '992')"))
+        VoProgram(Sub(g)
+                      ' Count 37 of 31.03.2025 is open: a-opopis has nothing to reopen.
+                      Tekst.Add(Obrabotka(Of WTrgP.ObrOtvPopis)(g, "a-opopis", Mart))
+                      Tekst.Add(Obrabotka(Of WTrgP.ObrZatvPopis)(g, "a-zpopis", Mart))
+                      Zatvoren = Stanje()
+                      ' Closed once, it is not closed again.
+                      Tekst.Add(Obrabotka(Of WTrgP.ObrZatvPopis)(g, "a-zpopis", Mart))
+                      Tekst.Add(Obrabotka(Of WTrgP.ObrOtvPopis)(g, "a-opopis", Mart))
+                      Otvoren = Stanje()
+                  End Sub)
+        Assert.Equal("Trebazatv", Tekst(0))
+        Assert.Equal({"Vnesendokkus", "Vnesendokvis", "", "Uspesno"}, Tekst(1).Split({vbCrLf, vbLf}, StringSplitOptions.None))
+        Assert.Equal({"Zatvpopis", "Uspesno"}, Tekst.Skip(2))
+        ' Closed: the shortage document 991/1 (5 kg flour out), the surplus 992/1 (sugar 2, juice 4 in).
+        Assert.Equal("D|1|1|991/1 001001 I 5, 992/1 001002 V 2, 992/1 002001 V 4", Zatvoren)
+        Assert.Contains("EXEC sp_IzmeniPopis3 @IDPopis=37, @Broj_dokK=1, @Broj_dokV=1, @Sifra_OE=37", Sql.Log())
+        ' Reopened: both documents deleted.
+        Assert.Equal("N|0|0|", Otvoren)
+    End Sub
+
     <Fact>
     Public Sub PregledNaPopisi()
         ' A day without a count shows nothing; 31.03.2025 the count with its 2 sheets and 3 lines.
