@@ -245,4 +245,40 @@ Public Class PopisTests
         Assert.Equal({"37|Popis magacin|2025-03-31|1|1|001001|Brasno T-400 1kg|kg|85"}, Redovi)
         Assert.Contains("EXEC sp_Art_VoPopis @Sifra_OE=37, @Datum='2025-03-31 00:00:00.000', @Sifra_Art='001001'", Sql.Log())
     End Sub
+
+    ''' <summary>Runs inventory report Kod (PodgPopisInventar) once per set of fields; returns each run's rows.</summary>
+    Private Function Inventar(ByVal Kod As String, ParamArray Vnesuvanja As Object()()) As List(Of List(Of String))
+        Dim Site As New List(Of List(Of String))
+        VoProgram(Sub(g)
+                      Dim p As Form = Otvori(Of Form)(g, Kod)
+                      For Each Vnes As Object() In Vnesuvanja
+                          For i As Integer = 0 To Vnes.Length - 1 Step 2
+                              Vnesi(p, CStr(Vnes(i)), Vnes(i + 1))
+                          Next
+                          Kopce(p, "cmdPrikazi")
+                          Site.Add(Izvestaj())
+                      Next
+                  End Sub)
+        Return Site
+    End Function
+
+    <Fact>
+    Public Sub PopisnaListaNaInventar()
+        ' No list number: the program asks for the unit and number; list 37/1 holds refrigerator 100001 at 000001.
+        Dim Redovi = Inventar("a-popL_inventar", {"txtOrgEd", "37", "txtBrOd", ""}, {"txtOrgEd", "37", "txtBrOd", "1"})
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn org ed br dok"))
+        Assert.Empty(Redovi(0))
+        Assert.Equal({"37|1|2025-04-15|000001|Kupuvac||100001|Frizider 300 l|1|000001"}, Redovi(1))
+        Assert.Contains("EXEC sp_Pregled_Popis_Inventar @Sifra_OE=37, @Broj_InvP=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaPopisiNaInventar()
+        Dim Redovi = Inventar("a-popA_inventar", {"txtOrgEd", "37", "txtDatOd", New Date(2025, 1, 1), "txtDatDo", New Date(2025, 3, 31)},
+                              {"txtOrgEd", "37", "txtDatOd", New Date(2025, 1, 1), "txtDatDo", New Date(2025, 12, 31)})
+        ' Counted refrigerators: none in the first quarter; in 2025 100001, found once (15.04.2025).
+        Assert.DoesNotContain(Redovi(0), Function(r) r.StartsWith("100001|"))
+        Assert.Contains("100001|Frizider 300 l|000001|Kupuvac|||1", Redovi(1))
+        Assert.Contains("@Datum_Do='2025-12-31 00:00:00.000', @BrojInvP_Od=NULL, @BrojInvP_Do=NULL, @SoStavki='D', @PrikSitePM='N', @Popisani='D', @NePopisani='N'", Sql.Log())
+    End Sub
 End Class

@@ -33,3 +33,11 @@ INSERT INTO LPopis (IDPopis, Broj, Rbr, Sifra_art, Popis)
 VALUES (37, 1, 1, '001001', 85), (37, 1, 2, '001002', 52), (37, 2, 1, '002001', 4), (38, 1, 1, '001001', 88), (38, 1, 2, '002001', 3);
 INSERT INTO RPopis (IDPopis, Sifra_art, Popis, KnigSost, Cena, DanCena, POsn, Sifra_Tar)
 VALUES (37, '001001', 85, 90, 55, 'N', 5, '002'), (37, '001002', 52, 50, 60, 'N', 5, '002'), (37, '002001', 4, 0, 75, 'N', 18, '001');
+
+-- Inventory of the points of sale (a-popL_inventar, a-popA_inventar): list 1 of unit 37 of
+-- 15.04.2025 found refrigerator 100001 (seed 92-uslovi.sql) with its client 000001.
+CREATE TABLE InvPopis (
+    Sifra_Oe INT NOT NULL, BrojInvP INT NOT NULL, Datum_InvP DATETIME, Sifra_Kup NVARCHAR(10) COLLATE NOCASE,
+    Sifra_Obj INT, Sifra_Mest NVARCHAR(6) COLLATE NOCASE, Popis DECIMAL(18,4)
+);
+INSERT INTO InvPopis VALUES (37, 1, '2025-04-15', '000001', NULL, '100001', 1);
