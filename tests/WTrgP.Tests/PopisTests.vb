@@ -71,14 +71,15 @@ Public Class PopisTests
         Application.DoEvents()
     End Sub
 
-    ''' <summary>The rows the newest report window shows in its viewer, cells joined by "|"; the window is closed.</summary>
+    ''' <summary>The rows the open report windows show in their viewers, in the order they opened, cells joined by "|"; the windows are closed.</summary>
     Private Shared Function Izvestaj() As List(Of String)
-        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().LastOrDefault()
-        If Izv Is Nothing Then Return New List(Of String)
-        Dim Tabela As DataGridView = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().Single()
-        Dim Redovi As List(Of String) = Tabela.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
-            Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Broj(c.Value)))).ToList()
-        Izv.Close()
+        Dim Redovi As New List(Of String)
+        For Each Izv As WTrgP.IzvPreglOpst In Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().ToList()
+            Dim Tabela As DataGridView = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().Single()
+            Redovi.AddRange(Tabela.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+                Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Broj(c.Value)))))
+            Izv.Close()
+        Next
         Return Redovi
     End Function
 
@@ -211,6 +212,9 @@ Public Class PopisTests
         Dim Redovi = Pregled("a-art_popis", {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", ""}, {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", "1"})
         Assert.Contains(Poraki, Function(p) p.Contains("Vn br pop lst"))
         Assert.Equal({"1|001001|85", "1|001002|52"}, Redovi.Select(Function(r) Koloni(r, 3, 4, 7)).ToArray())
+        ' Sheets 1 to 3: the count's sheets 1 and 2, one report each.
+        Redovi = Pregled("a-art_popis", {}, {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", "1", "txtBrListaDo", "3"})
+        Assert.Equal({"1|001001|85", "1|001002|52", "2|002001|4"}, Redovi.Select(Function(r) Koloni(r, 3, 4, 7)).ToArray())
     End Sub
 
     <Fact>
