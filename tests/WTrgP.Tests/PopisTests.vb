@@ -5,9 +5,9 @@ Imports Xunit
 
 ''' <summary>
 ''' The stock-count jobs of menu Попис (issue 20) from their menu codes against the SQL Server
-''' stand-in (seed 98a-popis.sql: unit 37 with 90 kg flour and 50 kg sugar in stock; count 37 of
-''' 31.03.2025, processed: flour 85, sugar 52, juice 4; count 38 of 30.06.2025, its sheet changed
-''' since: flour 88, juice 3): processing, closing and reopening a count, and the count reports,
+''' stand-in (seed 98a-popis.sql: unit 37 with 50 kg sugar in stock; count 37 of 31.03.2025,
+''' processed: flour 5, sugar 47, juice 4; count 38 of 30.06.2025, its sheet changed since: sugar
+''' 48, juice 3): processing, closing and reopening a count, and the count reports,
 ''' each with one harmless mistake answered by the program's own message.
 ''' </summary>
 <Collection("WTrgP")>
@@ -61,7 +61,13 @@ Public Class PopisTests
     Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Pole As String, ByVal Vrednost As Object)
         Dim c As Control = SqlStandIn.Kontrola(Ekran, Pole)
         c.Focus()
-        If TypeOf Vrednost Is Date Then CType(c, DateTimePicker).Value = CDate(Vrednost) Else c.Text = CStr(Vrednost)
+        If TypeOf Vrednost Is Date Then
+            CType(c, DateTimePicker).Value = CDate(Vrednost)
+        ElseIf TypeOf Vrednost Is Boolean Then
+            CType(c, CheckBox).Checked = CBool(Vrednost)
+        Else
+            c.Text = CStr(Vrednost)
+        End If
         Ekran.SelectNextControl(c, True, True, True, True)
         Application.DoEvents()
     End Sub
@@ -71,10 +77,14 @@ Public Class PopisTests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>The texts above the last report's rows (its title and parameters).</summary>
+    Private Shared Zaglavie As String = ""
+
     ''' <summary>The rows the open report windows show in their viewers, in the order they opened, cells joined by "|"; the windows are closed.</summary>
     Private Shared Function Izvestaj() As List(Of String)
         Dim Redovi As New List(Of String)
         For Each Izv As WTrgP.IzvPreglOpst In Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().ToList()
+            Zaglavie = String.Join(vbLf, Kontroli(Izv).OfType(Of Label)().Select(Function(l) l.Text))
             Dim Tabela As DataGridView = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().Single()
             Redovi.AddRange(Tabela.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
                 Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Broj(c.Value)))))
@@ -147,9 +157,9 @@ Public Class PopisTests
                       Redovi = Izvestaj()
                   End Sub)
         Assert.Equal({"Nemapopis", "Uspesno"}, Tekst.Select(Function(t) t.Trim()).ToArray())
-        Assert.Contains("EXEC SP_ZacuvajRPopis @IDPopis=38, @Sifra_art='001001', @Popis=88, @KnigSost=90, @Cena=55", Sql.Log())
-        ' Flour 88 counted against 90 in stock: 2 short (110); juice 3 over (225).
-        Assert.Equal({"001001|88|90|-2|2|0|110|0", "002001|3|0|3|0|3|0|225"}, Redovi.Select(Function(r) Koloni(r, 4, 9, 10, 18, 19, 20, 23, 24)).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajRPopis @IDPopis=38, @Sifra_art='001002', @Popis=48, @KnigSost=50, @Cena=60", Sql.Log())
+        ' Sugar 48 counted against 50 in stock: 2 short (120); juice 3 over (225).
+        Assert.Equal({"001002|48|50|-2|2|0|120|0", "002001|3|0|3|0|3|0|225"}, Redovi.Select(Function(r) Koloni(r, 4, 9, 10, 18, 19, 20, 23, 24)).ToArray())
         Assert.Equal("N", Izmenet)
     End Sub
 
@@ -182,8 +192,8 @@ Public Class PopisTests
         Assert.Equal("Trebazatv", Tekst(0))
         Assert.Equal({"Vnesendokkus", "Vnesendokvis", "", "Uspesno"}, Tekst(1).Split({vbCrLf, vbLf}, StringSplitOptions.None))
         Assert.Equal({"Zatvpopis", "Uspesno"}, Tekst.Skip(2))
-        ' Closed: the shortage document 991/1 (5 kg flour out), the surplus 992/1 (sugar 2, juice 4 in).
-        Assert.Equal("D|1|1|991/1 001001 I 5, 992/1 001002 V 2, 992/1 002001 V 4", Zatvoren)
+        ' Closed: the shortage document 991/1 (3 kg sugar out), the surplus 992/1 (flour 5, juice 4 in).
+        Assert.Equal("D|1|1|991/1 001002 I 3, 992/1 001001 V 5, 992/1 002001 V 4", Zatvoren)
         Assert.Contains("EXEC sp_IzmeniPopis3 @IDPopis=37, @Broj_dokK=1, @Broj_dokV=1, @Sifra_OE=37", Sql.Log())
         ' Reopened: both documents deleted.
         Assert.Equal("N|0|0|", Otvoren)
@@ -202,7 +212,7 @@ Public Class PopisTests
         ' January has no count; the year the three sheets of the two counts, lines and quantity.
         Dim Redovi = Pregled("a-lista_popis", {"txtOrgEd", "37", "txtOd", New Date(2025, 1, 1), "txtDo", New Date(2025, 2, 1)},
                              {"txtOrgEd", "37", "txtOd", New Date(2025, 1, 1), "txtDo", New Date(2025, 12, 31)})
-        Assert.Equal({"37|1|2|137", "37|2|1|4", "38|1|2|91"}, Redovi.Select(Function(r) Koloni(r, 0, 5, 6, 7)).ToArray())
+        Assert.Equal({"37|1|2|52", "37|2|1|4", "38|1|2|51"}, Redovi.Select(Function(r) Koloni(r, 0, 5, 6, 7)).ToArray())
         Assert.Contains("EXEC sp_Pregled_LPopis @Sifra_OE=37, @Datum='2025-01-01 00:00:00.000', @Datum_Do='2025-12-31 00:00:00.000'", Sql.Log())
     End Sub
 
@@ -211,19 +221,23 @@ Public Class PopisTests
         ' No sheet number: the program asks for one.
         Dim Redovi = Pregled("a-art_popis", {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", ""}, {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", "1"})
         Assert.Contains(Poraki, Function(p) p.Contains("Vn br pop lst"))
-        Assert.Equal({"1|001001|85", "1|001002|52"}, Redovi.Select(Function(r) Koloni(r, 3, 4, 7)).ToArray())
+        Assert.Equal({"1|001001|5", "1|001002|47"}, Redovi.Select(Function(r) Koloni(r, 3, 4, 7)).ToArray())
         ' Sheets 1 to 3: the count's sheets 1 and 2, one report each.
         Redovi = Pregled("a-art_popis", {}, {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", "1", "txtBrListaDo", "3"})
-        Assert.Equal({"1|001001|85", "1|001002|52", "2|002001|4"}, Redovi.Select(Function(r) Koloni(r, 3, 4, 7)).ToArray())
+        Assert.Equal({"1|001001|5", "1|001002|47", "2|002001|4"}, Redovi.Select(Function(r) Koloni(r, 3, 4, 7)).ToArray())
     End Sub
 
     <Fact>
     Public Sub KusokVisokPoPopis()
-        ' No unit: the program asks for one. Shortage 5 kg flour (275), surplus 2 kg sugar and 4 l juice.
+        ' No unit: the program asks for one. Shortage 3 kg sugar (180), surplus 5 kg flour and 4 l juice.
         Dim Redovi = Pregled("a-kusok_visok_popis", {"txtOrgEd", "", "txtOd", Mart}, {"txtOrgEd", "37", "txtOd", Mart})
         Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
-        Assert.Equal({"001001|5|0|275|0", "001002|0|2|0|120", "002001|0|4|0|300"}, Redovi.Select(Function(r) Koloni(r, 4, 19, 20, 23, 24)).ToArray())
+        Assert.Equal({"001001|0|5|0|275", "001002|3|0|180|0", "002001|0|4|0|300"}, Redovi.Select(Function(r) Koloni(r, 4, 19, 20, 23, 24)).ToArray())
         Assert.Contains("@KusokVisok='KV'", Sql.Log())
+        ' Without items: the count's totals only, counted 3395, book 3000, short 180, over 575.
+        Pregled("a-kusok_visok_popis", {}, {"txtOrgEd", "37", "txtOd", Mart, "chStavki", False})
+        Assert.Contains("Popis = 3395.00" & vbLf & "  Zaliha = 3000.00" & vbLf & "  Kusok = 180.00" & vbLf & "  Visok = 575.00", Zaglavie.Replace(vbCr, ""))
+        Assert.Contains("EXEC sp_Sum_RPopis @Sifra_OE=37, @Datum='2025-03-31 00:00:00.000'", Sql.Log())
     End Sub
 
     <Fact>
@@ -231,7 +245,7 @@ Public Class PopisTests
         ' The counted and the book stock with their values at the count's prices.
         Dim Redovi = Pregled("a-zaliha_popis", {"txtOrgEd", "", "txtOd", Mart}, {"txtOrgEd", "37", "txtOd", Mart})
         Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
-        Assert.Equal({"001001|85|90|4675|4950", "001002|52|50|3120|3000", "002001|4|0|300|0"}, Redovi.Select(Function(r) Koloni(r, 4, 9, 10, 21, 22)).ToArray())
+        Assert.Equal({"001001|5|0|275|0", "001002|47|50|2820|3000", "002001|4|0|300|0"}, Redovi.Select(Function(r) Koloni(r, 4, 9, 10, 21, 22)).ToArray())
     End Sub
 
     <Fact>
@@ -239,14 +253,14 @@ Public Class PopisTests
         ' Price, articles, quantity and value short and over, per price.
         Dim Redovi = Pregled("a-manjak_poceni", {"txtOrgEd", "", "txtOd", Mart}, {"txtOrgEd", "37", "txtOd", Mart})
         Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
-        Assert.Equal({"75|1|0|4|0|300", "60|1|0|2|0|120", "55|1|5|0|275|0"}, Redovi)
+        Assert.Equal({"75|1|0|4|0|300", "60|1|3|0|180|0", "55|1|0|5|0|275"}, Redovi)
     End Sub
 
     <Fact>
     Public Sub ArtiklVoPopisniListi()
         ' An article not counted shows nothing; flour, counted on sheet 1, line 1.
         Dim Redovi = Pregled("a-art_vo_popis", {"txtOrgEd", "37", "txtOd", Mart, "txtArtOd", "001009"}, {"txtOrgEd", "37", "txtOd", Mart, "txtArtOd", "001001"})
-        Assert.Equal({"37|Popis magacin|2025-03-31|1|1|001001|Brasno T-400 1kg|kg|85"}, Redovi)
+        Assert.Equal({"37|Popis magacin|2025-03-31|1|1|001001|Brasno T-400 1kg|kg|5"}, Redovi)
         Assert.Contains("EXEC sp_Art_VoPopis @Sifra_OE=37, @Datum='2025-03-31 00:00:00.000', @Sifra_Art='001001'", Sql.Log())
     End Sub
 

@@ -13,26 +13,24 @@ ALTER TABLE Popis ADD COLUMN DatZal DATETIME;
 
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (37, 'Popis magacin', 'G', 'M', 'N', 'N', 'Skopje');
--- Receipt 20/1 (flour 100, sugar 50) and invoice 10/1 (flour 10) of March 2025: the book stock
--- is 90 kg flour and 50 kg sugar from 20.03.2025 on.
+-- Receipt 20/1 of March 2025: 50 kg sugar, the unit's only stock. (No other article: the stock
+-- cards of the other areas count every unit's items of theirs.)
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Opis, DanDokCena, Pec_Fisc)
-VALUES (37, 20, 1, 'V', '2', '2025-03-10', 'Priem za popis', 'N', 0), (37, 10, 1, 'I', '1', '2025-03-20', 'Izdavanje', 'N', 0);
+VALUES (37, 20, 1, 'V', '2', '2025-03-10', 'Priem za popis', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
-SELECT d.DokrID, 37, d.Sifra_dok, 1, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
-FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS RBr, '001001' AS Art, 100 AS Kolic, 38.5 AS Cena
-                  UNION ALL SELECT 20, 2, '001002', 50, 45 UNION ALL SELECT 10, 1, '001001', 10, 55) i ON i.Dok = d.Sifra_dok
-WHERE d.Sifra_oe = 37 AND d.Broj_dok = 1;
+SELECT d.DokrID, 37, 20, 1, 1, d.Datum_dok, '001002', 'V', 50, 45, 45, 45, 45, 5, '002', 0, 'N'
+FROM Dokr d WHERE d.Sifra_oe = 37 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
 
--- Count 37 (31.03.2025), partial, processed: sheet 1 flour 85 and sugar 52, sheet 2 juice 4;
--- against the book stock: flour 5 short, sugar 2 and juice 4 over, at the wholesale prices.
--- Count 38 (30.06.2025): its sheet (flour 88, juice 3) changed since, not yet processed.
+-- Count 37 (31.03.2025), partial, processed: sheet 1 flour 5 and sugar 47, sheet 2 juice 4;
+-- against the book stock: sugar 3 short, flour 5 and juice 4 over, at the wholesale prices.
+-- Count 38 (30.06.2025): its sheet (sugar 48, juice 3) changed since, not yet processed.
 INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, Sifra_dokK, Sifra_dokV, Broj_dok_k, Broj_dok_v, DatZal)
 VALUES (37, 37, '2025-03-31', 'Popis prv kvartal', 'N', 'N', 'N', 991, 992, 0, 0, '2025-03-31'),
        (38, 37, '2025-06-30', 'Popis vtor kvartal', 'N', 'N', 'D', 991, 992, 0, 0, NULL);
 INSERT INTO LPopis (IDPopis, Broj, Rbr, Sifra_art, Popis)
-VALUES (37, 1, 1, '001001', 85), (37, 1, 2, '001002', 52), (37, 2, 1, '002001', 4), (38, 1, 1, '001001', 88), (38, 1, 2, '002001', 3);
+VALUES (37, 1, 1, '001001', 5), (37, 1, 2, '001002', 47), (37, 2, 1, '002001', 4), (38, 1, 1, '001002', 48), (38, 1, 2, '002001', 3);
 INSERT INTO RPopis (IDPopis, Sifra_art, Popis, KnigSost, Cena, DanCena, POsn, Sifra_Tar)
-VALUES (37, '001001', 85, 90, 55, 'N', 5, '002'), (37, '001002', 52, 50, 60, 'N', 5, '002'), (37, '002001', 4, 0, 75, 'N', 18, '001');
+VALUES (37, '001001', 5, 0, 55, 'N', 5, '002'), (37, '001002', 47, 50, 60, 'N', 5, '002'), (37, '002001', 4, 0, 75, 'N', 18, '001');
 
 -- Inventory of the points of sale (a-popL_inventar, a-popA_inventar): list 1 of unit 37 of
 -- 15.04.2025 found refrigerator 100001 (seed 92-uslovi.sql) with its client 000001.
