@@ -258,7 +258,7 @@ Public Class PopisTests
 
     <Fact>
     Public Sub ArtiklVoPopisniListi()
-        ' An article not counted shows nothing; flour, counted on sheet 1, line 1.
+        ' An article code not in the catalogue shows nothing; flour, counted on sheet 1, line 1.
         Dim Redovi = Pregled("a-art_vo_popis", {"txtOrgEd", "37", "txtOd", Mart, "txtArtOd", "001009"}, {"txtOrgEd", "37", "txtOd", Mart, "txtArtOd", "001001"})
         Assert.Equal({"37|Popis magacin|2025-03-31|1|1|001001|Brasno T-400 1kg|kg|5"}, Redovi)
         Assert.Contains("EXEC sp_Art_VoPopis @Sifra_OE=37, @Datum='2025-03-31 00:00:00.000', @Sifra_Art='001001'", Sql.Log())
