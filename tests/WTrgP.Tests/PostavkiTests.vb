@@ -1062,6 +1062,20 @@ Public Class PostavkiTests
         ' The cash statement 31/1 (seed/30-finansii.sql) posted: the buyer's account credited, the
         ' goods account debited and the cash account 1020 with both sums; the statement is closed.
         ' The same once more: the statement is closed already (the program says so).
+        ' The check of the posted statements (a-prov_knz_nal_blag), only those that do not agree:
+        ' 31/1 before it is posted, none after.
+        Dim Neslozeni = Function() As Integer
+                            Dim Redovi As Integer
+                            Otvori(Of WTrgP.PodgProvBlag)("operator", {"lozinka"}, "a-prov_knz_nal_blag",
+                                Sub(p)
+                                    Vnesi(p, "txtTipNal", "31")
+                                    Stikliraj(p, "chNesloz")
+                                    Klikni(p, "cmdPrikazi")
+                                    Redovi = RedoviVoIzvestaj()
+                                End Sub)
+                            Return Redovi
+                        End Function
+        Dim Pred As Integer = Neslozeni()
         Otvori(Of WTrgP.ObrKnizBlag)("operator", {"lozinka"}, "a-knzblag",
             Sub(e)
                 Vnesi(e, "txtSifNal", "31")
@@ -1078,6 +1092,7 @@ Public Class PostavkiTests
         Assert.Equal("1200:0/500 6600:200/0 1020:500/200", Convert.ToString(Stavki))
         Assert.Equal("D", Convert.ToString(Zatvoren))
         Assert.Equal("Proknal", Povtorno)
+        Assert.Equal({1, 0}, {Pred, Neslozeni()})
     End Sub
 
     <Fact>
