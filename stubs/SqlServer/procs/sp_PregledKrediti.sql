@@ -1,0 +1,15 @@
+-- Stand-in for SQL Server: procedure sp_PregledKrediti (a-pregledkredit, IzvEdnost.PreglKredit,
+-- layout "osnoven"): the loans by unit, holder, opening date, way of reckoning, statuses ("1,9") and
+-- kind of last reminder, each with its total, what is paid and what is still owed.
+SELECT k.Sifra_oe, k.Broj_kredit, k.Sifra_Kor, c.ImeKor, date(k.Datum_Kredit) AS Datum_Kredit, k.Broj_rati,
+    k.VkupnaGlavnica, k.VkupnaKamata, k.VkupnaGlavnica + k.VkupnaKamata AS Vkupno,
+    IFNULL((SELECT SUM(t.Pobaruva) FROM KreditTransakc t WHERE t.Sifra_oe = k.Sifra_oe AND t.Broj_kredit = k.Broj_kredit), 0) AS Plateno,
+    IFNULL((SELECT SUM(t.Dolzi - t.Pobaruva) FROM KreditTransakc t WHERE t.Sifra_oe = k.Sifra_oe AND t.Broj_kredit = k.Broj_kredit), 0) AS Dolg,
+    s.ImeStatusKredit
+FROM Kredit k LEFT JOIN KartKor c ON c.Sifra_Kor = k.Sifra_Kor LEFT JOIN KreditStatus s ON s.Status_Kredit = k.Status_kredit
+WHERE (@Sifra_Oe IS NULL OR k.Sifra_oe = @Sifra_Oe) AND (@Sifra_Kor IS NULL OR k.Sifra_Kor = @Sifra_Kor)
+    AND (@Nacin_Presm IS NULL OR k.Nacin_presm = CAST(@Nacin_Presm AS INTEGER))
+    AND (@Status_kredit IS NULL OR ',' || REPLACE(@Status_kredit, ' ', '') || ',' LIKE '%,' || k.Status_kredit || ',%')
+    AND (@DatumOd IS NULL OR date(k.Datum_Kredit) >= date(@DatumOd)) AND (@DatumDo IS NULL OR date(k.Datum_Kredit) <= date(@DatumDo))
+    AND (@Tip_posl_Opomena IS NULL OR ',' || REPLACE(@Tip_posl_Opomena, ' ', '') || ',' LIKE '%,' || k.Tip_posl_Opomena || ',%')
+ORDER BY k.Sifra_oe, k.Broj_kredit;

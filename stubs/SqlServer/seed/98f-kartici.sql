@@ -1,0 +1,22 @@
+-- Issue 23: customer cards, loans and interest (helper 42). Own codes only: card holder 00004201,
+-- loan 1/42.
+
+-- A holder of a loan card (KartKor, 50-prodazba.sql), of client 000001.
+INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
+VALUES (1, '00004201', 'Marija Kreditna', 'Bitola', '0202985455002', 'D', 9000, '000001', '0008');
+
+-- Loan 1/42 (Kredit, 93-servis.sql): 2700 principal and 300 interest in three instalments of 1000
+-- from 1.11.2026; the first instalment is paid by payment 4 (its link in KreditVrskaZatv).
+INSERT INTO Kredit (Sifra_oe, Broj_kredit, Sifra_Kor, Datum_Kredit, DatumPoc_Kredit, Broj_rati, VkupenProcQualerex,
+    Nacin_presm, VkupnaGlavnica, VkupnaKamata, PlatenoVednas, Kurs, OpisKredit, Status_kredit, ProcQualerex)
+VALUES (1, 42, '00004201', '2026-11-01', '2026-12-01', 3, 11.11, 1, 2700, 300, 0, 1, 'Frizider', 1, 3.7);
+INSERT INTO KreditTransakc (Sifra_oe, Broj_kredit, Rbr_KreditTrans, Dolzi, Pobaruva, Kurs, Datum_Dosp, Plateno_Dolzi, Plateno_Pobaruva)
+VALUES (1, 42, 1, 1000, 0, 1, '2026-12-01', 1000, 0), (1, 42, 2, 1000, 0, 1, '2027-01-01', 0, 0),
+       (1, 42, 3, 1000, 0, 1, '2027-02-01', 0, 0), (1, 42, 4, 0, 1000, 1, '2026-12-01', 0, 1000);
+-- Which instalment a payment closes (BazaTenok.ZacuvajKreditVrskaZatv: side 1 the payment, side 2
+-- the instalment).
+CREATE TABLE KreditVrskaZatv (
+    Sifra_Oe_1 INT, Broj_Kredit_1 INT, Rbr_KreditTrans_1 INT, Sifra_Oe_2 INT, Broj_Kredit_2 INT,
+    Rbr_KreditTrans_2 INT, Iznos DECIMAL(18,2), Datum_Zatv DATETIME
+);
+INSERT INTO KreditVrskaZatv VALUES (1, 42, 4, 1, 42, 1, 1000, '2026-12-01');

@@ -1,0 +1,124 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Issue 23: customer cards, loans and interest. Each job is typed into its screen as a user does,
+''' saved and reopened, or its report is shown from stored rows (seed/98f-kartici.sql: card holder
+''' 00004201, loan 1/42 with three instalments of 1000, the first paid).
+''' </summary>
+<Collection("WTrgP")>
+Public Class KarticiTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Sets a date field and moves on.</summary>
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal Den As Date)
+        Dim Pole As Object = SqlStandIn.Kontrola(Ekran, Ime)
+        CType(Pole, Control).Focus()
+        Pole.Value = Den
+        Ekran.SelectNextControl(CType(Pole, Control), True, True, True, True)
+    End Sub
+
+    ''' <summary>The review grid the screen opened, its rows as the given columns joined by "|" (closed after reading).</summary>
+    Private Shared Function Izvestaj(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith("|")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    Private Shared Function Brojki(ByVal Redovi As String()) As String()
+        Return Redovi.Select(Function(r) r.Replace(".0000", "").Replace(".00", "").Replace(" 00:00:00", "")).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub UplataPoKreditSeZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = Nothing, Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKreditTrans)(Poraki, SqlStandIn.Meni("a-upl_pokredit"),
+            Sub(m)
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtBrKredit", "42")
+                Broj = SqlStandIn.Kontrola(m, "txtRbrTrans").Text
+                Vnesi(m, "txtRbrTrans", Broj)
+                Vnesi(m, "txtDolzi", "1000")
+                Vnesi(m, "txtPobaruva", "1000")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtDolzi", "0")
+                Datum(m, "txtDatDosp", New Date(2027, 1, 5))
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtBrKredit", "42")
+                Vnesi(m, "txtRbrTrans", Broj)
+                Procitano = SqlStandIn.Kontrola(m, "txtPobaruva").Text & "|" & CType(SqlStandIn.Kontrola(m, "txtDatDosp"), Object).Value.ToString("yyyy-MM-dd")
+            End Sub)
+        Assert.Equal({"x"}, Poraki.ToArray())
+        Assert.Equal("5", Broj)
+        Assert.Equal("1000|2027-01-05", Procitano.Replace(".00", ""))
+        Assert.Contains("EXEC sp_ZacuvajKreditTransakc @Sifra_oe='1', @Broj_kredit=42, @Rbr_KreditTrans=5", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledKartickaSpecifikacijaISkalaNaKrediti()
+        Dim Pregled As String() = Nothing, Rati As String() = Nothing, Kart As String() = Nothing, Spec As String() = Nothing, Skala As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKredit)(Poraki, SqlStandIn.Meni("a-pregledkredit"),
+            Sub(p)
+                Vnesi(p, "txtSifra_Kor", "00004201")
+                Pritisni(p, "cmdPrikazi")
+                Pregled = Izvestaj("Broj_kredit", "ImeKor", "Vkupno", "Plateno", "Dolg", "ImeStatusKredit")
+                CType(SqlStandIn.Kontrola(p, "optSoRati"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Rati = Izvestaj("Rbr_KreditTrans", "Datum_Dosp", "Dolzi", "Plateno", "Ostatok")
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgKartKredit)(Poraki, SqlStandIn.Meni("a-kartkredit"),
+            Sub(p)
+                Vnesi(p, "txtSifOE", "1")
+                Vnesi(p, "txtBrKredit", "42")
+                Pritisni(p, "cmdPrikazi")
+                Kart = Izvestaj("Rbr_KreditTrans", "Datum", "Dolzi", "Pobaruva", "Saldo")
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgSpecifKredit)(Poraki, SqlStandIn.Meni("a-specifkredit"),
+            Sub(p)
+                Vnesi(p, "txtSifra_Kor", "00004201")
+                Pritisni(p, "cmdPrikazi")
+                Spec = Izvestaj("Sifra_Kor", "BrojKrediti", "Vkupno", "Plateno", "Dolg")
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgKreditSkalaDatum)(Poraki, SqlStandIn.Meni("a-kreditskaladatum"),
+            Sub(p)
+                Datum(p, "txtDatum_Kredit_Do", New Date(2026, 12, 31))
+                Datum(p, "txtDatum_Presm", New Date(2027, 2, 15))
+                Vnesi(p, "txtSifra_Kor", "00004201")
+                Vnesi(p, "txtNadPodX", "30")
+                Pritisni(p, "cmdPrikazi")
+                Skala = Izvestaj("Rbr_KreditTrans", "Denovi", "Neplateno", "Skala")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Loan 1/42: 3000 in three instalments, the first paid by payment 4.
+        Assert.Equal({"42|Marija Kreditna|3000|1000|2000|Redovno"}, Brojki(Pregled))
+        Assert.Equal({"1|2026-12-01|1000|1000|0", "2|2027-01-01|1000|0|1000", "3|2027-02-01|1000|0|1000"}, Brojki(Rati))
+        Assert.Equal({"1|2026-12-01|1000|0|1000", "4|2026-12-01|0|1000|0", "2|2027-01-01|1000|0|1000", "3|2027-02-01|1000|0|2000"}, Brojki(Kart))
+        Assert.Equal({"00004201|1|3000|1000|2000"}, Brojki(Spec))
+        ' On 15.2.2027 instalment 2 is 45 days late (above the 30-day scale), instalment 3 14 days.
+        Assert.Equal({"2|45|1000|-1", "3|14|1000|30"}, Brojki(Skala))
+        Assert.Contains("EXEC sp_Krediti_SkalaNaDatumi @Datum_kredit_Do='2026-12-31 00:00:00.000', @Datum_Presm='2027-02-15 00:00:00.000', @Sifra_Kor='00004201', @Skala='30,'", Sql.Log())
+    End Sub
+End Class
