@@ -37,6 +37,19 @@ Public Class KarticiTests
         Ekran.SelectNextControl(CType(Pole, Control), True, True, True, True)
     End Sub
 
+    ''' <summary>
+    ''' Opens the menu code's screen and runs Akcija on it; the program's own messages (MsgKopce,
+    ''' Msg.Kazi) go to Kazani as their two lines, other windows to Poraki.
+    ''' </summary>
+    Private Sub VoMaska(ByVal Kod As String, ByVal Kazani As List(Of String), ByVal Akcija As Action(Of Form))
+        Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                Akcija(m)
+                m.Close()
+            End Sub, Sub(p) Kazani.Add((p.Poraka & " " & p.Poraka2).Trim()))
+    End Sub
+
     ''' <summary>The review grid the screen opened, its rows as the given columns joined by "|" (closed after reading).</summary>
     Private Shared Function Izvestaj(ByVal ParamArray Koloni As String()) As String()
         Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
@@ -53,8 +66,8 @@ Public Class KarticiTests
 
     <Fact>
     Public Sub UplataPoKreditSeZacuvuvaIPovtornoOtvora()
-        Dim Broj As String = Nothing, Procitano As String = Nothing
-        Sql.VoEkran(Of WTrgP.MaskKreditTrans)(Poraki, SqlStandIn.Meni("a-upl_pokredit"),
+        Dim Broj As String = Nothing, Procitano As String = Nothing, Kazani As New List(Of String)
+        VoMaska("a-upl_pokredit", Kazani,
             Sub(m)
                 Vnesi(m, "txtOrgEd", "1")
                 Vnesi(m, "txtBrKredit", "42")
@@ -69,9 +82,11 @@ Public Class KarticiTests
                 Vnesi(m, "txtOrgEd", "1")
                 Vnesi(m, "txtBrKredit", "42")
                 Vnesi(m, "txtRbrTrans", Broj)
-                Procitano = SqlStandIn.Kontrola(m, "txtPobaruva").Text & "|" & CType(SqlStandIn.Kontrola(m, "txtDatDosp"), Object).Value.ToString("yyyy-MM-dd")
+                Procitano = SqlStandIn.Kontrola(m, "txtPobaruva").Text & "|" & Format(CDate(CType(SqlStandIn.Kontrola(m, "txtDatDosp"), Object).Value), "yyyy-MM-dd")
             End Sub)
-        Assert.Equal({"x"}, Poraki.ToArray())
+        Assert.Empty(Poraki)
+        ' Both an instalment and a payment typed: the program's own message, nothing saved.
+        Assert.Equal({"Ili rata ili uplata"}, Kazani.ToArray())
         Assert.Equal("5", Broj)
         Assert.Equal("1000|2027-01-05", Procitano.Replace(".00", ""))
         Assert.Contains("EXEC sp_ZacuvajKreditTransakc @Sifra_oe='1', @Broj_kredit=42, @Rbr_KreditTrans=5", Sql.Log())
