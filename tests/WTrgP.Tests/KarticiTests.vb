@@ -38,16 +38,19 @@ Public Class KarticiTests
     End Sub
 
     ''' <summary>
-    ''' Opens the menu code's screen and runs Akcija on it; the program's own messages (MsgKopce,
-    ''' Msg.Kazi) go to Kazani as their two lines, other windows to Poraki.
+    ''' Opens the menu code's screen and runs Akcija on it; the program's own messages of type T
+    ''' (MsgKopce from Msg.Kazi, MsgOpst from Msg.Por) go to Kazani, other windows to Poraki.
     ''' </summary>
-    Private Sub VoMaska(ByVal Kod As String, ByVal Kazani As List(Of String), ByVal Akcija As Action(Of Form))
-        Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Kazani As List(Of String), ByVal Akcija As Action(Of Form))
+        Sql.VoEkran(Of T)(Poraki,
             Sub()
                 Dim m As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
                 Akcija(m)
                 m.Close()
-            End Sub, Sub(p) Kazani.Add((p.Poraka & " " & p.Poraka2).Trim()))
+            End Sub, Sub(p)
+                         Dim o As Object = p
+                         Kazani.Add(If(TypeOf p Is WTrgP.MsgKopce, o.Poraka & " " & o.Poraka2, CStr(o.Poraka)).Trim())
+                     End Sub)
     End Sub
 
     ''' <summary>The review grid the screen opened, its rows as the given columns joined by "|" (closed after reading).</summary>
@@ -67,7 +70,7 @@ Public Class KarticiTests
     <Fact>
     Public Sub UplataPoKreditSeZacuvuvaIPovtornoOtvora()
         Dim Broj As String = Nothing, Procitano As String = Nothing, Kazani As New List(Of String)
-        VoMaska("a-upl_pokredit", Kazani,
+        VoMaska(Of WTrgP.MsgKopce)("a-upl_pokredit", Kazani,
             Sub(m)
                 Vnesi(m, "txtOrgEd", "1")
                 Vnesi(m, "txtBrKredit", "42")
@@ -135,5 +138,39 @@ Public Class KarticiTests
         ' On 15.2.2027 instalment 2 is 45 days late (above the 30-day scale), instalment 3 14 days.
         Assert.Equal({"2|45|1000|-1", "3|14|1000|30"}, Brojki(Skala))
         Assert.Contains("EXEC sp_Krediti_SkalaNaDatumi @Datum_kredit_Do='2026-12-31 00:00:00.000', @Datum_Presm='2027-02-15 00:00:00.000', @Sifra_Kor='00004201', @Skala='30,'", Sql.Log())
+    End Sub
+    ''' <summary>The rows the newest report window shows in its print viewer, cells joined by "|"; the window is closed.</summary>
+    Private Shared Function Pecatenje() As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Tabela As DataGridView = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().First()
+        Dim Redovi As String() = Tabela.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value)))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PecatenjeNaRatiIOpomenaZaKredit()
+        Dim Rati As String() = Nothing, Opomena As String() = Nothing, Kazani As New List(Of String)
+        VoMaska(Of WTrgP.MsgOpst)("a-pecdok_kredit", Kazani,
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Vnesi(p, "txtOrgEd", "1")
+                Pritisni(p, "cmdPrikazi")
+                Vnesi(p, "txtBrKredit", "42")
+                CType(SqlStandIn.Kontrola(p, "optRati"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Rati = Pecatenje()
+                CType(SqlStandIn.Kontrola(p, "optOpomena"), RadioButton).Checked = True
+                Datum(p, "txtDatPresm", New Date(2027, 2, 15))
+                Pritisni(p, "cmdPrikazi")
+                Opomena = Pecatenje()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Printed without a loan number: the program's own message.
+        Assert.Equal({"Vn org ed br dok"}, Kazani.ToArray())
+        Assert.Equal({"1|2026-12-01|1000|1000|0", "2|2027-01-01|1000|0|1000", "3|2027-02-01|1000|0|1000"}, Brojki(Rati))
+        ' The reminder on 15.2.2027: the two unpaid instalments and the days they are late.
+        Assert.Equal({"1|42|00004201|Marija Kreditna||Bitola|2|2027-01-01|1000|45", "1|42|00004201|Marija Kreditna||Bitola|3|2027-02-01|1000|14"}, Brojki(Opomena))
     End Sub
 End Class
