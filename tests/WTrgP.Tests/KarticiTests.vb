@@ -53,6 +53,12 @@ Public Class KarticiTests
                      End Sub)
     End Sub
 
+    ''' <summary>The text the screen's error provider (GreskaProv) shows beside a field.</summary>
+    Private Shared Function GreskaKaj(ByVal Ekran As Form, ByVal Pole As String) As String
+        Dim Prov = CType(Ekran.GetType().GetField("GreskaProv", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Ekran), ErrorProvider)
+        Return Prov.GetError(SqlStandIn.Kontrola(Ekran, Pole))
+    End Function
+
     ''' <summary>The review grid the screen opened, its rows as the given columns joined by "|" (closed after reading).</summary>
     Private Shared Function Izvestaj(ByVal ParamArray Koloni As String()) As String()
         Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
@@ -172,5 +178,34 @@ Public Class KarticiTests
         Assert.Equal({"1|2026-12-01|1000|1000|0", "2|2027-01-01|1000|0|1000", "3|2027-02-01|1000|0|1000"}, Brojki(Rati))
         ' The reminder on 15.2.2027: the two unpaid instalments and the days they are late.
         Assert.Equal({"1|42|00004201|Marija Kreditna||Bitola|2|2027-01-01|1000|45", "1|42|00004201|Marija Kreditna||Bitola|3|2027-02-01|1000|14"}, Brojki(Opomena))
+    End Sub
+    <Fact>
+    Public Sub OpomenaZaKreditSeZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = Nothing, Nepoznat As String = Nothing, Procitano As String = Nothing, Kazani As New List(Of String)
+        VoMaska(Of WTrgP.MsgKopce)("a-opomenakredit", Kazani,
+            Sub(m)
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtBrKredit", "42")
+                SqlStandIn.Kontrola(m, "txtBrOpomena").Focus()
+                Broj = SqlStandIn.Kontrola(m, "txtBrOpomena").Text
+                Vnesi(m, "txtBrOpomena", Broj)
+                Datum(m, "txtDatOpomena", New Date(2027, 1, 20))
+                Vnesi(m, "txtTip_Opomena", "77")
+                Nepoznat = GreskaKaj(m, "txtTip_Opomena")
+                Vnesi(m, "txtTip_Opomena", "42")
+                Vnesi(m, "txtKratok_Opis_Opomena", "Rata 2 docni")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtBrKredit", "42")
+                Vnesi(m, "txtBrOpomena", Broj)
+                Procitano = SqlStandIn.Kontrola(m, "txtTip_Opomena").Text & "|" & SqlStandIn.Kontrola(m, "lblIme").Text & "|" & SqlStandIn.Kontrola(m, "txtKratok_Opis_Opomena").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        Assert.Equal("1", Broj)
+        ' An unknown reminder type: the program marks the field "Nepostoi".
+        Assert.Equal("Nepostoi", Nepoznat)
+        Assert.Equal("42|Pismena opomena|Rata 2 docni", Procitano)
+        Assert.Contains("EXEC sp_ZacuvajKreditOpomena @Sifra_oe='1', @Broj_kredit=42, @Broj_Opomena=1, @Datum_Opomena='2027-01-20 00:00:00.000', @Tip_Opomena='42'", Sql.Log())
     End Sub
 End Class

@@ -20,3 +20,11 @@ CREATE TABLE KreditVrskaZatv (
     Rbr_KreditTrans_2 INT, Iznos DECIMAL(18,2), Datum_Zatv DATETIME
 );
 INSERT INTO KreditVrskaZatv VALUES (1, 42, 4, 1, 42, 1, 1000, '2026-12-01');
+
+-- Reminders sent for a loan (a-opomenakredit, MaskKreditOpomena / BazaKreditOpomena), numbered per
+-- loan; reminder type 42 of the code table (KreditTipOpomena, 93-servis.sql).
+INSERT INTO KreditTipOpomena VALUES (42, 'Pismena opomena');
+CREATE TABLE KreditOpomena (
+    Sifra_oe INT, Broj_kredit INT, Broj_Opomena INT, Datum_Opomena DATETIME, Tip_Opomena INT,
+    Kratok_Opis_Opomena NVARCHAR(50), OpisOpomena NVARCHAR(500), PRIMARY KEY (Sifra_oe, Broj_kredit, Broj_Opomena)
+);
