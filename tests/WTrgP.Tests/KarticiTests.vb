@@ -4,7 +4,7 @@ Imports Xunit
 ''' <summary>
 ''' Issue 23: customer cards, loans and interest. Each job is typed into its screen as a user does,
 ''' saved and reopened, or its report is shown from stored rows (seed/98f-kartici.sql: card holder
-''' 00004201, loan 1/42 with three instalments of 1000, the first paid).
+''' 00004201, loan 1/42 with three instalments of 1000, the first paid; holder 00004202, loans 1/43 and 1/44).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class KarticiTests
@@ -79,7 +79,7 @@ Public Class KarticiTests
         VoMaska(Of WTrgP.MsgKopce)("a-upl_pokredit", Kazani,
             Sub(m)
                 Vnesi(m, "txtOrgEd", "1")
-                Vnesi(m, "txtBrKredit", "42")
+                Vnesi(m, "txtBrKredit", "43")
                 Broj = SqlStandIn.Kontrola(m, "txtRbrTrans").Text
                 Vnesi(m, "txtRbrTrans", Broj)
                 Vnesi(m, "txtDolzi", "1000")
@@ -89,16 +89,16 @@ Public Class KarticiTests
                 Datum(m, "txtDatDosp", New Date(2027, 1, 5))
                 Pritisni(m, "cmdPotv")
                 Vnesi(m, "txtOrgEd", "1")
-                Vnesi(m, "txtBrKredit", "42")
+                Vnesi(m, "txtBrKredit", "43")
                 Vnesi(m, "txtRbrTrans", Broj)
                 Procitano = SqlStandIn.Kontrola(m, "txtPobaruva").Text & "|" & Format(CDate(CType(SqlStandIn.Kontrola(m, "txtDatDosp"), Object).Value), "yyyy-MM-dd")
             End Sub)
         Assert.Empty(Poraki)
         ' Both an instalment and a payment typed: the program's own message, nothing saved.
         Assert.Equal({"Ili rata ili uplata"}, Kazani.ToArray())
-        Assert.Equal("5", Broj)
+        Assert.Equal("2", Broj)
         Assert.Equal("1000|2027-01-05", Procitano.Replace(".00", ""))
-        Assert.Contains("EXEC sp_ZacuvajKreditTransakc @Sifra_oe='1', @Broj_kredit=42, @Rbr_KreditTrans=5", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajKreditTransakc @Sifra_oe='1', @Broj_kredit=43, @Rbr_KreditTrans=2", Sql.Log())
     End Sub
 
     <Fact>
@@ -207,5 +207,38 @@ Public Class KarticiTests
         Assert.Equal("Nepostoi", Nepoznat)
         Assert.Equal("42|Pismena opomena|Rata 2 docni", Procitano)
         Assert.Contains("EXEC sp_ZacuvajKreditOpomena @Sifra_oe='1', @Broj_kredit=42, @Broj_Opomena=1, @Datum_Opomena='2027-01-20 00:00:00.000', @Tip_Opomena='42'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub ZatvoranjeNaKredit()
+        Dim Saldo As String = Nothing, Posle As String = Nothing, Pat As Integer = 0
+        ' a-zatv-kredit opens loan 1/44 read-only; its button opens the closing (ObrZatvKredit).
+        Sql.VoEkran(Of WTrgP.ObrZatvKredit)(Poraki,
+            Sub()
+                For i As Integer = 1 To 3
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-zatv-kredit", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtSifOE", "1")
+                    Vnesi(m, "txtBroj_Kredit", "44")
+                    If i = 3 Then
+                        Posle = SqlStandIn.Kontrola(m, "lblImeStatus").Text & "|" & SqlStandIn.Kontrola(m, "lblSumSaldo").Text
+                        m.Close()
+                    Else
+                        Pritisni(m, "cmdZatvoriKredit")
+                    End If
+                Next
+            End Sub,
+            Sub(z)
+                Pat += 1
+                Saldo = SqlStandIn.Kontrola(z, "txtSaldo").Text
+                ' First with the loan's own status (1, open), refused; then Zatvoren (9).
+                If Pat = 2 Then CType(SqlStandIn.Kontrola(z, "lstKreditStatus"), Object).NajdiPrikazi("9", "Zatvoren")
+                Pritisni(z, "cmdObrabotka")
+            End Sub)
+        ' The open status is refused; once closed, the loan opens with the program's note that it is
+        ' closed and a balance of 0: the 800 still owed is written off as a charge of -800.
+        Assert.Equal({"Nesoodveten STATUS NA KREDIT", "KREDITOT E VEKE ZATVOREN"}, Poraki.Select(Function(p) p.Trim()).Where(Function(p) p <> "").ToArray())
+        Assert.Equal("800", Saldo)
+        Assert.EndsWith("|0.00", Posle)
+        Assert.Contains("EXEC sp_ZacuvajKreditTransakc @Sifra_oe='1', @Broj_kredit=44, @Rbr_KreditTrans=2, @Dolzi=-800, @Pobaruva=0", Sql.Log())
+        Assert.Contains("EXEC SP_Stavi_Status_Kredit @Sifra_Oe='1', @Broj_Kredit='44', @Status_Kredit='9'", Sql.Log())
     End Sub
 End Class

@@ -28,3 +28,13 @@ CREATE TABLE KreditOpomena (
     Sifra_oe INT, Broj_kredit INT, Broj_Opomena INT, Datum_Opomena DATETIME, Tip_Opomena INT,
     Kratok_Opis_Opomena NVARCHAR(50), OpisOpomena NVARCHAR(500), PRIMARY KEY (Sifra_oe, Broj_kredit, Broj_Opomena)
 );
+
+-- Loans 1/43 (a payment is typed on it) and 1/44 (closed) of holder 00004202, one instalment each.
+INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
+VALUES (1, '00004202', 'Petar Kreditni', 'Ohrid', '0303980455003', 'D', 9000, '000001', '0008');
+INSERT INTO Kredit (Sifra_oe, Broj_kredit, Sifra_Kor, Datum_Kredit, DatumPoc_Kredit, Broj_rati, VkupenProcQualerex,
+    Nacin_presm, VkupnaGlavnica, VkupnaKamata, PlatenoVednas, Kurs, OpisKredit, Status_kredit, ProcQualerex)
+VALUES (1, 43, '00004202', '2026-11-01', '2026-12-01', 1, 0, 1, 500, 0, 0, 1, 'Televizor', 1, 0),
+       (1, 44, '00004202', '2026-11-01', '2026-12-01', 1, 0, 1, 800, 0, 0, 1, 'Sporet', 1, 0);
+INSERT INTO KreditTransakc (Sifra_oe, Broj_kredit, Rbr_KreditTrans, Dolzi, Pobaruva, Kurs, Datum_Dosp, Plateno_Dolzi, Plateno_Pobaruva)
+VALUES (1, 43, 1, 500, 0, 1, '2026-12-01', 0, 0), (1, 44, 1, 800, 0, 1, '2026-12-01', 0, 0);
