@@ -241,4 +241,58 @@ Public Class KarticiTests
         Assert.Contains("EXEC sp_ZacuvajKreditTransakc @Sifra_oe='1', @Broj_kredit=44, @Rbr_KreditTrans=2, @Dolzi=-800, @Pobaruva=0", Sql.Log())
         Assert.Contains("EXEC SP_Stavi_Status_Kredit @Sifra_Oe='1', @Broj_Kredit='44', @Status_Kredit='9'", Sql.Log())
     End Sub
+    ''' <summary>Types a grid row cell by cell as a user does (a date as yyyy-MM-dd into its date editor), then moves up to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Polinja(i))
+            If TypeOf Pole Is WTrgP.OpstTextDatum Then
+                CType(Pole, WTrgP.OpstTextDatum).DatumBox.Value = Date.Parse(Vrednosti(i), Globalization.CultureInfo.InvariantCulture)
+            Else
+                Pole.Text = Vrednosti(i)
+            End If
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>The grid's filled rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub KamatnaListaSeZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = Nothing, Zaglavje As String = Nothing, Posle As String() = Nothing
+        Dim Koloni As String() = {"brdok", "datfak", "rok", "datupl", "iznos"}
+        Dim Polinja As String() = {"txtExtBrDok", "txtDatDok", "txtRok", "txtDatUpl", "txtIznos"}
+        Sql.VoEkran(Of WTrgP.MaskKLista)(Poraki, SqlStandIn.Meni("a-klistad"),
+            Sub(m)
+                ' The grid keeps its dates as the machine shows them and reads them back day first
+                ' (Konv.TxtVoDate): on a Macedonian machine, as the program expects.
+                Dim Kultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("mk-MK")
+                SqlStandIn.Kontrola(m, "txtBrDok").Focus()
+                Broj = SqlStandIn.Kontrola(m, "txtBrDok").Text
+                Vnesi(m, "txtBrDok", Broj)
+                Vnesi(m, "txtSifKom", "000001")
+                Datum(m, "txtDatKli", New Date(2026, 12, 31))
+                Vnesi(m, "txtOpis", "Kamata 2026")
+                VnesiRed(m, "lstStavki", 1, Koloni, Polinja, {"F-4201", "2026-11-01", "30", "2026-12-16", "10000"})
+                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"F-4202", "2026-11-05", "10", "2026-11-10", "2500"})
+                VnesiRed(m, "lstStavki", 2, {"datupl"}, {"txtDatUpl"}, {"2026-12-20"})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtBrDok", Broj)
+                Zaglavje = SqlStandIn.Kontrola(m, "txtSifKom").Text & "|" & SqlStandIn.Kontrola(m, "txtOpis").Text & "|" & SqlStandIn.Kontrola(m, "lblVkIzn").Text
+                Posle = Redovi(m, "lstStavki", "brdok", "datfak", "rok", "datdosp", "datupl", "iznos")
+                Threading.Thread.CurrentThread.CurrentCulture = Kultura
+            End Sub)
+        ' The second invoice first paid before it fell due: the program's own message.
+        Assert.Equal({"Datumot na uplata treba da e pogolem od Dospevanje"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.StartsWith("000001|Kamata 2026|", Zaglavje)
+        Assert.Equal({"F-4201|01.11.26|30|01.12.26|16.12.26|10000,00", "F-4202|05.11.26|10|15.11.26|20.12.26|2500,00"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajKLista @Broj=" & Broj & ", @Datum_Qualerex='2026-12-20 00:00:00.000', @Iznos=2500, @Datum_Fakt='2026-11-05 00:00:00.000', @Rok_Dosp=10, @Identif_Br='F-4202'", Sql.Log())
+    End Sub
 End Class

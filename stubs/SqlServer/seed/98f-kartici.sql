@@ -38,3 +38,13 @@ VALUES (1, 43, '00004202', '2026-11-01', '2026-12-01', 1, 0, 1, 500, 0, 0, 1, 'T
        (1, 44, '00004202', '2026-11-01', '2026-12-01', 1, 0, 1, 800, 0, 0, 1, 'Sporet', 1, 0);
 INSERT INTO KreditTransakc (Sifra_oe, Broj_kredit, Rbr_KreditTrans, Dolzi, Pobaruva, Kurs, Datum_Dosp, Plateno_Dolzi, Plateno_Pobaruva)
 VALUES (1, 43, 1, 500, 0, 1, '2026-12-01', 0, 0), (1, 44, 1, 800, 0, 1, '2026-12-01', 0, 0);
+
+-- Interest lists (a-klistad, MaskKLista / BazaKLista; KListaD is in wtrg.sql with its number): the
+-- client, date and description of a list, and its invoices with their payment dates (KLista).
+ALTER TABLE KListaD ADD COLUMN Sifra_Kup NVARCHAR(10);
+ALTER TABLE KListaD ADD COLUMN Opis NVARCHAR(100);
+ALTER TABLE KListaD ADD COLUMN Datum_Kli DATETIME;
+CREATE TABLE KLista (
+    Broj INT, Identif_Br NVARCHAR(25), Datum_Fakt DATETIME, Rok_Dosp INT, Datum_Qualerex DATETIME,
+    Iznos DECIMAL(18,2), Ekster NVARCHAR(10), AnID1 INT, AnID2 INT
+);

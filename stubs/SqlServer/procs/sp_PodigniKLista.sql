@@ -1,0 +1,2 @@
+-- Stand-in for SQL Server: procedure sp_PodigniKLista: an interest list's invoices (a-klistad).
+SELECT * FROM KLista WHERE Broj = @Broj ORDER BY rowid;
