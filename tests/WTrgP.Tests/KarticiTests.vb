@@ -295,4 +295,33 @@ Public Class KarticiTests
         Assert.Equal({"F-4201|01.11.26|30|01.12.26|16.12.26|10000,00", "F-4202|05.11.26|10|15.11.26|20.12.26|2500,00"}, Posle)
         Assert.Contains("EXEC SP_ZacuvajKLista @Broj=" & Broj & ", @Datum_Qualerex='2026-12-20 00:00:00.000', @Iznos=2500, @Datum_Fakt='2026-11-05 00:00:00.000', @Rok_Dosp=10, @Identif_Br='F-4202'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PecatenjeIAnalitikaNaKamatniListi()
+        Dim Lista As String() = Nothing, Analitika As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgBlagajna)(Poraki, SqlStandIn.Meni("a-pecklisti"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Vnesi(p, "txtBrNal", "4201")
+                Vnesi(p, "txtZgol", "1.5")
+                Pritisni(p, "cmdPrikazi")
+                Lista = Pecatenje()
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgAKListi)(Poraki, SqlStandIn.Meni("a-anal_kamlisti"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Datum(p, "txtOd", New Date(2026, 12, 1))
+                Datum(p, "txtDo", New Date(2026, 12, 31))
+                Vnesi(p, "txtKom", "000001")
+                Vnesi(p, "txtBrKL", "4201")
+                Vnesi(p, "txtBrKLDo", "4201")
+                Pritisni(p, "cmdPrikazi")
+                Analitika = Pecatenje()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' List 4201 at 10.5 % (a-kstapki, from 1.1.2026) raised by 1.5: 15 and 35 days past due.
+        Assert.Equal({"F-4211|2026-11-01|30|2026-12-01|2026-12-16|10000|15|12|49.32", "F-4212|2026-11-05|10|2026-11-15|2026-12-20|2500|35|12|28.77"}, Brojki(Lista))
+        ' The analysis reckons at the rate itself: 43.15 + 25.17.
+        Assert.Equal({"4201|2026-12-31|000001|Kupuvac|2|12500|68.32"}, Analitika)
+        Assert.Contains("EXEC sp_PresmKamataKomb @Broj_KLista=4201, @Zgolemuvanje=1.5", Sql.Log())
+    End Sub
 End Class

@@ -48,3 +48,8 @@ CREATE TABLE KLista (
     Broj INT, Identif_Br NVARCHAR(25), Datum_Fakt DATETIME, Rok_Dosp INT, Datum_Qualerex DATETIME,
     Iznos DECIMAL(18,2), Ekster NVARCHAR(10), AnID1 INT, AnID2 INT
 );
+-- Interest list 4201 of client 000001 (a-pecklisti, a-anal_kamlisti): invoice F-4211 of 10000 due on
+-- 1.12.2026 (30 days from 1.11.) paid 16.12.2026, and F-4212 of 2500 due 15.11. paid 20.12.
+INSERT INTO KListaD (Broj, Sifra_Kup, Opis, Datum_Kli) VALUES (4201, '000001', 'Kamata dekemvri', '2026-12-31');
+INSERT INTO KLista VALUES (4201, 'F-4211', '2026-11-01', 30, '2026-12-16', 10000, '', NULL, NULL),
+    (4201, 'F-4212', '2026-11-05', 10, '2026-12-20', 2500, '', NULL, NULL);
