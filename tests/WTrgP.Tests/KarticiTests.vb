@@ -54,9 +54,9 @@ Public Class KarticiTests
     End Sub
 
     ''' <summary>The text the screen's error provider (GreskaProv) shows beside a field.</summary>
-    Private Shared Function GreskaKaj(ByVal Ekran As Form, ByVal Pole As String) As String
+    Private Shared Function GreskaKaj(ByVal Ekran As Form, ByVal Pole As Control) As String
         Dim Prov = CType(Ekran.GetType().GetField("GreskaProv", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Ekran), ErrorProvider)
-        Return Prov.GetError(SqlStandIn.Kontrola(Ekran, Pole))
+        Return Prov.GetError(Pole)
     End Function
 
     ''' <summary>The review grid the screen opened, its rows as the given columns joined by "|" (closed after reading).</summary>
@@ -191,7 +191,7 @@ Public Class KarticiTests
                 Vnesi(m, "txtBrOpomena", Broj)
                 Datum(m, "txtDatOpomena", New Date(2027, 1, 20))
                 Vnesi(m, "txtTip_Opomena", "77")
-                Nepoznat = GreskaKaj(m, "txtTip_Opomena")
+                Nepoznat = GreskaKaj(m, SqlStandIn.Kontrola(m, "txtTip_Opomena"))
                 Vnesi(m, "txtTip_Opomena", "42")
                 Vnesi(m, "txtKratok_Opis_Opomena", "Rata 2 docni")
                 Pritisni(m, "cmdPotv")
@@ -323,5 +323,32 @@ Public Class KarticiTests
         ' The analysis reckons at the rate itself: 43.15 + 25.17.
         Assert.Equal({"4201|2026-12-31|000001|Kupuvac|2|12500|68.32"}, Analitika)
         Assert.Contains("EXEC sp_PresmKamataKomb @Broj_KLista=4201, @Zgolemuvanje=1.5", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub StapkiNaKamatnaListaSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Posle As String() = Nothing, Postoi As String = Nothing
+        Dim Koloni As String() = {"datum-od", "stapka"}, Polinja As String() = {"txtDatum_Od", "txtStapka"}
+        Sql.VoEkran(Of WTrgP.MaskKStapki1)(Poraki, SqlStandIn.Meni("a-kstapki1"),
+            Sub(m)
+                Dim Kultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                ' A Macedonian machine showing dates as dd.MM.yyyy, the form the screen compares them in.
+                Dim Mk As New Globalization.CultureInfo("mk-MK")
+                Mk.DateTimeFormat.ShortDatePattern = "dd.MM.yyyy"
+                Threading.Thread.CurrentThread.CurrentCulture = Mk
+                Vnesi(m, "txtBrQualerexLista", "4201")
+                VnesiRed(m, "lstSostav", 1, Koloni, Polinja, {"2026-01-01", "8.5"})
+                VnesiRed(m, "lstSostav", 2, Koloni, Polinja, {"2026-01-01", "9.25"})
+                Postoi = GreskaKaj(m, CType(SqlStandIn.Kontrola(m, "txtDatum_Od"), WTrgP.OpstTextDatum).DatumBox)
+                VnesiRed(m, "lstSostav", 2, Koloni, Polinja, {"2026-07-01", "9.25"})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtBrQualerexLista", "4201")
+                Posle = Redovi(m, "lstSostav", "datum-od", "stapka")
+                Threading.Thread.CurrentThread.CurrentCulture = Kultura
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The same date twice: the program marks the date "Postoi" and keeps the row from moving on.
+        Assert.Equal("Postoi", Postoi)
+        Assert.Equal({"01.01.2026 00:00:00|8,5000", "01.07.2026 00:00:00|9,2500"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajKStapki1 @BrQualerexLista=4201, @Datum_Od='2026-07-01 00:00:00.000', @God_Real_St=9.25", Sql.Log())
     End Sub
 End Class

@@ -53,3 +53,7 @@ CREATE TABLE KLista (
 INSERT INTO KListaD (Broj, Sifra_Kup, Opis, Datum_Kli) VALUES (4201, '000001', 'Kamata dekemvri', '2026-12-31');
 INSERT INTO KLista VALUES (4201, 'F-4211', '2026-11-01', 30, '2026-12-16', 10000, '', NULL, NULL),
     (4201, 'F-4212', '2026-11-05', 10, '2026-12-20', 2500, '', NULL, NULL);
+
+-- Interest rates of an interest list's own (a-kstapki1, MaskKStapki1 / BazaKStapki1): per list
+-- number, the yearly rates valid from a date.
+CREATE TABLE KStapki1 (BrQualerexLista INT, Datum_Od DATE, God_Real_St DECIMAL(9,4));
