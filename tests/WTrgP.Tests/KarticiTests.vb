@@ -351,4 +351,74 @@ Public Class KarticiTests
         Assert.Equal({"01.01.2026 00:00:00|8,5000", "01.07.2026 00:00:00|9,2500"}, Posle)
         Assert.Contains("EXEC SP_ZacuvajKStapki1 @BrQualerexLista=4201, @Datum_Od='2026-07-01 00:00:00.000', @God_Real_St=9.25", Sql.Log())
     End Sub
+    ''' <summary>Types the key of a card holder's entry as a-kartprom shows it: unit, holder, date, way of payment, number.</summary>
+    Private Shared Sub KlucNaKartProm(ByVal m As Form, ByVal Kor As String, ByVal Den As Date, ByVal Broj As String)
+        Vnesi(m, "txtSifraOe", "1")
+        Vnesi(m, "txtSifraKor", Kor)
+        Datum(m, "txtDatumSka", Den)
+        Vnesi(m, "txtSifraNac", "1")
+        SqlStandIn.Kontrola(m, "txtBrojSka").Focus()
+        If Broj <> "" Then Vnesi(m, "txtBrojSka", Broj)
+    End Sub
+
+    <Fact>
+    Public Sub SmetkaNaKarticaSeZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = Nothing, Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKartProm)(Poraki, SqlStandIn.Meni("a-kartprom"),
+            Sub(m)
+                Vnesi(m, "txtSifraOe", "1")
+                Vnesi(m, "txtSifraNac", "1")
+                Pritisni(m, "cmdPotv")
+                KlucNaKartProm(m, "00004201", New Date(2026, 12, 10), "")
+                Broj = SqlStandIn.Kontrola(m, "txtBrojSka").Text
+                Vnesi(m, "txtBrojSka", Broj)
+                Vnesi(m, "txtKomint", SqlStandIn.Kontrola(m, "txtKomint").Text)
+                Vnesi(m, "txtIznos", "1500")
+                Pritisni(m, "cmdPotv")
+                KlucNaKartProm(m, "00004201", New Date(2026, 12, 10), Broj)
+                Procitano = SqlStandIn.Kontrola(m, "txtKomint").Text & "|" & SqlStandIn.Kontrola(m, "txtIznos").Text
+            End Sub)
+        ' Saved before the holder was typed: the entry is not defined yet and nothing is stored.
+        Assert.Empty(Poraki)
+        ' The next number after holder 00004202's account 4201; the client comes from the holder's card.
+        Assert.Equal("4202", Broj)
+        Assert.Equal("000001|1500.00", Procitano)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKartProm")))
+        Assert.Contains("EXEC SP_ZacuvajKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004201', @Sifra_Nac=1, @Datum_Ska='2026-12-10 00:00:00.000', @Broj_Ska=4202, @Dolzi=1500, @Pobaruva=0, @FraUpl='F', @Sifra_Kup='000001'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub UplataINovKomintentNaSmetkaNaKartica()
+        Dim Broj As String = Nothing, Uplata As String = Nothing, Komint As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKartProm)(Poraki, SqlStandIn.Meni("a-kartupl"),
+            Sub(m)
+                Vnesi(m, "txtSifraOe", "1")
+                SqlStandIn.Kontrola(m, "txtBrojSka").Focus()
+                Broj = SqlStandIn.Kontrola(m, "txtBrojSka").Text
+                Vnesi(m, "txtBrojSka", Broj)
+                Vnesi(m, "txtSifraKor", "00004201")
+                Vnesi(m, "txtKomint", SqlStandIn.Kontrola(m, "txtKomint").Text)
+                Vnesi(m, "txtIznos", "500")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifraOe", "1")
+                Vnesi(m, "txtBrojSka", Broj)
+                Vnesi(m, "txtSifraKor", "00004201")
+                Uplata = SqlStandIn.Kontrola(m, "txtSifraNac").Text & "|" & SqlStandIn.Kontrola(m, "txtIznos").Text
+            End Sub)
+        ' a-kartupl_kom: holder 00004202's account 4201 moves to client 000002; the amount stays.
+        Sql.VoEkran(Of WTrgP.MaskKartProm)(Poraki, SqlStandIn.Meni("a-kartupl_kom"),
+            Sub(m)
+                KlucNaKartProm(m, "00004202", New Date(2026, 12, 5), "4201")
+                Vnesi(m, "txtKomint", "000002")
+                Pritisni(m, "cmdPotv")
+                KlucNaKartProm(m, "00004202", New Date(2026, 12, 5), "4201")
+                Komint = SqlStandIn.Kontrola(m, "txtKomint").Text & "|" & SqlStandIn.Kontrola(m, "txtIznos").Text & "|" & SqlStandIn.Kontrola(m, "txtIznos").Enabled
+            End Sub)
+        Assert.Empty(Poraki)
+        ' A payment takes way of payment 99 and the day's date; the first payment of unit 1 is number 1.
+        Assert.Equal("1", Broj)
+        Assert.Equal("99|500.00", Uplata)
+        Assert.Matches("EXEC SP_ZacuvajKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004201', @Sifra_Nac=99, @Datum_Ska='[0-9-]+ 00:00:00.000', @Broj_Ska=1, @Dolzi=0, @Pobaruva=500, @FraUpl='U', @Sifra_Kup='000001'", Sql.Log())
+        Assert.Equal("000002|700.00|False", Komint)
+        Assert.Contains("EXEC SP_IzmeniKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004202', @Sifra_Nac=1, @Datum_Ska='2026-12-05 00:00:00.000', @Broj_Ska=4201, @Dolzi=700.00, @Pobaruva=0.00, @FraUpl='F', @Sifra_Kup='000002'", Sql.Log())
+    End Sub
 End Class

@@ -57,3 +57,12 @@ INSERT INTO KLista VALUES (4201, 'F-4211', '2026-11-01', 30, '2026-12-16', 10000
 -- Interest rates of an interest list's own (a-kstapki1, MaskKStapki1 / BazaKStapki1): per list
 -- number, the yearly rates valid from a date.
 CREATE TABLE KStapki1 (BrQualerexLista INT, Datum_Od DATE, God_Real_St DECIMAL(9,4));
+
+-- Card holders' account entries (a-kartprom: F, charged on the account, Dolzi) and payments
+-- (a-kartupl: U, Pobaruva), by unit, mark, holder, way of payment, date and number (MaskKartProm /
+-- BazaKartProm). Holder 00004202's account 4201 of 700 (a-kartupl_kom moves it to another client).
+CREATE TABLE KartProm (
+    Sifra_Mark INT, Sifra_Oe INT, Sifra_Kor NVARCHAR(20), Sifra_Nac INT, Datum_Ska DATETIME, Broj_Ska INT,
+    Dolzi DECIMAL(18,2) DEFAULT 0, Pobaruva DECIMAL(18,2) DEFAULT 0, FraUpl NCHAR(1), Sifra_Kup NVARCHAR(10)
+);
+INSERT INTO KartProm VALUES (1, 1, '00004202', 1, '2026-12-05', 4201, 700, 0, 'F', '000001');
