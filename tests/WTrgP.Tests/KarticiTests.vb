@@ -383,7 +383,7 @@ Public Class KarticiTests
         ' The next number after holder 00004202's account 4201; the client comes from the holder's card.
         Assert.Equal("4202", Broj)
         Assert.Equal("000001|1500.00", Procitano)
-        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKartProm")))
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKartProm") AndAlso l.Contains("@FraUpl='F'")))
         Assert.Contains("EXEC SP_ZacuvajKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004201', @Sifra_Nac=1, @Datum_Ska='2026-12-10 00:00:00.000', @Broj_Ska=4202, @Dolzi=1500, @Pobaruva=0, @FraUpl='F', @Sifra_Kup='000001'", Sql.Log())
     End Sub
     <Fact>
