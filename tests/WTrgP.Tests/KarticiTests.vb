@@ -380,11 +380,11 @@ Public Class KarticiTests
             End Sub)
         ' Saved before the holder was typed: the entry is not defined yet and nothing is stored.
         Assert.Empty(Poraki)
-        ' The next number after holder 00004202's account 4201; the client comes from the holder's card.
-        Assert.Equal("4202", Broj)
+        ' The next number after the stored accounts (4203); the client comes from the holder's card.
+        Assert.Equal("4204", Broj)
         Assert.Equal("000001|1500.00", Procitano)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKartProm") AndAlso l.Contains("@FraUpl='F'")))
-        Assert.Contains("EXEC SP_ZacuvajKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004201', @Sifra_Nac=1, @Datum_Ska='2026-12-10 00:00:00.000', @Broj_Ska=4202, @Dolzi=1500, @Pobaruva=0, @FraUpl='F', @Sifra_Kup='000001'", Sql.Log())
+        Assert.Contains("EXEC SP_ZacuvajKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004201', @Sifra_Nac=1, @Datum_Ska='2026-12-10 00:00:00.000', @Broj_Ska=4204, @Dolzi=1500, @Pobaruva=0, @FraUpl='F', @Sifra_Kup='000001'", Sql.Log())
     End Sub
     <Fact>
     Public Sub UplataINovKomintentNaSmetkaNaKartica()
@@ -414,11 +414,44 @@ Public Class KarticiTests
                 Komint = SqlStandIn.Kontrola(m, "txtKomint").Text & "|" & SqlStandIn.Kontrola(m, "txtIznos").Text & "|" & SqlStandIn.Kontrola(m, "txtIznos").Enabled
             End Sub)
         Assert.Empty(Poraki)
-        ' A payment takes way of payment 99 and the day's date; the first payment of unit 1 is number 1.
-        Assert.Equal("1", Broj)
+        ' A payment takes way of payment 99 and the day's date, and the next number after 4203.
+        Assert.Equal("4204", Broj)
         Assert.Equal("99|500.00", Uplata)
-        Assert.Matches("EXEC SP_ZacuvajKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004201', @Sifra_Nac=99, @Datum_Ska='[0-9-]+ 00:00:00.000', @Broj_Ska=1, @Dolzi=0, @Pobaruva=500, @FraUpl='U', @Sifra_Kup='000001'", Sql.Log())
+        Assert.Matches("EXEC SP_ZacuvajKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004201', @Sifra_Nac=99, @Datum_Ska='[0-9-]+ 00:00:00.000', @Broj_Ska=4204, @Dolzi=0, @Pobaruva=500, @FraUpl='U', @Sifra_Kup='000001'", Sql.Log())
         Assert.Equal("000002|700.00|False", Komint)
         Assert.Contains("EXEC SP_IzmeniKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004202', @Sifra_Nac=1, @Datum_Ska='2026-12-05 00:00:00.000', @Broj_Ska=4201, @Dolzi=700.00, @Pobaruva=0.00, @FraUpl='F', @Sifra_Kup='000002'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub GrupnaPromenaNaKomintentNaKarticki()
+        Dim Poraka As String = Nothing, Smetka As String = Nothing, Uplata As String = Nothing
+        Sql.VoEkran(Of WTrgP.ObrPromKorNaSka)(Poraki, SqlStandIn.Meni("a-promkomintska_grupno"),
+            Sub(o)
+                CType(SqlStandIn.Kontrola(o, "optFri"), RadioButton).Checked = True
+                Vnesi(o, "txtSifra_Kor", "00004203")
+                Vnesi(o, "txtSifKupStar", "000003")
+                Vnesi(o, "txtSifKupNov", "000002")
+                Datum(o, "txtDatOd", New Date(2026, 12, 1))
+                Datum(o, "txtDatDo", New Date(2026, 12, 31))
+                Pritisni(o, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        ' The holder's account now belongs to 000002; the payment stays with 000003.
+        Sql.VoEkran(Of WTrgP.MaskKartProm)(Poraki, SqlStandIn.Meni("a-kartprom"),
+            Sub(m)
+                KlucNaKartProm(m, "00004203", New Date(2026, 12, 1), "4203")
+                Smetka = SqlStandIn.Kontrola(m, "txtKomint").Text & "|" & SqlStandIn.Kontrola(m, "txtIznos").Text
+            End Sub)
+        Sql.VoEkran(Of WTrgP.MaskKartProm)(Poraki, SqlStandIn.Meni("a-kartupl"),
+            Sub(m)
+                Vnesi(m, "txtSifraOe", "1")
+                Vnesi(m, "txtBrojSka", "4203")
+                Datum(m, "txtDatumSka", New Date(2026, 12, 8))
+                Vnesi(m, "txtSifraKor", "00004203")
+                Uplata = SqlStandIn.Kontrola(m, "txtKomint").Text & "|" & SqlStandIn.Kontrola(m, "txtIznos").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Postapkata e uspe{no zavr{ena", Poraka)
+        Assert.Equal("000002|900.00", Smetka)
+        Assert.Equal("000003|200.00", Uplata)
     End Sub
 End Class

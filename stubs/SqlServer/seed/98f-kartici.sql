@@ -66,3 +66,9 @@ CREATE TABLE KartProm (
     Dolzi DECIMAL(18,2) DEFAULT 0, Pobaruva DECIMAL(18,2) DEFAULT 0, FraUpl NCHAR(1), Sifra_Kup NVARCHAR(10)
 );
 INSERT INTO KartProm VALUES (1, 1, '00004202', 1, '2026-12-05', 4201, 700, 0, 'F', '000001');
+-- Holder 00004203 of client 000003: account 4203 of 900 (1.12.2026) and payment 4203 of 200
+-- (8.12.2026); a-promkomintska_grupno moves the account to another client.
+INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
+VALUES (1, '00004203', 'Elena Karticna', 'Stip', '0404975455004', 'D', 9000, '000003', '0008');
+INSERT INTO KartProm VALUES (1, 1, '00004203', 1, '2026-12-01', 4203, 900, 0, 'F', '000003'),
+    (1, 1, '00004203', 99, '2026-12-08', 4203, 0, 200, 'U', '000003');
