@@ -454,4 +454,20 @@ Public Class KarticiTests
         Assert.Equal("000002|900.00", Smetka)
         Assert.Equal("000003|200.00", Uplata)
     End Sub
+    <Fact>
+    Public Sub PregledNaKomintentiSoKarticki()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKorisnici)(Poraki, SqlStandIn.Meni("a-kart_preglkomint"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Vnesi(p, "txtAktiven", "D")
+                Vnesi(p, "txtKomint", "000003")
+                Pritisni(p, "cmdPrikazi")
+                Redovi = Pecatenje()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Client 000003's one active holder (00004203): limit 9000, 900 charged, 200 paid.
+        Assert.Equal({"000003|Partner GmbH|1|9000|900|200|700"}, Brojki(Redovi))
+        Assert.Contains("EXEC sp_Pregl_KartKor_Komint @Sifra_Kup='000003', @KoiKart='D'", Sql.Log())
+    End Sub
 End Class
