@@ -380,11 +380,11 @@ Public Class KarticiTests
             End Sub)
         ' Saved before the holder was typed: the entry is not defined yet and nothing is stored.
         Assert.Empty(Poraki)
-        ' The next number after the stored accounts (4203); the client comes from the holder's card.
-        Assert.Equal("4204", Broj)
+        ' The next number after the stored accounts (4205); the client comes from the holder's card.
+        Assert.Equal("4206", Broj)
         Assert.Equal("000001|1500.00", Procitano)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKartProm") AndAlso l.Contains("@FraUpl='F'")))
-        Assert.Contains("EXEC SP_ZacuvajKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004201', @Sifra_Nac=1, @Datum_Ska='2026-12-10 00:00:00.000', @Broj_Ska=4204, @Dolzi=1500, @Pobaruva=0, @FraUpl='F', @Sifra_Kup='000001'", Sql.Log())
+        Assert.Contains("EXEC SP_ZacuvajKartProm @Sifra_Mark=1, @Sifra_Oe=1, @Sifra_Kor='00004201', @Sifra_Nac=1, @Datum_Ska='2026-12-10 00:00:00.000', @Broj_Ska=4206, @Dolzi=1500, @Pobaruva=0, @FraUpl='F', @Sifra_Kup='000001'", Sql.Log())
     End Sub
     <Fact>
     Public Sub UplataINovKomintentNaSmetkaNaKartica()
@@ -494,5 +494,25 @@ Public Class KarticiTests
         ' 31.1.2027, 31 days late at 10.5 % raised by the screen's 10 points.
         Assert.Equal({"1-801/1|2026-12-01|30|2026-12-31|2026-12-05|500|0|20.5|0", "1-801/1|2026-12-01|30|2026-12-31|2027-01-31|680|31|20.5|11.84"}, Brojki(Lista))
         Assert.Contains("@Iznos=680, @Datum_Fakt='2026-12-01 00:00:00.000', @Rok_Dosp=30, @Identif_Br='1-801/1', @Ekster='F-100', @AnID1=1, @AnID2=NULL", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub FakturaZaKomintentOdSmetkiNaKarticki()
+        Dim Poraka As String = Nothing, Kazani As New List(Of String)
+        VoMaska(Of WTrgP.MsgOpst)("a-vnes_fakt_za_kom", Kazani,
+            Sub(o)
+                Vnesi(o, "txtTipDok", "10")
+                Vnesi(o, "txtKomint", "000001")
+                Pritisni(o, "cmdObrabotka")
+                Vnesi(o, "txtKor", "00004201")
+                Datum(o, "txtDatum", New Date(2026, 12, 9))
+                Pritisni(o, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Processed without a card holder: the program's own message.
+        Assert.Equal({"Vn kor"}, Kazani.ToArray())
+        ' The invoice 1-10/<next number> for holder 00004201's account of 1200 to 3.12.2026.
+        Assert.Matches("^Obr zavr 1-10/[0-9]+$", Poraka)
+        Assert.Contains("EXEC sp_VnesFaktZaKom @Sifra_OE='1', @Sifra_Dok='10', @Sifra_Kup='000001', @Kor_Od='00004201', @Kor_Do='00004201', @Datum_Dok='2026-12-09 00:00:00.000'", Sql.Log())
     End Sub
 End Class

@@ -72,3 +72,5 @@ INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit
 VALUES (1, '00004203', 'Elena Karticna', 'Stip', '0404975455004', 'D', 9000, '000003', '0008');
 INSERT INTO KartProm VALUES (1, 1, '00004203', 1, '2026-12-01', 4203, 900, 0, 'F', '000003'),
     (1, 1, '00004203', 99, '2026-12-08', 4203, 0, 200, 'U', '000003');
+-- Holder 00004201's account 4205 of 1200 (3.12.2026), which a-vnes_fakt_za_kom invoices to 000001.
+INSERT INTO KartProm VALUES (1, 1, '00004201', 1, '2026-12-03', 4205, 1200, 0, 'F', '000001');
