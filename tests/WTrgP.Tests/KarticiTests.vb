@@ -515,4 +515,27 @@ Public Class KarticiTests
         Assert.Matches("^Obr zavr 1-10/[0-9]+$", Poraka)
         Assert.Contains("EXEC sp_VnesFaktZaKom @Sifra_OE='1', @Sifra_Dok='10', @Sifra_Kup='000001', @Kor_Od='00004201', @Kor_Do='00004201', @Datum_Dok='2026-12-09 00:00:00.000'", Sql.Log())
     End Sub
+    ''' <summary>The program's message "not entered, field, X" (resTek's strings).</summary>
+    Private Shared Function Nevneseno(ByVal Pole As String) As String
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Return String.Concat({"nevneseno", "pole", Pole}.Select(Function(k) CStr(CallByName(Res, "GetStrRob", CallType.Method, k))))
+    End Function
+
+    <Fact>
+    Public Sub TipNaOpomenaSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKreditTipOpomena)(Poraki, SqlStandIn.Meni("a-kredittipopomena"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "43")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtIme", "Sudska opomena")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "43")
+                Procitano = SqlStandIn.Kontrola(m, "txtIme").Text
+            End Sub)
+        ' Saved without a name first: the program's own message.
+        Assert.Equal({Nevneseno("m-ImeGr")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Sudska opomena", Procitano)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC SP_ZacuvajKreditTipOpomena")))
+    End Sub
 End Class
