@@ -484,6 +484,7 @@ Public Class KarticiTests
                 Datum(p, "txtDatQualerex", New Date(2027, 1, 31))
                 Vnesi(p, "txtKomint", "000001")
                 Vnesi(p, "txtKomintDo", "000001")
+                Vnesi(p, "txtBrQualerexLista", "4299")
                 Pritisni(p, "cmdPrikazi")
                 Lista = Pecatenje()
             End Sub)
@@ -491,8 +492,8 @@ Public Class KarticiTests
         ' Foreign currency ticked without a currency: the program's own message.
         Assert.Equal({"Vnesi val"}, Kazani.ToArray())
         ' Buyer 000001's F-100 (1180, due 31.12.2026): 500 paid on 5.12. in time, 680 still open on
-        ' 31.1.2027, 31 days late at 10.5 % raised by the screen's 10 points.
-        Assert.Equal({"1-801/1|2026-12-01|30|2026-12-31|2026-12-05|500|0|20.5|0", "1-801/1|2026-12-01|30|2026-12-31|2027-01-31|680|31|20.5|11.84"}, Brojki(Lista))
+        ' 31.1.2027, 31 days late at the rates kept under 4299 (12 %) raised by the screen's 10 points.
+        Assert.Equal({"1-801/1|2026-12-01|30|2026-12-31|2026-12-05|500|0|22|0", "1-801/1|2026-12-01|30|2026-12-31|2027-01-31|680|31|22|12.71"}, Brojki(Lista))
         Assert.Contains("@Iznos=680, @Datum_Fakt='2026-12-01 00:00:00.000', @Rok_Dosp=30, @Identif_Br='1-801/1', @Ekster='F-100', @AnID1=1, @AnID2=NULL", Sql.Log())
     End Sub
     <Fact>

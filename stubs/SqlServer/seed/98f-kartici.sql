@@ -74,3 +74,5 @@ INSERT INTO KartProm VALUES (1, 1, '00004203', 1, '2026-12-01', 4203, 900, 0, 'F
     (1, 1, '00004203', 99, '2026-12-08', 4203, 0, 200, 'U', '000003');
 -- Holder 00004201's account 4205 of 1200 (3.12.2026), which a-vnes_fakt_za_kom invoices to 000001.
 INSERT INTO KartProm VALUES (1, 1, '00004201', 1, '2026-12-03', 4205, 1200, 0, 'F', '000001');
+-- Rates kept under number 4299 (a-klpokart reckons with them when the screen names it): 12 % from 1.1.2026.
+INSERT INTO KStapki1 VALUES (4299, '2026-01-01', 12);
