@@ -34,14 +34,19 @@ Public Class PlanRealTests
             Where(Function(s) s.Trim("|"c) <> "").ToArray()
     End Function
 
-    ''' <summary>Types one grid row cell by cell as a user does, then moves back to the first row.</summary>
+    ''' <summary>Types one grid row cell by cell as a user does, then moves to the next row (the grid keeps a row's cells when it is left).</summary>
     Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
         Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
         For i As Integer = 0 To Koloni.Length - 1
             Lista.OdiNaRedicaKolona(Red, Koloni(i))
             SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
         Next
-        Lista.OdiNaRedicaKolona(1, Koloni(0))
+        Lista.OdiNaRedicaKolona(Red + 1, Koloni(0))
+    End Sub
+
+    ''' <summary>What focus leaving a grid cell's editor raises (under Xvfb the moves between editors raise no Leave).</summary>
+    Private Shared Sub Napusti(ByVal Pole As Control)
+        GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, {EventArgs.Empty})
     End Sub
 
     <Fact>
@@ -79,5 +84,122 @@ Public Class PlanRealTests
         Assert.Equal({"1|91|Priem surovina|Brasno od magacin", "2|92|Mesenje|Testo"}, Pred)
         Assert.Equal({"1|91|Priem surovina|Brasno od magacin", "2|92|Mesenje|Testo", "3|93|Pecenje|Vo pecka"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajProizProcesFazi @Sifra_PProces='91', @Sifra_PFaza='93', @RbrFaza='3'", Sql.Log())
+    End Sub
+    ''' <summary>Runs a review screen on the grid: its rows from Od to Do, the columns joined.</summary>
+    Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Od As Date, ByVal DoDat As Date, ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Vnesi(p, "txtOrged", "1")
+                CType(SqlStandIn.Kontrola(p, "txtDatumOd"), WTrgP.DatumTextBox).Value = Od
+                CType(SqlStandIn.Kontrola(p, "txtDatumDo"), WTrgP.DatumTextBox).Value = DoDat
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).
+                    Where(Function(r) Not r.StartsWith("|")).ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PlanNaRabotaPoOperaciiSeZacuvuvaIPovtornoOtvora()
+        Dim Broj As String = Nothing, Odbieno As String = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanRabPoOper)(Poraki, SqlStandIn.Meni("a-plan-rab-po-oper"),
+            Sub(m)
+                Vnesi(m, "txtOrgEd", "1")
+                Broj = SqlStandIn.Kontrola(m, "txtBrPlan").Text
+                Vnesi(m, "txtBrPlan", Broj)
+                Vnesi(m, "txtDelovGod", "2026")
+                ' Unit 2's cost centre is refused in a plan of unit 1 and the cell is emptied.
+                Dim l = CType(SqlStandIn.Kontrola(m, "lst"), WTrgP.NasLstEd)
+                l.OdiNaRedicaKolona(1, "Sif_TrosM")
+                SqlStandIn.Kontrola(m, "txtTrosMesto").Text = "91"
+                l.OdiNaRedicaKolona(1, "Sif_Div")
+                Odbieno = SqlStandIn.Kontrola(m, "txtTrosMesto").Text
+                VnesiRed(m, "lst", 1, {"Sif_TrosM", "Sif_Div", "Sifra_Rab", "Sifra_Mas", "RabCasovi", "Kolicina"},
+                         {"txtTrosMesto", "txtDivizija", "txtRabotnik", "txtMasina", "txtRabCasovi", "txtKolicina"},
+                         {"1", "82", "2", "M2", "5", "60"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtBrPlan", Broj)
+                Posle = Redovi(m, "lst", "Sif_TrosM", "ImeTrosM", "Sif_Div", "ImeDiv", "ImeRab", "Sifra_Mas", "RabCasovi", "Kolicina")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal("", Odbieno)
+        Assert.Equal({"1|Farma Sever|82|Junci|Marija Markovska|M2|5|60"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajPlanRabPoOperStav @Sifra_OE=1, @Broj_Plan=" & Broj & ", @RbrPozic=1, @Datum_ZaReal='" & Date.Today.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture) & " 00:00:00.000', @Sifra_Div=82, @Sifra_TrosM=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PlanotZaDenotSePrenesuvaVoRealizacija()
+        Dim Poraka As String = Nothing, Stavki As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrPlanRabPoOperVoReal)(Poraki, SqlStandIn.Meni("a-obr-prenplanvoreal"),
+            Sub(o)
+                Vnesi(o, "txtOrgEd", "1")
+                CType(SqlStandIn.Kontrola(o, "txtDat"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 12)
+                Klikni(o, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                Dim Real As WTrgP.MaskRabPoOperReal = Application.OpenForms.OfType(Of WTrgP.MaskRabPoOperReal)().Single()
+                Stavki = Redovi(Real, "lstStavReal", "trosokmesto", "divizii", "imedivizii", "operac", "rabcasovi", "kolicina")
+                Real.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Matches("1/9\d$", Poraka.Trim())
+        ' Plan 91's row for 12.12.2026: division 82, 4 hours, 30.
+        Assert.Equal({"1|82|Junci|000001|4|30"}, Stavki.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_PrenosPlanRabPoOperVoReal @Sifra_OE='1', @Datum='2026-12-12 00:00:00.000'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub RealiziranaRabotaSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing, Glava As String = Nothing, Odbieno As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskRabPoOperReal)(Poraki, SqlStandIn.Meni("a-rab-oper-real2"),
+            Sub(m)
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBrDok", "95")
+                Vnesi(m, "txtRabotnik", "1")
+                Vnesi(m, "txtMasina", "M1")
+                ' Leaving the cost centre's cell takes its capacity (200); 250 is over it: the program
+                ' says so and sets 200.
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavReal"), WTrgP.NasLstEd)
+                l.OdiNaRedicaKolona(1, "trosokmesto")
+                SqlStandIn.Kontrola(m, "txtTrosokMesto").Text = "1"
+                Napusti(SqlStandIn.Kontrola(m, "txtTrosokMesto"))
+                VnesiRed(m, "lstStavReal", 1, {"divizii", "rabcasovi", "kolicina"}, {"txtDivizii", "txtRabCasovi", "txtIzvrsenaKolicina"}, {"81", "3", "250"})
+                Odbieno = SqlStandIn.Kontrola(m, "txtIzvrsenaKolicina").Text
+                l.OdiNaRedicaKolona(2, "trosokmesto")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBrDok", "95")
+                Glava = SqlStandIn.Kontrola(m, "txtRabotnik").Text & "|" & SqlStandIn.Kontrola(m, "txtMasina").Text
+                Posle = Redovi(m, "lstStavReal", "trosokmesto", "imetrosok", "divizii", "imedivizii", "rabcasovi", "kolicina")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal("200", Odbieno.Replace(".0000", ""))
+        Assert.Equal("1|M1", Glava)
+        Assert.Equal({"1|Farma Sever|81|Telinja|3|200"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajRabPoOperStavReal @Sifra_OE=1, @Broj_Dok=95, @RbrPozicReal='1', @Sifra_TrosM='1', @Sifra_Div='81'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaPlanotSporedRealizacijata()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgRabPoOper)("a-preg-plan-realplan", New Date(2026, 12, 11), New Date(2026, 12, 11),
+                                         "Broj_Plan", "ImeTrosM", "ImeDiv", "ImeOper", "ImeRab", "RabCasoviPlan", "KolicinaPlan", "RabCasoviReal", "KolicinaReal")
+        Assert.Empty(Poraki)
+        ' Plan 91's 8 hours and 50 for 11.12.2026 against document 91's 6 hours and 40.
+        Assert.Equal({"91|Farma Sever|Telinja|Oranje|Petar Petrovski|8|50|6|40"}, Redovi)
+        Assert.Contains("EXEC sp_PreglPlanRabPoOper @Datum_Od='2026-12-11 00:00:00.000', @Datum_Do='2026-12-11 00:00:00.000', @Sifra_Oe='1'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaRealizacijataSporedPlanot()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgRabPoOper)("a-preg-realplan", New Date(2026, 12, 11), New Date(2026, 12, 11),
+                                         "Broj_Dok", "ImeTrosM", "ImeDiv", "ImeOper", "RabCasovi", "IzvrsenaKolicina", "RabCasoviPlan", "KolicinaPlan")
+        Assert.Empty(Poraki)
+        Assert.Equal({"91|Farma Sever|Telinja|Oranje|6|40|8|50"}, Redovi)
+        Assert.Contains("EXEC sp_PreglRabPoOper @Datum_Od='2026-12-11 00:00:00.000'", Sql.Log())
     End Sub
 End Class

@@ -20,3 +20,26 @@ CREATE TABLE ProizProcesFazi (Sifra_PProces INT, RbrFaza INT, Sifra_PFaza INT, D
     Sifra_PFaza_Priem INT, Sifra_PFaza_Treb INT);
 INSERT INTO ProizProcesFazi VALUES (91, 1, 91, 'Brasno od magacin', NULL, '', NULL, '', 91, 92);
 INSERT INTO ProizProcesFazi VALUES (91, 2, 92, 'Testo', NULL, '', NULL, '', 91, 92);
+
+-- Plans of work per operation (a-plan-rab-po-oper, BazaPlanRabPoOper): a unit's numbered plan with
+-- its date and year, and rows of the day to do it, cost centre, division, operation, worker,
+-- machines, hours and quantity. Cost centre 91 belongs to unit 2 (a plan of unit 1 refuses it).
+INSERT INTO TrosokMesto (Sifra_TrosM, ImeTrosM, Sifra_OE, Kapacitet, EdMera, Vid) VALUES (91, 'Niva Jug', 2, 80, 'ha', 0);
+CREATE TABLE PlanRabPoOper (Sifra_OE INT, Broj_Plan INT, Datum_Plan DATETIME, Delov_God NVARCHAR(4), PRIMARY KEY (Sifra_OE, Broj_Plan));
+CREATE TABLE PlanRabPoOperStav (Sifra_OE INT, Broj_Plan INT, RbrPozic INT, Datum_ZaReal DATETIME, Sifra_Div INT, Sifra_TrosM INT,
+    Sif_Oper NVARCHAR(6) COLLATE NOCASE, Sifra_Rab INT, Sifra_Mas NVARCHAR(15) COLLATE NOCASE, Sifra_Mas_Prikl NVARCHAR(15) COLLATE NOCASE,
+    RabCasoviPlan DECIMAL(18,4), KolicinaPlan DECIMAL(18,4));
+INSERT INTO PlanRabPoOper VALUES (1, 91, '2026-12-10 00:00:00', '2026');
+INSERT INTO PlanRabPoOperStav VALUES (1, 91, 1, '2026-12-11 00:00:00', 81, 1, '000001', 1, 'M1', NULL, 8, 50);
+INSERT INTO PlanRabPoOperStav VALUES (1, 91, 2, '2026-12-12 00:00:00', 82, 1, '000001', 2, 'M2', NULL, 4, 30);
+
+-- Realised work per operation (a-rab-oper-real2, BazaRabPoOperReal): a unit's numbered document of a
+-- day, from a plan (a-obr-prenplanvoreal carries a day's planned rows into a new document) or typed.
+-- Document 1/91 realises the first row of plan 91: 6 of the 8 hours, 40 of the 50.
+CREATE TABLE RabPoOperReal (Sifra_OE INT, Broj_Dok INT, Broj_Plan INT, Datum_Real DATETIME, StatusDok NVARCHAR(1), Delov_God NVARCHAR(4),
+    PRIMARY KEY (Sifra_OE, Broj_Dok));
+CREATE TABLE RabPoOperStavReal (Sifra_OE INT, Broj_Dok INT, RbrPozicReal INT, Sifra_TrosM INT, Sifra_Div INT, Sif_Oper NVARCHAR(6) COLLATE NOCASE,
+    Sif_PodOper INT, Datum_Realiz DATETIME, Sifra_Rab INT, Sifra_Mas NVARCHAR(15) COLLATE NOCASE, Sifra_Mas_Prikl NVARCHAR(15) COLLATE NOCASE,
+    RabCasovi DECIMAL(18,4), IzvrsenaKolicina DECIMAL(18,4), NormiranaKolicina DECIMAL(18,4), EdCena DECIMAL(18,4), Uslovi NVARCHAR(10));
+INSERT INTO RabPoOperReal VALUES (1, 91, 91, '2026-12-11 00:00:00', NULL, '2026');
+INSERT INTO RabPoOperStavReal VALUES (1, 91, 1, 1, 81, '000001', NULL, '2026-12-11 00:00:00', 1, 'M1', NULL, 6, 40, NULL, 0, NULL);
