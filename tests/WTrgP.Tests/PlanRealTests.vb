@@ -202,4 +202,50 @@ Public Class PlanRealTests
         Assert.Equal({"91|Farma Sever|Telinja|Oranje|6|40|8|50"}, Redovi)
         Assert.Contains("EXEC sp_PreglRabPoOper @Datum_Od='2026-12-11 00:00:00.000'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PlaniranoOstvarenoPoOperacii()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPlanOstvZIK)(Poraki, SqlStandIn.Meni("a-planostv-zik"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "1")
+                Vnesi(p, "txtOperac", "1")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 11)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Where(Function(r) Convert.ToString(r("ImeTrosM")) <> "").
+                    Select(Function(r) String.Join("|", {"ImeTrosM", "ImeDiv", "ImeOper", "CasoviPlan", "KolicPlan", "CasoviReal", "KolicReal", "ProcOstv"}.
+                        Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Up to 11.12.2026: plan 91's first row (8 hours, 50) against document 91 (6 hours, 40).
+        Assert.Equal({"Farma Sever|Telinja|Oranje|8|50|6|40|80"}, Redovi)
+        Assert.Contains("EXEC sp_PlanOstv_ZIK @Sifra_Oe=1, @Sifra_Div=NULL, @Sif_Oper=1, @Sifra_TrosM=NULL", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PregledNaServisniNaloziZatvoreni()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPreglServisZIK)(Poraki, SqlStandIn.Meni("a-pregl-rabn-serv-zik"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "94")
+                CType(SqlStandIn.Kontrola(p, "optZatv"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Broj_RabN")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_OeRab", "Broj_RabN", "Sifra_Kup", "ImeKlient", "Sifra_Proiz", "Opis"}.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Unit 94's closed order (seed/93-servis.sql); its open ones are left out.
+        Assert.Equal({"94|2|000001|Ana|002001|Servis po garancija"}, Redovi)
+        ' The screen opens from the year's first day to today.
+        Assert.Matches("EXEC sp_Pregl_RabNal_Servis_ZIK @Sifra_Oe=94, @DatumOtv_Od='\d{4}-01-01 00:00:00.000', @DatumOtv_Do='[-0-9]+ 00:00:00.000', @Sifra_Mas=NULL, @Sifra_Rab=NULL, @Otv_Zatv='Z'", Sql.Log())
+    End Sub
 End Class
