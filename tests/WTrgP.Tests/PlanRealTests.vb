@@ -248,4 +248,31 @@ Public Class PlanRealTests
         ' The screen opens from the year's first day to today.
         Assert.Matches("EXEC sp_Pregl_RabNal_Servis_ZIK @Sifra_Oe=94, @DatumOtv_Od='\d{4}-01-01 00:00:00.000', @DatumOtv_Do='[-0-9]+ 00:00:00.000', @Sifra_Mas=NULL, @Sifra_Rab=NULL, @Otv_Zatv='Z'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PlanNaPatnikPoGrupiSeZacuvuvaIPovtornoOtvora()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanPatGrProiz)(Poraki, SqlStandIn.Meni("a-plan_grupa_proiz"),
+            Sub(m)
+                Vnesi(m, "txtSifra_Pat", "71")
+                Vnesi(m, "txtGodina", "2026")
+                Vnesi(m, "txtMesec", "11")
+                Pred = Redovi(m, "lstPlanPat", "sifra", "ime", "kolic", "prod")
+                Klikni(m, "cmdPonisti")
+                Vnesi(m, "txtSifra_Pat", "71")
+                Vnesi(m, "txtGodina", "2027")
+                Vnesi(m, "txtMesec", "1")
+                VnesiRed(m, "lstPlanPat", 1, {"sifra", "kolic", "prod", "razl"}, {"txtSifra_Podel", "txtKolic", "txtNetoProd", "txtRazlCena"}, {"000002", "300", "24000", "1"})
+                ' The same group in a second row is refused with the program's message and cleared.
+                VnesiRed(m, "lstPlanPat", 2, {"sifra", "kolic"}, {"txtSifra_Podel", "txtKolic"}, {"000002", "5"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Pat", "71")
+                Vnesi(m, "txtGodina", "2027")
+                Vnesi(m, "txtMesec", "1")
+                Posle = Redovi(m, "lstPlanPat", "sifra", "ime", "kolic", "prod", "razl")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"000001|Brasno i secer|500|30000"}, Pred.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Equal({"000002|Sokovi|300|24000|1"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajPlanPatGrProizSta @Sifra_Pat='71', @Godina=2027, @Mesec=1", Sql.Log())
+    End Sub
 End Class

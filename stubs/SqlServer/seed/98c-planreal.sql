@@ -43,3 +43,13 @@ CREATE TABLE RabPoOperStavReal (Sifra_OE INT, Broj_Dok INT, RbrPozicReal INT, Si
     RabCasovi DECIMAL(18,4), IzvrsenaKolicina DECIMAL(18,4), NormiranaKolicina DECIMAL(18,4), EdCena DECIMAL(18,4), Uslovi NVARCHAR(10));
 INSERT INTO RabPoOperReal VALUES (1, 91, 91, '2026-12-11 00:00:00', NULL, '2026');
 INSERT INTO RabPoOperStavReal VALUES (1, 91, 1, 1, 81, '000001', NULL, '2026-12-11 00:00:00', 1, 'M1', NULL, 6, 40, NULL, 0, NULL);
+
+-- Monthly plans of a salesman's production groups (a-plan_grupa_proiz, BazaPlanPatGrProiz): salesman,
+-- year, month and the kind of grouping (Konfig PlanTipArt: D marks Drugo1, otherwise subgroups), with
+-- rows of group, quantity in kg, net sales and price difference. Salesman 71's plan for 11/2026 holds
+-- subgroup 000001 (flour and sugar).
+CREATE TABLE PlanPatGrProiz (Sifra_Pat NVARCHAR(4) COLLATE NOCASE, Godina INT, Mesec INT, KojaPodel NVARCHAR(1));
+CREATE TABLE PlanPatGrProizSta (Sifra_Pat NVARCHAR(4) COLLATE NOCASE, Godina INT, Mesec INT, KojaPodel NVARCHAR(1), Rbr INT,
+    Sifra_Podel NVARCHAR(6) COLLATE NOCASE, Kolicina DECIMAL(18,4), NetoProd DECIMAL(18,4), RazlCena DECIMAL(18,4));
+INSERT INTO PlanPatGrProiz VALUES ('71', 2026, 11, '');
+INSERT INTO PlanPatGrProizSta VALUES ('71', 2026, 11, '', 1, '000001', 500, 30000, 2);
