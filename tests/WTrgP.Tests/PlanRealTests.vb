@@ -275,4 +275,27 @@ Public Class PlanRealTests
         Assert.Equal({"000002|Sokovi|300|24000|1"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajPlanPatGrProizSta @Sifra_Pat='71', @Godina=2027, @Mesec=1", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PregledNaGeneralniotPlanSoProdazbata()
+        Dim Redovi As String() = Nothing, Naslov As String = Nothing
+        Sql.VoEkran(Of WTrgP.PodgIzvPlanRealiz)(Poraki, SqlStandIn.Meni("a-pregl-plan-real"),
+            Sub(p)
+                Vnesi(p, "txtPlanOd", "1")
+                Vnesi(p, "txtPlanDo", "1")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Naslov = Izv.Text
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sif_PodelArt")) <> "").
+                    Select(Function(r) String.Join("|", {"Mesec", "Sif_PodelArt", "PlanKolic", "RealKolic"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The overview of general plan 1 (seed/91-planiranje.sql): December's 50 kg of sugar, 20 sold.
+        Assert.Equal("PREGLED NA GENERALNO PLANIRAWE", Naslov)
+        Assert.Equal({"12|001002|50|20"}, Redovi)
+    End Sub
 End Class
