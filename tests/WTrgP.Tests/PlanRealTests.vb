@@ -298,4 +298,48 @@ Public Class PlanRealTests
         Assert.Equal("PREGLED NA GENERALNO PLANIRAWE", Naslov)
         Assert.Equal({"12|001002|50|20"}, Redovi)
     End Sub
+    <Fact>
+    Public Sub FazaNaRabotenNalogSeZacuvuvaIJaPokazuvaPregledot()
+        Dim Fazi As String() = Nothing, Rbr As String = Nothing, Redovi As String() = Nothing
+        ' The order comes from a modal pick-list, which is the "screen" handed over here: Enter on
+        ' its list takes the unit's open order 2/91; the phase entry itself is typed in Otvori.
+        Sql.VoEkran(Of WTrgP.frmSelektRabNalGen)(Poraki,
+            Sub()
+                SqlStandIn.Meni("a-rabnal-pp-fazi")()
+                Dim m As Form = Application.OpenForms.OfType(Of WTrgP.MaskRabNalPPFazi)().Single()
+                Vnesi(m, "txtSifOETros", "2")
+                SqlStandIn.Kontrola(m, "txtBrRabNal").Focus()
+                Dim Faza = CType(SqlStandIn.Kontrola(m, "cmbFazi"), ComboBox)
+                Fazi = Faza.Items.Cast(Of Object)().Select(Function(f) Convert.ToString(f)).ToArray()
+                Faza.Focus()
+                Faza.SelectedIndex = 0
+                m.SelectNextControl(Faza, True, True, True, True)
+                Rbr = SqlStandIn.Kontrola(m, "lblImeRbrFaza").Text
+                Vnesi(m, "txtSifraArt", "001001")
+                Vnesi(m, "txtKolic", "40")
+                Vnesi(m, "txtLotBr", "L-91")
+                Vnesi(m, "txtOpisFaza", "Brasno primeno")
+                Klikni(m, "cmdPotv")
+                Klikni(m, "cmdPreg")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Broj_RabN")) <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Oe", "Broj_RabN", "Ime_PProces", "RbrFaza", "Ime_PFaza", "Sifra_Art", "Kolic", "LotBr", "OpisRNPPfaza"}.
+                        Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                m.Close()
+            End Sub,
+            Sub(Lista)
+                Dim l = CType(SqlStandIn.Kontrola(Lista, "lsvMatic"), WTrgP.NasLstEd)
+                l.OdiNaRedicaKolona(1, "Broj_RabN")
+                l.GetType().GetMethod("JaviPrifateno", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(l, Nothing)
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Process 91's phases: 91 and 92, and 93 once FaziNaProcesotSeZacuvuvaatIPovtornoOtvoraat has run.
+        Assert.InRange(Fazi.Length, 2, 3)
+        Assert.Equal("1", Rbr)
+        Assert.Equal({"2|91|Leb|1|Priem surovina|001001|40|L-91|Brasno primeno"}, Redovi)
+        Assert.Contains("EXEC sp_ZacuvajRabNalPPFazi @RabNalID=", Sql.Log())
+    End Sub
 End Class

@@ -53,3 +53,15 @@ CREATE TABLE PlanPatGrProizSta (Sifra_Pat NVARCHAR(4) COLLATE NOCASE, Godina INT
     Sifra_Podel NVARCHAR(6) COLLATE NOCASE, Kolicina DECIMAL(18,4), NetoProd DECIMAL(18,4), RazlCena DECIMAL(18,4));
 INSERT INTO PlanPatGrProiz VALUES ('71', 2026, 11, '');
 INSERT INTO PlanPatGrProizSta VALUES ('71', 2026, 11, '', 1, '000001', 500, 30000, 2);
+
+-- Work orders by production phase (a-rabnal-pp-fazi, BazaRabNalPPFazi): an entry of a work order's
+-- phase (the order picked from the unit's open orders, its process's phases in a list) with the
+-- date, article, quantities, price, lot, leader and a description. Work order 2/91 of process 91
+-- (bread: phases 91 and 92) is open for it.
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
+    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Sifra_Proiz, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan, Sifra_PProces)
+VALUES (2, 91, '2026-12-09 00:00:00', '2026-12-09 00:00:00', '2026-12-20 00:00:00', 'Leb za Jug', '', 2, '2026-12-20 00:00:00',
+    'N', 'N', 0, 0, NULL, 0, 0, 0, 0, 0, 91);
+CREATE TABLE RabNalPPFazi (RabNalID INT, Sifra_Oe INT, Sifra_PProces INT, Sifra_PFaza INT, RbrFaza INT, Datum_Dok DATETIME,
+    Stornirana NVARCHAR(1), Sifra_Art NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL(18,4), Alt_Kolic DECIMAL(18,4), CenaNeto DECIMAL(18,4),
+    LotBr NVARCHAR(30), Vodecki NVARCHAR(3), OpisRNPPfaza NVARCHAR(60));
