@@ -1,0 +1,33 @@
+-- Stand-in for SQL Server: seed of promotion sales and their reviews (issue 23, MeniDod49:
+-- a-zbpoart_akcii, a-preglprod_akcii, a-detpregl_akcii, a-kontr_akcii, a-presmakcrabat, a-preg_kol_rab,
+-- a-katasortlista). Unit 43 (Akcii) sells its own articles coffee 004301 and biscuits 004302 in the
+-- package 004309 of promotion AK43 (2 coffee at 50 and 1 biscuits at 58, 5 % off) in July 2027; a sale
+-- line carries its package (Stavr.Sifra_Art_Paket) and how many packages it sold (Kolku_Akcii).
+
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (43, 'Akcii', 'M', 'M', 'N', 'N', 'Skopje');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('004301', 'Kafe 200g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 40, 40, 55, 55, 55, 55),
+    ('004302', 'Keks 300g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 45, 45, 62, 62, 62, 62),
+    ('004309', 'Paket kafe i keks', 'kom', '002', '000001', 'M', 'D', 'N', 1, 0, 0, 158, 158, 158, 158);
+INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK43', 'Letna akcija', 'D', '2027-07-01', '2027-08-31');
+INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES
+    ('AK43', '004301', '004309', 2, 50, 5),
+    ('AK43', '004302', '004309', 1, 58, 5);
+-- Invoices 43/10/1 (3 packages and 2 coffee outside the promotion) and 43/10/2 (2 packages, but only
+-- 3 coffee where 4 belong: a-kontr_akcii shows it) by salesman 71 in July; 43/10/3 of 5.8.2027 without
+-- its discount yet (a-presmakcrabat puts the promotion's 5 % on it).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (43, 10, 1, 'I', '1', '000001', '71', '2027-07-10', 'N', 1, 560.3, 'Akciska prodazba 1'),
+       (43, 10, 2, 'I', '1', '000001', '71', '2027-07-12', 'N', 1, 252.7, 'Akciska prodazba 2'),
+       (43, 10, 3, 'I', '1', '000001', '71', '2027-08-05', 'N', 1, 158, 'Akciska prodazba 3');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, Sifra_Art_Paket, Kolku_Akcii)
+SELECT d.DokrID, 43, '10', d.Broj_dok, s.RBr, d.Datum_dok, s.Art, '000001', 'I', s.Kolic, s.Cena, s.Cena, s.Cena, 40, 5, '002', s.Uces, 'N', s.Paket, s.Paketi
+FROM Dokr d JOIN (SELECT 1 AS Br, 1 AS RBr, '004301' AS Art, 6 AS Kolic, 50 AS Cena, 5 AS Uces, '004309' AS Paket, 3 AS Paketi
+    UNION ALL SELECT 1, 2, '004302', 3, 58, 5, '004309', 3
+    UNION ALL SELECT 1, 3, '004301', 2, 55, 0, NULL, NULL
+    UNION ALL SELECT 2, 1, '004301', 3, 50, 5, '004309', 2
+    UNION ALL SELECT 2, 2, '004302', 2, 58, 5, '004309', 2
+    UNION ALL SELECT 3, 1, '004301', 2, 50, 0, '004309', 1
+    UNION ALL SELECT 3, 2, '004302', 1, 58, 0, '004309', 1) s ON s.Br = d.Broj_dok
+WHERE d.Sifra_oe = 43 AND d.Sifra_dok = 10;
