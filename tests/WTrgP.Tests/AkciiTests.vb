@@ -127,4 +127,156 @@ Public Class AkciiTests
         Assert.Equal({"004301 5 95", "004302 5 55.1"}, Rez)
         Assert.Contains("EXEC sp_AkciiPromo_tlk_Zapisi @Sifra_Oe='43'", Sql.Log())
     End Sub
+
+    ''' <summary>Opens the report screen, runs Pred on it and presses Prikazi (for the screen's own messages).</summary>
+    Private Sub Prikazi(Of T As Form)(ByVal Kod As String, ByVal Pred As Action(Of T))
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Pred(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+            End Sub)
+    End Sub
+
+    ''' <summary>Runs Rabota on the screen of the menu code; every window the program shows is written down in Poraki.</summary>
+    Private Sub VoMaska(ByVal Kod As String, ByVal Rabota As Action(Of Form))
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki, Sub()
+                                                  Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                                                  Rabota(Maska)
+                                                  Maska.Close()
+                                              End Sub, Sub(m) Klikni(m, "KopceDA"))
+    End Sub
+
+    <Fact>
+    Public Sub KategoriskaAsortimanLista()
+        ' a-katasortlista: list 43 with the same row twice is refused; with one row (group 001, coffee) saved
+        ' and typed again it shows the row with the stored names.
+        Dim Posle As String() = Nothing
+        VoMaska("a-katasortlista", Sub(m)
+                                       Vnesi(m, "txtBrojLista", "43")
+                                       Dim Lista = CType(SqlStandIn.Kontrola(m, "lstKatListi"), WTrgP.NasLstEd)
+                                       Lista.BrisiLista()
+                                       Lista.DodajRedica({"001", "", "004301", "", "1"})
+                                       Lista.DodajRedica({"001", "", "004301", "", "2"})
+                                       Klikni(m, "cmdPotv")
+                                       Lista.BrisiLista()
+                                       Lista.DodajRedica({"001", "", "004301", "", "1"})
+                                       Klikni(m, "cmdPotv")
+                                       Vnesi(m, "txtBrojLista", "43")
+                                       Posle = Redovi(m, "lstKatListi", "sif1", "ime1", "sif2", "ime2", "rbr")
+                                   End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"001|Prehrana|004301|Kafe 200g|1"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajKatAsortListi @Broj_ALista=43, @Sifra1='001', @Sifra2='004301', @Reden_broj=1", Sql.Log())
+    End Sub
+
+    ' Packaging (seed 95-isporaki.sql): unit 95 gave buyer 000096 10 crates 009501 on 5.5.2027 (146/1), 4 came back on 9.5 (147/1).
+    <Fact>
+    Public Sub ZbirenPregledNaAmbalazataKajKupuvacite()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-zbpr_ambkup", {"txtKom", "txtAmb", "txtOd"}, {"000096", "009501", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Amb").Value & " " & Broj(r, "Izlez") & " " & Broj(r, "Vlez") & " " & Broj(r, "SostAmb"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"000096 009501 10 4 6"}, Rez)
+        Assert.Contains("EXEC sp_Pregl_Ambalaza_KupDob @Sifra_Kup='000096'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SostojbaNaAmbalazataPoOrganizacioniEdinici()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-sost_amboe", {"txtOrgEd", "txtAmb", "txtOd"}, {"95", "009501", "2027-05-31"},
+            Function(r) r.Cells("Sifra_OE").Value & " " & r.Cells("Sifra_Amb").Value & " " & Broj(r, "Izlez") & " " & Broj(r, "Vlez") & " " & Broj(r, "SostAmb"))
+        Assert.Empty(Poraki)
+        ' Without a unit or group the screen says so.
+        Prikazi(Of WTrgP.PodgPreglAmb)("a-sost_amboe", Sub(p) Vnesi(p, "txtAmb", "009501"))
+        Assert.Single(Poraki)
+        Assert.Equal({"95 009501 10 4 6"}, Rez)
+        Assert.Contains("EXEC sp_Pregl_Ambalaza_OE", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KarticaNaAmbalazataPoOrganizacionaEdinica()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-kart_amboe", {"txtOrgEd", "txtAmb", "txtOd", "txtDo"}, {"95", "009501", "2027-05-06", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & r.Cells("Sifra_Kup").Value & " " & Broj(r, "Zadolz") & " " & Broj(r, "Razdolz") & " " & Broj(r, "PrethZadolz"))
+        Assert.Empty(Poraki)
+        ' Without a packaging code the screen says so.
+        Prikazi(Of WTrgP.PodgPreglAmb)("a-kart_amboe", Sub(p) Vnesi(p, "txtOrgEd", "95"))
+        Assert.Single(Poraki)
+        Assert.Equal({"147/1 000096 0 4 10"}, Rez)
+        Assert.Contains("EXEC sp_Kart_Ambalaza_OE @VkluciAmbOdDok=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaNaAmbalazata()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgPreglAmb)("a-anal_amb", {"txtKom", "txtOd", "txtDo"}, {"000096", "2027-05-01", "2027-05-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & r.Cells("Sifra_Amb").Value & " " & Broj(r, "Zadolz") & " " & Broj(r, "Razdolz"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"146/1 009501 10 0", "147/1 009501 0 4"}, Rez)
+        Assert.Contains("EXEC sp_AnalStaAmbal @KupDob='K', @Sifra_Kup='000096'", Sql.Log())
+    End Sub
+
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Ime As String, ByVal Datum As Date)
+        Dim Pole = CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.DatumTextBox)
+        Pole.Focus()
+        Pole.Value = Datum
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    <Fact>
+    Public Sub RutaZaDatumSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskRutiZaDatum)(Poraki, SqlStandIn.Meni("a-rutizadatum"),
+            Sub(m)
+                ' Salesman 71 on 12.7.2027: two clients in visiting order.
+                Vnesi(m, "txtSifra_Pat", "71")
+                VnesiDatum(m, "txtDatum", New Date(2027, 7, 12))
+                VnesiRed(m, "lstRutiPlan", 1, {"sifkup"}, {"txtSifra_Kup"}, {"000002"})
+                VnesiRed(m, "lstRutiPlan", 2, {"sifkup"}, {"txtSifra_Kup"}, {"000001"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Pat", "71")
+                VnesiDatum(m, "txtDatum", New Date(2027, 7, 12))
+                Posle = Redovi(m, "lstRutiPlan", "rbr", "sifkup", "imekup", "adresa")
+                ' A stored route takes no rows from another one: the screen says so.
+                Klikni(m, "cmdPrevzDrRutaZaDatum")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"1|000002|Dobavuvac|Ulica 2", "2|000001|Kupuvac|Ulica 1"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajRutiZaDatum @Sifra_Pat='71', @Datum='2027-07-12", Sql.Log())
+    End Sub
+
+    ' Salesman 71's route of 10.7.2027 (seed): 000001, who got invoice 43/10/1 that day, and 000002.
+    <Fact>
+    Public Sub PregledNaRutite()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgRuti)("a-preglruti", {"txtSifra_Pat", "txtDatOd", "txtDatDo"}, {"71", "2027-07-01", "2027-07-11"},
+            Function(r) CDate(r.Cells("Datum").Value).ToString("dd.MM") & " " & r.Cells("Rbr").Value & " " & r.Cells("Sifra_Kup").Value,
+            Sub(p) CType(SqlStandIn.Kontrola(p, "chSiteDatumi"), CheckBox).Checked = False)
+        Assert.Empty(Poraki)
+        Assert.Equal({"10.07 1 000001", "10.07 2 000002"}, Rez)
+        Assert.Contains("EXEC sp_PreglRuti @Sifra_Pat='71'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub DetalenPregledNaPosetitePoRuti()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgRuti)("a-detalruti", {"txtSifra_Pat", "txtDatOd", "txtDatDo"}, {"71", "2027-07-01", "2027-07-11"},
+            Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Poseten").Value & " " & Broj(r, "Iznos"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"000001 D 560.3", "000002 N 0"}, Rez)
+        Assert.Contains("EXEC sp_Pregl_DetalRuti @Sifra_Pat='71'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PeriodicenPregledNaPosetite()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgRuti)("a-periodruti", {"txtSifra_Pat", "txtDatOd", "txtDatDo"}, {"71", "2027-07-01", "2027-07-11"},
+            Function(r) CDate(r.Cells("Datum").Value).ToString("dd.MM") & " " & r.Cells("Planirani").Value & " " & r.Cells("Poseteni").Value & " " & Broj(r, "Proc_Poseta"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"10.07 2 1 50"}, Rez)
+        Assert.Contains("EXEC sp_Pregl_PeriodRutiPoDatum @Sifra_Pat='71'", Sql.Log())
+    End Sub
 End Class

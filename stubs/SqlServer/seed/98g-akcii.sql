@@ -31,3 +31,10 @@ FROM Dokr d JOIN (SELECT 1 AS Br, 1 AS RBr, '004301' AS Art, 6 AS Kolic, 50 AS C
     UNION ALL SELECT 3, 1, '004301', 2, 50, 0, '004309', 1
     UNION ALL SELECT 3, 2, '004302', 1, 58, 0, '004309', 1) s ON s.Br = d.Broj_dok
 WHERE d.Sifra_oe = 43 AND d.Sifra_dok = 10;
+
+-- Routes for a day (a-rutizadatum, MaskRutiZaDatum / BazaRutiZaDatum: sp_PodigniRutiZaDatum,
+-- sp_ZacuvajRutiZaDatum, sp_BrisiRutiZaDatum): a salesman's clients in visiting order on a date; the
+-- reviews a-preglruti, a-detalruti and a-periodruti count a client visited when the salesman made a
+-- document for it that day. Salesman 71's route of 10.7.2027: 000001 (invoice 43/10/1) and 000002.
+CREATE TABLE RutiZaDatum (Sifra_Pat NVARCHAR(10), Datum DATE, Rbr INT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT);
+INSERT INTO RutiZaDatum (Sifra_Pat, Datum, Rbr, Sifra_Kup, Sifra_Obj) VALUES ('71', '2027-07-10', 1, '000001', NULL), ('71', '2027-07-10', 2, '000002', NULL);
