@@ -279,4 +279,50 @@ Public Class AkciiTests
         Assert.Equal({"10.07 2 1 50"}, Rez)
         Assert.Contains("EXEC sp_Pregl_PeriodRutiPoDatum @Sifra_Pat='71'", Sql.Log())
     End Sub
+
+    ''' <summary>The rows of the grid report window (output "G"), as Koloni joined by blanks (closed after reading).</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ' The van 004340 (chassis ZCFC43000): received by unit 43 on 8.7.2027 (20/1), sold to 000001 on 20.7 (10/4).
+    <Fact>
+    Public Sub AnalitikaNaDokumentiZaVozila()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgAnalVozila)("a-analvoz", {"txtOrgEd", "txtOd", "txtDo"}, {"43", "2027-07-01", "2027-07-31"},
+            Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & r.Cells("Sifra_Kup").Value & " " & r.Cells("KontrSer").Value & " " & Broj(r, "Iznos"),
+            Sub(p) CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False)
+        Assert.Empty(Poraki)
+        Assert.Equal({"20/1 000002 ZCFC43000 1500000", "10/4 000001 ZCFC43000 1800000"}, Rez)
+        Assert.Contains("EXEC sp_AnalDokVozila @KoiOE=NULL, @Sifra_OE=43", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KarticaNaVoziloto()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAnalVozila)(Poraki, SqlStandIn.Meni("a-kart-voz"),
+            Sub(p)
+                Vnesi(p, "txtKontrSer", "ZCFC43000")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Rez = RedoviNaPregled("Sifra_OE", "Sifra_Dok", "Broj_Dok", "VlIzl", "Sifra_Kup")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"43 20 1 V 000002", "43 10 4 I 000001"}, Rez)
+        Assert.Contains("@KontrSer='ZCFC43000'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaVozilata()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgPreglVozila)("a-preglvozila", {"txtDatOd", "txtDatDo"}, {"2027-07-07", "2027-08-07"},
+            Function(r) r.Cells("Sifra_Art").Value & " " & r.Cells("BrSasija").Value & " " & r.Cells("ImeKup").Value & " " & CDate(r.Cells("Datum_Vlez").Value).ToString("dd.MM"))
+        Assert.Empty(Poraki)
+        ' The screen sends its dates as text, which the program reads day and month swapped here: 7.7 and 8.8 read alike.
+        Assert.Equal({"004340 ZCFC43000 Dobavuvac 08.07"}, Rez)
+        Assert.Contains("EXEC sp_PregledNaVozila @DatumOd=", Sql.Log())
+    End Sub
 End Class

@@ -38,3 +38,18 @@ WHERE d.Sifra_oe = 43 AND d.Sifra_dok = 10;
 -- document for it that day. Salesman 71's route of 10.7.2027: 000001 (invoice 43/10/1) and 000002.
 CREATE TABLE RutiZaDatum (Sifra_Pat NVARCHAR(10), Datum DATE, Rbr INT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT);
 INSERT INTO RutiZaDatum (Sifra_Pat, Datum, Rbr, Sifra_Kup, Sifra_Obj) VALUES ('71', '2027-07-10', 1, '000001', NULL), ('71', '2027-07-10', 2, '000002', NULL);
+
+-- Vehicles (MeniDod72: a-analvoz, a-kart-voz, a-prod-vozila, a-preglvozila): the van 004340, an article
+-- with its vehicle data (Vozila of seed 93-servis.sql, chassis ZCFC43000), received by unit 43 from
+-- supplier 000002 on 8.7.2027 (43/20/1) and sold to 000001 on 20.7.2027 (43/10/4); a line carries the
+-- chassis number in KontrSer.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('004340', 'Kombi Iveco Daily', 'kom', '002', '000001', 'M', 'D', 'D', 1, 1500000, 1500000, 1800000, 1800000, 1800000, 1800000);
+INSERT INTO Vozila (Sifra_Art, KomOznaka, BrSasija, BrMotor, GodProiz, GodModel, PotvrdaSoobr, Registracija, Sifra_Kup)
+VALUES ('004340', 'Daily 35S', 'ZCFC43000', 'F1C43', '2027', '2027', 'PS-43', '', '000002');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (43, 20, 1, 'V', '2', '000002', '2027-07-08', 'N', 1, 1500000, 'Priem vozilo'),
+       (43, 10, 4, 'I', '1', '000001', '2027-07-20', 'N', 1, 1800000, 'Prodazba vozilo');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, KontrSer)
+SELECT DokrID, 43, CAST(Sifra_dok AS TEXT), Broj_dok, 1, Datum_dok, '004340', Sifra_Kup, VlIzl, 1, Toc200, Toc200, 1500000, 1500000, 18, '002', 0, 'N', 'ZCFC43000'
+FROM Dokr WHERE Sifra_oe = 43 AND ((Sifra_dok = 20 AND Broj_dok = 1) OR (Sifra_dok = 10 AND Broj_dok = 4));
