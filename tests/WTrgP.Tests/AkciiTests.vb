@@ -325,4 +325,47 @@ Public Class AkciiTests
         Assert.Equal({"004340 ZCFC43000 Dobavuvac 08.07"}, Rez)
         Assert.Contains("EXEC sp_PregledNaVozila @DatumOd=", Sql.Log())
     End Sub
+
+    ' Project 004300: order 43/55/1 agreed 2 vans at 1800000; the van was received (20/1) and one sold (10/4).
+    <Fact>
+    Public Sub RealizacijaNaProektot()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgRealProekt)(Poraki, SqlStandIn.Meni("a-real-proekt"),
+            Sub(p)
+                Vnesi(p, "txtProekt", "004300")
+                Klikni(p, "cmdPrikazi")
+                Rez = RedoviNaPregled("Sifra_Dok", "Broj_Dok", "Vlez", "Izlez")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"20 1 1500000 0", "10 4 0 1800000"}, Rez.Select(Function(r) String.Join(" ", r.Split(" "c).Select(Function(b) If(IsNumeric(b), CDec(b).ToString("0"), b)))).ToArray())
+        Assert.Contains("EXEC sp_RealProekt", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub DogovorenoNasprotiRealiziranoPoProekt()
+        Dim Rez As String() = Nothing, Spec As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgProekti)(Poraki, SqlStandIn.Meni("a-pregl-dog-realiz"),
+            Sub(p)
+                ' Without a project the screen says so.
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtBrProekt", "4300")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Rez = RedoviNaPregled("Broj_Proekt", "Dog_Kolic", "Real_Kolic", "Ostanato_Kolic")
+            End Sub)
+        Assert.Equal(1, Poraki.Count)
+        Assert.Contains("Vnesete broj na proekt", Poraki(0))
+        Poraki.Clear()
+        Sql.VoEkran(Of WTrgP.PodgProekti)(Poraki, SqlStandIn.Meni("a-spec-dog-realiz"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Spec = RedoviNaPregled("Broj_Proekt", "Dog_Iznos", "Real_Iznos", "Proc_Real")
+            End Sub)
+        Assert.Empty(Poraki)
+        Dim Celi = Function(r As String) String.Join(" ", r.Split(" "c).Select(Function(b) If(IsNumeric(b), CDec(b).ToString("0.##"), b)))
+        Assert.Equal({"4300 2 1 1"}, Rez.Select(Celi).ToArray())
+        Assert.Equal({"4300 3600000 1800000 50"}, Spec.Select(Celi).ToArray())
+        Assert.Contains("EXEC sp_Situacija_Dogovoreno_Realizirano @Broj_Proekt=4300", Sql.Log())
+    End Sub
 End Class

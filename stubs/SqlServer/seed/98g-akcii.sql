@@ -53,3 +53,13 @@ VALUES (43, 20, 1, 'V', '2', '000002', '2027-07-08', 'N', 1, 1500000, 'Priem voz
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, KontrSer)
 SELECT DokrID, 43, CAST(Sifra_dok AS TEXT), Broj_dok, 1, Datum_dok, '004340', Sifra_Kup, VlIzl, 1, Toc200, Toc200, 1500000, 1500000, 18, '002', 0, 'N', 'ZCFC43000'
 FROM Dokr WHERE Sifra_oe = 43 AND ((Sifra_dok = 20 AND Broj_dok = 1) OR (Sifra_dok = 10 AND Broj_dok = 4));
+
+-- Project 004300 (a-proekt's table, seed 93-servis.sql) for client 000001: the van's receipt and sale above
+-- belong to it (Dokr.Broj_Proekt), and so does order 43/55/1 of 1.7.2027 that agreed 2 vans at 1800000
+-- (a-real-proekt shows its realization, a-pregl-dog-realiz and a-spec-dog-realiz agreed against realized).
+INSERT INTO Proekt (Broj_Proekt, ImeProekt, Sifra_Kup, Datum_Otv) VALUES ('004300', 'Nabavka kombi', '000001', '2027-07-01');
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Toc200, DanDokCena, DanMagCena, Kurs, Broj_Proekt)
+VALUES (43, 55, 1, '000001', '2027-07-01', 3600000, 'N', 'N', 1, '004300');
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '004340', 2, 1800000, 1800000, 18, '002', 0, 'N', 'N', 'kom' FROM Naracki WHERE Sifra_oe = 43 AND Sifra_nar = 55 AND Broj_nar = 1;
+UPDATE Dokr SET Broj_Proekt = '004300' WHERE Sifra_oe = 43 AND ((Sifra_dok = 20 AND Broj_dok = 1) OR (Sifra_dok = 10 AND Broj_dok = 4));
