@@ -368,4 +368,38 @@ Public Class AkciiTests
         Assert.Equal({"4300 3600000 1800000 50"}, Spec.Select(Celi).ToArray())
         Assert.Contains("EXEC sp_Situacija_Dogovoreno_Realizirano @Broj_Proekt=4300", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub RabotenKalendarSeZacuvuvaIPovtornoOtvora()
+        ' a-rabkalendar: 15.7.2027 without a mark is refused; marked "n", saved (as "N"), the day typed again shows it.
+        Dim Procitano As String = Nothing
+        VoMaska("a-rabkalendar", Sub(m)
+                                     VnesiDatum(m, "txtDatum", New Date(2027, 7, 15))
+                                     Klikni(m, "cmdPotv")
+                                     Vnesi(m, "txtSto", "n")
+                                     Klikni(m, "cmdPotv")
+                                     VnesiDatum(m, "txtDatum", New Date(2027, 7, 15))
+                                     Procitano = SqlStandIn.Kontrola(m, "txtSto").Text
+                                 End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal("N", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajRabKalendar @Datum='2027-07-15", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ProdazbaNaVozila()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgProdVozilaCD)(Poraki, SqlStandIn.Meni("a-prod-vozila"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "43")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                ' Detailed by unit (none of the three other layouts).
+                CType(SqlStandIn.Kontrola(p, "optSumaren"), RadioButton).Checked = False
+                Klikni(p, "cmdPrikazi")
+                Rez = RedoviNaPregled("Sifra_Dok", "Broj_Dok", "Sifra_Kup", "KontrSer")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"10 4 000001 ZCFC43000"}, Rez)
+        Assert.Contains("EXEC sp_prod_vozila_cd @Sifra_OE='43'", Sql.Log())
+    End Sub
 End Class

@@ -63,3 +63,7 @@ VALUES (43, 55, 1, '000001', '2027-07-01', 3600000, 'N', 'N', 1, '004300');
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
 SELECT NarID, 1, '004340', 2, 1800000, 1800000, 18, '002', 0, 'N', 'N', 'kom' FROM Naracki WHERE Sifra_oe = 43 AND Sifra_nar = 55 AND Broj_nar = 1;
 UPDATE Dokr SET Broj_Proekt = '004300' WHERE Sifra_oe = 43 AND ((Sifra_dok = 20 AND Broj_dok = 1) OR (Sifra_dok = 10 AND Broj_dok = 4));
+
+-- Working calendar (a-rabkalendar, MaskRabKalendar / BazaRabKalendar): a day and its mark (Sto, one
+-- letter), listed by sp_list_rabkalendar.
+CREATE TABLE RabKalendar (Datum DATE PRIMARY KEY, Sto NVARCHAR(1));
