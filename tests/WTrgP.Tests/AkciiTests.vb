@@ -402,4 +402,29 @@ Public Class AkciiTests
         Assert.Equal({"10 4 000001 ZCFC43000"}, Rez)
         Assert.Contains("EXEC sp_prod_vozila_cd @Sifra_OE='43'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub VozilaPoBrojNaPotvrda()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPrPoBrPotvrda)(Poraki, SqlStandIn.Meni("a-preg-po-brpotv"),
+            Sub(p)
+                Vnesi(p, "txtBrDokOd", "PS-40")
+                Vnesi(p, "txtBrDokDo", "PS-49")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Rez = RedoviNaPregled("PotvrdaSoobr", "KontrSer", "Sifra_Dok", "Broj_Dok", "Sifra_Kup")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"PS-43 ZCFC43000 10 4 000001"}, Rez)
+        Assert.Contains("EXEC sp_PregledPoBrojNaPotvrda", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaKolicinskiotRabat()
+        Dim Rez As String() = Pregled(Of WTrgP.PodgBezParam)("a-preg_kol_rab", {}, {},
+            Function(r) r.Cells("Sifra_oe").Value & " " & r.Cells("Imeorg").Value)
+        Assert.Empty(Poraki)
+        Assert.Equal({"10-49 2 %", "50-99999 5 %"}, Rez)
+        Assert.Contains("EXEC sp_Matic_Pregled @Tabela='Usl_KolRab_Fra'", Sql.Log())
+    End Sub
 End Class

@@ -67,3 +67,10 @@ UPDATE Dokr SET Broj_Proekt = '004300' WHERE Sifra_oe = 43 AND ((Sifra_dok = 20 
 -- Working calendar (a-rabkalendar, MaskRabKalendar / BazaRabKalendar): a day and its mark (Sto, one
 -- letter), listed by sp_list_rabkalendar.
 CREATE TABLE RabKalendar (Datum DATE PRIMARY KEY, Sto NVARCHAR(1));
+
+-- Quantity discounts on invoices (Usl_KolRab_Fra, BazaUslKolRabFra: from / to quantity, discount, for a
+-- client type or division or for all), reviewed by a-preg_kol_rab through sp_Matic_Pregled over the
+-- lookup view (the range as code, the discount as name): 10-49 pieces 2 %, from 50 pieces 5 %.
+CREATE TABLE Usl_KolRab_Fra (Od_Kolic DECIMAL, Do_Kolic DECIMAL, Rabat DECIMAL, Sifra_Tip NVARCHAR(10), Sifra_Podelba NVARCHAR(10), Tip_Podelba NVARCHAR(2));
+CREATE VIEW lkp_Usl_KolRab_Fra AS SELECT CAST(Od_Kolic AS TEXT) || '-' || CAST(Do_Kolic AS TEXT) AS Sifra, CAST(Rabat AS TEXT) || ' %' AS Ime, '' AS Ime2 FROM Usl_KolRab_Fra;
+INSERT INTO Usl_KolRab_Fra (Od_Kolic, Do_Kolic, Rabat) VALUES (10, 49, 2), (50, 99999, 5);
