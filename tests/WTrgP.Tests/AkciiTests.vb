@@ -427,4 +427,32 @@ Public Class AkciiTests
         Assert.Equal({"10-49 2 %", "50-99999 5 %"}, Rez)
         Assert.Contains("EXEC sp_Matic_Pregled @Tabela='Usl_KolRab_Fra'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PopisNaAmbalazataKajKupuvacot()
+        ' a-popis_amb: unit 43's 10 crates at buyer 000001 (43/146/1) are written off on a new document of
+        ' type 146; run again, nothing is left to write off. Without a buyer the screen says so.
+        Dim BezKupuvac As String = "", Prv As String = "", Vtor As String = ""
+        Sql.VoEkran(Of WTrgP.ObrPopisAmbalaza)(Poraki, SqlStandIn.Meni("a-popis_amb"),
+            Sub(e)
+                Vnesi(e, "txtOrgEd", "43")
+                Klikni(e, "cmdObrabotka")
+                BezKupuvac = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Vnesi(e, "txtSifKup", "000001")
+                Vnesi(e, "txtKupDob", "K")
+                VnesiDatum(e, "txtDatum", New Date(2027, 7, 31))
+                Klikni(e, "cmdObrabotka")
+                Prv = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                SqlStandIn.Kontrola(e, "TekstPoraki").Text = ""
+                Klikni(e, "cmdObrabotka")
+                Vtor = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.NotEqual("", BezKupuvac)
+        Assert.DoesNotContain("Vnesen", BezKupuvac)
+        Assert.Contains("Vnesen dok.", Prv)
+        Assert.Contains("Ne e vnesen dokument", Vtor)
+        Assert.Contains("EXEC sp_ZacuvajStaAmbal @DokrId=", Sql.Log())
+        Assert.Contains("@Sifra_Amb='009501', @Sifra_GAmb=NULL, @Kolic=-10", Sql.Log())
+    End Sub
 End Class

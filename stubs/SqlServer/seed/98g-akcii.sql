@@ -74,3 +74,13 @@ CREATE TABLE RabKalendar (Datum DATE PRIMARY KEY, Sto NVARCHAR(1));
 CREATE TABLE Usl_KolRab_Fra (Od_Kolic DECIMAL, Do_Kolic DECIMAL, Rabat DECIMAL, Sifra_Tip NVARCHAR(10), Sifra_Podelba NVARCHAR(10), Tip_Podelba NVARCHAR(2));
 CREATE VIEW lkp_Usl_KolRab_Fra AS SELECT CAST(Od_Kolic AS TEXT) || '-' || CAST(Do_Kolic AS TEXT) AS Sifra, CAST(Rabat AS TEXT) || ' %' AS Ime, '' AS Ime2 FROM Usl_KolRab_Fra;
 INSERT INTO Usl_KolRab_Fra (Od_Kolic, Do_Kolic, Rabat) VALUES (10, 49, 2), (50, 99999, 5);
+
+-- Packaging stocktaking (a-popis_amb, ObrPopisAmbalaza): what a buyer holds is written off on a
+-- document of type 146 (Konfig PopisAmb_SifDokKupuv; type 146 and crate 009501 of seed
+-- 95-isporaki.sql). Unit 43 gave buyer 000001 10 crates on 5.7.2027 (43/146/1).
+UPDATE Konfig SET PopisAmb_SifDokKupuv = '146';
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (43, 146, 1, 'I', '1', '000001', '2027-07-05', 'D', 1, 1000, 'Ambalaza izdadena');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT DokrID, 43, '146', 1, 1, Datum_dok, '009501', '000001', 'I', 10, 100, 100, 100, 100, 5, '002', 0, 'D'
+FROM Dokr WHERE Sifra_oe = 43 AND Sifra_dok = 146 AND Broj_dok = 1;
