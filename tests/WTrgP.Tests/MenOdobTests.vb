@@ -1,0 +1,92 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Issue 23's approvals and management reports (MeniDod88, MeniDod50, MeniDod8, MeniDod11,
+''' MeniDod18) typed into their screens as a user does, against unit 49's data of 2024
+''' (seed/98l-menodob.sql).
+''' </summary>
+<Collection("WTrgP")>
+Public Class MenOdobTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+    End Sub
+
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal Vrednost As Date)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.DatumTextBox).Value = Vrednost
+    End Sub
+
+    ''' <summary>The rows of the last report window in grid view (the named columns), then closes it.</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).Where(Function(r) Not r.StartsWith(" ")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    Private Shared Function Poraka(ByVal Kluc As String) As String
+        Return WTrgP.ResNasi.ResPorDaj().GetStrRob(Kluc)
+    End Function
+
+    <Fact>
+    Public Sub PregledNaVneseniPlanovi()
+        Dim Redovi As String() = Nothing
+        ' a-pr_planovi: unit 49, year 2024, all months: the plans entered, one row an article.
+        Sql.VoEkran(Of WTrgP.PodgPlan)(Poraki, SqlStandIn.Meni("a-pr_planovi"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "49")
+                Datum(p, "txtGodina", New Date(2024, 1, 1))
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Redovi = RedoviNaPregled("ImePlan", "Sifra_Art", "Mes1", "Mes2", "Mes3", "Kolic")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"PL49 001001 10 20 30 60", "PL49 002001 0 5 0 5"}, Redovi)
+        Assert.Contains("EXEC sp_Plan @KoiOE='49', @Sifra_Art=NULL, @Godina=2024, @Mesec=NULL", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KorisnickaTabelaPoPeriod()
+        Dim Redovi As String() = Nothing, Porakite As New List(Of String)
+        ' a-pregl_per_fitab: table 49 for unit 49, 13.-31.3.2024 (the dates are read back day first;
+        ' a day over 12 reads alike either way), with the year before and the cumulative: 500 in the
+        ' period, 200 a year before, 600 from January. The program's own messages (MsgOpst) are read
+        ' as they come up.
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-pregl_per_fitab", "", "", "", Nothing, Nothing)
+                Vnesi(p, "txtFiTabela", "49")
+                Vnesi(p, "txtOrgEd", "49")
+                Datum(p, "txtOd", New Date(2024, 3, 13))
+                Datum(p, "txtDo", New Date(2024, 3, 31))
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Redovi = RedoviNaPregled("RbrFi", "Opis", "Iznos", "Minat", "Kumul", "KumulMinat")
+                ' A period over two years is refused with the program's message.
+                Datum(p, "txtOd", New Date(2023, 12, 13))
+                Pritisni(p, "cmdPrikazi")
+                p.Close()
+            End Sub, Sub(m) Porakite.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 Prihodi 500 200 600 200"}, Redovi)
+        Assert.Equal({Poraka("IstaGodina")}, Porakite)
+        Assert.Contains("EXEC sp_OdFiTabelaPoPer @FiID=49, @Za_GrOrgEd=NULL, @Datum_Od='2024-03-13", Sql.Log())
+    End Sub
+End Class
