@@ -41,6 +41,11 @@ Public Class MenOdobTests
         Return Redovi
     End Function
 
+    ''' <summary>A cell's value as shown, numbers without trailing zeros.</summary>
+    Private Shared Function Broj(ByVal v As Object) As String
+        Return If(TypeOf v Is Decimal, CDec(v).ToString("0.####", Globalization.CultureInfo.InvariantCulture), Convert.ToString(v))
+    End Function
+
     Private Shared Function Poraka(ByVal Kluc As String) As String
         Return WTrgP.ResNasi.ResPorDaj().GetStrRob(Kluc)
     End Function
@@ -88,5 +93,48 @@ Public Class MenOdobTests
         Assert.Equal({"1 Prihodi 500 200 600 200"}, Redovi)
         Assert.Equal({Poraka("IstaGodina")}, Porakite)
         Assert.Contains("EXEC sp_OdFiTabelaPoPer @FiID=49, @Za_GrOrgEd=NULL, @Datum_Od='2024-03-13", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub AnalitikaNaOdobrenijaPoArtikli()
+        Dim Redovi As String() = Nothing
+        ' a-anal-odobr-art: unit 49, 13.4.-31.5.2024, summed by article: approval 49/49/1's lines.
+        Sql.VoEkran(Of WTrgP.PodgAnalOdobrArt)(Poraki, SqlStandIn.Meni("a-anal-odobr-art"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "49")
+                Datum(p, "txtOd", New Date(2024, 4, 13))
+                Datum(p, "txtDo", New Date(2024, 5, 31))
+                CType(SqlStandIn.Kontrola(p, "optZbA"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Redovi = RedoviNaPregled("Sifra_Art", "ImeArt", "Kolic", "OdobrNeto", "OdobrBruto")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001 Brasno T-400 1kg 100 100 105", "002001 Sok portokal 1l 10 30 35.4"}, Redovi)
+        Assert.Contains("EXEC sp_Odobrenie_Analitika_Art @Sifra_Dok=NULL, @Sifra_OE=49", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PecatenjeNaOdobrenjePoArtikli()
+        Dim Redovi As String() = Nothing, Porakite As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-pec_odobzadol_poart", "", "", "", Nothing, Nothing)
+                ' Without the number the program asks for unit, type and number.
+                Vnesi(p, "txtOrgEd", "49") : Vnesi(p, "txtSifraDok", "49")
+                Pritisni(p, "cmdPrikazi")
+                ' Approval 49/49/1 to client 000001, its lines by article.
+                Vnesi(p, "txtBrDok", "1")
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Viewer.Controls.OfType(Of DataGridView)().First().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join(" ", {"Sifra_Kup", "Sifra_Art", "Kolic", "ProcOz", "OdobrNeto", "OdobrBruto"}.Select(Function(k) Broj(r.Cells(k).Value)))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Porakite.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({Poraka("MoraOrgSifBrDok")}, Porakite)
+        Assert.Equal({"000001 001001 100 2 100 105", "000001 002001 10 4 30 35.4"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniStaDokrOdobr_Zadolz @Sifra_OE=49, @Sifra_Dok=49, @Broj_Dok=1", Sql.Log())
     End Sub
 End Class
