@@ -137,4 +137,99 @@ Public Class MenOdobTests
         Assert.Equal({"000001 001001 100 2 100 105", "000001 002001 10 4 30 35.4"}, Redovi)
         Assert.Contains("EXEC sp_PodigniStaDokrOdobr_Zadolz @Sifra_OE=49, @Sifra_Dok=49, @Broj_Dok=1", Sql.Log())
     End Sub
+    ''' <summary>The rows of a NasLstEd grid (the named columns, joined by |), empty rows left out.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r)))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ' As MenadzmentTests: logs in, opens the menu code and hands its screen of type T to Akcija. The
+    ' program's own questions (MsgKraj) are answered "Vo red"; every window that comes up is written
+    ' down in Poraki, and message boxes are closed.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
+                        Sub(f)
+                            Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
+                            Poraki.Add(If(TypeOf f Is WTrgP.MsgOpst, CType(f, WTrgP.MsgOpst).Poraka, If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f)))))
+                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub)
+        Assert.True(Glaven)
+    End Sub
+
+    ' What a screen keeps in its (private) fields, along the path of names.
+    Private Shared Function Objekt(ByVal Od As Object, ByVal ParamArray Pat() As String) As Object
+        For Each Ime As String In Pat
+            Dim Tip As Type = Od.GetType()
+            Dim Najdeno As Object = Nothing
+            Do While Najdeno Is Nothing AndAlso Tip IsNot Nothing
+                Dim p = Tip.GetProperty(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Dim f = Tip.GetField(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Najdeno = If(p IsNot Nothing, p.GetValue(Od, Nothing), If(f IsNot Nothing, f.GetValue(Od), Nothing))
+                Tip = Tip.BaseType
+            Loop
+            Od = Najdeno
+        Next
+        Return Od
+    End Function
+
+    ' The texts of the labels and text boxes of a window (the program's own dialogs).
+    Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(k) If(TypeOf k Is Label OrElse TypeOf k Is TextBox, {k.Text}, Natpisi(k)))
+    End Function
+
+    <Fact>
+    Public Sub OdobrenieNaDokumentSeZacuvuvaIOtvora()
+        Dim Prvo As String() = Nothing, Novo As String() = Nothing
+        Dim Kluc = Sub(m As Form, Broj As String)
+                       Vnesi(m, "txtSifOe", "49") : Vnesi(m, "txtSifDok", "49") : Vnesi(m, "txtBrDok", Broj)
+                   End Sub
+        VoMaska(Of WTrgP.MaskDokrOdobr)("a-stadokrodobr",
+            Sub(m)
+                ' The stored approval 49/49/1 reopens with its lines (after "continue with changes?").
+                Kluc(m, "1")
+                Prvo = Redovi(m, "lstStavki", "sifart", "kolic", "baznac", "procoz", "odobrneto", "odobrbruto")
+                Pritisni(m, "cmdPonisti")
+                ' A new approval 49/49/2 to client 000001: 2 % on 40 kg of flour at 50, saved.
+                Kluc(m, "2")
+                Vnesi(m, "txtSifra_kup", "000001")
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For Each kp In {({"sifart", "txtSifArt", "001001"}), ({"kolic", "txtKolic", "40"}), ({"baznac", "txtBaznaCena", "50"}), ({"procoz", "txtProcOz", "2"})}
+                    Lista.OdiNaRedicaKolona(1, kp(0))
+                    Vnesi(m, kp(1), kp(2))
+                Next
+                Lista.OdiNaRedicaKolona(2, "sifart")
+                Pritisni(m, "cmdPotv")
+                Kluc(m, "2")
+                Novo = Redovi(m, "lstStavki", "sifart", "kolic", "baznac", "procoz", "odobrneto", "odobrbruto")
+                Pritisni(m, "cmdPonisti")
+                ' A debit note takes only types 40 to 99: type 20 is refused with the program's message.
+                Vnesi(m, "txtSifOe", "49")
+                CType(SqlStandIn.Kontrola(m, "optZadolz"), RadioButton).Checked = True
+                Vnesi(m, "txtSifDok", "20")
+            End Sub)
+        Assert.Equal({"001001|100.0000|50.0000|2.0000|100.0000|105.0000", "002001|10.0000|75.0000|4.0000|30.0000|35.4000"}, Prvo)
+        ' The new one as the screen proposes it: the amount taken as gross (40), net 40 / 1.05.
+        Assert.Equal({"001001|40.0000|50.0000|2.0000|38.0952|40.0000"}, Novo)
+        ' Each reopening asks "continue with changes?"; the refused type's message comes again when
+        ' the screen closes with the focus still in the field.
+        Assert.Equal({"Prodolzi izm", "Prodolzi izm"}, Poraki.Take(2).Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({Poraka("SifDokOdobr")}, Poraki.Skip(2).Distinct().ToArray())
+        Assert.Contains("EXEC sp_ZacuvajStaDokrOdobr @DokrId=", Sql.Log())
+        Assert.Contains("@Broj_Dok='2', @Imadodatna='Z', @VlIzl='I', @Datum_Dok='" & Date.Today.ToString("yyyy-MM-dd") & " 00:00:00.000', @ZadolzDali='O', @NacinPresm='KBO', @DanNacinPresm='D', @ImaDanok='D', @Rbr=1, @Sifra_Art='001001', @ImeMat=NULL, @Kolic=40, @BaznaCena=50, @ProcOz=2", Sql.Log())
+    End Sub
 End Class

@@ -24,7 +24,8 @@ INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal
 -- Approvals of charges per document (a-stadokrodobr, MaskDokrOdobr / BazaDokrOdobr): the header is
 -- a Dokr row of a document type that is not a stock one (DaliMater N), Imadodatna Z; its lines by
 -- article are kept in StaDokrOdobr (sp_ZacuvajStaDokrOdobr, SP_PodigniStaDokrOdobr). Approval 49/49/1
--- of 10.5.2024 to client 000001: 2 % on 100 kg of flour at 50 (100 + 5 % VAT) and 4 % on 10 l of
+-- of 10.5.2024 to client 000001, computed as quantity x base price x % (KBO) on net amounts (N):
+-- 2 % on 100 kg of flour at 50 (100 + 5 % VAT) and 4 % on 10 l of
 -- juice at 75 (30 + 18 % VAT).
 CREATE TABLE StaDokrOdobr (
     DokrId INT, Sifra_Oe INT, Sifra_Dok INT, Broj_Dok INT, Imadodatna NVARCHAR(1), VlIzl NVARCHAR(1), Datum_Dok DATETIME,
@@ -33,11 +34,11 @@ CREATE TABLE StaDokrOdobr (
     EdOdobrNeto DECIMAL(18,4), OdobrNeto DECIMAL(18,4), POsn DECIMAL(9,4), OdobrBruto DECIMAL(18,4)
 );
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
-VALUES (49, 'Odobrenie po artikli', 0, 'ODOBRENIE', 'N', 'N', '-', 'I', 'O', 'K', 'N', 'N', 'N', 'D', 12);
+VALUES (49, 'Odobrenie po artikli', 0, 'ODOBRENIE', 'N', 'N', '+', 'I', 'O', 'K', 'N', 'N', 'N', 'D', 12);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, Imadodatna, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis)
 VALUES (49, 49, 1, 'Z', 'I', 'K', '000001', '2024-05-10 00:00:00', 'Odobrenie za maj');
 INSERT INTO StaDokrOdobr VALUES
     ((SELECT DokrID FROM Dokr WHERE Sifra_oe = 49 AND Sifra_dok = 49 AND Broj_dok = 1), 49, 49, 1, 'Z', 'I', '2024-05-10 00:00:00',
-     'O', '', 'D', 'D', 1, '001001', NULL, 100, 50, 2, 1, 100, 5, 105),
+     'O', 'KBO', 'N', 'D', 1, '001001', NULL, 100, 50, 2, 1, 100, 5, 105),
     ((SELECT DokrID FROM Dokr WHERE Sifra_oe = 49 AND Sifra_dok = 49 AND Broj_dok = 1), 49, 49, 1, 'Z', 'I', '2024-05-10 00:00:00',
-     'O', '', 'D', 'D', 2, '002001', NULL, 10, 75, 4, 3, 30, 18, 35.4);
+     'O', 'KBO', 'N', 'D', 2, '002001', NULL, 10, 75, 4, 3, 30, 18, 35.4);
