@@ -1,0 +1,25 @@
+-- The code tables and divisions of issue 23 (SifriTests): one row with code 945 (or its nearest
+-- form) in each table whose list a-preg*/a-pod_* shows, so the lists can be checked.
+INSERT INTO Patnici (Sifra_Pat, ImePat) VALUES (945, 'Patnik 945');
+INSERT INTO Tarifi (Sifra_Tar, ImeTar, ProcOsn) VALUES ('945', 'Tarifa 945', 0);
+INSERT INTO Grupi (Sifra_Gr, Ime_Gr) VALUES ('945', 'Grupa 945');
+INSERT INTO OrgEd (Sifra_OE, ImeOrg) VALUES (945, 'Edinica 945');
+INSERT INTO TipDok (Sifra_dok, ImeDok) VALUES (945, 'Dokument 945');
+INSERT INTO TipNal (Sifra_Nal, ImeNal) VALUES (945, 'Nalog 945');
+INSERT INTO GrNar (Sifra_GrNar, ImeGrNar) VALUES (945, 'Grupa naracki 945');
+INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (945, 'Brend 945');
+INSERT INTO VidProdObj (Sifra_VPJ, Ime_VPJ) VALUES ('945', 'Vid 945');
+INSERT INTO TipKomint (Sifra_Tip, ImeTip) VALUES ('945', 'Kanal 945');
+INSERT INTO Drugo1 (Sifra_1, Ime_1) VALUES (945, 'Oznaka1 945');
+INSERT INTO Drugo3 (Sifra_3, Ime_3) VALUES (945, 'Oznaka3 945');
+INSERT INTO Drugo4 (Sifra_4, Ime_4) VALUES (945, 'Oznaka4 945');
+INSERT INTO Drugo5 (Sifra_5, Ime_5) VALUES (945, 'Oznaka5 945');
+INSERT INTO Drugo6 (Sifra_6, Ime_6) VALUES (945, 'Oznaka6 945');
+INSERT INTO Drugo7 (Sifra_7, Ime_7) VALUES (945, 'Oznaka7 945');
+INSERT INTO KDrugo1 (Sifra_1K, Ime_1K) VALUES (945, 'KOznaka1 945');
+INSERT INTO KDrugo2 (Sifra_2K, Ime_2K) VALUES (945, 'KOznaka2 945');
+INSERT INTO KDrugo3 (Sifra_3K, Ime_3K) VALUES (945, 'KOznaka3 945');
+INSERT INTO KDrugo4 (Sifra_4K, Ime_4K) VALUES (945, 'KOznaka4 945');
+INSERT INTO KDrugo5 (Sifra_5K, Ime_5K) VALUES (945, 'KOznaka5 945');
+INSERT INTO KDrugo6 (Sifra_6K, Ime_6K) VALUES (945, 'KOznaka6 945');
+INSERT INTO KDrugo7 (Sifra_7K, Ime_7K) VALUES (945, 'KOznaka7 945');

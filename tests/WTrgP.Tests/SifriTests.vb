@@ -1,0 +1,81 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The code tables and divisions of issue 23 (Артикли → code tables, their lists and the division
+''' layers): a row typed into a code-table screen is saved and found again by its code; the lists
+''' show the stored rows (seed/98h-sifri.sql) through the screens' own code.
+''' </summary>
+<Collection("WTrgP")>
+Public Class SifriTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+    End Sub
+
+    ''' <summary>Runs Rabota on the screen of the menu code; every other window is written down in Poraki.</summary>
+    Private Sub VoMaska(ByVal Kod As String, ByVal Rabota As Action(Of Form))
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki, Sub()
+                                                  Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                                                  Rabota(Maska)
+                                                  Maska.Close()
+                                              End Sub, Sub(m) Pritisni(m, "KopceDA"))
+    End Sub
+
+    ''' <summary>
+    ''' Types the code and then each "field=value" of Polinja into the screen of Kod, saves, types the
+    ''' code again and gives the values the fields show.
+    ''' </summary>
+    Private Function ZacuvajOtvori(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String) As String
+        Dim Najdeno As String = Nothing
+        Dim Parovi As String()() = Polinja.Split(";"c).Select(Function(p) p.Split("="c)).ToArray()
+        VoMaska(Kod, Sub(m)
+                         Vnesi(m, "txtSifra", Sifra)
+                         For Each p As String() In Parovi
+                             Vnesi(m, p(0), p(1))
+                         Next
+                         Pritisni(m, "cmdPotv")
+                         Vnesi(m, "txtSifra", "")
+                         Vnesi(m, "txtSifra", Sifra)
+                         Najdeno = String.Join(";", Parovi.Select(Function(p) p(0) & "=" & SqlStandIn.Kontrola(m, p(0)).Text.Trim()))
+                     End Sub)
+        Return Najdeno
+    End Function
+
+    ' Each code table of the Артикли menu: a new code with its required fields, saved and found again.
+    <Theory>
+    <InlineData("a-grupi", "944", "txtIme=Test grupa", "SP_ZacuvajGrupa")>
+    <InlineData("a-patnik", "944", "txtIme=Test patnik;txtSMesto=Bitola", "SP_ZacuvajPatnik")>
+    <InlineData("a-orged", "944", "txtIme=Test edinica;txtGM=M;txtMF=M;txtSoDanok=D;txtDaliFin=N", "SP_ZacuvajOE")>
+    <InlineData("a-tipdok", "944", "txtIme=Test dokument;txtSifra_Nal=945;txtDaliMater=D;txtDev=N;txtPlus_Minus=-;txtVl_Izl=I;txtTipDok=1;txtSifra_Za=1;txtDaliFin=D;txtDaliMarza=N;txtProTar=DN;txtVoDDV_Knig=D;txtVoTrg_Knig=N;txtKoeKto=1200;txtAnalKupDob=N", "SP_ZacuvajTipDok")>
+    <InlineData("a-tipnal", "944", "txtIme=Test nalog;txtKnizi=D;txtSvojNalog=N", "SP_ZacuvajNalog")>
+    Public Sub NovaSifraSeZacuvuvaIOtvora(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String, ByVal Proc As String)
+        Dim Najdeno As String = ZacuvajOtvori(Kod, Sifra, Polinja)
+        Assert.Empty(Poraki)
+        Assert.Equal(Polinja, Najdeno)
+        Assert.Contains("EXEC " & Proc & " ", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub OrgEdinicaBezGMNeSeZacuvuva()
+        ' An org unit without its retail/wholesale mark: the program names the missing field.
+        ZacuvajOtvori("a-orged", "943", "txtIme=Bez oznaka")
+        Assert.Equal({"NevnesenoPoleGM" & vbLf & vbLf}, Poraki.ToArray())
+        Assert.DoesNotContain("@Sifra_OE=943", Sql.Log())
+    End Sub
+End Class
