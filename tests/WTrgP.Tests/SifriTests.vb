@@ -78,4 +78,53 @@ Public Class SifriTests
         Assert.Equal({"NevnesenoPoleGM" & vbLf & vbLf}, Poraki.ToArray())
         Assert.DoesNotContain("@Sifra_OE=943", Sql.Log())
     End Sub
+
+    ' The list's grid view: opens Kod, shows it as a grid and gives its rows as "code name" (the
+    ' first two filled columns: the document and journal types fill their own pair).
+    Private Function Lista(ByVal Kod As String) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgBezParam)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Select(Function(r) String.Join(" ", r.Row.ItemArray.Select(Function(v) Convert.ToString(v).Trim()).Where(Function(v) v <> "").Take(2))).ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    ' The lists of the code tables and divisions that share the code-and-name review: each shows
+    ' the row seed 98h stored in its table.
+    <Theory>
+    <InlineData("a-pregpatnik", "945 Patnik 945")>
+    <InlineData("a-pregtar", "945 Tarifa 945")>
+    <InlineData("a-preggr", "945 Grupa 945")>
+    <InlineData("a-pregorg", "945 Edinica 945")>
+    <InlineData("a-pregtipdok", "945 Dokument 945")>
+    <InlineData("a-pregtipnal", "945 Nalog 945")>
+    <InlineData("a-preg_grnar", "945 Grupa naracki 945")>
+    <InlineData("a-pdrgpodel", "945 Brend 945")>
+    <InlineData("a-pregvidprod", "945 Vid 945")>
+    <InlineData("a-pregkanalprod", "945 Kanal 945")>
+    <InlineData("a-pod_art1", "945 Oznaka1 945")>
+    <InlineData("a-pod_art3", "945 Oznaka3 945")>
+    <InlineData("a-pod_art4", "945 Oznaka4 945")>
+    <InlineData("a-pod_art5", "945 Oznaka5 945")>
+    <InlineData("a-pod_art6", "945 Oznaka6 945")>
+    <InlineData("a-pod_art7", "945 Oznaka7 945")>
+    <InlineData("a-pod_kom1", "945 KOznaka1 945")>
+    <InlineData("a-pod_kom2", "945 KOznaka2 945")>
+    <InlineData("a-pod_kom3", "945 KOznaka3 945")>
+    <InlineData("a-pod_kom4", "945 KOznaka4 945")>
+    <InlineData("a-pod_kom5", "945 KOznaka5 945")>
+    <InlineData("a-pod_kom6", "945 KOznaka6 945")>
+    <InlineData("a-pod_kom7", "945 KOznaka7 945")>
+    Public Sub ListataGoPokazuvaZacuvaniotRed(ByVal Kod As String, ByVal Red As String)
+        Dim Redovi As String() = Lista(Kod)
+        Assert.Empty(Poraki)
+        Assert.Contains(Red, Redovi)
+    End Sub
 End Class
