@@ -64,6 +64,9 @@ Public Class SifriTests
     <InlineData("a-orged", "944", "txtIme=Test edinica;txtGM=M;txtMF=M;txtSoDanok=D;txtDaliFin=N", "SP_ZacuvajOE")>
     <InlineData("a-tipdok", "944", "txtIme=Test dokument;txtSifra_Nal=945;txtDaliMater=D;txtDev=N;txtPlus_Minus=-;txtVl_Izl=I;txtTipDok=1;txtSifra_Za=1;txtDaliFin=D;txtDaliMarza=N;txtProTar=DN;txtVoDDV_Knig=D;txtVoTrg_Knig=N;txtKoeKto=1200;txtAnalKupDob=N", "SP_ZacuvajTipDok")>
     <InlineData("a-tipnal", "944", "txtIme=Test nalog;txtKnizi=D;txtSvojNalog=N", "SP_ZacuvajNalog")>
+    <InlineData("a-drgpodel", "944", "txtIme=Test brend", "SP_ZacuvajBrand")>
+    <InlineData("a-kathier", "944", "txtIme=Test hierarhija;txtAltIme=Test", "SP_ZacuvajKatHier")>
+    <InlineData("a-formuladef", "F944", "txtIme=Test formula;txtDaliZaok=D;txtBrDecimali=2", "SP_ZacuvajFormulaDef")>
     Public Sub NovaSifraSeZacuvuvaIOtvora(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String, ByVal Proc As String)
         Dim Najdeno As String = ZacuvajOtvori(Kod, Sifra, Polinja)
         Assert.Empty(Poraki)

@@ -23,3 +23,8 @@ INSERT INTO KDrugo4 (Sifra_4K, Ime_4K) VALUES (945, 'KOznaka4 945');
 INSERT INTO KDrugo5 (Sifra_5K, Ime_5K) VALUES (945, 'KOznaka5 945');
 INSERT INTO KDrugo6 (Sifra_6K, Ime_6K) VALUES (945, 'KOznaka6 945');
 INSERT INTO KDrugo7 (Sifra_7K, Ime_7K) VALUES (945, 'KOznaka7 945');
+-- Price formulas (a-formuladef, BazaFormulaDef): the columns its Smesti reads, read and deleted
+-- through Matic_FormulaDef.
+CREATE TABLE FormulaDef (Sifra_Formula NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Ime_Formula NVARCHAR(50), Formula1 NVARCHAR(500), DaliZaok NVARCHAR(1), BrDecimali INT DEFAULT 0);
+CREATE VIEW Matic_FormulaDef AS SELECT *, Sifra_Formula AS Kluc FROM FormulaDef;
+CREATE TRIGGER Matic_FormulaDef_Brisi INSTEAD OF DELETE ON Matic_FormulaDef BEGIN DELETE FROM FormulaDef WHERE Sifra_Formula = OLD.Kluc; END;
