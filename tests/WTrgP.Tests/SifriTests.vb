@@ -65,6 +65,8 @@ Public Class SifriTests
     <InlineData("a-tipdok", "944", "txtIme=Test dokument;txtSifra_Nal=945;txtDaliMater=D;txtDev=N;txtPlus_Minus=-;txtVl_Izl=I;txtTipDok=1;txtSifra_Za=1;txtDaliFin=D;txtDaliMarza=N;txtProTar=DN;txtVoDDV_Knig=D;txtVoTrg_Knig=N;txtKoeKto=1200;txtAnalKupDob=N", "SP_ZacuvajTipDok")>
     <InlineData("a-tipnal", "944", "txtIme=Test nalog;txtKnizi=D;txtSvojNalog=N", "SP_ZacuvajNalog")>
     <InlineData("a-drgpodel", "944", "txtIme=Test brend", "SP_ZacuvajBrand")>
+    <InlineData("a-ktoan", "9440", "txtIme=Test konto;txtDaliOrg=N;txtDaliKupuv=K;txtDaliDev=N;txtOtvPrenos=D;txtMozeTrans=D", "SP_ZacuvajAnal")>
+    <InlineData("a-edmeri", "KG9", "txtIme=Test merka;txtOpis=Proba", "SP_ZacuvajEdmeriList")>
     <InlineData("a-kathier", "944", "txtIme=Test hierarhija;txtAltIme=Test", "SP_ZacuvajKatHier")>
     <InlineData("a-formuladef", "F944", "txtIme=Test formula;txtDaliZaok=D;txtBrDecimali=2", "SP_ZacuvajFormulaDef")>
     Public Sub NovaSifraSeZacuvuvaIOtvora(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String, ByVal Proc As String)
@@ -74,12 +76,17 @@ Public Class SifriTests
         Assert.Contains("EXEC " & Proc & " ", Sql.Log())
     End Sub
 
-    <Fact>
-    Public Sub OrgEdinicaBezGMNeSeZacuvuva()
-        ' An org unit without its retail/wholesale mark: the program names the missing field.
-        ZacuvajOtvori("a-orged", "943", "txtIme=Bez oznaka")
-        Assert.Equal({"NevnesenoPoleGM" & vbLf & vbLf}, Poraki.ToArray())
-        Assert.DoesNotContain("@Sifra_OE=943", Sql.Log())
+    ' One harmless mistake per code-table screen: the program names the first required field left
+    ' empty (or refuses a unit code of digits only) and saves nothing.
+    <Theory>
+    <InlineData("a-orged", "943", "txtIme=Bez oznaka", "NevnesenoPoleGM", "@Sifra_OE=943")>
+    <InlineData("a-tipdok", "943", "txtIme=Bez nalog", "NevnesenoPoleSif nal", "@Sifra_Dok=943")>
+    <InlineData("a-tipnal", "943", "txtIme=Bez knizenje", "NevnesenoPoleKnizi", "@Sifra_Nal=943")>
+    <InlineData("a-edmeri", "943", "txtIme=Samo broevi", "", "@Edmera='943'")>
+    Public Sub GreskaVoSifraNeSeZacuvuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String, ByVal Poraka As String, ByVal Param As String)
+        ZacuvajOtvori(Kod, Sifra, Polinja)
+        Assert.Equal({If(Poraka = "", "", Poraka & vbLf & vbLf)}, Poraki.ToArray())
+        Assert.DoesNotContain(Param, Sql.Log())
     End Sub
 
     ' The list's grid view: opens Kod, shows it as a grid and gives its rows as "code name" (the
