@@ -137,4 +137,50 @@ Public Class SifriTests
         Assert.Empty(Poraki)
         Assert.Contains(Red, Redovi)
     End Sub
+
+    ''' <summary>Types Vrednosti into Polinja of the list screen T, shows it as a grid and gives the rows' Koloni.</summary>
+    Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Vnesi(p, Polinja(i), Vrednosti(i))
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k)).Trim().Replace(".0000", "")))).
+                    Where(Function(r) r.Trim() <> "").ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PregledNaKontaPoKlasaIDel()
+        ' a-pregkto: class 9, codes 945*: the seeded account 9450 alone.
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPregAnal)("a-pregkto", {"txtKlas", "txtSifKtoDel"}, {"9", "945*"}, "Kto_Anal", "ImeAnal", "Kto_Sint")
+        Assert.Empty(Poraki)
+        Assert.Equal({"9450 Konto 9450 945"}, Redovi)
+        Assert.Contains("EXEC sp_PreglAnal @Klasa='9', @DelSifKto='945%'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaHierarhijata()
+        ' a-pregkathier, all levels: the seeded level 945 and the one under it with its parent's name.
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPreglKatHier)("a-pregkathier", {}, {}, "Sifra_KHier", "Ime_KHier", "Ime_KHier_Hier")
+        Assert.Empty(Poraki)
+        Assert.Contains("945 Hierarhija 945 ", Redovi)
+        Assert.Contains("9451 Hierarhija 9451 Hierarhija 945", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaPodgrupiSoGrupata()
+        ' a-pregpgr: the seeded subgroup 945 under group 945 with its retail margin.
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPodgrArt)("a-pregpgr", {}, {}, "Sifra_Podg", "Ime_Podg", "Ime_Gr", "Marza_Mal")
+        Assert.Empty(Poraki)
+        Assert.Contains("945 Podgrupa 945 Grupa 945 20", Redovi)
+    End Sub
 End Class

@@ -28,3 +28,8 @@ INSERT INTO KDrugo7 (Sifra_7K, Ime_7K) VALUES (945, 'KOznaka7 945');
 CREATE TABLE FormulaDef (Sifra_Formula NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Ime_Formula NVARCHAR(50), Formula1 NVARCHAR(500), DaliZaok NVARCHAR(1), BrDecimali INT DEFAULT 0);
 CREATE VIEW Matic_FormulaDef AS SELECT *, Sifra_Formula AS Kluc FROM FormulaDef;
 CREATE TRIGGER Matic_FormulaDef_Brisi INSTEAD OF DELETE ON Matic_FormulaDef BEGIN DELETE FROM FormulaDef WHERE Sifra_Formula = OLD.Kluc; END;
+-- The lists of accounts, hierarchy and subgroups (a-pregkto, a-pregkathier, a-pregpgr).
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('9450', 'Konto 9450', '945');
+INSERT INTO KatHier (Sifra_KHier, Ime_KHier) VALUES ('945', 'Hierarhija 945');
+INSERT INTO KatHier (Sifra_KHier, Ime_KHier, Sifra_KHier_Hier) VALUES ('9451', 'Hierarhija 9451', '945');
+INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr, Marza_Mal) VALUES ('945', 'Podgrupa 945', '945', 20);
