@@ -183,4 +183,22 @@ Public Class SifriTests
         Assert.Empty(Poraki)
         Assert.Contains("945 Podgrupa 945 Grupa 945 20", Redovi)
     End Sub
+
+    <Fact>
+    Public Sub PregledNaGrupiOrgEdinici()
+        ' a-pr_gr_orged: the seeded group GR945 with its unit 945.
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPrGrOrgEd)("a-pr_gr_orged", {}, {}, "Sif_GrOrg", "Ime_GrOrg", "Sifra_OE", "ImeOrg")
+        Assert.Empty(Poraki)
+        Assert.Contains("GR945 Grupa edinici 945 945 Edinica 945", Redovi)
+        Assert.Contains("EXEC sp_Pregled_GrOrg", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaCrrKodovi()
+        ' a-pregcrrkodovi of type T9 and level N9: the seeded code 945 alone.
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgCrrKodovi)("a-pregcrrkodovi", {"txtTip", "txtNivo"}, {"T9", "N9"}, "Sifra_Crr", "ImeCrr")
+        Assert.Empty(Poraki)
+        Assert.Equal({"945 Crr kod 945"}, Redovi)
+        Assert.Contains("EXEC sp_PregledCrrKodovi @Tip_Crr='T9', @Nivo_Crr='N9'", Sql.Log())
+    End Sub
 End Class

@@ -33,3 +33,7 @@ INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('9450', 'Konto 9450', '94
 INSERT INTO KatHier (Sifra_KHier, Ime_KHier) VALUES ('945', 'Hierarhija 945');
 INSERT INTO KatHier (Sifra_KHier, Ime_KHier, Sifra_KHier_Hier) VALUES ('9451', 'Hierarhija 9451', '945');
 INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr, Marza_Mal) VALUES ('945', 'Podgrupa 945', '945', 20);
+-- A group of org units holding unit 945 (a-pr_gr_orged) and a CRR code (a-pregcrrkodovi).
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR945', 'Grupa edinici 945', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR945', 945);
+INSERT INTO CRRKodovi (Sifra_Crr, ImeCrr, Tip_Crr, Nivo_Crr) VALUES ('945', 'Crr kod 945', 'T9', 'N9');
