@@ -37,3 +37,7 @@ INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr, Marza_Mal) VALUES ('945', 
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR945', 'Grupa edinici 945', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR945', 945);
 INSERT INTO CRRKodovi (Sifra_Crr, ImeCrr, Tip_Crr, Nivo_Crr) VALUES ('945', 'Crr kod 945', 'T9', 'N9');
+-- Sub-areas of articles (a-podoblast, BazaPodOblast; Grupi.Sifra_PodOblast names one) under the
+-- areas (Oblast, seed 93), and their lookup view for the key field and the groups' combo box.
+CREATE TABLE PodOblast (Sifra_PodOblast NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_PodOblast NVARCHAR(100), Sifra_Oblast INT);
+CREATE VIEW lkp_PodOblast AS SELECT Sifra_PodOblast AS Sifra, Ime_PodOblast AS Ime, '' AS Ime2 FROM PodOblast;
