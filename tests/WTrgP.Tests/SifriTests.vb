@@ -68,6 +68,8 @@ Public Class SifriTests
     <InlineData("a-ktoan", "9440", "txtIme=Test konto;txtDaliOrg=N;txtDaliKupuv=K;txtDaliDev=N;txtOtvPrenos=D;txtMozeTrans=D", "SP_ZacuvajAnal")>
     <InlineData("a-edmeri", "KG9", "txtIme=Test merka;txtOpis=Proba", "SP_ZacuvajEdmeriList")>
     <InlineData("a-podoblast", "944", "txtIme=Test podoblast", "sp_ZacuvajPodOblast")>
+    <InlineData("a-layout", "944", "txtIme=Test raspored", "SP_ZacuvajLayOut")>
+    <InlineData("a-layoutunit", "944", "txtIme=Test edinica", "SP_ZacuvajLayOutUnit")>
     <InlineData("a-kathier", "944", "txtIme=Test hierarhija;txtAltIme=Test", "SP_ZacuvajKatHier")>
     <InlineData("a-formuladef", "F944", "txtIme=Test formula;txtDaliZaok=D;txtBrDecimali=2", "SP_ZacuvajFormulaDef")>
     Public Sub NovaSifraSeZacuvuvaIOtvora(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String, ByVal Proc As String)

@@ -41,3 +41,9 @@ INSERT INTO CRRKodovi (Sifra_Crr, ImeCrr, Tip_Crr, Nivo_Crr) VALUES ('945', 'Crr
 -- areas (Oblast, seed 93), and their lookup view for the key field and the groups' combo box.
 CREATE TABLE PodOblast (Sifra_PodOblast NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_PodOblast NVARCHAR(100), Sifra_Oblast INT);
 CREATE VIEW lkp_PodOblast AS SELECT Sifra_PodOblast AS Sifra, Ime_PodOblast AS Ime, '' AS Ime2 FROM PodOblast;
+-- Shop layouts and their units (a-layout, a-layoutunit; OrgEd.Sifra_LayOut names a layout), with
+-- their lookup views for the key fields.
+CREATE TABLE LayOut (Sifra_LayOut INT PRIMARY KEY, Ime_Layout NVARCHAR(50), ParamLayout1 NVARCHAR(50), ParamLayout2 NVARCHAR(50));
+CREATE VIEW lkp_LayOut AS SELECT Sifra_LayOut AS Sifra, Ime_Layout AS Ime, '' AS Ime2 FROM LayOut;
+CREATE TABLE LayOutUnit (Sifra_LayOutUnit INT PRIMARY KEY, Ime_LayoutUnit NVARCHAR(50), ParamLayoutUnit1 NVARCHAR(50), ParamLayoutUnit2 NVARCHAR(50));
+CREATE VIEW lkp_LayOutUnit AS SELECT Sifra_LayOutUnit AS Sifra, Ime_LayoutUnit AS Ime, '' AS Ime2 FROM LayOutUnit;
