@@ -110,7 +110,8 @@ Public Class SifriTests
     End Function
 
     ' The lists of the code tables and divisions that share the code-and-name review: each shows
-    ' the row seed 98h stored in its table.
+    ' the row seed 98h stored in its table (the sales channels: seed 92's channel 71, as a new
+    ' channel would show in other areas' lists of all channels).
     <Theory>
     <InlineData("a-pregpatnik", "945 Patnik 945")>
     <InlineData("a-pregtar", "945 Tarifa 945")>
@@ -121,7 +122,7 @@ Public Class SifriTests
     <InlineData("a-preg_grnar", "945 Grupa naracki 945")>
     <InlineData("a-pdrgpodel", "945 Brend 945")>
     <InlineData("a-pregvidprod", "945 Vid 945")>
-    <InlineData("a-pregkanalprod", "945 Kanal 945")>
+    <InlineData("a-pregkanalprod", "71 Golemoprodazba")>
     <InlineData("a-pod_art1", "945 Oznaka1 945")>
     <InlineData("a-pod_art3", "945 Oznaka3 945")>
     <InlineData("a-pod_art4", "945 Oznaka4 945")>
@@ -181,10 +182,10 @@ Public Class SifriTests
 
     <Fact>
     Public Sub PregledNaPodgrupiSoGrupata()
-        ' a-pregpgr: the seeded subgroup 945 under group 945 with its retail margin.
-        Dim Redovi As String() = Pregled(Of WTrgP.PodgPodgrArt)("a-pregpgr", {}, {}, "Sifra_Podg", "Ime_Podg", "Ime_Gr", "Marza_Mal")
+        ' a-pregpgr: the stored subgroups (seed 10) with their group's name, by group.
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgPodgrArt)("a-pregpgr", {}, {}, "Sifra_Podg", "Ime_Podg", "Ime_Gr")
         Assert.Empty(Poraki)
-        Assert.Contains("945 Podgrupa 945 Grupa 945 20", Redovi)
+        Assert.Equal({"000001 Brasno i secer Prehrana", "000002 Sokovi Pijaloci"}, Redovi)
     End Sub
 
     <Fact>

@@ -9,7 +9,6 @@ INSERT INTO TipNal (Sifra_Nal, ImeNal) VALUES (945, 'Nalog 945');
 INSERT INTO GrNar (Sifra_GrNar, ImeGrNar) VALUES (945, 'Grupa naracki 945');
 INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (945, 'Brend 945');
 INSERT INTO VidProdObj (Sifra_VPJ, Ime_VPJ) VALUES ('945', 'Vid 945');
-INSERT INTO TipKomint (Sifra_Tip, ImeTip) VALUES ('945', 'Kanal 945');
 INSERT INTO Drugo1 (Sifra_1, Ime_1) VALUES (945, 'Oznaka1 945');
 INSERT INTO Drugo3 (Sifra_3, Ime_3) VALUES (945, 'Oznaka3 945');
 INSERT INTO Drugo4 (Sifra_4, Ime_4) VALUES (945, 'Oznaka4 945');
@@ -28,11 +27,10 @@ INSERT INTO KDrugo7 (Sifra_7K, Ime_7K) VALUES (945, 'KOznaka7 945');
 CREATE TABLE FormulaDef (Sifra_Formula NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Ime_Formula NVARCHAR(50), Formula1 NVARCHAR(500), DaliZaok NVARCHAR(1), BrDecimali INT DEFAULT 0);
 CREATE VIEW Matic_FormulaDef AS SELECT *, Sifra_Formula AS Kluc FROM FormulaDef;
 CREATE TRIGGER Matic_FormulaDef_Brisi INSTEAD OF DELETE ON Matic_FormulaDef BEGIN DELETE FROM FormulaDef WHERE Sifra_Formula = OLD.Kluc; END;
--- The lists of accounts, hierarchy and subgroups (a-pregkto, a-pregkathier, a-pregpgr).
+-- The lists of accounts and of the hierarchy (a-pregkto, a-pregkathier).
 INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('9450', 'Konto 9450', '945');
 INSERT INTO KatHier (Sifra_KHier, Ime_KHier) VALUES ('945', 'Hierarhija 945');
 INSERT INTO KatHier (Sifra_KHier, Ime_KHier, Sifra_KHier_Hier) VALUES ('9451', 'Hierarhija 9451', '945');
-INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr, Marza_Mal) VALUES ('945', 'Podgrupa 945', '945', 20);
 -- A group of org units holding unit 945 (a-pr_gr_orged) and a CRR code (a-pregcrrkodovi).
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR945', 'Grupa edinici 945', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR945', 945);
