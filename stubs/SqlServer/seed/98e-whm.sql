@@ -1,0 +1,16 @@
+-- Seed of the warehouse area, part two (issue 22, WHM): packing types (a-tippakuv), ...
+-- Packing types (a-tippakuv, BazaTipKatPakuv through sp_PodigniMatic / Sp_BrisiMatic 'TIPKATPAKUV'):
+-- a code of up to three characters, its name and the kind of packing (0, 1 or 2). Codes compare
+-- without case, as on the server's collation.
+CREATE TABLE TipKatPakuv (
+    Sifra_KatPak NVARCHAR(3) PRIMARY KEY COLLATE NOCASE, ImeKatPak NVARCHAR(30), Sifra_Pak INT
+);
+INSERT INTO TipKatPakuv (Sifra_KatPak, ImeKatPak, Sifra_Pak) VALUES ('1', 'Kutija', 2);
+CREATE VIEW lkp_TipKatPakuv AS SELECT Sifra_KatPak AS Sifra, ImeKatPak AS Ime, '' AS Ime2 FROM TipKatPakuv;
+CREATE VIEW Matic_TipKatPakuv AS SELECT *, Sifra_KatPak AS Kluc FROM TipKatPakuv;
+CREATE TRIGGER Matic_TipKatPakuv_Brisi INSTEAD OF DELETE ON Matic_TipKatPakuv BEGIN DELETE FROM TipKatPakuv WHERE Sifra_KatPak = OLD.Kluc; END;
+
+-- Operator groups (a-operatori's group list, sp_podigni_sifrovnik 'GrupiOper'): the warehouse keepers.
+CREATE TABLE GrupiOper (Sifra_GrOper NVARCHAR(4) PRIMARY KEY COLLATE NOCASE, ImeGrOper NVARCHAR(30));
+INSERT INTO GrupiOper (Sifra_GrOper, ImeGrOper) VALUES ('MAG', 'Magacioneri');
+CREATE VIEW lkp_GrupiOper AS SELECT Sifra_GrOper AS Sifra, ImeGrOper AS Ime, '' AS Ime2 FROM GrupiOper;

@@ -1,0 +1,77 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The warehouse (WHM, issue 22), second part: the code tables of a-whmmagdef (packing types,
+''' operators, location groups, operators' warehouse rights, barcodes per packing), the warehouse
+''' documents and their reviews, and the label screens, driven from the menu.
+''' </summary>
+<Collection("WTrgP")>
+Public Class WhmTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+    End Sub
+
+    Private Shared Function LogRedovi(ByVal Log As String, ByVal Tekst As String) As Integer
+        Return Log.Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains(Tekst))
+    End Function
+
+    <Fact>
+    Public Sub TipPakuvanjeSeZacuvuvaIPovtornoOtvora()
+        Dim Vrednost As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskTipKatPakuv)(Poraki, SqlStandIn.Meni("a-tippakuv"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "5")
+                ' Without a name the save is refused with the program's message.
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtIme", "Paleta")
+                Vnesi(m, "txtSifra_Pak", "1")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "5")
+                Vrednost = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtSifra_Pak").Text
+            End Sub)
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Assert.Equal({String.Concat({"nevneseno", "pole", "m-ImeTar"}.Select(Function(k) CStr(CallByName(Res, "GetStrRob", CallType.Method, k))))}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Paleta|1", Vrednost)
+        Assert.Equal(1, LogRedovi(Sql.Log(), "EXEC SP_ZacuvajTipKatPakuv @Sifra_KatPak='5', @ImeKatPak='Paleta', @Sifra_Pak=1"))
+    End Sub
+
+    <Fact>
+    Public Sub OperatorSeZacuvuvaIPovtornoOtvora()
+        Dim Vrednost As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskOperatori)(Poraki, SqlStandIn.Meni("a-operatori"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "7")
+                Vnesi(m, "txtIme", "Magacioner Sedum")
+                Vnesi(m, "txtLogin_Ime", "magacin7")
+                Vnesi(m, "txtSifra_Oe", "1")
+                ' Without a password the save is refused with the program's message.
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtLozinka", "sedum")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "7")
+                Vrednost = String.Join("|", {"txtIme", "txtLogin_Ime", "txtSifra_Oe", "txtAktiven"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+            End Sub)
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Assert.Equal({String.Concat({"nevneseno", "pole", "m-lozinka"}.Select(Function(k) CStr(CallByName(Res, "GetString", CallType.Method, k))))}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Magacioner Sedum|magacin7|1|D", Vrednost)
+        Assert.Contains("EXEC sp_ZacuvajOperatori @Sifra_Oper='7', @Ime_Oper='Magacioner Sedum', @Lozinka='sedum', @Login_Ime='magacin7', @Sifra_Oe='1'", Sql.Log())
+        Assert.Contains("EXEC rk_ProveriDaliPostoilogin @Login_Ime='magacin7'", Sql.Log())
+    End Sub
+End Class
