@@ -74,4 +74,43 @@ Public Class WhmTests
         Assert.Contains("EXEC sp_ZacuvajOperatori @Sifra_Oper='7', @Ime_Oper='Magacioner Sedum', @Lozinka='sedum', @Login_Ime='magacin7', @Sifra_Oe='1'", Sql.Log())
         Assert.Contains("EXEC rk_ProveriDaliPostoilogin @Login_Ime='magacin7'", Sql.Log())
     End Sub
+
+    ''' <summary>Types a grid row cell by cell as a user does, then moves up to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstSostav"), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstSostav"), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r)))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub GrupaNaLokaciiSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskWhmLokacGrupi)(Poraki, SqlStandIn.Meni("a-whmlokacgrupi"),
+            Sub(m)
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtGr", "001")
+                ' The row is stored into the grid as the cursor leaves it for the next, empty row (Enter after the last cell).
+                VnesiRed(m, 1, {"lokcid", "prioritet"}, {"txtLokacID", "txtPrioritet"}, {"A-02", "1"})
+                CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd).DodajRedica()
+                CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "lokcid")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtGr", "001")
+                Posle = Redovi(m, "lokcid", "ime", "prioritet")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The location's name comes from the unit's locations.
+        Assert.Equal({"A-02|Regal A polica 2|1"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajWhmLokacGrupi @Sifra_Oe='1', @Sifra_Gr='001', @Lokac_ID='A-02', @Prioritet='1'", Sql.Log())
+    End Sub
 End Class

@@ -14,3 +14,10 @@ CREATE TRIGGER Matic_TipKatPakuv_Brisi INSTEAD OF DELETE ON Matic_TipKatPakuv BE
 CREATE TABLE GrupiOper (Sifra_GrOper NVARCHAR(4) PRIMARY KEY COLLATE NOCASE, ImeGrOper NVARCHAR(30));
 INSERT INTO GrupiOper (Sifra_GrOper, ImeGrOper) VALUES ('MAG', 'Magacioneri');
 CREATE VIEW lkp_GrupiOper AS SELECT Sifra_GrOper AS Sifra, ImeGrOper AS Ime, '' AS Ime2 FROM GrupiOper;
+
+-- Location groups (a-whmlokacgrupi, BazaWhmLokacGrupi): which locations of a unit hold an article
+-- group, each with its priority.
+CREATE TABLE WhmLokacGrupi (
+    Sifra_Oe INT, Sifra_Gr NVARCHAR(6) COLLATE NOCASE, Lokac_ID NVARCHAR(30) COLLATE NOCASE, Prioritet NVARCHAR(30),
+    PRIMARY KEY (Sifra_Oe, Sifra_Gr, Lokac_ID)
+);
