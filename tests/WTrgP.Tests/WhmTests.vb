@@ -76,8 +76,8 @@ Public Class WhmTests
     End Sub
 
     ''' <summary>Types a grid row cell by cell as a user does, then moves up to the first row.</summary>
-    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
-        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstSostav"), WTrgP.NasLstEd)
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
         For i As Integer = 0 To Koloni.Length - 1
             Lista.OdiNaRedicaKolona(Red, Koloni(i))
             SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
@@ -86,8 +86,8 @@ Public Class WhmTests
     End Sub
 
     ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
-    Private Shared Function Redovi(ByVal Ekran As Form, ByVal ParamArray Koloni As String()) As String()
-        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstSostav"), WTrgP.NasLstEd)
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
         Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r)))).
             Where(Function(s) s.Trim("|"c) <> "").ToArray()
     End Function
@@ -100,17 +100,38 @@ Public Class WhmTests
                 Vnesi(m, "txtOrgEd", "1")
                 Vnesi(m, "txtGr", "001")
                 ' The row is stored into the grid as the cursor leaves it for the next, empty row (Enter after the last cell).
-                VnesiRed(m, 1, {"lokcid", "prioritet"}, {"txtLokacID", "txtPrioritet"}, {"A-02", "1"})
+                VnesiRed(m, "lstSostav", 1, {"lokcid", "prioritet"}, {"txtLokacID", "txtPrioritet"}, {"A-02", "1"})
                 CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd).DodajRedica()
                 CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "lokcid")
                 Klikni(m, "cmdPotv")
                 Vnesi(m, "txtOrgEd", "1")
                 Vnesi(m, "txtGr", "001")
-                Posle = Redovi(m, "lokcid", "ime", "prioritet")
+                Posle = Redovi(m, "lstSostav", "lokcid", "ime", "prioritet")
             End Sub)
         Assert.Empty(Poraki)
         ' The location's name comes from the unit's locations.
         Assert.Equal({"A-02|Regal A polica 2|1"}, Posle)
         Assert.Contains("EXEC SP_ZacuvajWhmLokacGrupi @Sifra_Oe='1', @Sifra_Gr='001', @Lokac_ID='A-02', @Prioritet='1'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PravataNaOperatorVoMagacinSeZacuvuvaat()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskWHMPrivOper)(Poraki, SqlStandIn.Meni("a-whm_priv_oper"),
+            Sub(m)
+                Vnesi(m, "txtSifOper", "1")
+                Vnesi(m, "txtSifOrg", "1")
+                Pred = Redovi(m, "lstPrivil", "ime", "moze")
+                ' The right to receive goods is given; moving up to the first row stores the row.
+                VnesiRed(m, "lstPrivil", 2, {"moze", "opc1"}, {"txtMoze", "txtOpc1"}, {"D", "A"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifOper", "1")
+                Vnesi(m, "txtSifOrg", "1")
+                Posle = Redovi(m, "lstPrivil", "ime", "moze", "opc1")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"IZDAVANJE|", "PRIEM|", "PROMENA LOKACIJA|"}, Pred)
+        Assert.Equal({"IZDAVANJE||", "PRIEM|D|A", "PROMENA LOKACIJA||"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajWHMPrivOper @Sifra_Oe_WHM='1', @Sifra_Oper='1', @ImePrivilWHM='PRIEM', @Moze_Vlez='D', @Opc_Spec1='A'", Sql.Log())
     End Sub
 End Class

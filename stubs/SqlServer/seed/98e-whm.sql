@@ -21,3 +21,13 @@ CREATE TABLE WhmLokacGrupi (
     Sifra_Oe INT, Sifra_Gr NVARCHAR(6) COLLATE NOCASE, Lokac_ID NVARCHAR(30) COLLATE NOCASE, Prioritet NVARCHAR(30),
     PRIMARY KEY (Sifra_Oe, Sifra_Gr, Lokac_ID)
 );
+
+-- The warehouse rights an operator may be given (a-whm_priv_oper lists them all for an operator and
+-- a warehouse unit, MaskWHMPrivOper's grid), and the rights given (WHMPrivOper).
+CREATE TABLE WHMPrivil (ImePrivilWHM NVARCHAR(40) PRIMARY KEY COLLATE NOCASE);
+INSERT INTO WHMPrivil (ImePrivilWHM) VALUES ('PRIEM'), ('IZDAVANJE'), ('PROMENA LOKACIJA');
+CREATE TABLE WHMPrivOper (
+    Sifra_Oe_WHM INT, Sifra_Oper INT, ImePrivilWHM NVARCHAR(40) COLLATE NOCASE,
+    Moze_Vlez NCHAR(1), Opc_Spec1 NVARCHAR(20), Opc_Spec2 NVARCHAR(20),
+    PRIMARY KEY (Sifra_Oe_WHM, Sifra_Oper, ImePrivilWHM)
+);
