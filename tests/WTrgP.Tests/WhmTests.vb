@@ -134,4 +134,59 @@ Public Class WhmTests
         Assert.Equal({"IZDAVANJE||", "PRIEM|D|A", "PROMENA LOKACIJA||"}, Posle)
         Assert.Contains("EXEC SP_ZacuvajWHMPrivOper @Sifra_Oe_WHM='1', @Sifra_Oper='1', @ImePrivilWHM='PRIEM', @Moze_Vlez='D', @Opc_Spec1='A'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub BarkodoviPoPakuvanjeSeZacuvuvaatIDvaIstiSeOdbivaat()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskABarPak)(Poraki, SqlStandIn.Meni("a-barpak"),
+            Sub(m)
+                Vnesi(m, "txtSifra_Art", "001002")
+                Pred = Redovi(m, "lstStavki", "barkod", "sifpak", "ime", "zakolic")
+                Dim Koloni As String() = {"barkod", "sifpak", "zakolic", "opis"}, Polinja As String() = {"txtBarKOd", "txtKatPak", "txtZaKolic", "txtOpis"}
+                ' The box's barcode typed again: the save is refused with the program's message.
+                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"15310000000026", "1", "20", "Kutija 20"})
+                Klikni(m, "cmdPotv")
+                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"25310000000023", "1", "20", "Kutija 20"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Art", "001002")
+                Posle = Redovi(m, "lstStavki", "barkod", "ime", "zakolic", "opis")
+            End Sub)
+        Assert.Equal({"Ima dva isti barkodovi 15310000000026"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"15310000000026|1|Kutija|10"}, Pred)
+        Assert.Equal({"15310000000026|Kutija|10|Kutija 10", "25310000000023|Kutija|20|Kutija 20"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajABarPak @Sifra_Art='001002', @Nom='25310000000023'", Sql.Log())
+    End Sub
+
+    ''' <summary>Runs a review screen on the grid ("Ekran") with the fields typed in order: its report's rows, the columns joined.</summary>
+    Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Dim Pole As Control = SqlStandIn.Kontrola(p, Polinja(i))
+                    If TypeOf Pole Is CheckBox Then
+                        CType(Pole, CheckBox).Checked = (Vrednosti(i) = "D")
+                        Continue For
+                    End If
+                    Vnesi(p, Polinja(i), Vrednosti(i))
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).
+                    Where(Function(r) r.Trim() <> "").ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PregledNaBarkodoviPoPakuvanje()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgABarPak)("a-pregl-abarpak", {"txtArtOd", "txtArtDo"}, {"001001", "001002"}, "Sifra_Art", "Nom", "ImeKatPak", "ZaKolic")
+        Assert.Empty(Poraki)
+        Assert.Contains("001002 15310000000026 Kutija 10", Redovi)
+        Assert.Contains("EXEC sp_Pregl_ABarPak @Sifra_Art_Od='001001', @Sifra_Art_Do='001002'", Sql.Log())
+    End Sub
 End Class

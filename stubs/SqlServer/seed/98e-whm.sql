@@ -31,3 +31,12 @@ CREATE TABLE WHMPrivOper (
     Moze_Vlez NCHAR(1), Opc_Spec1 NVARCHAR(20), Opc_Spec2 NVARCHAR(20),
     PRIMARY KEY (Sifra_Oe_WHM, Sifra_Oper, ImePrivilWHM)
 );
+
+-- Barcodes per article packing (a-barpak, BazaABarPak; listed by a-pregl-abarpak): the sugar's
+-- box of 10 kg.
+CREATE TABLE ABarPak (
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, Nom NVARCHAR(30), Sifra_KatPak NVARCHAR(3) COLLATE NOCASE,
+    CenaPak DECIMAL DEFAULT 0, OpisPak NVARCHAR(50), ZaKolic DECIMAL DEFAULT 0, NetoTez DECIMAL DEFAULT 0, BrutoTez DECIMAL DEFAULT 0
+);
+INSERT INTO ABarPak (Sifra_Art, Nom, Sifra_KatPak, OpisPak, ZaKolic, NetoTez, BrutoTez)
+VALUES ('001002', '15310000000026', '1', 'Kutija 10', 10, 10, 10.4);
