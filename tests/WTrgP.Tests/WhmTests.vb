@@ -189,4 +189,32 @@ Public Class WhmTests
         Assert.Contains("001002 15310000000026 Kutija 10", Redovi)
         Assert.Contains("EXEC sp_Pregl_ABarPak @Sifra_Art_Od='001001', @Sifra_Art_Do='001002'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub MagacinskiDokumentGiPokazuvaStavkiteBezTipSeOdbiva()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-mag_priemizlez", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Vnesi(p, "txtOrgEd", "1")
+                Vnesi(p, "txtBrDok", "1")
+                ' Without the document type the program asks for it.
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtSifraDok", "20")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join(" ", {"Sifra_Art", "LotBr", "Lokacija", "Kolic"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnTipDok")}, Poraka)
+        ' Unit 1's receipt 20/1 put its sugar on the two locations.
+        Assert.Equal({"001002 L-2611 A-01 60", "001002 L-2611 A-02 40"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=1, @Broj_Dok=1, @Sifra_Dok=20", Sql.Log())
+    End Sub
 End Class
