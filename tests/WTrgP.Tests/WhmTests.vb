@@ -176,7 +176,7 @@ Public Class WhmTests
                 Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
                 Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
                     Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).
-                    Where(Function(r) r.Trim() <> "").ToArray()
+                    Where(Function(r) r.Trim() <> "" AndAlso Not r.StartsWith(" ")).ToArray()
                 Izv.Close()
             End Sub)
         Return Redovi
@@ -216,5 +216,85 @@ Public Class WhmTests
         ' Unit 1's receipt 20/1 put its sugar on the two locations.
         Assert.Equal({"001002 L-2611 A-01 60", "001002 L-2611 A-02 40"}, Redovi)
         Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=1, @Broj_Dok=1, @Sifra_Dok=20", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub DokumentZaPromenaNaLokacijaGiPokazuvaStavkite()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-mag_promlokstatus", {"txtOrgEd", "txtSifraDok", "txtBrDok"}, {"41", "860", "1"}, "Sifra_Art", "LotBr", "Lokacija", "Kolic")
+        Assert.Empty(Poraki)
+        ' Unit 41's change 860/1 took 10 kg off M-01 and put them on M-02.
+        Assert.Equal({"001002 L-4101 M-01 -10", "001002 L-4101 M-02 10"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=41, @Broj_Dok=1, @Sifra_Dok=860", Sql.Log())
+    End Sub
+
+    ''' <summary>The rows of ObrPromStatusWHM's grid: location, lot, quantity, status.</summary>
+    Private Shared Function StavkiPromena(ByVal e As Form) As String()
+        Return Redovi(e, "lstStavki", "lokacID", "lot", "kolic", "sts").Select(Function(r) r.Replace(".0000", "")).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub PromenaNaLokacijaFormiraDokument()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+            Sub()
+                Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-magpromlokac", "", "", "", Nothing, Nothing)
+                Vnesi(e, "txtSifOe", "41")
+                ' Without an article the program asks for one.
+                Klikni(e, "cmdPrikazi")
+                Vnesi(e, "txtSifArt", "001002")
+                Vnesi(e, "txtLokac", "M-01")
+                Klikni(e, "cmdPrikazi")
+                Pred = StavkiPromena(e)
+                ' 5 kg of the lot go to M-02; moving on to the next row stores the row.
+                VnesiRed(e, "lstStavki", 1, {"kolicnov", "lokac"}, {"txtKolicNov", "txtPloviLokac"}, {"5", "M-02"})
+                CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "kolicnov")
+                Klikni(e, "cmdObrabotka")
+                Vnesi(e, "txtSifOe", "41")
+                Vnesi(e, "txtSifArt", "001002")
+                Vnesi(e, "txtLokac", "M-01")
+                Klikni(e, "cmdPrikazi")
+                Posle = StavkiPromena(e)
+                e.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka & m.Poraka2))
+        Assert.Empty(Poraki)
+        Assert.Equal(2, Poraka.Count)
+        Assert.Contains("Vnesete Artikal", Poraka(0))
+        Assert.Contains("Formiran e Dokument 41-860\", Poraka(1))
+        Assert.Equal({"M-01|L-4101|20|1"}, Pred)
+        Assert.Equal({"M-01|L-4101|15|1"}, Posle)
+        Assert.Contains("@Sifra_art='001002', @Kolic=-5", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PromenaNaStatusFormiraDokument()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String), Karantin As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+            Sub()
+                Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-magpromstatus", "", "", "", Nothing, Nothing)
+                For Each Status As String In {"1", "1", "3"}
+                    Vnesi(e, "txtSifOe", "41")
+                    Vnesi(e, "txtSifArt", "001002")
+                    Vnesi(e, "txtStatus", Status)
+                    Klikni(e, "cmdPrikazi")
+                    If Pred Is Nothing Then
+                        Pred = StavkiPromena(e)
+                        ' 4 kg on M-02 go into quarantine (status 3); the next row stores the row.
+                        Dim Red As Integer = Array.FindIndex(Pred, Function(r) r.StartsWith("M-02|")) + 1
+                        VnesiRed(e, "lstStavki", Red, {"kolicnov", "sts"}, {"txtKolicNov", "txtPloviKatSts"}, {"4", "3"})
+                        CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(Pred.Length + 1, "kolicnov")
+                        Klikni(e, "cmdObrabotka")
+                    ElseIf Posle Is Nothing Then
+                        Posle = StavkiPromena(e)
+                    Else
+                        Karantin = StavkiPromena(e)
+                    End If
+                Next
+                e.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka & m.Poraka2))
+        Assert.Empty(Poraki)
+        Assert.Contains("Formiran e Dokument 41-860\", Poraka.Single())
+        Dim M02 = Function(Redovi As String()) CDec(Redovi.Single(Function(r) r.StartsWith("M-02|")).Split("|"c)(2))
+        Assert.Equal(M02(Pred) - 4, M02(Posle))
+        Assert.Equal({"M-02|L-4101|4|3"}, Karantin)
     End Sub
 End Class
