@@ -297,4 +297,14 @@ Public Class WhmTests
         Assert.Equal(M02(Pred) - 4, M02(Posle))
         Assert.Equal({"M-02|L-4101|4|3"}, Karantin)
     End Sub
+
+    <Fact>
+    Public Sub KriticnaZalihaVoPikingZonata()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-wms-kritzal", {"txtOrgEd"}, {"41"}, "Lokac_ID", "Sifra_Art", "Paketi", "Kolic")
+        Assert.Empty(Poraki)
+        ' Unit 41's picking location M-02 holds one box of sugar, fewer than the 10 asked for.
+        Assert.Single(Redovi, Function(r) r.StartsWith("M-02 001002 "))
+        Assert.DoesNotContain(Redovi, Function(r) r.StartsWith("M-01"))
+        Assert.Contains("EXEC sp_WHM_Kontrola_Pick_Desktop @Sifra_Oe_WHM='41', @MinZalPak=10", Sql.Log())
+    End Sub
 End Class

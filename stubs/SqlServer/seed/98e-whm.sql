@@ -44,22 +44,23 @@ VALUES ('001002', '15310000000026', '1', 'Kutija 10', 10, 10, 10.4);
 -- A warehouse unit of its own (41) for the status and location changes (a-magpromstatus,
 -- a-magpromlokac, ObrPromStatusWHM), so that the other units' stock stays as their areas seed it:
 -- shelf M with locations M-01 and M-02; a receipt 20/1 (1.12.2026) put 30 kg of sugar 001002, lot
--- L-4101, status 1 on M-01, and the change document 860/1 (2.12.2026) moved 10 of it to M-02. A
+-- L-4101 (3 boxes of 10 kg), status 1 on M-01, and the change document 860/1 (2.12.2026) moved 10
+-- of it to M-02, the picking location (Lokac_Pick), where the critical stock (a-wms-kritzal) looks. A
 -- change document (type 860) takes the goods off the old location or status and puts them on the
 -- new one; a-mag_promlokstatus shows its items.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (41, 'Magacin WMS', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO WhmSekcija (Sifra_Oe, Solsalix_ID, Solsalix_Ime, Solsalix_BarKod, Solsalix_Aktiven) VALUES (41, 'M', 'Regal M', '2000000000417', 'D');
-INSERT INTO WhmLokacija (Sifra_Oe, Lokac_ID, Solsalix_ID, Lokac_Ime, Lokac_BarKod, Lokac_Aktiven) VALUES
-    (41, 'M-01', 'M', 'Regal M polica 1', '2100000000415', 'D'),
-    (41, 'M-02', 'M', 'Regal M polica 2', '2100000000422', 'D');
+INSERT INTO WhmLokacija (Sifra_Oe, Lokac_ID, Solsalix_ID, Lokac_Ime, Lokac_BarKod, Lokac_Aktiven, Lokac_Pick) VALUES
+    (41, 'M-01', 'M', 'Regal M polica 1', '2100000000415', 'D', 'N'),
+    (41, 'M-02', 'M', 'Regal M polica 2', '2100000000422', 'D', 'D');
 INSERT INTO KatStatus (Sifra_KatStatus, ImeKatStatus, MozeProdazba, Nivo_Cena) VALUES (3, 'Karantin', 'N', '1');
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
 VALUES (860, 'Promena status WMS', 10, 'PROMENA NA LOKACIJA / STATUS', 'N', 'N', '+', 'I', '1', '2', 'N', 'N', 'N', 'N', 2);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Datum_dok, DanDokCena, Pec_Fisc)
 VALUES (41, 20, 1, 'V', '2', 10, '2026-12-01', 'N', 0), (41, 860, 1, 'I', '2', 10, '2026-12-02', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
-SELECT d.DokrID, m.Rbr, 41, 'V', '001002', m.Kolic, 0, 'L-4101', '1', m.Lok, '2027-12-01', 'D', 41
+SELECT d.DokrID, m.Rbr, 41, 'V', '001002', m.Kolic, m.Kolic / 10, 'L-4101', '1', m.Lok, '2027-12-01', 'D', 41
 FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, 30 AS Kolic, 'M-01' AS Lok
                   UNION ALL SELECT 860, 1, -10, 'M-01' UNION ALL SELECT 860, 2, 10, 'M-02') m ON m.Dok = d.Sifra_dok
 WHERE d.Sifra_oe = 41;
