@@ -307,4 +307,33 @@ Public Class WhmTests
         Assert.DoesNotContain(Redovi, Function(r) r.StartsWith("M-01"))
         Assert.Contains("EXEC sp_WHM_Kontrola_Pick_Desktop @Sifra_Oe_WHM='41', @MinZalPak=10", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub GeneriranjeNaLokaciiVoSekcija()
+        Dim Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-gener_lokacii", "", "", "", Nothing, Nothing)
+                Vnesi(e, "txtOrgEd", "41")
+                Vnesi(e, "txtID", "M")
+                For Each Do_Y As String In {"0", "2"}
+                    ' First the levels run backwards (2 to 0): the program says so and makes nothing.
+                    Vnesi(e, "txtLokX", "M")
+                    Vnesi(e, "txtLokY", "1")
+                    Vnesi(e, "txtLokY_Do", Do_Y)
+                    Vnesi(e, "txtLokZ", "1")
+                    Vnesi(e, "txtLokZ_Do", "2")
+                    Vnesi(e, "txtlokac_DaliPovekeArt", "N")
+                    Vnesi(e, "txtLokac_DaliPovekeLot", "D")
+                    Klikni(e, "cmdObrabotka")
+                Next
+                e.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWhmSekcii)("a-prlokacmag", {"txtOrgEd", "txtSolsalixID"}, {"41", "M"}, "Lokac_ID", "Lokac_BarKod")
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("Y1pomY2")}, Poraka)
+        ' Two levels of two places each, beside the seeded M-01 and M-02.
+        Assert.Equal({"M-01 2100000000415", "M-01-01 M-01-01", "M-01-02 M-01-02", "M-02 2100000000422", "M-02-01 M-02-01", "M-02-02 M-02-02"}, Redovi)
+        Assert.Contains("EXEC sp_WHM_GenerLokacPoSolsalix @Sifra_oe=41, @Solsalix_ID='M', @Lokac_X='M', @Poc_Y=1, @Poc_Z=1, @Poc_W=0, @Kr_Y=2", Sql.Log())
+    End Sub
 End Class
