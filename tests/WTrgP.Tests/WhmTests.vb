@@ -336,4 +336,28 @@ Public Class WhmTests
         Assert.Equal({"M-01 2100000000415", "M-01-01 M-01-01", "M-01-02 M-01-02", "M-02 2100000000422", "M-02-01 M-02-01", "M-02-02 M-02-02"}, Redovi)
         Assert.Contains("EXEC sp_WHM_GenerLokacPoSolsalix @Sifra_oe=41, @Solsalix_ID='M', @Lokac_X='M', @Poc_Y=1, @Poc_Z=1, @Poc_W=0, @Kr_Y=2", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub BrisenjeNaDokumentBezNalog()
+        Dim Poraka As New List(Of String), Tekstovi As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-brisenje-dok", "", "", "", Nothing, Nothing)
+                ' The receipt 20/1 is booked: the program refuses it. 20/2 is deleted, and a second try finds nothing.
+                For Each Broj As String In {"1", "2", "2"}
+                    Vnesi(e, "txtSifraOE", "41")
+                    Vnesi(e, "txtSifraDok", "20")
+                    Vnesi(e, "txtBrDok", Broj)
+                    SqlStandIn.Kontrola(e, "TekstPoraki").Text = ""
+                    Klikni(e, "cmdObrabotka")
+                    Tekstovi.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                Next
+                e.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("dok-e-azuriran")}, Poraka)
+        Assert.Equal({"", CStr(CallByName(Res, "GetStrRob", CallType.Method, "izbrisano")), CStr(CallByName(Res, "GetStrRob", CallType.Method, "nebrise"))}, Tekstovi)
+        Assert.Equal(2, LogRedovi(Sql.Log(), "EXEC sp_BrisiDokument @Sifra_OE=41, @Sifra_Dok=20, @Broj_Dok=2"))
+    End Sub
 End Class

@@ -57,10 +57,15 @@ INSERT INTO WhmLokacija (Sifra_Oe, Lokac_ID, Solsalix_ID, Lokac_Ime, Lokac_BarKo
 INSERT INTO KatStatus (Sifra_KatStatus, ImeKatStatus, MozeProdazba, Nivo_Cena) VALUES (3, 'Karantin', 'N', '1');
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
 VALUES (860, 'Promena status WMS', 10, 'PROMENA NA LOKACIJA / STATUS', 'N', 'N', '+', 'I', '1', '2', 'N', 'N', 'N', 'N', 2);
-INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (41, 20, 1, 'V', '2', 10, '2026-12-01', 'N', 0), (41, 860, 1, 'I', '2', 10, '2026-12-02', 'N', 0);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (41, 20, 1, 'V', '2', 10, 41, '2026-12-01', 'N', 0), (41, 860, 1, 'I', '2', 10, NULL, '2026-12-02', 'N', 0),
+       (41, 20, 2, 'V', '2', 10, NULL, '2026-12-03', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
 SELECT d.DokrID, m.Rbr, 41, 'V', '001002', m.Kolic, m.Kolic / 10, 'L-4101', '1', m.Lok, '2027-12-01', 'D', 41
 FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, 30 AS Kolic, 'M-01' AS Lok
                   UNION ALL SELECT 860, 1, -10, 'M-01' UNION ALL SELECT 860, 2, 10, 'M-02') m ON m.Dok = d.Sifra_dok
-WHERE d.Sifra_oe = 41;
+WHERE d.Sifra_oe = 41 AND d.Broj_dok = 1;
+-- The receipt 20/1 is booked (journal 10/41); the receipt 20/2 of 5 kg of flour on M-01 is not,
+-- and a-brisenje-dok may delete it.
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
+SELECT DokrID, 1, 41, 'V', '001001', 5, 0, 'L-4102', '1', 'M-01', '2027-12-03', 'D', 41 FROM Dokr WHERE Sifra_oe = 41 AND Sifra_dok = 20 AND Broj_dok = 2;
