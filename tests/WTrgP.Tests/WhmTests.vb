@@ -360,4 +360,23 @@ Public Class WhmTests
         Assert.Equal({"", CStr(CallByName(Res, "GetStrRob", CallType.Method, "izbrisano")), CStr(CallByName(Res, "GetStrRob", CallType.Method, "nebrise"))}, Tekstovi)
         Assert.Equal(2, LogRedovi(Sql.Log(), "EXEC sp_BrisiDokument @Sifra_OE=41, @Sifra_Dok=20, @Broj_Dok=2"))
     End Sub
+
+    <Fact>
+    Public Sub AnalizaNaWmsDokumenti()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgAnalWHM)("a-anal_WMSdok", {"txtOrgEdWHM", "chSite", "txtSifArt"}, {"41", "D", "001002"}, "Sifra_Dok", "Broj_Dok", "Lokacija", "Kolic")
+        Assert.Empty(Poraki)
+        ' Unit 41's receipt and its change from M-01 to M-02.
+        Assert.Equal({"20 1 M-01 30", "860 1 M-01 -10", "860 1 M-02 10"}, Redovi.Where(Function(r) r.StartsWith("20 ") OrElse r.StartsWith("860 1 ")).ToArray())
+        Assert.Contains("EXEC sp_Anal_WMS_Dok @Sifra_OE_WHM=41, @Sifra_OE=NULL, @KoiOE=NULL, @Sifra_Art_Od='001002'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaNaWmsDokumenti()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgAnalWHM)("a-spec_WMSdok", {"txtOrgEdWHM", "chSite"}, {"41", "D"}, "Sifra_Dok", "Sifra_Art", "Vlez", "Izlez")
+        Assert.Empty(Poraki)
+        ' The receipt took in 30 kg of sugar; a change gives out as much as it takes in.
+        Assert.Contains("20 001002 30 0", Redovi)
+        Assert.Single(Redovi, Function(r) r.StartsWith("860 001002 ") AndAlso r.Split(" "c)(2) = r.Split(" "c)(3))
+        Assert.Contains("EXEC sp_Specif_WMS_Dok @Sifra_OE_WHM=41", Sql.Log())
+    End Sub
 End Class
