@@ -379,4 +379,13 @@ Public Class WhmTests
         Assert.Single(Redovi, Function(r) r.StartsWith("860 001002 ") AndAlso r.Split(" "c)(2) = r.Split(" "c)(3))
         Assert.Contains("EXEC sp_Specif_WMS_Dok @Sifra_OE_WHM=41", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub AnalizaNaSkenListi()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-anal_scan_lista", {"txtOrgEd", "txtScLista"}, {"41", "2"}, "Broj_Lista", "Sifra_Art", "KolScan", "Sifra_Dok", "Broj_Dok", "Razlika")
+        Assert.Empty(Poraki)
+        ' List 1 went into the receipt 20/1 whole; list 2 is in no document yet.
+        Assert.Equal({"1 001002 30 20 1 0", "2 001001 6   6"}, Redovi)
+        Assert.Contains("EXEC sp_PreglScanListiPoDat @Sifra_Oe=41, @Tip_Lista=2", Sql.Log())
+    End Sub
 End Class

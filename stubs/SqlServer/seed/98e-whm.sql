@@ -69,3 +69,21 @@ WHERE d.Sifra_oe = 41 AND d.Broj_dok = 1;
 -- and a-brisenje-dok may delete it.
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
 SELECT DokrID, 1, 41, 'V', '001001', 5, 0, 'L-4102', '1', 'M-01', '2027-12-03', 'D', 41 FROM Dokr WHERE Sifra_oe = 41 AND Sifra_dok = 20 AND Broj_dok = 2;
+
+-- Scan lists of warehouse unit 41 (the hand scanners' lists, read by a-anal_scan_lista): input list
+-- (type 2) 1 of 1.12.2026 scanned 30 kg of sugar on M-01 and was taken into the receipt 20/1;
+-- input list 2 of 3.12.2026 scanned 6 kg of flour and is not taken into any document yet.
+CREATE TABLE ScanLista (
+    Sifra_Oe INT, Tip_Lista INT, Broj_Lista INT, Datum_Lista NVARCHAR(10), DokrID INT,
+    PRIMARY KEY (Sifra_Oe, Tip_Lista, Broj_Lista)
+);
+CREATE TABLE ScanListaSta (
+    Sifra_Oe INT, Tip_Lista INT, Broj_Lista INT, Rbr INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Kolic DECIMAL(18,4), LotBr NVARCHAR(20), Lokacija NVARCHAR(20)
+);
+INSERT INTO ScanLista (Sifra_Oe, Tip_Lista, Broj_Lista, Datum_Lista, DokrID)
+SELECT 41, 2, 1, '2026-12-01', DokrID FROM Dokr WHERE Sifra_oe = 41 AND Sifra_dok = 20 AND Broj_dok = 1;
+INSERT INTO ScanLista (Sifra_Oe, Tip_Lista, Broj_Lista, Datum_Lista, DokrID) VALUES (41, 2, 2, '2026-12-03', NULL);
+INSERT INTO ScanListaSta (Sifra_Oe, Tip_Lista, Broj_Lista, Rbr, Sifra_Art, Kolic, LotBr, Lokacija) VALUES
+    (41, 2, 1, 1, '001002', 30, 'L-4101', 'M-01'),
+    (41, 2, 2, 1, '001001', 6, 'L-4102', 'M-01');
