@@ -388,4 +388,34 @@ Public Class WhmTests
         Assert.Equal({"1 001002 30 20 1 0", "2 001001 6   6"}, Redovi)
         Assert.Contains("EXEC sp_PreglScanListiPoDat @Sifra_Oe=41, @Tip_Lista=2", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub StatusNaStavkiteNaDokumentSeZacuvuva()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-magstatus", "", "", "", Nothing, Nothing)
+                ' Unit 41 has no receipt 20/9: the program says so.
+                For Each Broj As String In {"9", "3"}
+                    Vnesi(m, "txtSifOE", "41")
+                    Vnesi(m, "txtSifDok", "20")
+                    Vnesi(m, "txtBrDok", Broj)
+                Next
+                Pred = Redovi(m, "lstStavki", "sifart", "lokac", "kolic", "status")
+                ' The flour goes into quarantine; moving on to the next row stores the row.
+                VnesiRed(m, "lstStavki", 1, {"status"}, {"txtKatStatus"}, {"3"})
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "status")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifOE", "41")
+                Vnesi(m, "txtSifDok", "20")
+                Vnesi(m, "txtBrDok", "3")
+                Posle = Redovi(m, "lstStavki", "sifart", "lokac", "kolic", "status")
+                m.Close()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("doknepost")}, Poraka)
+        Assert.Equal({"001001|M-02|4|1"}, Pred.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Equal({"001001|M-02|4|3"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("@Sifra_KatStatus='3'", Sql.Log())
+    End Sub
 End Class
