@@ -418,4 +418,33 @@ Public Class WhmTests
         Assert.Equal({"001001|M-02|4|3"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
         Assert.Contains("@Sifra_KatStatus='3'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PakingListaNaDokumentot()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-pec_paklista", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Vnesi(p, "txtOrgEd", "41")
+                Vnesi(p, "txtSifraDok", "20")
+                ' Unit 41 has no receipt 20/9: the program says so.
+                For Each Broj As String In {"9", "1"}
+                    Vnesi(p, "txtBrDok", Broj)
+                    Klikni(p, "cmdPrikazi")
+                Next
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join(" ", {"Sifra_Art", "LotBr", "Lokacija", "Paketi", "Kolic"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("NemaDok")}, Poraka)
+        ' The receipt's 3 boxes of sugar on M-01.
+        Assert.Equal({"001002 L-4101 M-01 3 30"}, Redovi)
+        Assert.Contains("EXEC sp_KontrolenList_Priem @Sifra_OE=41, @Broj_Dok=1, @Sifra_Dok=20", Sql.Log())
+    End Sub
 End Class
