@@ -222,8 +222,8 @@ Public Class WhmTests
     Public Sub DokumentZaPromenaNaLokacijaGiPokazuvaStavkite()
         Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-mag_promlokstatus", {"txtOrgEd", "txtSifraDok", "txtBrDok"}, {"41", "860", "1"}, "Sifra_Art", "LotBr", "Lokacija", "Kolic")
         Assert.Empty(Poraki)
-        ' Unit 41's change 860/1 took 10 kg off M-01 and put them on M-02.
-        Assert.Equal({"001002 L-4101 M-01 -10", "001002 L-4101 M-02 10"}, Redovi)
+        ' Unit 41's change 860/1 took 10 l off M-01 and put them on M-02.
+        Assert.Equal({"002001 L-4101 M-01 -10", "002001 L-4101 M-02 10"}, Redovi)
         Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=41, @Broj_Dok=1, @Sifra_Dok=860", Sql.Log())
     End Sub
 
@@ -241,16 +241,16 @@ Public Class WhmTests
                 Vnesi(e, "txtSifOe", "41")
                 ' Without an article the program asks for one.
                 Klikni(e, "cmdPrikazi")
-                Vnesi(e, "txtSifArt", "001002")
+                Vnesi(e, "txtSifArt", "002001")
                 Vnesi(e, "txtLokac", "M-01")
                 Klikni(e, "cmdPrikazi")
                 Pred = StavkiPromena(e)
-                ' 5 kg of the lot go to M-02; moving on to the next row stores the row.
+                ' 5 l of the lot go to M-02; moving on to the next row stores the row.
                 VnesiRed(e, "lstStavki", 1, {"kolicnov", "lokac"}, {"txtKolicNov", "txtPloviLokac"}, {"5", "M-02"})
                 CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "kolicnov")
                 Klikni(e, "cmdObrabotka")
                 Vnesi(e, "txtSifOe", "41")
-                Vnesi(e, "txtSifArt", "001002")
+                Vnesi(e, "txtSifArt", "002001")
                 Vnesi(e, "txtLokac", "M-01")
                 Klikni(e, "cmdPrikazi")
                 Posle = StavkiPromena(e)
@@ -262,7 +262,7 @@ Public Class WhmTests
         Assert.Contains("Formiran e Dokument 41-860\", Poraka(1))
         Assert.Equal({"M-01|L-4101|20|1"}, Pred)
         Assert.Equal({"M-01|L-4101|15|1"}, Posle)
-        Assert.Contains("@Sifra_art='001002', @Kolic=-5", Sql.Log())
+        Assert.Contains("@Sifra_art='002001', @Kolic=-5", Sql.Log())
     End Sub
 
     <Fact>
@@ -273,12 +273,12 @@ Public Class WhmTests
                 Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-magpromstatus", "", "", "", Nothing, Nothing)
                 For Each Status As String In {"1", "1", "3"}
                     Vnesi(e, "txtSifOe", "41")
-                    Vnesi(e, "txtSifArt", "001002")
+                    Vnesi(e, "txtSifArt", "002001")
                     Vnesi(e, "txtStatus", Status)
                     Klikni(e, "cmdPrikazi")
                     If Pred Is Nothing Then
                         Pred = StavkiPromena(e)
-                        ' 4 kg on M-02 go into quarantine (status 3); the next row stores the row.
+                        ' 4 l on M-02 go into quarantine (status 3); the next row stores the row.
                         Dim Red As Integer = Array.FindIndex(Pred, Function(r) r.StartsWith("M-02|")) + 1
                         VnesiRed(e, "lstStavki", Red, {"kolicnov", "sts"}, {"txtKolicNov", "txtPloviKatSts"}, {"4", "3"})
                         CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(Pred.Length + 1, "kolicnov")
@@ -302,8 +302,8 @@ Public Class WhmTests
     Public Sub KriticnaZalihaVoPikingZonata()
         Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-wms-kritzal", {"txtOrgEd"}, {"41"}, "Lokac_ID", "Sifra_Art", "Paketi", "Kolic")
         Assert.Empty(Poraki)
-        ' Unit 41's picking location M-02 holds one box of sugar, fewer than the 10 asked for.
-        Assert.Single(Redovi, Function(r) r.StartsWith("M-02 001002 "))
+        ' Unit 41's picking location M-02 holds one box of juice, fewer than the 10 asked for.
+        Assert.Single(Redovi, Function(r) r.StartsWith("M-02 002001 "))
         Assert.DoesNotContain(Redovi, Function(r) r.StartsWith("M-01"))
         Assert.Contains("EXEC sp_WHM_Kontrola_Pick_Desktop @Sifra_Oe_WHM='41', @MinZalPak=10", Sql.Log())
     End Sub
@@ -363,20 +363,20 @@ Public Class WhmTests
 
     <Fact>
     Public Sub AnalizaNaWmsDokumenti()
-        Dim Redovi As String() = Pregled(Of WTrgP.PodgAnalWHM)("a-anal_WMSdok", {"txtOrgEdWHM", "chSite", "txtSifArt"}, {"41", "D", "001002"}, "Sifra_Dok", "Broj_Dok", "Lokacija", "Kolic")
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgAnalWHM)("a-anal_WMSdok", {"txtOrgEdWHM", "chSite", "txtSifArt"}, {"41", "D", "002001"}, "Sifra_Dok", "Broj_Dok", "Lokacija", "Kolic")
         Assert.Empty(Poraki)
         ' Unit 41's receipt and its change from M-01 to M-02.
         Assert.Equal({"20 1 M-01 30", "860 1 M-01 -10", "860 1 M-02 10"}, Redovi.Where(Function(r) r.StartsWith("20 ") OrElse r.StartsWith("860 1 ")).ToArray())
-        Assert.Contains("EXEC sp_Anal_WMS_Dok @Sifra_OE_WHM=41, @Sifra_OE=NULL, @KoiOE=NULL, @Sifra_Art_Od='001002'", Sql.Log())
+        Assert.Contains("EXEC sp_Anal_WMS_Dok @Sifra_OE_WHM=41, @Sifra_OE=NULL, @KoiOE=NULL, @Sifra_Art_Od='002001'", Sql.Log())
     End Sub
 
     <Fact>
     Public Sub SpecifikacijaNaWmsDokumenti()
         Dim Redovi As String() = Pregled(Of WTrgP.PodgAnalWHM)("a-spec_WMSdok", {"txtOrgEdWHM", "chSite"}, {"41", "D"}, "Sifra_Dok", "Sifra_Art", "Vlez", "Izlez")
         Assert.Empty(Poraki)
-        ' The receipt took in 30 kg of sugar; a change gives out as much as it takes in.
-        Assert.Contains("20 001002 30 0", Redovi)
-        Assert.Single(Redovi, Function(r) r.StartsWith("860 001002 ") AndAlso r.Split(" "c)(2) = r.Split(" "c)(3))
+        ' The receipt took in 30 l of juice; a change gives out as much as it takes in.
+        Assert.Contains("20 002001 30 0", Redovi)
+        Assert.Single(Redovi, Function(r) r.StartsWith("860 002001 ") AndAlso r.Split(" "c)(2) = r.Split(" "c)(3))
         Assert.Contains("EXEC sp_Specif_WMS_Dok @Sifra_OE_WHM=41", Sql.Log())
     End Sub
 
@@ -385,7 +385,7 @@ Public Class WhmTests
         Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-anal_scan_lista", {"txtOrgEd", "txtScLista"}, {"41", "2"}, "Broj_Lista", "Sifra_Art", "KolScan", "Sifra_Dok", "Broj_Dok", "Razlika")
         Assert.Empty(Poraki)
         ' List 1 went into the receipt 20/1 whole; list 2 is in no document yet.
-        Assert.Equal({"1 001002 30 20 1 0", "2 001001 6   6"}, Redovi)
+        Assert.Equal({"1 002001 30 20 1 0", "2 001001 6   6"}, Redovi)
         Assert.Contains("EXEC sp_PreglScanListiPoDat @Sifra_Oe=41, @Tip_Lista=2", Sql.Log())
     End Sub
 
@@ -443,8 +443,8 @@ Public Class WhmTests
             End Sub, Sub(m) Poraka.Add(m.Poraka))
         Assert.Empty(Poraki)
         Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("NemaDok")}, Poraka)
-        ' The receipt's 3 boxes of sugar on M-01.
-        Assert.Equal({"001002 L-4101 M-01 3 30"}, Redovi)
+        ' The receipt's 3 boxes of juice on M-01.
+        Assert.Equal({"002001 L-4101 M-01 3 30"}, Redovi)
         Assert.Contains("EXEC sp_KontrolenList_Priem @Sifra_OE=41, @Broj_Dok=1, @Sifra_Dok=20", Sql.Log())
     End Sub
 End Class

@@ -43,8 +43,8 @@ VALUES ('001002', '15310000000026', '1', 'Kutija 10', 10, 10, 10.4);
 
 -- A warehouse unit of its own (41) for the status and location changes (a-magpromstatus,
 -- a-magpromlokac, ObrPromStatusWHM), so that the other units' stock stays as their areas seed it:
--- shelf M with locations M-01 and M-02; a receipt 20/1 (1.12.2026) put 30 kg of sugar 001002, lot
--- L-4101 (3 boxes of 10 kg), status 1 on M-01, and the change document 860/1 (2.12.2026) moved 10
+-- shelf M with locations M-01 and M-02; a receipt 20/1 (1.12.2026) put 30 l of orange juice 002001, lot
+-- L-4101 (3 boxes of 10 l), status 1 on M-01, and the change document 860/1 (2.12.2026) moved 10
 -- of it to M-02, the picking location (Lokac_Pick), where the critical stock (a-wms-kritzal) looks. A
 -- change document (type 860) takes the goods off the old location or status and puts them on the
 -- new one; a-mag_promlokstatus shows its items.
@@ -61,7 +61,7 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Bro
 VALUES (41, 20, 1, 'V', '2', 10, 41, '2026-12-01', 'N', 0), (41, 860, 1, 'I', '2', 10, NULL, '2026-12-02', 'N', 0),
        (41, 20, 2, 'V', '2', 10, NULL, '2026-12-03', 'N', 0), (41, 20, 3, 'V', '2', 10, NULL, '2026-12-04', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
-SELECT d.DokrID, m.Rbr, 41, 'V', '001002', m.Kolic, m.Kolic / 10, 'L-4101', '1', m.Lok, '2027-12-01', 'D', 41
+SELECT d.DokrID, m.Rbr, 41, 'V', '002001', m.Kolic, m.Kolic / 10, 'L-4101', '1', m.Lok, '2027-12-01', 'D', 41
 FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, 30 AS Kolic, 'M-01' AS Lok
                   UNION ALL SELECT 860, 1, -10, 'M-01' UNION ALL SELECT 860, 2, 10, 'M-02') m ON m.Dok = d.Sifra_dok
 WHERE d.Sifra_oe = 41 AND d.Broj_dok = 1;
@@ -74,7 +74,7 @@ INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, Lo
 SELECT DokrID, 1, 41, 'V', '001001', 4, 0, 'L-4103', '1', 'M-02', '2027-12-04', 'D', 41 FROM Dokr WHERE Sifra_oe = 41 AND Sifra_dok = 20 AND Broj_dok = 3;
 
 -- Scan lists of warehouse unit 41 (the hand scanners' lists, read by a-anal_scan_lista): input list
--- (type 2) 1 of 1.12.2026 scanned 30 kg of sugar on M-01 and was taken into the receipt 20/1;
+-- (type 2) 1 of 1.12.2026 scanned 30 l of juice on M-01 and was taken into the receipt 20/1;
 -- input list 2 of 3.12.2026 scanned 6 kg of flour and is not taken into any document yet.
 CREATE TABLE ScanLista (
     Sifra_Oe INT, Tip_Lista INT, Broj_Lista INT, Datum_Lista NVARCHAR(10), DokrID INT,
@@ -88,5 +88,5 @@ INSERT INTO ScanLista (Sifra_Oe, Tip_Lista, Broj_Lista, Datum_Lista, DokrID)
 SELECT 41, 2, 1, '2026-12-01', DokrID FROM Dokr WHERE Sifra_oe = 41 AND Sifra_dok = 20 AND Broj_dok = 1;
 INSERT INTO ScanLista (Sifra_Oe, Tip_Lista, Broj_Lista, Datum_Lista, DokrID) VALUES (41, 2, 2, '2026-12-03', NULL);
 INSERT INTO ScanListaSta (Sifra_Oe, Tip_Lista, Broj_Lista, Rbr, Sifra_Art, Kolic, LotBr, Lokacija) VALUES
-    (41, 2, 1, 1, '001002', 30, 'L-4101', 'M-01'),
+    (41, 2, 1, 1, '002001', 30, 'L-4101', 'M-01'),
     (41, 2, 2, 1, '001001', 6, 'L-4102', 'M-01');
