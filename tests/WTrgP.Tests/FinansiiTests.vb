@@ -306,6 +306,55 @@ Public Class FinansiiTests
     End Sub
 
     <Fact>
+    Public Sub IsplatnicaZbirenKasovPregledIAnaliza()
+        Dim Isplatnica As List(Of String) = Nothing, Zbiren As List(Of String) = Nothing, Analiza As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                      ' A payout of the cash book 30 in its statement 1: goods bought for 250 in cash.
+                      Vnesi(k, "txtSifNal", "30") : Vnesi(k, "txtPI", "I") : Vnesi(k, "txtBrDok", Nothing) : Vnesi(k, "txtBrNal", "1")
+                      Dim Broj As String = SqlStandIn.Kontrola(k, "txtBrDok").Text
+                      Vnesi(k, "txtKto", "6600") : Vnesi(k, "txtIznos", "250") : Vnesi(k, "txtOpis", "Kupena stoka") : Kopce(k, "cmdPotv")
+                      ' Its payout slip (a-kasa_primi): first without the number (the program asks for it).
+                      Dim p As WTrgP.PodgBlagajna = Otvori(Of WTrgP.PodgBlagajna)(g, "a-kasa_primi")
+                      Vnesi(p, "txtTipNal", "30") : Vnesi(p, "txtkasa", "I") : Kopce(p, "cmdPrikazi")
+                      Vnesi(p, "txtBrNal", Broj) : Vnesi(p, "txtBrNalDo", Broj) : Kopce(p, "cmdPrikazi") : Isplatnica = Izvestaj()
+                      ' The summary of the cash statement 30/1 (a-zb_kaspregl) on the goods account.
+                      Dim z As WTrgP.PodgBlagajna = Otvori(Of WTrgP.PodgBlagajna)(g, "a-zb_kaspregl")
+                      Vnesi(z, "txtTipNal", "30") : Vnesi(z, "txtBrNal", "1") : Vnesi(z, "txtKto", "6600") : Kopce(z, "cmdPrikazi") : Zbiren = Izvestaj()
+                      ' The analytics of the cash book (a-anal_kasovi) on that account, grouped by account.
+                      Dim a As WTrgP.PodgAnalKasovi = Otvori(Of WTrgP.PodgAnalKasovi)(g, "a-anal_kasovi")
+                      Vnesi(a, "txtTipNal", "30") : Vnesi(a, "txtKto", "6600")
+                      CType(SqlStandIn.Kontrola(a, "optPoKonto"), RadioButton).Checked = True
+                      CType(SqlStandIn.Kontrola(a, "chGrup"), CheckBox).Checked = True
+                      Kopce(a, "cmdPrikazi") : Analiza = Izvestaj()
+                  End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vneseno broj na dokument"))
+        Assert.Contains(Isplatnica, Function(r) r.Contains("|I|") AndAlso r.Contains("|6600|") AndAlso r.Contains("Kupena stoka") AndAlso r.EndsWith("|250"))
+        Assert.Equal({"6600|Stoki vo magacin|0|250|1|1"}, Zbiren.ToArray())
+        Assert.Equal({"6600||||||6600|||||0|250"}, Analiza.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub DeviznaBlagajnaZapis()
+        Dim Kurs As String = "", Denari As String = ""
+        VoProgram(Sub(g)
+                      Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-devkasa")
+                      ' A payout from the cash book 30 in its statement 1 for a price difference; the mistake: saved
+                      ' without the currency. Then 10 EUR at the listed rate.
+                      Vnesi(k, "txtSifNal", "30") : Vnesi(k, "txtPI", "I") : Vnesi(k, "txtBrDok", Nothing) : Vnesi(k, "txtBrNal", "1")
+                      Vnesi(k, "txtKto", "6690") : Vnesi(k, "txtOpis", "Razlika vo EUR")
+                      Kopce(k, "cmdPotv")
+                      Vnesi(k, "txtSifVal", "978") : Vnesi(k, "txtIznos", "10")
+                      Kurs = SqlStandIn.Kontrola(k, "txtKurs").Text : Denari = SqlStandIn.Kontrola(k, "txtIznDenZaDevDok").Text
+                      Kopce(k, "cmdPotv")
+                  End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn valuta"))
+        ' The rate of the day against the base currency, and the denars at it.
+        Assert.Equal({"61.5", "615"}, {Kurs, Denari})
+        Assert.Contains("@Kto_Anal='6690', @Sifra_Kup=NULL, @Dolzi=0, @Pobaruva=615, @Dev_Dolzi=0, @Dev_Pobar=10, @Kurs=61.5, @KojaVal='978'", Sql.Log())
+    End Sub
+
+    <Fact>
     Public Sub IzvodIsplataNaDobavuvac()
         Dim Redovi As List(Of String) = Nothing
         Dim Otvoreni As New List(Of String)
@@ -362,6 +411,21 @@ Public Class FinansiiTests
         Assert.Contains("EXEC sp_PodigniRazlProdDat @Sifra_OE=1, @Broj_RazlProd=1", Sql.Log())
         ' The juice's 48 l from 90 to 95: 240 in.
         Assert.Equal("002001|Sok portokal 1l|l|48.0000|90.0000|95.0000|240|0|001|18.00", Redovi.Single())
+    End Sub
+
+    <Fact>
+    Public Sub PreglNaPocetniNabavniCeni()
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgPecKonsig = Otvori(Of WTrgP.PodgPecKonsig)(g, "a-pregpoc_nabC")
+                      ' The mistake: the review asked for without a unit.
+                      Kopce(p, "cmdPrikazi")
+                      ' Unit 94's opening purchase prices (seed/92-uslovi.sql).
+                      Vnesi(p, "txtOrgEd", "94") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
+        Assert.Contains("EXEC sp_PreglPocNabCeni @Sifra_OE=94", Sql.Log())
+        Assert.Contains("94|001001|Brasno T-400 1kg|kg|30.0000|12/01/2026 00:00:00", Redovi)
     End Sub
 
     <Fact>
