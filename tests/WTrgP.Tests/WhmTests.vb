@@ -1,0 +1,450 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The warehouse (WHM, issue 22), second part: the code tables of a-whmmagdef (packing types,
+''' operators, location groups, operators' warehouse rights, barcodes per packing), the warehouse
+''' documents and their reviews, and the label screens, driven from the menu.
+''' </summary>
+<Collection("WTrgP")>
+Public Class WhmTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+    End Sub
+
+    Private Shared Function LogRedovi(ByVal Log As String, ByVal Tekst As String) As Integer
+        Return Log.Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains(Tekst))
+    End Function
+
+    <Fact>
+    Public Sub TipPakuvanjeSeZacuvuvaIPovtornoOtvora()
+        Dim Vrednost As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskTipKatPakuv)(Poraki, SqlStandIn.Meni("a-tippakuv"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "5")
+                ' Without a name the save is refused with the program's message.
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtIme", "Paleta")
+                Vnesi(m, "txtSifra_Pak", "1")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "5")
+                Vrednost = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtSifra_Pak").Text
+            End Sub)
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Assert.Equal({String.Concat({"nevneseno", "pole", "m-ImeTar"}.Select(Function(k) CStr(CallByName(Res, "GetStrRob", CallType.Method, k))))}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Paleta|1", Vrednost)
+        Assert.Equal(1, LogRedovi(Sql.Log(), "EXEC SP_ZacuvajTipKatPakuv @Sifra_KatPak='5', @ImeKatPak='Paleta', @Sifra_Pak=1"))
+    End Sub
+
+    <Fact>
+    Public Sub OperatorSeZacuvuvaIPovtornoOtvora()
+        Dim Vrednost As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskOperatori)(Poraki, SqlStandIn.Meni("a-operatori"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "7")
+                Vnesi(m, "txtIme", "Magacioner Sedum")
+                Vnesi(m, "txtLogin_Ime", "magacin7")
+                Vnesi(m, "txtSifra_Oe", "1")
+                ' Without a password the save is refused with the program's message.
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtLozinka", "sedum")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "7")
+                Vrednost = String.Join("|", {"txtIme", "txtLogin_Ime", "txtSifra_Oe", "txtAktiven"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+            End Sub)
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Assert.Equal({String.Concat({"nevneseno", "pole", "m-lozinka"}.Select(Function(k) CStr(CallByName(Res, "GetString", CallType.Method, k))))}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Magacioner Sedum|magacin7|1|D", Vrednost)
+        Assert.Contains("EXEC sp_ZacuvajOperatori @Sifra_Oper='7', @Ime_Oper='Magacioner Sedum', @Lozinka='sedum', @Login_Ime='magacin7', @Sifra_Oe='1'", Sql.Log())
+        Assert.Contains("EXEC rk_ProveriDaliPostoilogin @Login_Ime='magacin7'", Sql.Log())
+    End Sub
+
+    ''' <summary>Types a grid row cell by cell as a user does, then moves up to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r)))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub GrupaNaLokaciiSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskWhmLokacGrupi)(Poraki, SqlStandIn.Meni("a-whmlokacgrupi"),
+            Sub(m)
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtGr", "001")
+                ' The row is stored into the grid as the cursor leaves it for the next, empty row (Enter after the last cell).
+                VnesiRed(m, "lstSostav", 1, {"lokcid", "prioritet"}, {"txtLokacID", "txtPrioritet"}, {"A-02", "1"})
+                CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd).DodajRedica()
+                CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "lokcid")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtGr", "001")
+                Posle = Redovi(m, "lstSostav", "lokcid", "ime", "prioritet")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' The location's name comes from the unit's locations.
+        Assert.Equal({"A-02|Regal A polica 2|1"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajWhmLokacGrupi @Sifra_Oe='1', @Sifra_Gr='001', @Lokac_ID='A-02', @Prioritet='1'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PravataNaOperatorVoMagacinSeZacuvuvaat()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskWHMPrivOper)(Poraki, SqlStandIn.Meni("a-whm_priv_oper"),
+            Sub(m)
+                Vnesi(m, "txtSifOper", "1")
+                Vnesi(m, "txtSifOrg", "1")
+                Pred = Redovi(m, "lstPrivil", "ime", "moze")
+                ' The right to receive goods is given; moving up to the first row stores the row.
+                VnesiRed(m, "lstPrivil", 2, {"moze", "opc1"}, {"txtMoze", "txtOpc1"}, {"D", "A"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifOper", "1")
+                Vnesi(m, "txtSifOrg", "1")
+                Posle = Redovi(m, "lstPrivil", "ime", "moze", "opc1")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"IZDAVANJE|", "PRIEM|", "PROMENA LOKACIJA|"}, Pred)
+        Assert.Equal({"IZDAVANJE||", "PRIEM|D|A", "PROMENA LOKACIJA||"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajWHMPrivOper @Sifra_Oe_WHM='1', @Sifra_Oper='1', @ImePrivilWHM='PRIEM', @Moze_Vlez='D', @Opc_Spec1='A'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub BarkodoviPoPakuvanjeSeZacuvuvaatIDvaIstiSeOdbivaat()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskABarPak)(Poraki, SqlStandIn.Meni("a-barpak"),
+            Sub(m)
+                Vnesi(m, "txtSifra_Art", "001002")
+                Pred = Redovi(m, "lstStavki", "barkod", "sifpak", "ime", "zakolic")
+                Dim Koloni As String() = {"barkod", "sifpak", "zakolic", "opis"}, Polinja As String() = {"txtBarKOd", "txtKatPak", "txtZaKolic", "txtOpis"}
+                ' The box's barcode typed again: the save is refused with the program's message.
+                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"15310000000026", "1", "20", "Kutija 20"})
+                Klikni(m, "cmdPotv")
+                VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"25310000000023", "1", "20", "Kutija 20"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Art", "001002")
+                Posle = Redovi(m, "lstStavki", "barkod", "ime", "zakolic", "opis")
+            End Sub)
+        Assert.Equal({"Ima dva isti barkodovi 15310000000026"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"15310000000026|1|Kutija|10"}, Pred)
+        Assert.Equal({"15310000000026|Kutija|10|Kutija 10", "25310000000023|Kutija|20|Kutija 20"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajABarPak @Sifra_Art='001002', @Nom='25310000000023'", Sql.Log())
+    End Sub
+
+    ''' <summary>Runs a review screen on the grid ("Ekran") with the fields typed in order: its report's rows, the columns joined.</summary>
+    Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Polinja As String(), ByVal Vrednosti As String(), ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                For i As Integer = 0 To Polinja.Length - 1
+                    Dim Pole As Control = SqlStandIn.Kontrola(p, Polinja(i))
+                    If TypeOf Pole Is CheckBox Then
+                        CType(Pole, CheckBox).Checked = (Vrednosti(i) = "D")
+                        Continue For
+                    End If
+                    Vnesi(p, Polinja(i), Vrednosti(i))
+                Next
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).
+                    Where(Function(r) r.Trim() <> "" AndAlso Not r.StartsWith(" ")).ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PregledNaBarkodoviPoPakuvanje()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgABarPak)("a-pregl-abarpak", {"txtArtOd", "txtArtDo"}, {"001001", "001002"}, "Sifra_Art", "Nom", "ImeKatPak", "ZaKolic")
+        Assert.Empty(Poraki)
+        Assert.Contains("001002 15310000000026 Kutija 10", Redovi)
+        Assert.Contains("EXEC sp_Pregl_ABarPak @Sifra_Art_Od='001001', @Sifra_Art_Do='001002'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub MagacinskiDokumentGiPokazuvaStavkiteBezTipSeOdbiva()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-mag_priemizlez", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Vnesi(p, "txtOrgEd", "1")
+                Vnesi(p, "txtBrDok", "1")
+                ' Without the document type the program asks for it.
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtSifraDok", "20")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join(" ", {"Sifra_Art", "LotBr", "Lokacija", "Kolic"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("VnTipDok")}, Poraka)
+        ' Unit 1's receipt 20/1 put its sugar on the two locations.
+        Assert.Equal({"001002 L-2611 A-01 60", "001002 L-2611 A-02 40"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=1, @Broj_Dok=1, @Sifra_Dok=20", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub DokumentZaPromenaNaLokacijaGiPokazuvaStavkite()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-mag_promlokstatus", {"txtOrgEd", "txtSifraDok", "txtBrDok"}, {"41", "860", "1"}, "Sifra_Art", "LotBr", "Lokacija", "Kolic")
+        Assert.Empty(Poraki)
+        ' Unit 41's change 860/1 took 10 l off M-01 and put them on M-02.
+        Assert.Equal({"002001 L-4101 M-01 -10", "002001 L-4101 M-02 10"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=41, @Broj_Dok=1, @Sifra_Dok=860", Sql.Log())
+    End Sub
+
+    ''' <summary>The rows of ObrPromStatusWHM's grid: location, lot, quantity, status.</summary>
+    Private Shared Function StavkiPromena(ByVal e As Form) As String()
+        Return Redovi(e, "lstStavki", "lokacID", "lot", "kolic", "sts").Select(Function(r) r.Replace(".0000", "")).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub PromenaNaLokacijaFormiraDokument()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+            Sub()
+                Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-magpromlokac", "", "", "", Nothing, Nothing)
+                Vnesi(e, "txtSifOe", "41")
+                ' Without an article the program asks for one.
+                Klikni(e, "cmdPrikazi")
+                Vnesi(e, "txtSifArt", "002001")
+                Vnesi(e, "txtLokac", "M-01")
+                Klikni(e, "cmdPrikazi")
+                Pred = StavkiPromena(e)
+                ' 5 l of the lot go to M-02; moving on to the next row stores the row.
+                VnesiRed(e, "lstStavki", 1, {"kolicnov", "lokac"}, {"txtKolicNov", "txtPloviLokac"}, {"5", "M-02"})
+                CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "kolicnov")
+                Klikni(e, "cmdObrabotka")
+                Vnesi(e, "txtSifOe", "41")
+                Vnesi(e, "txtSifArt", "002001")
+                Vnesi(e, "txtLokac", "M-01")
+                Klikni(e, "cmdPrikazi")
+                Posle = StavkiPromena(e)
+                e.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka & m.Poraka2))
+        Assert.Empty(Poraki)
+        Assert.Equal(2, Poraka.Count)
+        Assert.Contains("Vnesete Artikal", Poraka(0))
+        Assert.Contains("Formiran e Dokument 41-860\", Poraka(1))
+        Assert.Equal({"M-01|L-4101|20|1"}, Pred)
+        Assert.Equal({"M-01|L-4101|15|1"}, Posle)
+        Assert.Contains("@Sifra_art='002001', @Kolic=-5", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PromenaNaStatusFormiraDokument()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String), Karantin As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+            Sub()
+                Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-magpromstatus", "", "", "", Nothing, Nothing)
+                For Each Status As String In {"1", "1", "3"}
+                    Vnesi(e, "txtSifOe", "41")
+                    Vnesi(e, "txtSifArt", "002001")
+                    Vnesi(e, "txtStatus", Status)
+                    Klikni(e, "cmdPrikazi")
+                    If Pred Is Nothing Then
+                        Pred = StavkiPromena(e)
+                        ' 4 l on M-02 go into quarantine (status 3); the next row stores the row.
+                        Dim Red As Integer = Array.FindIndex(Pred, Function(r) r.StartsWith("M-02|")) + 1
+                        VnesiRed(e, "lstStavki", Red, {"kolicnov", "sts"}, {"txtKolicNov", "txtPloviKatSts"}, {"4", "3"})
+                        CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(Pred.Length + 1, "kolicnov")
+                        Klikni(e, "cmdObrabotka")
+                    ElseIf Posle Is Nothing Then
+                        Posle = StavkiPromena(e)
+                    Else
+                        Karantin = StavkiPromena(e)
+                    End If
+                Next
+                e.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka & m.Poraka2))
+        Assert.Empty(Poraki)
+        Assert.Contains("Formiran e Dokument 41-860\", Poraka.Single())
+        Dim M02 = Function(Redovi As String()) CDec(Redovi.Single(Function(r) r.StartsWith("M-02|")).Split("|"c)(2))
+        Assert.Equal(M02(Pred) - 4, M02(Posle))
+        Assert.Equal({"M-02|L-4101|4|3"}, Karantin)
+    End Sub
+
+    <Fact>
+    Public Sub KriticnaZalihaVoPikingZonata()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-wms-kritzal", {"txtOrgEd"}, {"41"}, "Lokac_ID", "Sifra_Art", "Paketi", "Kolic")
+        Assert.Empty(Poraki)
+        ' Unit 41's picking location M-02 holds one box of juice, fewer than the 10 asked for.
+        Assert.Single(Redovi, Function(r) r.StartsWith("M-02 002001 "))
+        Assert.DoesNotContain(Redovi, Function(r) r.StartsWith("M-01"))
+        Assert.Contains("EXEC sp_WHM_Kontrola_Pick_Desktop @Sifra_Oe_WHM='41', @MinZalPak=10", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GeneriranjeNaLokaciiVoSekcija()
+        Dim Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-gener_lokacii", "", "", "", Nothing, Nothing)
+                Vnesi(e, "txtOrgEd", "41")
+                Vnesi(e, "txtID", "M")
+                For Each Do_Y As String In {"0", "2"}
+                    ' First the levels run backwards (2 to 0): the program says so and makes nothing.
+                    Vnesi(e, "txtLokX", "M")
+                    Vnesi(e, "txtLokY", "1")
+                    Vnesi(e, "txtLokY_Do", Do_Y)
+                    Vnesi(e, "txtLokZ", "1")
+                    Vnesi(e, "txtLokZ_Do", "2")
+                    Vnesi(e, "txtlokac_DaliPovekeArt", "N")
+                    Vnesi(e, "txtLokac_DaliPovekeLot", "D")
+                    Klikni(e, "cmdObrabotka")
+                Next
+                e.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWhmSekcii)("a-prlokacmag", {"txtOrgEd", "txtSolsalixID"}, {"41", "M"}, "Lokac_ID", "Lokac_BarKod")
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("Y1pomY2")}, Poraka)
+        ' Two levels of two places each, beside the seeded M-01 and M-02.
+        Assert.Equal({"M-01 2100000000415", "M-01-01 M-01-01", "M-01-02 M-01-02", "M-02 2100000000422", "M-02-01 M-02-01", "M-02-02 M-02-02"}, Redovi)
+        Assert.Contains("EXEC sp_WHM_GenerLokacPoSolsalix @Sifra_oe=41, @Solsalix_ID='M', @Lokac_X='M', @Poc_Y=1, @Poc_Z=1, @Poc_W=0, @Kr_Y=2", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub BrisenjeNaDokumentBezNalog()
+        Dim Poraka As New List(Of String), Tekstovi As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-brisenje-dok", "", "", "", Nothing, Nothing)
+                ' The receipt 20/1 is booked: the program refuses it. 20/2 is deleted, and a second try finds nothing.
+                For Each Broj As String In {"1", "2", "2"}
+                    Vnesi(e, "txtSifraOE", "41")
+                    Vnesi(e, "txtSifraDok", "20")
+                    Vnesi(e, "txtBrDok", Broj)
+                    SqlStandIn.Kontrola(e, "TekstPoraki").Text = ""
+                    Klikni(e, "cmdObrabotka")
+                    Tekstovi.Add(SqlStandIn.Kontrola(e, "TekstPoraki").Text)
+                Next
+                e.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("dok-e-azuriran")}, Poraka)
+        Assert.Equal({"", CStr(CallByName(Res, "GetStrRob", CallType.Method, "izbrisano")), CStr(CallByName(Res, "GetStrRob", CallType.Method, "nebrise"))}, Tekstovi)
+        Assert.Equal(2, LogRedovi(Sql.Log(), "EXEC sp_BrisiDokument @Sifra_OE=41, @Sifra_Dok=20, @Broj_Dok=2"))
+    End Sub
+
+    <Fact>
+    Public Sub AnalizaNaWmsDokumenti()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgAnalWHM)("a-anal_WMSdok", {"txtOrgEdWHM", "chSite", "txtSifArt"}, {"41", "D", "002001"}, "Sifra_Dok", "Broj_Dok", "Lokacija", "Kolic")
+        Assert.Empty(Poraki)
+        ' Unit 41's receipt and its change from M-01 to M-02.
+        Assert.Equal({"20 1 M-01 30", "860 1 M-01 -10", "860 1 M-02 10"}, Redovi.Where(Function(r) r.StartsWith("20 ") OrElse r.StartsWith("860 1 ")).ToArray())
+        Assert.Contains("EXEC sp_Anal_WMS_Dok @Sifra_OE_WHM=41, @Sifra_OE=NULL, @KoiOE=NULL, @Sifra_Art_Od='002001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaNaWmsDokumenti()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgAnalWHM)("a-spec_WMSdok", {"txtOrgEdWHM", "chSite"}, {"41", "D"}, "Sifra_Dok", "Sifra_Art", "Vlez", "Izlez")
+        Assert.Empty(Poraki)
+        ' The receipt took in 30 l of juice; a change gives out as much as it takes in.
+        Assert.Contains("20 002001 30 0", Redovi)
+        Assert.Single(Redovi, Function(r) r.StartsWith("860 002001 ") AndAlso r.Split(" "c)(2) = r.Split(" "c)(3))
+        Assert.Contains("EXEC sp_Specif_WMS_Dok @Sifra_OE_WHM=41", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub AnalizaNaSkenListi()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-anal_scan_lista", {"txtOrgEd", "txtScLista"}, {"41", "2"}, "Broj_Lista", "Sifra_Art", "KolScan", "Sifra_Dok", "Broj_Dok", "Razlika")
+        Assert.Empty(Poraki)
+        ' List 1 went into the receipt 20/1 whole; list 2 is in no document yet.
+        Assert.Equal({"1 002001 30 20 1 0", "2 001001 6   6"}, Redovi)
+        Assert.Contains("EXEC sp_PreglScanListiPoDat @Sifra_Oe=41, @Tip_Lista=2", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub StatusNaStavkiteNaDokumentSeZacuvuva()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-magstatus", "", "", "", Nothing, Nothing)
+                ' Unit 41 has no receipt 20/9: the program says so.
+                For Each Broj As String In {"9", "3"}
+                    Vnesi(m, "txtSifOE", "41")
+                    Vnesi(m, "txtSifDok", "20")
+                    Vnesi(m, "txtBrDok", Broj)
+                Next
+                Pred = Redovi(m, "lstStavki", "sifart", "lokac", "kolic", "status")
+                ' The flour goes into quarantine; moving on to the next row stores the row.
+                VnesiRed(m, "lstStavki", 1, {"status"}, {"txtKatStatus"}, {"3"})
+                CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "status")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifOE", "41")
+                Vnesi(m, "txtSifDok", "20")
+                Vnesi(m, "txtBrDok", "3")
+                Posle = Redovi(m, "lstStavki", "sifart", "lokac", "kolic", "status")
+                m.Close()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("doknepost")}, Poraka)
+        Assert.Equal({"001001|M-02|4|1"}, Pred.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Equal({"001001|M-02|4|3"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("@Sifra_KatStatus='3'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PakingListaNaDokumentot()
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-pec_paklista", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Vnesi(p, "txtOrgEd", "41")
+                Vnesi(p, "txtSifraDok", "20")
+                ' Unit 41 has no receipt 20/9: the program says so.
+                For Each Broj As String In {"9", "1"}
+                    Vnesi(p, "txtBrDok", Broj)
+                    Klikni(p, "cmdPrikazi")
+                Next
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Convert.ToString(r("Sifra_Art")) <> "").
+                    Select(Function(r) String.Join(" ", {"Sifra_Art", "LotBr", "Lokacija", "Paketi", "Kolic"}.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({WTrgP.ResNasi.ResPorDaj().GetStrRob("NemaDok")}, Poraka)
+        ' The receipt's 3 boxes of juice on M-01.
+        Assert.Equal({"002001 L-4101 M-01 3 30"}, Redovi)
+        Assert.Contains("EXEC sp_KontrolenList_Priem @Sifra_OE=41, @Broj_Dok=1, @Sifra_Dok=20", Sql.Log())
+    End Sub
+End Class
