@@ -232,4 +232,33 @@ Public Class MenOdobTests
         Assert.Contains("EXEC sp_ZacuvajStaDokrOdobr @DokrId=", Sql.Log())
         Assert.Contains("@Broj_Dok='2', @Imadodatna='Z', @VlIzl='I', @Datum_Dok='" & Date.Today.ToString("yyyy-MM-dd") & " 00:00:00.000', @ZadolzDali='O', @NacinPresm='KBO', @DanNacinPresm='D', @ImaDanok='D', @Rbr=1, @Sifra_Art='001001', @ImeMat=NULL, @Kolic=40, @BaznaCena=50, @ProcOz=2", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub EkvivalentniArtikliSeZacuvuvaatIOtvoraat()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ÌàskEkvivArt)(Poraki, SqlStandIn.Meni("a-ekvivart"),
+            Sub(m)
+                ' Group EKV49: flour counts 1, juice 2; saved, then the code again reopens it.
+                Vnesi(m, "txtGrpArt", "EKV49")
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For Each r In {({"1", "001001", "1"}), ({"2", "002001", "2"})}
+                    Lista.OdiNaRedicaKolona(CInt(r(0)), "sifart")
+                    Vnesi(m, "txtSifra_Art", r(1))
+                    Lista.OdiNaRedicaKolona(CInt(r(0)), "kolic")
+                    Vnesi(m, "txtZa_kolku", r(2))
+                Next
+                Lista.OdiNaRedicaKolona(3, "sifart")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtGrpArt", "EKV49")
+                Posle = Redovi(m, "lstStavki", "sifart", "imeart", "kolic")
+                ' The same article twice is refused with the program's message.
+                Lista.OdiNaRedicaKolona(3, "sifart")
+                Vnesi(m, "txtSifra_Art", "001001")
+                Lista.OdiNaRedicaKolona(4, "sifart")
+                Pritisni(m, "cmdPotv")
+                Pritisni(m, "cmdPonisti")
+            End Sub)
+        Assert.Equal({"001001|Brasno T-400 1kg|1.0000", "002001|Sok portokal 1l|2.0000"}, Posle)
+        Assert.Equal({"Ima dva isti artikli 001001"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Contains("EXEC SP_ZacuvajEkvivArt @Idekviv='EKV49', @Sifra_art='002001', @Rbr=2, @Za_Kolku=2", Sql.Log())
+    End Sub
 End Class

@@ -42,3 +42,7 @@ INSERT INTO StaDokrOdobr VALUES
      'O', 'KBO', 'N', 'D', 1, '001001', NULL, 100, 50, 2, 1, 100, 5, 105),
     ((SELECT DokrID FROM Dokr WHERE Sifra_oe = 49 AND Sifra_dok = 49 AND Broj_dok = 1), 49, 49, 1, 'Z', 'I', '2024-05-10 00:00:00',
      'O', 'KBO', 'N', 'D', 2, '002001', NULL, 10, 75, 4, 3, 30, 18, 35.4);
+
+-- Groups of equivalent articles (a-ekvivart, BazaEkvivArt): each article of a group with the
+-- quantity it counts for. None seeded.
+CREATE TABLE EkvivArt (IdEkviv NVARCHAR(10) COLLATE NOCASE, Rbr INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Za_Kolku DECIMAL(18,4));
