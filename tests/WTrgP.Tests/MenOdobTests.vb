@@ -261,4 +261,30 @@ Public Class MenOdobTests
         Assert.Equal({"Ima dva isti artikli 001001"}, Poraki.Select(Function(p) p.Trim()).ToArray())
         Assert.Contains("EXEC SP_ZacuvajEkvivArt @Idekviv='EKV49', @Sifra_art='002001', @Rbr=2, @Za_Kolku=2", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PecatenjeNaKonsignaciskiDokument()
+        Dim Redovi As String() = Nothing, Naslov As String = "", Porakite As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-pec_konsdok", "", "", "", Nothing, Nothing)
+                ' Consignment document 49/48/1 to client 000001: its items in EUR and in denars.
+                Vnesi(p, "txtOrgEd", "49") : Vnesi(p, "txtSifraDok", "48") : Vnesi(p, "txtBrDok", "1")
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Naslov = Izv.Text
+                Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Viewer.Controls.OfType(Of DataGridView)().First().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join(" ", {"Sifra_Art", "Kolic", "DevCena", "DevIznos", "DenIznos"}.Select(Function(k) Broj(r.Cells(k).Value)))).ToArray()
+                Izv.Close()
+                ' A number with no stored document: the program says so.
+                Vnesi(p, "txtBrDok", "9")
+                Pritisni(p, "cmdPrikazi")
+                p.Close()
+            End Sub, Sub(m) Porakite.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal("KONSIGNACIJA", Naslov)
+        Assert.Equal({"001001 20 0.8 16 984", "002001 5 1.2 6 369"}, Redovi)
+        Assert.Equal({Poraka("NemaDok")}, Porakite)
+        Assert.Contains("EXEC sp_StavkiPoDevKons @Sifra_OE=49, @Broj_Kons=1, @Sifra_Dok=48", Sql.Log())
+    End Sub
 End Class

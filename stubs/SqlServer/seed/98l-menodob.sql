@@ -46,3 +46,30 @@ INSERT INTO StaDokrOdobr VALUES
 -- Groups of equivalent articles (a-ekvivart, BazaEkvivArt): each article of a group with the
 -- quantity it counts for. None seeded.
 CREATE TABLE EkvivArt (IdEkviv NVARCHAR(10) COLLATE NOCASE, Rbr INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Za_Kolku DECIMAL(18,4));
+
+-- Consignment documents in a currency (BazaKonsDok: SP_ZacuvajDevKons, sp_ZacuvajDevStavKons; printed by
+-- a-pec_konsdok through sp_PodigniDevKonsSite and sp_StavkiPoDevKons): header DevKons, items
+-- DevStavKons. Document 49/48/1 of 12.6.2024: 20 kg of flour at 0.80 EUR and 5 l of juice at 1.20
+-- EUR sent to client 000001 (rate 61.5), 22 EUR.
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
+VALUES (48, 'Konsignacija', 0, 'Konsignacija', 'N', 'D', '-', 'I', 'K', 'K', 'N', 'N', 'N', 'N', 12);
+CREATE TABLE DevKons (
+    DevkonsID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_OE INT, Sifra_Dok INT, Broj_Kons INT, Storno NVARCHAR(1), Identif_Br NVARCHAR(30),
+    Datum_dok DATETIME, ECD NVARCHAR(30), Opis NVARCHAR(200), KojaVal NVARCHAR(3), Kurs DECIMAL(18,6), Sifra_kup NVARCHAR(10), Kto NVARCHAR(10),
+    Sifra_nal INT, Broj_nal INT, Swift NVARCHAR(30), Ispratnica NVARCHAR(30), Banka NVARCHAR(60), Vozilo NVARCHAR(30), KojaSmetka NVARCHAR(30),
+    TekstPosle NVARCHAR(500), TekstPred NVARCHAR(500), Koleti NVARCHAR(30), Bruto NVARCHAR(30), Neto NVARCHAR(30), Rok_Dosp INT DEFAULT 0,
+    DevIznos DECIMAL(18,4), Paleti NVARCHAR(30), CarOzn NVARCHAR(30), EvCarBroj NVARCHAR(30), Datum_Mag DATETIME, Paritet NVARCHAR(30),
+    RezimUvoz NVARCHAR(30), Poteklo NVARCHAR(30), VlIzl NVARCHAR(1), ZBroj NVARCHAR(30), SBroj NVARCHAR(30), IspZemja NVARCHAR(30)
+);
+CREATE TABLE DevStavKons (
+    Sifra_Oe INT, Sifra_Dok INT, Broj_Kons INT, VlIzl NVARCHAR(1), Datum_Mag DATETIME, Rbr INT, Sifra_Art NVARCHAR(20), Kolic DECIMAL(18,4),
+    DevCena DECIMAL(18,4), CenaIznos NVARCHAR(1), PTar NVARCHAR(3), POsn DECIMAL(9,4), DenCena DECIMAL(18,4), Sifra_Dok_Vlez INT,
+    Broj_Kons_Vlez INT, Koleti DECIMAL(18,4), Bruto DECIMAL(18,4), Neto DECIMAL(18,4)
+);
+INSERT INTO DevKons (Sifra_OE, Sifra_Dok, Broj_Kons, Storno, Identif_Br, Datum_dok, ECD, Opis, KojaVal, Kurs, Sifra_kup, Rok_Dosp, DevIznos,
+                     Datum_Mag, VlIzl, Koleti, Bruto, Neto, TekstPosle, TekstPred, IspZemja)
+VALUES (49, 48, 1, 'N', 'K-49', '2024-06-12 00:00:00', 'ECD-49', 'Konsignacija', '978', 61.5, '000001', 15, 22,
+        '2024-06-12 00:00:00', 'I', '2', '27', '25', '', '', 'MK');
+INSERT INTO DevStavKons VALUES
+    (49, 48, 1, 'I', '2024-06-12 00:00:00', 1, '001001', 20, 0.8, 'C', '002', 5, 49.2, NULL, NULL, 1, 21, 20),
+    (49, 48, 1, 'I', '2024-06-12 00:00:00', 2, '002001', 5, 1.2, 'C', '001', 18, 73.8, NULL, NULL, 1, 6, 5);
