@@ -287,4 +287,28 @@ Public Class MenOdobTests
         Assert.Equal({Poraka("NemaDok")}, Porakite)
         Assert.Contains("EXEC sp_StavkiPoDevKons @Sifra_OE=49, @Broj_Kons=1, @Sifra_Dok=48", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PecatenjeNaKontrolenList()
+        Dim Redovi As String() = Nothing, Porakite As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-pec_klist", "", "", "", Nothing, Nothing)
+                ' Without a number the program asks for unit, type and number.
+                Vnesi(p, "txtOrgEd", "49") : Vnesi(p, "txtSifraDok", "20")
+                Pritisni(p, "cmdPrikazi")
+                ' Receipt 49/20/1: its warehouse items by article and lot.
+                Vnesi(p, "txtBrDok", "1")
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Viewer.Controls.OfType(Of DataGridView)().First().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join(" ", {"Sifra_Art", "LotBr", "Paketi", "Kolic"}.Select(Function(k) Broj(r.Cells(k).Value)))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Porakite.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Equal({Poraka("MoraOrgSifBrDok")}, Porakite)
+        Assert.Equal({"001001 L-49 3 30", "002001 L-49 2 12"}, Redovi)
+        Assert.Contains("EXEC sp_KontrolenList_Priem @Sifra_OE=49, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
+    End Sub
 End Class

@@ -73,3 +73,13 @@ VALUES (49, 48, 1, 'N', 'K-49', '2024-06-12 00:00:00', 'ECD-49', 'Konsignacija',
 INSERT INTO DevStavKons VALUES
     (49, 48, 1, 'I', '2024-06-12 00:00:00', 1, '001001', 20, 0.8, 'C', '002', 5, 49.2, NULL, NULL, 1, 21, 20),
     (49, 48, 1, 'I', '2024-06-12 00:00:00', 2, '002001', 5, 1.2, 'C', '001', 18, 73.8, NULL, NULL, 1, 6, 5);
+
+-- a-pec_klist (the control list of a receipt, sp_KontrolenList_Priem over the warehouse items):
+-- receipt 49/20/1 of 20.6.2024 from supplier 000002, 30 kg of flour in 3 packages and 12 l of
+-- juice in 2, lot L-49.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis)
+VALUES (49, 20, 1, 'V', '2', '000002', '2024-06-20 00:00:00', 'Priem 49');
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
+SELECT d.DokrID, m.Rbr, 49, 'V', m.Art, m.Kolic, m.Paketi, 'L-49', 'A-01', '2025-06-20', 'D', 49
+FROM Dokr d JOIN (SELECT 1 AS Rbr, '001001' AS Art, 30 AS Kolic, 3 AS Paketi UNION ALL SELECT 2, '002001', 12, 2) m
+WHERE d.Sifra_oe = 49 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
