@@ -311,4 +311,57 @@ Public Class MenOdobTests
         Assert.Equal({"001001 L-49 3 30", "002001 L-49 2 12"}, Redovi)
         Assert.Contains("EXEC sp_KontrolenList_Priem @Sifra_OE=49, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
     End Sub
+    ''' <summary>The rows of the last report in the viewer (the named columns), then closes it.</summary>
+    Private Shared Function RedoviVoViewer(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().SingleOrDefault()
+        If Viewer Is Nothing Then Return RedoviNaPregled(Koloni)
+        Dim Redovi As String() = Viewer.Controls.OfType(Of DataGridView)().First().Rows.Cast(Of DataGridViewRow)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Broj(r.Cells(k).Value)))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub CrrICfrOdZacuvaniteDokumenti()
+        Dim Crr As String() = Nothing, Cfr As String() = Nothing
+        ' One screen under both codes: unit 49, 13.6.-31.7.2024. CRR: the 5 kg of flour returned
+        ' (25/1) against the 45 delivered; CFR: order 81/1 against invoice 24/1.
+        For Each Kod As String In {"a-crr-rpt", "a-cfr-rpt"}
+            Sql.VoEkran(Of WTrgP.Podg_CRR_CFR)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "49")
+                    Datum(p, "txtOd", New Date(2024, 6, 13))
+                    Datum(p, "txtDo", New Date(2024, 7, 31))
+                    Pritisni(p, "cmdPrikazi")
+                    If Kod = "a-crr-rpt" Then
+                        Crr = RedoviVoViewer("Sifra_Kup", "Sifra_Art", "Kolic", "Iznos", "Isporacano", "ProcPovrat")
+                    Else
+                        Cfr = RedoviVoViewer("Sifra_Pat", "Sifra_Kup", "Sifra_Art", "Naracano", "Isporacano", "CFR")
+                    End If
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"000001 001001 5 250 45 11.11"}, Crr)
+        Assert.Equal({"71 000001 001001 50 45 90", "71 000001 002001 20 20 100"}, Cfr)
+        Assert.Contains("EXEC sp_CRR_report @Sifra_Dok_Storno='13,33,106,25', @Sifra_OE_Storno=49, @Datum_Dok_Od='2024-06-13", Sql.Log())
+        Assert.Contains("EXEC sp_Naracano_Isporacano_CFR @TipNaracList='81,82,83', @TipDokList='1,6,24', @Sifra_OE_Fri=49", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub CrrKpiPoPatnici()
+        Dim Redovi As String() = Nothing
+        ' a-CRR_KPI: unit 49, 13.6.-31.7.2024: salesman 71's order 81/1 (70 ordered, 65 delivered)
+        ' and the 5 kg returned.
+        Sql.VoEkran(Of WTrgP.PodgCRRKPI)(Poraki, SqlStandIn.Meni("a-CRR_KPI"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "49")
+                Datum(p, "txtOd", New Date(2024, 6, 13))
+                Datum(p, "txtDo", New Date(2024, 7, 31))
+                Pritisni(p, "cmdPrikazi")
+                Redovi = RedoviVoViewer("Sifra_Pat", "BrNaracki", "Naracano", "Isporacano", "CFR", "Vrateno", "CRR")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"71 1 70 65 92.86 5 7.69"}, Redovi)
+        Assert.Contains("EXEC sp_CRR_Level_KPI @Sifra_Dok_Storno=NULL, @Sifra_Nar=NULL, @Sifra_OE_Storno=49", Sql.Log())
+    End Sub
 End Class

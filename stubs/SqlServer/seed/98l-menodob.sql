@@ -11,15 +11,15 @@ INSERT INTO PlanAzSta (Sifra_OE, ImePlan, Godina, PlanGodMes, Rbr, Sifra_Art, Me
     (49, 'PL49', 2024, 'M', 1, '001001', 3, 30, 1500, 0, 50),
     (49, 'PL49', 2024, 'M', 2, '002001', 2, 5, 375, 0, 75);
 
--- a-pregl_per_fitab: table 49, the income of account 7600 (credit balance of the period), posted
+-- a-pregl_per_fitab: table 49, the income of account 7649 (credit balance of the period), posted
 -- in unit 49 in journal 49: 100 in January and 500 in March 2024, 200 on 20 March 2023.
 INSERT INTO FiTabela VALUES (49, 'Prihodi 49', '', NULL, NULL);
 INSERT INTO FiStavki VALUES (49, 1, 'Prihodi', NULL, NULL, 'K', '+', NULL);
-INSERT INTO FiKonta (FiID, RbrFi, Kto_Anal, Egzaktno_Kto, TekPocVk, D_P_SD_SP, Znak) VALUES (49, 1, '7600', 'D', 'T', 'SP', '+');
+INSERT INTO FiKonta (FiID, RbrFi, Kto_Anal, Egzaktno_Kto, TekPocVk, D_P_SD_SP, Znak) VALUES (49, 1, '7649', 'D', 'T', 'SP', '+');
 INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, OdKade, Sts_Kniz, KolkuVrski, RbrNalog, Opis) VALUES
-    (49, 1, '2024-01-20', '2024-01-20', 49, '7600', 0, 100, 'S', 'N', 0, 1, 'Prihod'),
-    (49, 2, '2024-03-15', '2024-03-15', 49, '7600', 0, 500, 'S', 'N', 0, 1, 'Prihod'),
-    (49, 3, '2023-03-20', '2023-03-20', 49, '7600', 0, 200, 'S', 'N', 0, 1, 'Prihod');
+    (49, 1, '2024-01-20', '2024-01-20', 49, '7649', 0, 100, 'S', 'N', 0, 1, 'Prihod'),
+    (49, 2, '2024-03-15', '2024-03-15', 49, '7649', 0, 500, 'S', 'N', 0, 1, 'Prihod'),
+    (49, 3, '2023-03-20', '2023-03-20', 49, '7649', 0, 200, 'S', 'N', 0, 1, 'Prihod');
 
 -- Approvals of charges per document (a-stadokrodobr, MaskDokrOdobr / BazaDokrOdobr): the header is
 -- a Dokr row of a document type that is not a stock one (DaliMater N), Imadodatna Z; its lines by
@@ -83,3 +83,21 @@ INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, Lo
 SELECT d.DokrID, m.Rbr, 49, 'V', m.Art, m.Kolic, m.Paketi, 'L-49', 'A-01', '2025-06-20', 'D', 49
 FROM Dokr d JOIN (SELECT 1 AS Rbr, '001001' AS Art, 30 AS Kolic, 3 AS Paketi UNION ALL SELECT 2, '002001', 12, 2) m
 WHERE d.Sifra_oe = 49 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
+
+-- CRR and CFR (a-crr-rpt, a-cfr-rpt): in unit 49, salesman 71's order 81/1 of 1.7.2024 from client
+-- 000001 (50 kg of flour, 20 l of juice), delivered by invoice 24/1 of 2.7.2024 (45 kg and 20 l)
+-- and 5 kg of flour returned by 25/1 of 5.7.2024 at 50. (No TipDok rows: the reports take the
+-- types from their lists.)
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Sifra_Pat) VALUES (49, 81, 1, '000001', '2024-07-01 00:00:00', '71');
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena)
+SELECT n.NarID, m.Rbr, m.Art, m.Kolic, m.Cena FROM Naracki n
+JOIN (SELECT 1 AS Rbr, '001001' AS Art, 50 AS Kolic, 50 AS Cena UNION ALL SELECT 2, '002001', 20, 75) m
+WHERE n.Sifra_oe = 49 AND n.Sifra_nar = 81 AND n.Broj_nar = 1;
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Datum_dok, Sifra_OeNar, Sifra_Nar, Broj_Nar) VALUES
+    (49, 24, 1, 'I', '1', '000001', '71', '2024-07-02 00:00:00', '49', '81', '1'),
+    (49, 25, 1, 'V', '1', '000001', '71', '2024-07-05 00:00:00', NULL, NULL, NULL);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 49, d.Sifra_dok, 1, m.Rbr, d.Datum_dok, m.Art, '000001', d.VlIzl, m.Kolic, m.Cena, m.Cena, m.Cena, 40, 0, m.Tar, 0, 'N'
+FROM Dokr d JOIN (SELECT 24 AS Dok, 1 AS Rbr, '001001' AS Art, 45 AS Kolic, 50 AS Cena, '002' AS Tar
+                  UNION ALL SELECT 24, 2, '002001', 20, 75, '001' UNION ALL SELECT 25, 1, '001001', 5, 50, '002') m ON m.Dok = d.Sifra_dok
+WHERE d.Sifra_oe = 49 AND d.Broj_dok = 1 AND d.Sifra_dok IN (24, 25);
