@@ -364,4 +364,22 @@ Public Class MenOdobTests
         Assert.Equal({"71 1 70 65 92.86 5 7.69"}, Redovi)
         Assert.Contains("EXEC sp_CRR_Level_KPI @Sifra_Dok_Storno=NULL, @Sifra_Nar=NULL, @Sifra_OE_Storno=49", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ProdazbaPoKomercijalistiIBrendovi()
+        Dim Redovi As String() = Nothing
+        ' a-stt_pokomerc: unit 49, 13.6.-31.7.2024: salesman 71's invoice 24/1 by brand (flour in
+        ' brand 1, juice in brand 2).
+        Sql.VoEkran(Of WTrgP.PodgSTTKomercReg)(Poraki, SqlStandIn.Meni("a-stt_pokomerc"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "49")
+                Datum(p, "txtOd", New Date(2024, 6, 13))
+                Datum(p, "txtDo", New Date(2024, 7, 31))
+                Pritisni(p, "cmdPrikazi")
+                Redovi = RedoviVoViewer("Sifra_Pat", "Sifra_Brand", "Kolic", "Vrednost")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"71 1 45 2250", "71 2 20 1500"}, Redovi)
+        Assert.Contains("EXEC sp_STT_Komercijalisti_Brendovi @PrikaziSto='K', @PoArtHier='N'", Sql.Log())
+        Assert.Contains("@Sifra_OE=49, @KoiOE=NULL", Sql.Log())
+    End Sub
 End Class

@@ -1,0 +1,24 @@
+-- Stand-in for SQL Server: procedure sp_STT_Komercijalisti_Brendovi (IzvKomerc.STTPoKomercReg,
+-- a-stt_pokomerc; sales to trade by salesman and brand): the outgoing items (Stavr VlIzl I) of unit
+-- @Sifra_OE or the units @KoiOE, in the date range, of the checked types @TipDokProd, salesman
+-- (the document's Sifra_Pat), article range, client range, group, subgroup and brand; one row a
+-- salesman and brand with the quantity, the value and the month's estimate (value / @Denovi working
+-- days so far x @VkDenovi working days of the month).
+SELECT d.Sifra_Pat, p.ImePat, a.sifra_drg AS Sifra_Brand, b.Ime AS ImeBrand,
+       SUM(s.Kolic) AS Kolic, ROUND(SUM(s.Kolic * s.Cena), 2) AS Vrednost,
+       ROUND(CASE WHEN IFNULL(@Denovi, 0) > 0 THEN SUM(s.Kolic * s.Cena) * @VkDenovi / @Denovi ELSE SUM(s.Kolic * s.Cena) END, 2) AS Procena
+FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID
+LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art LEFT JOIN Podgrupi g ON g.Sifra_Podg = a.sifra_podg
+LEFT JOIN DrgPodel b ON b.Sifra_Drg = a.sifra_drg LEFT JOIN Patnici p ON CAST(p.Sifra_Pat AS TEXT) = d.Sifra_Pat
+WHERE s.VlIzl = 'I'
+  AND (@Sifra_OE IS NULL OR s.Sifra_OE = @Sifra_OE)
+  AND (@KoiOE IS NULL OR ',' || REPLACE(REPLACE(@KoiOE, ' ', ''), '''', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+  AND (@TipDokProd IS NULL OR ',' || REPLACE(REPLACE(@TipDokProd, ' ', ''), '''', '') || ',' LIKE '%,' || s.Sifra_Dok || ',%')
+  AND (@Datum_Od IS NULL OR date(s.Datum_Dok) >= date(@Datum_Od)) AND (@Datum_Do IS NULL OR date(s.Datum_Dok) <= date(@Datum_Do))
+  AND (@Sifra_Pat IS NULL OR d.Sifra_Pat = CAST(@Sifra_Pat AS TEXT))
+  AND (@Sifra_Art_Od IS NULL OR s.Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do IS NULL OR s.Sifra_Art <= @Sifra_Art_Do)
+  AND (@Sifra_Kup_Od IS NULL OR s.Sifra_Kup >= @Sifra_Kup_Od) AND (@Sifra_Kup_Do IS NULL OR s.Sifra_Kup <= @Sifra_Kup_Do)
+  AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR a.sifra_podg = @Sifra_Podg)
+  AND (@Sifra_Brand IS NULL OR a.sifra_drg = @Sifra_Brand)
+GROUP BY d.Sifra_Pat, p.ImePat, a.sifra_drg, b.Ime
+ORDER BY d.Sifra_Pat, a.sifra_drg;
