@@ -1,0 +1,180 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The finance reports of issues 20/23 from their menu codes against the SQL Server stand-in (seed
+''' 30-finansii.sql and 98i-finizv.sql): filters typed as a user does, Prikazi pressed, the rows of
+''' the report window read, and one harmless mistake per job answered by the program's own message.
+''' </summary>
+<Collection("WTrgP")>
+Public Class FinIzvTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    Private Sub VoProgram(ByVal Akcija As Action(Of WTrgP.mdiPrv), ParamArray Da() As String)
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Odgovoreni As New HashSet(Of Form)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not TypeOf x Is WTrgP.mdiPrv AndAlso Not Odgovoreni.Contains(x)).ToList()
+                                Odgovoreni.Add(f)
+                                Dim Tekst As String = SqlStandIn.TekstNaPoraka(f) & vbLf & String.Join(vbLf, Kontroli(f).Select(Function(c) c.Text))
+                                Poraki.Add(Tekst)
+                                f.DialogResult = If(Da.Any(Function(d) Tekst.Contains(d)), DialogResult.Yes, DialogResult.No)
+                            Next
+                        End Sub
+                    Odgovor.Start()
+                    Akcija(g)
+                    ' The screens close while their questions are still answered (Yes: leave the entry).
+                    Da = Da.Concat({"Ponisti vns"}).ToArray()
+                    For Each f As Form In g.MdiChildren
+                        f.Close()
+                        Application.DoEvents()
+                    Next
+                End Using
+            End Sub))
+    End Sub
+
+    Private Shared Function Kontroli(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Kontroli(x)))
+    End Function
+
+    ''' <summary>Opens a menu code as the menu does; returns its screen.</summary>
+    Private Shared Function Otvori(Of T As Form)(ByVal g As WTrgP.mdiPrv, ByVal Kod As String) As T
+        SqlStandIn.Meni(Kod)()
+        Application.DoEvents()
+        Return g.MdiChildren.OfType(Of T)().Last()
+    End Function
+
+    ''' <summary>Types Vrednost (Nothing: leaves the text) into the field and leaves it with Tab.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Pole As String, ByVal Vrednost As String)
+        Dim c As Control = SqlStandIn.Kontrola(Ekran, Pole)
+        c.Focus()
+        If Vrednost IsNot Nothing Then c.Text = Vrednost
+        Ekran.SelectNextControl(c, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>In a grid the current cell's editor takes each value (Nothing: as it is) and Enter moves on.</summary>
+    Private Shared Sub Kelii(ByVal Ekran As Form, ParamArray Vrednosti() As String)
+        For Each v As String In Vrednosti
+            Dim c As Control = Ekran.ActiveControl
+            If v IsNot Nothing Then c.Text = v
+            GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {New KeyEventArgs(Keys.Enter)})
+            Application.DoEvents()
+        Next
+    End Sub
+
+    Private Shared Sub Kopce(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Grid(ByVal Ekran As Form, ByVal Ime As String) As WTrgP.NasLstEd
+        Return CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.NasLstEd)
+    End Function
+
+    ''' <summary>The rows the newest report window shows in its viewer, cells joined by "|"; the window is closed.</summary>
+    Private Shared Function Izvestaj() As List(Of String)
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Tabela As DataGridView = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().Single()
+        Dim Redovi As List(Of String) = Tabela.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value)))).ToList()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+
+    ''' <summary>Opens the menu code, runs Filter on its screen, presses Prikazi and returns the report's rows.</summary>
+    Private Function Izvestaj(Of T As Form)(ByVal Kod As String, ByVal Filter As Action(Of T)) As List(Of String)
+        Dim Redovi As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p As T = Otvori(Of T)(g, Kod)
+                      If Filter IsNot Nothing Then Filter(p)
+                      Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub NeplateniDokumentiPoStarost()
+        ' The supplier's D-46 of 004601 is open 372 and due on 27.6., more than the 60 days of the scale.
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgSpecNenplPob)("a-nepl_fakt", Nothing)
+        Assert.Contains("004601|Partner 46|372|0|0|372", Redovi)
+        Assert.Contains("EXEC sp_SpecPob @Sifra_Za='2'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KnigaNaVlezniFakturi()
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKnigaFakt)("a-knfakt", Nothing)
+        Assert.Contains(Redovi, Function(r) r.StartsWith("46|802|Faktura od dobavuvac|1|D-46|") AndAlso r.EndsWith("|004601|Partner 46|2200|472|400|72|0|40|1"))
+        Assert.DoesNotContain(Redovi, Function(r) r.Contains("|F-4601|"))
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaProtivGlavnaKniga()
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKnigaFakt)("a-komp_anfin_gk",
+            Sub(p)
+                ' The mistake: no account.
+                Kopce(p, "cmdPrikazi")
+                Vnesi(p, "txtKto", "1200")
+            End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn kto"))
+        ' Journal 10/1: F-100 (1180) and its payment (500) on 1200, the ledger holds the invoice only.
+        Assert.Contains("10|1|1200|680|1180|-500", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub SporedbaMaterijalnoFinansisko()
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgSporMatFin)("a-spor_matfin", Nothing)
+        Assert.Contains(Redovi, Function(r) r.StartsWith("1|102|1|") AndAlso r.EndsWith("|000001|4750.0000|0|4750"))
+    End Sub
+
+    <Fact>
+    Public Sub AnalizaZaKompenzacija()
+        ' 004601 owes 780 as buyer and is owed 372 as supplier: 372 can be offset.
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgZaKompenz)("a-anal_komp", Nothing)
+        Assert.Contains("004601|Partner 46|780|372|372", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub AnalizaNaKompenzacii()
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgAnalKompenz)("a-komp_anal", Nothing)
+        Assert.Contains("4601|06/20/2026 00:00:00|004601|Partner 46|Kompenzacija 46|100|100", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub NaplataNaFakturi()
+        ' F-4601: 1180, of it 300 paid and 100 compensated.
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKnigaFaktNapl)("a-napl", Nothing)
+        Assert.Contains("004601|Partner 46|46|801|Faktura kon kupuvac|1|F-4601|06/10/2026 00:00:00|2026-07-10|1180|400|780", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaPoKonta()
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgSpecPoKonta)("a-speckta", Nothing)
+        Assert.Contains("1200|004601|Partner 46|1180|300|880", Redovi)
+        Assert.Contains("2200|004601|Partner 46|0|472|-472", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub OtvoreniStavkiNaDobavuvaci()
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgSpecOtvSta)("a-dob",
+            Sub(p)
+                ' The mistake: a top-N list longer than the program takes.
+                Vnesi(p, "txtTopN", "40000") : Kopce(p, "cmdPrikazi")
+                Vnesi(p, "txtTopN", "")
+            End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Vn1do30000"))
+        Assert.Contains(Redovi, Function(r) r.StartsWith("004601|Partner 46|46|802|Faktura od dobavuvac|1|D-46|") AndAlso r.Contains("|2200|0|472|100|-372|"))
+    End Sub
+
+End Class
