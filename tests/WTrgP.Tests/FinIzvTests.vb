@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -175,6 +176,26 @@ Public Class FinIzvTests
             End Sub)
         Assert.Contains(Poraki, Function(p) p.Contains("Vn1do30000"))
         Assert.Contains(Redovi, Function(r) r.StartsWith("004601|Partner 46|46|802|Faktura od dobavuvac|1|D-46|") AndAlso r.Contains("|2200|0|472|100|-372|"))
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaZaNaplata()
+        ' In grid view (sp_SpecifikacijaNaKomintenti.xml), client 004601 only: owes 780, is owed 372.
+        Dim Redovi As String() = Nothing
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgSpecKomNaplata = Otvori(Of WTrgP.PodgSpecKomNaplata)(g, "a-speckom_zanaplata")
+                      Vnesi(p, "txtSifraOd", "004601") : Vnesi(p, "txtSifraDo", "004601")
+                      CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                      Kopce(p, "cmdPrikazi")
+                      Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                      Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                      Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                          Where(Function(r) Not IsDBNull(r("Sifra_Kup"))).
+                          Select(Function(r) String.Join("|", {"Sifra_Kup", "ImeKup", "Pobaruvanja", "Obvrski", "ZaNaplata"}.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                      Izv.Close()
+                  End Sub)
+        Assert.Equal({"004601|Partner 46|780|372|408"}, Redovi)
+        Assert.Contains("@Sifra_Kup_Od='004601', @Sifra_Kup_Do='004601'", Sql.Log())
     End Sub
 
 End Class
