@@ -198,4 +198,35 @@ Public Class FinIzvTests
         Assert.Contains("@Sifra_Kup_Od='004601', @Sifra_Kup_Do='004601'", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub KursnaListaSeZacuvuvaIOtvora()
+        Dim Redovi As New List(Of String)
+        VoProgram(Sub(g)
+                      Dim m As WTrgP.MaskKrsVaznost = Otvori(Of WTrgP.MaskKrsVaznost)(g, "a-krsvaznost")
+                      Datum(m, "txtdatum", New Date(2026, 6, 20))
+                      Dim l As WTrgP.NasLstEd = Grid(m, "lstKrsVaznost")
+                      l.OdiNaRedicaKolona(1, "val")
+                      ' EUR: selling, buying, middle and market rate.
+                      Kelii(m, "978", "61.7", "61.3", "61.5", "61.6")
+                      Kopce(m, "cmdPotv")
+                      ' The list of 20.6. reopened.
+                      Datum(m, "txtdatum", New Date(2026, 6, 20))
+                      For r As Integer = 1 To l.BrojNaRedici
+                          If l.Pole("val", r) <> "" Then Redovi.Add(String.Join("|", {"val", "imeval", "prod", "kup", "sred", "paz"}.Select(Function(k) l.Pole(k, r))))
+                      Next
+                  End Sub, "Dali moze")
+        Assert.Equal({"978|EUR|61.7000|61.3000|61.5000|61.6000"}, Redovi)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_BrisiKrsVaznost @Datum='2026-06-20", Log)
+        Assert.Contains("EXEC sp_ZacuvajKrsVaznost @Datum='2026-06-20 00:00:00.000', @SImeVal='978', @KursKupoven=61.3, @KursProdazen=61.7, @KursSreden=61.5, @KursPazaren=61.6", Log)
+    End Sub
+
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal Den As Date)
+        Dim Pole As Object = SqlStandIn.Kontrola(Ekran, Ime)
+        CType(Pole, Control).Focus()
+        Pole.Value = Den
+        Ekran.SelectNextControl(CType(Pole, Control), True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
 End Class
