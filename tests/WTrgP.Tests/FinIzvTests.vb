@@ -229,4 +229,25 @@ Public Class FinIzvTests
         Application.DoEvents()
     End Sub
 
+    <Fact>
+    Public Sub TrgovskaKnigaSeZacuvuvaIOtvora()
+        Dim Opis As String = "", Prod As String = "", Nab As String = ""
+        VoProgram(Sub(g)
+                      Dim m As WTrgP.MaskKnigaTrg = Otvori(Of WTrgP.MaskKnigaTrg)(g, "a-knigatrg")
+                      Vnesi(m, "txtInterenBr", "4601")
+                      Vnesi(m, "txtBroj", "TK-46") : Vnesi(m, "txtOpis", "Popis 46")
+                      Vnesi(m, "txtProdVred", "1000") : Vnesi(m, "txtNabVred", "800")
+                      ' The mistake: the entry saved without its unit.
+                      Vnesi(m, "txtSifraOE", "") : Kopce(m, "cmdPotv")
+                      Vnesi(m, "txtSifraOE", "1") : Kopce(m, "cmdPotv")
+                      ' Entry 4601 reopened.
+                      Vnesi(m, "txtInterenBr", "4601")
+                      Opis = SqlStandIn.Kontrola(m, "txtOpis").Text : Prod = SqlStandIn.Kontrola(m, "txtProdVred").Text : Nab = SqlStandIn.Kontrola(m, "txtNabVred").Text
+                  End Sub, "Dali moze")
+        Assert.Contains(Poraki, Function(p) p.Contains("SAMO ZA Org.ed. 1"))
+        Assert.Equal("Popis 46|1000.00|800.00", Opis & "|" & Prod & "|" & Nab)
+        Assert.Contains("EXEC SP_ZacuvajKnigaTrg @InterenBr=4601, @Datum_Dok='2026-12-15 00:00:00.000'".Replace("2026-12-15", Date.Today.ToString("yyyy-MM-dd")), Sql.Log())
+        Assert.Contains("@Broj='TK-46', @Opis='Popis 46', @ProdVredn=1000, @VkalkDan=0, @ObvrskaDan=0, @VrednProd=0, @Sifra_OE=1, @NabVred=800", Sql.Log())
+    End Sub
+
 End Class
