@@ -250,4 +250,18 @@ Public Class FinIzvTests
         Assert.Contains("@Broj='TK-46', @Opis='Popis 46', @ProdVredn=1000, @VkalkDan=0, @ObvrskaDan=0, @VrednProd=0, @Sifra_OE=1, @NabVred=800", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub KarticaNaOrganizacionaEdinica()
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKartOrgEd)("a-kart_orged",
+            Sub(p)
+                ' The mistake: no unit.
+                Kopce(p, "cmdPrikazi")
+                Vnesi(p, "txtOrgEd", "1")
+            End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
+        Assert.Contains("1|801|Faktura kon kupuvac|1|F-100|12/01/2026 00:00:00|000001|Kupuvac|1200|1180|0|0|0|0", Redovi)
+        Assert.Contains("1|803|Uplata od kupuvac|1||12/05/2026 00:00:00|000001|Kupuvac|1200|0|500|0|0|0", Redovi)
+        Assert.DoesNotContain(Redovi, Function(r) r.Contains("F-4601"))
+    End Sub
+
 End Class
