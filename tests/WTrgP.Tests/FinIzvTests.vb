@@ -264,4 +264,21 @@ Public Class FinIzvTests
         Assert.DoesNotContain(Redovi, Function(r) r.Contains("F-4601"))
     End Sub
 
+    <Fact>
+    Public Sub OcekuvanaRealizacija()
+        ' F-4601 (780 open) falls due on 10.7.
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgOcekRealiz)("a-ocek_realiz",
+            Sub(p)
+                Vnesi(p, "txtKniga", "1")
+                ' The mistake: a period longer than 20 days, not confirmed.
+                Datum(p, "txtOd", New Date(2026, 6, 1)) : Datum(p, "txtDo", New Date(2026, 7, 15))
+                Kopce(p, "cmdPrikazi")
+                Datum(p, "txtOd", New Date(2026, 7, 1))
+            End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Pov Od20"))
+        Assert.Equal({"004601|Partner 46|46|801|1|F-4601|06/10/2026 00:00:00|2026-07-10|780"}, Redovi)
+        ' The unconfirmed run sent nothing.
+        Assert.Equal(1, Sql.Log().Split({"EXEC sp_OcekuvRealizPoKomint"}, StringSplitOptions.None).Length - 1)
+    End Sub
+
 End Class
