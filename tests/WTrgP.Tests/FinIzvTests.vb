@@ -281,4 +281,18 @@ Public Class FinIzvTests
         Assert.Equal(1, Sql.Log().Split({"EXEC sp_OcekuvRealizPoKomint"}, StringSplitOptions.None).Length - 1)
     End Sub
 
+    <Fact>
+    Public Sub DnevenFinansiskiIzvestaj()
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKnigaFakt)("a-dfi",
+            Sub(p)
+                ' The mistake: no unit.
+                Kopce(p, "cmdPrikazi")
+                Vnesi(p, "txtOrgEd", "1")
+            End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
+        ' Unit 1's documents by day and type, under the unit's name and place.
+        Assert.Contains("2026-12-01|102|Priem vo maloprodazba|1|4750|0|4750|Centrala|Skopje|", Redovi)
+        Assert.Contains("EXEC sp_Kniga_FiskIzv @Sifra_OE=1, @Koi_OE=NULL", Sql.Log())
+    End Sub
+
 End Class
