@@ -1,0 +1,204 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Production norms, milk purchase and packaging records (issue 22) against the SQL Server
+''' stand-in (seed/98d-normativi.sql): purchase price lists of milk, shifts, and the reports that
+''' compute from stored data.
+''' </summary>
+<Collection("WTrgP")>
+Public Class NormativiTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Sets a date field as a user does: it takes the focus, gets the date, and is left.</summary>
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Ime As String, ByVal Datum As Date)
+        Dim Pole = CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.DatumTextBox)
+        Pole.Focus()
+        Pole.Value = Datum
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>The rows of an item grid as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ''' <summary>Types one grid row cell by cell as a user does, then moves back to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>Clicks a button as a user does: the button takes the focus first.</summary>
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Ime As String)
+        Dim Kopce As Button = CType(SqlStandIn.Kontrola(Ekran, Ime), Button)
+        Kopce.Focus()
+        Application.DoEvents()
+        Kopce.PerformClick()
+    End Sub
+
+    ''' <summary>The rows of the report grid that a report button opened ("col1|col2|..." where Kluc is not empty); the window is closed.</summary>
+    Private Shared Function Tabela(ByVal Kluc As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Rez = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+            Where(Function(r) Not IsDBNull(r(Kluc))).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+        Izv.Close()
+        Return Rez
+    End Function
+
+    <Fact>
+    Public Sub SmenaSeZacuvuvaIPovtornoOtvora()
+        Dim Predlog As String = "", Ime As String = ""
+        Sql.VoEkran(Of WTrgP.MaskSmeni)(Poraki, SqlStandIn.Meni("a-smeni"),
+            Sub(m)
+                ' Shifts 1 and 2 are seeded: the screen proposes 3. Without a name: the program's message.
+                Predlog = SqlStandIn.Kontrola(m, "txtSifra_Smeni").Text
+                Vnesi(m, "txtSifra_Smeni", "3")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtIme_Smeni", "Nokna smena")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Smeni", "3")
+                Ime = SqlStandIn.Kontrola(m, "txtIme_Smeni").Text
+            End Sub)
+        Assert.Equal("3", Predlog)
+        Assert.Contains("Nevnespole", Assert.Single(Poraki))
+        Assert.Equal("Nokna smena", Ime)
+        Assert.Contains("EXEC SP_ZacuvajSmeni @Sifra_Smena='3', @Ime_Smena='Nokna smena'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub CenovnikZaOtkupSeZacuvuvaIPovtornoOtvora()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Dim Polinja As String() = {"txtMaslenost", "txtCena", "txtProteini", "txtCena2"}
+        Dim Koloni As String() = {"maslenost", "cena", "proteini", "cena2"}
+        Sql.VoEkran(Of WTrgP.MaskCenovnikOtkup)(Poraki, SqlStandIn.Meni("a-cenovnikotkup"),
+            Sub(m)
+                ' A new list of raw milk 004001 from 15.01.2027: fat 3.6 at 31, 4.2 at 35 with protein 3.2 at 2.5.
+                VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 15))
+                Vnesi(m, "txtSifra_Art", "004001")
+                Pred = Redovi(m, "lstCenOtkup", Koloni)
+                VnesiRed(m, "lstCenOtkup", 1, Koloni, Polinja, {"3.6", "31", "0", "0"})
+                VnesiRed(m, "lstCenOtkup", 2, Koloni, Polinja, {"4.2", "35", "3.2", "2.5"})
+                Klikni(m, "cmdPotv")
+                VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 15))
+                Vnesi(m, "txtSifra_Art", "004001")
+                Posle = Redovi(m, "lstCenOtkup", Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Pred)
+        Assert.Equal({"3.6000|31.0000|0.0000|0.0000", "4.2000|35.0000|3.2000|2.5000"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajCenovnikOtkup @Sifra_Art='004001', @Vazi_Od='2027-01-15 00:00:00.000', @Vrednost1=4.2, @Cena2=2.5, @Vrednost2=3.2, @Cena=35", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PregledNaCenovnikZaOtkupNaDatum()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgCenovnikOtkup)(Poraki, SqlStandIn.Meni("a-preglcenovnikotkup"),
+            Sub(p)
+                ' On 20.12.2026 the list of 01.12.2026 is in force for raw milk 004001.
+                CType(SqlStandIn.Kontrola(p, "txtVazi_Od"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 20)
+                Vnesi(p, "txtSifra_Art", "004001")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Sifra_Art", "Vrednost1", "Cena", "Vrednost2", "Cena2")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"004001|3.5000|30.0000|3.0000|2.0000", "004001|4.0000|33.0000|0.0000|0.0000"}, Redovi)
+        Assert.Contains("EXEC sp_PreglCenovnikOtkup @Vazi_Od='2026-12-20 00:00:00.000', @Sifra_Art='004001'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PregledNaMerenjaNaMaslenost()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOtkup)(Poraki, SqlStandIn.Meni("a-pregl-merenja_za_art"),
+            Sub(p)
+                ' Supplier 000980 in October 2025: the fat and protein of its two measurements.
+                Vnesi(p, "txtSifra_Kup", "000980")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Kup", "ImeKup", "Sifra_Art", "Vrednost", "Proteini")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Kooperant Petrov|004001|3.9000|3.3000", "Kooperant Petrov|004001|4.1000|3.4000"}, Redovi)
+        Assert.Contains("EXEC sp_PreglMaslenost @Sifra_Kup='000980'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PregledNaOtkupNaMleko()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOtkup)(Poraki, SqlStandIn.Meni("a-pregmlek"),
+            Sub(p)
+                ' Supplier 000980 in October 2025: its two intake receipts with the fat measured that day.
+                Vnesi(p, "txtSifra_Kup", "000980")
+                Vnesi(p, "txtSifra_KupDo", "000980")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Kup", "Broj_dok", "Kolic", "Mast", "Cena", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"980|120.0000|3.9000|31.0000|3720", "981|80.0000|4.1000|31.0000|2480"}, Redovi)
+        Assert.Contains("EXEC sp_DajDokZaDokrVoDetalni @Sifra_Kup_Od='000980', @Sifra_Kup_Do='000980'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PresmetkaNaOtkupotPoZbirnaBeleska()
+        Dim Redovi As String() = Nothing, PredBroj As Integer = -1
+        Sql.VoEkran(Of WTrgP.PodgPecDok3Param)(Poraki, SqlStandIn.Meni("a-pec_presm_otkup"),
+            Sub(p)
+                ' Type 2, note 980, without the unit: the program's message, no report.
+                Vnesi(p, "txtTipDok", "2")
+                Vnesi(p, "txtBrDokOd", "980")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                PredBroj = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Count()
+                ' Unit 301: the two intake receipts the note was made of.
+                Vnesi(p, "txtOrgEd", "301")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Kup", "Broj_dok", "Kolic", "Mast", "Iznos", "Nadomestok", "ZaIsplata")
+            End Sub)
+        Assert.Equal(0, PredBroj)
+        Assert.Single(Poraki)
+        Assert.Equal({"980|120.0000|3.9000|3720|186|3906", "981|80.0000|4.1000|2480|124|2604"}, Redovi)
+        Assert.Contains("EXEC sp_PresmOtkup @Sifra_OE=301, @Sifra_Dok=2, @Broj_Dok=980", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub OtkupnaBeleskaNaDobavuvacot()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOtkBeleska)(Poraki, SqlStandIn.Meni("a-otkbeleska"),
+            Sub(p)
+                ' Unit 301 and type 2 are proposed; supplier 000980, 13.10 to 31.10.2025.
+                Vnesi(p, "txtSifra_Kup", "000980")
+                Vnesi(p, "txtSifra_KupDo", "000980")
+                CType(SqlStandIn.Kontrola(p, "txtDatDokOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDatDokDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                ' Without the article: the program's message, no report; then raw milk 004001.
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtSifra_Art", "004001")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Kup", "Broj_dok", "Kolic", "Mast", "Cena", "Iznos", "Nadomestok", "ZaIsplata")
+            End Sub)
+        Assert.Contains("Vnesete ARTIKAL!", Assert.Single(Poraki))
+        Assert.Equal({"980|200.0000|4.1|31.0000|6200|310|6510"}, Redovi)
+        Assert.Contains("EXEC sp_PreglOtkBeleska @Sifra_Oe=301, @Sifra_Dok=2, @Sifra_KupOd='000980'", Sql.Log())
+    End Sub
+End Class
