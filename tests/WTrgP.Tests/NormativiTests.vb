@@ -201,4 +201,124 @@ Public Class NormativiTests
         Assert.Equal({"980|200.0000|4.1|31.0000|6200|310|6510"}, Redovi)
         Assert.Contains("EXEC sp_PreglOtkBeleska @Sifra_Oe=301, @Sifra_Dok=2, @Sifra_KupOd='000980'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub NormativVoGrupaOrgEdSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String() = Nothing, ZaKolku As String = ""
+        Dim Polinja As String() = {"txtSifSur", "txtKolicina", "txtReden"}
+        Sql.VoEkran(Of WTrgP.MaskGSostav)(Poraki, SqlStandIn.Meni("a-gsostav"),
+            Sub(m)
+                ' PL does not sell by norms: the program's message, the field is cleared; then the cafes KAF980.
+                Vnesi(m, "txtSifGrOrg", "PL")
+                Vnesi(m, "txtSifGrOrg", "KAF980")
+                ' Juice 002001 for 10: 0.5 sugar 001002.
+                Vnesi(m, "txtSifArt", "002001")
+                Vnesi(m, "txtZa_Kolku", "10")
+                VnesiRed(m, "lstGSostav", 1, {"sur", "kol", "rbr"}, Polinja, {"001002", "0.5", "1"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifGrOrg", "KAF980")
+                Vnesi(m, "txtSifArt", "002001")
+                ZaKolku = SqlStandIn.Kontrola(m, "txtZa_Kolku").Text
+                Posle = Redovi(m, "lstGSostav", "sur", "imesur", "kol", "rbr")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal("10.0000", ZaKolku)
+        Assert.Equal({"001002|Secer kristal 1kg|0.5000|1"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajGSostav @Sif_GrOrg='KAF980', @Sifra_Art='002001', @Sifra_sur='001002', @Reden=1, @Kolicina=0.5, @Za_Kolku=10", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub MagaciniNaSuroviniZaOrgEdSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Posle As String() = Nothing
+        Dim Polinja As String() = {"txtSifOESur", "txtReden"}
+        Sql.VoEkran(Of WTrgP.MaskGotSurOrg)(Poraki, SqlStandIn.Meni("a-gotovsurovorg"),
+            Sub(m)
+                ' The cafe 980 takes its materials from the bar store 981, then from unit 1.
+                Vnesi(m, "txtSifOEGot", "980")
+                VnesiRed(m, "lstGotSurOrg", 1, {"sur", "rbr"}, Polinja, {"981", "1"})
+                ' Unit 1 with the same order 1: the program's message, nothing saved; then order 2.
+                VnesiRed(m, "lstGotSurOrg", 2, {"sur", "rbr"}, Polinja, {"1", "1"})
+                Klikni(m, "cmdPotv")
+                VnesiRed(m, "lstGotSurOrg", 2, {"sur", "rbr"}, Polinja, {"1", "2"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifOEGot", "980")
+                Posle = Redovi(m, "lstGotSurOrg", "sur", "imesur", "rbr")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"981|Sank magacin|1", "1|Centrala|2"}, Posle)
+        Assert.Contains("EXEC SP_ZacuvajGotSurOrg @Sifra_OE_Got='980', @Sifra_OE_Sur='1', @Reden=2", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PregledNaNormativiPoGrupaOrgEd()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPrSostav)(Poraki, SqlStandIn.Meni("a-pregl_norm_gorged"),
+            Sub(p)
+                ' The cafes KAF980 with prices but without the unit of the prices: the program's message.
+                Vnesi(p, "txtGOrgEd", "KAF980")
+                CType(SqlStandIn.Kontrola(p, "chPrikCeni"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                ' Without prices: bread 003001's norm.
+                CType(SqlStandIn.Kontrola(p, "chPrikCeni"), CheckBox).Checked = False
+                Vnesi(p, "txtArtOd", "003001")
+                Vnesi(p, "txtArtDo", "003001")
+                Vnesi(p, "txtGOrgEd", "KAF980")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Sur", "Sif_GrOrg", "Sifra_Art", "Za_Kolku", "Sifra_Sur", "ImeSur", "Kolicina")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"KAF980|003001|1.0000|001001|Brasno T-400 1kg|0.4000", "KAF980|003001|1.0000|001002|Secer kristal 1kg|0.0200"}, Redovi)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_PregledGSostav") AndAlso l.Contains("@Sifra_Art_Od='003001'") AndAlso l.Contains("@Sif_GrOrg='KAF980'")))
+    End Sub
+    <Fact>
+    Public Sub ArtikliBezNormativVoGrupata()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgArtGrOrg)(Poraki, SqlStandIn.Meni("a-art_beznorm"),
+            Sub(p)
+                ' Without the group: the program's message, no report; then the cafes KAF980.
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtGOrgEd", "KAF980")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Sifra_Art", "ImeArt", "Cena")
+            End Sub)
+        Assert.Single(Poraki)
+        ' The bread has its norm; the espresso, sold at 60, has none.
+        Assert.Equal({"009801|Espreso|60.0000"}, Redovi)
+        Assert.Contains("EXEC sp_Art_GrupaOrgCen_BezNorm @Gr_Org='KAF980'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub NerasknizeniStavkiNaKafeanata()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgNeraskStavki)(Poraki, SqlStandIn.Meni("a-nerask_stavki"),
+            Sub(p)
+                ' The cafe 980 in October 2025: of its invoice only the espresso has no norm.
+                Vnesi(p, "txtOrgEd", "980")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Broj_Dok", "Sifra_Art", "Kolic", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"980|009801|20.0000|1200"}, Redovi)
+        Assert.Contains("EXEC sp_NerasknizeniStavki @Sifra_OE=980", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub KontrolaNaArtikliteNaKafeanata()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAktivnosti)(Poraki, SqlStandIn.Meni("a-kontr_art_kaf"),
+            Sub(p)
+                ' Priced articles without a norm; without the unit (unit 1 is proposed): the program's
+                ' message, then the cafe 980.
+                CType(SqlStandIn.Kontrola(p, "lstPrikazi"), CheckedListBox).SetItemChecked(0, True)
+                Vnesi(p, "txtOrgEd", "")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtOrgEd", "980")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "KojaAnom", "Sif_GrOrg", "Sifra_Art", "ImeArt")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"1|KAF980|009801|Espreso"}, Redovi)
+        Assert.Contains("EXEC sp_Izv_Art_Anomalii @Sifra_Oe=980, @KoiAnom='1'", Sql.Log())
+    End Sub
 End Class

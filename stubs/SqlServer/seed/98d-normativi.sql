@@ -24,3 +24,29 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '004001', d.Sifra_Kup, 'V',
     CASE d.Broj_dok WHEN 980 THEN CASE d.Sifra_dok WHEN 2 THEN 200 ELSE 120 END ELSE 80 END, 31, 31, 31, 31, 5, '002', 0, 'N'
 FROM Dokr d WHERE d.Sifra_oe = 301 AND d.Broj_dok IN (980, 981);
+
+-- Catering norms (a-gsostav, a-gotovsurovorg, a-pregl_norm_gorged): the group of units KAF980
+-- (cafes, GotovPro: its units sell by norms) holds the cafe 980, whose materials come from the bar
+-- store 981. The norm of bread 003001 in KAF980: 0.4 flour 001001 and 0.02 sugar 001002 for 1.
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, GotovPro) VALUES ('KAF980', 'Kafeani', 'D', 'D');
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (980, 'Kafe bar Centar', 'M', 'M', 'D', 'N', 'Skopje'), (981, 'Sank magacin', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('KAF980', 980);
+CREATE TABLE GSostav (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Sur NVARCHAR(20) COLLATE NOCASE,
+    Reden INT DEFAULT 0, Kolicina DECIMAL(18,4) DEFAULT 0, Za_Kolku DECIMAL(18,4) DEFAULT 1);
+INSERT INTO GSostav VALUES ('KAF980', '003001', '001001', 1, 0.4, 1), ('KAF980', '003001', '001002', 2, 0.02, 1);
+CREATE TABLE GotovSurovOrg (Sifra_OE_Got INT, Sifra_OE_Sur INT, Reden INT DEFAULT 0);
+-- Espresso 009801, made of ground coffee 009802, is sold in the cafes at 60 (CenGrOrg) and has no
+-- norm there yet (a-art_beznorm); the bread 003001 is sold there at 40.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, MKProiz, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('009801', 'Espreso', 'kom', '002', '000001', 'M', 'G', 'D', 'N', 1, 0, 0, 60, 60, 60, 60),
+    ('009802', 'Kafe mleeno', 'kg', '002', '000001', 'M', 'S', 'D', 'D', 1, 900, 900, 900, 900, 900, 900);
+INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('003001', 'KAF980', 40, 'D', 0, ''), ('009801', 'KAF980', 60, 'D', 0, '');
+-- The cafe's invoice 980/10/980 of 15.10.2025: 10 bread 003001 at 40 and 20 espresso 009801 at 60
+-- (a-nerask_stavki: the espresso has no norm, so its item cannot be broken down into materials).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (980, 10, 980, 'I', '1', 10, 0, '2025-10-15', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 1 AS RBr, '003001' AS Art, 10 AS Kolic, 40 AS Cena UNION ALL SELECT 2, '009801', 20, 60) i
+WHERE d.Sifra_oe = 980 AND d.Sifra_dok = 10 AND d.Broj_dok = 980;
