@@ -321,4 +321,33 @@ Public Class NormativiTests
         Assert.Equal({"1|KAF980|009801|Espreso"}, Redovi)
         Assert.Contains("EXEC sp_Izv_Art_Anomalii @Sifra_Oe=980, @KoiAnom='1'", Sql.Log())
     End Sub
+    ''' <summary>Runs the packaging record of a menu code for the cafe 980 over 13.10 to 31.10.2025 in the grid.</summary>
+    Private Function EvidencijaPakuvanje(ByVal Kod As String, ByVal Kluc As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAnalKatSpecPakuv)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "980")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela(Kluc, Koloni)
+            End Sub)
+        Return Redovi
+    End Function
+    <Fact>
+    Public Sub MesecnaEvidencijaNaPakuvanjeto()
+        ' The cafe's 20 espressos went out in paper cups of 0.01 kg: 0.2 kg of carton.
+        Dim Redovi As String() = EvidencijaPakuvanje("a-mes_evid_pak", "Sifra_Art", "Broj_Dok", "Sifra_Art", "Kolic", "ImeTipMat", "Opis_Komp", "VkTezina")
+        Assert.Empty(Poraki)
+        Assert.Equal({"980|009801|20.0000|Karton|Casa hartiena|0.2"}, Redovi)
+        Assert.Contains("EXEC sp_Anal_KatSpec @Sifra_Za='3'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub GodisnaEvidencijaNaPakuvanjeto()
+        Dim Redovi As String() = EvidencijaPakuvanje("a-god_evid_pak", "Sifra_TipMat", "Mesec", "ImeTipMat", "VkTezina")
+        Assert.Empty(Poraki)
+        Assert.Equal({"10|Karton|0.2"}, Redovi)
+        Assert.Contains("EXEC sp_Anal_KatSpec_Zb @Sifra_Za='3'", Sql.Log())
+    End Sub
 End Class

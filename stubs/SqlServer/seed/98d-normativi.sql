@@ -50,3 +50,6 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
 FROM Dokr d JOIN (SELECT 1 AS RBr, '003001' AS Art, 10 AS Kolic, 40 AS Cena UNION ALL SELECT 2, '009801', 20, 60) i
 WHERE d.Sifra_oe = 980 AND d.Sifra_dok = 10 AND d.Broj_dok = 980;
+-- Packaging put on the market (a-mes_evid_pak, a-god_evid_pak): each espresso 009801 goes out in a
+-- paper cup of 0.01 kg (material 1, Karton).
+INSERT INTO KatSpecPakuv (Sifra_Art, Opis_Komp, Tezina, Sifra_TipMat, Vid_Pakuv, Datum) VALUES ('009801', 'Casa hartiena', 0.01, 1, '1', '2025-01-01');
