@@ -350,4 +350,47 @@ Public Class NormativiTests
         Assert.Equal({"10|Karton|0.2"}, Redovi)
         Assert.Contains("EXEC sp_Anal_KatSpec_Zb @Sifra_Za='3'", Sql.Log())
     End Sub
+    ''' <summary>Fills the production screen for the bakery 982 (types 50 / 60), October 2025, grid.</summary>
+    Private Shared Sub PekaraOktomvri(ByVal p As Form)
+        Vnesi(p, "txtOrgEd", "982")
+        Vnesi(p, "txtTipDokTros", "50")
+        Vnesi(p, "txtTipDok", "60")
+        Vnesi(p, "txtTDPvo2", "")
+        CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
+        CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+        CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+    End Sub
+    <Fact>
+    Public Sub ProizvodstvoPoRabotenNalog()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPvoPoRabNal)(Poraki, SqlStandIn.Meni("a-pvopo_rabnal"),
+            Sub(p)
+                ' Without the production unit: the program's message, no report; then unit 982.
+                PekaraOktomvri(p)
+                Vnesi(p, "txtOrgEdPvo", "")
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtOrgEdPvo", "982")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Broj_RabN", "Tip_RabStav", "Sifra_Art", "Kolic", "Iznos")
+            End Sub)
+        Assert.Single(Poraki)
+        ' Work order 982/1: 100 loaves made of 42 flour and 2 sugar.
+        Assert.Equal({"1|P|003001|100.0000|2000", "1|T|001001|42.0000|1617", "1|T|001002|2.0000|90"}, Redovi)
+        Assert.Contains("EXEC sp_ProizvodstvoPoRabNal @PrikOpisi=", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PotrosokPoNormativ()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPvoPoRabNal)(Poraki, SqlStandIn.Meni("a-potr_norm"),
+            Sub(p)
+                PekaraOktomvri(p)
+                Vnesi(p, "txtOrgEdPvo", "982")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Sur", "Broj_RabN", "Proizvedeno", "Sifra_Sur", "PoNormativ", "Potroseno", "Razlika")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' 100 loaves by the bill of material: 40 flour due and 42 used, 2 sugar due and used.
+        Assert.Equal({"1|100|001001|40|42|2", "1|100|001002|2|2|0"}, Redovi)
+        Assert.Contains("EXEC sp_PotrosokPoNormativ @Sifra_OE_Tros=982, @Sifra_OE_Pvo=982, @Sifra_Dok_Tros='50', @Sifra_Dok_Pvo='60'", Sql.Log())
+    End Sub
 End Class
