@@ -393,4 +393,40 @@ Public Class NormativiTests
         Assert.Equal({"1|100|001001|40|42|2", "1|100|001002|2|2|0"}, Redovi)
         Assert.Contains("EXEC sp_PotrosokPoNormativ @Sifra_OE_Tros=982, @Sifra_OE_Pvo=982, @Sifra_Dok_Tros='50', @Sifra_Dok_Pvo='60'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub KaloPoRabotenNalog()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKaloRazl)(Poraki, SqlStandIn.Meni("a-kalo_razl"),
+            Sub(p)
+                ' The bakery 982's orders opened in October 2025.
+                Vnesi(p, "txtOrgEd", "982")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Broj_RabN", "Sifra_Art", "Planirano", "Proizvedeno", "Kalo", "ProcKalo")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Order 982/1 planned 105 loaves and made 100.
+        Assert.Equal({"1|003001|105|100|5|4.76"}, Redovi)
+        Assert.Contains("EXEC sp_RabNalozi_Kalo @Sifra_OE=982, @Datum_Od='2025-10-13 00:00:00.000'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub OtstapuvanjeNaCenitePoRabotenNalog()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKaloRazl)(Poraki, SqlStandIn.Meni("a-ceni_otst"),
+            Sub(p)
+                ' The bakery 982's orders closed in October 2025.
+                Vnesi(p, "txtOrgEd", "982")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Broj_RabN", "Sifra_Art", "Kolic", "Cena", "CenaPresm", "Razlika")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' 100 loaves taken in at 20; their materials cost 1617 + 90 = 1707, 17.07 a loaf.
+        Assert.Equal({"1|003001|100|20|17.07|2.93"}, Redovi)
+        Assert.Contains("EXEC sp_RabNal_Ceni @Sifra_OE=982, @Datum_Zatv_Od='2025-10-13 00:00:00.000'", Sql.Log())
+    End Sub
 End Class

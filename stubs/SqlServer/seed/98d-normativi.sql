@@ -54,8 +54,9 @@ WHERE d.Sifra_oe = 980 AND d.Sifra_dok = 10 AND d.Broj_dok = 980;
 -- paper cup of 0.01 kg (material 1, Karton).
 INSERT INTO KatSpecPakuv (Sifra_Art, Opis_Komp, Tezina, Sifra_TipMat, Vid_Pakuv, Datum) VALUES ('009801', 'Casa hartiena', 0.01, 1, '1', '2025-01-01');
 
--- Production against norms (a-pvopo_rabnal, a-potr_norm): the bakery 982's work order 982/1 of
--- 20.10.2025 for 100 loaves of bread 003001 (closed 21.10.2025); the requisition 982/50/1 issued
+-- Production against norms (a-pvopo_rabnal, a-potr_norm, a-kalo_razl, a-ceni_otst): the bakery
+-- 982's work order 982/1 of 20.10.2025 for 105 loaves of bread 003001 at 20 (closed 21.10.2025; 5
+-- were lost in the making); the requisition 982/50/1 issued
 -- 42 flour 001001 at 38.5 and 2 sugar 001002 at 45 to it, and the receipt 982/60/1 took in the 100
 -- loaves at 20. By the bread's bill of material (0.4 flour, 0.02 sugar) 40 flour and 2 sugar were due.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad) VALUES (982, 'Pekara Normativ', 'G', 'M', 'N', 'N', 'Skopje');
@@ -65,7 +66,7 @@ VALUES (982, 1, '2025-10-20 00:00:00', '2025-10-21 00:00:00', '2025-10-20 00:00:
     '2025-10-21 00:00:00', 'N', 'N', 0, 0, 0, 0, 0, 0, 0);
 INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, Proizv_EdVreme, Potros_EdVreme, Sir_Hilz, Opis_StaRab,
     Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
-SELECT RabNalID, '003001', 100, 20, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 982 AND Broj_RabN = 1;
+SELECT RabNalID, '003001', 105, 20, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 982 AND Broj_RabN = 1;
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
 VALUES (982, 50, 1, 'I', '1', 10, 0, '2025-10-20', 'N', 0), (982, 60, 1, 'V', '2', 10, 0, '2025-10-21', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
