@@ -429,4 +429,38 @@ Public Class NormativiTests
         Assert.Equal({"1|003001|100|20|17.07|2.93"}, Redovi)
         Assert.Contains("EXEC sp_RabNal_Ceni @Sifra_OE=982, @Datum_Zatv_Od='2025-10-13 00:00:00.000'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PregledNaSemaNaFiksniTrosoci()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregAnal)(Poraki, SqlStandIn.Meni("a-pregl_sema_fixtros"),
+            Sub(p)
+                Vnesi(p, "txtFixTros", "98")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Sifra_Art", "ImeArt", "Cena")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"008001|Struja vo proizvodstvo|0.3000", "008002|Rabota na pecka|0.2000"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniProizvTrosFix @Proiz_Sema=98", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub FiksniTrosociNaProizvodstvotoPoSema()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPrSostav)(Poraki, SqlStandIn.Meni("a-pregl_fixtros"),
+            Sub(p)
+                ' The bakery 982 in October 2025; without the scheme: the program's message, then scheme 98.
+                Vnesi(p, "txtOrgEd", "982")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtFixTros", "98")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Tros", "Broj_dok", "Sifra_Art", "Kolic", "Sifra_Tros", "IznosTros")
+            End Sub)
+        Assert.Single(Poraki)
+        ' The 100 loaves of receipt 982/60/1: 30 of electricity and 20 of oven work.
+        Assert.Equal({"1|003001|100.0000|008001|30", "1|003001|100.0000|008002|20"}, Redovi)
+        Assert.Contains("EXEC sp_IzvZaFiksniTrosoci @Sifra_Oe=982", Sql.Log())
+    End Sub
 End Class

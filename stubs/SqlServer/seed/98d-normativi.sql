@@ -77,3 +77,6 @@ WHERE d.Sifra_oe = 982 AND d.Broj_dok = 1;
 INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 982, d.Datum_dok, CASE d.Sifra_dok WHEN 50 THEN 'T' ELSE 'P' END FROM Dokr d, RabNal r
 WHERE d.Sifra_oe = 982 AND d.Broj_dok = 1 AND r.Sifra_oeRab = 982 AND r.Broj_RabN = 1;
+-- Fixed costs of production (a-pregl_sema_fixtros, a-pregl_fixtros): scheme 98 charges each unit
+-- made with 0.3 of electricity 008001 and 0.2 of oven work 008002.
+INSERT INTO ProizvTrosFix VALUES ('98', '008001', 0.3, 'N'), ('98', '008002', 0.2, 'N');
