@@ -463,4 +463,43 @@ Public Class NormativiTests
         Assert.Equal({"1|003001|100.0000|008001|30", "1|003001|100.0000|008002|20"}, Redovi)
         Assert.Contains("EXEC sp_IzvZaFiksniTrosoci @Sifra_Oe=982", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub TrebovanjePoPlanNaProizvodstvo()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgRandGR)(Poraki, SqlStandIn.Meni("a-pec_treb_GR"),
+            Sub(p)
+                ' Plant GRADSK, plan type 1, without the plan's number: the program's message; then plan 980.
+                Vnesi(p, "txtGOrgEd", "GRADSK")
+                Vnesi(p, "txtTipNar", "1")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtBrPlan", "980")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Sifra_Art", "ImeArt", "Kolic")
+            End Sub)
+        Assert.Single(Poraki)
+        ' 200 loaves by recipe R1 (60 flour and 2 sugar for 100).
+        Assert.Equal({"001001|Brasno T-400 1kg|120", "001002|Secer kristal 1kg|4"}, Redovi)
+        Assert.Contains("EXEC sp_TrebuvPoPlanPro @Sif_GrOrg='GRADSK', @Datum_Od=NULL, @Datum_Do=NULL, @Broj_Plan='980', @Sifra_Nar=1", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub PregledNaRecepturi()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSostavGR)(Poraki, SqlStandIn.Meni("a-preg_sost_GR"),
+            Sub(p)
+                ' Bread 003001's recipe R1 valued at the last purchase price, without the unit: the
+                ' program's message; then unit 1.
+                Vnesi(p, "txtArt", "003001")
+                Vnesi(p, "txtKontrSer", "R1")
+                CType(SqlStandIn.Kontrola(p, "optPoslNab"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtSifOE", "1")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Sur", "KontrSer", "Za_Kolku", "Sifra_Sur", "Ima_Kolic")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"R1|100.0000|001001|60.000000", "R1|100.0000|001002|2.000000"}, Redovi)
+        Assert.Contains("EXEC sp_PreglSostavGR @Sifra_Art='003001'", Sql.Log())
+    End Sub
 End Class

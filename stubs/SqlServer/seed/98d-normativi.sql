@@ -80,3 +80,9 @@ WHERE d.Sifra_oe = 982 AND d.Broj_dok = 1 AND r.Sifra_oeRab = 982 AND r.Broj_Rab
 -- Fixed costs of production (a-pregl_sema_fixtros, a-pregl_fixtros): scheme 98 charges each unit
 -- made with 0.3 of electricity 008001 and 0.2 of oven work 008002.
 INSERT INTO ProizvTrosFix VALUES ('98', '008001', 0.3, 'N'), ('98', '008002', 0.2, 'N');
+-- Requisition by production plan (a-pec_treb_GR): plan GRADSK/1/980 of 20.10.2025 makes 200 loaves
+-- of bread 003001 by recipe R1 (60 flour and 2 sugar for 100).
+INSERT INTO PlanPro (Sif_GrOrg, Sifra_nar, Broj_Plan, Datum_Plan, Za_Datum_Od, Za_Datum_Do, ZabelPlan)
+VALUES ('GRADSK', 1, '980', '2025-10-20 00:00:00', '2025-10-21 00:00:00', '2025-10-21 00:00:00', 'Leb za 21.10');
+INSERT INTO PlanProSta (Sif_GrOrg, Sifra_nar, Broj_Plan, Sifra_Art, KontrSer, Rbr, Kolic, Zaliha, GotovSur, Koefic, Presm_Kolic)
+VALUES ('GRADSK', 1, '980', '003001', 'R1', 1, 200, 0, 'G', 1, 200);
