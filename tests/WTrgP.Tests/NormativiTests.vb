@@ -502,4 +502,44 @@ Public Class NormativiTests
         Assert.Equal({"R1|100.0000|001001|60.000000", "R1|100.0000|001002|2.000000"}, Redovi)
         Assert.Contains("EXEC sp_PreglSostavGR @Sifra_Art='003001'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub KontrolaNaIsporacanotoMeso()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgMeso)(Poraki, SqlStandIn.Meni("a-kontr-meso"),
+            Sub(p)
+                ' Neither the distribution (DISTM is proposed) nor a unit: the program's message; then DISTM.
+                Vnesi(p, "txtDist", "")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 30)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtDist", "DISTM")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Sifra_Art", "Alt_Kolic", "Kolic", "ProcOdVlez")
+            End Sub)
+        Assert.Single(Poraki)
+        ' The slaughterhouse 503 took in 1000 kg of live pigs and delivered 20 half carcasses of 780 kg.
+        Assert.Equal({"005002|20|780|78"}, Redovi)
+        Assert.Contains("EXEC sp_Randeman_Meso_KontrIzv @Koi_OE_Distrib='DISTM'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub KarticaNaArtiklVoParcinjaIKilogrami()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgMeso)(Poraki, SqlStandIn.Meni("a-kartart_altkol"),
+            Sub(p)
+                ' The plant DISTM (MESOBR is proposed, which the seed does not hold) from 13.11.2025,
+                ' without the article: the program's message; then the live pig 005001.
+                Vnesi(p, "txtGOrgEd", "DISTM")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 30)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtArtOd", "005001")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Sifra_dok", "Broj_dok", "ImeKup", "VlBr", "VlKgr", "SaldoBr", "SaldoKgr")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"16|1|Dobavuvac|10|1000|10|1000"}, Redovi)
+        Assert.Contains("EXEC sp_KartArt_Meso @Sifra_Art='005001', @Koi_OE='DISTM', @Sifra_Oe=NULL", Sql.Log())
+    End Sub
 End Class
