@@ -542,4 +542,21 @@ Public Class NormativiTests
         Assert.Equal({"16|1|Dobavuvac|10|1000|10|1000"}, Redovi)
         Assert.Contains("EXEC sp_KartArt_Meso @Sifra_Art='005001', @Koi_OE='DISTM', @Sifra_Oe=NULL", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub KontrolenPregledNaProdazbataPoBoiIGolemini()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgEvidF)(Poraki, SqlStandIn.Meni("a-kontr_pregl_prom"),
+            Sub(p)
+                ' The shop 302 in October 2025: the bill's item without colour and size.
+                Vnesi(p, "txtOrgEd", "302")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Tabela("Sifra_Art", "Broj_dok", "RBr", "Sifra_Art", "Kolic", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"980|2|006001|2.0000|600"}, Redovi)
+        Assert.Contains("EXEC sp_Prodazba_KontrolenPregled @Sifra_OE=302, @Koi_OE=NULL", Sql.Log())
+    End Sub
 End Class

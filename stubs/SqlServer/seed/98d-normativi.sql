@@ -86,3 +86,12 @@ INSERT INTO PlanPro (Sif_GrOrg, Sifra_nar, Broj_Plan, Datum_Plan, Za_Datum_Od, Z
 VALUES ('GRADSK', 1, '980', '2025-10-20 00:00:00', '2025-10-21 00:00:00', '2025-10-21 00:00:00', 'Leb za 21.10');
 INSERT INTO PlanProSta (Sif_GrOrg, Sifra_nar, Broj_Plan, Sifra_Art, KontrSer, Rbr, Kolic, Zaliha, GotovSur, Koefic, Presm_Kolic)
 VALUES ('GRADSK', 1, '980', '003001', 'R1', 1, 200, 0, 'G', 1, 200);
+-- Control of the sales by colour and size (a-kontr_pregl_prom): the shop 302's retail bill
+-- 302/100/980 of 15.10.2025 sold a blue XL T-shirt 006001 (lot "006001 SINA:XL") and 2 more whose
+-- item carries no colour and size.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (302, 100, 980, 'I', '1', 10, 0, NULL, '2025-10-15', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, LotBr)
+SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, v.RBr, d.Datum_dok, '006001', d.Sifra_Kup, 'I', v.Kolic, 300, 300, 200, 200, 18, '002', 0, 'N', v.Lot
+FROM Dokr d, (SELECT 1 AS RBr, 1 AS Kolic, '006001 SINA:XL' AS Lot UNION ALL SELECT 2, 2, '') v
+WHERE d.Sifra_oe = 302 AND d.Sifra_dok = 100 AND d.Broj_dok = 980;
