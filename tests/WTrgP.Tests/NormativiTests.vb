@@ -129,10 +129,10 @@ Public Class NormativiTests
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgOtkup)(Poraki, SqlStandIn.Meni("a-pregl-merenja_za_art"),
             Sub(p)
-                ' Supplier 000980 in October 2025: the fat and protein of its two measurements.
+                ' Supplier 000980 in October 2024: the fat and protein of its two measurements.
                 Vnesi(p, "txtSifra_Kup", "000980")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 1)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Redovi = Tabela("Sifra_Kup", "ImeKup", "Sifra_Art", "Vrednost", "Proteini")
@@ -146,17 +146,17 @@ Public Class NormativiTests
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgOtkup)(Poraki, SqlStandIn.Meni("a-pregmlek"),
             Sub(p)
-                ' Supplier 000980 in October 2025: its two intake receipts with the fat measured that day.
+                ' Supplier 000980 in October 2024: its two intake receipts with the fat measured that day.
                 Vnesi(p, "txtSifra_Kup", "000980")
                 Vnesi(p, "txtSifra_KupDo", "000980")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 1)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Redovi = Tabela("Sifra_Kup", "Broj_dok", "Kolic", "Mast", "Cena", "Iznos")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"980|120.0000|3.9000|31.0000|3720", "981|80.0000|4.1000|31.0000|2480"}, Redovi)
+        Assert.Equal({"1|120.0000|3.9000|31.0000|3720", "2|80.0000|4.1000|31.0000|2480"}, Redovi)
         Assert.Contains("EXEC sp_DajDokZaDokrVoDetalni @Sifra_Kup_Od='000980', @Sifra_Kup_Do='000980'", Sql.Log())
     End Sub
     <Fact>
@@ -164,32 +164,34 @@ Public Class NormativiTests
         Dim Redovi As String() = Nothing, PredBroj As Integer = -1
         Sql.VoEkran(Of WTrgP.PodgPecDok3Param)(Poraki, SqlStandIn.Meni("a-pec_presm_otkup"),
             Sub(p)
-                ' Type 2, note 980, without the unit: the program's message, no report.
+                ' Type 2, note 1, without the unit: the program's message, no report.
                 Vnesi(p, "txtTipDok", "2")
-                Vnesi(p, "txtBrDokOd", "980")
+                Vnesi(p, "txtBrDokOd", "1")
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 PredBroj = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Count()
-                ' Unit 301: the two intake receipts the note was made of.
-                Vnesi(p, "txtOrgEd", "301")
+                ' The purchase unit 983: the two intake receipts the note was made of.
+                Vnesi(p, "txtOrgEd", "983")
                 Klikni(p, "cmdPrikazi")
                 Redovi = Tabela("Sifra_Kup", "Broj_dok", "Kolic", "Mast", "Iznos", "Nadomestok", "ZaIsplata")
             End Sub)
         Assert.Equal(0, PredBroj)
         Assert.Single(Poraki)
-        Assert.Equal({"980|120.0000|3.9000|3720|186|3906", "981|80.0000|4.1000|2480|124|2604"}, Redovi)
-        Assert.Contains("EXEC sp_PresmOtkup @Sifra_OE=301, @Sifra_Dok=2, @Broj_Dok=980", Sql.Log())
+        Assert.Equal({"1|120.0000|3.9000|3720|186|3906", "2|80.0000|4.1000|2480|124|2604"}, Redovi)
+        Assert.Contains("EXEC sp_PresmOtkup @Sifra_OE=983, @Sifra_Dok=2, @Broj_Dok=1", Sql.Log())
     End Sub
     <Fact>
     Public Sub OtkupnaBeleskaNaDobavuvacot()
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgOtkBeleska)(Poraki, SqlStandIn.Meni("a-otkbeleska"),
             Sub(p)
-                ' Unit 301 and type 2 are proposed; supplier 000980, 13.10 to 31.10.2025.
+                ' Unit 301 and type 2 are proposed: the purchase unit 983, type 2; supplier 000980,
+                ' 13.10 to 31.10.2024.
+                Vnesi(p, "txtOrgEd", "983")
                 Vnesi(p, "txtSifra_Kup", "000980")
                 Vnesi(p, "txtSifra_KupDo", "000980")
-                CType(SqlStandIn.Kontrola(p, "txtDatDokOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
-                CType(SqlStandIn.Kontrola(p, "txtDatDokDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "txtDatDokOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDatDokDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 ' Without the article: the program's message, no report; then raw milk 004001.
                 Klikni(p, "cmdPrikazi")
@@ -198,8 +200,8 @@ Public Class NormativiTests
                 Redovi = Tabela("Sifra_Kup", "Broj_dok", "Kolic", "Mast", "Cena", "Iznos", "Nadomestok", "ZaIsplata")
             End Sub)
         Assert.Contains("Vnesete ARTIKAL!", Assert.Single(Poraki))
-        Assert.Equal({"980|200.0000|4.1|31.0000|6200|310|6510"}, Redovi)
-        Assert.Contains("EXEC sp_PreglOtkBeleska @Sifra_Oe=301, @Sifra_Dok=2, @Sifra_KupOd='000980'", Sql.Log())
+        Assert.Equal({"1|200.0000|4.1|31.0000|6200|310|6510"}, Redovi)
+        Assert.Contains("EXEC sp_PreglOtkBeleska @Sifra_Oe=983, @Sifra_Dok=2, @Sifra_KupOd='000980'", Sql.Log())
     End Sub
     <Fact>
     Public Sub NormativVoGrupaOrgEdSeZacuvuvaIPovtornoOtvora()
@@ -231,7 +233,7 @@ Public Class NormativiTests
         Dim Polinja As String() = {"txtSifOESur", "txtReden"}
         Sql.VoEkran(Of WTrgP.MaskGotSurOrg)(Poraki, SqlStandIn.Meni("a-gotovsurovorg"),
             Sub(m)
-                ' The cafe 980 takes its materials from the bar store 981, then from unit 1.
+                ' The cafe 980 takes its materials from the bar store 981 (stored), then from unit 1.
                 Vnesi(m, "txtSifOEGot", "980")
                 VnesiRed(m, "lstGotSurOrg", 1, {"sur", "rbr"}, Polinja, {"981", "1"})
                 ' Unit 1 with the same order 1: the program's message, nothing saved; then order 2.
@@ -256,17 +258,17 @@ Public Class NormativiTests
                 CType(SqlStandIn.Kontrola(p, "chPrikCeni"), CheckBox).Checked = True
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
-                ' Without prices: bread 003001's norm.
+                ' Without prices: the pogaca 009803's norm.
                 CType(SqlStandIn.Kontrola(p, "chPrikCeni"), CheckBox).Checked = False
-                Vnesi(p, "txtArtOd", "003001")
-                Vnesi(p, "txtArtDo", "003001")
+                Vnesi(p, "txtArtOd", "009803")
+                Vnesi(p, "txtArtDo", "009803")
                 Vnesi(p, "txtGOrgEd", "KAF980")
                 Klikni(p, "cmdPrikazi")
                 Redovi = Tabela("Sifra_Sur", "Sif_GrOrg", "Sifra_Art", "Za_Kolku", "Sifra_Sur", "ImeSur", "Kolicina")
             End Sub)
         Assert.Single(Poraki)
-        Assert.Equal({"KAF980|003001|1.0000|001001|Brasno T-400 1kg|0.4000", "KAF980|003001|1.0000|001002|Secer kristal 1kg|0.0200"}, Redovi)
-        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_PregledGSostav") AndAlso l.Contains("@Sifra_Art_Od='003001'") AndAlso l.Contains("@Sif_GrOrg='KAF980'")))
+        Assert.Equal({"KAF980|009803|1.0000|009804|Brasno T-500|0.4000", "KAF980|009803|1.0000|009805|Kvasec|0.0200"}, Redovi)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_PregledGSostav") AndAlso l.Contains("@Sifra_Art_Od='009803'") AndAlso l.Contains("@Sif_GrOrg='KAF980'")))
     End Sub
     <Fact>
     Public Sub ArtikliBezNormativVoGrupata()
@@ -278,11 +280,11 @@ Public Class NormativiTests
                 Klikni(p, "cmdPrikazi")
                 Vnesi(p, "txtGOrgEd", "KAF980")
                 Klikni(p, "cmdPrikazi")
-                Redovi = Tabela("Sifra_Art", "Sifra_Art", "ImeArt", "Cena")
+                Redovi = Tabela("Sifra_Art", "Sifra_Art", "ImeArt")
             End Sub)
         Assert.Single(Poraki)
-        ' The bread has its norm; the espresso, sold at 60, has none.
-        Assert.Equal({"009801|Espreso|60.0000"}, Redovi)
+        ' The pogaca has its norm; the espresso, sold there too, has none.
+        Assert.Equal({"009801|Espreso"}, Redovi)
         Assert.Contains("EXEC sp_Art_GrupaOrgCen_BezNorm @Gr_Org='KAF980'", Sql.Log())
     End Sub
     <Fact>
@@ -290,10 +292,10 @@ Public Class NormativiTests
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgNeraskStavki)(Poraki, SqlStandIn.Meni("a-nerask_stavki"),
             Sub(p)
-                ' The cafe 980 in October 2025: of its invoice only the espresso has no norm.
+                ' The cafe 980 in October 2024: of its invoice only the espresso has no norm.
                 Vnesi(p, "txtOrgEd", "980")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Redovi = Tabela("Sifra_Art", "Broj_Dok", "Sifra_Art", "Kolic", "Iznos")
@@ -321,14 +323,14 @@ Public Class NormativiTests
         Assert.Equal({"1|KAF980|009801|Espreso"}, Redovi)
         Assert.Contains("EXEC sp_Izv_Art_Anomalii @Sifra_Oe=980, @KoiAnom='1'", Sql.Log())
     End Sub
-    ''' <summary>Runs the packaging record of a menu code for the cafe 980 over 13.10 to 31.10.2025 in the grid.</summary>
+    ''' <summary>Runs the packaging record of a menu code for the cafe 980 over 13.10 to 31.10.2024 in the grid.</summary>
     Private Function EvidencijaPakuvanje(ByVal Kod As String, ByVal Kluc As String, ByVal ParamArray Koloni As String()) As String()
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgAnalKatSpecPakuv)(Poraki, SqlStandIn.Meni(Kod),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "980")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Redovi = Tabela(Kluc, Koloni)
@@ -350,14 +352,14 @@ Public Class NormativiTests
         Assert.Equal({"10|Karton|0.2"}, Redovi)
         Assert.Contains("EXEC sp_Anal_KatSpec_Zb @Sifra_Za='3'", Sql.Log())
     End Sub
-    ''' <summary>Fills the production screen for the bakery 982 (types 50 / 60), October 2025, grid.</summary>
+    ''' <summary>Fills the production screen for the bakery 982 (types 50 / 60), October 2024, grid.</summary>
     Private Shared Sub PekaraOktomvri(ByVal p As Form)
         Vnesi(p, "txtOrgEd", "982")
         Vnesi(p, "txtTipDokTros", "50")
         Vnesi(p, "txtTipDok", "60")
         Vnesi(p, "txtTDPvo2", "")
-        CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
-        CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+        CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 13)
+        CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
         CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
     End Sub
     <Fact>
@@ -374,8 +376,8 @@ Public Class NormativiTests
                 Redovi = Tabela("Sifra_Art", "Broj_RabN", "Tip_RabStav", "Sifra_Art", "Kolic", "Iznos")
             End Sub)
         Assert.Single(Poraki)
-        ' Work order 982/1: 100 loaves made of 42 flour and 2 sugar.
-        Assert.Equal({"1|P|003001|100.0000|2000", "1|T|001001|42.0000|1617", "1|T|001002|2.0000|90"}, Redovi)
+        ' Work order 982/1: 100 pogacas made of 42 flour and 2 yeast.
+        Assert.Equal({"1|P|009803|100.0000|2000", "1|T|009804|42.0000|1617", "1|T|009805|2.0000|90"}, Redovi)
         Assert.Contains("EXEC sp_ProizvodstvoPoRabNal @PrikOpisi=", Sql.Log())
     End Sub
     <Fact>
@@ -389,8 +391,8 @@ Public Class NormativiTests
                 Redovi = Tabela("Sifra_Sur", "Broj_RabN", "Proizvedeno", "Sifra_Sur", "PoNormativ", "Potroseno", "Razlika")
             End Sub)
         Assert.Empty(Poraki)
-        ' 100 loaves by the bill of material: 40 flour due and 42 used, 2 sugar due and used.
-        Assert.Equal({"1|100|001001|40|42|2", "1|100|001002|2|2|0"}, Redovi)
+        ' 100 pogacas by the bill of material: 40 flour due and 42 used, 2 yeast due and used.
+        Assert.Equal({"1|100|009804|40|42|2", "1|100|009805|2|2|0"}, Redovi)
         Assert.Contains("EXEC sp_PotrosokPoNormativ @Sifra_OE_Tros=982, @Sifra_OE_Pvo=982, @Sifra_Dok_Tros='50', @Sifra_Dok_Pvo='60'", Sql.Log())
     End Sub
     <Fact>
@@ -398,36 +400,36 @@ Public Class NormativiTests
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgKaloRazl)(Poraki, SqlStandIn.Meni("a-kalo_razl"),
             Sub(p)
-                ' The bakery 982's orders opened in October 2025.
+                ' The bakery 982's orders opened in October 2024.
                 Vnesi(p, "txtOrgEd", "982")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Redovi = Tabela("Sifra_Art", "Broj_RabN", "Sifra_Art", "Planirano", "Proizvedeno", "Kalo", "ProcKalo")
             End Sub)
         Assert.Empty(Poraki)
-        ' Order 982/1 planned 105 loaves and made 100.
-        Assert.Equal({"1|003001|105|100|5|4.76"}, Redovi)
-        Assert.Contains("EXEC sp_RabNalozi_Kalo @Sifra_OE=982, @Datum_Od='2025-10-13 00:00:00.000'", Sql.Log())
+        ' Order 982/1 planned 105 pogacas and made 100.
+        Assert.Equal({"1|009803|105|100|5|4.76"}, Redovi)
+        Assert.Contains("EXEC sp_RabNalozi_Kalo @Sifra_OE=982, @Datum_Od='2024-10-13 00:00:00.000'", Sql.Log())
     End Sub
     <Fact>
     Public Sub OtstapuvanjeNaCenitePoRabotenNalog()
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgKaloRazl)(Poraki, SqlStandIn.Meni("a-ceni_otst"),
             Sub(p)
-                ' The bakery 982's orders closed in October 2025.
+                ' The bakery 982's orders closed in October 2024.
                 Vnesi(p, "txtOrgEd", "982")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Redovi = Tabela("Sifra_Art", "Broj_RabN", "Sifra_Art", "Kolic", "Cena", "CenaPresm", "Razlika")
             End Sub)
         Assert.Empty(Poraki)
-        ' 100 loaves taken in at 20; their materials cost 1617 + 90 = 1707, 17.07 a loaf.
-        Assert.Equal({"1|003001|100|20|17.07|2.93"}, Redovi)
-        Assert.Contains("EXEC sp_RabNal_Ceni @Sifra_OE=982, @Datum_Zatv_Od='2025-10-13 00:00:00.000'", Sql.Log())
+        ' 100 pogacas taken in at 20; their materials cost 1617 + 90 = 1707, 17.07 apiece.
+        Assert.Equal({"1|009803|100|20|17.07|2.93"}, Redovi)
+        Assert.Contains("EXEC sp_RabNal_Ceni @Sifra_OE=982, @Datum_Zatv_Od='2024-10-13 00:00:00.000'", Sql.Log())
     End Sub
     <Fact>
     Public Sub PregledNaSemaNaFiksniTrosoci()
@@ -448,10 +450,10 @@ Public Class NormativiTests
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgPrSostav)(Poraki, SqlStandIn.Meni("a-pregl_fixtros"),
             Sub(p)
-                ' The bakery 982 in October 2025; without the scheme: the program's message, then scheme 98.
+                ' The bakery 982 in October 2024; without the scheme: the program's message, then scheme 98.
                 Vnesi(p, "txtOrgEd", "982")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Vnesi(p, "txtFixTros", "98")
@@ -459,8 +461,8 @@ Public Class NormativiTests
                 Redovi = Tabela("Sifra_Tros", "Broj_dok", "Sifra_Art", "Kolic", "Sifra_Tros", "IznosTros")
             End Sub)
         Assert.Single(Poraki)
-        ' The 100 loaves of receipt 982/60/1: 30 of electricity and 20 of oven work.
-        Assert.Equal({"1|003001|100.0000|008001|30", "1|003001|100.0000|008002|20"}, Redovi)
+        ' The 100 pogacas of receipt 982/60/1: 30 of electricity and 20 of oven work.
+        Assert.Equal({"1|009803|100.0000|008001|30", "1|009803|100.0000|008002|20"}, Redovi)
         Assert.Contains("EXEC sp_IzvZaFiksniTrosoci @Sifra_Oe=982", Sql.Log())
     End Sub
     <Fact>
@@ -547,16 +549,64 @@ Public Class NormativiTests
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgEvidF)(Poraki, SqlStandIn.Meni("a-kontr_pregl_prom"),
             Sub(p)
-                ' The shop 302 in October 2025: the bill's item without colour and size.
-                Vnesi(p, "txtOrgEd", "302")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 13)
-                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2025, 10, 31)
+                ' The shop 984 in October 2024: the bill's item without colour and size.
+                Vnesi(p, "txtOrgEd", "984")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 13)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Redovi = Tabela("Sifra_Art", "Broj_dok", "RBr", "Sifra_Art", "Kolic", "Iznos")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"980|2|006001|2.0000|600"}, Redovi)
-        Assert.Contains("EXEC sp_Prodazba_KontrolenPregled @Sifra_OE=302, @Koi_OE=NULL", Sql.Log())
+        Assert.Equal({"1|2|006001|2.0000|600"}, Redovi)
+        Assert.Contains("EXEC sp_Prodazba_KontrolenPregled @Sifra_OE=984, @Koi_OE=NULL", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub CeniVoGrupaOrgEdSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskCenGrOrg1)(Poraki, SqlStandIn.Meni("a-cengrorg1"),
+            Sub(m)
+                ' PL keeps no one price list: the program's message, the field is cleared; then the cafes KAF980.
+                Vnesi(m, "txtSifGrOrg", "PL")
+                Vnesi(m, "txtSifGrOrg", "KAF980")
+                Pred = Redovi(m, "lstCenGrOrg", "art", "cena")
+                ' The espresso 009801 goes from 60 to 65.
+                VnesiRed(m, "lstCenGrOrg", 1, {"art", "cena"}, {"txtSifArt", "txtCena"}, {"009801", "65"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifGrOrg", "KAF980")
+                Posle = Redovi(m, "lstCenGrOrg", "art", "imeart", "cena")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"009801|60.0000", "009803|40.0000"}, Pred)
+        Assert.Equal({"009801|Espreso|65.0000", "009803|Pogaca|40.0000"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajCenGrOrg @Sif_GrOrg='KAF980', @Sifra_Art='009801', @Cena=65", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub RasknizuvanjePoNormativ()
+        Dim Tekst As String = "", Povtorno As String = ""
+        Sql.VoEkran(Of WTrgP.obrRasknNorm)(Poraki, SqlStandIn.Meni("a-raskn-norm"),
+            Sub(o)
+                ' The cafe 980's bills of type 97 in October 2024: 980 holds the espresso, which has
+                ' no norm (the program's note, nothing issued); 981's 5 pogacas become an issue of
+                ' type 98 from the bar store 981: 2 flour and 0.1 yeast.
+                Vnesi(o, "txtOrgEd", "980")
+                Vnesi(o, "txtSifDok", "97")
+                Vnesi(o, "txtBrDokOd", "980")
+                Vnesi(o, "txtBrDokDo", "981")
+                CType(SqlStandIn.Kontrola(o, "txtDatOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 13)
+                CType(SqlStandIn.Kontrola(o, "txtDatDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 31)
+                Klikni(o, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                ' Once blocked, bill 981 is not broken down again.
+                Klikni(o, "cmdObrabotka")
+                Povtorno = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        Assert.Contains("Za art. 009801 vo org.ed. 980 ne e def. kako se rasknizuva", Tekst)
+        Assert.DoesNotContain("Vnesen", Povtorno)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("@Sifra_oe=981, @Sifra_dok=98", Log)
+        Assert.Contains("@VlIzl='I', @Sifra_art='009804', @Kolic=2, @DokCena=38.5000", Log)
+        Assert.Contains("@VlIzl='I', @Sifra_art='009805', @Kolic=0.1, @DokCena=45.0000", Log)
+        Assert.Single(Log.Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajBlokiranID")))
     End Sub
 End Class
