@@ -609,4 +609,29 @@ Public Class NormativiTests
         Assert.Contains("@VlIzl='I', @Sifra_art='009805', @Kolic=0.1, @DokCena=45.0000", Log)
         Assert.Single(Log.Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_ZacuvajBlokiranID")))
     End Sub
+    <Fact>
+    Public Sub RasknizuvanjePoNormativOdPrometot()
+        Dim Tekst As String = ""
+        Sql.VoEkran(Of WTrgP.ObrRaskNormOdPromet)(Poraki, SqlStandIn.Meni("a-raskn-norm-prom"),
+            Sub(o)
+                ' The cafe 980, issues of type 98; 30.09 to 17.10.2024 spans two months: the program's
+                ' message; then 17.10.2024, whose bill 982 sold 3 pogacas: 1.2 flour and 0.06 yeast.
+                Vnesi(o, "txtOrgEd", "980")
+                For Each Pole As String In {"txtTDIzlPoz", "txtTDIzlNeg", "txtTDVlPoz", "txtTDVlNeg"}
+                    Vnesi(o, Pole, "98")
+                Next
+                CType(SqlStandIn.Kontrola(o, "txtDatOd"), WTrgP.DatumTextBox).Value = New Date(2024, 9, 30)
+                CType(SqlStandIn.Kontrola(o, "txtDatDo"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 17)
+                Klikni(o, "cmdObrabotka")
+                CType(SqlStandIn.Kontrola(o, "txtDatOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 17)
+                Klikni(o, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Contains("Vnesen dok.", Tekst)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("@VlIzl='I', @Sifra_art='009804', @Kolic=1.2, @DokCena=38.5000", Log)
+        Assert.Contains("@VlIzl='I', @Sifra_art='009805', @Kolic=0.06, @DokCena=45.0000", Log)
+        Assert.Contains("EXEC sp_IzmeniKSPrometRKolic @Sifra_OE='980', @Datum='2024-10-17 00:00:00.000', @Sifra_ArtNemaRaskn=NULL", Log)
+    End Sub
 End Class
