@@ -634,4 +634,34 @@ Public Class NormativiTests
         Assert.Contains("@VlIzl='I', @Sifra_art='009805', @Kolic=0.06, @DokCena=45.0000", Log)
         Assert.Contains("EXEC sp_IzmeniKSPrometRKolic @Sifra_OE='980', @Datum='2024-10-17 00:00:00.000', @Sifra_ArtNemaRaskn=NULL", Log)
     End Sub
+    ''' <summary>The rows a query gives on the stand-in, as "col1|col2|...", read as the program's login would.</summary>
+    Private Function Procitaj(ByVal Upit As String) As String()
+        Dim Rez As New List(Of String)
+        Using Vrska As New System.Data.SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka")
+            Vrska.Open()
+            Using Citac = New System.Data.SqlClient.SqlCommand(Upit, Vrska).ExecuteReader()
+                While Citac.Read()
+                    Rez.Add(String.Join("|", Enumerable.Range(0, Citac.FieldCount).Select(Function(i) Convert.ToString(Citac(i)))))
+                End While
+            End Using
+        End Using
+        Return Rez.ToArray()
+    End Function
+    <Fact>
+    Public Sub RasknizuvanjeNaKonsolidiranPromet()
+        Dim Tekst As String = ""
+        Sql.VoEkran(Of WTrgP.ObrRasknProm)(Poraki, SqlStandIn.Meni("a-raskn-promet"),
+            Sub(o)
+                ' The cafe 980 on 18.10.2024: bill 983's 4 pogacas become an issue from the bar store 981.
+                Vnesi(o, "txtOrgEd", "980")
+                CType(SqlStandIn.Kontrola(o, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 10, 18)
+                Klikni(o, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_RaskPromet @Za_Datum='2024-10-18 00:00:00.000', @Sifra_Oe='980', @Greska=NULL OUTPUT", Sql.Log())
+        Assert.Equal({"981|98|009804|1.6000", "981|98|009805|0.0800"}, Procitaj("SELECT s.Sifra_OE, s.Sifra_Dok, s.Sifra_Art, s.Kolic FROM Stavr s " &
+            "JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Identif_Br = 'raskn.prom' ORDER BY s.Sifra_Art"))
+        Assert.NotEqual("", Tekst.Trim())
+    End Sub
 End Class

@@ -55,7 +55,8 @@ INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES 
 -- a-raskn-norm): 980/97/980 of 15.10.2024: 10 pogaca 009803 at 40 and 20 espresso 009801 at 60
 -- (a-nerask_stavki: the espresso has no norm, so its item cannot be broken down into materials);
 -- 980/97/981 of 16.10.2024: 5 pogaca; 980/97/982 of 17.10.2024: 3 pogaca (the day's turnover,
--- a-raskn-norm-prom). DokRaskn ties a bill to the issues made of it.
+-- a-raskn-norm-prom); 980/97/983 of 18.10.2024: 4 pogaca (a-raskn-promet). DokRaskn ties a bill to
+-- the issues made of it.
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok,
     Zaokr_Suma_Dok, MozeRasknKaf, Sifra_Dok_Raskn, Sifra_Dok_RasknNeg) VALUES
     (97, 'Smetka kafe', 10, 'SMETKA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'D', 'D', 2, 'D', '98', '98'),
@@ -63,11 +64,12 @@ INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plu
 CREATE TABLE DokRaskn (DokrID_Orig INT, DokrID_Rezul INT);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
 VALUES (980, 97, 980, 'I', '1', 10, 0, '2024-10-15', 'N', 0), (980, 97, 981, 'I', '1', 10, 0, '2024-10-16', 'N', 0),
-       (980, 97, 982, 'I', '1', 10, 0, '2024-10-17', 'N', 0);
+       (980, 97, 982, 'I', '1', 10, 0, '2024-10-17', 'N', 0), (980, 97, 983, 'I', '1', 10, 0, '2024-10-18', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
 FROM Dokr d JOIN (SELECT 980 AS Br, 1 AS RBr, '009803' AS Art, 10 AS Kolic, 40 AS Cena UNION ALL SELECT 980, 2, '009801', 20, 60
-                  UNION ALL SELECT 981, 1, '009803', 5, 40 UNION ALL SELECT 982, 1, '009803', 3, 40) i ON i.Br = d.Broj_dok
+                  UNION ALL SELECT 981, 1, '009803', 5, 40 UNION ALL SELECT 982, 1, '009803', 3, 40
+                  UNION ALL SELECT 983, 1, '009803', 4, 40) i ON i.Br = d.Broj_dok
 WHERE d.Sifra_oe = 980 AND d.Sifra_dok = 97;
 -- Packaging put on the market (a-mes_evid_pak, a-god_evid_pak): each espresso 009801 goes out in a
 -- paper cup of 0.01 kg (material 1, Karton).
