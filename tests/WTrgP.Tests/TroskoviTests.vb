@@ -1,0 +1,111 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Costing (issue 22): cost norms, the plan of the work by parcel and crop, prices and norms of the
+''' kinds of cost, and the cost prices of finished products that compute from them (seed
+''' 98b-troskovi.sql).
+''' </summary>
+<Collection("WTrgP")>
+Public Class TroskoviTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Sets a date field as a user picks it and moves on.</summary>
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Ime As String, ByVal Datum As Date)
+        Dim Pole = CType(SqlStandIn.Kontrola(Ekran, Ime), DateTimePicker)
+        Pole.Focus()
+        Pole.Value = Datum
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+    End Sub
+
+    ''' <summary>Types a row of a NasLstEd grid cell by cell, then leaves the row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Lista As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            l.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        l.OdiNaRedicaKolona(If(Red = 1, 2, 1), Koloni(0))
+    End Sub
+
+    ''' <summary>A NasLstEd grid's filled rows as "col1|col2|...", without trailing ".0000".</summary>
+    Private Shared Function RedoviLista(ByVal Ekran As Form, ByVal Lista As String, ByVal ParamArray Koloni As String()) As String()
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", Koloni.Select(Function(k) l.Pole(k, r).Replace(".0000", "")))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ''' <summary>The rows of the open report grid (IzvPreglOpst), the given columns joined by "|"; closes it.</summary>
+    Private Shared Function Izvestaj(ByVal Prva As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+            Where(Function(r) Convert.ToString(r(Prva)) <> "").
+            Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "")))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ''' <summary>Opens a menu code and runs Akcija on its screen; the program's own messages (MsgOpst) come back.</summary>
+    Private Function SoPoraki(ByVal Kod As String, ByVal Akcija As Action(Of Form)) As String()
+        Dim Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim f As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                Akcija(f)
+                f.Close()
+            End Sub, Sub(p) Poraka.Add(p.Poraka))
+        Return Poraka.ToArray()
+    End Function
+
+    Private Shared Function Por(ByVal Kluc As String) As String
+        Return WTrgP.ResNasi.ResPorDaj().GetStrRob(Kluc)
+    End Function
+
+    <Fact>
+    Public Sub NormaZaPresmetkaSeZacuvuvaIPovtornoOtvora()
+        Dim Postoecka As String = Nothing, Nova As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskNormPresmTros)(Poraki, SqlStandIn.Meni("a-normpresmtros"),
+            Sub(m)
+                Dim Kluc = Sub(Uslovi As String)
+                               Vnesi(m, "txtSif_Oper", "38")
+                               Vnesi(m, "txtPodOperac", "1")
+                               Vnesi(m, "txtSifra_MasVid", "1")
+                               Vnesi(m, "txtSif_RabMesto", "1")
+                               Vnesi(m, "txtUslovi", Uslovi)
+                           End Sub
+                ' The seeded norm: sowing with a tractor in conditions 1, 900 a hectare.
+                Kluc("1")
+                Postoecka = SqlStandIn.Kontrola(m, "lblImePodOperac").Text & "|" & SqlStandIn.Kontrola(m, "txtCenaIzvrsenaKolic").Text
+                Klikni(m, "cmdPonisti")
+                ' A new one for conditions 2.
+                Kluc("2")
+                Vnesi(m, "txtCenaIzvrsenaKolic", "1100")
+                Klikni(m, "cmdPotv")
+                Kluc("2")
+                Nova = SqlStandIn.Kontrola(m, "txtCenaIzvrsenaKolic").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Seidba psenica|900", Postoecka.Replace(".0000", ""))
+        Assert.Equal("1100", Nova.Replace(".0000", ""))
+        Assert.Contains("EXEC sp_ZacuvajNormPresmTros @Sif_Oper=38, @Sif_PodOper=1, @Sifra_MasVid=1, @Sif_RabMesto=1, @Uslovi='2', @Sifra_MasVidPrikl=0, @CenaPoCas=0, @CenaIzvrsenaKolic=1100", Sql.Log())
+    End Sub
+End Class
