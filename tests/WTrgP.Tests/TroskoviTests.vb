@@ -108,4 +108,57 @@ Public Class TroskoviTests
         Assert.Equal("1100", Nova.Replace(".0000", ""))
         Assert.Contains("EXEC sp_ZacuvajNormPresmTros @Sif_Oper=38, @Sif_PodOper=1, @Sifra_MasVid=1, @Sif_RabMesto=1, @Uslovi='2', @Sifra_MasVidPrikl=0, @CenaPoCas=0, @CenaIzvrsenaKolic=1100", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PlanNaParcelaSeZacuvuvaIPovtornoOtvora()
+        Dim Posle As String = Nothing
+        Dim Poraka = SoPoraki("a-pog-plan-tros",
+            Sub(m)
+                Dim Kluc = Sub()
+                               Vnesi(m, "txtGodina", "2027")
+                               Vnesi(m, "txtSifra_TrosM", "38")
+                               Vnesi(m, "txtSifra_Div", "38")
+                               Vnesi(m, "txtRbrZetva", "1")
+                           End Sub
+                Kluc()
+                ' Parcel 38 has 100 ha: 120 is refused with the program's message.
+                Vnesi(m, "txtKolicKapac", "120")
+                Vnesi(m, "txtKolicKapac", "90")
+                Vnesi(m, "txtKolicPrinos", "450")
+                Vnesi(m, "txtZabeleska", "Psenica 2027")
+                Klikni(m, "cmdPotv")
+                Kluc()
+                Posle = String.Join("|", {"lblIme_TrosM", "lblIme_Div", "txtKolicKapac", "txtKolicPrinos", "txtZabeleska"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text.Replace(".0000", "")))
+                Klikni(m, "cmdPonisti")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({Por("nadm-kapac")}, Poraka)
+        Assert.Equal("Parcela 38|Psenica|90|450|Psenica 2027", Posle)
+        Assert.Contains("EXEC sp_ZacuvajPlanTrosM @Godina=2027, @Sifra_TrosM=38, @Sifra_Div=38, @RbrZetva=1, @KolicKapac=90, @KolicPrinos=450, @Zabeleska='Psenica 2027'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PlanPoTroskovniMestaVoTabela()
+        Dim Prethodno As String() = Nothing, Posle As String() = Nothing
+        Dim Poraka = SoPoraki("a-plan_tros_mest",
+            Sub(m)
+                Dim Kluc = Sub()
+                               VnesiDatum(m, "txtGodina", New Date(2028, 1, 1))
+                               Vnesi(m, "txtRbr", "2")
+                           End Sub
+                Kluc()
+                ' Parcel 38's earlier harvests show below; 150 ha on its 100 is refused.
+                VnesiRed(m, "lstStavki", 1, {"siftrosm", "sifdiv", "kapac"}, {"txtSifra_TrosM", "txtSifra_Div", "txtKapacitet"}, {"38", "38", "150"})
+                Prethodno = RedoviLista(m, "lstStavki2", "siftrosm", "sifdiv", "rbrzetva", "kapac", "prinos")
+                VnesiRed(m, "lstStavki", 1, {"kapac", "prinos", "zabel"}, {"txtKapacitet", "txtPrinos", "txtZabeleska"}, {"60", "300", "Vtora"})
+                Klikni(m, "cmdPotv")
+                Kluc()
+                Posle = RedoviLista(m, "lstStavki", "siftrosm", "imetrosm", "sifdiv", "imediv", "kapac", "prinos", "zabel")
+                Klikni(m, "cmdPonisti")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({Por("nadm-kapac")}, Poraka)
+        Assert.Equal({"38|38|1|80|400"}, Prethodno)
+        Assert.Equal({"38|Parcela 38|38|Psenica|60|300|Vtora"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajPlanTrosM @Godina=2028, @RbrZetva=2, @Sifra_TrosM='38', @Sifra_Div='38', @KolicKapac=60, @KolicPrinos=300, @Zabeleska='Vtora'", Sql.Log())
+    End Sub
 End Class
