@@ -161,4 +161,22 @@ Public Class TroskoviTests
         Assert.Equal({"38|Parcela 38|38|Psenica|60|300|Vtora"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajPlanTrosM @Godina=2028, @RbrZetva=2, @Sifra_TrosM='38', @Sifra_Div='38', @KolicKapac=60, @KolicPrinos=300, @Zabeleska='Vtora'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PregledNaPlanotPoTroskovniMesta()
+        Dim Redovi As String() = Nothing
+        Dim Poraka = SoPoraki("a-pergled_plan_tros_mest",
+            Sub(p)
+                ' A year before 2010 is refused with the program's message.
+                Vnesi(p, "txtGodina", "2009")
+                Klikni(p, "cmdPrikazi")
+                Vnesi(p, "txtGodina", "2026")
+                Vnesi(p, "txtTrosM", "38")
+                Klikni(p, "cmdPrikazi")
+                Redovi = Izvestaj("Sifra_TrosM", "Godina", "RbrZetva", "Sifra_TrosM", "ImeTrosM", "ImeDiv", "Sifra_Oe", "KolicKapac", "KolicPrinos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({Por("vnesete_validna_godina_2010")}, Poraka)
+        Assert.Equal({"2026|1|38|Parcela 38|Psenica|1|80|400"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniPlanTrosM @Godina=2026, @RbrZetva=NULL, @Sifra_TrosM=38, @Sifra_Div=NULL, @Sifra_Oe=NULL", Sql.Log())
+    End Sub
 End Class
