@@ -179,4 +179,47 @@ Public Class TroskoviTests
         Assert.Equal({"2026|1|38|Parcela 38|Psenica|1|80|400"}, Redovi)
         Assert.Contains("EXEC sp_PodigniPlanTrosM @Godina=2026, @RbrZetva=NULL, @Sifra_TrosM=38, @Sifra_Div=NULL, @Sifra_Oe=NULL", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub CenaNaVidTrosokOdDatumSeZacuvuvaIPovtornoOtvora()
+        Dim Postoecka As String = Nothing, Nova As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskTrosVCeni)(Poraki, SqlStandIn.Meni("a-vnes-cen-tros-mest"),
+            Sub(m)
+                Vnesi(m, "txtSifra_TrosV", "38")
+                VnesiDatum(m, "txtVazi_Od", New Date(2026, 1, 1))
+                Postoecka = SqlStandIn.Kontrola(m, "lblImeSifra_TrosV").Text & "|" & SqlStandIn.Kontrola(m, "txtCena").Text
+                Klikni(m, "cmdPonisti")
+                Vnesi(m, "txtSifra_TrosV", "38")
+                VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
+                Vnesi(m, "txtCena", "10")
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_TrosV", "38")
+                VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
+                Nova = SqlStandIn.Kontrola(m, "txtCena").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Struja|8", Postoecka.Replace(".0000", "").Replace(".00", ""))
+        Assert.Equal("10", Nova.Replace(".0000", "").Replace(".00", ""))
+        Assert.Contains("EXEC sp_ZacuvajTrosVCeni @Sifra_TrosV=38, @Vazi_Od='2027-01-01 00:00:00.000', @Cena=10", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub TrosociNaLinijaSeZacuvuvaatIPovtornoOtvoraat()
+        Dim Postoecki As String() = Nothing, Posle As String() = Nothing
+        Dim Poraka = SoPoraki("a-def-tros-vid",
+            Sub(m)
+                Vnesi(m, "txtSifra_Linija", "1")
+                Postoecki = RedoviLista(m, "lstArtTrosVid", "sifra_TrosV", "ImeTrosok", "normativ", "zakolku", "vardel")
+                ' The same kind of cost twice is refused with the program's message.
+                VnesiRed(m, "lstArtTrosVid", 3, {"sifra_TrosV"}, {"txtSifra_TrosV"}, {"38"})
+                VnesiRed(m, "lstArtTrosVid", 2, {"normativ"}, {"txtNormativ"}, {"3"})
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtSifra_Linija", "1")
+                Posle = RedoviLista(m, "lstArtTrosVid", "sifra_TrosV", "ImeTrosok", "normativ", "zakolku", "vardel")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"38|Struja|0.5000|1|100", "39|Rabotna raka|2|100|0"}, Postoecki)
+        Assert.Equal({Por("dupla-stavka")}, Poraka.Select(Function(p) p.Split("#"c)(0).Trim()).ToArray())
+        Assert.Equal({"38|Struja|0.5000|1|100", "39|Rabotna raka|3|100|0"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajArtTrosVid @Sifra_Linija='1', @Sifra_TrosV=39, @Normativ=3, @Za_EdMera=1, @Za_Kolku=100.0000, @VarDel=0.0000", Sql.Log())
+    End Sub
 End Class
