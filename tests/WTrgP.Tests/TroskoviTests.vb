@@ -184,42 +184,58 @@ Public Class TroskoviTests
         Dim Postoecka As String = Nothing, Nova As String = Nothing
         Sql.VoEkran(Of WTrgP.MaskTrosVCeni)(Poraki, SqlStandIn.Meni("a-vnes-cen-tros-mest"),
             Sub(m)
-                Vnesi(m, "txtSifra_TrosV", "38")
+                Vnesi(m, "txtSifra_TrosV", "40")
                 VnesiDatum(m, "txtVazi_Od", New Date(2026, 1, 1))
                 Postoecka = SqlStandIn.Kontrola(m, "lblImeSifra_TrosV").Text & "|" & SqlStandIn.Kontrola(m, "txtCena").Text
                 Klikni(m, "cmdPonisti")
-                Vnesi(m, "txtSifra_TrosV", "38")
+                Vnesi(m, "txtSifra_TrosV", "40")
                 VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
-                Vnesi(m, "txtCena", "10")
+                Vnesi(m, "txtCena", "35")
                 Klikni(m, "cmdPotv")
-                Vnesi(m, "txtSifra_TrosV", "38")
+                Vnesi(m, "txtSifra_TrosV", "40")
                 VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
                 Nova = SqlStandIn.Kontrola(m, "txtCena").Text
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal("Struja|8", Postoecka.Replace(".0000", "").Replace(".00", ""))
-        Assert.Equal("10", Nova.Replace(".0000", "").Replace(".00", ""))
-        Assert.Contains("EXEC sp_ZacuvajTrosVCeni @Sifra_TrosV=38, @Vazi_Od='2027-01-01 00:00:00.000', @Cena=10", Sql.Log())
+        Assert.Equal("Voda|30", Postoecka.Replace(".0000", "").Replace(".00", ""))
+        Assert.Equal("35", Nova.Replace(".0000", "").Replace(".00", ""))
+        Assert.Contains("EXEC sp_ZacuvajTrosVCeni @Sifra_TrosV=40, @Vazi_Od='2027-01-01 00:00:00.000', @Cena=35", Sql.Log())
     End Sub
 
     <Fact>
     Public Sub TrosociNaLinijaSeZacuvuvaatIPovtornoOtvoraat()
-        Dim Postoecki As String() = Nothing, Posle As String() = Nothing
+        Dim Posle As String() = Nothing
         Dim Poraka = SoPoraki("a-def-tros-vid",
             Sub(m)
-                Vnesi(m, "txtSifra_Linija", "1")
-                Postoecki = RedoviLista(m, "lstArtTrosVid", "sifra_TrosV", "ImeTrosok", "normativ", "zakolku", "vardel")
+                Vnesi(m, "txtSifra_Linija", "38")
+                VnesiRed(m, "lstArtTrosVid", 1, {"sifra_TrosV", "normativ", "edm", "zakolku", "vardel"}, {"txtSifra_TrosV", "txtNormativ", "txtZa_EdMera", "txtZa_Kolku", "txtVarDel"}, {"38", "1", "1", "10", "100"})
                 ' The same kind of cost twice is refused with the program's message.
-                VnesiRed(m, "lstArtTrosVid", 3, {"sifra_TrosV"}, {"txtSifra_TrosV"}, {"38"})
-                VnesiRed(m, "lstArtTrosVid", 2, {"normativ"}, {"txtNormativ"}, {"3"})
+                VnesiRed(m, "lstArtTrosVid", 2, {"sifra_TrosV"}, {"txtSifra_TrosV"}, {"38"})
+                VnesiRed(m, "lstArtTrosVid", 2, {"sifra_TrosV", "normativ", "edm", "zakolku"}, {"txtSifra_TrosV", "txtNormativ", "txtZa_EdMera", "txtZa_Kolku"}, {"40", "2", "2", "100"})
                 Klikni(m, "cmdPotv")
-                Vnesi(m, "txtSifra_Linija", "1")
-                Posle = RedoviLista(m, "lstArtTrosVid", "sifra_TrosV", "ImeTrosok", "normativ", "zakolku", "vardel")
+                Vnesi(m, "txtSifra_Linija", "38")
+                Posle = RedoviLista(m, "lstArtTrosVid", "sifra_TrosV", "ImeTrosok", "normativ", "edm", "zakolku", "vardel")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"38|Struja|0.5000|1|100", "39|Rabotna raka|2|100|0"}, Postoecki)
         Assert.Equal({Por("dupla-stavka")}, Poraka.Select(Function(p) p.Split("#"c)(0).Trim()).ToArray())
-        Assert.Equal({"38|Struja|0.5000|1|100", "39|Rabotna raka|3|100|0"}, Posle)
-        Assert.Contains("EXEC sp_ZacuvajArtTrosVid @Sifra_Linija='1', @Sifra_TrosV=39, @Normativ=3, @Za_EdMera=1, @Za_Kolku=100.0000, @VarDel=0.0000", Sql.Log())
+        Assert.Equal({"38|Struja|1|1|10|100", "40|Voda|2|2|100|0"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajArtTrosVid @Sifra_Linija='38', @Sifra_TrosV=40, @Normativ=2, @Za_EdMera=2, @Za_Kolku=100, @VarDel=0", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PlanskaCenaNaGotovProizvod()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgNabCenaGotProizTrosok)(Poraki, SqlStandIn.Meni("a-pregplancena-gp"),
+            Sub(p)
+                Vnesi(p, "txtArt", "003001")
+                Vnesi(p, "txtSifra_Linija", "1")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Izvestaj("Sifra", "Vid", "Sifra", "Kolic", "Cena", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' A loaf: 0.4 kg of flour at 38.5 and 0.02 kg of sugar at 45, 0.5 kWh at 8 and 0.02 hours at 250.
+        Assert.Equal({"M|001001|0.4|38.5|15.4", "M|001002|0.02|45|0.9", "T|38|0.5|8|4", "T|39|0.02|250|5"}, Redovi)
+        Assert.Contains("EXEC sp_PresmNabCenaGotProizTrosoci @Sifra_OeRab=NULL, @Sifra_Art='003001', @Linija=1, @PrikTekCena='D'", Sql.Log())
     End Sub
 End Class

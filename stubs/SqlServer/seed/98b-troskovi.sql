@@ -31,12 +31,14 @@ CREATE TABLE PlanTrosM (
 );
 INSERT INTO PlanTrosM VALUES (2026, 38, 38, 1, 80, 400, 'Prva zetva');
 
--- Kinds of cost 38 (electricity, by kWh) and 39 (labour, by hour) with their prices from a date
--- (a-vnes-cen-tros-mest, TrosVCeni), and the costs of bread line 1 (a-def-tros-vid, ArtTrosVid: a
--- norm of the cost for so many of the product, its variable part): 0.5 kWh and 0.02 hours a loaf.
-INSERT INTO TrosokVid (Sifra_TrosV, ImeTrosV, Tip) VALUES (38, 'Struja', 'V'), (39, 'Rabotna raka', 'F');
+-- Kinds of cost 38 (electricity, by kWh), 39 (labour, by hour) and 40 (water, by m3) with their
+-- prices from a date (a-vnes-cen-tros-mest, TrosVCeni), and the costs of bread line 1 (a-def-tros-vid,
+-- ArtTrosVid: a norm of the cost for so many of the product, its variable part): 0.5 kWh and 0.02
+-- hours a loaf. Line 38 of unit 38 has no costs yet.
+INSERT INTO TrosokVid (Sifra_TrosV, ImeTrosV, Tip) VALUES (38, 'Struja', 'V'), (39, 'Rabotna raka', 'F'), (40, 'Voda', 'V');
 CREATE TABLE TrosVCeni (Sifra_TrosV INT, Vazi_Od DATETIME, Cena DECIMAL(18,4));
-INSERT INTO TrosVCeni VALUES (38, '2026-01-01 00:00:00', 8), (39, '2026-01-01 00:00:00', 250);
+INSERT INTO TrosVCeni VALUES (38, '2026-01-01 00:00:00', 8), (39, '2026-01-01 00:00:00', 250), (40, '2026-01-01 00:00:00', 30);
+INSERT INTO Linii VALUES (38, 'Linija 38', 38);
 CREATE TABLE ArtTrosVid (
     Sifra_Linija NVARCHAR(15) COLLATE NOCASE, Sifra_TrosV INT, Normativ DECIMAL(18,4), Za_EdMera INT, Za_Kolku DECIMAL(18,4), VarDel DECIMAL(18,4)
 );
