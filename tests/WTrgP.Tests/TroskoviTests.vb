@@ -238,4 +238,40 @@ Public Class TroskoviTests
         Assert.Equal({"M|001001|0.4|38.5|15.4", "M|001002|0.02|45|0.9", "T|38|0.5|8|4", "T|39|0.02|250|5"}, Redovi)
         Assert.Contains("EXEC sp_PresmNabCenaGotProizTrosoci @Sifra_OeRab=NULL, @Sifra_Art='003001', @Linija=1, @PrikTekCena='D'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub NabavnaCenaNaGotovProizvodOdRabotenNalog()
+        Dim Tekst As String = Nothing, Ceni As String() = Nothing, Vrednosti As String() = Nothing
+        Dim Poraka = SoPoraki("a-presm-nabcen-gp",
+            Sub(o)
+                ' More than 50 orders at once are refused with the program's message.
+                Vnesi(o, "txtOrgEd", "38")
+                Vnesi(o, "txtBrDok", "1")
+                Vnesi(o, "txtBrDokDo", "100")
+                Klikni(o, "cmdObrabotka")
+                Vnesi(o, "txtBrDokDo", "")
+                Klikni(o, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        Dim Pregled = Sub(Vrednost As Boolean, Redovi As Action(Of String()))
+                          Sql.VoEkran(Of WTrgP.PodgPreglNabCenaGotProiz)(Poraki, SqlStandIn.Meni("a-pregnabcen-gp"),
+                              Sub(p)
+                                  Vnesi(p, "txtOrgEd", "38")
+                                  VnesiDatum(p, "txtDatumOd", New Date(2027, 2, 1))
+                                  VnesiDatum(p, "txtDatumDO", New Date(2027, 2, 28))
+                                  CType(SqlStandIn.Kontrola(p, If(Vrednost, "optVrednost", "optCena")), RadioButton).Checked = True
+                                  CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                                  Klikni(p, "cmdPrikazi")
+                                  Redovi(Izvestaj("Sifra_Art", "Broj_RabN", "Sifra_Art", "Kolic", "Surovini", "NabCena"))
+                              End Sub)
+                      End Sub
+        Pregled(False, Sub(r) Ceni = r)
+        Pregled(True, Sub(r) Vrednosti = r)
+        Assert.Empty(Poraki)
+        Assert.Equal({Por("max-nalozi") & " : 50"}, Poraka)
+        Assert.Equal(WTrgP.ResNasi.ResTekDaj().GetStrRob("uspesno"), Tekst)
+        ' Order 38/1: 40 kg of flour at 38.5 and 2 kg of sugar at 45 for 100 loaves, 16.30 a loaf.
+        Assert.Equal({"1|003001|100|16.3|16.3"}, Ceni)
+        Assert.Equal({"1|003001|100|1630|1630"}, Vrednosti)
+        Assert.Contains("EXEC sp_PresmNabCenaGotProiz @Sifra_OeRab=38, @BrojRabN_Od=1, @SamoPregl='N'", Sql.Log())
+    End Sub
 End Class
