@@ -274,4 +274,22 @@ Public Class TroskoviTests
         Assert.Equal({"1|003001|100|1630|1630"}, Vrednosti)
         Assert.Contains("EXEC sp_PresmNabCenaGotProiz @Sifra_OeRab=38, @BrojRabN_Od=1, @SamoPregl='N'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub SintetikaPoVidoviNaTrosok()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgIzvPoVrstiNaTrosok)(Poraki, SqlStandIn.Meni("a-sintet-vrst-tros"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "38")
+                VnesiDatum(p, "txtDatum_Od", New Date(2027, 3, 1))
+                VnesiDatum(p, "txtDatum_Do", New Date(2027, 3, 31))
+                Vnesi(p, "txtSifTrosM", "38")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Redovi = Izvestaj("ImeTrosV", "Sifra_TrosV", "ImeTrosV", "Dolzi", "Pobaruva", "Saldo")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Parcel 38's March: electricity 300, labour 700 less 100 returned.
+        Assert.Equal({"38|Struja|300|0|300", "39|Rabotna raka|700|100|600"}, Redovi.Select(Function(r) r.Replace(".00", "")).ToArray())
+        Assert.Contains("EXEC sp_Zemj_IzvPoVrstiNaTrosok @Sifra_Oe=38, @GrOrg=NULL, @Sifra_Div=NULL, @Sifra_TrosM=38, @Datum_Od='2027-03-01", Sql.Log())
+    End Sub
 End Class

@@ -66,3 +66,20 @@ WHERE d.Sifra_oe = 38 AND d.Broj_dok = 1 AND d.Sifra_dok = v.Dok;
 INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 38, d.Datum_dok, CASE d.Sifra_dok WHEN 50 THEN 'T' ELSE 'P' END FROM Dokr d, RabNal r
 WHERE d.Sifra_oe = 38 AND d.Sifra_dok IN (50, 60) AND d.Broj_dok = 1 AND r.Sifra_oeRab = 38 AND r.Broj_RabN = 1;
+
+-- Costs booked by kind (a-sintet-vrst-tros): a posting of the journal is spread over divisions, cost
+-- centres and kinds of cost (GstAnDiv, BazaTenokGstAnDiv). Unit 38's March 2027 costs of parcel 38's
+-- wheat, account 4138 (journal 38/1): electricity 300 and labour 700, less 100 of labour returned.
+CREATE TABLE GstAnDiv (
+    GStID INT, AnID INT, Sifra_Div INT, Dolzi DECIMAL(18,2) DEFAULT 0, Pobaruva DECIMAL(18,2) DEFAULT 0,
+    Sifra_TrosM INT, Sifra_TrosV INT, Sifra_4Tros INT
+);
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('4138', 'Trosoci na parceli', '413'), ('4139', 'Raspredeleni trosoci', '413');
+INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, OdKade, Sts_Kniz, KolkuVrski, RbrNalog, Opis) VALUES
+    (38, 1, '2027-03-31', '2027-03-31', 38, '4138', 1000, 0, 'S', 'N', 0, 1, 'Parcela 38'),
+    (38, 1, '2027-03-31', '2027-03-31', 38, '4138', 0, 100, 'S', 'N', 0, 2, 'Parcela 38'),
+    (38, 1, '2027-03-31', '2027-03-31', 38, '4139', 0, 900, 'S', 'N', 0, 3, 'Parcela 38');
+INSERT INTO GstAnDiv (GStID, Sifra_Div, Dolzi, Pobaruva, Sifra_TrosM, Sifra_TrosV)
+SELECT g.GStID, 38, v.Dolzi, v.Pobaruva, 38, v.TrosV FROM GStav g,
+    (SELECT 1 AS Rbr, 38 AS TrosV, 300 AS Dolzi, 0 AS Pobaruva UNION ALL SELECT 1, 39, 700, 0 UNION ALL SELECT 2, 39, 0, 100) v
+WHERE g.Sifra_Nal = 38 AND g.Broj_Nal = 1 AND g.Sifra_OE = 38 AND g.RbrNalog = v.Rbr;
