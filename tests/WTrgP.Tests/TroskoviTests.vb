@@ -82,9 +82,13 @@ Public Class TroskoviTests
 
     <Fact>
     Public Sub NormaZaPresmetkaSeZacuvuvaIPovtornoOtvora()
-        Dim Postoecka As String = Nothing, Nova As String = Nothing
+        Dim Postoecka As String = Nothing, Nova As String = Nothing, Greska As String = Nothing
         Sql.VoEkran(Of WTrgP.MaskNormPresmTros)(Poraki, SqlStandIn.Meni("a-normpresmtros"),
             Sub(m)
+                ' Sowing has no sub-operation 9: the field is marked with the program's "nepostoi".
+                Vnesi(m, "txtSif_Oper", "38")
+                Vnesi(m, "txtPodOperac", "9")
+                Greska = CType(m.GetType().GetField("GreskaProv", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(m), ErrorProvider).GetError(SqlStandIn.Kontrola(m, "txtPodOperac"))
                 Dim Kluc = Sub(Uslovi As String)
                                Vnesi(m, "txtSif_Oper", "38")
                                Vnesi(m, "txtPodOperac", "1")
@@ -104,6 +108,7 @@ Public Class TroskoviTests
                 Nova = SqlStandIn.Kontrola(m, "txtCenaIzvrsenaKolic").Text
             End Sub)
         Assert.Empty(Poraki)
+        Assert.Equal(CStr(CallByName(SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing), "GetStrRob", CallType.Method, "nepostoi")), Greska)
         Assert.Equal("Seidba psenica|900", Postoecka.Replace(".0000", ""))
         Assert.Equal("1100", Nova.Replace(".0000", ""))
         Assert.Contains("EXEC sp_ZacuvajNormPresmTros @Sif_Oper=38, @Sif_PodOper=1, @Sifra_MasVid=1, @Sif_RabMesto=1, @Uslovi='2', @Sifra_MasVidPrikl=0, @CenaPoCas=0, @CenaIzvrsenaKolic=1100", Sql.Log())
@@ -270,8 +275,8 @@ Public Class TroskoviTests
         Assert.Equal({Por("max-nalozi") & " : 50"}, Poraka)
         Assert.Equal(WTrgP.ResNasi.ResTekDaj().GetStrRob("uspesno"), Tekst)
         ' Order 38/1: 40 kg of flour at 38.5 and 2 kg of sugar at 45 for 100 loaves, 16.30 a loaf.
-        Assert.Equal({"1|003001|100|16.3|16.3"}, Ceni)
-        Assert.Equal({"1|003001|100|1630|1630"}, Vrednosti)
+        Assert.Equal({"1|003801|100|16.3|16.3"}, Ceni)
+        Assert.Equal({"1|003801|100|1630|1630"}, Vrednosti)
         Assert.Contains("EXEC sp_PresmNabCenaGotProiz @Sifra_OeRab=38, @BrojRabN_Od=1, @SamoPregl='N'", Sql.Log())
     End Sub
     <Fact>

@@ -1,6 +1,6 @@
 -- Seed of costing (issue 22: the a-pog-knig submenu's cost screens and a-mpresm-nabcen). Codes of
--- its own: operation 000038, parcel (cost centre) 38, crop (division) 38, cost types 38 and 39,
--- production unit 38 with work order 38/1.
+-- its own: operation 000038, parcel (cost centre) 38, crop (division) 38, cost types 38 to 40,
+-- production line 38, unit 38 with its articles 0038xx, work order 38/1 and journal 38/1.
 
 -- Workplaces (TugaSifra "RabMesta" of a-normpresmtros) and the lookup of the kinds of machines
 -- (MasinaVid is 91-planiranje.sql's table).
@@ -45,8 +45,13 @@ CREATE TABLE ArtTrosVid (
 INSERT INTO ArtTrosVid VALUES ('1', 38, 0.5, 1, 1, 100), ('1', 39, 2, 1, 100, 0);
 
 -- The cost price of finished products by work order (a-presm-nabcen-gp, a-pregnabcen-gp): unit 38's
--- order 38/1 for 100 loaves took 40 kg of flour at 38.5 and 2 kg of sugar at 45 (requisition
--- 38/50/1, 1630) and received the 100 loaves (receipt 38/60/1, not yet priced).
+-- order 38/1 for 100 loaves of its own bread 003801 took 40 kg of its flour 003811 at 38.5 and 2 kg of
+-- its sugar 003812 at 45 (requisition 38/50/1, 1630) and received the 100 loaves (receipt 38/60/1,
+-- not yet priced). Articles of their own keep the other articles' cards as they are.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, MKProiz, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('003801', 'Leb 38', 'kom', '002', '000001', 'M', 'G', 'D', 'D', 1, 0, 0, 0, 0, 0, 0),
+    ('003811', 'Brasno 38', 'kg', '002', '000001', 'M', 'S', 'D', 'D', 1, 38.5, 38.5, 38.5, 38.5, 38.5, 38.5),
+    ('003812', 'Secer 38', 'kg', '002', '000001', 'M', 'S', 'D', 'D', 1, 45, 45, 45, 45, 45, 45);
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (38, 'Pekara 38', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
@@ -55,13 +60,13 @@ VALUES (38, 1, '2027-02-01 00:00:00', '2027-02-01 00:00:00', '2027-02-02 00:00:0
     'N', 'N', 0, 0, 0, 0, 0, 0, 0, '1');
 INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, Proizv_EdVreme, Potros_EdVreme, Sir_Hilz, Opis_StaRab,
     Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
-SELECT RabNalID, '003001', 100, 0, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 38 AND Broj_RabN = 1;
+SELECT RabNalID, '003801', 100, 0, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 38 AND Broj_RabN = 1;
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
 VALUES (38, 50, 1, 'I', '1', 10, 0, '2027-02-01', 'N', 0), (38, 60, 1, 'V', '2', 10, 0, '2027-02-02', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, v.RBr, d.Datum_dok, v.Art, d.VlIzl, v.Kolic, v.Cena, v.Cena, v.Cena, v.Cena, 5, '002', 0, 'N'
-FROM Dokr d, (SELECT 50 AS Dok, 1 AS RBr, '001001' AS Art, 40 AS Kolic, 38.5 AS Cena UNION ALL SELECT 50, 2, '001002', 2, 45
-    UNION ALL SELECT 60, 1, '003001', 100, 0) v
+FROM Dokr d, (SELECT 50 AS Dok, 1 AS RBr, '003811' AS Art, 40 AS Kolic, 38.5 AS Cena UNION ALL SELECT 50, 2, '003812', 2, 45
+    UNION ALL SELECT 60, 1, '003801', 100, 0) v
 WHERE d.Sifra_oe = 38 AND d.Broj_dok = 1 AND d.Sifra_dok = v.Dok;
 INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 38, d.Datum_dok, CASE d.Sifra_dok WHEN 50 THEN 'T' ELSE 'P' END FROM Dokr d, RabNal r
