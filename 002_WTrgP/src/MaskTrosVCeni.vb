@@ -127,8 +127,7 @@ Public Class MaskTrosVCeni
     End Sub
 
     Private Sub txtCena_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCena.Validated
-        ' The price is written through Konv.ObjVoInt, not kept as the entered text.
-        MojTrosVCeni.Cena = Konv.ObjVoInt(txtCena.Text)
+        MojTrosVCeni.Cena = Konv.ObjVoDec(txtCena.Text)
     End Sub
 
     Protected Overrides Function TocnaVisina() As Integer

@@ -195,7 +195,7 @@ Public Class TroskoviTests
                 Klikni(m, "cmdPonisti")
                 Vnesi(m, "txtSifra_TrosV", "40")
                 VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
-                Vnesi(m, "txtCena", "35")
+                Vnesi(m, "txtCena", "35.5")
                 Klikni(m, "cmdPotv")
                 Vnesi(m, "txtSifra_TrosV", "40")
                 VnesiDatum(m, "txtVazi_Od", New Date(2027, 1, 1))
@@ -203,8 +203,8 @@ Public Class TroskoviTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal("Voda|30", Postoecka.Replace(".0000", "").Replace(".00", ""))
-        Assert.Equal("35", Nova.Replace(".0000", "").Replace(".00", ""))
-        Assert.Contains("EXEC sp_ZacuvajTrosVCeni @Sifra_TrosV=40, @Vazi_Od='2027-01-01 00:00:00.000', @Cena=35", Sql.Log())
+        Assert.Equal(35.5D, Decimal.Parse(Nova, Globalization.CultureInfo.InvariantCulture))
+        Assert.Contains("EXEC sp_ZacuvajTrosVCeni @Sifra_TrosV=40, @Vazi_Od='2027-01-01 00:00:00.000', @Cena=35.5", Sql.Log())
     End Sub
 
     <Fact>
