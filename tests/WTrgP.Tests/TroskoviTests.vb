@@ -76,6 +76,16 @@ Public Class TroskoviTests
         Return Poraka.ToArray()
     End Function
 
+    ''' <summary>The error the screen's ErrorProvider (GreskaProv) shows beside a field.</summary>
+    Private Shared Function Greska(ByVal Ekran As Form, ByVal Pole As String) As String
+        Dim Prov = CType(Ekran.GetType().GetField("GreskaProv", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Ekran), ErrorProvider)
+        Return Prov.GetError(SqlStandIn.Kontrola(Ekran, Pole))
+    End Function
+
+    Private Shared Function Tekst(ByVal Kluc As String) As String
+        Return CStr(CallByName(SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing), "GetStrRob", CallType.Method, Kluc))
+    End Function
+
     Private Shared Function Por(ByVal Kluc As String) As String
         Return WTrgP.ResNasi.ResPorDaj().GetStrRob(Kluc)
     End Function
@@ -88,7 +98,7 @@ Public Class TroskoviTests
                 ' Sowing has no sub-operation 9: the field is marked with the program's "nepostoi".
                 Vnesi(m, "txtSif_Oper", "38")
                 Vnesi(m, "txtPodOperac", "9")
-                Greska = CType(m.GetType().GetField("GreskaProv", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(m), ErrorProvider).GetError(SqlStandIn.Kontrola(m, "txtPodOperac"))
+                Greska = TroskoviTests.Greska(m, "txtPodOperac")
                 Dim Kluc = Sub(Uslovi As String)
                                Vnesi(m, "txtSif_Oper", "38")
                                Vnesi(m, "txtPodOperac", "1")
@@ -108,7 +118,7 @@ Public Class TroskoviTests
                 Nova = SqlStandIn.Kontrola(m, "txtCenaIzvrsenaKolic").Text
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal(CStr(CallByName(SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing), "GetStrRob", CallType.Method, "nepostoi")), Greska)
+        Assert.Equal(Tekst("nepostoi"), Greska)
         Assert.Equal("Seidba psenica|900", Postoecka.Replace(".0000", ""))
         Assert.Equal("1100", Nova.Replace(".0000", ""))
         Assert.Contains("EXEC sp_ZacuvajNormPresmTros @Sif_Oper=38, @Sif_PodOper=1, @Sifra_MasVid=1, @Sif_RabMesto=1, @Uslovi='2', @Sifra_MasVidPrikl=0, @CenaPoCas=0, @CenaIzvrsenaKolic=1100", Sql.Log())
@@ -186,9 +196,12 @@ Public Class TroskoviTests
     End Sub
     <Fact>
     Public Sub CenaNaVidTrosokOdDatumSeZacuvuvaIPovtornoOtvora()
-        Dim Postoecka As String = Nothing, Nova As String = Nothing
+        Dim Postoecka As String = Nothing, Nova As String = Nothing, Nepostoi As String = Nothing
         Sql.VoEkran(Of WTrgP.MaskTrosVCeni)(Poraki, SqlStandIn.Meni("a-vnes-cen-tros-mest"),
             Sub(m)
+                ' No kind of cost 99: the lookup marks the field.
+                Vnesi(m, "txtSifra_TrosV", "99")
+                Nepostoi = Greska(m, "txtSifra_TrosV")
                 Vnesi(m, "txtSifra_TrosV", "40")
                 VnesiDatum(m, "txtVazi_Od", New Date(2026, 1, 1))
                 Postoecka = SqlStandIn.Kontrola(m, "lblImeSifra_TrosV").Text & "|" & SqlStandIn.Kontrola(m, "txtCena").Text
@@ -202,6 +215,7 @@ Public Class TroskoviTests
                 Nova = SqlStandIn.Kontrola(m, "txtCena").Text
             End Sub)
         Assert.Empty(Poraki)
+        Assert.Equal(Tekst("nepostoi"), Nepostoi)
         Assert.Equal("Voda|30", Postoecka.Replace(".0000", "").Replace(".00", ""))
         Assert.Equal(35.5D, Decimal.Parse(Nova, Globalization.CultureInfo.InvariantCulture))
         Assert.Contains("EXEC sp_ZacuvajTrosVCeni @Sifra_TrosV=40, @Vazi_Od='2027-01-01 00:00:00.000', @Cena=35.5", Sql.Log())
