@@ -153,7 +153,7 @@ Public Class TroskoviTests
 
     <Fact>
     Public Sub PlanPoTroskovniMestaVoTabela()
-        Dim Prethodno As String() = Nothing, Posle As String() = Nothing
+        Dim Prethodno As String() = Nothing, Posle As String() = Nothing, Predlozeni As String() = Nothing
         Dim Poraka = SoPoraki("a-plan_tros_mest",
             Sub(m)
                 Dim Kluc = Sub()
@@ -161,10 +161,14 @@ Public Class TroskoviTests
                                Vnesi(m, "txtRbr", "2")
                            End Sub
                 Kluc()
-                ' Parcel 38's earlier harvests show below; 150 ha on its 100 is refused.
-                VnesiRed(m, "lstStavki", 1, {"siftrosm", "sifdiv", "kapac"}, {"txtSifra_TrosM", "txtSifra_Div", "txtKapacitet"}, {"38", "38", "150"})
+                ' Predlozi lists unit 1's parcels; parcel 38's earlier harvests show below; 150 ha on
+                ' its 100 is refused.
+                Vnesi(m, "txtOrgEd", "1")
+                Klikni(m, "btnPredl")
+                Predlozeni = RedoviLista(m, "lstStavki", "siftrosm", "imetrosm")
+                VnesiRed(m, "lstStavki", 2, {"sifdiv", "kapac"}, {"txtSifra_Div", "txtKapacitet"}, {"38", "150"})
                 Prethodno = RedoviLista(m, "lstStavki2", "siftrosm", "sifdiv", "rbrzetva", "kapac", "prinos")
-                VnesiRed(m, "lstStavki", 1, {"kapac", "prinos", "zabel"}, {"txtKapacitet", "txtPrinos", "txtZabeleska"}, {"60", "300", "Vtora"})
+                VnesiRed(m, "lstStavki", 2, {"kapac", "prinos", "zabel"}, {"txtKapacitet", "txtPrinos", "txtZabeleska"}, {"60", "300", "Vtora"})
                 Klikni(m, "cmdPotv")
                 Kluc()
                 Posle = RedoviLista(m, "lstStavki", "siftrosm", "imetrosm", "sifdiv", "imediv", "kapac", "prinos", "zabel")
@@ -172,6 +176,7 @@ Public Class TroskoviTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({Por("nadm-kapac")}, Poraka)
+        Assert.Equal({"1|Farma Sever", "38|Parcela 38"}, Predlozeni)
         Assert.Equal({"38|38|1|80|400"}, Prethodno)
         Assert.Equal({"38|Parcela 38|38|Psenica|60|300|Vtora"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajPlanTrosM @Godina=2028, @RbrZetva=2, @Sifra_TrosM='38', @Sifra_Div='38', @KolicKapac=60, @KolicPrinos=300, @Zabeleska='Vtora'", Sql.Log())
