@@ -316,4 +316,52 @@ Public Class TroskoviTests
         Assert.Equal({"38|Struja|300|0|300", "39|Rabotna raka|700|100|600"}, Redovi.Select(Function(r) r.Replace(".00", "")).ToArray())
         Assert.Contains("EXEC sp_Zemj_IzvPoVrstiNaTrosok @Sifra_Oe=38, @GrOrg=NULL, @Sifra_Div=NULL, @Sifra_TrosM=38, @Datum_Od='2027-03-01", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub SrabotenoPoParceliIOperacii()
+        Dim PoParceli As String() = Nothing, PoKulturi As String() = Nothing, Neobraboteni As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgIzvParcSrab)(Poraki, SqlStandIn.Meni("a-izv-parc-srab"),
+            Sub(p)
+                Vnesi(p, "txtOrged", "1")
+                VnesiDatum(p, "txtDatumOd", New Date(2026, 12, 1))
+                VnesiDatum(p, "txtDatumDo", New Date(2026, 12, 31))
+                ' By parcel and operation: the preview.
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Pregled = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                PoParceli = Pregled.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join("|", {"ImeTrosM", "ImeDiv", "ImeOper", "RabCasovi", "IzvrsenaKolicina"}.Select(Function(k) Convert.ToString(r.Cells(k).Value).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+                CType(SqlStandIn.Kontrola(p, "optOperKult"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                PoKulturi = Izvestaj("Sif_Oper", "Sif_Oper", "ImeDiv", "RabCasovi", "IzvrsenaKolicina")
+                CType(SqlStandIn.Kontrola(p, "optOperParc"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Neobraboteni = Izvestaj("Sif_Oper", "Sif_Oper", "Sifra_TrosM", "Kapacitet", "Obraboteno", "Neobraboteno")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Unit 1's realised work of 11 December 2026 (document 1/91): ploughing 40 of the north farm's 200 in 6 hours.
+        Assert.Equal({"Farma Sever|Telinja|Oranje|6|40"}, PoParceli)
+        Assert.Equal({"000001|Telinja|6|40"}, PoKulturi)
+        Assert.Equal({"000001|1|200|40|160", "000001|38|100|0|100"}, Neobraboteni)
+        Assert.Contains("EXEC sp_Izv_OperParc_Srab @Datum_Od='2026-12-01 00:00:00.000', @Datum_Do='2026-12-31 00:00:00.000', @Sifra_Oe='1'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SrabotenoPoDenoviIRabotnici()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgIzvRabSrab)(Poraki, SqlStandIn.Meni("a-izv-rab-srab"),
+            Sub(p)
+                Vnesi(p, "txtOrged", "1")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Pregled = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Pregled.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) String.Join("|", {"ImeRab", "ImeOper", "ImeTrosM", "ImeMas", "RabCasovi", "IzvrsenaKolicina"}.Select(Function(k) Convert.ToString(r.Cells(k).Value).Replace(".0000", "")))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Petar Petrovski|Oranje|Farma Sever|Pecka 1|6|40"}, Redovi)
+        Assert.Contains("EXEC sp_Izv_Rab_Srab @Sifra_Oe='1', @Sifra_Div=NULL", Sql.Log())
+    End Sub
 End Class
