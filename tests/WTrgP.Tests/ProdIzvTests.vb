@@ -1,0 +1,126 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The sales reports and price screens of issue 23 (helper 47) from their menu entries against the SQL
+''' Server stand-in: unit 47's documents of March 2024 (seed/98j-prodizv.sql).
+''' </summary>
+<Collection("WTrgP")>
+Public Class ProdIzvTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ' Logs in, opens the menu code and hands its screen of type T to Akcija; other windows that come
+    ' up are written down in Poraki and closed (the program's questions answered "Vo red").
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
+                        Sub(f)
+                            Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
+                            Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f))))
+                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub)
+        Assert.True(Glaven)
+    End Sub
+
+    Private Shared Function Aktivna(ByVal Ekran As Form) As Control
+        Dim c As Control = Ekran.ActiveControl
+        While TypeOf c Is ContainerControl AndAlso CType(c, ContainerControl).ActiveControl IsNot Nothing
+            c = CType(c, ContainerControl).ActiveControl
+        End While
+        Return c
+    End Function
+
+    Private Shared Function Objekt(ByVal Od As Object, ByVal ParamArray Pat() As String) As Object
+        For Each Ime As String In Pat
+            Dim Tip As Type = Od.GetType()
+            Dim Najdeno As Object = Nothing
+            Do While Najdeno Is Nothing AndAlso Tip IsNot Nothing
+                Dim p = Tip.GetProperty(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Dim f = Tip.GetField(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Najdeno = If(p IsNot Nothing, p.GetValue(Od, Nothing), If(f IsNot Nothing, f.GetValue(Od), Nothing))
+                Tip = Tip.BaseType
+            Loop
+            Od = Najdeno
+        Next
+        Return Od
+    End Function
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Taster As Keys)
+        If Taster = Keys.Tab Then
+            Ekran.SelectNextControl(Aktivna(Ekran), True, True, True, True)
+        Else
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Aktivna(Ekran), New Object() {New KeyEventArgs(Taster)})
+        End If
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(k) If(TypeOf k Is Label OrElse TypeOf k Is TextBox, {k.Text}, Natpisi(k)))
+    End Function
+
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Taster As Keys, ParamArray Vrednosti() As String)
+        For Each v As String In Vrednosti
+            If v IsNot Nothing Then Aktivna(Ekran).Text = v
+            Pritisni(Ekran, Taster)
+        Next
+    End Sub
+
+    ' The rows of the report viewer the screen opened, one string a row.
+    Private Shared Function Izvestaj(ByVal Red As Func(Of DataGridViewRow, String)) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Dim Redovi As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Red).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ' Unit (when given), March 2024, Prikazi.
+    Private Shared Sub Prikazi(ByVal p As Form, ByVal Oe As String)
+        If Oe IsNot Nothing Then SqlStandIn.Kontrola(p, "txtOrgEd").Text = Oe
+        CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2024, 3, 1)
+        CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2024, 3, 31)
+        CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+    End Sub
+
+    Private Shared Function Poraka(ByVal Kod As String) As String
+        Return WTrgP.ResNasi.ResPorDaj().GetStrRob(Kod)
+    End Function
+
+    Private Shared Function Br(ByVal v As Object) As String
+        Return CDec(v).ToString("0.00")
+    End Function
+
+    <Fact>
+    Public Sub ProdazbaPoFakturiIArtikliBaraEdinica()
+        Dim Redovi() As String = Nothing
+        ' a-prod_per_art: without a unit the program asks for one; unit 47 in March 2024 gives its two
+        ' invoices' items.
+        VoMaska(Of WTrgP.PodgProdArt)("a-prod_per_art",
+            Sub(p)
+                Prikazi(p, Nothing)
+                Prikazi(p, "47")
+                Redovi = Izvestaj(Function(r) r.Cells("Broj_Dok").Value & " " & r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value & " " & Br(r.Cells("Kolic").Value) & " " & Br(r.Cells("IznosSoDanok").Value))
+            End Sub)
+        Assert.Equal({Poraka("VnOrgEd")}, Poraki.ToArray())
+        Assert.Contains("EXEC sp_ProdPoArt_Jallalor @Sifra_OE=47,", Sql.Log())
+        Assert.Equal({"1 000001 001001 5.00 262.50", "1 000001 001002 2.00 126.00", "2 000002 001001 3.00 173.25"}, Redovi)
+    End Sub
+End Class
