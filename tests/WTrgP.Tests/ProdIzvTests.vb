@@ -123,4 +123,63 @@ Public Class ProdIzvTests
         Assert.Contains("EXEC sp_ProdPoArt_Jallalor @Sifra_OE=47,", Sql.Log())
         Assert.Equal({"1 000001 001001 5.00 262.50", "1 000001 001002 2.00 126.00", "2 000002 001001 3.00 173.25"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub SpisokNaFakturiNaEdinicata()
+        Dim Redovi() As String = Nothing
+        ' a-spis_fakt: unit 47 in March 2024: its two invoices with their value and tax.
+        VoMaska(Of WTrgP.PodgProdArt)("a-spis_fakt",
+            Sub(p)
+                Prikazi(p, "47")
+                Redovi = Izvestaj(Function(r) r.Cells("Broj_Dok").Value & " " & r.Cells("Sifra_Kup").Value & " " & Br(r.Cells("Iznos").Value) & " " & Br(r.Cells("Danok").Value) & " " & Br(r.Cells("IznosSoDanok").Value))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_SpisokNaFakturi @Sifra_OE=47,", Sql.Log())
+        Assert.Equal({"1 000001 370.00 18.50 388.50", "2 000002 165.00 8.25 173.25"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub ProdazbaSoferiMagaciniPoArtikl()
+        Dim Redovi() As String = Nothing
+        ' a-prod_sofmag: without a unit or warehouse the program asks for one; unit 47 in March 2024
+        ' sold 8 of flour 001001 and 2 of sugar 001002.
+        VoMaska(Of WTrgP.PodgProdArt)("a-prod_sofmag",
+            Sub(p)
+                Prikazi(p, Nothing)
+                Prikazi(p, "47")
+                Redovi = Izvestaj(Function(r) r.Cells("Sifra_Art").Value & " " & Br(r.Cells("Kolic").Value) & " " & Br(r.Cells("Iznos").Value))
+            End Sub)
+        Assert.Equal({Poraka("VnGOrgEd")}, Poraki.ToArray())
+        Assert.Contains("EXEC sp_ProdPoArt_Carsav @Sifra_OE=47,", Sql.Log())
+        Assert.Equal({"001001 8.00 415.00", "001002 2.00 120.00"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub DnevenIzvestajPoDistributer()
+        Dim Redovi() As String = Nothing
+        ' a-dnizvdistr_PP: unit 47 in March 2024, carrier 000001: what it carried per article.
+        VoMaska(Of WTrgP.PodgProdArt)("a-dnizvdistr_PP",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtPrev").Text = "000001"
+                Prikazi(p, "47")
+                Redovi = Izvestaj(Function(r) r.Cells("Sifra_Prev").Value & " " & r.Cells("Sifra_Art").Value & " " & Br(r.Cells("Kolic").Value) & " " & Br(r.Cells("IznosSoDanok").Value))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_DnevenIzvZaDistr @Sifra_OE=47,", Sql.Log())
+        Assert.Equal({"000001 001001 8.00 435.75", "000001 001002 2.00 126.00"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub LagerListaSoPrometotNaEdinicata()
+        Dim Redovi() As String = Nothing
+        ' a-izvprom_PP: unit 47 in March 2024: received, sold and left per article.
+        VoMaska(Of WTrgP.PodgProdArt)("a-izvprom_PP",
+            Sub(p)
+                Prikazi(p, "47")
+                Redovi = Izvestaj(Function(r) r.Cells("Sifra_Art").Value & " " & Br(r.Cells("Vlez").Value) & " " & Br(r.Cells("Izlez").Value) & " " & Br(r.Cells("Saldo").Value))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Promet_Magacin @Sifra_OE=47,", Sql.Log())
+        Assert.Equal({"001001 20.00 8.00 12.00", "001002 10.00 2.00 8.00"}, Redovi)
+    End Sub
 End Class
