@@ -182,4 +182,36 @@ Public Class ProdIzvTests
         Assert.Contains("EXEC sp_Promet_Magacin @Sifra_OE=47,", Sql.Log())
         Assert.Equal({"001001 20.00 8.00 12.00", "001002 10.00 2.00 8.00"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub StasaniFakturiNaKupuvacot()
+        Dim Redovi() As String = Nothing
+        ' a-stasani_fakt: buyer 000001 in December 2026: F-100 of 1180 due on 31.12., 500 paid.
+        VoMaska(Of WTrgP.PodgStasaniFakt)("a-stasani_fakt",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtKomintOd").Text = "000001"
+                SqlStandIn.Kontrola(p, "txtKomintDo").Text = "000001"
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Function(r) r.Cells("Sifra_Kup").Value & " " & Br(r.Cells("Dolzi").Value) & " " & Br(r.Cells("Pobaruva").Value) & " " & Br(r.Cells("Saldo").Value) & " " & Br(r.Cells("Dospeano").Value))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_StasaniFakturi @Datum_DokOd=", Sql.Log())
+        Assert.Equal({"000001 1180.00 500.00 680.00 680.00"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub ProdazbaPoBrojotNaObjekti()
+        Dim Redovi() As String = Nothing
+        ' a-prod_obj_brojn: unit 47 in March 2024: flour went to two buyers, sugar to one.
+        VoMaska(Of WTrgP.PodgProdPoObj)("a-prod_obj_brojn",
+            Sub(p)
+                Prikazi(p, "47")
+                Redovi = Izvestaj(Function(r) r.Cells("Sifra_Art").Value & " " & r.Cells("BrojObj").Value & " " & Br(r.Cells("Kolic").Value) & " " & Br(r.Cells("Iznos").Value))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_ProdPoKomObj @KojIzv='A', @Sifra_OE=47,", Sql.Log())
+        Assert.Equal({"001001 2 8.00 415.00", "001002 1 2.00 120.00"}, Redovi)
+    End Sub
 End Class
