@@ -214,4 +214,39 @@ Public Class ProdIzvTests
         Assert.Contains("EXEC sp_ProdPoKomObj @KojIzv='A', @Sifra_OE=47,", Sql.Log())
         Assert.Equal({"001001 2 8.00 415.00", "001002 1 2.00 120.00"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub PregledNaDnevnikotNaKomintent()
+        Dim Redovi() As String = Nothing
+        ' a-preg_dnev: events of March 2024 of client 000001: the reminder 4701 and its next step.
+        VoMaska(Of WTrgP.PodgPreglDnAkt)("a-preg_dnev",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtKomint").Text = "000001"
+                CType(SqlStandIn.Kontrola(p, "txtDatAkt"), WTrgP.DatumTextBox).Value = New Date(2024, 3, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDatAktDo"), WTrgP.DatumTextBox).Value = New Date(2024, 3, 31)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Function(r) r.Cells("IdDnevnik").Value & " " & r.Cells("Tip_Akt").Value & " " & r.Cells("Opis_Akt").Value & " " & r.Cells("Tip_SlAkt").Value)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PreglDnevnik @Sifra_Kup='000001', @Datum_AktOd=", Sql.Log())
+        Assert.Equal({"4701 O Opomena za F-1 T"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub IzvestajZaNaplataSoTrosociteNaEdinicata()
+        Dim Redovi() As String = Nothing
+        ' a-izv_zanaplata: unit 47 in March 2024, 5 %: sales of 535 without tax and 100 of travel costs.
+        VoMaska(Of WTrgP.PodgIzvNaplata)("a-izv_zanaplata",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "47"
+                SqlStandIn.Kontrola(p, "txtProc").Text = "5"
+                CType(SqlStandIn.Kontrola(p, "txtDatOd"), WTrgP.DatumTextBox).Value = New Date(2024, 3, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDatDo"), WTrgP.DatumTextBox).Value = New Date(2024, 3, 31)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Function(r) r.Cells("Sifra_OE").Value & " " & Br(r.Cells("Prodazba").Value) & " " & Br(r.Cells("Trosoci").Value))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_IzvZaTrosPatnik @Datum_Dok_Od=", Sql.Log())
+        Assert.Equal({"47 535.00 100.00"}, Redovi)
+    End Sub
 End Class

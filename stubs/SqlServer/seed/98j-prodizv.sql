@@ -17,3 +17,9 @@ FROM Dokr d JOIN (SELECT 132 AS Dok, 1 AS Br, 1 AS RBr, '001001' AS Art, 20 AS K
                   UNION ALL SELECT 110, 1, 2, '001002', 2, 60
                   UNION ALL SELECT 110, 2, 1, '001001', 3, 55) i ON i.Dok = d.Sifra_dok AND i.Br = d.Broj_dok
 WHERE d.Sifra_oe = 47;
+-- Journal of events (a-preg_dnev): two events of March 2024 with their next steps.
+INSERT INTO Dnevnik (IdDnevnik, OpisAkt, Sifra_Kup, Datum_Akt, Datum_SlAkt, Tip_Akt, Tip_SlAkt, Opis_Akt, Opis_SlAkt, DodadenOd)
+VALUES (4701, 'Opomena za F-1', '000001', '2024-03-04', '2024-03-20', 'O', 'T', 'Opomena za F-1', 'Opomena pred tuzba', 'operator'),
+       (4702, 'Izvod', '000002', '2024-03-10', NULL, 'I', NULL, 'Izvod', NULL, 'operator');
+-- Travel costs of unit 47 (a-izv_zanaplata): fuel of 100 on 2024-03-10.
+INSERT INTO TrosPatn (Sifra_Oe, Datum_Dok, Sif_Tros, Opis, Iznos, Poc_KM, Kr_KM) VALUES (47, '2024-03-10', '1', 'Gorivo', 100, '1000', '1200');
