@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -248,5 +249,56 @@ Public Class ProdIzvTests
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_IzvZaTrosPatnik @Datum_Dok_Od=", Sql.Log())
         Assert.Equal({"47 535.00 100.00"}, Redovi)
+    End Sub
+
+    ' The rows of the grid view ("Ekran") the screen opened: the named columns of each row.
+    Private Shared Function Mreza(ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Dg As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Dg.BindingContext(Dg.DataSource, Dg.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) If(TypeOf r(k) Is Decimal, Br(r(k)), Convert.ToString(r(k)))))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub SpecifikacijaNaPeriodicniCenovnici()
+        Dim Redovi() As String = Nothing
+        ' a-spec_percen: type 2 in March 2024, price kind 1: unit 47's list with flour at 58 (catalogue
+        ' 65) and sugar at 66 (70); by article with price kind 3 the program refuses.
+        VoMaska(Of WTrgP.PodgPreglPerCen)("a-spec_percen",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtTipPerCen").Text = "2"
+                SqlStandIn.Kontrola(p, "txtTipCen").Text = "1"
+                Prikazi(p, Nothing)
+                Redovi = Izvestaj(Function(r) r.Cells("Sifra_OE").Value & " " & r.Cells("Sifra_Art").Value & " " & Br(r.Cells("KatCena").Value) & " " & Br(r.Cells("Cena").Value) & " " & Br(r.Cells("ProcRazl").Value))
+                CType(SqlStandIn.Kontrola(p, "optPoArt"), RadioButton).Checked = True
+                SqlStandIn.Kontrola(p, "txtTipCen").Text = "3"
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Assert.Equal({Poraka("TipCen2ili1")}, Poraki.ToArray())
+        Assert.Contains("EXEC sp_SpecPerCenCeni @Sifra_TipC=2, @Datum_Od=", Sql.Log())
+        Assert.Equal({"47 001001 65.00 58.00 -10.77", "47 001002 70.00 66.00 -5.71"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub ZalihaPoPeriodicenCenovnik()
+        Dim Redovi() As String = Nothing
+        ' a-zal-po-percen: without a price-list type the program asks for one; type 2 on 20.3.2024 in
+        ' unit 47: 12 of flour at 58 and 8 of sugar at 66.
+        VoMaska(Of WTrgP.PodgZalihaPoPerC)("a-zal-po-percen",
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                CType(SqlStandIn.Kontrola(p, "chNaDatum"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2024, 3, 20)
+                SqlStandIn.Kontrola(p, "txtTipPerCen").Text = "2"
+                Dim l = CType(SqlStandIn.Kontrola(p, "lstOrgEd"), CheckedListBox)
+                l.SetItemChecked(Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = "47"), True)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Mreza("Sifra_OE", "Sifra_Art", "Zaliha", "Cena", "Vrednost")
+            End Sub)
+        Assert.Equal({Poraka("VnSifCen")}, Poraki.ToArray())
+        Assert.Contains("EXEC sp_Zaliha_PoPerCenovnik @KoiOe=", Sql.Log())
+        Assert.Equal({"47 001001 12 58.00 696", "47 001002 8 66.00 528"}, Redovi.Where(Function(r) Not r.StartsWith(" ")).ToArray())
     End Sub
 End Class

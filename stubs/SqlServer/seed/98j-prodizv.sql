@@ -23,3 +23,7 @@ VALUES (4701, 'Opomena za F-1', '000001', '2024-03-04', '2024-03-20', 'O', 'T', 
        (4702, 'Izvod', '000002', '2024-03-10', NULL, 'I', NULL, 'Izvod', NULL, 'operator');
 -- Travel costs of unit 47 (a-izv_zanaplata): fuel of 100 on 2024-03-10.
 INSERT INTO TrosPatn (Sifra_Oe, Datum_Dok, Sif_Tros, Opis, Iznos, Poc_KM, Kr_KM) VALUES (47, '2024-03-10', '1', 'Gorivo', 100, '1000', '1200');
+-- Periodic prices of type 2 for unit 47 in March 2024 (a-spec_percen, a-zal-po-percen): flour 001001 at
+-- 58 (purchase 40), sugar 001002 at 66 (purchase 45).
+INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
+VALUES ('2', '2024-03-01 00:00:00', '2024-03-31 00:00:00', '001001', 58, 47, 40), ('2', '2024-03-01 00:00:00', '2024-03-31 00:00:00', '001002', 66, 47, 45);
