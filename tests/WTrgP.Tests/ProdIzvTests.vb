@@ -301,4 +301,24 @@ Public Class ProdIzvTests
         Assert.Contains("EXEC sp_Zaliha_PoPerCenovnik @KoiOe=", Sql.Log())
         Assert.Equal({"47 001001 12 58.00 696", "47 001002 8 66.00 528"}, Redovi.Where(Function(r) Not r.StartsWith(" ")).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub CenovnikSoZalihaNaDatum()
+        Dim Redovi() As String = Nothing
+        ' a-cen_so_zal: without a unit the program asks for one; unit 47 on 20.3.2024 without tax:
+        ' 12 of flour (55, retail 65 less 5 %) and 8 of sugar (60, 70).
+        VoMaska(Of WTrgP.PodgCenSoZal)("a-cen_so_zal",
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "47"
+                CType(SqlStandIn.Kontrola(p, "chNaDatum"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chDanok"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2024, 3, 20)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Function(r) r.Cells("Sifra_Art").Value & " " & Br(r.Cells("Zaliha").Value) & " " & Br(r.Cells("Cena1").Value) & " " & Br(r.Cells("Cena2").Value))
+            End Sub)
+        Assert.Equal({Poraka("VnOrgEd")}, Poraki.ToArray())
+        Assert.Contains("EXEC sp_Zaliha_SoCenovnik @Koi_OE='47',", Sql.Log())
+        Assert.Equal({"001001 12.00 55.00 61.90", "001002 8.00 60.00 66.67"}, Redovi)
+    End Sub
 End Class
