@@ -321,4 +321,36 @@ Public Class ProdIzvTests
         Assert.Contains("EXEC sp_Zaliha_SoCenovnik @Koi_OE='47',", Sql.Log())
         Assert.Equal({"001001 12.00 55.00 61.90", "001002 8.00 60.00 66.67"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub ZatvorenaFakturaSeOtvoraZaIsporaka()
+        Dim Pred() As String = Nothing, Posle() As String = Nothing, Prazno As String = ""
+        ' a-obrotvfri: unit 47, type 110, March 2024: Obrabotka with nothing marked says so; the
+        ' closed invoice 47-110/2, marked "+", is opened again and no longer listed.
+        VoMaska(Of WTrgP.ObrStatFra)("a-obrotvfri",
+            Sub(e)
+                Dim Lista = CType(SqlStandIn.Kontrola(e, "lstFra"), WTrgP.NasLstEd)
+                Dim Redovi = Function() Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("celbrlst", r).Trim()).Where(Function(x) x <> "").ToArray()
+                SqlStandIn.Kontrola(e, "txtSifra_Oe").Text = "47"
+                SqlStandIn.Kontrola(e, "txtSifra_Dok").Text = "110"
+                CType(SqlStandIn.Kontrola(e, "txtDatOd"), DateTimePicker).Value = New Date(2024, 3, 1)
+                CType(SqlStandIn.Kontrola(e, "txtDatDo"), DateTimePicker).Value = New Date(2024, 3, 31)
+                CType(SqlStandIn.Kontrola(e, "cmdPredlozi"), Button).PerformClick()
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Prazno = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                CType(SqlStandIn.Kontrola(e, "cmdPredlozi"), Button).PerformClick()
+                Pred = Redovi()
+                Lista.OdiNaRedicaKolona(1, "oklst")
+                SqlStandIn.Kontrola(e, "txtOk").Text = "+"
+                Lista.OdiNaRedicaKolona(2, "oklst")
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                CType(SqlStandIn.Kontrola(e, "cmdPredlozi"), Button).PerformClick()
+                Posle = Redovi()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("NEMA DOKUMENTI ZA ZATVARAWE", Prazno.Trim())
+        Assert.Equal({"47-110/2"}, Pred)
+        Assert.Empty(Posle)
+        Assert.Contains("EXEC sp_Stavi_StatusDok @Sifra_OE='47', @Sifra_Dok='110', @Broj_Dok='2', @Dokr_Stat='R'", Sql.Log())
+    End Sub
 End Class
