@@ -353,4 +353,23 @@ Public Class ProdIzvTests
         Assert.Empty(Posle)
         Assert.Contains("EXEC sp_Stavi_StatusDok @Sifra_OE='47', @Sifra_Dok='110', @Broj_Dok='2', @Dokr_Stat='R'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KarticaNaLotBroj()
+        Dim Redovi() As String = Nothing
+        ' a-kart_nalot: without a lot the program asks for one; lot L-4701 in unit 47, all dates:
+        ' 20 received, 5 and 3 sold, 12 left.
+        VoMaska(Of WTrgP.PodgKartLot)("a-kart_nalot",
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                SqlStandIn.Kontrola(p, "txtLot").Text = "L-4701"
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "47"
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = Izvestaj(Function(r) r.Cells("Sifra_Dok").Value & "/" & r.Cells("Broj_Dok").Value & " " & Br(r.Cells("Vlez").Value) & " " & Br(r.Cells("Izlez").Value) & " " & Br(r.Cells("Saldo").Value))
+            End Sub)
+        Assert.Equal({Poraka("VnLotBr")}, Poraki.ToArray())
+        Assert.Contains("EXEC sp_Kartica_LotBroevi @LotBroj='L-4701', @Sifra_Oe=47,", Sql.Log())
+        Assert.Equal({"132/1 20.00 0.00 20.00", "110/1 0.00 5.00 15.00", "110/2 0.00 3.00 12.00"}, Redovi)
+    End Sub
 End Class

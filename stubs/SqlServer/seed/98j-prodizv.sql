@@ -3,14 +3,16 @@
 -- 20 of 001001 at 40, 10 of 001002 at 45. Sold (type 110, 5 % tax, prices without tax) through
 -- salesman 71 and carrier 000001: 2024-03-04 invoice 1 to buyer 000001, 5 of 001001 at 50 and 2 of
 -- 001002 at 60; 2024-03-05 invoice 2 to buyer 000002, 3 of 001001 at 55, closed for delivery (Dokr_Stat K).
+-- The flour's items carry lot L-4701 (a-kart_nalot).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (47, 'Izvestai PP', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Sifra_Prev, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc, Rok, Dokr_Stat)
 VALUES (47, 132, 1, 'V', '2', '000002', NULL, NULL, 10, 1, '2024-03-01', 'N', 0, 0, NULL),
        (47, 110, 1, 'I', '1', '000001', 71, '000001', 10, 2, '2024-03-04', 'N', 0, 15, NULL),
        (47, 110, 2, 'I', '1', '000002', 71, '000001', 10, 3, '2024-03-05', 'N', 0, 30, 'K');
-INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
-SELECT d.DokrID, 47, d.Sifra_dok, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, 40, 5, '002', 0, 'N'
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, LotBr)
+SELECT d.DokrID, 47, d.Sifra_dok, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, 40, 5, '002', 0, 'N',
+       CASE WHEN i.Art = '001001' THEN 'L-4701' END
 FROM Dokr d JOIN (SELECT 132 AS Dok, 1 AS Br, 1 AS RBr, '001001' AS Art, 20 AS Kolic, 40 AS Cena
                   UNION ALL SELECT 132, 1, 2, '001002', 10, 45
                   UNION ALL SELECT 110, 1, 1, '001001', 5, 50
