@@ -372,4 +372,43 @@ Public Class ProdIzvTests
         Assert.Contains("EXEC sp_Kartica_LotBroevi @LotBroj='L-4701', @Sifra_Oe=47,", Sql.Log())
         Assert.Equal({"132/1 20.00 0.00 20.00", "110/1 0.00 5.00 15.00", "110/2 0.00 3.00 12.00"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub PromenaNaCeniSporedSemataNaMarza()
+        Dim Problemi() As String = Nothing, Cena As Object = Nothing
+        ' a-grppromcenasemamarza: juice 002001 in the shops
+        ' (PL) by scheme 5 (15 %): 50 + 15 % = 57.50 against 75 is -23.33 %, outside -7..7, so it is
+        ' not carried out and listed; with -30 it is, and goes to CenGrOrg.
+        VoMaska(Of WTrgP.ObrPromCenaSemaMarza)("a-grppromcenasemamarza",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtGOrgEd").Text = "PL"
+                SqlStandIn.Kontrola(e, "txtSifArtOd").Text = "002001"
+                SqlStandIn.Kontrola(e, "txtSifArtDo").Text = "002001"
+                SqlStandIn.Kontrola(e, "txtGrpMarza").Text = "5"
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Problemi = Mreza("Sif_GrOrg", "Sifra_Art", "StaraCena", "NovaCena", "Proc_Prom")
+                SqlStandIn.Kontrola(e, "txtMinZgol").Text = "-30"
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Cena = New System.Data.SqlClient.SqlCommand("SELECT Cena FROM CenGrOrg WHERE Sifra_Art = '002001' AND Sif_GrOrg = 'PL'", CType(GetType(WTrgP.MeniAktSite).Assembly.GetType("WTrgP.modPrv").GetField("cn").GetValue(Nothing), System.Data.SqlClient.SqlConnection)).ExecuteScalar()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"PL 002001 75.00 57.50 -23.33"}, Problemi.Where(Function(r) r.Trim() <> "").ToArray())
+        Assert.Contains("EXEC sp_PromCena_SemaNaMarza @Sif_GrOrg='PL', @Sifra_Podg=NULL, @Sifra_Gr=NULL, @Kto=NULL, @Sifra_Art_Od='002001', @Sifra_Art_Do='002001', @Grupa_Marza='5', @MaxZgolProc='7', @MaxNamalProc='-30'", Sql.Log())
+        Assert.Equal(57.5D, CDec(Cena))
+    End Sub
+
+    <Fact>
+    Public Sub NesprovedeniPromeniNaCeni()
+        Dim Redovi() As String = Nothing
+        ' a-pregl_nesprovpromC: March 2024, group PL: flour's change of 15.3.2024 (55 to 44.28).
+        VoMaska(Of WTrgP.PodgNesprovC)("a-pregl_nesprovpromC",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtGOrgEd").Text = "PL"
+                Prikazi(p, Nothing)
+                Redovi = Mreza("Sif_GrOrg", "Sifra_Art", "StaraCena", "NovaCena", "Proc_Prom")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Pregl_RazlCeniProbl @Sif_GrOrg='PL', @Datum_Od=", Sql.Log())
+        Assert.Equal({"PL 001001 55.00 44.28 -19.49"}, Redovi.Where(Function(r) r.Trim() <> "").ToArray())
+    End Sub
 End Class

@@ -29,3 +29,11 @@ INSERT INTO TrosPatn (Sifra_Oe, Datum_Dok, Sif_Tros, Opis, Iznos, Poc_KM, Kr_KM)
 -- 58 (purchase 40), sugar 001002 at 66 (purchase 45).
 INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
 VALUES ('2', '2024-03-01 00:00:00', '2024-03-31 00:00:00', '001001', 58, 47, 40), ('2', '2024-03-01 00:00:00', '2024-03-31 00:00:00', '001002', 66, 47, 45);
+-- Price changes by margin scheme that were not carried out (a-grppromcenasemamarza writes them,
+-- a-pregl_nesprovpromC lists them): the unit group, article, old price, purchase price, margin, the
+-- new price and its change in percent, outside the allowed limits. One of 15.3.2024 for flour in PL.
+CREATE TABLE RazlCeniProbl (Datum_Probl DATETIME, Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    StaraCena DECIMAL(18,4), NabCena DECIMAL(18,4), Proc_Marza DECIMAL(9,2), NovaCena DECIMAL(18,4), Proc_Prom DECIMAL(9,2));
+INSERT INTO RazlCeniProbl VALUES ('2024-03-15 10:00:00', 'PL', '001001', 55, 38.5, 15, 44.28, -19.49);
+-- The margin schemes' lookup (the margin-scheme field of a-grppromcenasemamarza and a-pregl_nesprovpromC).
+CREATE VIEW lkp_GrpMarza AS SELECT Grupa_Marza AS Sifra, MIN(Ime_GrM) AS Ime, '' AS Ime2 FROM GrpMarza GROUP BY Grupa_Marza;
