@@ -411,4 +411,19 @@ Public Class ProdIzvTests
         Assert.Contains("EXEC sp_Pregl_RazlCeniProbl @Sif_GrOrg='PL', @Datum_Od=", Sql.Log())
         Assert.Equal({"PL 001001 55.00 44.28 -19.49"}, Redovi.Where(Function(r) r.Trim() <> "").ToArray())
     End Sub
+
+    <Fact>
+    Public Sub PerCenovnikRedovenOdbivaTipBezFiksniCeni()
+        ' a-percenceniredov: type 1 is a price list of price kind 1, not of fixed prices (kind 2): the
+        ' program refuses it.
+        VoMaska(Of WTrgP.MaskPerCenCeniRedov)("a-percenceniredov",
+            Sub(m)
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtTipPerCen")
+                Pole.Focus()
+                Pole.Text = "1"
+                m.SelectNextControl(Pole, True, True, True, True)
+                Application.DoEvents()
+            End Sub)
+        Assert.Equal({Poraka("PerCenovnikTip2")}, Poraki.Distinct().ToArray())
+    End Sub
 End Class
