@@ -426,4 +426,53 @@ Public Class ProdIzvTests
             End Sub)
         Assert.Equal({Poraka("PerCenovnikTip2")}, Poraki.Distinct().ToArray())
     End Sub
+
+    ' Types Tekst into the named field and moves on, so that its Validated handler takes it.
+    Private Shared Sub VnesiPole(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub PerCenovnikSoFiksniCeniSeZacuvuvaIPovtornoOtvora()
+        Dim Posle() As String = Nothing
+        ' a-tippercen: type 47 of fixed prices (price kind 2); a-percenceniredov: from 1.3.2024 flour at
+        ' 60, saved (F8) and reopened by type and date.
+        VoMaska(Of WTrgP.MaskTipPerCenovnik)("a-tippercen",
+            Sub(m)
+                VnesiPole(m, "txtSifra", "47")
+                VnesiPole(m, "txtIme", "Fiksni ceni PP")
+                VnesiPole(m, "txtTipCen", "2")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Dim Otvori = Sub(m As Form)
+                         Dim d = CType(SqlStandIn.Kontrola(m, "txtDatumOd"), DateTimePicker)
+                         d.Focus()
+                         d.Value = New Date(2024, 3, 1)
+                         VnesiPole(m, "txtTipPerCen", "47")
+                     End Sub
+        VoMaska(Of WTrgP.MaskPerCenCeniRedov)("a-percenceniredov",
+            Sub(m)
+                Otvori(m)
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstPerCenCeniRedov"), WTrgP.NasLstEd)
+                Lista.OdiNaRedicaKolona(1, "art")
+                SqlStandIn.Kontrola(m, "txtSifArt").Text = "001001"
+                Lista.OdiNaRedicaKolona(1, "prodcenanova")
+                SqlStandIn.Kontrola(m, "txtProdCenaNova").Text = "60"
+                Lista.OdiNaRedicaKolona(2, "art")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        VoMaska(Of WTrgP.MaskPerCenCeniRedov)("a-percenceniredov",
+            Sub(m)
+                Otvori(m)
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstPerCenCeniRedov"), WTrgP.NasLstEd)
+                Posle = Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("art", r).Trim() & "|" & Lista.Pole("prodcenanova", r).Trim()).Where(Function(x) x <> "|").ToArray()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_ZacuvajPerCenCeniRedov @Sifra_TipC='47', @Datum_Od='2024-03-01", Sql.Log())
+        Assert.Equal({"001001|60.00"}, Posle)
+    End Sub
 End Class

@@ -37,3 +37,8 @@ CREATE TABLE RazlCeniProbl (Datum_Probl DATETIME, Sif_GrOrg NVARCHAR(6) COLLATE 
 INSERT INTO RazlCeniProbl VALUES ('2024-03-15 10:00:00', 'PL', '001001', 55, 38.5, 15, 44.28, -19.49);
 -- The margin schemes' lookup (the margin-scheme field of a-grppromcenasemamarza and a-pregl_nesprovpromC).
 CREATE VIEW lkp_GrpMarza AS SELECT Grupa_Marza AS Sifra, MIN(Ime_GrM) AS Ime, '' AS Ime2 FROM GrpMarza GROUP BY Grupa_Marza;
+-- Periodic price lists of fixed prices (a-percenceniredov, MaskPerCenCeniRedov / BazaPerCenCeniRedov):
+-- per type of price kind 2 and start date, each article's new price and purchase price; Resen 'D'
+-- once the list is carried out (then it cannot be changed). Empty.
+CREATE TABLE PerCenCeniRedov (Sifra_TipC NVARCHAR(4) COLLATE NOCASE, Datum_Od DATETIME, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Cena DECIMAL(18,4) DEFAULT 0, NabCena DECIMAL(18,4) DEFAULT 0, Resen NVARCHAR(1) DEFAULT 'N');
