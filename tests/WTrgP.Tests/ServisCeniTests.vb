@@ -1,0 +1,82 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Issue 23: the service orders' reports and the price tables not done before. Each job opens from
+''' its menu code, computes from the stand-in's stored rows (seed/98k-servceni.sql) and is checked
+''' against what reached the stand-in.
+''' </summary>
+<Collection("WTrgP")>
+Public Class ServisCeniTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The rows of the last grid report shown, as the given columns joined by spaces.</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ''' <summary>Shows the screen's report in preview and gives its rows as the given columns.</summary>
+    Private Shared Function Pecati(ByVal p As Form, ParamArray Koloni As String()) As String()
+        CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+        Pritisni(p, "cmdPrikazi")
+        Dim Izv As Form = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Any())
+        Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Dim Redovi As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r.Cells(k).Value).Replace(".0000", "")))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Theory>
+    <InlineData("a-preg_vidvozila", "VidVozila", "KAM Kamion")>
+    <InlineData("a-pregC_vidvozila", "CenVidVozila", "KAM Kamion 100 km 1500.0")>
+    Public Sub PregledNaVidoviIPlakanjaZaPrevoz(ByVal Kod As String, ByVal Tabela As String, ByVal Red As String)
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgBezParam)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Redovi = Pecati(p, "Sifra_oe", "Imeorg")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains(Red, Redovi)
+        Assert.Contains("EXEC sp_Matic_Pregled @Tabela='" & Tabela & "'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaServisniNalozi()
+        Dim Redovi As String() = Nothing
+        ' a-servis_rn_pregl: unit 94's open orders of client 000001 with their parts' value.
+        Sql.VoEkran(Of WTrgP.PodgPreglServis)(Poraki, SqlStandIn.Meni("a-servis_rn_pregl"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "94")
+                Vnesi(p, "txtKomint", "000001")
+                Pritisni(p, "cmdPrikazi")
+                Redovi = RedoviNaPregled("Broj_RabN", "Sifra_Kup", "Sifra_Proiz", "Garancija")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 000001 002001 N"}, Redovi)
+        Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=94", Sql.Log())
+    End Sub
+End Class
