@@ -79,4 +79,23 @@ Public Class ServisCeniTests
         Assert.Equal({"1 000001 002001 N"}, Redovi)
         Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=94", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KarticaNaArtiklotPoServisniNalozi()
+        Dim Redovi As String() = Nothing
+        ' a-servis_rn_kartica: sugar 001002 on unit 48's orders opened from 2.2.2027 (a day-and-month-alike date: the screen passes it as text): order 2's two
+        ' pieces; order 1's one piece (15.1.) is the quantity before the period.
+        Sql.VoEkran(Of WTrgP.PodgPreglServis)(Poraki, SqlStandIn.Meni("a-servis_rn_kartica"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "48")
+                Vnesi(p, "txtArt", "001002")
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2027, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2027, 2, 2)
+                Pritisni(p, "cmdPrikazi")
+                Redovi = RedoviNaPregled("Broj_RabN", "Sifra_Kup", "Sifra_Art", "Izlez", "Iznos", "Garancija", "PrethIzlez")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"2 000001 001002 2 120 D 1"}, Redovi.Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray())
+        Assert.Contains("EXEC sp_Kartica_Art_RabNal_Servis @Sifra_Art='001002', @KontrSer=NULL, @Sifra_Oe=48", Sql.Log())
+    End Sub
 End Class
