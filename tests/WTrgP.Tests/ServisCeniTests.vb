@@ -45,9 +45,15 @@ Public Class ServisCeniTests
         Dim Izv As Form = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Any())
         Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
         Dim Redovi As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
-            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r.Cells(k).Value).Replace(".0000", "")))).ToArray()
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r.Cells(k).Value)))).ToArray()
         Izv.Close()
         Return Redovi
+    End Function
+
+    ''' <summary>A cell's value as text, numbers without trailing zeros.</summary>
+    Private Shared Function Tekst(ByVal v As Object) As String
+        If TypeOf v Is Decimal OrElse TypeOf v Is Double Then Return CDec(v).ToString("0.##", Globalization.CultureInfo.InvariantCulture)
+        Return Convert.ToString(v)
     End Function
 
     <Theory>
@@ -97,5 +103,43 @@ Public Class ServisCeniTests
         Assert.Empty(Poraki)
         Assert.Equal({"2 000001 001002 2 120 D 1"}, Redovi.Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray())
         Assert.Contains("EXEC sp_Kartica_Art_RabNal_Servis @Sifra_Art='001002', @KontrSer=NULL, @Sifra_Oe=48", Sql.Log())
+    End Sub
+
+    <Theory>
+    <InlineData("a-servis_auto-delovi")>
+    <InlineData("a-servis_auto-fakt")>
+    Public Sub AvtoServisDeloviIFakturiranje(ByVal Kod As String)
+        Dim Redovi As String() = Nothing, NovPriem As Boolean = True
+        ' The car service toolbar's parts and invoicing phases: unit 48's open orders with the value
+        ' of the parts linked to each; only the intake phase offers a new intake.
+        Sql.VoEkran(Of WTrgP.PodgAutoInter)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "48")
+                NovPriem = SqlStandIn.Kontrola(p, "btnNov").Visible
+                Pritisni(p, "cmdPrikazi")
+                Redovi = RedoviNaPregled("Broj_RabN", "Sifra_Kup", "Garancija", "IznosDelovi")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.False(NovPriem)
+        Assert.Equal({"1 000001 N 60", "2 000001 D 120"}, Redovi.Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray())
+        Assert.Contains("EXEC sp_Pregl_RabNal_Servis @Sifra_Oe=48", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PecatenjeNaServisenNalog()
+        Dim Redovi As String() = Nothing
+        ' a-servis_rn_pecat: order 48/2 printed with the parts of its requisition; without the
+        ' order's number the program's own message and no report.
+        Sql.VoEkran(Of WTrgP.PodgRabNalog)(Poraki, SqlStandIn.Meni("a-servis_rn_pecat"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "48")
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Vnesi(p, "txtBrNalog", "2")
+                Redovi = Pecati(p, "Broj_RabN", "Sifra_Kup", "Sifra_Art", "Kolic", "DokCena")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"2 000001 001002 2 60"}, Redovi)
+        Assert.Contains("EXEC sp_RabNalDok @Sifra_OERab=48, @Broj_RabN=2, @Tip_RabStav='T'", Sql.Log())
     End Sub
 End Class

@@ -3,11 +3,12 @@
 -- unit, opened in the dates, of a client, serviced article and worker; @PodGarancija D under
 -- guarantee, N the others, S both; @Otv_Zatv O open, Z closed, S both. Each order with its client,
 -- serviced article and the parts used (the order's cost document, type proiz_tipd_trosok of unit
--- proiz_org_trosok numbered as the order).
+-- proiz_org_trosok numbered as the order, or a requisition linked to it in DokRabNal).
 SELECT r.Sifra_oeRab AS Sifra_OeRab, r.Broj_RabN, r.Datum_Otv, r.Datum_Zatv, r.Sifra_Kup, k.ImeKup, r.ImeKlient,
        r.Sifra_Proiz, a.ImeArt, r.Opis, IFNULL(r.Garancija, 'N') AS Garancija, r.Sifra_Rab,
-       IFNULL((SELECT SUM(s.Kolic * s.DokCena) FROM Stavr s, Konfig c WHERE s.Sifra_OE = c.proiz_org_trosok
-               AND s.Sifra_Dok = c.proiz_tipd_trosok AND s.Broj_Dok = r.Broj_RabN AND r.Sifra_oeRab = c.proiz_org_trosok), 0) AS IznosDelovi
+       IFNULL((SELECT SUM(s.Kolic * s.DokCena) FROM Stavr s, Konfig c WHERE (s.Sifra_OE = c.proiz_org_trosok
+               AND s.Sifra_Dok = c.proiz_tipd_trosok AND s.Broj_Dok = r.Broj_RabN AND r.Sifra_oeRab = c.proiz_org_trosok)
+               OR s.DokrID IN (SELECT DokrID FROM DokRabNal WHERE RabNalID = r.RabNalID)), 0) AS IznosDelovi
 FROM RabNal r LEFT JOIN Komint k ON k.Sifra_Kup = r.Sifra_Kup LEFT JOIN KatArt a ON a.Sifra_Art = r.Sifra_Proiz
 WHERE (@Sifra_Oe IS NULL OR r.Sifra_oeRab = @Sifra_Oe)
   AND (@DatumOtv_Od IS NULL OR r.Datum_Otv >= date(@DatumOtv_Od)) AND (@DatumOtv_Do IS NULL OR r.Datum_Otv < date(@DatumOtv_Do, '+1 day'))
