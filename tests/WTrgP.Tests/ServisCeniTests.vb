@@ -142,4 +142,23 @@ Public Class ServisCeniTests
         Assert.Equal({"2 000001 001002 2 60"}, Redovi)
         Assert.Contains("EXEC sp_RabNalDok @Sifra_OERab=48, @Broj_RabN=2, @Tip_RabStav='T'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub IzvedeniCeniZaKomintent()
+        Dim Redovi As String() = Nothing
+        ' a-cen-izveden: client 000048 (type 71) gets flour and sugar at the wholesale price less
+        ' its type's 3 % on their subgroup; without a client the program's own message first.
+        Sql.VoEkran(Of WTrgP.PodgCenPoKomint)(Poraki, SqlStandIn.Meni("a-cen-izveden"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Vnesi(p, "txtArtOd", "001001")
+                Vnesi(p, "txtArtDo", "001002")
+                Vnesi(p, "txtKom", "000048")
+                Redovi = Pecati(p, "Sifra_Art", "Osn_Cena", "Uces", "Cena")
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"001001 55 3 53.35", "001002 60 3 58.2"}, Redovi)
+        Assert.Contains("EXEC sp_cen_kom_izveden @Sifra_Kup='000048'", Sql.Log())
+    End Sub
 End Class

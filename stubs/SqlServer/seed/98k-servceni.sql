@@ -23,3 +23,8 @@ FROM Dokr d WHERE d.Sifra_oe = 48 AND d.Sifra_dok = 50;
 INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 48, d.Datum_dok, 'T' FROM Dokr d JOIN RabNal r ON r.Sifra_oeRab = 48 AND r.Broj_RabN = d.Broj_dok
 WHERE d.Sifra_oe = 48 AND d.Sifra_dok = 50;
+
+-- Client 000048 of client type 71 (a-cen-izveden): its derived prices are the articles' wholesale
+-- prices less its type's discount on their subgroup (CenPoPodgr, 92-uslovi.sql: 3 % on 000001).
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, TipKup) VALUES
+    ('000048', 'Avtoservis kupuvac', 'Ulica 48', 'Skopje', '', '4030000000048', 'D', '1', '71');
