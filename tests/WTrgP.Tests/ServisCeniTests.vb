@@ -161,4 +161,21 @@ Public Class ServisCeniTests
         Assert.Equal({"001001 55 3 53.35", "001002 60 3 58.2"}, Redovi)
         Assert.Contains("EXEC sp_cen_kom_izveden @Sifra_Kup='000048'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KombiniraniCeniZaKomintent()
+        Dim Redovi As String() = Nothing
+        ' a-cen-komint-pregled: client 000048's own 5 % on subgroup 000002 (juice) before its type's
+        ' 3 % on subgroup 000001 (sugar).
+        Sql.VoEkran(Of WTrgP.PodgCenPoKomint)(Poraki, SqlStandIn.Meni("a-cen-komint-pregled"),
+            Sub(p)
+                Vnesi(p, "txtArtOd", "001002")
+                Vnesi(p, "txtArtDo", "002001")
+                Vnesi(p, "txtKom", "000048")
+                Redovi = Pecati(p, "Sifra_Art", "Osn_Cena", "Uces", "Cena")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001002 60 3 58.2", "002001 75 5 71.25"}, Redovi)
+        Assert.Contains("EXEC sp_cen_kombiniran @Sifra_Kup='000048'", Sql.Log())
+    End Sub
 End Class

@@ -28,3 +28,6 @@ WHERE d.Sifra_oe = 48 AND d.Sifra_dok = 50;
 -- prices less its type's discount on their subgroup (CenPoPodgr, 92-uslovi.sql: 3 % on 000001).
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, TipKup) VALUES
     ('000048', 'Avtoservis kupuvac', 'Ulica 48', 'Skopje', '', '4030000000048', 'D', '1', '71');
+-- Its own discount of 5 % on subgroup 000002 (a row of a-cenkompodgr, the client's code as TipKup),
+-- which a-cen-komint-pregled combines with its type's.
+INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000002', '000048', 'P', 5, 0);
