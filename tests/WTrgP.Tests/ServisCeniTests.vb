@@ -178,4 +178,20 @@ Public Class ServisCeniTests
         Assert.Equal({"001002 60 3 58.2", "002001 75 5 71.25"}, Redovi)
         Assert.Contains("EXEC sp_cen_kombiniran @Sifra_Kup='000048'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KomercijalniUsloviPoKomintenti()
+        Dim Redovi As String() = Nothing
+        ' a-cenkompodgr-site: the clients 000003-000048 with their discounts: 000048's type's 3 % on
+        ' subgroup 000001 and its own 5 % on 000002.
+        Sql.VoEkran(Of WTrgP.PodgCenPoKomint)(Poraki, SqlStandIn.Meni("a-cenkompodgr-site"),
+            Sub(p)
+                Vnesi(p, "txtKom", "000003")
+                Vnesi(p, "txtKomDo", "000048")
+                Redovi = Pecati(p, "Sifra_Kup", "Izvor", "Sifra_Podelba", "Uces")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"000048 T 000001 3", "000048 K 000002 5"}, Redovi)
+        Assert.Contains("EXEC sp_cen_kup_podel @Sifra_Kup='000003', @Sifra_Kup_Do='000048'", Sql.Log())
+    End Sub
 End Class
