@@ -182,8 +182,8 @@ Public Class ServisCeniTests
     <Fact>
     Public Sub KomercijalniUsloviPoKomintenti()
         Dim Redovi As String() = Nothing
-        ' a-cenkompodgr-site: the clients 000003-000048 with their discounts: 000048's type's 3 % on
-        ' subgroup 000001 and its own 5 % on 000002.
+        ' a-cenkompodgr-site: the clients 000003-000048 with their discounts: 000048's own 5 % on
+        ' subgroup 000002 (K), then its client type's 3 % on subgroup 000001 (T).
         Sql.VoEkran(Of WTrgP.PodgCenPoKomint)(Poraki, SqlStandIn.Meni("a-cenkompodgr-site"),
             Sub(p)
                 Vnesi(p, "txtKom", "000003")
@@ -191,7 +191,43 @@ Public Class ServisCeniTests
                 Redovi = Pecati(p, "Sifra_Kup", "Izvor", "Sifra_Podelba", "Uces")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"000048 T 000001 3", "000048 K 000002 5"}, Redovi)
+        Assert.Equal({"000048 K 000002 5", "000048 T 000001 3"}, Redovi)
         Assert.Contains("EXEC sp_cen_kup_podel @Sifra_Kup='000003', @Sifra_Kup_Do='000048'", Sql.Log())
+    End Sub
+
+    ''' <summary>Types a grid row cell by cell as a user does, then moves up to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>The grid's filled rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub RabatiNaKomintentPoPodgrupiSeZacuvuvaat()
+        Dim Posle As String() = Nothing
+        ' a-cenkompodgr: client 000071's discount of 4 % on subgroup 000001 saved and reopened; the
+        ' row of subgroup 000002 typed with no discount is not kept.
+        Sql.VoEkran(Of WTrgP.MaskCenPodgrKat)(Poraki, SqlStandIn.Meni("a-cenkompodgr"),
+            Sub(m)
+                Vnesi(m, "txtSifraKup", "000071")
+                VnesiRed(m, "lstStavki", 1, {"podg", "rabat"}, {"txtSifraPodg", "txtRabat"}, {"000001", "4"})
+                VnesiRed(m, "lstStavki", 2, {"podg", "rabat"}, {"txtSifraPodg", "txtRabat"}, {"000002", "0"})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifraKup", "000071")
+                Posle = Redovi(m, "lstStavki", "podg", "ime", "rabat")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"000001|Brasno i secer|4"}, Posle.Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+$", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Tip_Podelba='B', @TipKup='000071', @Sifra_podelba='000001', @Uces=4", Sql.Log())
     End Sub
 End Class

@@ -1,14 +1,14 @@
 -- Stand-in for SQL Server: procedure sp_cen_kombiniran @Sifra_Kup [, @Sifra_Kup_Do], @KojaPodel
 -- and the optional filters of sp_cen_kom_izveden (IzvEdnost.CenKomintKombiniran, a-cen-komint-pregled):
 -- the client's prices combined from the discounts of a-cenkompodgr, the client's own row for the
--- article's subgroup or brand (CenPoPodgr with the client's code as TipKup) before its client
--- type's; each article's base price as Konfig osn_cen_kom names it (M retail, G ready, else
+-- article's subgroup (B) or group (C) (CenPoPodgr with the client's code as TipKup) before its
+-- client type's (a-cenpodgr: P subgroup, B brand); each article's base price as Konfig osn_cen_kom names it (M retail, G ready, else
 -- wholesale) less those discounts.
 WITH b AS (
     SELECT a.Sifra_Art, a.ImeArt, a.EdMera, a.Sifra_Podg, c.Sifra_Kup, c.ImeKup, c.TipKup,
            CASE rtrim(IFNULL((SELECT osn_cen_kom FROM Konfig), '')) WHEN 'M' THEN a.malcena WHEN 'G' THEN a.gotcena ELSE a.dogcena END AS Osn_Cena,
-           COALESCE((SELECT x.Uces FROM CenPoPodgr x WHERE x.TipKup = c.Sifra_Kup AND ((x.Tip_Podelba = 'P' AND x.Sifra_Podelba = a.Sifra_Podg)
-                         OR (x.Tip_Podelba = 'B' AND x.Sifra_Podelba = CAST(a.sifra_drg AS TEXT)))),
+           COALESCE((SELECT x.Uces FROM CenPoPodgr x WHERE x.TipKup = c.Sifra_Kup AND ((x.Tip_Podelba = 'B' AND x.Sifra_Podelba = a.Sifra_Podg)
+                         OR (x.Tip_Podelba = 'C' AND x.Sifra_Podelba = g.Sifra_Gr))),
                     (SELECT x.Uces FROM CenPoPodgr x WHERE x.TipKup = c.TipKup AND ((x.Tip_Podelba = 'P' AND x.Sifra_Podelba = a.Sifra_Podg)
                          OR (x.Tip_Podelba = 'B' AND x.Sifra_Podelba = CAST(a.sifra_drg AS TEXT)))), 0) AS Uces
     FROM Komint c JOIN KatArt a LEFT JOIN Podgrupi g ON g.Sifra_Podg = a.Sifra_Podg

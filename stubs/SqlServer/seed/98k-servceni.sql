@@ -30,4 +30,12 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven
     ('000048', 'Avtoservis kupuvac', 'Ulica 48', 'Skopje', '', '4030000000048', 'D', '1', '71');
 -- Its own discount of 5 % on subgroup 000002 (a row of a-cenkompodgr, the client's code as TipKup),
 -- which a-cen-komint-pregled combines with its type's.
-INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000002', '000048', 'P', 5, 0);
+INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000002', '000048', 'B', 5, 0);
+
+-- The discount columns a-cenkompodgr (MaskCenPodgrKat / BazaCenPodgrKat) also writes and reads
+-- back; there the rows of one client (its code as TipKup) are kinds A (a category, Drugo7 by
+-- default), B (a subgroup) and C (a group).
+ALTER TABLE CenPoPodgr ADD COLUMN Uces3 DECIMAL DEFAULT 0;
+ALTER TABLE CenPoPodgr ADD COLUMN ParamN1 DECIMAL DEFAULT 0;
+ALTER TABLE CenPoPodgr ADD COLUMN ParamN2 DECIMAL DEFAULT 0;
+ALTER TABLE CenPoPodgr ADD COLUMN ParamN3 DECIMAL DEFAULT 0;
