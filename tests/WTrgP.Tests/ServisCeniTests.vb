@@ -230,4 +230,21 @@ Public Class ServisCeniTests
         Assert.Equal({"000001|Brasno i secer|4"}, Posle.Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+$", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Tip_Podelba='B', @TipKup='000071', @Sifra_podelba='000001', @Uces=4", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub CenovnikPoPodgrupi()
+        Dim Redovi As String() = Nothing
+        ' a-cen_popodg: subgroups 000001-000002, discounts of at least 1 %: client type 71's 3 % on
+        ' subgroup 000001 with its group.
+        Sql.VoEkran(Of WTrgP.PodgPodgCen)(Poraki, SqlStandIn.Meni("a-cen_popodg"),
+            Sub(p)
+                Vnesi(p, "txtPodg", "000001")
+                Vnesi(p, "txtPodgDo", "000002")
+                Vnesi(p, "txtMarzaOd", "1")
+                Redovi = Pecati(p, "TipKup", "Sifra_Podg", "Sifra_Gr", "Uces")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"71 000001 001 3"}, Redovi)
+        Assert.Contains("EXEC sp_Pregl_CenPoPodgr @TipKup_Od=NULL, @TipKup_Do=NULL, @Podelba_Od='000001', @Podelba_Do='000002'", Sql.Log())
+    End Sub
 End Class
