@@ -247,4 +247,24 @@ Public Class ServisCeniTests
         Assert.Equal({"71 000001 001 3"}, Redovi)
         Assert.Contains("EXEC sp_Pregl_CenPoPodgr @TipKup_Od=NULL, @TipKup_Do=NULL, @Podelba_Od='000001', @Podelba_Do='000002'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub RabatiPoPodgrupiZaTipKupuvacSeZacuvuvaat()
+        Dim Posle As String() = Nothing
+        ' a-cenpodgr_inv: client-type group M, 6 % on subgroup 000002 saved and reopened; 150 % is
+        ' refused with the program's own message first.
+        Sql.VoEkran(Of WTrgP.MaskCenPodgrInvert)(Poraki, SqlStandIn.Meni("a-cenpodgr_inv"),
+            Sub(m)
+                Vnesi(m, "txtKluc", "M")
+                VnesiRed(m, "lstStavki", 2, {"uces"}, {"txtUces"}, {"150"})
+                VnesiRed(m, "lstStavki", 2, {"uces"}, {"txtUces"}, {"6"})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtKluc", "M")
+                Posle = Redovi(m, "lstStavki", "sifra", "uces")
+                m.Dispose()
+            End Sub)
+        Assert.Single(Poraki)
+        Assert.Equal({"000001|0", "000002|6"}, Posle.Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+$", "")).ToArray())
+        Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Sifra_podelba='000002', @TipKup='M', @Cena=0, @Uces=6", Sql.Log())
+    End Sub
 End Class
