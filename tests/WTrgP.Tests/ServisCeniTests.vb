@@ -267,4 +267,38 @@ Public Class ServisCeniTests
         Assert.Equal({"000001|0", "000002|6"}, Posle.Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+$", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Sifra_podelba='000002', @TipKup='M', @Cena=0, @Uces=6", Sql.Log())
     End Sub
+
+    ''' <summary>The program's message "not entered, field, X" (resTek's strings).</summary>
+    Private Shared Function Nevneseno(ByVal Pole As String) As String
+        Dim Res As Object = SqlStandIn.ModPrv.GetField("resTek").GetValue(Nothing)
+        Return String.Concat({"nevneseno", "pole", Pole}.Select(Function(k) CStr(CallByName(Res, "GetStrRob", CallType.Method, k))))
+    End Function
+
+    <Fact>
+    Public Sub DivizijaSoArtiklIPolSeZacuvuvaIPovtornoOtvora()
+        Dim Procitano As String = Nothing
+        ' a-diviziiopcija (livestock fields): division 48 with its article, the next division 82,
+        ' gender and days of transfer; saved first without a name: the program's own message.
+        ' The screen shows these fields to an agricultural installation (Konfig zemjod D).
+        Sql.VoEkran(Of WTrgP.MaskDivizii)(Poraki,
+            Sub()
+                WTrgP.TekParam.Zemjod = "D"
+                SqlStandIn.Meni("a-diviziiopcija")()
+            End Sub,
+            Sub(m)
+                Vnesi(m, "txtSifra", "48")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtIme", "Telinja 48")
+                Vnesi(m, "txtArtikal", "003001")
+                Vnesi(m, "txtDivizija", "82")
+                Vnesi(m, "txtPol", "2")
+                Vnesi(m, "txtDenovi", "30")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifra", "48")
+                Procitano = String.Join("|", {"txtIme", "txtArtikal", "txtDivizija", "txtPol", "txtDenovi"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text.Trim()))
+            End Sub)
+        Assert.Equal({Nevneseno("Ime")}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("Telinja 48|003001|82|2|30", Procitano)
+        Assert.Contains("@Sifra_Art='003001', @Sledna_Div=82, @Pol='2', @Denovi=30", Sql.Log())
+    End Sub
 End Class
