@@ -3,7 +3,8 @@ Imports Xunit
 
 ''' <summary>
 ''' The lists of articles (a-pregart), clients (a-pregkomint) and objects (a-pregobj) (issue 23):
-''' each opens from its menu entry and shows in the viewer the seeded rows of seed/10-osnovni.sql.
+''' each opens from its menu entry and shows in the viewer the seeded rows of seed/10-osnovni.sql;
+''' the invoices bought by card holders (a-kart_preglfakt) those of seed/98o-pregledi.sql.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class PreglediTests
@@ -63,5 +64,21 @@ Public Class PreglediTests
         Assert.Empty(Poraki)
         Assert.Contains("000001 Ulica 1", Redovi)
         Assert.Contains("EXEC sp_PregledNaObjekti ", Sql.Log())
+    End Sub
+
+    ' Seed 98o: unit 52's invoice 10/1 of 10.12.2026 on the card of holder 00005201, 2 kg of flour at 55.
+    <Fact>
+    Public Sub FakturiteNaKorisniciteSePokazuvaat()
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgKorisnici)("a-kart_preglfakt",
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "52"
+                SqlStandIn.Kontrola(p, "txtTipDok").Text = "10"
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = #12/1/2026#
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = #12/31/2026#
+            End Sub,
+            Function(r) r.Cells("Broj_Dok").Value.ToString() & " " & r.Cells("Sifra_Kor").Value.ToString() & " " & CDec(r.Cells("Iznos").Value).ToString("0.##"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 00005201 110"}, Redovi)
+        Assert.Contains("EXEC sp_PreglFakturi_Korisnici ", Sql.Log())
     End Sub
 End Class
