@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports ClosedXML.Excel
@@ -41,9 +41,10 @@ Public Class IzvestajTests
                 Izv.Close()
             End Sub)
 
-        ' Unit 1's invoice and two receipts, unit 2's receipt and invoice in a currency, and unit 2's
-        ' receipt 20/3 of 2025 that a-azurdok posts (seed/60-postavki.sql).
-        Assert.Equal(6, Redovi)
+        ' Unit 1's invoice and two receipts, unit 2's receipt and invoice in a currency, unit 2's
+        ' receipt 20/3 of 2025 that a-azurdok posts (seed/60-postavki.sql), unit 47's receipt and two
+        ' invoices (seed/98j-prodizv.sql) and unit 49's delivery and return (seed/98l-menodob.sql).
+        Assert.Equal(11, Redovi)
         Assert.Contains("EXEC sp_stavr_kart_art", Sql.Log())
         Assert.StartsWith("%PDF", File.ReadAllText(Pdf).Substring(0, 8))
         ' The export writes .xlsx content also under the .xls name the program gives.
