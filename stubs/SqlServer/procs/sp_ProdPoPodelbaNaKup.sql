@@ -7,7 +7,10 @@
 -- difference to the purchase price, documents, buyers, brand units, weights, hectolitres; @BrKoloni
 -- and @BrRedici the number of columns and rows. Filtered by unit(s), document types, articles,
 -- buyers, buyer types, supplier (@Kto), group, subgroup, brand; @NeraspredKom N leaves out the
--- items of no buyer. The other filters the screen sends are taken and not applied.
+-- items of no buyer; the buyer's divisions @Pod1..@Pod7 (Komint.Kdrugo1..7; @KFPod1..7 D: all but
+-- that division, a buyer of none included), the article's @APod1..@APod7 (KatArt.Drugo1..7) and
+-- division @Sifra_Div, each compared as integers. The other filters the screen sends are taken and
+-- not applied.
 DROP TABLE IF EXISTS temp.VkrsStavki;
 CREATE TEMP TABLE VkrsStavki AS
 SELECT s.Sifra_OE AS OE, COALESCE(o.ImeOrg, '') AS ImeOrg, s.Sifra_Dok AS Dok, COALESCE(t.ImeDok, '') AS ImeDok,
@@ -51,7 +54,19 @@ WHERE s.VlIzl = 'I'
   AND (@TipKup IS NULL OR instr(',' || replace(replace(@TipKup, '''', ''), ' ', '') || ',', ',' || m.TipKup || ',') > 0)
   AND (@Kto IS NULL OR k.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr)
   AND (@Sifra_Podg IS NULL OR k.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Brand IS NULL OR k.Sifra_drg = @Sifra_Brand)
-  AND (COALESCE(@NeraspredKom, 'D') <> 'N' OR m.Sifra_Kup IS NOT NULL);
+  AND (COALESCE(@NeraspredKom, 'D') <> 'N' OR m.Sifra_Kup IS NOT NULL)
+  AND (@Pod1 IS NULL OR COALESCE(CAST(m.Kdrugo1 AS INT) = CAST(@Pod1 AS INT), 0) = (COALESCE(@KFPod1, '') <> 'D'))
+  AND (@Pod2 IS NULL OR COALESCE(CAST(m.Kdrugo2 AS INT) = CAST(@Pod2 AS INT), 0) = (COALESCE(@KFPod2, '') <> 'D'))
+  AND (@Pod3 IS NULL OR COALESCE(CAST(m.Kdrugo3 AS INT) = CAST(@Pod3 AS INT), 0) = (COALESCE(@KFPod3, '') <> 'D'))
+  AND (@Pod4 IS NULL OR COALESCE(CAST(m.Kdrugo4 AS INT) = CAST(@Pod4 AS INT), 0) = (COALESCE(@KFPod4, '') <> 'D'))
+  AND (@Pod5 IS NULL OR COALESCE(CAST(m.Kdrugo5 AS INT) = CAST(@Pod5 AS INT), 0) = (COALESCE(@KFPod5, '') <> 'D'))
+  AND (@Pod6 IS NULL OR COALESCE(CAST(m.Kdrugo6 AS INT) = CAST(@Pod6 AS INT), 0) = (COALESCE(@KFPod6, '') <> 'D'))
+  AND (@Pod7 IS NULL OR COALESCE(CAST(m.Kdrugo7 AS INT) = CAST(@Pod7 AS INT), 0) = (COALESCE(@KFPod7, '') <> 'D'))
+  AND (@APod1 IS NULL OR CAST(k.Drugo1 AS INT) = CAST(@APod1 AS INT)) AND (@APod2 IS NULL OR CAST(k.Drugo2 AS INT) = CAST(@APod2 AS INT))
+  AND (@APod3 IS NULL OR CAST(k.Drugo3 AS INT) = CAST(@APod3 AS INT)) AND (@APod4 IS NULL OR CAST(k.Drugo4 AS INT) = CAST(@APod4 AS INT))
+  AND (@APod5 IS NULL OR CAST(k.Drugo5 AS INT) = CAST(@APod5 AS INT)) AND (@APod6 IS NULL OR CAST(k.Drugo6 AS INT) = CAST(@APod6 AS INT))
+  AND (@APod7 IS NULL OR CAST(k.Drugo7 AS INT) = CAST(@APod7 AS INT))
+  AND (@Sifra_Div IS NULL OR CAST(k.Sifra_Div AS INT) = CAST(@Sifra_Div AS INT));
 DROP TABLE IF EXISTS temp.VkrsRedovi;
 CREATE TEMP TABLE VkrsRedovi AS
 SELECT Tip, Ime, SifraPodel, ImePodel, ROUND(SUM(Kolic), 4) AS Kolicina, ROUND(SUM(Krajna), 2) AS Vr_Krajna,
