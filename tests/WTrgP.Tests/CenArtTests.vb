@@ -1,0 +1,84 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Issue 23: the clients' groups for calculation (MeniDod81/86). Each job opens from its menu code,
+''' works on the stand-in's stored rows (seed/98n-cenart.sql) and is checked against what reached
+''' the stand-in.
+''' </summary>
+<Collection("WTrgP")>
+Public Class CenArtTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Types a grid row's cells, then moves back to row 1 so the cells are taken.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r)))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ''' <summary>The rows of the last grid report shown, as the given columns joined by spaces.</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub GrupiZaPresmetkaSeZacuvuvaatIPecatat()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Pecateni As String() = Nothing
+        ' a-presm_grupi: client 000051 shows its stored group 1; a second number 1 is refused with
+        ' the program's own message; group 2 is added and saved, and reopening shows both.
+        Sql.VoEkran(Of WTrgP.MaskPresmGrupi)(Poraki, SqlStandIn.Meni("a-presm_grupi"),
+            Sub(m)
+                Vnesi(m, "txtSifra_Kup", "000051")
+                Pred = Redovi(m, "lstPresmGrupi", "broj", "ime")
+                VnesiRed(m, "lstPresmGrupi", 2, {"broj", "ime"}, {"txtBroj_PresmGrupa", "txtIme_PresmGrupa"}, {"1", "Dupla"})
+                VnesiRed(m, "lstPresmGrupi", 2, {"broj", "ime"}, {"txtBroj_PresmGrupa", "txtIme_PresmGrupa"}, {"2", "Maloprodazba"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Sql.VoEkran(Of WTrgP.MaskPresmGrupi)(Poraki, SqlStandIn.Meni("a-presm_grupi"),
+            Sub(m)
+                Vnesi(m, "txtSifra_Kup", "000051")
+                Posle = Redovi(m, "lstPresmGrupi", "broj", "ime")
+            End Sub)
+        ' a-pregl_presm_grupi: every client's groups in the grid.
+        Sql.VoEkran(Of WTrgP.PodgPresmGrupi)(Poraki, SqlStandIn.Meni("a-pregl_presm_grupi"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Pecateni = RedoviNaPregled("Sifra_Kup", "Broj_PresmGrupa", "Ime_PresmGrupa")
+            End Sub)
+        Assert.Equal({"1|Golemoprodazba"}, Pred)
+        Assert.Single(Poraki)
+        Assert.Equal({"1|Golemoprodazba", "2|Maloprodazba"}, Posle)
+        Assert.Contains("000051 2 Maloprodazba", Pecateni)
+        Assert.Contains("EXEC sp_ZacuvajPresmGrupa @Sifra_Kup='000051', @Broj_PresmGrupa=2, @Ime_PresmGrupa='Maloprodazba'", Sql.Log())
+    End Sub
+End Class
