@@ -81,4 +81,45 @@ Public Class CenArtTests
         Assert.Contains("000051 2 Maloprodazba", Pecateni)
         Assert.Contains("EXEC sp_ZacuvajPresmGrupa @Sifra_Kup='000051', @Broj_PresmGrupa=2, @Ime_PresmGrupa='Maloprodazba'", Sql.Log())
     End Sub
+
+    ''' <summary>Sets a date field's value.</summary>
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal d As Date)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), DateTimePicker).Value = d
+    End Sub
+
+    <Fact>
+    Public Sub CenovnikNaDobavuvacotSeZacuvuvaIOtvora()
+        Dim Listi As String() = Nothing, Grupi As String() = Nothing
+        Dim Denes As Date = Date.Today
+        ' a-sm-cendob: a new regular list of supplier 000051 from today for 30 days, 5 % on the
+        ' supplier's own level (group 0) and 3 % on its group 1; reopening shows the list and its
+        ' discounts; a new list ending before it starts gives the program's own message.
+        Sql.VoEkran(Of WTrgP.ObrSMCenDob)(Poraki, SqlStandIn.Meni("a-sm-cendob"),
+            Sub(o)
+                Vnesi(o, "txtKom", "000051")
+                CType(SqlStandIn.Kontrola(o, "cmdNovCen"), Button).PerformClick()
+                SqlStandIn.Kontrola(o, "txtImeCen").Text = "Osnoven"
+                Datum(o, "txtVaziOd", Denes) : Datum(o, "txtVaziDo", Denes.AddDays(30))
+                SqlStandIn.Kontrola(o, "txtRokPlak").Text = "15"
+                VnesiRed(o, "lstCenGrOrg", 1, {"rabat11"}, {"txtRabat11"}, {"5"})
+                VnesiRed(o, "lstCenGrOrg", 2, {"rabat11"}, {"txtRabat11"}, {"3"})
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        Assert.Empty(Poraki)
+        Sql.VoEkran(Of WTrgP.ObrSMCenDob)(Poraki, SqlStandIn.Meni("a-sm-cendob"),
+            Sub(o)
+                Vnesi(o, "txtKom", "000051")
+                Listi = Redovi(o, "lstCenDob", "ime", "redakc", "sifraplak", "aktiven")
+                Grupi = Redovi(o, "lstCenGrOrg", "presm", "rabat11")
+                CType(SqlStandIn.Kontrola(o, "cmdNovCen"), Button).PerformClick()
+                Datum(o, "txtVaziOd", Denes.AddDays(40)) : Datum(o, "txtVaziDo", Denes.AddDays(35))
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        Assert.Equal({"Osnoven|R|15|D"}, Listi)
+        Assert.Contains("0|5", Grupi)
+        Assert.Contains("1|3", Grupi)
+        Assert.Single(Poraki)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_SM_ZacuvajSMCenDob @")))
+        Assert.Contains("EXEC sp_SM_ZacuvajSMCenDob_Sta @SMCenDobID=1, @Sifra_Kup='000051', @Broj_PresmGrupa=1, @Sifra_Plak=0, @RabatProc1=3", Sql.Log())
+    End Sub
 End Class

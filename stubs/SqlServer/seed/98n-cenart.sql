@@ -11,3 +11,18 @@ CREATE TABLE PresmGrupa (
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, TipKup) VALUES
     ('000051', 'Kupuvac 51', 'Ulica 51', 'Skopje', '', '4030000000051', 'D', '1', '');
 INSERT INTO PresmGrupa (Sifra_Kup, Broj_PresmGrupa, Ime_PresmGrupa) VALUES ('000051', 1, 'Golemoprodazba');
+
+-- A supplier's price lists (a-sm-cendob, BazaTenokSMCenDob): the header with its validity, and a
+-- row per group for calculation (0 the supplier's own level) with five levels of discount.
+CREATE TABLE SMCenDob (
+    SMCenDobID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE,
+    SMCenDob_Ime NVARCHAR(60), Vazi_Od DATETIME, Vazi_Do DATETIME, Rok_Plak INT, TipRedAkc NCHAR(1), Aktiven NCHAR(1)
+);
+CREATE TABLE SMCenDob_Sta (
+    SMCenDobID INT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Broj_PresmGrupa INT, Sifra_Plak INT,
+    RabatProc1 DECIMAL, Dod_HierRab1, Dod_HierDob1, Iskaz_Fra1, SmCenDobStaAktiven1,
+    RabatProc2 DECIMAL, Dod_HierRab2, Dod_HierDob2, Iskaz_Fra2, SmCenDobStaAktiven2,
+    RabatProc3 DECIMAL, Dod_HierRab3, Dod_HierDob3, Iskaz_Fra3, SmCenDobStaAktiven3,
+    RabatProc4 DECIMAL, Dod_HierRab4, Dod_HierDob4, Iskaz_Fra4, SmCenDobStaAktiven4,
+    RabatProc5 DECIMAL, Dod_HierRab5, Dod_HierDob5, Iskaz_Fra5, SmCenDobStaAktiven5
+);
