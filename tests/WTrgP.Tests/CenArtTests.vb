@@ -122,4 +122,39 @@ Public Class CenArtTests
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_SM_ZacuvajSMCenDob @")))
         Assert.Contains("EXEC sp_SM_ZacuvajSMCenDob_Sta @SMCenDobID=1, @Sifra_Kup='000051', @Broj_PresmGrupa=1, @Sifra_Plak=0, @RabatProc1=3", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub NabavnaCenaNaArtiklotSeZacuvuvaIOtvora()
+        Dim Listi As String() = Nothing, Dobav As String = ""
+        Dim Denes As Date = Date.Today
+        ' a-sm-cenartnab: article 051001 shows its supplier 000051 and group 1; a new regular list
+        ' at 120 less 10 % from today for 30 days is saved and reopens; a new list at price 0 gives
+        ' the program's own message and is not saved.
+        Sql.VoEkran(Of WTrgP.ObrSMCenArtNab)(Poraki, SqlStandIn.Meni("a-sm-cenartnab"),
+            Sub(o)
+                Vnesi(o, "txtArt", "051001")
+                Dobav = SqlStandIn.Kontrola(o, "lbltxtImeKup").Text
+                CType(SqlStandIn.Kontrola(o, "cmdNovCen"), Button).PerformClick()
+                SqlStandIn.Kontrola(o, "txtImeCen").Text = "Redovna"
+                Datum(o, "txtVaziOd", Denes) : Datum(o, "txtVaziDo", Denes.AddDays(30))
+                SqlStandIn.Kontrola(o, "txtCenaNab").Text = "120"
+                SqlStandIn.Kontrola(o, "txtRabat11").Text = "10"
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        Assert.Empty(Poraki)
+        Sql.VoEkran(Of WTrgP.ObrSMCenArtNab)(Poraki, SqlStandIn.Meni("a-sm-cenartnab"),
+            Sub(o)
+                Vnesi(o, "txtArt", "051001")
+                Listi = Redovi(o, "lstCenDob", "ime", "cenanab", "rabat1", "redakc", "aktiven")
+                CType(SqlStandIn.Kontrola(o, "cmdNovCen"), Button).PerformClick()
+                Datum(o, "txtVaziOd", Denes.AddDays(40)) : Datum(o, "txtVaziDo", Denes.AddDays(50))
+                SqlStandIn.Kontrola(o, "txtCenaNab").Text = "0"
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+        Assert.Equal("Kupuvac 51 (obr.grupa:1)", Dobav)
+        Assert.Equal({"Redovna|120.00|10|R|D"}, Listi)
+        Assert.Single(Poraki)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_SM_ZacuvajSMCenArtNab @")))
+        Assert.Contains("EXEC sp_SM_PostaviNabCena_Katart_1Art @Sifra_Art='051001'", Sql.Log())
+    End Sub
 End Class

@@ -26,3 +26,26 @@ CREATE TABLE SMCenDob_Sta (
     RabatProc4 DECIMAL, Dod_HierRab4, Dod_HierDob4, Iskaz_Fra4, SmCenDobStaAktiven4,
     RabatProc5 DECIMAL, Dod_HierRab5, Dod_HierDob5, Iskaz_Fra5, SmCenDobStaAktiven5
 );
+
+-- An article's purchase price lists (a-sm-cenartnab, BazaTenokSMCenArtNab): price, validity and
+-- five levels of discount, each list one row.
+CREATE TABLE SMCenArtNab (
+    SMCenArtNabID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    SMCenArtNab_Ime NVARCHAR(60), CenaNab DECIMAL, Vazi_Od DATETIME, Vazi_Do DATETIME, TipRedAkc NCHAR(1), Aktiven NCHAR(1),
+    SMCenArtNabGrupenID INT, Sifra_Kup NVARCHAR(10),
+    RabatProc1 DECIMAL, Dod_HierRab1, Dod_HierDob1, Iskaz_Fra1, SmCenArtNabStaAktiven1,
+    RabatProc2 DECIMAL, Dod_HierRab2, Dod_HierDob2, Iskaz_Fra2, SmCenArtNabStaAktiven2,
+    RabatProc3 DECIMAL, Dod_HierRab3, Dod_HierDob3, Iskaz_Fra3, SmCenArtNabStaAktiven3,
+    RabatProc4 DECIMAL, Dod_HierRab4, Dod_HierDob4, Iskaz_Fra4, SmCenArtNabStaAktiven4,
+    RabatProc5 DECIMAL, Dod_HierRab5, Dod_HierDob5, Iskaz_Fra5, SmCenArtNabStaAktiven5,
+    KolicDog4 DECIMAL, KolicDog5 DECIMAL, IznosDog4 DECIMAL, IznosDog5 DECIMAL
+);
+
+-- Article 051001 of calculation group 1, bought from supplier 000051 (a receipt of unit 51 on
+-- 10.3.2023): a-sm-cenartnab shows that supplier and group.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, broj_presmgrupa) VALUES
+    ('051001', 'Kafe 51 500g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 0, 0, 150, 180, 180, 150, 1);
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (51, 'Magacin 51', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO Stavr (Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+VALUES (51, 1, 1, 1, '2023-03-10', '051001', '000051', 'V', 10, 100, 100, 100, 100, 0, '002', 0, 'N');
