@@ -87,9 +87,19 @@ Public Class CenArtTests
         CType(SqlStandIn.Kontrola(Ekran, Ime), DateTimePicker).Value = d
     End Sub
 
+    ''' <summary>Prints the shown list: the print choice's first option ("the list shown") is confirmed.</summary>
+    Private Shared Function PecatiIzbor(ByVal Ekran As Form) As String()
+        Using Odgovor As New Timer With {.Interval = 20}
+            AddHandler Odgovor.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.IzborOpstGrp)().ToList().ForEach(Sub(f) f.DialogResult = DialogResult.Yes)
+            Odgovor.Start()
+            CType(SqlStandIn.Kontrola(Ekran, "cmdPecati"), Button).PerformClick()
+        End Using
+        Return RedoviNaPregled("Sifra_Kup", "SmCenDob_Ime", "Broj_PresmGrupa", "RabatProc1").Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray()
+    End Function
+
     <Fact>
     Public Sub CenovnikNaDobavuvacotSeZacuvuvaIOtvora()
-        Dim Listi As String() = Nothing, Grupi As String() = Nothing
+        Dim Listi As String() = Nothing, Grupi As String() = Nothing, Pecateni As String() = Nothing
         Dim Denes As Date = Date.Today
         ' a-sm-cendob: a new regular list of supplier 000051 from today for 30 days, 5 % on the
         ' supplier's own level (group 0) and 3 % on its group 1; reopening shows the list and its
@@ -111,6 +121,7 @@ Public Class CenArtTests
                 Vnesi(o, "txtKom", "000051")
                 Listi = Redovi(o, "lstCenDob", "ime", "redakc", "sifraplak", "aktiven")
                 Grupi = Redovi(o, "lstCenGrOrg", "presm", "rabat11")
+                Pecateni = PecatiIzbor(o)
                 CType(SqlStandIn.Kontrola(o, "cmdNovCen"), Button).PerformClick()
                 Datum(o, "txtVaziOd", Denes.AddDays(40)) : Datum(o, "txtVaziDo", Denes.AddDays(35))
                 CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
@@ -118,6 +129,9 @@ Public Class CenArtTests
         Assert.Equal({"Osnoven|R|15|D"}, Listi)
         Assert.Contains("0|5", Grupi)
         Assert.Contains("1|3", Grupi)
+        Assert.Contains("000051 Osnoven 0 5", Pecateni)
+        Assert.Contains("000051 Osnoven 1 3", Pecateni)
+        Assert.Contains("EXEC sp_Sm_Pregl_CenDob @Sifra_Kup='000051', @SmCenDobID=1", Sql.Log())
         Assert.Single(Poraki)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_SM_ZacuvajSMCenDob @")))
         Assert.Contains("EXEC sp_SM_ZacuvajSMCenDob_Sta @SMCenDobID=1, @Sifra_Kup='000051', @Broj_PresmGrupa=1, @Sifra_Plak=0, @RabatProc1=3", Sql.Log())
