@@ -87,14 +87,18 @@ Public Class CenArtTests
         CType(SqlStandIn.Kontrola(Ekran, Ime), DateTimePicker).Value = d
     End Sub
 
-    ''' <summary>Prints the shown list: the print choice's first option ("the list shown") is confirmed.</summary>
-    Private Shared Function PecatiIzbor(ByVal Ekran As Form) As String()
+    ''' <summary>Prints from the screen: option Opcija (from 1) of the print choice is ticked and confirmed; the report's rows as the given columns.</summary>
+    Private Shared Function PecatiIzbor(ByVal Ekran As Form, ByVal Opcija As Integer, ParamArray Koloni As String()) As String()
         Using Odgovor As New Timer With {.Interval = 20}
-            AddHandler Odgovor.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.IzborOpstGrp)().ToList().ForEach(Sub(f) f.DialogResult = DialogResult.Yes)
+            AddHandler Odgovor.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.IzborOpstGrp)().ToList().ForEach(
+                Sub(f)
+                    f.Controls.OfType(Of WTrgP.OpstRadioButton)().Where(Function(r) r.KojPoRed = Opcija - 1).ToList().ForEach(Sub(r) r.Checked = True)
+                    f.DialogResult = DialogResult.Yes
+                End Sub)
             Odgovor.Start()
             CType(SqlStandIn.Kontrola(Ekran, "cmdPecati"), Button).PerformClick()
         End Using
-        Return RedoviNaPregled("Sifra_Kup", "SmCenDob_Ime", "Broj_PresmGrupa", "RabatProc1").Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray()
+        Return RedoviNaPregled(Koloni).Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray()
     End Function
 
     <Fact>
@@ -121,7 +125,7 @@ Public Class CenArtTests
                 Vnesi(o, "txtKom", "000051")
                 Listi = Redovi(o, "lstCenDob", "ime", "redakc", "sifraplak", "aktiven")
                 Grupi = Redovi(o, "lstCenGrOrg", "presm", "rabat11")
-                Pecateni = PecatiIzbor(o)
+                Pecateni = PecatiIzbor(o, 1, "Sifra_Kup", "SmCenDob_Ime", "Broj_PresmGrupa", "RabatProc1")
                 CType(SqlStandIn.Kontrola(o, "cmdNovCen"), Button).PerformClick()
                 Datum(o, "txtVaziOd", Denes.AddDays(40)) : Datum(o, "txtVaziDo", Denes.AddDays(35))
                 CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
@@ -139,7 +143,7 @@ Public Class CenArtTests
 
     <Fact>
     Public Sub NabavnaCenaNaArtiklotSeZacuvuvaIOtvora()
-        Dim Listi As String() = Nothing, Dobav As String = ""
+        Dim Listi As String() = Nothing, Dobav As String = "", Pecateni As String() = Nothing
         Dim Denes As Date = Date.Today
         ' a-sm-cenartnab: article 051001 shows its supplier 000051 and group 1; a new regular list
         ' at 120 less 10 % from today for 30 days is saved and reopens; a new list at price 0 gives
@@ -160,6 +164,7 @@ Public Class CenArtTests
             Sub(o)
                 Vnesi(o, "txtArt", "051001")
                 Listi = Redovi(o, "lstCenDob", "ime", "cenanab", "rabat1", "redakc", "aktiven")
+                Pecateni = PecatiIzbor(o, 2, "Sifra_Art", "SmCenArtNab_Ime", "CenaNab", "RabatProc1", "NetoNabavna")
                 CType(SqlStandIn.Kontrola(o, "cmdNovCen"), Button).PerformClick()
                 Datum(o, "txtVaziOd", Denes.AddDays(40)) : Datum(o, "txtVaziDo", Denes.AddDays(50))
                 SqlStandIn.Kontrola(o, "txtCenaNab").Text = "0"
@@ -167,6 +172,8 @@ Public Class CenArtTests
             End Sub)
         Assert.Equal("Kupuvac 51 (obr.grupa:1)", Dobav)
         Assert.Equal({"Redovna|120.00|10|R|D"}, Listi)
+        Assert.Equal({"051001 Redovna 120 10 108"}, Pecateni)
+        Assert.Contains("EXEC sp_Sm_Pregl_CenArtNab @Sifra_Art='051001', @SmCenArtNabID=1", Sql.Log())
         Assert.Single(Poraki)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_SM_ZacuvajSMCenArtNab @")))
         Assert.Contains("EXEC sp_SM_PostaviNabCena_Katart_1Art @Sifra_Art='051001'", Sql.Log())
