@@ -52,7 +52,8 @@ Public Class IzvestajTests
         Using Kniga As New XLWorkbook(New MemoryStream(File.ReadAllBytes(Xls)))
             Dim List As IXLWorksheet = Kniga.Worksheet("sp_stavr_kart_art")
             Assert.Equal({"Datum_Dok", "Sifra_Dok", "Broj_Dok"}, List.Row(1).CellsUsed().Take(3).Select(Function(c) c.GetString()).ToArray())
-            Assert.Equal({"FAK 17", "PRI 5", "PRI 3"}, List.Rows(2, 4).Select(Function(r) r.Cell(2).GetString() & " " & r.Cell(3).GetString()).ToArray())
+            ' The newest first: unit 52's invoice 10/1 of 10.12.2026, then unit 1's invoice and receipt.
+            Assert.Equal({"10 1", "FAK 17", "PRI 5"}, List.Rows(2, 4).Select(Function(r) r.Cell(2).GetString() & " " & r.Cell(3).GetString()).ToArray())
         End Using
     End Sub
 End Class
