@@ -1,0 +1,59 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Issue 23's management reports of MeniDod50 typed into their screens as a user does, against
+''' unit 51's stock and sales of March 2023 (seed/98m-stt.sql).
+''' </summary>
+<Collection("WTrgP")>
+Public Class SttTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+    Private ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-stt-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        Directory.CreateDirectory(Papka)
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal Vrednost As Date)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.DatumTextBox).Value = Vrednost
+    End Sub
+
+    ''' <summary>The used rows of the single workbook Excel showed, cells joined by spaces.</summary>
+    Private Function Kniga() As String()
+        Using k As New ClosedXML.Excel.XLWorkbook(Directory.GetFiles(Papka, "*.xlsx").Single())
+            Return k.Worksheet(1).RowsUsed().Select(Function(r) String.Join(" ", r.CellsUsed().Select(Function(c) c.GetString().Trim()).Where(Function(s) s <> ""))).Where(Function(s) s <> "").ToArray()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub OutOfStockIKriticnaZaliha()
+        ' a-outof: unit 51, 1.-31.3.2023: sugar sold out on 15.03 heads the out-of-stock list; flour
+        ' (30 left, 13 days at March's rate) is critical, not out. Excel is shown after the first
+        ' list, so the saved workbook holds that list (Excel turns the code into the number 1002).
+        Environment.SetEnvironmentVariable("EXCEL_FOLDER", Papka)
+        Sql.VoEkran(Of WTrgP.PodgOutOf)(Poraki, SqlStandIn.Meni("a-outof"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "51")
+                Datum(p, "txtOd", New Date(2023, 3, 1))
+                Datum(p, "txtDo", New Date(2023, 3, 31))
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Assert.Empty(Poraki)
+        Dim Redovi As String() = Kniga()
+        Assert.Contains("OUT OF STOCKLIST - TELNEVEX PRODUCTS", Redovi)
+        Assert.Equal("1002 Secer kristal 1kg 2023-03-15", Redovi.Last())
+        Assert.DoesNotContain(Redovi, Function(r) r.Contains("Brasno") OrElse r.Contains("Sok"))
+        Assert.Contains("EXEC sp_Zaliha_KriticnaZaliha @Sifra_OE=51", Sql.Log())
+    End Sub
+End Class
