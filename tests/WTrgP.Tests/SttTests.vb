@@ -56,4 +56,27 @@ Public Class SttTests
         Assert.DoesNotContain(Redovi, Function(r) r.Contains("Brasno") OrElse r.Contains("Sok"))
         Assert.Contains("EXEC sp_Zaliha_KriticnaZaliha @Sifra_OE=51", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ProdazbaPoTipKupuvacIHierarhija()
+        ' a-mes_trade: unit 51, quantities up to 31.3.2023: flour and sugar (subgroup 000001) to
+        ' type T51 40 in March, 45 since January, 5 in March 2022; to type M 80; juice 10 to T51.
+        Environment.SetEnvironmentVariable("EXCEL_FOLDER", Papka)
+        Sql.VoEkran(Of WTrgP.PodgSalesToTrade)(Poraki, SqlStandIn.Meni("a-mes_trade"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "51")
+                Datum(p, "txtOd", New Date(2023, 3, 31))
+                CType(SqlStandIn.Kontrola(p, "optKolic"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Assert.Empty(Poraki)
+        Dim Redovi As String() = Kniga()
+        ' Columns Maloprodazba (M) and Trgovija 51; a row per subgroup (Excel shows 000001 as 1):
+        ' March 2022 and since 1.1.2022, then March 2023 and since 1.1.2023.
+        Assert.Contains("Maloprodazba Trgovija 51 TOTAL Maloprodazba Trgovija 51 TOTAL", Redovi)
+        Assert.Equal({"1 Brasno i secer 0 5 0 5", "1 Brasno i secer 80 40 80 45", "2 Sokovi 10 10"},
+                     Redovi.Where(Function(r) r.StartsWith("1 Brasno i secer 0 5") OrElse r.StartsWith("1 Brasno i secer 80") OrElse r.StartsWith("2 Sokovi 10")).ToArray())
+        Assert.Contains("@PrikaziSto='K'", Sql.Log())
+        Assert.Contains("@KojIzv='T'", Sql.Log())
+    End Sub
 End Class
