@@ -29,10 +29,10 @@ Public Class SttTests
         CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.DatumTextBox).Value = Vrednost
     End Sub
 
-    ''' <summary>The used rows of the single workbook Excel showed, cells joined by spaces.</summary>
+    ''' <summary>The used rows of the single workbook Excel showed, cells joined by spaces (formulas left out).</summary>
     Private Function Kniga() As String()
         Using k As New ClosedXML.Excel.XLWorkbook(Directory.GetFiles(Papka, "*.xlsx").Single())
-            Return k.Worksheet(1).RowsUsed().Select(Function(r) String.Join(" ", r.CellsUsed().Select(Function(c) c.GetString().Trim()).Where(Function(s) s <> ""))).Where(Function(s) s <> "").ToArray()
+            Return k.Worksheet(1).RowsUsed().Select(Function(r) String.Join(" ", r.CellsUsed().Where(Function(c) Not c.HasFormula).Select(Function(c) c.GetString().Trim()).Where(Function(s) s <> ""))).Where(Function(s) s <> "").ToArray()
         End Using
     End Function
 
@@ -78,5 +78,26 @@ Public Class SttTests
                      Redovi.Where(Function(r) r.StartsWith("1 Brasno i secer 0 5") OrElse r.StartsWith("1 Brasno i secer 80") OrElse r.StartsWith("2 Sokovi 10")).ToArray())
         Assert.Contains("@PrikaziSto='K'", Sql.Log())
         Assert.Contains("@KojIzv='T'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ProdazbaPoKanaliIHierarhija()
+        ' a-mes_kanali: unit 51, quantities up to 31.3.2023 by the buyer's kind: 000512
+        ' (Golemoprodazba) 80 of subgroup 000001, 000511 (Maloprodazba) 40 and 10 of juice.
+        Environment.SetEnvironmentVariable("EXCEL_FOLDER", Papka)
+        Sql.VoEkran(Of WTrgP.PodgSalesToTrade)(Poraki, SqlStandIn.Meni("a-mes_kanali"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "51")
+                Datum(p, "txtOd", New Date(2023, 3, 31))
+                CType(SqlStandIn.Kontrola(p, "optKolic"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Assert.Empty(Poraki)
+        Dim Redovi As String() = Kniga()
+        ' Each subgroup's row, then its group's (summed by formulas): March 2022/2023 and since 1.1.
+        Assert.Contains("Golemoprodazba Maloprodazba TOTAL Golemoprodazba Maloprodazba TOTAL", Redovi)
+        Assert.Equal({"1 Brasno i secer 0 5 0 5", "1 Prehrana", "2 Sokovi 0 0", "2 Pijaloci", "1 Brasno i secer 80 40 80 45", "1 Prehrana", "2 Sokovi 10 10"},
+                     Redovi.Skip(5).Take(9).Where(Function(r) Not r.StartsWith("Category") AndAlso Not r.StartsWith("Golemo")).ToArray())
+        Assert.Contains("@KojIzv='K'", Sql.Log())
     End Sub
 End Class

@@ -1,14 +1,15 @@
 -- Stand-in for SQL Server: procedure sp_ProdazbaPoArtHierarhii, sales by article hierarchy and
 -- buyer (IzvKomerc.PoArtHierarhii: a-mes_kanali @KojIzv 'K', a-mes_trade 'T', a-mes_area 'R',
 -- a-sol 'P'). One row per article hierarchy (Sifra_Red: the article's Sifra_KHier, else its
--- subgroup; Sifra_Red_2 the same) and column (Sifra_Kolona: the buyer's kind Sifra_Tip for 'K',
+-- subgroup; for 'K' and 'R' Sifra_Red is the subgroup's group and Sifra_Red_2 / Ime_Red_2 the
+-- subgroup, the rows the report lists under it; otherwise Sifra_Red_2 = Sifra_Red) and column (Sifra_Kolona: the buyer's kind Sifra_Tip for 'K',
 -- its type TipKup for 'T', its region Sifra_reg for 'R', the buyer for 'P') of the items sold
 -- (Stavr 'I') in the unit @Sifra_OE or the units of @KoiOE: TekPromet from @Datum_Od to
 -- @Datum_Do, KumulPromet from 1 January to @Datum_Do, PrethGod* the same a year earlier,
 -- Proc* the change in %. The measure @PrikaziSto: K quantity, V value, P packages (imakomerc),
 -- L litres (Volumen), otherwise weight (tezina). Filters: articles, buyers, group, subgroup,
 -- location, type, regions, salesman, brand (sifra_drg), Drugo1..5.
-SELECT Sifra_Red, Ime_Red, Sifra_Red AS Sifra_Red_2, Sifra_Kolona, Ime_Kolona,
+SELECT Sifra_Red, Ime_Red, Sifra_Red_2, Ime_Red_2, Sifra_Kolona, Ime_Kolona,
        SUM(CASE WHEN Datum >= date(@Datum_Od) THEN Mera ELSE 0 END) AS TekPromet,
        SUM(CASE WHEN Datum >= strftime('%Y-01-01', @Datum_Do) THEN Mera ELSE 0 END) AS KumulPromet,
        SUM(CASE WHEN Datum < strftime('%Y-01-01', @Datum_Do) AND Datum >= date(@Datum_Od, '-1 year')
@@ -18,14 +19,15 @@ SELECT Sifra_Red, Ime_Red, Sifra_Red AS Sifra_Red_2, Sifra_Kolona, Ime_Kolona,
        0 AS ProcTekPromet, 0 AS ProcKumulPromet
 FROM (
   SELECT date(s.Datum_Dok) AS Datum,
-         COALESCE(a.Sifra_KHier, a.Sifra_Podg) AS Sifra_Red,
-         COALESCE(h.Ime_KHier, p.Ime_Podg, '') AS Ime_Red,
+         CASE WHEN @KojIzv IN ('K', 'R') THEN p.Sifra_Gr ELSE COALESCE(a.Sifra_KHier, a.Sifra_Podg) END AS Sifra_Red,
+         CASE WHEN @KojIzv IN ('K', 'R') THEN COALESCE(gr.Ime_Gr, '') ELSE COALESCE(h.Ime_KHier, p.Ime_Podg, '') END AS Ime_Red,
+         COALESCE(a.Sifra_KHier, a.Sifra_Podg) AS Sifra_Red_2, COALESCE(h.Ime_KHier, p.Ime_Podg, '') AS Ime_Red_2,
          CASE @KojIzv WHEN 'K' THEN k.Sifra_Tip WHEN 'T' THEN k.TipKup WHEN 'R' THEN k.Sifra_reg ELSE k.Sifra_Kup END AS Sifra_Kolona,
          COALESCE(CASE @KojIzv WHEN 'K' THEN tk.ImeTip WHEN 'T' THEN g.ImeTipKup WHEN 'R' THEN k.Sifra_reg ELSE k.ImeKup END, '') AS Ime_Kolona,
          s.Kolic * CASE @PrikaziSto WHEN 'K' THEN 1 WHEN 'V' THEN s.Cena
                    WHEN 'P' THEN 1.0 / NULLIF(a.imakomerc, 0) WHEN 'L' THEN a.Volumen ELSE a.tezina END AS Mera
   FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art JOIN Komint k ON k.Sifra_Kup = s.Sifra_Kup
-  LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg LEFT JOIN KatHier h ON h.Sifra_KHier = a.Sifra_KHier
+  LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg LEFT JOIN Grupi gr ON gr.Sifra_Gr = p.Sifra_Gr LEFT JOIN KatHier h ON h.Sifra_KHier = a.Sifra_KHier
   LEFT JOIN TipKomint tk ON tk.Sifra_Tip = k.Sifra_Tip LEFT JOIN Gtipkup g ON g.TipKup = k.TipKup
   WHERE s.VlIzl = 'I'
     AND s.Datum_Dok >= strftime('%Y-01-01', @Datum_Do, '-1 year') AND s.Datum_Dok < date(@Datum_Do, '+1 day')
@@ -45,5 +47,5 @@ FROM (
     AND (@Drugo3 IS NULL OR a.Drugo3 = @Drugo3) AND (@Drugo4 IS NULL OR a.Drugo4 = @Drugo4)
     AND (@Drugo5 IS NULL OR a.Drugo5 = @Drugo5)
 ) x
-GROUP BY Sifra_Red, Ime_Red, Sifra_Kolona, Ime_Kolona
-ORDER BY Sifra_Red, Sifra_Kolona;
+GROUP BY Sifra_Red, Ime_Red, Sifra_Red_2, Ime_Red_2, Sifra_Kolona, Ime_Kolona
+ORDER BY Sifra_Red, Sifra_Red_2, Sifra_Kolona;
