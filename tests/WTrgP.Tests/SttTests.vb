@@ -100,4 +100,29 @@ Public Class SttTests
                      Redovi.Skip(5).Take(9).Where(Function(r) Not r.StartsWith("Category") AndAlso Not r.StartsWith("Golemo")).ToArray())
         Assert.Contains("@KojIzv='K'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub SoldDistribucijaNaTopArtikli()
+        ' a-sol: unit 51, 1.-31.3.2023, the 2 best sold articles of March: flour to both buyers
+        ' (40 and 30), sugar to 000512 (50); juice (10) is not among them.
+        Environment.SetEnvironmentVariable("EXCEL_FOLDER", Papka)
+        Sql.VoEkran(Of WTrgP.PodgSalesToTrade)(Poraki, SqlStandIn.Meni("a-sol"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "51")
+                Datum(p, "txtOd", New Date(2023, 3, 1))
+                Datum(p, "txtDo", New Date(2023, 3, 31))
+                SqlStandIn.Kontrola(p, "txtTopN").Text = "2"
+                Datum(p, "txtOdTopN", New Date(2023, 3, 1))
+                Datum(p, "txtDoTopN", New Date(2023, 3, 31))
+                CType(SqlStandIn.Kontrola(p, "optKolic"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Assert.Empty(Poraki)
+        Dim Redovi As String() = Kniga()
+        ' A column per buyer; a row per subgroup and article (Excel shows the codes as numbers).
+        Assert.Contains("Market 51 Veletrgovija 51", Redovi(2))
+        Assert.Equal({"1 Brasno i secer 1001 Brasno T-400 1kg 40 30", "1 Brasno i secer 1002 Secer kristal 1kg 50"}, Redovi.Skip(4).ToArray())
+        Assert.Contains("@KojIzv='P'", Sql.Log())
+        Assert.Contains("@TopKolku=2", Sql.Log())
+    End Sub
 End Class

@@ -2,11 +2,13 @@
 -- buyer (IzvKomerc.PoArtHierarhii: a-mes_kanali @KojIzv 'K', a-mes_trade 'T', a-mes_area 'R',
 -- a-sol 'P'). One row per article hierarchy (Sifra_Red: the article's Sifra_KHier, else its
 -- subgroup; for 'K' and 'R' Sifra_Red is the subgroup's group and Sifra_Red_2 / Ime_Red_2 the
--- subgroup, the rows the report lists under it; otherwise Sifra_Red_2 = Sifra_Red) and column (Sifra_Kolona: the buyer's kind Sifra_Tip for 'K',
+-- subgroup, the rows the report lists under it; for 'P' Sifra_Red_2 / Ime_Red_2 the article,
+-- only the @TopKolku best sold (quantity) from @Datum_TopOd to @Datum_TopDo when given;
+-- otherwise Sifra_Red_2 = Sifra_Red) and column (Sifra_Kolona: the buyer's kind Sifra_Tip for 'K',
 -- its type TipKup for 'T', its region Sifra_reg for 'R', the buyer for 'P') of the items sold
 -- (Stavr 'I') in the unit @Sifra_OE or the units of @KoiOE: TekPromet from @Datum_Od to
 -- @Datum_Do, KumulPromet from 1 January to @Datum_Do, PrethGod* the same a year earlier,
--- Proc* the change in %. The measure @PrikaziSto: K quantity, V value, P packages (imakomerc),
+-- Proc* the change in %; for 'P' only the cells sold in the period. The measure @PrikaziSto: K quantity, V value, P packages (imakomerc),
 -- L litres (Volumen), otherwise weight (tezina). Filters: articles, buyers, group, subgroup,
 -- location, type, regions, salesman, brand (sifra_drg), Drugo1..5.
 SELECT Sifra_Red, Ime_Red, Sifra_Red_2, Ime_Red_2, Sifra_Kolona, Ime_Kolona,
@@ -21,7 +23,8 @@ FROM (
   SELECT date(s.Datum_Dok) AS Datum,
          CASE WHEN @KojIzv IN ('K', 'R') THEN p.Sifra_Gr ELSE COALESCE(a.Sifra_KHier, a.Sifra_Podg) END AS Sifra_Red,
          CASE WHEN @KojIzv IN ('K', 'R') THEN COALESCE(gr.Ime_Gr, '') ELSE COALESCE(h.Ime_KHier, p.Ime_Podg, '') END AS Ime_Red,
-         COALESCE(a.Sifra_KHier, a.Sifra_Podg) AS Sifra_Red_2, COALESCE(h.Ime_KHier, p.Ime_Podg, '') AS Ime_Red_2,
+         CASE WHEN @KojIzv = 'P' THEN a.Sifra_Art ELSE COALESCE(a.Sifra_KHier, a.Sifra_Podg) END AS Sifra_Red_2,
+         CASE WHEN @KojIzv = 'P' THEN a.ImeArt ELSE COALESCE(h.Ime_KHier, p.Ime_Podg, '') END AS Ime_Red_2,
          CASE @KojIzv WHEN 'K' THEN k.Sifra_Tip WHEN 'T' THEN k.TipKup WHEN 'R' THEN k.Sifra_reg ELSE k.Sifra_Kup END AS Sifra_Kolona,
          COALESCE(CASE @KojIzv WHEN 'K' THEN tk.ImeTip WHEN 'T' THEN g.ImeTipKup WHEN 'R' THEN k.Sifra_reg ELSE k.ImeKup END, '') AS Ime_Kolona,
          s.Kolic * CASE @PrikaziSto WHEN 'K' THEN 1 WHEN 'V' THEN s.Cena
@@ -46,6 +49,11 @@ FROM (
     AND (@Drugo1 IS NULL OR a.Drugo1 = @Drugo1) AND (@Drugo2 IS NULL OR a.Drugo2 = @Drugo2)
     AND (@Drugo3 IS NULL OR a.Drugo3 = @Drugo3) AND (@Drugo4 IS NULL OR a.Drugo4 = @Drugo4)
     AND (@Drugo5 IS NULL OR a.Drugo5 = @Drugo5)
+    AND (@KojIzv <> 'P' OR @TopKolku IS NULL OR s.Sifra_Art IN (
+         SELECT t.Sifra_Art FROM Stavr t WHERE t.VlIzl = 'I' AND t.Sifra_OE = COALESCE(@Sifra_OE, t.Sifra_OE)
+            AND t.Datum_Dok >= date(COALESCE(@Datum_TopOd, @Datum_Od)) AND t.Datum_Dok < date(COALESCE(@Datum_TopDo, @Datum_Do), '+1 day')
+         GROUP BY t.Sifra_Art ORDER BY SUM(t.Kolic) DESC LIMIT @TopKolku))
 ) x
 GROUP BY Sifra_Red, Ime_Red, Sifra_Red_2, Ime_Red_2, Sifra_Kolona, Ime_Kolona
+HAVING @KojIzv <> 'P' OR TekPromet <> 0
 ORDER BY Sifra_Red, Sifra_Red_2, Sifra_Kolona;
