@@ -125,4 +125,24 @@ Public Class SttTests
         Assert.Contains("@KojIzv='P'", Sql.Log())
         Assert.Contains("@TopKolku=2", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ProdazbaPoRegioni()
+        ' a-mes_area: unit 51, quantities up to 31.3.2023 by the buyer's region: R52 (000512) 80,
+        ' R51 (000511) 40 of subgroup 000001 and 10 of juice.
+        Environment.SetEnvironmentVariable("EXCEL_FOLDER", Papka)
+        Sql.VoEkran(Of WTrgP.PodgSalesToTrade)(Poraki, SqlStandIn.Meni("a-mes_area"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "51")
+                Datum(p, "txtOd", New Date(2023, 3, 31))
+                CType(SqlStandIn.Kontrola(p, "optKolic"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Assert.Empty(Poraki)
+        Dim Redovi As String() = Kniga()
+        Assert.Contains("Region 51 Sever Region 51 Jug TOTAL Region 51 Sever Region 51 Jug TOTAL", Redovi)
+        Assert.Contains("1 Brasno i secer 5 0 5 0", Redovi)
+        Assert.Contains("1 Brasno i secer 40 80 45 80", Redovi)
+        Assert.Contains("@KojIzv='R'", Sql.Log())
+    End Sub
 End Class

@@ -26,12 +26,13 @@ FROM (
          CASE WHEN @KojIzv = 'P' THEN a.Sifra_Art ELSE COALESCE(a.Sifra_KHier, a.Sifra_Podg) END AS Sifra_Red_2,
          CASE WHEN @KojIzv = 'P' THEN a.ImeArt ELSE COALESCE(h.Ime_KHier, p.Ime_Podg, '') END AS Ime_Red_2,
          CASE @KojIzv WHEN 'K' THEN k.Sifra_Tip WHEN 'T' THEN k.TipKup WHEN 'R' THEN k.Sifra_reg ELSE k.Sifra_Kup END AS Sifra_Kolona,
-         COALESCE(CASE @KojIzv WHEN 'K' THEN tk.ImeTip WHEN 'T' THEN g.ImeTipKup WHEN 'R' THEN k.Sifra_reg ELSE k.ImeKup END, '') AS Ime_Kolona,
+         COALESCE(CASE @KojIzv WHEN 'K' THEN tk.ImeTip WHEN 'T' THEN g.ImeTipKup WHEN 'R' THEN rg.ImeRegion ELSE k.ImeKup END, '') AS Ime_Kolona,
          s.Kolic * CASE @PrikaziSto WHEN 'K' THEN 1 WHEN 'V' THEN s.Cena
                    WHEN 'P' THEN 1.0 / NULLIF(a.imakomerc, 0) WHEN 'L' THEN a.Volumen ELSE a.tezina END AS Mera
   FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art JOIN Komint k ON k.Sifra_Kup = s.Sifra_Kup
   LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg LEFT JOIN Grupi gr ON gr.Sifra_Gr = p.Sifra_Gr LEFT JOIN KatHier h ON h.Sifra_KHier = a.Sifra_KHier
   LEFT JOIN TipKomint tk ON tk.Sifra_Tip = k.Sifra_Tip LEFT JOIN Gtipkup g ON g.TipKup = k.TipKup
+  LEFT JOIN GRegion rg ON rg.Sifra_Reg = k.Sifra_reg
   WHERE s.VlIzl = 'I'
     AND s.Datum_Dok >= strftime('%Y-01-01', @Datum_Do, '-1 year') AND s.Datum_Dok < date(@Datum_Do, '+1 day')
     AND (@Sifra_OE IS NULL OR s.Sifra_OE = @Sifra_OE)

@@ -3,9 +3,11 @@
 -- rate; 001002: 50 in, 50 sold on 15.03 -> out of stock since then; 002001: 100 in, 10 sold.
 -- The sales by article hierarchy and buyer type (a-mes_kanali/_trade/_area,
 -- sp_ProdazbaPoArtHierarhii) take the buyers of those invoices: 000511 (type T51, retail buyer
--- kind 72) and 000512 (M, 71), with a sale in January 2023 and one in March 2022 to compare.
+-- kind 72, region R51) and 000512 (M, 71, R52), with a sale in January 2023 and one in March
+-- 2022 to compare.
 INSERT INTO Gtipkup (TipKup, ImeTipKup) VALUES ('T51', 'Trgovija 51');
-INSERT INTO Komint (Sifra_Kup, ImeKup, TipKup, Sifra_Tip) VALUES ('000511', 'Market 51', 'T51', '72'), ('000512', 'Veletrgovija 51', 'M', '71');
+INSERT INTO GRegion (Sifra_Reg, ImeRegion) VALUES ('R51', 'Region 51 Sever'), ('R52', 'Region 51 Jug');
+INSERT INTO Komint (Sifra_Kup, ImeKup, TipKup, Sifra_Tip, Sifra_reg) VALUES ('000511', 'Market 51', 'T51', '72', 'R51'), ('000512', 'Veletrgovija 51', 'M', '71', 'R52');
 INSERT OR IGNORE INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok) VALUES (51, 'Magacin 51', 'G', 'M', 'N');
 INSERT INTO Stavr (Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena) VALUES
     (51, 'PRI', 1, 1, '2023-03-01', '001001', NULL, 'V', 100, 38.5),
