@@ -41,11 +41,11 @@ CREATE TABLE SMCenArtNab (
     KolicDog4 DECIMAL, KolicDog5 DECIMAL, IznosDog4 DECIMAL, IznosDog5 DECIMAL
 );
 
--- Article 051001 of calculation group 1, bought from supplier 000051 (a receipt of unit 51 on
+-- Article 051001 of calculation group 1, bought from supplier 000051 (a receipt of unit 54 on
 -- 10.3.2023): a-sm-cenartnab shows that supplier and group.
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, broj_presmgrupa) VALUES
     ('051001', 'Kafe 51 500g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 0, 0, 150, 180, 180, 150, 1);
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
-VALUES (51, 'Magacin 51', 'G', 'M', 'N', 'N', 'Skopje');
+VALUES (54, 'Magacin 54', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Stavr (Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
-VALUES (51, 1, 1, 1, '2023-03-10', '051001', '000051', 'V', 10, 100, 100, 100, 100, 0, '002', 0, 'N');
+VALUES (54, 1, 1, 1, '2023-03-10', '051001', '000051', 'V', 10, 100, 100, 100, 100, 0, '002', 0, 'N');
