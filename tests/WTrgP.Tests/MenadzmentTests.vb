@@ -401,7 +401,8 @@ Public Class MenadzmentTests
                 End Sub)
         Next
         Assert.Empty(Poraki)
-        Assert.Equal({"M Maloprodazba"}, Tipovi)
+        ' The retail type and the management reports' T51 (seed/98m-stt.sql).
+        Assert.Equal({"M Maloprodazba", "T51 Trgovija 51"}, Tipovi)
         Assert.Equal({"1 Domasno"}, Oznaki)
         Assert.Contains("EXEC sp_Matic_Pregled @Tabela='Drugo2", Sql.Log())
     End Sub
