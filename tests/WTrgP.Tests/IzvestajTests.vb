@@ -44,9 +44,9 @@ Public Class IzvestajTests
         ' Unit 1's invoice and two receipts, unit 2's receipt and invoice in a currency, unit 2's
         ' receipt 20/3 of 2025 that a-azurdok posts (seed/60-postavki.sql), unit 47's receipt and two
         ' invoices (seed/98j-prodizv.sql), unit 49's delivery and return (seed/98l-menodob.sql) and
-        ' unit 52's invoice to a card holder (seed/98o-pregledi.sql) and unit 51's receipt
-        ' (seed/98m-stt.sql).
-        Assert.Equal(13, Redovi)
+        ' unit 52's invoice to a card holder (seed/98o-pregledi.sql) and unit 51's receipt and
+        ' five sales (seed/98m-stt.sql).
+        Assert.Equal(17, Redovi)
         Assert.Contains("EXEC sp_stavr_kart_art", Sql.Log())
         Assert.StartsWith("%PDF", File.ReadAllText(Pdf).Substring(0, 8))
         ' The export writes .xlsx content also under the .xls name the program gives.
