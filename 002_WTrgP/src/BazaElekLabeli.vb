@@ -172,9 +172,7 @@ Public Class BazaElekLabeli
 		End Get
 		Set(ByVal Value As String)
 			bIDLabela = Value
-			If KompletenKluc(False) Then
-				SebePodigni()
-			End If
+			ObrabCepnat(True)
 		End Set
 	End Property
 

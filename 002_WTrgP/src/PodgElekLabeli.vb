@@ -466,7 +466,7 @@ Public Class PodgElekLabeli
         Dim SamoNaZal As DaNe = DaNe.Ne
         Dim SamoPromeni As DaNe = DaNe.Ne
         Dim SekojDanNov As DaNe = DaNe.Da
-        Dim CurrOpc As String
+        Dim CurrOpc As String = ""
         Dim TipPec As String = "6"
         Dim Pecati As String
         Dim Cena As KojaCena = KojaCena.Osnovna

@@ -1,0 +1,16 @@
+-- Seed of the labels (issues 22 and 23): unit 59 "Prodavnica 59" with electronic shelf labels
+-- (a-vnes-labeli, a-zal-elek-labeli, a-razl-elek-labeli) on the existing articles: orange juice
+-- 002001 carries label 5901; a receipt of 12 l of it (10.5.2024) and its price change 902/1
+-- (12.5.2024) from 90 to 95.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (59, 'Prodavnica 59', 'M', 'M', 'D', 'N', 'Skopje');
+-- Electronic shelf labels (BazaElekLabeli): one per article of a unit, its label's address.
+CREATE TABLE ElekLabeli (
+    Sifra_OE INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, AdrTaggy NVARCHAR(20),
+    PRIMARY KEY (Sifra_OE, Sifra_Art)
+);
+INSERT INTO ElekLabeli (Sifra_OE, Sifra_Art, AdrTaggy) VALUES (59, '002001', '5901');
+INSERT INTO Stavr (Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+VALUES (59, 20, 59001, 1, '2024-05-10', '002001', 'V', 12, 90, 90, 90, 50, 0, '001', 0, 'D');
+INSERT INTO RazlCeni (Sifra_OE, Sifra_Razl, Broj_Razl, Broj_TrgKniga, Datum_Razl, Sifra_Art, Kolic, PocetnaCena, KrajnaCena)
+VALUES (59, '902', 1, 1, '2024-05-12', '002001', 12, 90, 95);

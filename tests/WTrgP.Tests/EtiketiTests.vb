@@ -1,0 +1,116 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Labels and electronic shelf labels from their menu codes against the SQL Server stand-in (seed
+''' 98u-etiketi.sql: unit 59 whose orange juice 002001 carries the electronic label 5901, a receipt of
+''' 12 l and its price change 902 from 90 to 95). Label prints go to UrediTests' CUPS queue Labeli.
+''' </summary>
+<Collection("WTrgP")>
+Public Class EtiketiTests
+    Implements IClassFixture(Of UrediTests.Stampac)
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Labeli As UrediTests.Stampac
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
+        Sql = Fixture
+        Labeli = Printer
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Clicks a button of the screen as a user does: the button takes the focus first.</summary>
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Ime As String)
+        Dim Kopce As Button = CType(SqlStandIn.Kontrola(Ekran, Ime), Button)
+        Kopce.Focus()
+        Application.DoEvents()
+        Kopce.PerformClick()
+    End Sub
+
+    ''' <summary>The labels an electronic-label screen read for sending (its KojTekstEtiketa): code, label, price.</summary>
+    Private Shared Function ZaLabeli(ByVal Ekran As Form) As String()
+        Dim Niza = CType(Ekran.GetType().GetField("KojTekstEtiketa", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Ekran), WTrgP.UnvMater.TekstEtiketa())
+        If Niza Is Nothing Then Return {}
+        Return Niza.Select(Function(t) t.bSif_art & " " & t.bIDLabela & " " & CDec(t.bCena).ToString("0.##", Globalization.CultureInfo.InvariantCulture)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ElektronskaLabelaSeZacuvuvaIPovtornoOtvora()
+        Dim Nova As String = "", Promeneta As String = ""
+        ' a-vnes-labeli: flour 001001 of unit 59 gets label 5902; the juice's stored label 5901
+        ' becomes 5903. Both reopen with their new labels.
+        Sql.VoEkran(Of WTrgP.MaskElekLabeli)(Poraki, SqlStandIn.Meni("a-vnes-labeli"),
+            Sub(m)
+                For Each Red As String() In {New String() {"001001", "5902"}, New String() {"002001", "5903"}}
+                    Vnesi(m, "txtSifOE", "59")
+                    Vnesi(m, "txtSifArt", Red(0))
+                    Vnesi(m, "txtIDLabela", Red(1))
+                    Pritisni(m, "cmdPotv")
+                Next
+                Vnesi(m, "txtSifOE", "59")
+                Vnesi(m, "txtSifArt", "001001")
+                Nova = SqlStandIn.Kontrola(m, "txtIDLabela").Text
+                Vnesi(m, "txtSifOE", "59")
+                Vnesi(m, "txtSifArt", "002001")
+                Promeneta = SqlStandIn.Kontrola(m, "txtIDLabela").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"5902", "5903"}, {Nova, Promeneta})
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_ZacuvajElekLabeli @Sifra_OE='59', @Sifra_art='001001', @IDLabela='5902'", Log)
+        Assert.Contains("EXEC sp_IzmeniElekLabeli @Sifra_OE='59', @Sifra_art='002001', @IDLabela='5903'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub ElektronskiLabeliPoZaliha()
+        Dim Redovi As String() = Nothing
+        ' a-zal-elek-labeli: unit 59's labelled articles in stock (juice 002001, label 5901, at the
+        ' catalog's retail 90) are read; the labels' device (the Windows ESL.dll on the network) is
+        ' not on this machine: the program shows the error.
+        Sql.VoEkran(Of WTrgP.PodgElekLabeli)(Poraki, SqlStandIn.Meni("a-zal-elek-labeli"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "59")
+                Vnesi(p, "txtArtOd", "002001")
+                Vnesi(p, "txtArtDo", "002001")
+                Pritisni(p, "cmdPrikazi")
+                Redovi = ZaLabeli(p)
+            End Sub)
+        Assert.Contains("ESL.dll", Assert.Single(Poraki))
+        Assert.Equal({"002001 5901 90"}, Redovi)
+        Assert.Contains("EXEC sp_lanvenex_zaliha_oe_esl @Sifra_OE=59, @Koi_Artikli='S', @Tip_Podr='S', @Sifra_Od='002001', @Sifra_Do='002001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ElektronskiLabeliPoRazlikaVoCeni()
+        Dim Redovi As String() = Nothing
+        ' a-razl-elek-labeli: unit 59's price change 902 of 12.5.2024 gives juice 002001's label
+        ' 5901 the new price 95 (the device is missing, as above); with no kind of change checked
+        ' first the program's own message and nothing read.
+        Sql.VoEkran(Of WTrgP.PodgElekLabeli)(Poraki, SqlStandIn.Meni("a-razl-elek-labeli"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "59")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2024, 5, 12)
+                CType(SqlStandIn.Kontrola(p, "opt902"), CheckBox).Checked = False
+                Pritisni(p, "cmdPrikazi")
+                CType(SqlStandIn.Kontrola(p, "opt902"), CheckBox).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Redovi = ZaLabeli(p)
+            End Sub)
+        ' The screen goes on to the device after the message as well, so each press ends in its error.
+        Assert.Equal(3, Poraki.Count)
+        Assert.Contains("Odberete sifra na razlika!", Poraki(0))
+        Assert.Contains("ESL.dll", Poraki(2))
+        Assert.Equal({"002001 5901 95"}, Redovi)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_IzvRazlCeni_esl @Sifra_OE=59, @KoiOE=NULL, @Datum_Od='2024-05-12")))
+    End Sub
+
+End Class
