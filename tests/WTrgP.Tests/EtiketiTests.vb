@@ -43,6 +43,34 @@ Public Class EtiketiTests
         Return Niza.Select(Function(t) t.bSif_art & " " & t.bIDLabela & " " & CDec(t.bCena).ToString("0.##", Globalization.CultureInfo.InvariantCulture)).ToArray()
     End Function
 
+    ''' <summary>
+    ''' Opens the menu code's screen and runs Akcija on it; the program's own messages (MsgOpst, from
+    ''' Msg.Por) go to Kazani by their text, other windows to Poraki.
+    ''' </summary>
+    Private Sub VoEkranSoPoraki(Of T As Form)(ByVal Kod As String, ByVal Kazani As List(Of String), ByVal Akcija As Action(Of T))
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As T = CType(WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing), T)
+                Akcija(m)
+                m.Close()
+            End Sub, Sub(p) Kazani.Add(p.Poraka))
+    End Sub
+
+    ''' <summary>
+    ''' Runs Pecati, which prints labels on the queue Labeli; the text of the one job it printed (the
+    ''' new file in the spool), read with Ghostscript, as lines.
+    ''' </summary>
+    Private Function Ispecateno(ByVal Pecati As Action) As String()
+        Dim Pred As String() = Directory.GetFiles(Labeli.Spool, "d*")
+        Pecati()
+        Dim Novi As String() = Directory.GetFiles(Labeli.Spool, "d*").Except(Pred).ToArray()
+        Assert.True(Novi.Length = 1, "Printed jobs: " & Novi.Length & "; " & String.Join(" | ", Poraki))
+        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Novi(0)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Strana As String = Gs.StandardOutput.ReadToEnd()
+        Gs.WaitForExit()
+        Return Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(r) r.Trim()).ToArray()
+    End Function
+
     <Fact>
     Public Sub ElektronskaLabelaSeZacuvuvaIPovtornoOtvora()
         Dim Nova As String = "", Promeneta As String = ""
@@ -111,6 +139,33 @@ Public Class EtiketiTests
         Assert.Contains("ESL.dll", Poraki(2))
         Assert.Equal({"002001 5901 95"}, Redovi)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_IzvRazlCeni_esl @Sifra_OE=59, @KoiOE=NULL, @Datum_Od='2024-05-12")))
+    End Sub
+
+    <Fact>
+    Public Sub SlobodnaEtiketaSoBarKodSePecati()
+        ' a-pecetik_slob: the juice's barcode typed in the grid, one copy, one label a page, on the
+        ' label printer Labeli; without a printer chosen first the program's own message.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgBarKod)("a-pecetik_slob", Kazani,
+                    Sub(p)
+                        Dim Lista = CType(SqlStandIn.Kontrola(p, "lstBarKod"), WTrgP.NasLstEd)
+                        Lista.OdiNaRedicaKolona(1, "BarKod")
+                        SqlStandIn.Kontrola(p, "txtBarKod").Text = "5310000000036"
+                        Lista.OdiNaRedicaKolona(2, "BarKod")
+                        For Each Pole As String() In {New String() {"txtLMarg", "5"}, New String() {"txtTMarg", "5"}, New String() {"txtSirina", "2"},
+                                                      New String() {"txtVisina", "10"}, New String() {"txtBrEtikHor", "1"}, New String() {"txtBrEtikVert", "1"}, New String() {"txtBrKopii", "1"}}
+                            Vnesi(p, Pole(0), Pole(1))
+                        Next
+                        Pritisni(p, "cmdPrikazi")
+                        CType(SqlStandIn.Kontrola(p, "lstPrinteri"), ListBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Odb pec"}, Kazani)
+        Assert.Contains("5310000000036", String.Join(" ", Strana).Replace(" ", ""))
     End Sub
 
 End Class
