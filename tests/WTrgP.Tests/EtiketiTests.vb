@@ -44,16 +44,34 @@ Public Class EtiketiTests
     End Function
 
     ''' <summary>
-    ''' Opens the menu code's screen and runs Akcija on it; the program's own messages (MsgOpst, from
-    ''' Msg.Por) go to Kazani by their text, other windows to Poraki.
+    ''' Opens the menu code's screen and runs Akcija on it. The program's questions (MsgKraj) are
+    ''' answered "Vo red"; its messages (MsgOpst from Msg.Por, MsgKraj) go to Kazani by their text,
+    ''' other windows to Poraki (the main window's tile box aside). With Konfig given, a copy of
+    ''' Konfig.xml of the test's own adds it, and its label printer is the queue Labeli, one label a page.
     ''' </summary>
-    Private Sub VoEkranSoPoraki(Of T As Form)(ByVal Kod As String, ByVal Kazani As List(Of String), ByVal Akcija As Action(Of T))
-        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+    Private Sub VoEkranSoPoraki(Of T As Form)(ByVal Kod As String, ByVal Kazani As List(Of String), ByVal Akcija As Action(Of T), Optional ByVal Konfig As String = Nothing)
+        Sql.VoEkran(Of Form)(Poraki,
             Sub()
+                If Konfig IsNot Nothing Then
+                    Dim Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-etiketi-" & Guid.NewGuid().ToString("N"))
+                    Directory.CreateDirectory(Papka)
+                    File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac><BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert>" & Konfig & "</Konfig>"))
+                    SqlStandIn.Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
+                End If
                 Dim m As T = CType(WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing), T)
                 Akcija(m)
                 m.Close()
-            End Sub, Sub(p) Kazani.Add(p.Poraka))
+            End Sub,
+            Sub(d)
+                If TypeOf d Is WTrgP.MsgKraj Then
+                    Kazani.Add(CObj(d).Poraka)
+                    CType(SqlStandIn.Kontrola(d, "KopceDA"), Button).PerformClick()
+                ElseIf TypeOf d Is WTrgP.MsgOpst Then
+                    Kazani.Add(CObj(d).Poraka)
+                ElseIf TypeOf d IsNot WTrgP.MeniKvadr Then
+                    Poraki.Add(d.GetType().Name & " " & SqlStandIn.TekstNaPoraka(d))
+                End If
+            End Sub)
     End Sub
 
     ''' <summary>
@@ -166,6 +184,32 @@ Public Class EtiketiTests
         Assert.Empty(Poraki)
         Assert.Equal({"Odb pec"}, Kazani)
         Assert.Contains("5310000000036", String.Join(" ", Strana).Replace(" ", ""))
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiPoSeriskiBroeviNaDokument()
+        ' a-pecetik_serbr (a-pecetik_kontrlist opens the same screen the same way): the receipt 20/1
+        ' of unit 59, one label for its item with the juice's serial code, after the program's
+        ' question; without the document's number first the program's own message.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgRabNalog)("a-pecetik_serbr", Kazani,
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        Vnesi(p, "txtSifraDok", "20")
+                        Pritisni(p, "cmdPrikazi")
+                        Vnesi(p, "txtBrDok", "1")
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub, "<BrEtikHorLANRAVAN>1</BrEtikHorLANRAVAN><BrEtikVertLANRAVAN>1</BrEtikVertLANRAVAN><FontImeArtLANRAVAN>DejaVu Sans</FontImeArtLANRAVAN>" &
+                             "<GFontImeArtLANRAVAN>10</GFontImeArtLANRAVAN><FontKolicLANRAVAN>DejaVu Sans</FontKolicLANRAVAN><GFontKolicLANRAVAN>10</GFontKolicLANRAVAN><RectImeSirLANRAVAN>300</RectImeSirLANRAVAN>" &
+                             "<RectImeVisLANRAVAN>30</RectImeVisLANRAVAN><KolicMIKY>40</KolicMIKY><LotBrMIKY>60</LotBrMIKY><RokMIKY>80</RokMIKY><BarKodMIKY>100</BarKodMIKY><VisinaBarLANRAVAN>20</VisinaBarLANRAVAN><SirinaBarLANRAVAN>1</SirinaBarLANRAVAN>")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Dali pec etik dok", "Nema vneseno broj na dokument. Procesirajte pak", "Dali pec etik dok"}, Kazani)
+        ' Name, code and unit, the lot's date 10.5.24 with the serial code's characters 14-16, the serial code.
+        Assert.Equal({"SOK PORTOKAL 1L", "2001 l", "100524001", "5310000000036001P002001"}, Strana)
+        Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=59, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
     End Sub
 
 End Class

@@ -1,9 +1,11 @@
 -- Stand-in for SQL Server: procedure sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE, @Broj_Dok, @Sifra_Dok
 -- (a-mag_priemizlez and a-mag_promlokstatus, IzvWHM.PreglMaterDok): the warehouse items of the
--- document of that unit, type and number, with the article's name and unit, in their order.
+-- document of that unit, type and number, with the article's name and unit, in their order; the
+-- labels by serial numbers (a-pecetik_serbr, PecEtik) also read the item's SpecOzn and the article's
+-- barcode, declaration and shelf life.
 SELECT d.Sifra_oe AS Sifra_OE, d.Sifra_dok AS Sifra_Dok, d.Broj_dok AS Broj_Dok, d.Datum_dok AS Datum_Dok,
        m.Rbr, m.Sifra_Art, k.ImeArt, k.EdMera, m.Kolic, m.Paketi, m.LotBr, m.Lokacija, m.LokacPrima,
-       m.Sifra_KatStatus, s.ImeKatStatus, m.RokRed, m.SSCC_Oznaka
+       m.Sifra_KatStatus, s.ImeKatStatus, m.RokRed, m.SSCC_Oznaka, m.SpecOzn, k.Nom, k.DeklArt, k.RokTraDen
 FROM MagStavr m JOIN Dokr d ON d.DokrID = m.DokrID
      LEFT JOIN KatArt k ON k.Sifra_Art = m.Sifra_Art
      LEFT JOIN KatStatus s ON s.Sifra_KatStatus = m.Sifra_KatStatus

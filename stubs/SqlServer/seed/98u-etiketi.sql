@@ -14,3 +14,9 @@ INSERT INTO Stavr (Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlI
 VALUES (59, 20, 59001, 1, '2024-05-10', '002001', 'V', 12, 90, 90, 90, 50, 0, '001', 0, 'D');
 INSERT INTO RazlCeni (Sifra_OE, Sifra_Razl, Broj_Razl, Broj_TrgKniga, Datum_Razl, Sifra_Art, Kolic, PocetnaCena, KrajnaCena)
 VALUES (59, '902', 1, 1, '2024-05-12', '002001', 12, 90, 95);
+-- A receipt 20/1 of unit 59 (10.5.2024) whose warehouse item carries the juice's serial code
+-- (SpecOzn: barcode, three characters, P and the article's code) and lot 240510, for the labels by
+-- a document's serial numbers (a-pecetik_serbr, a-pecetik_kontrlist).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Datum_dok) VALUES (59, 20, 1, 'V', '2024-05-10');
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, SpecOzn, LotBr)
+SELECT DokrID, 1, 59, 'V', '002001', 2, 0, '5310000000036001P002001', '240510' FROM Dokr WHERE Sifra_oe = 59 AND Sifra_dok = 20 AND Broj_dok = 1;
