@@ -212,4 +212,53 @@ Public Class EtiketiTests
         Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=59, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
     End Sub
 
+    ''' <summary>
+    ''' Runs Akcija with the label template Ime (the fields of Sablon, lengths in mm) in the templates'
+    ''' folder C:\ib\Etiketi\, which the screens list (under Mono a folder of that name in the working
+    ''' folder) and where PecEtik2 reads it (under Mono a file of that whole name there, found while a
+    ''' folder C:/ib/Etiketi is there too). Mono's MONO_IOMAP would map the names, so the shell writes them.
+    ''' </summary>
+    Private Shared Sub SoSablon(ByVal Ime As String, ByVal Sablon As String, ByVal Akcija As Action)
+        Dim Izvor As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-" & Ime & ".xml")
+        File.WriteAllText(Izvor, "<Etiketi><Etiketa><TopMarg>5</TopMarg><LeftMarg>5</LeftMarg><BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert>" & Sablon & "</Etiketa></Etiketi>")
+        Dim Pateki As String() = {"C:\ib\Etiketi\/" & Ime & ".xml", "C:\ib\Etiketi\" & Ime & ".xml"}
+        Dim Sh = Sub(k As String) Process.Start(New ProcessStartInfo("sh", "-c """ & k & """") With {.UseShellExecute = False}).WaitForExit()
+        Try
+            Sh("mkdir -p C:/ib/Etiketi")
+            For Each p As String In Pateki
+                Sh("cp '" & Izvor & "' '" & p & "'")
+            Next
+            Akcija()
+        Finally
+            Sh("rm -f '" & String.Join("' '", Pateki) & "' '" & Izvor & "'; rmdir C:/ib/Etiketi C:/ib C: 2>/dev/null")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaWhmLokacii()
+        ' a-pec_lok_whm: the labels of unit 59's locations at x E (E-01 and E-02), one each on the
+        ' printer chosen, by the template Lok59 (name, coordinates, section).
+        Dim Kazani As New List(Of String), Strana As String() = Nothing
+        SoSablon("Lok59", "<ImePec>D</ImePec><ImeX>0</ImeX><ImeY>0</ImeY><ImeRectW>80</ImeRectW><ImeRectH>8</ImeRectH><ImeFont>DejaVu Sans</ImeFont><ImeGFont>10</ImeGFont>" &
+                          "<SifArtPec>D</SifArtPec><SifArtX>0</SifArtX><SifArtY>10</SifArtY><SifArtFont>DejaVu Sans</SifArtFont><SifArtGFont>10</SifArtGFont>" &
+                          "<DeklPec>D</DeklPec><DeklX>0</DeklX><DeklY>20</DeklY><DeklRectW>80</DeklRectW><DeklRectH>8</DeklRectH><DeklFont>DejaVu Sans</DeklFont><DeklGFont>10</DeklGFont>",
+            Sub()
+                Strana = Ispecateno(
+                    Sub()
+                        VoEkranSoPoraki(Of WTrgP.PodgEtikWhmLok)("a-pec_lok_whm", Kazani,
+                            Sub(p)
+                                Vnesi(p, "txtOrgEd", "59")
+                                Vnesi(p, "txtLokX", "E")
+                                CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                                Pritisni(p, "cmdPrikazi")
+                            End Sub)
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        ' The section (in a rectangle) does not print under Mono: README, a-pec_labeli.
+        Assert.Equal({"REGAL E POLICA 1", "E 1 1", "REGAL E POLICA 2", "E 1 2"}, Strana)
+        Assert.Contains("EXEC sp_Pecati_Whm_LokEtik @Sifra_Oe=59, @Lokac_ID=NULL, @Lokac_X='E'", Sql.Log())
+    End Sub
+
 End Class

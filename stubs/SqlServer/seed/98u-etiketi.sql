@@ -20,3 +20,8 @@ VALUES (59, '902', 1, 1, '2024-05-12', '002001', 12, 90, 95);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Datum_dok) VALUES (59, 20, 1, 'V', '2024-05-10');
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, SpecOzn, LotBr)
 SELECT DokrID, 1, 59, 'V', '002001', 2, 0, '5310000000036001P002001', '240510' FROM Dokr WHERE Sifra_oe = 59 AND Sifra_dok = 20 AND Broj_dok = 1;
+-- Two locations of unit 59 on shelf E (a-pec_lok_whm prints their labels): E-01 at x E, y 1, z 1
+-- and E-02 at x E, y 1, z 2.
+INSERT INTO WhmLokacija (Sifra_Oe, Lokac_ID, Solsalix_ID, Lokac_Ime, Lokac_BarKod, Lokac_Aktiven, Lokac_X, Lokac_Y, Lokac_Z) VALUES
+    (59, 'E-01', 'E', 'Regal E polica 1', '2100000000590', 'D', 'E', '1', '1'),
+    (59, 'E-02', 'E', 'Regal E polica 2', '2100000000591', 'D', 'E', '1', '2');
