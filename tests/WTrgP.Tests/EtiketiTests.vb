@@ -60,7 +60,7 @@ Public Class EtiketiTests
                 End If
                 Dim m As T = CType(WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing), T)
                 Akcija(m)
-                m.Close()
+                If Not m.IsDisposed Then m.Close()
             End Sub,
             Sub(d)
                 If TypeOf d Is WTrgP.MsgKraj Then
@@ -259,6 +259,34 @@ Public Class EtiketiTests
         ' The section (in a rectangle) does not print under Mono: README, a-pec_labeli.
         Assert.Equal({"REGAL E POLICA 1", "E 1 1", "REGAL E POLICA 2", "E 1 2"}, Strana)
         Assert.Contains("EXEC sp_Pecati_Whm_LokEtik @Sifra_Oe=59, @Lokac_ID=NULL, @Lokac_X='E'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GS1EtiketaSoRokILot()
+        ' a-etik-rok-lot: the juice's box (packing 1 of 6 l), 2 boxes, lot 5901, expiry 31.12.2027,
+        ' on the printer chosen, by the built-in layout (no template).
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgEtikABarPak)("a-etik-rok-lot", Kazani,
+                    Sub(p)
+                        Vnesi(p, "txtArtOd", "002001")
+                        Vnesi(p, "txtKatPak", "1")
+                        Vnesi(p, "txtKolic", "2")
+                        Vnesi(p, "txtRok", "271231")
+                        Vnesi(p, "txtLot", "5901")
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                        ' Closed with its own button: on leaving the article the screen proposes
+                        ' packing 0, which is no packing type, so the field holds the window open.
+                        Pritisni(p, "cmdKraj")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        ' The built-in layout's texts overlap; the GS1 code as printed under its barcode stands apart.
+        Assert.Contains("(01)15310000000033(15)271231(10)5901", Strana)
+        Assert.Contains("EXEC sp_DajPodatArtZaWHMEtik @Sifra_Art='002001', @Sifra_KatPak='1', @Rok='271231', @LotBr='5901', @DaliMK='D', @Kolic=2", Sql.Log())
     End Sub
 
 End Class

@@ -25,3 +25,7 @@ SELECT DokrID, 1, 59, 'V', '002001', 2, 0, '5310000000036001P002001', '240510' F
 INSERT INTO WhmLokacija (Sifra_Oe, Lokac_ID, Solsalix_ID, Lokac_Ime, Lokac_BarKod, Lokac_Aktiven, Lokac_X, Lokac_Y, Lokac_Z) VALUES
     (59, 'E-01', 'E', 'Regal E polica 1', '2100000000590', 'D', 'E', '1', '1'),
     (59, 'E-02', 'E', 'Regal E polica 2', '2100000000591', 'D', 'E', '1', '2');
+-- The orange juice's box of 6 l (packing 1, barcode 15310000000033) for its GS1 label with expiry
+-- and lot (a-etik-rok-lot).
+INSERT INTO ABarPak (Sifra_Art, Nom, Sifra_KatPak, OpisPak, ZaKolic, NetoTez, BrutoTez)
+VALUES ('002001', '15310000000033', '1', 'Kutija 6', 6, 6, 6.3);
