@@ -289,4 +289,29 @@ Public Class EtiketiTests
         Assert.Contains("EXEC sp_DajPodatArtZaWHMEtik @Sifra_Art='002001', @Sifra_KatPak='1', @Rok='271231', @LotBr='5901', @DaliMK='D', @Kolic=2", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub EtiketiNaDokumentPoNovo()
+        ' a-pec_lab_prdok2 (the newer label screen, PodgPecEtik2): the receipt 20/1 of unit 59 (juice
+        ' 002001), one label an item on the printer chosen, by the built-in layout (no template in
+        ' C:\ib\wtrg\Etiketi\); without the document's number first the program's own message.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgPecEtik2)("a-pec_lab_prdok2", Kazani,
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        Vnesi(p, "txtSifraDok", "20")
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                        Vnesi(p, "txtBrDok", "1")
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Nema vneseno broj na dokument. Procesirajte pak"}, Kazani)
+        ' The name, then the barcode and the code (the price's block, a rectangle, does not print under Mono).
+        Assert.Equal({"SOK PORTOKAL 1L", "5310000000036             002001"}, Strana)
+        Assert.Contains("EXEC sp_StavkiPoDok @Sifra_OE=59, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
+    End Sub
+
 End Class
