@@ -314,4 +314,46 @@ Public Class EtiketiTests
         Assert.Contains("EXEC sp_StavkiPoDok @Sifra_OE=59, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub EtiketiNaPromenetiCeniPoNovo()
+        ' a-pec_lab_razl2 (PodgPecEtik2 for price changes): unit 59's change 902 of 12.5.2024 gives
+        ' the juice's label at its new price 95 (the price's block does not print under Mono).
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgPecEtik2)("a-pec_lab_razl2", Kazani,
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2024, 5, 12)
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        Assert.Equal({"SOK PORTOKAL 1L", "5310000000036             002001"}, Strana)
+        Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=59, @KoiOE=NULL, @Datum_Od='2024-05-12", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaTekovnaZalihaPoNovo()
+        ' a-pec_lab_tekzal2 (PodgPecEtik2 for the stock): unit 59's juice 002001 in stock, one label.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgPecEtik2)("a-pec_lab_tekzal2", Kazani,
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        Vnesi(p, "txtArtOd", "002001")
+                        Vnesi(p, "txtArtDo", "002001")
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        Assert.Equal({"SOK PORTOKAL 1L", "5310000000036             002001"}, Strana)
+        Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=59", Sql.Log())
+    End Sub
+
 End Class

@@ -5,10 +5,12 @@
 -- the raised prices, 'N' the lowered ones. Each row carries the article's names, barcode (Nom)
 -- and declaration. The price-change report (a-izv_prom_ceni, IzvMater.IzvRazlCeni) also gives the
 -- units @KoiOE ("1,2") instead of one, the group and subgroup, and reads the date and the change
--- of the stock's value (Razlika).
+-- of the stock's value (Razlika). The newer label screen (PecEtikNov, a-pec_lab_razl2) also reads
+-- the second alternative name and the subgroup's name.
 SELECT r.RDokID, r.Sifra_Razl, r.Broj_Razl, r.Broj_TrgKniga, r.Sifra_Art, a.ImeArt, a.ImeArt2,
        a.Nom AS Nomen, r.Kolic, r.PocetnaCena, r.KrajnaCena, a.DogCena, a.Alt_Ime, a.DeklArt,
-       a.ImaKomerc, r.Datum_Razl, ROUND(r.Kolic * (r.KrajnaCena - r.PocetnaCena), 2) AS Razlika
+       a.ImaKomerc, r.Datum_Razl, ROUND(r.Kolic * (r.KrajnaCena - r.PocetnaCena), 2) AS Razlika,
+       IFNULL(a.Alt_Ime2, '') AS Alt_ime2, '' AS Ime_3, '' AS Ime_4, IFNULL(p.Ime_Podg, '') AS Ime_Podg
 FROM RazlCeni r JOIN KatArt a ON a.Sifra_Art = r.Sifra_Art LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
 WHERE (r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) OR (@Sifra_OE IS NULL AND ',' || @KoiOE || ',' LIKE '%,' || r.Sifra_OE || ',%'))
   AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg)

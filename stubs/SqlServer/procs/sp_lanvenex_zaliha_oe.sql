@@ -2,7 +2,8 @@
 -- IzvMater.ZalihaTek) and the price list (a-cenovnik, IzvMater.Cenovnik) of unit @Sifra_OE: per
 -- article its inputs, outputs and stock (Zaliha) from the stored items (Stavr), its prices from the
 -- catalog (KatArt; the report's price formulas read Cena, DanCena, ProcOsn, ImaKomerc, Dogcena,
--- Malcena, Gotcena, SpeCena, Nabavna, NNabCena) and the stock's value at Cena.
+-- Malcena, Gotcena, SpeCena, Nabavna, NNabCena) and the stock's value at Cena; the labels of the
+-- stock (PecEtikNov, a-pec_lab_tekzal2) also read the barcode (Nomen), names and declaration.
 -- Filters: @Koi_Artikli S non-zero, P positive, N negative, 0 zero stock; the article range, supplier
 -- (@Kto), group, subgroup, tariff, location, active flag and a part of the name; @Iskluci 'D' leaves
 -- out excluded articles; without @SiteArt 'D' only articles with items in the unit.
@@ -17,7 +18,9 @@ SELECT * FROM (
          IFNULL(a.SpeCena, 0) AS SpeCena, IFNULL(a.Nabavna, 0) AS Nabavna,
          COALESCE(z.PoslNab, a.Nabavna, 0) AS NNabCena, IFNULL(z.ProsNab, 0) AS ProsNabCena,
          ROUND((IFNULL(z.Vlez, 0) - IFNULL(z.Izlez, 0)) * COALESCE(NULLIF(a.MalCena, 0), z.PoslCena, 0), 2) AS Vrednost,
-         z.Sifra_Art IS NOT NULL AS ImaStavki
+         z.Sifra_Art IS NOT NULL AS ImaStavki,
+         IFNULL(a.Nom, '') AS Nomen, IFNULL(a.ImeArt2, '') AS ImeArt2, IFNULL(a.ImaBroevi, 0) AS ImaBroevi, IFNULL(a.DeklArt, '') AS DeklArt, IFNULL(a.Alt_Ime, '') AS Alt_ime,
+         IFNULL(a.Alt_Ime2, '') AS Alt_ime2, '' AS Ime_3, '' AS Ime_4, IFNULL(a.RokTraDen, 0) AS RokTraDen, IFNULL(a.VoPDA, '') AS VoPDA
   FROM KatArt a
   LEFT JOIN (SELECT s.Sifra_Art,
                     SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE 0 END) AS Vlez,
