@@ -92,28 +92,26 @@ Public Class EtiketiTests
     <Fact>
     Public Sub ElektronskaLabelaSeZacuvuvaIPovtornoOtvora()
         Dim Nova As String = "", Promeneta As String = ""
-        ' a-vnes-labeli: flour 001001 of unit 59 gets label 5902; the juice's stored label 5901
-        ' becomes 5903. Both reopen with their new labels.
+        ' a-vnes-labeli: flour 001001 of unit 59 gets label 5902, which reopens; changed to 5903 it
+        ' reopens with 5903.
         Sql.VoEkran(Of WTrgP.MaskElekLabeli)(Poraki, SqlStandIn.Meni("a-vnes-labeli"),
             Sub(m)
-                For Each Red As String() In {New String() {"001001", "5902"}, New String() {"002001", "5903"}}
+                For Each Labela As String In {"5902", "5903"}
                     Vnesi(m, "txtSifOE", "59")
-                    Vnesi(m, "txtSifArt", Red(0))
-                    Vnesi(m, "txtIDLabela", Red(1))
+                    Vnesi(m, "txtSifArt", "001001")
+                    If Labela = "5903" Then Nova = SqlStandIn.Kontrola(m, "txtIDLabela").Text
+                    Vnesi(m, "txtIDLabela", Labela)
                     Pritisni(m, "cmdPotv")
                 Next
                 Vnesi(m, "txtSifOE", "59")
                 Vnesi(m, "txtSifArt", "001001")
-                Nova = SqlStandIn.Kontrola(m, "txtIDLabela").Text
-                Vnesi(m, "txtSifOE", "59")
-                Vnesi(m, "txtSifArt", "002001")
                 Promeneta = SqlStandIn.Kontrola(m, "txtIDLabela").Text
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"5902", "5903"}, {Nova, Promeneta})
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC sp_ZacuvajElekLabeli @Sifra_OE='59', @Sifra_art='001001', @IDLabela='5902'", Log)
-        Assert.Contains("EXEC sp_IzmeniElekLabeli @Sifra_OE='59', @Sifra_art='002001', @IDLabela='5903'", Log)
+        Assert.Contains("EXEC sp_IzmeniElekLabeli @Sifra_OE='59', @Sifra_art='001001', @IDLabela='5903'", Log)
     End Sub
 
     <Fact>
