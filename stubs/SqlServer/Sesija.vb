@@ -437,13 +437,19 @@ Friend Class Sesija
             ' T-SQL's SELECT TOP n ... is SQLite's SELECT ... LIMIT n (the lookup lists send it).
             Dim Top As Match = Regex.Match(Izraz, "^SELECT\s+TOP\s+(\d+)\s+(.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Top.Success Then Izraz = "SELECT " & Top.Groups(2).Value & " LIMIT " & Top.Groups(1).Value
+            ' T-SQL's UPDATE t SET ... FROM a, t x WHERE ...: the t of FROM is the row updated, as in
+            ' SQLite's UPDATE t AS x SET ... FROM a WHERE ... (SQLite would join another t).
+            Dim Upd As Match = Regex.Match(Izraz, "^UPDATE\s+(\w+)\s+(SET\s.*?\sFROM\s+)(.*?)(\s+WHERE\s.*)$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            Dim Od As List(Of String) = Upd.Groups(3).Value.Split(","c).ToList()
+            Dim Ist As Match = Od.Select(Function(x) Regex.Match(x.Trim(), "^" & Upd.Groups(1).Value & "(?:\s+(?:AS\s+)?(\w+))?$", RegexOptions.IgnoreCase)).FirstOrDefault(Function(x) x.Success)
+            If Upd.Success AndAlso Od.Count > 1 AndAlso Ist IsNot Nothing Then Izraz = "UPDATE " & Upd.Groups(1).Value & If(Ist.Groups(1).Success, " AS " & Ist.Groups(1).Value, "") & " " & Upd.Groups(2).Value & String.Join(",", Od.Where(Function(x) x.Trim() <> Ist.Value)) & Upd.Groups(4).Value
             ' T-SQL's temporary tables #t and ##t are SQLite names only in brackets: [##t].
             Izraz = Regex.Replace(Izraz, "'(?:[^']|'')*'|\[[^\]]*\]|(#{1,2}[A-Za-z_]\w*)", Function(m) If(m.Groups(1).Success, "[" & m.Value & "]", m.Value))
             Try
                 Dim Iminja As New List(Of String), Deklarirani As New List(Of String), Redovi As New List(Of Object())
                 Dim Zafateni As Integer
                 Using k As SqliteCommand = Vrska.CreateCommand()
-                    k.CommandText = Backup(Izraz, Params)
+                    k.CommandText = Bulk(Backup(Izraz, Params), Params)
                     For Each pr As Parametar In Params
                         k.Parameters.Add(New SqliteParameter(pr.Ime, ZaSqlite(pr.Vrednost)))
                     Next
@@ -529,6 +535,27 @@ Friend Class Sesija
         File.Delete(Fajl)
         Params.Add(New Parametar With {.Ime = "@_backup_fajl", .Vrednost = Path.GetFullPath(Fajl)})
         Return "VACUUM INTO @_backup_fajl"
+    End Function
+
+    ' BULK INSERT <table> FROM <file> [WITH (FIELDTERMINATOR = x, ROWTERMINATOR = y)]: the rows
+    ' of the file (on the server's side, as BACKUP's) into the table, the fields in the table's
+    ' column order, an empty field NULL; \n, \t and \r in a terminator are those characters, and a
+    ' row ended by \n may end in \r\n too (the defaults are \t and \n, as SQL Server's). The file
+    ' and the terminators may be parameters, as a procedure's dynamic SQL would put them.
+    Private Function Bulk(ByVal Izraz As String, ByVal Params As List(Of Parametar)) As String
+        Dim g As Match = Regex.Match(Izraz, "^BULK\s+INSERT\s+(\S+)\s+FROM\s+(@\w+|N?'(?:[^']|'')*')(?:\s+WITH\s*\((.*)\))?$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If Not g.Success Then Return Izraz
+        Dim Tekst = Function(x As String) If(x.StartsWith("@"), Convert.ToString(Params.Find(Function(p) String.Equals(p.Ime, x, StringComparison.OrdinalIgnoreCase))?.Vrednost), x.TrimStart("N"c).Trim("'"c).Replace("''", "'"))
+        Dim Opcija = Function(Ime As String, Osnovna As String) Tekst(Regex.Match(g.Groups(3).Value & " " & Ime & "='" & Osnovna & "'", Ime & "\s*=\s*(@\w+|N?'(?:[^']|'')*')", RegexOptions.IgnoreCase).Groups(1).Value).Replace("\n", vbLf).Replace("\t", vbTab).Replace("\r", vbCr)
+        Dim Fajl As String = Tekst(g.Groups(2).Value).Replace("\"c, "/"c)
+        Zapisi(Spid, "  bulk insert into " & g.Groups(1).Value & " from " & Path.GetFullPath(Fajl))
+        If Not File.Exists(Fajl) Then Throw New IOException("Cannot bulk load. The file """ & Tekst(g.Groups(2).Value) & """ does not exist.")
+        Dim Redovi As New List(Of String)
+        For Each Red As String In File.ReadAllText(Fajl).Split({Opcija("ROWTERMINATOR", "\n")}, StringSplitOptions.RemoveEmptyEntries)
+            If Opcija("ROWTERMINATOR", "\n") = vbLf Then Red = Red.TrimEnd(vbCr(0))
+            If Red <> "" Then Redovi.Add("(" & String.Join(", ", Red.Split({Opcija("FIELDTERMINATOR", "\t")}, StringSplitOptions.None).Select(Function(v) If(v = "", "NULL", "'" & v.Replace("'", "''") & "'"))) & ")")
+        Next
+        Return "INSERT INTO " & g.Groups(1).Value & If(Redovi.Count = 0, " SELECT * FROM " & g.Groups(1).Value & " WHERE 0", " VALUES " & String.Join(", ", Redovi))
     End Function
 
     ' TDS current-command codes SqlClient counts rows for.

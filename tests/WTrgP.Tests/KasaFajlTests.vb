@@ -1,0 +1,130 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Text
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The register's files and the scanners (issues 19 and 20), in unit 62 (seed/98x-kasafajl.sql):
+''' a register's sales file loaded into PRODAZBA and posted (a-raskn), the receiving slip and the
+''' picking list of an order (a-naracka_scan, Konfig SifAvtoDel D), a count sheet from the
+''' scanner's dBASE file (a-od-scanpal) and an XML file opened through the program's file dialog
+''' and saved (a-edit_xml).
+''' </summary>
+<Collection("WTrgP")>
+Public Class KasaFajlTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+    Private ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-kasafajl-" & Process.GetCurrentProcess().Id) & Path.DirectorySeparatorChar
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        Directory.CreateDirectory(Papka)
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program, opens the menu code and runs Akcija on the screen of type T that it
+    ''' opens in the main window; the windows Odgovor knows are answered by it, every other window
+    ''' is written down in Poraki and closed (report windows stay).
+    ''' </summary>
+    Private Sub VoEkran(Of T As Form)(ByVal Kod As String, ByVal Odgovor As Func(Of Form, Boolean), ByVal Akcija As Action(Of T))
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Videni As New List(Of Form)
+                Using Tajmer As New System.Windows.Forms.Timer With {.Interval = 200}
+                    AddHandler Tajmer.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not x.IsMdiChild AndAlso x IsNot g AndAlso Not Videni.Contains(x) AndAlso Not TypeOf x Is WTrgP.IzvPreglOpst).ToList()
+                                Videni.Add(f)
+                                If Not Odgovor(f) Then
+                                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                    f.Close()
+                                End If
+                            Next
+                        End Sub
+                    Tajmer.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Akcija(g.MdiChildren.OfType(Of T)().Single())
+                    For Each f As Form In g.MdiChildren
+                        f.Dispose()
+                    Next
+                End Using
+            End Sub))
+    End Sub
+
+    ''' <summary>Answers the program's question (MsgKraj) with yes.</summary>
+    Private Shared Function Da(ByVal d As Form) As Boolean
+        If Not TypeOf d Is WTrgP.MsgKraj Then Return False
+        CType(SqlStandIn.Kontrola(d, "KopceDA"), Button).PerformClick()
+        Return True
+    End Function
+
+    ''' <summary>The rows of the report window the screen opened (its first page), then closes it.</summary>
+    Private Shared Function Izvestaj() As String()
+        Dim Kraj As Date = Date.Now.AddSeconds(10)
+        Do While Not Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Any() AndAlso Date.Now < Kraj
+            Application.DoEvents()
+        Loop
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+        Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Viewer.ShowNthPage(1)
+        Dim Grid As DataGridView = Viewer.Controls.OfType(Of DataGridView)().Single()
+        Dim Redovi As String() = Grid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value)))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ''' <summary>Runs SQL text on the stand-in, as the operator; the first value it gives.</summary>
+    Private Function Vrednost(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
+
+    ''' <summary>Runs a-raskn on the register's file (its rows) in the transfer folder; the screen's messages.</summary>
+    Private Function Rasknizi(ByVal ParamArray Redovi As String()) As String
+        File.WriteAllText(Papka & "WPromet1.txt", String.Join(vbCrLf, Redovi) & vbCrLf)
+        SqlStandIn.ModPrv.GetField("PatekaRaskn").SetValue(Nothing, Papka)
+        Dim Tekst As String = ""
+        VoEkran(Of WTrgP.ObrRasknKasa)("a-raskn", AddressOf Da,
+            Sub(o)
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        File.Delete(Papka & "WPromet1.txt")
+        Return Tekst
+    End Function
+
+    <Fact>
+    Public Sub FajlotNaKasataSeVcituvaVoProdazbaISeKnizi()
+        ' Register 1 of market 62 on 15.3.2027: 2 kg of sugar at 63 and 1 l of juice at 90.
+        Dim Tekst As String = Rasknizi("62,001002,1,03/15/2027,03/15/2027,63,2,0", "62,002001,1,03/15/2027,03/15/2027,90,1,0")
+        Assert.Contains("EXEC sp_Citaj_BulkPromet @BulkFile='" & Papka & "WPromet1.txt', @BulkFieldTerminator=',', @BulkRowTerminator='\n'" & vbLf, Sql.Log().Replace(vbCrLf, vbLf))
+        Assert.Contains("Zemeni podatoci od proda`ba vo TMP. od WPromet1.txt", Tekst)
+        Assert.Contains("Vneseno. za market 62, datum 15/03/27 - dokument 100", Tekst)
+
+        ' The sales report of unit 62 for March 2027 lists the posted sale by article.
+        Dim Rez As String() = {}
+        VoEkran(Of WTrgP.PodgOpst)("a-toprealiz", Function(d) False,
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "62"
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2027, 3, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2027, 3, 31)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Rez = Izvestaj()
+            End Sub)
+        Assert.Equal({"001002|Secer kristal 1kg|kg|1|2|126", "002001|Sok portokal 1l|l|1|1|90"}, Rez)
+        Assert.Empty(Poraki)
+    End Sub
+
+    <Fact>
+    Public Sub FajlotSoNepostoeckiArtiklNeSeVnesuva()
+        Dim Tekst As String = Rasknizi("62,62999,2,03/16/2027,03/16/2027,10,1,0")
+        Assert.Contains("NE POSTOJAT ARTIKLITE 62999", Tekst)
+        Assert.Equal("0", Vrednost("SELECT COUNT(*) FROM PRODAZBA WHERE SIFRA_ART = '62999'"))
+    End Sub
+
+End Class
