@@ -161,4 +161,68 @@ Public Class KasaFajlTests
                      Lista.Select(Function(r) If(r.StartsWith("2|"), r.Substring(0, r.LastIndexOf("|"c)), r)))
     End Sub
 
+    ''' <summary>
+    ''' Runs a-od-scanpal for unit 62 on the day given: the installation's c:\scanpal\wzemi.bat
+    ''' (Mono's Shell looks for it as c:/scanpal/wzemi.bat, then starts the file of the literal
+    ''' name, so both are written) and the scanner's table primi.dbf (field zapis: the article's code and the quantity counted)
+    ''' in C:\Scanpal\, which this Mono takes as names in the working folder (it maps no
+    ''' Windows paths); the screen's messages.
+    ''' </summary>
+    Private Function OdSkener(ByVal Datum As Date, ByVal ParamArray Zapisi As String()) As String
+        Dim Mapa As String = Path.Combine(Environment.CurrentDirectory, "C:\Scanpal\")
+        Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\scanpal\wzemi.bat")
+        Process.Start("sh", "-c ""mkdir -p '" & Mapa & "' && printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "' && mkdir -p c:/scanpal && cp '" & Bat & "' c:/scanpal/wzemi.bat""").WaitForExit()
+        ' The scanner's dBASE III table: one character field of 20.
+        Using w As New BinaryWriter(File.Create(Papka & "primi.dbf"))
+            w.Write(New Byte() {3, 127, 3, 20}) : w.Write(Zapisi.Length) : w.Write(CShort(65)) : w.Write(CShort(21)) : w.Write(New Byte(19) {})
+            w.Write(Encoding.ASCII.GetBytes("zapis".PadRight(11, ChrW(0)))) : w.Write(CByte(AscW("C"c))) : w.Write(New Byte(3) {})
+            w.Write(CByte(20)) : w.Write(New Byte(14) {}) : w.Write(CByte(&HD))
+            For Each z As String In Zapisi
+                w.Write(Encoding.ASCII.GetBytes(" " & z.PadRight(20)))
+            Next
+            w.Write(CByte(&H1A))
+        End Using
+        ' Copied by an outside program into the folder of that name, which the driver lists, and
+        ' into C:/Scanpal, where this Mono's file calls (backslashes as folders) open it.
+        Process.Start("sh", "-c ""mkdir -p C:/Scanpal && cp '" & Papka & "primi.dbf' C:/Scanpal/ && mv '" & Papka & "primi.dbf' '" & Mapa & "'""").WaitForExit()
+        ' An installation whose scanner leaves its table in c:\scanpal: scanpal_xp neither D nor X
+        ' (the seed's X reads a scanner on a serial line).
+        Dim Xp As String = Vrednost("SELECT scanpal_xp FROM Konfig")
+        Vrednost("UPDATE Konfig SET scanpal_xp = 'N'")
+        Dim Tekst As String = ""
+        Try
+            VoEkran(Of WTrgP.ObrOdScanpal)("a-od-scanpal", AddressOf Da,
+                Sub(o)
+                    SqlStandIn.Kontrola(o, "txtSifOE").Text = "62"
+                    CType(SqlStandIn.Kontrola(o, "txtDatum"), DateTimePicker).Value = Datum
+                    CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                    Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                End Sub)
+        Finally
+            Vrednost("UPDATE Konfig SET scanpal_xp = '" & Xp & "'")
+            Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "' c:/scanpal/wzemi.bat C:/Scanpal/primi.dbf").WaitForExit()
+        End Try
+        Return Tekst
+    End Function
+
+    <Fact>
+    Public Sub PopisnaListaOdSkenerotSeZacuvuva()
+        ' Flour 001001: 7 counted, juice 002001: 2, on sheet 1 (the scanner's numbers start at 5001
+        ' only after a sheet of theirs).
+        Dim Tekst As String = OdSkener(New Date(2027, 3, 20), "0010017", "0020012")
+        Assert.Contains("Prevzemam Tabela primi so 2 zapisi.", Tekst)
+        Assert.Equal("1 1 001001 7, 1 2 002001 2", Vrednost("SELECT group_concat(Broj || ' ' || Rbr || ' ' || Sifra_art || ' ' || Popis, ', ') FROM LPopis WHERE IDPopis = 30"))
+        ' The message of the sheet's number, then the print options (closed: nothing printed).
+        Assert.Equal(2, Poraki.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SkenerBezPopisZaDenotNeJaPraznitLentata()
+        ' No count of unit 62 on 21.3.2027: the screen says so before the batch runs.
+        Dim Tekst As String = OdSkener(New Date(2027, 3, 21), "0010017")
+        ' (Its text "nemapopis" is missing from the program's strings, which then show the key.)
+        Assert.Equal("Nemapopis", Tekst)
+        Assert.Empty(Poraki)
+    End Sub
+
 End Class

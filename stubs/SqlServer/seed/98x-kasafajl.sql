@@ -18,3 +18,8 @@ VALUES (62, 20, 1, 'V', '2', '2027-03-01', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT DokrID, 62, 20, 1, 1, Datum_dok, '001001', 'V', 10, 38.5, 38.5, 38.5, 38.5, 5, '002', 0, 'N'
 FROM Dokr WHERE Sifra_oe = 62 AND Sifra_dok = 20 AND Broj_dok = 1;
+
+-- a-od-scanpal: unit 62's count of 20.3.2027 (its id below the other seeds' last count, which
+-- the count screens propose); the scanner's sheets of it are numbered from 5001.
+INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, Sifra_dokK, Sifra_dokV, Broj_dok_k, Broj_dok_v)
+VALUES (30, 62, '2027-03-20', 'Popis kasa', 'N', 'N', 'N', 991, 992, 0, 0);
