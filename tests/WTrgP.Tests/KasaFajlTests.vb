@@ -225,4 +225,48 @@ Public Class KasaFajlTests
         Assert.Empty(Poraki)
     End Sub
 
+    ''' <summary>
+    ''' Opens the file through the screen's own open dialog (Mono's FileDialog: its file-name box
+    ''' and its Open button, kept in private fields; the dialog is modal, so a timer of its own
+    ''' answers it), then returns its grid's first table.
+    ''' </summary>
+    Private Function Otvori(ByVal Ekran As Form, ByVal Fajl As String) As DataTable
+        Dim Dijalog As Object = Ekran.GetType().GetField("OFD", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Ekran)
+        Dim Pole = Function(Ime As String) CType(GetType(FileDialog).GetField(Ime, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Dijalog), Control)
+        Using Tajmer As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler Tajmer.Tick, Sub()
+                                        If Not Pole("fileNameComboBox").Visible Then Return
+                                        Pole("fileNameComboBox").Text = Fajl
+                                        CType(Pole("openSaveButton"), Button).PerformClick()
+                                    End Sub
+            Tajmer.Start()
+            ' The screen then binds the grid and calls DataGrid.Expand(-1) (every row, in .NET),
+            ' which Mono's DataGrid takes as a row's index and throws; a user gets Mono's error
+            ' window, and the file's text is not put on the second tab.
+            Assert.Throws(Of IndexOutOfRangeException)(Sub() CType(SqlStandIn.Kontrola(Ekran, "cmdOpenXML"), Button).PerformClick())
+        End Using
+        Return CType(CType(SqlStandIn.Kontrola(Ekran, "grd_Data"), DataGrid).DataSource, DataSet).Tables(0)
+    End Function
+
+    <Fact>
+    Public Sub XmlDatotekaSeOtvoraPrekuDijalogotMenuvaIZacuvuva()
+        Dim Fajl As String = Papka & "Kasi.xml"
+        File.WriteAllText(Fajl, "<Kasi><Kasa><Broj>1</Broj><Ime>Kasa</Ime></Kasa></Kasi>")
+        Dim Pred As String = "", Potoa As String = ""
+        VoEkran(Of WTrgP.PodgOpst)("a-edit_xml", Function(d) d.GetType().Name = "DialogForm",
+            Sub(p)
+                Dim Tabela As DataTable = Otvori(p, Fajl)
+                Pred = Tabela.TableName & " " & Tabela.Rows(0)("Broj") & " " & Tabela.Rows(0)("Ime")
+                ' The name changed in the grid (its tab in front) and saved.
+                Tabela.Rows(0)("Ime") = "Kasa Sever"
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Tabela = Otvori(p, Fajl)
+                Potoa = Tabela.Rows(0)("Ime").ToString()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Kasa 1 Kasa", Pred)
+        Assert.Equal("Kasa Sever", Potoa)
+        Assert.Contains("<Ime>Kasa Sever</Ime>", File.ReadAllText(Fajl))
+    End Sub
+
 End Class
