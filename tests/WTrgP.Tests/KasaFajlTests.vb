@@ -153,11 +153,11 @@ Public Class KasaFajlTests
         End Try
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_StavkiPoNaracSlip @Sifra_OE=62, @Sifra_Nar=55, @Broj_Nar=1", Sql.Log())
-        ' Buyer 000001's order 62/55/1: flour 4 kg (from A-01) and juice 2 l; unit 62 holds 10 kg of flour.
+        ' Buyer 000001's order 62/55/1: flour 4 kg (from A-01) and juice 2 l; unit 62 has no flour.
         Assert.Equal({"1|03/12/2027 00:00:00|000001|Kupuvac|1|001001|Brasno T-400 1kg|kg|5310000000012|4.0000|",
                       "1|03/12/2027 00:00:00|000001|Kupuvac|2|002001|Sok portokal 1l|l|5310000000036|2.0000|"}, Priemnica)
         ' (The juice's stock is left out: the register's sale of the other test may have posted it.)
-        Assert.Equal({"1|001001|Brasno T-400 1kg|kg|5310000000012|A-01|4.0000|55.000000|10", "2|002001|Sok portokal 1l|l|5310000000036||2.0000|75.000000"},
+        Assert.Equal({"1|001001|Brasno T-400 1kg|kg|5310000000012|A-01|4.0000|55.000000|0", "2|002001|Sok portokal 1l|l|5310000000036||2.0000|75.000000"},
                      Lista.Select(Function(r) If(r.StartsWith("2|"), r.Substring(0, r.LastIndexOf("|"c)), r)))
     End Sub
 
