@@ -1,0 +1,172 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Document operations and record screens of issues 19 and 23 on unit 60 (seed/98v-dokobr.sql): the
+''' reversal of a stored receipt (a-storno), a shop layout's units (a-layoutelem), the cost centres
+''' of the cost updates (a-konfazurtros) and the groups of brands (a-drgpodel1).
+''' </summary>
+<Collection("WTrgP")>
+Public Class DokObrTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Clicks a button: it takes the focus first, so the field being typed is left (a grid keeps its row).</summary>
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As String)
+        Ekran.ActiveControl = SqlStandIn.Kontrola(Ekran, Kopce)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+    End Sub
+
+    ''' <summary>Types a grid row cell by cell as a user does, then moves up to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ''' <summary>Runs Rabota on the screen of the menu code, closes it and answers its questions (MsgKraj) yes; every other window is written down in Poraki.</summary>
+    Private Sub VoMaska(ByVal Kod As String, ByVal Rabota As Action(Of Form))
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki, Sub()
+                                                  Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                                                  Rabota(Maska)
+                                                  Maska.Close()
+                                              End Sub, Sub(m) Pritisni(m, "KopceDA"))
+    End Sub
+
+    <Fact>
+    Public Sub ZbirenBrendSeZacuvuvaIOtvora()
+        Dim Ime As String = Nothing
+        VoMaska("a-drgpodel1", Sub(m)
+                                   Vnesi(m, "txtSifra", "60")
+                                   Vnesi(m, "txtIme", "Brendovi 60")
+                                   Pritisni(m, "cmdPotv")
+                                   Vnesi(m, "txtSifra", "")
+                                   Vnesi(m, "txtSifra", "60")
+                                   Ime = SqlStandIn.Kontrola(m, "txtIme").Text.Trim()
+                               End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_ZacuvajZbirenBrand @Sifra_ZBrand=60, @Ime_Brand='Brendovi 60'", Sql.Log())
+        Assert.Equal("Brendovi 60", Ime)
+    End Sub
+
+    <Fact>
+    Public Sub ZbirenBrendBezImeNeSeZacuvuva()
+        VoMaska("a-drgpodel1", Sub(m)
+                                   Vnesi(m, "txtSifra", "61")
+                                   Pritisni(m, "cmdPotv")
+                               End Sub)
+        ' The program names the empty field and saves nothing.
+        Assert.Equal({"NevnesenoPoleIme" & vbLf & vbLf}, Poraki.ToArray())
+        Assert.DoesNotContain("@Sifra_ZBrand=61", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ElementiNaRasporedSeZacuvuvaatIOtvoraat()
+        Dim Najdeni As String() = Nothing
+        VoMaska("a-layoutelem", Sub(m)
+                                    Vnesi(m, "txtSifra_LayOut", "60")
+                                    VnesiRed(m, "lstLayOutElem", 1, {"sifra"}, {"txtSifra_LayOutUnit"}, {"61"})
+                                    VnesiRed(m, "lstLayOutElem", 2, {"sifra"}, {"txtSifra_LayOutUnit"}, {"60"})
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifra_LayOut", "")
+                                    Vnesi(m, "txtSifra_LayOut", "60")
+                                    Najdeni = Redovi(m, "lstLayOutElem", "sifra", "ime")
+                                End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_ZacuvajLayOutElem @Sifra_LayOut=60, @Sifra_LayOutUnit=61, @rbr_LayOutUnit=1", Sql.Log())
+        Assert.Equal({"61|Kasa", "60|Vlez"}, Najdeni)
+    End Sub
+
+    <Fact>
+    Public Sub ElementVoRasporedDvapatiSeOdbiva()
+        Dim Najdeni As String() = Nothing
+        VoMaska("a-layoutelem", Sub(m)
+                                    Vnesi(m, "txtSifra_LayOut", "61")
+                                    VnesiRed(m, "lstLayOutElem", 1, {"sifra"}, {"txtSifra_LayOutUnit"}, {"60"})
+                                    VnesiRed(m, "lstLayOutElem", 2, {"sifra"}, {"txtSifra_LayOutUnit"}, {"60"})
+                                    Najdeni = Redovi(m, "lstLayOutElem", "sifra")
+                                End Sub)
+        ' The program's message (podatok-poveke-stv: the row that holds the unit already) and the second row cleared.
+        Assert.Single(Poraki)
+        Assert.Equal({"60"}, Najdeni)
+    End Sub
+
+    <Fact>
+    Public Sub KonfiguracijaNaTroskoviSeZacuvuvaIOtvora()
+        Dim Najdeni As String() = Nothing
+        VoMaska("a-konfazurtros", Sub(m)
+                                      VnesiRed(m, "lstSostav", 1, {"Sifra_TrosM", "Sifra_Oe", "Sifra_Dok"}, {"txtSifra_TrosM", "txtSifra_Oe", "txtSifra_Dok"}, {"1", "60", "601"})
+                                      Pritisni(m, "cmdPotv")
+                                  End Sub)
+        VoMaska("a-konfazurtros", Sub(m) Najdeni = Redovi(m, "lstSostav", "Sifra_TrosM", "ImeTrosM", "Sifra_Pat", "Sifra_Oe", "ImeOrg", "Sifra_Dok", "ImeDok"))
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_ZacuvajKonfAzurTros @Sifra_Pat='', @Sifra_Oe='60', @Sifra_Dok='601', @Sifra_TrosM='1'", Sql.Log())
+        Assert.Equal({"1|Farma Sever||60|Edinica 60|601|Priem 60"}, Najdeni)
+    End Sub
+
+    ''' <summary>Types unit, type and number of a document into the reversal screen.</summary>
+    Private Shared Sub Dokument(ByVal e As Form, ByVal Broj As String, ByVal Tip As String)
+        Vnesi(e, "txtSifOe", "60")
+        Vnesi(e, "txtSifDok", Tip)
+        Vnesi(e, "txtBrDok", Broj)
+    End Sub
+
+    <Fact>
+    Public Sub StornoNaPriemSeZacuvuvaIOtvora()
+        Dim Poraka As String = Nothing, Storno As String = Nothing
+        VoMaska("a-storno", Sub(e)
+                                Dokument(e, "1", "601")
+                                Dim Datum = CType(SqlStandIn.Kontrola(e, "txtNovDatum"), DateTimePicker)
+                                Datum.Value = New Date(2024, 3, 20)
+                                Pritisni(e, "cmdObrabotka")
+                                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                                Dokument(e, "1", "602")
+                                Storno = SqlStandIn.Kontrola(e, "lblOpisKomint").Text & "|" & SqlStandIn.Kontrola(e, "lblOpisIznos").Text & "|" &
+                                    CType(SqlStandIn.Kontrola(e, "txtOpisDatum"), DateTimePicker).Value.ToString("yyyy-MM-dd")
+                            End Sub)
+        ' The receipt 601/1 is reversed by 602/1 on the day typed: the sugar's 10 kg go out again.
+        Assert.Equal("Vnesendok 60-602/1", Poraka)
+        Assert.Contains("EXEC sp_ZacuvajStavr @Sifra_oe=60, @Sifra_dok=602, @Broj_Dok=1, @Sifra_Prim=NULL, @Imadodatna=NULL, @RBr=1, @VlIzl='V', @Sifra_art='001002', @Kolic=-10.0000,", Sql.Log())
+        Assert.Matches("EXEC SP_ZacuvajDokrStorno @Dokr_ID_Orig=[0-9]+, @Dokr_ID_Storno=[0-9]+", Sql.Log())
+        ' Typed again, the stored reversal shows the supplier, the negative total and its date.
+        Assert.Equal("000002 Dobavuvac|-1050.0000|2024-03-20", Storno)
+        ' The receipt asks how many copies to print (closed: none).
+        Assert.Equal(1, Poraki.Count)
+    End Sub
+
+    <Fact>
+    Public Sub StornoNaNepostoeckiDokumentNeSeZacuvuva()
+        Dim Poraka As String = Nothing, Pred As Integer = Sql.Log().Length
+        VoMaska("a-storno", Sub(e)
+                                ' Unit 60 has no receipt 601/9.
+                                Dokument(e, "9", "601")
+                                Pritisni(e, "cmdObrabotka")
+                                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                            End Sub)
+        Assert.Equal("Vnesidok", Poraka)
+        Assert.DoesNotContain("EXEC SP_ZacuvajDokr ", Sql.Log().Substring(Pred))
+        Assert.Empty(Poraki)
+    End Sub
+End Class
