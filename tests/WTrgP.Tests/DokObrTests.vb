@@ -169,4 +169,23 @@ Public Class DokObrTests
         Assert.DoesNotContain("EXEC SP_ZacuvajDokr ", Sql.Log().Substring(Pred))
         Assert.Empty(Poraki)
     End Sub
+
+    <Fact>
+    Public Sub PregledNaTrgovskaKnigaGiPokazuvaStavkite()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgBezParam)(Poraki, SqlStandIn.Meni("a-matpreg_trg_kniga"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Select(Function(r) String.Join(" ", r.Row.ItemArray.Select(Function(v) Convert.ToString(v).Trim()).Where(Function(v) v <> "").Take(2))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Each entry of the trade book by its internal number and description: unit 60's entry 60.
+        Assert.Contains("60 Kniga 60", Redovi)
+        Assert.Contains("EXEC sp_Matic_Pregled @Tabela='KnigaTrg", Sql.Log())
+    End Sub
 End Class

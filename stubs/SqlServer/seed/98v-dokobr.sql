@@ -21,3 +21,8 @@ SELECT DokrID, 60, 601, 1, 1, Datum_dok, '001002', '000002', 'V', 10, 100, 100, 
 FROM Dokr WHERE Sifra_oe = 60 AND Sifra_dok = 601 AND Broj_dok = 1;
 -- Which document reverses which (UnvStorno.DodajDokrStorno).
 CREATE TABLE DokrStorno (Dokr_ID_Orig INT, Dokr_ID_Storno INT);
+-- The trade book's list (a-matpreg_trg_kniga: sp_Matic_Pregled @Tabela='KnigaTrg' reads lkp_KnigaTrg):
+-- each entry by its internal number and description; unit 60's entry 60 of 10.5.2024.
+CREATE VIEW lkp_KnigaTrg AS SELECT InterenBr AS Sifra, Opis AS Ime, Broj AS Ime2 FROM KnigaTrg;
+INSERT INTO KnigaTrg (InterenBr, Sifra_OE, Datum_Dok, Datum_knz, Broj, Opis, ProdVredn, VkalkDan, ObvrskaDan, VrednProd, NabVred, Uplata_DR)
+VALUES (60, 60, '2024-05-10', '2024-05-10', 'TK-60', 'Kniga 60', 500, 76.27, 0, 0, 400, 0);
