@@ -4,7 +4,8 @@ Imports Xunit
 ''' <summary>
 ''' Document operations and record screens of issues 19 and 23 on unit 60 (seed/98v-dokobr.sql): the
 ''' reversal of a stored receipt (a-storno), a shop layout's units (a-layoutelem), the cost centres
-''' of the cost updates (a-konfazurtros) and the groups of brands (a-drgpodel1).
+''' of the cost updates (a-konfazurtros), the groups of brands (a-drgpodel1), the trade book's list
+''' (a-matpreg_trg_kniga) and the shortened order entry (a-nar-skr, a-nar-skrM).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class DokObrTests
@@ -187,5 +188,62 @@ Public Class DokObrTests
         ' Each entry of the trade book by its internal number and description: unit 60's entry 60.
         Assert.Contains("60 Kniga 60", Redovi)
         Assert.Contains("EXEC sp_Matic_Pregled @Tabela='KnigaTrg", Sql.Log())
+    End Sub
+
+    ''' <summary>A field or property of an object the program keeps private.</summary>
+    Private Shared Function Del(ByVal Obj As Object, ByVal Ime As String) As Object
+        Dim Tip As Type = Obj.GetType()
+        Do
+            Dim p As Reflection.PropertyInfo = Tip.GetProperty(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return p.GetValue(Obj, Nothing)
+            Dim f As Reflection.FieldInfo = Tip.GetField(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+            If f IsNot Nothing Then Return f.GetValue(Obj)
+            Tip = Tip.BaseType
+        Loop
+    End Function
+
+    ''' <summary>A key pressed in a field, as the keyboard raises it.</summary>
+    Private Shared Sub Kopce(ByVal Pole As Control, ByVal Koe As Keys, Optional ByVal Nastan As String = "OnKeyDown")
+        GetType(Control).GetMethod(Nastan, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, New Object() {New KeyEventArgs(Koe)})
+    End Sub
+
+    ''' <summary>Text typed into a field key by key (a grid marks its cell edited), then Enter.</summary>
+    Private Shared Sub Tipkaj(ByVal Pole As Control, ByVal Tekst As String)
+        Pole.Text = Tekst
+        For Each c As Char In Tekst
+            Kopce(Pole, CType(AscW(Char.ToUpperInvariant(c)), Keys))
+        Next
+        Kopce(Pole, Keys.Enter)
+    End Sub
+
+    ' The shortened order entry: the unit and the order type come set and locked (a-nar-skr: Konfig
+    ' nar_brz_oe 1, nar_brz_dok 55; a-nar-skrM: unit 506 and type 10 fixed by the menu), the
+    ' client and the item are typed, F8 saves; the order is found again by its number alone.
+    <Theory>
+    <InlineData("a-nar-skr", "1/55", "@Sifra_oe=1, @Sifra_nar=55, @Broj_nar=2 OUTPUT,")>
+    <InlineData("a-nar-skrM", "506/10", "@Sifra_oe=506, @Sifra_nar=10, @Broj_nar=1 OUTPUT,")>
+    Public Sub SkratenaNarackaSeZacuvuvaIOtvora(ByVal Kod As String, ByVal OeNar As String, ByVal Param As String)
+        Dim Zadadeno As String = "", Broj As String = "", Stavka As String = ""
+        VoMaska(Kod, Sub(n)
+                         Zadadeno = SqlStandIn.Kontrola(n, "txtSifra_oe").Text.Trim() & "/" & SqlStandIn.Kontrola(n, "txtSifra_nar").Text.Trim() & " " &
+                             CType(SqlStandIn.Kontrola(n, "txtSifra_oe"), TextBox).ReadOnly & " " & SqlStandIn.Kontrola(n, "txtDatum_dok").Enabled
+                         Dim Stavki As Object = Del(n, "MatStavki")
+                         ' The screen starts in the number, which draws the next one; the client follows.
+                         SqlStandIn.Kontrola(n, "txtBroj_nar").Focus()
+                         Vnesi(n, "txtSifra_kup", "000001")
+                         Dim Lista As WTrgP.NasLstEd = CType(Del(Stavki, "MojList"), WTrgP.NasLstEd)
+                         Lista.OdiNaRedicaKolona(1, "sifra_art")
+                         Broj = SqlStandIn.Kontrola(n, "txtBroj_nar").Text.Trim()
+                         Tipkaj(CType(Del(Stavki, "txtSifraArt"), Control), "001001")
+                         Lista.OdiNaKolonaTekRedica("kolic", True)
+                         Tipkaj(CType(Del(Stavki, "txtKolic"), Control), "3")
+                         Kopce(n, Keys.F8, "OnKeyUp")
+                         Vnesi(n, "txtBroj_nar", Broj)
+                         Stavka = Lista.Pole("sifra_art", 1) & " " & Lista.Pole("kolic", 1)
+                     End Sub)
+        Assert.Equal(OeNar & " True False", Zadadeno)
+        Assert.Contains("EXEC SP_ZacuvajNaracki " & Param, Sql.Log())
+        Assert.Equal("001001 3.0000", Stavka)
+        Assert.Empty(Poraki)
     End Sub
 End Class
