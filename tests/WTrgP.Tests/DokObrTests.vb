@@ -47,13 +47,21 @@ Public Class DokObrTests
             Where(Function(s) s.Trim("|"c) <> "").ToArray()
     End Function
 
-    ''' <summary>Runs Rabota on the screen of the menu code, closes it and answers its questions (MsgKraj) yes; every other window is written down in Poraki.</summary>
+    ''' <summary>
+    ''' Runs Rabota on the screen of the menu code and closes it. The program's questions (MsgKraj) are
+    ''' answered yes; every other window is written down in Poraki (a message by its text) and closed.
+    ''' </summary>
     Private Sub VoMaska(ByVal Kod As String, ByVal Rabota As Action(Of Form))
-        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki, Sub()
-                                                  Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
-                                                  Rabota(Maska)
-                                                  Maska.Close()
-                                              End Sub, Sub(m) Pritisni(m, "KopceDA"))
+        Sql.VoEkran(Of Form)(Poraki, Sub()
+                                         Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                                         Rabota(Maska)
+                                         Maska.Close()
+                                     End Sub, Sub(m)
+                                                  If m.IsMdiChild Then Return
+                                                  If TypeOf m Is WTrgP.MsgKraj Then Pritisni(m, "KopceDA") : Return
+                                                  Poraki.Add(If(TypeOf m Is WTrgP.MsgOpst, SqlStandIn.Kontrola(m, "txtPoraka").Text, If(TypeOf m Is WTrgP.MsgKopce, SqlStandIn.Kontrola(m, "lblPoraka").Text, SqlStandIn.TekstNaPoraka(m))))
+                                                  m.Close()
+                                              End Sub)
     End Sub
 
     <Fact>
@@ -110,7 +118,7 @@ Public Class DokObrTests
                                     Najdeni = Redovi(m, "lstLayOutElem", "sifra")
                                 End Sub)
         ' The program's message (podatok-poveke-stv: the row that holds the unit already) and the second row cleared.
-        Assert.Single(Poraki)
+        Assert.Equal({"Podatok poveke stv."}, Poraki.ToArray())
         Assert.Equal({"60"}, Najdeni)
     End Sub
 
@@ -121,6 +129,8 @@ Public Class DokObrTests
                                       VnesiRed(m, "lstSostav", 1, {"Sifra_TrosM", "Sifra_Oe", "Sifra_Dok"}, {"txtSifra_TrosM", "txtSifra_Oe", "txtSifra_Dok"}, {"1", "60", "601"})
                                       Pritisni(m, "cmdPotv")
                                   End Sub)
+        ' Reopened: the grid's row callback marks the loaded set changed (ForsCepnat), so closing it
+        ' asks whether to drop the changes (MsgKraj, answered here).
         VoMaska("a-konfazurtros", Sub(m) Najdeni = Redovi(m, "lstSostav", "Sifra_TrosM", "ImeTrosM", "Sifra_Pat", "Sifra_Oe", "ImeOrg", "Sifra_Dok", "ImeDok"))
         Assert.Empty(Poraki)
         Assert.Contains("EXEC SP_ZacuvajKonfAzurTros @Sifra_Pat='', @Sifra_Oe='60', @Sifra_Dok='601', @Sifra_TrosM='1'", Sql.Log())
@@ -155,6 +165,19 @@ Public Class DokObrTests
         Assert.Equal("000002 Dobavuvac|-1050.0000|2024-03-20", Storno)
         ' The receipt asks how many copies to print (closed: none).
         Assert.Equal(1, Poraki.Count)
+        ' Opened in the document screen, the reversed receipt may no longer be changed: the program
+        ' says so (dok-e-storniran) and does not take the document up.
+        Dim Otvoren As String = Nothing
+        VoMaska("a-matdok", Sub(e)
+                                For Each p As String() In {({"txtSifra_oe", "60"}), ({"txtSifra_dok", "601"}), ({"txtBroj_dok", "1"})}
+                                    Vnesi(e, p(0), p(1))
+                                Next
+                                Otvoren = CType(Del(e, "MojDokr"), WTrgP.BazaDokr).SostObj.ToString()
+                            End Sub)
+        Assert.Contains("EXEC SP_Proveri_DokrStorno @DokrID=", Sql.Log())
+        Assert.Equal(2, Poraki.Count)
+        Assert.Equal("Dok e storniran (Ne moze promena)", Poraki(1))
+        Assert.Equal("Nedefiniran", Otvoren)
     End Sub
 
     <Fact>
