@@ -212,8 +212,8 @@ WHERE d.Sifra_oe = 50 AND d.Datum_dok LIKE '2024-06%';
 
 -- Posting the register's sales (a-raskn, ObrRasknKasa): the markets' sales (PRODAZBA, one row per
 -- market, register, article, day and price; RKOLIC the quantity already posted), the table the
--- registers' files are loaded into (TmpProd, by BULK INSERT on the server: sp_Citaj_BulkPromet,
--- which the stand-in cannot run) and the units' own prices (Lanvenex). The files are taken from
+-- registers' files are loaded into (TmpProd, by BULK INSERT on the server: sp_Citaj_BulkPromet)
+-- and the units' own prices (Lanvenex). The files are taken from
 -- every WProm*.txt of the transfer folder (Konfig RasknKasaPovF, without the batch file
 -- wrkasa.bat). Market 50 is unit 50; on 20 May 2024 its register 1 sold 3 kg of sugar at 63 and
 -- register 2's 3 kg posted before were taken back. The program compares the days with
