@@ -262,12 +262,14 @@ Public Class EtiketiTests
     <Fact>
     Public Sub GS1EtiketaSoRokILot()
         ' a-etik-rok-lot: the juice's box (packing 1 of 6 l), 2 boxes, lot 5901, expiry 31.12.2027,
-        ' on the printer chosen, by the built-in layout (no template).
+        ' on the printer chosen, by the built-in layout (no template); printed before the article is
+        ' typed: the program's own message.
         Dim Kazani As New List(Of String)
         Dim Strana As String() = Ispecateno(
             Sub()
                 VoEkranSoPoraki(Of WTrgP.PodgEtikABarPak)("a-etik-rok-lot", Kazani,
                     Sub(p)
+                        Pritisni(p, "cmdPrikazi")
                         Vnesi(p, "txtArtOd", "002001")
                         Vnesi(p, "txtKatPak", "1")
                         Vnesi(p, "txtKolic", "2")
@@ -281,7 +283,7 @@ Public Class EtiketiTests
                     End Sub)
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Empty(Kazani)
+        Assert.Equal({"Vn artikl"}, Kazani)
         ' The built-in layout's texts overlap; the GS1 code as printed under its barcode stands apart.
         Assert.Contains("(01)15310000000033(15)271231(10)5901", Strana)
         Assert.Contains("EXEC sp_DajPodatArtZaWHMEtik @Sifra_Art='002001', @Sifra_KatPak='1', @Rok='271231', @LotBr='5901', @DaliMK='D', @Kolic=2", Sql.Log())
