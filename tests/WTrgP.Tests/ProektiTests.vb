@@ -1,0 +1,65 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Projects (issue 23: the overview and the situation print of MeniDof75), objects, and the cleaning and
+''' processing records (seed 98r-proekti.sql, unit 56; project 004300 of seed 98g-akcii.sql read only).
+''' </summary>
+<Collection("WTrgP")>
+Public Class ProektiTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The rows of the grid report window (output "G"), as Koloni joined by blanks (closed after reading).</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ''' <summary>Runs Rabota on the screen of the menu code; every window the program shows is written down in Poraki.</summary>
+    Private Sub VoMaska(ByVal Kod As String, ByVal Rabota As Action(Of Form))
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki, Sub()
+                                                  Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                                                  Rabota(Maska)
+                                                  Maska.Close()
+                                              End Sub, Sub(m) Klikni(m, "KopceDA"))
+    End Sub
+
+    ' Project 004300 (seed 98g-akcii.sql): order 43/55/1 of 1.7.2027, receipt 43/20/1 of 8.7 and sale 43/10/4 of 20.7.
+    <Fact>
+    Public Sub PregledNaDokumentitePoProekt()
+        Dim Rez As String() = Nothing
+        VoMaska("a-preglproekti", Sub(p)
+                                      ' Unit 43 in place of the preset unit group M+P+K, which the stand-in does not hold: left
+                                      ' with it, the screen fails the group's lookup and will not close.
+                                      Vnesi(p, "txtOrgEd", "43")
+                                      Vnesi(p, "txtProekt", "004300")
+                                      CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                                      Klikni(p, "cmdPrikazi")
+                                      Rez = RedoviNaPregled("FraNar", "Sifra_OE", "Sifra_Dok", "Broj_Dok", "Sifra_Kup")
+                                  End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"N 43 55 1 000001", "F 43 20 1 000002", "F 43 10 4 000001"}, Rez)
+        Assert.Contains("EXEC sp_proekt_pregl_dok @Sifra_OE='43', @Broj_Proekt=4300", Sql.Log())
+    End Sub
+End Class
