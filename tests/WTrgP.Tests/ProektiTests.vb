@@ -62,4 +62,35 @@ Public Class ProektiTests
         Assert.Equal({"N 43 55 1 000001", "F 43 20 1 000002", "F 43 10 4 000001"}, Rez)
         Assert.Contains("EXEC sp_proekt_pregl_dok @Sifra_OE='43', @Broj_Proekt=4300", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ObjektSeZacuvuvaOtvoraIMenuva()
+        ' a-kobjekt: client 000001's object 56 without a name is refused; named and saved, typed again it shows
+        ' what was saved; its address changed and saved, typed again it shows the new one.
+        Dim Prvo As String = Nothing, Vtoro As String = Nothing
+        Dim Klucot = Sub(m As Form)
+                         Vnesi(m, "txtSifKom", "000001")
+                         Vnesi(m, "txtSifObj", "56")
+                     End Sub
+        VoMaska("a-kobjekt", Sub(m)
+                                 Klucot(m)
+                                 Klikni(m, "cmdPotv")
+                                 Vnesi(m, "txtIme", "Magacin Centar")
+                                 Vnesi(m, "txtAdresa", "Ulica 56")
+                                 Vnesi(m, "txtMesto", "Skopje")
+                                 Klikni(m, "cmdPotv")
+                                 Klucot(m)
+                                 Prvo = SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtAdresa").Text & "|" & SqlStandIn.Kontrola(m, "txtMesto").Text
+                                 Vnesi(m, "txtAdresa", "Ulica 57")
+                                 Klikni(m, "cmdPotv")
+                                 Klucot(m)
+                                 Vtoro = SqlStandIn.Kontrola(m, "txtAdresa").Text
+                             End Sub)
+        Assert.Single(Poraki)
+        Assert.Contains("Ime", Poraki(0))
+        Assert.Equal("Magacin Centar|Ulica 56|Skopje", Prvo)
+        Assert.Equal("Ulica 57", Vtoro)
+        Assert.Contains("EXEC SP_ZacuvajKObj @Sifra_Kup='000001', @Sifra_obj=56, @ImeObj='Magacin Centar'", Sql.Log())
+        Assert.Contains("EXEC SP_IzmeniKObj @Sifra_Kup='000001', @Sifra_obj=56, @ImeObj='Magacin Centar', @ImeObj2='', @Adresa='Ulica 57'", Sql.Log())
+    End Sub
 End Class

@@ -1,0 +1,20 @@
+-- Stand-in for SQL Server: seed of the projects' reports, objects and the cleaning / processing records
+-- (issue 23, ProektiTests): unit 56 (Proekti) holds the documents these tests add.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (56, 'Proekti', 'M', 'M', 'N', 'N', 'Skopje');
+
+-- A client's trading objects (a-kobjekt, MaskKObj / BazaKObj: SP_ZacuvajKObj, SP_IzmeniKObj, sp_PodigniKObj,
+-- SP_BrisiKObjekti): the client and the object's number are the key; the columns are named as
+-- BazaKObj.ParamOpst's parameters and Smesti's readers name them. Pictures (sp_PodigniKObjSliki) in KObjSliki.
+CREATE TABLE KObj (
+    Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT, ImeObj NVARCHAR(100), ImeObj2 NVARCHAR(100),
+    Adresa NVARCHAR(100), Adresa2 NVARCHAR(100), SMesto NVARCHAR(50), Posta NVARCHAR(10), Zemja NVARCHAR(50),
+    Telefon NVARCHAR(30), Tel1 NVARCHAR(30), Tel2 NVARCHAR(30), TelMobil NVARCHAR(30), Fax NVARCHAR(30), Telex NVARCHAR(30),
+    EMail NVARCHAR(50), Kontakt NVARCHAR(50), Sifra_pat INT, Sifra_pat2 INT, Sifra_Grad INT, TipKup NVARCHAR(10),
+    Sifra_reg NVARCHAR(10), KDrugo1 INT, KDrugo2 INT, KDrugo3 INT, KDrugo4 INT, KDrugo5 INT, KDrugo6 INT, KDrugo7 INT,
+    KDrugo11 INT, KDrugo12 INT, Sifra_nivo NVARCHAR(10), Sifra_Tip NVARCHAR(10), Star_kup NVARCHAR(10),
+    Zabeleska NVARCHAR(200), Aktiven NVARCHAR(1), BrProdMesta INT DEFAULT 0, BrAktProdMesta INT DEFAULT 0,
+    Prenesen NVARCHAR(1), BrPoseti INT DEFAULT 0, m2 INT DEFAULT 0, Sifra_VPJ NVARCHAR(10), GLN NVARCHAR(20),
+    EMail2 NVARCHAR(50), EMail3 NVARCHAR(50), Sifra_Kup_Cenov NVARCHAR(10),
+    PRIMARY KEY (Sifra_Kup, Sifra_Obj));
+CREATE TABLE KObjSliki (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT, SlikaKObj BLOB, ImeFile NVARCHAR(200));
