@@ -87,10 +87,29 @@ Public Class ProektiTests
                                  Vtoro = SqlStandIn.Kontrola(m, "txtAdresa").Text
                              End Sub)
         Assert.Single(Poraki)
-        Assert.Contains("Ime", Poraki(0))
+        Assert.Contains("NevnesenoPoleIme", Poraki(0))
         Assert.Equal("Magacin Centar|Ulica 56|Skopje", Prvo)
         Assert.Equal("Ulica 57", Vtoro)
         Assert.Contains("EXEC SP_ZacuvajKObj @Sifra_Kup='000001', @Sifra_obj=56, @ImeObj='Magacin Centar'", Sql.Log())
         Assert.Contains("EXEC SP_IzmeniKObj @Sifra_Kup='000001', @Sifra_obj=56, @ImeObj='Magacin Centar', @ImeObj2='', @Adresa='Ulica 57'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SpremacSeZacuvuvaIPovtornoOtvora()
+        ' a-spremac: preparer S56 without a name is refused; named and saved, typed again it shows the name.
+        Dim Ime As String = Nothing
+        VoMaska("a-spremac", Sub(m)
+                                 Vnesi(m, "txtSifra", "S56")
+                                 Klikni(m, "cmdPotv")
+                                 Vnesi(m, "txtIme", "Spremac 56")
+                                 Klikni(m, "cmdPotv")
+                                 Vnesi(m, "txtSifra", "")
+                                 Vnesi(m, "txtSifra", "S56")
+                                 Ime = SqlStandIn.Kontrola(m, "txtIme").Text
+                             End Sub)
+        Assert.Single(Poraki)
+        Assert.Contains("Imespremac", Poraki(0))
+        Assert.Equal("Spremac 56", Ime)
+        Assert.Contains("EXEC sp_ZacuvajSpremac @Sif_Spremac='S56', @ImeSpremac='Spremac 56'", Sql.Log())
     End Sub
 End Class

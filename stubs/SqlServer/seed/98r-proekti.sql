@@ -18,3 +18,10 @@ CREATE TABLE KObj (
     EMail2 NVARCHAR(50), EMail3 NVARCHAR(50), Sifra_Kup_Cenov NVARCHAR(10),
     PRIMARY KEY (Sifra_Kup, Sifra_Obj));
 CREATE TABLE KObjSliki (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT, SlikaKObj BLOB, ImeFile NVARCHAR(200));
+
+-- Preparers (a-spremac, MaskSpremac / BazaSpremac: sp_ZacuvajSpremac, sp_IzmeniSpremac; read through
+-- sp_PodigniMatic 'Spremac', looked up through lkp_Spremac, deleted through sp_BrisiMatic): code and name.
+CREATE TABLE Spremac (Sif_Spremac NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeSpremac NVARCHAR(50));
+CREATE VIEW lkp_Spremac AS SELECT Sif_Spremac AS Sifra, ImeSpremac AS Ime, '' AS Ime2 FROM Spremac;
+CREATE VIEW Matic_Spremac AS SELECT *, Sif_Spremac AS Kluc FROM Spremac;
+CREATE TRIGGER Matic_Spremac_Brisi INSTEAD OF DELETE ON Matic_Spremac BEGIN DELETE FROM Spremac WHERE Sif_Spremac = OLD.Kluc; END;
