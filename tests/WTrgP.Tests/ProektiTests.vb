@@ -112,4 +112,55 @@ Public Class ProektiTests
         Assert.Equal("Spremac 56", Ime)
         Assert.Contains("EXEC sp_ZacuvajSpremac @Sif_Spremac='S56', @ImeSpremac='Spremac 56'", Sql.Log())
     End Sub
+
+    ''' <summary>Types one grid row cell by cell as a user does, then moves back to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
+
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ZapisnikZaPrerabotkaSeZacuvuvaIPovtornoOtvora()
+        ' a-zprerab: unit 56's record 1 of 15.3.2027 makes 8 kg salad 005601 of 10 kg cabbage 005602; saved (the
+        ' work order and its consumption 56/191/1 and production 56/192/1) and typed again it shows both lists.
+        Dim Broj As String = "", Proizvodi As String() = Nothing, Surovini As String() = Nothing
+        VoMaska("a-zprerab", Sub(m)
+                                 Vnesi(m, "txtSifOETros", "56")
+                                 Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                                 Broj = Pole.Text
+                                 m.SelectNextControl(Pole, True, True, True, True)
+                                 Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatDok"), WTrgP.DatumTextBox)
+                                 Datum.Focus()
+                                 Datum.Value = New Date(2027, 3, 15)
+                                 m.SelectNextControl(Datum, True, True, True, True)
+                                 Vnesi(m, "txtSifOEProiz", "56")
+                                 VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic"}, {"txtSifArt2", "txtKolic2"}, {"005602", "10"})
+                                 VnesiRed(m, "lstStavki", 1, {"sifart", "kolic"}, {"txtSifArt", "txtKolic"}, {"005601", "8"})
+                                 Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button)
+                                 Kopce.Focus()
+                                 Application.DoEvents()
+                                 Kopce.PerformClick()
+                                 Vnesi(m, "txtSifOETros", "56")
+                                 Vnesi(m, "txtBrRabNal", Broj)
+                                 Proizvodi = Redovi(m, "lstStavki", "sifart", "imeart", "kolic")
+                                 Surovini = Redovi(m, "lstStavki2", "sifart", "imeart", "kolic")
+                             End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("1", Broj)
+        Assert.Equal({"005601|Salata mesana|8.0000"}, Proizvodi)
+        Assert.Equal({"005602|Zelka sveza|10.0000"}, Surovini)
+        Assert.Contains("EXEC sp_DajMaxBrDokZP @Sifra_OETros='56'", Sql.Log())
+        Assert.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=56, @Broj_RabN=1 OUTPUT, @Datum_Otv='2027-03-15", Sql.Log())
+        Assert.Contains("@Sifra_dok=192, @Broj_Dok=1, @Sifra_Prim=NULL, @Imadodatna=NULL, @RBr=1, @VlIzl='V', @Sifra_art='005601', @Kolic=8", Sql.Log())
+    End Sub
 End Class

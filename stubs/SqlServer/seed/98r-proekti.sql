@@ -25,3 +25,17 @@ CREATE TABLE Spremac (Sif_Spremac NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeSp
 CREATE VIEW lkp_Spremac AS SELECT Sif_Spremac AS Sifra, ImeSpremac AS Ime, '' AS Ime2 FROM Spremac;
 CREATE VIEW Matic_Spremac AS SELECT *, Sif_Spremac AS Kluc FROM Spremac;
 CREATE TRIGGER Matic_Spremac_Brisi INSTEAD OF DELETE ON Matic_Spremac BEGIN DELETE FROM Spremac WHERE Sif_Spremac = OLD.Kluc; END;
+
+-- Processing records (a-zprerab, MaskZapPrerab / BazaZapPrerab): unit 56 turns cabbage 005602 into salad
+-- 005601 (its own articles).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('005601', 'Salata mesana', 'kg', '002', '000001', 'M', 'D', 'D', 1, 0, 0, 120, 120, 120, 120),
+    ('005602', 'Zelka sveza', 'kg', '002', '000001', 'M', 'D', 'D', 1, 30, 30, 40, 40, 40, 40);
+-- The record is a work order (RabNal of seed 90-proizvodstvo.sql) with a consumption and a production
+-- document; BazaZapPrerab also reads how many finished products it made.
+ALTER TABLE RabNal ADD COLUMN BrGotovi INT DEFAULT 0;
+-- The record's two document types (Konfig zapisn_tipd_tros / zapisn_tipd_proiz left empty: the program's
+-- 191 and 192): the consumption goes out, the production comes in.
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
+    (191, 'Trosok vo prerabotka', 0, 'TREBUVANJE', 'D', 'N', '+', 'I', '1', '4', 'N', 'N', 'N', 'D', 2),
+    (192, 'Priem od prerabotka', 0, 'PRIEMNICA', 'D', 'N', '+', 'V', '1', '4', 'N', 'N', 'N', 'D', 2);
