@@ -163,4 +163,33 @@ Public Class ProektiTests
         Assert.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=56, @Broj_RabN=1 OUTPUT, @Datum_Otv='2027-03-15", Sql.Log())
         Assert.Contains("@Sifra_dok=192, @Broj_Dok=1, @Sifra_Prim=NULL, @Imadodatna=NULL, @RBr=1, @VlIzl='V', @Sifra_art='005601', @Kolic=8", Sql.Log())
     End Sub
+
+    ''' <summary>The rows of the report window the screen opened in the viewer (closed after reading).</summary>
+    Private Shared Function Izvestaj(ByVal Red As Func(Of DataGridViewRow, String)) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Red).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    ' Project 005600's situations (seed): 1 of 30.4.2027 (100 m3 digging, 20 m3 concrete), 2 of 31.5.2027 (50 and 30).
+    <Fact>
+    Public Sub PecatenjeNaSituacija()
+        Dim Rez As String() = Nothing
+        VoMaska("a-pec-situacija", Sub(p)
+                                       Vnesi(p, "txtBrProekt", "5600")
+                                       Vnesi(p, "txtBrSituacija", "2")
+                                       CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                                       Klikni(p, "cmdPrikazi")
+                                       Rez = Izvestaj(Function(r) String.Join(" ", {"Pozicija", "Kolic_Pret", "Kolic", "Kolic_Kumul", "Iznos", "Iznos_Kumul"}.
+                                                          Select(Function(k) If(IsNumeric(r.Cells(k).Value), CDec(r.Cells(k).Value).ToString("0.##"), Convert.ToString(r.Cells(k).Value)))))
+                                   End Sub)
+        ' The one other window is the program's choice of cumulative or single situation (IzborOpstOpt),
+        ' closed unanswered: cumulative.
+        Assert.Equal({""}, Poraki)
+        Assert.Equal({"Iskop zemja 100 50 150 15000 45000", "Beton MB30 20 30 50 150000 250000"}, Rez)
+        Assert.Contains("EXEC sp_Situacija_Pecatenje @Broj_Proekt=5600, @Broj_Situacija='2', @Kumul='D'", Sql.Log())
+        Assert.Contains("EXEC sp_Situacija_Pecatenje_Sum @Broj_Proekt=5600, @Broj_Situacija='2', @Iznos_So_DDV=NULL OUTPUT", Sql.Log())
+    End Sub
 End Class

@@ -39,3 +39,17 @@ ALTER TABLE RabNal ADD COLUMN BrGotovi INT DEFAULT 0;
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
     (191, 'Trosok vo prerabotka', 0, 'TREBUVANJE', 'D', 'N', '+', 'I', '1', '4', 'N', 'N', 'N', 'D', 2),
     (192, 'Priem od prerabotka', 0, 'PRIEMNICA', 'D', 'N', '+', 'V', '1', '4', 'N', 'N', 'N', 'D', 2);
+
+-- Project situations (a-pec-situacija, PodgProekti / IzvMater.PecSituacija: sp_Situacija_Pecatenje and
+-- sp_Situacija_Pecatenje_Sum): the bill of quantities a project's situation bills, by position (written by
+-- the program's outside editor wTrgAux5, so the stand-in keeps them in tables of its own). Project 005600
+-- for client 000001: situation 1 of 30.4.2027 (100 m3 digging at 300, 20 m3 concrete at 5000) and
+-- situation 2 of 31.5.2027 (50 m3 digging, 30 m3 concrete), 18 % VAT.
+INSERT INTO Proekt (Broj_Proekt, ImeProekt, Sifra_Kup, Datum_Otv) VALUES ('005600', 'Izgradba magacin', '000001', '2027-04-01');
+CREATE TABLE ProektSituacija (Broj_Proekt NVARCHAR(10) COLLATE NOCASE, Broj_Situacija INT, Datum_Situacija DATETIME, Opis NVARCHAR(100));
+CREATE TABLE ProektSituacijaSta (Broj_Proekt NVARCHAR(10) COLLATE NOCASE, Broj_Situacija INT, RBr INT, Pozicija NVARCHAR(100),
+    EdMera NVARCHAR(10), Kolic DECIMAL(18,4), Cena DECIMAL(18,4), POsn DECIMAL(9,2));
+INSERT INTO ProektSituacija VALUES ('005600', 1, '2027-04-30', 'Prva situacija'), ('005600', 2, '2027-05-31', 'Vtora situacija');
+INSERT INTO ProektSituacijaSta VALUES
+    ('005600', 1, 1, 'Iskop zemja', 'm3', 100, 300, 18), ('005600', 1, 2, 'Beton MB30', 'm3', 20, 5000, 18),
+    ('005600', 2, 1, 'Iskop zemja', 'm3', 50, 300, 18), ('005600', 2, 2, 'Beton MB30', 'm3', 30, 5000, 18);
