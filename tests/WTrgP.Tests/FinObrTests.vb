@@ -168,4 +168,46 @@ Public Class FinObrTests
         Assert.Equal({"10|61|2|0|6150"}, Nalog)
     End Sub
 
+    ''' <summary>One value read from the stand-in's database over the program's own connection.</summary>
+    Private Shared Function Procitaj(ByVal Upit As String) As Object
+        Dim cn As SqlClient.SqlConnection = CType(SqlStandIn.ModPrv.GetField("cn").GetValue(Nothing), SqlClient.SqlConnection)
+        Using k As New SqlClient.SqlCommand(Upit, cn)
+            Return k.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>Sets Konfig daliavtkont through a-konfigizm; the next login reads it.</summary>
+    Private Sub AvtKontiranje(ByVal Vrednost As String)
+        VoProgram(Sub(g)
+                      Dim e As WTrgP.ObrKonfigIzm = Otvori(Of WTrgP.ObrKonfigIzm)(g, "a-konfigizm")
+                      Vnesi(e, "txtPole", "daliavtkont") : Vnesi(e, "txtGolemina", "1") : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                      Kopce(e, "cmdObrabotka")
+                  End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AvtKontiranjePoKontaNaArtikli()
+        Dim Rezultat As String = "", Stavki As Object = Nothing, Tekoven As Integer
+        AvtKontiranje("D")
+        Try
+            VoProgram(Sub(g)
+                          Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
+                          ' Unit 61's receipt 20/3 by the rules of group KNIZ61.
+                          Tekoven = Convert.ToInt32(Procitaj("SELECT Broj_Nal FROM BrNal WHERE Sifra_Nal = 10"))
+                          Vnesi(e, "txtOrgEd", "61") : Vnesi(e, "txtSifDok", "20") : Vnesi(e, "txtBrDokOd", "3")
+                          Datum(e, "txtDatOd", New Date(2024, 1, 1))
+                          Kopce(e, "cmdObrabotka")
+                          Rezultat = Tekst(e, "TekstPoraki").Trim()
+                          Stavki = Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || v.Dolzi || '/' || v.Pobaruva AS r FROM AvtVrski v JOIN GStav g ON g.GStID = v.GStID " &
+                                            "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 3) ORDER BY v.RbrNalog)")
+                      End Sub)
+        Finally
+            AvtKontiranje("N")
+        End Try
+        Assert.Equal("A`urirano za dokument 61/20 - 1 dokumenti vo nalog 10/" & Tekoven, Rezultat)
+        Assert.Contains("EXEC sp_IznPoTarPoDokPoArt @DokrID=", Sql.Log())
+        ' The goods on the accounts their articles' accounts map to, the VAT, the supplier's total.
+        Assert.Equal("61661:500/0 61671:200/0 1300:126/0 2200:0/826", Convert.ToString(Stavki))
+    End Sub
+
 End Class
