@@ -210,4 +210,30 @@ Public Class FinObrTests
         Assert.Equal("61661:500/0 61671:200/0 1300:126/0 2200:0/826", Convert.ToString(Stavki))
     End Sub
 
+    <Fact>
+    Public Sub AvtKontiranjeNaUvoznaKalkulacijaSoAkciza()
+        Dim Rezultat As String = "", Stavki As Object = Nothing, Kalkulacija As Object = Nothing
+        AvtKontiranje("D")
+        Try
+            VoProgram(Sub(g)
+                          Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
+                          ' Unit 61's import calculation 132/1 by the rules of group KNIZ61.
+                          Vnesi(e, "txtOrgEd", "61") : Vnesi(e, "txtSifDok", "132") : Vnesi(e, "txtBrDokOd", "1")
+                          Datum(e, "txtDatOd", New Date(2024, 1, 1))
+                          Kopce(e, "cmdObrabotka")
+                          Rezultat = Tekst(e, "TekstPoraki").Trim()
+                          Stavki = Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || v.Dolzi || '/' || v.Pobaruva AS r FROM AvtVrski v JOIN GStav g ON g.GStID = v.GStID " &
+                                            "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 132 AND Broj_dok = 1) ORDER BY v.RbrNalog)")
+                          Kalkulacija = Procitaj("SELECT VoGlk FROM DevKalk WHERE Sifra_oe = 61 AND Sifra_Dok = 132 AND Broj_kalk = 1")
+                      End Sub)
+        Finally
+            AvtKontiranje("N")
+        End Try
+        Assert.StartsWith("A`urirano za dokument 61/132 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Contains("EXEC sp_IznPoTarZaDevKalk @Sifra_OE='61', @Sifra_DokDK=132, @Broj_Dok='1'", Sql.Log())
+        ' The goods at purchase price against the supplier's invoice, the transport and the excise.
+        Assert.Equal("6600:13600/0 61210:0/12300 61220:0/1000 61470:0/300", Convert.ToString(Stavki))
+        Assert.Equal("D", Convert.ToString(Kalkulacija))
+    End Sub
+
 End Class

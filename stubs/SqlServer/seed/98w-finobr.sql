@@ -47,3 +47,30 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT DokrID, 61, '20', 3, 1, '2024-06-10', '61001', 'V', 5, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 3
 UNION ALL
 SELECT DokrID, 61, '20', 3, 2, '2024-06-10', '61002', 'V', 10, 20, 20, 20, 20, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 3;
+
+-- Automatic accounting of an import calculation (document type 132, document group UVOZ) with its
+-- excise: calculation 61/132/1 of July 2024 brings 10 of 61001 at 20 EUR (61.5) from supplier
+-- 610001 (its invoice, 12300, on 61210 in ANFINDOK under the calculation; the calculation's own
+-- material document names no client, so it makes no financial document of its own), with transport of 1000
+-- and excise of 300 (DevKalk) in the goods' purchase price of 1360. Group KNIZ61 posts the goods at
+-- purchase price on 6600, the supplier's invoice (fin-devkalk), the transport (dk-prevoz) and the
+-- excise (dk-akciza) owed (the type's account KoeKto: the suppliers' 2200). The program marks the
+-- calculation posted in DevKalk.VoGlk.
+ALTER TABLE DevKalk ADD COLUMN VoGlk;
+UPDATE TipDok SET Sif_GrDok = 'UVOZ', KoeKto = '2200' WHERE Sifra_dok = 132;
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('610001', 'Dobavuvac 61', 'Ulica 61', 'Wien', '', '', 'D');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('61210', 'Dobavuvaci vo stranstvo 61', '612'), ('61220', 'Obvrski za prevoz 61', '612'),
+    ('61470', 'Obvrski za akcizi 61', '614');
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos) VALUES
+    ('KNIZ61', 'UVOZ', 1, 10, '6600', 'D', 'A mag-nab'), ('KNIZ61', 'UVOZ', 2, 10, '61210', 'P', 'B fin-devkalk'),
+    ('KNIZ61', 'UVOZ', 3, 10, '61220', 'P', 'G dk-prevoz'), ('KNIZ61', 'UVOZ', 4, 10, '61470', 'P', 'U dk-akciza');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (61, 132, 1, 'V', '2', '61210', '2024-07-01', 'Uvoz 61', 'N', 13600, 0, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 61, '132', 1, 1, '2024-07-01', '61001', 'V', 10, 1360, 1360, 1360, 1360, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 132 AND Broj_dok = 1;
+INSERT INTO DevKalk (Sifra_oe, Sifra_Dok, Broj_kalk, Datum_dok, ECD, Opis, KojaVal, Kurs, Broj_dok, Prevoz, Akciza)
+VALUES (61, 132, 1, '2024-07-01', 'ECD-61', 'Uvoz 61', '978', 61.5, 1, 1000, 300);
+INSERT INTO DevStavk (Sifra_oe, Sifra_Dok, Broj_kalk, Sifra_Art, Kolic, DevCena, Uces, PTar, POsn, NabCena)
+VALUES (61, 132, 1, '61001', 10, 20, 0, '001', 18, 1360);
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Pobaruva, KojaVal, Datum_Dok, Broj_Kalk, Sifra_DokDK, Opis)
+VALUES (61, 802, 1, 'INV-61', '61210', '2', '610001', 0, 12300, 200, '978', '2024-07-01', 1, '132', 'Faktura za uvoz 61');
