@@ -176,11 +176,11 @@ Public Class FinObrTests
         End Using
     End Function
 
-    ''' <summary>Sets Konfig daliavtkont through a-konfigizm; the next login reads it.</summary>
-    Private Sub AvtKontiranje(ByVal Vrednost As String)
+    ''' <summary>Sets Konfig daliavtkont (or Pole) through a-konfigizm; the next login reads it.</summary>
+    Private Sub AvtKontiranje(ByVal Vrednost As String, Optional ByVal Pole As String = "daliavtkont")
         VoProgram(Sub(g)
                       Dim e As WTrgP.ObrKonfigIzm = Otvori(Of WTrgP.ObrKonfigIzm)(g, "a-konfigizm")
-                      Vnesi(e, "txtPole", "daliavtkont") : Vnesi(e, "txtGolemina", "1") : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                      Vnesi(e, "txtPole", Pole) : Vnesi(e, "txtGolemina", "1") : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
                       Kopce(e, "cmdObrabotka")
                   End Sub)
     End Sub
@@ -234,6 +234,30 @@ Public Class FinObrTests
         ' The goods at purchase price against the supplier's invoice, the transport and the excise.
         Assert.Equal("6600:13600/0 61210:0/12300 61220:0/1000 61470:0/300", Convert.ToString(Stavki))
         Assert.Equal("D", Convert.ToString(Kalkulacija))
+    End Sub
+
+
+    <Fact>
+    Public Sub AvtKontiranjePoDivizii()
+        Dim Rezultat As String = "", Stavki As Object = Nothing
+        AvtKontiranje("D") : AvtKontiranje("D", "dalidivizii")
+        Try
+            VoProgram(Sub(g)
+                          Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
+                          ' Unit 61's receipt 20/4 of division 61.
+                          Vnesi(e, "txtOrgEd", "61") : Vnesi(e, "txtSifDok", "20") : Vnesi(e, "txtBrDokOd", "4")
+                          Datum(e, "txtDatOd", New Date(2024, 1, 1))
+                          Kopce(e, "cmdObrabotka")
+                          Rezultat = Tekst(e, "TekstPoraki").Trim()
+                          Stavki = Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || v.Dolzi || '/' || v.Pobaruva || ':' || IFNULL(g.Sifra_Div, '') AS r FROM AvtVrski v JOIN GStav g ON g.GStID = v.GStID " &
+                                            "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 4) ORDER BY v.RbrNalog)")
+                      End Sub)
+        Finally
+            AvtKontiranje("N", "dalidivizii") : AvtKontiranje("N")
+        End Try
+        Assert.StartsWith("A`urirano za dokument 61/20 - 1 dokumenti vo nalog 10/", Rezultat)
+        ' Each posting of the receipt carries its division.
+        Assert.Equal("61661:200/0:61 1300:36/0:61 2200:0/236:61", Convert.ToString(Stavki))
     End Sub
 
 End Class

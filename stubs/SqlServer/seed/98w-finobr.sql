@@ -74,3 +74,12 @@ INSERT INTO DevStavk (Sifra_oe, Sifra_Dok, Broj_kalk, Sifra_Art, Kolic, DevCena,
 VALUES (61, 132, 1, '61001', 10, 20, 0, '001', 18, 1360);
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Pobaruva, KojaVal, Datum_Dok, Broj_Kalk, Sifra_DokDK, Opis)
 VALUES (61, 802, 1, 'INV-61', '61210', '2', '610001', 0, 12300, 200, '978', '2024-07-01', 1, '132', 'Faktura za uvoz 61');
+
+-- Automatic accounting by divisions (Konfig dalidivizii D: each posting takes its document's
+-- division): unit 61's receipt 20/4 of division 61, 2 of 61001 at 100 with 18% VAT, posted by the
+-- rules of group KNIZ61 as receipt 20/3 above.
+INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (61, 'Divizija 61');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok, Sifra_Div)
+VALUES (61, 20, 4, 'V', '2', '000002', '2200', '2024-06-20', 'Priem na divizija 61', 'N', 236, 36, 15, 61);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 61, '20', 4, 1, '2024-06-20', '61001', 'V', 2, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 4;
