@@ -260,4 +260,29 @@ Public Class FinObrTests
         Assert.Equal("61661:200/0:61 1300:36/0:61 2200:0/236:61", Convert.ToString(Stavki))
     End Sub
 
+
+    <Fact>
+    Public Sub AvtKontiranjePoMestaNaTrosok()
+        Dim Rezultat As String = "", Delovi As Object = Nothing
+        AvtKontiranje("D") : AvtKontiranje("T", "divizspec")
+        Try
+            VoProgram(Sub(g)
+                          Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
+                          ' Unit 61's receipt 20/5 of division 61 and cost centre 61.
+                          Vnesi(e, "txtOrgEd", "61") : Vnesi(e, "txtSifDok", "20") : Vnesi(e, "txtBrDokOd", "5")
+                          Datum(e, "txtDatOd", New Date(2024, 1, 1))
+                          Kopce(e, "cmdObrabotka")
+                          Rezultat = Tekst(e, "TekstPoraki").Trim()
+                          Delovi = Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || d.Dolzi || '/' || d.Pobaruva || ':' || d.Sifra_Div || ':' || d.Sifra_TrosM AS r " &
+                                            "FROM GstAnDiv d JOIN GStav g ON g.GStID = d.GStID JOIN AvtVrski v ON v.GStID = g.GStID " &
+                                            "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 5))")
+                      End Sub)
+        Finally
+            AvtKontiranje("", "divizspec") : AvtKontiranje("N")
+        End Try
+        Assert.StartsWith("A`urirano za dokument 61/20 - 1 dokumenti vo nalog 10/", Rezultat)
+        ' Only the goods' posting, its rule account kept by cost centre, gets its part on division and cost centre 61.
+        Assert.Equal("61661:300/0:61:61", Convert.ToString(Delovi))
+    End Sub
+
 End Class

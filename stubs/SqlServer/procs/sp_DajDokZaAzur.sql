@@ -4,7 +4,7 @@
 SELECT d.DokrID, IFNULL(d.Imadodatna, '') AS ImaDodatna, d.Sifra_Prim, d.Sifra_Za, d.VlIzl, d.Sifra_Nivo, d.KasaPoDDV,
        d.Sifra_oe AS Sifra_OE, d.Broj_dok AS Broj_Dok, IFNULL(d.Identif_Br, '') AS Identif_br, d.Datum_dok AS Datum_Dok,
        d.Danok1, d.Danok2, d.Toc200, IFNULL(d.Opis, '') AS Opis, IFNULL(d.Sifra_Kup, '') AS Sifra_kup, d.Kto, d.Rok, d.Kasa,
-       d.Sifra_Pat, t.Sif_GrDok, d.Sifra_Div, NULL AS Sifra_TrosM, 1 AS BrDiv, k.Kto_Anal AS Kto_AnalKup,
+       d.Sifra_Pat, t.Sif_GrDok, d.Sifra_Div, d.Sifra_TrosM, 1 AS BrDiv, k.Kto_Anal AS Kto_AnalKup,
        NULL AS Sifra_OE_Mas, NULL AS Sifra_Div_OdArt
 FROM Dokr d JOIN TipDok t ON t.Sifra_dok = d.Sifra_dok LEFT JOIN Komint k ON k.Sifra_Kup = d.Sifra_Kup
 WHERE d.Sifra_dok = @Sifra_Dok AND IFNULL(d.Broj_nal, 0) = 0

@@ -26,19 +26,20 @@ VALUES (10, 61, '2024-12-31', '2024-12-31', 61, '61200', 0, 6130, 0, 100, 61.3, 
 
 -- Automatic accounting by the articles' accounts (obrKniz, a-azurdok with Konfig daliavtkont D):
 -- group KNIZ61 (unit 61) posts its receipts (document group PRIEM) with the goods' value without
--- tax on the account each article's account maps to under 6600 (Po_Art_Kto D, AvtKontArtMap), the
+-- tax on the account each article's account maps to under the rule's goods
+-- account 61600 (Po_Art_Kto D, AvtKontArtMap), the
 -- input VAT on 1300 and the supplier's total on the document's account. Receipt 20/3 of unit 61,
 -- not yet posted: 5 of 61001 (food, 61660) at 100 and 10 of 61002 (drinks, 61670) at 20, 18% VAT.
-INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('61660', 'Stoki 61 - prehrana', '616'), ('61670', 'Stoki 61 - pijalaci', '616'),
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('61600', 'Stoki 61', '616'), ('61660', 'Stoki 61 - prehrana', '616'), ('61670', 'Stoki 61 - pijalaci', '616'),
     ('61661', 'Zaliha 61 - prehrana', '616'), ('61671', 'Zaliha 61 - pijalaci', '616');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Kto_Anal) VALUES
     ('61001', 'Brasno 61', 'kg', '001', '000001', 'M', 'D', 'D', 1, 100, 100, 120, 140, 140, 120, '61660'),
     ('61002', 'Voda 61', 'l', '001', '000002', 'M', 'D', 'D', 1, 20, 20, 25, 30, 30, 25, '61670');
-INSERT INTO AvtKontArtMap (Kto_Anal_OdAvtKont, Kto_Anal_Art, Kto_Anal_Kniz) VALUES ('6600', '61660', '61661'), ('6600', '61670', '61671');
+INSERT INTO AvtKontArtMap (Kto_Anal_OdAvtKont, Kto_Anal_Art, Kto_Anal_Kniz) VALUES ('61600', '61660', '61661'), ('61600', '61670', '61671');
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('KNIZ61', 'Knizenje 61', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('KNIZ61', 61);
 INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
-    ('KNIZ61', 'PRIEM', 1, 10, '6600', 'D', 'dok-netobezddv', 'N', 'D'),
+    ('KNIZ61', 'PRIEM', 1, 10, '61600', 'D', 'dok-netobezddv', 'N', 'D'),
     ('KNIZ61', 'PRIEM', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
     ('KNIZ61', 'PRIEM', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
@@ -83,3 +84,15 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto
 VALUES (61, 20, 4, 'V', '2', '000002', '2200', '2024-06-20', 'Priem na divizija 61', 'N', 236, 36, 15, 61);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
 SELECT DokrID, 61, '20', 4, 1, '2024-06-20', '61001', 'V', 2, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 4;
+
+-- Automatic accounting by cost centres (Konfig divizspec T: the postings on an account kept by
+-- cost centre, the rule's Anal SoTrosok D, take their document's division and cost centre, Dokr Sifra_TrosM,
+-- into GstAnDiv): unit 61's receipt 20/5 of division 61 and cost centre 61, 3 of 61001 at 100 with
+-- 18% VAT; the goods' rule account 61600 is kept by cost centre.
+ALTER TABLE Dokr ADD COLUMN Sifra_TrosM INT;
+INSERT INTO TrosokMesto (Sifra_TrosM, ImeTrosM, Sifra_OE) VALUES (61, 'Magacin 61', 61);
+UPDATE Anal SET SoTrosok = 'D' WHERE Kto_Anal = '61600';
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok, Sifra_Div, Sifra_TrosM)
+VALUES (61, 20, 5, 'V', '2', '000002', '2200', '2024-06-25', 'Priem za mesto na trosok 61', 'N', 354, 54, 15, 61, 61);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 61, '20', 5, 1, '2024-06-25', '61001', 'V', 3, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 5;
