@@ -28,7 +28,7 @@ Public Class FinObrTests
                         Sub()
                             For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not TypeOf x Is WTrgP.mdiPrv AndAlso Not Odgovoreni.Contains(x)).ToList()
                                 Odgovoreni.Add(f)
-                                Dim Tekst As String = SqlStandIn.TekstNaPoraka(f)
+                                Dim Tekst As String = SqlStandIn.TekstNaPoraka(f) & vbLf & String.Join(vbLf, Kontroli(f).Select(Function(c) c.Text))
                                 Poraki.Add(Tekst)
                                 f.DialogResult = If(Da.Any(Function(d) Tekst.Contains(d)), DialogResult.Yes, DialogResult.No)
                             Next
@@ -43,6 +43,10 @@ Public Class FinObrTests
                 End Using
             End Sub))
     End Sub
+
+    Private Shared Function Kontroli(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Kontroli(x)))
+    End Function
 
     Private Shared Function Otvori(Of T As Form)(ByVal g As WTrgP.mdiPrv, ByVal Kod As String) As T
         SqlStandIn.Meni(Kod)()
@@ -236,30 +240,32 @@ Public Class FinObrTests
         Assert.Equal("D", Convert.ToString(Kalkulacija))
     End Sub
 
-
     <Fact>
     Public Sub AvtKontiranjePoDivizii()
-        Dim Rezultat As String = "", Stavki As Object = Nothing
+        Dim Rezultat As String = "", Stavki As Object = Nothing, Neazuriran As Object = Nothing
         AvtKontiranje("D") : AvtKontiranje("D", "dalidivizii")
         Try
             VoProgram(Sub(g)
                           Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
-                          ' Unit 61's receipt 20/4 of division 61.
-                          Vnesi(e, "txtOrgEd", "61") : Vnesi(e, "txtSifDok", "20") : Vnesi(e, "txtBrDokOd", "4")
+                          ' The mistake: receipt 20/6 names no division. Then unit 61's receipt 20/4 of division 61.
+                          Vnesi(e, "txtOrgEd", "61") : Vnesi(e, "txtSifDok", "20") : Vnesi(e, "txtBrDokOd", "6")
                           Datum(e, "txtDatOd", New Date(2024, 1, 1))
                           Kopce(e, "cmdObrabotka")
+                          Vnesi(e, "txtBrDokOd", "4") : Vnesi(e, "txtBrDokDo", "4") : Kopce(e, "cmdObrabotka")
                           Rezultat = Tekst(e, "TekstPoraki").Trim()
+                          Neazuriran = Procitaj("SELECT IFNULL(Broj_nal, 0) FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 6")
                           Stavki = Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || v.Dolzi || '/' || v.Pobaruva || ':' || IFNULL(g.Sifra_Div, '') AS r FROM AvtVrski v JOIN GStav g ON g.GStID = v.GStID " &
                                             "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 4) ORDER BY v.RbrNalog)")
                       End Sub)
         Finally
             AvtKontiranje("N", "dalidivizii") : AvtKontiranje("N")
         End Try
-        Assert.StartsWith("A`urirano za dokument 61/20 - 1 dokumenti vo nalog 10/", Rezultat)
-        ' Each posting of the receipt carries its division.
+        Assert.Contains(Poraki, Function(p) p.Contains("edefdivizija"))
+        Assert.Contains("A`urirano za dokument 61/20 - 1 dokumenti vo nalog 10/", Rezultat)
+        ' Each posting of the receipt carries its division; 20/6 is left unposted.
         Assert.Equal("61661:200/0:61 1300:36/0:61 2200:0/236:61", Convert.ToString(Stavki))
+        Assert.Equal(0L, Convert.ToInt64(Neazuriran))
     End Sub
-
 
     <Fact>
     Public Sub AvtKontiranjePoMestaNaTrosok()

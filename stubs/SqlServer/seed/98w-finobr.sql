@@ -78,7 +78,7 @@ VALUES (61, 802, 1, 'INV-61', '61210', '2', '610001', 0, 12300, 200, '978', '202
 
 -- Automatic accounting by divisions (Konfig dalidivizii D: each posting takes its document's
 -- division): unit 61's receipt 20/4 of division 61, 2 of 61001 at 100 with 18% VAT, posted by the
--- rules of group KNIZ61 as receipt 20/3 above.
+-- rules of group KNIZ61 as receipt 20/3 above; receipt 20/6 names no division.
 INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (61, 'Divizija 61');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok, Sifra_Div)
 VALUES (61, 20, 4, 'V', '2', '000002', '2200', '2024-06-20', 'Priem na divizija 61', 'N', 236, 36, 15, 61);
@@ -96,3 +96,7 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto
 VALUES (61, 20, 5, 'V', '2', '000002', '2200', '2024-06-25', 'Priem za mesto na trosok 61', 'N', 354, 54, 15, 61, 61);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
 SELECT DokrID, 61, '20', 5, 1, '2024-06-25', '61001', 'V', 3, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 5;
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (61, 20, 6, 'V', '2', '000002', '2200', '2024-06-28', 'Priem bez divizija', 'N', 118, 18, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 61, '20', 6, 1, '2024-06-28', '61001', 'V', 1, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 6;
