@@ -1,0 +1,16 @@
+-- Stand-in for SQL Server: procedure sp_DajNematerDokZaAzur @Sifra_oe, @Sifra_Dok, @BrDokOd, @BrDokDo,
+-- @Datum_Od, @Datum_Do, @Sifra_Prim, @Sifra_Kup: the non-material documents (a type with TipDok
+-- DaliMater N, e.g. service invoices) not yet posted, each filter NULL for all, in the columns of
+-- sp_DajDokZaAzur (obrKniz.AzurDok).
+SELECT d.DokrID, IFNULL(d.Imadodatna, '') AS ImaDodatna, d.Sifra_Prim, d.Sifra_Za, d.VlIzl, d.Sifra_Nivo, d.KasaPoDDV,
+       d.Sifra_oe AS Sifra_OE, d.Broj_dok AS Broj_Dok, IFNULL(d.Identif_Br, '') AS Identif_br, d.Datum_dok AS Datum_Dok,
+       d.Danok1, d.Danok2, d.Toc200, IFNULL(d.Opis, '') AS Opis, IFNULL(d.Sifra_Kup, '') AS Sifra_kup, d.Kto, d.Rok, d.Kasa,
+       d.Sifra_Pat, t.Sif_GrDok, d.Sifra_Div, d.Sifra_TrosM, 1 AS BrDiv, k.Kto_Anal AS Kto_AnalKup,
+       NULL AS Sifra_OE_Mas, NULL AS Sifra_Div_OdArt
+FROM Dokr d JOIN TipDok t ON t.Sifra_dok = d.Sifra_dok LEFT JOIN Komint k ON k.Sifra_Kup = d.Sifra_Kup
+WHERE d.Sifra_dok = @Sifra_Dok AND IFNULL(t.DaliMater, '') = 'N' AND IFNULL(d.Broj_nal, 0) = 0
+  AND (@Sifra_oe IS NULL OR d.Sifra_oe = CAST(@Sifra_oe AS INTEGER))
+  AND (@BrDokOd IS NULL OR d.Broj_dok >= CAST(@BrDokOd AS INTEGER)) AND (@BrDokDo IS NULL OR d.Broj_dok <= CAST(@BrDokDo AS INTEGER))
+  AND date(d.Datum_dok) >= date(@Datum_Od) AND date(d.Datum_dok) <= date(@Datum_Do)
+  AND (@Sifra_Prim IS NULL OR d.Sifra_Prim = CAST(@Sifra_Prim AS INTEGER)) AND (@Sifra_Kup IS NULL OR d.Sifra_Kup = @Sifra_Kup)
+ORDER BY d.Sifra_oe, d.Broj_dok;

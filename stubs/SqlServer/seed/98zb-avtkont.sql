@@ -1,0 +1,38 @@
+-- Stand-in seed for the automatic accounting of issue 20 (AvtKontTests, obrKniz, a-azurdok with
+-- Konfig daliavtkont D), all in unit 66.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (66, 'Avtomatsko kontiranje', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('KNIZ66', 'Knizenje 66', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('KNIZ66', 66);
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('66120', 'Kupuvaci 66', '120'), ('66230', 'DDV za plakanje 66', '230'),
+    ('66760', 'Prihodi od uslugi 66', '760'), ('66761', 'Prihodi od servis 66', '760');
+
+-- Non-material documents (TipDok DaliMater N: sp_DajNematerDokZaAzur, sp_IznPoTarPoNematerDok*):
+-- type 660 (service invoice, document group USLUGA66) posts the client's total on the document's
+-- account, the services without tax on 66760 and the VAT on 66230. Invoice 66/660/1: 2 hours of
+-- service 66001 at 150 and 1 of 66002 at 100, 18% VAT. Type 661 (document group USLART66) posts
+-- the services by their articles' accounts (Po_Art_Kto D); its invoice 66/661/1 is of service
+-- 66003, which names no account.
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Sif_GrDok, KoeKto) VALUES
+    (660, 'Usluzna faktura 66', 10, 'FAKTURA ZA USLUGI', 'N', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 'USLUGA66', '66120'),
+    (661, 'Servisna faktura 66', 10, 'FAKTURA ZA SERVIS', 'N', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 'USLART66', '66120');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Kto_Anal) VALUES
+    ('66001', 'Montaza 66', 'h', '001', '000001', 'U', 'D', 'N', 1, 0, 150, 150, 150, 150, 150, '66761'),
+    ('66002', 'Prevoz 66', 'h', '001', '000001', 'U', 'D', 'N', 1, 0, 100, 100, 100, 100, 100, '66761'),
+    ('66003', 'Servis 66', 'h', '001', '000001', 'U', 'D', 'N', 1, 0, 50, 50, 50, 50, 50, NULL);
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
+    ('KNIZ66', 'USLUGA66', 1, 10, '66120', 'D', 'fin-iznos', 'D', 'N'),
+    ('KNIZ66', 'USLUGA66', 2, 10, '66760', 'P', 'dok-netobezddv', 'N', 'N'),
+    ('KNIZ66', 'USLUGA66', 3, 10, '66230', 'P', 'dok-ddv', 'N', 'N'),
+    ('KNIZ66', 'USLART66', 1, 10, '66120', 'D', 'fin-iznos', 'D', 'N'),
+    ('KNIZ66', 'USLART66', 2, 10, '66760', 'P', 'dok-netobezddv', 'N', 'D'),
+    ('KNIZ66', 'USLART66', 3, 10, '66230', 'P', 'dok-ddv', 'N', 'N');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
+    (66, 660, 1, 'I', '1', '000001', '66120', '2024-05-10', 'Uslugi 66', 'N', 472, 72, 15),
+    (66, 661, 1, 'I', '1', '000001', '66120', '2024-05-12', 'Servis 66', 'N', 59, 9, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 66, '660', 1, 1, '2024-05-10', '66001', 'I', 2, 150, 150, 0, 0, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 660 AND Broj_dok = 1
+UNION ALL
+SELECT DokrID, 66, '660', 1, 2, '2024-05-10', '66002', 'I', 1, 100, 100, 0, 0, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 660 AND Broj_dok = 1
+UNION ALL
+SELECT DokrID, 66, '661', 1, 1, '2024-05-12', '66003', 'I', 1, 50, 50, 0, 0, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 661 AND Broj_dok = 1;

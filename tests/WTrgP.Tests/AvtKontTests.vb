@@ -1,0 +1,136 @@
+Imports System.Data
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The automatic accounting of issue 20 (a-azurdok, obrKniz) against the SQL Server stand-in (seed
+''' 98zb-avtkont.sql, unit 66): the screen's fields typed as a user does, its own button pressed, the
+''' journal entries read back from the stand-in's database, and the program's own message for a
+''' harmless mistake.
+''' </summary>
+<Collection("WTrgP")>
+Public Class AvtKontTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Starts the program and runs Akcija in its main window; each dialog is written down in Poraki and answered No (Yes where its text holds one of Da).</summary>
+    Private Sub VoProgram(ByVal Akcija As Action(Of WTrgP.mdiPrv), ParamArray Da() As String)
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Odgovoreni As New HashSet(Of Form)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not TypeOf x Is WTrgP.mdiPrv AndAlso Not Odgovoreni.Contains(x)).ToList()
+                                Odgovoreni.Add(f)
+                                Dim Tekst As String = SqlStandIn.TekstNaPoraka(f) & vbLf & String.Join(vbLf, Kontroli(f).Select(Function(c) c.Text))
+                                Poraki.Add(Tekst)
+                                f.DialogResult = If(Da.Any(Function(d) Tekst.Contains(d)), DialogResult.Yes, DialogResult.No)
+                            Next
+                        End Sub
+                    Odgovor.Start()
+                    Akcija(g)
+                    Da = Da.Concat({"Ponisti vns"}).ToArray()
+                    For Each f As Form In g.MdiChildren
+                        f.Close()
+                        Application.DoEvents()
+                    Next
+                End Using
+            End Sub))
+    End Sub
+
+    Private Shared Function Kontroli(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Kontroli(x)))
+    End Function
+
+    Private Shared Function Otvori(Of T As Form)(ByVal g As WTrgP.mdiPrv, ByVal Kod As String) As T
+        SqlStandIn.Meni(Kod)()
+        Application.DoEvents()
+        Return g.MdiChildren.OfType(Of T)().Last()
+    End Function
+
+    ''' <summary>Types Vrednost (Nothing: leaves the text) into the field and leaves it with Tab.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Pole As String, ByVal Vrednost As String)
+        Dim c As Control = SqlStandIn.Kontrola(Ekran, Pole)
+        c.Focus()
+        If Vrednost IsNot Nothing Then c.Text = Vrednost
+        Ekran.SelectNextControl(c, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal Den As Date)
+        Dim Pole As Object = SqlStandIn.Kontrola(Ekran, Ime)
+        CType(Pole, Control).Focus()
+        Pole.Value = Den
+        Ekran.SelectNextControl(CType(Pole, Control), True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Kopce(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Tekst(ByVal Ekran As Form, ByVal Ime As String) As String
+        Return SqlStandIn.Kontrola(Ekran, Ime).Text
+    End Function
+
+    ''' <summary>One value read from the stand-in's database over the program's own connection.</summary>
+    Private Shared Function Procitaj(ByVal Upit As String) As Object
+        Dim cn As SqlClient.SqlConnection = CType(SqlStandIn.ModPrv.GetField("cn").GetValue(Nothing), SqlClient.SqlConnection)
+        Using k As New SqlClient.SqlCommand(Upit, cn)
+            Return k.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>Sets Konfig daliavtkont (or Pole) through a-konfigizm; the next login reads it.</summary>
+    Private Sub AvtKontiranje(ByVal Vrednost As String, Optional ByVal Pole As String = "daliavtkont")
+        VoProgram(Sub(g)
+                      Dim e As WTrgP.ObrKonfigIzm = Otvori(Of WTrgP.ObrKonfigIzm)(g, "a-konfigizm")
+                      Vnesi(e, "txtPole", Pole) : Vnesi(e, "txtGolemina", "1") : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                      Kopce(e, "cmdObrabotka")
+                  End Sub)
+    End Sub
+
+    ''' <summary>Posts unit 66's document Tip/Broj by a-azurdok with Konfig daliavtkont D; returns the screen's message.</summary>
+    Private Function Knizi(ByVal Tip As String, ByVal Broj As String) As String
+        Dim Rezultat As String = ""
+        AvtKontiranje("D")
+        Try
+            VoProgram(Sub(g)
+                          Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
+                          Vnesi(e, "txtOrgEd", "66") : Vnesi(e, "txtSifDok", Tip) : Vnesi(e, "txtBrDokOd", Broj)
+                          Datum(e, "txtDatOd", New Date(2024, 1, 1))
+                          Kopce(e, "cmdObrabotka")
+                          Rezultat = Tekst(e, "TekstPoraki").Trim()
+                      End Sub)
+        Finally
+            AvtKontiranje("N")
+        End Try
+        Return Rezultat
+    End Function
+
+    ''' <summary>The journal entries of unit 66's document Tip/Broj as account:debit/credit, in their order.</summary>
+    Private Shared Function Stavki(ByVal Tip As Integer, ByVal Broj As Integer) As String
+        Return Convert.ToString(Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || v.Dolzi || '/' || v.Pobaruva AS r FROM AvtVrski v JOIN GStav g ON g.GStID = v.GStID " &
+                                         "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = " & Tip & " AND Broj_dok = " & Broj & ") ORDER BY v.RbrNalog)"))
+    End Function
+
+    <Fact>
+    Public Sub NematerijalenDokumentSeKnizi()
+        Dim Zapisi As String = ""
+        Dim Rezultat As String = Knizi("660", "1")
+        VoProgram(Sub(g) Zapisi = Stavki(660, 1))
+        Assert.StartsWith("A`urirano za dokument 66/660 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Contains("EXEC sp_DajNematerDokZaAzur @Sifra_oe='66', @Sifra_Dok=660", Sql.Log())
+        Assert.Contains("EXEC sp_IznPoTarPoNematerDok @DokrID=", Sql.Log())
+        ' The client's total, the services without tax and the VAT.
+        Assert.Equal("66120:472/0 66760:0/400 66230:0/72", Zapisi)
+    End Sub
+
+End Class
