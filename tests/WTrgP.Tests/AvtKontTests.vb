@@ -133,4 +133,16 @@ Public Class AvtKontTests
         Assert.Equal("66120:472/0 66760:0/400 66230:0/72", Zapisi)
     End Sub
 
+    <Fact>
+    Public Sub NematerijalenDokumentPoArtikliBezKonto()
+        Dim Neazuriran As Object = Nothing
+        ' The mistake: service 66003 of invoice 661/1, posted by its articles' accounts, names no account.
+        Dim Rezultat As String = Knizi("661", "1")
+        VoProgram(Sub(g) Neazuriran = Procitaj("SELECT IFNULL(Broj_nal, 0) FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 661 AND Broj_dok = 1"))
+        Assert.Contains("EXEC sp_IznPoTarPoNematerDokPoArt @DokrID=", Sql.Log())
+        Assert.Contains(Poraki, Function(p) p.Contains("Art bez kto 66-661/1"))
+        Assert.StartsWith("NE SE A@UR", Rezultat)
+        Assert.Equal(0L, Convert.ToInt64(Neazuriran))
+    End Sub
+
 End Class
