@@ -145,4 +145,23 @@ Public Class AvtKontTests
         Assert.Equal(0L, Convert.ToInt64(Neazuriran))
     End Sub
 
+    <Fact>
+    Public Sub ZbirenDokumentSeKnizi()
+        Dim Zapisi As String = "", Stavki As String = ""
+        ' Summary invoice 665/5 of unit 66 with its service notes 665/6 and 665/7.
+        Dim Rezultat As String = Knizi("665", "5")
+        VoProgram(Sub(g)
+                      Zapisi = Convert.ToString(Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || g.Dolzi || '/' || g.Pobaruva AS r FROM GStav g " &
+                                                         "WHERE g.Kto_Anal LIKE '66%' AND date(g.Datum_Dok) = '2024-06-05' ORDER BY g.RbrNalog)"))
+                      Stavki = Convert.ToString(Procitaj("SELECT GROUP_CONCAT(Broj_dok || ':' || Sifra_nal || '/' || Broj_nal, ' ') FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 665"))
+                  End Sub)
+        Assert.StartsWith("A`urirano za dokument 66/665 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Contains("EXEC sp_DajDokZbZaAzur @Sifra_oe='66', @Sifra_Dok=665", Sql.Log())
+        Assert.Contains("EXEC sp_PodigniDokrZbStaZaAzur @DokrZbID=", Sql.Log())
+        ' The client's total and the VAT from the summary (the services' rule at 0 on it), the services of each note.
+        Assert.Equal("66120:531/0 66230:0/81 66760:0/0 66760:0/150 66760:0/300", Zapisi)
+        ' The notes carry the journal of their summary.
+        Assert.Matches("^6:10/\d+ 7:10/\d+$", Stavki)
+    End Sub
+
 End Class

@@ -36,3 +36,26 @@ UNION ALL
 SELECT DokrID, 66, '660', 1, 2, '2024-05-10', '66002', 'I', 1, 100, 100, 0, 0, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 660 AND Broj_dok = 1
 UNION ALL
 SELECT DokrID, 66, '661', 1, 1, '2024-05-12', '66003', 'I', 1, 50, 50, 0, 0, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 661 AND Broj_dok = 1;
+
+-- Summary documents (TipDok Dali_Accru D: sp_DajDokZbZaAzur, sp_PodigniDokrZbStaZaAzur): the
+-- summary invoice of services 66/665/5 (DokrZb, document group ZBIR66) gathers the service notes
+-- 665/6 and 665/7 (Dokr, 1 and 2 hours of 66001 at 150, 18% VAT). The summary posts its client's
+-- total on its account and its VAT (rules of rate 15: the header takes Danok1 for a rate of 15 or
+-- more, and the notes, all at 18, pass them over); each note posts its services without tax at 18
+-- on 66760 (the header posts that rule at 0).
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Sif_GrDok, KoeKto, Dali_Accru) VALUES
+    (665, 'Zbirna usluzna faktura 66', 10, 'ZBIRNA FAKTURA ZA USLUGI', 'N', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 'ZBIR66', '66120', 'D');
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto, POsn) VALUES
+    ('KNIZ66', 'ZBIR66', 1, 10, '66120', 'D', 'fin-iznos', 'D', 'N', 15),
+    ('KNIZ66', 'ZBIR66', 2, 10, '66230', 'P', 'dok-ddv', 'N', 'N', 15),
+    ('KNIZ66', 'ZBIR66', 3, 10, '66760', 'P', 'dok-netobezddv', 'N', 'N', 18);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
+    (66, 665, 6, 'I', '1', '000001', '2024-06-03', 'Ispratnica 66/6', 'N', 177, 27, 15),
+    (66, 665, 7, 'I', '1', '000001', '2024-06-04', 'Ispratnica 66/7', 'N', 354, 54, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 66, '665', Broj_dok, 1, Datum_dok, '66001', 'I', Broj_dok - 5, 150, 150, 0, 0, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 665;
+INSERT INTO DokrZb (Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Rok_Dosp, Sifra_Kup, Kasa, Kto, Toc200, Danok1, Danok2, Opis)
+VALUES (66, 665, 5, '2024-06-05', 15, '000001', 0, '66120', 531, 81, 0, 'Zbirna 66');
+INSERT INTO DokrZbSta (Sifra_OE, Sifra_Dok, Broj_Dok, Rbr, DokrID)
+SELECT 66, 665, 5, Broj_dok - 5, DokrID FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 665;
+UPDATE Dokr SET DokrZbId = (SELECT DokrZbID FROM DokrZb WHERE Sifra_OE = 66 AND Sifra_Dok = 665 AND Broj_Dok = 5) WHERE Sifra_oe = 66 AND Sifra_dok = 665;
