@@ -1,0 +1,359 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Labels and electronic shelf labels from their menu codes against the SQL Server stand-in (seed
+''' 98u-etiketi.sql: unit 59 whose orange juice 002001 carries the electronic label 5901, a receipt of
+''' 12 l and its price change 902 from 90 to 95). Label prints go to UrediTests' CUPS queue Labeli.
+''' </summary>
+<Collection("WTrgP")>
+Public Class EtiketiTests
+    Implements IClassFixture(Of UrediTests.Stampac)
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Labeli As UrediTests.Stampac
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
+        Sql = Fixture
+        Labeli = Printer
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Clicks a button of the screen as a user does: the button takes the focus first.</summary>
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Ime As String)
+        Dim Kopce As Button = CType(SqlStandIn.Kontrola(Ekran, Ime), Button)
+        Kopce.Focus()
+        Application.DoEvents()
+        Kopce.PerformClick()
+    End Sub
+
+    ''' <summary>The labels an electronic-label screen read for sending (its KojTekstEtiketa): code, label, price.</summary>
+    Private Shared Function ZaLabeli(ByVal Ekran As Form) As String()
+        Dim Niza = CType(Ekran.GetType().GetField("KojTekstEtiketa", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Ekran), WTrgP.UnvMater.TekstEtiketa())
+        If Niza Is Nothing Then Return {}
+        Return Niza.Select(Function(t) t.bSif_art & " " & t.bIDLabela & " " & CDec(t.bCena).ToString("0.##", Globalization.CultureInfo.InvariantCulture)).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Opens the menu code's screen and runs Akcija on it. The program's questions (MsgKraj) are
+    ''' answered "Vo red"; its messages (MsgOpst from Msg.Por, MsgKraj) go to Kazani by their text,
+    ''' other windows to Poraki (the main window's tile box aside). With Konfig given, a copy of
+    ''' Konfig.xml of the test's own adds it, and its label printer is the queue Labeli, one label a page.
+    ''' </summary>
+    Private Sub VoEkranSoPoraki(Of T As Form)(ByVal Kod As String, ByVal Kazani As List(Of String), ByVal Akcija As Action(Of T), Optional ByVal Konfig As String = Nothing)
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                If Konfig IsNot Nothing Then
+                    Dim Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-etiketi-" & Guid.NewGuid().ToString("N"))
+                    Directory.CreateDirectory(Papka)
+                    File.WriteAllText(Path.Combine(Papka, "Konfig.xml"), File.ReadAllText(Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<Stampac>Labeli</Stampac><BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert>" & Konfig & "</Konfig>"))
+                    SqlStandIn.Postavi("PatekaKonfig", Papka & Path.DirectorySeparatorChar)
+                End If
+                Dim m As T = CType(WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing), T)
+                Akcija(m)
+                If Not m.IsDisposed Then m.Close()
+            End Sub,
+            Sub(d)
+                If TypeOf d Is WTrgP.MsgKraj Then
+                    Kazani.Add(CObj(d).Poraka)
+                    CType(SqlStandIn.Kontrola(d, "KopceDA"), Button).PerformClick()
+                ElseIf TypeOf d Is WTrgP.MsgOpst Then
+                    Kazani.Add(CObj(d).Poraka)
+                ElseIf TypeOf d IsNot WTrgP.MeniKvadr Then
+                    Poraki.Add(d.GetType().Name & " " & SqlStandIn.TekstNaPoraka(d))
+                End If
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Runs Pecati, which prints labels on the queue Labeli; the text of the one job it printed (the
+    ''' new file in the spool), read with Ghostscript, as lines.
+    ''' </summary>
+    Private Function Ispecateno(ByVal Pecati As Action) As String()
+        Dim Pred As String() = Directory.GetFiles(Labeli.Spool, "d*")
+        Pecati()
+        Dim Novi As String() = Directory.GetFiles(Labeli.Spool, "d*").Except(Pred).ToArray()
+        Assert.True(Novi.Length = 1, "Printed jobs: " & Novi.Length & "; " & String.Join(" | ", Poraki))
+        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Novi(0)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Strana As String = Gs.StandardOutput.ReadToEnd()
+        Gs.WaitForExit()
+        Return Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(r) r.Trim()).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ElektronskaLabelaSeZacuvuvaIPovtornoOtvora()
+        Dim Nova As String = "", Promeneta As String = ""
+        ' a-vnes-labeli: flour 001001 of unit 59 gets label 5902, which reopens; changed to 5903 it
+        ' reopens with 5903.
+        Sql.VoEkran(Of WTrgP.MaskElekLabeli)(Poraki, SqlStandIn.Meni("a-vnes-labeli"),
+            Sub(m)
+                For Each Labela As String In {"5902", "5903"}
+                    Vnesi(m, "txtSifOE", "59")
+                    Vnesi(m, "txtSifArt", "001001")
+                    If Labela = "5903" Then Nova = SqlStandIn.Kontrola(m, "txtIDLabela").Text
+                    Vnesi(m, "txtIDLabela", Labela)
+                    Pritisni(m, "cmdPotv")
+                Next
+                Vnesi(m, "txtSifOE", "59")
+                Vnesi(m, "txtSifArt", "001001")
+                Promeneta = SqlStandIn.Kontrola(m, "txtIDLabela").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"5902", "5903"}, {Nova, Promeneta})
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_ZacuvajElekLabeli @Sifra_OE='59', @Sifra_art='001001', @IDLabela='5902'", Log)
+        Assert.Contains("EXEC sp_IzmeniElekLabeli @Sifra_OE='59', @Sifra_art='001001', @IDLabela='5903'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub ElektronskiLabeliPoZaliha()
+        Dim Redovi As String() = Nothing
+        ' a-zal-elek-labeli: unit 59's labelled articles in stock (juice 002001, label 5901, at the
+        ' catalog's retail 90) are read; the labels' device (the Windows ESL.dll on the network) is
+        ' not on this machine: the program shows the error.
+        Sql.VoEkran(Of WTrgP.PodgElekLabeli)(Poraki, SqlStandIn.Meni("a-zal-elek-labeli"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "59")
+                Vnesi(p, "txtArtOd", "002001")
+                Vnesi(p, "txtArtDo", "002001")
+                Pritisni(p, "cmdPrikazi")
+                Redovi = ZaLabeli(p)
+            End Sub)
+        Assert.Contains("ESL.dll", Assert.Single(Poraki))
+        Assert.Equal({"002001 5901 90"}, Redovi)
+        Assert.Contains("EXEC sp_lanvenex_zaliha_oe_esl @Sifra_OE=59, @Koi_Artikli='S', @Tip_Podr='S', @Sifra_Od='002001', @Sifra_Do='002001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ElektronskiLabeliPoRazlikaVoCeni()
+        Dim Redovi As String() = Nothing
+        ' a-razl-elek-labeli: unit 59's price change 902 of 12.5.2024 gives juice 002001's label
+        ' 5901 the new price 95 (the device is missing, as above); with no kind of change checked
+        ' first the program's own message and nothing read.
+        Sql.VoEkran(Of WTrgP.PodgElekLabeli)(Poraki, SqlStandIn.Meni("a-razl-elek-labeli"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "59")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2024, 5, 12)
+                CType(SqlStandIn.Kontrola(p, "opt902"), CheckBox).Checked = False
+                Pritisni(p, "cmdPrikazi")
+                CType(SqlStandIn.Kontrola(p, "opt902"), CheckBox).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Redovi = ZaLabeli(p)
+            End Sub)
+        ' The screen goes on to the device after the message as well, so each press ends in its error.
+        Assert.Equal(3, Poraki.Count)
+        Assert.Contains("Odberete sifra na razlika!", Poraki(0))
+        Assert.Contains("ESL.dll", Poraki(2))
+        Assert.Equal({"002001 5901 95"}, Redovi)
+        Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_IzvRazlCeni_esl @Sifra_OE=59, @KoiOE=NULL, @Datum_Od='2024-05-12")))
+    End Sub
+
+    <Fact>
+    Public Sub SlobodnaEtiketaSoBarKodSePecati()
+        ' a-pecetik_slob: the juice's barcode typed in the grid, one copy, one label a page, on the
+        ' label printer Labeli; without a printer chosen first the program's own message.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgBarKod)("a-pecetik_slob", Kazani,
+                    Sub(p)
+                        Dim Lista = CType(SqlStandIn.Kontrola(p, "lstBarKod"), WTrgP.NasLstEd)
+                        Lista.OdiNaRedicaKolona(1, "BarKod")
+                        SqlStandIn.Kontrola(p, "txtBarKod").Text = "5310000000036"
+                        Lista.OdiNaRedicaKolona(2, "BarKod")
+                        For Each Pole As String() In {New String() {"txtLMarg", "5"}, New String() {"txtTMarg", "5"}, New String() {"txtSirina", "2"},
+                                                      New String() {"txtVisina", "10"}, New String() {"txtBrEtikHor", "1"}, New String() {"txtBrEtikVert", "1"}, New String() {"txtBrKopii", "1"}}
+                            Vnesi(p, Pole(0), Pole(1))
+                        Next
+                        Pritisni(p, "cmdPrikazi")
+                        CType(SqlStandIn.Kontrola(p, "lstPrinteri"), ListBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Odb pec"}, Kazani)
+        Assert.Contains("5310000000036", String.Join(" ", Strana).Replace(" ", ""))
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiPoSeriskiBroeviNaDokument()
+        ' a-pecetik_serbr (a-pecetik_kontrlist opens the same screen the same way): the receipt 20/1
+        ' of unit 59, one label for its item with the juice's serial code, after the program's
+        ' question; without the document's number first the program's own message.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgRabNalog)("a-pecetik_serbr", Kazani,
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        Vnesi(p, "txtSifraDok", "20")
+                        Pritisni(p, "cmdPrikazi")
+                        Vnesi(p, "txtBrDok", "1")
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub, "<BrEtikHorLANRAVAN>1</BrEtikHorLANRAVAN><BrEtikVertLANRAVAN>1</BrEtikVertLANRAVAN><FontImeArtLANRAVAN>DejaVu Sans</FontImeArtLANRAVAN>" &
+                             "<GFontImeArtLANRAVAN>10</GFontImeArtLANRAVAN><FontKolicLANRAVAN>DejaVu Sans</FontKolicLANRAVAN><GFontKolicLANRAVAN>10</GFontKolicLANRAVAN><RectImeSirLANRAVAN>300</RectImeSirLANRAVAN>" &
+                             "<RectImeVisLANRAVAN>30</RectImeVisLANRAVAN><KolicMIKY>40</KolicMIKY><LotBrMIKY>60</LotBrMIKY><RokMIKY>80</RokMIKY><BarKodMIKY>100</BarKodMIKY><VisinaBarLANRAVAN>20</VisinaBarLANRAVAN><SirinaBarLANRAVAN>1</SirinaBarLANRAVAN>")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Dali pec etik dok", "Nema vneseno broj na dokument. Procesirajte pak", "Dali pec etik dok"}, Kazani)
+        ' Name, code and unit, the lot's date 10.5.24 with the serial code's characters 14-16, the serial code.
+        Assert.Equal({"SOK PORTOKAL 1L", "2001 l", "100524001", "5310000000036001P002001"}, Strana)
+        Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=59, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
+    End Sub
+
+    ''' <summary>
+    ''' Runs Akcija with the label template Ime (the fields of Sablon, lengths in mm) in the templates'
+    ''' folder C:\ib\Etiketi\, which the screens list (under Mono a folder of that name in the working
+    ''' folder) and where PecEtik2 reads it (under Mono a file of that whole name there, found while a
+    ''' folder C:/ib/Etiketi is there too). Mono's MONO_IOMAP would map the names, so the shell writes them.
+    ''' </summary>
+    Private Shared Sub SoSablon(ByVal Ime As String, ByVal Sablon As String, ByVal Akcija As Action)
+        Dim Izvor As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-" & Ime & ".xml")
+        File.WriteAllText(Izvor, "<Etiketi><Etiketa><TopMarg>5</TopMarg><LeftMarg>5</LeftMarg><BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert>" & Sablon & "</Etiketa></Etiketi>")
+        Dim Pateki As String() = {"C:\ib\Etiketi\/" & Ime & ".xml", "C:\ib\Etiketi\" & Ime & ".xml"}
+        Dim Sh = Sub(k As String) Process.Start(New ProcessStartInfo("sh", "-c """ & k & """") With {.UseShellExecute = False}).WaitForExit()
+        Try
+            Sh("mkdir -p C:/ib/Etiketi")
+            For Each p As String In Pateki
+                Sh("cp '" & Izvor & "' '" & p & "'")
+            Next
+            Akcija()
+        Finally
+            Sh("rm -f '" & String.Join("' '", Pateki) & "' '" & Izvor & "'; rmdir C:/ib/Etiketi C:/ib C: 2>/dev/null")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaWhmLokacii()
+        ' a-pec_lok_whm: the labels of unit 59's locations at x E (E-01 and E-02), one each on the
+        ' printer chosen, by the template Lok59 (name, coordinates, section).
+        Dim Kazani As New List(Of String), Strana As String() = Nothing
+        SoSablon("Lok59", "<ImePec>D</ImePec><ImeX>0</ImeX><ImeY>0</ImeY><ImeRectW>80</ImeRectW><ImeRectH>8</ImeRectH><ImeFont>DejaVu Sans</ImeFont><ImeGFont>10</ImeGFont>" &
+                          "<SifArtPec>D</SifArtPec><SifArtX>0</SifArtX><SifArtY>10</SifArtY><SifArtFont>DejaVu Sans</SifArtFont><SifArtGFont>10</SifArtGFont>" &
+                          "<DeklPec>D</DeklPec><DeklX>0</DeklX><DeklY>20</DeklY><DeklRectW>80</DeklRectW><DeklRectH>8</DeklRectH><DeklFont>DejaVu Sans</DeklFont><DeklGFont>10</DeklGFont>",
+            Sub()
+                Strana = Ispecateno(
+                    Sub()
+                        VoEkranSoPoraki(Of WTrgP.PodgEtikWhmLok)("a-pec_lok_whm", Kazani,
+                            Sub(p)
+                                Vnesi(p, "txtOrgEd", "59")
+                                Vnesi(p, "txtLokX", "E")
+                                CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                                Pritisni(p, "cmdPrikazi")
+                            End Sub)
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        ' The section (in a rectangle) does not print under Mono: README, a-pec_labeli.
+        Assert.Equal({"REGAL E POLICA 1", "E 1 1", "REGAL E POLICA 2", "E 1 2"}, Strana)
+        Assert.Contains("EXEC sp_Pecati_Whm_LokEtik @Sifra_Oe=59, @Lokac_ID=NULL, @Lokac_X='E'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GS1EtiketaSoRokILot()
+        ' a-etik-rok-lot: the juice's box (packing 1 of 6 l), 2 boxes, lot 5901, expiry 31.12.2027,
+        ' on the printer chosen, by the built-in layout (no template); printed before the article is
+        ' typed: the program's own message.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgEtikABarPak)("a-etik-rok-lot", Kazani,
+                    Sub(p)
+                        Pritisni(p, "cmdPrikazi")
+                        Vnesi(p, "txtArtOd", "002001")
+                        Vnesi(p, "txtKatPak", "1")
+                        Vnesi(p, "txtKolic", "2")
+                        Vnesi(p, "txtRok", "271231")
+                        Vnesi(p, "txtLot", "5901")
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                        ' Closed with its own button: on leaving the article the screen proposes
+                        ' packing 0, which is no packing type, so the field holds the window open.
+                        Pritisni(p, "cmdKraj")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Vn artikl"}, Kazani)
+        ' The built-in layout's texts overlap; the GS1 code as printed under its barcode stands apart.
+        Assert.Contains("(01)15310000000033(15)271231(10)5901", Strana)
+        Assert.Contains("EXEC sp_DajPodatArtZaWHMEtik @Sifra_Art='002001', @Sifra_KatPak='1', @Rok='271231', @LotBr='5901', @DaliMK='D', @Kolic=2", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaDokumentPoNovo()
+        ' a-pec_lab_prdok2 (the newer label screen, PodgPecEtik2): the receipt 20/1 of unit 59 (juice
+        ' 002001), one label an item on the printer chosen, by the built-in layout (no template in
+        ' C:\ib\wtrg\Etiketi\); without the document's number first the program's own message.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgPecEtik2)("a-pec_lab_prdok2", Kazani,
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        Vnesi(p, "txtSifraDok", "20")
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                        Vnesi(p, "txtBrDok", "1")
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Nema vneseno broj na dokument. Procesirajte pak"}, Kazani)
+        ' The name, then the barcode and the code (the price's block, a rectangle, does not print under Mono).
+        Assert.Equal({"SOK PORTOKAL 1L", "5310000000036             002001"}, Strana)
+        Assert.Contains("EXEC sp_StavkiPoDok @Sifra_OE=59, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaPromenetiCeniPoNovo()
+        ' a-pec_lab_razl2 (PodgPecEtik2 for price changes): unit 59's change 902 of 12.5.2024 gives
+        ' the juice's label at its new price 95 (the price's block does not print under Mono).
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgPecEtik2)("a-pec_lab_razl2", Kazani,
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2024, 5, 12)
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        Assert.Equal({"SOK PORTOKAL 1L", "5310000000036             002001"}, Strana)
+        Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=59, @KoiOE=NULL, @Datum_Od='2024-05-12", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub EtiketiNaTekovnaZalihaPoNovo()
+        ' a-pec_lab_tekzal2 (PodgPecEtik2 for the stock): unit 59's juice 002001 in stock, one label.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                VoEkranSoPoraki(Of WTrgP.PodgPecEtik2)("a-pec_lab_tekzal2", Kazani,
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        Vnesi(p, "txtArtOd", "002001")
+                        Vnesi(p, "txtArtDo", "002001")
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        Assert.Equal({"SOK PORTOKAL 1L", "5310000000036             002001"}, Strana)
+        Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=59", Sql.Log())
+    End Sub
+
+End Class
