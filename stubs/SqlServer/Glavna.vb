@@ -36,6 +36,7 @@ Module Glavna
 
         Dnevnik = New StreamWriter(args(1), True) With {.AutoFlush = True}
         SqliteFunction.RegisterFunction(GetType(GetDate))
+        SqliteFunction.RegisterFunction(GetType(UserName))
         KreirajBaza(PatekaBaza, Path.Combine(Papka, ImeBaza & ".sql"))
         For Each f As String In Directory.GetFiles(Path.Combine(Papka, "procs"), "*.sql")
             Proceduri(Path.GetFileNameWithoutExtension(f).ToLowerInvariant()) = f
@@ -93,5 +94,16 @@ Public Class GetDate
 
     Public Overrides Function Invoke(ByVal args() As Object) As Object
         Return Date.Now.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
+    End Function
+End Class
+
+' T-SQL's USER_NAME() in SQL text the program sends (ObrPromKartKor stamps IzmenetOd): the database
+' user, which for the logins the program makes is the owner, dbo.
+<SqliteFunction(Name:="user_name", Arguments:=0, FuncType:=FunctionType.Scalar)>
+Public Class UserName
+    Inherits SqliteFunction
+
+    Public Overrides Function Invoke(ByVal args() As Object) As Object
+        Return "dbo"
     End Function
 End Class

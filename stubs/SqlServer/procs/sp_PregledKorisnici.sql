@@ -3,7 +3,8 @@
 -- type, activity and code range given, each with the value of the register's sales to the card
 -- (document items VlIzl I of documents with Dokr.Sifra_Kor) from @Dat_Promet_Od to
 -- @Dat_Promet_Do: @KorSoPromet D only those with sales, N only those without, otherwise all;
--- @Promet_Od / @Promet_Do bound that value; in the order @Podred (A name, otherwise code).
+-- @Promet_Od / @Promet_Do bound that value; in the order @Podred (A name, otherwise code). Called
+-- without @Podred (PodgEMail, a-mail_jalvarex) it gives the holders' codes, names and e-mail.
 WITH Kor AS (
     SELECT k.Sifra_OE, k.Sifra_Kor, k.ImeKor, k.SMesto, k.LK, k.Aktiven, k.Sifra_Kup, k.Sifra_TipKartKor, k.Nov_Limit,
            COALESCE((SELECT ROUND(SUM(s.Kolic * COALESCE(NULLIF(s.DokCena, 0), s.Cena) * (1 - COALESCE(s.Uces, 0) / 100.0)), 2)
@@ -17,12 +18,15 @@ WITH Kor AS (
       AND (@Sifra_Kup IS NULL OR k.Sifra_Kup = @Sifra_Kup) AND (@Aktiven IS NULL OR k.Aktiven = @Aktiven)
       AND (@Sifra_TipKartKor IS NULL OR k.Sifra_TipKartKor = @Sifra_TipKartKor)
       AND (@Sifra_Kor_Od IS NULL OR k.Sifra_Kor >= @Sifra_Kor_Od) AND (@Sifra_Kor_Do IS NULL OR k.Sifra_Kor <= @Sifra_Kor_Do)
-)
-SELECT c.Sifra_OE, c.Sifra_Kor, c.ImeKor, c.SMesto, c.LK, c.Aktiven, c.Sifra_Kup, COALESCE(m.ImeKup, '') AS ImeKup,
+),
+Red AS (SELECT c.Sifra_OE, c.Sifra_Kor, c.ImeKor, c.SMesto, c.LK, c.Aktiven, c.Sifra_Kup, COALESCE(m.ImeKup, '') AS ImeKup,
        c.Sifra_TipKartKor, COALESCE(t.Ime_TipKartKor, '') AS ImeKartKor, c.Nov_Limit, c.Promet
 FROM Kor c
 LEFT JOIN Komint m ON m.Sifra_Kup = c.Sifra_Kup
 LEFT JOIN TipKartKor t ON t.Sifra_TipKartKor = c.Sifra_TipKartKor
 WHERE (COALESCE(@KorSoPromet, 'S') NOT IN ('D', 'N') OR (c.Promet <> 0) = (@KorSoPromet = 'D'))
-  AND (@Promet_Od IS NULL OR c.Promet >= @Promet_Od) AND (@Promet_Do IS NULL OR c.Promet <= @Promet_Do)
-ORDER BY CASE WHEN @Podred = 'A' THEN c.ImeKor END, c.Sifra_OE, c.Sifra_Kor;
+  AND (@Promet_Od IS NULL OR c.Promet >= @Promet_Od) AND (@Promet_Do IS NULL OR c.Promet <= @Promet_Do)),
+RedS_ AS (SELECT * FROM Red), RedA_ AS (SELECT * FROM Red), RedK_ AS (SELECT * FROM Red),
+Red_ AS (SELECT r.Sifra_OE, r.Sifra_Kor, r.ImeKor, k.EMail FROM Red r JOIN KartKor k ON k.Sifra_OE = r.Sifra_OE AND k.Sifra_Kor = r.Sifra_Kor)
+SELECT * FROM [Red{@Podred}_]
+ORDER BY CASE WHEN @Podred = 'A' THEN ImeKor END, Sifra_OE, Sifra_Kor;
