@@ -92,4 +92,114 @@ Public Class KartKorTests
         Assert.Empty(Poraki)
         Assert.Equal("VNESETE KOMINTENT", Poraka)
     End Sub
+    <Fact>
+    Public Sub PromenaNaAktivnostNaKartickiteNaKomintent()
+        Dim Poraka As String = Nothing, Aktiven As String = Nothing, Kazani As New List(Of String)
+        Sql.VoEkran(Of WTrgP.ObrPromKartKor)(Poraki, SqlStandIn.Meni("a-prom_kartkor"),
+            Sub(o)
+                ' No client: the program's own message, nothing changed.
+                Vnesi(o, "txtAkcija", "D")
+                Pritisni(o, "cmdObrabotka")
+                Kazani.AddRange(Poraki) : Poraki.Clear()
+                Vnesi(o, "txtSifra_Kup", "550001")
+                Vnesi(o, "txtAktiven", "N")
+                Vnesi(o, "txtAkcija", "D")
+                Pritisni(o, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        ' Reopened in the club card screen (the cards are of the club type 0009).
+        Sql.VoEkran(Of WTrgP.MaskKartKorJalvarex)(Poraki, SqlStandIn.Meni("a-vnes_kor_jalvarex"),
+            Sub(m)
+                For Each Pole As String() In {({"txtSifOe", "55"}), ({"txtSifKor", "55000002"})}
+                    SqlStandIn.Kontrola(m, Pole(0)).Focus()
+                    SqlStandIn.Kontrola(m, Pole(0)).Text = Pole(1)
+                Next
+                SqlStandIn.Kontrola(m, "txtMesto").Focus()
+                Application.DoEvents()
+                Aktiven = SqlStandIn.Kontrola(m, "txtMesto").Text & "|" & SqlStandIn.Kontrola(m, "txtAktiven").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Vnesete Komintent"}, Kazani.Select(Function(t) t.Trim()).ToArray())
+        Assert.Equal("Izmenet status za korisnicite od komintent 550001 Aktiven=N", Poraka)
+        Assert.Equal("Veles|N", Aktiven)
+        Assert.Contains("SQL: Update KartKor Set Aktiven = @Aktiven, IzmenetNa=GetDate(), IzmenetOd=User_Name() Where Sifra_Kup = @Sifra_Kup -- @Aktiven='N', @Sifra_Kup='550001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub TopListaNaKartickiOdProdazbiteNaEdinicata()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgProdKartKorAPT5)(Poraki, SqlStandIn.Meni("a-top_poart_kartkor"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Vnesi(p, "txtOrgEd", "55")
+                ' The screen hands the dates on as text read day first: a day past 12 reads the same in any culture.
+                Datum(p, "txtOd", New Date(2024, 5, 15))
+                Datum(p, "txtDo", New Date(2024, 6, 30))
+                Pritisni(p, "cmdPrikazi")
+                Redovi = Pecatenje()
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Unit 55's June 2024 receipts on the two cards, the biggest value first.
+        Assert.Equal({"55000002|Goran Klubski|002001|Sok portokal 1l|l|3|225", "55000001|Vesna Klubska|001001|Brasno T-400 1kg|kg|4|220",
+                      "55000001|Vesna Klubska|002001|Sok portokal 1l|l|1|75"}, Redovi)
+        Assert.Contains("EXEC sp_KartProm_Analitika @Sifra_OE=55, @Datum_Ska_Od='2024-05-15 00:00:00.000', @Datum_Ska_Do='2024-06-30 00:00:00.000', @Sifra_Kup=NULL", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ProdazbaPoKorisniciNaKlubot()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSpecPromKor)(Poraki, SqlStandIn.Meni("a-spec_prod_po_kor_sos"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Vnesi(p, "txtOrgEd", "55")
+                Datum(p, "txtOd", New Date(2024, 6, 1))
+                Datum(p, "txtDo", New Date(2024, 6, 30))
+                ' Neither the old nor the new system ticked: the program's own message.
+                CType(SqlStandIn.Kontrola(p, "chkStarSistem"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "chkNovSistem"), CheckBox).Checked = False
+                Pritisni(p, "cmdPrikazi")
+                Assert.Equal({"Selektiraj star / nov sistem"}, Poraki.Select(Function(t) t.Trim()).ToArray())
+                Poraki.Clear()
+                CType(SqlStandIn.Kontrola(p, "chkNovSistem"), CheckBox).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Redovi = Pecatenje()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"55000001|Vesna Klubska|001001|Brasno T-400 1kg|kg|4|220|295", "55000001|Vesna Klubska|002001|Sok portokal 1l|l|1|75|295",
+                      "55000002|Goran Klubski|002001|Sok portokal 1l|l|3|225|225"}, Redovi)
+    End Sub
+    ''' <summary>
+    ''' Opens the menu code's screen and runs Akcija on it; the program's own messages (MsgOpst from
+    ''' Msg.Por) go to Kazani, other windows to Poraki.
+    ''' </summary>
+    Private Sub VoMaska(ByVal Kod As String, ByVal Kazani As List(Of String), ByVal Akcija As Action(Of Form))
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing)
+                Akcija(m)
+                m.Close()
+            End Sub, Sub(p) Kazani.Add(CStr(CType(p, Object).Poraka).Trim()))
+    End Sub
+
+    <Fact>
+    Public Sub EPostaDoKorisniciteNaKlubot()
+        Dim Adresi As String = Nothing, Kazani As New List(Of String)
+        VoMaska("a-mail_jalvarex", Kazani,
+            Sub(p)
+                Vnesi(p, "txtFrom", "klub55@example.invalid")
+                Vnesi(p, "txtKor", "55000011")
+                Vnesi(p, "txtKorDo", "55000012")
+                Vnesi(p, "txtSubject", "Popust")
+                Adresi = SqlStandIn.Kontrola(p, "lblMailDod").Text & "|" & SqlStandIn.Kontrola(p, "lblMailDodDo").Text
+                Pritisni(p, "cmdPrikazi")
+            End Sub)
+        ' The club's holders of unit 1 from 55000011 to 55000012 and their addresses; the one without
+        ' a valid address is named in the program's own message and left out.
+        Assert.Equal("ana55@example.invalid|boris-bez-adresa", Adresi)
+        Assert.Contains("EXEC sp_PregledKorisnici @Sifra_Kor_Od='55000011', @Sifra_Kor_Do='55000012', @Sifra_Oe=1, @KorSoPromet='S', @Sifra_TipKartKor=77", Sql.Log())
+        Assert.Single(Kazani)
+        Assert.Contains("boris-bez-adresa", Kazani(0))
+        ' Sending stops before any mail server is named: Mono has no Windows service list (smtpsvc).
+        Assert.Contains("ServiceController.GetServices", Assert.Single(Poraki))
+    End Sub
 End Class
