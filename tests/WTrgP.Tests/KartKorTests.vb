@@ -101,27 +101,34 @@ Public Class KartKorTests
                 Vnesi(o, "txtAkcija", "D")
                 Pritisni(o, "cmdObrabotka")
                 Kazani.AddRange(Poraki) : Poraki.Clear()
+                ' The limit of the client's active holders, then every holder inactive.
+                CType(SqlStandIn.Kontrola(o, "btnLimit"), RadioButton).Checked = True
+                Vnesi(o, "txtSifra_Kup", "550001")
+                Vnesi(o, "txtLimit", "5000")
+                Vnesi(o, "txtAkcija", "D")
+                Pritisni(o, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                CType(SqlStandIn.Kontrola(o, "btnAktiven"), RadioButton).Checked = True
                 Vnesi(o, "txtSifra_Kup", "550001")
                 Vnesi(o, "txtAktiven", "N")
                 Vnesi(o, "txtAkcija", "D")
                 Pritisni(o, "cmdObrabotka")
-                Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                Poraka &= "/" & SqlStandIn.Kontrola(o, "TekstPoraki").Text
             End Sub)
-        ' Reopened in the club card screen (the cards are of the club type 0009).
-        Sql.VoEkran(Of WTrgP.MaskKartKorJalvarex)(Poraki, SqlStandIn.Meni("a-vnes_kor_jalvarex"),
+        Sql.VoEkran(Of WTrgP.MaskKartKor)(Poraki, SqlStandIn.Meni("a-vnes_kor"),
             Sub(m)
                 For Each Pole As String() In {({"txtSifOe", "55"}), ({"txtSifKor", "55000002"})}
                     SqlStandIn.Kontrola(m, Pole(0)).Focus()
                     SqlStandIn.Kontrola(m, Pole(0)).Text = Pole(1)
                 Next
-                SqlStandIn.Kontrola(m, "txtMesto").Focus()
+                SqlStandIn.Kontrola(m, "txtImeKor").Focus()
                 Application.DoEvents()
-                Aktiven = SqlStandIn.Kontrola(m, "txtMesto").Text & "|" & SqlStandIn.Kontrola(m, "txtAktiven").Text
+                Aktiven = SqlStandIn.Kontrola(m, "txtImeKor").Text & "|" & SqlStandIn.Kontrola(m, "txtLimit").Text & "|" & SqlStandIn.Kontrola(m, "txtAktiven").Text
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"Vnesete Komintent"}, Kazani.Select(Function(t) t.Trim()).ToArray())
-        Assert.Equal("Izmenet status za korisnicite od komintent 550001 Aktiven=N", Poraka)
-        Assert.Equal("Veles|N", Aktiven)
+        Assert.Equal("Izmenet limit za korisnicite od komintent 550001 Limit=5000/Izmenet status za korisnicite od komintent 550001 Aktiven=N", Poraka)
+        Assert.Equal("Goran Klubski|5000.00|N", Aktiven)
         Assert.Contains("SQL: Update KartKor Set Aktiven = @Aktiven, IzmenetNa=GetDate(), IzmenetOd=User_Name() Where Sifra_Kup = @Sifra_Kup -- @Aktiven='N', @Sifra_Kup='550001'", Sql.Log())
     End Sub
 

@@ -4,11 +4,11 @@ INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, 
 VALUES (55, 'Kartici korisnici', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('550001', 'Klub Kartici', 'Ulica 55', 'Skopje', '', '', 'D');
 
--- Client 550001's two holders in unit 55 (club type 0009): 55000001 charged 300 and paid 100 on
+-- Client 550001's two holders in unit 55 (type 0008): 55000001 charged 300 and paid 100 on
 -- account (a-grpuplkor closes the 200 left), 55000002 charged 150.
 INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
-VALUES (55, '55000001', 'Vesna Klubska', 'Skopje', '5501990455001', 'D', 4000, '550001', '0009'),
-       (55, '55000002', 'Goran Klubski', 'Veles', '5502990455002', 'D', 4000, '550001', '0009');
+VALUES (55, '55000001', 'Vesna Klubska', 'Skopje', '5501990455001', 'D', 4000, '550001', '0008'),
+       (55, '55000002', 'Goran Klubski', 'Veles', '5502990455002', 'D', 4000, '550001', '0008');
 INSERT INTO KartProm VALUES (1, 55, '55000001', 1, '2024-05-10', 5501, 300, 0, 'F', '550001'),
     (1, 55, '55000001', 99, '2024-05-20', 5501, 0, 100, 'U', '550001'),
     (1, 55, '55000002', 1, '2024-05-12', 5502, 150, 0, 'F', '550001');
@@ -25,9 +25,15 @@ FROM Dokr d JOIN (SELECT 1 AS Broj, 1 AS RBr, '001001' AS Art, 4 AS Kolic, 55 AS
                   UNION ALL SELECT 2, 1, '002001', 3, 75) s ON s.Broj = d.Broj_dok
 WHERE d.Sifra_oe = 55 AND d.Sifra_dok = 10;
 
--- a-prom_kartkor stamps the change (IzmenetNa, IzmenetOd) on the holders it changes.
+-- a-prom_kartkor stamps the change (IzmenetNa, IzmenetOd) on the holders it changes, and sets the
+-- limit under the program's column name Novi_Limi: kept equal to Nov_Limit, which the procedures use.
 ALTER TABLE KartKor ADD COLUMN IzmenetNa DATETIME;
 ALTER TABLE KartKor ADD COLUMN IzmenetOd NVARCHAR(50);
+ALTER TABLE KartKor ADD COLUMN Novi_Limi DECIMAL(18,2);
+UPDATE KartKor SET Novi_Limi = Nov_Limit;
+CREATE TRIGGER KartKor_Novi_Limi_Vnes AFTER INSERT ON KartKor BEGIN UPDATE KartKor SET Novi_Limi = NEW.Nov_Limit WHERE rowid = NEW.rowid; END;
+CREATE TRIGGER KartKor_Nov_Limit AFTER UPDATE OF Nov_Limit ON KartKor BEGIN UPDATE KartKor SET Novi_Limi = NEW.Nov_Limit WHERE rowid = NEW.rowid; END;
+CREATE TRIGGER KartKor_Novi_Limi AFTER UPDATE OF Novi_Limi ON KartKor BEGIN UPDATE KartKor SET Nov_Limit = NEW.Novi_Limi WHERE rowid = NEW.rowid; END;
 
 -- The club's e-mail list (a-mail_jalvarex) reads unit 1's holders of card type 77 with an address:
 -- 55000011 and 55000012 (one address not valid), client 550001.
