@@ -147,8 +147,8 @@ Public Class KartKorTests
             End Sub)
         Assert.Empty(Poraki)
         ' Unit 55's June 2024 receipts on the two cards, the biggest value first.
-        Assert.Equal({"55000002|Goran Klubski|002001|Sok portokal 1l|l|3|225", "55000001|Vesna Klubska|001001|Brasno T-400 1kg|kg|4|220",
-                      "55000001|Vesna Klubska|002001|Sok portokal 1l|l|1|75"}, Redovi)
+        Assert.Equal({"55000002|Goran Klubski|550002|Caj 55 20 kesi|kom|3|225", "55000001|Vesna Klubska|550001|Kafe 55 200g|kom|4|220",
+                      "55000001|Vesna Klubska|550002|Caj 55 20 kesi|kom|1|75"}, Redovi)
         Assert.Contains("EXEC sp_KartProm_Analitika @Sifra_OE=55, @Datum_Ska_Od='2024-05-15 00:00:00.000', @Datum_Ska_Do='2024-06-30 00:00:00.000', @Sifra_Kup=NULL", Sql.Log())
     End Sub
 
@@ -172,8 +172,8 @@ Public Class KartKorTests
                 Redovi = Pecatenje()
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"55000001|Vesna Klubska|001001|Brasno T-400 1kg|kg|4|220|295", "55000001|Vesna Klubska|002001|Sok portokal 1l|l|1|75|295",
-                      "55000002|Goran Klubski|002001|Sok portokal 1l|l|3|225|225"}, Redovi)
+        Assert.Equal({"55000001|Vesna Klubska|550001|Kafe 55 200g|kom|4|220|295", "55000001|Vesna Klubska|550002|Caj 55 20 kesi|kom|1|75|295",
+                      "55000002|Goran Klubski|550002|Caj 55 20 kesi|kom|3|225|225"}, Redovi)
     End Sub
     ''' <summary>
     ''' Opens the menu code's screen and runs Akcija on it; the program's own messages (MsgOpst from

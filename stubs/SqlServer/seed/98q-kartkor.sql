@@ -13,16 +13,19 @@ INSERT INTO KartProm VALUES (1, 55, '55000001', 1, '2024-05-10', 5501, 300, 0, '
     (1, 55, '55000001', 99, '2024-05-20', 5501, 0, 100, 'U', '550001'),
     (1, 55, '55000002', 1, '2024-05-12', 5502, 150, 0, 'F', '550001');
 
--- The register's sales on those cards in unit 55 (a-top_poart_kartkor, a-spec_prod_po_kor_sos):
--- 3.6.2024 receipt 1 on 55000001: flour 001001 4 kg at 55 and juice 002001 1 l at 75;
--- 5.6.2024 receipt 2 on 55000002: juice 002001 3 l at 75.
+-- The register's sales on those cards in unit 55 (a-top_poart_kartkor, a-spec_prod_po_kor_sos) of
+-- two own articles: 3.6.2024 receipt 1 on 55000001: coffee 550001 4 pieces at 55 and tea 550002 1
+-- at 75; 5.6.2024 receipt 2 on 55000002: tea 550002 3 at 75.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Nom) VALUES
+    ('550001', 'Kafe 55 200g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 40, 40, 55, 55, 55, 55, ''),
+    ('550002', 'Caj 55 20 kesi', 'kom', '002', '000001', 'M', 'D', 'D', 1, 50, 50, 75, 75, 75, 75, '');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc, Sifra_Kor)
 VALUES (55, 10, 1, 'I', '1', '550001', '2024-06-03', 'N', 0, '55000001'),
        (55, 10, 2, 'I', '1', '550001', '2024-06-05', 'N', 0, '55000002');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, 55, 10, d.Broj_dok, s.RBr, d.Datum_dok, s.Art, '550001', 'I', s.Kolic, s.Cena, s.Cena, 0, 0, 18, '002', 0, 'N'
-FROM Dokr d JOIN (SELECT 1 AS Broj, 1 AS RBr, '001001' AS Art, 4 AS Kolic, 55 AS Cena UNION ALL SELECT 1, 2, '002001', 1, 75
-                  UNION ALL SELECT 2, 1, '002001', 3, 75) s ON s.Broj = d.Broj_dok
+FROM Dokr d JOIN (SELECT 1 AS Broj, 1 AS RBr, '550001' AS Art, 4 AS Kolic, 55 AS Cena UNION ALL SELECT 1, 2, '550002', 1, 75
+                  UNION ALL SELECT 2, 1, '550002', 3, 75) s ON s.Broj = d.Broj_dok
 WHERE d.Sifra_oe = 55 AND d.Sifra_dok = 10;
 
 -- a-prom_kartkor stamps the change (IzmenetNa, IzmenetOd) on the holders it changes, and sets the
