@@ -97,10 +97,11 @@ Public Class AvtKontTests
                   End Sub)
     End Sub
 
-    ''' <summary>Posts unit 66's document Tip/Broj by a-azurdok with Konfig daliavtkont D; returns the screen's message.</summary>
-    Private Function Knizi(ByVal Tip As String, ByVal Broj As String) As String
+    ''' <summary>Posts unit 66's document Tip/Broj by a-azurdok with Konfig daliavtkont D (and divizspec Divizii where given); returns the screen's message.</summary>
+    Private Function Knizi(ByVal Tip As String, ByVal Broj As String, Optional ByVal Divizii As String = "") As String
         Dim Rezultat As String = ""
         AvtKontiranje("D")
+        If Divizii <> "" Then AvtKontiranje(Divizii, "divizspec")
         Try
             VoProgram(Sub(g)
                           Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
@@ -110,6 +111,7 @@ Public Class AvtKontTests
                           Rezultat = Tekst(e, "TekstPoraki").Trim()
                       End Sub)
         Finally
+            If Divizii <> "" Then AvtKontiranje("", "divizspec")
             AvtKontiranje("N")
         End Try
         Return Rezultat
@@ -162,6 +164,31 @@ Public Class AvtKontTests
         Assert.Equal("66120:531/0 66230:0/81 66760:0/0 66760:0/150 66760:0/300", Zapisi)
         ' The notes carry the journal of their summary.
         Assert.Matches("^6:10/\d+ 7:10/\d+$", Stavki)
+    End Sub
+
+    <Fact>
+    Public Sub DokumentSeDeliPoDiviziiNaArtikli()
+        Dim Delovi As String = ""
+        ' Receipt 20/1 of unit 66 with articles of divisions 661 and 662.
+        Dim Rezultat As String = Knizi("20", "1", "D")
+        VoProgram(Sub(g) Delovi = Convert.ToString(Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || d.Dolzi || '/' || d.Pobaruva || ':' || d.Sifra_Div AS r " &
+                                                             "FROM GstAnDiv d JOIN GStav g ON g.GStID = d.GStID JOIN AvtVrski v ON v.GStID = g.GStID " &
+                                                             "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 20 AND Broj_dok = 1) ORDER BY d.Sifra_Div)")))
+        Assert.StartsWith("A`urirano za dokument 66/20 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Contains("@Sifra_Kup=NULL, @OdrediImaPovDivVoDok='D'", Sql.Log())
+        Assert.Contains("EXEC sp_IznPoTarPoDokPoDivOdArt @DokrID=", Sql.Log())
+        ' The goods' posting (300, its account kept by division) split by its articles' divisions.
+        Assert.Equal("66600:200/0:661 66600:100/0:662", Delovi)
+    End Sub
+
+    <Fact>
+    Public Sub DokumentSoArtikalBezDivizija()
+        Dim Neazuriran As Object = Nothing
+        ' The mistake: receipt 20/2 holds article 66013 of no division next to one of division 661.
+        Knizi("20", "2", "D")
+        VoProgram(Sub(g) Neazuriran = Procitaj("SELECT IFNULL(Broj_nal, 0) FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 20 AND Broj_dok = 2"))
+        Assert.Contains(Poraki, Function(p) p.Contains("Imaartbezdiv 66-/2"))
+        Assert.Equal(0L, Convert.ToInt64(Neazuriran))
     End Sub
 
 End Class

@@ -1,11 +1,15 @@
 -- Stand-in for SQL Server: procedure sp_DajDokZaAzur @Sifra_oe, @Sifra_Dok, @BrDokOd, @BrDokDo,
 -- @Datum_Od, @Datum_Do, @Sifra_Prim, @Sifra_Kup: the goods documents of a type not yet posted
--- (no journal number), each filter NULL for all, with what their posting takes (obrKniz.AzurDok).
+-- (no journal number), each filter NULL for all, with what their posting takes (obrKniz.AzurDok);
+-- with @OdrediImaPovDivVoDok D (divisions by articles) BrDiv counts its articles' divisions (one
+-- without a division counting as one more) and Sifra_Div_OdArt gives the division of them all.
 SELECT d.DokrID, IFNULL(d.Imadodatna, '') AS ImaDodatna, d.Sifra_Prim, d.Sifra_Za, d.VlIzl, d.Sifra_Nivo, d.KasaPoDDV,
        d.Sifra_oe AS Sifra_OE, d.Broj_dok AS Broj_Dok, IFNULL(d.Identif_Br, '') AS Identif_br, d.Datum_dok AS Datum_Dok,
        d.Danok1, d.Danok2, d.Toc200, IFNULL(d.Opis, '') AS Opis, IFNULL(d.Sifra_Kup, '') AS Sifra_kup, d.Kto, d.Rok, d.Kasa,
-       d.Sifra_Pat, t.Sif_GrDok, d.Sifra_Div, d.Sifra_TrosM, 1 AS BrDiv, k.Kto_Anal AS Kto_AnalKup,
-       NULL AS Sifra_OE_Mas, NULL AS Sifra_Div_OdArt
+       d.Sifra_Pat, t.Sif_GrDok, d.Sifra_Div, d.Sifra_TrosM,
+       CASE WHEN @OdrediImaPovDivVoDok = 'D' THEN MAX(1, (SELECT COUNT(DISTINCT IFNULL(a.Sifra_Div, '')) FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art WHERE s.DokrID = d.DokrID)) ELSE 1 END AS BrDiv,
+       k.Kto_Anal AS Kto_AnalKup, NULL AS Sifra_OE_Mas,
+       CASE WHEN @OdrediImaPovDivVoDok = 'D' THEN (SELECT MAX(a.Sifra_Div) FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art WHERE s.DokrID = d.DokrID) END AS Sifra_Div_OdArt
 FROM Dokr d JOIN TipDok t ON t.Sifra_dok = d.Sifra_dok LEFT JOIN Komint k ON k.Sifra_Kup = d.Sifra_Kup
 WHERE d.Sifra_dok = @Sifra_Dok AND IFNULL(d.Broj_nal, 0) = 0
   AND (@Sifra_oe IS NULL OR d.Sifra_oe = CAST(@Sifra_oe AS INTEGER))

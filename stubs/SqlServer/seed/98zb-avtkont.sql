@@ -59,3 +59,28 @@ VALUES (66, 665, 5, '2024-06-05', 15, '000001', 0, '66120', 531, 81, 0, 'Zbirna 
 INSERT INTO DokrZbSta (Sifra_OE, Sifra_Dok, Broj_Dok, Rbr, DokrID)
 SELECT 66, 665, 5, Broj_dok - 5, DokrID FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 665;
 UPDATE Dokr SET DokrZbId = (SELECT DokrZbID FROM DokrZb WHERE Sifra_OE = 66 AND Sifra_Dok = 665 AND Broj_Dok = 5) WHERE Sifra_oe = 66 AND Sifra_dok = 665;
+
+-- One document split over its articles' divisions (Konfig divizspec D: sp_DajDokZaAzur's BrDiv and
+-- Sifra_Div_OdArt, sp_IznPoTarPoDokPoDivOdArt): group KNIZ66 posts unit 66's receipts (document
+-- group PRIEM) with the goods' value on 66600, kept by division (Anal DetalDiv D), the VAT on 1300
+-- and the supplier's total on the document's account. Receipt 66/20/1: 2 of 66011 (division 661)
+-- and 1 of 66012 (division 662) at 100, 18% VAT; receipt 66/20/2 adds 1 of 66013, of no division.
+INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (661, 'Divizija 661'), (662, 'Divizija 662');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint, DetalDiv) VALUES ('66600', 'Stoki 66', '660', 'D');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Sifra_Div) VALUES
+    ('66011', 'Stoka 66 A', 'kom', '001', '000001', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, 661),
+    ('66012', 'Stoka 66 B', 'kom', '001', '000001', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, 662),
+    ('66013', 'Stoka 66 V', 'kom', '001', '000001', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, NULL);
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
+    ('KNIZ66', 'PRIEM', 1, 10, '66600', 'D', 'dok-netobezddv', 'N', 'N'),
+    ('KNIZ66', 'PRIEM', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
+    ('KNIZ66', 'PRIEM', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
+    (66, 20, 1, 'V', '2', '000002', '2200', '2024-07-10', 'Priem po divizii 66', 'N', 354, 54, 15),
+    (66, 20, 2, 'V', '2', '000002', '2200', '2024-07-11', 'Priem bez divizija 66', 'N', 236, 36, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 66, '20', Broj_dok, 1, Datum_dok, '66011', 'V', 2 - (Broj_dok - 1), 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 20
+UNION ALL
+SELECT DokrID, 66, '20', 1, 2, Datum_dok, '66012', 'V', 1, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 20 AND Broj_dok = 1
+UNION ALL
+SELECT DokrID, 66, '20', 2, 2, Datum_dok, '66013', 'V', 1, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 20 AND Broj_dok = 2;
