@@ -92,16 +92,16 @@ Public Class AvtKontTests
     Private Sub AvtKontiranje(ByVal Vrednost As String, Optional ByVal Pole As String = "daliavtkont")
         VoProgram(Sub(g)
                       Dim e As WTrgP.ObrKonfigIzm = Otvori(Of WTrgP.ObrKonfigIzm)(g, "a-konfigizm")
-                      Vnesi(e, "txtPole", Pole) : Vnesi(e, "txtGolemina", "1") : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                      Vnesi(e, "txtPole", Pole) : Vnesi(e, "txtGolemina", Math.Max(1, Vrednost.Length).ToString()) : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
                       Kopce(e, "cmdObrabotka")
                   End Sub)
     End Sub
 
-    ''' <summary>Posts unit 66's document Tip/Broj by a-azurdok with Konfig daliavtkont D (and divizspec Divizii where given); returns the screen's message.</summary>
-    Private Function Knizi(ByVal Tip As String, ByVal Broj As String, Optional ByVal Divizii As String = "") As String
+    ''' <summary>Posts unit 66's document Tip/Broj by a-azurdok with Konfig daliavtkont D (and the Konfig field Pole set to Divizii where given); returns the screen's message.</summary>
+    Private Function Knizi(ByVal Tip As String, ByVal Broj As String, Optional ByVal Divizii As String = "", Optional ByVal Pole As String = "divizspec") As String
         Dim Rezultat As String = ""
         AvtKontiranje("D")
-        If Divizii <> "" Then AvtKontiranje(Divizii, "divizspec")
+        If Divizii <> "" Then AvtKontiranje(Divizii, Pole)
         Try
             VoProgram(Sub(g)
                           Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
@@ -111,7 +111,7 @@ Public Class AvtKontTests
                           Rezultat = Tekst(e, "TekstPoraki").Trim()
                       End Sub)
         Finally
-            If Divizii <> "" Then AvtKontiranje("", "divizspec")
+            If Divizii <> "" Then AvtKontiranje("", Pole)
             AvtKontiranje("N")
         End Try
         Return Rezultat
@@ -189,6 +189,28 @@ Public Class AvtKontTests
         VoProgram(Sub(g) Neazuriran = Procitaj("SELECT IFNULL(Broj_nal, 0) FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 20 AND Broj_dok = 2"))
         Assert.Contains(Poraki, Function(p) p.Contains("Imaartbezdiv 66-/2"))
         Assert.Equal(0L, Convert.ToInt64(Neazuriran))
+    End Sub
+
+    <Fact>
+    Public Sub ArtikliNaKontoTrosokNaDobavuvac()
+        Dim Rezultat As String = Knizi("662", "1", "D", "ktotroskup")
+        Dim Zapisi As String = ""
+        VoProgram(Sub(g) Zapisi = Stavki(662, 1))
+        Assert.StartsWith("A`urirano za dokument 66/662 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Contains("EXEC sp_IznPoTarPoDokPoArtKtoTros @DokrID=", Sql.Log())
+        ' The goods on supplier 660001's cost account, the VAT, the supplier's total.
+        Assert.Equal("66710:100/0 1300:18/0 2200:0/118", Zapisi)
+    End Sub
+
+    <Fact>
+    Public Sub ArtikliNaKontoNaGrupa()
+        Dim Rezultat As String = Knizi("663", "1", "GRP66", "ktoodgrpknizgrdok")
+        Dim Zapisi As String = ""
+        VoProgram(Sub(g) Zapisi = Stavki(663, 1))
+        Assert.StartsWith("A`urirano za dokument 66/663 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Contains("EXEC sp_IznPoTarPoDokPoArtKtoGrp @DokrID=", Sql.Log())
+        ' The goods on the account of their group 660, the VAT, the supplier's total.
+        Assert.Equal("66720:100/0 1300:18/0 2200:0/118", Zapisi)
     End Sub
 
 End Class

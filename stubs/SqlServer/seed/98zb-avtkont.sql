@@ -84,3 +84,32 @@ UNION ALL
 SELECT DokrID, 66, '20', 1, 2, Datum_dok, '66012', 'V', 1, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 20 AND Broj_dok = 1
 UNION ALL
 SELECT DokrID, 66, '20', 2, 2, Datum_dok, '66013', 'V', 1, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 20 AND Broj_dok = 2;
+
+-- The articles' accounts taken as they are (rules by the articles' accounts, Po_Art_Kto D):
+-- Konfig KtoTrosKup D (sp_IznPoTarPoDokPoArtKtoTros) posts the goods of a cost invoice (type 662,
+-- document group TROS66) on its supplier's cost account (Komint Sopst_mesto: 660001's 66710), and a
+-- document group listed in Konfig KtoOdGrpKnizGrDok (type 663, group GRP66;
+-- sp_IznPoTarPoDokPoArtKtoGrp) on the account of its articles' group (Grupi Kto_Anal_Grp: group
+-- 660's 66720). Invoices 66/662/1 and 66/663/1: 1 of 66021 (subgroup 660001) at 100, 18% VAT.
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('66700', 'Trosoci 66', '660'), ('66710', 'Trosoci za materijal 66', '660'),
+    ('66720', 'Trosoci na grupa 66', '660');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, Sopst_mesto) VALUES ('660001', 'Dobavuvac 66', 'Ulica 66', 'Skopje', '', '', 'D', '66710');
+INSERT INTO Grupi (Sifra_Gr, Ime_Gr, Kto_Anal_Grp) VALUES ('660', 'Grupa 66', '66720');
+INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES ('660001', 'Podgrupa 66', '660');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Kto_Anal) VALUES
+    ('66021', 'Materijal 66', 'kom', '001', '660001', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, '66700');
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Sif_GrDok, KoeKto) VALUES
+    (662, 'Trosocna faktura 66', 10, 'TROSOCNA FAKTURA', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 'TROS66', '2200'),
+    (663, 'Faktura po grupi 66', 10, 'FAKTURA PO GRUPI', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 'GRP66', '2200');
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
+    ('KNIZ66', 'TROS66', 1, 10, '66700', 'D', 'dok-netobezddv', 'N', 'D'),
+    ('KNIZ66', 'TROS66', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
+    ('KNIZ66', 'TROS66', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N'),
+    ('KNIZ66', 'GRP66', 1, 10, '66700', 'D', 'dok-netobezddv', 'N', 'D'),
+    ('KNIZ66', 'GRP66', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
+    ('KNIZ66', 'GRP66', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
+    (66, 662, 1, 'V', '2', '660001', '2200', '2024-08-10', 'Trosok 66', 'N', 118, 18, 15),
+    (66, 663, 1, 'V', '2', '000002', '2200', '2024-08-12', 'Po grupi 66', 'N', 118, 18, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 66, Sifra_dok, 1, 1, Datum_dok, '66021', 'V', 1, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok IN (662, 663);
