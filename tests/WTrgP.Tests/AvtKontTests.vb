@@ -213,4 +213,17 @@ Public Class AvtKontTests
         Assert.Equal("66720:100/0 1300:18/0 2200:0/118", Zapisi)
     End Sub
 
+    <Fact>
+    Public Sub ZbirenDokumentSeDeliPoDiviziiNaArtikli()
+        Dim Delovi As String = ""
+        ' Summary invoice 667/5 of unit 66 over notes of divisions 661 and 662.
+        Dim Rezultat As String = Knizi("667", "5", "D")
+        VoProgram(Sub(g) Delovi = Convert.ToString(Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || d.Dolzi || '/' || d.Pobaruva || ':' || d.Sifra_Div AS r " &
+                                                             "FROM GstAnDiv d JOIN GStav g ON g.GStID = d.GStID WHERE g.Kto_Anal = '66770' ORDER BY d.Sifra_Div)")))
+        Assert.StartsWith("A`urirano za dokument 66/667 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Contains("EXEC sp_IznPoTarPoDokZbPoDivOdArt @DokrZbID=", Sql.Log())
+        ' Each note's goods on 66770 with the division of its articles.
+        Assert.Equal("66770:0/200:661 66770:0/100:662", Delovi)
+    End Sub
+
 End Class

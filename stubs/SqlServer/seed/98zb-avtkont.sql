@@ -113,3 +113,27 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto
     (66, 663, 1, 'V', '2', '000002', '2200', '2024-08-12', 'Po grupi 66', 'N', 118, 18, 15);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
 SELECT DokrID, 66, Sifra_dok, 1, 1, Datum_dok, '66021', 'V', 1, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok IN (662, 663);
+
+-- A summary document split over its articles' divisions (Konfig divizspec D: sp_DajDokZbZaAzur's
+-- BrDiv, sp_IznPoTarPoDokZbPoDivOdArt): summary invoice 66/667/5 (group ZBDIV66) gathers the
+-- notes 667/6 (2 of 66011, division 661) and 667/7 (1 of 66012, division 662) at 100, 18% VAT;
+-- the summary posts its total and VAT (rules of rate 15, as 665 above), each note its goods on
+-- 66770, kept by division.
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint, DetalDiv) VALUES ('66770', 'Prihodi po divizii 66', '760', 'D');
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Sif_GrDok, KoeKto, Dali_Accru) VALUES
+    (667, 'Zbirna faktura po divizii 66', 10, 'ZBIRNA FAKTURA', 'D', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 'ZBDIV66', '66120', 'D');
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto, POsn) VALUES
+    ('KNIZ66', 'ZBDIV66', 1, 10, '66120', 'D', 'fin-iznos', 'D', 'N', 15),
+    ('KNIZ66', 'ZBDIV66', 2, 10, '66230', 'P', 'dok-ddv', 'N', 'N', 15),
+    ('KNIZ66', 'ZBDIV66', 3, 10, '66770', 'P', 'dok-netobezddv', 'N', 'N', 18);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
+    (66, 667, 6, 'I', '1', '000001', '2024-09-03', 'Ispratnica 66/6', 'N', 236, 36, 15),
+    (66, 667, 7, 'I', '1', '000001', '2024-09-04', 'Ispratnica 66/7', 'N', 118, 18, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 66, '667', Broj_dok, 1, Datum_dok, CASE Broj_dok WHEN 6 THEN '66011' ELSE '66012' END, 'I', 8 - Broj_dok, 100, 100, 100, 100, 18, '001', 'N', 'N'
+FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 667;
+INSERT INTO DokrZb (Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Rok_Dosp, Sifra_Kup, Kasa, Kto, Toc200, Danok1, Danok2, Opis)
+VALUES (66, 667, 5, '2024-09-05', 15, '000001', 0, '66120', 354, 54, 0, 'Zbirna po divizii 66');
+INSERT INTO DokrZbSta (Sifra_OE, Sifra_Dok, Broj_Dok, Rbr, DokrID)
+SELECT 66, 667, 5, Broj_dok - 5, DokrID FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 667;
+UPDATE Dokr SET DokrZbId = (SELECT DokrZbID FROM DokrZb WHERE Sifra_OE = 66 AND Sifra_Dok = 667 AND Broj_Dok = 5) WHERE Sifra_oe = 66 AND Sifra_dok = 667;
