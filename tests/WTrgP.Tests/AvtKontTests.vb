@@ -209,7 +209,7 @@ Public Class AvtKontTests
         VoProgram(Sub(g) Zapisi = Stavki(663, 1))
         Assert.StartsWith("A`urirano za dokument 66/663 - 1 dokumenti vo nalog 10/", Rezultat)
         Assert.Contains("EXEC sp_IznPoTarPoDokPoArtKtoGrp @DokrID=", Sql.Log())
-        ' The goods on the account of their group 660, the VAT, the supplier's total.
+        ' The goods on the account of their group 001, the VAT, the supplier's total.
         Assert.Equal("66720:100/0 1300:18/0 2200:0/118", Zapisi)
     End Sub
 

@@ -90,14 +90,14 @@ SELECT DokrID, 66, '20', 2, 2, Datum_dok, '66013', 'V', 1, 100, 100, 100, 100, 1
 -- document group TROS66) on its supplier's cost account (Komint Sopst_mesto: 660001's 66710), and a
 -- document group listed in Konfig KtoOdGrpKnizGrDok (type 663, group GRP66;
 -- sp_IznPoTarPoDokPoArtKtoGrp) on the account of its articles' group (Grupi Kto_Anal_Grp: group
--- 660's 66720). Invoices 66/662/1 and 66/663/1: 1 of 66021 (subgroup 660001) at 100, 18% VAT.
+-- 001's 66720, which no other part reads). Invoices 66/662/1 and 66/663/1: 1 of 66021 (subgroup
+-- 000001 of group 001) at 100, 18% VAT.
 INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('66700', 'Trosoci 66', '660'), ('66710', 'Trosoci za materijal 66', '660'),
     ('66720', 'Trosoci na grupa 66', '660');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, Sopst_mesto) VALUES ('660001', 'Dobavuvac 66', 'Ulica 66', 'Skopje', '', '', 'D', '66710');
-INSERT INTO Grupi (Sifra_Gr, Ime_Gr, Kto_Anal_Grp) VALUES ('660', 'Grupa 66', '66720');
-INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES ('660001', 'Podgrupa 66', '660');
+UPDATE Grupi SET Kto_Anal_Grp = '66720' WHERE Sifra_Gr = '001';
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Kto_Anal) VALUES
-    ('66021', 'Materijal 66', 'kom', '001', '660001', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, '66700');
+    ('66021', 'Materijal 66', 'kom', '001', '000001', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, '66700');
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Sif_GrDok, KoeKto) VALUES
     (662, 'Trosocna faktura 66', 10, 'TROSOCNA FAKTURA', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 'TROS66', '2200'),
     (663, 'Faktura po grupi 66', 10, 'FAKTURA PO GRUPI', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 'GRP66', '2200');
