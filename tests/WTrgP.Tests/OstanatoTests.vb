@@ -2,7 +2,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Leftovers: the article list (a-pregart) over a typed code range.
+''' Leftovers: an order from sales and stock (a-podg_narac_prodzal, seed/98z-ostanato.sql's shop 64)
+''' and the article list (a-pregart) over a typed code range.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class OstanatoTests
@@ -36,6 +37,42 @@ Public Class OstanatoTests
             End Sub)
         Return Rezultat
     End Function
+
+    ''' <summary>The rows of the grid report that is open (those with Kluc filled), columns joined by |; closes it.</summary>
+    Private Shared Function Tabela(ByVal Kluc As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Rez = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Where(Function(r) Not IsDBNull(r(Kluc))).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+        Izv.Close()
+        Return Rez
+    End Function
+
+    ' Shop 64 sold 7 T-shirts 640001 in 2024 and holds 2: order 5. By colour and size, only
+    ' those with stock: red M sold 3, 2 in stock, order 1 (red L, sold out, is left out).
+    <Fact>
+    Public Sub NarackaSporedProdazbaIZaliha()
+        Dim Bez As String() = Nothing, So As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgEvidF)(Poraki, SqlStandIn.Meni("a-podg_narac_prodzal"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "64")
+                Vnesi(p, "txtZOrgEd", "64")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 1, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Bez = Tabela("Sifra_Art", "Sifra_Art", "Prodazba", "Zaliha", "Naracka")
+                CType(SqlStandIn.Kontrola(p, "chPrikGolBoi"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chSamoSoZal"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                So = Tabela("Sifra_Art", "Sifra_Art", "Boja", "Golemina", "Prodazba", "Zaliha", "Naracka")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"640001|7|2|5"}, Bez)
+        Assert.Equal({"640001|CRVENA|M|3|2|1"}, So)
+        Assert.Contains("EXEC sp_Prodazba_Zaliha_ZaNaracka @KoiArt='S', @SoBoiGolemini='N', @Sifra_OE_Prod=64, @Sifra_OE_Zal=64, @Datum_Prod_Od='2024-01-01 00:00:00.000', @Datum_Prod_Do='2024-12-31 00:00:00.000'", Sql.Log())
+        Assert.Contains("EXEC sp_Prodazba_Zaliha_ZaNaracka @KoiArt='Z', @SoBoiGolemini='D', @Sifra_OE_Prod=64, @Sifra_OE_Zal=64", Sql.Log())
+    End Sub
 
     ' The range's bounds are article lookups (TugaSifra "KatArt"): a code that is no article (001999)
     ' is refused and keeps the focus, so the screen cannot be left (the hang of the earlier test);
