@@ -1,7 +1,7 @@
 -- Stand-in for SQL Server: procedure sp_ProdazbaPoPodelbi (IzvKomerc.VkrstProd, a-prodart_komint):
 -- the buyers of the articles. The items that went out (Stavr VlIzl I) from @Datum_Od to @Datum_Do
 -- summed per article grouping @PodelArt in rows (AR article, GR group, PG subgroup, BR brand, KT
--- supplier, ME month, KH category, DI division, D1..D7 the article's divisions) and buyer grouping
+-- supplier, ME month, KH and H1 category, DI division, D1..D7 the article's divisions) and buyer grouping
 -- @Podelba in columns (KO buyer, OE unit, ME month, TD document type, GR city, D1..D7 ... as in
 -- sp_ProdPoPodelbaNaKup), with the same values; @BrKoloni the number of columns. Filtered as
 -- sp_ProdPoPodelbaNaKup; @NeraspredArt N leaves out the rows of no article grouping.
@@ -56,9 +56,10 @@ SELECT Tip, Ime, SifraPodel, ImePodel, ROUND(SUM(Kolic), 4) AS Kolicina, ROUND(S
        COUNT(DISTINCT DokKluc) AS BrFakturi, COUNT(DISTINCT NULLIF(Kup, '')) AS Brojnost, ROUND(SUM(BrandKol), 4) AS BrandKolic,
        ROUND(SUM(Bruto), 4) AS BrutoTezina, ROUND(SUM(Neto), 4) AS NetoTezina, ROUND(SUM(Hekto), 4) AS Hektolitri,
        ROUND(SUM(Vred / Kurs), 2) AS Vr_NPS
-FROM (SELECT CASE @PodelArt WHEN 'AR' THEN ImeArt WHEN 'GR' THEN ImeGr WHEN 'PG' THEN ImePodg WHEN 'BR' THEN ImeBrand WHEN 'KT' THEN ImeDob ELSE Tip END AS Ime,
+FROM (SELECT CASE @PodelArt WHEN 'AR' THEN ImeArt WHEN 'GR' THEN ImeGr WHEN 'PG' THEN ImePodg WHEN 'BR' THEN ImeBrand WHEN 'KT' THEN ImeDob
+                  WHEN 'H1' THEN (SELECT Ime_KHier FROM KatHier WHERE Sifra_KHier = KHier) ELSE Tip END AS Ime,
              CASE @Podelba WHEN 'KO' THEN ImeKup WHEN 'OE' THEN ImeOrg WHEN 'TD' THEN ImeDok ELSE SifraPodel END AS ImePodel, y.*
-      FROM (SELECT CASE @PodelArt WHEN 'AR' THEN Art WHEN 'GR' THEN Gr WHEN 'PG' THEN Podg WHEN 'BR' THEN Brand WHEN 'KT' THEN Dob WHEN 'ME' THEN Mes WHEN 'KH' THEN KHier
+      FROM (SELECT CASE @PodelArt WHEN 'AR' THEN Art WHEN 'GR' THEN Gr WHEN 'PG' THEN Podg WHEN 'BR' THEN Brand WHEN 'KT' THEN Dob WHEN 'ME' THEN Mes WHEN 'KH' THEN KHier WHEN 'H1' THEN KHier
                        WHEN 'DI' THEN Div WHEN 'D1' THEN A1 WHEN 'D2' THEN A2 WHEN 'D3' THEN A3 WHEN 'D4' THEN A4 WHEN 'D5' THEN A5 WHEN 'D6' THEN A6
                        WHEN 'D7' THEN A7 END AS Tip,
                    CASE @Podelba WHEN 'KO' THEN Kup WHEN 'OE' THEN OE WHEN 'ME' THEN Mes WHEN 'TD' THEN Dok WHEN 'GR' THEN Grad WHEN 'RE' THEN Reg WHEN 'TK' THEN TipKup
@@ -67,5 +68,5 @@ FROM (SELECT CASE @PodelArt WHEN 'AR' THEN ImeArt WHEN 'GR' THEN ImeGr WHEN 'PG'
             FROM VkrsStavki x) y)
 WHERE COALESCE(@NeraspredArt, 'D') <> 'N' OR Tip <> ''
 GROUP BY Tip, SifraPodel;
-SELECT COUNT(DISTINCT SifraPodel) AS BrKoloni FROM VkrsRedovi;
 SELECT * FROM VkrsRedovi ORDER BY CASE WHEN @Podred = 'A' THEN Ime ELSE Tip END, SifraPodel;
+SELECT COUNT(DISTINCT SifraPodel) AS BrKoloni FROM VkrsRedovi;
