@@ -445,6 +445,8 @@ Friend Class Sesija
             If Upd.Success AndAlso Od.Count > 1 AndAlso Ist IsNot Nothing Then Izraz = "UPDATE " & Upd.Groups(1).Value & If(Ist.Groups(1).Success, " AS " & Ist.Groups(1).Value, "") & " " & Upd.Groups(2).Value & String.Join(",", Od.Where(Function(x) x.Trim() <> Ist.Value)) & Upd.Groups(4).Value
             ' T-SQL's temporary tables #t and ##t are SQLite names only in brackets: [##t].
             Izraz = Regex.Replace(Izraz, "'(?:[^']|'')*'|\[[^\]]*\]|(#{1,2}[A-Za-z_]\w*)", Function(m) If(m.Groups(1).Success, "[" & m.Value & "]", m.Value))
+            ' The table hint WITH(NOLOCK) means nothing to SQLite: dropped.
+            Izraz = Regex.Replace(Izraz, "\s+WITH\s*\(\s*NOLOCK\s*\)", " ", RegexOptions.IgnoreCase)
             Try
                 Dim Iminja As New List(Of String), Deklarirani As New List(Of String), Redovi As New List(Of Object())
                 Dim Zafateni As Integer

@@ -67,9 +67,36 @@ Public Class BcpTests
         End Try
         Assert.Contains("Prefrleni se sostojbi/ceni", Tekst)
         Assert.Contains("001" & vbTab & "Prehrana" & vbTab & vbTab, File.ReadAllLines(Papka & "grupi1.txt"))
-        Assert.Contains(File.ReadAllLines(Papka & "Katart1.txt"), Function(r) r.StartsWith("001001" & vbTab & "Brasno T-400 1kg" & vbTab))
-        Assert.Equal({"65" & vbTab & "001001" & vbTab & "65.000000" & vbTab & "40.000000"}, File.ReadAllLines(Papka & "Lanvenex1.txt"))
+        Assert.Contains("65001" & vbTab & "Caj kamilica 65" & vbTab & "5310000650010" & vbTab & "kg" & vbTab & "000001" & vbTab & "2" & vbTab & "M", File.ReadAllLines(Papka & "Katart1.txt"))
+        Assert.Equal({"65" & vbTab & "65001" & vbTab & "65.000000" & vbTab & "40.000000"}, File.ReadAllLines(Papka & "Lanvenex1.txt"))
         ' The site's wvoapt.bat is not in PatekaIzv: Shell's error is the program's last message.
         Assert.Equal({"File not found."}, Poraki.Select(Function(p) p.Trim()))
+    End Sub
+
+    <Fact>
+    Public Sub PrefrlanjetoVoObjektotGiPisuvaArtikliteSostojbataICeniteNaEdinicata()
+        ' The user's own unit is 65; the articles changed or received in the last 1000 days,
+        ' without the loyalty cards.
+        Dim Moja As String = WTrgP.Zemi.MojaOrgEd
+        Dim Tekst As String = ""
+        Try
+            VoEkran(Of WTrgP.ObrPrefMaticVoObj)("a-matkonobj",
+                Sub(o)
+                    Assert.Equal("65", SqlStandIn.Kontrola(o, "txtOrgEd1").Text)
+                    SqlStandIn.Kontrola(o, "txtBrDena").Text = "1000"
+                    CType(SqlStandIn.Kontrola(o, "chKart"), CheckBox).Checked = False
+                    CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                    Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                End Sub,
+                Sub() WTrgP.Zemi.MojaOrgEd = "65")
+        Finally
+            WTrgP.Zemi.MojaOrgEd = Moja
+        End Try
+        Assert.Contains("Prefrleni se razliki", Tekst)
+        Assert.Equal({"65001" & vbTab & "Caj kamilica 65"}, File.ReadAllLines(Papka & "KatArt1.txt").Select(Function(r) String.Join(vbTab, r.Split(vbTab(0)).Take(2))))
+        Assert.Equal({"65001" & vbTab & "40.000000" & vbTab & "65.000000"}, File.ReadAllLines(Papka & "LanveNex1.txt"))
+        Assert.Equal({"65001" & vbTab & "100.000000" & vbTab & "0.000000" & vbTab & "40.000000" & vbTab & "S"}, File.ReadAllLines(Papka & "PoslCeni.txt"))
+        Assert.Equal("", File.ReadAllText(Papka & "KartKor1.txt"))
+        Assert.Empty(Poraki)
     End Sub
 End Class
