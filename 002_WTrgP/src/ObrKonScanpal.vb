@@ -234,7 +234,7 @@ Partial Public Class ObrKonScanpal
                             ' with zero in, out and price, so they still reach the terminal.
                             .CommandText = "INSERT INTO ##TMPSOART (SIFRA_ART, VLEZ, IZLEZ, CENA, Dozvoleno) SELECT K.Sifra_Art, 0,0,0,A.Dozvoleno FROM KATART K " & _
                                             "LEFT OUTER JOIN OptZalPoOe A ON K.Sifra_Art=A.Sifra_Art AND A.Sifra_OE=@SifOE " & _
-                                            "WHERE K.Sifra_Art NOT IN (SELECT Sifra_Art FROM ##TmpLanveNex)"
+                                            "WHERE K.Sifra_Art NOT IN (SELECT Sifra_Art FROM ##TMPSOART)"
 
                             If TekParam.ProvOptDozv = "Z" Then
                                 .CommandText &= " AND (A.Dozvoleno Is Null Or A.Dozvoleno <> 'D') "

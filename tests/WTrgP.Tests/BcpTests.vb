@@ -99,4 +99,41 @@ Public Class BcpTests
         Assert.Equal("", File.ReadAllText(Papka & "KartKor1.txt"))
         Assert.Empty(Poraki)
     End Sub
+    <Fact>
+    Public Sub KonsolidacijataGiPisuvaZalihiteNaEdinicataZaSkenerot()
+        Dim Tekst As String = ""
+        ' The installation's c:\scanpal and c:\Scanpal: this Mono takes them as the folders
+        ' c:/scanpal and c:/Scanpal of the working folder (backslashes as folders, case kept).
+        Directory.CreateDirectory("c:/scanpal")
+        Directory.CreateDirectory("c:/Scanpal")
+        VoEkran(Of WTrgP.ObrKonScanpal)("a-konscanpal",
+            Sub(o)
+                SqlStandIn.Kontrola(o, "txtSifOE").Text = "65"
+                CType(SqlStandIn.Kontrola(o, "chSiteArt"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        Dim Redovi As String() = File.ReadAllLines("c:/Scanpal/Lanvenex_s.txt")
+        File.Delete("c:/Scanpal/Lanvenex_s.txt")
+        ' Unit 65's stock of 65001, then every other article with nothing (all articles checked).
+        Assert.Equal("65001" & vbTab & "100.000000" & vbTab & "35.000000" & vbTab & "40.000000" & vbTab, Redovi(0))
+        Assert.Contains("001001" & vbTab & "0.000000" & vbTab & "0.000000" & vbTab & "0.000000" & vbTab, Redovi)
+        Assert.Contains("Prefrleni se zalihi, ceni", Tekst)
+        ' The site's c:\scanpal\wprati.bat is not there: Shell's error is the program's message.
+        Assert.Equal({"File not found."}, Poraki.Select(Function(p) p.Trim()))
+    End Sub
+
+    <Fact>
+    Public Sub KonsolidacijataBezEdinicaNePravNista()
+        Dim Tekst As String = ""
+        VoEkran(Of WTrgP.ObrKonScanpal)("a-konscanpal",
+            Sub(o)
+                SqlStandIn.Kontrola(o, "txtSifOE").Text = ""
+                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        ' The screen's own message; nothing is exported and no batch file is started.
+        Assert.Equal("Nepostoi OE", Tekst)
+        Assert.Empty(Poraki)
+    End Sub
 End Class
