@@ -4,7 +4,8 @@ Imports Xunit
 
 ''' <summary>
 ''' The service work orders' consumption report (a-potr-servis, PodgPreglServis with KojIzv "TROS"):
-''' unit 68's order with its parts at their stored cost (seed/98zd-servtros.sql).
+''' unit 68's order with its parts at their stored cost; and the list of brand groups (a-drg_podel1)
+''' (seed/98zd-servtros.sql).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ServTrosTests
@@ -48,5 +49,24 @@ Public Class ServTrosTests
         Assert.Empty(Poraki)
         Assert.Equal({"1 000001 001002 3 45 135"}, Redovi.Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+(?= |$)", "")).ToArray())
         Assert.Contains("EXEC sp_Kartica_Art_RabNal_Servis_Tros @Sifra_Art=NULL, @KontrSer=NULL, @Sifra_Oe=68", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PregledNaZbirniBrendovi()
+        Dim Redovi As String() = Nothing
+        ' a-drg_podel1: the stored brand group 68 in the list of DrgPodel1.
+        Sql.VoEkran(Of WTrgP.PodgBezParam)(Poraki, SqlStandIn.Meni("a-drg_podel1"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As Form = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Any())
+                Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Redovi = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                    Select(Function(r) Convert.ToString(r.Cells("Sifra_oe").Value) & " " & Convert.ToString(r.Cells("Imeorg").Value)).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("68 Brendovi 68", Redovi)
+        Assert.Contains("EXEC sp_Matic_Pregled @Tabela='DrgPodel1'", Sql.Log())
     End Sub
 End Class

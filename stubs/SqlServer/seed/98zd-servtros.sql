@@ -13,3 +13,6 @@ FROM Dokr d WHERE d.Sifra_oe = 68 AND d.Sifra_dok = 50;
 INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 68, d.Datum_dok, 'T' FROM Dokr d JOIN RabNal r ON r.Sifra_oeRab = 68 AND r.Broj_RabN = 1
 WHERE d.Sifra_oe = 68 AND d.Sifra_dok = 50;
+
+-- A group of brands (a-drg_podel1, the list of DrgPodel1 through sp_Matic_Pregled and lkp_DrgPodel1).
+INSERT INTO DrgPodel1 (Sifra_Drg1, Ime_drg1) VALUES ('68', 'Brendovi 68');
