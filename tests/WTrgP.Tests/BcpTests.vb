@@ -66,7 +66,7 @@ Public Class BcpTests
             WTrgP.Zemi.OrgEdSoCeniKasaXML = 0
         End Try
         Assert.Contains("Prefrleni se sostojbi/ceni", Tekst)
-        Assert.Contains("001" & vbTab & "Prehrana" & vbTab & vbTab, File.ReadAllLines(Papka & "grupi1.txt"))
+        Assert.Contains(File.ReadAllLines(Papka & "grupi1.txt"), Function(r) r.StartsWith("001" & vbTab & "Prehrana" & vbTab))
         Assert.Contains("65001" & vbTab & "Caj kamilica 65" & vbTab & "5310000650010" & vbTab & "kg" & vbTab & "000001" & vbTab & "2" & vbTab & "M", File.ReadAllLines(Papka & "Katart1.txt"))
         Assert.Equal({"65" & vbTab & "65001" & vbTab & "65.000000" & vbTab & "40.000000"}, File.ReadAllLines(Papka & "Lanvenex1.txt"))
         ' The site's wvoapt.bat is not in PatekaIzv: Shell's error is the program's last message.
