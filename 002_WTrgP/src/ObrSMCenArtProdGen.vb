@@ -35,10 +35,10 @@ Partial Public Class ObrSMCenArtProdGen
     ''' </summary>
     Private bDenesNaServerot As Date
     ''' <summary>
-    ''' String fields start as Nothing until assigned, and calling an instance member on one
-    ''' before then throws NullReferenceException.
+    ''' Read once, when the form instance is built, as in ObrSMCenArtProdTab: "D" adds the
+    ''' group-change tab.
     ''' </summary>
-    Private SmProdGrupna As String
+    Private SmProdGrupna As String = TekParam.ZemiStr("SmProd_Grupna").Trim
     Private DenAkcNabPred As Integer
     Private DenAkcNabPo As Integer
     Private DenAkcNabPredDef As Integer

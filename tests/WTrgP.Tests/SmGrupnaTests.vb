@@ -1,0 +1,108 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' a-sm-cenartprod's group change of sales prices (Konfig SmProd_Grupna D), on the stand-in's rows
+''' of seed/98ze-smgrupna.sql (layout 69 holding articles 690001 and 690002 of unit 69).
+''' </summary>
+<Collection("WTrgP")>
+Public Class SmGrupnaTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Runs SQL text on the stand-in, as the operator.</summary>
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>Types into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r)))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ''' <summary>Brings a tab of the screen to the front.</summary>
+    Private Shared Sub Tab(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, "MojTabCel"), TabControl).SelectedTab = CType(SqlStandIn.Kontrola(Ekran, Ime), TabPage)
+    End Sub
+
+    ''' <summary>Opens a-sm-cenartprod with SmProd_Grupna D (read as the screen is built), then sets it back.</summary>
+    Private Sub SoGrupna(ByVal Akcija As Action(Of WTrgP.ObrSMCenArtProdGen))
+        Izvrsi("UPDATE Konfig SET SmProd_Grupna = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrSMCenArtProdGen)(Poraki, SqlStandIn.Meni("a-sm-cenartprod"), Akcija)
+        Finally
+            Izvrsi("UPDATE Konfig SET SmProd_Grupna = NULL")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GrupnaPromenaNaProdazniCeniSeZacuvuvaIOtvora()
+        Dim Predlog As String() = Nothing, Istorija1 As String() = Nothing, Istorija2 As String() = Nothing
+        ' Layout 69's articles at a 20% margin as regular prices for 2027; 690001's price of 70
+        ' (2024-2027, stored here: a seeded list would take the id that CenArtProdTests' new list
+        ' expects) is closed at the end of 2026.
+        Izvrsi("INSERT INTO SmCenArtProd (Sifra_Art, SmCenArtProd_Ime, CenaProd, Vazi_Od, Vazi_Do, TipRedAkc, SmCenArtProdAktiven, SmCenArtProdGrupenID, OpisCenArtProd, DatumNabC) " &
+               "VALUES ('690001', '', 70, '2024-01-01', '2027-12-31', 'R', 'D', 0, '', '2024-01-01')")
+        SoGrupna(Sub(o)
+                     Tab(o, "MojTabAnaliza")
+                     Vnesi(o, "txtSifra_LayOutX", "69")
+                     Klikni(o, "cmdPrik2X")
+                     SqlStandIn.Kontrola(o, "txtSetMarzaX").Text = "20"
+                     Klikni(o, "cmdSetMarzaX")
+                     Predlog = Redovi(o, "lstCenGrOrgX", "art", "teknabc", "cena", "marza", "cenar")
+                     CType(SqlStandIn.Kontrola(o, "optRedovenX"), RadioButton).Checked = True
+                     CType(SqlStandIn.Kontrola(o, "txtXVaziOd"), DateTimePicker).Value = New Date(2027, 1, 1)
+                     CType(SqlStandIn.Kontrola(o, "txtXVaziDo"), DateTimePicker).Value = New Date(2027, 12, 31)
+                     Klikni(o, "cmdObrabotka")
+                 End Sub)
+        Sql.VoEkran(Of WTrgP.ObrSMCenArtProdGen)(Poraki, SqlStandIn.Meni("a-sm-cenartprod"),
+            Sub(o)
+                Tab(o, "MojTabPoed")
+                Vnesi(o, "txtArt", "690001")
+                Istorija1 = Redovi(o, "lstCenDob", "CenaProd", "vaziod", "vazido", "redakc")
+                Vnesi(o, "txtArt", "690002")
+                Istorija2 = Redovi(o, "lstCenDob", "CenaProd", "vaziod", "vazido", "redakc")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"690001|50|70|20.00|66", "690002|20|25|20.00|27"}, Predlog)
+        Assert.Equal({"70.00|01/01/2024|12/31/2026|R", "66.00|01/01/2027|12/31/2027|R"}, Istorija1)
+        Assert.Equal({"27.00|01/01/2027|12/31/2027|R"}, Istorija2)
+        Assert.Contains("EXEC sp_SM_PodigniProd_Filter @Sifra_LayOut='69'", Sql.Log())
+        Assert.Contains("EXEC SP_SM_Zatvori_Vaznost_Cen @SMCenArtProdID=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GrupnaPromenaBezKriteriumDavaPoraka()
+        Dim Lista As String() = Nothing
+        ' Show with no article, layout or subgroup: the screen's own message, nothing loaded.
+        SoGrupna(Sub(o)
+                     Tab(o, "MojTabAnaliza")
+                     Klikni(o, "cmdPrik2X")
+                     Lista = Redovi(o, "lstCenGrOrgX", "art")
+                 End Sub)
+        Assert.Contains("Mora da se odbere kriterium", Assert.Single(Poraki))
+        Assert.Empty(Lista)
+    End Sub
+End Class
