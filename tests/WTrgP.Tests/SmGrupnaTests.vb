@@ -57,6 +57,28 @@ Public Class SmGrupnaTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Types the article into the price tab's field while the price list choice window that comes
+    ''' up is answered with a new regular price (after the timer's Tick, as in CenArtProdTests); then
+    ''' runs Akcija and empties the field, which would ask the choice again as the window closes.
+    ''' </summary>
+    Private Shared Sub SoArtikl(ByVal Ekran As Form, ByVal SifArt As String, ByVal Akcija As Action)
+        Using Odgovor As New Timer With {.Interval = 20}
+            AddHandler Odgovor.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.frmSelektCena)().ToList().ForEach(
+                Sub(f)
+                    If f.Tag Is Nothing Then
+                        f.Tag = "btnNovRedoven"
+                        f.BeginInvoke(New Action(Sub() Klikni(f, "btnNovRedoven")))
+                    End If
+                End Sub)
+            Application.DoEvents()
+            Odgovor.Start()
+            Vnesi(Ekran, "txtWArt", SifArt)
+            Akcija()
+        End Using
+        SqlStandIn.Kontrola(Ekran, "txtWArt").Text = ""
+    End Sub
+
     <Fact>
     Public Sub GrupnaPromenaNaProdazniCeniSeZacuvuvaIOtvora()
         Dim Predlog As String() = Nothing, Istorija1 As String() = Nothing, Istorija2 As String() = Nothing
@@ -104,5 +126,16 @@ Public Class SmGrupnaTests
                  End Sub)
         Assert.Contains("Mora da se odbere kriterium", Assert.Single(Poraki))
         Assert.Empty(Lista)
+    End Sub
+
+    <Fact>
+    Public Sub UsloviNaDobavuvacotNaArtiklotSeGledaatKajCenata()
+        Dim Uslovi As String() = Nothing
+        ' 690001, received from supplier 690001: that supplier's terms for its group 1.
+        Sql.VoEkran(Of WTrgP.ObrSMCenArtProdGen)(Poraki, SqlStandIn.Meni("a-sm-cenartprod"),
+            Sub(o) SoArtikl(o, "690001", Sub() Uslovi = Redovi(o, "lstCenDob_DDD", "vaziod", "vazido", "presm", "rabat1", "kaskadno", "rabat2", "rabat3", "redakc")))
+        Assert.Empty(Poraki)
+        Assert.Equal({"01/01/2024|12/31/2027|1|5|D|2|1|R"}, Uslovi)
+        Assert.Contains("EXEC SP_SM_DajAktUsl_Sta @Sifra_Art='690001'", Sql.Log())
     End Sub
 End Class
