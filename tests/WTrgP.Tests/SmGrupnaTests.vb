@@ -2,13 +2,15 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' a-sm-cenartprod's group change of sales prices (Konfig SmProd_Grupna D), on the stand-in's rows
-''' of seed/98ze-smgrupna.sql (layout 69 holding articles 690001 and 690002 of unit 69).
+''' a-sm-cenartprod's sales prices on the stand-in's rows of seed/98ze-smgrupna.sql (unit 69): the
+''' group change (Konfig SmProd_Grupna D) of layout 69's articles 690001 and 690002, the terms of
+''' 690003's supplier on the price tab, and the tabular screen (Konfig DM5 D) saving 690004's price.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class SmGrupnaTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
+    Private ReadOnly Kazani As New List(Of String)
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
@@ -58,25 +60,44 @@ Public Class SmGrupnaTests
     End Sub
 
     ''' <summary>
-    ''' Types the article into the price tab's field while the price list choice window that comes
-    ''' up is answered with a new regular price (after the timer's Tick, as in CenArtProdTests); then
-    ''' runs Akcija and empties the field, which would ask the choice again as the window closes.
+    ''' Starts the program, opens a-sm-cenartprod and runs Akcija on the screen of type T it opens in
+    ''' the main window. One timer answers every window that comes up meanwhile, so that none is
+    ''' taken by another timer first: the price list choice (frmSelektCena) by clicking Kopce on it
+    ''' (after the Tick, in which Mono runs no other Tick of it); the program's messages (MsgKopce)
+    ''' go to Kazani by their text, any other window to Poraki by its type and text; both closed.
     ''' </summary>
-    Private Shared Sub SoArtikl(ByVal Ekran As Form, ByVal SifArt As String, ByVal Akcija As Action)
-        Using Odgovor As New Timer With {.Interval = 20}
-            AddHandler Odgovor.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.frmSelektCena)().ToList().ForEach(
-                Sub(f)
-                    If f.Tag Is Nothing Then
-                        f.Tag = "btnNovRedoven"
-                        f.BeginInvoke(New Action(Sub() Klikni(f, "btnNovRedoven")))
-                    End If
-                End Sub)
-            Application.DoEvents()
-            Odgovor.Start()
-            Vnesi(Ekran, "txtWArt", SifArt)
-            Akcija()
-        End Using
-        SqlStandIn.Kontrola(Ekran, "txtWArt").Text = ""
+    Private Sub VoCeni(Of T As Form)(ByVal Kopce As String, ByVal Akcija As Action(Of T))
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Videni As New List(Of Form)
+                Using Tajmer As New Timer With {.Interval = 50}
+                    AddHandler Tajmer.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not x.IsMdiChild AndAlso x IsNot g AndAlso Not Videni.Contains(x)).ToList()
+                                Videni.Add(f)
+                                If TypeOf f Is WTrgP.frmSelektCena Then
+                                    f.BeginInvoke(New Action(Sub() Klikni(f, Kopce)))
+                                ElseIf TypeOf f Is WTrgP.MsgKopce Then
+                                    Kazani.Add(SqlStandIn.Kontrola(f, "lblPoraka").Text)
+                                    f.Close()
+                                Else
+                                    Poraki.Add(f.GetType().Name & SqlStandIn.TekstNaPoraka(f))
+                                    f.Close()
+                                End If
+                            Next
+                        End Sub
+                    Tajmer.Start()
+                    SqlStandIn.Meni("a-sm-cenartprod")()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Akcija(Ekran)
+                    ' An article left in its field is validated again as the window closes, which
+                    ' would ask the choice once more.
+                    SqlStandIn.Kontrola(Ekran, "txtWArt").Text = ""
+                    For Each f As Form In g.MdiChildren
+                        f.Dispose()
+                    Next
+                End Using
+            End Sub))
     End Sub
 
     <Fact>
@@ -131,11 +152,51 @@ Public Class SmGrupnaTests
     <Fact>
     Public Sub UsloviNaDobavuvacotNaArtiklotSeGledaatKajCenata()
         Dim Uslovi As String() = Nothing
-        ' 690001, received from supplier 690001: that supplier's terms for its group 1.
-        Sql.VoEkran(Of WTrgP.ObrSMCenArtProdGen)(Poraki, SqlStandIn.Meni("a-sm-cenartprod"),
-            Sub(o) SoArtikl(o, "690001", Sub() Uslovi = Redovi(o, "lstCenDob_DDD", "vaziod", "vazido", "presm", "rabat1", "kaskadno", "rabat2", "rabat3", "redakc")))
+        ' 690003, received from supplier 690001: that supplier's terms for its group 1.
+        VoCeni(Of WTrgP.ObrSMCenArtProdGen)("btnNovRedoven",
+            Sub(o)
+                Vnesi(o, "txtWArt", "690003")
+                Uslovi = Redovi(o, "lstCenDob_DDD", "vaziod", "vazido", "presm", "rabat1", "kaskadno", "rabat2", "rabat3", "redakc")
+            End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"01/01/2024|12/31/2027|1|5|D|2|1|R"}, Uslovi)
-        Assert.Contains("EXEC SP_SM_DajAktUsl_Sta @Sifra_Art='690001'", Sql.Log())
+        Assert.Contains("EXEC SP_SM_DajAktUsl_Sta @Sifra_Art='690003'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub TabelarnaProdaznaCenaSoDm5SeZacuvuvaIOtvora()
+        Dim Cena As String = "", Od As Date, Dob As Date
+        ' With Konfig DM5 D (read at the login) a-sm-cenartprod opens the tabular screen: a new
+        ' regular price of 690004 at 120 for 2027 is saved; reopening and choosing it shows it;
+        ' changing it to 0 gives the screen's own message, unsaved.
+        Izvrsi("UPDATE Konfig SET dm5 = 'D'")
+        Try
+            VoCeni(Of WTrgP.ObrSMCenArtProdTab)("btnNovRedoven",
+                Sub(o)
+                    Vnesi(o, "txtWArt", "690004")
+                    CType(SqlStandIn.Kontrola(o, "txtWVaziOd"), DateTimePicker).Value = New Date(2027, 1, 1)
+                    CType(SqlStandIn.Kontrola(o, "txtWVaziDo"), DateTimePicker).Value = New Date(2027, 12, 31)
+                    Vnesi(o, "txtWNovaCenaProd", "120")
+                    Klikni(o, "cmdObrabotka")
+                End Sub)
+            VoCeni(Of WTrgP.ObrSMCenArtProdTab)("btnOdberi",
+                Sub(o)
+                    Vnesi(o, "txtWArt", "690004")
+                    Cena = SqlStandIn.Kontrola(o, "txtWNovaCenaProd").Text
+                    Od = CType(SqlStandIn.Kontrola(o, "txtWVaziOd"), DateTimePicker).Value
+                    Dob = CType(SqlStandIn.Kontrola(o, "txtWVaziDo"), DateTimePicker).Value
+                    Vnesi(o, "txtWNovaCenaProd", "0")
+                    Klikni(o, "cmdObrabotka")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET dm5 = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"Art nema prod cena"}, Kazani)
+        Assert.Equal("120.00", Cena)
+        Assert.Equal(New Date(2027, 1, 1), Od.Date)
+        Assert.Equal(New Date(2027, 12, 31), Dob.Date)
+        Assert.Contains("EXEC sp_SM_ZacuvajSMCenArtProd @Sifra_Art='690004'", Sql.Log())
+        Assert.DoesNotContain("EXEC sp_SM_IzmeniSMCenArtProd", Sql.Log())
     End Sub
 End Class
