@@ -37,6 +37,8 @@ Module Glavna
         Dnevnik = New StreamWriter(args(1), True) With {.AutoFlush = True}
         SqliteFunction.RegisterFunction(GetType(GetDate))
         SqliteFunction.RegisterFunction(GetType(UserName))
+        SqliteFunction.RegisterFunction(GetType(Mesec))
+        SqliteFunction.RegisterFunction(GetType(Godina))
         KreirajBaza(PatekaBaza, Path.Combine(Papka, ImeBaza & ".sql"))
         For Each f As String In Directory.GetFiles(Path.Combine(Papka, "procs"), "*.sql")
             Proceduri(Path.GetFileNameWithoutExtension(f).ToLowerInvariant()) = f
@@ -105,5 +107,27 @@ Public Class UserName
 
     Public Overrides Function Invoke(ByVal args() As Object) As Object
         Return "dbo"
+    End Function
+End Class
+
+' T-SQL's MONTH(date) and YEAR(date) in SQL text the program sends (a-matkonobj's card balances):
+' the month and year of a stored date, NULL for NULL.
+<SqliteFunction(Name:="month", Arguments:=1, FuncType:=FunctionType.Scalar)>
+Public Class Mesec
+    Inherits SqliteFunction
+
+    Public Overrides Function Invoke(ByVal args() As Object) As Object
+        If args(0) Is Nothing OrElse IsDBNull(args(0)) Then Return DBNull.Value
+        Return Convert.ToDateTime(args(0), Globalization.CultureInfo.InvariantCulture).Month
+    End Function
+End Class
+
+<SqliteFunction(Name:="year", Arguments:=1, FuncType:=FunctionType.Scalar)>
+Public Class Godina
+    Inherits SqliteFunction
+
+    Public Overrides Function Invoke(ByVal args() As Object) As Object
+        If args(0) Is Nothing OrElse IsDBNull(args(0)) Then Return DBNull.Value
+        Return Convert.ToDateTime(args(0), Globalization.CultureInfo.InvariantCulture).Year
     End Function
 End Class

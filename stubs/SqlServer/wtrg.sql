@@ -465,16 +465,23 @@ CREATE TABLE KartKor (
     Aktiven NCHAR(1),
     Nov_Limit DECIMAL(18,2),
     Sifra_Kup NVARCHAR(10),
-    Sifra_TipKartKor NVARCHAR(10)
+    Sifra_TipKartKor NVARCHAR(10),
+    -- The loyalty-card export (a-matkonobj, ObrPrefMaticVoObj.PrefKartKor) reads these besides.
+    Poc_Popust DECIMAL(6,2),
+    ImeKor2 NVARCHAR(40),
+    MaticenBr2 NVARCHAR(15),
+    ImeKor3 NVARCHAR(40),
+    MaticenBr3 NVARCHAR(15),
+    RegBrLK NVARCHAR(10),
+    DodadenNa DATETIME
 );
 -- The holder's record (sp_PodigniMatic, BazaKartKor.Smesti): the stored columns, the others empty.
 CREATE VIEW Matic_KartKor AS SELECT k.*, Sifra_Kor AS Kluc, Sifra_OE AS Sifra_Oe_Podigni,
     (SELECT ImeKup FROM Komint m WHERE m.Sifra_Kup = k.Sifra_Kup) AS ImeKup,
     (SELECT Ime_TipKartKor FROM TipKartKor t WHERE t.Sifra_TipKartKor = k.Sifra_TipKartKor) AS ImeKartKor,
     Nov_Limit AS Novi_Limi, NULL AS BracenStatus, NULL AS Datum_Rag, NULL AS Email, NULL AS Ime,
-    NULL AS ImeKor2, NULL AS ImeKor3, NULL AS MaticenBr2, NULL AS MaticenBr3, NULL AS Poc_Popust,
     NULL AS PodTipKart, NULL AS Pol, NULL AS Prezime, NULL AS Profesija, NULL AS RegBrKor2,
-    NULL AS RegBrKor3, NULL AS RegBrLK, NULL AS Sredno_Ime, NULL AS TelMobil, NULL AS Tuzen,
+    NULL AS RegBrKor3, NULL AS Sredno_Ime, NULL AS TelMobil, NULL AS Tuzen,
     NULL AS ZabelKart, NULL AS adresa, NULL AS posta, NULL AS tel2, NULL AS telefon
 FROM KartKor k;
 
