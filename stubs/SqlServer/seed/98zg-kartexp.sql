@@ -19,3 +19,13 @@ VALUES (71, '71000001', 'Marija Kartova', 'Ohrid', 'Ilindenska 71', '6000', '046
 INSERT INTO KartProm (Sifra_Mark, Sifra_Oe, Sifra_Kor, Sifra_Nac, Datum_Ska, Broj_Ska, Dolzi, Pobaruva, FraUpl, Sifra_Kup)
 VALUES (1, 71, '71000001', 1, '2024-05-20', 7101, 400, 0, 'F', NULL),
     (1, 71, '71000001', 99, '2024-05-25', 7101, 0, 150, 'U', NULL);
+
+-- An order to a supplier in unit 71 (a-potv_narac with Konfig rnar_oe 71, type 50 of
+-- 50-prodazba.sql): order 1 of 3.6.2024 to supplier 71001, 20 kg of coffee 71001 at 20.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('71001', 'Dobavuvac 71', 'Ulica 71', 'Ohrid', '', '', 'D');
+INSERT INTO KatArt (Sifra_Art, imeart, sifra_tar, Edmera, sifra_podg, Nom, malcena, Aktiven, MKProiz)
+VALUES ('71001', 'Kafe 71 zrno', '002', 'kg', '000001', '', 30, 'D', 'M');
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Identif_Br, Sifra_Kup, Datum_nar, Dat_Ocek, Uces, Kasa, Rok, Stat_Nar, Toc200, DanDokCena, DanMagCena, CenaIznos, Kurs)
+VALUES (71, 50, 1, '', '71001', '2024-06-03', '2024-06-10', 0, 0, 0, 'N', 400, 'N', 'N', 'N', 1);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '71001', 20, 20, 20, 5, '002', 0, 'N', 'N', 'kg' FROM Naracki WHERE Sifra_oe = 71 AND Sifra_nar = 50 AND Broj_nar = 1;
