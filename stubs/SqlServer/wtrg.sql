@@ -94,6 +94,7 @@ CREATE TABLE Konfig (
     CijaDevFakt, CijaDevNarac, CijaFakt, CijaFakt_NizaOrgEd, CijaFakt_OrgEd, CijaFPonuda,
     CijaNarac, CijaNaracBezVredn, CijaNaracK, CijaNaracWMS, CijaPDVPrij, CijaPonuda, CijaSoobr,
     CijKontrList, CijKredit, CijProekt, CijRabNal, CijTranspNalog, cisto_meni_prom_fixc,
+    CrrCfr_TipDokList, CrrCfr_TipNarList, CrrCfr_TipPovrList,
     cmdPrikNarSamoNerealiz, company_code, D, DajRabat_PrevzDokOdPeriod, DajTezAmb, Dali_Paleta,
     dali_paleti, Dali_ProcAlkoh, Dali_SodrziEd, daliavic, daliavtkont, daliboivel, DaliCenDogIznos,
     dalidancenacenpooe, DaliDanokVoPecRabNalog, DaliDatumDoKonsolProm, dalideklart, dalidivizii,
