@@ -39,9 +39,9 @@ Partial Public Class ObrSMCenArtProdGen
     ''' group-change tab.
     ''' </summary>
     Private SmProdGrupna As String = TekParam.ZemiStr("SmProd_Grupna").Trim
-    Private DenAkcNabPred As Integer
-    Private DenAkcNabPo As Integer
-    Private DenAkcNabPredDef As Integer
+    Private DenAkcNabPred As Integer = TekParam.ZemiInt("denakc_nab_pred")
+    Private DenAkcNabPo As Integer = TekParam.ZemiInt("denakc_nab_po")
+    Private DenAkcNabPredDef As Integer = TekParam.ZemiInt("denakc_nab_pred_def")
     ''' <summary>
     ''' There is one TekOperac field for each control-group suffix (none, _W, _Y, _Z, _OTV), so
     ''' setting one group's value never changes another's.
