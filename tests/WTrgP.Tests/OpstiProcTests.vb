@@ -73,6 +73,18 @@ Public Class OpstiProcTests
         Return l.Items.Cast(Of Object)().Select(Function(x) l.GetItemText(x)).ToArray()
     End Function
 
+    ' A field or property the program keeps private (in the object's type or a base type).
+    Private Shared Function Del(ByVal Obj As Object, ByVal Ime As String) As Object
+        Dim Tip As Type = Obj.GetType()
+        Do
+            Dim p As PropertyInfo = Tip.GetProperty(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return p.GetValue(Obj, Nothing)
+            Dim f As FieldInfo = Tip.GetField(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            If f IsNot Nothing Then Return f.GetValue(Obj)
+            Tip = Tip.BaseType
+        Loop
+    End Function
+
     <Fact>
     Public Sub StavkataGoZemaDanokotNaArtiklot()
         Dim OdArtikl As String = "", Vnesen As String = ""
@@ -128,5 +140,28 @@ Public Class OpstiProcTests
             End Sub)
         Assert.Contains("EXEC sp_VratiIminja @Sifri='47', @ImeTabela='Orged'", Sql.Log())
         Assert.Contains("Izvestai PP", Zaglavie)
+    End Sub
+
+    <Fact>
+    Public Sub NarackataGoPokazuvaRezerviranotoVoGrupata()
+        Dim Rezervirano As String = ""
+        ' A buyer's order of unit 73 (type 55, of no sub-type: order group 3): 001001 shows the 7
+        ' that unit 73's open order of type 73, of group 3, keeps reserved (seed 98zi).
+        VoMaska(Of WTrgP.MaskNar)("a-nar_prod",
+            Sub(n)
+                For Each Pole As String() In {New String() {"txtSifra_oe", "73"}, New String() {"txtSifra_nar", "55"}, New String() {"txtBroj_nar", Nothing}, New String() {"txtSifra_kup", "000001"}}
+                    SqlStandIn.Kontrola(n, Pole(0)).Focus()
+                    If Pole(1) IsNot Nothing Then SqlStandIn.Kontrola(n, Pole(0)).Text = Pole(1)
+                Next
+                Dim Stavki As Object = Del(n, "MatStavki")
+                CType(Del(Stavki, "MojList"), WTrgP.NasLstEd).OdiNaRedicaKolona(1, "sifra_art")
+                Dim Art As Control = CType(Del(Stavki, "txtSifraArt"), Control)
+                Art.Text = "001001"
+                GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Art, New Object() {New KeyEventArgs(Keys.Enter)})
+                Application.DoEvents()
+                Rezervirano = CType(Del(Stavki, "lblTekRez"), Label).Text
+            End Sub)
+        Assert.Contains("EXEC SP_sonar @sifra_art='001001', @sifra_oe=73, @sifra_grnar=3", Sql.Log())
+        Assert.Equal("7", Rezervirano)
     End Sub
 End Class
