@@ -5,8 +5,9 @@ Imports Xunit
 ''' <summary>
 ''' What the common procedures the screens call on their way give a user: an item's tariff from its
 ''' article (sp_Pregl_Katart_Kratok, sp_PodigniTarifa), the account and supplier lists of the
-''' reports' filters (sp_ListBoxKta, sp_DajDobavuvaci) and the names of the chosen units in a
-''' report's header (sp_VratiIminja), opened from their menu codes against the SQL Server stand-in.
+''' reports' filters (sp_ListBoxKta, sp_DajDobavuvaci), the names of the chosen units in a
+''' report's header (sp_VratiIminja) and the stock an order group keeps reserved (SP_sonar), opened
+''' from their menu codes against the SQL Server stand-in.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class OpstiProcTests
@@ -109,7 +110,8 @@ Public Class OpstiProcTests
     Public Sub FilteriteGiNudatKontataIDobavuvacite()
         Dim Specif As String() = Nothing, Kup As String() = Nothing, Dob As String() = Nothing, Popis As String() = Nothing
         ' The clients' specification lists the clients' and suppliers' accounts, the compensation
-        ' analysis splits them into its two lists, the stock by stocktaking lists the articles' supplier.
+        ' analysis splits them into its two lists, the stock by stocktaking lists the articles'
+        ' supplier.
         VoMaska(Of WTrgP.PodgSpecKom)("a-specifkup", Sub(p) Specif = Lista(p, "lstKonta"))
         VoMaska(Of WTrgP.PodgZaKompenz)("a-anal_komp",
             Sub(p)
