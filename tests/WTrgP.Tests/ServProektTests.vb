@@ -1,0 +1,76 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The service work orders' consumption by article (a-potr-servis "po artikli",
+''' sp_Specif_RabNal_Servis_Tros) and the projects' review by article (a-preglproekti,
+''' sp_proekt_pregl_art), over unit 72's orders, project and documents (seed/98zh-servproekt.sql).
+''' </summary>
+<Collection("WTrgP")>
+Public Class ServProektTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>The rows of the last grid report shown, as the given columns joined by spaces (numbers without trailing zeros).</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).
+            Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+(?= |$)", "")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub PotrosokPoArtikli()
+        Dim Redovi As String() = Nothing
+        ' a-potr-servis "po artikli": in 2024 unit 72's orders 2 and 3 used 2 + 3 filters 72001 at 100 and 110
+        ' (530, 106 on average) and a belt 72002 at 30; order 1 of 2023 stays out.
+        Sql.VoEkran(Of WTrgP.PodgPreglServis)(Poraki, SqlStandIn.Meni("a-potr-servis"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "72")
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2024, 12, 31)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2024, 1, 1)
+                CType(SqlStandIn.Kontrola(p, "chSpecif"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = RedoviNaPregled("Sifra_Art", "ImeArt", "Izlez", "Cena", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"72001 Filter 72 5 106 530", "72002 Remen 72 1 30 30"}, Redovi)
+        Assert.Contains("EXEC sp_Specif_RabNal_Servis_Tros @Sifra_Art=NULL, @KontrSer=NULL, @Sifra_Oe=72", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ProektPoArtikli()
+        Dim Redovi As String() = Nothing
+        ' a-preglproekti by articles: project 007200's order 72/55/1 (2 filters at 500) and sale 72/10/1
+        ' (a filter at 520, 4 belts at 50), one row per item, by article.
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-preglproekti"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "72")
+                Vnesi(p, "txtProekt", "007200")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "optPoArtikli"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Redovi = RedoviNaPregled("Sifra_Art", "FraNar", "Sifra_Dok", "Broj_Dok", "Kolic", "Cena", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"72001 N 55 1 2 500 1000", "72001 F 10 1 1 520 520", "72002 F 10 1 4 50 200"}, Redovi)
+        Assert.Contains("EXEC sp_proekt_pregl_art @Sifra_OE='72', @Broj_Proekt=7200", Sql.Log())
+    End Sub
+
+End Class
