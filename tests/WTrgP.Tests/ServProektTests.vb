@@ -24,22 +24,31 @@ Public Class ServProektTests
         Ekran.SelectNextControl(Pole, True, True, True, True)
     End Sub
 
-    ''' <summary>The rows of the last grid report shown, as the given columns joined by spaces (numbers without trailing zeros).</summary>
-    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
-        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+    ''' <summary>The last grid report window shown.</summary>
+    Private Shared Function Pregled() As WTrgP.IzvPreglOpst
+        Return Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+    End Function
+
+    ''' <summary>The rows of a grid report window, as the given columns joined by spaces (numbers without trailing zeros).</summary>
+    Private Shared Function RedoviNaPregled(ByVal Izv As WTrgP.IzvPreglOpst, ByVal ParamArray Koloni As String()) As String()
         Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
-        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+        Return CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
             Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).Where(Function(r) Not r.StartsWith(" ")).
             Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+(?= |$)", "")).ToArray()
-        Izv.Close()
-        Return Redovi
     End Function
+
+    Private Shared Sub ZatvoriPregledi()
+        For Each f As Form In Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().ToList()
+            f.Close()
+        Next
+    End Sub
 
     <Fact>
     Public Sub PotrosokPoArtikli()
-        Dim Redovi As String() = Nothing
+        Dim Redovi As String() = Nothing, Karta As String() = Nothing
         ' a-potr-servis "po artikli": in 2024 unit 72's orders 2 and 3 used 2 + 3 filters 72001 at 100 and 110
-        ' (530, 106 on average) and a belt 72002 at 30; order 1 of 2023 stays out.
+        ' (530, 106 on average) and a belt 72002 at 30; order 1 of 2023 stays out. The filters' row picked
+        ' opens their consumption card over the same period.
         Sql.VoEkran(Of WTrgP.PodgPreglServis)(Poraki, SqlStandIn.Meni("a-potr-servis"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "72")
@@ -47,11 +56,17 @@ Public Class ServProektTests
                 CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2024, 1, 1)
                 CType(SqlStandIn.Kontrola(p, "chSpecif"), CheckBox).Checked = True
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
-                Redovi = RedoviNaPregled("Sifra_Art", "ImeArt", "Izlez", "Cena", "Iznos")
+                Dim Spec As WTrgP.IzvPreglOpst = Pregled()
+                Redovi = RedoviNaPregled(Spec, "Sifra_Art", "ImeArt", "Izlez", "Cena", "Iznos")
+                GetType(WTrgP.IzvPreglOpst).GetMethod("TojNestoIzbra", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Spec, {0, "Sifra_Art"})
+                If Pregled() IsNot Spec Then Karta = RedoviNaPregled(Pregled(), "Broj_RabN", "Sifra_Art", "Izlez", "Cena", "Iznos")
+                ZatvoriPregledi()
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"72001 Filter 72 5 106 530", "72002 Remen 72 1 30 30"}, Redovi)
+        Assert.Equal({"2 72001 2 100 200", "3 72001 3 110 330"}, Karta)
         Assert.Contains("EXEC sp_Specif_RabNal_Servis_Tros @Sifra_Art=NULL, @KontrSer=NULL, @Sifra_Oe=72", Sql.Log())
+        Assert.Contains("EXEC sp_Kartica_Art_RabNal_Servis_Tros @Sifra_Art='72001', @KontrSer=NULL, @Sifra_Oe=NULL", Sql.Log())
     End Sub
 
     <Fact>
@@ -66,11 +81,11 @@ Public Class ServProektTests
                 CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
                 CType(SqlStandIn.Kontrola(p, "optPoArtikli"), RadioButton).Checked = True
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
-                Redovi = RedoviNaPregled("Sifra_Art", "FraNar", "Sifra_Dok", "Broj_Dok", "Kolic", "Cena", "Iznos")
+                Redovi = RedoviNaPregled(Pregled(), "Sifra_Art", "FraNar", "Sifra_Dok", "Broj_Dok", "Kolic", "Cena", "Iznos")
+                ZatvoriPregledi()
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"72001 N 55 1 2 500 1000", "72001 F 10 1 1 520 520", "72002 F 10 1 4 50 200"}, Redovi)
         Assert.Contains("EXEC sp_proekt_pregl_art @Sifra_OE='72', @Broj_Proekt=7200", Sql.Log())
     End Sub
-
 End Class
