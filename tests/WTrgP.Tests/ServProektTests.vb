@@ -72,8 +72,8 @@ Public Class ServProektTests
     <Fact>
     Public Sub ProektPoArtikli()
         Dim Redovi As String() = Nothing
-        ' a-preglproekti by articles: project 007200's order 72/55/1 (2 filters at 500) and sale 72/10/1
-        ' (a filter at 520, 4 belts at 50), one row per item, by article.
+        ' a-preglproekti by articles: project 007200's receipts 72/20/1 (2 filters at 100, 4 belts at 30) and
+        ' 72/20/2 (a filter at 105), one row per item, by article.
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-preglproekti"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "72")
@@ -85,7 +85,7 @@ Public Class ServProektTests
                 ZatvoriPregledi()
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"72001 N 55 1 2 500 1000", "72001 F 10 1 1 520 520", "72002 F 10 1 4 50 200"}, Redovi)
+        Assert.Equal({"72001 F 20 1 2 100 200", "72001 F 20 2 1 105 105", "72002 F 20 1 4 30 120"}, Redovi)
         Assert.Contains("EXEC sp_proekt_pregl_art @Sifra_OE='72', @Broj_Proekt=7200", Sql.Log())
     End Sub
 End Class

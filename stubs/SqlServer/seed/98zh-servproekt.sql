@@ -25,16 +25,16 @@ INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 72, d.Datum_dok, 'T' FROM Dokr d JOIN RabNal r ON r.Sifra_oeRab = 72 AND r.Broj_RabN = d.Broj_dok
 WHERE d.Sifra_oe = 72 AND d.Sifra_dok = 50;
 
--- Project 007200 of client 720001: its order 72/55/1 of 10.2.2027 (two filters 72001 at 500) and its
--- sale 72/10/1 of 20.2.2027 (one filter at 520 and four belts 72002 at 50).
+-- Project 007200 of client 720001 with its two receipts (type 20, incoming, so the projects' agreed /
+-- realized lists, which count orders and outgoing documents of every project, stay as they are):
+-- 72/20/1 of 10.2.2027 (two filters 72001 at 100, four belts 72002 at 30) and 72/20/2 of 20.2.2027
+-- (one filter at 105).
 INSERT INTO Proekt (Broj_Proekt, ImeProekt, Sifra_Kup, Datum_Otv) VALUES ('007200', 'Proekt 72', '720001', '2027-02-01');
-INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Toc200, DanDokCena, DanMagCena, Kurs, Broj_Proekt)
-VALUES (72, 55, 1, '720001', '2027-02-10', 1000, 'N', 'N', 1, '007200');
-INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
-SELECT NarID, 1, '72001', 2, 500, 100, 18, '002', 0, 'N', 'N', 'kom' FROM Naracki WHERE Sifra_oe = 72 AND Sifra_nar = 55 AND Broj_nar = 1;
-INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc, Toc200, Broj_Proekt)
-VALUES (72, 10, 1, 'I', '1', 10, 0, '720001', '2027-02-20', 'N', 0, 720, '007200');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc, Toc200, Broj_Proekt) VALUES
+    (72, 20, 1, 'V', '2', 10, 0, '720001', '2027-02-10', 'N', 0, 320, '007200'),
+    (72, 20, 2, 'V', '2', 10, 0, '720001', '2027-02-20', 'N', 0, 105, '007200');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
-SELECT d.DokrID, 72, 10, 1, v.RBr, d.Datum_dok, v.Art, '720001', 'I', v.Kolic, v.Cena, v.Cena, v.Mag, v.Mag, 18, '002', 0, 'N'
-FROM Dokr d JOIN (SELECT 1 AS RBr, '72001' AS Art, 1 AS Kolic, 520 AS Cena, 100 AS Mag UNION ALL SELECT 2, '72002', 4, 50, 30) v
-WHERE d.Sifra_oe = 72 AND d.Sifra_dok = 10 AND d.Broj_dok = 1;
+SELECT d.DokrID, 72, 20, d.Broj_dok, v.RBr, d.Datum_dok, v.Art, '720001', 'V', v.Kolic, v.Cena, v.Cena, v.Cena, v.Cena, 0, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 1 AS Broj, 1 AS RBr, '72001' AS Art, 2 AS Kolic, 100 AS Cena UNION ALL SELECT 1, 2, '72002', 4, 30
+                  UNION ALL SELECT 2, 1, '72001', 1, 105) v ON v.Broj = d.Broj_dok
+WHERE d.Sifra_oe = 72 AND d.Sifra_dok = 20;
