@@ -2,8 +2,9 @@
 -- "po artikli", IzvProizvodstvo.ServisKartArt with wDaliPotrosok and wDaliSpecif): the consumption
 -- on service work orders summed per article: the orders' items (linked requisitions or cost
 -- document, as sp_Kartica_Art_RabNal_Servis_Tros) at their stored cost price (Stavr.MagCena), with
--- the same filters; Cena the average cost; @PrethIzlez / @PrethIznos the quantity and cost used on
--- orders opened before @DatumOtv_Od (@PrethVlez 0: parts only go out).
+-- the same filters and @Tip_Operacija (the orders' kind, sent only when one is chosen); Cena the
+-- average cost; @PrethIzlez / @PrethIznos the quantity and cost used on orders opened before
+-- @DatumOtv_Od (@PrethVlez 0: parts only go out).
 WITH d AS (
     SELECT r.Datum_Otv, s.Sifra_Art, a.ImeArt, a.EdMera, g.Sifra_Gr, a.Sifra_Podg, s.Kolic AS Izlez, s.Kolic * s.MagCena AS Iznos
     FROM RabNal r JOIN Stavr s ON s.DokrID IN (SELECT DokrID FROM DokRabNal WHERE RabNalID = r.RabNalID)
@@ -16,6 +17,7 @@ WITH d AS (
       AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg)
       AND (@PodGarancija = 'S' OR IFNULL(r.Garancija, 'N') = CASE WHEN @PodGarancija = 'D' THEN 'D' ELSE 'N' END)
       AND (@DatumOtv_Do IS NULL OR r.Datum_Otv < date(@DatumOtv_Do, '+1 day'))
+      AND (@Tip_Operacija IS NULL OR r.Tip_Operacija = @Tip_Operacija)
 )
 SELECT d.Sifra_Art, d.ImeArt, d.EdMera, d.Sifra_Gr, d.Sifra_Podg, SUM(d.Izlez) AS Izlez,
        CASE WHEN SUM(d.Izlez) = 0 THEN 0 ELSE ROUND(SUM(d.Iznos) / SUM(d.Izlez), 4) END AS Cena, SUM(d.Iznos) AS Iznos,
