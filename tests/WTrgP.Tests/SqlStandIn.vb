@@ -220,8 +220,9 @@ Public Class SqlStandIn
     Public Sub VoEkran(Of T As Form)(ByVal Poraki As List(Of String), ByVal Otvori As Action, ByVal Akcija As Action(Of T))
         Dim Glaven As Boolean = Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
+                ' The price lists' choice window (frmSelektCena) is left to the test's own answer.
                 Dim Videni As New List(Of Form)
-                Dim Nadvor = Function(Ekran As Boolean) Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsMdiChild AndAlso f IsNot g AndAlso Not Videni.Contains(f) AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst AndAlso TypeOf f Is T = Ekran).ToList()
+                Dim Nadvor = Function(Ekran As Boolean) Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsMdiChild AndAlso f IsNot g AndAlso Not Videni.Contains(f) AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst AndAlso Not TypeOf f Is WTrgP.frmSelektCena AndAlso TypeOf f Is T = Ekran).ToList()
                 Using ZaEkran As New System.Windows.Forms.Timer With {.Interval = 200}, ZaPoraki As New System.Windows.Forms.Timer With {.Interval = 200}
                     AddHandler ZaEkran.Tick, Sub() Nadvor(True).ForEach(Sub(f)
                                                                            Videni.Add(f)
