@@ -1,0 +1,55 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' What the production and finance procedures of the stand-in give on the screens' paths: the
+''' realised work per operation (a-rab-oper-real2) with the crop planned on a parcel and the
+''' quantity already done (seed/98c-planreal.sql, 98b-troskovi.sql).
+''' </summary>
+<Collection("WTrgP")>
+Public Class ProizFinProcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>What focus leaving a grid cell's editor raises (under Xvfb the moves between editors raise no Leave).</summary>
+    Private Shared Sub Napusti(ByVal Pole As Control)
+        GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, {EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub RealiziranaRabotaDavaKulturaNaParcelataIVekeIzvrseno()
+        Dim Izvrseno As String = Nothing, Kultura As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskRabPoOperReal)(Poraki, SqlStandIn.Meni("a-rab-oper-real2"),
+            Sub(m)
+                ' Document 1/91: its row (parcel 1, calves 81, ploughing) shows the 40 done so far.
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBrDok", "91")
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavReal"), WTrgP.NasLstEd)
+                l.OdiNaRedicaKolona(1, "kolicina")
+                Izvrseno = SqlStandIn.Kontrola(m, "lblSrabKolic").Text
+                ' A new document of 2026: leaving parcel 38 takes the crop planned on it that year (wheat,
+                ' 80 ha) into the row.
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBrDok", "97")
+                Vnesi(m, "txtDelovGod", "2026")
+                l.OdiNaRedicaKolona(1, "trosokmesto")
+                SqlStandIn.Kontrola(m, "txtTrosokMesto").Text = "38"
+                Napusti(SqlStandIn.Kontrola(m, "txtTrosokMesto"))
+                Kultura = SqlStandIn.Kontrola(m, "txtDivizii").Text & "|" & SqlStandIn.Kontrola(m, "txtIzvrsenaKolicina").Text
+            End Sub)
+        Assert.Equal("40", Izvrseno.Replace(".0000", ""))
+        Assert.Equal("38|80", Kultura.Replace(".0000", ""))
+        Assert.Contains("EXEC sp_DajKolicRabPoOperStav @Delov_God=2026, @Sifra_Div=81, @Sifra_TrosM=1, @Sif_Oper=1", Sql.Log())
+    End Sub
+End Class
