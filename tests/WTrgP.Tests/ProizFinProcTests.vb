@@ -27,6 +27,33 @@ Public Class ProizFinProcTests
         GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, {EventArgs.Empty})
     End Sub
 
+    ''' <summary>
+    ''' Opens a screen from the menu as VoEkran does, but answers the program's questions Yes (its
+    ''' KopceDA: reopening a stored document asks whether to go on changing it).
+    ''' </summary>
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild).ToList().ForEach(
+                        Sub(f)
+                            Dim Da As Button = TryCast(f.GetType().GetProperty("KopceDA", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)?.GetValue(f, Nothing), Button)
+                            Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub))
+    End Sub
+
     <Fact>
     Public Sub RealiziranaRabotaDavaKulturaNaParcelataIVekeIzvrseno()
         Dim Izvrseno As String = Nothing, Kultura As String = Nothing
@@ -51,5 +78,21 @@ Public Class ProizFinProcTests
         Assert.Equal("40", Izvrseno.Replace(".0000", ""))
         Assert.Equal("38|80", Kultura.Replace(".0000", ""))
         Assert.Contains("EXEC sp_DajKolicRabPoOperStav @Delov_God=2026, @Sifra_Div=81, @Sifra_TrosM=1, @Sif_Oper=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub DeviznaKalkulacijaSeOtvoraSoFinansiskiotDokument()
+        Dim Fin As String() = Nothing
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                ' Calculation 75/132/1 comes back with its supplier's invoice 75/802/1, stored with
+                ' the calculation's number and type (the program first asks to go on changing it).
+                Vnesi(e, "txtSifOE", "75")
+                Vnesi(e, "txtSifDok", "132")
+                Vnesi(e, "txtBrKalk", "1")
+                Fin = e.MojDevKalk.SiteFinDok.Where(Function(f) f.Sifra_Kup <> "").Select(Function(f) f.Sifra_OE & "/" & f.Sifra_Dok & "/" & f.Broj_dok & " " & f.Sifra_Kup & " " & f.Pobaruva.ToString("0")).ToArray()
+            End Sub)
+        Assert.Equal({"75/802/1 750001 6150"}, Fin)
+        Assert.Contains("EXEC sp_PodigniAnFinDokDevKalk @Sifra_oe=75, @Sifra_Dok='132', @Broj_Kalk=1", Sql.Log())
     End Sub
 End Class

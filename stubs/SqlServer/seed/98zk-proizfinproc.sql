@@ -1,0 +1,14 @@
+-- Stand-in seed of the production and finance procedures (helper h7, ProizFinProcTests), all in
+-- unit 75: currency calculation 75/132/1 of March 2027 (its material document not yet posted) with
+-- the supplier's invoice 75/802/1 stored with it (ANFINDOK Broj_Kalk 1, Sifra_DokDK 132), which
+-- sp_PodigniAnFinDokDevKalk gives back when a-devkalk reopens the calculation.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (75, 'Uvoz 75', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('750001', 'Dobavuvac 75', 'Ulica 75', 'Graz', '', '', 'D');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (75, 132, 1, 'V', '2', '2200', '2027-03-01', 'Uvoz 75', 'N', 6150, 0, 0);
+INSERT INTO DevKalk (Sifra_oe, Sifra_Dok, Broj_kalk, Datum_dok, ECD, Opis, KojaVal, Kurs, Broj_dok)
+VALUES (75, 132, 1, '2027-03-01', 'ECD-75', 'Uvoz 75', '978', 61.5, 1);
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva,
+    Dev_Pobaruva, Kurs, KojaVal, Datum_Dok, Rok, Opis, Broj_Kalk, Sifra_DokDK)
+VALUES (75, 802, 1, 'INV-75', 10, 0, '2027-03-01', '2200', '2', '750001', 0, 6150, 100, 61.5, '978', '2027-03-01', 0, 'Faktura za uvoz 75', 1, '132');
