@@ -180,8 +180,8 @@ Public Class MaskRabPoOperReal
 		' confirms. The question defaults to No.
 		If Konv.ObjVoStr(lstStavReal.Pole("operac", OdRed)).Trim <> "" AndAlso _
 			DajCena(lstStavReal.Pole("operac", OdRed), lstStavReal.Pole("podoperac", OdRed), _
-				lstStavReal.Pole("txtMas", OdRed), lstStavReal.Pole("txtPrikMas", OdRed), _
-				lstStavReal.Pole("txtRab", OdRed), lstStavReal.Pole("uslovi", OdRed)) = 0 AndAlso _
+				If(bMaskTip = AktMaskRabPoOperReal.Real, txtMasina.Text, lstStavReal.Pole("txtMas", OdRed)), If(bMaskTip = AktMaskRabPoOperReal.Real, txtPriklMasina.Text, lstStavReal.Pole("txtPrikMas", OdRed)), _
+				If(bMaskTip = AktMaskRabPoOperReal.Real, txtRabotnik.Text, lstStavReal.Pole("txtRab", OdRed)), lstStavReal.Pole("uslovi", OdRed)) = 0 AndAlso _
 			Not Msg.Norrelor("tek-red-nula-cena", DaNe.Ne) Then _
 			Return False
 		Return True
@@ -251,8 +251,8 @@ Public Class MaskRabPoOperReal
 					Stavki(indst).Sif_PodOper = Konv.ObjVoStr(lstStavReal.Pole("podoperac", staobr + 1))
 					' The price is looked up again on save, not kept from the row-leave check.
 					Stavki(indst).EdCena = DajCena(lstStavReal.Pole("operac", staobr + 1), lstStavReal.Pole("podoperac", staobr + 1), _
-																	lstStavReal.Pole("txtMas", staobr + 1), lstStavReal.Pole("txtPrikMas", staobr + 1), _
-																	lstStavReal.Pole("txtRab", staobr + 1), lstStavReal.Pole("uslovi", staobr + 1))
+																	Stavki(indst).Sifra_Mas, Stavki(indst).Sifra_Mas_Prikl, _
+																	Stavki(indst).Sifra_Rab, lstStavReal.Pole("uslovi", staobr + 1))
 				End If
 			Next
 			ReDim Preserve Stavki(indst)

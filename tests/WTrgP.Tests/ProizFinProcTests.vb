@@ -22,6 +22,15 @@ Public Class ProizFinProcTests
         Ekran.SelectNextControl(Pole, True, True, True, True)
     End Sub
 
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstStavReal"), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(Red + 1, Koloni(0))
+    End Sub
+
     ''' <summary>What focus leaving a grid cell's editor raises (under Xvfb the moves between editors raise no Leave).</summary>
     Private Shared Sub Napusti(ByVal Pole As Control)
         GetType(Control).GetMethod("OnLeave", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, {EventArgs.Empty})
@@ -94,5 +103,27 @@ Public Class ProizFinProcTests
             End Sub)
         Assert.Equal({"75/802/1 750001 6150"}, Fin)
         Assert.Contains("EXEC sp_PodigniAnFinDokDevKalk @Sifra_oe=75, @Sifra_Dok='132', @Broj_Kalk=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub RealiziranaRabotaSeCeniPoNormata()
+        Sql.VoEkran(Of WTrgP.MaskRabPoOperReal)(Poraki, SqlStandIn.Meni("a-rab-oper-real2"),
+            Sub(m)
+                ' Tractor 75M1 (kind 1) with its driver 751 (workplace 1) sowing (38/1) in conditions
+                ' 1 on parcel 38: the norm's 900 a hectare, so no question about a zero price.
+                Vnesi(m, "txtSifOE", "1")
+                Vnesi(m, "txtBrDok", "98")
+                Vnesi(m, "txtDelovGod", "2026")
+                Vnesi(m, "txtRabotnik", "751")
+                Vnesi(m, "txtMasina", "75M1")
+                CType(SqlStandIn.Kontrola(m, "lstStavReal"), WTrgP.NasLstEd).OdiNaRedicaKolona(1, "trosokmesto")
+                SqlStandIn.Kontrola(m, "txtTrosokMesto").Text = "38"
+                Napusti(SqlStandIn.Kontrola(m, "txtTrosokMesto"))
+                VnesiRed(m, 1, {"operac", "podoperac", "uslovi", "rabcasovi", "kolicina"}, {"txtOperac", "txtPodOperac", "txtUslovi", "txtRabCasovi", "txtIzvrsenaKolicina"}, {"38", "1", "1", "2", "50"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_DajCenaNormPresmTros @Sif_Oper=38, @Sif_PodOper=1, @Sifra_Mas='75M1', @Sifra_MasPrikl='', @Sifra_Rab=751, @Uslovi='1'", Sql.Log())
+        Assert.Matches("EXEC sp_ZacuvajRabPoOperStavReal @Sifra_OE=1, @Broj_Dok=98, .*@EdCena=900", Sql.Log())
     End Sub
 End Class

@@ -12,3 +12,7 @@ VALUES (75, 132, 1, '2027-03-01', 'ECD-75', 'Uvoz 75', '978', 61.5, 1);
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva,
     Dev_Pobaruva, Kurs, KojaVal, Datum_Dok, Rok, Opis, Broj_Kalk, Sifra_DokDK)
 VALUES (75, 802, 1, 'INV-75', 10, 0, '2027-03-01', '2200', '2', '750001', 0, 6150, 100, 61.5, '978', '2027-03-01', 0, 'Faktura za uvoz 75', 1, '132');
+-- A tractor (kind of machine 1) and its driver (workplace 1) of unit 75: realised sowing with them
+-- (a-rab-oper-real2) is priced by the cost norm of 98b-troskovi.sql (sp_DajCenaNormPresmTros).
+INSERT INTO Masini (Sifra_Mas, ImeMas, Linija, Sifra_Oe, Sifra_MasVid, Inv_Broj) VALUES ('75M1', 'Traktor 75', NULL, 75, 1, 'INV-751');
+INSERT INTO Rabotnik (Sifra_Rab, ImeRab, Sifra_Oe, RabMesto) VALUES (751, 'Traktorist 75', 75, '1');
