@@ -16,3 +16,7 @@ VALUES (75, 802, 1, 'INV-75', 10, 0, '2027-03-01', '2200', '2', '750001', 0, 615
 -- (a-rab-oper-real2) is priced by the cost norm of 98b-troskovi.sql (sp_DajCenaNormPresmTros).
 INSERT INTO Masini (Sifra_Mas, ImeMas, Linija, Sifra_Oe, Sifra_MasVid, Inv_Broj) VALUES ('75M1', 'Traktor 75', NULL, 75, 1, 'INV-751');
 INSERT INTO Rabotnik (Sifra_Rab, ImeRab, Sifra_Oe, RabMesto) VALUES (751, 'Traktorist 75', 75, '1');
+-- The log of the processing of a stock count (a-rpopis, ObrKnizPopis.ZapisiLog: sp_ZacuvajLogObrabPopis):
+-- which count of which unit, its date, who processed it, the stock date and the kind of price taken.
+CREATE TABLE LogObrabPopis (IDPopis INT, Sifra_OE INT, Datum_Popis DATETIME, Korisnik NVARCHAR(50), Datum_Zaliha DATETIME,
+    KojaCena NVARCHAR(1), Datum_Obrab DATETIME DEFAULT (datetime('now', 'localtime')));
