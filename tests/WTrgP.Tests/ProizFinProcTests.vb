@@ -126,4 +126,19 @@ Public Class ProizFinProcTests
         Assert.Contains("EXEC sp_DajCenaNormPresmTros @Sif_Oper=38, @Sif_PodOper=1, @Sifra_Mas='75M1', @Sifra_MasPrikl='', @Sifra_Rab=751, @Uslovi='1'", Sql.Log())
         Assert.Matches("EXEC sp_ZacuvajRabPoOperStavReal @Sifra_OE=1, @Broj_Dok=98, .*@EdCena=900", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ServisenNalogSoKniziraniDokumentiNeSeMenuva()
+        Dim Klient As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskRabNServis)(Poraki, SqlStandIn.Meni("a-servis_rn_priem"),
+            Sub(m)
+                ' Order 75/1's parts requisition 75-50/1 is posted: the program says so and drops it.
+                Vnesi(m, "txtSifOETros", "75")
+                Vnesi(m, "txtBrRabNal", "1")
+                Klient = SqlStandIn.Kontrola(m, "txtSifKup").Text
+            End Sub)
+        Assert.Equal("Dokumentite od rabotniot nalog se veke azurirani 75-50/1", Assert.Single(Poraki).Trim())
+        Assert.Equal("", Klient)
+        Assert.Contains("EXEC SP_Daj_List_AzDok_RabNal @RabNalId=", Sql.Log())
+    End Sub
 End Class

@@ -20,3 +20,14 @@ INSERT INTO Rabotnik (Sifra_Rab, ImeRab, Sifra_Oe, RabMesto) VALUES (751, 'Trakt
 -- which count of which unit, its date, who processed it, the stock date and the kind of price taken.
 CREATE TABLE LogObrabPopis (IDPopis INT, Sifra_OE INT, Datum_Popis DATETIME, Korisnik NVARCHAR(50), Datum_Zaliha DATETIME,
     KojaCena NVARCHAR(1), Datum_Obrab DATETIME DEFAULT (datetime('now', 'localtime')));
+-- Service work order 75/1 of February 2027 whose parts requisition 75/50/1 is already posted (journal
+-- 10/75): a-servis_rn_priem refuses to change it (SP_Daj_List_AzDok_RabNal names the document).
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
+    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Sifra_Kup, ImeKlient, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan)
+VALUES (75, 1, '2027-02-01 00:00:00', '2027-02-01 00:00:00', '2027-02-10 00:00:00', 'Servis 75', '', 75, '2027-02-10 00:00:00',
+    'N', 'N', 0, 0, '750001', 'Klient 75', 0, 0, 0, 0, 0);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (75, 50, 1, 'I', '1', 10, 75, '2027-02-02', 'Delovi za servis 75', 'N', 0, 0, 0);
+INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
+SELECT d.DokrID, r.RabNalID, 75, '2027-02-02', 'T' FROM Dokr d, RabNal r
+WHERE d.Sifra_oe = 75 AND d.Sifra_dok = 50 AND d.Broj_dok = 1 AND r.Sifra_oeRab = 75 AND r.Broj_RabN = 1;
