@@ -1,0 +1,202 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' a-sm-cenartprod's sales prices on the stand-in's rows of seed/98ze-smgrupna.sql (unit 69): the
+''' group change (Konfig SmProd_Grupna D) of layout 69's articles 690001 and 690002, the terms of
+''' 690003's supplier on the price tab, and the tabular screen (Konfig DM5 D) saving 690004's price.
+''' </summary>
+<Collection("WTrgP")>
+Public Class SmGrupnaTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+    Private ReadOnly Kazani As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Runs SQL text on the stand-in, as the operator.</summary>
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>Types into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The grid's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r)))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ''' <summary>Brings a tab of the screen to the front.</summary>
+    Private Shared Sub Tab(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, "MojTabCel"), TabControl).SelectedTab = CType(SqlStandIn.Kontrola(Ekran, Ime), TabPage)
+    End Sub
+
+    ''' <summary>Opens a-sm-cenartprod with SmProd_Grupna D (read as the screen is built), then sets it back.</summary>
+    Private Sub SoGrupna(ByVal Akcija As Action(Of WTrgP.ObrSMCenArtProdGen))
+        Izvrsi("UPDATE Konfig SET SmProd_Grupna = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrSMCenArtProdGen)(Poraki, SqlStandIn.Meni("a-sm-cenartprod"), Akcija)
+        Finally
+            Izvrsi("UPDATE Konfig SET SmProd_Grupna = NULL")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Starts the program, opens a-sm-cenartprod and runs Akcija on the screen of type T it opens in
+    ''' the main window. One timer answers every window that comes up meanwhile, so that none is
+    ''' taken by another timer first: the price list choice (frmSelektCena) by clicking Kopce on it
+    ''' (after the Tick, in which Mono runs no other Tick of it); the program's messages (MsgKopce)
+    ''' go to Kazani by their text, any other window to Poraki by its type and text; both closed.
+    ''' </summary>
+    Private Sub VoCeni(Of T As Form)(ByVal Kopce As String, ByVal Akcija As Action(Of T))
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Videni As New List(Of Form)
+                Using Tajmer As New Timer With {.Interval = 50}
+                    AddHandler Tajmer.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not x.IsMdiChild AndAlso x IsNot g AndAlso Not Videni.Contains(x)).ToList()
+                                Videni.Add(f)
+                                If TypeOf f Is WTrgP.frmSelektCena Then
+                                    f.BeginInvoke(New Action(Sub() Klikni(f, Kopce)))
+                                ElseIf TypeOf f Is WTrgP.MsgKopce Then
+                                    Kazani.Add(SqlStandIn.Kontrola(f, "lblPoraka").Text)
+                                    f.Close()
+                                Else
+                                    Poraki.Add(f.GetType().Name & SqlStandIn.TekstNaPoraka(f))
+                                    f.Close()
+                                End If
+                            Next
+                        End Sub
+                    Tajmer.Start()
+                    SqlStandIn.Meni("a-sm-cenartprod")()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Akcija(Ekran)
+                    ' An article left in its field is validated again as the window closes, which
+                    ' would ask the choice once more.
+                    SqlStandIn.Kontrola(Ekran, "txtWArt").Text = ""
+                    For Each f As Form In g.MdiChildren
+                        f.Dispose()
+                    Next
+                End Using
+            End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub GrupnaPromenaNaProdazniCeniSeZacuvuvaIOtvora()
+        Dim Predlog As String() = Nothing, Istorija1 As String() = Nothing, Istorija2 As String() = Nothing
+        ' Layout 69's articles at a 20% margin as regular prices for 2027; 690001's price of 70
+        ' (2024-2027, stored here: a seeded list would take the id that CenArtProdTests' new list
+        ' expects) is closed at the end of 2026.
+        Izvrsi("INSERT INTO SmCenArtProd (Sifra_Art, SmCenArtProd_Ime, CenaProd, Vazi_Od, Vazi_Do, TipRedAkc, SmCenArtProdAktiven, SmCenArtProdGrupenID, OpisCenArtProd, DatumNabC) " &
+               "VALUES ('690001', '', 70, '2024-01-01', '2027-12-31', 'R', 'D', 0, '', '2024-01-01')")
+        SoGrupna(Sub(o)
+                     Tab(o, "MojTabAnaliza")
+                     Vnesi(o, "txtSifra_LayOutX", "69")
+                     Klikni(o, "cmdPrik2X")
+                     SqlStandIn.Kontrola(o, "txtSetMarzaX").Text = "20"
+                     Klikni(o, "cmdSetMarzaX")
+                     Predlog = Redovi(o, "lstCenGrOrgX", "art", "teknabc", "cena", "marza", "cenar")
+                     CType(SqlStandIn.Kontrola(o, "optRedovenX"), RadioButton).Checked = True
+                     CType(SqlStandIn.Kontrola(o, "txtXVaziOd"), DateTimePicker).Value = New Date(2027, 1, 1)
+                     CType(SqlStandIn.Kontrola(o, "txtXVaziDo"), DateTimePicker).Value = New Date(2027, 12, 31)
+                     Klikni(o, "cmdObrabotka")
+                 End Sub)
+        Sql.VoEkran(Of WTrgP.ObrSMCenArtProdGen)(Poraki, SqlStandIn.Meni("a-sm-cenartprod"),
+            Sub(o)
+                Tab(o, "MojTabPoed")
+                Vnesi(o, "txtArt", "690001")
+                Istorija1 = Redovi(o, "lstCenDob", "CenaProd", "vaziod", "vazido", "redakc")
+                Vnesi(o, "txtArt", "690002")
+                Istorija2 = Redovi(o, "lstCenDob", "CenaProd", "vaziod", "vazido", "redakc")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"690001|50|70|20.00|66", "690002|20|25|20.00|27"}, Predlog)
+        Assert.Equal({"70.00|01/01/2024|12/31/2026|R", "66.00|01/01/2027|12/31/2027|R"}, Istorija1)
+        Assert.Equal({"27.00|01/01/2027|12/31/2027|R"}, Istorija2)
+        Assert.Contains("EXEC sp_SM_PodigniProd_Filter @Sifra_LayOut='69'", Sql.Log())
+        Assert.Contains("EXEC SP_SM_Zatvori_Vaznost_Cen @SMCenArtProdID=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GrupnaPromenaBezKriteriumDavaPoraka()
+        Dim Lista As String() = Nothing
+        ' Show with no article, layout or subgroup: the screen's own message, nothing loaded.
+        SoGrupna(Sub(o)
+                     Tab(o, "MojTabAnaliza")
+                     Klikni(o, "cmdPrik2X")
+                     Lista = Redovi(o, "lstCenGrOrgX", "art")
+                 End Sub)
+        Assert.Contains("Mora da se odbere kriterium", Assert.Single(Poraki))
+        Assert.Empty(Lista)
+    End Sub
+
+    <Fact>
+    Public Sub UsloviNaDobavuvacotNaArtiklotSeGledaatKajCenata()
+        Dim Uslovi As String() = Nothing
+        ' 690003, received from supplier 690001: that supplier's terms for its group 1.
+        VoCeni(Of WTrgP.ObrSMCenArtProdGen)("btnNovRedoven",
+            Sub(o)
+                Vnesi(o, "txtWArt", "690003")
+                Uslovi = Redovi(o, "lstCenDob_DDD", "vaziod", "vazido", "presm", "rabat1", "kaskadno", "rabat2", "rabat3", "redakc")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"01/01/2024|12/31/2027|1|5|D|2|1|R"}, Uslovi)
+        Assert.Contains("EXEC SP_SM_DajAktUsl_Sta @Sifra_Art='690003'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub TabelarnaProdaznaCenaSoDm5SeZacuvuvaIOtvora()
+        Dim Cena As String = "", Od As Date, Dob As Date
+        ' With Konfig DM5 D (read at the login) a-sm-cenartprod opens the tabular screen: a new
+        ' regular price of 690004 at 120 for 2027 is saved; reopening and choosing it shows it;
+        ' changing it to 0 gives the screen's own message, unsaved.
+        Izvrsi("UPDATE Konfig SET dm5 = 'D'")
+        Try
+            VoCeni(Of WTrgP.ObrSMCenArtProdTab)("btnNovRedoven",
+                Sub(o)
+                    Vnesi(o, "txtWArt", "690004")
+                    CType(SqlStandIn.Kontrola(o, "txtWVaziOd"), DateTimePicker).Value = New Date(2027, 1, 1)
+                    CType(SqlStandIn.Kontrola(o, "txtWVaziDo"), DateTimePicker).Value = New Date(2027, 12, 31)
+                    Vnesi(o, "txtWNovaCenaProd", "120")
+                    Klikni(o, "cmdObrabotka")
+                End Sub)
+            VoCeni(Of WTrgP.ObrSMCenArtProdTab)("btnOdberi",
+                Sub(o)
+                    Vnesi(o, "txtWArt", "690004")
+                    Cena = SqlStandIn.Kontrola(o, "txtWNovaCenaProd").Text
+                    Od = CType(SqlStandIn.Kontrola(o, "txtWVaziOd"), DateTimePicker).Value
+                    Dob = CType(SqlStandIn.Kontrola(o, "txtWVaziDo"), DateTimePicker).Value
+                    Vnesi(o, "txtWNovaCenaProd", "0")
+                    Klikni(o, "cmdObrabotka")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET dm5 = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"Art nema prod cena"}, Kazani)
+        Assert.Equal("120.00", Cena)
+        Assert.Equal(New Date(2027, 1, 1), Od.Date)
+        Assert.Equal(New Date(2027, 12, 31), Dob.Date)
+        Assert.Contains("EXEC sp_SM_ZacuvajSMCenArtProd @Sifra_Art='690004'", Sql.Log())
+        Assert.DoesNotContain("EXEC sp_SM_IzmeniSMCenArtProd", Sql.Log())
+    End Sub
+End Class
