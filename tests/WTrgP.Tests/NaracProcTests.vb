@@ -1,0 +1,58 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The checks a buyer's order (a-nar_prod) passes before it may be changed: an order an invoice
+''' was made from is refused (sp_DaliRealiziranaNar), and for one whose items the warehouse has
+''' already scanned the program asks first (sp_Proveri_Sken_Po_Naracka). Seed 98zj: unit 74.
+''' </summary>
+<Collection("WTrgP")>
+Public Class NaracProcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types into a field of the screen; the next field the test goes to takes it.</summary>
+    Private Shared Sub Napisi(ByVal Ekran As Form, ByVal Pole As String, ByVal Tekst As String)
+        Dim k As Control = SqlStandIn.Kontrola(Ekran, Pole)
+        k.Focus()
+        k.Text = Tekst
+    End Sub
+
+    ''' <summary>Opens the stored order 74/55/Broj on the screen by its number.</summary>
+    Private Shared Sub Otvori(ByVal n As Form, ByVal Broj As String)
+        Napisi(n, "txtSifra_oe", "74")
+        Napisi(n, "txtSifra_nar", "55")
+        Napisi(n, "txtBroj_nar", Broj)
+        SqlStandIn.Kontrola(n, "txtSifra_kup").Focus()
+    End Sub
+
+    <Fact>
+    Public Sub RealiziranaNarackaSeOdbivaASkeniranaPrasuva()
+        ' The program's messages and questions by their text; a question is left unanswered (no).
+        Dim Kazani As New List(Of String)
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim n As Form = CType(WTrgP.MeniAktSite.MeniAkt("a-nar_prod", "", "", "", Nothing, Nothing), Form)
+                Otvori(n, "1")
+                Kazani.Add("|")
+                Otvori(n, "2")
+                n.Dispose()
+            End Sub,
+            Sub(d)
+                If TypeOf d Is WTrgP.MsgKraj OrElse TypeOf d Is WTrgP.MsgOpst Then
+                    Kazani.Add(d.GetType().Name & ": " & CStr(CObj(d).Poraka))
+                ElseIf TypeOf d IsNot WTrgP.MeniKvadr Then
+                    Poraki.Add(d.GetType().Name & " " & SqlStandIn.TekstNaPoraka(d))
+                End If
+            End Sub)
+
+        ' Order 1 is refused with the program's message; order 2 asks first, and no stops the change.
+        Assert.Equal({"MsgOpst: Nar izm real ne", "|", "MsgKraj: Ima mag stavki nar"}, Kazani.ToArray())
+        Assert.Empty(Poraki)
+    End Sub
+
+End Class
