@@ -4,7 +4,8 @@ Imports Xunit
 ''' <summary>
 ''' The checks a buyer's order (a-nar_prod) passes before it may be changed: an order an invoice
 ''' was made from is refused (sp_DaliRealiziranaNar), and for one whose items the warehouse has
-''' already scanned the program asks first (sp_Proveri_Sken_Po_Naracka). Seed 98zj: unit 74.
+''' already scanned the program asks first (sp_Proveri_Sken_Po_Naracka); and a posted document
+''' (a-matdok) cannot be changed (SP_Knizen_Li_E_Dok). Seed 98zj: unit 74.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class NaracProcTests
@@ -28,6 +29,38 @@ Public Class NaracProcTests
         Napisi(n, "txtSifra_nar", "55")
         Napisi(n, "txtBroj_nar", Broj)
         SqlStandIn.Kontrola(n, "txtSifra_kup").Focus()
+    End Sub
+
+    <Fact>
+    Public Sub ProknizenDokumentNeSeMenuva()
+        ' a-matdok: invoice 74/10/1, posted to journal 10/1, reopened and confirmed again.
+        Dim Kazani As New List(Of String)
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim e As Form = CType(WTrgP.MeniAktSite.MeniAkt("a-matdok", "", "", "", Nothing, Nothing), Form)
+                For Each p As String() In {({"txtSifra_oe", "74"}), ({"txtSifra_dok", "10"}), ({"txtBroj_dok", "1"})}
+                    Dim Pole As Control = SqlStandIn.Kontrola(e, p(0))
+                    Pole.Focus()
+                    Pole.Text = p(1)
+                    e.SelectNextControl(Pole, True, True, True, True)
+                    Application.DoEvents()
+                Next
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                Application.DoEvents()
+                e.Dispose()
+            End Sub,
+            Sub(d)
+                If TypeOf d Is WTrgP.MsgKraj OrElse TypeOf d Is WTrgP.MsgOpst Then
+                    Kazani.Add(d.GetType().Name & ": " & CStr(CObj(d).Poraka))
+                    If TypeOf d Is WTrgP.MsgKraj Then CType(SqlStandIn.Kontrola(d, "KopceDA"), Button).PerformClick()
+                ElseIf TypeOf d IsNot WTrgP.MeniKvadr Then
+                    Poraki.Add(d.GetType().Name & " " & SqlStandIn.TekstNaPoraka(d))
+                End If
+            End Sub)
+        ' Asked whether to go on changing it (yes), the confirmation is refused and nothing is written.
+        Assert.Equal({"MsgKraj: Prodolzi izm", "MsgKraj: Prokn dok"}, Kazani.ToArray())
+        Assert.Empty(Poraki)
+        Assert.DoesNotContain("EXEC SP_IzmeniDokr @Sifra_oe=74", Sql.Log())
     End Sub
 
     <Fact>
