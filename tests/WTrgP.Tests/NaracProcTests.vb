@@ -32,6 +32,23 @@ Public Class NaracProcTests
     End Sub
 
     <Fact>
+    Public Sub CeniPoGrupaPokazuvaStapkataNaDanokot()
+        ' a-CenGrOrg: juice 002001 (tariff 001, 18%) shows its VAT rate (sp_DajPosnZaArt).
+        Dim Stapka As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskCenGrOrg)(Poraki, SqlStandIn.Meni("a-CenGrOrg"),
+            Sub(m)
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtSifArt")
+                Pole.Focus()
+                Pole.Text = "002001"
+                m.SelectNextControl(Pole, True, True, True, True)
+                Application.DoEvents()
+                Stapka = SqlStandIn.Kontrola(m, "lblPOsn").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("18.00", Stapka)
+    End Sub
+
+    <Fact>
     Public Sub ProknizenDokumentNeSeMenuva()
         ' a-matdok: invoice 74/10/1, posted to journal 10/1, reopened and confirmed again.
         Dim Kazani As New List(Of String)
