@@ -242,4 +242,23 @@ Public Class AvtRasprTests
         Assert.Equal("70600:100/0:701 70600:200/0:702", Delovi)
     End Sub
 
+    <Fact>
+    Public Sub IstaDivizijaDvapatiVoRaspredelbata()
+        Dim Pred As Integer = 0, Potoa As Integer = 0
+        Dim Povici = Function() Sql.Log().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=70,"))
+        SoRaspredelba(
+            Sub()
+                Pred = Povici()
+                ' The mistake: division 701 on two rows. The dialog says so and stays; left by Kraj,
+                ' the document is not saved.
+                NovaPriemnica(Sub(f)
+                                  Raspredeli(f, "701", "1", "701", "2")
+                                  Kopce(f, "cmdKraj")
+                              End Sub)
+                Potoa = Povici()
+            End Sub)
+        Assert.Contains(Poraki, Function(p) p.Contains("Ima2istist 1 i 2"))
+        Assert.Equal(Pred, Potoa)
+    End Sub
+
 End Class
