@@ -261,4 +261,28 @@ Public Class AvtRasprTests
         Assert.Equal(Pred, Potoa)
     End Sub
 
+    <Fact>
+    Public Sub PriemnicataSePecatiSoRaspredelbata()
+        Dim Broj As String = "", Izvestaj As String = "", Redovi As String = ""
+        SoRaspredelba(
+            Sub()
+                Broj = NovaPriemnica(Sub(f) Raspredeli(f, "701", "1", "702", "2"))
+                ' a-kalk prints it as a receipt (Priemnica).
+                VoProgram(Sub(g)
+                              Dim p As WTrgP.PodgFraKalk = Otvori(Of WTrgP.PodgFraKalk)(g, "a-kalk")
+                              VnesiVo(p, "txtOrgEd", "70") : VnesiVo(p, "txtSifraDok", "700") : VnesiVo(p, "txtBrDok", Broj)
+                              CType(SqlStandIn.Kontrola(p, "chPriemnica"), RadioButton).Checked = True
+                              Kopce(p, "cmdPrikazi")
+                              Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                              Izvestaj = CStr(Objekt(Izv, "sImeRep"))
+                              Dim Tabela As Data.DataTable = CType(Objekt(Izv, "dsTek"), Data.DataSet).Tables("sp_PodigniDokRaspr")
+                              Redovi = String.Join(" ", Tabela.Rows.Cast(Of Data.DataRow)().Select(Function(r) r("Sifra_Div") & " " & r("ImeDiv") & " " & CDec(r("Kolicina")).ToString("0")))
+                              Izv.Close()
+                          End Sub)
+            End Sub)
+        Assert.EndsWith("crPriemTrebZem", Izvestaj)
+        ' The distribution's subreport: each division with its quantity.
+        Assert.Equal("701 Nasad 701 1 702 Nasad 702 2", Redovi)
+    End Sub
+
 End Class
