@@ -5,7 +5,8 @@ Imports Xunit
 ''' The distribution branch of automatic accounting against the SQL Server stand-in (seed
 ''' 98zf-avtraspr.sql, unit 70): with Konfig zemjod D and TipDRaspr 700 a document of type 700 typed
 ''' in a-matdok takes its distribution rows in the program's dialog on saving, keeps them when
-''' reopened, and a-azurdok splits its postings on an account kept by division by those rows.
+''' reopened, a-azurdok splits its postings on an account kept by division by those rows, and a-kalk
+''' prints it as a receipt with the distribution's subreport.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class AvtRasprTests
