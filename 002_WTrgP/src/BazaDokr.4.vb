@@ -488,7 +488,7 @@ Partial Public Class BazaDokr
                 .Sifra_Div = Konv.ObjVoStr(sqlRead("Sifra_Div"))
                 .ImeDiv = Konv.ObjVoStr(sqlRead("ImeDiv"))
                 .Sifra_TrosM = Konv.ObjVoStr(sqlRead("Sifra_TrosM"))
-                .ImeTrosM = Konv.ObjVoStr(sqlRead("Sifra_Div"))
+                .ImeTrosM = Konv.ObjVoStr(sqlRead("ImeTrosM"))
                 .Kolicina = CDec(sqlRead("Kolicina"))
                 .BrMarkica = Konv.ObjVoStr(sqlRead("BrMarkica"))
                 bImaseDokRaspr = True
