@@ -81,6 +81,41 @@ Public Class KartKorTests
     End Sub
 
     <Fact>
+    Public Sub UplatataSeNaogaSpoedBrojot()
+        Dim Najdeno As String = Nothing
+        ' With a default unit for card payments (Konfig DefOrgKartProm), the number of the stored
+        ' payment 4203 alone brings its holder, name, date and amount.
+        Izvrsi("UPDATE Konfig SET DefOrgKartProm = '1'")
+        Try
+            Sql.VoEkran(Of WTrgP.MaskKartProm)(Poraki, SqlStandIn.Meni("a-kartupl"),
+                Sub(m)
+                    ' The list keeps the date as the machine shows it and reads it back day first
+                    ' (Konv.TxtVoDate): on a Macedonian machine, as the program expects.
+                    Dim Kultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                    Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("mk-MK")
+                    Vnesi(m, "txtBrojSka", "4203")
+                    Threading.Thread.CurrentThread.CurrentCulture = Kultura
+                    Najdeno = String.Join("|", SqlStandIn.Kontrola(m, "txtSifraKor").Text, SqlStandIn.Kontrola(m, "lblImeKor").Text,
+                                          CDate(CType(SqlStandIn.Kontrola(m, "txtDatumSka"), Object).Value).ToString("yyyy-MM-dd"), SqlStandIn.Kontrola(m, "txtIznos").Text)
+                    Pritisni(m, "cmdPonisti")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET DefOrgKartProm = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal("00004203|Elena Karticna|2026-12-08|200,00", Najdeno)
+        Assert.Contains("EXEC sp_PodigniKartProm_ZaUpl @Sifra_Mark='1', @Sifra_Oe='1', @Sifra_Nac='99', @FraUpl='U', @Broj_Ska='4203'", Sql.Log())
+    End Sub
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GrupnaUplataBezKomintent()
         Dim Poraka As String = Nothing
         Sql.VoEkran(Of WTrgP.ObrGrupnaUplKor)(Poraki, SqlStandIn.Meni("a-grpuplkor"),
