@@ -291,4 +291,30 @@ Public Class FinObrTests
         Assert.Equal("61661:300/0:61:61", Convert.ToString(Delovi))
     End Sub
 
+    <Fact>
+    Public Sub AvtKontiranjeSoMestoNaTrosokOdKonfiguracija()
+        Dim Delovi As Object = Nothing
+        AvtKontiranje("D") : AvtKontiranje("T", "divizspec")
+        Try
+            VoProgram(Sub(g)
+                          ' The a-konfazurtros rule: unit 61's receipts go to cost centre 61; receipt 20/7 names none.
+                          Procitaj("INSERT INTO KonfAzurTros (Sifra_Pat, Sifra_Oe, Sifra_Dok, Sifra_TrosM) VALUES (NULL, 61, 20, 61)")
+                          Try
+                              Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
+                              Vnesi(e, "txtOrgEd", "61") : Vnesi(e, "txtSifDok", "20") : Vnesi(e, "txtBrDokOd", "7")
+                              Datum(e, "txtDatOd", New Date(2024, 1, 1))
+                              Kopce(e, "cmdObrabotka")
+                          Finally
+                              Procitaj("DELETE FROM KonfAzurTros WHERE Sifra_Oe = 61")
+                          End Try
+                          Delovi = Procitaj("SELECT GROUP_CONCAT(d.Dolzi || ':' || d.Sifra_Div || ':' || d.Sifra_TrosM, ' ') FROM GstAnDiv d JOIN AvtVrski v ON v.GStID = d.GStID " &
+                                            "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 7)")
+                      End Sub)
+        Finally
+            AvtKontiranje("", "divizspec") : AvtKontiranje("N")
+        End Try
+        Assert.Contains("EXEC sp_NajdiKonfAzurTros @Sifra_Dok='20', @Sifra_OE='61'", Sql.Log())
+        Assert.Equal("200:61:61", Convert.ToString(Delovi))
+    End Sub
+
 End Class

@@ -100,3 +100,9 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto
 VALUES (61, 20, 6, 'V', '2', '000002', '2200', '2024-06-28', 'Priem bez divizija', 'N', 118, 18, 15);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
 SELECT DokrID, 61, '20', 6, 1, '2024-06-28', '61001', 'V', 1, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 6;
+-- Receipt 20/7 of division 61 with no cost centre of its own: the cost centre comes from the
+-- a-konfazurtros rule for unit 61's receipts (sp_NajdiKonfAzurTros).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok, Sifra_Div)
+VALUES (61, 20, 7, 'V', '2', '000002', '2200', '2024-06-29', 'Priem za mesto na trosok od konfiguracija', 'N', 236, 36, 15, 61);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 61, '20', 7, 1, '2024-06-29', '61001', 'V', 2, 100, 100, 100, 100, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 61 AND Sifra_dok = 20 AND Broj_dok = 7;
