@@ -28,14 +28,14 @@ Public Module Konv
         ' ====================================================================
 
         ' Opis:   Formatot za konverzija na broevite: tocka za decimalite,
-        '         bez oddeluvac na iljadi
+        '         zapirka za iljadite ("1,500.00" kako sto go pisuva programata)
 
         ' ====================================================================
 
         Dim wNumFormat As Globalization.NumberFormatInfo
         ' CurrentInfo is read-only, so the settings are changed on a clone.
         wNumFormat = CType(Globalization.NumberFormatInfo.CurrentInfo.Clone(), Globalization.NumberFormatInfo)
-        wNumFormat.NumberGroupSeparator = ""
+        wNumFormat.NumberGroupSeparator = ","
         wNumFormat.NumberDecimalSeparator = "."
         Return wNumFormat
     End Function
@@ -219,7 +219,7 @@ Public Module Konv
 #Region " Datumi "
 
     ''' <summary>
-    ''' Day-first forms the program writes, tried before the regional format: "dd.MM.yyyy" (also
+    ''' Day-first forms the program writes, tried after the regional formats: "dd.MM.yyyy" (also
     ''' with "/" or "-" and with a two-digit year), optionally followed by a time.
     ''' </summary>
     Private ReadOnly FormatiDatum() As String = { _
@@ -228,13 +228,16 @@ Public Module Konv
         "d-M-yyyy", "d-M-yy", "d-M-yyyy H:mm:ss", "d-M-yyyy H:mm", "d-M-yy H:mm:ss", "d-M-yy H:mm"}
 
     ''' <summary>
-    ''' Reads "25.03.2024", "25/03/2024 14:30:00" and other day-first forms, then anything the
-    ''' regional settings read. "" and unreadable text give DefDatum.
+    ''' Reads first what the regional settings write (ToShortDateString, ToString), then
+    ''' "25.03.2024", "25/03/2024 14:30:00" and other day-first forms, then anything the regional
+    ''' settings read. "" and unreadable text give DefDatum.
     ''' </summary>
     Public Function TxtVoDate(ByVal Txt As String) As Date
         Dim wDatum As Date
         If Txt = "" Then Return DefDatum
         Txt = Txt.Trim()
+        If Date.TryParseExact(Txt, Globalization.DateTimeFormatInfo.CurrentInfo.GetAllDateTimePatterns(), Globalization.CultureInfo.CurrentCulture, _
+                              Globalization.DateTimeStyles.None, wDatum) Then Return wDatum
         If Date.TryParseExact(Txt, FormatiDatum, Globalization.CultureInfo.InvariantCulture, _
                               Globalization.DateTimeStyles.None, wDatum) Then Return wDatum
         If Date.TryParse(Txt, wDatum) Then Return wDatum
