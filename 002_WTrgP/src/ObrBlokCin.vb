@@ -133,6 +133,8 @@ Public Class ObrBlok_1_Kom
     End Function
 
     Protected Overrides Sub DrugoLoad()
+        ' The box keeps its bottom edge above the buttons, so the options above it stay free.
+        TekstPoraki.Top += TekstPoraki.Height - 50
         TekstPoraki.Height = 50
         Me.ActiveControl = txtSifraKup
     End Sub
