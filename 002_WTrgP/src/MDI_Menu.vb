@@ -114,6 +114,16 @@ Public Class MeniMdiOpcija
         End Set
     End Property
 
+    ''' <summary>
+    ''' The copy (Mono's MDI window merges copies of the menu while a screen is maximised) is a
+    ''' MeniMdiOpcija too, with the same code, font and image.
+    ''' </summary>
+    Public Overloads Overrides Function CloneMenu() As MenuItem
+        Dim Kopija As New MeniMdiOpcija("", Nothing, bKodOpcija, Fontot, bImage)
+        Kopija.CloneMenu(Me)
+        Return Kopija
+    End Function
+
     Private bImage As Image
 
     Property Image() As Image
@@ -273,7 +283,8 @@ Public Class MeniMdi
     End Sub
 
     ''' <summary>
-    ''' The cast holds because only MeniMdiOpcija items are given this handler here.
+    ''' The cast holds because only MeniMdiOpcija items (and their copies, see CloneMenu) are given
+    ''' this handler here.
     ''' </summary>
     Private Shared Sub Meni_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim miSender As MeniMdiOpcija = CType(sender, MeniMdiOpcija)
