@@ -328,7 +328,9 @@ Friend Class Sesija
             Dim Site As New List(Of Parametar)(Params)
             For Each Ime2 As String In ImenaVo(Tekst)
                 If Not Site.Exists(Function(x) String.Equals(x.Ime, Ime2, StringComparison.OrdinalIgnoreCase)) Then
-                    Site.Add(New Parametar With {.Ime = Ime2, .Vrednost = If(String.Equals(Ime2, "@suser_sname", StringComparison.OrdinalIgnoreCase), CObj(Login), DBNull.Value)})
+                    ' @trancount is the connection's open transactions (@@TRANCOUNT).
+                    Site.Add(New Parametar With {.Ime = Ime2, .Vrednost = If(String.Equals(Ime2, "@suser_sname", StringComparison.OrdinalIgnoreCase), CObj(Login),
+                                                 If(String.Equals(Ime2, "@trancount", StringComparison.OrdinalIgnoreCase), CObj(If(Transakcija <> 0, 1, 0)), DBNull.Value))})
                 End If
             Next
             Uspeh = Izvrsi(Tekst, Site, o, DONEINPROC, Izlezni, Ime)
