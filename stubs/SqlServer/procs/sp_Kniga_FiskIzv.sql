@@ -9,7 +9,7 @@ SELECT date(d.Datum_dok) AS datum, d.Sifra_dok AS sifra_dok, COALESCE(t.ImeDok, 
 FROM Dokr d LEFT JOIN TipDok t ON t.Sifra_dok = d.Sifra_dok LEFT JOIN OrgEd o ON o.Sifra_OE = d.Sifra_oe
 WHERE (@Sifra_OE IS NULL OR d.Sifra_oe = CAST(@Sifra_OE AS INTEGER))
   AND (@Koi_OE IS NULL OR ',' || replace(@Koi_OE, ' ', '') || ',' LIKE '%,' || d.Sifra_oe || ',%')
-  AND (@Datum_Dok_Od IS NULL OR d.Datum_dok >= @Datum_Dok_Od) AND (@Datum_Dok_Do IS NULL OR d.Datum_dok <= @Datum_Dok_Do)
+  AND (@Datum_Dok_Od IS NULL OR datetime(d.Datum_dok) >= datetime(@Datum_Dok_Od)) AND (@Datum_Dok_Do IS NULL OR datetime(d.Datum_dok) <= datetime(@Datum_Dok_Do))
   AND (@Sifra_Dok IS NULL OR d.Sifra_dok = CAST(@Sifra_Dok AS INTEGER)) AND (@Sifra_Nal IS NULL OR d.Sifra_nal = CAST(@Sifra_Nal AS INTEGER))
 GROUP BY date(d.Datum_dok), d.Sifra_dok, t.ImeDok, o.ImeOrg, o.OrgGrad
 ORDER BY date(d.Datum_dok), d.Sifra_dok;
