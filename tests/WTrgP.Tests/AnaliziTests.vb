@@ -243,8 +243,8 @@ Public Class AnaliziTests
         Dim Redici As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgAktivnosti)(Poraki, SqlStandIn.Meni("a-aktivnosti"),
             Sub(p)
-                ' The screen sends its dates as text that Konv.ObjVoDate reads day first, so the
-                ' start is a day after the 12th (the tests' culture writes the month first).
+                ' The screen sends its dates as text in the machine's format, which Konv.ObjVoDate
+                ' reads back as written.
                 SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
                 CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 15)
                 CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 31)
@@ -390,7 +390,7 @@ Public Class AnaliziTests
         Dim Redici As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgAnalRabNal)(Poraki, SqlStandIn.Meni("a-anal_rabnal"),
             Sub(p)
-                ' The dates go as text that Konv.ObjVoDate reads day first: the start is after the 12th.
+                ' The dates go as text in the machine's format, which Konv.ObjVoDate reads back.
                 SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
                 CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
                 CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 15)

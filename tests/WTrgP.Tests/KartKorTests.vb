@@ -89,8 +89,8 @@ Public Class KartKorTests
         Try
             Sql.VoEkran(Of WTrgP.MaskKartProm)(Poraki, SqlStandIn.Meni("a-kartupl"),
                 Sub(m)
-                    ' The list keeps the date as the machine shows it and reads it back day first
-                    ' (Konv.TxtVoDate): on a Macedonian machine, as the program expects.
+                    ' The list keeps the date as the machine shows it and reads it back
+                    ' (Konv.TxtVoDate): here on a Macedonian machine.
                     Dim Kultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
                     Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("mk-MK")
                     Vnesi(m, "txtBrojSka", "4203")

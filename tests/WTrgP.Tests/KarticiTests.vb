@@ -270,8 +270,8 @@ Public Class KarticiTests
         Dim Polinja As String() = {"txtExtBrDok", "txtDatDok", "txtRok", "txtDatUpl", "txtIznos"}
         Sql.VoEkran(Of WTrgP.MaskKLista)(Poraki, SqlStandIn.Meni("a-klistad"),
             Sub(m)
-                ' The grid keeps its dates as the machine shows them and reads them back day first
-                ' (Konv.TxtVoDate): on a Macedonian machine, as the program expects.
+                ' The grid keeps its dates as the machine shows them and reads them back
+                ' (Konv.TxtVoDate): here on a Macedonian machine.
                 Dim Kultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
                 Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("mk-MK")
                 SqlStandIn.Kontrola(m, "txtBrDok").Focus()
