@@ -64,15 +64,15 @@ CREATE TABLE DevKons (
 CREATE TABLE DevStavKons (
     Sifra_Oe INT, Sifra_Dok INT, Broj_Kons INT, VlIzl NVARCHAR(1), Datum_Mag DATETIME, Rbr INT, Sifra_Art NVARCHAR(20), Kolic DECIMAL(18,4),
     DevCena DECIMAL(18,4), CenaIznos NVARCHAR(1), PTar NVARCHAR(3), POsn DECIMAL(9,4), DenCena DECIMAL(18,4), Sifra_Dok_Vlez INT,
-    Broj_Kons_Vlez INT, Koleti DECIMAL(18,4), Bruto DECIMAL(18,4), Neto DECIMAL(18,4)
+    Broj_Kons_Vlez INT, Koleti DECIMAL(18,4), Bruto DECIMAL(18,4), Neto DECIMAL(18,4), Cena_Pak DECIMAL(18,4), Uces DECIMAL(9,4), KontrSer NVARCHAR(30)
 );
 INSERT INTO DevKons (Sifra_OE, Sifra_Dok, Broj_Kons, Storno, Identif_Br, Datum_dok, ECD, Opis, KojaVal, Kurs, Sifra_kup, Rok_Dosp, DevIznos,
                      Datum_Mag, VlIzl, Koleti, Bruto, Neto, TekstPosle, TekstPred, IspZemja)
 VALUES (49, 48, 1, 'N', 'K-49', '2024-06-12 00:00:00', 'ECD-49', 'Konsignacija', '978', 61.5, '000001', 15, 22,
         '2024-06-12 00:00:00', 'I', '2', '27', '25', '', '', 'MK');
 INSERT INTO DevStavKons VALUES
-    (49, 48, 1, 'I', '2024-06-12 00:00:00', 1, '001001', 20, 0.8, 'C', '002', 5, 49.2, NULL, NULL, 1, 21, 20),
-    (49, 48, 1, 'I', '2024-06-12 00:00:00', 2, '002001', 5, 1.2, 'C', '001', 18, 73.8, NULL, NULL, 1, 6, 5);
+    (49, 48, 1, 'I', '2024-06-12 00:00:00', 1, '001001', 20, 0.8, 'C', '002', 5, 49.2, NULL, NULL, 1, 21, 20, 0, 0, NULL),
+    (49, 48, 1, 'I', '2024-06-12 00:00:00', 2, '002001', 5, 1.2, 'C', '001', 18, 73.8, NULL, NULL, 1, 6, 5, 0, 0, NULL);
 
 -- a-pec_klist (the control list of a receipt, sp_KontrolenList_Priem over the warehouse items):
 -- receipt 49/20/1 of 20.6.2024 from supplier 000002, 30 kg of flour in 3 packages and 12 l of
