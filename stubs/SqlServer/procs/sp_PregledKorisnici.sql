@@ -2,7 +2,8 @@
 -- loyalty card holders of the units (@Sifra_OE; @KoiOE a list such as '1,2'), of the buyer, card
 -- type, activity and code range given, each with the value of the register's sales to the card
 -- (document items VlIzl I of documents with Dokr.Sifra_Kor) from @Dat_Promet_Od to
--- @Dat_Promet_Do: @KorSoPromet D only those with sales, N only those without, otherwise all;
+-- @Dat_Promet_Do: @KorSoPromet P ("with sales", as the screens send it) only those with sales, N
+-- only those without, otherwise all;
 -- @Promet_Od / @Promet_Do bound that value; in the order @Podred (A name, otherwise code). Called
 -- without @Podred (PodgEMail, a-mail_jalvarex) it gives the holders' codes, names and e-mail.
 WITH Kor AS (
@@ -24,7 +25,7 @@ Red AS (SELECT c.Sifra_OE, c.Sifra_Kor, c.ImeKor, c.SMesto, c.LK, c.Aktiven, c.S
 FROM Kor c
 LEFT JOIN Komint m ON m.Sifra_Kup = c.Sifra_Kup
 LEFT JOIN TipKartKor t ON t.Sifra_TipKartKor = c.Sifra_TipKartKor
-WHERE (COALESCE(@KorSoPromet, 'S') NOT IN ('D', 'N') OR (c.Promet <> 0) = (@KorSoPromet = 'D'))
+WHERE (COALESCE(@KorSoPromet, 'S') NOT IN ('P', 'N') OR (c.Promet <> 0) = (@KorSoPromet = 'P'))
   AND (@Promet_Od IS NULL OR c.Promet >= @Promet_Od) AND (@Promet_Do IS NULL OR c.Promet <= @Promet_Do)),
 RedS_ AS (SELECT * FROM Red), RedA_ AS (SELECT * FROM Red), RedK_ AS (SELECT * FROM Red),
 Red_ AS (SELECT r.Sifra_OE, r.Sifra_Kor, r.ImeKor, k.EMail FROM Red r JOIN KartKor k ON k.Sifra_OE = r.Sifra_OE AND k.Sifra_Kor = r.Sifra_Kor)

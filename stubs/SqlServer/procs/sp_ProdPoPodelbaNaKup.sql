@@ -9,8 +9,11 @@
 -- buyers, buyer types, supplier (@Kto), group, subgroup, brand; @NeraspredKom N leaves out the
 -- items of no buyer; the buyer's divisions @Pod1..@Pod7 (Komint.Kdrugo1..7; @KFPod1..7 D: all but
 -- that division, a buyer of none included), the article's @APod1..@APod7 (KatArt.Drugo1..7) and
--- division @Sifra_Div, each compared as integers. The other filters the screen sends are taken and
--- not applied.
+-- division @Sifra_Div, each compared as integers; the buyer's cities (@Koi_Gradovi), regions
+-- (@Koi_Regioni), client type (@Sifra_Tip) and kind of point of sale (@Sifra_VPJ), the documents'
+-- sales reps (@KoiPat; lists such as '1, 2' or '''1'', ''2'''), the article's location (@Lokacija) and
+-- with @PocnuvaSo D the subgroups starting with the first @KolkuMesta characters of @Sifra_Podg. The
+-- other filters the screen sends are taken and not applied.
 DROP TABLE IF EXISTS temp.VkrsStavki;
 CREATE TEMP TABLE VkrsStavki AS
 SELECT s.Sifra_OE AS OE, COALESCE(o.ImeOrg, '') AS ImeOrg, s.Sifra_Dok AS Dok, COALESCE(t.ImeDok, '') AS ImeDok,
@@ -53,7 +56,16 @@ WHERE s.VlIzl = 'I'
   AND (@Sifra_Kup_Od IS NULL OR m.Sifra_Kup >= @Sifra_Kup_Od) AND (@Sifra_Kup_Do IS NULL OR m.Sifra_Kup <= @Sifra_Kup_Do)
   AND (@TipKup IS NULL OR instr(',' || replace(replace(@TipKup, '''', ''), ' ', '') || ',', ',' || m.TipKup || ',') > 0)
   AND (@Kto IS NULL OR k.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr)
-  AND (@Sifra_Podg IS NULL OR k.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Brand IS NULL OR k.Sifra_drg = @Sifra_Brand)
+  AND (@Sifra_Podg IS NULL OR (COALESCE(@PocnuvaSo, 'N') <> 'D' AND k.Sifra_Podg = @Sifra_Podg)
+       OR (COALESCE(@PocnuvaSo, 'N') = 'D' AND substr(k.Sifra_Podg, 1, COALESCE(CAST(@KolkuMesta AS INT), length(@Sifra_Podg)))
+                                             = substr(@Sifra_Podg, 1, COALESCE(CAST(@KolkuMesta AS INT), length(@Sifra_Podg)))))
+  AND (@Sifra_Brand IS NULL OR k.Sifra_drg = @Sifra_Brand)
+  AND (@Koi_Gradovi IS NULL OR instr(',' || replace(replace(@Koi_Gradovi, '''', ''), ' ', '') || ',', ',' || m.Sifra_Grad || ',') > 0)
+  AND (@Koi_Regioni IS NULL OR instr(',' || replace(replace(@Koi_Regioni, '''', ''), ' ', '') || ',', ',' || m.Sifra_reg || ',') > 0)
+  AND (@KoiPat IS NULL OR instr(',' || replace(replace(@KoiPat, '''', ''), ' ', '') || ',', ',' || CAST(d.Sifra_Pat AS INT) || ',') > 0)
+  AND (@Sifra_Tip IS NULL OR CAST(m.Sifra_Tip AS INT) = CAST(@Sifra_Tip AS INT))
+  AND (@Sifra_VPJ IS NULL OR CAST(m.Sifra_VPJ AS INT) = CAST(@Sifra_VPJ AS INT))
+  AND (@Lokacija IS NULL OR k.lokacija = @Lokacija)
   AND (COALESCE(@NeraspredKom, 'D') <> 'N' OR m.Sifra_Kup IS NOT NULL)
   AND (@Pod1 IS NULL OR COALESCE(CAST(m.Kdrugo1 AS INT) = CAST(@Pod1 AS INT), 0) = (COALESCE(@KFPod1, '') <> 'D'))
   AND (@Pod2 IS NULL OR COALESCE(CAST(m.Kdrugo2 AS INT) = CAST(@Pod2 AS INT), 0) = (COALESCE(@KFPod2, '') <> 'D'))

@@ -2,7 +2,9 @@
 -- @Sifra_Za 1, and suppliers a-dob, 2): each client's documents (view KomintDok) not yet paid in
 -- full, with what is paid, what is open and the days past due, by document type, document, due
 -- and posting date, client code and name range, unit, accounts (@KoiKta) and external number; by
--- client, then by due date (@Podred ending in V) or document date.
+-- client, then by due date (@Podred ending in V) or document date. A material document's account is
+-- its own (Dokr.Kto), else its type's (TipDok.KoeKto, the first code given); one with neither is
+-- kept under every account.
 SELECT Sifra_Kup AS sifra_kup, ImeKup AS imekup, Sifra_OE AS sifra_oe, Sifra_Dok AS sifra_dok, ImeDok AS imedok,
        Broj_Dok AS broj_dok, BrojDok AS brojdok, Datum_Dok AS datum_dok, Datum_Dosp AS datum_dosp, Kto AS kto,
        Dolzi AS dolzi, Pobaruva AS pobaruva, Plateno_Dolzi + Plateno_Pobar AS plateno,
@@ -17,7 +19,10 @@ WHERE Dolzi - Plateno_Dolzi - (Pobaruva - Plateno_Pobar) <> 0
   AND (@Sifra_Kup_Od IS NULL OR Sifra_Kup >= @Sifra_Kup_Od) AND (@Sifra_Kup_Do IS NULL OR Sifra_Kup <= @Sifra_Kup_Do)
   AND (@Ime_Kup_Od IS NULL OR ImeKup >= @Ime_Kup_Od) AND (@Ime_Kup_Do IS NULL OR ImeKup <= @Ime_Kup_Do)
   AND (@Sifra_OE IS NULL OR Sifra_OE = CAST(@Sifra_OE AS INTEGER))
-  AND (@KoiKta IS NULL OR Izvor = 'M' OR ',' || replace(replace(@KoiKta, '''', ''), ' ', '') || ',' LIKE '%,' || Kto || ',%')
+  AND (@KoiKta IS NULL OR ',' || replace(replace(@KoiKta, '''', ''), ' ', '') || ',' LIKE '%,' || CASE WHEN Izvor = 'M' AND Kto = ''
+       THEN (SELECT rtrim(substr(t.KoeKto || ' ', 1, instr(t.KoeKto || ' ', ' ') - 1)) FROM TipDok t WHERE t.Sifra_dok = KomintDok.Sifra_Dok)
+       ELSE Kto END || ',%'
+       OR (Izvor = 'M' AND Kto = '' AND IFNULL((SELECT t.KoeKto FROM TipDok t WHERE t.Sifra_dok = KomintDok.Sifra_Dok), '') = ''))
   AND (@Sifra_Pat IS NULL OR Sifra_Pat = @Sifra_Pat)
   AND (COALESCE(@BrojDok, '') = '' OR BrojDok = @BrojDok)
 ORDER BY Sifra_Kup, CASE WHEN @Podred LIKE '%V' THEN Datum_Dosp ELSE Datum_Dok END, Izvor, DokID;

@@ -3,8 +3,8 @@
 -- items (PlanGenerStavki, by article) of the months inside @DatOd..@DatDo (none: all) against the
 -- items of the sales document types @TipDokProd (a list; none: all outgoing) in that range,
 -- domestic (@Dev 'N', no currency), export ('D') or both: quantity and value without tax after
--- discount, the difference, the share achieved and the achieved value in EUR at @Kurs_EUR.
--- @Sif_GrPat is taken, not used (the stand-in keeps no groups of sales reps).
+-- discount, the difference, the share achieved and the achieved value in EUR at @Kurs_EUR. With
+-- @Sif_GrPat the sales are those of the documents of the group's sales reps (SGrPat).
 SELECT x.Sifra, a.ImeArt AS Ime, a.EdMera,
        SUM(x.PlanKol) AS PlanKolic, SUM(x.PlanVred) AS PlanVrednost,
        SUM(x.OstKol) AS OstKolic, SUM(x.OstVred) AS OstVrednost,
@@ -21,6 +21,7 @@ FROM (SELECT p.Sif_PodelArt AS Sifra, p.Kolic AS PlanKol, p.Vrednost AS PlanVred
       WHERE s.VlIzl = 'I'
         AND (@TipDokProd IS NULL OR ',' || REPLACE(REPLACE(@TipDokProd, ' ', ''), '''', '') || ',' LIKE '%,' || s.Sifra_Dok || ',%')
         AND (@DatOd IS NULL OR date(s.Datum_Dok) >= date(@DatOd)) AND (@DatDo IS NULL OR date(s.Datum_Dok) <= date(@DatDo))
+        AND (@Sif_GrPat IS NULL OR CAST(d.Sifra_Pat AS INT) IN (SELECT CAST(g.Sifra_Pat AS INT) FROM SGrPat g WHERE g.Sif_GrPat = @Sif_GrPat))
         AND (@Dev IS NULL OR @Dev = 'T' OR (@Dev = 'N' AND IFNULL(d.KojaVal, '') = '') OR (@Dev = 'D' AND IFNULL(d.KojaVal, '') <> ''))) x
 JOIN KatArt a ON a.Sifra_Art = x.Sifra
 GROUP BY x.Sifra, a.ImeArt, a.EdMera
