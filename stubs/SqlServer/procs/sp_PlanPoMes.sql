@@ -38,4 +38,4 @@ WHERE (@Sifra_Art_Od IS NULL OR x.Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do
   AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR a.sifra_podg = @Sifra_Podg)
   AND (@Sifra_Brand IS NULL OR a.sifra_drg = @Sifra_Brand)
 GROUP BY x.Sifra_Art, a.ImeArt, a.EdMera
-ORDER BY CASE @Podred WHEN 'A' THEN a.ImeArt WHEN 'P' THEN -SUM(x.RealKol) ELSE x.Sifra_Art END, x.Sifra_Art;
+ORDER BY CASE @Podred WHEN 'A' THEN a.ImeArt WHEN 'P' THEN -SUM(x.RealKol) * m.Koef ELSE x.Sifra_Art END, x.Sifra_Art;

@@ -1,8 +1,9 @@
 -- The procedures that now honour what the screens send (issue 32 part 2, ProcParamTests), unit 77:
--- group of units G77 (its one member 77) and group of sales reps G77 (rep 71).
+-- group of units G77 (its one member 77, one price list for all: a-cengrorg1 takes it) and group
+-- of sales reps G77 (rep 71).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (77, 'Proc 77', 'G', 'M', 'N', 'N', 'Skopje');
-INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('G77', 'Grupa 77', 'D');
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, Edinstvena) VALUES ('G77', 'Grupa 77', 'D', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G77', 77);
 
 -- Groups of sales reps (a-grpat, BazaGrPat: the group read through sp_PodigniMatic 'GRPAT', its reps
@@ -67,7 +68,7 @@ INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Opis, Sifra_Kup, Sifra_Ar
 INSERT INTO PlanAzSta (Sifra_OE, ImePlan, Godina, PlanGodMes, Rbr, Sifra_Art, Mesec, Kolic, Vred, Proc, Cena)
 VALUES (77, 'PLAN77', 2019, 'M', 1, '770001', 6, 10, 500, 0, 50);
 
--- G77's prices: 770001 (group 001, which G77 may work with) stored as not allowed, 770002 (group 002)
--- stored as allowed.
+-- G77's prices: 770001 (group 001, which G77 may work with) and 770002 (group 002, which it may not),
+-- both stored as allowed.
 INSERT INTO DozvOrgArt (Sif_GrOrg, Sifra_Gr) VALUES ('G77', '001');
-INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('770001', 'G77', 55, 'N', 0, ''), ('770002', 'G77', 33, 'D', 0, '');
+INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('770001', 'G77', 55, 'D', 0, ''), ('770002', 'G77', 33, 'D', 0, '');
