@@ -18,9 +18,9 @@ INSERT INTO SGrPat (Sif_GrPat, Sifra_Pat) VALUES ('G77', 71);
 -- Articles: 770001 (2 brand units a piece) added on 5.3.2019; 770002, added on 10.1.2018, last
 -- saved on 1.6.2019; 770003 made of half a piece of 770001. Stock levels of 770001 in unit 77.
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, Kto, kolkudrg, Nabavna, Cena, Datum_Art_Poc, Datum_Cena) VALUES
-    ('770001', 'Artikl 77 A', 'kom', '002', '000001', 'M', 'D', '000002', 2, 40, 50, '2019-03-05 00:00:00', '2019-03-05 00:00:00'),
-    ('770002', 'Artikl 77 B', 'kom', '002', '000002', 'M', 'D', '000002', 0, 20, 30, '2018-01-10 00:00:00', '2019-06-01 00:00:00'),
-    ('770003', 'Proizvod 77', 'kom', '002', '000001', 'M', 'D', '', 0, 15, 20, '2018-01-10 00:00:00', '2018-01-10 00:00:00');
+    ('770001', 'Artikl 77 A', 'kom', '002', '000001', 'M', 'D', NULL, 2, 40, 50, '2019-03-05 00:00:00', '2019-03-05 00:00:00'),
+    ('770002', 'Artikl 77 B', 'kom', '002', '000002', 'M', 'D', NULL, 0, 20, 30, '2018-01-10 00:00:00', '2019-06-01 00:00:00'),
+    ('770003', 'Proizvod 77', 'kom', '002', '000001', 'M', 'D', NULL, 0, 15, 20, '2018-01-10 00:00:00', '2018-01-10 00:00:00');
 INSERT INTO Sostav (Sifra_Art, Sifra_Sur, Ima_Kolic, Cena, VkCena, VodeckiArtikal, KolicZbir, FiraProc, Za_Kolku)
 VALUES ('770003', '770001', 0.5, 40, 20, 'N', 'N', 0, 1);
 INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('770001', 77, 'D', 1, 9, 5);
