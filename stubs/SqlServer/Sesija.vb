@@ -1,4 +1,4 @@
-' Stand-in for SQL Server: one client connection. It answers what System.Data.SqlClient sends
+﻿' Stand-in for SQL Server: one client connection. It answers what System.Data.SqlClient sends
 ' over TDS: pre-login (no encryption), login (checked against the Korisnici table), SQL batches,
 ' RPC requests (procedures, and sp_executesql for parameterized text), transaction manager
 ' requests (begin, commit, rollback) and attention. SQL text runs in SQLite as it is sent.
@@ -333,12 +333,10 @@ Friend Class Sesija
             Next
             Uspeh = Izvrsi(Tekst, Site, o, DONEINPROC, Izlezni, Ime)
         Else
-            ' A procedure the stand-in does not have answers as one that finds nothing: an empty
-            ' result set, output parameters as sent, return status 0.
-            Zapisi(Spid, "EXEC " & Ime & " " & Prikaz(Params) & " -- no such procedure in the stand-in, empty result")
-            o.Rezultat(New List(Of String) From {""}, New List(Of TipInfo) From {New TipInfo(TipInfo.INTN, 4)}, New List(Of Object()))
-            o.Done(DONEINPROC, DONE_MORE Or DONE_COUNT, &HC1, 0)
-            Uspeh = True
+            ' A procedure the stand-in does not have fails as on SQL Server: error 2812.
+            Zapisi(Spid, "EXEC " & Ime & " " & Prikaz(Params) & " -- no such procedure in the stand-in, error 2812")
+            o.Greska(2812, 16, "Could not find stored procedure '" & Ime & "'.")
+            Uspeh = False
         End If
         If Not Uspeh Then
             o.Done(DONEPROC, DONE_ERROR, 0, 0)

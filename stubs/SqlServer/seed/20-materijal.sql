@@ -53,6 +53,14 @@ CREATE TABLE StaNaracki (
     KolicOdZal DECIMAL(18,4), Sifra_CRR INT, Sifra_Boja NVARCHAR(10), Sifra_Velic NVARCHAR(10), Sifra_KatStatus NVARCHAR(10),
     Ozn_Dekl NVARCHAR(10), Realiziran NVARCHAR(1), Realiz_Kolic DECIMAL(18,4), RealFlag_KBO NVARCHAR(1)
 );
+-- What an order's items got realised by: a row per document item (DokrId) or per order item
+-- (NarIDOtkaz, an order realising another) made from it; an item's Realiz_Kolic and Realiziran
+-- (D all, P part, N none) and the order's Realiziran follow them (sp_BrisiStaNaracReal_PoDokrId,
+-- sp_BrisiStaNaracRealPoNarIDOtkaz clear them when that document or order is deleted).
+CREATE TABLE StaNaracReal (
+    NarId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, DokrId INT, Kolic DECIMAL(18,4), Kolic_BO DECIMAL(18,4),
+    Sifra_Nar NVARCHAR(10), Datum_Real DATETIME, Opis_Real NVARCHAR(100), Ozn_Real NVARCHAR(10), NarIDOtkaz INT
+);
 
 -- Compensations (a-komp_sost: SP_ZacuvajKompenz / sp_ZacuvajKompStav; a-komp_pec: sp_PodigniKompenz).
 -- A line closes (part of) a document's open amount: Dolzi the client's debt, Pobaruva ours.

@@ -1,0 +1,3 @@
+-- Stand-in for SQL Server: procedure sp_BrisiDevCar @AnId (BazaFinDok.DodatnoBrisi: the customs
+-- rows of a financial document, deleted with it). The customs rows (sp_ZacuvajDevCar) are not
+-- stored by the stand-in, so there is nothing to delete.
