@@ -430,18 +430,10 @@ Public Class FinansiiTests
 
     <Fact>
     Public Sub VirmanSeZacuvuvaOtvoraIPecati()
-        ' The installation's slip settings beside the program: Pret.xml the printer and the ordering
-        ' party 000001, Virmani.xml the layout of the four forms (PP10, PP30, PP40, PP50).
-        Dim Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-virman-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(Papka)
-        File.WriteAllText(Path.Combine(Papka, "Pret.xml"), "<NewDataSet><Pret><DaliNalogodavac></DaliNalogodavac><Sifra>000001</Sifra><Mesto>Skopje</Mesto>" &
-                          "<Stampac>Labeli</Stampac><DecSep>.</DecSep><ThouSep>,</ThouSep></Pret></NewDataSet>")
-        File.WriteAllText(Path.Combine(Papka, "Virmani.xml"), "<NewDataSet>" & String.Concat(Enumerable.Repeat("<Virman><FontGolem>10</FontGolem>" &
-                          "<FontLat>DejaVu Sans</FontLat><FontKir>DejaVu Sans</FontKir><SirinaVirman>52</SirinaVirman><VisinaVirman>25</VisinaVirman>" &
-                          "<ImePrimX>10</ImePrimX><ImePrimY>10</ImePrimY><DenariX>30</DenariX><DenariY>20</DenariY></Virman>", 4)) & "</NewDataSet>")
+        ' The slip settings that ship beside the program: Pret.xml (the printer PDF, the tests' own queue)
+        ' and Virmani.xml (the layout of the four forms PP10, PP30, PP40, PP50).
         Dim Pred As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
         Dim Otvoreno As String = "", Lista As New List(Of String)
-        SqlStandIn.Postavi("PatekaVirmani", Papka & "/")
         VoProgram(Sub(g)
                       Dim v As WTrgP.PodgVirman = Otvori(Of WTrgP.PodgVirman)(g, "a-virman")
                       Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(v, "MojTabCel"), TabControl)
@@ -472,8 +464,6 @@ Public Class FinansiiTests
                       Kopce(v, "cmdPrikazi")
                       If Izv.Visible Then Izv.Close()
                   End Sub)
-        SqlStandIn.Postavi("PatekaVirmani", AppDomain.CurrentDomain.BaseDirectory)
-        Directory.Delete(Papka, True)
 
         Assert.Contains(Poraki, Function(p) p.Contains("VnNalogPrim") OrElse p.Contains("Vn nalog"))
         Dim Log As String = Sql.Log()

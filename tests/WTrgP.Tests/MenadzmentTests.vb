@@ -1,4 +1,5 @@
-﻿Imports System.Windows.Forms
+﻿Imports System.IO
+Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -7,11 +8,14 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class MenadzmentTests
+    Implements IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Stampac As UrediTests.Stampac
     Private ReadOnly Poraki As New List(Of String)
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
         Sql = Fixture
+        Stampac = Printer
     End Sub
 
     ' Logs in, opens the menu code and hands its screen of type T to Akcija. The program's own
@@ -138,7 +142,8 @@ Public Class MenadzmentTests
         Dim Broj As String = "", Otvorena As String = ""
         ' A new calculation of unit 2 (type 132 as the screen proposes, its next number): currency
         ' EUR by its name, its rate from the exchange list, 50 kg of 001001 at 0.60 EUR; saved and
-        ' printed (one copy; with no CUPS printer the program says so after reading it).
+        ' printed (one copy, on the tests' own printer: its default queue Labeli).
+        Dim Pred As String() = Directory.GetFiles(Stampac.Spool, "d*")
         VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
             Sub(e)
                 Vnesi(e, Keys.Tab, "2", Nothing, Nothing, Nothing, Nothing, "uvoz", Nothing, Nothing, Nothing, "EUR")
@@ -155,7 +160,14 @@ Public Class MenadzmentTests
         Assert.Contains("@Sifra_Art='001001', @Kolic=50, @DevCena=0.6,", Log)
         Assert.Contains("@Sifra_art='001001', @Kolic=50, @DokCena=36.9000,", Log)
         Assert.Contains("EXEC sp_MatStavkiOdDevKalk @Sifra_OE=2, @Broj_Kalk=" & Broj & ", @Sifra_Dok=132", Log)
-        Assert.Contains(Poraki, Function(p) p.StartsWith("No printers are installed"))
+        Dim Novi As String() = Directory.GetFiles(Stampac.Spool, "d*").Except(Pred).ToArray()
+        Assert.True(Novi.Length = 1, "Printed jobs: " & Novi.Length & "; " & String.Join(" | ", Poraki))
+        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Novi(0)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Ispecateno As String = Gs.StandardOutput.ReadToEnd()
+        Gs.WaitForExit()
+        ' The printed calculation: its title and the item, 50 of 001001 at 0.60 EUR, 36.90 in denars.
+        Assert.Contains("DEVIZNA KALKULACIJA", Ispecateno)
+        Assert.Matches(" 001001 +50\.0000 +0\.6000 .* 36\.9000 ", Ispecateno)
         VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
             Sub(e)
                 Vnesi(e, Keys.Tab, "2", Nothing, Broj, Nothing)

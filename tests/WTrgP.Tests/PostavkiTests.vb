@@ -138,13 +138,15 @@ Public Class PostavkiTests
 
     <Fact>
     Public Sub PravotoNaGrupataVaziZaNejziniotKorisnik()
-        ' The operator gives (and then takes away) role prodavaci the right to a-konfceni; a member
-        ' of the role finds it at the next login.
+        ' The operator takes away (and then gives back) role prodavaci's right to a-konfceni, which
+        ' the operation's default (Operacii) gives; a member of the role finds it at the next login.
         Dim Dodeli = Sub(Moze As Boolean) Otvori(Of WTrgP.MaskPriv)("operator", {"lozinka"}, "a-privil",
             Sub(e)
                 Vnesi(e, "txtGrupa", "prodavaci")
                 Dim Priv As WTrgP.BazaPriv = CType(GetType(WTrgP.MaskPriv).GetField("_MoiPriv", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), WTrgP.BazaPriv)
-                Priv.SitePrivil.Where(Function(r) r IsNot Nothing).SelectMany(Function(r) r.Skip(1)).First(Function(p) p.Operacija = "a-konfceni").NaEkranPrez(1).Checked = Moze
+                Dim Konfceni As WTrgP.BazaPriv.Privilegija = Priv.SitePrivil.Where(Function(r) r IsNot Nothing).SelectMany(Function(r) r.Skip(1)).First(Function(p) p.Operacija = "a-konfceni")
+                Konfceni.NaEkranPrez(1).Checked = Moze
+                Konfceni.NaEkranPrez(2).Checked = Not Moze
                 Klikni(e, "cmdPotv")
                 Klikni(e, "cmdKraj")
             End Sub)
@@ -159,12 +161,12 @@ Public Class PostavkiTests
                        Return If(Otvoren, "", String.Join(vbLf, Poraki))
                    End Function
 
-        Assert.Contains("Nedov ovlast", Konf())
-        Dodeli(True)
-        Assert.Contains("EXEC sp_ZacuvajPrivilegija @Sifra_GrKor='prodavaci', @Operacija='a-konfceni', @Gener_moze='D'", Sql.Log())
         Assert.Equal("", Konf())
         Dodeli(False)
+        Assert.Contains("EXEC sp_ZacuvajPrivilegija @Sifra_GrKor='prodavaci', @Operacija='a-konfceni', @Gener_moze='N'", Sql.Log())
         Assert.Contains("Nedov ovlast", Konf())
+        Dodeli(True)
+        Assert.Equal("", Konf())
     End Sub
 
     <Fact>

@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Threading
 Imports System.Windows.Forms
 Imports Xunit
@@ -18,9 +18,9 @@ Public Class UrediTests
     Private ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-uredi-" & Guid.NewGuid().ToString("N"))
 
     ''' <summary>
-    ''' A CUPS server of the tests' own (cupsd on a socket, CUPS_SERVER) with one queue, Labeli, whose
-    ''' jobs stay in its spool folder. It starts before the program first asks for printers, which
-    ''' Mono and CUPS then keep for the process.
+    ''' A CUPS server of the tests' own (cupsd on a socket, CUPS_SERVER) with the queues Labeli (the
+    ''' first, so the default) and PDF, whose jobs stay in its spool folder. It starts before the
+    ''' program first asks for printers, which Mono and CUPS then keep for the process.
     ''' </summary>
     Public Class Stampac
         Implements IDisposable
@@ -44,6 +44,8 @@ Public Class UrediTests
                 Thread.Sleep(100)
             Next
             Process.Start(New ProcessStartInfo("lpadmin", "-p Labeli -E -v file:/dev/null -m raw") With {.UseShellExecute = False}).WaitForExit()
+            ' The printer the shipped Pret.xml names (the README's PDF); its jobs go to the same spool.
+            Process.Start(New ProcessStartInfo("lpadmin", "-p PDF -E -v file:/dev/null -m raw") With {.UseShellExecute = False}).WaitForExit()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -324,7 +326,7 @@ Public Class UrediTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_EtiketiArt @Sifra_OE=1, @Sifra_Art='002001'", Sql.Log())
-        Assert.Equal({"002001", "5310000000036", "SOK PORTOKAL 1L"}, Redovi.Take(3))
+        Assert.Equal({"SOK PORTOKAL 1L", "002001", "5310000000036"}, Redovi.Take(3))
     End Sub
 
     <Fact>
@@ -339,7 +341,7 @@ Public Class UrediTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_Pregled_Narac_Art @Sifra_Nar=55, @Sifra_OE=1, @KoiOE=NULL, @Broj_Nar_Od=1, @Broj_Nar_Do=1", Sql.Log())
-        Assert.Equal({"001001", "5310000000012", "BRASNO T-400 1KG"}, Redovi.Take(3))
+        Assert.Equal({"BRASNO T-400 1KG", "001001", "5310000000012"}, Redovi.Take(3))
         Assert.Contains("SOK PORTOKAL 1L", Redovi)
     End Sub
 
@@ -355,7 +357,7 @@ Public Class UrediTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_StavkiPoDok @Sifra_OE=1, @Sifra_Dok=20, @Broj_Dok=1,", Sql.Log())
-        Assert.Equal({"001002", "5310000000029", "SECER KRISTAL 1KG"}, Redovi.Take(3))
+        Assert.Equal({"SECER KRISTAL 1KG", "001002", "5310000000029"}, Redovi.Take(3))
         Assert.Contains("SOK PORTOKAL 1L", Redovi)
     End Sub
 
@@ -381,9 +383,9 @@ Public Class UrediTests
             Sub(p) Assert.Equal("Labeli", SqlStandIn.Kontrola(p, "lblStampac").Text))
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=1, @KoiOE=NULL, @Datum_Od='" & Date.Today.ToString("yyyy-MM-dd"), Sql.Log())
-        ' Code, barcode, name and the price block (of the price 60 only its fraction and the currency
-        ' print under Mono: README).
-        Assert.Equal({"001002", "5310000000029", "SECER KRISTAL 1KG"}, Redovi.Take(3))
+        ' Name, code, barcode as the shipped Konfig.xml lays them out, and the price block (of the
+        ' price 60 only its fraction and the currency print under Mono: README).
+        Assert.Equal({"SECER KRISTAL 1KG", "001002", "5310000000029"}, Redovi.Take(3))
         Assert.Contains("den.", Redovi)
     End Sub
 

@@ -14,7 +14,7 @@ VALUES (1, 'Centrala', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
     (10, 'Faktura', 10, 'FAKTURA', 'D', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 12),
     (20, 'Priemnica', 10, 'PRIEMNICA', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 12),
-    (100, 'Smetka maloprodazba', 10, 'SMETKA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'D', 'D', 2),
+    (100, 'Smetka maloprodazba', 10, 'SMETKA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'D', 'D', 12),
     (801, 'Faktura kon kupuvac', 10, 'FAKTURA', 'N', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 2),
     (802, 'Faktura od dobavuvac', 10, 'FAKTURA', 'N', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 2),
     (991, 'Kusok po popis', 10, 'KUSOK', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'N', 'D', 2),

@@ -104,13 +104,17 @@ INSERT INTO KonfMeniUser (Grupa_Kor, OznPC, Rbr, PodMeni, Moznost) VALUES
 
 -- The register's documents (MaskProd.OdrSifDok: 100 a sale; a bill with a negative total is a
 -- return, 101: stock comes back, an output with the sign -, printed as a storno receipt) and the
--- shop's own goods receipt (102), by which the seed puts goods on its shelves.
+-- shop's own goods receipt (102), by which the seed puts goods on its shelves. The register's
+-- 100 and 101 keep their totals and payments to the two decimals of the fiscal receipt (12).
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
-    (101, 'Vrakanje maloprodazba', 10, 'STORNO SMETKA', 'D', 'N', '-', 'I', '1', '1', 'N', 'N', 'D', 'D', 2),
+    (101, 'Vrakanje maloprodazba', 10, 'STORNO SMETKA', 'D', 'N', '-', 'I', '1', '1', 'N', 'N', 'D', 'D', 12),
     (102, 'Priem vo maloprodazba', 10, 'PRIEMNICA', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'D', 2);
 -- The register prints only the fiscal receipt after a sale: no invoice or delivery note
 -- (MaskProd.PecatiTekObjekt, a negative F3Fakt_Malopr).
 UPDATE Konfig SET F3Fakt_Malopr = -1;
+-- A sale can carry a loyalty card: the register's "Fizicko lice (F5)" button asks for the card
+-- holder (MaskProd, Konfig kor_vo_dokr 'P').
+UPDATE Konfig SET kor_vo_dokr = 'P';
 -- Goods on the shop's shelves (unit 1) besides the flour of wtrg.sql: juice and sugar.
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200)
 VALUES (1, 102, 1, 'V', '2', '000001', '2026-12-01', 'N', 1, 4750);

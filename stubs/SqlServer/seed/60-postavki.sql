@@ -2,20 +2,118 @@
 -- (menu Pocetno): privileges of the database roles, the password change, price configuration,
 -- stock counts and the system event log.
 
--- A second login, member of the role 'prodavaci'; of its own it may only change its password
--- (Kor_Operacija), everything else only as a role's privileges (Privilegii) grant.
+-- A second login, member of the role 'prodavaci'; of its own it may change its password
+-- (Kor_Operacija), everything else as the operations' defaults (Operacii) and its role's
+-- privileges (Privilegii) give.
 INSERT INTO Korisnici (Sifra_Kor, Ime_Kor, Lozinka) VALUES (2, 'prodavac', 'prodavac');
 INSERT INTO Kor_Operacija VALUES (2, 'a-password', 'D', 'D', 'D', 'D', 'D');
 INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'public');
 INSERT INTO Kor_Grupa (Sifra_Kor, Name) VALUES (2, 'prodavaci');
 
 -- The menu operations and their default right (SP_KOR_NAJAVA writes them, a-prevz_oper;
--- sp_PodigniOperaciiSite reads them): none until taken over.
+-- sp_PodigniOperaciiSite reads them): every operation of the menus as a-prevz_oper takes them over
+-- (MeniDef.DajSiteMoznosti, default MeniDef.PoDefaultDozvolenaOpcija: 'D'). a-privil writes a
+-- role's row only where it differs from this default, so a right is taken away with 'N'.
 CREATE TABLE Operacii (
     Operacija NVARCHAR(50) PRIMARY KEY COLLATE NOCASE,
     Opis NVARCHAR(100),
     Dozv_Def NVARCHAR(1)
 );
+INSERT INTO Operacii (Operacija, Opis, Dozv_Def) VALUES
+    ('a-kraj', '', 'D'), ('a-edit_xml', '', 'D'), ('a-password', '', 'D'), ('a-privil', '', 'D'),
+    ('a-privorgtip', '', 'D'), ('a-priv-koncept', '', 'D'), ('a-privfilt_oper', '', 'D'),
+    ('a-kor_po_grupi', '', 'D'), ('a-dozvorgart', '', 'D'), ('a-konfceni', '', 'D'),
+    ('a-prom_logo', '', 'D'), ('a-konfdat', '', 'D'), ('a-log', '', 'D'),
+    ('a-postav-brnal', '', 'D'), ('a-sledenbrdok', '', 'D'), ('a-konfigizm', '', 'D'),
+    ('a-site1sif', '', 'D'), ('a-truncatelog', '', 'D'), ('a-backupbaza', '', 'D'),
+    ('a-tekopc', '', 'D'), ('a-akt-levo', '', 'D'), ('a-logoff-on', '', 'D'),
+    ('a-katart', '', 'D'), ('a-komint', '', 'D'), ('a-kobjekt', '', 'D'), ('a-patnik', '', 'D'),
+    ('a-tarifi', '', 'D'), ('a-grupi', '', 'D'), ('a-podgr', '', 'D'), ('a-kathier', '', 'D'),
+    ('a-orged', '', 'D'), ('a-tipdok', '', 'D'), ('a-tipnal', '', 'D'), ('a-ktoan', '', 'D'),
+    ('a-podel_art1', '', 'D'), ('a-podel_art2', '', 'D'), ('a-podel_art3', '', 'D'),
+    ('a-podel_art4', '', 'D'), ('a-podel_art5', '', 'D'), ('a-podel_art6', '', 'D'),
+    ('a-podel_art7', '', 'D'), ('a-drgpodel', '', 'D'), ('a-drgpodel1', '', 'D'),
+    ('a-karakt', '', 'D'), ('a-formuladef', '', 'D'), ('a-gtipkup', '', 'D'), ('a-kdr1', '', 'D'),
+    ('a-kdr2', '', 'D'), ('a-kdr3', '', 'D'), ('a-podel4', '', 'D'), ('a-podel5', '', 'D'),
+    ('a-podel6', '', 'D'), ('a-podel7', '', 'D'), ('a-vidprodobj', '', 'D'),
+    ('a-kanalprod', '', 'D'), ('a-gregion', '', 'D'), ('a-divizii', '', 'D'), ('a-grorg', '', 'D'),
+    ('a-mark', '', 'D'), ('a-sostav', '', 'D'), ('a-kurs_lista', '', 'D'), ('a-cbroevi', '', 'D'),
+    ('a-grad', '', 'D'), ('a-tip_narac', '', 'D'), ('a-nivo', '', 'D'), ('a-klas', '', 'D'),
+    ('a-granal', '', 'D'), ('a-sint', '', 'D'), ('a-grnar', '', 'D'), ('a-banki', '', 'D'),
+    ('a-kbanki', '', 'D'), ('a-fixtekst-n', '', 'D'), ('a-fixtekst', '', 'D'),
+    ('a-ambal', '', 'D'), ('a-komart_altsif', '', 'D'), ('a-prevoznik', '', 'D'),
+    ('a-katlisti', '', 'D'), ('a-grupaweb', '', 'D'), ('a-podgrweb', '', 'D'),
+    ('a-pregregion', '', 'D'), ('a-pr_gr_orged', '', 'D'), ('a-pregmark', '', 'D'),
+    ('a-pr_sostav', '', 'D'), ('a-matpreg_trg_kniga', '', 'D'), ('a-preg_krslista', '', 'D'),
+    ('a-preg_cbroevi', '', 'D'), ('a-preg_grad', '', 'D'), ('a-preg_klas', '', 'D'),
+    ('a-preg_granal', '', 'D'), ('a-preg_sint', '', 'D'), ('a-pr_nivo', '', 'D'),
+    ('a-preg_grnar', '', 'D'), ('a-preg_tipnar', '', 'D'), ('a-pregl_tippercen', '', 'D'),
+    ('a-pr_ambal', '', 'D'), ('a-preg_komart', '', 'D'), ('a-preg_katlisti', '', 'D'),
+    ('a-pregcrrkodovi', '', 'D'), ('a-pr_gr_kup', '', 'D'), ('a-crrkodovi', '', 'D'),
+    ('a-spremac', '', 'D'), ('a-pregart', '', 'D'), ('a-pregkomint', '', 'D'),
+    ('a-pregobj', '', 'D'), ('a-pregpatnik', '', 'D'), ('a-pregtar', '', 'D'),
+    ('a-preggr', '', 'D'), ('a-pregpgr', '', 'D'), ('a-pregkathier', '', 'D'),
+    ('a-pregorg', '', 'D'), ('a-pregtipdok', '', 'D'), ('a-pregtipnal', '', 'D'),
+    ('a-pregkto', '', 'D'), ('a-pod_art1', '', 'D'), ('a-pod_art2', '', 'D'),
+    ('a-pod_art3', '', 'D'), ('a-pod_art4', '', 'D'), ('a-pod_art5', '', 'D'),
+    ('a-pod_art6', '', 'D'), ('a-pod_art7', '', 'D'), ('a-pdrgpodel', '', 'D'),
+    ('a-drg_podel1', '', 'D'), ('a-pregtipkup', '', 'D'), ('a-pod_kom1', '', 'D'),
+    ('a-pod_kom2', '', 'D'), ('a-pod_kom3', '', 'D'), ('a-pod_kom4', '', 'D'),
+    ('a-pod_kom5', '', 'D'), ('a-pod_kom6', '', 'D'), ('a-pod_kom7', '', 'D'),
+    ('a-pregvidprod', '', 'D'), ('a-pregkanalprod', '', 'D'), ('a-matdok', '', 'D'),
+    ('a-findok', '', 'D'), ('a-profak', '', 'D'), ('a-devkalk', '', 'D'), ('a-devfri', '', 'D'),
+    ('a-devnar', '', 'D'), ('a-zprerab', '', 'D'), ('a-storno', '', 'D'), ('a-ispfakt', '', 'D'),
+    ('a-kalk', '', 'D'), ('a-pr_dev_kalk', '', 'D'), ('a-pec_dev_fra', '', 'D'),
+    ('a-pec_devprofakt', '', 'D'), ('a-naracka_scan', '', 'D'), ('a-podg_narac', '', 'D'),
+    ('a-pec_rabnal', '', 'D'), ('a-odob_zadol', '', 'D'), ('a-pec_odobzadol_poart', '', 'D'),
+    ('a-pec_konsdok', '', 'D'), ('a-pec_klist', '', 'D'), ('a-nalogotv', '', 'D'),
+    ('a-blan_pop_lista', '', 'D'), ('a-popis', '', 'D'), ('a-lpopis', '', 'D'),
+    ('a-rpopis', '', 'D'), ('a-zpopis', '', 'D'), ('a-opopis', '', 'D'), ('a-genpop', '', 'D'),
+    ('a-od-scanpal', '', 'D'), ('a-preg_popisi', '', 'D'), ('a-lista_popis', '', 'D'),
+    ('a-art_popis', '', 'D'), ('a-kusok_visok_popis', '', 'D'), ('a-zaliha_popis', '', 'D'),
+    ('a-manjak_poceni', '', 'D'), ('a-art_vo_popis', '', 'D'), ('a-spor_popisi', '', 'D'),
+    ('a-knigatrg', '', 'D'), ('a-komp_sost', '', 'D'), ('a-komp_pec', '', 'D'),
+    ('a-komp_anal', '', 'D'), ('a-vnes_finrazl', '', 'D'), ('a-upr_kart', '', 'D'),
+    ('a-upr-grupa', '', 'D'), ('a-pregl_finrazl', '', 'D'), ('a-anal_finrazl', '', 'D'),
+    ('a-pocnabceni', '', 'D'), ('a-pregpoc_nabC', '', 'D'), ('a-obr-kniz-razl-fin', '', 'D'),
+    ('a-kasa', '', 'D'), ('a-blag_izv', '', 'D'), ('a-anal_kasovi', '', 'D'),
+    ('a-zb_kaspregl', '', 'D'), ('a-kasa_primi', '', 'D'), ('a-zatvnal', '', 'D'),
+    ('a-rabfisc', '', 'D'), ('a-devkasa', '', 'D'), ('a-knzblag', '', 'D'),
+    ('a-prov_knz_nal_blag', '', 'D'), ('a-kartart', '', 'D'), ('a-tekzal', '', 'D'),
+    ('a-optzal_oe', '', 'D'), ('a-optzal_oe_oe', '', 'D'), ('a-zal_mmo', '', 'D'),
+    ('a-mmo-1', '', 'D'), ('a-pregoptzal_oe', '', 'D'), ('a-zal_ponar', '', 'D'),
+    ('a-promart', '', 'D'), ('a-analmatdok', '', 'D'), ('a-AMD-brz', '', 'D'),
+    ('a-listarabat', '', 'D'), ('a-anal_naracki', '', 'D'), ('a-anal_rabnal', '', 'D'),
+    ('a-anal_devkalk', '', 'D'), ('a-anal_devfakt', '', 'D'), ('a-sostart', '', 'D'),
+    ('a-izv_prom_ceni', '', 'D'), ('a-promtar', '', 'D'), ('a-odjava', '', 'D'),
+    ('a-cenovnik', '', 'D'), ('a-det_preg_matdok', '', 'D'), ('a-trg_kniga', '', 'D'),
+    ('a-trg_kniga_disk', '', 'D'), ('a-anal_knigatrg', '', 'D'), ('a-aktivnosti', '', 'D'),
+    ('a-ORC_podok', '', 'D'), ('a-prom_fix_ceni', '', 'D'), ('a-sumpregl_podok', '', 'D'),
+    ('a-AMD_vreme', '', 'D'), ('a-kartkup', '', 'D'), ('a-kartdob', '', 'D'),
+    ('a-kart_orged', '', 'D'), ('a-specifkup', '', 'D'), ('a-specifdob', '', 'D'),
+    ('a-speckom_zanaplata', '', 'D'), ('a-napl', '', 'D'), ('a-speckta', '', 'D'),
+    ('a-analfindok', '', 'D'), ('a-kup', '', 'D'), ('a-dob', '', 'D'), ('a-nepl_fakt', '', 'D'),
+    ('a-knfakt', '', 'D'), ('a-dfi', '', 'D'), ('a-ocek_realiz', '', 'D'),
+    ('a-komp_anfin_gk', '', 'D'), ('a-spor_matfin', '', 'D'), ('a-krsvaznost', '', 'D'),
+    ('a-anal_komp', '', 'D'), ('a-pregmatnal', '', 'D'), ('a-nalog', '', 'D'),
+    ('a-specmatnal', '', 'D'), ('a-specnal', '', 'D'), ('a-neazur_dok', '', 'D'),
+    ('a-prombrnal', '', 'D'), ('a-smenibrnal', '', 'D'), ('a-azurdok', '', 'D'),
+    ('a-promcen', '', 'D'), ('a-promcenaproc', '', 'D'), ('a-promcenagrid', '', 'D'),
+    ('a-otvkniz', '', 'D'), ('a-promkniz', '', 'D'), ('a-raskn', '', 'D'), ('a-export', '', 'D'),
+    ('a-vnes_cenpokomint', '', 'D'), ('a-preg_cenpokomint', '', 'D'),
+    ('a-spec_cenpokomint', '', 'D'), ('a-finzatv', '', 'D'), ('a-finotv', '', 'D'),
+    ('a-kursnirazl', '', 'D'), ('a-toplistavred', '', 'D'), ('a-toplistakup', '', 'D'),
+    ('a-toprealiz', '', 'D'), ('a-vkrs_pokom', '', 'D'), ('a-prodart_komint', '', 'D'),
+    ('a-vkrs_poart', '', 'D'), ('a-toplistaopt', '', 'D'), ('a-toplistaorg', '', 'D'),
+    ('a-prod_pokup_pomes', '', 'D'), ('a-prodsovrat', '', 'D'), ('a-razlceni', '', 'D'),
+    ('a-nulaprod', '', 'D'), ('a-prod_po_dob', '', 'D'), ('a-brand_pomes', '', 'D'),
+    ('a-top_pod2', '', 'D'), ('a-prod_obj_pomes', '', 'D'), ('a-prodnapl_komint', '', 'D'),
+    ('a-prod_ponabC', '', 'D'), ('a-analfindok_naplata', '', 'D'), ('a-kumul_prod', '', 'D'),
+    ('a-marza_devkalk', '', 'D'), ('a-pec_labeli', '', 'D'), ('a-pec_lab_prdok', '', 'D'),
+    ('a-pec_lab_tekzal', '', 'D'), ('a-pec_lab_ponar', '', 'D'), ('a-etik_komint', '', 'D'),
+    ('a-virman', '', 'D'), ('a-konscanpal', '', 'D'), ('a-nar-odscanpal', '', 'D'),
+    ('a-matkonobj', '', 'D'), ('a-barajdok', '', 'D'), ('a-art_promlok', '', 'D'),
+    ('a-pomos', '', 'D'), ('a-about', '', 'D');
 -- Rights of a role per operation (a-privil). Gener_Moze 'D' all, 'N' none, '' the four flags.
 CREATE TABLE Privilegii (
     Sifra_GrKor NVARCHAR(128) NOT NULL COLLATE NOCASE,
