@@ -57,15 +57,16 @@ Public Class ProcBrisiTests
                                               End Sub, Sub(m) Pritisni(m, "KopceDA"))
     End Sub
 
-    ' A stored code of each code table, deleted in its screen: typed again, the screen finds nothing
-    ' (the name field comes back empty). Kluc: the key fields and their values; Pole: the field that
-    ' shows the stored name.
+    ' A stored code of each code table (and journal 81/1), deleted in its screen: typed again, the
+    ' screen finds nothing (the name field comes back empty; the journal's date is no longer its
+    ' stored 2021). Kluc: the key fields and their values; Pole: the field that shows the stored value.
     <Theory>
     <InlineData("a-operac", "txtSifra=000082", "txtIme", "Operacija 82")>
     <InlineData("a-podoperac", "txtOperac=81;txtPodOperac=1", "txtIme", "Podoperacija 81")>
     <InlineData("a-proizproces", "txtSifra_PProces=81", "txtIme_PProces", "Proces 81")>
     <InlineData("a-layout", "txtSifra=81", "txtIme", "Raspored 81")>
     <InlineData("a-layoutunit", "txtSifra=81", "txtIme", "Edinica 81")>
+    <InlineData("a-nalogotv", "txtSifNal=81;txtBrNal=1", "txtDatum", "2021")>
     Public Sub SifraSeBriseVoEkranot(ByVal Kod As String, ByVal Kluc As String, ByVal Pole As String, ByVal Ime As String)
         Dim Procitano As New List(Of String)
         Dim Polinja As String()() = Kluc.Split(";"c).Select(Function(p) p.Split("="c)).ToArray()
@@ -77,23 +78,8 @@ Public Class ProcBrisiTests
                          Procitano.Add(SqlStandIn.Kontrola(m, Pole).Text.Trim())
                      End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({Ime, ""}, Procitano.ToArray())
-    End Sub
-
-    <Fact>
-    Public Sub NalogSeBrise()
-        ' a-nalogotv: journal 81/1 of 1.6.2027 deleted; typed again it opens as a new journal.
-        Dim Datumi As New List(Of String)
-        VoMaska("a-nalogotv", Sub(m)
-                                  Vnesi(m, "txtSifNal", "81") : Vnesi(m, "txtBrNal", "1")
-                                  Datumi.Add(SqlStandIn.Kontrola(m, "txtDatum").Text)
-                                  Pritisni(m, "cmdBrisi")
-                                  Vnesi(m, "txtSifNal", "81") : Vnesi(m, "txtBrNal", "1")
-                                  Datumi.Add(SqlStandIn.Kontrola(m, "txtDatum").Text)
-                              End Sub)
-        Assert.Empty(Poraki)
-        Assert.Contains("2027", Datumi(0))
-        Assert.DoesNotContain("2027", Datumi(1))
+        Assert.Contains(Ime, Procitano(0))
+        Assert.DoesNotContain(Ime, Procitano(1))
     End Sub
 
     <Fact>

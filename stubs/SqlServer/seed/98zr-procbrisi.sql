@@ -12,7 +12,7 @@ INSERT INTO ProizProces (Sifra_PProces, Ime_PProces) VALUES (81, 'Proces 81');
 INSERT INTO LayOut (Sifra_LayOut, Ime_Layout, ParamLayout1, ParamLayout2) VALUES (81, 'Raspored 81', '', '');
 INSERT INTO LayOutUnit (Sifra_LayOutUnit, Ime_LayoutUnit, ParamLayoutUnit1, ParamLayoutUnit2) VALUES (81, 'Edinica 81', '', '');
 INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal) VALUES (81, 'Nalog 81', 'D', 'N');
-INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (81, 1, '2027-06-01');
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (81, 1, '2021-06-01');
 
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES
     ('810001', 'Dobavuvac 81', 'Ulica 81', 'Skopje', '', '', 'D'), ('810002', 'Komintent 81', 'Ulica 81', 'Skopje', '', '', 'D');
