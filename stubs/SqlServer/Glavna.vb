@@ -12,6 +12,7 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
+Imports System.Text.RegularExpressions
 Imports System.Threading
 Imports Mono.Data.Sqlite
 
@@ -70,7 +71,7 @@ Module Glavna
                 ' The schema, then each part of the seed in seed/, in the order of their names.
                 Dim Seme As String = Path.Combine(Path.GetDirectoryName(PatekaSema), "seed")
                 For Each f As String In {PatekaSema}.Concat(If(Directory.Exists(Seme), Directory.GetFiles(Seme, "*.sql"), {}).OrderBy(Function(x) x, StringComparer.Ordinal))
-                    k.CommandText = File.ReadAllText(f)
+                    k.CommandText = String.Join(";" & vbLf, Sesija.RazdeliIzrazi(File.ReadAllText(f)).Select(AddressOf BezGolemiMaliKoloni))
                     k.ExecuteNonQuery()
                 Next
                 ' WAL lets one session read while another holds a transaction open.
@@ -79,6 +80,62 @@ Module Glavna
             End Using
         End Using
     End Sub
+
+    ' SQL Server compares text by the database's collation, which ignores case; SQLite compares by
+    ' BINARY unless a column or an operand names another collation. Every column of a table made
+    ' here (CREATE TABLE's column list, ALTER TABLE ... ADD) gets SQLite's NOCASE unless it names
+    ' its own, so comparisons with a column, ORDER BY, GROUP BY, DISTINCT, keys and indexes ignore
+    ' case. The statement comes as RazdeliIzrazi gives it (without comments).
+    Public Function BezGolemiMaliKoloni(ByVal Izraz As String) As String
+        Dim Nocase = Function(Kolona As String) If(Regex.IsMatch(Regex.Replace(Kolona, "'(?:[^']|'')*'", "''"), "^\s*(?:CONSTRAINT|PRIMARY|UNIQUE|CHECK|FOREIGN)\b|\bCOLLATE\b", RegexOptions.IgnoreCase), Kolona, Kolona & " COLLATE NOCASE")
+        If Regex.IsMatch(Izraz, "^ALTER\s+TABLE\s+\S+\s+ADD\s", RegexOptions.IgnoreCase) Then Return Nocase(Izraz)
+        Dim g As Match = Regex.Match(Izraz, "^CREATE\s+(?:TEMP(?:ORARY)?\s+)?TABLE\s+(?:IF\s+NOT\s+EXISTS\s+)?(?:\[[^\]]*\]|""[^""]*""|[\w.]+)\s*\(", RegexOptions.IgnoreCase)
+        If Not g.Success Then Return Izraz
+        ' The column list, cut at its commas outside parentheses and quotes, up to its closing parenthesis.
+        Dim Koloni As New List(Of String)
+        Dim Pocetok As Integer = g.Length, Dlabocina As Integer = 0
+        For i As Integer = g.Length To Izraz.Length - 1
+            Dim ch As Char = Izraz(i)
+            If ch = "'"c OrElse ch = """"c OrElse ch = "["c Then
+                i = Izraz.IndexOf(If(ch = "["c, "]"c, ch), i + 1)
+                If i < 0 Then Return Izraz
+            ElseIf ch = "("c Then
+                Dlabocina += 1
+            ElseIf ch = ")"c AndAlso Dlabocina > 0 Then
+                Dlabocina -= 1
+            ElseIf ch = ","c AndAlso Dlabocina = 0 OrElse ch = ")"c Then
+                Koloni.Add(Nocase(Izraz.Substring(Pocetok, i - Pocetok)))
+                Pocetok = i + 1
+                If ch = ")"c Then Return Izraz.Substring(0, g.Length) & String.Join(",", Koloni) & Izraz.Substring(i)
+            End If
+        Next
+        Return Izraz
+    End Function
+
+    ' The values a statement compares: each parameter, and each text literal where it stands for a
+    ' value, gets COLLATE NOCASE, so that a parameter compared with a literal (SP_lkpSleden's
+    ' @Nacin = 'Sleden' when 'SLEDEN' is sent), or either compared with an expression over a column
+    ' (COALESCE(Sts_Kniz, 'N') <> 'D'), ignores case as in SQL Server. A literal that names
+    ' something (an alias after AS or after a value, a column's DEFAULT), the statements that make
+    ' a table's columns and PRAGMAs are left as they are.
+    Public Function BezGolemiMaliVrednosti(ByVal Izraz As String) As String
+        If Regex.IsMatch(Izraz, "^(?:PRAGMA|ALTER)\b", RegexOptions.IgnoreCase) OrElse BezGolemiMaliKoloni(Izraz) <> Izraz Then Return Izraz
+        Return Regex.Replace(Izraz, "'(?:[^']|'')*'|""(?:[^""]|"""")*""|\[[^\]]*\]|(?<![\w@$#])@[A-Za-z_#$][\w#$@]*",
+            Function(m As Match)
+                If m.Value.StartsWith("@") Then Return m.Value & " COLLATE NOCASE"
+                If Not m.Value.StartsWith("'") Then Return m.Value
+                ' What stands before the literal: a word other than these, a value or a name ends an
+                ' expression, so the literal is an alias.
+                Dim Pred As Match = Regex.Match(Izraz.Substring(0, m.Index), "(\w+|\S)\s*$")
+                If Not Pred.Success Then Return m.Value
+                Dim p As String = Pred.Groups(1).Value.ToUpperInvariant()
+                If p = ")" OrElse p = "]" OrElse p = """" OrElse p = "'" Then Return m.Value
+                If (Char.IsLetterOrDigit(p(0)) OrElse p(0) = "_"c) AndAlso
+                   Not {"SELECT", "WHERE", "AND", "OR", "NOT", "WHEN", "THEN", "ELSE", "CASE", "IN", "LIKE", "GLOB", "IS", "BETWEEN", "ON",
+                        "SET", "VALUES", "HAVING", "BY", "ESCAPE", "DISTINCT", "ALL", "LIMIT", "OFFSET", "EXISTS"}.Contains(p) Then Return m.Value
+                Return m.Value & " COLLATE NOCASE"
+            End Function)
+    End Function
 
     ' Appends one request to the log, on one line.
     Public Sub Zapisi(ByVal Spid As Integer, ByVal Tekst As String)

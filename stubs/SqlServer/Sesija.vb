@@ -451,14 +451,16 @@ Friend Class Sesija
                 Dim Iminja As New List(Of String), Deklarirani As New List(Of String), Redovi As New List(Of Object())
                 Dim Zafateni As Integer
                 Using k As SqliteCommand = Vrska.CreateCommand()
-                    k.CommandText = Bulk(Backup(Izraz, Params), Params)
+                    k.CommandText = BezGolemiMaliVrednosti(BezGolemiMaliKoloni(Bulk(Backup(Izraz, Params), Params)))
                     For Each pr As Parametar In Params
                         k.Parameters.Add(New SqliteParameter(pr.Ime, ZaSqlite(pr.Vrednost)))
                     Next
                     TekovnaKomanda = k
                     Using r As SqliteDataReader = k.ExecuteReader()
                         For i As Integer = 0 To r.FieldCount - 1
-                            Iminja.Add(r.GetName(i))
+                            ' A column without an alias is named by its text as it was sent, without
+                            ' the COLLATE NOCASE that BezGolemiMaliVrednosti added.
+                            Iminja.Add(r.GetName(i).Replace(" COLLATE NOCASE", ""))
                             Deklarirani.Add(r.GetDataTypeName(i))
                         Next
                         While r.Read()
