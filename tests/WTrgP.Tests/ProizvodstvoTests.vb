@@ -365,7 +365,8 @@ Public Class ProizvodstvoTests
         Dim Pred As String() = Nothing, Posle As String() = Nothing
         Sql.VoEkran(Of WTrgP.ObrOtkupMleko)(Poraki, SqlStandIn.Meni("a-otkupmleko"),
             Sub(m)
-                ' Unit 1, article 001001 on 11.12.2026: no receipt yet; supplier 000002 brings 120.
+                ' Unit 1, article 001001 on 11.12.2026: no receipt yet. The suppliers who have delivered
+                ' on type 88 are listed (the supplier column is read-only); 000002's 120 is typed in his row.
                 Dim Prikazi = Function() As String()
                                   Vnesi(m, "txtOrgEd", "1")
                                   Vnesi(m, "txtSifraArt", "001001")
@@ -377,16 +378,16 @@ Public Class ProizvodstvoTests
                                   Return Redovi(m, "lstStavki", "sifkup", "imekup", "kol", "brdok")
                               End Function
                 Pred = Prikazi()
-                VnesiRed(m, "lstStavki", 1, {"sifkup", "kol"}, {"txtSifraKup", "txtKolicina"}, {"000002", "120"})
+                VnesiRed(m, "lstStavki", Array.IndexOf(Pred, "000002|Dobavuvac||") + 1, {"kol"}, {"txtKolicina"}, {"120"})
                 Dim Obrabotka As Button = CType(SqlStandIn.Kontrola(m, "cmdObrabotka"), Button)
                 Obrabotka.Focus()
                 Application.DoEvents()
                 Obrabotka.PerformClick()
                 Posle = Prikazi()
             End Sub)
-        Assert.Empty(Pred)
+        Assert.Equal({"000002|Dobavuvac||", "000980|Kooperant Petrov||"}, Pred)
         Assert.Contains("Vneseni se 1 dok.", Assert.Single(Poraki))
-        Assert.Equal({"000002|Dobavuvac|120.0000|1"}, Posle)
+        Assert.Equal({"000002|Dobavuvac|120.0000|1", "000980|Kooperant Petrov||"}, Posle)
         Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=88, @Broj_Dok=1 OUTPUT", Sql.Log())
     End Sub
     <Fact>
