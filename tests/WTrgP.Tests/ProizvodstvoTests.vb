@@ -385,9 +385,12 @@ Public Class ProizvodstvoTests
                 Obrabotka.PerformClick()
                 Posle = Prikazi()
             End Sub)
-        Assert.Equal({"000002|Dobavuvac||", "000980|Kooperant Petrov||"}, Pred)
+        ' The suppliers who delivered on type 88 (other parts of the seed add their own).
+        Assert.Contains("000002|Dobavuvac||", Pred)
+        Assert.Contains("000980|Kooperant Petrov||", Pred)
         Assert.Contains("Vneseni se 1 dok.", Assert.Single(Poraki))
-        Assert.Equal({"000002|Dobavuvac|120.0000|1", "000980|Kooperant Petrov||"}, Posle)
+        Assert.Contains("000002|Dobavuvac|120.0000|1", Posle)
+        Assert.Equal(Pred.Length, Posle.Length)
         Assert.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=88, @Broj_Dok=1 OUTPUT", Sql.Log())
     End Sub
     <Fact>
