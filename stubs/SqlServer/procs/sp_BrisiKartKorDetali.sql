@@ -1,0 +1,3 @@
+-- Stand-in for SQL Server: procedure sp_BrisiKartKorDetali @Sifra_Kor (BazaKartKor, before a card
+-- holder is changed or deleted): the holder's detail rows (children, pets, contacts). The
+-- stand-in keeps no such rows (sp_PodigniKartKorDetali reads none), so there is nothing to delete.

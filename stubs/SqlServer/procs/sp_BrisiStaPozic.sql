@@ -1,0 +1,3 @@
+-- Stand-in for SQL Server: procedure sp_BrisiStaPozic (BazaNaracki.BrisiExtraDodatnoNajprvo, the
+-- first step of deleting any order): the order's item positions. The stand-in keeps no item
+-- positions (no screen of the shipped menus writes them), so there is nothing to delete.
