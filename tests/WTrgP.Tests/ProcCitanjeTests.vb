@@ -59,4 +59,26 @@ Public Class ProcCitanjeTests
         Assert.Equal({"50 2 1"}, PoDatum)
         Assert.Contains("EXEC sp_Pregl_DetalRuti_NS @Sifra_Pat='71'", Sql.Log())
     End Sub
+
+    ' a-virman, payment orders by documents: the unit, the document type and the numbers typed fill the
+    ' list of the documents with their client, amount and giro account (seed/98zv-proccitanje.sql).
+    <Fact>
+    Public Sub VirmaniPoDokumentiListaNaDokumentite()
+        Dim Lista As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgVirman)(Poraki, SqlStandIn.Meni("a-virman"),
+            Sub(v)
+                Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(v, "MojTabCel"), TabControl)
+                Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabPrv"), TabPage)
+                Application.DoEvents()
+                CType(SqlStandIn.Kontrola(v, "txtDatOd"), DateTimePicker).Value = New Date(2027, 8, 1)
+                CType(SqlStandIn.Kontrola(v, "txtDatDo"), DateTimePicker).Value = New Date(2027, 8, 31)
+                Vnesi(v, "txtOrgEd", "85")
+                Vnesi(v, "txtSifDok", "10")
+                Vnesi(v, "txtBrDokOd", "1")
+                Vnesi(v, "txtBrDokDo", "3")
+                Lista = CType(SqlStandIn.Kontrola(v, "lblOpisDok"), ListBox).Items.Cast(Of Object)().Select(Function(r) r.ToString()).ToArray()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"", "008501  Platec 85", "1180.0000  Den", "300000000008501  Banka 85", "", "008501  Platec 85", "590.0000  Den", "300000000008501  Banka 85"}, Lista)
+    End Sub
 End Class
