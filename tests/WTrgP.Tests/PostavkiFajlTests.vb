@@ -51,7 +51,8 @@ Public Class PostavkiFajlTests
     <Fact>
     Public Sub SmetkataNaKasataSeZacuvuvaSoDecimalite()
         ' A juice of 88.50 sold at the register, paid with 100 in cash: the sale (type 100) is stored
-        ' with the total the fiscal receipt gives, 88.50.
+        ' with the total the fiscal receipt gives, 88.50, and its payments with the receipt's cash
+        ' 100 and change (KUSUR) 11.50.
         Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 ' The register asks for the cashier's login; the payment window takes the cash.
@@ -85,6 +86,8 @@ Public Class PostavkiFajlTests
 
         Dim Smetka As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_ZacuvajDokr @Sifra_oe=1, @Sifra_dok=100,"))
         Assert.Matches("@Toc200=88\.50?,", Smetka)
+        Dim Plakanja As String() = Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC RK_ZacuvajKPlkProm @Sifra_oe=1, @Grp_Kasa=100,")).Select(Function(l) Text.RegularExpressions.Regex.Match(l, "@Iznos=([^,]*),").Groups(1).Value).ToArray()
+        Assert.Equal({"100", "-11.50"}, Plakanja)
         Assert.Empty(Poraki)
     End Sub
 

@@ -10,7 +10,7 @@ VALUES (1, 'Centrala', 'G', 'M', 'N', 'N', 'Skopje');
 -- Document types. Vl_Izl: V in, I out; Plus_Minus: + the normal direction, - its reversal;
 -- Sifra_Za: 1 for a buyer, 2 for a supplier; DaliFisc 'D' goes through the fiscal printer.
 -- Zaokr_Suma_Dok: 10 + the decimals a document's total is rounded to; below 10 the total takes
--- Konfig's zaokr_fra (BazaTipDok.ZaokrSumaDok), 0 decimals when Konfig gives none.
+-- Konfig's zaokr_fra (BazaTipDok.ZaokrSumaDok; seed/50-prodazba.sql sets 2 for the register).
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
     (10, 'Faktura', 10, 'FAKTURA', 'D', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 12),
     (20, 'Priemnica', 10, 'PRIEMNICA', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 12),

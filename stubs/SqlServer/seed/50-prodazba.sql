@@ -105,13 +105,17 @@ INSERT INTO KonfMeniUser (Grupa_Kor, OznPC, Rbr, PodMeni, Moznost) VALUES
 -- The register's documents (MaskProd.OdrSifDok: 100 a sale; a bill with a negative total is a
 -- return, 101: stock comes back, an output with the sign -, printed as a storno receipt) and the
 -- shop's own goods receipt (102), by which the seed puts goods on its shelves. The register's
--- 100 and 101 keep their totals and payments to the two decimals of the fiscal receipt (12).
+-- 100 and 101 keep their totals to the two decimals of the fiscal receipt (12).
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok) VALUES
     (101, 'Vrakanje maloprodazba', 10, 'STORNO SMETKA', 'D', 'N', '-', 'I', '1', '1', 'N', 'N', 'D', 'D', 12),
     (102, 'Priem vo maloprodazba', 10, 'PRIEMNICA', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'D', 2);
 -- The register prints only the fiscal receipt after a sale: no invoice or delivery note
 -- (MaskProd.PecatiTekObjekt, a negative F3Fakt_Malopr).
 UPDATE Konfig SET F3Fakt_Malopr = -1;
+-- The register works out a bill's total, and the cash and change it takes, before the bill has a
+-- type (the type follows the total's sign, MaskProd.OdrSifDok), so to Konfig's zaokr_fra: the two
+-- decimals of the fiscal receipt. Types whose Zaokr_Suma_Dok is below 10 take it too.
+UPDATE Konfig SET zaokr_fra = 2;
 -- A sale can carry a loyalty card: the register's "Fizicko lice (F5)" button asks for the card
 -- holder (MaskProd, Konfig kor_vo_dokr 'P').
 UPDATE Konfig SET kor_vo_dokr = 'P';
