@@ -6,8 +6,8 @@ Imports Xunit
 ''' <summary>
 ''' Jobs that need the settings and files the program ships with (issue 33): the register's payments
 ''' to the receipt's two decimals, a right taken away from a database role (Operacii's defaults), a
-''' price label laid out by the shipped Konfig.xml, and the collective invoices' review in the grid
-''' (its layout sp_Pregl_ZbDok.xml beside the program).
+''' price label laid out by the shipped Konfig.xml, and the collective invoices' review and the card
+''' holders' specification in the grid (their layouts beside the program).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class PostavkiFajlTests
@@ -169,6 +169,27 @@ Public Class PostavkiFajlTests
 
         Assert.Empty(Poraki)
         Assert.Contains("1 95/140/5 3000", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaPoKorisniciNaEkran()
+        ' a-spec_prod_po_kor_jalvarex with "Ekran": the club's sales by card holder and article in the
+        ' grid, laid out by the shipped rk_Specif_Korisnici_PoArt_KLUB_Z.xml (the procedure's name
+        ' and the screen's suffix): holder 00005201's 2 kg of flour for 110 (seed/98o-pregledi.sql).
+        Dim Redovi As String() = {}
+        Sql.VoEkran(Of WTrgP.PodgSpecPromKor)(Poraki, SqlStandIn.Meni("a-spec_prod_po_kor_jalvarex"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Not IsDBNull(r("Sifra_Kor"))).Select(Function(r) r("Sifra_Kor").ToString() & " " & r("Sifra_Art").ToString() & " " & CDec(r("Kolic")).ToString("0") & " " & CDec(r("Vrednost")).ToString("0")).ToArray()
+                Izv.Close()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("00005201 001001 2 110", Redovi)
     End Sub
 
 End Class
