@@ -309,6 +309,23 @@ Public Class ProcParamTests
         Assert.DoesNotContain("Prodavnica Aerodrom 77", Objekti)
     End Sub
 
+    <Fact>
+    Public Sub OtvoreniStavkiSamoNaKontotoNaDokumentot()
+        Dim Redovi As String() = Nothing
+        ' Buyer 770001's open items of unit 77 on account 1200.
+        Sql.VoEkran(Of WTrgP.PodgSpecOtvSta)(Poraki, SqlStandIn.Meni("a-kup"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "77")
+                Vnesi(p, "txtSifraOd", "770001")
+                Vnesi(p, "txtSifraDo", "770001")
+                Vnesi(p, "txtKto", "1200")
+                Redovi = Prikazi(p, False, "sifra_dok", "broj_dok", "kto", "otvoreno")
+            End Sub)
+        Assert.Empty(Poraki)
+        ' Invoice 10/2 is booked on 1210, and type 110's documents go to its account 1210.
+        Assert.Equal({"10|1|1200|100"}, Redovi)
+    End Sub
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)

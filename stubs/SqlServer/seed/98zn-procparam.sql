@@ -36,12 +36,14 @@ INSERT INTO KObj (Sifra_Kup, Sifra_Obj, ImeObj, Adresa, SMesto, Aktiven, Prenese
 
 -- Unit 77's sales of June 2019 (type 110): 1 by rep 71 to 770001 (on card 77000001), 4 of 770001 at
 -- 50, open for 200; 2 without a rep to 770002, 3 of 770002 at 30; 3 by rep 71 to 770001, 10 of
--- 770003 at 20. Invoice 10/1 of 5.6.2019 to 770001 on account 1200, open for 100.
+-- 770003 at 20. Invoices of 770001: 10/1 of 5.6.2019 on account 1200, open for 100; 10/2 of 7.6.2019
+-- booked on the foreign buyers' account 1210, open for 150.
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Sifra_Kor, Datum_dok, DanDokCena, Pec_Fisc, Toc200, Kto) VALUES
     (77, 110, 1, 'I', '1', '770001', 71, '77000001', '2019-06-10', 'N', 0, 200, NULL),
     (77, 110, 2, 'I', '1', '770002', NULL, NULL, '2019-06-12', 'N', 0, 0, NULL),
     (77, 110, 3, 'I', '1', '770001', 71, NULL, '2019-06-20', 'N', 0, 0, NULL),
-    (77, 10, 1, 'I', '1', '770001', NULL, NULL, '2019-06-05', 'N', 0, 100, '1200');
+    (77, 10, 1, 'I', '1', '770001', NULL, NULL, '2019-06-05', 'N', 0, 100, '1200'),
+    (77, 10, 2, 'I', '1', '770001', NULL, NULL, '2019-06-07', 'N', 0, 150, '1210');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, 77, 110, d.Broj_dok, 1, d.Datum_dok, i.Art, d.Sifra_Kup, 'I', i.Kolic, i.Cena, i.Cena, i.Cena, i.Nab, 5, '002', 0, 'N'
 FROM Dokr d JOIN (SELECT 1 AS Br, '770001' AS Art, 4 AS Kolic, 50 AS Cena, 40 AS Nab
