@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -36,11 +35,27 @@ Public Class EtiketiTests
         Kopce.PerformClick()
     End Sub
 
-    ''' <summary>The labels an electronic-label screen read for sending (its KojTekstEtiketa): code, label, price.</summary>
-    Private Shared Function ZaLabeli(ByVal Ekran As Form) As String()
-        Dim Niza = CType(Ekran.GetType().GetField("KojTekstEtiketa", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Ekran), WTrgP.UnvMater.TekstEtiketa())
-        If Niza Is Nothing Then Return {}
-        Return Niza.Select(Function(t) t.bSif_art & " " & t.bIDLabela & " " & CDec(t.bCena).ToString("0.##", Globalization.CultureInfo.InvariantCulture)).ToArray()
+    ''' <summary>
+    ''' Runs Akcija with the shelf-label device's stand-in (stubs/ESL, the program's ESL.dll) logging to
+    ''' a file of its own (ESL_LOG); what the device received, one line a call.
+    ''' </summary>
+    Private Shared Function VoUred(ByVal Akcija As Action) As String()
+        Dim Log As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-esl-" & Guid.NewGuid().ToString("N") & ".log")
+        Environment.SetEnvironmentVariable("ESL_LOG", Log)
+        Try
+            Akcija()
+        Finally
+            Environment.SetEnvironmentVariable("ESL_LOG", Nothing)
+        End Try
+        If Not File.Exists(Log) Then Return {}
+        Dim Redovi As String() = File.ReadAllLines(Log)
+        File.Delete(Log)
+        Return Redovi
+    End Function
+
+    ''' <summary>What the device gets from one send of the screen: open, antenna 1 on, the labels, antennas off, close.</summary>
+    Private Shared Function Prakjanje(ByVal ParamArray Labeli As String()) As String()
+        Return {"OPT 1 192.168.0.249 4001 -> 1", "INS 1 0 0 0 0 0 0 0 1 -> 1"}.Concat(Labeli).Concat({"INS 1 0 0 0 0 0 0 0 3 -> 1", "CPT 1 192.168.0.249 4001 -> 1"}).ToArray()
     End Function
 
     ''' <summary>
@@ -116,44 +131,43 @@ Public Class EtiketiTests
 
     <Fact>
     Public Sub ElektronskiLabeliPoZaliha()
-        Dim Redovi As String() = Nothing
         ' a-zal-elek-labeli: unit 59's labelled articles in stock (juice 002001, label 5901, at the
-        ' catalog's retail 90) are read; the labels' device (the Windows ESL.dll on the network) is
-        ' not on this machine: the program shows the error.
-        Sql.VoEkran(Of WTrgP.PodgElekLabeli)(Poraki, SqlStandIn.Meni("a-zal-elek-labeli"),
-            Sub(p)
-                Vnesi(p, "txtOrgEd", "59")
-                Vnesi(p, "txtArtOd", "002001")
-                Vnesi(p, "txtArtDo", "002001")
-                Pritisni(p, "cmdPrikazi")
-                Redovi = ZaLabeli(p)
+        ' catalog's retail 90) go to the shelf-label device: label 5901 gets the digits of 90.00 (15
+        ' a blank place).
+        Dim Ured As String() = VoUred(
+            Sub()
+                Sql.VoEkran(Of WTrgP.PodgElekLabeli)(Poraki, SqlStandIn.Meni("a-zal-elek-labeli"),
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        Vnesi(p, "txtArtOd", "002001")
+                        Vnesi(p, "txtArtDo", "002001")
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
             End Sub)
-        Assert.Contains("ESL.dll", Assert.Single(Poraki))
-        Assert.Equal({"002001 5901 90"}, Redovi)
+        Assert.Empty(Poraki)
+        Assert.Equal(Prakjanje("INS 1 5901 15 15 9 0 0 0 1 -> 1", "label 5901 got 90.00 (sector 1)"), Ured)
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe_esl @Sifra_OE=59, @Koi_Artikli='S', @Tip_Podr='S', @Sifra_Od='002001', @Sifra_Do='002001'", Sql.Log())
     End Sub
 
     <Fact>
     Public Sub ElektronskiLabeliPoRazlikaVoCeni()
-        Dim Redovi As String() = Nothing
-        ' a-razl-elek-labeli: unit 59's price change 902 of 12.5.2024 gives juice 002001's label
-        ' 5901 the new price 95 (the device is missing, as above); with no kind of change checked
-        ' first the program's own message and nothing read.
-        Sql.VoEkran(Of WTrgP.PodgElekLabeli)(Poraki, SqlStandIn.Meni("a-razl-elek-labeli"),
-            Sub(p)
-                Vnesi(p, "txtOrgEd", "59")
-                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2024, 5, 12)
-                CType(SqlStandIn.Kontrola(p, "opt902"), CheckBox).Checked = False
-                Pritisni(p, "cmdPrikazi")
-                CType(SqlStandIn.Kontrola(p, "opt902"), CheckBox).Checked = True
-                Pritisni(p, "cmdPrikazi")
-                Redovi = ZaLabeli(p)
+        ' a-razl-elek-labeli: unit 59's price change 902 of 12.5.2024 sends juice 002001's label 5901
+        ' its new price 95; with no kind of change checked first the program's own message, nothing
+        ' read, and the device opened and closed with no label.
+        Dim Ured As String() = VoUred(
+            Sub()
+                Sql.VoEkran(Of WTrgP.PodgElekLabeli)(Poraki, SqlStandIn.Meni("a-razl-elek-labeli"),
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "59")
+                        CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2024, 5, 12)
+                        CType(SqlStandIn.Kontrola(p, "opt902"), CheckBox).Checked = False
+                        Pritisni(p, "cmdPrikazi")
+                        CType(SqlStandIn.Kontrola(p, "opt902"), CheckBox).Checked = True
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
             End Sub)
-        ' The screen goes on to the device after the message as well, so each press ends in its error.
-        Assert.Equal(3, Poraki.Count)
-        Assert.Contains("Odberete sifra na razlika!", Poraki(0))
-        Assert.Contains("ESL.dll", Poraki(2))
-        Assert.Equal({"002001 5901 95"}, Redovi)
+        Assert.Contains("Odberete sifra na razlika!", Assert.Single(Poraki))
+        Assert.Equal(Prakjanje().Concat(Prakjanje("INS 1 5901 15 15 9 5 0 0 1 -> 1", "label 5901 got 95.00 (sector 1)")), Ured)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_IzvRazlCeni_esl @Sifra_OE=59, @KoiOE=NULL, @Datum_Od='2024-05-12")))
     End Sub
 
