@@ -5,7 +5,8 @@ Imports Xunit
 ''' <summary>
 ''' Labels and electronic shelf labels from their menu codes against the SQL Server stand-in (seed
 ''' 98u-etiketi.sql: unit 59 whose orange juice 002001 carries the electronic label 5901, a receipt of
-''' 12 l and its price change 902 from 90 to 95). Label prints go to UrediTests' CUPS queue Labeli.
+''' 12 l and its price change 902 from 90 to 95). Label prints go to UrediTests' CUPS queue Labeli; the
+''' label screens list the templates that ship with the program (002_WTrgP/src/Etiketi).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class EtiketiTests
@@ -224,60 +225,35 @@ Public Class EtiketiTests
         Assert.Contains("EXEC sp_PodigniMagStavr_Oe_Dok_Broj @Sifra_OE=59, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
     End Sub
 
-    ''' <summary>
-    ''' Runs Akcija with the label template Ime (the fields of Sablon, lengths in mm) in the templates'
-    ''' folder C:\ib\Etiketi\, which the screens list (under Mono a folder of that name in the working
-    ''' folder) and where PecEtik2 reads it (under Mono a file of that whole name there, found while a
-    ''' folder C:/ib/Etiketi is there too). Mono's MONO_IOMAP would map the names, so the shell writes them.
-    ''' </summary>
-    Private Shared Sub SoSablon(ByVal Ime As String, ByVal Sablon As String, ByVal Akcija As Action)
-        Dim Izvor As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-" & Ime & ".xml")
-        File.WriteAllText(Izvor, "<Etiketi><Etiketa><TopMarg>5</TopMarg><LeftMarg>5</LeftMarg><BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert>" & Sablon & "</Etiketa></Etiketi>")
-        Dim Pateki As String() = {"C:\ib\Etiketi\/" & Ime & ".xml", "C:\ib\Etiketi\" & Ime & ".xml"}
-        Dim Sh = Sub(k As String) Process.Start(New ProcessStartInfo("sh", "-c """ & k & """") With {.UseShellExecute = False}).WaitForExit()
-        Try
-            Sh("mkdir -p C:/ib/Etiketi")
-            For Each p As String In Pateki
-                Sh("cp '" & Izvor & "' '" & p & "'")
-            Next
-            Akcija()
-        Finally
-            Sh("rm -f '" & String.Join("' '", Pateki) & "' '" & Izvor & "'; rmdir C:/ib/Etiketi C:/ib C: 2>/dev/null")
-        End Try
-    End Sub
-
     <Fact>
     Public Sub EtiketiNaWhmLokacii()
         ' a-pec_lok_whm: the labels of unit 59's locations at x E (E-01 and E-02), one each on the
-        ' printer chosen, by the template Lok59 (name, coordinates, section).
-        Dim Kazani As New List(Of String), Strana As String() = Nothing
-        SoSablon("Lok59", "<ImePec>D</ImePec><ImeX>0</ImeX><ImeY>0</ImeY><ImeRectW>80</ImeRectW><ImeRectH>8</ImeRectH><ImeFont>DejaVu Sans</ImeFont><ImeGFont>10</ImeGFont>" &
-                          "<SifArtPec>D</SifArtPec><SifArtX>0</SifArtX><SifArtY>10</SifArtY><SifArtFont>DejaVu Sans</SifArtFont><SifArtGFont>10</SifArtGFont>" &
-                          "<DeklPec>D</DeklPec><DeklX>0</DeklX><DeklY>20</DeklY><DeklRectW>80</DeklRectW><DeklRectH>8</DeklRectH><DeklFont>DejaVu Sans</DeklFont><DeklGFont>10</DeklGFont>",
+        ' printer chosen, by the template that ships in C:\ib\Etiketi\ (Osnovna: name, coordinates,
+        ' section), which the screen lists and has checked.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String() = Ispecateno(
             Sub()
-                Strana = Ispecateno(
-                    Sub()
-                        VoEkranSoPoraki(Of WTrgP.PodgEtikWhmLok)("a-pec_lok_whm", Kazani,
-                            Sub(p)
-                                Vnesi(p, "txtOrgEd", "59")
-                                Vnesi(p, "txtLokX", "E")
-                                CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
-                                Pritisni(p, "cmdPrikazi")
-                            End Sub)
+                VoEkranSoPoraki(Of WTrgP.PodgEtikWhmLok)("a-pec_lok_whm", Kazani,
+                    Sub(p)
+                        Assert.True(CType(Assert.Single(p.Controls.Find("Osnovna", True)), RadioButton).Checked)
+                        Vnesi(p, "txtOrgEd", "59")
+                        Vnesi(p, "txtLokX", "E")
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
                     End Sub)
             End Sub)
         Assert.Empty(Poraki)
         Assert.Empty(Kazani)
-        ' The section (in a rectangle) does not print under Mono: README, a-pec_labeli.
-        Assert.Equal({"REGAL E POLICA 1", "E 1 1", "REGAL E POLICA 2", "E 1 2"}, Strana)
+        ' Each location's name, its coordinates and its section E.
+        Assert.Equal({"REGAL E POLICA 1", "E 1 1", "E", "REGAL E POLICA 2", "E 1 2", "E"}, Strana)
         Assert.Contains("EXEC sp_Pecati_Whm_LokEtik @Sifra_Oe=59, @Lokac_ID=NULL, @Lokac_X='E'", Sql.Log())
     End Sub
 
     <Fact>
     Public Sub GS1EtiketaSoRokILot()
         ' a-etik-rok-lot: the juice's box (packing 1 of 6 l), 2 boxes, lot 5901, expiry 31.12.2027,
-        ' on the printer chosen, by the built-in layout (no template); printed before the article is
-        ' typed: the program's own message.
+        ' on the printer chosen, by the template that ships in Etiketi/GS1 beside the exe (Osnovna,
+        ' the one listed and checked); printed before the article is typed: the program's own message.
         Dim Kazani As New List(Of String)
         Dim Strana As String() = Ispecateno(
             Sub()
@@ -298,16 +274,19 @@ Public Class EtiketiTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"Vn artikl"}, Kazani)
-        ' The built-in layout's texts overlap; the GS1 code as printed under its barcode stands apart.
-        Assert.Contains("(01)15310000000033(15)271231(10)5901", Strana)
+        ' Name, code, content, boxes and quantity, expiry, lot (each under its heading, in the
+        ' program's Latin letters for Cyrillic), and the GS1 code as printed under its barcode.
+        Assert.Equal({"Sok portokal 1l", "[IFRA NA ARTIKAL", "002001", "SODR@INA", "5310000000036", "BR. KUTIJA         KOL.ED.MERA",
+                      "2                  12 l", "UPOTREBLIVO DO", "31.12.2027", "LOT", "5901", "(01)15310000000033(15)271231(10)5901"}, Strana)
         Assert.Contains("EXEC sp_DajPodatArtZaWHMEtik @Sifra_Art='002001', @Sifra_KatPak='1', @Rok='271231', @LotBr='5901', @DaliMK='D', @Kolic=2", Sql.Log())
     End Sub
 
     <Fact>
     Public Sub EtiketiNaDokumentPoNovo()
         ' a-pec_lab_prdok2 (the newer label screen, PodgPecEtik2): the receipt 20/1 of unit 59 (juice
-        ' 002001), one label an item on the printer chosen, by the built-in layout (no template in
-        ' C:\ib\wtrg\Etiketi\); without the document's number first the program's own message.
+        ' 002001), one label an item on the printer chosen, by the template that ships in
+        ' C:\ib\wtrg\Etiketi\ (Osnovna, the one listed and checked); without the document's number
+        ' first the program's own message.
         Dim Kazani As New List(Of String)
         Dim Strana As String() = Ispecateno(
             Sub()
@@ -323,15 +302,15 @@ Public Class EtiketiTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"Nema vneseno broj na dokument. Procesirajte pak"}, Kazani)
-        ' The name, then the barcode and the code (the price's block, a rectangle, does not print under Mono).
-        Assert.Equal({"SOK PORTOKAL 1L", "5310000000036             002001"}, Strana)
+        ' The name, the price 90 with its decimals and currency, the barcode's digits and the code.
+        Assert.Equal({"SOK PORTOKAL 1L", "90        00", "den.", "5310000000036           002001"}, Strana)
         Assert.Contains("EXEC sp_StavkiPoDok @Sifra_OE=59, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
     End Sub
 
     <Fact>
     Public Sub EtiketiNaPromenetiCeniPoNovo()
         ' a-pec_lab_razl2 (PodgPecEtik2 for price changes): unit 59's change 902 of 12.5.2024 gives
-        ' the juice's label at its new price 95 (the price's block does not print under Mono).
+        ' the juice's label at its new price 95, by the shipped template.
         Dim Kazani As New List(Of String)
         Dim Strana As String() = Ispecateno(
             Sub()
@@ -345,13 +324,14 @@ Public Class EtiketiTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Empty(Kazani)
-        Assert.Equal({"SOK PORTOKAL 1L", "5310000000036             002001"}, Strana)
+        Assert.Equal({"SOK PORTOKAL 1L", "95        00", "den.", "5310000000036           002001"}, Strana)
         Assert.Contains("EXEC sp_IzvRazlCeni @Sifra_OE=59, @KoiOE=NULL, @Datum_Od='2024-05-12", Sql.Log())
     End Sub
 
     <Fact>
     Public Sub EtiketiNaTekovnaZalihaPoNovo()
-        ' a-pec_lab_tekzal2 (PodgPecEtik2 for the stock): unit 59's juice 002001 in stock, one label.
+        ' a-pec_lab_tekzal2 (PodgPecEtik2 for the stock): unit 59's juice 002001 in stock, one label
+        ' at the catalog's retail 90, by the shipped template.
         Dim Kazani As New List(Of String)
         Dim Strana As String() = Ispecateno(
             Sub()
@@ -366,7 +346,7 @@ Public Class EtiketiTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Empty(Kazani)
-        Assert.Equal({"SOK PORTOKAL 1L", "5310000000036             002001"}, Strana)
+        Assert.Equal({"SOK PORTOKAL 1L", "90        00", "den.", "5310000000036           002001"}, Strana)
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=59", Sql.Log())
     End Sub
 

@@ -69,11 +69,6 @@ Public Class SqlStandIn
             Dim Url As String = CStr(CallByName(Activator.CreateInstance(GetType(WTrgP.mdiPrv).Assembly.GetType(Ime, True)), "Url", CallType.Get))
             If New Uri(Url).Host <> "127.0.0.1" Then Throw New InvalidOperationException(Ime & " points at " & Url & ", not at this machine")
         Next
-        ' The label-template folders of an installation, which the label screens list
-        ' (PodgPecEtik2, PodgEtikWhmLok, PodgEtikABarPak); the first two are fixed in the code.
-        For Each Etiketi As String In {"C:\ib\Etiketi\", "C:\ib\wtrg\Etiketi\", Path.Combine(Papka, "Etiketi", "GS1")}
-            Directory.CreateDirectory(Etiketi)
-        Next
 
         UiNitka = New Thread(Sub()
                                  For Each a As Action In Raboti.GetConsumingEnumerable()
