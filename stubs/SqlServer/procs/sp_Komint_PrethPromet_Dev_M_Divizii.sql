@@ -1,0 +1,17 @@
+-- Stand-in for SQL Server: procedure sp_Komint_PrethPromet_Dev_M_Divizii (IzvFin.DevKart by
+-- divisions, a-kartkup / a-kartdob "Dev kartica" with Konfig divizspec D or T): the client's
+-- turnover up to the end of the period (@Datum_Dok_Do / @Datum_Nal_Do), per division and currency,
+-- in denars (Dolzi, Pobaruva) and in the currency, of the documents sp_KartIOS_Komint_Dev_Divizii
+-- lists.
+SELECT Sifra_Div AS sifra_div, KojaVal AS kojaval, COALESCE(SUM(Dolzi), 0) AS Dolzi, COALESCE(SUM(Pobaruva), 0) AS Pobaruva,
+       COALESCE(SUM(Dev_Dolzi), 0) AS Dev_Dolzi, COALESCE(SUM(Dev_Pobaruva), 0) AS Dev_Pobaruva,
+       COALESCE(SUM(Dev_Dolzi), 0) - COALESCE(SUM(Dev_Pobaruva), 0) AS Dev_Saldo
+FROM FinDok
+WHERE Sifra_Kup = @Sifra_Kup AND COALESCE(KojaVal, '') <> '' AND (@KojaVal IS NULL OR KojaVal = @KojaVal)
+  AND (@Sifra_Za IS NULL OR Sifra_Za = CAST(@Sifra_Za AS TEXT))
+  AND (@Datum_Dok_Od IS NULL OR Datum_Dok >= @Datum_Dok_Od) AND (@Datum_Dok_Do IS NULL OR Datum_Dok <= @Datum_Dok_Do)
+  AND (@Datum_Nal_Od IS NULL OR Datum_Nal >= @Datum_Nal_Od) AND (@Datum_Nal_Do IS NULL OR Datum_Nal <= @Datum_Nal_Do)
+  AND (@Sifra_OE IS NULL OR Sifra_OE = CAST(@Sifra_OE AS INTEGER))
+  AND (@Kto IS NULL OR Kto = @Kto)
+  AND (@Sifra_Div IS NULL OR Sifra_Div = CAST(@Sifra_Div AS TEXT))
+GROUP BY Sifra_Div, KojaVal ORDER BY Sifra_Div, KojaVal;

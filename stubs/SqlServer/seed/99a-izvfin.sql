@@ -1,0 +1,22 @@
+-- Stand-in seed for the finance reports' other choices of issue 39 (IzvFinOpcTests): unit 86 with
+-- buyer 008601 (Kupuvac 86) and supplier 008602 (Dobavuvac 86), documents in euros (kurs 61.50)
+-- in journal 10/86, split over divisions 86 and 87:
+--   F-8600 of 1.10.2026, 123 (2 EUR), division 86: before the period the tests ask from 1.11.;
+--   F-8601 of 2.11.2026, 1230 (20 EUR, 180 VAT), division 86, 615 (10 EUR) paid on 20.11.;
+--   F-8602 of 10.11.2026, 615 (10 EUR), division 87, unpaid;
+--   the buyer's payment of 20.11.2026, 615 (10 EUR), division 86, closing half of F-8601;
+--   the supplier's invoice D-8601 of 5.11.2026, 2460 (40 EUR, 360 VAT), division 86.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad) VALUES (86, 'Edinica 86', 'G', 'F', 'N', 'N', 'Strumica');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES
+    ('008601', 'Kupuvac 86', 'Ulica 86', 'Strumica', '', '4030000000086', 'D'),
+    ('008602', 'Dobavuvac 86', 'Ulica 87', 'Strumica', '', '4030000000087', 'D');
+INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (86, 'Divizija 86'), (87, 'Divizija 87');
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Dev_Pobaruva, Kurs, KojaVal, Datum_Dok, Rok, Danok1, Opis, Sifra_Div) VALUES
+    (86, 801, 8600, 'F-8600', 10, 86, '2026-10-01', '1200', '1', '008601', 123, 0, 2, 0, 61.5, 'EUR', '2026-10-01', 30, 0, 'Faktura 8600', '86'),
+    (86, 801, 8601, 'F-8601', 10, 86, '2026-11-02', '1200', '1', '008601', 1230, 0, 20, 0, 61.5, 'EUR', '2026-11-02', 30, 180, 'Faktura 8601', '86'),
+    (86, 801, 8602, 'F-8602', 10, 86, '2026-11-10', '1200', '1', '008601', 615, 0, 10, 0, 61.5, 'EUR', '2026-11-10', 15, 0, 'Faktura 8602', '87'),
+    (86, 803, 8601, '', 10, 86, '2026-11-20', '1200', '1', '008601', 0, 615, 0, 10, 61.5, 'EUR', '2026-11-20', 0, 0, 'Uplata po F-8601', '86'),
+    (86, 802, 8601, 'D-8601', 10, 86, '2026-11-05', '2200', '2', '008602', 0, 2460, 0, 40, 61.5, 'EUR', '2026-11-05', 15, 360, 'Faktura od Dobavuvac 86', '86');
+INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev)
+SELECT p.AnID, f.AnID, 615, 10 FROM ANFINDOK p, ANFINDOK f
+WHERE p.Sifra_OE = 86 AND p.Sifra_Dok = 803 AND p.Broj_Dok = 8601 AND f.Sifra_OE = 86 AND f.Sifra_Dok = 801 AND f.Broj_Dok = 8601;

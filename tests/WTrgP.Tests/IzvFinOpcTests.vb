@@ -1,0 +1,200 @@
+Imports System.Data
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The finance report screens' other choices (issue 39) against the SQL Server stand-in (seed
+''' 99a-izvfin.sql, unit 86): the option chosen as a user chooses it, Prikazi pressed, and the rows
+''' of the report window (viewer or "Ekran" grid) read.
+''' </summary>
+<Collection("WTrgP")>
+Public Class IzvFinOpcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    Private Sub VoProgram(ByVal Akcija As Action(Of WTrgP.mdiPrv))
+        Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Odgovoreni As New HashSet(Of Form)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick,
+                        Sub()
+                            For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not TypeOf x Is WTrgP.mdiPrv AndAlso Not Odgovoreni.Contains(x)).ToList()
+                                Odgovoreni.Add(f)
+                                Poraki.Add(SqlStandIn.TekstNaPoraka(f) & vbLf & String.Join(vbLf, Kontroli(f).Select(Function(c) c.Text)))
+                                f.DialogResult = DialogResult.No
+                            Next
+                        End Sub
+                    Odgovor.Start()
+                    Akcija(g)
+                    For Each f As Form In g.MdiChildren
+                        f.Close()
+                        Application.DoEvents()
+                    Next
+                End Using
+            End Sub))
+    End Sub
+
+    Private Shared Function Kontroli(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Kontroli(x)))
+    End Function
+
+    ''' <summary>Sets Konfig columns (name, value pairs) as a-konfigizm would.</summary>
+    Private Sub Konfig(ParamArray Pola() As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false")
+            v.Open()
+            For i As Integer = 0 To Pola.Length - 1 Step 2
+                Using k As New SqlClient.SqlCommand("UPDATE Konfig SET [" & Pola(i) & "] = @v", v)
+                    k.Parameters.AddWithValue("@v", Pola(i + 1))
+                    k.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>Opens a menu code as the menu does; returns its screen.</summary>
+    Private Shared Function Otvori(Of T As Form)(ByVal g As WTrgP.mdiPrv, ByVal Kod As String) As T
+        SqlStandIn.Meni(Kod)()
+        Application.DoEvents()
+        Return g.MdiChildren.OfType(Of T)().Last()
+    End Function
+
+    ''' <summary>Types Vrednost into the field and leaves it with Tab.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Pole As String, ByVal Vrednost As String)
+        Dim c As Control = SqlStandIn.Kontrola(Ekran, Pole)
+        c.Focus()
+        c.Text = Vrednost
+        Ekran.SelectNextControl(c, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Ticks a check box or chooses a radio button.</summary>
+    Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Ime As String, Optional ByVal Da As Boolean = True)
+        Dim c As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf c Is RadioButton Then CType(c, RadioButton).Checked = Da Else CType(c, CheckBox).Checked = Da
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Kopce(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The rows the newest report window shows (viewer or "Ekran" grid), cells joined by "|"; the window is closed.</summary>
+    Private Shared Function Izvestaj() As List(Of String)
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Redovi As List(Of String)
+        Dim Pregled = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().SingleOrDefault()
+        If Pregled IsNot Nothing Then
+            Dim Tabela As DataGridView = Pregled.Controls.OfType(Of DataGridView)().Single()
+            Redovi = Tabela.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+                Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value)))).ToList()
+        Else
+            Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+            Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                Select(Function(r) String.Join("|", r.Row.ItemArray.Select(Function(v) Convert.ToString(v)))).ToList()
+        End If
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ''' <summary>Sets a date field as the user picks it.</summary>
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Pole As String, ByVal Vrednost As Date)
+        CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker).Value = Vrednost
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Runs Test with the Konfig columns (name, value pairs) set, and clears them after it.</summary>
+    Private Sub SoKonfig(ByVal Test As Action, ParamArray Pola() As String)
+        Konfig(Pola)
+        Try
+            Test()
+        Finally
+            Konfig(Pola.Select(Function(v, i) If(i Mod 2 = 0, v, "")).ToArray())
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeviznaSpecifikacijaNaKupuvaci()
+        ' a-specifkup with "Dev spec", in the viewer and on the screen; with divisions kept (Konfig
+        ' divizspec D) and division 86 typed, by division, in the currency and in denars.
+        Dim Pregled, Ekran, DevDiv, Div As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgSpecKom)(g, "a-specifkup")
+                                   Izberi(p, "chDevizna") : Kopce(p, "cmdPrikazi") : Pregled = Izvestaj()
+                                   Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Ekran = Izvestaj()
+                                   Vnesi(p, "txtDivizija", "86") : Kopce(p, "cmdPrikazi") : DevDiv = Izvestaj()
+                                   Izberi(p, "chDevizna", False) : Kopce(p, "cmdPrikazi") : Div = Izvestaj()
+                               End Sub)
+                 End Sub, "divizspec", "D")
+
+        Assert.Empty(Poraki)
+        ' F-8600, F-8601 and F-8602 (32 EUR, 1968 den.) and the payment of 10 EUR (615 den.).
+        Assert.Contains("008601|Kupuvac 86|EUR|1968|615|1353|32|10|22|22|4", Pregled)
+        Assert.Contains(Ekran, Function(r) r.StartsWith("008601|Kupuvac 86|EUR|1968|615|1353|32|10|22|22|4"))
+        ' Division 86 without F-8602.
+        Assert.Contains(DevDiv, Function(r) r.StartsWith("008601|Kupuvac 86|86|Divizija 86|EUR|1353|615|738|22|10|12|12|3"))
+        Assert.Contains(Div, Function(r) r.StartsWith("008601|Kupuvac 86|86|Divizija 86|1353|615|738|738|3"))
+        Assert.DoesNotContain(Div, Function(r) r.Contains("Divizija 87"))
+    End Sub
+
+    <Fact>
+    Public Sub AnalitikaPoKomintentNaEkran()
+        ' a-analfindok "Po komint" with "Ekran": unit 86's documents of November, with their items
+        ' (the box the option ticks) and as the client's total.
+        Dim Stavki, Zbirno As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgAnalFinDok)(g, "a-analfindok")
+                      Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                      Vnesi(p, "txtOrgEd", "86")
+                      Izberi(p, "optPoKomint") : Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Stavki = Izvestaj()
+                      Izberi(p, "chStavki", False) : Kopce(p, "cmdPrikazi") : Zbirno = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Stavki, Function(r) r.StartsWith("008601|Kupuvac 86|86|801|Faktura kon kupuvac|8602|F-8602|"))
+        Assert.Contains(Stavki, Function(r) r.StartsWith("008602|Dobavuvac 86|86|802|Faktura od dobavuvac|8601|D-8601|"))
+        Assert.Contains(Zbirno, Function(r) r.StartsWith("008601|Kupuvac 86||||||||3|1845.00|615.00|180.00|0.00|1230|1230|1230|D|"))
+        Assert.Contains(Zbirno, Function(r) r.StartsWith("008602|Dobavuvac 86||||||||1|0.00|2460.00|360.00|0.00|0|2460|-2460|D|"))
+    End Sub
+
+    <Fact>
+    Public Sub KarticaNaKupuvacDeviznaZatvoreniIPoDivizii()
+        ' a-kartkup for 008601 in November: the foreign-currency card and statement, the card with
+        ' its settlements, the settled items, and (Konfig divizspec D) the card by divisions.
+        Dim Dev, DevEkran, Ios, Zatv, ZatvStavki, Divizii As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgKartIOS)(g, "a-kartkup")
+                                   Vnesi(p, "txtKomint", "8601")
+                                   Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                                   Izberi(p, "btnDevKart") : Kopce(p, "cmdPrikazi") : Dev = Izvestaj()
+                                   Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : DevEkran = Izvestaj()
+                                   Izberi(p, "btnDevIOS") : Kopce(p, "cmdPrikazi") : Ios = Izvestaj()
+                                   Izberi(p, "btnKart") : Izberi(p, "chZatv") : Kopce(p, "cmdPrikazi") : Zatv = Izvestaj()
+                                   Izberi(p, "btnZatvStavki") : Kopce(p, "cmdPrikazi") : ZatvStavki = Izvestaj()
+                                   Izberi(p, "btnKart") : Izberi(p, "chZatv", False) : Izberi(p, "chPoDivizii") : Kopce(p, "cmdPrikazi") : Divizii = Izvestaj()
+                               End Sub)
+                 End Sub, "divizspec", "D")
+
+        Assert.Empty(Poraki)
+        ' F-8601: 20 EUR, 10 of them paid.
+        Assert.Contains(Dev, Function(r) r.StartsWith("86|1|801|Faktura kon kupuvac|8601|F-8601|") AndAlso r.EndsWith("|EUR|61.500000|1230.00|0.00|20.00|0.00|10|0|10"))
+        Assert.Contains(DevEkran, Function(r) r.StartsWith("86|1|803|Uplata od kupuvac|8601||"))
+        ' The statement: what is open, without the payment that closed in full.
+        Assert.Contains(Ios, Function(r) r.StartsWith("86|1|801|Faktura kon kupuvac|8602|F-8602|"))
+        Assert.DoesNotContain(Ios, Function(r) r.Contains("|803|"))
+        ' The payment of 20.11. closed 615 of F-8601, 12 days before it was due.
+        Assert.Contains(Zatv, Function(r) r.Contains("|F-8601|") AndAlso r.Contains("|803|Uplata od kupuvac|8601||") AndAlso r.Contains("|615|-12|615|"))
+        Assert.Contains(ZatvStavki, Function(r) r.Contains("|F-8601|") AndAlso r.Contains("|615|615|803|Uplata od kupuvac|8601||") AndAlso r.Contains("|615.00|-12"))
+        Assert.DoesNotContain(ZatvStavki, Function(r) r.Contains("|F-8602|"))
+        Assert.Contains(Divizii, Function(r) r.StartsWith("86|801|Faktura kon kupuvac|8602|F-8602|") AndAlso r.Contains("|87|Divizija 87|"))
+    End Sub
+End Class
