@@ -953,3 +953,22 @@ CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DE
 -- SELECT of the list's columns (sOpen; for KATART the list's TOP 1000 form), the code and name
 -- columns a typed filter and the order use (KIIME up to its comma, CIIME), a column prefix.
 CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen, prefix, CIIME, KIIME, KOD);
+
+-- izvfin: the general ledger's lines (the ledger cards, the trial balance and the journal reviews,
+-- IzvNal): each posting of GStav with its own amounts, or, for a summary posting linked to client
+-- documents (AvtVrski), one line per linked document with the document's amounts, client, number,
+-- date, currency and division; with the account's synthetic account.
+CREATE VIEW GKStav AS
+SELECT g.GStID, g.Sifra_Nal, g.Broj_Nal, g.Datum_Nal, COALESCE(a.Datum_Dok, g.Datum_Dok) AS Datum_Dok,
+       COALESCE(g.Sifra_OE, a.Sifra_OE) AS Sifra_OE, g.Kto_Anal, COALESCE(n.Kto_Sint, substr(g.Kto_Anal, 1, 3)) AS Kto_Sint,
+       g.RbrNalog, COALESCE(NULLIF(g.Opis, ''), a.Opis, '') AS Opis, COALESCE(NULLIF(g.Opis2, ''), a.BrojDok, '') AS Opis2,
+       a.Sifra_Kup, a.Sifra_Dok, a.Broj_Dok, a.BrojDok,
+       CASE WHEN v.GStID IS NULL THEN g.Dolzi ELSE v.Dolzi END AS Dolzi,
+       CASE WHEN v.GStID IS NULL THEN g.Pobaruva ELSE v.Pobaruva END AS Pobaruva,
+       CASE WHEN v.GStID IS NULL THEN g.Dev_Dolzi ELSE COALESCE(a.Dev_Dolzi, v.Dev_Dolzi) END AS Dev_Dolzi,
+       CASE WHEN v.GStID IS NULL THEN g.Dev_Pobaruva ELSE COALESCE(a.Dev_Pobaruva, v.Dev_Pobaruva) END AS Dev_Pobaruva,
+       COALESCE(NULLIF(g.KojaVal, ''), a.KojaVal, '') AS KojaVal, COALESCE(g.Sifra_Div, a.Sifra_Div) AS Sifra_Div, g.Sts_Kniz
+FROM GStav g
+LEFT JOIN AvtVrski v ON v.GStID = g.GStID
+LEFT JOIN ANFINDOK a ON a.AnID = v.AnID
+LEFT JOIN Anal n ON n.Kto_Anal = g.Kto_Anal;

@@ -197,4 +197,58 @@ Public Class IzvFinOpcTests
         Assert.DoesNotContain(ZatvStavki, Function(r) r.Contains("|F-8602|"))
         Assert.Contains(Divizii, Function(r) r.StartsWith("86|801|Faktura kon kupuvac|8602|F-8602|") AndAlso r.Contains("|87|Divizija 87|"))
     End Sub
+
+    <Fact>
+    Public Sub BrutoBilansStranskiIPoDivizii()
+        ' a-brutobilans for unit 86 in November: the plain trial balance, with the accounts' names in
+        ' the second language ("Stranski"), and (Konfig divizspec D) by divisions on the screen.
+        Dim Bilans, Stranski, Divizii As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgBrutoBilans)(g, "a-brutobilans")
+                                   Vnesi(p, "txtOrgEd", "86")
+                                   Datum(p, "txtDatNalOd", New Date(2026, 11, 1)) : Datum(p, "txtDatNalDo", New Date(2026, 11, 30))
+                                   Kopce(p, "cmdPrikazi") : Bilans = Izvestaj()
+                                   Izberi(p, "chStranski") : Kopce(p, "cmdPrikazi") : Stranski = Izvestaj()
+                                   Izberi(p, "chStranski", False) : Izberi(p, "chPoDivizii") : Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Divizii = Izvestaj()
+                               End Sub)
+                 End Sub, "divizspec", "D")
+
+        Assert.Empty(Poraki)
+        ' Journal 10/86: F-8601 and F-8602 (1845) and the payment (615) on 1200.
+        Assert.Contains("1200|Pobaruvanja od kupuvaci|120|Pobaruvanja od kupuvaci|1|86|0|0|1845|615|1845|615|1230|0", Bilans)
+        Assert.Contains("7686|Prihodi od uslugi 86|768||7|86|0|0|0|1845|0|1845|0|1845", Bilans)
+        Assert.Contains(Stranski, Function(r) r.StartsWith("7686|Revenue 86|768|"))
+        ' F-8602 is division 87's.
+        Assert.Contains(Divizii, Function(r) r.StartsWith("87|Divizija 87|1200|Pobaruvanja od kupuvaci|120|Pobaruvanja od kupuvaci|1|86|0|0|615|0|615|0|615|0|"))
+        Assert.Contains(Divizii, Function(r) r.StartsWith("86|Divizija 86|1200|Pobaruvanja od kupuvaci|120|Pobaruvanja od kupuvaci|1|86|0|0|1230|615|1230|615|615|0|"))
+    End Sub
+
+    <Fact>
+    Public Sub KarticaNaKontoSoSubanalitikaIPoDivizii()
+        ' a-kartanal for account 1200 of unit 86 in November: the card, by client, and (Konfig
+        ' divizspec D) by divisions on the screen; a-kartsint for its synthetic account 120.
+        Dim Kartica, SubAnal, Divizii, Sint As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgKartAnal)(g, "a-kartanal")
+                                   Vnesi(p, "txtKto", "1200") : Vnesi(p, "txtOrgEd", "86")
+                                   Datum(p, "txtDatNalOd", New Date(2026, 11, 1)) : Datum(p, "txtDatNalDo", New Date(2026, 11, 30))
+                                   Kopce(p, "cmdPrikazi") : Kartica = Izvestaj()
+                                   Izberi(p, "chSoSubAnal") : Kopce(p, "cmdPrikazi") : SubAnal = Izvestaj()
+                                   Izberi(p, "chSoSubAnal", False) : Izberi(p, "chPoDivizii") : Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Divizii = Izvestaj()
+                                   Dim s = Otvori(Of WTrgP.PodgKartAnal)(g, "a-kartsint")
+                                   Vnesi(s, "txtSKto", "120") : Vnesi(s, "txtOrgEd", "86")
+                                   Datum(s, "txtDatNalOd", New Date(2026, 11, 1)) : Datum(s, "txtDatNalDo", New Date(2026, 11, 30))
+                                   Kopce(s, "cmdPrikazi") : Sint = Izvestaj()
+                               End Sub)
+                 End Sub, "divizspec", "D")
+
+        Assert.Empty(Poraki)
+        ' The summary posting of journal 10/86 as its three documents, the balance running.
+        Assert.Contains(Kartica, Function(r) r.StartsWith("10|86|") AndAlso r.Contains("|1200|Pobaruvanja od kupuvaci|120|86|Edinica 86|Faktura 8602|F-8602|008601|Kupuvac 86|801|8602|87|615|0|EUR|10|0|1845"))
+        Assert.Contains(SubAnal, Function(r) r.Contains("|Uplata po F-8601||008601|Kupuvac 86|803|8601|86|0|615|EUR|0|10|"))
+        Assert.Contains(Divizii, Function(r) r.Contains("|F-8602|008601|Kupuvac 86|801|8602|87|Divizija 87|615|0|EUR|10|0|615|"))
+        Assert.Contains(Sint, Function(r) r.Contains("|1200|Pobaruvanja od kupuvaci|120|86|Edinica 86|Faktura 8601|F-8601|"))
+    End Sub
 End Class

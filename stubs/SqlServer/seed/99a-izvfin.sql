@@ -20,3 +20,17 @@ INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Na
 INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev)
 SELECT p.AnID, f.AnID, 615, 10 FROM ANFINDOK p, ANFINDOK f
 WHERE p.Sifra_OE = 86 AND p.Sifra_Dok = 803 AND p.Broj_Dok = 8601 AND f.Sifra_OE = 86 AND f.Sifra_Dok = 801 AND f.Broj_Dok = 8601;
+-- Journal 10/86 of 30.11.2026 books them: the summary posting on 1200 (linked to F-8601, F-8602
+-- and the payment), the income on 7686 (1845, an account with a name in the second language too)
+-- and the payment on the bank account 1000 (615); the supplier's invoice D-8601 stays unbooked.
+INSERT INTO Anal (Kto_Anal, ImeAnal, ImeAnal2, Kto_Sint) VALUES ('7686', 'Prihodi od uslugi 86', 'Revenue 86', '768');
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (10, 86, '2026-11-30');
+INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, OdKade, Sts_Kniz, KolkuVrski, RbrNalog, Opis, Opis2, Sifra_Div) VALUES
+    (10, 86, '2026-11-30', '2026-11-30', 86, '1200', 0, 0, 'V', 'N', 3, 1, '', '', NULL),
+    (10, 86, '2026-11-30', '2026-11-30', 86, '7686', 0, 1845, 'S', 'N', 0, 2, 'Prihod 86', '', '86'),
+    (10, 86, '2026-11-30', '2026-11-20', 86, '1000', 615, 0, 'S', 'N', 0, 3, 'Izvod 86', '', '86');
+INSERT INTO AvtVrski (GStID, AnID, RbrNalog, Dolzi, Pobaruva)
+SELECT g.GStID, a.AnID, 1, a.Dolzi, a.Pobaruva FROM GStav g, ANFINDOK a
+WHERE g.Sifra_Nal = 10 AND g.Broj_Nal = 86 AND g.Kto_Anal = '1200' AND a.Sifra_OE = 86 AND a.Sifra_Kup = '008601' AND a.Datum_Dok >= '2026-11-01';
+-- The synthetic account of the buyers' account 1200, for its card (a-kartsint).
+INSERT OR IGNORE INTO Sint (Kto_Sint, ImeSint) VALUES ('120', 'Pobaruvanja od kupuvaci');

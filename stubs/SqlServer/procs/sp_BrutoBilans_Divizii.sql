@@ -1,0 +1,28 @@
+-- Stand-in for SQL Server: procedure sp_BrutoBilans_Divizii (IzvNal.BrutoBilans, a-brutobilans "Po
+-- divizii", Konfig divizspec D or T): the trial balance of sp_BrutoBilans (opening, period and
+-- total debit and credit and the balance of each account and unit from the ledger's lines, view
+-- GKStav, under the same filters) per division, with the division's name. The cost centres sent
+-- (@Sifra_TrosM, @Sifra_TrosV, @Sifra_4Tros) filter nothing: the ledger's lines keep none.
+SELECT sifra_div, imediv, kto_anal, imeanal, kto_sint, imesint, klasa, sifra_oe,
+       poc_dolzi, poc_pobaruva, dolzi, pobaruva, poc_dolzi + dolzi AS vk_dolzi, poc_pobaruva + pobaruva AS vk_pobaruva,
+       CASE WHEN poc_dolzi + dolzi > poc_pobaruva + pobaruva THEN poc_dolzi + dolzi - poc_pobaruva - pobaruva ELSE 0 END AS saldo_dolzi,
+       CASE WHEN poc_pobaruva + pobaruva > poc_dolzi + dolzi THEN poc_pobaruva + pobaruva - poc_dolzi - dolzi ELSE 0 END AS saldo_pobaruva
+FROM (
+    SELECT s.Sifra_Div AS sifra_div, COALESCE(MAX(v.ImeDiv), '') AS imediv, s.Kto_Anal AS kto_anal, COALESCE(MAX(n.ImeAnal), '') AS imeanal, s.Kto_Sint AS kto_sint, COALESCE(MAX(i.ImeSint), '') AS imesint,
+           substr(s.Kto_Anal, 1, 1) AS klasa, s.Sifra_OE AS sifra_oe,
+           ROUND(SUM(CASE WHEN @Datum_Od IS NOT NULL AND s.Datum_Nal < @Datum_Od THEN s.Dolzi ELSE 0 END) / CASE WHEN @Kurs > 0 THEN @Kurs ELSE 1 END, 2) AS poc_dolzi,
+           ROUND(SUM(CASE WHEN @Datum_Od IS NOT NULL AND s.Datum_Nal < @Datum_Od THEN s.Pobaruva ELSE 0 END) / CASE WHEN @Kurs > 0 THEN @Kurs ELSE 1 END, 2) AS poc_pobaruva,
+           ROUND(SUM(CASE WHEN @Datum_Od IS NULL OR s.Datum_Nal >= @Datum_Od THEN s.Dolzi ELSE 0 END) / CASE WHEN @Kurs > 0 THEN @Kurs ELSE 1 END, 2) AS dolzi,
+           ROUND(SUM(CASE WHEN @Datum_Od IS NULL OR s.Datum_Nal >= @Datum_Od THEN s.Pobaruva ELSE 0 END) / CASE WHEN @Kurs > 0 THEN @Kurs ELSE 1 END, 2) AS pobaruva
+    FROM GKStav s LEFT JOIN Anal n ON n.Kto_Anal = s.Kto_Anal LEFT JOIN Sint i ON i.Kto_Sint = s.Kto_Sint
+         LEFT JOIN Divizii v ON CAST(v.Sifra_Div AS TEXT) = s.Sifra_Div
+    WHERE (@Datum_Do IS NULL OR s.Datum_Nal <= @Datum_Do)
+      AND (@KoiKlasi IS NULL OR ',' || replace(replace(@KoiKlasi, '''', ''), ' ', '') || ',' LIKE '%,' || substr(s.Kto_Anal, 1, 1) || ',%')
+      AND (@KtoSint IS NULL OR s.Kto_Sint = @KtoSint)
+      AND (@PocnuvaSo IS NULL OR s.Kto_Anal LIKE @PocnuvaSo || '%')
+      AND (@Sifra_OE IS NULL OR s.Sifra_OE = CAST(@Sifra_OE AS INTEGER))
+      AND (@Koi_OE IS NULL OR ',' || replace(replace(@Koi_OE, '''', ''), ' ', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+      AND (@Sifra_Div IS NULL OR s.Sifra_Div = CAST(@Sifra_Div AS TEXT))
+      AND (COALESCE(@BezDivizija, 'N') <> 'D' OR COALESCE(s.Sifra_Div, '') = '')
+    GROUP BY s.Sifra_Div, s.Kto_Anal, s.Sifra_OE)
+ORDER BY sifra_div, kto_anal, sifra_oe;
