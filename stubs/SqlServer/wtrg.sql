@@ -972,3 +972,11 @@ FROM GStav g
 LEFT JOIN AvtVrski v ON v.GStID = g.GStID
 LEFT JOIN ANFINDOK a ON a.AnID = v.AnID
 LEFT JOIN Anal n ON n.Kto_Anal = g.Kto_Anal;
+
+-- izvfin: the card holders' deposits (BazaKartDepoz, MaskKartDepoz a-kartdepoz; the deposits'
+-- report a-izvdepoz, sp_IzvKartDepoz): per deposit its number, the client and the holder, the date,
+-- the amount received and the amount returned.
+CREATE TABLE KartDepoz (
+    Broj_Depoz INT PRIMARY KEY, Sifra_Kup NVARCHAR(10), Sifra_Kor NVARCHAR(20), Datum DATETIME,
+    Primen_Izn DECIMAL(18,2) DEFAULT 0, Vraten_Izn DECIMAL(18,2) DEFAULT 0
+);

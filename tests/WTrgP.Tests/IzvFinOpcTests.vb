@@ -251,4 +251,71 @@ Public Class IzvFinOpcTests
         Assert.Contains(Divizii, Function(r) r.Contains("|F-8602|008601|Kupuvac 86|801|8602|87|Divizija 87|615|0|EUR|10|0|615|"))
         Assert.Contains(Sint, Function(r) r.Contains("|1200|Pobaruvanja od kupuvaci|120|86|Edinica 86|Faktura 8601|F-8601|"))
     End Sub
+
+    <Fact>
+    Public Sub PregledNaNalogStandardenIPoDivizii()
+        ' a-preglnalog for journal 10/86: its postings, the summary posting on 1200 as its three
+        ' documents; detailed and (Konfig divizspec D) by divisions on the screen.
+        Dim Nalog, Divizii As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgPreglNalog)(g, "a-preglnalog")
+                                   Vnesi(p, "txtTipNal", "10") : Vnesi(p, "txtBrNal", "86")
+                                   Kopce(p, "cmdPrikazi") : Nalog = Izvestaj()
+                                   Izberi(p, "optOpsiren") : Izberi(p, "chPoDivizii") : Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Divizii = Izvestaj()
+                               End Sub)
+                 End Sub, "divizspec", "D")
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Nalog, Function(r) r.StartsWith("10|86|") AndAlso r.Contains("|1200|Pobaruvanja od kupuvaci|120|Pobaruvanja od kupuvaci|86|Edinica 86|008601|Kupuvac 86|801|8602|") AndAlso r.Contains("|615|0|EUR|10|0|87|"))
+        Assert.Contains(Nalog, Function(r) r.Contains("|7686|Prihodi od uslugi 86|768||86|Edinica 86|||||") AndAlso r.Contains("|Prihod 86||0|1845|"))
+        Assert.Contains(Divizii, Function(r) r.Contains("|801|8602|") AndAlso r.Contains("|87|Divizija 87|"))
+    End Sub
+
+    <Fact>
+    Public Sub ListaNaNaloziSostojbaNaKonta()
+        ' a-pregl_nalozi "Sostojba na konta" for November: what the ledger books per account.
+        Dim Konta As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgPreglNalozi)(g, "a-pregl_nalozi")
+                      Datum(p, "txtDatNalOd", New Date(2026, 11, 1)) : Datum(p, "txtDatNalDo", New Date(2026, 11, 30))
+                      Izberi(p, "optSostKta") : Kopce(p, "cmdPrikazi") : Konta = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Konta, Function(r) r.StartsWith("7686|Prihodi od uslugi 86|768|1|0|1845|-1845|"))
+        Assert.Contains(Konta, Function(r) r.StartsWith("1200|Pobaruvanja od kupuvaci|120|"))
+    End Sub
+
+    <Fact>
+    Public Sub DepozitiNaKorisnici()
+        ' a-izvdepoz for holder 00008601 in November: each deposit with what is left, and the
+        ' specification (Specif N) of the holder's totals.
+        Dim Depoziti, Specif As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgKorisnici)(g, "a-izvdepoz")
+                      Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                      Vnesi(p, "txtKor", "00008601")
+                      Kopce(p, "cmdPrikazi") : Depoziti = Izvestaj()
+                      Vnesi(p, "txtSpecif", "N") : Kopce(p, "cmdPrikazi") : Specif = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Depoziti, Function(r) r.StartsWith("8602|") AndAlso r.EndsWith("|00008601|Korisnik 86|008601|Kupuvac 86|0.00|2000.00|3000"))
+        Assert.Contains(Specif, Function(r) r.StartsWith("|") AndAlso r.EndsWith("|00008601|Korisnik 86|008601|Kupuvac 86|5000.00|2000.00|3000"))
+    End Sub
+
+    <Fact>
+    Public Sub KontrolenPregledNaKorisnici()
+        ' a-kart_kontr_pregl for client 008601: its holder without a card type or limit.
+        Dim Redovi As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgKorisnici)(g, "a-kart_kontr_pregl")
+                      Vnesi(p, "txtKomint", "8601")
+                      Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"86|00008601|Korisnik 86|Strumica|008601|Kupuvac 86||0|D"}, Redovi)
+    End Sub
 End Class

@@ -34,3 +34,10 @@ SELECT g.GStID, a.AnID, 1, a.Dolzi, a.Pobaruva FROM GStav g, ANFINDOK a
 WHERE g.Sifra_Nal = 10 AND g.Broj_Nal = 86 AND g.Kto_Anal = '1200' AND a.Sifra_OE = 86 AND a.Sifra_Kup = '008601' AND a.Datum_Dok >= '2026-11-01';
 -- The synthetic account of the buyers' account 1200, for its card (a-kartsint).
 INSERT OR IGNORE INTO Sint (Kto_Sint, ImeSint) VALUES ('120', 'Pobaruvanja od kupuvaci');
+-- Card holder 00008601 of unit 86 (client 008601), without a card type or a limit, who left a
+-- deposit of 5000 on 3.11.2026 and took 2000 of it back on 25.11.2026.
+INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
+VALUES (86, '00008601', 'Korisnik 86', 'Strumica', '', 'D', 0, '008601', '');
+INSERT INTO KartDepoz (Broj_Depoz, Sifra_Kup, Sifra_Kor, Datum, Primen_Izn, Vraten_Izn) VALUES
+    (8601, '008601', '00008601', '2026-11-03', 5000, 0),
+    (8602, '008601', '00008601', '2026-11-25', 0, 2000);
