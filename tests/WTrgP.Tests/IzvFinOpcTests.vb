@@ -104,6 +104,12 @@ Public Class IzvFinOpcTests
         Return Redovi
     End Function
 
+    ''' <summary>The rows of one table (a subreport's) of the newest report window's data, cells joined by "|".</summary>
+    Private Shared Function Tabela(ByVal Ime As String) As List(Of String)
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Return Izv.dsTek.Tables(Ime).Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) Convert.ToString(v)))).ToList()
+    End Function
+
     ''' <summary>Sets a date field as the user picks it.</summary>
     Private Shared Sub Datum(ByVal Ekran As Form, ByVal Pole As String, ByVal Vrednost As Date)
         CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker).Value = Vrednost
@@ -317,5 +323,72 @@ Public Class IzvFinOpcTests
 
         Assert.Empty(Poraki)
         Assert.Equal({"86|00008601|Korisnik 86|Strumica|008601|Kupuvac 86||0|D"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub KnigaFakturiPoNaplata()
+        ' a-napl for 008601: "Po uplati", what the payment of 20.11. paid of F-8601 (12 days before
+        ' its due date); "Kniga izlezni fakturi", every invoice with what is paid of it.
+        Dim Uplati, Kniga As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgKnigaFaktNapl)(g, "a-napl")
+                      Vnesi(p, "txtKomintOd", "8601") : Vnesi(p, "txtKomintDo", "8601")
+                      Izberi(p, "optPoUpl") : Kopce(p, "cmdPrikazi") : Uplati = Izvestaj()
+                      Izberi(p, "optPoFri") : Izberi(p, "optKnIzlFakt") : Kopce(p, "cmdPrikazi") : Kniga = Izvestaj()
+                  End Sub)
+
+        Assert.Contains(Uplati, Function(r) r.StartsWith("008601|Kupuvac 86||86|Edinica 86|86|801|Faktura kon kupuvac|8601|F-8601|") AndAlso r.EndsWith("|1230|180|803|Uplata od kupuvac|8601|11/20/2026 00:00:00|615|615|18|-12"))
+        Assert.DoesNotContain(Uplati, Function(r) r.Contains("|F-8602|"))
+        Assert.Contains(Kniga, Function(r) r.Contains("|87|801|Faktura kon kupuvac|8602|F-8602|") AndAlso r.EndsWith("|615|0|||||0|615||"))
+    End Sub
+
+    <Fact>
+    Public Sub BlagajnickiIzvestajVoDevizi()
+        ' a-blag_izv for the cash statement 30/86 of 20.11.: its receipt in euros, and the totals
+        ' per currency that a statement in foreign currency adds.
+        Dim Stavki, Sumi As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgBlagajna)(g, "a-blag_izv")
+                      Vnesi(p, "txtTipNal", "30") : Vnesi(p, "txtBrNal", "86")
+                      Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi")
+                      Sumi = Tabela("sp_Blagajnicki_Izv_Sum") : Stavki = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Stavki, Function(r) r.StartsWith("86|P|8601|11/20/2026 00:00:00|1200|008601|Kupuvac 86|Kupuvac 86|Uplata vo evra||615.00|0.00|0|86|D"))
+        Assert.Equal({"EUR|0|615|0|615|0|10|0|10"}, Sumi)
+    End Sub
+
+    <Fact>
+    Public Sub OcekuvanaRealizacijaPoSkala()
+        ' a-ocek_realiz "Po skala" on 15.11.2026 for the buyers from 008601: F-8600 already due,
+        ' F-8602 due within 15 days, F-8601 within 30; by months both within the first.
+        Dim Denovi, Meseci As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgOcekRealiz)(g, "a-ocek_realiz")
+                      Vnesi(p, "txtKniga", "1") : Izberi(p, "chPoSkala")
+                      Vnesi(p, "txtKomintOd", "8601") : Datum(p, "txtOd", New Date(2026, 11, 15))
+                      Kopce(p, "cmdPrikazi") : Denovi = Izvestaj()
+                      Izberi(p, "optSkala2") : Kopce(p, "cmdPrikazi") : Meseci = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Denovi, Function(r) r.StartsWith("008601|Kupuvac 86|123|615|615|0|0|0|0|1353|"))
+        Assert.Contains(Meseci, Function(r) r.StartsWith("008601|Kupuvac 86|123|1230|0|0|0|0|0|1353|"))
+    End Sub
+
+    <Fact>
+    Public Sub TrosociNaPatniciPoGrupaOrgEd()
+        ' a-preg_doktros for the group of units G86 in November: unit 86's fuel.
+        Dim Redovi As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgIzvNaplata)(g, "a-preg_doktros")
+                      Vnesi(p, "txtGOrgEd", "G86")
+                      Datum(p, "txtDatOd", New Date(2026, 11, 1)) : Datum(p, "txtDatDo", New Date(2026, 11, 30))
+                      Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"86|Edinica 86|11/12/2026 00:00:00|1|Gorivo 86|1000|1200|1500.00"}, Redovi)
     End Sub
 End Class

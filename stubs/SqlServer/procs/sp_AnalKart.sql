@@ -1,9 +1,9 @@
 -- Stand-in for SQL Server: procedure sp_AnalKart (IzvNal.AnalKartKto, the account card a-kartanal,
 -- @Kto_Anal, and the synthetic account card a-kartsint, @Kto_Sint; in denars or in foreign
 -- currency): the ledger's lines (view GKStav) booked on the account, by posting and document date,
--- unit (@Sifra_OE or the units @KoiOE), journal type, currency and division, each with its
--- journal, description, client and document, the debit and credit in denars and in the currency
--- and the running balance; by posting date.
+-- unit (@Sifra_OE or the units of group @KoiOE, SGrOrg), journal type, currency and division, each
+-- with its journal, description, client and document, the debit and credit in denars and in the
+-- currency and the running balance; by posting date.
 SELECT s.Sifra_Nal AS Sifra_Nal, s.Broj_Nal AS Broj_Nal, s.Datum_Nal AS Datum_Nal, s.Datum_Dok AS Datum_Dok, s.RbrNalog AS RbrNalog,
        s.Kto_Anal AS Kto_Anal, COALESCE(n.ImeAnal, '') AS ImeAnal, s.Kto_Sint AS Kto_Sint, s.Sifra_OE AS Sifra_OE,
        COALESCE(o.ImeOrg, '') AS ImeOrg, s.Opis AS Opis, s.Opis2 AS Opis2, COALESCE(s.Sifra_Kup, '') AS Sifra_Kup,
@@ -19,7 +19,7 @@ WHERE (@Kto_Anal IS NULL OR s.Kto_Anal = @Kto_Anal) AND (@Kto_Sint IS NULL OR s.
   AND (@Datum_Nal_Od IS NULL OR s.Datum_Nal >= @Datum_Nal_Od) AND (@Datum_Nal_Do IS NULL OR s.Datum_Nal <= @Datum_Nal_Do)
   AND (@Datum_Dok_Od IS NULL OR s.Datum_Dok >= @Datum_Dok_Od) AND (@Datum_Dok_Do IS NULL OR s.Datum_Dok <= @Datum_Dok_Do)
   AND (@Sifra_OE IS NULL OR s.Sifra_OE = CAST(@Sifra_OE AS INTEGER))
-  AND (@KoiOE IS NULL OR ',' || replace(replace(@KoiOE, '''', ''), ' ', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+  AND (@KoiOE IS NULL OR s.Sifra_OE IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @KoiOE))
   AND (@Sifra_Nal IS NULL OR s.Sifra_Nal = CAST(@Sifra_Nal AS INTEGER))
   AND (@KojaVal IS NULL OR s.KojaVal = @KojaVal)
   AND (@Sifra_Div IS NULL OR s.Sifra_Div = CAST(@Sifra_Div AS TEXT))

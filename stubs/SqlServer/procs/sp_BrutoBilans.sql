@@ -2,9 +2,10 @@
 -- a-brutobilans): per analytical account and unit of the ledger's lines (view GKStav) the debit and
 -- credit before @Datum_Od (the opening), in the period up to @Datum_Do, their totals and the
 -- balance on its side; by classes (@KoiKlasi, the accounts' first digits separated by commas),
--- synthetic account, accounts starting with @PocnuvaSo, unit (@Sifra_OE or the units @Koi_OE),
--- division (@BezDivizija D: only lines without one); with @Kurs above 0 divided by that rate.
--- @Grupa (a group of accounts) filters nothing: the stand-in keeps no accounts' groups.
+-- synthetic account, accounts starting with @PocnuvaSo, unit (@Sifra_OE or the units of group
+-- @Koi_OE, SGrOrg), division (@BezDivizija D: only lines without one); with @Kurs above 0 divided
+-- by that rate. @Grupa (a group of accounts) filters nothing: the stand-in keeps no accounts'
+-- groups.
 SELECT kto_anal, imeanal, kto_sint, imesint, klasa, sifra_oe,
        poc_dolzi, poc_pobaruva, dolzi, pobaruva, poc_dolzi + dolzi AS vk_dolzi, poc_pobaruva + pobaruva AS vk_pobaruva,
        CASE WHEN poc_dolzi + dolzi > poc_pobaruva + pobaruva THEN poc_dolzi + dolzi - poc_pobaruva - pobaruva ELSE 0 END AS saldo_dolzi,
@@ -22,7 +23,7 @@ FROM (
       AND (@KtoSint IS NULL OR s.Kto_Sint = @KtoSint)
       AND (@PocnuvaSo IS NULL OR s.Kto_Anal LIKE @PocnuvaSo || '%')
       AND (@Sifra_OE IS NULL OR s.Sifra_OE = CAST(@Sifra_OE AS INTEGER))
-      AND (@Koi_OE IS NULL OR ',' || replace(replace(@Koi_OE, '''', ''), ' ', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+      AND (@Koi_OE IS NULL OR s.Sifra_OE IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @Koi_OE))
       AND (@Sifra_Div IS NULL OR s.Sifra_Div = CAST(@Sifra_Div AS TEXT))
       AND (COALESCE(@BezDivizija, 'N') <> 'D' OR COALESCE(s.Sifra_Div, '') = '')
     GROUP BY s.Kto_Anal, s.Sifra_OE)

@@ -21,7 +21,7 @@ FROM (
       AND (@KtoSint IS NULL OR s.Kto_Sint = @KtoSint)
       AND (@PocnuvaSo IS NULL OR s.Kto_Anal LIKE @PocnuvaSo || '%')
       AND (@Sifra_OE IS NULL OR s.Sifra_OE = CAST(@Sifra_OE AS INTEGER))
-      AND (@Koi_OE IS NULL OR ',' || replace(replace(@Koi_OE, '''', ''), ' ', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+      AND (@Koi_OE IS NULL OR s.Sifra_OE IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @Koi_OE))
       AND (@Sifra_Div IS NULL OR s.Sifra_Div = CAST(@Sifra_Div AS TEXT))
       AND (COALESCE(@BezDivizija, 'N') <> 'D' OR COALESCE(s.Sifra_Div, '') = '')
     GROUP BY s.Sifra_Div, s.Kto_Anal, s.Sifra_OE)

@@ -1,7 +1,7 @@
--- Stand-in for SQL Server: procedure sp_BrutoBilans_Stranski (IzvNal.BrutoBilans, a-brutobilans with
--- "Stranski bruto bilans"): the trial balance of sp_BrutoBilans (opening, period and total debit
--- and credit and the balance of each account and unit from the ledger's lines, view GKStav, under
--- the same filters) with the accounts' and synthetic accounts' names in the second language
+-- Stand-in for SQL Server: procedure sp_BrutoBilans_Stranski (IzvNal.BrutoBilans, a-brutobilans
+-- with "Stranski bruto bilans"): the trial balance of sp_BrutoBilans (opening, period and total
+-- debit and credit and the balance of each account and unit from the ledger's lines, view GKStav,
+-- under the same filters) with the accounts' and synthetic accounts' names in the second language
 -- (ImeAnal2, ImeSint2; the first where none is kept).
 SELECT kto_anal, imeanal, kto_sint, imesint, klasa, sifra_oe,
        poc_dolzi, poc_pobaruva, dolzi, pobaruva, poc_dolzi + dolzi AS vk_dolzi, poc_pobaruva + pobaruva AS vk_pobaruva,
@@ -20,7 +20,7 @@ FROM (
       AND (@KtoSint IS NULL OR s.Kto_Sint = @KtoSint)
       AND (@PocnuvaSo IS NULL OR s.Kto_Anal LIKE @PocnuvaSo || '%')
       AND (@Sifra_OE IS NULL OR s.Sifra_OE = CAST(@Sifra_OE AS INTEGER))
-      AND (@Koi_OE IS NULL OR ',' || replace(replace(@Koi_OE, '''', ''), ' ', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+      AND (@Koi_OE IS NULL OR s.Sifra_OE IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @Koi_OE))
       AND (@Sifra_Div IS NULL OR s.Sifra_Div = CAST(@Sifra_Div AS TEXT))
       AND (COALESCE(@BezDivizija, 'N') <> 'D' OR COALESCE(s.Sifra_Div, '') = '')
     GROUP BY s.Kto_Anal, s.Sifra_OE)

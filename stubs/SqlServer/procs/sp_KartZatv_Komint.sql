@@ -1,10 +1,10 @@
 -- Stand-in for SQL Server: procedure sp_KartZatv_Komint (IzvFin.KartIOS and IzvFin.DevKart: the
 -- client card a-kartkup / a-kartdob "Kako zatvoreni", in denars or with @Dev D in the documents'
--- currency): the client's financial documents of the side asked (@Sifra_Za 1 buyer, 2 supplier),
--- by document, posting and due date, unit, account, sales person and currency, each with the
--- documents that closed it or that it closed (Zatv), one row per settlement, and how many days after
--- its due date it was closed; @KojaStrana D only the invoices, P only the payments (TipDok 1 and 2),
--- S or none both. A document nothing closed stands on one row without a settlement.
+-- currency): the client's financial documents of the side asked (@Sifra_Za 1 buyer, 2 supplier), by
+-- document, posting and due date, unit, account, sales person and currency, each with the documents
+-- that closed it or that it closed (Zatv), one row per settlement, and how many days after its due
+-- date it was closed; @KojaStrana D only the invoices, P only the payments (TipDok 1 and 2), S or
+-- none both. A document nothing closed stands on one row without a settlement.
 SELECT f.Sifra_OE AS sifra_oe, f.Sifra_Za AS sifra_za, f.Sifra_Dok AS sifra_dok, f.ImeDok AS imedok, f.Broj_Dok AS broj_dok,
        f.BrojDok AS brojdok, f.Datum_Dok AS datum_dok, f.Datum_Dosp AS datum_dosp, f.Datum_Nal AS datum_nal, f.Sifra_Kup AS sifra_kup,
        f.ImeKup AS imekup, f.Kto AS kto, f.Opis AS opis, f.KojaVal AS kojaval,

@@ -1,7 +1,7 @@
--- Stand-in for SQL Server: procedure sp_Komint_PrethPromet_Dev_M (IzvFin.DevKart, the foreign-currency
--- card's and statement's subreport of the balance at the end, a-kartkup / a-kartdob): the client's
--- turnover up to the end of the period (@Datum_Dok_Do / @Datum_Nal_Do), per currency, in denars
--- and in the currency, of the documents sp_KartIOS_Komint_Dev lists, by side, unit, account,
+-- Stand-in for SQL Server: procedure sp_Komint_PrethPromet_Dev_M (IzvFin.DevKart, the foreign-
+-- currency card's and statement's subreport of the balance at the end, a-kartkup / a-kartdob): the
+-- client's turnover up to the end of the period (@Datum_Dok_Do / @Datum_Nal_Do), per currency, in
+-- denars and in the currency, of the documents sp_KartIOS_Komint_Dev lists, by side, unit, account,
 -- currency and division.
 SELECT KojaVal AS kojaval, COALESCE(SUM(Dolzi), 0) AS Dolzi, COALESCE(SUM(Pobaruva), 0) AS Pobaruva,
        COALESCE(SUM(Dev_Dolzi), 0) AS Dev_Dolzi, COALESCE(SUM(Dev_Pobaruva), 0) AS Dev_Pobaruva,

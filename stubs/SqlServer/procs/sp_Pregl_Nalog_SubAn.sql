@@ -1,10 +1,10 @@
 -- Stand-in for SQL Server: procedure sp_Pregl_Nalog_SubAn (IzvNal.PreglNalog: the journal print
 -- a-preglnalog and the print of MaskGKNal a-gknal, standard, detailed, per account or synthetic):
 -- the ledger's lines (view GKStav, a summary posting as the client documents linked to it) of
--- journal @Sifra_Nal / @Broj_Nal of the unit asked (@Sifra_OE or the units @KoiOE), each with its
--- account, synthetic account, unit, client, document, description, debit and credit in denars
--- and in the currency; the outputs @Datum_Nalog (the journal's date) and @DaliDev (D when a line
--- is in foreign currency) as the columns of the same names.
+-- journal @Sifra_Nal / @Broj_Nal of the unit asked (@Sifra_OE or the units of group @KoiOE,
+-- SGrOrg), each with its account, synthetic account, unit, client, document, description, debit and
+-- credit in denars and in the currency; the outputs @Datum_Nalog (the journal's date) and @DaliDev
+-- (D when a line is in foreign currency) as the columns of the same names.
 SELECT s.Sifra_Nal AS Sifra_Nal, s.Broj_Nal AS Broj_Nal, s.Datum_Nal AS Datum_Nal, s.RbrNalog AS RbrNalog,
        s.Kto_Anal AS Kto_Anal, COALESCE(n.ImeAnal, '') AS ImeAnal, s.Kto_Sint AS Kto_Sint, COALESCE(i.ImeSint, '') AS ImeSint,
        s.Sifra_OE AS Sifra_OE, COALESCE(o.ImeOrg, '') AS ImeOrg, COALESCE(s.Sifra_Kup, '') AS Sifra_Kup, COALESCE(k.ImeKup, '') AS ImeKup,
@@ -19,5 +19,5 @@ LEFT JOIN OrgEd o ON o.Sifra_OE = s.Sifra_OE
 LEFT JOIN Komint k ON k.Sifra_Kup = s.Sifra_Kup
 WHERE s.Sifra_Nal = CAST(@Sifra_Nal AS INTEGER) AND s.Broj_Nal = CAST(@Broj_Nal AS INTEGER)
   AND (@Sifra_OE IS NULL OR s.Sifra_OE = CAST(@Sifra_OE AS INTEGER))
-  AND (@KoiOE IS NULL OR ',' || replace(replace(@KoiOE, '''', ''), ' ', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+  AND (@KoiOE IS NULL OR s.Sifra_OE IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @KoiOE))
 ORDER BY s.RbrNalog, s.GStID, s.Datum_Dok, s.Broj_Dok;

@@ -18,5 +18,5 @@ LEFT JOIN Komint k ON k.Sifra_Kup = s.Sifra_Kup
 LEFT JOIN Divizii v ON CAST(v.Sifra_Div AS TEXT) = s.Sifra_Div
 WHERE s.Sifra_Nal = CAST(@Sifra_Nal AS INTEGER) AND s.Broj_Nal = CAST(@Broj_Nal AS INTEGER)
   AND (@Sifra_OE IS NULL OR s.Sifra_OE = CAST(@Sifra_OE AS INTEGER))
-  AND (@KoiOE IS NULL OR ',' || replace(replace(@KoiOE, '''', ''), ' ', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+  AND (@KoiOE IS NULL OR s.Sifra_OE IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @KoiOE))
 ORDER BY s.Sifra_Div, s.RbrNalog, s.GStID, s.Datum_Dok, s.Broj_Dok;

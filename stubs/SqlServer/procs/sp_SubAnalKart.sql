@@ -1,9 +1,9 @@
--- Stand-in for SQL Server: procedure sp_SubAnalKart (IzvNal.AnalKartKto "So subanalitika", a-kartanal
--- / a-kartsint): the ledger's lines (view GKStav) on the account (@Kto_Anal, or the synthetic
--- @Kto_Sint) by client (@Sifra_Kup one only), by posting and document date, unit (@Sifra_OE or the
--- units @KoiOE), journal type and division, each with its journal, description, client, document,
--- the debit and credit in denars and in the currency and the client's running balance; per client
--- by the document's number (@Podred B), posting date (N) or document date (D).
+-- Stand-in for SQL Server: procedure sp_SubAnalKart (IzvNal.AnalKartKto "So subanalitika",
+-- a-kartanal / a-kartsint): the ledger's lines (view GKStav) on the account (@Kto_Anal, or the
+-- synthetic @Kto_Sint) by client (@Sifra_Kup one only), by posting and document date, unit
+-- (@Sifra_OE or the units @KoiOE), journal type and division, each with its journal, description,
+-- client, document, the debit and credit in denars and in the currency and the client's running
+-- balance; per client by the document's number (@Podred B), posting date (N) or document date (D).
 SELECT s.Sifra_Nal AS Sifra_Nal, s.Broj_Nal AS Broj_Nal, s.Datum_Nal AS Datum_Nal, s.Datum_Dok AS Datum_Dok, s.RbrNalog AS RbrNalog,
        s.Kto_Anal AS Kto_Anal, COALESCE(n.ImeAnal, '') AS ImeAnal, s.Kto_Sint AS Kto_Sint, s.Sifra_OE AS Sifra_OE,
        COALESCE(o.ImeOrg, '') AS ImeOrg, s.Opis AS Opis, s.Opis2 AS Opis2, COALESCE(s.Sifra_Kup, '') AS Sifra_Kup,
@@ -19,7 +19,7 @@ WHERE (@Kto_Anal IS NULL OR s.Kto_Anal = @Kto_Anal) AND (@Kto_Sint IS NULL OR s.
   AND (@Datum_Nal_Od IS NULL OR s.Datum_Nal >= @Datum_Nal_Od) AND (@Datum_Nal_Do IS NULL OR s.Datum_Nal <= @Datum_Nal_Do)
   AND (@Datum_Dok_Od IS NULL OR s.Datum_Dok >= @Datum_Dok_Od) AND (@Datum_Dok_Do IS NULL OR s.Datum_Dok <= @Datum_Dok_Do)
   AND (@Sifra_OE IS NULL OR s.Sifra_OE = CAST(@Sifra_OE AS INTEGER))
-  AND (@KoiOE IS NULL OR ',' || replace(replace(@KoiOE, '''', ''), ' ', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+  AND (@KoiOE IS NULL OR s.Sifra_OE IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @KoiOE))
   AND (@Sifra_Nal IS NULL OR s.Sifra_Nal = CAST(@Sifra_Nal AS INTEGER))
   AND (@Sifra_Kup IS NULL OR s.Sifra_Kup = @Sifra_Kup)
   AND (@Sifra_Div IS NULL OR s.Sifra_Div = CAST(@Sifra_Div AS TEXT))

@@ -1,5 +1,5 @@
--- Stand-in for SQL Server: procedure sp_SubAnalKart_Divizii (IzvNal.AnalKartKto "So subanalitika" by
--- divisions, a-kartanal / a-kartsint with Konfig divizspec D or T): the lines of sp_SubAnalKart
+-- Stand-in for SQL Server: procedure sp_SubAnalKart_Divizii (IzvNal.AnalKartKto "So subanalitika"
+-- by divisions, a-kartanal / a-kartsint with Konfig divizspec D or T): the lines of sp_SubAnalKart
 -- (the ledger's lines on the account by client, view GKStav, under the same filters) with their
 -- division's name, by division and client. The cost centres sent (@Sifra_TrosM, @Sifra_TrosV,
 -- @Sifra_4Tros) filter nothing: the ledger's lines keep none.
@@ -19,7 +19,7 @@ WHERE (@Kto_Anal IS NULL OR s.Kto_Anal = @Kto_Anal) AND (@Kto_Sint IS NULL OR s.
   AND (@Datum_Nal_Od IS NULL OR s.Datum_Nal >= @Datum_Nal_Od) AND (@Datum_Nal_Do IS NULL OR s.Datum_Nal <= @Datum_Nal_Do)
   AND (@Datum_Dok_Od IS NULL OR s.Datum_Dok >= @Datum_Dok_Od) AND (@Datum_Dok_Do IS NULL OR s.Datum_Dok <= @Datum_Dok_Do)
   AND (@Sifra_OE IS NULL OR s.Sifra_OE = CAST(@Sifra_OE AS INTEGER))
-  AND (@KoiOE IS NULL OR ',' || replace(replace(@KoiOE, '''', ''), ' ', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+  AND (@KoiOE IS NULL OR s.Sifra_OE IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @KoiOE))
   AND (@Sifra_Nal IS NULL OR s.Sifra_Nal = CAST(@Sifra_Nal AS INTEGER))
   AND (@Sifra_Kup IS NULL OR s.Sifra_Kup = @Sifra_Kup)
   AND (@Sifra_Div IS NULL OR s.Sifra_Div = CAST(@Sifra_Div AS TEXT))

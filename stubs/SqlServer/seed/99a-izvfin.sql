@@ -41,3 +41,11 @@ VALUES (86, '00008601', 'Korisnik 86', 'Strumica', '', 'D', 0, '008601', '');
 INSERT INTO KartDepoz (Broj_Depoz, Sifra_Kup, Sifra_Kor, Datum, Primen_Izn, Vraten_Izn) VALUES
     (8601, '008601', '00008601', '2026-11-03', 5000, 0),
     (8602, '008601', '00008601', '2026-11-25', 0, 2000);
+-- Cash statement 30/86 of 20.11.2026 (unit 86): 615 (10 EUR) received from the buyer 008601.
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (30, 86, '2026-11-20');
+INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, TipBlag, Broj_Nal, Dod_Datum, Kto_Anal, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Dev_Pobar, Kurs, KojaVal, Opis, Lice, Sifra_OE)
+VALUES (30, 'P', 8601, '', 86, '2026-11-20', '1200', '008601', 615, 0, 10, 0, 61.5, 'EUR', 'Uplata vo evra', 'Kupuvac 86', 86);
+-- Unit group G86 (unit 86) and a travel cost of unit 86 on 12.11.2026.
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('G86', 'Grupa 86', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G86', 86);
+INSERT INTO TrosPatn (Sifra_Oe, Datum_Dok, Sif_Tros, Opis, Iznos, Poc_KM, Kr_KM) VALUES (86, '2026-11-12', '1', 'Gorivo 86', 1500, '1000', '1200');
