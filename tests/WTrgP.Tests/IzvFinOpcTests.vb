@@ -391,4 +391,31 @@ Public Class IzvFinOpcTests
         Assert.Empty(Poraki)
         Assert.Equal({"86|Edinica 86|11/12/2026 00:00:00|1|Gorivo 86|1000|1200|1500.00"}, Redovi)
     End Sub
+
+    <Fact>
+    Public Sub KarticaNaKupuvacPoPatnikIParalelnaBaza()
+        ' a-kartkup for 008601 in November: "Po patnik" for sales rep 86 (F-8602 only); with a
+        ' parallel database (Konfig Paralelna_Baza, here this same database) each document from
+        ' both; with Konfig KartKomint_PrikGot D where each comes from.
+        Dim Patnik, DveBazi, SoDokr As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgKartIOS)(g, "a-kartkup")
+                                   Vnesi(p, "txtKomint", "8601")
+                                   Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                                   Izberi(p, "chPoPatnik") : Vnesi(p, "txtPat", "86") : Kopce(p, "cmdPrikazi") : Patnik = Izvestaj()
+                                   Izberi(p, "chPoPatnik", False) : Vnesi(p, "txtPat", "")
+                                   Izberi(p, "chParBaza") : Kopce(p, "cmdPrikazi") : DveBazi = Izvestaj()
+                                   Izberi(p, "chParBaza", False) : Kopce(p, "cmdPrikazi") : SoDokr = Izvestaj()
+                               End Sub)
+                 End Sub, "Paralelna_Baza", "wtrg", "KartKomint_PrikGot", "D")
+
+        Assert.Empty(Poraki)
+        Assert.Equal(1, Patnik.Count)
+        Assert.Contains("|F-8602|", Patnik(0))
+        Assert.Contains("|86|Patnik 86|", Patnik(0))
+        Assert.Equal(2, DveBazi.Where(Function(r) r.Contains("|F-8601|")).Count())
+        Assert.Contains(DveBazi, Function(r) r.StartsWith("2|wtrg|86|801|Faktura kon kupuvac|8601|F-8601|"))
+        Assert.Contains(SoDokr, Function(r) r.StartsWith("F|86|803|Uplata od kupuvac|8601||"))
+    End Sub
 End Class

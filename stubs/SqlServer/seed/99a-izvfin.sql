@@ -3,7 +3,7 @@
 -- in journal 10/86, split over divisions 86 and 87:
 --   F-8600 of 1.10.2026, 123 (2 EUR), division 86: before the period the tests ask from 1.11.;
 --   F-8601 of 2.11.2026, 1230 (20 EUR, 180 VAT), division 86, 615 (10 EUR) paid on 20.11.;
---   F-8602 of 10.11.2026, 615 (10 EUR), division 87, unpaid;
+--   F-8602 of 10.11.2026, 615 (10 EUR), division 87, sales rep 86, unpaid;
 --   the buyer's payment of 20.11.2026, 615 (10 EUR), division 86, closing half of F-8601;
 --   the supplier's invoice D-8601 of 5.11.2026, 2460 (40 EUR, 360 VAT), division 86.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad) VALUES (86, 'Edinica 86', 'G', 'F', 'N', 'N', 'Strumica');
@@ -17,6 +17,9 @@ INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Na
     (86, 801, 8602, 'F-8602', 10, 86, '2026-11-10', '1200', '1', '008601', 615, 0, 10, 0, 61.5, 'EUR', '2026-11-10', 15, 0, 'Faktura 8602', '87'),
     (86, 803, 8601, '', 10, 86, '2026-11-20', '1200', '1', '008601', 0, 615, 0, 10, 61.5, 'EUR', '2026-11-20', 0, 0, 'Uplata po F-8601', '86'),
     (86, 802, 8601, 'D-8601', 10, 86, '2026-11-05', '2200', '2', '008602', 0, 2460, 0, 40, 61.5, 'EUR', '2026-11-05', 15, 360, 'Faktura od Dobavuvac 86', '86');
+-- F-8602 was sold by sales rep 86.
+INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (86, 'Patnik 86', 'D');
+UPDATE ANFINDOK SET Sifra_Pat = '86' WHERE Sifra_OE = 86 AND Sifra_Dok = 801 AND Broj_Dok = 8602;
 INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev)
 SELECT p.AnID, f.AnID, 615, 10 FROM ANFINDOK p, ANFINDOK f
 WHERE p.Sifra_OE = 86 AND p.Sifra_Dok = 803 AND p.Broj_Dok = 8601 AND f.Sifra_OE = 86 AND f.Sifra_Dok = 801 AND f.Broj_Dok = 8601;

@@ -1,0 +1,21 @@
+-- Stand-in for SQL Server: procedure sp_Kartica_Patnik (IzvFin.KartIOSPoPat: the client card
+-- a-kartkup / a-kartdob "Po patnik"): the documents of sp_KartIOS_Komint (the client's financial and
+-- material documents of the side asked, by document, posting and due date, unit or the units of
+-- group @Koi_OE (SGrOrg) and account) of the sales rep asked (@Sifra_Pat), each with its sales rep
+-- and the rep's name, by rep and date.
+SELECT Sifra_OE AS sifra_oe, Sifra_Dok AS sifra_dok, ImeDok AS imedok, Broj_Dok AS broj_dok, BrojDok AS brojdok,
+       Datum_Dok AS datum_dok, Datum_Dosp AS datum_dosp, Datum_Nal AS datum_nal, Sifra_Nal AS sifra_nal, Broj_Nal AS broj_nal,
+       Sifra_Kup AS sifra_kup, ImeKup AS imekup, Kto AS kto, COALESCE(k.Sifra_Pat, '') AS sifra_pat, COALESCE(p.ImePat, '') AS imepat,
+       CAST(julianday(Datum_Dosp) - julianday(date(Datum_Dok)) AS INTEGER) AS rok, 0 AS kurs, CASE WHEN Izvor = 'F' THEN DokID END AS anid, Opis AS opis,
+       Dolzi AS dolzi, Pobaruva AS pobaruva, Plateno_Dolzi AS plateno_dolzi, Plateno_Pobar AS plateno_pobar,
+       Dolzi - Plateno_Dolzi - (Pobaruva - Plateno_Pobar) AS otvoreno
+FROM KomintDok k LEFT JOIN Patnici p ON CAST(p.Sifra_Pat AS TEXT) = k.Sifra_Pat
+WHERE Sifra_Kup = @Sifra_Kup AND (@Sifra_Za IS NULL OR Sifra_Za = CAST(@Sifra_Za AS TEXT))
+  AND (@Datum_Dok_Od IS NULL OR Datum_Dok >= @Datum_Dok_Od) AND (@Datum_Dok_Do IS NULL OR Datum_Dok <= @Datum_Dok_Do)
+  AND (@Datum_Nal_Od IS NULL OR Datum_Nal >= @Datum_Nal_Od) AND (@Datum_Nal_Do IS NULL OR Datum_Nal <= @Datum_Nal_Do)
+  AND (@Datum_Dosp_Od IS NULL OR Datum_Dosp >= date(@Datum_Dosp_Od)) AND (@Datum_Dosp_Do IS NULL OR Datum_Dosp <= date(@Datum_Dosp_Do))
+  AND (@Sifra_OE IS NULL OR Sifra_OE = CAST(@Sifra_OE AS INTEGER))
+  AND (@Kto IS NULL OR Izvor = 'M' OR Kto = @Kto)
+  AND (@Sifra_Pat IS NULL OR k.Sifra_Pat = CAST(@Sifra_Pat AS TEXT))
+  AND (@Koi_OE IS NULL OR k.Sifra_OE IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @Koi_OE))
+ORDER BY COALESCE(k.Sifra_Pat, ''), Datum_Dok, Izvor, DokID;
