@@ -129,8 +129,9 @@ Public Class IzvFinOpcTests
     <Fact>
     Public Sub DeviznaSpecifikacijaNaKupuvaci()
         ' a-specifkup with "Dev spec", in the viewer and on the screen; with divisions kept (Konfig
-        ' divizspec D) and division 86 typed, by division, in the currency and in denars.
-        Dim Pregled, Ekran, DevDiv, Div As List(Of String)
+        ' divizspec D) and division 86 typed, by division, in the currency and in denars; with the
+        ' opening balance.
+        Dim Pregled, Ekran, DevDiv, Div, PocSaldo As List(Of String)
         SoKonfig(Sub()
                      VoProgram(Sub(g)
                                    Dim p = Otvori(Of WTrgP.PodgSpecKom)(g, "a-specifkup")
@@ -138,6 +139,12 @@ Public Class IzvFinOpcTests
                                    Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Ekran = Izvestaj()
                                    Vnesi(p, "txtDivizija", "86") : Kopce(p, "cmdPrikazi") : DevDiv = Izvestaj()
                                    Izberi(p, "chDevizna", False) : Kopce(p, "cmdPrikazi") : Div = Izvestaj()
+                                   ' "Prik. so pocetno saldo" (the fourth entry of the list) from 1.11.
+                                   Dim s = Otvori(Of WTrgP.PodgSpecKom)(g, "a-specifkup")
+                                   Vnesi(s, "txtSifraOd", "008601") : Vnesi(s, "txtSifraDo", "008601")
+                                   Izberi(s, "chSite", False) : Datum(s, "txtOd", New Date(2026, 11, 1)) : Datum(s, "txtDo", New Date(2026, 11, 30))
+                                   CType(SqlStandIn.Kontrola(s, "lstKojaSpec"), ListBox).TopIndex = 3
+                                   Kopce(s, "cmdPrikazi") : PocSaldo = Tabela("sp_Specif_Komint_Sum") : Izvestaj()
                                End Sub)
                  End Sub, "divizspec", "D")
 
@@ -149,6 +156,8 @@ Public Class IzvFinOpcTests
         Assert.Contains(DevDiv, Function(r) r.StartsWith("008601|Kupuvac 86|86|Divizija 86|EUR|1353|615|738|22|10|12|12|3"))
         Assert.Contains(Div, Function(r) r.StartsWith("008601|Kupuvac 86|86|Divizija 86|1353|615|738|738|3"))
         Assert.DoesNotContain(Div, Function(r) r.Contains("Divizija 87"))
+        ' F-8600 of 1.10. before the period, F-8601, F-8602 and the payment within it.
+        Assert.Equal({"008601|Kupuvac 86|123|0|1845|615|1353"}, PocSaldo)
     End Sub
 
     <Fact>
