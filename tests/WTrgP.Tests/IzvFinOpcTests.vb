@@ -427,4 +427,20 @@ Public Class IzvFinOpcTests
         Assert.Contains(DveBazi, Function(r) r.StartsWith("2|wtrg|86|801|Faktura kon kupuvac|8601|F-8601|"))
         Assert.Contains(SoDokr, Function(r) r.StartsWith("F|86|803|Uplata od kupuvac|8601||"))
     End Sub
+
+    <Fact>
+    Public Sub PregledNaAvtomatskoKontiranje()
+        ' a-avtkont's Pregled: the rules with their groups' and accounts' names, and the document
+        ' types of their document groups (unit group KNIZ66 of seed 98zb-avtkont.sql).
+        Dim Pravila, TipoviDok As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.MaskAvtKont)(g, "a-avtkont")
+                      Kopce(p, "cmdPreg")
+                      TipoviDok = Tabela("sp_PregledAvtKont_TipDok") : Pravila = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Pravila, Function(r) r.StartsWith("KNIZ66|Knizenje 66|USLUGA66|") AndAlso r.Contains("|66760|Prihodi od uslugi 66|"))
+        Assert.Contains(TipoviDok, Function(r) r.StartsWith("USLUGA66|660|"))
+    End Sub
 End Class
