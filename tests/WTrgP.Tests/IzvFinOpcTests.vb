@@ -443,4 +443,40 @@ Public Class IzvFinOpcTests
         Assert.Contains(Pravila, Function(r) r.StartsWith("KNIZ66|Knizenje 66|USLUGA66|") AndAlso r.Contains("|66760|Prihodi od uslugi 66|"))
         Assert.Contains(TipoviDok, Function(r) r.StartsWith("USLUGA66|660|"))
     End Sub
+
+    <Fact>
+    Public Sub OtvoreniStavkiSoParalelnaBaza()
+        ' a-kup for 008601 with a parallel database (Konfig Paralelna_Baza, here this same one): the
+        ' open invoices of both databases.
+        Dim Redovi As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgSpecOtvSta)(g, "a-kup")
+                                   Vnesi(p, "txtSifraOd", "008601") : Vnesi(p, "txtSifraDo", "008601")
+                                   Izberi(p, "chParBaza") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                               End Sub)
+                 End Sub, "Paralelna_Baza", "wtrg")
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Redovi, Function(r) r.StartsWith("1|wtrg|008601|Kupuvac 86|86|801|Faktura kon kupuvac|8601|F-8601|") AndAlso r.Contains("|1230|0|615|615|"))
+        Assert.Contains(Redovi, Function(r) r.StartsWith("2|wtrg|008601|Kupuvac 86|86|801|Faktura kon kupuvac|8601|F-8601|"))
+    End Sub
+
+    <Fact>
+    Public Sub NeplateniDokumentiSoParalelnaBaza()
+        ' a-nepl_fakt for the supplier 008602 on 30.11.2026 with a parallel database (Konfig
+        ' Paralelna_Baza, this same one): D-8601, due on 20.11., within the 60 days, per database.
+        Dim Redovi As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgSpecNenplPob)(g, "a-nepl_fakt")
+                                   Vnesi(p, "txtSifraOd", "008602") : Vnesi(p, "txtSifraDo", "008602")
+                                   Datum(p, "txtDatDokDo", New Date(2026, 11, 30)) : Datum(p, "txtDatPresm", New Date(2026, 11, 30))
+                                   Izberi(p, "chParBaza") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                               End Sub)
+                 End Sub, "Paralelna_Baza", "wtrg")
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|008602|Dobavuvac 86|2460|0|2460|0", "2|008602|Dobavuvac 86|2460|0|2460|0"}, Redovi)
+    End Sub
 End Class
