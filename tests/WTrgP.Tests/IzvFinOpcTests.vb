@@ -342,6 +342,7 @@ Public Class IzvFinOpcTests
         VoProgram(Sub(g)
                       Dim p = Otvori(Of WTrgP.PodgKnigaFaktNapl)(g, "a-napl")
                       Vnesi(p, "txtKomintOd", "8601") : Vnesi(p, "txtKomintDo", "8601")
+                      Datum(p, "txtOd", New Date(2026, 10, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
                       Izberi(p, "optPoUpl") : Kopce(p, "cmdPrikazi") : Uplati = Izvestaj()
                       Izberi(p, "optPoFri") : Izberi(p, "optKnIzlFakt") : Kopce(p, "cmdPrikazi") : Kniga = Izvestaj()
                   End Sub)
@@ -353,18 +354,18 @@ Public Class IzvFinOpcTests
 
     <Fact>
     Public Sub BlagajnickiIzvestajVoDevizi()
-        ' a-blag_izv for the cash statement 30/86 of 20.11.: its receipt in euros, and the totals
-        ' per currency that a statement in foreign currency adds.
+        ' a-blag_izv for unit 86's cash statement 86/1 of 20.11.: its receipt in euros, and the
+        ' totals per currency that a statement in foreign currency adds.
         Dim Stavki, Sumi As List(Of String)
         VoProgram(Sub(g)
                       Dim p = Otvori(Of WTrgP.PodgBlagajna)(g, "a-blag_izv")
-                      Vnesi(p, "txtTipNal", "30") : Vnesi(p, "txtBrNal", "86")
+                      Vnesi(p, "txtTipNal", "86") : Vnesi(p, "txtBrNal", "1")
                       Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi")
                       Sumi = Tabela("sp_Blagajnicki_Izv_Sum") : Stavki = Izvestaj()
                   End Sub)
 
         Assert.Empty(Poraki)
-        Assert.Contains(Stavki, Function(r) r.StartsWith("86|P|8601|11/20/2026 00:00:00|1200|008601|Kupuvac 86|Kupuvac 86|Uplata vo evra||615.00|0.00|0|86|D"))
+        Assert.Contains(Stavki, Function(r) r.StartsWith("1|P|1|11/20/2026 00:00:00|1200|008601|Kupuvac 86|Kupuvac 86|Uplata vo evra||615.00|0.00|0|1|D"))
         Assert.Equal({"EUR|0|615|0|615|0|10|0|10"}, Sumi)
     End Sub
 

@@ -44,10 +44,13 @@ VALUES (86, '00008601', 'Korisnik 86', 'Strumica', '', 'D', 0, '008601', '');
 INSERT INTO KartDepoz (Broj_Depoz, Sifra_Kup, Sifra_Kor, Datum, Primen_Izn, Vraten_Izn) VALUES
     (8601, '008601', '00008601', '2026-11-03', 5000, 0),
     (8602, '008601', '00008601', '2026-11-25', 0, 2000);
--- Cash statement 30/86 of 20.11.2026 (unit 86): 615 (10 EUR) received from the buyer 008601.
-INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (30, 86, '2026-11-20');
+-- Unit 86's own cash book, journal type 86, and its statement 86/1 of 20.11.2026: receipt 1, 615
+-- (10 EUR) received from the buyer 008601.
+INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok, NorrelorDanokDev, Kto_Blag, Kto_Anal_Def_Blag) VALUES
+    (86, 'Blagajna 86', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (86, 1, '2026-11-20');
 INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, TipBlag, Broj_Nal, Dod_Datum, Kto_Anal, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Dev_Pobar, Kurs, KojaVal, Opis, Lice, Sifra_OE)
-VALUES (30, 'P', 8601, '', 86, '2026-11-20', '1200', '008601', 615, 0, 10, 0, 61.5, 'EUR', 'Uplata vo evra', 'Kupuvac 86', 86);
+VALUES (86, 'P', 1, '', 1, '2026-11-20', '1200', '008601', 615, 0, 10, 0, 61.5, 'EUR', 'Uplata vo evra', 'Kupuvac 86', 86);
 -- Unit group G86 (unit 86) and a travel cost of unit 86 on 12.11.2026.
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('G86', 'Grupa 86', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G86', 86);
