@@ -953,3 +953,29 @@ CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DE
 -- SELECT of the list's columns (sOpen; for KATART the list's TOP 1000 form), the code and name
 -- columns a typed filter and the order use (KIIME up to its comma, CIIME), a column prefix.
 CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen, prefix, CIIME, KIIME, KOD);
+
+-- bazalz: the clothing code tables of the article (a-stilovi styles, a-velicini-t sizes,
+-- a-def-serii-t size scales with their ordered sizes) and the article's model, loyalty-term and
+-- contract-kind tables (a-tarmodel, a-verntraenje, a-viddog); records read through Matic_<T>,
+-- deleted through its trigger, looked up through lkp_<T>.
+CREATE TABLE Stil (Sifra_Stil NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeStil NVARCHAR(50));
+CREATE TABLE Velicina (Sifra_Velic INT PRIMARY KEY, ImeVelic NVARCHAR(30), SkrImeVelic NVARCHAR(10), OpcStandard NVARCHAR(15));
+CREATE TABLE VelicSkala (Sifra_VelSkala NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_VelSkala NVARCHAR(30));
+CREATE TABLE VelicSkalaStav (Sifra_VelSkala NVARCHAR(10) COLLATE NOCASE, RbrVoSkala INT, Sifra_Velic INT, PRIMARY KEY (Sifra_VelSkala, RbrVoSkala));
+CREATE TABLE TarModel (Sifra_TarModel NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Ime_TarModel NVARCHAR(30));
+CREATE TABLE VernTraenje (Sifra_Vernost INT PRIMARY KEY, Ime_Vernost NVARCHAR(30));
+CREATE TABLE VidDog (Sifra_VidDog NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Ime_VidDog NVARCHAR(30));
+CREATE VIEW Matic_Velicina AS SELECT *, Sifra_Velic AS Kluc FROM Velicina;
+CREATE VIEW Matic_TarModel AS SELECT *, Sifra_TarModel AS Kluc FROM TarModel;
+CREATE VIEW Matic_VernTraenje AS SELECT *, Sifra_Vernost AS Kluc FROM VernTraenje;
+CREATE VIEW Matic_VidDog AS SELECT *, Sifra_VidDog AS Kluc FROM VidDog;
+CREATE TRIGGER Matic_Velicina_Brisi INSTEAD OF DELETE ON Matic_Velicina BEGIN DELETE FROM Velicina WHERE Sifra_Velic = OLD.Kluc; END;
+CREATE TRIGGER Matic_TarModel_Brisi INSTEAD OF DELETE ON Matic_TarModel BEGIN DELETE FROM TarModel WHERE Sifra_TarModel = OLD.Kluc; END;
+CREATE TRIGGER Matic_VernTraenje_Brisi INSTEAD OF DELETE ON Matic_VernTraenje BEGIN DELETE FROM VernTraenje WHERE Sifra_Vernost = OLD.Kluc; END;
+CREATE TRIGGER Matic_VidDog_Brisi INSTEAD OF DELETE ON Matic_VidDog BEGIN DELETE FROM VidDog WHERE Sifra_VidDog = OLD.Kluc; END;
+CREATE VIEW lkp_Stil AS SELECT Sifra_Stil AS Sifra, ImeStil AS Ime, '' AS Ime2 FROM Stil;
+CREATE VIEW lkp_Velicina AS SELECT Sifra_Velic AS Sifra, ImeVelic AS Ime, SkrImeVelic AS Ime2 FROM Velicina;
+CREATE VIEW lkp_VelicSkala AS SELECT Sifra_VelSkala AS Sifra, Ime_VelSkala AS Ime, '' AS Ime2 FROM VelicSkala;
+CREATE VIEW lkp_TarModel AS SELECT Sifra_TarModel AS Sifra, Ime_TarModel AS Ime, '' AS Ime2 FROM TarModel;
+CREATE VIEW lkp_VernTraenje AS SELECT Sifra_Vernost AS Sifra, Ime_Vernost AS Ime, '' AS Ime2 FROM VernTraenje;
+CREATE VIEW lkp_VidDog AS SELECT Sifra_VidDog AS Sifra, Ime_VidDog AS Ime, '' AS Ime2 FROM VidDog;

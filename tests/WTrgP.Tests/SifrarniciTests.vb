@@ -161,6 +161,9 @@ Public Class SifrarniciTests
     <InlineData("a-tipprodmesto", "2", "txtImeTipProdM=Market")>
     <InlineData("a-golprodmesto", "2", "ImeGolemina=Golemo")>
     <InlineData("a-fixtekst", "5", "txtIme=Pozdrav|txtFixTekst=Vi blagodarime")>
+    <InlineData("a-tarmodel", "M93", "txtIme=Model 93")>
+    <InlineData("a-verntraenje", "93", "txtIme=Dve godini")>
+    <InlineData("a-viddog", "D93", "txtIme=Godisen dogovor")>
     <InlineData("a-fixtekst-n", "105", "txtIme=Grupa pozdravi|txtFixTekst=Prijaten den")>
     <InlineData("a-kdr1", "6", "txtIme=Objekt A|txtKompr=D")>
     <InlineData("a-kdr2", "6", "txtIme=Grupa B")>
@@ -267,6 +270,76 @@ Public Class SifrarniciTests
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_Anal_1450_1451 ", Sql.Log())
         Assert.Equal({"901 Partner GmbH 1250"}, Redici)
+    End Sub
+
+    ''' <summary>The rows of the list (Pregled) the screen opened in its grid, as Koloni joined by | (rows with the first one empty left out); the list closes.</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Where(Function(r) Convert.ToString(r(Koloni(0))) <> "").Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub StilVelicinaISkalaNaVeliciniSeZacuvuvaat()
+        ' The clothing code tables: style 93001 (a-stilovi), sizes 931 and 932 (a-velicini-t) and
+        ' scale 93S of those two sizes in that order (a-def-serii-t) are saved with F8 and typed
+        ' again; the style's name is changed and the scale deleted.
+        Dim Stil As String = Nothing, Velicina As String = Nothing, Skala As String = Nothing, PoBrisenje As String = Nothing
+        Dim ListaStilovi As String() = Nothing, ListaSkali As String() = Nothing
+        VoMaska("a-stilovi", Sub(m)
+                                 Vnesi(m, "txtSifra", "93001")
+                                 Vnesi(m, "txtIme", "Klasicen")
+                                 Pritisni(m, "cmdPotv")
+                                 Vnesi(m, "txtSifra", "93001")
+                                 Vnesi(m, "txtIme", "Klasicen kroj")
+                                 Pritisni(m, "cmdPotv")
+                                 Vnesi(m, "txtSifra", "93001")
+                                 Stil = SqlStandIn.Kontrola(m, "txtIme").Text
+                                 Pritisni(m, "cmdPreg")
+                                 ListaStilovi = RedoviNaPregled("Sifra_Stil", "ImeStil")
+                             End Sub)
+        VoMaska("a-velicini-t", Sub(m)
+                                    For Each v In {({"931", "Mala", "S", "EU"}), ({"932", "Sredna", "M", "EU"})}
+                                        Vnesi(m, "txtSifra", v(0))
+                                        Vnesi(m, "txtIme", v(1))
+                                        Vnesi(m, "txtSkrIme", v(2))
+                                        Vnesi(m, "txtOpcStandard", v(3))
+                                        Pritisni(m, "cmdPotv")
+                                    Next
+                                    Vnesi(m, "txtSifra", "932")
+                                    Velicina = String.Join("|", {"txtIme", "txtSkrIme", "txtOpcStandard"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                                End Sub)
+        VoMaska("a-def-serii-t", Sub(m)
+                                     Vnesi(m, "txtSifra_VelSkala", "93S")
+                                     Vnesi(m, "txtIme_VelSkala", "Zenska")
+                                     Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                                     For Each r In {1, 2}
+                                         Lista.OdiNaRedicaKolona(r, "sifra")
+                                         SqlStandIn.Kontrola(m, "txtSifra_Velic").Text = CStr(930 + r)
+                                     Next
+                                     Lista.OdiNaRedicaKolona(1, "sifra")
+                                     Pritisni(m, "cmdPotv")
+                                     Vnesi(m, "txtSifra_VelSkala", "93S")
+                                     Skala = SqlStandIn.Kontrola(m, "txtIme_VelSkala").Text & ":" & String.Join(",", Enumerable.Range(1, Lista.Items.Count).
+                                         Select(Function(r) (Lista.Pole("sifra", r).Trim() & " " & Lista.Pole("ime", r).Trim()).Trim()).Where(Function(t) t <> ""))
+                                     Pritisni(m, "cmdPreg")
+                                     ListaSkali = RedoviNaPregled("Sifra_VelSkala", "RbrVoSkala", "Sifra_Velic", "ImeVelic")
+                                     Pritisni(m, "cmdBrisi")
+                                     Vnesi(m, "txtSifra_VelSkala", "93S")
+                                     PoBrisenje = SqlStandIn.Kontrola(m, "txtIme_VelSkala").Text
+                                 End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Klasicen kroj", Stil)
+        Assert.Equal("Sredna|M|EU", Velicina)
+        Assert.Equal("Zenska:931 Mala,932 Sredna", Skala)
+        Assert.Equal("", PoBrisenje)
+        Assert.Equal({"93001|Klasicen kroj"}, ListaStilovi)
+        Assert.Equal({"93S|1|931|Mala", "93S|2|932|Sredna"}, ListaSkali)
+        Assert.Contains("EXEC sp_ZacuvajVelicSkalaStav @Sifra_VelSkala='93S', @RbrVoSkala=2, @Sifra_Velic=932", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiVelicSkala @Sifra_VelSkala='93S'", Sql.Log())
     End Sub
 
 End Class
