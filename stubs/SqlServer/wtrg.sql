@@ -979,3 +979,6 @@ CREATE VIEW lkp_VelicSkala AS SELECT Sifra_VelSkala AS Sifra, Ime_VelSkala AS Im
 CREATE VIEW lkp_TarModel AS SELECT Sifra_TarModel AS Sifra, Ime_TarModel AS Ime, '' AS Ime2 FROM TarModel;
 CREATE VIEW lkp_VernTraenje AS SELECT Sifra_Vernost AS Sifra, Ime_Vernost AS Ime, '' AS Ime2 FROM VernTraenje;
 CREATE VIEW lkp_VidDog AS SELECT Sifra_VidDog AS Sifra, Ime_VidDog AS Ime, '' AS Ime2 FROM VidDog;
+-- bazalz: the daily production plan of a unit (a-planproizdn, BazaPlanProizDn): per day, shift and
+-- article the quantity planned.
+CREATE TABLE PlanProizDn (Sifra_Oe INT, Datum_Pl DATE, Sifra_Smena NVARCHAR(2) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Kolicina DECIMAL(18,4));

@@ -985,4 +985,50 @@ Public Class PlaniranjeTests
         Assert.Equal("Molzenje", Procitano)
         Assert.Contains("EXEC sp_ZacuvajProizProces @Sifra_PProces=1, @Ime_PProces='Molzenje'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub DnevenPlanNaProizvodstvoSeZacuvuvaIPovtornoOtvora()
+        ' a-planproizdn: unit 93's plan for 1-7.5.2027, bread 930001 in shift 1 (120) and shift 2 (80)
+        ' on the first day, is saved with F8, typed again (dates and unit) to show both rows, then
+        ' deleted.
+        Dim Posle As String() = Nothing, PoBrisenje As Integer = -1
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                SqlStandIn.Meni("a-planproizdn")()
+                Dim m As Form = Application.OpenForms.OfType(Of WTrgP.MaskPlanProizDn)().Single()
+                Dim Kluc = Sub()
+                               For Each d In {({"txtDatum_Od", "1"}), ({"txtDatum_Do", "7"})}
+                                   Dim Datum = CType(SqlStandIn.Kontrola(m, d(0)), WTrgP.DatumTextBox)
+                                   Datum.Focus()
+                                   Datum.Value = New Date(2027, 5, CInt(d(1)))
+                                   m.SelectNextControl(Datum, True, True, True, True)
+                               Next
+                               Vnesi(m, "txtSifOE", "93")
+                           End Sub
+                Kluc()
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For Each r In {({"1", "1", "120"}), ({"2", "2", "80"})}
+                    Dim Red As Integer = CInt(r(0))
+                    l.OdiNaRedicaKolona(Red, "Sifra_Smena")
+                    SqlStandIn.Kontrola(m, "txtSifra_Smena").Text = r(1)
+                    l.OdiNaRedicaKolona(Red, "Sifra_Art")
+                    SqlStandIn.Kontrola(m, "txtSifra_Art").Text = "930001"
+                    l.OdiNaRedicaKolona(Red, "Kolicina")
+                    SqlStandIn.Kontrola(m, "txtKolicina").Text = r(2)
+                    l.OdiNaRedicaKolona(Red + 1, "Sifra_Smena")
+                Next
+                Klikni(m, "cmdPotv")
+                Kluc()
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Where(Function(r) l.Pole("Sifra_Smena", r).Trim() <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Smena", "Ime_Smena", "Sifra_Art", "ImeArt", "Kolicina"}.Select(Function(k) l.Pole(k, r).Trim()))).ToArray()
+                Klikni(m, "cmdBrisi")
+                Kluc()
+                PoBrisenje = Enumerable.Range(1, l.BrojNaRedici).Count(Function(r) l.Pole("Sifra_Smena", r).Trim() <> "")
+                m.Close()
+            End Sub, Sub(p) Klikni(p, "KopceDA"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|Prva smena|930001|Leb 93|120", "2|Vtora smena|930001|Leb 93|80"}, Posle)
+        Assert.Equal(0, PoBrisenje)
+        Assert.Contains("EXEC sp_ZacuvajPlanProizDn @Sifra_Oe=93, @Datum_Pl='2027-05-01", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiPlanProizDn @Sifra_Oe=93, @Datum_Od='2027-05-01", Sql.Log())
+    End Sub
 End Class
