@@ -982,3 +982,7 @@ CREATE VIEW lkp_VidDog AS SELECT Sifra_VidDog AS Sifra, Ime_VidDog AS Ime, '' AS
 -- bazalz: the daily production plan of a unit (a-planproizdn, BazaPlanProizDn): per day, shift and
 -- article the quantity planned.
 CREATE TABLE PlanProizDn (Sifra_Oe INT, Datum_Pl DATE, Sifra_Smena NVARCHAR(2) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Kolicina DECIMAL(18,4));
+-- bazalz: the characteristics typed for the items of a record of processing (a-zprerab, F11 with
+-- PosebniMaski Selviria; BazaZapPrerab.bStaRabNKarakt), per work order.
+CREATE TABLE StaRabNKarakt (RabNalId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Karakt INT, DVredn_Karakt DECIMAL(18,4),
+    CVredn_Karakt NVARCHAR(50), KontrSer NVARCHAR(40), TokenKontr NVARCHAR(40));

@@ -192,4 +192,45 @@ Public Class ProektiTests
         Assert.Contains("EXEC sp_Situacija_Pecatenje @Broj_Proekt=5600, @Broj_Situacija='2', @Kumul='D'", Sql.Log())
         Assert.Contains("EXEC sp_Situacija_Pecatenje_Sum @Broj_Proekt=5600, @Broj_Situacija='2', @Iznos_So_DDV=NULL OUTPUT", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ZapisnikZaPrerabotkaSeMenuvaIBrise()
+        ' a-zprerab: unit 93's record of 20.5.2027 (10 kg flour 930002 into 8 bread 930001) saved,
+        ' typed again and changed to 9 bread (its items' characteristics are removed and written
+        ' again), typed again, then deleted: typed again it is empty.
+        Dim Broj As String = "", PoIzmena As String() = Nothing, PoBrisenje As String() = Nothing
+        VoMaska("a-zprerab", Sub(m)
+                                 Vnesi(m, "txtSifOETros", "93")
+                                 Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                                 Broj = Pole.Text
+                                 m.SelectNextControl(Pole, True, True, True, True)
+                                 Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatDok"), WTrgP.DatumTextBox)
+                                 Datum.Focus()
+                                 Datum.Value = New Date(2027, 5, 20)
+                                 m.SelectNextControl(Datum, True, True, True, True)
+                                 Vnesi(m, "txtSifOEProiz", "93")
+                                 VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic"}, {"txtSifArt2", "txtKolic2"}, {"930002", "10"})
+                                 VnesiRed(m, "lstStavki", 1, {"sifart", "kolic"}, {"txtSifArt", "txtKolic"}, {"930001", "8"})
+                                 Dim Potvrdi = Sub()
+                                                   Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button)
+                                                   Kopce.Focus()
+                                                   Application.DoEvents()
+                                                   Kopce.PerformClick()
+                                                   Vnesi(m, "txtSifOETros", "93")
+                                                   Vnesi(m, "txtBrRabNal", Broj)
+                                               End Sub
+                                 Potvrdi()
+                                 VnesiRed(m, "lstStavki", 1, {"kolic"}, {"txtKolic"}, {"9"})
+                                 Potvrdi()
+                                 PoIzmena = Redovi(m, "lstStavki", "sifart", "kolic")
+                                 Klikni(m, "cmdBrisi")
+                                 Vnesi(m, "txtSifOETros", "93")
+                                 Vnesi(m, "txtBrRabNal", Broj)
+                                 PoBrisenje = Redovi(m, "lstStavki", "sifart", "kolic")
+                             End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"930001|9.0000"}, PoIzmena)
+        Assert.Empty(PoBrisenje)
+        Assert.Contains("EXEC sp_BrisiStaRabN_Karakt @RabNalId=", Sql.Log())
+    End Sub
+
 End Class

@@ -1,5 +1,7 @@
--- Stand-in for SQL Server: procedure sp_PodigniStaRabNKarakt @RabNalId (BazaZapPrerab: the
--- characteristics of a work order's items). The stand-in stores no characteristics of work-order
--- items, so an order has none.
-SELECT NULL AS Sifra_Art, NULL AS ImeArt, NULL AS Sifra_Karakt, NULL AS SkrOzn, NULL AS DVredn_Karakt,
-       NULL AS CVredn_Karakt, NULL AS KontrSer, NULL AS TokenKontr WHERE 0;
+-- Stand-in for SQL Server: procedure sp_PodigniStaRabNKarakt @RabNalId (BazaZapPrerab.PodigniStaKarakt,
+-- a-zprerab: the characteristics of a work order's items): the rows of StaRabNKarakt of that work
+-- order in the order they were saved, with the article's name and the characteristic's short mark.
+SELECT s.Sifra_Art, COALESCE(k.ImeArt, '') AS ImeArt, s.Sifra_Karakt, COALESCE(c.SkrOzn, '') AS SkrOzn, s.DVredn_Karakt,
+       s.CVredn_Karakt, s.KontrSer, s.TokenKontr
+FROM StaRabNKarakt s LEFT JOIN KatArt k ON k.Sifra_Art = s.Sifra_Art LEFT JOIN Karakterist c ON c.Sifra_Karakt = s.Sifra_Karakt
+WHERE s.RabNalId = @RabNalId ORDER BY s.rowid;
