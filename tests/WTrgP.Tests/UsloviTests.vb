@@ -916,4 +916,57 @@ Public Class UsloviTests
         Assert.Contains("PL|15", Posle.Select(Function(r) Cisto(r)))
         Assert.Contains("EXEC sp_ZacuvajGrpMarza @Grupa_Marza='5', @Ime_GrM='Pijalaci', @Sif_GrOrg='MG', @Proc_Marza=20", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub TipNaPeriodicenCenovnikZaSiteOrganizacioniEdinici()
+        ' a-tippercen: new type 93 takes every unit with "Site OE (F4)" (Predlozi), is saved and
+        ' typed again: it holds for the units listed, unit 93 among them.
+        Dim Predlozeni As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskTipPerCenovnik)(Poraki, SqlStandIn.Meni("a-tippercen"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "93")
+                Vnesi(m, "txtIme", "Site edinici")
+                Vnesi(m, "txtPrioritet", "5")
+                Vnesi(m, "txtTipCen", "1")
+                Vnesi(m, "txtDanCena", "D")
+                CType(SqlStandIn.Kontrola(m, "cmdPredlozi"), Button).PerformClick()
+                Predlozeni = Redovi(m, "lstStavki", "orged", "imeorg")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra", "93")
+                Posle = Redovi(m, "lstStavki", "orged", "imeorg")
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("1|Centrala", Predlozeni)
+        Assert.Contains("93|Pekara 93", Predlozeni)
+        Assert.Equal(Predlozeni, Posle)
+        Assert.Contains("EXEC sp_ZacuvajTipPerCenVaziZa @Sifra_TipC='93', @Sif_GrOrg=NULL, @Sifra_OE='93'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub RazlikaVoProdazbaGiPrevzemaZalihataSoPlanskiteCeni()
+        ' a-vnes_razlprod, Prevzemi: unit 93 on 1.6.2027 has 40 bread 930001 in stock, whose planned
+        ' price (group G93) goes from 30 to 33 that day; saved, the difference is 40 x 3.
+        Dim Broj As String = "", Prevzemeni As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskRazlProd)(Poraki, SqlStandIn.Meni("a-vnes_razlprod"),
+            Sub(m)
+                Vnesi(m, "txtSifOE", "93")
+                Broj = SqlStandIn.Kontrola(m, "txtBrDok").Text
+                Vnesi(m, "txtBrDok", Broj)
+                Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatum_Dok"), WTrgP.DatumTextBox)
+                Datum.Focus()
+                Datum.Value = New Date(2027, 6, 1)
+                m.SelectNextControl(Datum, True, True, True, True)
+                CType(SqlStandIn.Kontrola(m, "btnPrevzemi"), Button).PerformClick()
+                Prevzemeni = Redovi(m, "lstStavki", "sifart", "imeart", "kolic", "staracena", "novacena").Select(Function(r) Cisto(r)).ToArray()
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifOE", "93")
+                Vnesi(m, "txtBrDok", Broj)
+                Posle = Redovi(m, "lstStavki", "sifart", "kolic", "staracena", "novacena", "vlez").Select(Function(r) Cisto(r)).ToArray()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"930001|Leb 93|40|30|33"}, Prevzemeni)
+        Assert.Equal({"930001|40|30|33|120"}, Posle)
+        Assert.Contains("EXEC sp_Zemi_Zaliha_PlanskiCeni @Sifra_oe='93', @Datum='2027-06-01", Sql.Log())
+    End Sub
+
 End Class
