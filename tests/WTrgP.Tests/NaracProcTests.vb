@@ -105,4 +105,32 @@ Public Class NaracProcTests
         Assert.Empty(Poraki)
     End Sub
 
+    <Fact>
+    Public Sub F12NaBrojotNaNarackataNudiNarackiteNaEdinicata()
+        ' a-nar_prod, unit 93, type 55, F12 on the number: unit 93's orders of that type are listed,
+        ' newest first (93/55/2, 93/55/1); the second one picked, its number is typed in.
+        Dim Lista As String() = Nothing, Broj As String = Nothing
+        Sql.VoEkran(Of WTrgP.frmMatic)(Poraki,
+            Sub()
+                Dim n As Form = CType(WTrgP.MeniAktSite.MeniAkt("a-nar_prod", "", "", "", Nothing, Nothing), Form)
+                Napisi(n, "txtSifra_oe", "93")
+                Napisi(n, "txtSifra_nar", "55")
+                Dim Pole As Control = SqlStandIn.Kontrola(n, "txtBroj_nar")
+                Pole.Focus()
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, {New KeyEventArgs(Keys.F12)})
+                Broj = Pole.Text
+                n.Dispose()
+            End Sub,
+            Sub(f)
+                Dim l = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                Lista = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("ImeKup", r).Trim() & "|" & l.Pole("Sifra_nar", r).Trim() & "|" & l.Pole("Broj_nar", r).Trim()).ToArray()
+                l.OdiNaRedicaKolona(2, "NarID")
+                l.GetType().GetMethod("JaviPrifateno", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(l, Nothing)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Kupuvac|55|2", "Kupuvac|55|1"}, Lista)
+        Assert.Equal("1", Broj)
+        Assert.Contains("EXEC sp_PodigniNarackiSkrSoID @NarID=", Sql.Log())
+    End Sub
+
 End Class

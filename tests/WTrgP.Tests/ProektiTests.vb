@@ -233,4 +233,32 @@ Public Class ProektiTests
         Assert.Contains("EXEC sp_BrisiStaRabN_Karakt @RabNalId=", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub ZapisnikZaPrerabotkaPrevzemaSuroviniOdPriemnica()
+        ' a-zprerab, "Prevzemi": unit 93's receipts of the last five days are listed (receipt 93/20/2 of
+        ' yesterday, from Kupuvac); picked, its 25 kg flour 930002 fill the materials' grid.
+        Dim Lista As String() = Nothing, Surovini As String() = Nothing, Dobav As String = Nothing
+        Sql.VoEkran(Of WTrgP.frmMatic)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-zprerab", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOETros", "93")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                m.SelectNextControl(Pole, True, True, True, True)
+                Klikni(m, "cmdPredlDokPotr")
+                Surovini = Redovi(m, "lstStavki2", "sifart", "imeart", "kolic")
+                Dobav = SqlStandIn.Kontrola(m, "txtDobav").Text
+                m.Close()
+            End Sub,
+            Sub(p)
+                Dim l = CType(SqlStandIn.Kontrola(p, "lsvMatic"), WTrgP.NasLstEd)
+                Lista = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("ImeKup", r).Trim() & "|" & l.Pole("Sifra_dok", r).Trim() & "|" & l.Pole("Broj_dok", r).Trim()).ToArray()
+                l.OdiNaRedicaKolona(1, "DokrID")
+                l.GetType().GetMethod("JaviPrifateno", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(l, Nothing)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Kupuvac|20|2"}, Lista)
+        Assert.Equal({"930002|Brasno 93|25.0000"}, Surovini)
+        Assert.Equal("Kupuvac", Dobav.Trim())
+    End Sub
+
 End Class

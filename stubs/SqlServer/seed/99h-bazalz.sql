@@ -16,3 +16,21 @@ FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 1;
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, ZaedPlanCeni) VALUES ('G93', 'Pekari', 'D', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G93', 93);
 INSERT INTO CeniPlanski VALUES ('G93', '2027-01-01 00:00:00', '930001', 30, 'D'), ('G93', '2027-06-01 00:00:00', '930001', 33, 'D');
+-- Receipt 93/20/2 of yesterday, 25 kg flour 930002 (a-zprerab's "Prevzemi" lists the unit's receipts
+-- of the last five days, sp_PreglMatDokKratok), and the heads of that pick-list (frmMatic "Dokr").
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200)
+VALUES (93, 20, 2, 'V', '1', '000001', date('now', '-1 day'), 'D', 1, 625);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena, EdMera)
+SELECT DokrID, 93, '20', 2, 1, Datum_dok, '930002', '000001', 'V', 25, 25, 25, 25, 5, '002', 'D', 'kg'
+FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 2;
+INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
+    ('DOKR', 'Dokumenti', 'SELECT DokrID AS Sifra, ImeKup AS Komintent_______________, Sifra_dok AS Tip, Broj_dok AS Broj__, Datum_dok AS Datum_____ FROM Dokr LEFT JOIN Komint ON Komint.Sifra_Kup = Dokr.Sifra_Kup', '', 'ImeKup', 'DokrID,', 'a-matdok');
+-- Orders 93/55/1 and 93/55/2 of unit 93 (F12 on an order's number lists them, sp_PreglNarKratokF12),
+-- and the heads of that pick-list (frmMatic "DOKUMENTI": ID, client, type, number, date).
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Kasa, Rok) VALUES
+    (93, 55, 1, '000001', '2027-05-03', '2027-05-05', 'N', 300, 'D', 'D', 1, 0, 0, 0),
+    (93, 55, 2, '000001', '2027-05-04', '2027-05-06', 'N', 150, 'D', 'D', 1, 0, 0, 0);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '930001', Broj_nar * 5, 30, 30, 5, '002', 0, 'D', 'D', 'kom' FROM Naracki WHERE Sifra_oe = 93 AND Sifra_nar = 55;
+INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
+    ('DOKUMENTI', 'Dokumenti', 'SELECT NarID AS Sifra, ImeKup AS Komintent_______________, Sifra_nar AS Tip, Broj_nar AS Broj__, Datum_nar AS Datum_____ FROM Naracki LEFT JOIN Komint ON Komint.Sifra_Kup = Naracki.Sifra_Kup', '', 'ImeKup', 'NarID,', '');
