@@ -986,3 +986,6 @@ CREATE TABLE PlanProizDn (Sifra_Oe INT, Datum_Pl DATE, Sifra_Smena NVARCHAR(2) C
 -- PosebniMaski Selviria; BazaZapPrerab.bStaRabNKarakt), per work order.
 CREATE TABLE StaRabNKarakt (RabNalId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Karakt INT, DVredn_Karakt DECIMAL(18,4),
     CVredn_Karakt NVARCHAR(50), KontrSer NVARCHAR(40), TokenKontr NVARCHAR(40));
+-- bazalz: the labour hours of a work order (Konfig zemjod: the service work order's hours panel,
+-- BazaRabN.RabCasoviStavki): worker, day, operation, hours and price of an hour.
+CREATE TABLE RabNalIzrab (RabNalID INT, Sifra_Rab INT, Datum DATETIME, Operacija NVARCHAR(50), RabCasovi DECIMAL(18,4), CenaCas DECIMAL(18,4));

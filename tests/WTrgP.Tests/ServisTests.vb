@@ -655,4 +655,42 @@ Public Class ServisTests
         Dim Zacuvaj As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=94, @Broj_RabN=3 OUTPUT"))
         Assert.Contains("@Tip_Operacija='M'", Zacuvaj)
     End Sub
+    <Fact>
+    Public Sub ServisnaNarackaGiCuvaRabotniteCasoviKajZemjod()
+        ' Konfig zemjod: service order 93/1 (a-servis_rn_priem) opens with its labour hours (3 hours
+        ' of worker 9301 at 500); its description changed and the machine typed, saved, the hours
+        ' are written again and come back with it.
+        Dim Polje = GetType(WTrgP.TekParam).GetField("Zemjod")
+        Dim Bese As Object = Polje.GetValue(Nothing)
+        Dim Casovi As String() = Nothing, Posle As String() = Nothing, Opis As String = Nothing
+        Try
+            Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+                Sub()
+                    ' After the login, which reads Konfig into TekParam.
+                    Polje.SetValue(Nothing, "D")
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-servis_rn_priem", "", "", "", Nothing, Nothing)
+                    Dim Otvori = Function()
+                                     Vnesi(m, "txtSifOETros", "93")
+                                     Vnesi(m, "txtBrRabNal", "1")
+                                     Return Redovi(m, "lstRabCasovi", "sif-rab", "ime-rab", "operac", "rab-casovi", "cena-cas")
+                                 End Function
+                    Casovi = Otvori()
+                    Vnesi(m, "txtOpis", "Servis traktor i prikolka")
+                    Vnesi(m, "txtSifProiz", "930001")
+                    Pritisni(m, "cmdPotv")
+                    Posle = Otvori()
+                    Opis = SqlStandIn.Kontrola(m, "txtOpis").Text
+                    m.Close()
+                End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
+        Finally
+            Polje.SetValue(Nothing, Bese)
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"9301|Marko Markovski|Popravka|3|500"}, Casovi.Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray())
+        Assert.Equal(Casovi, Posle)
+        Assert.Equal("Servis traktor i prikolka", Opis)
+        Assert.Contains("EXEC sp_BrisiRabNalIzrab @RabNalID=", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajRabNalIzrab @RabNalID=", Sql.Log())
+    End Sub
+
 End Class

@@ -34,3 +34,11 @@ INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PT
 SELECT NarID, 1, '930001', Broj_nar * 5, 30, 30, 5, '002', 0, 'D', 'D', 'kom' FROM Naracki WHERE Sifra_oe = 93 AND Sifra_nar = 55;
 INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
     ('DOKUMENTI', 'Dokumenti', 'SELECT NarID AS Sifra, ImeKup AS Komintent_______________, Sifra_nar AS Tip, Broj_nar AS Broj__, Datum_nar AS Datum_____ FROM Naracki LEFT JOIN Komint ON Komint.Sifra_Kup = Naracki.Sifra_Kup', '', 'ImeKup', 'NarID,', '');
+-- Worker 9301 of unit 93 (the hours of a service work order under Konfig zemjod).
+INSERT INTO Rabotnik (Sifra_Rab, ImeRab, Sifra_Oe) VALUES (9301, 'Marko Markovski', 93);
+-- Service work order 93/1 of 6.5.2027 with its labour hours (Konfig zemjod): 3 hours of worker
+-- 9301 at 500 on 10.5.2027.
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Zatv, Datum_Dog, Datum_Rok, Opis, Sifra_Kup, ImeKlient, Garancija, Sifra_Proiz, Pomosen)
+VALUES (93, 1, '2027-05-06 00:00:00', NULL, '2027-05-06 00:00:00', '2027-05-20 00:00:00', 'Servis traktor', '000001', 'Petre', 'N', '930001', 'N');
+INSERT INTO RabNalIzrab (RabNalID, Sifra_Rab, Datum, Operacija, RabCasovi, CenaCas)
+SELECT RabNalID, 9301, '2027-05-10 00:00:00', 'Popravka', 3, 500 FROM RabNal WHERE Sifra_oeRab = 93 AND Broj_RabN = 1;
