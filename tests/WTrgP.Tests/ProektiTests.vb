@@ -192,4 +192,73 @@ Public Class ProektiTests
         Assert.Contains("EXEC sp_Situacija_Pecatenje @Broj_Proekt=5600, @Broj_Situacija='2', @Kumul='D'", Sql.Log())
         Assert.Contains("EXEC sp_Situacija_Pecatenje_Sum @Broj_Proekt=5600, @Broj_Situacija='2', @Iznos_So_DDV=NULL OUTPUT", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ZapisnikZaPrerabotkaSeMenuvaIBrise()
+        ' a-zprerab: unit 93's record of 20.5.2027 (10 kg flour 930002 into 8 bread 930001) saved,
+        ' typed again and changed to 9 bread (its items' characteristics are removed and written
+        ' again), typed again, then deleted: typed again it is empty.
+        Dim Broj As String = "", PoIzmena As String() = Nothing, PoBrisenje As String() = Nothing
+        VoMaska("a-zprerab", Sub(m)
+                                 Vnesi(m, "txtSifOETros", "93")
+                                 Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                                 Broj = Pole.Text
+                                 m.SelectNextControl(Pole, True, True, True, True)
+                                 Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatDok"), WTrgP.DatumTextBox)
+                                 Datum.Focus()
+                                 Datum.Value = New Date(2027, 5, 20)
+                                 m.SelectNextControl(Datum, True, True, True, True)
+                                 Vnesi(m, "txtSifOEProiz", "93")
+                                 VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic"}, {"txtSifArt2", "txtKolic2"}, {"930002", "10"})
+                                 VnesiRed(m, "lstStavki", 1, {"sifart", "kolic"}, {"txtSifArt", "txtKolic"}, {"930001", "8"})
+                                 Dim Potvrdi = Sub()
+                                                   Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button)
+                                                   Kopce.Focus()
+                                                   Application.DoEvents()
+                                                   Kopce.PerformClick()
+                                                   Vnesi(m, "txtSifOETros", "93")
+                                                   Vnesi(m, "txtBrRabNal", Broj)
+                                               End Sub
+                                 Potvrdi()
+                                 VnesiRed(m, "lstStavki", 1, {"kolic"}, {"txtKolic"}, {"9"})
+                                 Potvrdi()
+                                 PoIzmena = Redovi(m, "lstStavki", "sifart", "kolic")
+                                 Klikni(m, "cmdBrisi")
+                                 Vnesi(m, "txtSifOETros", "93")
+                                 Vnesi(m, "txtBrRabNal", Broj)
+                                 PoBrisenje = Redovi(m, "lstStavki", "sifart", "kolic")
+                             End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"930001|9.0000"}, PoIzmena)
+        Assert.Empty(PoBrisenje)
+        Assert.Contains("EXEC sp_BrisiStaRabN_Karakt @RabNalId=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ZapisnikZaPrerabotkaPrevzemaSuroviniOdPriemnica()
+        ' a-zprerab, "Prevzemi": unit 93's receipts of the last five days are listed (receipt 93/20/2 of
+        ' yesterday, from Kupuvac); picked, its 25 kg flour 930002 fill the materials' grid.
+        Dim Lista As String() = Nothing, Surovini As String() = Nothing, Dobav As String = Nothing
+        Sql.VoEkran(Of WTrgP.frmMatic)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-zprerab", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOETros", "93")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                m.SelectNextControl(Pole, True, True, True, True)
+                Klikni(m, "cmdPredlDokPotr")
+                Surovini = Redovi(m, "lstStavki2", "sifart", "imeart", "kolic")
+                Dobav = SqlStandIn.Kontrola(m, "txtDobav").Text
+                m.Close()
+            End Sub,
+            Sub(p)
+                Dim l = CType(SqlStandIn.Kontrola(p, "lsvMatic"), WTrgP.NasLstEd)
+                Lista = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("ImeKup", r).Trim() & "|" & l.Pole("Sifra_dok", r).Trim() & "|" & l.Pole("Broj_dok", r).Trim()).ToArray()
+                l.OdiNaRedicaKolona(1, "DokrID")
+                l.GetType().GetMethod("JaviPrifateno", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(l, Nothing)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Kupuvac|20|2"}, Lista)
+        Assert.Equal({"930002|Brasno 93|25.0000"}, Surovini)
+        Assert.Equal("Kupuvac", Dobav.Trim())
+    End Sub
+
 End Class

@@ -1,0 +1,44 @@
+-- Unit 93 and its articles (bazalz): 930001 bread, planned by day and shift in a-planproizdn.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (93, 'Pekara 93', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('930001', 'Leb 93', 'kom', '002', '000001', 'M', 'D', 'D', 1, 20, 30, 30, 30, 30, 30);
+-- Flour 930002, which unit 93's records of processing (a-zprerab) turn into bread 930001.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('930002', 'Brasno 93', 'kg', '002', '000001', 'M', 'D', 'D', 1, 25, 25, 25, 25, 25, 25);
+-- Unit 93's stock: receipt 93/20/1 of 2.5.2027, 40 bread 930001. Its group of units G93 holds its
+-- planned prices (CeniPlanski): 30 from 1.1.2027, 33 from 1.6.2027 (a-vnes_razlprod, Prevzemi).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200)
+VALUES (93, 20, 1, 'V', '1', '000001', '2027-05-02', 'D', 1, 1200);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena)
+SELECT DokrID, 93, '20', 1, 1, '2027-05-02', '930001', '000001', 'V', 40, 30, 30, 30, 5, '002', 'D'
+FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 1;
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, ZaedPlanCeni) VALUES ('G93', 'Pekari', 'D', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G93', 93);
+INSERT INTO CeniPlanski VALUES ('G93', '2027-01-01 00:00:00', '930001', 30, 'D'), ('G93', '2027-06-01 00:00:00', '930001', 33, 'D');
+-- Receipt 93/20/2 of yesterday, 25 kg flour 930002 (a-zprerab's "Prevzemi" lists the unit's receipts
+-- of the last five days, sp_PreglMatDokKratok), and the heads of that pick-list (frmMatic "Dokr").
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200)
+VALUES (93, 20, 2, 'V', '1', '000001', date('now', '-1 day'), 'D', 1, 625);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena, EdMera)
+SELECT DokrID, 93, '20', 2, 1, Datum_dok, '930002', '000001', 'V', 25, 25, 25, 25, 5, '002', 'D', 'kg'
+FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 2;
+INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
+    ('DOKR', 'Dokumenti', 'SELECT DokrID AS Sifra, ImeKup AS Komintent_______________, Sifra_dok AS Tip, Broj_dok AS Broj__, Datum_dok AS Datum_____ FROM Dokr LEFT JOIN Komint ON Komint.Sifra_Kup = Dokr.Sifra_Kup', '', 'ImeKup', 'DokrID,', 'a-matdok');
+-- Orders 93/55/1 and 93/55/2 of unit 93 (F12 on an order's number lists them, sp_PreglNarKratokF12),
+-- and the heads of that pick-list (frmMatic "DOKUMENTI": ID, client, type, number, date).
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Kasa, Rok) VALUES
+    (93, 55, 1, '000001', '2027-05-03', '2027-05-05', 'N', 300, 'D', 'D', 1, 0, 0, 0),
+    (93, 55, 2, '000001', '2027-05-04', '2027-05-06', 'N', 150, 'D', 'D', 1, 0, 0, 0);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '930001', Broj_nar * 5, 30, 30, 5, '002', 0, 'D', 'D', 'kom' FROM Naracki WHERE Sifra_oe = 93 AND Sifra_nar = 55;
+INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
+    ('DOKUMENTI', 'Dokumenti', 'SELECT NarID AS Sifra, ImeKup AS Komintent_______________, Sifra_nar AS Tip, Broj_nar AS Broj__, Datum_nar AS Datum_____ FROM Naracki LEFT JOIN Komint ON Komint.Sifra_Kup = Naracki.Sifra_Kup', '', 'ImeKup', 'NarID,', '');
+-- Worker 9301 of unit 93 (the hours of a service work order under Konfig zemjod).
+INSERT INTO Rabotnik (Sifra_Rab, ImeRab, Sifra_Oe) VALUES (9301, 'Marko Markovski', 93);
+-- Service work order 93/1 of 6.5.2027 with its labour hours (Konfig zemjod): 3 hours of worker
+-- 9301 at 500 on 10.5.2027.
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Zatv, Datum_Dog, Datum_Rok, Opis, Sifra_Kup, ImeKlient, Garancija, Sifra_Proiz, Pomosen)
+VALUES (93, 1, '2027-05-06 00:00:00', NULL, '2027-05-06 00:00:00', '2027-05-20 00:00:00', 'Servis traktor', '000001', 'Petre', 'N', '930001', 'N');
+INSERT INTO RabNalIzrab (RabNalID, Sifra_Rab, Datum, Operacija, RabCasovi, CenaCas)
+SELECT RabNalID, 9301, '2027-05-10 00:00:00', 'Popravka', 3, 500 FROM RabNal WHERE Sifra_oeRab = 93 AND Broj_RabN = 1;
