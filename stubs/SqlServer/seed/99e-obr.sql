@@ -1,0 +1,26 @@
+-- Stand-in for SQL Server: seed of the processing screens (issue 40, part obr: ObrOpcTests) in unit 90
+-- (seed/90-proizvodstvo.sql's Pogon leb, whose documents are of 2025) from September 2027 on, with its
+-- own articles 9000xx and clients 0090xx.
+
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('900001', 'Caj 100g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 30, 30, 45, 45, 45, 45),
+    ('900002', 'Med 500g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 150, 150, 220, 220, 220, 220),
+    ('900009', 'Paket caj i med', 'kom', '002', '000001', 'M', 'D', 'N', 1, 0, 0, 250, 250, 250, 250);
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena) VALUES
+    ('009001', 'Kupuvac Obrabotki', 'Ul. 90', 'Skopje', '', 'D', 'D', '1');
+
+-- a-presmakcrabat, option Poedinecno (sp_AkciiPromo_tlk_Zapisi_Poedinecno): promotion AK90 of
+-- September 2027 gives tea 4 % and honey 10 % in package 900009; invoice 90/10/1 of 6.9.2027 sold one
+-- package (tea and honey) and 3 tea on their own, all still without a discount.
+INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK90', 'Esenska akcija', 'D', '2027-09-01', '2027-09-30');
+INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES
+    ('AK90', '900001', '900009', 1, 40, 4),
+    ('AK90', '900002', '900009', 1, 210, 10);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (90, 10, 1, 'I', '1', '009001', '2027-09-06', 'N', 1, 385, 'Prodazba so akcija');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, Sifra_Art_Paket, Kolku_Akcii)
+SELECT d.DokrID, 90, '10', 1, s.RBr, d.Datum_dok, s.Art, '009001', 'I', s.Kolic, s.Cena, s.Cena, s.Cena, 30, 5, '002', 0, 'N', s.Paket, s.Paketi
+FROM Dokr d JOIN (SELECT 1 AS RBr, '900001' AS Art, 1 AS Kolic, 40 AS Cena, '900009' AS Paket, 1 AS Paketi
+    UNION ALL SELECT 2, '900002', 1, 210, '900009', 1
+    UNION ALL SELECT 3, '900001', 3, 45, NULL, NULL) s
+WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 10 AND d.Broj_dok = 1;

@@ -1,0 +1,66 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Processing screens whose run or option called a procedure the stand-in lacked (issue 40, part
+''' obr), each run as a user does it on seed/99e-obr.sql (unit 90).
+''' </summary>
+<Collection("WTrgP")>
+Public Class ObrOpcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Opcija As String)
+        CType(SqlStandIn.Kontrola(Ekran, Opcija), RadioButton).Checked = True
+    End Sub
+
+    ''' <summary>Reads one value from the stand-in over the program's own connection.</summary>
+    Private Shared Function Procitaj(ByVal Upit As String) As String
+        Dim cn As SqlClient.SqlConnection = CType(SqlStandIn.ModPrv.GetField("cn").GetValue(Nothing), SqlClient.SqlConnection)
+        Using k As New SqlClient.SqlCommand(Upit, cn)
+            Dim v As Object = k.ExecuteScalar()
+            If TypeOf v Is Decimal OrElse TypeOf v Is Double Then Return Convert.ToDecimal(v).ToString("0.##", Globalization.CultureInfo.InvariantCulture)
+            Return Convert.ToString(v)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub AkciskiRabatPoedinecno()
+        ' a-presmakcrabat with Poedinecno: the package's tea and honey take 4 % and 10 %, the tea sold on
+        ' its own takes tea's 4 % too.
+        Dim Poraka As String = Nothing, Rabati As String = Nothing
+        Sql.VoEkran(Of WTrgP.ObrPresmAkcRabat)(Poraki, SqlStandIn.Meni("a-presmakcrabat"),
+            Sub(e)
+                Vnesi(e, "txtSifra_Oe", "90")
+                CType(SqlStandIn.Kontrola(e, "txtDatOd"), DateTimePicker).Value = New Date(2027, 9, 1)
+                CType(SqlStandIn.Kontrola(e, "txtDatDo"), DateTimePicker).Value = New Date(2027, 9, 30)
+                Izberi(e, "optPoedinecno")
+                Klikni(e, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Rabati = Procitaj("SELECT group_concat(Sifra_Art || ' ' || CAST(Uces AS INT), ', ') FROM (SELECT Sifra_Art, Uces FROM Stavr WHERE Sifra_OE = 90 AND Sifra_Dok = '10' AND Broj_Dok = 1 ORDER BY RBr)")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("zavr", Poraka)
+        Assert.Equal("900001 4, 900002 10, 900001 4", Rabati)
+        Assert.Contains("EXEC sp_AkciiPromo_tlk_Zapisi_Poedinecno @Sifra_Oe='90'", Sql.Log())
+    End Sub
+
+End Class
