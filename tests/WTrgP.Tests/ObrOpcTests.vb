@@ -28,6 +28,14 @@ Public Class ObrOpcTests
         Application.DoEvents()
     End Sub
 
+    Private Shared Sub VnesiDatum(ByVal Ekran As Form, ByVal Pole As String, ByVal Datum As Date)
+        Dim k As DateTimePicker = CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker)
+        k.Focus()
+        k.Value = Datum
+        Ekran.SelectNextControl(k, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
     Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Opcija As String)
         CType(SqlStandIn.Kontrola(Ekran, Opcija), RadioButton).Checked = True
     End Sub
@@ -61,6 +69,27 @@ Public Class ObrOpcTests
         Assert.Contains("zavr", Poraka)
         Assert.Equal("900001 4, 900002 10, 900001 4", Rabati)
         Assert.Contains("EXEC sp_AkciiPromo_tlk_Zapisi_Poedinecno @Sifra_Oe='90'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PopisniListiDoZadadenIznos()
+        ' a-genpop with a count value of 800: the stock of tea 16 and honey 4 (at 45 and 220, 1600 in all,
+        ' both within what came in since 1.9.) is halved onto the sheet.
+        Dim Poraka As String = Nothing, Lista As String = Nothing
+        Sql.VoEkran(Of WTrgP.ObrGenPopis)(Poraki, SqlStandIn.Meni("a-genpop"),
+            Sub(e)
+                Vnesi(e, "txtSifOE", "90")
+                VnesiDatum(e, "txtDatum", New Date(2027, 9, 30))
+                Vnesi(e, "txtSumaPopis", "800")
+                VnesiDatum(e, "txtPocDatVlez", New Date(2027, 9, 1))
+                Klikni(e, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Lista = Procitaj("SELECT group_concat(Sifra_art || ' ' || CAST(Popis AS INT), ', ') FROM (SELECT Sifra_art, Popis FROM LPopis WHERE IDPopis = 90 ORDER BY Rbr)")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Uspesno", Poraka.Trim())
+        Assert.Equal("900001 8, 900002 2", Lista)
+        Assert.Contains("EXEC sp_VlezKol @Sifra_OE='90'", Sql.Log())
     End Sub
 
 End Class

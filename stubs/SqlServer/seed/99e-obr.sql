@@ -24,3 +24,14 @@ FROM Dokr d JOIN (SELECT 1 AS RBr, '900001' AS Art, 1 AS Kolic, 40 AS Cena, '900
     UNION ALL SELECT 2, '900002', 1, 210, '900009', 1
     UNION ALL SELECT 3, '900001', 3, 45, NULL, NULL) s
 WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 10 AND d.Broj_dok = 1;
+
+-- a-genpop with a count value (sp_VlezKol): receipt 90/20/1 of 2.9.2027 brought 20 tea and 5 honey;
+-- the count 90 of 30.9.2027 (articles with items) has no sheets yet.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (90, 20, 1, 'V', '2', '009001', '2027-09-02', 'N', 1, 1350, 'Priem caj i med');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 90, '20', 1, s.RBr, d.Datum_dok, s.Art, '009001', 'V', s.Kolic, s.Cena, s.Cena, s.Cena, s.Cena, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 1 AS RBr, '900001' AS Art, 20 AS Kolic, 30 AS Cena UNION ALL SELECT 2, '900002', 5, 150) s
+WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
+INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, Broj_dok_k, Broj_dok_v)
+VALUES (90, 90, '2027-09-30', 'Popis Obrabotki', 'N', 'N', 'N', 0, 0);
