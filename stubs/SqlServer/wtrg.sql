@@ -953,3 +953,8 @@ CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DE
 -- SELECT of the list's columns (sOpen; for KATART the list's TOP 1000 form), the code and name
 -- columns a typed filter and the order use (KIIME up to its comma, CIIME), a column prefix.
 CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen, prefix, CIIME, KIIME, KOD);
+
+-- obr: the log of article code changes (a-prom-artsif, ObrPromSifArt: SP_promeni_sifra_artikal logs a
+-- change made, sp_ZacuvajPromKatSifra an attempt refused): old and new code, when, who, done or not.
+CREATE TABLE PromKatSifra (Sifra_Art_Star NVARCHAR(20) COLLATE NOCASE, Sifra_Art_Nov NVARCHAR(20) COLLATE NOCASE,
+    Datum DATETIME, Korisnik NVARCHAR(50), Uspesno NVARCHAR(1));

@@ -92,4 +92,28 @@ Public Class ObrOpcTests
         Assert.Contains("EXEC sp_VlezKol @Sifra_OE='90'", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub PromenaNaSifraNaArtikal()
+        ' a-prom-artsif: a new code of 5 characters is refused and logged as not done; salt 900020 then
+        ' becomes 900021, its receipt line with it, and the change is logged as done.
+        Dim Poraka As String = Nothing, Posle As String = Nothing, Log As String = Nothing
+        Sql.VoEkran(Of WTrgP.ObrPromSifArt)(Poraki, SqlStandIn.Meni("a-prom-artsif"),
+            Sub(e)
+                Vnesi(e, "txtSifArt", "900020")
+                Vnesi(e, "txtSifArtNova", "90002")
+                Klikni(e, "cmdObrabotka")
+                Vnesi(e, "txtSifArt", "900020")
+                Vnesi(e, "txtSifArtNova", "900021")
+                Klikni(e, "cmdObrabotka")
+                Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                Posle = Procitaj("SELECT (SELECT ImeArt FROM KatArt WHERE Sifra_Art = '900021') || ' ' || (SELECT COUNT(*) FROM KatArt WHERE Sifra_Art = '900020') || ' ' || (SELECT Kolic FROM Stavr WHERE Sifra_OE = 90 AND Sifra_Dok = '20' AND Broj_Dok = 2)")
+                Log = Procitaj("SELECT group_concat(Sifra_Art_Nov || ' ' || Uspesno, ', ') FROM PromKatSifra WHERE Sifra_Art_Star = '900020' AND Sifra_Art_Nov IN ('90002', '900021')")
+            End Sub)
+        ' The refusal's message window.
+        Assert.Single(Poraki)
+        Assert.Equal("900020 -> 900021 Gotovo", Poraka.Trim())
+        Assert.Equal("Sol 1kg 0 10", Posle)
+        Assert.Equal("90002 N, 900021 D", Log)
+    End Sub
+
 End Class

@@ -35,3 +35,12 @@ FROM Dokr d JOIN (SELECT 1 AS RBr, '900001' AS Art, 20 AS Kolic, 30 AS Cena UNIO
 WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
 INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, Broj_dok_k, Broj_dok_v)
 VALUES (90, 90, '2027-09-30', 'Popis Obrabotki', 'N', 'N', 'N', 0, 0);
+
+-- a-prom-artsif (SP_promeni_sifra_artikal, sp_ZacuvajPromKatSifra): salt 900020, received on 5.10.2027
+-- (90/20/2), takes a new code.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('900020', 'Sol 1kg', 'kom', '002', '000001', 'M', 'D', 'D', 1, 20, 20, 30, 30, 30, 30);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (90, 20, 2, 'V', '2', '009001', '2027-10-05', 'N', 1, 200, 'Priem sol');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT DokrID, 90, '20', 2, 1, Datum_dok, '900020', '009001', 'V', 10, 20, 20, 20, 20, 5, '002', 0, 'N' FROM Dokr WHERE Sifra_oe = 90 AND Sifra_dok = 20 AND Broj_dok = 2;
