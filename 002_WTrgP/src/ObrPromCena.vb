@@ -745,6 +745,7 @@ Partial Public Class ObrPromCena
             .Parameters.Clear()
             .Parameters.Add(New SqlParameter("@sifra_art", wSifArt))
             .Parameters.Add(New SqlParameter("@dogcena", NovaCena))
+            .Parameters("@dogcena").Precision = 18
             .Parameters("@dogcena").Scale = 4
             .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
             .Parameters("@Greska").Direction = ParameterDirection.ReturnValue

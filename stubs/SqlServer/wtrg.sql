@@ -958,3 +958,8 @@ CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen
 -- change made, sp_ZacuvajPromKatSifra an attempt refused): old and new code, when, who, done or not.
 CREATE TABLE PromKatSifra (Sifra_Art_Star NVARCHAR(20) COLLATE NOCASE, Sifra_Art_Nov NVARCHAR(20) COLLATE NOCASE,
     Datum DATETIME, Korisnik NVARCHAR(50), Uspesno NVARCHAR(1));
+
+-- obr: what waits to go to a unit's registers (a-promcen with "APT5" ticked, ObrPromCena.SmeniCenaVoAPT5:
+-- rk_Podatoci_Za_Prenos_EdenArt writes one article's row for the register service to pick up).
+CREATE TABLE PodatociZaPrenos (Sifra_OE INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, ImeArt NVARCHAR(100), EdMera NVARCHAR(10),
+    Sifra_Tar NVARCHAR(3), Cena DECIMAL DEFAULT 0, Datum DATETIME, PRIMARY KEY (Sifra_OE, Sifra_Art));

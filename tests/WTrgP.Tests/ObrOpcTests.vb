@@ -19,9 +19,18 @@ Public Class ObrOpcTests
         Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
         Pole.Focus()
         Pole.Text = Tekst
-        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Ekran.SelectNextControl(Aktivna(Ekran), True, True, True, True)
         Application.DoEvents()
     End Sub
+
+    ''' <summary>The field that has the focus (inside the screen's containers).</summary>
+    Private Shared Function Aktivna(ByVal Ekran As Form) As Control
+        Dim c As Control = Ekran.ActiveControl
+        While TypeOf c Is ContainerControl AndAlso CType(c, ContainerControl).ActiveControl IsNot Nothing
+            c = CType(c, ContainerControl).ActiveControl
+        End While
+        Return c
+    End Function
 
     Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Kopce As String)
         CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
@@ -38,6 +47,19 @@ Public Class ObrOpcTests
 
     Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Opcija As String)
         CType(SqlStandIn.Kontrola(Ekran, Opcija), RadioButton).Checked = True
+    End Sub
+
+    ''' <summary>Runs a statement on the stand-in over a connection of its own (before the program logs in).</summary>
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Shared Sub Stikliraj(ByVal Ekran As Form, ByVal Pole As String, ByVal Da As Boolean)
+        CType(SqlStandIn.Kontrola(Ekran, Pole), CheckBox).Checked = Da
     End Sub
 
     ''' <summary>Reads one value from the stand-in over the program's own connection.</summary>
@@ -114,6 +136,40 @@ Public Class ObrOpcTests
         Assert.Equal("900020 -> 900021 Gotovo", Poraka.Trim())
         Assert.Equal("Sol 1kg 0 10", Posle)
         Assert.Equal("90002 N, 900021 D", Log)
+    End Sub
+
+    <Fact>
+    Public Sub PromenaNaCenaSoNabavnaDogovorenaIKasa()
+        ' a-promcen in the workstation's unit 1 (Konfig.xml MojaOrgEd) with Konfig Promc_NabC 'D' (purchase
+        ' price typed too), vrzi_dogc_org 1 (unit 1's price is the agreed price) and OgrPromArtIma 'P' (the
+        ' operator may change prices of subgroup 000001 only), "APT5" ticked: juice (000002) is refused; oil
+        ' gets 118, purchase price 85, the agreed price 118, and its row waits for unit 1's registers.
+        Dim Posle As String = Nothing, Prenos As String = Nothing, Prazno As String = Nothing
+        Izvrsi("UPDATE Konfig SET Promc_NabC = 'D', vrzi_dogc_org = '1', OgrPromArtIma = 'P'")
+        Izvrsi("INSERT INTO Priv_User (NIme_User, TipPrivil, PodTipPrivil, PrivilSodrz) VALUES ('operator', 'PromCena', 'P', '000001')")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrPromCena)(Poraki, SqlStandIn.Meni("a-promcen"),
+                Sub(e)
+                    Stikliraj(e, "chKasa", False)
+                    Stikliraj(e, "chKasaAPT5", True)
+                    Vnesi(e, "txtSifArt", "900030")
+                    Prazno = SqlStandIn.Kontrola(e, "txtSifArt").Text
+                    Vnesi(e, "txtSifArt", "900031")
+                    Vnesi(e, "txtNovaCena", "118")
+                    Vnesi(e, "txtNabCena", "85")
+                    Klikni(e, "cmdObrabotka")
+                    Posle = Procitaj("SELECT Cena || ' ' || Nabavna || ' ' || DogCena FROM KatArt WHERE Sifra_Art = '900031'")
+                    Prenos = Procitaj("SELECT Sifra_Art || ' ' || ImeArt || ' ' || Cena FROM PodatociZaPrenos WHERE Sifra_OE = 1")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET Promc_NabC = NULL, vrzi_dogc_org = NULL, OgrPromArtIma = NULL")
+            Izvrsi("DELETE FROM Priv_User WHERE TipPrivil = 'PromCena'")
+        End Try
+        Assert.Equal("", Prazno)
+        Assert.Equal("118 85 118", Posle)
+        Assert.Equal("900031 Maslo 1l 118", Prenos)
+        Assert.Contains("EXEC sp_Kor_PromCena @ImeNaKorisnik='operator', @Sifra_Art='900030', @Tip_Podelba='P'", Sql.Log())
+        Assert.Contains("EXEC rk_Podatoci_Za_Prenos_EdenArt @Sifra_oe=1, @Sifra_artN='900031'", Sql.Log())
     End Sub
 
 End Class

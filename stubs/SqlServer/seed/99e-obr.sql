@@ -44,3 +44,10 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Dat
 VALUES (90, 20, 2, 'V', '2', '009001', '2027-10-05', 'N', 1, 200, 'Priem sol');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT DokrID, 90, '20', 2, 1, Datum_dok, '900020', '009001', 'V', 10, 20, 20, 20, 20, 5, '002', 0, 'N' FROM Dokr WHERE Sifra_oe = 90 AND Sifra_dok = 20 AND Broj_dok = 2;
+
+-- a-promcen with a purchase price, the agreed price tied to unit 90 and price changes limited by subgroup
+-- (sp_PostaviNabCKat, sp_PostaviDogC, sp_Kor_PromCena, rk_Podatoci_Za_Prenos_EdenArt): apple juice 900030
+-- (subgroup 000002) and oil 900031 (subgroup 000001).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('900030', 'Sok jabolko 1l', 'kom', '002', '000002', 'M', 'D', 'D', 1, 40, 40, 60, 60, 60, 60),
+    ('900031', 'Maslo 1l', 'kom', '002', '000001', 'M', 'D', 'D', 1, 80, 80, 110, 110, 110, 110);
