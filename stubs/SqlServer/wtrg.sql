@@ -963,3 +963,9 @@ CREATE TABLE PromKatSifra (Sifra_Art_Star NVARCHAR(20) COLLATE NOCASE, Sifra_Art
 -- rk_Podatoci_Za_Prenos_EdenArt writes one article's row for the register service to pick up).
 CREATE TABLE PodatociZaPrenos (Sifra_OE INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, ImeArt NVARCHAR(100), EdMera NVARCHAR(10),
     Sifra_Tar NVARCHAR(3), Cena DECIMAL DEFAULT 0, Datum DATETIME, PRIMARY KEY (Sifra_OE, Sifra_Art));
+
+-- obr: orders split off another (a-podelnar, ObrPodelNar: sp_ZacuvajNarPodnar; sp_DaliPodelenaNar reads
+-- it): the original order, the new sub-order, the order it was split from, the kind ('P' split, 'D'
+-- supplement, 'F' return), whether it wants a material document, and whether the link is active.
+CREATE TABLE NarPodnar (NarID_Orig INT, NarID_PodNar INT, NarID_OdKoja INT, TipPodNar NVARCHAR(1), DaliMat NVARCHAR(1),
+    Aktiven NVARCHAR(1) DEFAULT 'D');

@@ -1,4 +1,4 @@
 -- Stand-in for SQL Server: procedure sp_DaliPodelenaNar @NarID (UnvNarForm.DaliPodelenaNaracka:
--- a split order cannot be changed): the orders split from it. The splits of a-podelnar
--- (sp_ZacuvajNarPodnar) are not stored by the stand-in, so no order is split.
-SELECT NULL AS NarID WHERE 0;
+-- a split order cannot be changed): the active sub-orders split from it (NarPodnar, which a-podelnar
+-- fills through sp_ZacuvajNarPodnar).
+SELECT NarID_PodNar AS NarID FROM NarPodnar WHERE NarID_Orig = @NarID AND Aktiven = 'D';
