@@ -172,4 +172,35 @@ Public Class ObrOpcTests
         Assert.Contains("EXEC rk_Podatoci_Za_Prenos_EdenArt @Sifra_oe=1, @Sifra_artN='900031'", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub BackupPoNovo()
+        ' a-backupbaza with Konfig backupponovo 'D': the database is copied into the folder Konfig.xml names
+        ' (PatekaBackup), as wtrg_FULL_<date and time>.bak.
+        Dim Papka As String = IO.Path.Combine(IO.Path.GetTempPath(), "obr-backup-" & Sql.Port)
+        Dim Poraka As String = Nothing
+        IO.Directory.CreateDirectory(Papka)
+        IO.File.WriteAllText(IO.Path.Combine(Papka, "Konfig.xml"), IO.File.ReadAllText(IO.Path.Combine(Sql.Papka, "Konfig.xml")).Replace("</Konfig>", "<PatekaBackup>" & Papka & "/</PatekaBackup></Konfig>"))
+        Izvrsi("UPDATE Konfig SET backupponovo = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrBackupBaza)(Poraki,
+                Sub()
+                    SqlStandIn.Postavi("PatekaKonfig", Papka & IO.Path.DirectorySeparatorChar)
+                    SqlStandIn.Meni("a-backupbaza")()
+                End Sub,
+                Sub(e)
+                    Klikni(e, "cmdObrabotka")
+                    Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                End Sub)
+            Assert.Empty(Poraki)
+            Assert.Equal("Novo - Uspesno", Poraka)
+            Dim Kopii As String() = IO.Directory.GetFiles(Papka, "wtrg_FULL_*.bak")
+            Assert.Single(Kopii)
+            Assert.Equal("SQLite format 3", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(Kopii(0)), 0, 15))
+        Finally
+            Izvrsi("UPDATE Konfig SET backupponovo = NULL")
+            IO.Directory.Delete(Papka, True)
+        End Try
+        Assert.Contains("EXEC sp_BackUpDataBase @databaseName='wtrg', @backupType='F', @BackupFolder='" & Papka & "/\'", Sql.Log())
+    End Sub
+
 End Class
