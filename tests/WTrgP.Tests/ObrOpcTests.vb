@@ -203,4 +203,27 @@ Public Class ObrOpcTests
         Assert.Contains("EXEC sp_BackUpDataBase @databaseName='wtrg', @backupType='F', @BackupFolder='" & Papka & "/\'", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub ZbirnaBeleskaSoCenaOdMaslenosta()
+        ' a-obrzbpri with Konfig PresmOtkSamoSoMasl 'D' for client 009001 up to 31.10.2027: the 100 l of the
+        ' intake 90/88/1 at 30 with 3.5 % fat become a collective note (unit 301, type 2) at 30 x 3.5 = 105,
+        ' the fat kept on the item in hundredths.
+        Dim Beleska As String = Nothing
+        Izvrsi("UPDATE Konfig SET PresmOtkSamoSoMasl = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrZbPri)(Poraki, SqlStandIn.Meni("a-obrzbpri"),
+                Sub(o)
+                    Vnesi(o, "txtSifKupOd", "009001")
+                    Vnesi(o, "txtSifKupDo", "009001")
+                    CType(SqlStandIn.Kontrola(o, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2027, 10, 31)
+                    Klikni(o, "cmdObrabotka")
+                    Beleska = Procitaj("SELECT d.Sifra_oe || '/' || d.Sifra_dok || ' ' || s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || s.DokCena || ' ' || s.Proc_Rand FROM Dokr d JOIN Stavr s ON s.DokrID = d.DokrID WHERE d.Sifra_Kup = '009001' AND d.Sifra_dok = 2")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET PresmOtkSamoSoMasl = NULL")
+        End Try
+        Assert.Equal("301/2 004001 100 105 350", Beleska)
+        Assert.Contains("EXEC sp_DajDokZaDokrVoZbirni @Datum_Do='2027-10-31 00:00:00.000', @Sifra_Kup_Od='009001'", Sql.Log())
+    End Sub
+
 End Class

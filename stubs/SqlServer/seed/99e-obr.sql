@@ -51,3 +51,12 @@ SELECT DokrID, 90, '20', 2, 1, Datum_dok, '900020', '009001', 'V', 10, 20, 20, 2
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
     ('900030', 'Sok jabolko 1l', 'kom', '002', '000002', 'M', 'D', 'D', 1, 40, 40, 60, 60, 60, 60),
     ('900031', 'Maslo 1l', 'kom', '002', '000001', 'M', 'D', 'D', 1, 80, 80, 110, 110, 110, 110);
+
+-- a-obrzbpri with the price from the fat (Konfig PresmOtkSamoSoMasl 'D', sp_DajDokZaDokrVoZbirni): client
+-- 009001 delivered 100 l of raw milk (004001) at 30 on 10.10.2027 (intake 90/88/1) with 3.5 % fat.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (90, 88, 1, 'V', '2', 10, 0, '009001', '2027-10-10', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 90, 88, 1, 1, d.Datum_dok, '004001', '009001', 'V', 100, 30, 30, 30, 30, 5, '002', 0, 'N'
+FROM Dokr d WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 88 AND d.Broj_dok = 1;
+INSERT INTO MerenjaZaArt (Sifra_Kup, Datum, Sifra_Art, Vrednost, Proteini) VALUES ('009001', '2027-10-10', '004001', 3.5, 3.2);
