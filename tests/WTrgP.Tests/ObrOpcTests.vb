@@ -226,4 +226,34 @@ Public Class ObrOpcTests
         Assert.Contains("EXEC sp_DajDokZaDokrVoZbirni @Datum_Do='2027-10-31 00:00:00.000', @Sifra_Kup_Od='009001'", Sql.Log())
     End Sub
 
+    ''' <summary>Runs a-raskn-promet for unit 90 on Den with Konfig Dokr_100_Po_Smetki set to Nacin; returns the issues made that day as number:article quantity.</summary>
+    Private Function Rasknizi(ByVal Nacin As String, ByVal Den As Date) As String
+        Dim Izdatnici As String = Nothing
+        Izvrsi("UPDATE Konfig SET Dokr_100_Po_Smetki = '" & Nacin & "'")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrRasknProm)(Poraki, SqlStandIn.Meni("a-raskn-promet"),
+                Sub(o)
+                    Vnesi(o, "txtOrgEd", "90")
+                    CType(SqlStandIn.Kontrola(o, "txtOd"), WTrgP.DatumTextBox).Value = Den
+                    Klikni(o, "cmdObrabotka")
+                    Izdatnici = Procitaj("SELECT group_concat(r, ', ') FROM (SELECT d.Sifra_dok || '/' || d.Broj_dok || ':' || s.Sifra_Art || ' ' || (s.Kolic + 0) AS r FROM Dokr d JOIN Stavr s ON s.DokrID = d.DokrID " &
+                                         "WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 98 AND date(d.Datum_dok) = '" & Den.ToString("yyyy-MM-dd") & "' ORDER BY d.Broj_dok, s.RBr)")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET Dokr_100_Po_Smetki = NULL")
+        End Try
+        Return Izdatnici
+    End Function
+
+    <Fact>
+    Public Sub RasknizuvanjeNaKafeIPoSmetki()
+        ' 'K', a cafe: 3.11.'s sandwiches go out as 0.3 ham and 3 bread, the juices as themselves, in one issue.
+        Assert.Equal("98/1:900030 3, 98/1:900041 0.3, 98/1:900042 3", Rasknizi("K", New Date(2027, 11, 3)))
+        ' 'D', one issue per bill: 4.11.'s bills of 2 and 1 sandwiches.
+        Assert.Equal("98/2:900041 0.2, 98/2:900042 2, 98/3:900041 0.1, 98/3:900042 1", Rasknizi("D", New Date(2027, 11, 4)))
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_RaskPrometKaf @Za_Datum='2027-11-03 00:00:00.000', @Sifra_Oe='90'", Sql.Log())
+        Assert.Contains("EXEC sp_RaskProm_1_za_1 @Za_Datum='2027-11-04 00:00:00.000', @Sifra_Oe='90'", Sql.Log())
+    End Sub
+
 End Class

@@ -60,3 +60,24 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT d.DokrID, 90, 88, 1, 1, d.Datum_dok, '004001', '009001', 'V', 100, 30, 30, 30, 30, 5, '002', 0, 'N'
 FROM Dokr d WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 88 AND d.Broj_dok = 1;
 INSERT INTO MerenjaZaArt (Sifra_Kup, Datum, Sifra_Art, Vrednost, Proteini) VALUES ('009001', '2027-10-10', '004001', 3.5, 3.2);
+
+-- a-raskn-promet for a cafe's turnover and one issue per bill (Konfig Dokr_100_Po_Smetki 'K' / 'D':
+-- sp_RaskPrometKaf, sp_RaskProm_1_za_1): unit 90 sells by norms (group OBR90); a sandwich 900040 takes
+-- 0.1 ham 900041 and 1 bread 900042. Cafe bills (type 97): 90/97/1 of 3.11.2027 2 sandwiches, 90/97/2
+-- of the same day 1 sandwich and 3 apple juices 900030 (no norm); 90/97/3 of 4.11.2027 2 sandwiches and
+-- 90/97/4 of that day 1.
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, GotovPro, Edinstvena) VALUES ('OBR90', 'Obrabotki bife', 'D', 'D', 'N');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('OBR90', 90);
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('900040', 'Sendvic', 'kom', '002', '000001', 'M', 'D', 'N', 1, 0, 0, 90, 90, 90, 90),
+    ('900041', 'Sunka', 'kg', '002', '000001', 'M', 'D', 'D', 1, 500, 500, 600, 600, 600, 600),
+    ('900042', 'Leb', 'kom', '002', '000001', 'M', 'D', 'D', 1, 25, 25, 30, 30, 30, 30);
+INSERT INTO GSostav (Sif_GrOrg, Sifra_Art, Sifra_Sur, Reden, Kolicina, Za_Kolku) VALUES ('OBR90', '900040', '900041', 1, 0.1, 1), ('OBR90', '900040', '900042', 2, 1, 1);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (90, 97, 1, 'I', '1', 10, 0, '2027-11-03', 'N', 0), (90, 97, 2, 'I', '1', 10, 0, '2027-11-03', 'N', 0),
+       (90, 97, 3, 'I', '1', 10, 0, '2027-11-04', 'N', 0), (90, 97, 4, 'I', '1', 10, 0, '2027-11-04', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 90, 97, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, 'I', i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 1 AS Br, 1 AS RBr, '900040' AS Art, 2 AS Kolic, 90 AS Cena UNION ALL SELECT 2, 1, '900040', 1, 90
+                  UNION ALL SELECT 2, 2, '900030', 3, 60 UNION ALL SELECT 3, 1, '900040', 2, 90 UNION ALL SELECT 4, 1, '900040', 1, 90) i ON i.Br = d.Broj_dok
+WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 97;
