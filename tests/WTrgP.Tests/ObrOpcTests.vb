@@ -256,4 +256,38 @@ Public Class ObrOpcTests
         Assert.Contains("EXEC sp_RaskProm_1_za_1 @Za_Datum='2027-11-04 00:00:00.000', @Sifra_Oe='90'", Sql.Log())
     End Sub
 
+    ''' <summary>Runs a-vnes_finodb with Konfig set by Konfig for client 009001's payments of Den (no print).</summary>
+    Private Sub Odobrenija(ByVal Konfig As String, ByVal Den As Date)
+        Izvrsi("UPDATE Konfig SET " & Konfig)
+        Try
+            Sql.VoEkran(Of WTrgP.ObrOdobrenija)(Poraki, SqlStandIn.Meni("a-vnes_finodb"),
+                Sub(o)
+                    CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = Den
+                    CType(SqlStandIn.Kontrola(o, "txtDatDo"), DateTimePicker).Value = Den
+                    Vnesi(o, "txtSifKup", "009001")
+                    Vnesi(o, "txtPecOdob", "N")
+                    Klikni(o, "cmdObrabotka")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET DaliKomSpecRabat = NULL, SpecFormaPecSpecRabatKomint = NULL, DenaMaxRabPlakOdOrg = NULL, OdobrDenaMalRabat = NULL, OdobrDenaGolemRabat = NULL, ProcOdob = NULL")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FinansiskiOdobrenijaPoRabatiNaKlientot()
+        ' The client's special 6 % for F-901: 70.8 of 1180, 71 as the document rounds it.
+        Odobrenija("DaliKomSpecRabat = 'D'", New Date(2027, 9, 5))
+        ' Two discounts, F-902 paid within unit 90's 10 days of the highest one: 6 % + 2 %.
+        Odobrenija("SpecFormaPecSpecRabatKomint = 'D', DenaMaxRabPlakOdOrg = 'D'", New Date(2027, 9, 15))
+        ' 3 % within 7 days, the client's 2 % within 20: F-903 paid after 15 days takes 2 %.
+        Odobrenija("OdobrDenaMalRabat = 20, OdobrDenaGolemRabat = 7, ProcOdob = 3", New Date(2027, 9, 25))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_GenOdobrenija_RabatOdKomint ", Log)
+        Assert.Contains("EXEC sp_GenOdobrenija_Dva_Rabati ", Log)
+        Assert.Contains("EXEC sp_GenOdobrenija_Dva_RabatiSP @ProcOdob=3, @DenoviOdob1=7, @DenoviOdobMal=20", Log)
+        Assert.Contains("@Sifra_Kup='009001', @Dolzi=-71, @Pobaruva=0", Log)
+        Assert.Contains("@Sifra_Kup='009001', @Dolzi=-94, @Pobaruva=0", Log)
+        Assert.Contains("@Sifra_Kup='009001', @Dolzi=-24, @Pobaruva=0", Log)
+    End Sub
+
 End Class

@@ -81,3 +81,22 @@ SELECT d.DokrID, 90, 97, d.Broj_dok, i.RBr, d.Datum_dok, i.Art, 'I', i.Kolic, i.
 FROM Dokr d JOIN (SELECT 1 AS Br, 1 AS RBr, '900040' AS Art, 2 AS Kolic, 90 AS Cena UNION ALL SELECT 2, 1, '900040', 1, 90
                   UNION ALL SELECT 2, 2, '900030', 3, 60 UNION ALL SELECT 3, 1, '900040', 2, 90 UNION ALL SELECT 4, 1, '900040', 1, 90) i ON i.Br = d.Broj_dok
 WHERE d.Sifra_oe = 90 AND d.Sifra_dok = 97;
+
+-- a-vnes_finodb with the rate from the client (Konfig DaliKomSpecRabat 'D'), two discounts per client
+-- (SpecFormaPecSpecRabatKomint 'D') and a big and a small discount by days (OdobrDenaMalRabat):
+-- client 009001 has 2 % ordinary and 6 % special discount; its invoices of unit 90 on 1200, each 1180
+-- (180 VAT) due in 30 days and paid in full: F-901 of 1.9.2027 paid on 5.9., F-902 of 10.9. paid on 15.9.,
+-- F-903 of 10.9. paid on 25.9.
+UPDATE Komint SET Uces = 2, Spec_Rabat = 6 WHERE Sifra_Kup = '009001';
+-- Unit 90 gives the highest discount for payment within 10 days.
+UPDATE OrgEd SET DenaMaxRabPlak = 10 WHERE Sifra_OE = 90;
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis) VALUES
+    (90, 801, 901, 'F-901', 40, 90, '2027-09-01', '1200', '1', '009001', 1180, 0, '2027-09-01', 30, 180, 'Faktura 901'),
+    (90, 803, 901, '', 40, 90, '2027-09-01', '1200', '1', '009001', 0, 1180, '2027-09-05', 0, 0, 'Uplata po F-901'),
+    (90, 801, 902, 'F-902', 40, 90, '2027-09-01', '1200', '1', '009001', 1180, 0, '2027-09-10', 30, 180, 'Faktura 902'),
+    (90, 803, 902, '', 40, 90, '2027-09-01', '1200', '1', '009001', 0, 1180, '2027-09-15', 0, 0, 'Uplata po F-902'),
+    (90, 801, 903, 'F-903', 40, 90, '2027-09-01', '1200', '1', '009001', 1180, 0, '2027-09-10', 30, 180, 'Faktura 903'),
+    (90, 803, 903, '', 40, 90, '2027-09-01', '1200', '1', '009001', 0, 1180, '2027-09-25', 0, 0, 'Uplata po F-903');
+INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev)
+SELECT u.AnID, f.AnID, 1180, 1180 FROM ANFINDOK f JOIN ANFINDOK u ON u.Sifra_OE = 90 AND u.Sifra_Dok = 803 AND u.Broj_Dok = f.Broj_Dok
+WHERE f.Sifra_OE = 90 AND f.Sifra_Dok = 801 AND f.Broj_Dok IN (901, 902, 903);
