@@ -969,3 +969,8 @@ CREATE TABLE PodatociZaPrenos (Sifra_OE INT, Sifra_Art NVARCHAR(20) COLLATE NOCA
 -- supplement, 'F' return), whether it wants a material document, and whether the link is active.
 CREATE TABLE NarPodnar (NarID_Orig INT, NarID_PodNar INT, NarID_OdKoja INT, TipPodNar NVARCHAR(1), DaliMat NVARCHAR(1),
     Aktiven NVARCHAR(1) DEFAULT 'D');
+
+-- obr: the automatic postings' links as the program reads them when it reopens a posted document
+-- (a-otvkniz with Konfig daliavtkont 'D', ObrOtvKniz: FAvtVrski by DokrID or DokrZbID, and
+-- sp_PodigniFAvtVrski_AnID by AnID): the stand-in keeps them in AvtVrski (seed/30-finansii.sql).
+CREATE VIEW FAvtVrski AS SELECT * FROM AvtVrski;

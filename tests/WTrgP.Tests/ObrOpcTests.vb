@@ -290,4 +290,35 @@ Public Class ObrOpcTests
         Assert.Contains("@Sifra_Kup='009001', @Dolzi=-24, @Pobaruva=0", Log)
     End Sub
 
+    <Fact>
+    Public Sub OtvoranjeNaAvtomatskiKniziranDokument()
+        ' a-otvkniz with Konfig daliavtkont 'D' on receipt 90/20/4: its 100 comes off the goods' summary posting
+        ' (50 of receipt 5 stay), its VAT and its financial document's supplier posting go, and the receipt is
+        ' out of the journal.
+        Dim Poraka As String = Nothing, Stavki As String = Nothing, Ostanati As String = Nothing
+        Izvrsi("UPDATE Konfig SET daliavtkont = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrOtvKniz)(Poraki, SqlStandIn.Meni("a-otvkniz"),
+                Sub(e)
+                    Vnesi(e, "txtOrgEd", "90")
+                    Vnesi(e, "txtSifDok", "20")
+                    Vnesi(e, "txtBrDokOd", "4")
+                    Klikni(e, "cmdObrabotka")
+                    Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                    Stavki = Procitaj("SELECT group_concat(r, ', ') FROM (SELECT Kto_Anal || ' ' || (Dolzi + 0) || '/' || (Pobaruva + 0) || ' ' || KolkuVrski AS r FROM GStav WHERE Sifra_Nal = 10 AND Broj_Nal = 901 ORDER BY RbrNalog)")
+                    Ostanati = Procitaj("SELECT COUNT(*) FROM AvtVrski v JOIN GStav g ON g.GStID = v.GStID WHERE g.Broj_Nal = 901") & " " &
+                        Procitaj("SELECT COUNT(*) FROM ANFINDOK WHERE Sifra_OE = 90 AND Sifra_Dok = 20") & " " &
+                        Procitaj("SELECT COUNT(*) FROM Dokr WHERE Sifra_oe = 90 AND Sifra_dok = 20 AND Broj_dok = 4 AND Broj_nal IS NULL")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET daliavtkont = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Contains("Otvoren 90-20/4", Poraka)
+        Assert.Equal("6600 50/0 1", Stavki)
+        Assert.Equal("1 0 1", Ostanati)
+        Assert.Contains("EXEC sp_PodigniFAvtVrski_AnID @AnID=", Sql.Log())
+        Assert.Contains("EXEC sp_UpdGStavOtvKniz @GstID=", Sql.Log())
+    End Sub
+
 End Class

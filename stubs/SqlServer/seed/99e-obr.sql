@@ -100,3 +100,28 @@ INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Na
 INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev)
 SELECT u.AnID, f.AnID, 1180, 1180 FROM ANFINDOK f JOIN ANFINDOK u ON u.Sifra_OE = 90 AND u.Sifra_Dok = 803 AND u.Broj_Dok = f.Broj_Dok
 WHERE f.Sifra_OE = 90 AND f.Sifra_Dok = 801 AND f.Broj_Dok IN (901, 902, 903);
+
+-- a-otvkniz with Konfig daliavtkont 'D' (sp_UpdGStavOtvKniz, sp_PodigniFAvtVrski_AnID): the receipts
+-- 90/20/4 (10 oil at 10, 18 VAT, from 009001) and 90/20/5 (5 oil, 50) of 1.12.2027 were posted
+-- automatically into journal 10/901: the goods' summary posting on 6600 holds 100 + 50, the VAT on 1300
+-- receipt 4's 18, and the supplier's 118 on 2200 belongs to receipt 4's financial document (Odnadvor F).
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (10, 901, '2027-12-01');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (90, 20, 4, 'V', '2', '009001', 10, 901, '2027-12-01', 'N', 1, 118, 'Priem maslo'),
+       (90, 20, 5, 'V', '2', '009001', 10, 901, '2027-12-01', 'N', 1, 59, 'Priem maslo 2');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT DokrID, 90, '20', Broj_dok, 1, Datum_dok, '900031', '009001', 'V', CASE Broj_dok WHEN 4 THEN 10 ELSE 5 END, 10, 10, 10, 10, 18, '002', 0, 'N'
+FROM Dokr WHERE Sifra_oe = 90 AND Sifra_dok = 20 AND Broj_dok IN (4, 5);
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis, Odnadvor)
+VALUES (90, 20, 4, '4', 10, 901, '2027-12-01', '2200', '2', '009001', 0, 118, '2027-12-01', 15, 18, 'Priem maslo', 'F');
+INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, OdKade, Sts_Kniz, KolkuVrski, RbrNalog, Opis) VALUES
+    (10, 901, '2027-12-01', '2027-12-01', 90, '6600', 150, 0, 'V', 'N', 2, 1, 'Obrabotki stoka'),
+    (10, 901, '2027-12-01', '2027-12-01', 90, '1300', 18, 0, 'V', 'N', 1, 2, 'Obrabotki DDV'),
+    (10, 901, '2027-12-01', '2027-12-01', 90, '2200', 0, 118, 'V', 'N', 1, 3, 'Obrabotki dobavuvac');
+INSERT INTO AvtVrski (GStID, AnID, DokrID, RbrNalog, Dolzi, Pobaruva)
+SELECT g.GStID, NULL, d.DokrID, g.RbrNalog, CASE WHEN d.Broj_dok = 4 THEN 100 ELSE 50 END, 0
+FROM GStav g JOIN Dokr d ON d.Sifra_oe = 90 AND d.Sifra_dok = 20 AND d.Broj_dok IN (4, 5) WHERE g.Opis = 'Obrabotki stoka'
+UNION ALL SELECT g.GStID, NULL, d.DokrID, g.RbrNalog, 18, 0
+FROM GStav g JOIN Dokr d ON d.Sifra_oe = 90 AND d.Sifra_dok = 20 AND d.Broj_dok = 4 WHERE g.Opis = 'Obrabotki DDV'
+UNION ALL SELECT g.GStID, a.AnID, NULL, g.RbrNalog, 0, 118
+FROM GStav g JOIN ANFINDOK a ON a.Sifra_OE = 90 AND a.Sifra_Dok = 20 AND a.Broj_Dok = 4 WHERE g.Opis = 'Obrabotki dobavuvac';
