@@ -321,4 +321,31 @@ Public Class ObrOpcTests
         Assert.Contains("EXEC sp_UpdGStavOtvKniz @GstID=", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub KnizenjeSoKontoPoGrupaNaArtikli()
+        ' a-azurdok with Konfig daliavtkont 'D', Pos_Kto_Grupa_Dali 'D' and Pos_Kto_Grupa 6600: receipt 90/20/6's
+        ' goods are posted on 6600 with the suffix of its oil's group 001 (the VAT and the supplier as they are).
+        Dim Poraka As String = Nothing, Zapisi As String = Nothing
+        Izvrsi("UPDATE Konfig SET daliavtkont = 'D', Pos_Kto_Grupa_Dali = 'D', Pos_Kto_Grupa = '6600'")
+        Try
+            Sql.VoEkran(Of WTrgP.obrKniz)(Poraki, SqlStandIn.Meni("a-azurdok"),
+                Sub(e)
+                    Vnesi(e, "txtOrgEd", "90")
+                    Vnesi(e, "txtSifDok", "20")
+                    Vnesi(e, "txtBrDokOd", "6")
+                    VnesiDatum(e, "txtDatOd", New Date(2027, 12, 1))
+                    VnesiDatum(e, "txtDatDo", New Date(2027, 12, 31))
+                    Klikni(e, "cmdObrabotka")
+                    Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                    Zapisi = Procitaj("SELECT group_concat(r, ' ') FROM (SELECT g.Kto_Anal || ':' || (v.Dolzi + 0) || '/' || (v.Pobaruva + 0) AS r FROM AvtVrski v JOIN GStav g ON g.GStID = v.GStID " &
+                                      "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 90 AND Sifra_dok = 20 AND Broj_dok = 6) ORDER BY v.RbrNalog)")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET daliavtkont = NULL, Pos_Kto_Grupa_Dali = NULL, Pos_Kto_Grupa = NULL")
+        End Try
+        Assert.StartsWith("A`urirano za dokument 90/20 - 1 dokumenti vo nalog 10/", Poraka)
+        Assert.Equal("6600001:100/0 1300:18/0 2200:0/118", Zapisi)
+        Assert.Contains("EXEC sp_Odredi_Kto_Grupa @Sifra_Oe='90', @Sifra_Dok=20, @Broj_Dok='6'", Sql.Log())
+    End Sub
+
 End Class

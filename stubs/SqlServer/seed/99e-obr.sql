@@ -125,3 +125,19 @@ UNION ALL SELECT g.GStID, NULL, d.DokrID, g.RbrNalog, 18, 0
 FROM GStav g JOIN Dokr d ON d.Sifra_oe = 90 AND d.Sifra_dok = 20 AND d.Broj_dok = 4 WHERE g.Opis = 'Obrabotki DDV'
 UNION ALL SELECT g.GStID, a.AnID, NULL, g.RbrNalog, 0, 118
 FROM GStav g JOIN ANFINDOK a ON a.Sifra_OE = 90 AND a.Sifra_Dok = 20 AND a.Broj_Dok = 4 WHERE g.Opis = 'Obrabotki dobavuvac';
+
+-- a-azurdok with Konfig daliavtkont 'D' and the postings on the accounts of Konfig Pos_Kto_Grupa taking
+-- the articles' group as suffix (Pos_Kto_Grupa_Dali 'D', sp_Odredi_Kto_Grupa): group KNIZ90 posts unit
+-- 90's receipts (PRIEM) with the goods on 6600, the VAT on 1300 and the supplier's total on 2200.
+-- Receipt 90/20/6 of 2.12.2027: 10 oil 900031 (group 001) at 10, 18 % VAT, from 009001.
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('KNIZ90', 'Knizenje 90', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('KNIZ90', 90);
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('6600001', 'Stoki grupa 001', '660');
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
+    ('KNIZ90', 'PRIEM', 1, 10, '6600', 'D', 'dok-netobezddv', 'N', 'N'),
+    ('KNIZ90', 'PRIEM', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
+    ('KNIZ90', 'PRIEM', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (90, 20, 6, 'V', '2', '009001', '2200', '2027-12-02', 'Priem maslo 3', 'N', 118, 18, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, DanMagCena)
+SELECT DokrID, 90, '20', 6, 1, Datum_dok, '900031', '009001', 'V', 10, 10, 10, 10, 10, 18, '002', 0, 'N', 'N' FROM Dokr WHERE Sifra_oe = 90 AND Sifra_dok = 20 AND Broj_dok = 6;
