@@ -974,3 +974,7 @@ CREATE TABLE NarPodnar (NarID_Orig INT, NarID_PodNar INT, NarID_OdKoja INT, TipP
 -- (a-otvkniz with Konfig daliavtkont 'D', ObrOtvKniz: FAvtVrski by DokrID or DokrZbID, and
 -- sp_PodigniFAvtVrski_AnID by AnID): the stand-in keeps them in AvtVrski (seed/30-finansii.sql).
 CREATE VIEW FAvtVrski AS SELECT * FROM AvtVrski;
+
+-- obr: the loyalty points of a document (the Margento terminal, ObrMargento from the document screen's
+-- "Margento" button, Konfig.xml DaliMargento D): whether its points were used (sp_zapisiIskorDokrMargento).
+CREATE TABLE MargentoDokr (DokrID INT PRIMARY KEY, Iskoristena NVARCHAR(1) DEFAULT 'N');
