@@ -1015,3 +1015,27 @@ CREATE TABLE StaRabNKarakt (RabNalId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
 -- bazalz: the labour hours of a work order (Konfig zemjod: the service work order's hours panel,
 -- BazaRabN.RabCasoviStavki): worker, day, operation, hours and price of an hour.
 CREATE TABLE RabNalIzrab (RabNalID INT, Sifra_Rab INT, Datum DATETIME, Operacija NVARCHAR(50), RabCasovi DECIMAL(18,4), CenaCas DECIMAL(18,4));
+-- obr: the log of article code changes (a-prom-artsif, ObrPromSifArt: SP_promeni_sifra_artikal logs a
+-- change made, sp_ZacuvajPromKatSifra an attempt refused): old and new code, when, who, done or not.
+CREATE TABLE PromKatSifra (Sifra_Art_Star NVARCHAR(20) COLLATE NOCASE, Sifra_Art_Nov NVARCHAR(20) COLLATE NOCASE,
+    Datum DATETIME, Korisnik NVARCHAR(50), Uspesno NVARCHAR(1));
+
+-- obr: what waits to go to a unit's registers (a-promcen with "APT5" ticked, ObrPromCena.SmeniCenaVoAPT5:
+-- rk_Podatoci_Za_Prenos_EdenArt writes one article's row for the register service to pick up).
+CREATE TABLE PodatociZaPrenos (Sifra_OE INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, ImeArt NVARCHAR(100), EdMera NVARCHAR(10),
+    Sifra_Tar NVARCHAR(3), Cena DECIMAL DEFAULT 0, Datum DATETIME, PRIMARY KEY (Sifra_OE, Sifra_Art));
+
+-- obr: orders split off another (a-podelnar, ObrPodelNar: sp_ZacuvajNarPodnar; sp_DaliPodelenaNar reads
+-- it): the original order, the new sub-order, the order it was split from, the kind ('P' split, 'D'
+-- supplement, 'F' return), whether it wants a material document, and whether the link is active.
+CREATE TABLE NarPodnar (NarID_Orig INT, NarID_PodNar INT, NarID_OdKoja INT, TipPodNar NVARCHAR(1), DaliMat NVARCHAR(1),
+    Aktiven NVARCHAR(1) DEFAULT 'D');
+
+-- obr: the automatic postings' links as the program reads them when it reopens a posted document
+-- (a-otvkniz with Konfig daliavtkont 'D', ObrOtvKniz: FAvtVrski by DokrID or DokrZbID, and
+-- sp_PodigniFAvtVrski_AnID by AnID): the stand-in keeps them in AvtVrski (seed/30-finansii.sql).
+CREATE VIEW FAvtVrski AS SELECT * FROM AvtVrski;
+
+-- obr: the loyalty points of a document (the Margento terminal, ObrMargento from the document screen's
+-- "Margento" button, Konfig.xml DaliMargento D): whether its points were used (sp_zapisiIskorDokrMargento).
+CREATE TABLE MargentoDokr (DokrID INT PRIMARY KEY, Iskoristena NVARCHAR(1) DEFAULT 'N');
