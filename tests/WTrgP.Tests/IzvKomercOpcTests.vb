@@ -88,4 +88,81 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"87 2 2 750 750", "88 1 1 300 150"}, Vrednosti)
         Assert.Contains("EXEC sp_Pregl_periodRuti_NS @Sifra_Pat=NULL, @Sifra_GrPat='G87'", Sql.Log())
     End Sub
+
+    Private Shared Sub Otstrani(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), CheckBox).Checked = False
+    End Sub
+
+    ''' <summary>Types unit 87 and September 2027 into a report screen's unit and period fields.</summary>
+    Private Shared Sub Septemvri(ByVal Ekran As Form, Optional ByVal Od As String = "txtOd", Optional ByVal Do_ As String = "txtDo")
+        Vnesi(Ekran, "txtOrgEd", "87")
+        Vnesi(Ekran, Od, "2027-09-01")
+        Vnesi(Ekran, Do_, "2027-09-30")
+    End Sub
+
+    ' a-toplistavred for unit 87 in September 2027: with "Nabavki" the articles bought (100 coffee at 40,
+    ' 50 tea at 20, 30 juice at 10), with "Prik. prodazba" beside them what was sold of them, and "Po
+    ' brend" the sales of brand 87 (15 coffee and 10 tea for 1300).
+    <Fact>
+    Public Sub TopListaNaArtikliNabavkiIBrendovi()
+        Dim Nabavki As String() = Nothing, SoProd As String() = Nothing, Brendovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistavred"),
+            Sub(p)
+                Septemvri(p)
+                Izberi(p, "chNabavki")
+                Nabavki = Prikazi(p, "btnEkran", "Sifra_Art", "Kolic", "NabCena", "Vrednost")
+                Izberi(p, "chPrikProd")
+                SoProd = Prikazi(p, "btnPreview", "Sifra_Art", "Kolic", "KolicProd", "VrednostProd")
+                Otstrani(p, "chPrikProd")
+                Otstrani(p, "chNabavki")
+                Izberi(p, "chPoBrand")
+                Brendovi = Prikazi(p, "btnEkran", "Sifra_Brand", "Ime_Brand", "Kolic", "Vrednost")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"008701 100 40 4000", "008702 50 20 1000", "008703 30 10 300"}, Nabavki)
+        Assert.Equal({"008701 100 15 900", "008702 50 10 400", "008703 30 25 500"}, SoProd)
+        Assert.Equal({"87 Brend 87 25 1300"}, Brendovi)
+    End Sub
+
+    ' a-toplistakup for unit 87 in September 2027: "Top 10" the buyers of each subgroup (008701 alone
+    ' in coffee and tea; 008703 before 008701 in juices), "Nabavki" the suppliers 008704 and 008705.
+    <Fact>
+    Public Sub TopListaNaKupuvaciTop10IDobavuvaci()
+        Dim Top10 As String() = Nothing, Dobavuvaci As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistakup"),
+            Sub(p)
+                Septemvri(p)
+                Izberi(p, "chTop10")
+                Top10 = Prikazi(p, "btnEkran", "Sifra_Podg", "Mesto", "Sifra_Kup", "Vrednost")
+                Otstrani(p, "chTop10")
+                Izberi(p, "chNabavki")
+                Dobavuvaci = Prikazi(p, "btnPreview", "Sifra_Kup", "Kolic", "Vrednost")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"000001 1 008701 1300", "000002 1 008703 300", "000002 2 008701 200"}, Top10)
+        Assert.Equal({"008704 150 5000", "008705 30 300"}, Dobavuvaci)
+    End Sub
+
+    ' a-toplistaorg with "Nabavki": unit 87 bought in September 2027 on 2 receipts from 2 suppliers.
+    ' a-brand_pomes by article division 4 and date: 35 sold on 6.9 (20 of division 87 for 1000, 15
+    ' juice without a division) and 15 on 7.9.
+    <Fact>
+    Public Sub NabavkiPoOrgEdIProdazbaPoPodelba4PoDatum()
+        Dim Nabavki As String() = Nothing, PoDatum As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistaorg"),
+            Sub(p)
+                Septemvri(p)
+                Izberi(p, "chNabavki")
+                Nabavki = Prikazi(p, "btnEkran", "Sifra_OE", "BrDok", "Br_Dobav", "Vrednost")
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-brand_pomes"),
+            Sub(p)
+                Septemvri(p)
+                Izberi(p, "optPod4Datum")
+                PoDatum = Prikazi(p, "btnEkran", "Datum", "Sifra_4", "Kolic", "Vrednost")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"87 2 2 5300"}, Nabavki)
+        Assert.Equal({"2027-09-06  15 300", "2027-09-06 87 20 1000", "2027-09-07  10 200", "2027-09-07 87 5 300"}, PoDatum)
+    End Sub
 End Class

@@ -10,14 +10,41 @@ INSERT INTO KDrugo1 (Sifra_1K, Ime_1K) VALUES (87, 'Podelba 87');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, Kdrugo1, Sifra_Pat) VALUES
     ('008701', 'Kupuvac 8701', 'Ulica 87', 'Skopje', '', '4030000008701', 'D', '1', 87, 87),
     ('008702', 'Kupuvac 8702', 'Ulica 88', 'Skopje', '', '4030000008702', 'D', '1', NULL, 87),
-    ('008703', 'Kupuvac 8703', 'Ulica 89', 'Bitola', '', '4030000008703', 'D', '1', NULL, 88);
+    ('008703', 'Kupuvac 8703', 'Ulica 89', 'Bitola', '', '4030000008703', 'D', '1', NULL, 88),
+    ('008704', 'Dobavuvac 8704', 'Ulica 90', 'Skopje', '', '4030000008704', 'D', '1', NULL, NULL),
+    ('008705', 'Dobavuvac 8705', 'Ulica 91', 'Ohrid', '', '4030000008705', 'D', '1', NULL, NULL);
+-- Articles of brand 87 (DrgPodel): coffee 008701 and tea 008702 (subgroup 000001, group 001), and the
+-- juice 008703 without a brand (subgroup 000002, group 002).
+-- Coffee and tea are also in article division 4 code 87 (Drugo4).
+INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (87, 'Brend 87');
+INSERT INTO Drugo4 (Sifra_4, Ime_4) VALUES (87, 'Podelba4 87');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Sifra_drg, Drugo4) VALUES
+    ('008701', 'Kafe 87', 'kg', '002', '000001', 'M', 'D', 'D', 1, 40, 40, 60, 70, 70, 60, 87, 87),
+    ('008702', 'Caj 87', 'kom', '002', '000001', 'M', 'D', 'D', 1, 20, 20, 40, 45, 45, 40, 87, 87),
+    ('008703', 'Sok 87', 'l', '001', '000002', 'M', 'D', 'D', 1, 10, 10, 20, 25, 25, 20, NULL, NULL);
 
--- Invoices (type 10) of September 2027: 87/10/1 of 6.9 to 008701 by salesman 87 (1000), 87/10/2 of
--- 7.9 to 008701 by 87 (500), 87/10/3 of 6.9 to 008703 by 88 (300).
+-- Receipts (type 20) and invoices (type 10) of September 2027, prices without tax: 87/20/1 of 1.9
+-- from 008704, 100 coffee at 40 and 50 tea at 20; 87/20/2 of 2.9 from 008705, 30 juice at 10;
+-- 87/10/1 of 6.9 to 008701 by salesman 87, 10 coffee at 60 and 10 tea at 40 (1000); 87/10/2 of 7.9
+-- to 008701 by 87, 5 coffee at 60 and 10 juice at 20 (500); 87/10/3 of 6.9 to 008703 by 88, 15
+-- juice at 20 (300).
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
-VALUES (87, 10, 1, 'I', '1', '008701', '87', '2027-09-06', 'N', 1, 1000, 'Prodazba 87-1'),
+VALUES (87, 20, 1, 'V', '2', '008704', NULL, '2027-09-01', 'N', 1, 5000, 'Priem 87-1'),
+       (87, 20, 2, 'V', '2', '008705', NULL, '2027-09-02', 'N', 1, 300, 'Priem 87-2'),
+       (87, 10, 1, 'I', '1', '008701', '87', '2027-09-06', 'N', 1, 1000, 'Prodazba 87-1'),
        (87, 10, 2, 'I', '1', '008701', '87', '2027-09-07', 'N', 1, 500, 'Prodazba 87-2'),
        (87, 10, 3, 'I', '1', '008703', '88', '2027-09-06', 'N', 1, 300, 'Prodazba 87-3');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 87, CAST(d.Sifra_dok AS TEXT), d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.Sifra_Kup, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Nab, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Br, 1 AS RBr, '008701' AS Art, 100 AS Kolic, 40 AS Cena, 40 AS Nab
+                  UNION ALL SELECT 20, 1, 2, '008702', 50, 20, 20
+                  UNION ALL SELECT 20, 2, 1, '008703', 30, 10, 10
+                  UNION ALL SELECT 10, 1, 1, '008701', 10, 60, 40
+                  UNION ALL SELECT 10, 1, 2, '008702', 10, 40, 20
+                  UNION ALL SELECT 10, 2, 1, '008701', 5, 60, 40
+                  UNION ALL SELECT 10, 2, 2, '008703', 10, 20, 10
+                  UNION ALL SELECT 10, 3, 1, '008703', 15, 20, 10) i ON i.Dok = d.Sifra_dok AND i.Br = d.Broj_dok
+WHERE d.Sifra_oe = 87;
 
 -- Routes for days (a-periodruti): salesman 87 on 6.9.2027 visits 008701 (invoice 87/10/1) and
 -- 008702 (nothing), on 7.9 008701 (87/10/2); salesman 88 on 6.9 visits 008703 (87/10/3).

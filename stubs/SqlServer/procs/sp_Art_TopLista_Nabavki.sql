@@ -1,0 +1,31 @@
+-- Stand-in for SQL Server: procedure sp_Art_TopLista_Nabavki (IzvKomerc.TopListi, a-toplistavred with
+-- "Nabavki": the top list of purchases by article): the articles that came into the units (document
+-- items VlIzl V, of the purchase types @TipDokNab if given) in the period, with how many documents,
+-- the quantity, the average purchase price and the value (price less discount), filtered by unit
+-- (@Sifra_OE or the list @KoiOE), articles, suppliers (@Kto or the range @Sifra_Kup_Od..Do), subgroup
+-- and group; @Kolku keeps the first ones in the order @Podred: S code, A name, 1 documents,
+-- 2 quantity, anything else value.
+WITH V AS (
+    SELECT s.Sifra_Art, COALESCE(s.DokrID, s.DokID) AS Dok, s.Kolic,
+           s.Kolic * COALESCE(NULLIF(s.DokCena, 0), s.Cena) * (1 - COALESCE(s.Uces, 0) / 100.0) AS Vred
+    FROM Stavr s
+    LEFT JOIN KatArt k ON k.Sifra_Art = s.Sifra_Art
+    LEFT JOIN Podgrupi g ON g.Sifra_Podg = k.Sifra_Podg
+    WHERE s.VlIzl = 'V'
+      AND (@Sifra_OE IS NULL OR s.Sifra_OE = @Sifra_OE)
+      AND (COALESCE(@KoiOE, '') = '' OR ',' || REPLACE(@KoiOE, '''', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
+      AND (COALESCE(@TipDokNab, '') = '' OR ',' || REPLACE(@TipDokNab, '''', '') || ',' LIKE '%,' || s.Sifra_Dok || ',%')
+      AND (@Datum_Od IS NULL OR date(s.Datum_Dok) >= date(@Datum_Od)) AND (@Datum_Do IS NULL OR date(s.Datum_Dok) <= date(@Datum_Do))
+      AND (@Sifra_Art_Od IS NULL OR s.Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do IS NULL OR s.Sifra_Art <= @Sifra_Art_Do)
+      AND (COALESCE(@Kto, '') = '' OR ',' || REPLACE(@Kto, '''', '') || ',' LIKE '%,' || s.Sifra_Kup || ',%')
+      AND (@Sifra_Kup_Od IS NULL OR s.Sifra_Kup >= @Sifra_Kup_Od) AND (@Sifra_Kup_Do IS NULL OR s.Sifra_Kup <= @Sifra_Kup_Do)
+      AND (@Sifra_Podg IS NULL OR k.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr))
+SELECT V.Sifra_Art, k.ImeArt AS ImeArt, k.EdMera AS EdMera, COUNT(DISTINCT V.Dok) AS BrVlezovi, SUM(V.Kolic) AS Kolic,
+       ROUND(CASE WHEN SUM(V.Kolic) = 0 THEN 0 ELSE SUM(V.Vred) / SUM(V.Kolic) END, 4) AS NabCena,
+       ROUND(SUM(V.Vred), 2) AS Vrednost
+FROM V
+LEFT JOIN KatArt k ON k.Sifra_Art = V.Sifra_Art
+GROUP BY V.Sifra_Art
+ORDER BY CASE @Podred WHEN 'S' THEN V.Sifra_Art WHEN 'A' THEN k.ImeArt END,
+         CASE @Podred WHEN '1' THEN -COUNT(DISTINCT V.Dok) WHEN '2' THEN -SUM(V.Kolic) ELSE -SUM(V.Vred) END
+LIMIT COALESCE(@Kolku, -1);
