@@ -165,4 +165,34 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"87 2 2 5300"}, Nabavki)
         Assert.Equal({"2027-09-06  15 300", "2027-09-06 87 20 1000", "2027-09-07  10 200", "2027-09-07 87 5 300"}, PoDatum)
     End Sub
+
+    ' The code tables' screens with their Pregled button, which lists the table in a grid (seed 99b's
+    ' rows of code 87 among them): the row as its first columns joined by blanks.
+    <Theory>
+    <InlineData("a-edmeri", "EdMera ImeEdMera OpisEdMera", "K87 Kutija 87 Kutija od 12")>
+    <InlineData("a-karakt", "Sifra_Karakt ImeKarakt SkrOzn", "87 Karakt 87 K87")>
+    <InlineData("a-maskgrdiviz", "Gr_Div ImeGrDiv Sifra_Div ImeDiv", "G87 Grupa divizii 87 87 Divizija 87")>
+    <InlineData("a-grupikonta", "Sif_GrAnalPlan Ime_GrAnalPlan Kto_anal ImeAnal", "870 Prihodi 87 7600 Prihodi od prodazba")>
+    <InlineData("a-normpresmtros", "Sif_Oper ImeOper ImePodOper ImeMasVid CenaPoCas", "87 Operacija 87 Podoperacija 87 Masini 87 870")>
+    <InlineData("a-operac", "Sif_Oper ImeOper ImeOperGr", "000087 Operacija 87 Grupa operacii 87")>
+    <InlineData("a-operac-gr", "Sif_OperGr ImeOperGr BrOperacii", "000087 Grupa operacii 87 1")>
+    <InlineData("a-pog-plan-tros", "Godina ImeTrosM ImeDiv KolicPrinos", "2027 Parcela 38 Divizija 87 87")>
+    <InlineData("a-vid-mas", "Sifra_MasVid ImeMasVid SkrImeMasVid", "87 Masini 87 M87")>
+    <InlineData("a-proizprocesfazi", "Ime_PProces RbrFaza Ime_PFaza DodOpisFaza", "Proces 87 1 Faza 87 Prva faza 87")>
+    <InlineData("a-tippakuv", "Sifra_KatPak ImeKatPak", "87 Paleta 87")>
+    <InlineData("a-plan_grupa_proiz", "Sifra_Pat Mesec ImePodel Kolicina NetoProd", "87 9 Brasno i secer 87 8700")>
+    Public Sub PregledNaSifrarnikot(ByVal Kod As String, ByVal Koloni As String, ByVal Red As String)
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(m)
+                CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Select(Function(r) String.Join(" ", Koloni.Split(" "c).Select(Function(k) Tekst(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains(Red, Redovi)
+    End Sub
 End Class

@@ -51,3 +51,27 @@ WHERE d.Sifra_oe = 87;
 INSERT INTO RutiZaDatum (Sifra_Pat, Datum, Rbr, Sifra_Kup, Sifra_Obj) VALUES
     ('87', '2027-09-06', 1, '008701', NULL), ('87', '2027-09-06', 2, '008702', NULL),
     ('87', '2027-09-07', 1, '008701', NULL), ('88', '2027-09-06', 1, '008703', NULL);
+
+-- Code tables' reviews (the Pregled button of their screens): unit of measure K87, characteristic 87,
+-- group of divisions G87 with division 87, group of accounts 870 with account 7600, group of
+-- operations 000087 with operation 000087, machine kind 87, packing category 87, process 87 with its
+-- phase 87, the norm of operation 87 on machine kind 87, the plan of cost centre 38 and division 87
+-- for 2027 and salesman 87's plan of September 2027 for subgroup 000001.
+INSERT INTO EdMeriList (EdMera, ImeEdMera, OpisEdMera) VALUES ('K87', 'Kutija 87', 'Kutija od 12');
+INSERT INTO Karakterist (Sifra_Karakt, ImeKarakt, SkrOzn, MaxDec, DefVredn) VALUES (87, 'Karakt 87', 'K87', 2, 1);
+INSERT INTO GrDiviz (Gr_Div, ImeGrDiv) VALUES ('G87', 'Grupa divizii 87');
+INSERT INTO Divizii (Sifra_Div, ImeDiv, Gr_Div, ImeGrDiv) VALUES (87, 'Divizija 87', 'G87', 'Grupa divizii 87');
+INSERT INTO GrAnalPlan (Sif_GrAnalPlan, Ime_GrAnalPlan) VALUES ('870', 'Prihodi 87');
+INSERT INTO GrAnalPlanSt VALUES ('870', '7600', 'P');
+INSERT INTO OperacGr (Sif_OperGr, ImeOperGr) VALUES ('000087', 'Grupa operacii 87');
+INSERT INTO Operac (Sif_Oper, ImeOper, Sif_OperGr) VALUES ('000087', 'Operacija 87', '000087');
+INSERT INTO PodOperac (Sif_Oper, Sif_PodOper, ImePodOper) VALUES (87, 1, 'Podoperacija 87');
+INSERT INTO MasinaVid VALUES (87, 'Masini 87', 'M87');
+INSERT INTO NormPresmTros VALUES (87, 1, 87, 1, '1', 0, 870, 0);
+INSERT INTO PlanTrosM VALUES (2027, 38, 87, 1, 10, 87, 'Plan 87');
+INSERT INTO TipKatPakuv (Sifra_KatPak, ImeKatPak, Sifra_Pak) VALUES ('87', 'Paleta 87', 2);
+INSERT INTO ProizProces (Sifra_PProces, Ime_PProces) VALUES (87, 'Proces 87');
+INSERT INTO ProizFazi (Sifra_PFaza, Ime_PFaza) VALUES (87, 'Faza 87');
+INSERT INTO ProizProcesFazi (Sifra_PProces, RbrFaza, Sifra_PFaza, DodOpisFaza) VALUES (87, 1, 87, 'Prva faza 87');
+INSERT INTO PlanPatGrProiz VALUES ('87', 2027, 9, '');
+INSERT INTO PlanPatGrProizSta VALUES ('87', 2027, 9, '', 1, '000001', 87, 8700, 1);
