@@ -195,4 +195,22 @@ Public Class IzvKomercOpcTests
         Assert.Empty(Poraki)
         Assert.Contains(Red, Redovi)
     End Sub
+
+    ' a-pregkomint with "Kartica na komintent" for the clients 008701..008703: each client's card with
+    ' its salesman and division 1, in the grid and in the viewer.
+    <Fact>
+    Public Sub KarticaNaKomintentite()
+        Dim Ekran As String() = Nothing, Preview As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregKomint)(Poraki, SqlStandIn.Meni("a-pregkomint"),
+            Sub(p)
+                Vnesi(p, "txtKomintOd", "008701")
+                Vnesi(p, "txtKomintDo", "008703")
+                Izberi(p, "chKomStr")
+                Ekran = Prikazi(p, "btnEkran", "Sifra_Kup", "SMesto", "ImePat", "Ime_1K")
+                Preview = Prikazi(p, "btnPreview", "Sifra_Kup", "Danocen")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"008701 Skopje Patnik 87 Podelba 87", "008702 Skopje Patnik 87 ", "008703 Bitola Patnik 88 "}, Ekran)
+        Assert.Equal({"008701 4030000008701", "008702 4030000008702", "008703 4030000008703"}, Preview)
+    End Sub
 End Class

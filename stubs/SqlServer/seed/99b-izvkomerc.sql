@@ -75,3 +75,6 @@ INSERT INTO ProizFazi (Sifra_PFaza, Ime_PFaza) VALUES (87, 'Faza 87');
 INSERT INTO ProizProcesFazi (Sifra_PProces, RbrFaza, Sifra_PFaza, DodOpisFaza) VALUES (87, 1, 87, 'Prva faza 87');
 INSERT INTO PlanPatGrProiz VALUES ('87', 2027, 9, '');
 INSERT INTO PlanPatGrProizSta VALUES ('87', 2027, 9, '', 1, '000001', 87, 8700, 1);
+-- Group of clients G87 holds 008701 and 008702 (a-komint's button of the groups of clients).
+INSERT INTO GrKup (Sif_GrKup, ImeGrKup, Aktivna) VALUES ('G87', 'Kupuvaci 87', 'D');
+INSERT INTO SGrKup (Sif_GrKup, Sifra_Kup) VALUES ('G87', '008701'), ('G87', '008702');
