@@ -464,6 +464,7 @@ Partial Public Class IzvKomerc
         "", DaNe.Ne, "", DaNe.Ne, "", "", DaNe.Ne, "", ADrugo1, DaNe.Ne, "", ADrugo2, DaNe.Ne, "", ADrugo3, _
         DaNe.Ne, "", ADrugo4, DaNe.Ne, "", ADrugo5, DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", "", "", "", "", "", "", "", "", "", "", "", _
         DaNe.Ne, "", QtyOpis, "", "")
+        Izvestaj.FlaOpisi = QtyOpis
 
         Izvestaj.Text = NazivNaRep
         Izvestaj.OutPutNa = EkranPrinter

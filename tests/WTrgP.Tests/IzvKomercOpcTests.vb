@@ -22,6 +22,9 @@ Public Class IzvKomercOpcTests
         If TypeOf Pole Is DateTimePicker Then
             CType(Pole, DateTimePicker).Value = Date.Parse(Tekst)
             Return
+        ElseIf TypeOf Pole Is WTrgP.DatumTextBox Then
+            CType(Pole, WTrgP.DatumTextBox).Value = Date.Parse(Tekst)
+            Return
         End If
         Pole.Focus()
         Pole.Text = Tekst
@@ -212,5 +215,36 @@ Public Class IzvKomercOpcTests
         Assert.Empty(Poraki)
         Assert.Equal({"008701 Skopje Patnik 87 Podelba 87", "008702 Skopje Patnik 87 ", "008703 Bitola Patnik 88 "}, Ekran)
         Assert.Equal({"008701 4030000008701", "008702 4030000008702", "008703 4030000008703"}, Preview)
+    End Sub
+
+    ' a-prod_obj_pomes with "Prik. grad": unit 87's sales of September 2027 by client and point of sale
+    ' in the grid laid out as sp_ProdPoMesPoKObj1 (1500 to 008701, 300 to 008703).
+    ' a-prod_povreme: unit 87's register receipts of 4.10.2027 by half hour for the period, then by
+    ' hour and day.
+    <Fact>
+    Public Sub ProdazbaPoObjektiIPrometPoVreme()
+        Dim Objekti As String() = Nothing, PolaSat As String() = Nothing, PoDenovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgProdObjPoMes)(Poraki, SqlStandIn.Meni("a-prod_obj_pomes"),
+            Sub(p)
+                Septemvri(p)
+                Izberi(p, "chPrikGrad")
+                Objekti = Prikazi(p, "btnEkran", "Sifra_Kup", "M09", "Vrednost")
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgPromPoSmetki)(Poraki, SqlStandIn.Meni("a-prod_povreme"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "87")
+                Otstrani(p, "chSite")
+                Vnesi(p, "txtOd", "2027-10-01")
+                Vnesi(p, "txtDo", "2027-10-31")
+                Izberi(p, "chNaPolaSat")
+                PolaSat = Prikazi(p, "btnEkran", "Vreme", "BrSmetki", "Iznos")
+                Otstrani(p, "chNaPolaSat")
+                Otstrani(p, "chZbZaPeriod")
+                PoDenovi = Prikazi(p, "btnPreview", "Datum", "Vreme", "BrSmetki", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"008701 1500 1500", "008703 300 300"}, Objekti)
+        Assert.Equal({"08:00 1 140", "08:30 1 45", "09:00 1 75"}, PolaSat)
+        Assert.Equal({"2027-10-04 08:00 2 185", "2027-10-04 09:00 1 75"}, PoDenovi)
     End Sub
 End Class

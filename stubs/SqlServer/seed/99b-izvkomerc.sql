@@ -78,3 +78,18 @@ INSERT INTO PlanPatGrProizSta VALUES ('87', 2027, 9, '', 1, '000001', 87, 8700, 
 -- Group of clients G87 holds 008701 and 008702 (a-komint's button of the groups of clients).
 INSERT INTO GrKup (Sif_GrKup, ImeGrKup, Aktivna) VALUES ('G87', 'Kupuvaci 87', 'D');
 INSERT INTO SGrKup (Sif_GrKup, Sifra_Kup) VALUES ('G87', '008701'), ('G87', '008702');
+-- Register receipts of unit 87 (a-prod_povreme; type 100, register 1, each with its document
+-- 87/100/n): 4.10.2027 at 08:10 2 coffee at 70, at 08:40 1 tea at 45, at 09:05 3 juice at 25.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (87, 100, 1, 'I', '1', NULL, '2027-10-04', 'D', 1, 140, 'Smetka 87-1'),
+       (87, 100, 2, 'I', '1', NULL, '2027-10-04', 'D', 1, 45, 'Smetka 87-2'),
+       (87, 100, 3, 'I', '1', NULL, '2027-10-04', 'D', 1, 75, 'Smetka 87-3');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 87, '100', d.Broj_dok, 1, d.Datum_dok, i.Art, 'I', i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'D'
+FROM Dokr d JOIN (SELECT 1 AS Br, '008701' AS Art, 2 AS Kolic, 70 AS Cena UNION ALL SELECT 2, '008702', 1, 45
+                  UNION ALL SELECT 3, '008703', 3, 25) i ON i.Br = d.Broj_dok
+WHERE d.Sifra_oe = 87 AND d.Sifra_dok = 100;
+INSERT INTO KPromet (Sifra_oe, Grp_Kasa, BrKasa, Broj_Ska, Sifra_Oper, Rasknizen, Departm, Datum_Evid, DatumVreme, BrSmena, Otvoren)
+VALUES (87, 100, 1, 1, 'operator', 'D', '1', '2027-10-04', '2027-10-04 08:10:00', 1, 'N'),
+       (87, 100, 1, 2, 'operator', 'D', '2', '2027-10-04', '2027-10-04 08:40:00', 1, 'N'),
+       (87, 100, 1, 3, 'operator', 'D', '3', '2027-10-04', '2027-10-04 09:05:00', 1, 'N');
