@@ -247,4 +247,24 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"08:00 1 140", "08:30 1 45", "09:00 1 75"}, PolaSat)
         Assert.Equal({"2027-10-04 08:00 2 185", "2027-10-04 09:00 1 75"}, PoDenovi)
     End Sub
+
+    ' a-spec_percen "Po artikli": list type 87 of September 2027 at retail prices, coffee at 63 against
+    ' its catalogue 70 (10 % less), tea at its catalogue 45.
+    <Fact>
+    Public Sub SpecifikacijaNaPeriodicniCenovniciPoArtikli()
+        Dim Ekran As String() = Nothing, Preview As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPreglPerCen)(Poraki, SqlStandIn.Meni("a-spec_percen"),
+            Sub(p)
+                Vnesi(p, "txtTipPerCen", "87")
+                Vnesi(p, "txtOd", "2027-09-01")
+                Vnesi(p, "txtDo", "2027-09-30")
+                Izberi(p, "optPoArt")
+                Vnesi(p, "txtTipCen", "1")
+                Ekran = Prikazi(p, "btnEkran", "Sifra_Art", "KatCena", "Cena", "ProcRazl")
+                Preview = Prikazi(p, "btnPreview", "Sifra_Art", "Sifra_OE", "NabCena")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"008701 70 63 -10", "008702 45 45 0"}, Ekran)
+        Assert.Equal({"008701 87 40", "008702 87 20"}, Preview)
+    End Sub
 End Class

@@ -93,3 +93,9 @@ INSERT INTO KPromet (Sifra_oe, Grp_Kasa, BrKasa, Broj_Ska, Sifra_Oper, Rasknizen
 VALUES (87, 100, 1, 1, 'operator', 'D', '1', '2027-10-04', '2027-10-04 08:10:00', 1, 'N'),
        (87, 100, 1, 2, 'operator', 'D', '2', '2027-10-04', '2027-10-04 08:40:00', 1, 'N'),
        (87, 100, 1, 3, 'operator', 'D', '3', '2027-10-04', '2027-10-04 09:05:00', 1, 'N');
+-- Periodic price list of type 87 (retail, a-spec_percen by article): coffee at 63 and tea at 45 in
+-- unit 87 through September 2027.
+INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zaokr_ZC) VALUES ('87', 'Akcija 87', 2, '1', 'D', '0');
+INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
+VALUES ('87', '2027-09-01 00:00:00', '2027-09-30 00:00:00', '008701', 63, 87, 40),
+       ('87', '2027-09-01 00:00:00', '2027-09-30 00:00:00', '008702', 45, 87, 20);
