@@ -49,9 +49,14 @@ Public Class IzvKomercOpcTests
     Private Shared Function Prikazi(ByVal Ekran As Form, ByVal Izlez As String, ByVal ParamArray Koloni As String()) As String()
         Izberi(Ekran, Izlez)
         CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
+        Return Citaj(Izlez = "btnEkran", Koloni)
+    End Function
+
+    ''' <summary>The rows of the last report window, from its grid (VoMreza) or its viewer; closes it.</summary>
+    Private Shared Function Citaj(ByVal VoMreza As Boolean, ByVal Koloni As String()) As String()
         Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
         Dim Redovi As IEnumerable(Of Func(Of String, Object))
-        If Izlez = "btnEkran" Then
+        If VoMreza Then
             Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
             Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
                 Select(Function(r) New Func(Of String, Object)(Function(k) r(k)))
@@ -266,5 +271,26 @@ Public Class IzvKomercOpcTests
         Assert.Empty(Poraki)
         Assert.Equal({"008701 70 63 -10", "008702 45 45 0"}, Ekran)
         Assert.Equal({"008701 87 40", "008702 87 20"}, Preview)
+    End Sub
+
+    ' The Pregled button of a-cenpodgr lists the discounts by client type and subgroup in a grid (type
+    ' 87's 4 % on the juices), that of a-katasortlista the assortment lists in the viewer (list 87).
+    <Fact>
+    Public Sub PregledNaPopustiPoPodgrupiIAsortimanskiListi()
+        Dim Popusti As String() = Nothing, Listi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni("a-cenpodgr"),
+            Sub(m)
+                CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
+                Popusti = Citaj(True, {"TipKup", "ImeTip", "Sifra_Podelba", "ImePodelba", "Uces"})
+            End Sub)
+        Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni("a-katasortlista"),
+            Sub(m)
+                CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
+                Listi = Citaj(False, {"Broj_ALista", "Sifra1", "Sifra2", "Ime2"})
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("87 Tip 87 000002 Sokovi 4", Popusti)
+        Assert.Contains("87 001 008701 Kafe 87", Listi)
+        Assert.Contains("87 001 008702 Caj 87", Listi)
     End Sub
 End Class

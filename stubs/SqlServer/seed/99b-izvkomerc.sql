@@ -99,3 +99,8 @@ INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zao
 INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
 VALUES ('87', '2027-09-01 00:00:00', '2027-09-30 00:00:00', '008701', 63, 87, 40),
        ('87', '2027-09-01 00:00:00', '2027-09-30 00:00:00', '008702', 45, 87, 20);
+-- Client type 87 with 4 % on subgroup 000002 (a-cenpodgr's review); assortment list 87: coffee and
+-- tea of group 001 (a-katasortlista's review).
+INSERT INTO TipKomint (Sifra_Tip, ImeTip, Alt_ImeTip) VALUES ('87', 'Tip 87', '');
+INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000002', '87', 'P', 4, 0);
+INSERT INTO KatAsortListi (Broj_ALista, Sifra1, Sifra2, Reden_broj) VALUES (87, '001', '008701', 1), (87, '001', '008702', 2);
