@@ -293,4 +293,38 @@ Public Class IzvKomercOpcTests
         Assert.Contains("87 001 008701 Kafe 87", Listi)
         Assert.Contains("87 001 008702 Caj 87", Listi)
     End Sub
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ' a-pregart with "Art/Str" for a user whose privilege concept lets him see purchase prices
+    ' (NabavniCeni N, as a-priv-koncept stores it; otherwise the program gives the short list): the
+    ' cards of the articles 008701..008703 with their brand, tax rate and retail price, in the grid and
+    ' in the viewer.
+    <Fact>
+    Public Sub KarticaNaArtikliteOdPregledot()
+        Dim Ekran As String() = Nothing, Preview As String() = Nothing
+        Izvrsi("INSERT INTO PrivKoncept (Sifra_Kor, NabavniCeni, PromCena, Promet, Maticni, GlkVnes, GlkPrg, KupDobVnes, KupDobPrg, Zaliha, Komerc, FiltPatnik, IzborKonto, KatCeniZal, GrOrgIzv, DozvoliDokCenaIzlez, DozvoliOtvZatvRabN, ZabraniPreglTekZal) " &
+               "VALUES (1, 'N', 'D', 'D', 'D', 'D', 'D', 'D', 'D', 'D', 'D', 'D', '', 'D', '', 'D', 'D', 'D')")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgArt)(Poraki, SqlStandIn.Meni("a-pregart"),
+                Sub(p)
+                    Vnesi(p, "txtArtOd", "008701")
+                    Vnesi(p, "txtArtDo", "008703")
+                    Izberi(p, "chArtStr")
+                    Ekran = Prikazi(p, "btnEkran", "Sifra_Art", "ImeBrand", "ProcOsn", "MalCena")
+                    Preview = Prikazi(p, "btnPreview", "Sifra_Art", "Ime_Gr")
+                End Sub)
+        Finally
+            Izvrsi("DELETE FROM PrivKoncept WHERE Sifra_Kor = 1 AND NabavniCeni = 'N'")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"008701 Brend 87 5 70", "008702 Brend 87 5 45", "008703  18 25"}, Ekran)
+        Assert.Equal({"008701 Prehrana", "008702 Prehrana", "008703 Pijaloci"}, Preview)
+    End Sub
 End Class
