@@ -327,4 +327,21 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"008701 Brend 87 5 70", "008702 Brend 87 5 45", "008703  18 25"}, Ekran)
         Assert.Equal({"008701 Prehrana", "008702 Prehrana", "008703 Pijaloci"}, Preview)
     End Sub
+
+    ' a-preglkor_jalvarex with "Skraten": unit 87's club card holder with the 140 of the register receipt
+    ' paid with the card.
+    <Fact>
+    Public Sub SkratenPregledNaKlubKarticki()
+        Dim Ekran As String() = Nothing, Preview As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKorisnici)(Poraki, SqlStandIn.Meni("a-preglkor_jalvarex"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "87")
+                Izberi(p, "optSkraten")
+                Ekran = Prikazi(p, "btnEkran", "Sifra_Kor", "ImeKor", "Promet")
+                Preview = Prikazi(p, "btnPreview", "Sifra_OE", "Sifra_Kor", "Aktiven")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"87000001 Klient 87 140"}, Ekran)
+        Assert.Equal({"87 87000001 D"}, Preview)
+    End Sub
 End Class

@@ -104,3 +104,7 @@ VALUES ('87', '2027-09-01 00:00:00', '2027-09-30 00:00:00', '008701', 63, 87, 40
 INSERT INTO TipKomint (Sifra_Tip, ImeTip, Alt_ImeTip) VALUES ('87', 'Tip 87', '');
 INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000002', '87', 'P', 4, 0);
 INSERT INTO KatAsortListi (Broj_ALista, Sifra1, Sifra2, Reden_broj) VALUES (87, '001', '008701', 1), (87, '001', '008702', 2);
+-- Club card 87000001 of unit 87 (a-preglkor_jalvarex); the register receipt 87/100/1 was paid with it.
+INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
+VALUES (87, '87000001', 'Klient 87', 'Skopje', '', 'D', 1000, NULL, NULL);
+UPDATE Dokr SET Sifra_Kor = '87000001' WHERE Sifra_oe = 87 AND Sifra_dok = 100 AND Broj_dok = 1;
