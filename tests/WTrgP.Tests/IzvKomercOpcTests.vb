@@ -344,4 +344,48 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"87000001 Klient 87 140"}, Ekran)
         Assert.Equal({"87 87000001 D"}, Preview)
     End Sub
+
+    ''' <summary>Checks the first value to show in the crossed sales' list of values (the quantity).</summary>
+    Private Shared Sub Kolicina(ByVal Ekran As Form)
+        CType(SqlStandIn.Kontrola(Ekran, "lstPrikazi"), CheckedListBox).SetItemChecked(0, True)
+    End Sub
+
+    ' a-prodart_komint for unit 87 in September 2027, rows by brand: "Nerasp. redovi" the juice without a
+    ' brand (25 sold), "Nerasp. koloni" (columns by division 1) the buyer 008703 of no division;
+    ' "Spor. prod. odobr." the sales against approval 87/49/1 (5 % on the coffee) in the grid.
+    ' a-vkrs_pokom with "Skraten": the active clients 008701..008705 by city and salesman.
+    <Fact>
+    Public Sub VkrsteniProdazbiNeraspredeleniOdobrenijaIBrojnost()
+        Dim Redovi As String() = Nothing, Koloni As String() = Nothing, Odobr As String() = Nothing, Brojnost As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgVkrstProdKom)(Poraki, SqlStandIn.Meni("a-prodart_komint"),
+            Sub(p)
+                Septemvri(p)
+                Kolicina(p)
+                Izberi(p, "optBrand")
+                Izberi(p, "chNeRed")
+                Redovi = Prikazi(p, "btnPreview", "Tip", "Ime", "Kolicina")
+                Otstrani(p, "chNeRed")
+                Izberi(p, "chNeKolona")
+                Koloni = Prikazi(p, "btnPreview", "Tip", "Ime", "Vr_SoRabat")
+                Otstrani(p, "chNeKolona")
+                Izberi(p, "chSporProdOdob")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Odobr = Citaj(True, {"Sifra_Art", "Sifra_Kup", "Vr_Prodazba", "Vr_Odobr", "Proc_Odobr"})
+            End Sub)
+        Sql.VoEkran(Of WTrgP.PodgVkrstProdKom)(Poraki, SqlStandIn.Meni("a-vkrs_pokom"),
+            Sub(p)
+                Vnesi(p, "txtSifraOd", "008701")
+                Vnesi(p, "txtSifraDo", "008705")
+                Izberi(p, "chSkraten")
+                Izberi(p, "optLevoGR")
+                Izberi(p, "optDesnoPatnikT")
+                Brojnost = Prikazi(p, "btnPreview", "Ime", "SifraPodel", "Brojnost")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"008703 Sok 87 25"}, Redovi)
+        Assert.Equal({"008703 Kupuvac 8703 300"}, Koloni)
+        Assert.Contains("008701 008701 900 45 5", Odobr)
+        Assert.Contains("008703 008703 300 0 0", Odobr)
+        Assert.Equal({"Bitola 88 1", "Ohrid  1", "Skopje 87 2", "Skopje  1"}, Brojnost)
+    End Sub
 End Class

@@ -108,3 +108,10 @@ INSERT INTO KatAsortListi (Broj_ALista, Sifra1, Sifra2, Reden_broj) VALUES (87, 
 INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
 VALUES (87, '87000001', 'Klient 87', 'Skopje', '', 'D', 1000, NULL, NULL);
 UPDATE Dokr SET Sifra_Kor = '87000001' WHERE Sifra_oe = 87 AND Sifra_dok = 100 AND Broj_dok = 1;
+-- Approval 87/49/1 of 20.9.2027 to 008701 (a-prodart_komint's comparison of sales and approvals): 5 %
+-- on the 15 coffee sold at 60 (45 + 5 % VAT).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, Imadodatna, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis)
+VALUES (87, 49, 1, 'Z', 'I', 'K', '008701', '2027-09-20 00:00:00', 'Odobrenie 87');
+INSERT INTO StaDokrOdobr VALUES
+    ((SELECT DokrID FROM Dokr WHERE Sifra_oe = 87 AND Sifra_dok = 49 AND Broj_dok = 1), 87, 49, 1, 'Z', 'I', '2027-09-20 00:00:00',
+     'O', 'KBO', 'N', 'D', 1, '008701', NULL, 15, 60, 5, 3, 45, 5, 47.25);
