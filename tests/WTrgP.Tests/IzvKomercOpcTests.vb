@@ -388,4 +388,27 @@ Public Class IzvKomercOpcTests
         Assert.Contains("008703 008703 300 0 0", Odobr)
         Assert.Equal({"Bitola 88 1", "Ohrid  1", "Skopje 87 2", "Skopje  1"}, Brojnost)
     End Sub
+
+    ' The Pregled button of a-planprodproiz lists the general plans in the viewer (plan 87: 100 coffee
+    ' for 6000 in September 2027); a-kobjekt's button of the object's page shows client 008701's
+    ' object 1 with its salesman and division.
+    <Fact>
+    Public Sub PregledNaPlanotIStranaNaObjektot()
+        Dim Planovi As String() = Nothing, Objekt As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanProdProiz)(Poraki, SqlStandIn.Meni("a-planprodproiz"),
+            Sub(m)
+                CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
+                Planovi = Citaj(False, {"Sifra_Plan", "ImeOrg", "Mesec", "Sif_PodelArt", "Kolic", "Vrednost"})
+            End Sub)
+        Sql.VoEkran(Of WTrgP.MaskKObj)(Poraki, SqlStandIn.Meni("a-kobjekt"),
+            Sub(m)
+                Vnesi(m, "txtSifKom", "008701")
+                Vnesi(m, "txtSifObj", "1")
+                CType(SqlStandIn.Kontrola(m, "cmdObjStrana"), Button).PerformClick()
+                Objekt = Citaj(False, {"Sifra_Kup", "Sifra_Obj", "ImeObj", "ImePat", "Ime_1K"})
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("87 Komercijala 87 9 008701 100 6000", Planovi)
+        Assert.Equal({"008701 1 Market 87 Patnik 87 Podelba 87"}, Objekt)
+    End Sub
 End Class

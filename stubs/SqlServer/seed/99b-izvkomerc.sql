@@ -115,3 +115,10 @@ VALUES (87, 49, 1, 'Z', 'I', 'K', '008701', '2027-09-20 00:00:00', 'Odobrenie 87
 INSERT INTO StaDokrOdobr VALUES
     ((SELECT DokrID FROM Dokr WHERE Sifra_oe = 87 AND Sifra_dok = 49 AND Broj_dok = 1), 87, 49, 1, 'Z', 'I', '2027-09-20 00:00:00',
      'O', 'KBO', 'N', 'D', 1, '008701', NULL, 15, 60, 5, 3, 45, 5, 47.25);
+-- General plan 87 of unit 87 (a-planprodproiz's review): 100 coffee for 6000 in September 2027.
+INSERT INTO PlanGener (Sifra_Plan, ImePlan, Sifra_Oe, VidPodelKup, VidPodelArt, VredSoDDV, Datum_Plan)
+VALUES (87, 'Plan 87', 87, 'K', '', 'N', '2027-08-20');
+INSERT INTO PlanGenerStavki VALUES (87, 2027, 9, '008701', 100, 6000, 0);
+-- Client 008701's trading object 1 (a-kobjekt's page of the object).
+INSERT INTO KObj (Sifra_Kup, Sifra_Obj, ImeObj, Adresa, SMesto, Telefon, Sifra_pat, KDrugo1, Aktiven, BrPoseti)
+VALUES ('008701', 1, 'Market 87', 'Ulica 87a', 'Skopje', '02 870 870', 87, 87, 'D', 4);
