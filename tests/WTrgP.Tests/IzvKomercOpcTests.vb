@@ -411,4 +411,24 @@ Public Class IzvKomercOpcTests
         Assert.Contains("87 Komercijala 87 9 008701 100 6000", Planovi)
         Assert.Equal({"008701 1 Market 87 Patnik 87 Podelba 87"}, Objekt)
     End Sub
+
+    ' a-kumul_prod where Konfig firmaxml is RALLAZA (a-konfigizm sets it): unit 87's cumulative sales of
+    ' September 2027 with approval 87/49/1 (45 on the coffee) deducted.
+    <Fact>
+    Public Sub KumulativnaProdazbaSoOdmetnatiOdobrenija()
+        Dim Redovi As String() = Nothing
+        Izvrsi("UPDATE Konfig SET firmaxml = 'RALLAZA'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgKumulProd)(Poraki, SqlStandIn.Meni("a-kumul_prod"),
+                Sub(p)
+                    Septemvri(p)
+                    Redovi = Prikazi(p, "btnPreview", "Sifra", "KumKolic", "KumVrednost")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET firmaxml = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"008701 15 855", "008702 10 400", "008703 25 500"}, Redovi)
+        Assert.Contains("EXEC sp_Kumul_IzvZaProd_POdmetnat @Sifra_OE=87", Sql.Log())
+    End Sub
 End Class
