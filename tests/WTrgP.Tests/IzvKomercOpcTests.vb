@@ -431,4 +431,31 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"008701 15 855", "008702 10 400", "008703 25 500"}, Redovi)
         Assert.Contains("EXEC sp_Kumul_IzvZaProd_POdmetnat @Sifra_OE=87", Sql.Log())
     End Sub
+
+    ' a-komint where Konfig PrikgrKup is D (a-konfigizm sets it): the button of the groups of clients for
+    ' client 008701 lists group G87, which holds 008701 and 008702.
+    <Fact>
+    Public Sub GrupiNaKomintentot()
+        Dim Grupi As String() = Nothing
+        Izvrsi("UPDATE Konfig SET PrikgrKup = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni("a-komint"),
+                Sub(m)
+                    Vnesi(m, "txtSifra", "008701")
+                    Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdGrKup"), Button)
+                    Dim Strana As Control = Kopce.Parent
+                    Do Until TypeOf Strana Is TabPage OrElse Strana Is Nothing
+                        Strana = Strana.Parent
+                    Loop
+                    If Strana IsNot Nothing Then CType(Strana.Parent, TabControl).SelectedTab = CType(Strana, TabPage)
+                    Application.DoEvents()
+                    Kopce.PerformClick()
+                    Grupi = Citaj(True, {"Sif_GrKup", "ImeGrKup", "Sifra_Kup", "BrKomint"})
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET PrikgrKup = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"G87 Kupuvaci 87 008701 2"}, Grupi)
+    End Sub
 End Class
