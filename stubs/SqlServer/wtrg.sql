@@ -953,3 +953,8 @@ CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DE
 -- SELECT of the list's columns (sOpen; for KATART the list's TOP 1000 form), the code and name
 -- columns a typed filter and the order use (KIIME up to its comma, CIIME), a column prefix.
 CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen, prefix, CIIME, KIIME, KOD);
+
+-- izvkomerc: the groups of clients' trading objects (a-kobjekt's button of the groups, Konfig PrikgrKup:
+-- sp_Pregled_GrKup_OdObj lists them, sp_ZacuvajSGrKupObj / sp_BrisiObjektOdGrKup add and take out an
+-- object of a group of clients, GrKup); a client's own membership is SGrKup.
+CREATE TABLE SGrKupObj (Sif_GrKup NVARCHAR(6) COLLATE NOCASE, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT);

@@ -432,30 +432,73 @@ Public Class IzvKomercOpcTests
         Assert.Contains("EXEC sp_Kumul_IzvZaProd_POdmetnat @Sifra_OE=87", Sql.Log())
     End Sub
 
+    ''' <summary>Brings the tab page that holds the button to the front and presses it.</summary>
+    Private Shared Sub KlikniNaStrana(ByVal Kopce As Button)
+        Dim Strana As Control = Kopce.Parent
+        Do Until TypeOf Strana Is TabPage OrElse Strana Is Nothing
+            Strana = Strana.Parent
+        Loop
+        If Strana IsNot Nothing Then CType(Strana.Parent, TabControl).SelectedTab = CType(Strana, TabPage)
+        Application.DoEvents()
+        Kopce.PerformClick()
+    End Sub
+
+    ''' <summary>Types D or N into the VnesiClen cells of the groups H87 and G87 of the last grid and confirms with F8.</summary>
+    Private Shared Sub VnesiClenovi(ByVal VoH87 As String, ByVal VoG87 As String)
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        For Each r As DataRowView In CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().ToList()
+            If Tekst(r("Sif_GrKup")) = "H87" Then r("VnesiClen") = VoH87
+            If Tekst(r("Sif_GrKup")) = "G87" Then r("VnesiClen") = VoG87
+        Next
+        GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Izv, New Object() {New KeyEventArgs(Keys.F8)})
+        Izv.Close()
+    End Sub
+
     ' a-komint where Konfig PrikgrKup is D (a-konfigizm sets it): the button of the groups of clients for
-    ' client 008701 lists group G87, which holds 008701 and 008702.
+    ' client 008701 lists every group with whether the client is in it (G87 yes, H87 no); typed into
+    ' VnesiClen and confirmed with F8, the client leaves G87 and joins H87. a-kobjekt's button of the
+    ' groups does the same for the client's object 1, which joins H87.
     <Fact>
-    Public Sub GrupiNaKomintentot()
-        Dim Grupi As String() = Nothing
+    Public Sub GrupiNaKomintentotIObjektot()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing, Objekt As String() = Nothing
+        Dim Koloni As String() = {"Sif_GrKup", "Ime_GrKup", "Clen"}
+        Dim Nasi = Function(Redovi As String()) Redovi.Where(Function(r) r.StartsWith("G87") OrElse r.StartsWith("H87")).ToArray()
         Izvrsi("UPDATE Konfig SET PrikgrKup = 'D'")
         Try
             Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni("a-komint"),
                 Sub(m)
                     Vnesi(m, "txtSifra", "008701")
                     Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdGrKup"), Button)
-                    Dim Strana As Control = Kopce.Parent
-                    Do Until TypeOf Strana Is TabPage OrElse Strana Is Nothing
-                        Strana = Strana.Parent
-                    Loop
-                    If Strana IsNot Nothing Then CType(Strana.Parent, TabControl).SelectedTab = CType(Strana, TabPage)
-                    Application.DoEvents()
-                    Kopce.PerformClick()
-                    Grupi = Citaj(True, {"Sif_GrKup", "ImeGrKup", "Sifra_Kup", "BrKomint"})
+                    KlikniNaStrana(Kopce)
+                    Pred = Nasi(Citaj(True, Koloni))
+                    KlikniNaStrana(Kopce)
+                    VnesiClenovi("D", "N")
+                    KlikniNaStrana(Kopce)
+                    Posle = Nasi(Citaj(True, Koloni))
+                End Sub)
+            Sql.VoEkran(Of WTrgP.MaskKObj)(Poraki, SqlStandIn.Meni("a-kobjekt"),
+                Sub(m)
+                    Vnesi(m, "txtSifKom", "008701")
+                    Vnesi(m, "txtSifObj", "1")
+                    Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdGrKup"), Button)
+                    KlikniNaStrana(Kopce)
+                    VnesiClenovi("D", "N")
+                    KlikniNaStrana(Kopce)
+                    Objekt = Nasi(Citaj(True, {"Sif_GrKup", "Sifra_Obj", "ImeObj", "Clen"}))
                 End Sub)
         Finally
             Izvrsi("UPDATE Konfig SET PrikgrKup = NULL")
+            Izvrsi("DELETE FROM SGrKup WHERE Sif_GrKup IN ('G87', 'H87') AND Sifra_Kup = '008701'")
+            Izvrsi("INSERT INTO SGrKup (Sif_GrKup, Sifra_Kup) VALUES ('G87', '008701')")
+            Izvrsi("DELETE FROM SGrKupObj WHERE Sifra_Kup = '008701'")
         End Try
-        Assert.Empty(Poraki)
-        Assert.Equal({"G87 Kupuvaci 87 008701 2"}, Grupi)
+        Assert.Equal({"Komintentot e izbrisan od 1 grupi na komintenti", "Komintentot e dodaden vo 1 grupi na komintenti",
+                      "Objektot e dodaden vo 1 grupi na Objekti"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"G87 Kupuvaci 87 D", "H87 Novi kupuvaci 87 N"}, Pred)
+        Assert.Equal({"G87 Kupuvaci 87 N", "H87 Novi kupuvaci 87 D"}, Posle)
+        Assert.Equal({"G87 1 Market 87 N", "H87 1 Market 87 D"}, Objekt)
+        Assert.Contains("EXEC sp_ZacuvajSGrKupObj @Sif_GrKup='H87', @Sifra_Kup='008701', @Sifra_Obj=NULL", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiKomintOdGrKup @Sif_GrKup='G87', @Sifra_Kup='008701'", Sql.Log())
     End Sub
 End Class

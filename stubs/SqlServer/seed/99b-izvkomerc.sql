@@ -75,8 +75,8 @@ INSERT INTO ProizFazi (Sifra_PFaza, Ime_PFaza) VALUES (87, 'Faza 87');
 INSERT INTO ProizProcesFazi (Sifra_PProces, RbrFaza, Sifra_PFaza, DodOpisFaza) VALUES (87, 1, 87, 'Prva faza 87');
 INSERT INTO PlanPatGrProiz VALUES ('87', 2027, 9, '');
 INSERT INTO PlanPatGrProizSta VALUES ('87', 2027, 9, '', 1, '000001', 87, 8700, 1);
--- Group of clients G87 holds 008701 and 008702 (a-komint's button of the groups of clients).
-INSERT INTO GrKup (Sif_GrKup, ImeGrKup, Aktivna) VALUES ('G87', 'Kupuvaci 87', 'D');
+-- Group of clients G87 holds 008701 and 008702, group H87 none (a-komint's button of the groups of clients).
+INSERT INTO GrKup (Sif_GrKup, ImeGrKup, Aktivna) VALUES ('G87', 'Kupuvaci 87', 'D'), ('H87', 'Novi kupuvaci 87', 'D');
 INSERT INTO SGrKup (Sif_GrKup, Sifra_Kup) VALUES ('G87', '008701'), ('G87', '008702');
 -- Register receipts of unit 87 (a-prod_povreme; type 100, register 1, each with its document
 -- 87/100/n): 4.10.2027 at 08:10 2 coffee at 70, at 08:40 1 tea at 45, at 09:05 3 juice at 25.
