@@ -958,3 +958,8 @@ CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen
 -- sp_Pregled_GrKup_OdObj lists them, sp_ZacuvajSGrKupObj / sp_BrisiObjektOdGrKup add and take out an
 -- object of a group of clients, GrKup); a client's own membership is SGrKup.
 CREATE TABLE SGrKupObj (Sif_GrKup NVARCHAR(6) COLLATE NOCASE, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT);
+-- izvkomerc: the groups of articles (BazaGrArt: Sif_GrArt, ImeGrArt, Aktivna) and their articles (SGrArt);
+-- a-katart's button of the groups lists them for an article (sp_Pregled_GrArt_OdArtikal) and F8 in that
+-- grid adds and takes out the article (sp_ZacuvajSGrArt, sp_BrisiArtikalOdGrArt).
+CREATE TABLE GrArt (Sif_GrArt NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeGrArt NVARCHAR(60), Aktivna NVARCHAR(1));
+CREATE TABLE SGrArt (Sif_GrArt NVARCHAR(6) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE);

@@ -443,13 +443,13 @@ Public Class IzvKomercOpcTests
         Kopce.PerformClick()
     End Sub
 
-    ''' <summary>Types D or N into the VnesiClen cells of the groups H87 and G87 of the last grid and confirms with F8.</summary>
-    Private Shared Sub VnesiClenovi(ByVal VoH87 As String, ByVal VoG87 As String)
+    ''' <summary>Types D or N into the VnesiClen cells of the groups H87 and G87 (column Grupa) of the last grid and confirms with F8.</summary>
+    Private Shared Sub VnesiClenovi(ByVal VoH87 As String, ByVal VoG87 As String, Optional ByVal Grupa As String = "Sif_GrKup")
         Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
         Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
         For Each r As DataRowView In CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().ToList()
-            If Tekst(r("Sif_GrKup")) = "H87" Then r("VnesiClen") = VoH87
-            If Tekst(r("Sif_GrKup")) = "G87" Then r("VnesiClen") = VoG87
+            If Tekst(r(Grupa)) = "H87" Then r("VnesiClen") = VoH87
+            If Tekst(r(Grupa)) = "G87" Then r("VnesiClen") = VoG87
         Next
         GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Izv, New Object() {New KeyEventArgs(Keys.F8)})
         Izv.Close()
@@ -500,5 +500,35 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"G87 1 Market 87 N", "H87 1 Market 87 D"}, Objekt)
         Assert.Contains("EXEC sp_ZacuvajSGrKupObj @Sif_GrKup='H87', @Sifra_Kup='008701', @Sifra_Obj=NULL", Sql.Log())
         Assert.Contains("EXEC sp_BrisiKomintOdGrKup @Sif_GrKup='G87', @Sifra_Kup='008701'", Sql.Log())
+    End Sub
+
+    ' a-katart's button of the groups of articles for the coffee 008701: every group with whether the
+    ' article is in it (G87 yes, H87 no); typed into VnesiClen and confirmed with F8, the coffee leaves
+    ' G87 and joins H87 (the program's messages speak of clients here too).
+    <Fact>
+    Public Sub GrupiNaArtikalot()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Dim Koloni As String() = {"Sif_GrArt", "Ime_GrArt", "Clen"}
+        Try
+            Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni("a-katart"),
+                Sub(m)
+                    Vnesi(m, "txtSifra", "008701")
+                    Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdGrKup"), Button)
+                    KlikniNaStrana(Kopce)
+                    Pred = Citaj(True, Koloni)
+                    KlikniNaStrana(Kopce)
+                    VnesiClenovi("D", "N", "Sif_GrArt")
+                    KlikniNaStrana(Kopce)
+                    Posle = Citaj(True, Koloni)
+                End Sub)
+        Finally
+            Izvrsi("DELETE FROM SGrArt WHERE Sifra_Art = '008701'")
+            Izvrsi("INSERT INTO SGrArt (Sif_GrArt, Sifra_Art) VALUES ('G87', '008701')")
+        End Try
+        Assert.Equal({"Komintentot e izbrisan od 1 grupi na komintenti", "Komintentot e dodaden vo 1 grupi na komintenti"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"G87 Artikli 87 D", "H87 Novi artikli 87 N"}, Pred)
+        Assert.Equal({"G87 Artikli 87 N", "H87 Novi artikli 87 D"}, Posle)
+        Assert.Contains("EXEC sp_ZacuvajSGrArt @Sif_GrArt='H87', @Sifra_Art='008701'", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiArtikalOdGrArt @Sif_GrArt='G87', @Sifra_Art='008701'", Sql.Log())
     End Sub
 End Class

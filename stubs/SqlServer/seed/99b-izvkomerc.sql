@@ -122,3 +122,6 @@ INSERT INTO PlanGenerStavki VALUES (87, 2027, 9, '008701', 100, 6000, 0);
 -- Client 008701's trading object 1 (a-kobjekt's page of the object).
 INSERT INTO KObj (Sifra_Kup, Sifra_Obj, ImeObj, Adresa, SMesto, Telefon, Sifra_pat, KDrugo1, Aktiven, BrPoseti)
 VALUES ('008701', 1, 'Market 87', 'Ulica 87a', 'Skopje', '02 870 870', 87, 87, 'D', 4);
+-- Groups of articles G87 (holds the coffee 008701) and H87 (a-katart's button of the groups).
+INSERT INTO GrArt (Sif_GrArt, ImeGrArt, Aktivna) VALUES ('G87', 'Artikli 87', 'D'), ('H87', 'Novi artikli 87', 'D');
+INSERT INTO SGrArt (Sif_GrArt, Sifra_Art) VALUES ('G87', '008701');
