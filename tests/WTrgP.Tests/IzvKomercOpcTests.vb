@@ -531,4 +531,26 @@ Public Class IzvKomercOpcTests
         Assert.Contains("EXEC sp_ZacuvajSGrArt @Sif_GrArt='H87', @Sifra_Art='008701'", Sql.Log())
         Assert.Contains("EXEC sp_BrisiArtikalOdGrArt @Sif_GrArt='G87', @Sifra_Art='008701'", Sql.Log())
     End Sub
+
+    ' a-naracka_scan printed from its tab of the client and date: client 008701's orders of 5.9.2027
+    ' (87/55/1: 10 coffee at 60 and 5 tea at 40) in the viewer.
+    <Fact>
+    Public Sub NarackiNaKomintentZaDatum()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgNarackaScanPal)(Poraki, SqlStandIn.Meni("a-naracka_scan"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "87")
+                Vnesi(p, "txtSifraNarac", "55")
+                Vnesi(p, "txtBrNarac", "1")
+                Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(p, "MojTabCel"), TabControl)
+                Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(p, "MojTabVtor"), TabPage)
+                Application.DoEvents()
+                Vnesi(p, "txtKup", "008701")
+                Vnesi(p, "txtOd", "2027-09-05")
+                Redovi = Prikazi(p, "btnPreview", "Broj_nar", "Sifra_Art", "Kolic", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 008701 10 600", "1 008702 5 200"}, Redovi)
+        Assert.Contains("EXEC sp_Narac_Komint_Datum @Sifra_Kup='008701'", Sql.Log())
+    End Sub
 End Class

@@ -125,3 +125,11 @@ VALUES ('008701', 1, 'Market 87', 'Ulica 87a', 'Skopje', '02 870 870', 87, 87, '
 -- Groups of articles G87 (holds the coffee 008701) and H87 (a-katart's button of the groups).
 INSERT INTO GrArt (Sif_GrArt, ImeGrArt, Aktivna) VALUES ('G87', 'Artikli 87', 'D'), ('H87', 'Novi artikli 87', 'D');
 INSERT INTO SGrArt (Sif_GrArt, Sifra_Art) VALUES ('G87', '008701');
+-- Order 87/55/1 of 5.9.2027 by 008701 (a-naracka_scan printed by client and date): 10 coffee at 60 and
+-- 5 tea at 40.
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs)
+VALUES (87, 55, 1, '008701', '2027-09-05', '2027-09-06', 'N', 800, 'N', 'N', 1);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, i.RBr, i.Art, i.Kolic, i.Cena, i.Cena, 5, '002', 0, 'N', 'N', i.EdM
+FROM Naracki JOIN (SELECT 1 AS RBr, '008701' AS Art, 10 AS Kolic, 60 AS Cena, 'kg' AS EdM UNION ALL SELECT 2, '008702', 5, 40, 'kom') i
+WHERE Sifra_oe = 87 AND Sifra_nar = 55 AND Broj_nar = 1;
