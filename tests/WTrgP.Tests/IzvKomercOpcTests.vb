@@ -553,4 +553,30 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"1 008701 10 600", "1 008702 5 200"}, Redovi)
         Assert.Contains("EXEC sp_Narac_Komint_Datum @Sifra_Kup='008701'", Sql.Log())
     End Sub
+
+    ' a-pr_sostav where Konfig kojafirma is CALNOREL (a-konfigizm sets it): the juice's bill of material
+    ' priced at the coffee's average purchase price in unit 87 (40), in the grid and in the viewer.
+    <Fact>
+    Public Sub SostavnicaSoProsecniNabavniCeni()
+        Dim Ekran As String() = Nothing, Preview As String() = Nothing
+        Izvrsi("UPDATE Konfig SET kojafirma = 'CALNOREL'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgPrSostav)(Poraki, SqlStandIn.Meni("a-pr_sostav"),
+                Sub(p)
+                    Vnesi(p, "txtArtOd", "008703")
+                    Vnesi(p, "txtArtDo", "008703")
+                    Vnesi(p, "txtOrgEd", "87")
+                    Izberi(p, "chNNabCeni")
+                    Izberi(p, "chPrikCeni")
+                    Ekran = Prikazi(p, "btnEkran", "Sifra_Art", "Sifra_Sur", "Ima_Kolic", "Cena", "Vrednost")
+                    Preview = Prikazi(p, "btnPreview", "Sifra_Art", "ImeSur", "Cena")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET kojafirma = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"008703 008701 0.1 40 4"}, Ekran)
+        Assert.Equal({"008703 Kafe 87 40"}, Preview)
+        Assert.Contains("EXEC sp_PregledSostav @Sifra_Oe=87", Sql.Log())
+    End Sub
 End Class

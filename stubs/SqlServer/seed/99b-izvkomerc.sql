@@ -133,3 +133,5 @@ INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PT
 SELECT NarID, i.RBr, i.Art, i.Kolic, i.Cena, i.Cena, 5, '002', 0, 'N', 'N', i.EdM
 FROM Naracki JOIN (SELECT 1 AS RBr, '008701' AS Art, 10 AS Kolic, 60 AS Cena, 'kg' AS EdM UNION ALL SELECT 2, '008702', 5, 40, 'kom') i
 WHERE Sifra_oe = 87 AND Sifra_nar = 55 AND Broj_nar = 1;
+-- The juice 008703's bill of material (a-pr_sostav): 0.1 of coffee 008701 at a stored 35 for one litre.
+INSERT INTO Sostav (Sifra_Art, Sifra_Sur, Ima_Kolic, Cena, Za_Kolku) VALUES ('008703', '008701', 0.1, 35, 1);
