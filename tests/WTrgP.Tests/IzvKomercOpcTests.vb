@@ -579,4 +579,28 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"008703 Kafe 87 40"}, Preview)
         Assert.Contains("EXEC sp_PregledSostav @Sifra_Oe=87", Sql.Log())
     End Sub
+
+    ' a-pregart where Konfig sifavtodel is D (a-konfigizm sets it): the catalogue of parts by brand for
+    ' the articles 008701..008703, in the grid and in the viewer.
+    <Fact>
+    Public Sub KatalogNaDeloviPoBrend()
+        Dim Ekran As String() = Nothing, Preview As String() = Nothing
+        Izvrsi("UPDATE Konfig SET sifavtodel = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgArt)(Poraki, SqlStandIn.Meni("a-pregart"),
+                Sub(p)
+                    Vnesi(p, "txtArtOd", "008701")
+                    Vnesi(p, "txtArtDo", "008703")
+                    Izberi(p, "optBrandPodg")
+                    Ekran = Prikazi(p, "btnEkran", "Sifra_Art", "ImeBrand", "Ime_Podg", "Cena")
+                    Preview = Prikazi(p, "btnPreview", "Sifra_Art", "Ime_Gr")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET sifavtodel = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"008701 Brend 87 Brasno i secer 70", "008702 Brend 87 Brasno i secer 45", "008703  Sokovi 25"}, Ekran)
+        Assert.Equal({"008701 Prehrana", "008702 Prehrana", "008703 Pijaloci"}, Preview)
+        Assert.Contains("EXEC sp_AvtoKatartPregled ", Sql.Log())
+    End Sub
 End Class
