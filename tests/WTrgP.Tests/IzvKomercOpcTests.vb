@@ -175,31 +175,35 @@ Public Class IzvKomercOpcTests
     End Sub
 
     ' The code tables' screens with their Pregled button, which lists the table in a grid (seed 99b's
-    ' rows of code 87 among them): the row as its first columns joined by blanks.
+    ' rows of code 87 among them; the plan of the cost centres, which other tests list whole, gets its
+    ' row for this run only): the row as its first columns joined by blanks.
     <Theory>
     <InlineData("a-edmeri", "EdMera ImeEdMera OpisEdMera", "K87 Kutija 87 Kutija od 12")>
     <InlineData("a-karakt", "Sifra_Karakt ImeKarakt SkrOzn", "87 Karakt 87 K87")>
     <InlineData("a-maskgrdiviz", "Gr_Div ImeGrDiv Sifra_Div ImeDiv", "G87 Grupa divizii 87 87 Divizija 87")>
-    <InlineData("a-grupikonta", "Sif_GrAnalPlan Ime_GrAnalPlan Kto_anal ImeAnal", "870 Prihodi 87 7600 Prihodi od prodazba")>
+    <InlineData("a-grupikonta", "Sif_GrAnalPlan Ime_GrAnalPlan Kto_anal ImeAnal", "870 Prihodi 87 8700 Prihodi 87")>
     <InlineData("a-normpresmtros", "Sif_Oper ImeOper ImePodOper ImeMasVid CenaPoCas", "87 Operacija 87 Podoperacija 87 Masini 87 870")>
     <InlineData("a-operac", "Sif_Oper ImeOper ImeOperGr", "000087 Operacija 87 Grupa operacii 87")>
     <InlineData("a-operac-gr", "Sif_OperGr ImeOperGr BrOperacii", "000087 Grupa operacii 87 1")>
-    <InlineData("a-pog-plan-tros", "Godina ImeTrosM ImeDiv KolicPrinos", "2027 Parcela 38 Divizija 87 87")>
+    <InlineData("a-pog-plan-tros", "Godina ImeTrosM ImeDiv KolicPrinos", "2027 Parcela 38 Divizija 87 87",
+                "INSERT INTO PlanTrosM VALUES (2027, 38, 87, 1, 10, 87, 'Plan 87')", "DELETE FROM PlanTrosM WHERE Godina = 2027 AND Sifra_Div = 87")>
     <InlineData("a-vid-mas", "Sifra_MasVid ImeMasVid SkrImeMasVid", "87 Masini 87 M87")>
     <InlineData("a-proizprocesfazi", "Ime_PProces RbrFaza Ime_PFaza DodOpisFaza", "Proces 87 1 Faza 87 Prva faza 87")>
     <InlineData("a-tippakuv", "Sifra_KatPak ImeKatPak", "87 Paleta 87")>
     <InlineData("a-plan_grupa_proiz", "Sifra_Pat Mesec ImePodel Kolicina NetoProd", "87 9 Brasno i secer 87 8700")>
-    Public Sub PregledNaSifrarnikot(ByVal Kod As String, ByVal Koloni As String, ByVal Red As String)
+    Public Sub PregledNaSifrarnikot(ByVal Kod As String, ByVal Koloni As String, ByVal Red As String,
+                                    Optional ByVal Podgotovka As String = Nothing, Optional ByVal Iscisti As String = Nothing)
         Dim Redovi As String() = Nothing
-        Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni(Kod),
-            Sub(m)
-                CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
-                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
-                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
-                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
-                    Select(Function(r) String.Join(" ", Koloni.Split(" "c).Select(Function(k) Tekst(r(k))))).ToArray()
-                Izv.Close()
-            End Sub)
+        If Podgotovka IsNot Nothing Then Izvrsi(Podgotovka)
+        Try
+            Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni(Kod),
+                Sub(m)
+                    CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
+                    Redovi = Citaj(True, Koloni.Split(" "c))
+                End Sub)
+        Finally
+            If Iscisti IsNot Nothing Then Izvrsi(Iscisti)
+        End Try
         Assert.Empty(Poraki)
         Assert.Contains(Red, Redovi)
     End Sub
@@ -253,21 +257,30 @@ Public Class IzvKomercOpcTests
         Assert.Equal({"2027-10-04 08:00 2 185", "2027-10-04 09:00 1 75"}, PoDenovi)
     End Sub
 
-    ' a-spec_percen "Po artikli": list type 87 of September 2027 at retail prices, coffee at 63 against
+    ' a-spec_percen "Po artikli": list type 87 of September 2027 at retail prices (unit 87), coffee at 63 against
     ' its catalogue 70 (10 % less), tea at its catalogue 45.
     <Fact>
     Public Sub SpecifikacijaNaPeriodicniCenovniciPoArtikli()
         Dim Ekran As String() = Nothing, Preview As String() = Nothing
-        Sql.VoEkran(Of WTrgP.PodgPreglPerCen)(Poraki, SqlStandIn.Meni("a-spec_percen"),
-            Sub(p)
-                Vnesi(p, "txtTipPerCen", "87")
-                Vnesi(p, "txtOd", "2027-09-01")
-                Vnesi(p, "txtDo", "2027-09-30")
-                Izberi(p, "optPoArt")
-                Vnesi(p, "txtTipCen", "1")
-                Ekran = Prikazi(p, "btnEkran", "Sifra_Art", "KatCena", "Cena", "ProcRazl")
-                Preview = Prikazi(p, "btnPreview", "Sifra_Art", "Sifra_OE", "NabCena")
-            End Sub)
+        ' The type and its list, which other tests list whole, are made for this run only.
+        Izvrsi("INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zaokr_ZC) VALUES ('87', 'Akcija 87', 2, '1', 'D', '0')")
+        Izvrsi("INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena) VALUES " &
+               "('87', '2027-09-01 00:00:00', '2027-09-30 00:00:00', '008701', 63, 87, 40), ('87', '2027-09-01 00:00:00', '2027-09-30 00:00:00', '008702', 45, 87, 20)")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgPreglPerCen)(Poraki, SqlStandIn.Meni("a-spec_percen"),
+                Sub(p)
+                    Vnesi(p, "txtTipPerCen", "87")
+                    Vnesi(p, "txtOd", "2027-09-01")
+                    Vnesi(p, "txtDo", "2027-09-30")
+                    Izberi(p, "optPoArt")
+                    Vnesi(p, "txtTipCen", "1")
+                    Ekran = Prikazi(p, "btnEkran", "Sifra_Art", "KatCena", "Cena", "ProcRazl")
+                    Preview = Prikazi(p, "btnPreview", "Sifra_Art", "Sifra_OE", "NabCena")
+                End Sub)
+        Finally
+            Izvrsi("DELETE FROM PerCenCeni WHERE Sifra_TipC = '87'")
+            Izvrsi("DELETE FROM TipPerCenovnik WHERE Sifra_TipC = '87'")
+        End Try
         Assert.Empty(Poraki)
         Assert.Equal({"008701 70 63 -10", "008702 45 45 0"}, Ekran)
         Assert.Equal({"008701 87 40", "008702 87 20"}, Preview)
@@ -278,11 +291,19 @@ Public Class IzvKomercOpcTests
     <Fact>
     Public Sub PregledNaPopustiPoPodgrupiIAsortimanskiListi()
         Dim Popusti As String() = Nothing, Listi As String() = Nothing
-        Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni("a-cenpodgr"),
-            Sub(m)
-                CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
-                Popusti = Citaj(True, {"TipKup", "ImeTip", "Sifra_Podelba", "ImePodelba", "Uces"})
-            End Sub)
+        ' Client type 87 and its discount, which other tests list whole, are made for this run only.
+        Izvrsi("INSERT INTO TipKomint (Sifra_Tip, ImeTip, Alt_ImeTip) VALUES ('87', 'Tip 87', '')")
+        Izvrsi("INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000002', '87', 'P', 4, 0)")
+        Try
+            Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni("a-cenpodgr"),
+                Sub(m)
+                    CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
+                    Popusti = Citaj(True, {"TipKup", "ImeTip", "Sifra_Podelba", "ImePodelba", "Uces"})
+                End Sub)
+        Finally
+            Izvrsi("DELETE FROM CenPoPodgr WHERE TipKup = '87'")
+            Izvrsi("DELETE FROM TipKomint WHERE Sifra_Tip = '87'")
+        End Try
         Sql.VoEkran(Of WTrgP.MaskOpst)(Poraki, SqlStandIn.Meni("a-katasortlista"),
             Sub(m)
                 CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
@@ -395,11 +416,19 @@ Public Class IzvKomercOpcTests
     <Fact>
     Public Sub PregledNaPlanotIStranaNaObjektot()
         Dim Planovi As String() = Nothing, Objekt As String() = Nothing
-        Sql.VoEkran(Of WTrgP.MaskPlanProdProiz)(Poraki, SqlStandIn.Meni("a-planprodproiz"),
-            Sub(m)
-                CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
-                Planovi = Citaj(False, {"Sifra_Plan", "ImeOrg", "Mesec", "Sif_PodelArt", "Kolic", "Vrednost"})
-            End Sub)
+        ' Plan 87 is made here and taken away after (the screen proposes the number after the highest).
+        Izvrsi("INSERT INTO PlanGener (Sifra_Plan, ImePlan, Sifra_Oe, VidPodelKup, VidPodelArt, VredSoDDV, Datum_Plan) VALUES (87, 'Plan 87', 87, 'K', '', 'N', '2027-08-20')")
+        Izvrsi("INSERT INTO PlanGenerStavki VALUES (87, 2027, 9, '008701', 100, 6000, 0)")
+        Try
+            Sql.VoEkran(Of WTrgP.MaskPlanProdProiz)(Poraki, SqlStandIn.Meni("a-planprodproiz"),
+                Sub(m)
+                    CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
+                    Planovi = Citaj(False, {"Sifra_Plan", "ImeOrg", "Mesec", "Sif_PodelArt", "Kolic", "Vrednost"})
+                End Sub)
+        Finally
+            Izvrsi("DELETE FROM PlanGenerStavki WHERE Sifra_Plan = 87")
+            Izvrsi("DELETE FROM PlanGener WHERE Sifra_Plan = 87")
+        End Try
         Sql.VoEkran(Of WTrgP.MaskKObj)(Poraki, SqlStandIn.Meni("a-kobjekt"),
             Sub(m)
                 Vnesi(m, "txtSifKom", "008701")

@@ -53,22 +53,22 @@ INSERT INTO RutiZaDatum (Sifra_Pat, Datum, Rbr, Sifra_Kup, Sifra_Obj) VALUES
     ('87', '2027-09-07', 1, '008701', NULL), ('88', '2027-09-06', 1, '008703', NULL);
 
 -- Code tables' reviews (the Pregled button of their screens): unit of measure K87, characteristic 87,
--- group of divisions G87 with division 87, group of accounts 870 with account 7600, group of
+-- group of divisions G87 with division 87, group of accounts 870 with account 8700, group of
 -- operations 000087 with operation 000087, machine kind 87, packing category 87, process 87 with its
--- phase 87, the norm of operation 87 on machine kind 87, the plan of cost centre 38 and division 87
--- for 2027 and salesman 87's plan of September 2027 for subgroup 000001.
+-- phase 87, the norm of operation 87 on machine kind 87 and salesman 87's plan of September 2027 for
+-- subgroup 000001 (the plan of the cost centres, which other tests list whole, is made by the test).
 INSERT INTO EdMeriList (EdMera, ImeEdMera, OpisEdMera) VALUES ('K87', 'Kutija 87', 'Kutija od 12');
 INSERT INTO Karakterist (Sifra_Karakt, ImeKarakt, SkrOzn, MaxDec, DefVredn) VALUES (87, 'Karakt 87', 'K87', 2, 1);
 INSERT INTO GrDiviz (Gr_Div, ImeGrDiv) VALUES ('G87', 'Grupa divizii 87');
 INSERT INTO Divizii (Sifra_Div, ImeDiv, Gr_Div, ImeGrDiv) VALUES (87, 'Divizija 87', 'G87', 'Grupa divizii 87');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('8700', 'Prihodi 87', '870');
 INSERT INTO GrAnalPlan (Sif_GrAnalPlan, Ime_GrAnalPlan) VALUES ('870', 'Prihodi 87');
-INSERT INTO GrAnalPlanSt VALUES ('870', '7600', 'P');
+INSERT INTO GrAnalPlanSt VALUES ('870', '8700', 'P');
 INSERT INTO OperacGr (Sif_OperGr, ImeOperGr) VALUES ('000087', 'Grupa operacii 87');
 INSERT INTO Operac (Sif_Oper, ImeOper, Sif_OperGr) VALUES ('000087', 'Operacija 87', '000087');
 INSERT INTO PodOperac (Sif_Oper, Sif_PodOper, ImePodOper) VALUES (87, 1, 'Podoperacija 87');
 INSERT INTO MasinaVid VALUES (87, 'Masini 87', 'M87');
 INSERT INTO NormPresmTros VALUES (87, 1, 87, 1, '1', 0, 870, 0);
-INSERT INTO PlanTrosM VALUES (2027, 38, 87, 1, 10, 87, 'Plan 87');
 INSERT INTO TipKatPakuv (Sifra_KatPak, ImeKatPak, Sifra_Pak) VALUES ('87', 'Paleta 87', 2);
 INSERT INTO ProizProces (Sifra_PProces, Ime_PProces) VALUES (87, 'Proces 87');
 INSERT INTO ProizFazi (Sifra_PFaza, Ime_PFaza) VALUES (87, 'Faza 87');
@@ -93,16 +93,7 @@ INSERT INTO KPromet (Sifra_oe, Grp_Kasa, BrKasa, Broj_Ska, Sifra_Oper, Rasknizen
 VALUES (87, 100, 1, 1, 'operator', 'D', '1', '2027-10-04', '2027-10-04 08:10:00', 1, 'N'),
        (87, 100, 1, 2, 'operator', 'D', '2', '2027-10-04', '2027-10-04 08:40:00', 1, 'N'),
        (87, 100, 1, 3, 'operator', 'D', '3', '2027-10-04', '2027-10-04 09:05:00', 1, 'N');
--- Periodic price list of type 87 (retail, a-spec_percen by article): coffee at 63 and tea at 45 in
--- unit 87 through September 2027.
-INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zaokr_ZC) VALUES ('87', 'Akcija 87', 2, '1', 'D', '0');
-INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
-VALUES ('87', '2027-09-01 00:00:00', '2027-09-30 00:00:00', '008701', 63, 87, 40),
-       ('87', '2027-09-01 00:00:00', '2027-09-30 00:00:00', '008702', 45, 87, 20);
--- Client type 87 with 4 % on subgroup 000002 (a-cenpodgr's review); assortment list 87: coffee and
--- tea of group 001 (a-katasortlista's review).
-INSERT INTO TipKomint (Sifra_Tip, ImeTip, Alt_ImeTip) VALUES ('87', 'Tip 87', '');
-INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000002', '87', 'P', 4, 0);
+-- Assortment list 87: coffee and tea of group 001 (a-katasortlista's review).
 INSERT INTO KatAsortListi (Broj_ALista, Sifra1, Sifra2, Reden_broj) VALUES (87, '001', '008701', 1), (87, '001', '008702', 2);
 -- Club card 87000001 of unit 87 (a-preglkor_jalvarex); the register receipt 87/100/1 was paid with it.
 INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
@@ -115,10 +106,6 @@ VALUES (87, 49, 1, 'Z', 'I', 'K', '008701', '2027-09-20 00:00:00', 'Odobrenie 87
 INSERT INTO StaDokrOdobr VALUES
     ((SELECT DokrID FROM Dokr WHERE Sifra_oe = 87 AND Sifra_dok = 49 AND Broj_dok = 1), 87, 49, 1, 'Z', 'I', '2027-09-20 00:00:00',
      'O', 'KBO', 'N', 'D', 1, '008701', NULL, 15, 60, 5, 3, 45, 5, 47.25);
--- General plan 87 of unit 87 (a-planprodproiz's review): 100 coffee for 6000 in September 2027.
-INSERT INTO PlanGener (Sifra_Plan, ImePlan, Sifra_Oe, VidPodelKup, VidPodelArt, VredSoDDV, Datum_Plan)
-VALUES (87, 'Plan 87', 87, 'K', '', 'N', '2027-08-20');
-INSERT INTO PlanGenerStavki VALUES (87, 2027, 9, '008701', 100, 6000, 0);
 -- Client 008701's trading object 1 (a-kobjekt's page of the object).
 INSERT INTO KObj (Sifra_Kup, Sifra_Obj, ImeObj, Adresa, SMesto, Telefon, Sifra_pat, KDrugo1, Aktiven, BrPoseti)
 VALUES ('008701', 1, 'Market 87', 'Ulica 87a', 'Skopje', '02 870 870', 87, 87, 'D', 4);
