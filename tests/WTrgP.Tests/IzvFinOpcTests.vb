@@ -11,28 +11,38 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class IzvFinOpcTests
+    Implements IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Stampac As UrediTests.Stampac
     Private ReadOnly Poraki As New List(Of String)
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
         Sql = Fixture
+        Stampac = Printer
     End Sub
 
     Private Sub VoProgram(ByVal Akcija As Action(Of WTrgP.mdiPrv))
         Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Dim Odgovoreni As New HashSet(Of Form)
+                Dim Zatvora As Boolean = False
                 Using Odgovor As New Timer With {.Interval = 100}
                     AddHandler Odgovor.Tick,
                         Sub()
                             For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not TypeOf x Is WTrgP.mdiPrv AndAlso Not Odgovoreni.Contains(x)).ToList()
                                 Odgovoreni.Add(f)
+                                ' The print's "how many copies" (Izbor) is confirmed as it stands; it is no message.
+                                If TypeOf f Is WTrgP.Izbor Then f.DialogResult = DialogResult.Yes : Continue For
+                                ' A screen closed at the end with an entry begun: the entry is left (Yes), as a user leaves it.
+                                If Zatvora AndAlso Kontroli(f).Any(Function(c) c.Text = "Ponisti vns") Then f.DialogResult = DialogResult.Yes : Continue For
                                 Poraki.Add(SqlStandIn.TekstNaPoraka(f) & vbLf & String.Join(vbLf, Kontroli(f).Select(Function(c) c.Text)))
                                 f.DialogResult = DialogResult.No
                             Next
                         End Sub
                     Odgovor.Start()
                     Akcija(g)
+                    Zatvora = True
                     For Each f As Form In g.MdiChildren
                         f.Close()
                         Application.DoEvents()
@@ -337,16 +347,23 @@ Public Class IzvFinOpcTests
     <Fact>
     Public Sub KnigaFakturiPoNaplata()
         ' a-napl for 008601: "Po uplati", what the payment of 20.11. paid of F-8601 (12 days before
-        ' its due date); "Kniga izlezni fakturi", every invoice with what is paid of it.
-        Dim Uplati, Kniga As List(Of String)
-        VoProgram(Sub(g)
-                      Dim p = Otvori(Of WTrgP.PodgKnigaFaktNapl)(g, "a-napl")
-                      Vnesi(p, "txtKomintOd", "8601") : Vnesi(p, "txtKomintDo", "8601")
-                      Datum(p, "txtOd", New Date(2026, 10, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
-                      Izberi(p, "optPoUpl") : Kopce(p, "cmdPrikazi") : Uplati = Izvestaj()
-                      Izberi(p, "optPoFri") : Izberi(p, "optKnIzlFakt") : Kopce(p, "cmdPrikazi") : Kniga = Izvestaj()
-                  End Sub)
+        ' its due date); "Kniga izlezni fakturi", every invoice with what is paid of it; with the EOS
+        ' box (Konfig IzvAgencija E) the same payments for the agency, on the screen.
+        Dim Uplati, Kniga, Eos As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgKnigaFaktNapl)(g, "a-napl")
+                                   Vnesi(p, "txtKomintOd", "8601") : Vnesi(p, "txtKomintDo", "8601")
+                                   Datum(p, "txtOd", New Date(2026, 10, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                                   Izberi(p, "optPoUpl") : Kopce(p, "cmdPrikazi") : Uplati = Izvestaj()
+                                   Izberi(p, "chEOS") : Kopce(p, "cmdPrikazi") : Eos = Izvestaj()
+                                   Izberi(p, "chEOS", False)
+                                   Izberi(p, "optPoFri") : Izberi(p, "optKnIzlFakt") : Kopce(p, "cmdPrikazi") : Kniga = Izvestaj()
+                               End Sub)
+                 End Sub, "IzvAgencija", "E")
 
+        Assert.Contains(Eos, Function(r) r.StartsWith("008601|Kupuvac 86||86|Edinica 86|86|801|Faktura kon kupuvac|8601|F-8601|") AndAlso r.Contains("|803|Uplata od kupuvac|8601|") AndAlso r.Contains("|615|615|18|-12"))
+        Assert.DoesNotContain(Eos, Function(r) r.Contains("|F-8602|"))
         Assert.Contains(Uplati, Function(r) r.StartsWith("008601|Kupuvac 86||86|Edinica 86|86|801|Faktura kon kupuvac|8601|F-8601|") AndAlso r.EndsWith("|1230|180|803|Uplata od kupuvac|8601|11/20/2026 00:00:00|615|615|18|-12"))
         Assert.DoesNotContain(Uplati, Function(r) r.Contains("|F-8602|"))
         Assert.Contains(Kniga, Function(r) r.Contains("|87|801|Faktura kon kupuvac|8602|F-8602|") AndAlso r.EndsWith("|615|0|||||0|615||"))
@@ -479,5 +496,229 @@ Public Class IzvFinOpcTests
 
         Assert.Empty(Poraki)
         Assert.Equal({"1|008602|Dobavuvac 86|2460|0|2460|0", "2|008602|Dobavuvac 86|2460|0|2460|0"}, Redovi)
+    End Sub
+
+    ''' <summary>Ticks the item with the code Kod in a code check list, as a user clicks it.</summary>
+    Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String)
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
+        l.SetItemChecked(i, True)
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaSoNefakturiraniIspratnici()
+        ' a-specifkup for buyer 000095 (seed 95-isporaki.sql) with "Nefakturirani ispratnici", a box
+        ' Konfig KojaFirma VELLAZO shows: its balance without the delivery notes 1 to 4 that no
+        ' collective invoice holds yet, and those notes (6000) beside it, on the screen.
+        Dim Redovi As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgSpecKom)(g, "a-specifkup")
+                                   Vnesi(p, "txtSifraOd", "000095") : Vnesi(p, "txtSifraDo", "000095")
+                                   Izberi(p, "chNefaktIspr") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                               End Sub)
+                 End Sub, "KojaFirma", "VELLAZO")
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"000095"}, Redovi.Where(Function(r) Not r.StartsWith("|")).Select(Function(r) r.Split("|"c)(0)).ToArray())
+        Assert.Contains(Redovi, Function(r) r.StartsWith("000095|") AndAlso r.Contains("|4|6000|"))
+    End Sub
+
+    <Fact>
+    Public Sub OtvoreniStavkiZaVirmaniNaEkran()
+        ' a-kup for 008601 on the screen with its items and Konfig DaliVirman D: the grid laid out
+        ' for payment orders (sp_SpecIOSVirman) lists the open invoices.
+        Dim Redovi As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgSpecOtvSta)(g, "a-kup")
+                                   Vnesi(p, "txtSifraOd", "008601") : Vnesi(p, "txtSifraDo", "008601")
+                                   Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
+                               End Sub)
+                 End Sub, "DaliVirman", "D")
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Redovi, Function(r) r.StartsWith("008601|Kupuvac 86|86|801|Faktura kon kupuvac|8601|F-8601|") AndAlso r.Contains("|1230|0|615|615|"))
+        Assert.Contains(Redovi, Function(r) r.StartsWith("008601|Kupuvac 86|86|801|Faktura kon kupuvac|8602|F-8602|"))
+    End Sub
+
+    <Fact>
+    Public Sub NeplateniDokumentiKonsolidiranoIPlus()
+        ' a-nepl_fakt (the suppliers) for 008601 and 008602 on 30.11.2026: "Konsolidirano" on the
+        ' screen (Konfig DaliAvic D) nets each supplier's two sides; with Konfig FirmaRPT LJM the
+        ' report comes from sp_SpecPob_Plus.
+        Dim Konsol, Plus As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgSpecNenplPob)(g, "a-nepl_fakt")
+                                   Vnesi(p, "txtSifraOd", "008601") : Vnesi(p, "txtSifraDo", "008602")
+                                   Datum(p, "txtDatDokDo", New Date(2026, 11, 30)) : Datum(p, "txtDatPresm", New Date(2026, 11, 30))
+                                   Izberi(p, "chKonsol") : Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Konsol = Izvestaj()
+                               End Sub)
+                 End Sub, "DaliAvic", "D")
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgSpecNenplPob)(g, "a-nepl_fakt")
+                                   Vnesi(p, "txtSifraOd", "008601") : Vnesi(p, "txtSifraDo", "008602")
+                                   Datum(p, "txtDatDokDo", New Date(2026, 11, 30)) : Datum(p, "txtDatPresm", New Date(2026, 11, 30))
+                                   Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Plus = Izvestaj()
+                               End Sub)
+                 End Sub, "FirmaRPT", "LJM")
+
+        Assert.Empty(Poraki)
+        ' D-8601 (2460) owed to 008602, due on 20.11., within the 60 days; 008601 is no supplier.
+        Assert.Contains(Konsol, Function(r) r.StartsWith("008602|Dobavuvac 86|0|2460|2460|0|2460|0|"))
+        Assert.DoesNotContain(Konsol, Function(r) r.StartsWith("008601|"))
+        Assert.Contains(Plus, Function(r) r.StartsWith("008602|Dobavuvac 86|2460|0|2460|0"))
+        Assert.Contains("EXEC sp_SpecPob_Plus @Sifra_Za='2'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KorisnickaTabelaPoEdiniciGrupiPeriodiIRaspored()
+        ' Table 86 for November: a-pregl_fitab by units (86 and 1 ticked, saved for the report as
+        ' group COSTMO) and by unit group G86; a-pregl_per_fitab with two periods (Konfig KojaFirma
+        ' ELLEBEX, October beside November) and for the period with the year before and the
+        ' cumulative (KojaFirma TX); a-pregl_fitab's cost distribution by unit (Konfig FinIzvSys D).
+        Dim PoEd, PoGr, DvaPer, TX, Raspored As List(Of String)
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgFiTabela)(g, "a-pregl_fitab")
+                      Vnesi(p, "txtFiTabela", "86")
+                      Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                      Izberi(p, "btnEkran")
+                      Izberi(p, "optPoOrgEd") : Cekiraj(p, "lstOrgEd", "86") : Cekiraj(p, "lstOrgEd", "1")
+                      Kopce(p, "cmdPrikazi") : PoEd = Izvestaj()
+                      Izberi(p, "optPoGOrgEd") : Cekiraj(p, "lstGOrgEd", "G86")
+                      Kopce(p, "cmdPrikazi") : PoGr = Izvestaj()
+                  End Sub)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgFiTabela)(g, "a-pregl_per_fitab")
+                                   Vnesi(p, "txtFiTabela", "86") : Vnesi(p, "txtOrgEd", "86")
+                                   Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                                   Datum(p, "txtOd2", New Date(2026, 10, 1)) : Datum(p, "txtDo2", New Date(2026, 10, 31))
+                                   Izberi(p, "btnEkran") : Izberi(p, "optDvaPer") : Kopce(p, "cmdPrikazi") : DvaPer = Izvestaj()
+                               End Sub)
+                 End Sub, "KojaFirma", "ELLEBEX")
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgFiTabela)(g, "a-pregl_per_fitab")
+                                   Vnesi(p, "txtFiTabela", "86") : Vnesi(p, "txtOrgEd", "86")
+                                   Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                                   Izberi(p, "btnEkran") : Izberi(p, "optPoPer") : Kopce(p, "cmdPrikazi") : TX = Izvestaj()
+                               End Sub)
+                 End Sub, "KojaFirma", "TX")
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgFiTabela)(g, "a-pregl_fitab")
+                                   Vnesi(p, "txtFiTabela", "86") : Vnesi(p, "txtOrgEd", "86")
+                                   Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                                   Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Raspored = Izvestaj()
+                               End Sub)
+                 End Sub, "FinIzvSys", "D")
+
+        Assert.Empty(Poraki)
+        ' Journal 10/86: 1845 of income on 7686 and 615 on the bank account 1000, unit 86's.
+        ' The rows of each table row (the grid's own total rows have no table number).
+        Assert.Equal({"86|1|Prihodi 86|K|1", "86|1|Prihodi 86|K|86|Edinica 86|1845", "86|2|Banka 86|K|1", "86|2|Banka 86|K|86|Edinica 86|615"},
+                     PoEd.Where(Function(r) r.StartsWith("86|")).Select(Function(r) If(r.Contains("|86|Edinica 86|"), String.Join("|", r.Split("|"c).Take(7)), String.Join("|", r.Split("|"c).Take(5)))).ToArray())
+        Assert.Contains("EXEC sp_OdFiTabelaPoOrgEd @FiID=86, @Za_GrOrgEd='COSTMO'", Sql.Log())
+        Assert.Equal({"86|1|Prihodi 86|K|G86|Grupa 86|1845", "86|2|Banka 86|K|G86|Grupa 86|615"}, PoGr.Where(Function(r) r.StartsWith("86|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(7))).ToArray())
+        Assert.Equal({"86|1|Prihodi 86|K|1845|0|-1845", "86|2|Banka 86|K|615|0|-615"}, DvaPer.Where(Function(r) r.StartsWith("86|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(7))).ToArray())
+        Assert.Equal({"86|1|Prihodi 86|K|1845|0|1845|0", "86|2|Banka 86|K|615|0|615|0"}, TX.Where(Function(r) r.StartsWith("86|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(8))).ToArray())
+        Assert.Equal({"ORGTROS|86||Edinica 86|2460"}, Raspored.Where(Function(r) r.StartsWith("ORGTROS|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(5))).ToArray())
+    End Sub
+
+    ''' <summary>a-knfakt for unit 86 in November on the screen: the rows of each choice in turn (radio buttons, several separated by commas).</summary>
+    Private Function KnigiNaFakturi(ByVal Izbori As String()) As List(Of List(Of String))
+        Dim Rez As New List(Of List(Of String))
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgKnigaFakt)(g, "a-knfakt")
+                      Izberi(p, "chSite", False)
+                      Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                      Vnesi(p, "txtOrgEd", "86") : Izberi(p, "btnEkran")
+                      For Each i As String In Izbori
+                          For Each o As String In i.Split(","c)
+                              Izberi(p, o)
+                          Next
+                          ' The grid's own total rows (no code in the first column) are left out.
+                          Kopce(p, "cmdPrikazi") : Rez.Add(Izvestaj().Where(Function(r) Not r.StartsWith("|")).ToList())
+                      Next
+                  End Sub)
+        Return Rez
+    End Function
+
+    <Fact>
+    Public Sub KnigiNaFakturiPoDrzavi()
+        ' a-knfakt for unit 86 in November on the screen: F-8601 (180 VAT) is the issued invoice and
+        ' D-8601 (360 VAT) the received one, both in journal 10. Konfig drzava unset (MK): the
+        ' issued book, and the cost book of the cost journals (Konfig listtipnaltros 10); BH: the
+        ' received book of regular invoices and of advances, the issued book; SR and HR: issued and
+        ' received; KS with journal 10 a cost journal (Konfig TipNalTros_KS): the sales book, the
+        ' purchase book without the cost journal's invoice, and the cost book.
+        Dim MK, BH, SR, HR, KS As List(Of List(Of String))
+        SoKonfig(Sub() MK = KnigiNaFakturi({"optIzlez", "optTros"}), "listtipnaltros", "10")
+        SoKonfig(Sub() BH = KnigiNaFakturi({"optVlez", "optGrpAvansna", "optIzlez,optGrpRedovna"}), "drzava", "BH")
+        SoKonfig(Sub() SR = KnigiNaFakturi({"optIzlez", "optVlez"}), "drzava", "SR")
+        SoKonfig(Sub() HR = KnigiNaFakturi({"optIzlez", "optVlez"}), "drzava", "HR")
+        SoKonfig(Sub() KS = KnigiNaFakturi({"optIzlez", "optVlez", "optTros"}), "drzava", "KS", "TipNalTros_KS", "10")
+
+        Assert.Empty(Poraki)
+        Dim Izlezna As Predicate(Of List(Of String)) = Function(l) l.Count = 1 AndAlso l(0).StartsWith("86|801|Faktura kon kupuvac|8601|F-8601|") AndAlso l(0).Contains("|008601|Kupuvac 86|1200|1230|1050|180|0|10|86|")
+        Dim Vlezna As Predicate(Of List(Of String)) = Function(l) l.Count = 1 AndAlso l(0).StartsWith("86|802|Faktura od dobavuvac|8601|D-8601|") AndAlso l(0).Contains("|008602|Dobavuvac 86|2200|2460|2100|360|0|10|86|")
+        Assert.True(Izlezna(MK(0)), String.Join(vbLf, MK(0)))
+        Assert.True(Vlezna(MK(1)), String.Join(vbLf, MK(1)))
+        Assert.True(Vlezna(BH(0)), String.Join(vbLf, BH(0)))
+        Assert.Empty(BH(1))
+        Assert.True(Izlezna(BH(2)), String.Join(vbLf, BH(2)))
+        Assert.True(Izlezna(SR(0)) AndAlso Vlezna(SR(1)), String.Join(vbLf, SR(0).Concat(SR(1))))
+        Assert.True(Izlezna(HR(0)) AndAlso Vlezna(HR(1)), String.Join(vbLf, HR(0).Concat(HR(1))))
+        Assert.True(Izlezna(KS(0)), String.Join(vbLf, KS(0)))
+        Assert.Empty(KS(1))
+        Assert.True(Vlezna(KS(2)), String.Join(vbLf, KS(2)))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_Kniga_FaktVl_BH @Dok_Od_Dokr='D', @Dok_Od_KasStav='N', @DaliPrenIzlez='N', @KojaKnigaFakt='A'", Log)
+        Assert.Contains("EXEC sp_Kniga_Fakt_KS @KojaKnigaFakt='S', @Sifra_Za='2'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub PriznanicaOdFinDokSePecati()
+        ' a-findok: a cash receipt of type 886 (printed at once, Odma_KP) of 500 from 008603, saved
+        ' and printed: the receipt is read as a cash book entry and goes to the printer.
+        Dim Pred As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
+        VoProgram(Sub(g)
+                      Dim e = Otvori(Of WTrgP.MaskFinDok)(g, "a-findok")
+                      For Each p As String() In {({"txtSifOE", "86"}), ({"txtSifDok", "886"}), ({"txtBrDok", "1"}), ({"txtSifKom", "8603"}),
+                                                  ({"txtIznos", "500"}), ({"txtOpis", "Uplata vo gotovo"})}
+                          Vnesi(e, p(0), p(1))
+                      Next
+                      Kopce(e, "cmdPotvPec")
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Pregl_AnFinDok @Sifra_Dok=886, @Sifra_Oe=86, @Broj_Dok=1, @P_I='P'", Sql.Log())
+        Assert.Equal(Pred + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
+    End Sub
+
+    <Fact>
+    Public Sub UplataNaKarticaSePecati()
+        ' a-kartupl: holder 00008601's payment of 300 in unit 86, saved and printed: the payment
+        ' card with its amount goes to the printer.
+        Dim Pred As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
+        VoProgram(Sub(g)
+                      Dim m = Otvori(Of WTrgP.MaskKartProm)(g, "a-kartupl")
+                      Vnesi(m, "txtSifraOe", "86")
+                      SqlStandIn.Kontrola(m, "txtBrojSka").Focus()
+                      Application.DoEvents()
+                      Vnesi(m, "txtBrojSka", SqlStandIn.Kontrola(m, "txtBrojSka").Text)
+                      Vnesi(m, "txtSifraKor", "00008601")
+                      Vnesi(m, "txtKomint", SqlStandIn.Kontrola(m, "txtKomint").Text)
+                      Vnesi(m, "txtIznos", "300")
+                      Kopce(m, "cmdPotvPec")
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Matches("EXEC sp_PecatiKartProm_ZaUpl @Sifra_Mark=\d+, @Sifra_Oe=86, @Sifra_Kor='00008601', @Sifra_Nac=99, ", Sql.Log())
+        Assert.Equal(Pred + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
     End Sub
 End Class

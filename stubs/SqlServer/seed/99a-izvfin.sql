@@ -55,3 +55,15 @@ VALUES (86, 'P', 1, '', 1, '2026-11-20', '1200', '008601', 615, 0, 10, 0, 61.5, 
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('G86', 'Grupa 86', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G86', 86);
 INSERT INTO TrosPatn (Sifra_Oe, Datum_Dok, Sif_Tros, Opis, Iznos, Poc_KM, Kr_KM) VALUES (86, '2026-11-12', '1', 'Gorivo 86', 1500, '1000', '1200');
+-- Document type 886, a buyer's cash receipt that a-findok prints at once (Odma_KP), and client
+-- 008603 (Kupuvac 86 gotovina), who pays in cash and has no invoices.
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, KoeKto, Odma_KP) VALUES
+    (886, 'Priznanica 86', 10, 'PRIZNANICA', 'N', 'N', '+', 'V', '2', '1', 'D', 'N', 'N', 'N', '1200', 1);
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES
+    ('008603', 'Kupuvac 86 gotovina', 'Ulica 88', 'Strumica', '', '4030000000088', 'D');
+-- User-defined financial table 86 (a-pregl_fitab, a-pregl_per_fitab): row 1 the income on 7686
+-- (credit balance of the period), row 2 the bank account 1000 (debit balance of the period).
+INSERT INTO FiTabela VALUES (86, 'Tabela 86', '', NULL, NULL);
+INSERT INTO FiStavki VALUES (86, 1, 'Prihodi 86', NULL, NULL, 'K', '+', NULL), (86, 2, 'Banka 86', NULL, NULL, 'K', '+', NULL);
+INSERT INTO FiKonta (FiID, RbrFi, Kto_Anal, Egzaktno_Kto, TekPocVk, D_P_SD_SP, Znak) VALUES
+    (86, 1, '7686', 'D', 'T', 'SP', '+'), (86, 2, '1000', 'D', 'T', 'SD', '+');
