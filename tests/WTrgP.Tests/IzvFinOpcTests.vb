@@ -721,4 +721,47 @@ Public Class IzvFinOpcTests
         Assert.Matches("EXEC sp_PecatiKartProm_ZaUpl @Sifra_Mark=\d+, @Sifra_Oe=86, @Sifra_Kor='00008601', @Sifra_Nac=99, ", Sql.Log())
         Assert.Equal(Pred + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
     End Sub
+
+    <Fact>
+    Public Sub NalogNaEkran()
+        ' a-nalog for journal 10/86 on the screen, whose grid did not ship: its client documents.
+        Dim Nalog As List(Of String)
+        VoProgram(Sub(g)
+                      Dim n = Otvori(Of WTrgP.PodgFinNal)(g, "a-nalog")
+                      Vnesi(n, "txtTipNal", "10") : Vnesi(n, "txtBrNal", "86") : Vnesi(n, "txtOrgEd", "86")
+                      Izberi(n, "btnEkran") : Kopce(n, "cmdPrikazi") : Nalog = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Nalog, Function(r) r.StartsWith("10|86|") AndAlso r.Contains("|86|801|Faktura kon kupuvac|8601|F-8601|"))
+    End Sub
+
+    <Fact>
+    Public Sub KarticaPoOrgEdNaEkran()
+        ' a-kart_orged for 008601 in unit 86 on the screen, whose grid did not ship: its documents.
+        Dim Kartica As List(Of String)
+        VoProgram(Sub(g)
+                      Dim k = Otvori(Of WTrgP.PodgKartOrgEd)(g, "a-kart_orged")
+                      Vnesi(k, "txtKomint", "008601") : Vnesi(k, "txtKomintDo", "008601") : Vnesi(k, "txtOrgEd", "86")
+                      Izberi(k, "btnEkran") : Kopce(k, "cmdPrikazi") : Kartica = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Kartica, Function(r) r.StartsWith("86|803|Uplata od kupuvac|8601||"))
+    End Sub
+
+    <Fact>
+    Public Sub PriznaniciNaEkran()
+        ' a-kasa_primi for cash book 86's receipt 1 on the screen, whose grid did not ship: 615 from
+        ' 008601.
+        Dim Priznanici As List(Of String)
+        VoProgram(Sub(g)
+                      Dim b = Otvori(Of WTrgP.PodgBlagajna)(g, "a-kasa_primi")
+                      Vnesi(b, "txtTipNal", "86") : Vnesi(b, "txtBrNal", "1") : Vnesi(b, "txtBrNalDo", "1")
+                      Izberi(b, "btnEkran") : Kopce(b, "cmdPrikazi") : Priznanici = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Priznanici, Function(r) r.Contains("|86|P|1||1|") AndAlso r.Contains("|1200|008601|615.00|0.00|"))
+    End Sub
 End Class
