@@ -60,7 +60,8 @@ INSERT INTO RutiZaDatum (Sifra_Pat, Datum, Rbr, Sifra_Kup, Sifra_Obj) VALUES
 INSERT INTO EdMeriList (EdMera, ImeEdMera, OpisEdMera) VALUES ('K87', 'Kutija 87', 'Kutija od 12');
 INSERT INTO Karakterist (Sifra_Karakt, ImeKarakt, SkrOzn, MaxDec, DefVredn) VALUES (87, 'Karakt 87', 'K87', 2, 1);
 INSERT INTO GrDiviz (Gr_Div, ImeGrDiv) VALUES ('G87', 'Grupa divizii 87');
-INSERT INTO Divizii (Sifra_Div, ImeDiv, Gr_Div, ImeGrDiv) VALUES (87, 'Divizija 87', 'G87', 'Grupa divizii 87');
+INSERT OR IGNORE INTO Divizii (Sifra_Div, ImeDiv) VALUES (87, 'Divizija 87');
+UPDATE Divizii SET Gr_Div = 'G87', ImeGrDiv = 'Grupa divizii 87' WHERE Sifra_Div = 87;
 INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('8700', 'Prihodi 87', '870');
 INSERT INTO GrAnalPlan (Sif_GrAnalPlan, Ime_GrAnalPlan) VALUES ('870', 'Prihodi 87');
 INSERT INTO GrAnalPlanSt VALUES ('870', '8700', 'P');
