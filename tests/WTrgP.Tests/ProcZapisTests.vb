@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -158,5 +158,24 @@ Public Class ProcZapisTests
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_SM_IzmeniSMCenArtProd @Sifra_Art='830002'", Sql.Log())
         Assert.Equal("130.00", Cena)
+    End Sub
+
+    <Fact>
+    Public Sub KorisnikotOdDrugaEdinicaSeMenuva()
+        Dim Limit As String = ""
+        ' a-vnes_kor at unit 1's workstation: holder 83000001 of unit 83 typed, its limit 3000
+        ' changed to 4500 and saved (Potvrdi); opened again, the holder shows 4500.
+        VoMaska("a-vnes_kor",
+            Sub(m)
+                Vnesi(m, "txtSifKor", "83000001")
+                Limit = SqlStandIn.Kontrola(m, "txtLimit").Text
+                Vnesi(m, "txtLimit", "4500")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifKor", "83000001")
+                Limit &= "|" & SqlStandIn.Kontrola(m, "txtLimit").Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_IzmeniKartKor @Sifra_oe=1, @Sifra_Kor='83000001'", Sql.Log())
+        Assert.Equal("3000.00|4500.00", Limit)
     End Sub
 End Class
