@@ -1,4 +1,4 @@
-Imports System.Data
+﻿Imports System.Data
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
@@ -97,15 +97,15 @@ Public Class AvtKontTests
                   End Sub)
     End Sub
 
-    ''' <summary>Posts unit 66's document Tip/Broj by a-azurdok with Konfig daliavtkont D (and the Konfig field Pole set to Divizii where given); returns the screen's message.</summary>
-    Private Function Knizi(ByVal Tip As String, ByVal Broj As String, Optional ByVal Divizii As String = "", Optional ByVal Pole As String = "divizspec") As String
+    ''' <summary>Posts unit 66's (or OrgEd's) document Tip/Broj by a-azurdok with Konfig daliavtkont D (and the Konfig field Pole set to Divizii where given); returns the screen's message.</summary>
+    Private Function Knizi(ByVal Tip As String, ByVal Broj As String, Optional ByVal Divizii As String = "", Optional ByVal Pole As String = "divizspec", Optional ByVal OrgEd As String = "66") As String
         Dim Rezultat As String = ""
         AvtKontiranje("D")
         If Divizii <> "" Then AvtKontiranje(Divizii, Pole)
         Try
             VoProgram(Sub(g)
                           Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
-                          Vnesi(e, "txtOrgEd", "66") : Vnesi(e, "txtSifDok", Tip) : Vnesi(e, "txtBrDokOd", Broj)
+                          Vnesi(e, "txtOrgEd", OrgEd) : Vnesi(e, "txtSifDok", Tip) : Vnesi(e, "txtBrDokOd", Broj)
                           Datum(e, "txtDatOd", New Date(2024, 1, 1))
                           Kopce(e, "cmdObrabotka")
                           Rezultat = Tekst(e, "TekstPoraki").Trim()
@@ -117,10 +117,10 @@ Public Class AvtKontTests
         Return Rezultat
     End Function
 
-    ''' <summary>The journal entries of unit 66's document Tip/Broj as account:debit/credit, in their order.</summary>
-    Private Shared Function Stavki(ByVal Tip As Integer, ByVal Broj As Integer) As String
+    ''' <summary>The journal entries of unit 66's (or OrgEd's) document Tip/Broj as account:debit/credit, in their order.</summary>
+    Private Shared Function Stavki(ByVal Tip As Integer, ByVal Broj As Integer, Optional ByVal OrgEd As Integer = 66) As String
         Return Convert.ToString(Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || v.Dolzi || '/' || v.Pobaruva AS r FROM AvtVrski v JOIN GStav g ON g.GStID = v.GStID " &
-                                         "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = " & Tip & " AND Broj_dok = " & Broj & ") ORDER BY v.RbrNalog)"))
+                                         "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = " & OrgEd & " AND Sifra_dok = " & Tip & " AND Broj_dok = " & Broj & ") ORDER BY v.RbrNalog)"))
     End Function
 
     <Fact>
@@ -226,4 +226,23 @@ Public Class AvtKontTests
         Assert.Equal("66770:0/200:661 66770:0/100:662", Delovi)
     End Sub
 
+    <Fact>
+    Public Sub PraviloSePrikazuvaSoKodotIPakKnizi()
+        ' a-avtkont: unit 92's rules of the service invoices (KNIZ92, USLUGA66) show each amount as
+        ' the code typed in the grid; saved again from the screen (Potvrdi), they still post invoice
+        ' 92/660/1: the client's total, the services without tax and the VAT.
+        Dim Pravila As String = "", Zapisi As String = ""
+        VoProgram(Sub(g)
+                      Dim m As WTrgP.MaskAvtKont = Otvori(Of WTrgP.MaskAvtKont)(g, "a-avtkont")
+                      Vnesi(m, "txtSifGrOrg", "KNIZ92") : Vnesi(m, "txtSifGrDok", "USLUGA66")
+                      Dim Lista = CType(SqlStandIn.Kontrola(m, "lstAvtKont"), WTrgP.NasLstEd)
+                      Pravila = String.Join(" ", Enumerable.Range(1, 3).Select(Function(r) Lista.Pole("kto", r).Trim() & "|" & Lista.Pole("koji", r).Trim()))
+                      Kopce(m, "cmdPotv")
+                  End Sub)
+        Dim Rezultat As String = Knizi("660", "1", OrgEd:="92")
+        VoProgram(Sub(g) Zapisi = Stavki(660, 1, 92) & " " & Convert.ToString(Procitaj("SELECT GROUP_CONCAT(KojIznos, ',') FROM AvtKont WHERE Sif_GrOrg = 'KNIZ92'")))
+        Assert.Equal("66120|9 66760|0 66230|2", Pravila)
+        Assert.StartsWith("A`urirano za dokument 92/660 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Equal("66120:236/0 66760:0/200 66230:0/36 9 fin-iznos,0 dok-netobezddv,2 dok-ddv", Zapisi)
+    End Sub
 End Class

@@ -279,7 +279,9 @@ VALUES (2, 20, 2, 'V', '2', '000002', '2025-12-20', 'Priem od dobavuvac', 'N', 1
 
 -- Automatic accounting (Konfig daliavtkont D, a-azurdok): the rules of a document group (TipDok
 -- Sif_GrDok) for a group of units (GrOrg/SGrOrg), optionally by receiving group: each rule posts
--- one amount of the document (KojIznos) on an account, debit (DP D) or credit (P), into journal
+-- one amount of the document (KojIznos, as a-avtkont stores it: the code typed in its grid and the
+-- amount's text, '0 dok-netobezddv', '2 dok-ddv', '9 fin-iznos'; booking matches the text's end) on
+-- an account, debit (DP D) or credit (P), into journal
 -- type Sifra_Nal; whether the account is a client's (DaliKupuv), per unit (DaliOrg) or by division
 -- is the account's own (Anal). The receipts (20) of group KNIZ (unit 2): goods 6600 and input VAT
 -- 1300 owed, the supplier's account of the document (Kto_OdDok D) credited with its total.
@@ -296,9 +298,9 @@ INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('KNIZ', 2);
 UPDATE TipDok SET Sif_GrDok = 'PRIEM' WHERE Sifra_dok = 20;
 INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('1300', 'DDV vo vleznite fakturi', '130'), ('6600', 'Stoki vo magacin', '660');
 INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok) VALUES
-    ('KNIZ', 'PRIEM', 1, 10, '6600', 'D', 'dok-netobezddv', 'N'),
-    ('KNIZ', 'PRIEM', 2, 10, '1300', 'D', 'dok-ddv', 'N'),
-    ('KNIZ', 'PRIEM', 3, 10, '2200', 'P', 'fin-iznos', 'D');
+    ('KNIZ', 'PRIEM', 1, 10, '6600', 'D', '0 dok-netobezddv', 'N'),
+    ('KNIZ', 'PRIEM', 2, 10, '1300', 'D', '2 dok-ddv', 'N'),
+    ('KNIZ', 'PRIEM', 3, 10, '2200', 'P', '9 fin-iznos', 'D');
 -- Receipt 20/3 of unit 2: 10 pieces at 100 without VAT, 18% (1000 + 180).
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
 VALUES (2, 20, 3, 'V', '2', '000002', '2200', '2025-12-21', 'Priem so avt. kontiranje', 'N', 1180, 180, 15);

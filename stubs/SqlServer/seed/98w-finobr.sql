@@ -39,9 +39,9 @@ INSERT INTO AvtKontArtMap (Kto_Anal_OdAvtKont, Kto_Anal_Art, Kto_Anal_Kniz) VALU
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('KNIZ61', 'Knizenje 61', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('KNIZ61', 61);
 INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
-    ('KNIZ61', 'PRIEM', 1, 10, '61600', 'D', 'dok-netobezddv', 'N', 'D'),
-    ('KNIZ61', 'PRIEM', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
-    ('KNIZ61', 'PRIEM', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N');
+    ('KNIZ61', 'PRIEM', 1, 10, '61600', 'D', '0 dok-netobezddv', 'N', 'D'),
+    ('KNIZ61', 'PRIEM', 2, 10, '1300', 'D', '2 dok-ddv', 'N', 'N'),
+    ('KNIZ61', 'PRIEM', 3, 10, '2200', 'P', '9 fin-iznos', 'D', 'N');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
 VALUES (61, 20, 3, 'V', '2', '000002', '2200', '2024-06-10', 'Priem po artikli 61', 'N', 826, 126, 15);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)

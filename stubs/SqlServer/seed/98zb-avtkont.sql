@@ -21,12 +21,12 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, A
     ('66002', 'Prevoz 66', 'h', '001', '000001', 'U', 'D', 'N', 1, 0, 100, 100, 100, 100, 100, '66761'),
     ('66003', 'Servis 66', 'h', '001', '000001', 'U', 'D', 'N', 1, 0, 50, 50, 50, 50, 50, NULL);
 INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
-    ('KNIZ66', 'USLUGA66', 1, 10, '66120', 'D', 'fin-iznos', 'D', 'N'),
-    ('KNIZ66', 'USLUGA66', 2, 10, '66760', 'P', 'dok-netobezddv', 'N', 'N'),
-    ('KNIZ66', 'USLUGA66', 3, 10, '66230', 'P', 'dok-ddv', 'N', 'N'),
-    ('KNIZ66', 'USLART66', 1, 10, '66120', 'D', 'fin-iznos', 'D', 'N'),
-    ('KNIZ66', 'USLART66', 2, 10, '66760', 'P', 'dok-netobezddv', 'N', 'D'),
-    ('KNIZ66', 'USLART66', 3, 10, '66230', 'P', 'dok-ddv', 'N', 'N');
+    ('KNIZ66', 'USLUGA66', 1, 10, '66120', 'D', '9 fin-iznos', 'D', 'N'),
+    ('KNIZ66', 'USLUGA66', 2, 10, '66760', 'P', '0 dok-netobezddv', 'N', 'N'),
+    ('KNIZ66', 'USLUGA66', 3, 10, '66230', 'P', '2 dok-ddv', 'N', 'N'),
+    ('KNIZ66', 'USLART66', 1, 10, '66120', 'D', '9 fin-iznos', 'D', 'N'),
+    ('KNIZ66', 'USLART66', 2, 10, '66760', 'P', '0 dok-netobezddv', 'N', 'D'),
+    ('KNIZ66', 'USLART66', 3, 10, '66230', 'P', '2 dok-ddv', 'N', 'N');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
     (66, 660, 1, 'I', '1', '000001', '66120', '2024-05-10', 'Uslugi 66', 'N', 472, 72, 15),
     (66, 661, 1, 'I', '1', '000001', '66120', '2024-05-12', 'Servis 66', 'N', 59, 9, 15);
@@ -46,9 +46,9 @@ SELECT DokrID, 66, '661', 1, 1, '2024-05-12', '66003', 'I', 1, 50, 50, 0, 0, 18,
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Sif_GrDok, KoeKto, Dali_Accru) VALUES
     (665, 'Zbirna usluzna faktura 66', 10, 'ZBIRNA FAKTURA ZA USLUGI', 'N', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 'ZBIR66', '66120', 'D');
 INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto, POsn) VALUES
-    ('KNIZ66', 'ZBIR66', 1, 10, '66120', 'D', 'fin-iznos', 'D', 'N', 15),
-    ('KNIZ66', 'ZBIR66', 2, 10, '66230', 'P', 'dok-ddv', 'N', 'N', 15),
-    ('KNIZ66', 'ZBIR66', 3, 10, '66760', 'P', 'dok-netobezddv', 'N', 'N', 18);
+    ('KNIZ66', 'ZBIR66', 1, 10, '66120', 'D', '9 fin-iznos', 'D', 'N', 15),
+    ('KNIZ66', 'ZBIR66', 2, 10, '66230', 'P', '2 dok-ddv', 'N', 'N', 15),
+    ('KNIZ66', 'ZBIR66', 3, 10, '66760', 'P', '0 dok-netobezddv', 'N', 'N', 18);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
     (66, 665, 6, 'I', '1', '000001', '2024-06-03', 'Ispratnica 66/6', 'N', 177, 27, 15),
     (66, 665, 7, 'I', '1', '000001', '2024-06-04', 'Ispratnica 66/7', 'N', 354, 54, 15);
@@ -72,9 +72,9 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, A
     ('66012', 'Stoka 66 B', 'kom', '001', '000001', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, 662),
     ('66013', 'Stoka 66 V', 'kom', '001', '000001', 'M', 'D', 'D', 1, 100, 100, 100, 100, 100, 100, NULL);
 INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
-    ('KNIZ66', 'PRIEM', 1, 10, '66600', 'D', 'dok-netobezddv', 'N', 'N'),
-    ('KNIZ66', 'PRIEM', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
-    ('KNIZ66', 'PRIEM', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N');
+    ('KNIZ66', 'PRIEM', 1, 10, '66600', 'D', '0 dok-netobezddv', 'N', 'N'),
+    ('KNIZ66', 'PRIEM', 2, 10, '1300', 'D', '2 dok-ddv', 'N', 'N'),
+    ('KNIZ66', 'PRIEM', 3, 10, '2200', 'P', '9 fin-iznos', 'D', 'N');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
     (66, 20, 1, 'V', '2', '000002', '2200', '2024-07-10', 'Priem po divizii 66', 'N', 354, 54, 15),
     (66, 20, 2, 'V', '2', '000002', '2200', '2024-07-11', 'Priem bez divizija 66', 'N', 236, 36, 15);
@@ -102,12 +102,12 @@ INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plu
     (662, 'Trosocna faktura 66', 10, 'TROSOCNA FAKTURA', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 'TROS66', '2200'),
     (663, 'Faktura po grupi 66', 10, 'FAKTURA PO GRUPI', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 'GRP66', '2200');
 INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
-    ('KNIZ66', 'TROS66', 1, 10, '66700', 'D', 'dok-netobezddv', 'N', 'D'),
-    ('KNIZ66', 'TROS66', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
-    ('KNIZ66', 'TROS66', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N'),
-    ('KNIZ66', 'GRP66', 1, 10, '66700', 'D', 'dok-netobezddv', 'N', 'D'),
-    ('KNIZ66', 'GRP66', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
-    ('KNIZ66', 'GRP66', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N');
+    ('KNIZ66', 'TROS66', 1, 10, '66700', 'D', '0 dok-netobezddv', 'N', 'D'),
+    ('KNIZ66', 'TROS66', 2, 10, '1300', 'D', '2 dok-ddv', 'N', 'N'),
+    ('KNIZ66', 'TROS66', 3, 10, '2200', 'P', '9 fin-iznos', 'D', 'N'),
+    ('KNIZ66', 'GRP66', 1, 10, '66700', 'D', '0 dok-netobezddv', 'N', 'D'),
+    ('KNIZ66', 'GRP66', 2, 10, '1300', 'D', '2 dok-ddv', 'N', 'N'),
+    ('KNIZ66', 'GRP66', 3, 10, '2200', 'P', '9 fin-iznos', 'D', 'N');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
     (66, 662, 1, 'V', '2', '660001', '2200', '2024-08-10', 'Trosok 66', 'N', 118, 18, 15),
     (66, 663, 1, 'V', '2', '000002', '2200', '2024-08-12', 'Po grupi 66', 'N', 118, 18, 15);
@@ -123,9 +123,9 @@ INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint, DetalDiv) VALUES ('66770', 'Priho
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Sif_GrDok, KoeKto, Dali_Accru) VALUES
     (667, 'Zbirna faktura po divizii 66', 10, 'ZBIRNA FAKTURA', 'D', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 'ZBDIV66', '66120', 'D');
 INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto, POsn) VALUES
-    ('KNIZ66', 'ZBDIV66', 1, 10, '66120', 'D', 'fin-iznos', 'D', 'N', 15),
-    ('KNIZ66', 'ZBDIV66', 2, 10, '66230', 'P', 'dok-ddv', 'N', 'N', 15),
-    ('KNIZ66', 'ZBDIV66', 3, 10, '66770', 'P', 'dok-netobezddv', 'N', 'N', 18);
+    ('KNIZ66', 'ZBDIV66', 1, 10, '66120', 'D', '9 fin-iznos', 'D', 'N', 15),
+    ('KNIZ66', 'ZBDIV66', 2, 10, '66230', 'P', '2 dok-ddv', 'N', 'N', 15),
+    ('KNIZ66', 'ZBDIV66', 3, 10, '66770', 'P', '0 dok-netobezddv', 'N', 'N', 18);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok) VALUES
     (66, 667, 6, 'I', '1', '000001', '2024-09-03', 'Ispratnica 66/6', 'N', 236, 36, 15),
     (66, 667, 7, 'I', '1', '000001', '2024-09-04', 'Ispratnica 66/7', 'N', 118, 18, 15);

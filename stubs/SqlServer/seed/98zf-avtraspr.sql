@@ -19,6 +19,6 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, A
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Sif_GrDok, KoeKto, Zaokr_Suma_Dok) VALUES
     (700, 'Priemnica po nasadi 70', 10, 'PRIEMNICA', 'D', 'N', '+', 'V', '1', '2', 'D', 'N', 'N', 'D', 'RASPR70', '2200', 12);
 INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
-    ('KNIZ70', 'RASPR70', 1, 10, '70600', 'D', 'dok-netobezddv', 'N', 'N'),
-    ('KNIZ70', 'RASPR70', 2, 10, '1300', 'D', 'dok-ddv', 'N', 'N'),
-    ('KNIZ70', 'RASPR70', 3, 10, '2200', 'P', 'fin-iznos', 'D', 'N');
+    ('KNIZ70', 'RASPR70', 1, 10, '70600', 'D', '0 dok-netobezddv', 'N', 'N'),
+    ('KNIZ70', 'RASPR70', 2, 10, '1300', 'D', '2 dok-ddv', 'N', 'N'),
+    ('KNIZ70', 'RASPR70', 3, 10, '2200', 'P', '9 fin-iznos', 'D', 'N');

@@ -1,0 +1,15 @@
+-- Stand-in seed of issue 42's first half (record screens Baza*/Mask* A..K), unit 92 and its codes.
+
+-- a-avtkont shows a rule's amount as the code typed in its grid ('9 fin-iznos' shows 9): unit 92's
+-- group KNIZ92 posts the service invoices (type 660, document group USLUGA66) as unit 66's group
+-- does; invoice 92/660/1 of 2 hours of 66001 at 100, 18% VAT (AvtKontTests).
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('KNIZ92', 'Knizenje 92', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('KNIZ92', 92);
+INSERT INTO AvtKont (Sif_GrOrg, Sif_GrDok, Rbr, Sifra_Nal, Kto_Anal, DP, KojIznos, Kto_OdDok, Po_Art_Kto) VALUES
+    ('KNIZ92', 'USLUGA66', 1, 10, '66120', 'D', '9 fin-iznos', 'D', 'N'),
+    ('KNIZ92', 'USLUGA66', 2, 10, '66760', 'P', '0 dok-netobezddv', 'N', 'N'),
+    ('KNIZ92', 'USLUGA66', 3, 10, '66230', 'P', '2 dok-ddv', 'N', 'N');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (92, 660, 1, 'I', '1', '000001', '66120', '2024-05-10', 'Uslugi 92', 'N', 236, 36, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 92, '660', 1, 1, '2024-05-10', '66001', 'I', 2, 100, 100, 0, 0, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 92 AND Sifra_dok = 660 AND Broj_dok = 1;
