@@ -953,3 +953,13 @@ CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DE
 -- SELECT of the list's columns (sOpen; for KATART the list's TOP 1000 form), the code and name
 -- columns a typed filter and the order use (KIIME up to its comma, CIIME), a column prefix.
 CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen, prefix, CIIME, KIIME, KOD);
+
+-- bazaak: serial numbers of the articles kept by serial number (KatArt RokKontrDali 'S'; Konfig
+-- matdoksoserbr D, a-matdok: SrvKatSerKlas, BazaKatSerKlas): one row per article and control
+-- serial number (KontrSer, "CD-<article>-00001"), with the chassis number (KontrSerExt), another
+-- number, a description, the year made, the colour (a Drugo3 code, Sifra_3), mass and power.
+-- The document's warehouse items (MagStavr, SpecOzn) say where each one is.
+CREATE TABLE KatSerKlas (Sifra_Art NVARCHAR(20) COLLATE NOCASE, KontrSer NVARCHAR(30) COLLATE NOCASE,
+    KontrSerExt NVARCHAR(30) COLLATE NOCASE, AltKontrSer NVARCHAR(30), Opis NVARCHAR(100), GodProiz INT,
+    Sifra_3 INT, Masa_Kgr DECIMAL(18,3) DEFAULT 0, Sila_KW DECIMAL(18,3) DEFAULT 0,
+    PRIMARY KEY (Sifra_Art, KontrSer));

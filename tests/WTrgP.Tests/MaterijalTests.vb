@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -22,7 +22,8 @@ Public Class MaterijalTests
     ' Logs in, opens the menu code and hands its screen of type T to Akcija. The program's own
     ' dialogs (MsgKraj, Izbor) are answered "Vo red"; every window that comes up is written down in
     ' Poraki, and message boxes are closed.
-    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+    ' Dijalog, when given, answers the program's own dialogs that have no KopceDA instead.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T), Optional ByVal Dijalog As Action(Of Form) = Nothing)
         Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Using Odgovor As New Timer With {.Interval = 100}
@@ -30,7 +31,13 @@ Public Class MaterijalTests
                         Sub(f)
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
                             Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f))))
-                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                            If Da IsNot Nothing Then
+                                Da.PerformClick()
+                            ElseIf Dijalog IsNot Nothing AndAlso f.GetType().Assembly Is GetType(WTrgP.MaskDokr).Assembly Then
+                                Dijalog(f)
+                            Else
+                                f.Close()
+                            End If
                         End Sub)
                     Odgovor.Start()
                     SqlStandIn.Meni(Kod)()
@@ -510,5 +517,51 @@ Public Class MaterijalTests
         Assert.Equal("Nepostoi", Nepoznat)
         Assert.Contains("20/" & Priemnica & " 20 0", Redovi)
         Assert.Contains("10/" & Faktura & " 0 5", Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub SeriskiteBroeviSeDavaatPriPriemISePredlagaatPriIzdavanje()
+        ' With Konfig matdoksoserbr D (a-konfigizm), a-matdok in unit 92: a receipt (type 20) of 2
+        ' fridges 920001, kept by serial number, brings the serial numbers' dialog on saving with two
+        ' new numbers, confirmed; an invoice (type 10) of 1 proposes the first of them from the
+        ' unit's stock, confirmed.
+        Dim Seriski As New List(Of String)
+        Dim Konfig = Sub(Vrednost As String)
+                         VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+                             Sub(k)
+                                 For Each p As String() In {({"txtPole", "matdoksoserbr"}), ({"txtGolemina", "1"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                                     SqlStandIn.Kontrola(k, p(0)).Focus()
+                                     Vnesi(k, Keys.Tab, p(1))
+                                 Next
+                                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+                             End Sub)
+                     End Sub
+        Dim Dokument = Sub(Tip As String, Komint As String, Kolic As String, Cena As String)
+                           VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                               Sub(e)
+                                   OtvoriDokument(e, "92", Tip, Nothing)
+                                   Vnesi(e, Keys.Tab, Komint)
+                                   VnesiStavki(e, "920001", Kolic, Cena)
+                                   CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                               End Sub,
+                               Sub(d)
+                                   Dim Lista = CType(Objekt(d, "lstStavki"), WTrgP.NasLstEd)
+                                   Seriski.Add(String.Join(" ", Enumerable.Range(1, Lista.BrojNaRedici).Where(Function(r) Lista.Pole("kontrser", r).Trim() <> "").
+                                                           Select(Function(r) Lista.Pole("sifra_art", r).Trim() & ":" & Lista.Pole("kontrser", r).Trim())))
+                                   CType(Objekt(d, "btnPotvrdi"), Button).PerformClick()
+                               End Sub)
+                       End Sub
+        Konfig("D")
+        Try
+            Dokument("20", "000002", "2", "100")
+            Dokument("10", "000001", "1", "150")
+        Finally
+            Konfig("N")
+        End Try
+        Dim Log As String = Sql.Log()
+        Assert.Equal({"920001:CD-920001-00001 920001:CD-920001-00002", "920001:CD-920001-00001"}, Seriski.ToArray())
+        Assert.Contains("EXEC SP_ZacuvajKatSerKlas @Sifra_Art='920001', @KontrSer='CD-920001-00002'", Log)
+        Assert.Contains("EXEC SP_ZacuvajIzmeni_KatSerKlas @Sifra_Art='920001', @KontrSer='CD-920001-00001'", Log)
+        Assert.Contains("EXEC SP_Daj_KatSerKlas_Od_SoMag @Sifra_Oe='92', @Sifra_Art='920001', @Kolku=1", Log)
     End Sub
 End Class

@@ -13,3 +13,8 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto
 VALUES (92, 660, 1, 'I', '1', '000001', '66120', '2024-05-10', 'Uslugi 92', 'N', 236, 36, 15);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
 SELECT DokrID, 92, '660', 1, 1, '2024-05-10', '66001', 'I', 2, 100, 100, 0, 0, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 92 AND Sifra_dok = 660 AND Broj_dok = 1;
+
+-- Serial numbers on material documents (Konfig matdoksoserbr D, MaterijalTests): fridge 920001 is
+-- kept by serial number (RokKontrDali S); unit 92 receives and issues it in a-matdok.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, RokKontrDali)
+VALUES ('920001', 'Frizider 92', 'kom', '001', '000001', 'M', 'D', 'D', 1, 100, 150, 150, 150, 150, 150, 'S');
