@@ -963,3 +963,10 @@ CREATE TABLE KatSerKlas (Sifra_Art NVARCHAR(20) COLLATE NOCASE, KontrSer NVARCHA
     KontrSerExt NVARCHAR(30) COLLATE NOCASE, AltKontrSer NVARCHAR(30), Opis NVARCHAR(100), GodProiz INT,
     Sifra_3 INT, Masa_Kgr DECIMAL(18,3) DEFAULT 0, Sila_KW DECIMAL(18,3) DEFAULT 0,
     PRIMARY KEY (Sifra_Art, KontrSer));
+-- bazaak: the articles' declarations (Konfig dalideklart D: a-devnar checks the declaration mark
+-- typed on an item, BazaDeklArt): per article and mark (Ozn) the declaration's text, package,
+-- name, instructions and picture; its marking elements (Oznaka) and the buyers it is for (DeklArtKup).
+CREATE TABLE DeklArt (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, DeklTekst NVARCHAR(2000),
+    Sifra_KatPak NVARCHAR(10), ImeArt NVARCHAR(100), Upatstvo NVARCHAR(2000), FileTmp BLOB, PRIMARY KEY (Sifra_Art, Ozn));
+CREATE TABLE Oznaka (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, Ozn_Elem NVARCHAR(100));
+CREATE TABLE DeklArtKup (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, Sifra_Kup NVARCHAR(10) COLLATE NOCASE);

@@ -418,4 +418,54 @@ Public Class MenadzmentTests
         Assert.Equal({"1 Domasno"}, Oznaki)
         Assert.Contains("EXEC sp_Matic_Pregled @Tabela='Drugo2", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub OznakataNaDeklaracijataSeProveruvaVoDeviznaNaracka()
+        Dim Oznaki As New List(Of String), Deklaracija As String = ""
+        ' With Konfig dalideklart D (a-konfigizm), a-devnar's items take the article's declaration
+        ' mark: a new currency order of unit 2, type 60, buyer 000001 in EUR, 5 kg of cheese 920002
+        ' at 2.00 EUR; the mark X92 is not one of its declarations (the program's message), A92 is.
+        Dim Konfig = Sub(Vrednost As String)
+                         VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+                             Sub(k)
+                                 For Each p As String() In {({"txtPole", "dalideklart"}), ({"txtGolemina", "1"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                                     SqlStandIn.Kontrola(k, p(0)).Focus()
+                                     Vnesi(k, Keys.Tab, p(1))
+                                 Next
+                                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+                             End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            VoMaska(Of WTrgP.MaskDevNar)("a-devnar",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifOE").Focus()
+                    Vnesi(e, Keys.Tab, "2", "60", Nothing, Nothing, "000001", Nothing, "EUR", Nothing, Nothing)
+                    Dim Ozn As Control = CType(Objekt(e, "txtOzn"), Control)
+                    SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+                    Vnesi(e, Keys.Enter, "920002", "5", "2")
+                    For Each Oznaka As String In {"X92", "A92"}
+                        For k As Integer = 1 To 10
+                            If Aktivna(e) Is Ozn Then Exit For
+                            Pritisni(e, Keys.Enter)
+                        Next
+                        Vnesi(e, Keys.Enter, Oznaka)
+                        Oznaki.Add(Oznaka & ":" & Poraki.Count)
+                    Next
+                    Dim d As WTrgP.BazaDeklArt = e.MojaBazaDeklArt
+                    Deklaracija = d.DeklTekst & "|" & String.Join(",", d.Ozn_Elem) & "|" & String.Join(",", d.StavkiKup.Select(Function(k) k.Sifra_Kup))
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Equal({"X92:1", "A92:1"}, Oznaki.ToArray())
+        Assert.Equal("Sirenje od kravjo mleko, 45% maslenost|MK-92,EU-92|000001", Deklaracija)
+        Assert.Contains("EXEC sp_PodigniDeklArt @Sifra_Art='920002', @Ozn='X92'", Sql.Log())
+        Assert.Contains("EXEC sp_PodigniKupZaDeklArt @Sifra_Art='920002', @Ozn='A92'", Sql.Log())
+        Assert.Contains("@Sifra_Art='920002', @Kolic=5, @DevCena=2,", Sql.Log())
+        Assert.Contains("@Ozn_Dekl='A92'", Sql.Log())
+        ' The program's message on X92, then its question on saving (answered yes).
+        Assert.Equal({"Gresna dev ozn", "Presm kol tez"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+    End Sub
 End Class

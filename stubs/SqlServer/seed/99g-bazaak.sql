@@ -18,3 +18,11 @@ SELECT DokrID, 92, '660', 1, 1, '2024-05-10', '66001', 'I', 2, 100, 100, 0, 0, 1
 -- kept by serial number (RokKontrDali S); unit 92 receives and issues it in a-matdok.
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, RokKontrDali)
 VALUES ('920001', 'Frizider 92', 'kom', '001', '000001', 'M', 'D', 'D', 1, 100, 150, 150, 150, 150, 150, 'S');
+
+-- The articles' declarations (Konfig dalideklart D, MenadzmentTests): cheese 920002 has its
+-- declaration A92 (two marking elements, for buyer 000001); a-devnar checks the mark typed on an item.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('920002', 'Sirenje 92', 'kg', '001', '000001', 'M', 'D', 'D', 1, 100, 120, 120, 120, 120, 120);
+INSERT INTO DeklArt (Sifra_Art, Ozn, DeklTekst, ImeArt, Upatstvo) VALUES ('920002', 'A92', 'Sirenje od kravjo mleko, 45% maslenost', 'Sirenje 92', 'Da se cuva na 4 C');
+INSERT INTO Oznaka (Sifra_Art, Ozn, Ozn_Elem) VALUES ('920002', 'A92', 'MK-92'), ('920002', 'A92', 'EU-92');
+INSERT INTO DeklArtKup (Sifra_Art, Ozn, Sifra_Kup) VALUES ('920002', 'A92', '000001');
