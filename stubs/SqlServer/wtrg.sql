@@ -970,3 +970,6 @@ CREATE TABLE DeklArt (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) CO
     Sifra_KatPak NVARCHAR(10), ImeArt NVARCHAR(100), Upatstvo NVARCHAR(2000), FileTmp BLOB, PRIMARY KEY (Sifra_Art, Ozn));
 CREATE TABLE Oznaka (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, Ozn_Elem NVARCHAR(100));
 CREATE TABLE DeklArtKup (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, Sifra_Kup NVARCHAR(10) COLLATE NOCASE);
+-- bazaak: the kinds of points of sale an article has priority for (Konfig katprior_vidobj D,
+-- a-katart's check list of VidProdObj: BazaArtikl).
+CREATE TABLE KatPrior_VidObj (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_VPJ NVARCHAR(10) COLLATE NOCASE);

@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -269,4 +269,40 @@ Public Class SifrarniciTests
         Assert.Equal({"901 Partner GmbH 1250"}, Redici)
     End Sub
 
+    <Fact>
+    Public Sub PrioritetotPoVidNaObjektSeZacuvuvaSoArtiklot()
+        Dim Cekirani As New List(Of String)
+        ' With Konfig katprior_vidobj D (a-konfigizm), a-katart lists the kinds of points of sale:
+        ' cheese 920002 gets kind 921 checked and is saved; opened again, 921 is checked.
+        Dim Konfig = Sub(Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", "katprior_vidobj") : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            VoMaska("a-katart", Sub(m)
+                                    Vnesi(m, "txtSifra", "920002")
+                                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstKatPriorVidObj"), WTrgP.OpstChkListBox)
+                                    ' The list is on the screen's other tab: that tab is chosen first.
+                                    CType(Lista.Parent.Parent, TabControl).SelectedTab = CType(Lista.Parent, TabPage)
+                                    Application.DoEvents()
+                                    Lista.Focus()
+                                    For i As Integer = 0 To Lista.Items.Count - 1
+                                        If Convert.ToString(CallByName(Lista.Items(i), "getKod", CallType.Get)).Trim() = "921" Then Lista.SetItemChecked(i, True)
+                                    Next
+                                    m.SelectNextControl(Lista, True, True, True, True)
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifra", "920002")
+                                    Cekirani.Add(String.Join(",", Lista.DajListaCekirani().Where(Function(c) c IsNot Nothing)))
+                                End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"921"}, Cekirani.ToArray())
+        Assert.Contains("EXEC sp_ZacuvajKatPrior_VidObj @Sifra_Art='920002', @Sifra_VPJ='921'", Sql.Log())
+    End Sub
 End Class

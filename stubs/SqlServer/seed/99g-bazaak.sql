@@ -26,3 +26,7 @@ VALUES ('920002', 'Sirenje 92', 'kg', '001', '000001', 'M', 'D', 'D', 1, 100, 12
 INSERT INTO DeklArt (Sifra_Art, Ozn, DeklTekst, ImeArt, Upatstvo) VALUES ('920002', 'A92', 'Sirenje od kravjo mleko, 45% maslenost', 'Sirenje 92', 'Da se cuva na 4 C');
 INSERT INTO Oznaka (Sifra_Art, Ozn, Ozn_Elem) VALUES ('920002', 'A92', 'MK-92'), ('920002', 'A92', 'EU-92');
 INSERT INTO DeklArtKup (Sifra_Art, Ozn, Sifra_Kup) VALUES ('920002', 'A92', '000001');
+
+-- Kinds of points of sale an article has priority for (Konfig katprior_vidobj D, SifrarniciTests):
+-- a-katart's check list shows 921 and 922.
+INSERT INTO VidProdObj (Sifra_VPJ, Ime_VPJ) VALUES ('921', 'Kanal 92 Market'), ('922', 'Kanal 92 Kiosk');
