@@ -973,3 +973,5 @@ CREATE TABLE DeklArtKup (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20)
 -- bazaak: the kinds of points of sale an article has priority for (Konfig katprior_vidobj D,
 -- a-katart's check list of VidProdObj: BazaArtikl).
 CREATE TABLE KatPrior_VidObj (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_VPJ NVARCHAR(10) COLLATE NOCASE);
+-- bazaak: the makers' (OEM) numbers of an article (Konfig oemdali D, a-katart's OEM grid: BazaArtikl).
+CREATE TABLE KatartOEM (Sifra_Art NVARCHAR(20) COLLATE NOCASE, OEMBroj NVARCHAR(40) COLLATE NOCASE, OpisOEM NVARCHAR(100), RbrOEM INT);

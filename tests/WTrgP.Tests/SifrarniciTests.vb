@@ -270,21 +270,28 @@ Public Class SifrarniciTests
     End Sub
 
     <Fact>
-    Public Sub PrioritetotPoVidNaObjektSeZacuvuvaSoArtiklot()
-        Dim Cekirani As New List(Of String)
-        ' With Konfig katprior_vidobj D (a-konfigizm), a-katart lists the kinds of points of sale:
-        ' cheese 920002 gets kind 921 checked and is saved; opened again, 921 is checked.
-        Dim Konfig = Sub(Vrednost As String)
+    Public Sub DodatniteListiNaArtiklotSeZacuvuvaatSoNego()
+        Dim Procitano As New List(Of String)
+        ' With Konfig katprior_vidobj D and oemdali D (a-konfigizm), a-katart shows the kinds of
+        ' points of sale (on its other tab) and the makers' numbers: cheese 920002 gets kind 921
+        ' checked and the numbers OEM-92-A and OEM-92-B and is saved; opened again, it shows them.
+        Dim Konfig = Sub(Pole As String, Vrednost As String)
                          Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
                              Sub(k)
-                                 Vnesi(k, "txtPole", "katprior_vidobj") : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Vnesi(k, "txtPole", Pole) : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
                                  Pritisni(k, "cmdObrabotka")
                              End Sub)
                      End Sub
-        Konfig("D")
+        Konfig("katprior_vidobj", "D") : Konfig("oemdali", "D")
         Try
             VoMaska("a-katart", Sub(m)
                                     Vnesi(m, "txtSifra", "920002")
+                                    Dim Oem = CType(SqlStandIn.Kontrola(m, "lstOEM"), WTrgP.NasLstEd)
+                                    For Each r As Integer In {1, 2}
+                                        Oem.OdiNaRedicaKolona(r, "oem")
+                                        SqlStandIn.Kontrola(m, "txtOEM").Text = "OEM-92-" & Chr(64 + r)
+                                    Next
+                                    Oem.OdiNaRedicaKolona(1, "oem")
                                     Dim Lista = CType(SqlStandIn.Kontrola(m, "lstKatPriorVidObj"), WTrgP.OpstChkListBox)
                                     ' The list is on the screen's other tab: that tab is chosen first.
                                     CType(Lista.Parent.Parent, TabControl).SelectedTab = CType(Lista.Parent, TabPage)
@@ -296,13 +303,15 @@ Public Class SifrarniciTests
                                     m.SelectNextControl(Lista, True, True, True, True)
                                     Pritisni(m, "cmdPotv")
                                     Vnesi(m, "txtSifra", "920002")
-                                    Cekirani.Add(String.Join(",", Lista.DajListaCekirani().Where(Function(c) c IsNot Nothing)))
+                                    Procitano.Add(String.Join(",", Lista.DajListaCekirani().Where(Function(c) c IsNot Nothing)))
+                                    Procitano.Add(String.Join(",", Enumerable.Range(1, Oem.BrojNaRedici).Select(Function(r) Oem.Pole("oem", r).Trim()).Where(Function(t) t <> "")))
                                 End Sub)
         Finally
-            Konfig("N")
+            Konfig("katprior_vidobj", "N") : Konfig("oemdali", "N")
         End Try
         Assert.Empty(Poraki)
-        Assert.Equal({"921"}, Cekirani.ToArray())
+        Assert.Equal({"921", "OEM-92-A,OEM-92-B"}, Procitano.ToArray())
         Assert.Contains("EXEC sp_ZacuvajKatPrior_VidObj @Sifra_Art='920002', @Sifra_VPJ='921'", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajKatartOEM @Sifra_Art='920002', @OEMBroj='OEM-92-B'", Sql.Log())
     End Sub
 End Class
