@@ -975,3 +975,5 @@ CREATE TABLE DeklArtKup (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20)
 CREATE TABLE KatPrior_VidObj (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_VPJ NVARCHAR(10) COLLATE NOCASE);
 -- bazaak: the makers' (OEM) numbers of an article (Konfig oemdali D, a-katart's OEM grid: BazaArtikl).
 CREATE TABLE KatartOEM (Sifra_Art NVARCHAR(20) COLLATE NOCASE, OEMBroj NVARCHAR(40) COLLATE NOCASE, OpisOEM NVARCHAR(100), RbrOEM INT);
+-- bazaak: a client's picture (Konfig slikakompodigni D, a-komint's picture box: BazaKomint).
+CREATE TABLE KomSliki (Sifra_Kup NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, SlikaKom BLOB, ImeFile NVARCHAR(260));

@@ -314,4 +314,41 @@ Public Class SifrarniciTests
         Assert.Contains("EXEC sp_ZacuvajKatPrior_VidObj @Sifra_Art='920002', @Sifra_VPJ='921'", Sql.Log())
         Assert.Contains("EXEC sp_ZacuvajKatartOEM @Sifra_Art='920002', @OEMBroj='OEM-92-B'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub SlikataNaKomintentotSeCuvaIBrise()
+        Dim Sliki As New List(Of String)
+        ' With Konfig slikakompodigni D (a-konfigizm), a-komint shows client 920001's picture (2 x 1
+        ' pixels); saved, the client keeps it; "Brisi slika" from the picture's menu and saved, it
+        ' has none when opened again.
+        Dim Konfig = Sub(Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", "slikakompodigni") : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            VoMaska("a-komint", Sub(m)
+                                    Dim Slika = CType(SqlStandIn.Kontrola(m, "pboxSlika"), PictureBox)
+                                    Dim Vidi = Sub() Sliki.Add(If(Slika.Image Is Nothing, "-", Slika.Image.Width & "x" & Slika.Image.Height))
+                                    Vnesi(m, "txtSifra", "920001")
+                                    Vidi()
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifra", "920001")
+                                    Vidi()
+                                    Slika.ContextMenu.MenuItems.Cast(Of MenuItem)().Single(Function(i) i.Text = "Brisi slika").PerformClick()
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifra", "920001")
+                                    Vidi()
+                                End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"2x1", "2x1", "-"}, Sliki.ToArray())
+        Assert.Contains("EXEC sp_ZacuvajKomSliki @Sifra_Kup='920001'", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiKomSliki @Sifra_Kup='920001'", Sql.Log())
+    End Sub
 End Class

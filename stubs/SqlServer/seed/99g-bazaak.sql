@@ -30,3 +30,7 @@ INSERT INTO DeklArtKup (Sifra_Art, Ozn, Sifra_Kup) VALUES ('920002', 'A92', '000
 -- Kinds of points of sale an article has priority for (Konfig katprior_vidobj D, SifrarniciTests):
 -- a-katart's check list shows 921 and 922.
 INSERT INTO VidProdObj (Sifra_VPJ, Ime_VPJ) VALUES ('921', 'Kanal 92 Market'), ('922', 'Kanal 92 Kiosk');
+
+-- A client's picture (Konfig slikakompodigni D, SifrarniciTests): client 920001 has a 2 x 1 PNG.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('920001', 'Komintent 92', 'Ulica 92', 'Skopje', '', '', 'D');
+INSERT INTO KomSliki (Sifra_Kup, SlikaKom) VALUES ('920001', X'89504E470D0A1A0A0000000D49484452000000020000000108020000007B40E8DD0000000D49444154789C63F8CF0004FF01070001FFE2239E590000000049454E44AE426082');
