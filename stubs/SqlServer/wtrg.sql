@@ -977,3 +977,9 @@ CREATE TABLE KatPrior_VidObj (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_VPJ N
 CREATE TABLE KatartOEM (Sifra_Art NVARCHAR(20) COLLATE NOCASE, OEMBroj NVARCHAR(40) COLLATE NOCASE, OpisOEM NVARCHAR(100), RbrOEM INT);
 -- bazaak: a client's picture (Konfig slikakompodigni D, a-komint's picture box: BazaKomint).
 CREATE TABLE KomSliki (Sifra_Kup NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, SlikaKom BLOB, ImeFile NVARCHAR(260));
+-- bazaak: groups of packaging (a-gambal, from a-ambal's left menu: BazaGAmbal; KatAmb.Sifra_GAmb
+-- names one), how many packages a group holds.
+CREATE TABLE KatGAmb (Sifra_GAmb NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeGAmb NVARCHAR(50), SodrziAmb DECIMAL(18,4) DEFAULT 0);
+CREATE VIEW Matic_KatGAmb AS SELECT *, Sifra_GAmb AS Kluc FROM KatGAmb;
+CREATE TRIGGER Matic_KatGAmb_Brisi INSTEAD OF DELETE ON Matic_KatGAmb BEGIN DELETE FROM KatGAmb WHERE Sifra_GAmb = OLD.Kluc; END;
+CREATE VIEW lkp_KatGAmb AS SELECT Sifra_GAmb AS Sifra, ImeGAmb AS Ime, '' AS Ime2 FROM KatGAmb;

@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -46,6 +46,7 @@ Public Class RaznoTests
     <InlineData("a-tip_narac", "77", "txtIme=Naracka od kupuvac|txtVlIzl=I")>
     <InlineData("a-mark", "000007", "txtIme=Market Centar|txtImeBaza=wtrg_mc|txtBrVrab=12|txtMKvadr=300")>
     <InlineData("a-ambal", "009002", "txtIme=Paleta|txtSodrziArt=40.0000|txtPovratna=D")>
+    <InlineData("a-gambal", "000092", "txtIme=Gajbi 92|txtSodrziAmb=12.0000")>
     <InlineData("a-divizii", "0077", "txtIme=Divizija Jug")>
     <InlineData("a-kurs_lista", "826", "txtImeVal=GBP|txtBankKod=GBP|txtZemja=GB|txtFaktor=1")>
     <InlineData("a-grupaweb", "007", "txtIme=Pijaloci")>
