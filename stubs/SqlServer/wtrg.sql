@@ -983,3 +983,9 @@ CREATE TABLE KatGAmb (Sifra_GAmb NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeGAm
 CREATE VIEW Matic_KatGAmb AS SELECT *, Sifra_GAmb AS Kluc FROM KatGAmb;
 CREATE TRIGGER Matic_KatGAmb_Brisi INSTEAD OF DELETE ON Matic_KatGAmb BEGIN DELETE FROM KatGAmb WHERE Sifra_GAmb = OLD.Kluc; END;
 CREATE VIEW lkp_KatGAmb AS SELECT Sifra_GAmb AS Sifra, ImeGAmb AS Ime, '' AS Ime2 FROM KatGAmb;
+-- bazaak: an import calculation's customs tariff numbers with their two taxes (DevNaim) and the
+-- descriptions and amounts under each (DevNaimSt): a-devkalk's tab "m-carb" (BazaDevKalk).
+CREATE TABLE DevNaim (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
+    Danok1 DECIMAL(18,4) DEFAULT 0, Danok2 DECIMAL(18,4) DEFAULT 0);
+CREATE TABLE DevNaimSt (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
+    Opis NVARCHAR(100), Iznos DECIMAL(18,4) DEFAULT 0);

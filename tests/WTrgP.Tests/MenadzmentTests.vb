@@ -468,4 +468,52 @@ Public Class MenadzmentTests
         ' The program's message on X92, then its question on saving (answered yes).
         Assert.Equal({"Gresna dev ozn", "Presm kol tez"}, Poraki.Select(Function(p) p.Trim()).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub CarinskiteBroeviNaKalkulacijataSeCuvaatMenuvaatIBrisat()
+        Dim Broj As String = "", Procitano As New List(Of String)
+        ' a-devkalk, unit 2: a new calculation (50 kg of 001001 at 0.60 EUR) with customs tariff
+        ' number 2201100000 at taxes 5 and 18 on its tab "m-carb", saved; opened again it shows the
+        ' number and is saved again (its rows stored anew); then the calculation is deleted.
+        Dim Naimenuvanja = Function(e As WTrgP.MaskDevKalk) String.Join(",", e.MojDevKalk.DevNaim.Select(Function(n) n.CarBroj & " " & n.Ime & " " & n.Danok1.ToString("0.##") & "/" & n.Danok2.ToString("0.##")))
+        Dim Tab = Sub(e As WTrgP.MaskDevKalk)
+                      Dim Strana = CType(Objekt(e, "MojTabCN"), TabPage)
+                      CType(Strana.Parent, TabControl).SelectedTab = Strana
+                      Application.DoEvents()
+                  End Sub
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", Nothing, Nothing, Nothing, Nothing, "uvoz", Nothing, Nothing, Nothing, "EUR")
+                Broj = SqlStandIn.Kontrola(e, "txtBrKalk").Text
+                SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+                Vnesi(e, Keys.Enter, "1001", "50", "0.6", Nothing)
+                Tab(e)
+                CType(Objekt(e, "txtCarBr"), Control).Focus()
+                Vnesi(e, Keys.Enter, "2201100000", "5", "18")
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", Nothing, Broj, Nothing)
+                Procitano.Add(Naimenuvanja(e))
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", Nothing, Broj, Nothing)
+                Procitano.Add(Naimenuvanja(e))
+                CType(SqlStandIn.Kontrola(e, "cmdBrisi"), Button).PerformClick()
+            End Sub)
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", Nothing, Broj, Nothing)
+                Procitano.Add(Naimenuvanja(e))
+            End Sub)
+        ' Only the program's own questions (change? keep the prices? delete?), answered yes.
+        Assert.Equal({"Prodolzi izm", "Prifati ceni izm  Da stanat tek", "Prodolzi izm", "Dali moze bris", "Ponisti vns"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal({"2201100000 Mineralna voda 5/18", "2201100000 Mineralna voda 5/18", ""}, Procitano.ToArray())
+        Assert.Contains("EXEC SP_IzmeniDevKalk @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
+        Assert.Contains("EXEC sp_BrisiDevNaim @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
+        Assert.Contains("EXEC SP_BrisiDevKalk @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
+    End Sub
 End Class
