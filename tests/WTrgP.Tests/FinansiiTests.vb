@@ -559,4 +559,50 @@ Public Class FinansiiTests
         Assert.EndsWith("|-59|-9|2|801|90|F-190|1180.00|5.00", Analitika(0))
     End Sub
 
+    <Fact>
+    Public Sub BlagajnaSoVidNaKasaVoKlucot()
+        Dim Broj As String = "", Iznosi As New List(Of String)
+        ' With Konfig kasstavso4kluca D (a-konfigizm), a-kasa keys an entry also by its kind of cash
+        ' desk: cash book 92, receipt, kind KAR, the number proposed counting only that kind's
+        ' entries (1, though the fiscal desk's receipt 5 is there); a cash sale of 300 on 7600 saved; opened again by its key it shows 300, is changed
+        ' to 350 and saved; opened again it shows 350.
+        Dim Konfig = Sub(Vrednost As String)
+                         VoProgram(Sub(g)
+                                       Dim e As WTrgP.ObrKonfigIzm = Otvori(Of WTrgP.ObrKonfigIzm)(g, "a-konfigizm")
+                                       Vnesi(e, "txtPole", "kasstavso4kluca") : Vnesi(e, "txtGolemina", "1") : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                                       Kopce(e, "cmdObrabotka")
+                                   End Sub)
+                     End Sub
+        Dim Kluc = Sub(k As Form, BrDok As String)
+                       Vnesi(k, "txtSifNal", "92") : Vnesi(k, "txtTipBlag", "KAR") : Vnesi(k, "txtPI", "P") : Vnesi(k, "txtBrDok", BrDok)
+                   End Sub
+        Konfig("D")
+        Try
+            VoProgram(Sub(g)
+                          Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                          Kluc(k, Nothing)
+                          Broj = SqlStandIn.Kontrola(k, "txtBrDok").Text
+                          Vnesi(k, "txtBrNal", "1") : Vnesi(k, "txtKto", "7600") : Vnesi(k, "txtIznos", "300") : Vnesi(k, "txtOpis", "Prodazba KAR")
+                          Kopce(k, "cmdPotv")
+                      End Sub)
+            VoProgram(Sub(g)
+                          Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                          Kluc(k, Broj)
+                          Iznosi.Add(SqlStandIn.Kontrola(k, "txtIznos").Text)
+                          Vnesi(k, "txtIznos", "350")
+                          Kopce(k, "cmdPotv")
+                      End Sub, "Prodolzi izm")
+            VoProgram(Sub(g)
+                          Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                          Kluc(k, Broj)
+                          Iznosi.Add(SqlStandIn.Kontrola(k, "txtIznos").Text)
+                      End Sub, "Ponisti izm")
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Equal("1", Broj)
+        Assert.Equal({"300.00", "350.00"}, Iznosi.ToArray())
+        Assert.Contains("EXEC sp_DajMaxBrDok @Sifra_Nal='92', @P_I='P', @TipBlag='KAR'", Sql.Log())
+        Assert.Contains("EXEC sp_IzmeniKasStav4 @Sifra_Nal=92, @P_I='P', @Broj_Dok=1, @TipBlag='KAR'", Sql.Log())
+    End Sub
 End Class

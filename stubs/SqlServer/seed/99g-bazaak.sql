@@ -34,3 +34,12 @@ INSERT INTO VidProdObj (Sifra_VPJ, Ime_VPJ) VALUES ('921', 'Kanal 92 Market'), (
 -- A client's picture (Konfig slikakompodigni D, SifrarniciTests): client 920001 has a 2 x 1 PNG.
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('920001', 'Komintent 92', 'Ulica 92', 'Skopje', '', '', 'D');
 INSERT INTO KomSliki (Sifra_Kup, SlikaKom) VALUES ('920001', X'89504E470D0A1A0A0000000D49484452000000020000000108020000007B40E8DD0000000D49444154789C63F8CF0004FF01070001FFE2239E590000000049454E44AE426082');
+
+-- Cash book 92 (Konfig kasstavso4kluca D, FinansiiTests): a-kasa keys its entries also by the
+-- kind of cash desk; statement 1 of it, with receipt 5 of the fiscal cash desk (FIS).
+INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok, NorrelorDanokDev, Kto_Blag, Kto_Anal_Def_Blag)
+VALUES (92, 'Blagajna 92', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (92, 1, '2026-12-01');
+INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('92', '1');
+INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, TipBlag, Broj_Nal, Dod_Datum, Kto_Anal, Dolzi, Opis)
+VALUES (92, 'P', 5, 'FIS', 1, '2026-12-01', '7600', 100, 'Prodazba FIS');
