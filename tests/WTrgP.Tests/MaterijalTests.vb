@@ -564,4 +564,36 @@ Public Class MaterijalTests
         Assert.Contains("EXEC SP_ZacuvajIzmeni_KatSerKlas @Sifra_Art='920001', @KontrSer='CD-920001-00001'", Log)
         Assert.Contains("EXEC SP_Daj_KatSerKlas_Od_SoMag @Sifra_Oe='92', @Sifra_Art='920001', @Kolku=1", Log)
     End Sub
+
+    <Fact>
+    Public Sub FakturaPodMinimalnataZalihaNaGrupataOpomenuva()
+        ' With Konfig OpomPodMinZalGrOE KNIZ92 (a-konfigizm), an invoice item that leaves the group's
+        ' stock at or below its minimum is warned about: a-matdok, unit 92, type 10, client 000001,
+        ' 8 of yogurt 920003 (10 in stock, minimum 5); the invoice is still saved.
+        Dim Konfig = Sub(Vrednost As String)
+                         VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+                             Sub(k)
+                                 For Each p As String() In {({"txtPole", "OpomPodMinZalGrOE"}), ({"txtGolemina", "6"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                                     SqlStandIn.Kontrola(k, p(0)).Focus()
+                                     Vnesi(k, Keys.Tab, p(1))
+                                 Next
+                                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+                             End Sub)
+                     End Sub
+        Konfig("KNIZ92")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "92", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "000001")
+                    VnesiStavki(e, "920003", "8", "50")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("")
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("Art:920003 Min.Zal:5"))
+        Assert.Contains("EXEC sp_ZalIMinZal @Sif_GrOrg='KNIZ92', @Sifra_Art='920003'", Sql.Log())
+        Assert.Contains("@Sifra_art='920003', @Kolic=8, @DokCena=50", Sql.Log())
+    End Sub
 End Class

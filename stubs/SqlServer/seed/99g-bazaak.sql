@@ -43,3 +43,13 @@ INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (92, 1, '2026-12-01')
 INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('92', '1');
 INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, TipBlag, Broj_Nal, Dod_Datum, Kto_Anal, Dolzi, Opis)
 VALUES (92, 'P', 5, 'FIS', 1, '2026-12-01', '7600', 100, 'Prodazba FIS');
+
+-- The minimum stock of a group of units (Konfig OpomPodMinZalGrOE KNIZ92, MaterijalTests): yogurt
+-- 920003, 10 received by unit 92 (receipt 92/20/10), should not fall to 5 in unit 92.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('920003', 'Jogurt 92', 'kom', '001', '000001', 'M', 'D', 'D', 1, 30, 50, 50, 50, 50, 50);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (92, 20, 10, 'V', '2', '000002', '2026-12-01', 'Priem jogurt 92', 'N', 354, 54, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 92, '20', 10, 1, '2026-12-01', '920003', 'V', 10, 30, 30, 30, 30, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 92 AND Sifra_dok = 20 AND Broj_dok = 10;
+INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('920003', 92, 'D', 5, 20, 10);
