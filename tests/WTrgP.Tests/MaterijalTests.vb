@@ -596,4 +596,41 @@ Public Class MaterijalTests
         Assert.Contains("EXEC sp_ZalIMinZal @Sif_GrOrg='KNIZ92', @Sifra_Art='920003'", Sql.Log())
         Assert.Contains("@Sifra_art='920003', @Kolic=8, @DokCena=50", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PriemNaArtiklKojEdinicataNeSmeeDaGoCuvaSeOdbiva()
+        ' With Konfig prov_optdozv Z (a-konfigizm), a receipt item of an article its unit may not
+        ' keep (OptZalPoOe Dozvoleno N) is refused: a-matdok, unit 92, type 20, client 000002, cheese
+        ' 920002 (refused with the program's message), then yogurt 920003 (kept); saved.
+        Dim Konfig = Sub(Vrednost As String)
+                         VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+                             Sub(k)
+                                 For Each p As String() In {({"txtPole", "prov_optdozv"}), ({"txtGolemina", "1"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                                     SqlStandIn.Kontrola(k, p(0)).Focus()
+                                     Vnesi(k, Keys.Tab, p(1))
+                                 Next
+                                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+                             End Sub)
+                     End Sub
+        Konfig("Z")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "92", "20", Nothing)
+                    Vnesi(e, Keys.Tab, "000002")
+                    Dim Sifra As Control = Pole(e, "MatStavki", "txtSifraArt")
+                    Sifra.Focus()
+                    Vnesi(e, Keys.Enter, "920002")
+                    Sifra.Text = ""
+                    VnesiStavki(e, "920003", "4", "30")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("")
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("Art:920002-Sirenje 92"))
+        Assert.Contains("EXEC SP_OptZal_Dozv @Sifra_Oe='92', @Sifra_Art='920003'", Sql.Log())
+        Assert.Contains("@Sifra_art='920003', @Kolic=4, @DokCena=30", Sql.Log())
+        Assert.DoesNotContain("@Sifra_art='920002', @Kolic=", Sql.Log())
+    End Sub
 End Class

@@ -53,3 +53,5 @@ VALUES (92, 20, 10, 'V', '2', '000002', '2026-12-01', 'Priem jogurt 92', 'N', 35
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
 SELECT DokrID, 92, '20', 10, 1, '2026-12-01', '920003', 'V', 10, 30, 30, 30, 30, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 92 AND Sifra_dok = 20 AND Broj_dok = 10;
 INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('920003', 92, 'D', 5, 20, 10);
+-- Unit 92 may not keep cheese 920002 (Konfig prov_optdozv Z refuses it on a receipt).
+INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('920002', 92, 'N', 0, 0, 0);
