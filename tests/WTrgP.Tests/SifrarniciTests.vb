@@ -351,4 +351,46 @@ Public Class SifrarniciTests
         Assert.Contains("EXEC sp_ZacuvajKomSliki @Sifra_Kup='920001'", Sql.Log())
         Assert.Contains("EXEC sp_BrisiKomSliki @Sifra_Kup='920001'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub DvojnaAlternativnaSifraSePrasuva()
+        Dim Prasanja As New List(Of String)
+        ' With Konfig ProvDuplaAltSifra D (a-konfigizm), a-katart asks before keeping an alternative
+        ' code another article has: cheese 920002 gets ALT-92, which yogurt 920003 has; the question
+        ' names 920003 (answered yes, the code is kept and saved).
+        Dim Konfig = Sub(Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", "ProvDuplaAltSifra") : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-katart", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtSifra", "920002")
+                    Dim Alt As Control = SqlStandIn.Kontrola(m, "txtAltSifra")
+                    ' The field is on another tab of the screen: that tab is chosen first.
+                    Dim Strana As Control = Alt.Parent
+                    While Strana IsNot Nothing AndAlso Not TypeOf Strana Is TabPage : Strana = Strana.Parent : End While
+                    If Strana IsNot Nothing Then CType(Strana.Parent, TabControl).SelectedTab = CType(Strana, TabPage)
+                    Application.DoEvents()
+                    Vnesi(m, "txtAltSifra", "ALT-92")
+                    Application.DoEvents()
+                    Pritisni(m, "cmdPotv")
+                    m.Close()
+                End Sub,
+                Sub(d)
+                    Prasanja.Add(String.Join(" ", d.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(c.Controls.Cast(Of Control)())).OfType(Of Label)().Select(Function(l) l.Text)))
+                    Pritisni(d, "KopceDA")
+                End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Contains(Prasanja, Function(p) p.Contains("920003"))
+        Assert.Contains("EXEC sp_ProveriKatartAlt_Sifra @Sifra_Art='920002', @Alt_Sifra='ALT-92'", Sql.Log())
+        Assert.Contains("@AltSifra='ALT-92'", Sql.Log())
+    End Sub
 End Class

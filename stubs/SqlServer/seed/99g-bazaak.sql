@@ -55,3 +55,5 @@ SELECT DokrID, 92, '20', 10, 1, '2026-12-01', '920003', 'V', 10, 30, 30, 30, 30,
 INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('920003', 92, 'D', 5, 20, 10);
 -- Unit 92 may not keep cheese 920002 (Konfig prov_optdozv Z refuses it on a receipt).
 INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('920002', 92, 'N', 0, 0, 0);
+-- The yogurt 920003 has the alternative code ALT-92 (Konfig ProvDuplaAltSifra D, SifrarniciTests).
+UPDATE KatArt SET alt_sifra = 'ALT-92' WHERE Sifra_Art = '920003';
