@@ -393,4 +393,20 @@ Public Class SifrarniciTests
         Assert.Contains("EXEC sp_ProveriKatartAlt_Sifra @Sifra_Art='920002', @Alt_Sifra='ALT-92'", Sql.Log())
         Assert.Contains("@AltSifra='ALT-92'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KarakteristikiteNaSedmataPodelbaSePokazuvaatZaArtiklot()
+        Dim Redovi As String() = Nothing
+        ' a-katart: yogurt 920003 of seventh mark 927 shows that mark's characteristics, colour with
+        ' its value white and weight without one.
+        VoMaska("a-katart", Sub(m)
+                                Vnesi(m, "txtSifra", "920003")
+                                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstKarakt"), WTrgP.NasLstEd)
+                                Redovi = Enumerable.Range(0, Lista.Items.Count).Select(Function(r) String.Join("|", Enumerable.Range(1, 3).Select(Function(k) Lista.Items(r).SubItems(k).Text.Trim()))).
+                                    Where(Function(t) t.Trim("|"c) <> "").ToArray()
+                            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"921|Boja 92|bela", "922|Tezina 92|"}, Redovi)
+        Assert.Contains("EXEC sp_DajKaraktZaDrugo7 @Sifra_7=927, @Sifra_Art='920003'", Sql.Log())
+    End Sub
 End Class

@@ -57,3 +57,11 @@ INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) 
 INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('920002', 92, 'N', 0, 0, 0);
 -- The yogurt 920003 has the alternative code ALT-92 (Konfig ProvDuplaAltSifra D, SifrarniciTests).
 UPDATE KatArt SET alt_sifra = 'ALT-92' WHERE Sifra_Art = '920003';
+
+-- The characteristics of a seventh mark (a-katart lists them for the article, SifrarniciTests):
+-- mark 927 has colour (921) and weight (922); yogurt 920003 is of mark 927, its colour white.
+INSERT INTO Drugo7 (Sifra_7, Ime_7) VALUES (927, 'Mlecni 92');
+INSERT INTO Karakterist (Sifra_Karakt, ImeKarakt) VALUES (921, 'Boja 92'), (922, 'Tezina 92');
+INSERT INTO TipKarakt (Sifra_7, Sifra_Karakt) VALUES (927, 921), (927, 922);
+UPDATE KatArt SET Drugo7 = 927 WHERE Sifra_Art = '920003';
+INSERT INTO KatKarakt (Sifra_Art, Sifra_Karakt, Karakt) VALUES ('920003', 921, 'bela');
