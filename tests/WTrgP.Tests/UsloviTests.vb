@@ -916,4 +916,58 @@ Public Class UsloviTests
         Assert.Contains("PL|15", Posle.Select(Function(r) Cisto(r)))
         Assert.Contains("EXEC sp_ZacuvajGrpMarza @Grupa_Marza='5', @Ime_GrM='Pijalaci', @Sif_GrOrg='MG', @Proc_Marza=20", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub AkcijaSoPaketIPodelbaSeProveruvaSoDrugiteAkcii()
+        ' With Konfig AkciiPodelKup 1 and AkciiKolicOgr D (a-konfigizm), a-vnes_akciipromo checks a
+        ' new promotion against the others: AK93 of division 92 from 10 to 20 December 2026, 5 of
+        ' yogurt 920003; with the package 920002, which AK92 has, it is refused; with 920001 it is
+        ' saved, after the warning that AK92 of the same division and period has 920003.
+        Dim Konfig = Sub(Pole As String, Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", Pole) : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+                             End Sub)
+                     End Sub
+        Konfig("AkciiPodelKup", "1") : Konfig("AkciiKolicOgr", "D")
+        Poraki.Clear()
+        Dim PoPaket As Integer = 0
+        Try
+            Sql.VoEkran(Of WTrgP.MaskAkciiPromo)(Poraki, SqlStandIn.Meni("a-vnes_akciipromo"),
+                Sub(m)
+                    Vnesi(m, "txtSifra", "AK93")
+                    Vnesi(m, "txtAktivna", "D")
+                    VnesiDatum(m, "txtDatumPoc", New Date(2026, 12, 10))
+                    VnesiDatum(m, "txtDatumKraj", New Date(2026, 12, 20))
+                    Dim Podelba = CType(SqlStandIn.Kontrola(m, "lstSifra_Podelba"), ComboBox)
+                    Podelba.Focus()
+                    Podelba.SelectedItem = Podelba.Items.Cast(Of WTrgP.OpstSifrovnik)().First(Function(o) o.Sifra.Trim() = "92")
+                    m.SelectNextControl(Podelba, True, True, True, True)
+                    Vnesi(m, "txtOpis", "Akcija 93")
+                    Vnesi(m, "txtSifArtPakG", "920002")
+                    Vnesi(m, "txtKolAkcPaket", "50")
+                    VnesiRed(m, "lstStavki", 1, {"osn", "kol", "cena", "rab"}, {"txtSifArtOsn", "txtKolicina", "txtCena", "txtRabat"}, {"920003", "5", "45", "0"})
+                    CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "osn")
+                    CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                    Application.DoEvents()
+                    PoPaket = Poraki.Count
+                    Vnesi(m, "txtSifArtPakG", "920001")
+                    CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                    Application.DoEvents()
+                    m.Dispose()
+                End Sub)
+        Finally
+            Konfig("AkciiPodelKup", "") : Konfig("AkciiKolicOgr", "")
+        End Try
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_ProvImaArtAkcPak @Sifra_Art_Paket='920002', @Ozn_Akcija='AK93'", Log)
+        Assert.Contains("EXEC sp_ProvImaAkcijaVoPeriodZaPodel @Datum_Poc=", Log)
+        ' One message refusing the package, one warning about AK92's article on the second try.
+        Assert.Equal(1, PoPaket)
+        Assert.Equal(2, Poraki.Count)
+        Assert.True(Log.IndexOf("EXEC SP_ZacuvajAkcijaPromo @Ozn_Akcija='AK93'") > Log.IndexOf("@Sifra_Art_Paket='920001', @Ozn_Akcija='AK93'"))
+        Assert.Contains("EXEC SP_ZacuvajAkcijaPromo @Ozn_Akcija='AK93'", Log)
+        Assert.Contains("EXEC sp_ZacuvajAkciiKolic @Ozn_Akcija='AK93', @Sifra_Art_Paket='920001'", Log)
+    End Sub
 End Class

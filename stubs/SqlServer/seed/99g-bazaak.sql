@@ -65,3 +65,10 @@ INSERT INTO Karakterist (Sifra_Karakt, ImeKarakt) VALUES (921, 'Boja 92'), (922,
 INSERT INTO TipKarakt (Sifra_7, Sifra_Karakt) VALUES (927, 921), (927, 922);
 UPDATE KatArt SET Drugo7 = 927 WHERE Sifra_Art = '920003';
 INSERT INTO KatKarakt (Sifra_Art, Sifra_Karakt, Karakt) VALUES ('920003', 921, 'bela');
+
+-- Promotions of a client division (Konfig AkciiPodelKup 1, AkciiKolicOgr D; UsloviTests): AK92
+-- of division 92 in December 2026 has yogurt 920003 and the package cheese 920002.
+INSERT INTO KDrugo1 (Sifra_1K, Ime_1K) VALUES (92, 'Podelba 92');
+INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr, Sifra_Podelba) VALUES ('AK92', 'Akcija 92', 'D', '2026-12-01', '2026-12-31', 92);
+INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES ('AK92', '920003', '920003', 10, 50, 0);
+INSERT INTO AkciiKolic (Ozn_Akcija, Sifra_Art_Paket, Kolic_Plan, Kolic_Ispor) VALUES ('AK92', '920002', 100, 0);
