@@ -1,4 +1,4 @@
-Imports System.Data
+﻿Imports System.Data
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
@@ -984,5 +984,42 @@ Public Class PlaniranjeTests
         Assert.Empty(Poraki)
         Assert.Equal("Molzenje", Procitano)
         Assert.Contains("EXEC sp_ZacuvajProizProces @Sifra_PProces=1, @Ime_PProces='Molzenje'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GrlataZaPrenosIMarkiciteSePredlagaat()
+        Dim Predlog As String() = Nothing, Markici As String() = Nothing
+        ' a-vnes-dokr-stocar, unit 1, a move of animals (type 921, kind K) on 5 December 2026 from
+        ' the north farm, division 81: "predlozi prenos" fills the lines with the calves the farm
+        ' has (T-1001, T-1002 at 250); F12 on a line's ear tag lists the unit's tags in the division.
+        Sql.VoEkran(Of WTrgP.frmSelektBrMarkica)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-vnes-dokr-stocar", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtSifraDok", "921")
+                Vnesi(m, "txtBrDok", "1")
+                VnesiDatum(m, "txtDatumDok", New Date(2026, 12, 5))
+                Vnesi(m, "txtTrosMesto", "1")
+                Vnesi(m, "txtDivizija", "81")
+                Vnesi(m, "txtTip", "K")
+                Klikni(m, "cmdPredloziPrenos")
+                Dim l = CType(SqlStandIn.Kontrola(m, "lst"), WTrgP.NasLstEd)
+                Predlog = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"br-markica", "br-grla", "cena"}.Select(Function(k) l.Pole(k, r).Replace(".0000", "").Replace(".00", "")))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+                l.OdiNaRedicaKolona(l.BrojNaRedici, "br-markica")
+                Dim Markica As Control = SqlStandIn.Kontrola(m, "txtBrMarkica")
+                Markica.Focus()
+                GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Markica, New Object() {New KeyEventArgs(Keys.F12)})
+                Klikni(m, "cmdPonisti")
+                m.Dispose()
+            End Sub,
+            Sub(f)
+                Dim Lista = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                Markici = Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) String.Join("|", {"BrMarkica", "ImeDiv", "Broj"}.Select(Function(k) Lista.Pole(k, r).Trim()))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+            End Sub)
+        Assert.Equal({"T-1001|1|250", "T-1002|1|250"}, Predlog)
+        Assert.Contains("T-1001|Telinja|1", Markici)
+        Assert.Contains("EXEC sp_PredloziBrMarkici @Sifra_OE=1, @Sifra_Div=81", Sql.Log())
     End Sub
 End Class

@@ -72,3 +72,7 @@ INSERT INTO KDrugo1 (Sifra_1K, Ime_1K) VALUES (92, 'Podelba 92');
 INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr, Sifra_Podelba) VALUES ('AK92', 'Akcija 92', 'D', '2026-12-01', '2026-12-31', 92);
 INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES ('AK92', '920003', '920003', 10, 50, 0);
 INSERT INTO AkciiKolic (Ozn_Akcija, Sifra_Art_Paket, Kolic_Plan, Kolic_Ispor) VALUES ('AK92', '920002', 100, 0);
+
+-- Moving animals between farms (a-vnes-dokr-stocar, type K; PlaniranjeTests): document type 921.
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
+VALUES (921, 'Prenos grla 92', 10, 'PRENOS GRLA', 'D', 'N', '+', 'I', '1', '3', 'N', 'N', 'N', 'N', 12);
