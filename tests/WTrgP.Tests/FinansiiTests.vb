@@ -605,4 +605,23 @@ Public Class FinansiiTests
         Assert.Contains("EXEC sp_DajMaxBrDok @Sifra_Nal='92', @P_I='P', @TipBlag='KAR'", Sql.Log())
         Assert.Contains("EXEC sp_IzmeniKasStav4 @Sifra_Nal=92, @P_I='P', @Broj_Dok=1, @TipBlag='KAR'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub SaldoNaKontoDoDatumotNaNalogot()
+        ' a-gknal: journal 10/1 (of 1.12.2026) opened, account 9201 typed on a line, the link
+        ' "m-prik_saldo" shows its balance up to the journal's date: 1000 less 300 (the 50 of
+        ' 20.12.2026 is later).
+        VoProgram(Sub(g)
+                      Dim e As WTrgP.MaskGKNal = Otvori(Of WTrgP.MaskGKNal)(g, "a-gknal")
+                      Vnesi(e, "txtSifNal", "10") : Vnesi(e, "txtBrNal", "1")
+                      Grid(e, "lstStavki").OdiNaRedicaKolona(Grid(e, "lstStavki").BrojNaRedici, "kto")
+                      Kelii(e, "9201")
+                      Poraki.Clear()
+                      GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(SqlStandIn.Kontrola(e, "lblPrikSaldoZaKonto"), New Object() {EventArgs.Empty})
+                      Application.DoEvents()
+                      Kopce(e, "cmdPonisti")
+                  End Sub, "Dali moze")
+        Assert.Contains("EXEC sp_PrikSaldoZaKonto @Kto_Anal='9201', @Datum='2026-12-01", Sql.Log())
+        Assert.Contains(Poraki, Function(p) p.Contains("700"))
+    End Sub
 End Class

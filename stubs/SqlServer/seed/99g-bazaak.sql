@@ -76,3 +76,10 @@ INSERT INTO AkciiKolic (Ozn_Akcija, Sifra_Art_Paket, Kolic_Plan, Kolic_Ispor) VA
 -- Moving animals between farms (a-vnes-dokr-stocar, type K; PlaniranjeTests): document type 921.
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
 VALUES (921, 'Prenos grla 92', 10, 'PRENOS GRLA', 'D', 'N', '+', 'I', '1', '3', 'N', 'N', 'N', 'N', 12);
+
+-- Account 9201's journal entries (a-gknal shows its balance up to a date, FinansiiTests): 1000
+-- debit on 1.11.2026, 300 credit on 15.11.2026, 50 debit on 20.12.2026 (journal 92/1).
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('9201', 'Konto 92', '920');
+INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva) VALUES
+    (92, 1, '2026-11-01', '2026-11-01', 92, '9201', 1000, 0), (92, 1, '2026-11-15', '2026-11-15', 92, '9201', 0, 300),
+    (92, 1, '2026-12-20', '2026-12-20', 92, '9201', 50, 0);
