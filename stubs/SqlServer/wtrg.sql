@@ -1048,3 +1048,38 @@ CREATE TABLE SGrKupObj (Sif_GrKup NVARCHAR(6) COLLATE NOCASE, Sifra_Kup NVARCHAR
 -- grid adds and takes out the article (sp_ZacuvajSGrArt, sp_BrisiArtikalOdGrArt).
 CREATE TABLE GrArt (Sif_GrArt NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeGrArt NVARCHAR(60), Aktivna NVARCHAR(1));
 CREATE TABLE SGrArt (Sif_GrArt NVARCHAR(6) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE);
+-- bazaak: serial numbers of the articles kept by serial number (KatArt RokKontrDali 'S'; Konfig
+-- matdoksoserbr D, a-matdok: SrvKatSerKlas, BazaKatSerKlas): one row per article and control
+-- serial number (KontrSer, "CD-<article>-00001"), with the chassis number (KontrSerExt), another
+-- number, a description, the year made, the colour (a Drugo3 code, Sifra_3), mass and power.
+-- The document's warehouse items (MagStavr, SpecOzn) say where each one is.
+CREATE TABLE KatSerKlas (Sifra_Art NVARCHAR(20) COLLATE NOCASE, KontrSer NVARCHAR(30) COLLATE NOCASE,
+    KontrSerExt NVARCHAR(30) COLLATE NOCASE, AltKontrSer NVARCHAR(30), Opis NVARCHAR(100), GodProiz INT,
+    Sifra_3 INT, Masa_Kgr DECIMAL(18,3) DEFAULT 0, Sila_KW DECIMAL(18,3) DEFAULT 0,
+    PRIMARY KEY (Sifra_Art, KontrSer));
+-- bazaak: the articles' declarations (Konfig dalideklart D: a-devnar checks the declaration mark
+-- typed on an item, BazaDeklArt): per article and mark (Ozn) the declaration's text, package,
+-- name, instructions and picture; its marking elements (Oznaka) and the buyers it is for (DeklArtKup).
+CREATE TABLE DeklArt (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, DeklTekst NVARCHAR(2000),
+    Sifra_KatPak NVARCHAR(10), ImeArt NVARCHAR(100), Upatstvo NVARCHAR(2000), FileTmp BLOB, PRIMARY KEY (Sifra_Art, Ozn));
+CREATE TABLE Oznaka (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, Ozn_Elem NVARCHAR(100));
+CREATE TABLE DeklArtKup (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, Sifra_Kup NVARCHAR(10) COLLATE NOCASE);
+-- bazaak: the kinds of points of sale an article has priority for (Konfig katprior_vidobj D,
+-- a-katart's check list of VidProdObj: BazaArtikl).
+CREATE TABLE KatPrior_VidObj (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_VPJ NVARCHAR(10) COLLATE NOCASE);
+-- bazaak: the makers' (OEM) numbers of an article (Konfig oemdali D, a-katart's OEM grid: BazaArtikl).
+CREATE TABLE KatartOEM (Sifra_Art NVARCHAR(20) COLLATE NOCASE, OEMBroj NVARCHAR(40) COLLATE NOCASE, OpisOEM NVARCHAR(100), RbrOEM INT);
+-- bazaak: a client's picture (Konfig slikakompodigni D, a-komint's picture box: BazaKomint).
+CREATE TABLE KomSliki (Sifra_Kup NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, SlikaKom BLOB, ImeFile NVARCHAR(260));
+-- bazaak: groups of packaging (a-gambal, from a-ambal's left menu: BazaGAmbal; KatAmb.Sifra_GAmb
+-- names one), how many packages a group holds.
+CREATE TABLE KatGAmb (Sifra_GAmb NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeGAmb NVARCHAR(50), SodrziAmb DECIMAL(18,4) DEFAULT 0);
+CREATE VIEW Matic_KatGAmb AS SELECT *, Sifra_GAmb AS Kluc FROM KatGAmb;
+CREATE TRIGGER Matic_KatGAmb_Brisi INSTEAD OF DELETE ON Matic_KatGAmb BEGIN DELETE FROM KatGAmb WHERE Sifra_GAmb = OLD.Kluc; END;
+CREATE VIEW lkp_KatGAmb AS SELECT Sifra_GAmb AS Sifra, ImeGAmb AS Ime, '' AS Ime2 FROM KatGAmb;
+-- bazaak: an import calculation's customs tariff numbers with their two taxes (DevNaim) and the
+-- descriptions and amounts under each (DevNaimSt): a-devkalk's tab "m-carb" (BazaDevKalk).
+CREATE TABLE DevNaim (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
+    Danok1 DECIMAL(18,4) DEFAULT 0, Danok2 DECIMAL(18,4) DEFAULT 0);
+CREATE TABLE DevNaimSt (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
+    Opis NVARCHAR(100), Iznos DECIMAL(18,4) DEFAULT 0);
