@@ -112,4 +112,85 @@ Public Class IzvMaterOpcTests
         Assert.Equal({"902 8801 60"}, Razl)
         Assert.Equal({"8801 14.16"}, Fin)
     End Sub
+
+    ''' <summary>
+    ''' a-tekzal in unit 88: "Razbij" counts the 3 sets 880002 as their 6 pieces of 880001 (8 of its
+    ''' own); "Ceni na datum" gives the stock on the day; without "Stavki" the stock sums per subgroup.
+    ''' </summary>
+    <Fact>
+    Public Sub TekovnaZalihaRazbienaNaDatumIBezStavki()
+        Dim Razb As String() = Nothing, NaDatum As String() = Nothing, Sum As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-tekzal"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chRazbij", True)
+                Prikazi(p, True)
+                Razb = VoTabela("Sifra_Art", "Zaliha")
+                Stikliraj(p, "chRazbij", False)
+                Stikliraj(p, "chNaBaranDatum", True)
+                Prikazi(p, True)
+                NaDatum = VoTabela("Sifra_Art", "Zaliha")
+                Stikliraj(p, "chNaBaranDatum", False)
+                Stikliraj(p, "chStavki", False)
+                Prikazi(p, True)
+                Sum = VoTabela("Sifra_Podg", "BrArt", "Zaliha")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"880001 14", "880003 -1", "880009 -5"}, Razb)
+        Assert.Equal({"880001 8", "880002 3", "880003 -1", "880009 -5"}, NaDatum)
+        Assert.Equal({"000001 4 5"}, Sum)
+    End Sub
+
+    ''' <summary>
+    ''' a-analmatdok in unit 88: "Zbirno" sums the documents per type; "Po art" adds the subgroup
+    ''' subreport; "Meni fin razl" the financial difference of 2026-10-25.
+    ''' </summary>
+    <Fact>
+    Public Sub AnalizaMatDokZbirnoPoArtIFinRazliki()
+        Dim Zbir As String() = Nothing, Podgr As String() = Nothing, Fin As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "optZbirno", True)
+                Prikazi(p, True)
+                Zbir = VoTabela("Sifra_Dok", "BrDok", "Kolic", "Iznos")
+                Stikliraj(p, "optZbirno", False)
+                Stikliraj(p, "chArtikli", True)
+                Prikazi(p, False)
+                Podgr = VoPregled("Sifra_Podg", "Kolic", "Iznos")
+                Stikliraj(p, "chArtikli", False)
+                Stikliraj(p, "chFinRazl", True)
+                Prikazi(p, False)
+                Fin = VoPregled("Broj_RazlFin", "Sifra_Art", "Vlez")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"10 1 10 500", "20 3 15 660", "75 1 0 0"}, Zbir)
+        ' The articles' rows (without tax), then the subgroup subreport with tax.
+        Assert.Equal({"000001 16 820", "000001 3 240", "000001 1 50", "000001 5 50", "000001 25 1368.8"}, Podgr)
+        Assert.Equal({"8801 880001 14.16"}, Fin)
+    End Sub
+
+    ''' <summary>a-ORC_podok "Po dok": invoice 8802 of unit 88, its value against its purchase value.</summary>
+    <Fact>
+    Public Sub OstvarenaRazlikaPoDokumenti()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgORCPoDok)(Poraki, SqlStandIn.Meni("a-ORC_podok"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "optDokum", True)
+                Prikazi(p, True)
+                Redici = VoTabela("Broj_Dok", "Iznos", "Nabavna", "Razlika")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"8802 500 260 240"}, Redici)
+    End Sub
 End Class

@@ -6,7 +6,7 @@
 -- Stavr, that carry the order's NarID), what is left, and the price and value, with the item's tax
 -- when @SoDanok is 'D'.
 SELECT n.Sifra_oe AS Sifra_OE, n.Sifra_nar AS Sifra_Nar, n.Broj_nar AS Broj_Nar, n.Datum_nar AS Datum_Nar,
-       n.Sifra_Kup, k.ImeKup, s.Sifra_Art, a.ImeArt, s.Kolic AS Naracano,
+       n.Sifra_Kup, k.ImeKup, s.Sifra_Art, a.ImeArt AS ImeArt, s.Kolic AS Naracano,
        IFNULL(f.Kolic, 0) AS Fakturirano, s.Kolic - IFNULL(f.Kolic, 0) AS Ostanato,
        ROUND(s.DokCena * CASE WHEN @SoDanok = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END, 4) AS Cena,
        ROUND(s.Kolic * s.DokCena * CASE WHEN @SoDanok = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END, 2) AS Iznos
