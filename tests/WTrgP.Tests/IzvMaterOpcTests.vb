@@ -193,4 +193,171 @@ Public Class IzvMaterOpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"8802 500 260 240"}, Redici)
     End Sub
+
+    ''' <summary>a-trg_kniga "Usl": the service 880003 billed on invoice 8802 of unit 88.</summary>
+    <Fact>
+    Public Sub EvidencijaTrgovskiUslugi()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-trg_kniga"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chUsl", True)
+                Prikazi(p, False)
+                Redici = VoPregled("Broj_Dok", "Sifra_Art", "Kolic", "Iznos", "IznosSoDanok")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"8802 880003 1 50 59"}, Redici)
+    End Sub
+
+    ''' <summary>a-anal-dok-stocar "Po kat" (which the screen shows in Preview): the two calves of unit 88 under category R.</summary>
+    <Fact>
+    Public Sub DokumentiStocarstvoPoKategorii()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-anal-dok-stocar"),
+            Sub(p)
+                Vnesi(p, "txtOrged", "88")
+                Stikliraj(p, "optPoKategorii", True)
+                Prikazi(p, False)
+                Redici = VoPregled("Sifra_OE", "Tip", "Broj", "Tezina", "Iznos")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"88 R 2 75 15000"}, Redici)
+    End Sub
+
+    ''' <summary>a-anal_devkalk "Po art": receipt 8804 of unit 88 in euros, by article.</summary>
+    <Fact>
+    Public Sub DevizniKalkulaciiPoArtikli()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-anal_devkalk"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chArtikli", True)
+                Prikazi(p, True)
+                Redici = VoTabela("Sifra_Art", "Kolic", "DevIznos", "Iznos")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"880001 2 20 1230"}, Redici)
+    End Sub
+
+    ''' <summary>a-izv_prom_ceni "Izv pretar": the price change 902/8801 of unit 88 with the tax in its values.</summary>
+    <Fact>
+    Public Sub IzvestajZaPretarifiranje()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-izv_prom_ceni"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chPretar", True)
+                Prikazi(p, True)
+                Redici = VoTabela("Broj_Razl", "Sifra_Art", "StaraVrednost", "NovaVrednost", "NovDanok", "Razlika")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"8801 880001 600 660 100.68 60"}, Redici)
+    End Sub
+
+    ''' <summary>
+    ''' a-odjava "Zemi prod do denes" from the screen's first day (1 January): unit 88's stock on that
+    ''' day (none), what went out after it up to today and the stock today.
+    ''' </summary>
+    <Fact>
+    Public Sub OdjavaSoProdazbaDoDenes()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-odjava"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chProdDoDenes", True)
+                Prikazi(p, True)
+                Redici = VoTabela("Sifra_Art", "Zaliha", "ProdDoDenes", "ZalihaDenes")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"880001 0 4 8", "880002 0 0 3", "880003 0 1 -1", "880009 0 5 -5"}, Redici)
+    End Sub
+
+    ''' <summary>a-preg_cenpokomint "Izm cenovnici": client 008801's price of 880001 lowered from 100 to 95.</summary>
+    <Fact>
+    Public Sub IzmeniNaCenovnici()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-preg_cenpokomint"),
+            Sub(p)
+                Stikliraj(p, "optIzmCenovnici", True)
+                Prikazi(p, True)
+                Redici = VoTabela("Sifra_Kup", "Sifra_Art", "StaraCena", "Cena", "Korisnik")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("008801 880001 100.0000 95.0000 operator", Redici)
+    End Sub
+
+    ''' <summary>a-promtar without "Stavki": unit 88's receipts summed at the 18 % rate.</summary>
+    <Fact>
+    Public Sub PrometPoTarifiBezStavki()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promtar"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chStavki", False)
+                Prikazi(p, True)
+                Redici = VoTabela("PTar", "POsn", "BrDok", "Iznos", "Danok")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"001 18 3 660 118.8"}, Redici)
+    End Sub
+
+    ''' <summary>a-spis_fakt "Vredn plastamb": the 5 plastic crates on invoice 8802 of unit 88.</summary>
+    <Fact>
+    Public Sub VrednostNaPlasticnaAmbalaza()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-spis_fakt"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chDajTezAmb", True)
+                Prikazi(p, True)
+                Redici = VoTabela("Broj_Dok", "Kolic", "Tezina", "Iznos", "IznosSoDanok")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"8802 5 2.5 50 59"}, Redici)
+    End Sub
+
+    ''' <summary>
+    ''' a-promart "Kont preg": unit 88's booked values against the stock at the last price (with tax),
+    ''' only the articles that differ.
+    ''' </summary>
+    <Fact>
+    Public Sub KontrolenPregledNaMagacin()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promart"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chKontPr", True)
+                Prikazi(p, True)
+                Redici = VoTabela("Sifra_Art", "Zaliha", "Saldo", "VrZaliha", "Razlika")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("880001 8 23.6 944 -920.4", Redici)
+    End Sub
 End Class

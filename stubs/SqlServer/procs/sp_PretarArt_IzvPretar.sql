@@ -9,8 +9,8 @@
 SELECT r.Sifra_Razl, r.Broj_Razl, r.Datum_Razl, r.Sifra_OE, r.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, a.Sifra_Tar AS Sifra_Tar, IFNULL(t.ProcOsn, 0) AS ProcOsn,
        r.Kolic, r.PocetnaCena, r.KrajnaCena,
        ROUND(r.Kolic * r.PocetnaCena, 2) AS StaraVrednost, ROUND(r.Kolic * r.KrajnaCena, 2) AS NovaVrednost,
-       ROUND(r.Kolic * r.PocetnaCena * IFNULL(t.ProcOsn, 0) / (100 + IFNULL(t.ProcOsn, 0)), 2) AS StarDanok,
-       ROUND(r.Kolic * r.KrajnaCena * IFNULL(t.ProcOsn, 0) / (100 + IFNULL(t.ProcOsn, 0)), 2) AS NovDanok,
+       ROUND(r.Kolic * r.PocetnaCena * IFNULL(t.ProcOsn, 0) / (100.0 + IFNULL(t.ProcOsn, 0)), 2) AS StarDanok,
+       ROUND(r.Kolic * r.KrajnaCena * IFNULL(t.ProcOsn, 0) / (100.0 + IFNULL(t.ProcOsn, 0)), 2) AS NovDanok,
        ROUND(r.Kolic * (r.KrajnaCena - r.PocetnaCena), 2) AS Razlika
 FROM RazlCeni r JOIN KatArt a ON a.Sifra_Art = r.Sifra_Art LEFT JOIN Tarifi t ON t.Sifra_Tar = a.Sifra_Tar
      LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
