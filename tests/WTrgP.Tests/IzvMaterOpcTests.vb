@@ -360,4 +360,30 @@ Public Class IzvMaterOpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("880001 8 23.6 944 -920.4", Redici)
     End Sub
+
+    ''' <summary>
+    ''' a-zal_ponar in unit 88: "Razbij" sets the 2 ordered sets 880002 down as 4 more pieces of
+    ''' 880001 against its stock of 8; "Ceni na datum" sets the orders against the stock on the day.
+    ''' </summary>
+    <Fact>
+    Public Sub ZalihaPoNarackiRazbienaINaDatum()
+        Dim Razb As String() = Nothing, NaDatum As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-zal_ponar"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chRazbij", True)
+                Prikazi(p, True)
+                Razb = VoTabela("Sifra_Art", "Naracano", "Zaliha", "Ostanuva")
+                Stikliraj(p, "chRazbij", False)
+                Stikliraj(p, "chNaDatum", True)
+                Prikazi(p, True)
+                NaDatum = VoTabela("Sifra_Art", "Naracano", "Zaliha", "Ostanuva")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"880001 10 8 -2"}, Razb)
+        Assert.Equal({"880001 6 8 2", "880002 2 3 1"}, NaDatum)
+    End Sub
 End Class

@@ -50,3 +50,5 @@ INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_
 INSERT INTO DokrStocar (DokrID, Tip, VlIzl, Sifra_TrosM, Sifra_Div, Rbr, BrMarkica, Broj, Tezina, Cena, Sif_Rasa, Datum) VALUES
     (8805, 'R', 'V', 1, 81, 1, 'T-8801', 1, 30, 200, 1, '2026-11-10'),
     (8805, 'R', 'V', 1, 81, 2, 'T-8802', 1, 45, 200, 1, '2026-11-10');
+-- a-zal_ponar "Razbij": order 8801 also asks for 2 sets 880002 (4 pieces of 880001 in them).
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, POsn) VALUES (8801, 2, '880002', 2, 200, 18);

@@ -1,0 +1,26 @@
+-- Stand-in for SQL Server: procedure sp_SoNar_Zaliha_Oe_Sostav, the stock at the open orders broken down
+-- into components (a-zal_ponar "Razbij", IzvMater.ZalihaPoNar): as sp_SoNar_zaliha_oe (the same columns,
+-- filters and order), but an ordered article that has a bill of material (Sostav) counts as its raw
+-- materials (Sifra_Sur, Ima_Kolic for Za_Kolku pieces), set against their stock.
+SELECT *, Zaliha - Naracano AS Ostanuva FROM (
+  SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, a.Sifra_Podg AS Sifra_Podg,
+         a.Lokacija AS Lokacija, n.Naracano,
+         IFNULL((SELECT SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) FROM Stavr s
+                 WHERE s.Sifra_Art = a.Sifra_Art AND s.Sifra_OE = IFNULL(@Sifra_OEZal, @Sifra_OE)), 0) AS Zaliha
+  FROM (SELECT COALESCE(c.Sifra_Sur, st.Sifra_Art) AS Sifra_Art,
+               SUM((st.Kolic - IFNULL(st.Realiz_Kolic, 0)) * CASE WHEN c.Sifra_Sur IS NULL THEN 1 ELSE IFNULL(c.Ima_Kolic, 0) / COALESCE(NULLIF(c.Za_Kolku, 0), 1) END) AS Naracano
+        FROM Naracki na JOIN StaNaracki st ON st.NarID = na.NarID
+        LEFT JOIN Sostav c ON c.Sifra_Art = st.Sifra_Art
+        WHERE IFNULL(na.Realiziran, 'N') <> 'D' AND IFNULL(st.Realiziran, 'N') <> 'D'
+          AND (@Sifra_OE IS NULL OR na.Sifra_oe = @Sifra_OE) AND (@KoiOE IS NULL OR ',' || @KoiOE || ',' LIKE '%,' || na.Sifra_oe || ',%')
+        GROUP BY COALESCE(c.Sifra_Sur, st.Sifra_Art)) n
+  JOIN KatArt a ON a.Sifra_Art = n.Sifra_Art
+  LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
+  WHERE (@Sifra_Od IS NULL OR a.Sifra_Art >= @Sifra_Od) AND (@Sifra_Do IS NULL OR a.Sifra_Art <= @Sifra_Do)
+    AND (@Kto IS NULL OR a.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_gr = @Sifra_Gr)
+    AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Tar IS NULL OR a.Sifra_Tar = @Sifra_Tar)
+    AND (@Lokacija IS NULL OR a.Lokacija = @Lokacija)
+) x
+WHERE @Koi_Artikli IS NULL OR (@Koi_Artikli = 'S' AND Zaliha - Naracano <> 0) OR (@Koi_Artikli = 'P' AND Zaliha - Naracano > 0)
+   OR (@Koi_Artikli = 'N' AND Zaliha - Naracano < 0) OR (@Koi_Artikli = '0' AND Zaliha - Naracano = 0)
+ORDER BY CASE @Tip_Podr WHEN 'A' THEN ImeArt WHEN 'G' THEN Sifra_Gr WHEN 'P' THEN Sifra_Podg WHEN 'L' THEN Lokacija ELSE '' END, Sifra_Art;
