@@ -115,11 +115,13 @@ Public Class IzvMaterOpcTests
 
     ''' <summary>
     ''' a-tekzal in unit 88: "Razbij" counts the 3 sets 880002 as their 6 pieces of 880001 (8 of its
-    ''' own); "Ceni na datum" gives the stock on the day; without "Stavki" the stock sums per subgroup.
+    ''' own); "Ceni na datum" gives the stock on the day; without "Stavki" the stock sums per subgroup;
+    ''' by the unit group G88 (unit 88) per unit, also broken down.
     ''' </summary>
     <Fact>
     Public Sub TekovnaZalihaRazbienaNaDatumIBezStavki()
         Dim Razb As String() = Nothing, NaDatum As String() = Nothing, Sum As String() = Nothing
+        Dim Grupa As String() = Nothing, GrupaRazb As String() = Nothing
         Dim Pred As Integer = Neuspesni()
         Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-tekzal"),
             Sub(p)
@@ -135,6 +137,14 @@ Public Class IzvMaterOpcTests
                 Stikliraj(p, "chStavki", False)
                 Prikazi(p, True)
                 Sum = VoTabela("Sifra_Podg", "BrArt", "Zaliha")
+                Stikliraj(p, "chStavki", True)
+                Vnesi(p, "txtOrgEd", "")
+                Vnesi(p, "txtGOrgEd", "G88")
+                Prikazi(p, True)
+                Grupa = VoTabela("Sifra_OE", "Sifra_Art", "Zaliha")
+                Stikliraj(p, "chRazbij", True)
+                Prikazi(p, True)
+                GrupaRazb = VoTabela("Sifra_OE", "Sifra_Art", "Zaliha")
             End Sub)
 
         Assert.Empty(Poraki)
@@ -142,6 +152,8 @@ Public Class IzvMaterOpcTests
         Assert.Equal({"880001 14", "880003 -1", "880009 -5"}, Razb)
         Assert.Equal({"880001 8", "880002 3", "880003 -1", "880009 -5"}, NaDatum)
         Assert.Equal({"000001 4 5"}, Sum)
+        Assert.Equal({"88 880001 8", "88 880002 3", "88 880003 -1", "88 880009 -5"}, Grupa)
+        Assert.Equal({"88 880001 14", "88 880003 -1", "88 880009 -5"}, GrupaRazb)
     End Sub
 
     ''' <summary>

@@ -52,3 +52,6 @@ INSERT INTO DokrStocar (DokrID, Tip, VlIzl, Sifra_TrosM, Sifra_Div, Rbr, BrMarki
     (8805, 'R', 'V', 1, 81, 2, 'T-8802', 1, 45, 200, 1, '2026-11-10');
 -- a-zal_ponar "Razbij": order 8801 also asks for 2 sets 880002 (4 pieces of 880001 in them).
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, POsn) VALUES (8801, 2, '880002', 2, 200, 18);
+-- a-tekzal by a group of units: group G88 holds unit 88.
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('G88', 'Grupa 88', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G88', 88);
