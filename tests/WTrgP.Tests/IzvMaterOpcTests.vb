@@ -398,4 +398,26 @@ Public Class IzvMaterOpcTests
         Assert.Equal({"880001 10 8 -2"}, Razb)
         Assert.Equal({"880001 6 8 2", "880002 2 3 1"}, NaDatum)
     End Sub
+
+    ''' <summary>
+    ''' a-det_preg_matdok "Samosubrep": no documents in the main part, only the tax-rate subreport of
+    ''' unit 88's receipts, the screen's default direction (their items at 18 %).
+    ''' </summary>
+    <Fact>
+    Public Sub DetalnaAnalizaSamoSubreporti()
+        Dim Tarifi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-det_preg_matdok"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chSamoSubRep", True)
+                Prikazi(p, False)
+                Tarifi = VoPregled("PTar", "POsn", "Iznos")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_AMD_Prazna", Sql.Log())
+        Assert.Equal({"001 18 660"}, Tarifi)
+    End Sub
 End Class
