@@ -420,4 +420,21 @@ Public Class IzvMaterOpcTests
         Assert.Contains("EXEC sp_AMD_Prazna", Sql.Log())
         Assert.Equal({"001 18 660"}, Tarifi)
     End Sub
+
+    ''' <summary>a-potr_repro (default run): unit 88's receipts per article, with their purchase value.</summary>
+    <Fact>
+    Public Sub PotrosokNaRepromaterijali()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-potr_repro"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Prikazi(p, True)
+                Redici = VoTabela("Sifra_Art", "Kolic", "NabVrednost")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"880001 12 1630", "880002 3 240"}, Redici)
+    End Sub
 End Class
