@@ -437,4 +437,37 @@ Public Class IzvMaterOpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"880001 12 1630", "880002 3 240"}, Redici)
     End Sub
+
+    ''' <summary>a-preg_konsig (default run): the customs declaration ECD-88 of unit 88's consignment entry.</summary>
+    <Fact>
+    Public Sub ListaNaDeklaraciiKonsignacija()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-preg_konsig"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Prikazi(p, True)
+                Redici = VoTabela("Broj_Kons", "ECD", "Sifra_Art", "Kolic", "Iznos")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"8801 ECD-88 880001 10.0000 20"}, Redici)
+    End Sub
+
+    ''' <summary>a-pregl-cenpopodgr (default run): client 008801's own 5 % on subgroup 000001.</summary>
+    <Fact>
+    Public Sub CeniPoPodgrupiNaKlienti()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-pregl-cenpopodgr"),
+            Sub(p)
+                Prikazi(p, True)
+                Redici = VoTabela("Sifra_Kup", "Tip_Podelba", "Sifra_Podelba", "Uces")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("008801 B 000001 5.0000", Redici)
+    End Sub
 End Class

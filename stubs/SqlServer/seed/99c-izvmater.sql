@@ -55,3 +55,10 @@ INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, POsn) VALUES (880
 -- a-tekzal by a group of units: group G88 holds unit 88.
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('G88', 'Grupa 88', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G88', 88);
+-- a-pregl-cenpopodgr: client 008801's own discount of 5 % on subgroup 000001.
+INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('000001', '008801', 'B', 5, 0);
+-- a-preg_konsig: consignment entry 48/8801 of unit 88 (declaration ECD-88, euros at 61.5): 10 × 880001 at 2.
+INSERT INTO DevKons (Sifra_OE, Sifra_Dok, Broj_Kons, Storno, Identif_Br, Datum_dok, ECD, KojaVal, Kurs, Sifra_kup, VlIzl)
+VALUES (88, 48, 8801, 'N', 'K-88', '2026-11-20 00:00:00', 'ECD-88', '978', 61.5, '008801', 'V');
+INSERT INTO DevStavKons (Sifra_Oe, Sifra_Dok, Broj_Kons, VlIzl, Datum_Mag, Rbr, Sifra_Art, Kolic, DevCena, CenaIznos, PTar, POsn)
+VALUES (88, 48, 8801, 'V', '2026-11-20 00:00:00', 1, '880001', 10, 2, 'C', '001', 18);
