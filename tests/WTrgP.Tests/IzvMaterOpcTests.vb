@@ -438,21 +438,32 @@ Public Class IzvMaterOpcTests
         Assert.Equal({"880001 12 1630", "880002 3 240"}, Redici)
     End Sub
 
-    ''' <summary>a-preg_konsig (default run): the customs declaration ECD-88 of unit 88's consignment entry.</summary>
+    ''' <summary>
+    ''' a-preg_konsig: by default the declarations of unit 88's consignment entry and exit; "Kons izl"
+    ''' only the exit; "Kart kons" the turnover of 880001 in the consignment warehouse.
+    ''' </summary>
     <Fact>
     Public Sub ListaNaDeklaraciiKonsignacija()
-        Dim Redici As String() = Nothing
+        Dim Redici As String() = Nothing, Izlezi As String() = Nothing, Kartica As String() = Nothing
         Dim Pred As Integer = Neuspesni()
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-preg_konsig"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
                 Prikazi(p, True)
                 Redici = VoTabela("Broj_Kons", "ECD", "Sifra_Art", "Kolic", "Iznos")
+                Stikliraj(p, "optKonsIzl", True)
+                Prikazi(p, True)
+                Izlezi = VoTabela("Broj_Kons", "ECD", "Sifra_Art", "Kolic", "Iznos")
+                Stikliraj(p, "optKartica", True)
+                Prikazi(p, True)
+                Kartica = VoTabela("Sifra_Art", "Vlez", "Izlez", "Saldo")
             End Sub)
 
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
-        Assert.Equal({"8801 ECD-88 880001 10.0000 20"}, Redici)
+        Assert.Equal({"8801 ECD-88 880001 10.0000 20", "8802 ECD-88I 880001 4.0000 8"}, Redici)
+        Assert.Equal({"8802 ECD-88I 880001 4.0000 8"}, Izlezi)
+        Assert.Equal({"880001 10 4 6"}, Kartica)
     End Sub
 
     ''' <summary>a-pregl-cenpopodgr (default run): client 008801's own 5 % on subgroup 000001.</summary>

@@ -62,3 +62,8 @@ INSERT INTO DevKons (Sifra_OE, Sifra_Dok, Broj_Kons, Storno, Identif_Br, Datum_d
 VALUES (88, 48, 8801, 'N', 'K-88', '2026-11-20 00:00:00', 'ECD-88', '978', 61.5, '008801', 'V');
 INSERT INTO DevStavKons (Sifra_Oe, Sifra_Dok, Broj_Kons, VlIzl, Datum_Mag, Rbr, Sifra_Art, Kolic, DevCena, CenaIznos, PTar, POsn)
 VALUES (88, 48, 8801, 'V', '2026-11-20 00:00:00', 1, '880001', 10, 2, 'C', '001', 18);
+-- and its exit 48/8802 of 4 pieces on 2026-11-25.
+INSERT INTO DevKons (Sifra_OE, Sifra_Dok, Broj_Kons, Storno, Identif_Br, Datum_dok, ECD, KojaVal, Kurs, Sifra_kup, VlIzl)
+VALUES (88, 48, 8802, 'N', 'K-88I', '2026-11-25 00:00:00', 'ECD-88I', '978', 61.5, '008801', 'I');
+INSERT INTO DevStavKons (Sifra_Oe, Sifra_Dok, Broj_Kons, VlIzl, Datum_Mag, Rbr, Sifra_Art, Kolic, DevCena, CenaIznos, PTar, POsn)
+VALUES (88, 48, 8802, 'I', '2026-11-25 00:00:00', 1, '880001', 4, 2, 'C', '001', 18);
