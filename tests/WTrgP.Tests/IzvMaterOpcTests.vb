@@ -481,4 +481,35 @@ Public Class IzvMaterOpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("008801 B 000001 5.0000", Redici)
     End Sub
+
+    ''' <summary>
+    ''' a-ceni_po_grorged for group G88 (unit 88): "Cen gr OE site" its price of 880001 (105) against the
+    ''' catalog's; "Cen gr OE nab" the last purchase price of 880001 there (615, the receipt in euros);
+    ''' "Razlcenisoart" the difference of 5 between the group's price and the catalog's.
+    ''' </summary>
+    <Fact>
+    Public Sub CeniPoGrupiOrgEdinici()
+        Dim Site As String() = Nothing, Nab As String() = Nothing, Razl As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-ceni_po_grorged"),
+            Sub(p)
+                Vnesi(p, "txtGOrgEd", "G88")
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "optCenSiteGOrgEd", True)
+                Prikazi(p, True)
+                Site = VoTabela("Sif_GrOrg", "Sifra_Art", "Cena", "KatCena", "MarzaN")
+                Stikliraj(p, "optCenNabCeni", True)
+                Prikazi(p, True)
+                Nab = VoTabela("Sifra_Art", "PoslNabCena")
+                Stikliraj(p, "optRazlCeniLanvenexCenGrOrg", True)
+                Prikazi(p, True)
+                Razl = VoTabela("Sif_GrOrg", "Sifra_Art", "Razlika")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("G88 880001 105.0000 100 5", Site)
+        Assert.Contains("880001 615", Nab)
+        Assert.Equal({"G88 880001 5"}, Razl)
+    End Sub
 End Class

@@ -67,3 +67,5 @@ INSERT INTO DevKons (Sifra_OE, Sifra_Dok, Broj_Kons, Storno, Identif_Br, Datum_d
 VALUES (88, 48, 8802, 'N', 'K-88I', '2026-11-25 00:00:00', 'ECD-88I', '978', 61.5, '008801', 'I');
 INSERT INTO DevStavKons (Sifra_Oe, Sifra_Dok, Broj_Kons, VlIzl, Datum_Mag, Rbr, Sifra_Art, Kolic, DevCena, CenaIznos, PTar, POsn)
 VALUES (88, 48, 8802, 'I', '2026-11-25 00:00:00', 1, '880001', 4, 2, 'C', '001', 18);
+-- a-ceni_po_grorged: 880001 sells at 105 in group G88 (the catalog says 100).
+INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('880001', 'G88', 105, 'D', 0, '');
