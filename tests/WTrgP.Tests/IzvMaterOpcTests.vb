@@ -512,4 +512,22 @@ Public Class IzvMaterOpcTests
         Assert.Contains("880001 615", Nab)
         Assert.Equal({"G88 880001 5"}, Razl)
     End Sub
+
+    ''' <summary>a-aktivnosti "Po obj": unit 88's sale to client 008801 (invoice 8802, 590 with tax).</summary>
+    <Fact>
+    Public Sub AktivnostiPoObjekti()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-aktivnosti"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "88")
+                Stikliraj(p, "chPrikPoObj", True)
+                Prikazi(p, True)
+                Redici = VoTabela("Sifra_OE", "Sifra_Kup", "Prodazba", "BrDok")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"88 008801 590 1"}, Redici)
+    End Sub
 End Class
