@@ -273,7 +273,7 @@ Public Class ObrImpTxtKalk
 
 
         'Skratki mi trgna go path-ot 
-        Dim wTekPath As String = txtPatekaExcel.Text.Trim.ToUpper
+        Dim wTekPath As String = txtPatekaExcel.Text.Trim
         Dim wCistoImeFile As String
         Dim wFolderot As String
         wFolderot = ""
@@ -1130,7 +1130,7 @@ Public Class ObrImpTxtKalk
     Private Sub staviVoLog(ByVal wFolderot As String, ByVal wImeFile As String, ByVal wCistoImeFile As String)
         Dim wBacPathLOG As String
         Try
-            wBacPathLOG = wFolderot & "\Log\"
+            wBacPathLOG = wFolderot & Path.DirectorySeparatorChar & "Log" & Path.DirectorySeparatorChar
             If Directory.Exists(wBacPathLOG) = False Then
                 Directory.CreateDirectory(wBacPathLOG)
             End If
@@ -1313,7 +1313,7 @@ Public Class ObrImpTxtKalk
     End Function
 
     ''' <summary>
-    ''' Splits at the last backslash. "C:\IMPTXT\A.TXT" gives the folder "C:\IMPTXT\" (with trailing
+    ''' Splits at the last backslash (or the system's separator). "C:\IMPTXT\A.TXT" gives the folder "C:\IMPTXT\" (with trailing
     ''' backslash) and returns "A.TXT". With no backslash, the folder is empty.
     ''' </summary>
     Private Shared Function OcistiPath(ByVal wImeFileSoPath As String, ByRef wFolderot As String) As String
@@ -1322,7 +1322,7 @@ Public Class ObrImpTxtKalk
         Dim wLDelim As Integer = -1
         dolz = wImeFileSoPath.Length
         For i = 0 To dolz - 1
-            If wImeFileSoPath.Substring(i, 1) = "\" Then wLDelim = i
+            If wImeFileSoPath.Substring(i, 1) = "\" OrElse wImeFileSoPath.Substring(i, 1) = Path.DirectorySeparatorChar Then wLDelim = i
         Next i
 
         If wLDelim >= 0 Then

@@ -1039,3 +1039,36 @@ CREATE VIEW FAvtVrski AS SELECT * FROM AvtVrski;
 -- obr: the loyalty points of a document (the Margento terminal, ObrMargento from the document screen's
 -- "Margento" button, Konfig.xml DaliMargento D): whether its points were used (sp_zapisiIskorDokrMargento).
 CREATE TABLE MargentoDokr (DokrID INT PRIMARY KEY, Iskoristena NVARCHAR(1) DEFAULT 'N');
+
+-- obr: the import definitions of the document screens' import button (Konfig Import_Dok 'D' in a-matdok,
+-- import_nar 'D' in the foreign calculation; ObrImpTxtKalk, import "nargen": sp_podigni_importDef). Per
+-- import and sheet range (Sheet "1", "2-4" or "2-K" for sheet 2 on; the first in the order Rbr that
+-- matches a sheet counts): the header lines to skip, how many blank rows end the sheet, the field whose
+-- blank cell makes a row blank, whether a text file is tab-delimited, and the command (%1 = the import's
+-- token) that gives the imported rows back to the screen. The program has no screen to enter them.
+CREATE TABLE ImportDef (ImeImp NVARCHAR(20) COLLATE NOCASE, Sheet NVARCHAR(10) COLLATE NOCASE, Rbr INT, NaslovLinii_Skokni INT DEFAULT 0,
+    PrazniLinii_E_Kraj INT DEFAULT 1, Pole_Neprazno NVARCHAR(30), DaliTabDel NVARCHAR(1) DEFAULT 'N', VratiSoKomanda NVARCHAR(2000),
+    PRIMARY KEY (ImeImp, Sheet));
+-- obr: the fields of an import definition in their order Rbr (the n of the value's Pole<n>C/N/D): the
+-- name, the Excel column (RbrPole) or a text line's first and last character, the kind (C text, N number,
+-- D date), the date's pattern and the decimal sign ('Z' a comma).
+CREATE TABLE ImportDefPole (ImeImp NVARCHAR(20) COLLATE NOCASE, Sheet NVARCHAR(10) COLLATE NOCASE, Rbr INT, ImePole NVARCHAR(30),
+    RbrPole INT, TipPole NVARCHAR(1), PocIndex INT, KrIndex INT, FormatDatum NVARCHAR(20), FormatDec NVARCHAR(1),
+    PRIMARY KEY (ImeImp, Sheet, Rbr));
+-- obr: the imported rows (sp_import_vrednosti): import, token of the run (one per sheet), row number,
+-- the file's name, when, the sheet, whether the row was read and what failed, and the values by field.
+CREATE TABLE ImportVrednosti (ImeImp NVARCHAR(20) COLLATE NOCASE, TokenStamp BIGINT, TokenMaster BIGINT, RbrZapis INT,
+    Ext_Vrska NVARCHAR(255) COLLATE NOCASE, Datum_Vnes DATETIME, SheetIme NVARCHAR(50), SheetIndex INT, DaliUspeh NVARCHAR(1),
+    OpisGreska NVARCHAR(1000),
+    Pole1C NVARCHAR(255), Pole2C NVARCHAR(255), Pole3C NVARCHAR(255), Pole4C NVARCHAR(255), Pole5C NVARCHAR(255),
+    Pole6C NVARCHAR(255), Pole7C NVARCHAR(255), Pole8C NVARCHAR(255), Pole9C NVARCHAR(255), Pole10C NVARCHAR(255),
+    Pole11C NVARCHAR(255), Pole12C NVARCHAR(255), Pole13C NVARCHAR(255), Pole14C NVARCHAR(255), Pole15C NVARCHAR(255),
+    Pole16C NVARCHAR(255), Pole17C NVARCHAR(255), Pole18C NVARCHAR(255), Pole19C NVARCHAR(255), Pole20C NVARCHAR(255),
+    Pole1N DECIMAL(18,6), Pole2N DECIMAL(18,6), Pole3N DECIMAL(18,6), Pole4N DECIMAL(18,6), Pole5N DECIMAL(18,6),
+    Pole6N DECIMAL(18,6), Pole7N DECIMAL(18,6), Pole8N DECIMAL(18,6), Pole9N DECIMAL(18,6), Pole10N DECIMAL(18,6),
+    Pole11N DECIMAL(18,6), Pole12N DECIMAL(18,6), Pole13N DECIMAL(18,6), Pole14N DECIMAL(18,6), Pole15N DECIMAL(18,6),
+    Pole16N DECIMAL(18,6), Pole17N DECIMAL(18,6), Pole18N DECIMAL(18,6), Pole19N DECIMAL(18,6), Pole20N DECIMAL(18,6),
+    Pole1D DATETIME, Pole2D DATETIME, Pole3D DATETIME, Pole4D DATETIME, Pole5D DATETIME,
+    Pole6D DATETIME, Pole7D DATETIME, Pole8D DATETIME, Pole9D DATETIME, Pole10D DATETIME,
+    Pole11D DATETIME, Pole12D DATETIME, Pole13D DATETIME, Pole14D DATETIME, Pole15D DATETIME,
+    Pole16D DATETIME, Pole17D DATETIME, Pole18D DATETIME, Pole19D DATETIME, Pole20D DATETIME);

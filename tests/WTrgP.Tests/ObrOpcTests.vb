@@ -348,4 +348,86 @@ Public Class ObrOpcTests
         Assert.Contains("EXEC sp_Odredi_Kto_Grupa @Sifra_Oe='90', @Sifra_Dok=20, @Broj_Dok='6'", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub UvozNaStavkiVoDokumentOdExcel()
+        ' a-matdok with Konfig Import_Dok 'D': a new invoice of unit 90 takes its items from an Excel file
+        ' through import "nargen" (heading row; tea 5 at 45 with 10 %, honey 2 at 220; a blank row ends it)
+        ' and is saved with them for client 009001; the file goes to the Log folder beside it.
+        Dim Papka As String = IO.Path.Combine(IO.Path.GetTempPath(), "obr-import-" & Sql.Port)
+        Dim Fajl As String = IO.Path.Combine(Papka, "naracka.xlsx")
+        IO.Directory.CreateDirectory(Papka)
+        Dim Kniga As Excel.Workbook = New Excel.ApplicationClass().Workbooks.Add()
+        Dim List As Excel.Worksheet = Kniga.Worksheets(1)
+        Dim Redovi As Object()() = {New Object() {"Sifra", "Kolicina", "Cena", "Rabat"},
+                                    New Object() {"900001", 5, 45, 10},
+                                    New Object() {"900002", 2, 220, 0},
+                                    New Object() {"", "", "", ""},
+                                    New Object() {"900001", 9, 1, 0}}
+        For r As Integer = 0 To Redovi.Length - 1
+            For k As Integer = 0 To 3
+                List.Cells(r + 1, k + 1).Value = Redovi(r)(k)
+            Next
+        Next
+        List.SaveAs(Fajl)
+        Kniga.Close()
+        Dim Broj As String = Nothing, Stavki As String = Nothing
+        Izvrsi("UPDATE Konfig SET Import_Dok = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrImpTxtKalk)(Poraki,
+                Sub()
+                    SqlStandIn.Meni("a-matdok")()
+                    Dim d As Form = Application.OpenForms.OfType(Of WTrgP.MaskDokr)().Single()
+                    SqlStandIn.Kontrola(d, "txtSifra_oe").Focus()
+                    For Each v As String In {"90", "10", Nothing}
+                        If v IsNot Nothing Then Aktivna(d).Text = v
+                        d.SelectNextControl(Aktivna(d), True, True, True, True)
+                        Application.DoEvents()
+                    Next
+                    Broj = SqlStandIn.Kontrola(d, "txtBroj_dok").Text
+                    Klikni(d, "cmdImport")
+                    ' The import takes the items and leaves the client to be typed.
+                    Vnesi(d, "txtSifra_kup", "009001")
+                    Klikni(d, "cmdPotv")
+                    Stavki = Procitaj("SELECT group_concat(r, ', ') FROM (SELECT Sifra_Art || ' ' || (Kolic + 0) || ' ' || (DokCena + 0) || ' ' || (Uces + 0) AS r FROM Stavr WHERE Sifra_OE = 90 AND Sifra_Dok = '10' AND Broj_Dok = " & Broj & " ORDER BY RBr)")
+                End Sub,
+                Sub(u)
+                    Vnesi(u, "txtPatekaExcel", Fajl)
+                    Klikni(u, "cmdOdnadvor")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET Import_Dok = NULL")
+        End Try
+        Dim VoLog As Boolean = IO.File.Exists(IO.Path.Combine(Papka, "Log", "naracka.xlsx"))
+        IO.Directory.Delete(Papka, True)
+        Assert.Empty(Poraki)
+        Assert.Equal("900001 5 45 10, 900002 2 220 0", Stavki)
+        Assert.True(VoLog)
+        Assert.Contains("EXEC sp_import_vrednosti @ImeImp='nargen', @RbrZapis=2, @TokenStamp=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub ObrabotkaNaPopisPoBojaIVelicina()
+        ' a-rpopis with Konfig daliboivel 'D' (stock by colour and size, always on a day): unit 90's count of
+        ' 1.12.2027 found 14 l of oil against the 15 in stock that day; the items keep no colour or size.
+        Dim Poraka As String = Nothing, Redovi As String = Nothing
+        Izvrsi("UPDATE Konfig SET daliboivel = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrKnizPopis)(Poraki, SqlStandIn.Meni("a-rpopis"),
+                Sub(e)
+                    Vnesi(e, "txtSifOE", "90")
+                    VnesiDatum(e, "txtDatum", New Date(2027, 12, 1))
+                    VnesiDatum(e, "txtDatSost", New Date(2027, 12, 1))
+                    Klikni(e, "cmdObrabotka")
+                    Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                    Redovi = Procitaj("SELECT group_concat(Sifra_art || ' ' || (Popis + 0) || '/' || (KnigSost + 0) || ' [' || IFNULL(Sifra_Boja, '') || IFNULL(Sifra_Velic, '') || ']', ', ') FROM RPopis WHERE IDPopis = 91")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET daliboivel = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Contains("Uspesno", Poraka)
+        Assert.Equal("900031 14/15 []", Redovi)
+        Assert.Contains("EXEC sp_Citaj_ZalihaPelveLin @Sifra_OE=90, @Celosen='N'", Sql.Log())
+    End Sub
+
 End Class

@@ -141,3 +141,24 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto
 VALUES (90, 20, 6, 'V', '2', '009001', '2200', '2027-12-02', 'Priem maslo 3', 'N', 118, 18, 15);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, DanMagCena)
 SELECT DokrID, 90, '20', 6, 1, Datum_dok, '900031', '009001', 'V', 10, 10, 10, 10, 10, 18, '002', 0, 'N', 'N' FROM Dokr WHERE Sifra_oe = 90 AND Sifra_dok = 20 AND Broj_dok = 6;
+
+-- The document screens' import (a-matdok with Konfig Import_Dok 'D', the "Importiraj" button; ObrImpTxtKalk:
+-- sp_import_imali_Ext, sp_podigni_importDef, sp_import_vrednosti): import "nargen" reads the first sheet
+-- of an Excel file from its second row (the first is a heading) until the first row without an article
+-- code: A article code, B quantity, C price, D discount %; its command gives the rows read back to the
+-- screen as the items' article, quantity, price and discount.
+INSERT INTO ImportDef (ImeImp, Sheet, Rbr, NaslovLinii_Skokni, PrazniLinii_E_Kraj, Pole_Neprazno, VratiSoKomanda)
+VALUES ('nargen', '1', 1, 1, 1, 'Sifra_Art',
+        'SELECT Pole1C AS Sifra_Art, Pole2N AS Kolic, Pole3N AS Cena, Pole4N AS RabatProc FROM ImportVrednosti WHERE TokenStamp = %1 AND DaliUspeh = ''D'' ORDER BY RbrZapis');
+INSERT INTO ImportDefPole (ImeImp, Sheet, Rbr, ImePole, RbrPole, TipPole, FormatDec) VALUES
+    ('nargen', '1', 1, 'Sifra_Art', 1, 'C', NULL),
+    ('nargen', '1', 2, 'Kolic', 2, 'N', 'T'),
+    ('nargen', '1', 3, 'Cena', 3, 'N', 'T'),
+    ('nargen', '1', 4, 'RabatProc', 4, 'N', 'T');
+
+-- a-rpopis with Konfig daliboivel 'D' (stock by colour and size: sp_Citaj_ZalihaPelveLin): the count 91
+-- of 1.12.2027 (the counted articles only) found 14 l of oil 900031, which receipts 90/20/4 and 5 of that
+-- day brought 15 of (receipt 6 of 2.12. comes later); the items keep no colour or size.
+INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, Broj_dok_k, Broj_dok_v)
+VALUES (91, 90, '2027-12-01', 'Popis maslo', 'N', 'N', 'N', 0, 0);
+INSERT INTO LPopis (IDPopis, Broj, Rbr, Sifra_art, Popis, Sifra_Boja, Sifra_Velic) VALUES (91, 1, 1, '900031', 14, '', '');
