@@ -5,7 +5,7 @@ Partial Public Class ObrSMCenArtProdGen
     Inherits ObrOpst
 
     Private WithEvents cmdYOdberiAkcCen As System.Windows.Forms.Button = New System.Windows.Forms.Button
-    Private WithEvents txtYSifArt As TugaSifra = New TugaSifra("KatArt", 6, txtYImeArt, Nothing)
+    Private WithEvents txtYSifArt As TugaSifra
     Private WithEvents txtVaziOd_DDD As OpstTextBox = New OpstTextBox
     Private WithEvents txtYDatumNabC As OpstTextDatum = New OpstTextDatum(DatumTextBox.OgranicuvanjaDatum.Nema)
     Private WithEvents txtYNamalProc As NumTextBox = New NumTextBox
@@ -52,6 +52,7 @@ Partial Public Class ObrSMCenArtProdGen
         txtArt = New TugaSifra("KatArt", 6, lblImeArt, Nothing)
         txtSifra_LayOutX = New TugaSifra("LayOut", 4, lblImeLayOutX, False, Nothing)
         txtSifArtTocenX = New TugaSifra("KatArt", 6, lblImeArtTocenX, Nothing, True)
+        txtYSifArt = New TugaSifra("KatArt", 6, txtYImeArt, Nothing)
     End Sub
 
     Public Sub New(ByVal AktMoznost As String, ByVal wSifraOdnadvor As String)

@@ -1015,3 +1015,8 @@ CREATE TABLE StaRabNKarakt (RabNalId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
 -- bazalz: the labour hours of a work order (Konfig zemjod: the service work order's hours panel,
 -- BazaRabN.RabCasoviStavki): worker, day, operation, hours and price of an hour.
 CREATE TABLE RabNalIzrab (RabNalID INT, Sifra_Rab INT, Datum DATETIME, Operacija NVARCHAR(50), RabCasovi DECIMAL(18,4), CenaCas DECIMAL(18,4));
+-- bazalz: the promotional (and group) sales price lists of a-sm-cenartprod (BazaTenokSmCenProdGrupen,
+-- the "otv-akc-cen" tab): name, validity, kind R/A and activity; the articles' prices of a list are
+-- the SmCenArtProd rows with its SmCenArtProdGrupenID.
+CREATE TABLE SMCenProdGrupen (SmCenArtProdGrupenID INTEGER PRIMARY KEY AUTOINCREMENT, SmCenProdAkc_Ime NVARCHAR(60),
+    Vazi_Od DATETIME, Vazi_Do DATETIME, TipRedAkc NCHAR(1), SmCenArtProdAktiven NCHAR(1));

@@ -4,7 +4,8 @@ Imports Xunit
 ''' <summary>
 ''' a-sm-cenartprod's sales prices on the stand-in's rows of seed/98ze-smgrupna.sql (unit 69): the
 ''' group change (Konfig SmProd_Grupna D) of layout 69's articles 690001 and 690002, the terms of
-''' 690003's supplier on the price tab, and the tabular screen (Konfig DM5 D) saving 690004's price.
+''' 690003's supplier on the price tab, and the tabular screen (Konfig DM5 D) saving 690004's price;
+''' a promotion with unit 93's articles of seed/99h-bazalz.sql.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class SmGrupnaTests
@@ -197,6 +198,139 @@ Public Class SmGrupnaTests
         Assert.Equal(New Date(2027, 1, 1), Od.Date)
         Assert.Equal(New Date(2027, 12, 31), Dob.Date)
         Assert.Contains("EXEC sp_SM_ZacuvajSMCenArtProd @Sifra_Art='690004'", Sql.Log())
-        Assert.DoesNotContain("EXEC sp_SM_IzmeniSMCenArtProd", Sql.Log())
+        Assert.DoesNotContain("EXEC sp_SM_IzmeniSMCenArtProd @Sifra_Art='690004'", Sql.Log())
+    End Sub
+
+    ''' <summary>Runs a query on the stand-in's database and gives its first value.</summary>
+    Private Function Procitaj(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Runs Rabota on a-sm-cenartprod. Each price list choice window (frmSelektCena) is answered by
+    ''' clicking the next button of Kopcinja (then btnOdberi); the program's questions (MsgKraj) are
+    ''' answered yes; the prices per group of units (NorrelorSmCenGrOrg) get CenaG93 in group G93's
+    ''' row and are taken; every other window is written down in Poraki and closed.
+    ''' </summary>
+    Private Sub VoCenovnik(ByVal Kopcinja As Queue(Of String), ByVal CenaG93 As String, ByVal Rabota As Action(Of Form))
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Using Odgovor As New Timer With {.Interval = 20}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.frmSelektCena)().Where(Function(f) f.Tag Is Nothing).ToList().ForEach(
+                        Sub(f)
+                            Dim Kopce As String = If(Kopcinja.Count > 0, Kopcinja.Dequeue(), "btnOdberi")
+                            f.Tag = Kopce
+                            f.BeginInvoke(New Action(Sub() CType(SqlStandIn.Kontrola(f, Kopce), Button).PerformClick()))
+                        End Sub)
+                    Application.DoEvents()
+                    Odgovor.Start()
+                    Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt("a-sm-cenartprod", "", "", "", Nothing, Nothing)
+                    Rabota(Maska)
+                    ' An article left in its field would be validated again as the window closes.
+                    SqlStandIn.Kontrola(Maska, "txtWArt").Text = ""
+                    Maska.Close()
+                End Using
+            End Sub,
+            Sub(m)
+                If m.IsMdiChild Then Return
+                If TypeOf m Is WTrgP.MsgKraj Then
+                    CType(SqlStandIn.Kontrola(m, "KopceDA"), Button).PerformClick()
+                ElseIf TypeOf m Is WTrgP.NorrelorSmCenGrOrg Then
+                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstCenGrOrg"), WTrgP.NasLstEd)
+                    Dim Red As Integer = Enumerable.Range(1, Lista.BrojNaRedici).First(Function(r) Lista.Pole("grorg", r).Trim() = "G93")
+                    Lista.OdiNaRedicaKolona(Red, "cena")
+                    SqlStandIn.Kontrola(m, "txtCena").Text = CenaG93
+                    Lista.OdiNaRedicaKolona(If(Red > 1, Red - 1, Red + 1), "cena")
+                    CType(SqlStandIn.Kontrola(m, "cmdPrikazi"), Button).PerformClick()
+                Else
+                    Poraki.Add(If(TypeOf m Is WTrgP.MsgOpst, SqlStandIn.Kontrola(m, "txtPoraka").Text, If(TypeOf m Is WTrgP.MsgKopce, SqlStandIn.Kontrola(m, "lblPoraka").Text, SqlStandIn.TekstNaPoraka(m))))
+                    m.Close()
+                End If
+            End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Types a row of the promotional prices' grid (its article, then its price) and moves to the
+    ''' next row, so that the row's cells are taken.
+    ''' </summary>
+    Private Shared Sub VnesiAkcCena(ByVal Ekran As Form, ByVal Red As Integer, ByVal Art As String, ByVal Cena As String)
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, "lstPerCenCeni"), WTrgP.NasLstEd)
+        Lista.OdiNaRedicaKolona(Red, "art")
+        SqlStandIn.Kontrola(Ekran, "txtYSifArt").Text = Art
+        Lista.OdiNaRedicaKolona(Red, "cena")
+        SqlStandIn.Kontrola(Ekran, "txtYNovaCena").Text = Cena
+        Lista.OdiNaRedicaKolona(Red + 1, "art")
+    End Sub
+
+    <Fact>
+    Public Sub AkciskiCenovnikSoArtikliSeZacuvuvaIMenuva()
+        ' A promotion "Vikend 93" (tab of the promotions) valid from tomorrow for ten days; bread
+        ' 930001 at 25 in it (tab of the promotional prices), and a new promotional price of the
+        ' bread in the same promotion is then refused; the bread's promotional price gets 24 for
+        ' the group of units G93; the promotion's end moved ten days on moves its articles' prices;
+        ' the bread replaced by flour 930002 at 40. With Konfig SmProd_Grupna the group change tab
+        ' fills the promotion's name from its id.
+        Dim Od As Date = Date.Today.AddDays(1), Dob As Date = Date.Today.AddDays(10)
+        Dim Strana = Sub(m As Form, Koja As String)
+                         Tab(m, Koja)
+                         Application.DoEvents()
+                     End Sub
+        Dim Artikli As String() = Nothing, Odbien As Integer = -1
+        VoCenovnik(New Queue(Of String)({"btnOdberi", "btnNovAkciski"}), "24",
+            Sub(m)
+                Strana(m, "MojTabOtvAkc")
+                Klikni(m, "cmdNovAkcCen_OTV")
+                SqlStandIn.Kontrola(m, "txtImeAkcCen_OTV").Text = "Vikend 93"
+                CType(SqlStandIn.Kontrola(m, "txtVaziOd_OTV"), DateTimePicker).Value = Od
+                CType(SqlStandIn.Kontrola(m, "txtVaziDo_OTV"), DateTimePicker).Value = Dob
+                Klikni(m, "cmdObrabotka")
+                Strana(m, "MojTabAkc")
+                Klikni(m, "cmdYOdberiAkcCen")
+                VnesiAkcCena(m, 1, "930001", "25")
+                Klikni(m, "cmdObrabotka")
+                Strana(m, "MojTabOsnoven")
+                Vnesi(m, "txtWArt", "930001")
+                Odbien = Poraki.Count
+                Vnesi(m, "txtWArt", "930001")
+                Klikni(m, "cmdPoOrgEd_W")
+                Klikni(m, "cmdObrabotka")
+                Strana(m, "MojTabOtvAkc")
+                Klikni(m, "cmdEditAkcCen_OTV")
+                CType(SqlStandIn.Kontrola(m, "txtVaziDo_OTV"), DateTimePicker).Value = Dob.AddDays(10)
+                Klikni(m, "cmdObrabotka")
+                Strana(m, "MojTabAkc")
+                Klikni(m, "cmdYOdberiAkcCen")
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstPerCenCeni"), WTrgP.NasLstEd)
+                Artikli = Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) Lista.Pole("art", r) & "|" & Lista.Pole("cena", r)).Where(Function(r) r <> "|").ToArray()
+                VnesiAkcCena(m, 1, "930002", "40")
+                Klikni(m, "cmdObrabotka")
+            End Sub)
+        Dim Id As String = Procitaj("SELECT SmCenArtProdGrupenID FROM SMCenProdGrupen WHERE SmCenProdAkc_Ime = 'Vikend 93'")
+        Assert.Equal(1, Odbien)
+        Assert.Equal(1, Poraki.Count)
+        Assert.Equal({"930001|25"}, Artikli)
+        Assert.Contains("EXEC sp_SM_ZacuvajSMCenArtPr_Org @Sifra_Art='930001', @SMCenArtProdId=", Sql.Log())
+        Assert.Contains("@Sif_GrOrg='G93', @CenaProdOrg=24", Sql.Log())
+        Assert.Equal(Dob.AddDays(10).ToString("yyyy-MM-dd"), Procitaj("SELECT date(Vazi_Do) FROM SMCenProdGrupen WHERE SmCenArtProdGrupenID = " & Id))
+        Assert.Equal("930002 40 " & Dob.AddDays(10).ToString("yyyy-MM-dd"),
+                     Procitaj("SELECT group_concat(Sifra_Art || ' ' || CAST(CenaProd AS INT) || ' ' || date(Vazi_Do)) FROM SmCenArtProd WHERE SmCenArtProdGrupenID = " & Id))
+        Assert.Equal("0", Procitaj("SELECT COUNT(*) FROM SmCenArtPr_Org WHERE Sifra_Art = '930001'"))
+        Dim Ime As String = Nothing
+        Izvrsi("UPDATE Konfig SET SmProd_Grupna = 'D'")
+        Try
+            VoCenovnik(New Queue(Of String)(), "",
+                Sub(m)
+                    Strana(m, "MojTabAnaliza")
+                    Vnesi(m, "txtXIdAkcCen", Id)
+                    Ime = SqlStandIn.Kontrola(m, "txtXImeAkcCen").Text
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET SmProd_Grupna = NULL")
+        End Try
+        Assert.Equal("Vikend 93", Ime)
     End Sub
 End Class
