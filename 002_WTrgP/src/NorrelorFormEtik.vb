@@ -210,6 +210,18 @@ Public Class NorrelorFormEtik
         Dim uspesno As Boolean = True
         Dim wGreska As Greski
 
+        ' The document type is read before the transaction, which no command of its lookup joins.
+        Dim wTipDok As New BazaTipDok
+        ' If the document type cannot be loaded, the entries are saved with a plus sign.
+        Dim wPlusMinus As Integer = 1
+        If wTipDok.Podigni(bSifDok, PodigniOpcii.Postoecki, wGreska) Then
+            If wTipDok.Plus_Minus = "+" Then
+                wPlusMinus = 1
+            Else
+                wPlusMinus = -1
+            End If
+        End If
+
         Dim trans As System.Data.SqlClient.SqlTransaction
         Try
             ' Lot entries and warehouse entries go into one transaction, so either both are
@@ -220,19 +232,6 @@ Public Class NorrelorFormEtik
             uspesno = BazaLotSer.ZacuvajStavki(komanda, acLotSer)
 
             If uspesno Then
-
-                Dim wTipDok As New BazaTipDok
-                ' If the document type cannot be loaded, the entries are saved with a plus sign.
-                Dim wPlusMinus As Integer = 1
-                If wTipDok.Podigni(bSifDok, PodigniOpcii.Postoecki, wGreska) Then
-                    If wTipDok.Plus_Minus = "+" Then
-                        wPlusMinus = 1
-                    Else
-                        wPlusMinus = -1
-                    End If
-                End If
-
-
                 uspesno = BazaMagStavr.UnvZacuvajMagStavr(komanda, bDokrId, bSifOe, bVlIzl, acStavki, wLotoviEvid, wPlusMinus)
             End If
 

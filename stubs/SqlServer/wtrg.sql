@@ -1020,3 +1020,8 @@ CREATE TABLE RabNalIzrab (RabNalID INT, Sifra_Rab INT, Datum DATETIME, Operacija
 -- the SmCenArtProd rows with its SmCenArtProdGrupenID.
 CREATE TABLE SMCenProdGrupen (SmCenArtProdGrupenID INTEGER PRIMARY KEY AUTOINCREMENT, SmCenProdAkc_Ime NVARCHAR(60),
     Vazi_Od DATETIME, Vazi_Do DATETIME, TipRedAkc NCHAR(1), SmCenArtProdAktiven NCHAR(1));
+-- bazalz: the serial codes of labels made for a document's items (Konfig SerBrVoMagStavr, the
+-- labels' dialog of a-pecetik_serbr, BazaLotSer): code, article, position in its set and set size;
+-- the document's warehouse items (MagStavr) carry the same code in SpecOzn.
+CREATE TABLE LotSer (SpecOzn NVARCHAR(40) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, TugaOzn NVARCHAR(40),
+    RbrVoSet INT, Tip_Set INT, KolkuVoSet INT, Status_Spec NVARCHAR(10));

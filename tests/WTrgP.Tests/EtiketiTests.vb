@@ -350,4 +350,89 @@ Public Class EtiketiTests
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=59", Sql.Log())
     End Sub
 
+    ''' <summary>Runs SQL text on the stand-in, as the operator.</summary>
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SeriskiKodoviNaEtiketiSeFormiraatIBrisat()
+        ' Konfig SerBrVoMagStavr: a-pecetik_serbr on unit 93's receipt 20/3 (made for labels) opens
+        ' the labels' dialog: bread 930001 (3) and flour 930002 (2) have no serial codes yet; F8
+        ' makes a code a piece; opened again it shows them, deleting the bread's row drops the
+        ' bread's codes and deleting the labels drops the rest. Printing is declined each time.
+        Dim Otvoreni As New List(Of String()), PoRed As String() = Nothing, PoBrisi As String() = Nothing
+        Dim Kazani As New List(Of String)
+        Dim Redovi = Function(f As Form)
+                         Dim Lista = CType(SqlStandIn.Kontrola(f, "lstStavki"), WTrgP.NasLstEd)
+                         Return Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) Lista.Pole("sifart", r) & "|" & Lista.Pole("vostavr", r) & "|" & Lista.Pole("vomagstavr1", r)).
+                             Where(Function(r) r <> "||").ToArray()
+                     End Function
+        Izvrsi("UPDATE Konfig SET SerBrVoMagStavr = 'D'")
+        Try
+            Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+                Sub(g)
+                    Dim Videni As New List(Of Form)
+                    Using Tajmer As New Timer With {.Interval = 50}
+                        AddHandler Tajmer.Tick,
+                            Sub()
+                                For Each d As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso Not x.IsMdiChild AndAlso x IsNot g AndAlso Not Videni.Contains(x)).ToList()
+                                    Videni.Add(d)
+                                    If TypeOf d Is WTrgP.NorrelorFormEtik Then
+                                        Otvoreni.Add(Redovi(d))
+                                        Dim Dijalog As Form = d
+                                        If Otvoreni.Count = 1 Then
+                                            d.BeginInvoke(New Action(Sub() CType(SqlStandIn.Kontrola(Dijalog, "btnPotvrdi"), Button).PerformClick()))
+                                        Else
+                                            d.BeginInvoke(New Action(
+                                                Sub()
+                                                    CType(SqlStandIn.Kontrola(Dijalog, "btnBrisiRed"), Button).PerformClick()
+                                                    PoRed = Redovi(Dijalog)
+                                                    CType(SqlStandIn.Kontrola(Dijalog, "btnBrisiEtik"), Button).PerformClick()
+                                                    PoBrisi = Redovi(Dijalog)
+                                                    CType(SqlStandIn.Kontrola(Dijalog, "btnOdiNazad"), Button).PerformClick()
+                                                End Sub))
+                                        End If
+                                    ElseIf TypeOf d Is WTrgP.MsgKraj Then
+                                        Dim Poraka As String = CObj(d).Poraka
+                                        Kazani.Add(Poraka)
+                                        CType(SqlStandIn.Kontrola(d, If(Poraka.StartsWith("Dali pec"), "KopceNE", "KopceDA")), Button).PerformClick()
+                                    ElseIf TypeOf d Is WTrgP.MsgKopce Then
+                                        Kazani.Add(SqlStandIn.Kontrola(d, "lblPoraka").Text)
+                                        d.Close()
+                                    ElseIf TypeOf d IsNot WTrgP.MeniKvadr Then
+                                        Poraki.Add(d.GetType().Name & " " & SqlStandIn.TekstNaPoraka(d))
+                                        d.Close()
+                                    End If
+                                Next
+                            End Sub
+                        Tajmer.Start()
+                        Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-pecetik_serbr", "", "", "", Nothing, Nothing)
+                        Vnesi(m, "txtOrgEd", "93")
+                        Vnesi(m, "txtSifraDok", "20")
+                        Vnesi(m, "txtBrDok", "3")
+                        CType(SqlStandIn.Kontrola(m, "cmdPrikazi"), Button).PerformClick()
+                        CType(SqlStandIn.Kontrola(m, "cmdPrikazi"), Button).PerformClick()
+                        m.Close()
+                    End Using
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET SerBrVoMagStavr = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal(2, Otvoreni.Count)
+        Assert.Equal({"930001|3|0", "930002|2|0"}, Otvoreni(0))
+        Assert.Equal({"930001|3|3", "930002|2|2"}, Otvoreni(1))
+        Assert.Equal({"930001|3|0", "930002|2|2"}, PoRed)
+        Assert.Equal({"930001|3|0", "930002|2|0"}, PoBrisi)
+        Assert.Equal({"Etik uspesno form", "Dali pec etik dok", "Dali brisi etik", "Uspesno bris", "Dali brisi etik", "Uspesno bris", "Dali pec etik dok"}, Kazani)
+        Assert.Contains("EXEC SP_ZacuvajLotSer @SpecOzn='20209300010000000311', @Sifra_Art='930001'", Sql.Log())
+        Assert.Contains("EXEC SP_ZacuvajLotSer @SpecOzn='20209300020000000211', @Sifra_Art='930002'", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiMagStavr_Art @DokrID=", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiLotSer_PoDokrId @DokrID=", Sql.Log())
+    End Sub
 End Class
