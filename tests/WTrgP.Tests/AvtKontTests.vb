@@ -226,4 +226,26 @@ Public Class AvtKontTests
         Assert.Equal("66770:0/200:661 66770:0/100:662", Delovi)
     End Sub
 
+    <Fact>
+    Public Sub AlternativniSemiNaKnizenjeSoAvtAltKniz()
+        ' Konfig AvtAltKniz (a-konfigizm): a-azurdok lists for the receipts (20, group PRIEM) the
+        ' standard scheme and the other groups of documents that have booking rules, PRIEM not among them.
+        Dim Semi As String() = Nothing
+        AvtKontiranje("D", "avtaltkniz")
+        Try
+            VoProgram(Sub(g)
+                          Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
+                          Vnesi(e, "txtOrgEd", "66") : Vnesi(e, "txtSifDok", "20")
+                          Semi = CType(SqlStandIn.Kontrola(e, "lstAltKniz"), ComboBox).Items.Cast(Of WTrgP.OpstSifrovnik)().Select(Function(p) p.Sifra.Trim()).ToArray()
+                      End Sub)
+        Finally
+            AvtKontiranje("", "avtaltkniz")
+        End Try
+        Assert.Equal("STDSEMA", Semi(0))
+        Assert.Contains("DFF", Semi)
+        Assert.Contains("UVOZ", Semi)
+        Assert.DoesNotContain("PRIEM", Semi)
+        Assert.Contains("EXEC sp_DajAltKniz @Sifra_Dok='20'", Sql.Log())
+    End Sub
+
 End Class
