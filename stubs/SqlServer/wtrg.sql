@@ -1025,3 +1025,6 @@ CREATE TABLE SMCenProdGrupen (SmCenArtProdGrupenID INTEGER PRIMARY KEY AUTOINCRE
 -- the document's warehouse items (MagStavr) carry the same code in SpecOzn.
 CREATE TABLE LotSer (SpecOzn NVARCHAR(40) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, TugaOzn NVARCHAR(40),
     RbrVoSet INT, Tip_Set INT, KolkuVoSet INT, Status_Spec NVARCHAR(10));
+-- bazalz: the promotion packages (sets) sold on an issued document (a-matdok with Konfig
+-- akciiprodtab: BazaDokr.bStavAkciiProd), how many of each; its rows hold the sets' articles.
+CREATE TABLE AkciiProd (DokrID INT, Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL(18,4));

@@ -511,4 +511,53 @@ Public Class MaterijalTests
         Assert.Contains("20/" & Priemnica & " 20 0", Redovi)
         Assert.Contains("10/" & Faktura & " 0 5", Redovi)
     End Sub
+    ' Runs SQL text on the stand-in, as the operator.
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PaketOdAkcijaSeRazvivaNaArtikliPriZacuvuvanje()
+        Dim Broj As String = "", Artikli As String = ""
+        ' Konfig akciiprodtab (read at the login): an invoice of unit 93 with 2 packages 930003 of
+        ' promotion AK93 is saved as its articles, 4 bread 930001 at 5 % off and 2 kg flour 930002,
+        ' and keeps the packages it sold; reopened and saved again it keeps them once.
+        Izvrsi("UPDATE Konfig SET akciiprodtab = 'D'")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "93", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Vnesi(e, Keys.Tab, "000001")
+                    VnesiStavki(e, "930003", "2", "80")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                    OtvoriDokument(e, "93", "10", Broj)
+                    Artikli = String.Join(",", Dokument(e).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET akciiprodtab = NULL")
+        End Try
+        ' The program asks only whether to go on with the change.
+        Assert.StartsWith("Prodolzi izm", Assert.Single(Poraki))
+        Assert.Equal("930001x4,930002x2", Artikli)
+        Assert.Contains("EXEC sp_AkcPromoSet_Podigni @Sifra_Art_Paket='930003'", Sql.Log())
+        Assert.Contains("@Sifra_art='930001', @Kolic=4,", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiAkciiProd @DokrID=", Sql.Log())
+        Dim Paketi As String = Procitaj("SELECT group_concat(p.Sifra_Art_Paket || 'x' || CAST(ABS(p.Kolic) AS INT)) FROM AkciiProd p JOIN Dokr d ON d.DokrID = p.DokrID WHERE d.Sifra_oe = 93 AND d.Sifra_dok = 10 AND d.Broj_dok = " & Broj)
+        Assert.Equal("930003x2", Paketi)
+    End Sub
+
+    ' One value read from the stand-in, as the operator.
+    Private Function Procitaj(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
 End Class

@@ -50,3 +50,11 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT DokrID, 93, '20', 3, 1, '2027-07-01', '930001', '000001', 'V', 3, 30, 30, 30, 5, '002', 'D' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 3
 UNION ALL
 SELECT DokrID, 93, '20', 3, 2, '2027-07-01', '930002', '000001', 'V', 2, 25, 25, 25, 5, '002', 'D' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 3;
+-- Package 930003 (bread and flour) of unit 93's promotion AK93, running 2020-2099: a set is 2
+-- bread 930001 at 5 % off and 1 kg flour 930002 (with Konfig akciiprodtab an issued document's
+-- package row is expanded into them on save).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('930003', 'Paket 93', 'kom', '002', '000001', 'M', 'D', 'D', 1, 70, 80, 80, 80, 80, 80);
+INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK93', 'Paket leb i brasno', 'D', '2020-01-01', '2099-12-31');
+INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES
+    ('AK93', '930001', '930003', 2, 30, 5), ('AK93', '930002', '930003', 1, 25, 0);
