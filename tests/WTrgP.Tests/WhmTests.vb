@@ -447,4 +447,53 @@ Public Class WhmTests
         Assert.Equal({"002001 L-4101 M-01 3 30"}, Redovi)
         Assert.Contains("EXEC sp_KontrolenList_Priem @Sifra_OE=41, @Broj_Dok=1, @Sifra_Dok=20", Sql.Log())
     End Sub
+    ''' <summary>Runs SQL text on the stand-in, as the operator; gives the first value.</summary>
+    Private Function Izvrsi(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub DokumentOdSkenListaJaPrevzemaListata()
+        ' Konfig whm (read at the login): a-magstavr, a new receipt of unit 93, "Od scan lista" lists
+        ' the unit's input lists not yet taken (1 of 2.7.2027); picked, its flour and bread fill the
+        ' items per article, lot and location; saved, the items are the document's and the list is
+        ' marked as taken into it.
+        Dim Listi As String() = Nothing, Stavki As String() = Nothing
+        Izvrsi("UPDATE Konfig SET whm = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.frmMatic)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-magstavr", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtSifOETros", "93")
+                    Vnesi(m, "txtSifDok", "20")
+                    SqlStandIn.Kontrola(m, "txtSifra_kup").Focus()
+                    Application.DoEvents()
+                    Klikni(m, "cmdOdScanLista")
+                    Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                    Stavki = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("sifart", r) & "|" & l.Pole("lot", r) & "|" & l.Pole("lokac", r) & "|" & l.Pole("kolic", r)).
+                        Where(Function(r) r <> "|||").ToArray()
+                    Klikni(m, "cmdPotv")
+                    m.Close()
+                End Sub,
+                Sub(p)
+                    Dim l = CType(SqlStandIn.Kontrola(p, "lsvMatic"), WTrgP.NasLstEd)
+                    Listi = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("Broj_Lista", r).Trim() & "|" & l.Pole("Sifra_Oe", r).Trim() & "|" & l.Pole("Datum_Lista", r).Trim()).ToArray()
+                    l.OdiNaRedicaKolona(1, "Broj_Lista")
+                    l.GetType().GetMethod("JaviPrifateno", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(l, Nothing)
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET whm = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|93|2027-07-02"}, Listi)
+        Assert.Equal({"930002|L-9301|P-01|3", "930001|L-9302|P-02|2"}, Stavki)
+        Dim Dokument As String = Izvrsi("SELECT d.Sifra_dok || '/' || d.Broj_dok || ' ' || (SELECT group_concat(m.Sifra_Art || ':' || CAST(m.Kolic AS INT)) FROM MagStavr m WHERE m.DokrID = d.DokrID) " &
+                                        "FROM ScanLista l JOIN Dokr d ON d.DokrID = l.DokrID WHERE l.Sifra_Oe = 93 AND l.Tip_Lista = 2 AND l.Broj_Lista = 1")
+        Assert.Matches("^20/\d+ 930002:3,930001:2$", Dokument)
+    End Sub
+
 End Class

@@ -58,3 +58,11 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, A
 INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK93', 'Paket leb i brasno', 'D', '2020-01-01', '2099-12-31');
 INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES
     ('AK93', '930001', '930003', 2, 30, 5), ('AK93', '930002', '930003', 1, 25, 0);
+-- Unit 93's input scan list 1 of 2.7.2027 (a-magstavr with Konfig whm, "Od scan lista"): 3 kg flour
+-- 930002 of lot L-9301 on P-01 scanned twice and 2 bread 930001 on P-02; not taken into a document.
+-- The heads of the lists' pick-list (frmMatic "SCANLISTA": number, unit, date, document).
+INSERT INTO ScanLista (Sifra_Oe, Tip_Lista, Broj_Lista, Datum_Lista, DokrID) VALUES (93, 2, 1, '2027-07-02', NULL);
+INSERT INTO ScanListaSta (Sifra_Oe, Tip_Lista, Broj_Lista, Rbr, Sifra_Art, Kolic, LotBr, Lokacija) VALUES
+    (93, 2, 1, 1, '930002', 2, 'L-9301', 'P-01'), (93, 2, 1, 2, '930001', 2, 'L-9302', 'P-02'), (93, 2, 1, 3, '930002', 1, 'L-9301', 'P-01');
+INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
+    ('SCANLISTA', 'Skener listi', 'SELECT Broj_Lista AS Sifra, Sifra_Oe AS Edinica, Datum_Lista AS Datum_____, DokrID AS Dokument FROM ScanLista', '', 'Sifra_Oe', 'Broj_Lista,', '');
