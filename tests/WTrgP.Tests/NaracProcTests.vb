@@ -133,4 +133,36 @@ Public Class NaracProcTests
         Assert.Contains("EXEC sp_PodigniNarackiSkrSoID @NarID=", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub MagacinskiDokumentPrevzemaNarackaOdTipotZaDokumentot()
+        ' a-magstavr, a new invoice (10) of unit 93, "...": the order type that goes into invoices
+        ' (93) gives the unit's recent orders of that type (93/93/1); picked, its 6 bread fill the items.
+        Dim Lista As String() = Nothing, Stavki As String() = Nothing
+        Sql.VoEkran(Of WTrgP.frmMatic)(Poraki,
+            Sub()
+                Dim m As Form = CType(WTrgP.MeniAktSite.MeniAkt("a-magstavr", "", "", "", Nothing, Nothing), Form)
+                Napisi(m, "txtSifOETros", "93")
+                Napisi(m, "txtSifDok", "10")
+                ' Through the number, which proposes the next one, to the client: a new document.
+                SqlStandIn.Kontrola(m, "txtBrDok").Focus()
+                Application.DoEvents()
+                SqlStandIn.Kontrola(m, "txtSifra_kup").Focus()
+                Application.DoEvents()
+                CType(SqlStandIn.Kontrola(m, "cmdPrikNar"), Button).PerformClick()
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                Stavki = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("sifart", r) & "|" & l.Pole("kolic", r)).Where(Function(r) r <> "|").ToArray()
+                m.Dispose()
+            End Sub,
+            Sub(f)
+                Dim l = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                Lista = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("ImeKup", r).Trim() & "|" & l.Pole("Sifra_nar", r).Trim() & "|" & l.Pole("Broj_nar", r).Trim()).ToArray()
+                l.OdiNaRedicaKolona(1, "NarID")
+                l.GetType().GetMethod("JaviPrifateno", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(l, Nothing)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Kupuvac|93|1"}, Lista)
+        Assert.Equal({"930001|6"}, Stavki.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_DajTipNarZaPrik @Sifra_OE='93', @Sifra_Dok='10', @Sifra_Nar=NULL OUTPUT", Sql.Log())
+    End Sub
+
 End Class

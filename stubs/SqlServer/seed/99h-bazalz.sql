@@ -66,3 +66,14 @@ INSERT INTO ScanListaSta (Sifra_Oe, Tip_Lista, Broj_Lista, Rbr, Sifra_Art, Kolic
     (93, 2, 1, 1, '930002', 2, 'L-9301', 'P-01'), (93, 2, 1, 2, '930001', 2, 'L-9302', 'P-02'), (93, 2, 1, 3, '930002', 1, 'L-9301', 'P-01');
 INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
     ('SCANLISTA', 'Skener listi', 'SELECT Broj_Lista AS Sifra, Sifra_Oe AS Edinica, Datum_Lista AS Datum_____, DokrID AS Dokument FROM ScanLista', '', 'Sifra_Oe', 'Broj_Lista,', '');
+-- Order type 93, which goes into invoices (type 10), and unit 93's order 93/93/1 of two days ago:
+-- 6 bread 930001 (a-magstavr takes it over into a new invoice with "..."). The heads of the orders'
+-- pick-list (frmMatic "NARACKI": ID, client, type, number, date).
+INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, DaliDev, Dozv_Neg, OdiVo_Sifra_Dok)
+VALUES (93, 'Naracka za faktura 93', 'NARACKA', '+', 'I', 'D', 'D', 'N', 'D', 10);
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Kasa, Rok)
+VALUES (93, 93, 1, '000001', date('now', '-2 day'), date('now'), 'N', 180, 'D', 'D', 1, 0, 0, 0);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '930001', 6, 30, 30, 5, '002', 0, 'D', 'D', 'kom' FROM Naracki WHERE Sifra_oe = 93 AND Sifra_nar = 93 AND Broj_nar = 1;
+INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
+    ('NARACKI', 'Naracki', 'SELECT NarID AS Sifra, ImeKup AS Komintent_______________, Sifra_nar AS Tip, Broj_nar AS Broj__, Datum_nar AS Datum_____ FROM Naracki LEFT JOIN Komint ON Komint.Sifra_Kup = Naracki.Sifra_Kup', '', 'ImeKup', 'NarID,', '');
