@@ -496,4 +496,31 @@ Public Class WhmTests
         Assert.Matches("^20/\d+ 930002:3,930001:2$", Dokument)
     End Sub
 
+    <Fact>
+    Public Sub MagacinskiStavkiNaTipVoStavrGiZadrzuvaatCeniteNaStavkite()
+        ' Konfig MagSt_VoStavr_TipD 20 (read as the screen opens): a-magstavr on unit 93's receipt
+        ' 20/3 (3 bread at 32, 2 kg flour at 25), 5 bread typed on its warehouse items and saved: the
+        ' document's item of bread becomes 5 at the price its item had, the flour it no longer has.
+        Izvrsi("UPDATE Konfig SET MagSt_VoStavr_TipD = '20'")
+        Try
+            Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-magstavr", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtSifOETros", "93")
+                    Vnesi(m, "txtSifDok", "20")
+                    Vnesi(m, "txtBrDok", "3")
+                    VnesiRed(m, "lstStavki", 1, {"sifart", "kolic"}, {"txtSifArt", "txtKolic"}, {"930001", "5"})
+                    CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "sifart")
+                    Klikni(m, "cmdPotv")
+                    m.Close()
+                End Sub, Sub(q) CType(SqlStandIn.Kontrola(q, "KopceDA"), Button).PerformClick())
+        Finally
+            Izvrsi("UPDATE Konfig SET MagSt_VoStavr_TipD = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PodigniStavr_DokrIDArt @DokrID=", Sql.Log())
+        Assert.Equal("930001 5 32", Izvrsi("SELECT group_concat(s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.DokCena AS INT)) FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID " &
+                                           "WHERE d.Sifra_oe = 93 AND d.Sifra_dok = 20 AND d.Broj_dok = 3"))
+    End Sub
+
 End Class

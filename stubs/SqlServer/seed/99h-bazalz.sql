@@ -43,11 +43,11 @@ VALUES (93, 1, '2027-05-06 00:00:00', NULL, '2027-05-06 00:00:00', '2027-05-20 0
 INSERT INTO RabNalIzrab (RabNalID, Sifra_Rab, Datum, Operacija, RabCasovi, CenaCas)
 SELECT RabNalID, 9301, '2027-05-10 00:00:00', 'Popravka', 3, 500 FROM RabNal WHERE Sifra_oeRab = 93 AND Broj_RabN = 1;
 -- Receipt 93/20/3 of 1.7.2027 made for labels with serial codes (Sifra_Za 2: with Konfig
--- SerBrVoMagStavr a-pecetik_serbr opens the labels' dialog): 3 bread 930001, 2 kg flour 930002.
+-- SerBrVoMagStavr a-pecetik_serbr opens the labels' dialog): 3 bread 930001 at 32, 2 kg flour 930002.
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200)
-VALUES (93, 20, 3, 'V', '2', '000001', '2027-07-01', 'D', 1, 140);
+VALUES (93, 20, 3, 'V', '2', '000001', '2027-07-01', 'D', 1, 146);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena)
-SELECT DokrID, 93, '20', 3, 1, '2027-07-01', '930001', '000001', 'V', 3, 30, 30, 30, 5, '002', 'D' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 3
+SELECT DokrID, 93, '20', 3, 1, '2027-07-01', '930001', '000001', 'V', 3, 32, 32, 32, 5, '002', 'D' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 3
 UNION ALL
 SELECT DokrID, 93, '20', 3, 2, '2027-07-01', '930002', '000001', 'V', 2, 25, 25, 25, 5, '002', 'D' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 3;
 -- Package 930003 (bread and flour) of unit 93's promotion AK93, running 2020-2099: a set is 2
