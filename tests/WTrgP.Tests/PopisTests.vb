@@ -299,4 +299,60 @@ Public Class PopisTests
         Assert.Contains("100001|Frizider 300 l|000001|Kupuvac|||1", Redovi(1))
         Assert.Contains("@Datum_Do='2025-12-31 00:00:00.000', @BrojInvP_Od=NULL, @BrojInvP_Do=NULL, @SoStavki='D', @PrikSitePM='N', @Popisani='D', @NePopisani='N'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PopisnaListaPrevzemaMagacinskiStavkiNaDokument()
+        ' Unit 93 keeping lots (OrgEd LotoviIma D): a-lpopis, "Prevzemi", asked for receipt 93/20/1,
+        ' whose warehouse items hold 15 and 25 bread 930001 in two lots: the sheet gets 40 bread.
+        Dim Redovi As String() = Nothing
+        Dim Izvrsi = Sub(Tekst As String)
+                         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+                               k As New SqlClient.SqlCommand(Tekst, v)
+                             v.Open()
+                             k.ExecuteNonQuery()
+                         End Using
+                     End Sub
+        Izvrsi("UPDATE OrgEd SET LotoviIma = 'D' WHERE Sifra_OE = 93")
+        Izvrsi("INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr) SELECT DokrID, 1, 93, 'V', '930001', 15, 0, 'L-9311' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 1")
+        Izvrsi("INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr) SELECT DokrID, 2, 93, 'V', '930001', 25, 0, 'L-9312' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 1")
+        Try
+            Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+                Sub(g)
+                    Using Odgovor As New Timer With {.Interval = 100}
+                        Dim Odgovoreni As New HashSet(Of Form)
+                        AddHandler Odgovor.Tick,
+                            Sub()
+                                For Each d As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso x IsNot g AndAlso Not Odgovoreni.Contains(x)).ToList()
+                                    Odgovoreni.Add(d)
+                                    If TypeOf d Is WTrgP.Izbor Then
+                                        ' Unit, type and number of the document, in the dialog's order.
+                                        Dim Polinja = Kontroli(d).OfType(Of TextBox)().Where(Function(c) c.Visible AndAlso Not c.ReadOnly).OrderBy(Function(c) c.Top).ThenBy(Function(c) c.Left).ToList()
+                                        For i As Integer = 0 To 2
+                                            Polinja(i).Text = {"93", "20", "1"}(i)
+                                        Next
+                                        CType(SqlStandIn.Kontrola(d, "KopceDA"), Button).PerformClick()
+                                    Else
+                                        Poraki.Add(d.GetType().Name & ": " & SqlStandIn.TekstNaPoraka(d) & vbLf & String.Join(vbLf, Kontroli(d).Select(Function(c) c.Text)))
+                                        d.DialogResult = DialogResult.No
+                                    End If
+                                Next
+                            End Sub
+                        Odgovor.Start()
+                        Dim e As WTrgP.MaskLPopis = Otvori(Of WTrgP.MaskLPopis)(g, "a-lpopis")
+                        Vnesi(e, "txtSifOE", "93")
+                        Kopce(e, "cmdPrevzMagDok")
+                        Dim Lista As Object = SqlStandIn.Kontrola(e, "lstLPopis")
+                        Redovi = Enumerable.Range(1, CInt(Lista.BrojNaRedici)).Select(Function(r) CStr(Lista.Pole("art", r)) & "|" & CStr(Lista.Pole("kol", r))).Where(Function(r) r <> "|").ToArray()
+                        e.Close()
+                        Application.DoEvents()
+                    End Using
+                End Sub))
+        Finally
+            Izvrsi("DELETE FROM MagStavr WHERE Sifra_Oe = 93 AND LotBr IN ('L-9311', 'L-9312')")
+            Izvrsi("UPDATE OrgEd SET LotoviIma = NULL WHERE Sifra_OE = 93")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"930001|40"}, Redovi.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_DajZbStavOdMagStavr @DokrID=", Sql.Log())
+    End Sub
+
 End Class
