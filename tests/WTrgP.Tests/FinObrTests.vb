@@ -317,4 +317,39 @@ Public Class FinObrTests
         Assert.Equal("200:61:61", Convert.ToString(Delovi))
     End Sub
 
+    <Fact>
+    Public Sub NalogotGiPokazuvaDelovitePoDivizii()
+        ' Konfig divizspec D: receipt 20/1 of unit 66 booked, its journal opened in a-gknal: on the
+        ' goods' posting (account 66600, kept by division) the parts per division come back.
+        Dim Delovi As New List(Of String)
+        Dim Rezultat As String = ""
+        AvtKontiranje("D") : AvtKontiranje("D", "divizspec")
+        Try
+            VoProgram(Sub(g)
+                          Dim e As WTrgP.obrKniz = Otvori(Of WTrgP.obrKniz)(g, "a-azurdok")
+                          Vnesi(e, "txtOrgEd", "66") : Vnesi(e, "txtSifDok", "20") : Vnesi(e, "txtBrDokOd", "1")
+                          Datum(e, "txtDatOd", New Date(2024, 1, 1))
+                          Kopce(e, "cmdObrabotka")
+                          Rezultat = Tekst(e, "TekstPoraki").Trim()
+                      End Sub)
+            Dim Nalog As String = ""
+            VoProgram(Sub(g)
+                          Nalog = Convert.ToString(Procitaj("SELECT Broj_nal FROM Dokr WHERE Sifra_oe = 66 AND Sifra_dok = 20 AND Broj_dok = 1"))
+                          Dim e As WTrgP.MaskGKNal = Otvori(Of WTrgP.MaskGKNal)(g, "a-gknal")
+                          Vnesi(e, "txtSifNal", "10") : Vnesi(e, "txtBrNal", Nalog)
+                          Dim l = CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd)
+                          For r As Integer = 1 To l.BrojNaRedici
+                              l.OdiNaRedicaKolona(r, "kto")
+                              Application.DoEvents()
+                              If l.Pole("kto", r).Trim() = "66600" Then Delovi.Add(SqlStandIn.Kontrola(e, "txtDivB").Text)
+                          Next
+                      End Sub)
+        Finally
+            AvtKontiranje("", "divizspec") : AvtKontiranje("N")
+        End Try
+        Assert.StartsWith("A`urirano za dokument 66/20 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Equal({"b661:200.00a662:100.00b"}, Delovi.ToArray())
+        Assert.Contains("EXEC sp_PodigniGstAnDiv @GStID=", Sql.Log())
+    End Sub
+
 End Class
