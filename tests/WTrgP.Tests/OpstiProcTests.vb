@@ -166,4 +166,38 @@ Public Class OpstiProcTests
         Assert.Contains("EXEC SP_sonar @sifra_art='001001', @sifra_oe=73, @sifra_grnar=3", Sql.Log())
         Assert.Equal("7", Rezervirano)
     End Sub
+    <Fact>
+    Public Sub NarackataGoPokazuvaRezerviranotoVoDveEdinici()
+        Dim Rezervirano As String = ""
+        ' Konfig grpzalnar1 73 and grpzalnar2 93: a buyer's order of unit 93 (type 55, group 3) shows
+        ' for 001001 the 7 that unit 73's open order keeps reserved, over both units.
+        Dim Izvrsi = Sub(Tekst As String)
+                         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+                               k As New SqlClient.SqlCommand(Tekst, v)
+                             v.Open()
+                             k.ExecuteNonQuery()
+                         End Using
+                     End Sub
+        Izvrsi("UPDATE Konfig SET grpzalnar1 = '73', grpzalnar2 = '93'")
+        Try
+            VoMaska(Of WTrgP.MaskNar)("a-nar_prod",
+                Sub(n)
+                    For Each Pole As String() In {New String() {"txtSifra_oe", "93"}, New String() {"txtSifra_nar", "55"}, New String() {"txtBroj_nar", Nothing}, New String() {"txtSifra_kup", "000001"}}
+                        SqlStandIn.Kontrola(n, Pole(0)).Focus()
+                        If Pole(1) IsNot Nothing Then SqlStandIn.Kontrola(n, Pole(0)).Text = Pole(1)
+                    Next
+                    Dim Stavki As Object = Del(n, "MatStavki")
+                    CType(Del(Stavki, "MojList"), WTrgP.NasLstEd).OdiNaRedicaKolona(1, "sifra_art")
+                    Dim Art As Control = CType(Del(Stavki, "txtSifraArt"), Control)
+                    Art.Text = "001001"
+                    GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Art, New Object() {New KeyEventArgs(Keys.Enter)})
+                    Application.DoEvents()
+                    Rezervirano = CType(Del(Stavki, "lblTekRez"), Label).Text
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET grpzalnar1 = NULL, grpzalnar2 = NULL")
+        End Try
+        Assert.Contains("EXEC SP_sonar2org @sifra_art='001001', @sifra_oe=73, @sifra_oe2=93, @sifra_grnar=3", Sql.Log())
+        Assert.Equal("7", Rezervirano)
+    End Sub
 End Class
