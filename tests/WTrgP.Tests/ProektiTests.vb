@@ -261,4 +261,44 @@ Public Class ProektiTests
         Assert.Equal("Kupuvac", Dobav.Trim())
     End Sub
 
+    <Fact>
+    Public Sub ZapisnikZaPrerabotkaPrevzemaLotoviKajEdinicaSoLotovi()
+        ' Unit 93 keeping lots (OrgEd LotoviIma D): a-zprerab's "Prevzemi" of receipt 93/20/2, whose
+        ' warehouse items hold its 25 kg flour 930002 in lots L-A (10) and L-B (15): a row a lot.
+        Dim Surovini As String() = Nothing
+        Dim Izvrsi = Sub(Tekst As String)
+                         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+                               k As New SqlClient.SqlCommand(Tekst, v)
+                             v.Open()
+                             k.ExecuteNonQuery()
+                         End Using
+                     End Sub
+        Izvrsi("UPDATE OrgEd SET LotoviIma = 'D' WHERE Sifra_OE = 93")
+        Izvrsi("INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr) SELECT DokrID, 1, 93, 'V', '930002', 10, 0, 'L-A' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 2")
+        Izvrsi("INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr) SELECT DokrID, 2, 93, 'V', '930002', 15, 0, 'L-B' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 2")
+        Try
+            Sql.VoEkran(Of WTrgP.frmMatic)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-zprerab", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtSifOETros", "93")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Klikni(m, "cmdPredlDokPotr")
+                    Surovini = Redovi(m, "lstStavki2", "sifart", "kolic", "kontrser")
+                    m.Close()
+                End Sub,
+                Sub(p)
+                    Dim l = CType(SqlStandIn.Kontrola(p, "lsvMatic"), WTrgP.NasLstEd)
+                    l.OdiNaRedicaKolona(1, "DokrID")
+                    l.GetType().GetMethod("JaviPrifateno", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(l, Nothing)
+                End Sub)
+        Finally
+            Izvrsi("DELETE FROM MagStavr WHERE Sifra_Oe = 93 AND LotBr IN ('L-A', 'L-B')")
+            Izvrsi("UPDATE OrgEd SET LotoviIma = NULL WHERE Sifra_OE = 93")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"930002|10.0000|L-A", "930002|15.0000|L-B"}, Surovini)
+        Assert.Contains("EXEC SP_PodigniMagStavr_DokrID1 @DokrID=", Sql.Log())
+    End Sub
+
 End Class
