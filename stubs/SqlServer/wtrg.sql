@@ -1116,3 +1116,16 @@ CREATE TABLE ImportVrednosti (ImeImp NVARCHAR(20) COLLATE NOCASE, TokenStamp BIG
     Pole6D DATETIME, Pole7D DATETIME, Pole8D DATETIME, Pole9D DATETIME, Pole10D DATETIME,
     Pole11D DATETIME, Pole12D DATETIME, Pole13D DATETIME, Pole14D DATETIME, Pole15D DATETIME,
     Pole16D DATETIME, Pole17D DATETIME, Pole18D DATETIME, Pole19D DATETIME, Pole20D DATETIME);
+-- bazalz: the promotional (and group) sales price lists of a-sm-cenartprod (BazaTenokSmCenProdGrupen,
+-- the "otv-akc-cen" tab): name, validity, kind R/A and activity; the articles' prices of a list are
+-- the SmCenArtProd rows with its SmCenArtProdGrupenID.
+CREATE TABLE SMCenProdGrupen (SmCenArtProdGrupenID INTEGER PRIMARY KEY AUTOINCREMENT, SmCenProdAkc_Ime NVARCHAR(60),
+    Vazi_Od DATETIME, Vazi_Do DATETIME, TipRedAkc NCHAR(1), SmCenArtProdAktiven NCHAR(1));
+-- bazalz: the serial codes of labels made for a document's items (Konfig SerBrVoMagStavr, the
+-- labels' dialog of a-pecetik_serbr, BazaLotSer): code, article, position in its set and set size;
+-- the document's warehouse items (MagStavr) carry the same code in SpecOzn.
+CREATE TABLE LotSer (SpecOzn NVARCHAR(40) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, TugaOzn NVARCHAR(40),
+    RbrVoSet INT, Tip_Set INT, KolkuVoSet INT, Status_Spec NVARCHAR(10));
+-- bazalz: the promotion packages (sets) sold on an issued document (a-matdok with Konfig
+-- akciiprodtab: BazaDokr.bStavAkciiProd), how many of each; its rows hold the sets' articles.
+CREATE TABLE AkciiProd (DokrID INT, Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL(18,4));
