@@ -214,7 +214,7 @@ Public Class PostavkiTests
             Assert.Equal("Neuspesno", Tekst)
         Finally
             ZapisiKonfig(Konfig, Original)
-            If File.Exists(Fajl) Then Directory.Delete(Path.GetDirectoryName(Path.GetDirectoryName(Fajl)), True)
+            If File.Exists(Fajl) Then Directory.Delete(Path.GetDirectoryName(Fajl), True)
         End Try
     End Sub
 

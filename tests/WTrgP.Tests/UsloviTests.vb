@@ -973,7 +973,7 @@ Public Class UsloviTests
     <Fact>
     Public Sub AkcijaSoPaketIPodelbaSeProveruvaSoDrugiteAkcii()
         ' With Konfig AkciiPodelKup 1 and AkciiKolicOgr D (a-konfigizm), a-vnes_akciipromo checks a
-        ' new promotion against the others: AK93 of division 92 from 10 to 20 December 2026, 5 of
+        ' new promotion against the others: AK922 of division 92 from 10 to 20 December 2026, 5 of
         ' yogurt 920003; with the package 920002, which AK92 has, it is refused; with 920001 it is
         ' saved, after the warning that AK92 of the same division and period has 920003.
         Dim Konfig = Sub(Pole As String, Vrednost As String)
@@ -989,7 +989,7 @@ Public Class UsloviTests
         Try
             Sql.VoEkran(Of WTrgP.MaskAkciiPromo)(Poraki, SqlStandIn.Meni("a-vnes_akciipromo"),
                 Sub(m)
-                    Vnesi(m, "txtSifra", "AK93")
+                    Vnesi(m, "txtSifra", "AK922")
                     Vnesi(m, "txtAktivna", "D")
                     VnesiDatum(m, "txtDatumPoc", New Date(2026, 12, 10))
                     VnesiDatum(m, "txtDatumKraj", New Date(2026, 12, 20))
@@ -1014,13 +1014,13 @@ Public Class UsloviTests
             Konfig("AkciiPodelKup", "") : Konfig("AkciiKolicOgr", "")
         End Try
         Dim Log As String = Sql.Log()
-        Assert.Contains("EXEC sp_ProvImaArtAkcPak @Sifra_Art_Paket='920002', @Ozn_Akcija='AK93'", Log)
+        Assert.Contains("EXEC sp_ProvImaArtAkcPak @Sifra_Art_Paket='920002', @Ozn_Akcija='AK922'", Log)
         Assert.Contains("EXEC sp_ProvImaAkcijaVoPeriodZaPodel @Datum_Poc=", Log)
         ' One message refusing the package, one warning about AK92's article on the second try.
         Assert.Equal(1, PoPaket)
         Assert.Equal(2, Poraki.Count)
-        Assert.True(Log.IndexOf("EXEC SP_ZacuvajAkcijaPromo @Ozn_Akcija='AK93'") > Log.IndexOf("@Sifra_Art_Paket='920001', @Ozn_Akcija='AK93'"))
-        Assert.Contains("EXEC SP_ZacuvajAkcijaPromo @Ozn_Akcija='AK93'", Log)
-        Assert.Contains("EXEC sp_ZacuvajAkciiKolic @Ozn_Akcija='AK93', @Sifra_Art_Paket='920001'", Log)
+        Assert.True(Log.IndexOf("EXEC SP_ZacuvajAkcijaPromo @Ozn_Akcija='AK922'") > Log.IndexOf("@Sifra_Art_Paket='920001', @Ozn_Akcija='AK922'"))
+        Assert.Contains("EXEC SP_ZacuvajAkcijaPromo @Ozn_Akcija='AK922'", Log)
+        Assert.Contains("EXEC sp_ZacuvajAkciiKolic @Ozn_Akcija='AK922', @Sifra_Art_Paket='920001'", Log)
     End Sub
 End Class
