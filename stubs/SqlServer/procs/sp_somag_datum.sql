@@ -2,7 +2,8 @@
 -- (a-popis-whm, ObrPopisWHM): per article, lot, location, package, status, use-by date and SSCC the
 -- balance (Sostojba) of the warehouse items (MagStavr, signed quantities) of the unit's documents
 -- up to @Datum, filtered by article range, subgroup, group and location; @Koi_Artikli 'P' keeps
--- the positive balances, 'N' the negative ones.
+-- the positive balances, 'N' the negative ones, 'R' the ones not zero, '0' the zero ones (a-mag_sost
+-- "Na datum", IzvWHM.SostPoLot, sends these too).
 SELECT m.Sifra_Art, m.LotBr, m.Lokacija, m.Sifra_KatPak, m.Sifra_KatStatus, m.RokRed, m.SSCC_Oznaka,
        SUM(m.Kolic) AS Sostojba, 0 AS ImaKomerc
 FROM MagStavr m JOIN Dokr d ON d.DokrID = m.DokrID
@@ -13,5 +14,6 @@ WHERE d.Sifra_oe = @Sifra_oe AND d.Datum_dok <= @Datum
   AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr)
   AND (@Lokacija IS NULL OR m.Lokacija = @Lokacija)
 GROUP BY m.Sifra_Art, m.LotBr, m.Lokacija, m.Sifra_KatPak, m.Sifra_KatStatus, m.RokRed, m.SSCC_Oznaka
-HAVING (@Koi_Artikli IS NULL OR (@Koi_Artikli = 'P' AND SUM(m.Kolic) > 0) OR (@Koi_Artikli = 'N' AND SUM(m.Kolic) < 0))
+HAVING (@Koi_Artikli IS NULL OR (@Koi_Artikli = 'P' AND SUM(m.Kolic) > 0) OR (@Koi_Artikli = 'N' AND SUM(m.Kolic) < 0)
+    OR (@Koi_Artikli = 'R' AND SUM(m.Kolic) <> 0) OR (@Koi_Artikli = '0' AND SUM(m.Kolic) = 0))
 ORDER BY m.Sifra_Art, m.LotBr, m.Lokacija;

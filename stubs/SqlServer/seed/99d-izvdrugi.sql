@@ -1,0 +1,31 @@
+-- Rows only the other report screens' tests need (IzvDrugiOpcTests), unit 89: articles 89xxxx,
+-- clients 0089xx, group 089 with subgroup 089001.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (89, 'Magacin 89', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO Grupi (Sifra_Gr, Ime_Gr) VALUES ('089', 'Grupa 89');
+INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES ('089001', 'Podgrupa 89', '089');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena) VALUES
+    ('008901', 'Dobavuvac 89', 'Ulica 89', 'Skopje', '', '4030000008901', 'D', '1');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Nom, kto) VALUES
+    ('890001', 'Oriz 89 1kg', 'kg', '002', '089001', 'M', 'D', 'D', 1, 60, 60, 80, 95, 95, 80, '5310000890015', '008901'),
+    ('890002', 'Grav 89 1kg', 'kg', '002', '089001', 'M', 'D', 'D', 1, 90, 90, 120, 140, 140, 120, '5310000890022', '008901');
+
+-- a-mag_sost (IzvWHM.SostPoLot): the receipt 20/1 of 1.3.2027 put 40 kg of rice in lot L-8901 on
+-- location M-89 and 12 kg of beans in lot L-8902, two pallets (SSCC) of 6 kg each; the issue 10/1 of
+-- 5.3.2027 took 15 kg of the rice.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok) VALUES
+    (89, 20, 1, 'V', '2', '008901', '2027-03-01'), (89, 10, 1, 'I', '1', '000001', '2027-03-05');
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, SSCC_Oznaka, WHMSys, Sifra_Oe_WHM)
+SELECT d.DokrID, m.Rbr, 89, d.VlIzl, m.Art, m.Kolic, m.Pak, m.Lot, '1', 'M-89', m.Rok, m.SSCC, 'D', 89
+FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, '890001' AS Art, 40 AS Kolic, 4 AS Pak, 'L-8901' AS Lot, '2028-03-01' AS Rok, NULL AS SSCC
+                  UNION ALL SELECT 20, 2, '890002', 6, 1, 'L-8902', '2028-06-01', '389000000000000011'
+                  UNION ALL SELECT 20, 3, '890002', 6, 1, 'L-8902', '2028-06-01', '389000000000000028'
+                  UNION ALL SELECT 10, 1, '890001', -15, -1.5, 'L-8901', '2028-03-01', NULL) m ON m.Dok = d.Sifra_dok
+WHERE d.Sifra_oe = 89 AND d.Broj_dok = 1;
+-- Their material items (a-mag_sporedba, sp_Sporedba_Magacinsko_Materijalno_WHM): the issue 10/1 was
+-- booked for 16 kg of rice, one more than the warehouse took.
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena)
+SELECT d.DokrID, 89, d.Sifra_dok, 1, d.Datum_dok, s.Art, d.Sifra_Kup, d.VlIzl, s.Kolic, s.Cena
+FROM Dokr d JOIN (SELECT 20 AS Dok, '890001' AS Art, 40 AS Kolic, 60 AS Cena UNION ALL SELECT 20, '890002', 12, 90
+                  UNION ALL SELECT 10, '890001', 16, 80) s ON s.Dok = d.Sifra_dok
+WHERE d.Sifra_oe = 89 AND d.Broj_dok = 1;

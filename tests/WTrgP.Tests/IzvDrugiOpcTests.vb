@@ -1,0 +1,122 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The other report screens (issue 39): the options, groupings and outputs of a menu code's report
+''' that called a procedure the stand-in lacked, or a grid layout the program did not ship, run
+''' through the screen as a user chooses them (seed/99d-izvdrugi.sql, unit 89).
+''' </summary>
+<Collection("WTrgP")>
+Public Class IzvDrugiOpcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Stikliraj(ByVal Ekran As Form, ByVal Ime As String, Optional ByVal Vrednost As Boolean = True)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Pole Is RadioButton Then CType(Pole, RadioButton).Checked = Vrednost Else CType(Pole, CheckBox).Checked = Vrednost
+    End Sub
+
+    ''' <summary>
+    ''' Opens the code's screen, lets Izberi fill it, shows the report in the grid ("Ekran") and
+    ''' gives its rows (the named columns joined by spaces; the total rows left out).
+    ''' </summary>
+    Private Function VoMreza(Of T As Form)(ByVal Kod As String, ByVal Izberi As Action(Of T), ParamArray Koloni As String()) As String()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Izberi(p)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().LastOrDefault()
+                If Izv Is Nothing Then Return
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Not IsDBNull(r(Koloni(0))) AndAlso Convert.ToString(r(Koloni(0))).Trim() <> "").
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Format(r(k))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Return Redovi
+    End Function
+
+    ''' <summary>A cell as the assertions write it: numbers without trailing zeros, dates as yyyy-MM-dd.</summary>
+    Private Shared Function Format(ByVal v As Object) As String
+        If TypeOf v Is Decimal OrElse TypeOf v Is Double Then Return CDec(v).ToString("0.##", Globalization.CultureInfo.InvariantCulture)
+        If TypeOf v Is Date Then Return CDate(v).ToString("yyyy-MM-dd")
+        Return Convert.ToString(v).Trim()
+    End Function
+
+    <Fact>
+    Public Sub SostojbaPoLotoviSoOpcii()
+        ' a-mag_sost for unit 89: "Nov sistem" with the SSCC pallets apart (sp_SostojbaMag_po_Lotovi_Lokacii10),
+        ' grouped by group (its _G layout) and on 2.3.2027, before the issue of 15 kg (sp_SoMag_Datum).
+        Dim Nov As String() = VoMreza(Of WTrgP.PodgWHM)("a-mag_sost",
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "89")
+                Stikliraj(p, "chWHM10")
+                Stikliraj(p, "chZbirno", False)
+            End Sub, "Sifra_Art", "LotBr", "SSCC_Oznaka", "Kolic")
+        Dim PoGrupa As String() = VoMreza(Of WTrgP.PodgWHM)("a-mag_sost",
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "89")
+                Stikliraj(p, "optPoGrupa")
+            End Sub, "Sifra_Art", "LotBr", "Kolic")
+        Dim NaDatum As String() = VoMreza(Of WTrgP.PodgWHM)("a-mag_sost",
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "89")
+                Stikliraj(p, "chNaDatum")
+                CType(SqlStandIn.Kontrola(p, "txtDatum"), DateTimePicker).Value = New Date(2027, 3, 2)
+            End Sub, "Sifra_Art", "LotBr", "Sostojba")
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"890001 L-8901  25", "890002 L-8902 389000000000000011 6", "890002 L-8902 389000000000000028 6"}, Nov)
+        Assert.Equal({"890001 L-8901 25", "890002 L-8902 12"}, PoGrupa)
+        Assert.Equal({"890001 L-8901 40", "890002 L-8902 6", "890002 L-8902 6"}, NaDatum)
+    End Sub
+
+    <Fact>
+    Public Sub SporedbaMagacinMaterijalnoNovSistem()
+        ' a-mag_sporedba in a site on the new warehouse system (Konfig poc_dat_whm10): unit 89's
+        ' documents against its warehouse items by article, only the differences
+        ' (sp_Sporedba_Magacinsko_Materijalno_WHM): the issue 10/1 booked 16 kg of rice, the warehouse took 15.
+        Izvrsi("UPDATE Konfig SET poc_dat_whm10 = '2027-01-01'")
+        Dim Redovi As String()
+        Try
+            Redovi = VoMreza(Of WTrgP.PodgWHM)("a-mag_sporedba",
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "89")
+                    Vnesi(p, "txtOrgEdMat", "89")
+                    Stikliraj(p, "chPoArt")
+                    Stikliraj(p, "chSamoRazl")
+                    CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2027, 3, 1)
+                    CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2027, 3, 31)
+                End Sub, "Sifra_Dok", "Broj_Dok", "Sifra_Art", "KolMat", "KolMag", "Razlika")
+        Finally
+            Izvrsi("UPDATE Konfig SET poc_dat_whm10 = NULL")
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"10 1 890001 -16 -15 -1"}, Redovi)
+    End Sub
+
+    ''' <summary>Runs one statement on the stand-in (the site's settings in Konfig), as KartExpTests does.</summary>
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+End Class
