@@ -119,4 +119,47 @@ Public Class IzvDrugiOpcTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub PotrosokPoNormativSpecifikacijaIKonfig()
+        ' a-potr_norm for work order 89/1 (requisitions 50, receipts 60): "Vrednosna specifikacija" with
+        ' the purchase price of the materials (sp_PreglRabNalozi): 20 pies were due 10 kg of rice, 11 kg
+        ' were issued at 60; in a site whose work orders make one article (Konfig RabNSamo1Art,
+        ' sp_PotrosokPoNormativGotovProiz) the same use valued at the document price 80; in a site
+        ' issuing by control number (KontrSer_PotrSur, sp_PotrosokPoNormativReceptura).
+        Dim Izberi = Sub(p As WTrgP.PodgPvoPoRabNal, Vrednosna As Boolean)
+                         Vnesi(p, "txtOrgEd", "89")
+                         Vnesi(p, "txtOrgEdPvo", "89")
+                         Stikliraj(p, "chSite")
+                         Vnesi(p, "txtTipDokTros", "50")
+                         Vnesi(p, "txtTipDok", "60")
+                         If Vrednosna Then
+                             Stikliraj(p, "chVrSpor")
+                             Stikliraj(p, "chCenaOdSur")
+                         End If
+                     End Sub
+        Dim Spec As String() = VoMreza(Of WTrgP.PodgPvoPoRabNal)("a-potr_norm", Sub(p) Izberi(p, True),
+            "Broj_RabN", "Sifra_Art", "Proizvedeno", "Sifra_Sur", "PoNormativ", "Potroseno", "Vrednost", "CenaPoEd")
+        Dim Gotov, Recept As String()
+        Izvrsi("UPDATE Konfig SET RabNSamo1Art = 'D'")
+        Try
+            Gotov = VoMreza(Of WTrgP.PodgPvoPoRabNal)("a-potr_norm", Sub(p) Izberi(p, False),
+                "Broj_RabN", "Sifra_Art", "Sifra_Sur", "PoNormativ", "Potroseno", "VrednPotroseno")
+        Finally
+            Izvrsi("UPDATE Konfig SET RabNSamo1Art = NULL")
+        End Try
+        Izvrsi("UPDATE Konfig SET KontrSer_PotrSur = 'D'")
+        Try
+            Recept = VoMreza(Of WTrgP.PodgPvoPoRabNal)("a-potr_norm", Sub(p) Izberi(p, False),
+                "Broj_RabN", "Sifra_Sur", "PoNormativ", "Potroseno", "Razlika")
+        Finally
+            Izvrsi("UPDATE Konfig SET KontrSer_PotrSur = NULL")
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 890010 20 890001 10 11 660 33"}, Spec)
+        Assert.Equal({"1 890010 890001 10 11 880"}, Gotov)
+        Assert.Equal({"1 890001 10 11 1"}, Recept)
+        Assert.Contains("EXEC sp_PotrosokPoNormativReceptura @Sifra_OE_Tros=89", Sql.Log())
+    End Sub
+
 End Class
