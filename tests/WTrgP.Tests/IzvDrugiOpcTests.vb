@@ -162,4 +162,31 @@ Public Class IzvDrugiOpcTests
         Assert.Contains("EXEC sp_PotrosokPoNormativReceptura @Sifra_OE_Tros=89", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub PrometNaSuroviniIRandeman()
+        ' a-prom_sur for the raw-material store 89 from 2.3 to 30.4.2027 (sp_Promet_Surovini_GotovProiz):
+        ' 40 kg of rice before, 27 kg out (16 + 11), 13 left; the pies made came in. a-rand for the
+        ' plant 89 in April (sp_Randeman): 20 pies out of the 11 kg of rice issued then.
+        Dim Period = Sub(p As Form, Od As Date, Do_ As Date)
+                         CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = Od
+                         CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = Do_
+                     End Sub
+        Dim Promet As String() = VoMreza(Of WTrgP.PodgProizv)("a-prom_sur",
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "89")
+                Period(p, New Date(2027, 3, 2), New Date(2027, 4, 30))
+            End Sub, "Sifra_Art", "PocSostojba", "Vlez", "Izlez", "Sostojba")
+        Dim Rand As String() = VoMreza(Of WTrgP.PodgProizv)("a-rand",
+            Sub(p)
+                Dim Pogon As ComboBox = CType(SqlStandIn.Kontrola(p, "lstGrOrg"), ComboBox)
+                Pogon.SelectedIndex = Enumerable.Range(0, Pogon.Items.Count).First(Function(i) CStr(CallByName(Pogon.Items(i), "Sifra", CallType.Get)).Trim() = "89")
+                Period(p, New Date(2027, 4, 1), New Date(2027, 4, 30))
+            End Sub, "Sifra_Art", "Kolic", "Randeman", "PotrosSur")
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"890001 40 0 27 13", "890002 12 0 0 12", "890010 0 20 0 20"}, Promet)
+        Assert.Equal({"890010 20 181.82 11"}, Rand)
+        Assert.Contains("EXEC sp_Randeman @KoiOEPogon='89'", Sql.Log())
+    End Sub
+
 End Class

@@ -46,3 +46,9 @@ FROM Dokr WHERE Sifra_oe = 89 AND Sifra_dok IN (50, 60) AND Broj_dok = 2;
 INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 89, d.Datum_dok, CASE d.Sifra_dok WHEN 50 THEN 'T' ELSE 'P' END FROM Dokr d, RabNal r
 WHERE d.Sifra_oe = 89 AND d.Sifra_dok IN (50, 60) AND d.Broj_dok = 2 AND r.Sifra_oeRab = 89 AND r.Broj_RabN = 1;
+
+-- a-prom_sur (sp_Promet_Surovini_GotovProiz): unit 89 is a raw-material store; a-rand (sp_Randeman):
+-- the plant 89 (GrOrg, DaliPogon 'D') is unit 89.
+UPDATE OrgEd SET TipMag = 'S' WHERE Sifra_OE = 89;
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, DaliPogon) VALUES ('89', 'Pogon 89', 'D', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('89', 89);
