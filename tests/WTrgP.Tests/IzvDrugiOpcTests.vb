@@ -189,4 +189,33 @@ Public Class IzvDrugiOpcTests
         Assert.Contains("EXEC sp_Randeman @KoiOEPogon='89'", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub ServisSpecifikacijaIAvtoServis()
+        ' a-servis_rn_kartica with "Specifikacija" for unit 89's rice (sp_Specif_RabNal_Servis): 11 kg at
+        ' 80 on work order 89/1; a-servis_rn_pregl in a car-service site (Konfig autoauto,
+        ' sp_Pregl_RabNal_AutoAuto): the open order 89/1 with its kind of work and vehicle.
+        Dim Specif As String() = VoMreza(Of WTrgP.PodgPreglServis)("a-servis_rn_kartica",
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "89")
+                Stikliraj(p, "chSite")
+                Stikliraj(p, "chSpecif")
+                Vnesi(p, "txtArt", "890001")
+            End Sub, "Sifra_Art", "Izlez", "Cena", "Iznos")
+        Dim Auto As String()
+        Izvrsi("UPDATE Konfig SET autoauto = 'D'")
+        Try
+            Auto = VoMreza(Of WTrgP.PodgPreglServis)("a-servis_rn_pregl",
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "89")
+                    Stikliraj(p, "chSite")
+                End Sub, "Broj_RabN", "Sifra_Kup", "Tip_Operacija", "AltSerBr1")
+        Finally
+            Izvrsi("UPDATE Konfig SET autoauto = NULL")
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"890001 11 80 880"}, Specif)
+        Assert.Equal({"1 008901 S SK-8901-AB"}, Auto)
+    End Sub
+
 End Class

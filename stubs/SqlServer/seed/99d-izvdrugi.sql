@@ -32,16 +32,20 @@ WHERE d.Sifra_oe = 89 AND d.Broj_dok = 1;
 
 -- a-potr_norm with "Vrednosna specifikacija" (sp_PreglRabNalozi): work order 89/1 of 10.4.2027 made
 -- 20 rice pies (890010, 0.5 kg of rice each by its bill of material), received with 60/2; the
--- requisition 50/2 issued 11 kg of rice at the purchase price 60 (document price 80).
+-- requisition 50/2 issued 11 kg of rice at the purchase price 60 (document price 80). The same
+-- order is a service order for a-servis_rn_kartica "Specifikacija" (sp_Specif_RabNal_Servis) and
+-- a-servis_rn_pregl in a car-service site (sp_Pregl_RabNal_AutoAuto), for client 008901.
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, MKProiz, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
     ('890010', 'Pita so oriz 89', 'kom', '002', '089001', 'M', 'G', 'D', 'D', 1, 0, 0, 100, 120, 120, 100);
 INSERT INTO Sostav (Sifra_Art, Sifra_Sur, Ima_Kolic, Za_Kolku) VALUES ('890010', '890001', 1, 2);
-INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Opis) VALUES (89, 1, '2027-04-10 00:00:00', 'Piti so oriz');
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Opis, Sifra_Kup, Tip_Operacija, AltSerBr1) VALUES
+    (89, 1, '2027-04-10 00:00:00', 'Piti so oriz', '008901', 'S', 'SK-8901-AB');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok) VALUES
     (89, 50, 2, 'I', '1', '2027-04-10'), (89, 60, 2, 'V', '2', '2027-04-11');
-INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, NabCena)
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, NabCena)
 SELECT DokrID, 89, Sifra_dok, 2, Datum_dok, CASE Sifra_dok WHEN 50 THEN '890001' ELSE '890010' END, VlIzl,
-       CASE Sifra_dok WHEN 50 THEN 11 ELSE 20 END, CASE Sifra_dok WHEN 50 THEN 80 ELSE 100 END, CASE Sifra_dok WHEN 50 THEN 60 ELSE 0 END
+       CASE Sifra_dok WHEN 50 THEN 11 ELSE 20 END, CASE Sifra_dok WHEN 50 THEN 80 ELSE 100 END,
+       CASE Sifra_dok WHEN 50 THEN 80 ELSE 100 END, CASE Sifra_dok WHEN 50 THEN 60 ELSE 0 END
 FROM Dokr WHERE Sifra_oe = 89 AND Sifra_dok IN (50, 60) AND Broj_dok = 2;
 INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 89, d.Datum_dok, CASE d.Sifra_dok WHEN 50 THEN 'T' ELSE 'P' END FROM Dokr d, RabNal r
