@@ -218,4 +218,19 @@ Public Class IzvDrugiOpcTests
         Assert.Equal({"1 008901 S SK-8901-AB"}, Auto)
     End Sub
 
+    <Fact>
+    Public Sub KarticaNaLotNaEkran()
+        ' a-kart_nalot with "Ekran" (its layout sp_Kartica_LotBroevi): lot L-8901 in unit 89, all dates:
+        ' 40 kg of rice received with 20/1, 16 kg issued with 10/1, 24 left.
+        Dim Redovi As String() = VoMreza(Of WTrgP.PodgKartLot)("a-kart_nalot",
+            Sub(p)
+                Vnesi(p, "txtLot", "L-8901")
+                Vnesi(p, "txtOrgEd", "89")
+                Stikliraj(p, "chSite")
+            End Sub, "Sifra_Dok", "Broj_Dok", "Vlez", "Izlez", "Saldo")
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"20 1 40 0 40", "10 1 0 16 24"}, Redovi)
+    End Sub
+
 End Class

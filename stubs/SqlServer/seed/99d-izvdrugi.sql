@@ -56,3 +56,6 @@ WHERE d.Sifra_oe = 89 AND d.Sifra_dok IN (50, 60) AND d.Broj_dok = 2 AND r.Sifra
 UPDATE OrgEd SET TipMag = 'S' WHERE Sifra_OE = 89;
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, DaliPogon) VALUES ('89', 'Pogon 89', 'D', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('89', 89);
+
+-- a-kart_nalot in the grid (layout sp_Kartica_LotBroevi): the rice of 20/1 and 10/1 is lot L-8901.
+UPDATE Stavr SET LotBr = 'L-8901' WHERE Sifra_OE = 89 AND Sifra_Art = '890001' AND Broj_Dok = 1;
