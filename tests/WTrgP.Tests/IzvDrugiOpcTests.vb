@@ -233,4 +233,31 @@ Public Class IzvDrugiOpcTests
         Assert.Equal({"20 1 40 0 40", "10 1 0 16 24"}, Redovi)
     End Sub
 
+    <Fact>
+    Public Sub NedelnaProdazbaPoPlanKanaliITop10()
+        ' a-plan_real_period, the "Nedelen" tab, the week 1 .. 7.3.2027 of unit 89 against PLAN89: the
+        ' week's plan of rice, 14 kg of March's 62, and the 16 kg sold on Friday (sp_PlanVoPeriod);
+        ' "Po tip na kupuvac": the market channel MAR (sp_ProdPoTipKup); "Top 10": buyer 008902 (sp_ProdTop10).
+        Dim Nedela = Sub(p As WTrgP.PodgPlanRealiz, Opcija As String)
+                         CType(SqlStandIn.Kontrola(p, "MojTabCel"), TabControl).SelectedIndex = 1
+                         CType(SqlStandIn.Kontrola(p, "txtNedOd"), DateTimePicker).Value = New Date(2027, 3, 1)
+                         CType(SqlStandIn.Kontrola(p, "txtNedDo"), DateTimePicker).Value = New Date(2027, 3, 7)
+                         Vnesi(p, "txtPOrgEd2", "89")
+                         Vnesi(p, "txtImePlan2", "PLAN89")
+                         Vnesi(p, "txtOrgEd", "89")
+                         If Opcija <> "" Then Stikliraj(p, Opcija)
+                     End Sub
+        Dim Plan As String() = VoMreza(Of WTrgP.PodgPlanRealiz)("a-plan_real_period", Sub(p) Nedela(p, ""),
+            "Sifra_Art", "PlanKolic", "Den5", "RealKolic", "Proc")
+        Dim Kanali As String() = VoMreza(Of WTrgP.PodgPlanRealiz)("a-plan_real_period", Sub(p) Nedela(p, "chTipKup"),
+            "TipKup", "Sifra_Art", "Kolic", "Vrednost", "PlanKolic")
+        Dim Top10 As String() = VoMreza(Of WTrgP.PodgPlanRealiz)("a-plan_real_period", Sub(p) Nedela(p, "chTop10"),
+            "Rbr", "Sifra_Kup", "Kolic", "Vrednost")
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"890001 14 16 16 114.29"}, Plan)
+        Assert.Equal({"MAR 890001 16 1280 62"}, Kanali)
+        Assert.Equal({"1 008902 16 1280"}, Top10)
+    End Sub
+
 End Class

@@ -4,17 +4,18 @@ INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, 
 VALUES (89, 'Magacin 89', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Grupi (Sifra_Gr, Ime_Gr) VALUES ('089', 'Grupa 89');
 INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES ('089001', 'Podgrupa 89', '089');
-INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena) VALUES
-    ('008901', 'Dobavuvac 89', 'Ulica 89', 'Skopje', '', '4030000008901', 'D', '1');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, TipKup) VALUES
+    ('008901', 'Dobavuvac 89', 'Ulica 89', 'Skopje', '', '4030000008901', 'D', '1', NULL),
+    ('008902', 'Market 89', 'Ulica 89a', 'Skopje', '', '4030000008902', 'D', '1', 'MAR');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Nom, kto) VALUES
     ('890001', 'Oriz 89 1kg', 'kg', '002', '089001', 'M', 'D', 'D', 1, 60, 60, 80, 95, 95, 80, '5310000890015', '008901'),
     ('890002', 'Grav 89 1kg', 'kg', '002', '089001', 'M', 'D', 'D', 1, 90, 90, 120, 140, 140, 120, '5310000890022', '008901');
 
 -- a-mag_sost (IzvWHM.SostPoLot): the receipt 20/1 of 1.3.2027 put 40 kg of rice in lot L-8901 on
 -- location M-89 and 12 kg of beans in lot L-8902, two pallets (SSCC) of 6 kg each; the issue 10/1 of
--- 5.3.2027 took 15 kg of the rice.
+-- 5.3.2027 to the market 008902 took 15 kg of the rice.
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok) VALUES
-    (89, 20, 1, 'V', '2', '008901', '2027-03-01'), (89, 10, 1, 'I', '1', '000001', '2027-03-05');
+    (89, 20, 1, 'V', '2', '008901', '2027-03-01'), (89, 10, 1, 'I', '1', '008902', '2027-03-05');
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, SSCC_Oznaka, WHMSys, Sifra_Oe_WHM)
 SELECT d.DokrID, m.Rbr, 89, d.VlIzl, m.Art, m.Kolic, m.Pak, m.Lot, '1', 'M-89', m.Rok, m.SSCC, 'D', 89
 FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, '890001' AS Art, 40 AS Kolic, 4 AS Pak, 'L-8901' AS Lot, '2028-03-01' AS Rok, NULL AS SSCC
@@ -59,3 +60,9 @@ INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('89', 89);
 
 -- a-kart_nalot in the grid (layout sp_Kartica_LotBroevi): the rice of 20/1 and 10/1 is lot L-8901.
 UPDATE Stavr SET LotBr = 'L-8901' WHERE Sifra_OE = 89 AND Sifra_Art = '890001' AND Broj_Dok = 1;
+
+-- a-plan_real_period, the "Nedelen" tab (sp_PlanVoPeriod, sp_ProdPoTipKup, sp_ProdTop10): unit 89's
+-- plan PLAN89 of March 2027, 62 kg of rice (14 kg a week of 1.3 .. 7.3.2027).
+INSERT INTO PlanAz VALUES (89, 'PLAN89', 2027, 'M');
+INSERT INTO PlanAzSta (Sifra_OE, ImePlan, Godina, PlanGodMes, Rbr, Sifra_Art, Mesec, Kolic, Vred, Proc, Cena)
+VALUES (89, 'PLAN89', 2027, 'M', 1, '890001', 3, 62, 0, 0, 0);
