@@ -260,4 +260,25 @@ Public Class IzvDrugiOpcTests
         Assert.Equal({"1 008902 16 1280"}, Top10)
     End Sub
 
+    <Fact>
+    Public Sub SpecijalnaPopisnaListaZaPeriod()
+        ' a-blan_pop_lista in a site with the special list (Konfig Spec_Pop_Lista), unit 89 for
+        ' 2 .. 31.3.2027 (sp_spec_pop_lista): 40 kg of rice before, 16 kg out, 24 left at 80 + 5 % VAT.
+        Dim Redovi As String()
+        Izvrsi("UPDATE Konfig SET Spec_Pop_Lista = 'D'")
+        Try
+            Redovi = VoMreza(Of WTrgP.PodgBlanPopLista)("a-blan_pop_lista",
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "89")
+                    CType(SqlStandIn.Kontrola(p, "txtPocDat"), DateTimePicker).Value = New Date(2027, 3, 2)
+                    CType(SqlStandIn.Kontrola(p, "txtDatSost"), DateTimePicker).Value = New Date(2027, 3, 31)
+                End Sub, "Sifra_Art", "PocZaliha", "Vlez", "Izlez", "Zaliha", "Cena", "Vrednost")
+        Finally
+            Izvrsi("UPDATE Konfig SET Spec_Pop_Lista = NULL")
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"890001 40 0 16 24 84 2016", "890002 12 0 0 12 126 1512"}, Redovi)
+    End Sub
+
 End Class
