@@ -281,4 +281,48 @@ Public Class IzvDrugiOpcTests
         Assert.Equal({"890001 40 0 16 24 84 2016", "890002 12 0 0 12 126 1512"}, Redovi)
     End Sub
 
+    ''' <summary>Opens the code's screen, presses Pregled and gives the grid's first row whose Kolona is Vrednost (the named columns joined).</summary>
+    Private Function Pregled(Of T As Form)(ByVal Kod As String, ByVal Kolona As String, ByVal Vrednost As String, ParamArray Koloni As String()) As String
+        Dim Najden As String = Nothing
+        Sql.VoEkran(Of T)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(m)
+                CType(SqlStandIn.Kontrola(m, "cmdPreg"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Najden = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Format(r(Kolona)) = Vrednost).
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Format(r(k))))).FirstOrDefault()
+                Izv.Close()
+            End Sub)
+        Return Kod & ": " & Najden
+    End Function
+
+    <Fact>
+    Public Sub PregledNaSifrarniciteVoMreza()
+        ' The Pregled button of the code screens lists their table in the grid (sp_list_* and
+        ' sp_PregledPrivilegii*, each with its layout): the rows of seed/99d-izvdrugi.sql.
+        Dim Redovi As String() = {
+            Pregled(Of WTrgP.ÌàskEkvivArt)("a-ekvivart", "Sifra_Art", "890002", "IdEkviv", "Rbr", "ImeArt"), Pregled(Of WTrgP.MaskFormulaDef)("a-formuladef", "Sifra_Formula", "F89", "Ime_Formula", "Formula1"),
+            Pregled(Of WTrgP.MaskKomintPat)("a-komintpat", "Sifra_Pat", "89", "ImePat", "Sifra_Kup", "ImeKup"), Pregled(Of WTrgP.MaskKreditOpomena)("a-opomenakredit", "Sifra_oe", "89", "Broj_kredit", "ImeTipOpomena", "Kratok_Opis_Opomena"),
+            Pregled(Of WTrgP.MaskKreditStatus)("a-kreditstatus", "Status_Kredit", "89", "ImeStatusKredit"), Pregled(Of WTrgP.MaskKreditTipOpomena)("a-kredittipopomena", "Tip_Opomena", "89", "ImeTipOpomena"),
+            Pregled(Of WTrgP.MaskProekt)("a-proekt", "Broj_Proekt", "008900", "ImeProekt"), Pregled(Of WTrgP.MaskVozila)("a-vozila", "Sifra_Art", "890020", "ImeArt", "KomOznaka", "BrSasija"),
+            Pregled(Of WTrgP.MaskWhmLokacGrupi)("a-whmlokacgrupi", "Sifra_Oe", "89", "Ime_Gr", "Lokac_ID"), Pregled(Of WTrgP.MaskPriv)("a-privil", "Sifra_GrKor", "grupa89", "Operacija", "Vnes", "Izmena"),
+            Pregled(Of WTrgP.MaskPrivOrgTip)("a-privorgtip", "Sifra_GrKor", "grupa89", "ImeOrg", "Sifra_Dok", "Vnes"), Pregled(Of WTrgP.MaskRabKalendar)("a-rabkalendar", "Datum", "2027-03-08", "Sto")}
+
+        Assert.Empty(Poraki)
+        Assert.Equal({
+            "a-ekvivart: E89 2 Grav 89 1kg",
+            "a-formuladef: Formula 89 A*2",
+            "a-komintpat: Patnik 89 008902 Market 89",
+            "a-opomenakredit: 1 Opomena 89 Prva opomena 89",
+            "a-kreditstatus: Status 89",
+            "a-kredittipopomena: Opomena 89",
+            "a-proekt: Proekt 89",
+            "a-vozila: Kombi 89 Kombi 89 L2 SAS8900020",
+            "a-whmlokacgrupi: Prehrana M-89",
+            "a-privil: a-proekt D N",
+            "a-privorgtip: Magacin 89 10 D",
+            "a-rabkalendar: N"}, Redovi)
+    End Sub
+
 End Class

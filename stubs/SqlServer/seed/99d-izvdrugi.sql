@@ -1,15 +1,13 @@
--- Rows only the other report screens' tests need (IzvDrugiOpcTests), unit 89: articles 89xxxx,
--- clients 0089xx, group 089 with subgroup 089001.
+-- Rows only the other report screens' tests need (IzvDrugiOpcTests), unit 89: articles 89xxxx (in
+-- the subgroup 000001 of seed 10, whose list other tests read whole), clients 0089xx.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (89, 'Magacin 89', 'G', 'M', 'N', 'N', 'Skopje');
-INSERT INTO Grupi (Sifra_Gr, Ime_Gr) VALUES ('089', 'Grupa 89');
-INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES ('089001', 'Podgrupa 89', '089');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, TipKup) VALUES
     ('008901', 'Dobavuvac 89', 'Ulica 89', 'Skopje', '', '4030000008901', 'D', '1', NULL),
     ('008902', 'Market 89', 'Ulica 89a', 'Skopje', '', '4030000008902', 'D', '1', 'MAR');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Nom, kto) VALUES
-    ('890001', 'Oriz 89 1kg', 'kg', '002', '089001', 'M', 'D', 'D', 1, 60, 60, 80, 95, 95, 80, '5310000890015', '008901'),
-    ('890002', 'Grav 89 1kg', 'kg', '002', '089001', 'M', 'D', 'D', 1, 90, 90, 120, 140, 140, 120, '5310000890022', '008901');
+    ('890001', 'Oriz 89 1kg', 'kg', '002', '000001', 'M', 'D', 'D', 1, 60, 60, 80, 95, 95, 80, '5310000890015', '008901'),
+    ('890002', 'Grav 89 1kg', 'kg', '002', '000001', 'M', 'D', 'D', 1, 90, 90, 120, 140, 140, 120, '5310000890022', '008901');
 
 -- a-mag_sost (IzvWHM.SostPoLot): the receipt 20/1 of 1.3.2027 put 40 kg of rice in lot L-8901 on
 -- location M-89 and 12 kg of beans in lot L-8902, two pallets (SSCC) of 6 kg each; the issue 10/1 of
@@ -37,7 +35,7 @@ WHERE d.Sifra_oe = 89 AND d.Broj_dok = 1;
 -- order is a service order for a-servis_rn_kartica "Specifikacija" (sp_Specif_RabNal_Servis) and
 -- a-servis_rn_pregl in a car-service site (sp_Pregl_RabNal_AutoAuto), for client 008901.
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, MKProiz, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
-    ('890010', 'Pita so oriz 89', 'kom', '002', '089001', 'M', 'G', 'D', 'D', 1, 0, 0, 100, 120, 120, 100);
+    ('890010', 'Pita so oriz 89', 'kom', '002', '000001', 'M', 'G', 'D', 'D', 1, 0, 0, 100, 120, 120, 100);
 INSERT INTO Sostav (Sifra_Art, Sifra_Sur, Ima_Kolic, Za_Kolku) VALUES ('890010', '890001', 1, 2);
 INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Opis, Sifra_Kup, Tip_Operacija, AltSerBr1) VALUES
     (89, 1, '2027-04-10 00:00:00', 'Piti so oriz', '008901', 'S', 'SK-8901-AB');
@@ -66,3 +64,21 @@ UPDATE Stavr SET LotBr = 'L-8901' WHERE Sifra_OE = 89 AND Sifra_Art = '890001' A
 INSERT INTO PlanAz VALUES (89, 'PLAN89', 2027, 'M');
 INSERT INTO PlanAzSta (Sifra_OE, ImePlan, Godina, PlanGodMes, Rbr, Sifra_Art, Mesec, Kolic, Vred, Proc, Cena)
 VALUES (89, 'PLAN89', 2027, 'M', 1, '890001', 3, 62, 0, 0, 0);
+
+-- The code screens' Pregled lists (sp_list_*, sp_PregledPrivilegii*): one row of each table, 89.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef) VALUES
+    ('890020', 'Kombi 89', 'kom', '001', '000001', 'M', 'D', 'D', 1);
+INSERT INTO Vozila (Sifra_Art, KomOznaka, BrSasija, BrMotor, GodProiz) VALUES ('890020', 'Kombi 89 L2', 'SAS8900020', 'MOT89', '2026');
+INSERT INTO EkvivArt (IdEkviv, Rbr, Sifra_Art, Za_Kolku) VALUES ('E89', 1, '890001', 1), ('E89', 2, '890002', 1);
+INSERT INTO FormulaDef (Sifra_Formula, Ime_Formula, Formula1, DaliZaok, BrDecimali) VALUES ('F89', 'Formula 89', 'A*2', 'D', 2);
+INSERT INTO KreditStatus VALUES (89, 'Status 89', 'N');
+INSERT INTO KreditTipOpomena VALUES (89, 'Opomena 89');
+INSERT INTO KreditOpomena (Sifra_oe, Broj_kredit, Broj_Opomena, Datum_Opomena, Tip_Opomena, Kratok_Opis_Opomena, OpisOpomena)
+VALUES (89, 1, 1, '2027-03-10 00:00:00', 89, 'Prva opomena 89', '');
+INSERT INTO Proekt (Broj_Proekt, ImeProekt) VALUES ('008900', 'Proekt 89');
+INSERT INTO Patnici (Sifra_Pat, ImePat) VALUES (89, 'Patnik 89');
+INSERT INTO KomintPat (Sifra_Pat, Sifra_Kup, Sifra_Obj) VALUES ('89', '008902', NULL);
+INSERT INTO WhmLokacGrupi (Sifra_Oe, Sifra_Gr, Lokac_ID, Prioritet) VALUES (89, '001', 'M-89', '1');
+INSERT INTO Privilegii (Sifra_GrKor, Operacija, Gener_Moze, Vnes, Izmena, Brisenje, Pregled) VALUES ('grupa89', 'a-proekt', 'N', 'D', 'N', 'N', 'D');
+INSERT INTO PrivOrgTip (Sifra_GrKor, Sifra_Oe, Sifra_Dok, Gener_Moze, Vnes, Izmena, Brisenje, Pregled) VALUES ('grupa89', 89, 10, 'N', 'D', 'N', 'N', 'D');
+INSERT INTO RabKalendar (Datum, Sto) VALUES ('2027-03-08', 'N');
