@@ -325,4 +325,92 @@ Public Class IzvDrugiOpcTests
             "a-rabkalendar: N"}, Redovi)
     End Sub
 
+    ''' <summary>The option (from 1) that the print choice (IzborOpstGrp) is answered with.</summary>
+    Private Opcija As Integer
+
+    ''' <summary>Runs Rabota in the main window; the print choice it raises is answered with Opcija.</summary>
+    Private Sub SoIzbor(ByVal Rabota As Action)
+        Sql.VoEkran(Of WTrgP.IzborOpstGrp)(Poraki, Rabota,
+            Sub(f)
+                f.Controls.OfType(Of WTrgP.OpstRadioButton)().ToList().ForEach(Sub(r) r.Checked = (r.KojPoRed = Opcija - 1))
+                f.DialogResult = DialogResult.Yes
+            End Sub)
+    End Sub
+
+    ''' <summary>Presses the screen's print button with option Izbor of its choice; the grid's rows as the named columns.</summary>
+    Private Function PecatiIzbor(ByVal Ekran As Form, ByVal Izbor As Integer, ParamArray Koloni As String()) As String()
+        Opcija = Izbor
+        Application.DoEvents()
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPecati"), Button).PerformClick()
+        Return RedoviNaMreza(Koloni)
+    End Function
+
+    ''' <summary>The rows of the report last shown in the grid (the named columns joined), and the report closed.</summary>
+    Private Shared Function RedoviNaMreza(ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+            Where(Function(r) Not IsDBNull(r(Koloni(0))) AndAlso Convert.ToString(r(Koloni(0))).Trim() <> "").
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Format(r(k))))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub CenovniciPecatenjeIndeksiIAkcii()
+        ' a-sm-cendob, print the index of supplier 008901's lists (sp_Sm_Pregl_CenDob_Index);
+        ' a-sm-cenartprod for rice 890001: its lists (sp_Sm_Pregl_CenArtProd), the index of all
+        ' (sp_Sm_Pregl_CenArtProd_Index), the grouped lists valid today (sp_Sm_Pregl_CenProdGrupen)
+        ' and the actions' articles (sp_Sm_Pregl_CenProdGrupenDetalno); a-katart's history of the
+        ' rice's purchase prices (sp_PregledCeniArtEff, its _1 layout).
+        Dim Dobav As String() = Nothing, Art As String() = Nothing, Indeks As String() = Nothing
+        Dim Grupni As String() = Nothing, Akcii As String() = Nothing, Istorija As String() = Nothing
+        SoIzbor(Sub()
+                    Dim o As Form = WTrgP.MeniAktSite.MeniAkt("a-sm-cendob", "", "", "", Nothing, Nothing)
+                    Vnesi(o, "txtKom", "008901")
+                    Dobav = PecatiIzbor(o, 3, "Sifra_Kup", "SmCenDob_Ime", "Rok_Plak", "BrGrupi")
+                    o.Close()
+                End Sub)
+        SoIzbor(Sub()
+                Dim o As Form = WTrgP.MeniAktSite.MeniAkt("a-sm-cenartprod", "", "", "", Nothing, Nothing)
+                ' The article's price lists come up to choose from (frmSelektCena): a new regular one is begun.
+                Using Odgovor As New Timer With {.Interval = 20}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.frmSelektCena)().Where(Function(f) f.Tag Is Nothing).ToList().ForEach(
+                        Sub(f)
+                            f.Tag = "D"
+                            f.BeginInvoke(New Action(Sub() CType(SqlStandIn.Kontrola(f, "btnNovRedoven"), Button).PerformClick()))
+                        End Sub)
+                    Application.DoEvents()
+                    Odgovor.Start()
+                    Vnesi(o, "txtWArt", "890001")
+                End Using
+                Art = PecatiIzbor(o, 1, "SmCenArtProd_Ime", "CenaProd", "Sif_GrOrg", "CenaProdOrg")
+                Indeks = PecatiIzbor(o, 3, "Sifra_Art", "SmCenArtProd_Ime", "CenaProd", "BrGrOrg").Where(Function(r) r.StartsWith("890001")).ToArray()
+                Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(o, "MojTabCel"), TabControl)
+                Tabovi.SelectedIndex = 3
+                Grupni = PecatiIzbor(o, 1, "SmCenArtProdGrupenID", "OpisCenArtProd", "BrArtikli").Where(Function(r) r.StartsWith("89 ")).ToArray()
+                Tabovi.SelectedIndex = 1
+                Akcii = PecatiIzbor(o, 2, "SmCenArtProdGrupenID", "Sifra_Art", "RedovnaCena", "CenaProd").Where(Function(r) r.StartsWith("89 ")).ToArray()
+                ' An article left in its field would be validated, and its lists offered, again as the screen closes.
+                SqlStandIn.Kontrola(o, "txtWArt").Text = ""
+                o.Close()
+            End Sub)
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-katart", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifra", "890001")
+                CType(SqlStandIn.Kontrola(m, "cmdIstorNabC"), Button).PerformClick()
+                Istorija = RedoviNaMreza("Sifra_Kup", "SmCenArtNab_Ime", "CenaNab", "RabatProc1", "NetoNabavna")
+                m.Close()
+            End Sub, Sub(m) CType(SqlStandIn.Kontrola(m, "KopceDA"), Button).PerformClick())
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"008901 Uslovi 89 30 1"}, Dobav)
+        Assert.Equal({"Akcija 89 72  ", "Redovna 89 80 89 78"}, Art)
+        Assert.Equal({"890001 Akcija 89 72 0", "890001 Redovna 89 80 1"}, Indeks)
+        Assert.Equal({"89 Akcija 89 1"}, Grupni)
+        Assert.Equal({"89 890001 80 72"}, Akcii)
+        Assert.Equal({"008901 Nabavna 89 60 10 54"}, Istorija)
+    End Sub
+
 End Class

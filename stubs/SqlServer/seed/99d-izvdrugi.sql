@@ -82,3 +82,18 @@ INSERT INTO WhmLokacGrupi (Sifra_Oe, Sifra_Gr, Lokac_ID, Prioritet) VALUES (89, 
 INSERT INTO Privilegii (Sifra_GrKor, Operacija, Gener_Moze, Vnes, Izmena, Brisenje, Pregled) VALUES ('grupa89', 'a-proekt', 'N', 'D', 'N', 'N', 'D');
 INSERT INTO PrivOrgTip (Sifra_GrKor, Sifra_Oe, Sifra_Dok, Gener_Moze, Vnes, Izmena, Brisenje, Pregled) VALUES ('grupa89', 89, 10, 'N', 'D', 'N', 'N', 'D');
 INSERT INTO RabKalendar (Datum, Sto) VALUES ('2027-03-08', 'N');
+
+-- The price lists' prints (a-sm-cendob, a-sm-cenartprod, a-katart's history of purchase prices):
+-- supplier 008901's list "Uslovi 89" (5 % on group 1), its purchase list for rice at 60 less 10 %,
+-- and the rice's sales lists: the regular one at 80 (group of units 89 at 78) and the action 89
+-- at 72, valid 2026 .. 2030.
+INSERT INTO SMCenDob (SMCenDobID, Sifra_Kup, SMCenDob_Ime, Vazi_Od, Vazi_Do, Rok_Plak, TipRedAkc, Aktiven)
+VALUES (-89, '008901', 'Uslovi 89', '2026-01-01 00:00:00', '2030-12-31 00:00:00', 30, 'R', 'D');
+INSERT INTO SMCenDob_Sta (SMCenDobID, Sifra_Kup, Broj_PresmGrupa, Sifra_Plak, RabatProc1, RabatProc2, RabatProc3, RabatProc4, RabatProc5)
+VALUES (-89, '008901', 1, 0, 5, 0, 0, 0, 0);
+INSERT INTO SMCenArtNab (SMCenArtNabID, Sifra_Art, SMCenArtNab_Ime, CenaNab, Vazi_Od, Vazi_Do, TipRedAkc, Aktiven, Sifra_Kup, RabatProc1, RabatProc2, RabatProc3, RabatProc4, RabatProc5)
+VALUES (-89, '890001', 'Nabavna 89', 60, '2026-01-01 00:00:00', '2030-12-31 00:00:00', 'R', 'D', '008901', 10, 0, 0, 0, 0);
+INSERT INTO SmCenArtProd (SmCenArtProdID, Sifra_Art, SmCenArtProd_Ime, CenaProd, Vazi_Od, Vazi_Do, TipRedAkc, SmCenArtProdAktiven, SmCenArtProdGrupenID, OpisCenArtProd) VALUES
+    (-89, '890001', 'Redovna 89', 80, '2026-01-01 00:00:00', '2030-12-31 00:00:00', 'R', 'D', NULL, ''),
+    (-90, '890001', 'Akcija 89', 72, '2026-01-01 00:00:00', '2030-12-31 00:00:00', 'A', 'D', 89, 'Akcija 89');
+INSERT INTO SmCenArtPr_Org (Sifra_Art, SmCenArtProdID, Sif_GrOrg, CenaProdOrg, AktivenOrg, OpisCenArtProdOrg) VALUES ('890001', -89, '89', 78, 'D', '');
