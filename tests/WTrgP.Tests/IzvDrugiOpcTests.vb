@@ -413,4 +413,19 @@ Public Class IzvDrugiOpcTests
         Assert.Equal({"008901 Nabavna 89 60 10 54"}, Istorija)
     End Sub
 
+    <Fact>
+    Public Sub KalkulacijaNaNivelacija()
+        ' a-kalk for 89/891/1, a document of a type that only changes prices (TipDok.SamoNivel):
+        ' the price change in the grid (sp_KalkNivelacija), 24 kg of rice from 80 to 85.
+        Dim Redovi As String() = VoMreza(Of WTrgP.PodgFraKalk)("a-kalk",
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "89")
+                Vnesi(p, "txtSifraDok", "891")
+                Vnesi(p, "txtBrDok", "1")
+            End Sub, "Sifra_Art", "Kolic", "StaraCena", "NovaCena", "VrednRazlika")
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"890001 24 80 85 120"}, Redovi)
+    End Sub
+
 End Class

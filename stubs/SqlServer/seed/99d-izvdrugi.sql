@@ -97,3 +97,11 @@ INSERT INTO SmCenArtProd (SmCenArtProdID, Sifra_Art, SmCenArtProd_Ime, CenaProd,
     (-89, '890001', 'Redovna 89', 80, '2026-01-01 00:00:00', '2030-12-31 00:00:00', 'R', 'D', NULL, ''),
     (-90, '890001', 'Akcija 89', 72, '2026-01-01 00:00:00', '2030-12-31 00:00:00', 'A', 'D', 89, 'Akcija 89');
 INSERT INTO SmCenArtPr_Org (Sifra_Art, SmCenArtProdID, Sif_GrOrg, CenaProdOrg, AktivenOrg, OpisCenArtProdOrg) VALUES ('890001', -89, '89', 78, 'D', '');
+
+-- a-kalk for a document of type 891, which only changes prices (TipDok.SamoNivel, sp_KalkNivelacija):
+-- 891/1 of 1.6.2027 raised the 24 kg of rice kept at 80 to 85.
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok, SamoNivel) VALUES
+    (891, 'Nivelacija 89', 10, 'NIVELACIJA', 'D', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 12, 'D');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok) VALUES (89, 891, 1, 'V', '2', '2027-06-01');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena)
+SELECT DokrID, 89, '891', 1, 1, Datum_dok, '890001', 'V', 24, 85, 85, 80 FROM Dokr WHERE Sifra_oe = 89 AND Sifra_dok = 891 AND Broj_dok = 1;
