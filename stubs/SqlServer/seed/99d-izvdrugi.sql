@@ -105,3 +105,9 @@ INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plu
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok) VALUES (89, 891, 1, 'V', '2', '2027-06-01');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena)
 SELECT DokrID, 89, '891', 1, 1, Datum_dok, '890001', 'V', 24, 85, 85, 80 FROM Dokr WHERE Sifra_oe = 89 AND Sifra_dok = 891 AND Broj_dok = 1;
+
+-- How many times a cash-book item and a journal item went to the fiscal printer (IzvFiscPrn:
+-- SP_KasStavPecFisc / SP_KasStavPecFiscNV, SP_AnFinPecFiscProveri / SP_AnFinPecFisc_Mark), as
+-- Dokr.Pec_Fisc keeps it for documents.
+ALTER TABLE KasStav ADD COLUMN Pec_Fisc INT DEFAULT 0;
+ALTER TABLE ANFINDOK ADD COLUMN Pec_Fisc INT DEFAULT 0;
