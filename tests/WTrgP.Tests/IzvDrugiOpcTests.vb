@@ -428,4 +428,25 @@ Public Class IzvDrugiOpcTests
         Assert.Equal({"890001 24 80 85 120"}, Redovi)
     End Sub
 
+    <Fact>
+    Public Sub PresmetkaOtkupVoSrbija()
+        ' a-pec_presm_otkup in a site of Konfig drzava SR, for 89/20/1 (sp_IsplListOtkupSR): the
+        ' purchase list of 40 kg of rice at 60 and 12 kg of beans at 90 from 008901.
+        Dim Redovi As String()
+        Izvrsi("UPDATE Konfig SET drzava = 'SR'")
+        Try
+            Redovi = VoMreza(Of WTrgP.PodgPecDok3Param)("a-pec_presm_otkup",
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "89")
+                    Vnesi(p, "txtTipDok", "20")
+                    Vnesi(p, "txtBrDokOd", "1")
+                End Sub, "Sifra_Art", "Kolic", "Cena", "Iznos", "Sifra_Kup")
+        Finally
+            Izvrsi("UPDATE Konfig SET drzava = NULL")
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"890001 40 60 2400 008901", "890002 12 90 1080 008901"}, Redovi)
+    End Sub
+
 End Class
