@@ -42,9 +42,10 @@ Public Class IzvDrugiOpcTests
                 Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().LastOrDefault()
                 If Izv Is Nothing Then Return
                 Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
-                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                ' A report without rows leaves its grid unbound.
+                Redovi = If(Mreza.DataSource Is Nothing, New String() {}, CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
                     Where(Function(r) Not IsDBNull(r(Koloni(0))) AndAlso Convert.ToString(r(Koloni(0))).Trim() <> "").
-                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Format(r(k))))).ToArray()
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Format(r(k))))).ToArray())
                 Izv.Close()
             End Sub)
         Return Redovi
@@ -447,6 +448,33 @@ Public Class IzvDrugiOpcTests
 
         Assert.Empty(Poraki)
         Assert.Equal({"890001 40 60 2400 008901", "890002 12 90 1080 008901"}, Redovi)
+    End Sub
+
+    <Fact>
+    Public Sub SpecifikacijaNaPrometBezKlubKartiIAdh()
+        ' a-spec_prod_po_kor_jalvarex for unit 89, all dates: with "Klub karti" cleared the sales by
+        ' article (rk_Specif_Korisnici_PoArt, its _Z layout): 16 + 11 kg of rice for 2160; with the club's
+        ' cards in a site of Konfig JalvarexKlubADH (rk_Specif_Korisnici_PoArt_KLUB_SPrometADH) none
+        ' of unit 89's sales went to a card.
+        Dim Izberi = Sub(p As WTrgP.PodgSpecPromKor, Klub As Boolean)
+                         Vnesi(p, "txtOrgEd", "89")
+                         Stikliraj(p, "chSite")
+                         Stikliraj(p, "chKlubKart", Klub)
+                     End Sub
+        Dim PoArt As String() = VoMreza(Of WTrgP.PodgSpecPromKor)("a-spec_prod_po_kor_jalvarex", Sub(p) Izberi(p, False),
+            "Sifra_Art", "Kolic", "Vrednost")
+        Dim Adh As String()
+        Izvrsi("UPDATE Konfig SET JalvarexKlubADH = 'D'")
+        Try
+            Adh = VoMreza(Of WTrgP.PodgSpecPromKor)("a-spec_prod_po_kor_jalvarex", Sub(p) Izberi(p, True), "Sifra_Art", "Kolic")
+        Finally
+            Izvrsi("UPDATE Konfig SET JalvarexKlubADH = NULL")
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"890001 27 2160"}, PoArt)
+        Assert.Empty(Adh)
+        Assert.Contains("EXEC rk_Specif_Korisnici_PoArt_KLUB_SPrometADH @Sifra_Oe=89", Sql.Log())
     End Sub
 
 End Class
