@@ -477,4 +477,33 @@ Public Class IzvDrugiOpcTests
         Assert.Contains("EXEC rk_Specif_Korisnici_PoArt_KLUB_SPrometADH @Sifra_Oe=89", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub ListaZaNarackaZalihaPoOrgEdinici()
+        ' a-podg_narac for unit 89 in March 2027 (both periods), in the grid: a click on the rice's stock column
+        ' (vkzal) opens its sales and stock by unit (sp_ProdIZalPoOEZaArt): 16 kg sold in 89, 24 left.
+        Dim PoOe As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-podg_narac"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "89")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2027, 3, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2027, 3, 31)
+                CType(SqlStandIn.Kontrola(p, "txtProdOd"), WTrgP.DatumTextBox).Value = New Date(2027, 3, 1)
+                CType(SqlStandIn.Kontrola(p, "txtProdDo"), WTrgP.DatumTextBox).Value = New Date(2027, 3, 31)
+                Vnesi(p, "txtArtOd", "890001")
+                Vnesi(p, "txtArtDo", "890001")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Lista As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Lista, "dgIzv"), DataGrid)
+                Dim Red As Integer = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    ToList().FindIndex(Function(r) Convert.ToString(r("Sifra_Art")).Trim() = "890001")
+                GetType(WTrgP.IzvPreglOpst).GetMethod("TojNestoIzbra", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Lista, New Object() {Red, "vkzal"})
+                PoOe = RedoviNaMreza("Sifra_OE", "Prodazba", "Zaliha")
+                Lista.Close()
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"89 16 24"}, PoOe)
+    End Sub
+
 End Class
