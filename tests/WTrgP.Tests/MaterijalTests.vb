@@ -633,4 +633,74 @@ Public Class MaterijalTests
         Assert.Contains("@Sifra_art='920003', @Kolic=4, @DokCena=30", Sql.Log())
         Assert.DoesNotContain("@Sifra_art='920002', @Kolic=", Sql.Log())
     End Sub
+
+    ' Sets a Konfig column as a-konfigizm does (field, its size, value, action D).
+    Private Sub Konfig(ByVal Pole As String, ByVal Golemina As String, ByVal Vrednost As String)
+        VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+            Sub(k)
+                For Each p As String() In {({"txtPole", Pole}), ({"txtGolemina", Golemina}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                    SqlStandIn.Kontrola(k, p(0)).Focus()
+                    Vnesi(k, Keys.Tab, p(1))
+                Next
+                CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+    End Sub
+
+    ' The item grid's cells of the given columns, row by row ("a|b|..."), the empty rows left out.
+    Private Shared Function StavkiVoMreza(ByVal Ekran As Form, ByVal ParamArray Koloni() As String) As String()
+        Dim Lista = CType(Objekt(Ekran, "MatStavki", "MojList"), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(Lista.Pole(k, r)).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub StavkataGiPredlagaCeniteIPopustiteNaEdinicata()
+        ' a-matdok in unit 94, article 940001 (seed/99i-bazaak2.sql): with Konfig cena_grupa_predl D
+        ' a receipt (type 20) proposes the sale price of unit 94's group GR94 (77), and Alt+M on the
+        ' item names the periodic price list 94 (72.50); on an invoice (type 10) to client 009401
+        ' with Konfig rabat_od_podgr D the discount is client type 94's for the subgroup (4), and
+        ' with cenkompodgr_spec D and cenkompodgr_kojapodel 1 the client's own for division 94 (6).
+        Dim Redovi As New List(Of String)
+        Dim Dokument = Sub(Tip As String, Komint As String, PoStavka As Action(Of Form))
+                           VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                               Sub(e)
+                                   OtvoriDokument(e, "94", Tip, Nothing)
+                                   Vnesi(e, Keys.Tab, Komint)
+                                   VnesiStavki(e, "940001", "2", "50")
+                                   Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic", "cena", "pcena", "rabat"))
+                                   If PoStavka IsNot Nothing Then PoStavka(e)
+                               End Sub)
+                       End Sub
+        Konfig("cena_grupa_predl", "1", "D")
+        Try
+            Dokument("20", "000002",
+                Sub(e)
+                    Dim Sifra As Control = Pole(e, "MatStavki", "txtSifraArt")
+                    Sifra.Focus()
+                    Sifra.Text = "940001"
+                    ' Alt+M reaches the screen first (KeyPreview), as the key does.
+                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(e, New Object() {New KeyEventArgs(Keys.M Or Keys.Alt)})
+                End Sub)
+        Finally
+            Konfig("cena_grupa_predl", "1", "")
+        End Try
+        Konfig("rabat_od_podgr", "1", "D")
+        Try
+            Dokument("10", "009401", Nothing)
+            Konfig("cenkompodgr_spec", "1", "D")
+            Konfig("cenkompodgr_kojapodel", "1", "1")
+            Dokument("10", "009401", Nothing)
+        Finally
+            Konfig("rabat_od_podgr", "1", "")
+            Konfig("cenkompodgr_spec", "1", "")
+            Konfig("cenkompodgr_kojapodel", "1", "")
+        End Try
+        Assert.Equal({"940001|2|50.00|77.00|0", "940001|2|50.00|60.00|4.0000", "940001|2|50.00|60.00|6.0000"}, Redovi.ToArray())
+        Assert.Contains(Poraki, Function(p) p.StartsWith("Vo per.cenovnik 94 od 01.01.2026 - 31.12.2026 so cena 72.50"))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_PodigniCenaZaGrOrg @sifra_oe='94', @sifra_art='940001'", Log)
+        Assert.Contains("EXEC sp_ArtEVoPerCenovnikPoOrgEd @Sifra_Art='940001', @Sifra_OE='94'", Log)
+        Assert.Contains("EXEC SP_DajRabatZaTipKup @tipkup='94', @sifra_art='940001'", Log)
+        Assert.Contains("EXEC SP_DajRabat_Kup_Podel @Sifra_Kup='009401', @Sifra_art='940001', @KojaPodel='1'", Log)
+    End Sub
 End Class
