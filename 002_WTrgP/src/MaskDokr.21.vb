@@ -98,6 +98,7 @@ Partial Public Class MaskDokr
                                 .STDokCena = wCena
                                 .STMagCena = .STDokCena
                                 .STNabCena = 0.0
+                                .STSifBoja = "" : .STimeBoja = "" : .STSifVelic = "" : .StImeVelic = ""
 
                             End With
                         End If

@@ -703,4 +703,60 @@ Public Class MaterijalTests
         Assert.Contains("EXEC SP_DajRabatZaTipKup @tipkup='94', @sifra_art='940001'", Log)
         Assert.Contains("EXEC SP_DajRabat_Kup_Podel @Sifra_Kup='009401', @Sifra_art='940001', @KojaPodel='1'", Log)
     End Sub
+
+    ' A key pressed in a document screen: the screen sees it first (KeyPreview), as the key does.
+    Private Shared Sub Kopce(ByVal Ekran As Form, ByVal Taster As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Ekran, New Object() {New KeyEventArgs(Taster)})
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub PrenosotGiPredlagaStavkiteIPovtornoSeOtvora()
+        ' a-matdok, transfer type 941 from unit 94 to its warehouse 941 (seed/99i-bazaak2.sql): Alt+F4
+        ' up to 1000 proposes the 3 of 940001 the warehouse is short of; with Konfig opc_alt_f4 M it
+        ' takes over the warehouse's invoices (type 10) of December (3 for 180, 60 each); neither is
+        ' saved. Alt+O proposes 23, up to the warehouse's maximum of 20; saved, reopened.
+        Dim Redovi As New List(Of String)
+        Dim Broj As String = ""
+        Dim Prenos = Sub(Taster As Keys, Dijalog As Action(Of Form))
+                         VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                             Sub(e)
+                                 OtvoriDokument(e, "94", "941", Nothing)
+                                 Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                                 Vnesi(e, Keys.Tab, "941")
+                                 Kopce(e, Taster)
+                                 Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic", "cena"))
+                                 If Taster = (Keys.O Or Keys.Alt) Then CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                             End Sub, Dijalog)
+                     End Sub
+        Prenos(Keys.F4 Or Keys.Alt,
+            Sub(d)
+                CType(Objekt(d, "txtIznosDo"), Control).Text = "1000"
+                CType(Objekt(d, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Konfig("opc_alt_f4", "1", "M")
+        Try
+            Prenos(Keys.F4 Or Keys.Alt,
+                Sub(d)
+                    CType(Objekt(d, "txtSifDok"), Control).Text = "10"
+                    CType(Objekt(d, "txtDatOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                    CType(Objekt(d, "txtDatDo"), DateTimePicker).Value = New Date(2026, 12, 15)
+                    CType(Objekt(d, "cmdPrikazi"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("opc_alt_f4", "1", "")
+        End Try
+        Prenos(Keys.O Or Keys.Alt, Nothing)
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "94", "941", Broj)
+                Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic", "cena"))
+            End Sub)
+        Assert.Equal({"940001|3|60.00", "940001|3|60.00", "940001|23|60.00", "940001|23|60.00"}, Redovi.ToArray())
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_neg_vtora_poz_prva @Sifra_oe='94', @Sifra_Prim='941'", Log)
+        Assert.Contains("EXEC sp_Vrednost_PoArt @Sifra_Oe='941', @Sifra_Dok='10'", Log)
+        Assert.Contains("EXEC SP_PredlogTreb @Sifra_Oe_Dava='94', @Sifra_Oe_Prima='941'", Log)
+        Assert.Contains("EXEC SP_DokrId @Sifra_oe=941, @Sifra_dok=941, @Broj_Dok=" & Broj & ", @Sifra_Prim=94, @Imadodatna='P'", Log)
+    End Sub
 End Class

@@ -25,3 +25,18 @@ INSERT INTO TipPerCenVaziZa (Sifra_TipC, Sif_GrOrg, Sifra_OE) VALUES ('94', NULL
 INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
 VALUES ('94', '2026-01-01 00:00:00', '2026-12-31 00:00:00', '940001', 72.5, NULL, 0);
 INSERT INTO Drugo1 (Sifra_1, Ime_1) VALUES (94, 'Oznaka1 94');
+
+-- Transfers between units (a-matdok, MaterijalTests): type 941 moves goods from unit 94 to its
+-- warehouse 941 (a parallel receipt there); unit 94 has 10 of coffee 940001 (receipt 94/20/1),
+-- the warehouse is 3 short of it (issue 941/10/1), and it should keep 5 to 20 of it (OptZalPoOe).
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad) VALUES (941, 'Magacin 94', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
+VALUES (941, 'Prenos 94', 10, 'PRENOSNICA', 'D', 'N', '+', 'I', '1', '3', 'N', 'N', 'N', 'D', 12);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (94, 20, 1, 'V', '2', '000002', '2026-12-01', 'Priem kafe 94', 'N', 590, 90, 15),
+       (941, 10, 1, 'I', '1', '009401', '2026-12-02', 'Faktura kafe 941', 'N', 212.4, 32.4, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 94, '20', 1, 1, '2026-12-01', '940001', 'V', 10, 50, 50, 50, 50, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 20 AND Broj_dok = 1;
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 941, '10', 1, 1, '2026-12-02', '940001', 'I', 3, 60, 60, 50, 50, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 941 AND Sifra_dok = 10 AND Broj_dok = 1;
+INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('940001', 941, 'D', 5, 20, 10);
