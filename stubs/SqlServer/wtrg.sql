@@ -1083,3 +1083,8 @@ CREATE TABLE DevNaim (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBr
     Danok1 DECIMAL(18,4) DEFAULT 0, Danok2 DECIMAL(18,4) DEFAULT 0);
 CREATE TABLE DevNaimSt (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
     Opis NVARCHAR(100), Iznos DECIMAL(18,4) DEFAULT 0);
+
+-- bazaak2: the promotion packages (sets) an invoice sold (Konfig akciiprodtab; BazaDokr: one row
+-- per document and package with the number of packages, sp_ZacuvajAkciiProd / sp_PodigniAkciiProd
+-- / sp_BrisiAkciiProd).
+CREATE TABLE AkciiProd (DokrId INT, Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL(18,4));

@@ -759,4 +759,38 @@ Public Class MaterijalTests
         Assert.Contains("EXEC SP_PredlogTreb @Sifra_Oe_Dava='94', @Sifra_Oe_Prima='941'", Log)
         Assert.Contains("EXEC SP_DokrId @Sifra_oe=941, @Sifra_dok=941, @Broj_Dok=" & Broj & ", @Sifra_Prim=94, @Imadodatna='P'", Log)
     End Sub
+
+    <Fact>
+    Public Sub FakturaSoPaketGoRazvivaPaketotIGoPamti()
+        ' With Konfig akciiprodtab D (a-konfigizm), a-matdok, invoice of unit 94 to client 009401: 2 of
+        ' the promotion package 940010 (AK94, seed/99i-bazaak2.sql) are expanded on saving into 4 of
+        ' coffee 940001 at 10 % off and 2 of sugar 940002 at 5 % off, and the document keeps that it
+        ' sold 2 packages; reopened it shows them, deleted it forgets them.
+        Dim Broj As String = "", Redovi As String() = Nothing
+        Konfig("akciiprodtab", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Vnesi(e, Keys.Tab, "009401")
+                    VnesiStavki(e, "940010", "2", "160")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", Broj)
+                    Redovi = StavkiVoMreza(e, "sifra_art", "kolic", "rabat", "artpaket")
+                    CType(SqlStandIn.Kontrola(e, "cmdBrisi"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("akciiprodtab", "1", "")
+        End Try
+        Assert.Equal({"940001|4|10.0000|940010", "940002|2|5.0000|940010"}, Redovi)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_AkcPromoSet_Podigni @Sifra_Art_Paket='940010'", Log)
+        Assert.Contains("@Sifra_Art_Paket='940010', @Kolic=2", Log)
+        Assert.Contains("EXEC sp_PodigniAkciiProd @DokrID=", Log)
+        Assert.Contains("EXEC sp_BrisiAkciiProd @DokrID=", Log)
+    End Sub
 End Class

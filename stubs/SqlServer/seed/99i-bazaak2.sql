@@ -40,3 +40,12 @@ SELECT DokrID, 94, '20', 1, 1, '2026-12-01', '940001', 'V', 10, 50, 50, 50, 50, 
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
 SELECT DokrID, 941, '10', 1, 1, '2026-12-02', '940001', 'I', 3, 60, 60, 50, 50, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 941 AND Sifra_dok = 10 AND Broj_dok = 1;
 INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('940001', 941, 'D', 5, 20, 10);
+
+-- A promotion package (Konfig akciiprodtab D, MaterijalTests): package 940010 of promotion AK94
+-- (December 2026) is 2 of coffee 940001 at 10 % off and 1 of sugar 940002 at 5 % off.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('940002', 'Secer 94', 'kg', '002', '940001', 'M', 'D', 'D', 1, 40, 45, 45, 50, 50, 45),
+       ('940010', 'Paket kafe i secer 94', 'kom', '001', '940001', 'M', 'D', 'N', 1, 0, 160, 160, 160, 160, 160);
+INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK94', 'Paket 94', 'D', '2026-12-01', '2026-12-31');
+INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat)
+VALUES ('AK94', '940001', '940010', 2, 60, 10), ('AK94', '940002', '940010', 1, 45, 5);
