@@ -1088,3 +1088,6 @@ CREATE TABLE DevNaimSt (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, Car
 -- per document and package with the number of packages, sp_ZacuvajAkciiProd / sp_PodigniAkciiProd
 -- / sp_BrisiAkciiProd).
 CREATE TABLE AkciiProd (DokrId INT, Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL(18,4));
+-- bazaak2: the serial numbers of a document's items (Konfig sorandbrstavr D; BazaDokr:
+-- sp_ZacuvajBrStavrArt / sp_PodigniBrStavrSite / sp_BrisiBrStavr).
+CREATE TABLE BrStavr (DokrId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, SeriskiBr NVARCHAR(50));

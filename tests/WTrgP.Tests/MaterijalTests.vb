@@ -23,7 +23,8 @@ Public Class MaterijalTests
     ' dialogs (MsgKraj, Izbor) are answered "Vo red"; every window that comes up is written down in
     ' Poraki, and message boxes are closed.
     ' Dijalog, when given, answers the program's own dialogs that have no KopceDA instead.
-    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T), Optional ByVal Dijalog As Action(Of Form) = Nothing)
+    ' PredDa, when given, fills in a dialog that has KopceDA before it is pressed.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T), Optional ByVal Dijalog As Action(Of Form) = Nothing, Optional ByVal PredDa As Action(Of Form) = Nothing)
         Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Using Odgovor As New Timer With {.Interval = 100}
@@ -32,6 +33,7 @@ Public Class MaterijalTests
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
                             Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f))))
                             If Da IsNot Nothing Then
+                                If PredDa IsNot Nothing Then PredDa(f)
                                 Da.PerformClick()
                             ElseIf Dijalog IsNot Nothing AndAlso f.GetType().Assembly Is GetType(WTrgP.MaskDokr).Assembly Then
                                 Dijalog(f)
@@ -792,5 +794,80 @@ Public Class MaterijalTests
         Assert.Contains("@Sifra_Art_Paket='940010', @Kolic=2", Log)
         Assert.Contains("EXEC sp_PodigniAkciiProd @DokrID=", Log)
         Assert.Contains("EXEC sp_BrisiAkciiProd @DokrID=", Log)
+    End Sub
+
+    <Fact>
+    Public Sub FakturaOdNarackaGoPamtiRealiziranotoOdNarackata()
+        ' With Konfig TipNarBO 55 and az_stanaracreal D (a-konfigizm), a-matdok, invoice of unit 94 to
+        ' client 009401 taking over order 94/55/1 ("od profaktura": 10 of 940001, 4 of them delivered
+        ' already, seed/99i-bazaak2.sql): the item is the 6 still due; saved, the order is realised,
+        ' and a second invoice taking it over gets nothing more of it.
+        Dim Redovi As New List(Of String)
+        Dim Naracka = Sub(f As Form)
+                          If Not TypeOf f Is WTrgP.Izbor Then Return
+                          Dim Vnes = f.Controls.OfType(Of Control)().Where(Function(c) TypeOf c Is TextBox).OrderBy(Function(c) c.Top).ToList()
+                          For Each p In Vnes.Zip({"94", "55", "1"}, Function(c, v) New With {c, v})
+                              p.c.Focus()
+                              p.c.Text = p.v
+                          Next
+                      End Sub
+        Dim Faktura = Sub(Zacuvaj As Boolean)
+                          VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                              Sub(e)
+                                  OtvoriDokument(e, "94", "10", Nothing)
+                                  Vnesi(e, Keys.Tab, "009401")
+                                  CType(SqlStandIn.Kontrola(e, "cmdOdProfra"), Button).PerformClick()
+                                  Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic"))
+                                  If Zacuvaj Then CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                              End Sub, Nothing, Naracka)
+                      End Sub
+        Konfig("TipNarBO", "10", "55")
+        Konfig("az_stanaracreal", "1", "D")
+        Try
+            Faktura(True)
+            Faktura(False)
+        Finally
+            Konfig("TipNarBO", "10", "")
+            Konfig("az_stanaracreal", "1", "")
+        End Try
+        Assert.Equal({"940001|6", "940001|0"}, Redovi.ToArray())
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_Realizirano_PoNar @Sifra_OE='94', @Sifra_Nar='55', @Broj_Nar='1'", Log)
+        Assert.Matches("EXEC sp_ZacuvajStaNaracReal @NarId=\d+, @Sifra_Art='940001', @DokrId=\d+, @Kolic=6", Log)
+    End Sub
+
+    <Fact>
+    Public Sub IzmenetDokumentGiZadrzuvaSeriskiteBroeviIAmbalazata()
+        ' With Konfig sorandbrstavr D and amb_vo_art D (a-konfigizm), a-matdok: invoice 94/10/2
+        ' (seed/99i-bazaak2.sql, 1 of 940001 with serial number SB-94-0001) reopened loads its serial
+        ' numbers and packaging lines; its quantity changed to 2 and saved, the serial number is
+        ' written again with the items.
+        Dim Redovi As String() = Nothing
+        Konfig("sorandbrstavr", "1", "D")
+        Konfig("amb_vo_art", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", "2")
+                    Pole(e, "MatStavki", "txtSifraArt").Focus()
+                    Vnesi(e, Keys.Enter, Nothing, "2", Nothing)
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", "2")
+                    Redovi = StavkiVoMreza(e, "sifra_art", "kolic")
+                End Sub)
+        Finally
+            Konfig("sorandbrstavr", "1", "")
+            Konfig("amb_vo_art", "1", "")
+        End Try
+        Assert.Equal({"940001|2"}, Redovi)
+        Assert.DoesNotContain(Poraki, Function(p) p.Contains("Greska"))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_PodigniStaAmbal @dokrid=", Log)
+        Assert.Contains("EXEC sp_BrisiBrStavr @Sifra_oe=94, @Sifra_dok=10, @Broj_Dok=2", Log)
+        Assert.Matches("EXEC sp_ZacuvajBrStavrArt @DokrId=\d+, @Sifra_Art='940001', @SeriskiBr='SB-94-0001'", Log)
+        Assert.Matches("EXEC sp_PodigniBrStavrSite @DokrID=\d+", Log)
     End Sub
 End Class

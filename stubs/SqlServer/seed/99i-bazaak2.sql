@@ -49,3 +49,26 @@ VALUES ('940002', 'Secer 94', 'kg', '002', '940001', 'M', 'D', 'D', 1, 40, 45, 4
 INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK94', 'Paket 94', 'D', '2026-12-01', '2026-12-31');
 INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat)
 VALUES ('AK94', '940001', '940010', 2, 60, 10), ('AK94', '940002', '940010', 1, 45, 5);
+
+-- A buyer's order realised in parts (Konfig TipNarBO 55 and az_stanaracreal D, MaterijalTests):
+-- order 94/55/1 of client 009401 for 10 of coffee 940001, 4 of them already delivered by invoice
+-- 94/10/3 (StaNaracReal).
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Realiziran)
+VALUES (94, 55, 1, '009401', '2026-12-05', '2026-12-20', 'N', 708, 'N', 'N', 1, 'P');
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera, Realiziran, Realiz_Kolic)
+SELECT NarID, 1, '940001', 10, 60, 60, 18, '001', 0, 'N', 'N', 'kg', 'P', 4 FROM Naracki WHERE Sifra_oe = 94 AND Sifra_nar = 55 AND Broj_nar = 1;
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (94, 10, 3, 'I', '1', '009401', '2026-12-06', 'Del od naracka 94/55/1', 'N', 283.2, 43.2, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 94, '10', 3, 1, '2026-12-06', '940001', 'I', 4, 60, 60, 50, 50, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok = 3;
+INSERT INTO StaNaracReal (NarId, Sifra_Art, DokrId, Kolic, Kolic_BO, Sifra_Nar, Datum_Real)
+SELECT n.NarID, '940001', d.DokrID, 4, 0, '55', '2026-12-06' FROM Naracki n, Dokr d
+WHERE n.Sifra_oe = 94 AND n.Sifra_nar = 55 AND n.Broj_nar = 1 AND d.Sifra_oe = 94 AND d.Sifra_dok = 10 AND d.Broj_dok = 3;
+
+-- Serial numbers of a document's items (Konfig sorandbrstavr D, MaterijalTests): invoice 94/10/2 of
+-- 1 of coffee 940001 with serial number SB-94-0001 (BrStavr).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (94, 10, 2, 'I', '1', '009401', '2026-12-04', 'Kafe so seriski broj', 'N', 70.8, 10.8, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 94, '10', 2, 1, '2026-12-04', '940001', 'I', 1, 60, 60, 50, 50, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok = 2;
+INSERT INTO BrStavr (DokrId, Sifra_Art, SeriskiBr) SELECT DokrID, '940001', 'SB-94-0001' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok = 2;
