@@ -870,4 +870,42 @@ Public Class MaterijalTests
         Assert.Matches("EXEC sp_ZacuvajBrStavrArt @DokrId=\d+, @Sifra_Art='940001', @SeriskiBr='SB-94-0001'", Log)
         Assert.Matches("EXEC sp_PodigniBrStavrSite @DokrID=\d+", Log)
     End Sub
+
+    ' One value the stand-in's database answers to a query (what a screen stored).
+    Private Function Vrednost(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub DokumentotSeOtvoraOdMagacinotIBriseSoKasata()
+        ' a-matdok, unit 94 (seed/99i-bazaak2.sql): with Konfig MagSt_so_tipd 942 the dispatch
+        ' 94/942/1, which has only warehouse items, opens with them summed per article; with
+        ' Upl_Odma_Dokr_Kasa D deleting invoice 94/10/4 also deletes its receipt in the cash book.
+        Dim Redovi As String() = Nothing
+        Konfig("MagSt_so_tipd", "10", "942")
+        Konfig("Upl_Odma_Dokr_Kasa", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "942", "1")
+                    Redovi = StavkiVoMreza(e, "sifra_art", "kolic")
+                End Sub)
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", "4")
+                    CType(SqlStandIn.Kontrola(e, "cmdBrisi"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("MagSt_so_tipd", "10", "")
+            Konfig("Upl_Odma_Dokr_Kasa", "1", "")
+        End Try
+        Assert.Equal({"940001|5", "940002|2"}, Redovi)
+        Assert.Matches("EXEC sp_DajZbStavOdMagStavr @DokrID=\d+", Sql.Log())
+        Assert.Matches("EXEC sp_BrisiKasStav_DokrID @DokrID=\d+", Sql.Log())
+        Assert.Equal("0", Vrednost("SELECT COUNT(*) FROM KasStav WHERE Sifra_Nal = 94 AND Opis = 'Naplata 94/10/4'"))
+    End Sub
 End Class

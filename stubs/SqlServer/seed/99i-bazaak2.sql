@@ -72,3 +72,23 @@ VALUES (94, 10, 2, 'I', '1', '009401', '2026-12-04', 'Kafe so seriski broj', 'N'
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
 SELECT DokrID, 94, '10', 2, 1, '2026-12-04', '940001', 'I', 1, 60, 60, 50, 50, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok = 2;
 INSERT INTO BrStavr (DokrId, Sifra_Art, SeriskiBr) SELECT DokrID, '940001', 'SB-94-0001' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok = 2;
+
+-- An invoice paid at once into the cash book (Konfig Upl_Odma_Dokr_Kasa D, MaterijalTests): invoice
+-- 94/10/4 and its receipt 1 in cash book 94 (KasStav.DokrId).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (94, 10, 4, 'I', '1', '009401', '2026-12-07', 'Platena vednas', 'N', 70.8, 10.8, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 94, '10', 4, 1, '2026-12-07', '940001', 'I', 1, 60, 60, 50, 50, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok = 4;
+INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, Broj_Nal, Dod_Datum, Kto_Anal, Sifra_Kup, Dolzi, Opis, Sifra_OE, DokrId)
+SELECT 94, 'P', 1, 1, '2026-12-07', '1200', '009401', 70.8, 'Naplata 94/10/4', 94, DokrID FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok = 4;
+
+-- A document whose items are only its warehouse items (Konfig MagSt_so_tipd 942, MaterijalTests):
+-- type 942 (a dispatch by the warehouse) 94/942/1 has 5 of 940001 and 2 of 940002 picked (MagStavr).
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
+VALUES (942, 'Ispratnica od magacin 94', 10, 'ISPRATNICA', 'D', 'N', '+', 'I', '1', '1', 'N', 'N', 'N', 'D', 12);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (94, 942, 1, 'I', '1', '009401', '2026-12-08', 'Od magacin', 'N', 0, 0, 0);
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija)
+SELECT DokrID, 1, 94, 'I', '940001', 3, 0, '', 'A1' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 942 AND Broj_dok = 1
+UNION ALL SELECT DokrID, 2, 94, 'I', '940002', 2, 0, '', 'A2' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 942 AND Broj_dok = 1
+UNION ALL SELECT DokrID, 3, 94, 'I', '940001', 2, 0, '', 'B1' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 942 AND Broj_dok = 1;
