@@ -352,6 +352,7 @@ Public Class BazaDokrZb
                     .STEdMera = Konv.ObjVoStr(sqlRead("EdMera"))
                     .STSEdmera = Konv.ObjVoStr(sqlRead("SEdMera"))
                     .STSMatUsl = Konv.ObjVoStr(sqlRead("SMatUsl"))
+                    .STSifBoja = "" : .STimeBoja = "" : .STSifVelic = "" : .StImeVelic = ""
                 End With
             Loop
             sqlRead.Close()

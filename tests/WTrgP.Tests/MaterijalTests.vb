@@ -908,4 +908,57 @@ Public Class MaterijalTests
         Assert.Matches("EXEC sp_BrisiKasStav_DokrID @DokrID=\d+", Sql.Log())
         Assert.Equal("0", Vrednost("SELECT COUNT(*) FROM KasStav WHERE Sifra_Nal = 94 AND Opis = 'Naplata 94/10/4'"))
     End Sub
+
+    ' Fills a choice dialog's (Izbor) fields from the top with the values.
+    Private Shared Function VoIzbor(ByVal ParamArray Vrednosti() As String) As Action(Of Form)
+        Return Sub(f)
+                   If Not TypeOf f Is WTrgP.Izbor Then Return
+                   Dim Vnes = f.Controls.OfType(Of Control)().Where(Function(c) TypeOf c Is TextBox).OrderBy(Function(c) c.Top).ToList()
+                   For i As Integer = 0 To Math.Min(Vrednosti.Length, Vnes.Count) - 1
+                       Vnes(i).Focus()
+                       Vnes(i).Text = Vrednosti(i)
+                   Next
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub NovDokumentPrevzemaZbirenIDokumentiPoDatum()
+        ' a-matdok, new invoice of unit 94 to client 009401 (seed/99i-bazaak2.sql): "Prevzemi" of the
+        ' collective invoice 94/943/1 brings the items of the invoices it gathers (4 of 940001, 3 of
+        ' 940002); "po datum" of unit 94's invoices (type 10) of 9.12.2026 brings invoice 94/10/5's
+        ' 3 of 940002 at 45.
+        Dim Redovi As New List(Of String)
+        ' Konfig prevzdok3 D: "Prevzemi" asks for the unit and type too.
+        Konfig("prevzdok3", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "009401")
+                    CType(SqlStandIn.Kontrola(e, "cmdPrevz"), Button).PerformClick()
+                    Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic"))
+                End Sub, Nothing, VoIzbor("94", "943", "1"))
+        Finally
+            Konfig("prevzdok3", "1", "")
+        End Try
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "94", "10", Nothing)
+                Vnesi(e, Keys.Tab, "009401")
+                CType(SqlStandIn.Kontrola(e, "cmdPoDat"), Button).PerformClick()
+                Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic", "cena"))
+            End Sub,
+            Sub(d)
+                If Not TypeOf d Is WTrgP.NorrelorPoDat Then d.Close() : Return
+                Dim Pd = CType(d, WTrgP.NorrelorPoDat)
+                Pd.txtTipDok.Text = "10"
+                Pd.txtOrgEd.Text = "94"
+                Pd.txtDatumOd.Value = New Date(2026, 12, 9)
+                Pd.txtDatumDo.Value = New Date(2026, 12, 9)
+                CType(Objekt(d, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Assert.Equal({"940001|4", "940002|3", "940002|3|45.00"}, Redovi.ToArray())
+        Assert.Contains("EXEC sp_PodigniDokrZbStavr @Sifra_OE='94', @Sifra_Dok='943', @Broj_Dok=1", Sql.Log())
+        Assert.Contains("EXEC sp_ZbirniDokumenti @OdKade='D', @Sifra_oe='94', @Sifra_dok_lista='10'", Sql.Log())
+    End Sub
 End Class

@@ -92,3 +92,16 @@ INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, Lo
 SELECT DokrID, 1, 94, 'I', '940001', 3, 0, '', 'A1' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 942 AND Broj_dok = 1
 UNION ALL SELECT DokrID, 2, 94, 'I', '940002', 2, 0, '', 'A2' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 942 AND Broj_dok = 1
 UNION ALL SELECT DokrID, 3, 94, 'I', '940001', 2, 0, '', 'B1' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 942 AND Broj_dok = 1;
+
+-- A collective invoice taken over into a document (a-matdok "Prevzemi", MaterijalTests): type 943
+-- (Dali_Accru D) 94/943/1 gathers invoice 94/10/3 (4 of 940001) and 94/10/5 (3 of sugar 940002).
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok, Dali_Accru, KoeKto)
+VALUES (943, 'Zbirna faktura 94', 10, 'ZBIRNA FAKTURA', 'N', 'N', '+', 'I', '1', '1', 'D', 'N', 'N', 'D', 12, 'D', '1200');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis, DanDokCena, Toc200, Danok2, Rok)
+VALUES (94, 10, 5, 'I', '1', '009401', '2026-12-09', 'Secer 94', 'N', 141.75, 6.75, 15);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 94, '10', 5, 1, '2026-12-09', '940002', 'I', 3, 45, 45, 40, 40, 5, '002', 'N', 'N' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok = 5;
+INSERT INTO DokrZb (Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Rok_Dosp, Sifra_Kup, Kasa, Kto, Toc200, Danok1, Danok2)
+VALUES (94, 943, 1, '2026-12-10', 15, '009401', 0, '1200', 424.95, 43.2, 6.75);
+INSERT INTO DokrZbSta (Sifra_OE, Sifra_Dok, Broj_Dok, Rbr, DokrID)
+SELECT 94, 943, 1, Broj_dok - 2, DokrID FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok IN (3, 5);
