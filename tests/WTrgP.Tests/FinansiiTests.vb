@@ -29,6 +29,9 @@ Public Class FinansiiTests
     ''' meanwhile is written down in Poraki (its texts) and answered Yes when its text holds one of
     ''' Da, otherwise No (which closes a message).
     ''' </summary>
+    ''' <summary>When set, fills in each dialog before it is answered (a question's field).</summary>
+    Private Popolni As Action(Of Form)
+
     Private Sub VoProgram(ByVal Akcija As Action(Of WTrgP.mdiPrv), ParamArray Da() As String)
         Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
@@ -38,6 +41,7 @@ Public Class FinansiiTests
                         Sub()
                             For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso Not TypeOf x Is WTrgP.mdiPrv AndAlso Not Odgovoreni.Contains(x)).ToList()
                                 Odgovoreni.Add(f)
+                                If Popolni IsNot Nothing Then Popolni(f)
                                 Dim Tekst As String = SqlStandIn.TekstNaPoraka(f) & vbLf & String.Join(vbLf, Kontroli(f).Select(Function(c) c.Text))
                                 Poraki.Add(Tekst)
                                 f.DialogResult = If(Da.Any(Function(d) Tekst.Contains(d)), DialogResult.Yes, DialogResult.No)
@@ -623,5 +627,33 @@ Public Class FinansiiTests
                   End Sub, "Dali moze")
         Assert.Contains("EXEC sp_PrikSaldoZaKonto @Kto_Anal='9201', @Datum='2026-12-01", Sql.Log())
         Assert.Contains(Poraki, Function(p) p.Contains("700"))
+    End Sub
+
+    <Fact>
+    Public Sub IsplatataGoZemaZbirotNaGrupataSoF10()
+        ' a-kasa, cash book 94, statement 1 (seed/99i-bazaak2.sql: receipts of 100 and 50 of the cash
+        ' group G94, 30 of X94): a payout, F10 in its amount, group G94 typed in the question: the
+        ' amount becomes the group's 150 and the group goes to the entry.
+        Dim Iznos As String = "", Grupa As String = ""
+        Popolni = Sub(f)
+                      If TypeOf f Is WTrgP.Izbor Then f.Controls.OfType(Of TextBox)().First().Text = "g94"
+                  End Sub
+        Try
+            VoProgram(Sub(g)
+                          Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                          Vnesi(k, "txtSifNal", "94") : Vnesi(k, "txtPI", "I") : Vnesi(k, "txtBrDok", Nothing) : Vnesi(k, "txtBrNal", "1")
+                          Dim Pole As Control = SqlStandIn.Kontrola(k, "txtIznos")
+                          Pole.Focus()
+                          GetType(Control).GetMethod("OnKeyUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Pole, New Object() {New KeyEventArgs(Keys.F10)})
+                          Application.DoEvents()
+                          Iznos = Pole.Text
+                          Grupa = SqlStandIn.Kontrola(k, "txtKasaGrupa").Text
+                      End Sub, "Zbir za grp")
+        Finally
+            Popolni = Nothing
+        End Try
+        Assert.Equal("150.00", Iznos)
+        Assert.Equal("G94", Grupa)
+        Assert.Contains("EXEC sp_BlagSumKPZaGrupa @Sifra_Nal='94', @Broj_Nal='1', @KasaGrupa='G94', @Sifra_Nac=NULL", Sql.Log())
     End Sub
 End Class

@@ -105,3 +105,13 @@ INSERT INTO DokrZb (Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Rok_Dosp, Sifra_Ku
 VALUES (94, 943, 1, '2026-12-10', 15, '009401', 0, '1200', 424.95, 43.2, 6.75);
 INSERT INTO DokrZbSta (Sifra_OE, Sifra_Dok, Broj_Dok, Rbr, DokrID)
 SELECT 94, 943, 1, Broj_dok - 2, DokrID FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 10 AND Broj_dok IN (3, 5);
+
+-- Cash book 94 (a-kasa, FinansiiTests): statement 1 has receipts of 100 and 50 of the cash group G94
+-- and 30 of the group X94; a payout sums a group's receipts with F10 in its amount.
+INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok, NorrelorDanokDev, Kto_Blag, Kto_Anal_Def_Blag)
+VALUES (94, 'Blagajna 94', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (94, 1, '2026-12-01');
+INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('94', '1');
+INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, Broj_Nal, Dod_Datum, Kto_Anal, Dolzi, Opis, KasaGrupa)
+VALUES (94, 'P', 2, 1, '2026-12-01', '7600', 100, 'Pazar G94', 'G94'), (94, 'P', 3, 1, '2026-12-01', '7600', 50, 'Pazar G94', 'G94'),
+       (94, 'P', 4, 1, '2026-12-01', '7600', 30, 'Pazar X94', 'X94');
