@@ -482,4 +482,33 @@ Public Class SifrarniciTests
         Assert.Equal({"921|Boja 92|bela", "922|Tezina 92|"}, Redovi)
         Assert.Contains("EXEC sp_DajKaraktZaDrugo7 @Sifra_7=927, @Sifra_Art='920003'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub DoznakiteNaNalogodavacotSeNudatVoListata()
+        ' a-1450: ordering client 009401 typed, "pick" lists the client's stored payment orders
+        ' (seed/99i-bazaak2.sql: 940 to Dobavuvac 94 GmbH, 400 EUR); the list is closed unchosen and
+        ' the screen's question on closing it answered yes.
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-1450", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtKom", "009401")
+                Pritisni(m, "cmdPick")
+                m.Close()
+            End Sub,
+            Sub(f)
+                If TypeOf f Is WTrgP.IzvPreglPick Then
+                    Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(f, "dgIzv"), DataGrid)
+                    Redici = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                        Where(Function(r) Not IsDBNull(r("Broj_Doznaka"))).Select(Function(r) String.Join(" ", {"Broj_Doznaka", "ImeKorisnik", "KojaVal", "Iznos"}.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+                ElseIf TypeOf f Is WTrgP.MsgKraj Then
+                    Pritisni(f, "KopceDA")
+                ElseIf Not f.IsMdiChild Then
+                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                End If
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"940 Dobavuvac 94 GmbH EUR 400"}, Redici)
+        Assert.Contains("EXEC sp_picklist_doznaki @Sifra_Firma='009401'", Sql.Log())
+    End Sub
 End Class

@@ -115,3 +115,8 @@ INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('94', '1');
 INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, Broj_Nal, Dod_Datum, Kto_Anal, Dolzi, Opis, KasaGrupa)
 VALUES (94, 'P', 2, 1, '2026-12-01', '7600', 100, 'Pazar G94', 'G94'), (94, 'P', 3, 1, '2026-12-01', '7600', 50, 'Pazar G94', 'G94'),
        (94, 'P', 4, 1, '2026-12-01', '7600', 30, 'Pazar X94', 'X94');
+
+-- A payment order abroad of client 009401 (a-1450's pick list, SifrarniciTests): 940 to Dobavuvac
+-- 94 GmbH, 400 EUR.
+INSERT INTO Doznaki (Broj_Doznaka, Datum, Dat_Dosp, Sif_Nalogodav, Sif_Banka, Vo_Korist, KojaVal, Nalog_Opis, Izn_Val1, Izn_Val2)
+VALUES (940, '2026-12-03 00:00:00', '2026-12-23 00:00:00', '009401', '000002', 'Dobavuvac 94 GmbH' || char(13) || char(10) || 'Ring 4', 'EUR', 'Kafe 94', 300, 100);
