@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -690,5 +690,81 @@ Public Class ProizvodstvoTests
         Assert.Equal({"008001|Struja vo proizvodstvo|2.5000|N"}, Sema1)
         Assert.Equal({"008002|Rabota na pecka|4.0000|D"}, Posle)
         Assert.Contains("EXEC SP_ZacuvajProizvTrosFix @Proiz_Sema='2', @Sifra_art='008002', @Cena=4, @PoVodeckiArtikal='D'", Sql.Log())
+    End Sub
+
+    ''' <summary>
+    ''' Runs Akcija on the requisition or receipt screen of the menu code; the program's questions
+    ''' (MsgKraj) are answered "Vo red", a choice (Izbor) gets the values typed into its fields from
+    ''' the top, other windows go to Poraki.
+    ''' </summary>
+    Private Sub VoDokumentSoIzbor(ByVal Kod As String, ByVal Izbor As String(), ByVal Akcija As Action(Of WTrgP.MaskDokRabNal))
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim m As WTrgP.MaskDokRabNal = CType(WTrgP.MeniAktSite.MeniAkt(Kod, "", "", "", Nothing, Nothing), WTrgP.MaskDokRabNal)
+                Akcija(m)
+                m.Close()
+            End Sub,
+            Sub(f)
+                If TypeOf f Is WTrgP.MsgKraj Then
+                    CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                ElseIf TypeOf f Is WTrgP.Izbor Then
+                    Dim Polinja = f.Controls.OfType(Of TextBox)().OrderBy(Function(c) c.Top).ToList()
+                    For i As Integer = 0 To Math.Min(Izbor.Length, Polinja.Count) - 1
+                        Polinja(i).Focus()
+                        Polinja(i).Text = Izbor(i)
+                    Next
+                    CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                ElseIf Not f.IsMdiChild Then
+                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                End If
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PriemOdRabotenNalogITrebovanjeZaNegovotoProizvedeno()
+        ' Unit 94's work order 94/94 (seed/99i-bazaak2.sql: 20 of coffee 940001, half a kilo of sugar
+        ' 940002 each): a-priem-proiz, receipt type 60 of unit 94, "od rab. nalog" 94/94 takes over
+        ' 20 with the status not for sale (Karantin); saved. a-treb-proiz, requisition type 50 of
+        ' unit 94 for order 94 with 1 of sugar, saved and reopened: "popolni kolicina za datum" takes
+        ' today's 20 produced and proposes the 10 of sugar they used.
+        Dim Priem As String() = Nothing, Trebovanje As String() = Nothing, ZaKolic As String = ""
+        VoDokumentSoIzbor("a-priem-proiz", {"94", "94"},
+            Sub(m)
+                Vnesi(m, "txtSifOETros", "94")
+                Vnesi(m, "txtSifDok", "60")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrDok")
+                Pole.Focus()
+                m.SelectNextControl(Pole, True, True, True, True)
+                CType(SqlStandIn.Kontrola(m, "cmdPrevzOdRabN"), Button).PerformClick()
+                Priem = Redovi(m, "lstStavki2", "sifart", "kolic", "sts")
+                Zacuvaj(m)
+            End Sub)
+        VoDokumentSoIzbor("a-treb-proiz", {},
+            Sub(m)
+                Vnesi(m, "txtSifOETros", "94")
+                Vnesi(m, "txtSifDok", "50")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrDok")
+                Pole.Focus()
+                Dim Broj As String = Pole.Text
+                m.SelectNextControl(Pole, True, True, True, True)
+                ' The order's number typed before the field is entered (an empty one opens the list).
+                Pole = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                Pole.Text = "94"
+                Pole.Focus()
+                m.SelectNextControl(Pole, True, True, True, True)
+                VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic"}, {"txtSifArt2", "txtKolic2"}, {"940002", "1"})
+                Zacuvaj(m)
+                Vnesi(m, "txtSifOETros", "94")
+                Vnesi(m, "txtSifDok", "50")
+                Vnesi(m, "txtBrDok", Broj)
+                CType(SqlStandIn.Kontrola(m, "cmdPrikKolic"), Button).PerformClick()
+                ZaKolic = SqlStandIn.Kontrola(m, "txtZaKolic").Text
+                Trebovanje = Redovi(m, "lstStavki2", "sifart", "kolic")
+            End Sub)
+        Assert.Equal({"940001|20.0000|3"}, Priem)
+        Assert.Equal("20", ZaKolic)
+        Assert.Equal({"940002|10.0000"}, Trebovanje)
+        Assert.Contains("EXEC sp_DajKatStatusBezProd ", Sql.Log())
+        Assert.Matches("EXEC sp_DajKolicArtZaPotrosok @Datum_Dok='[^']*', @RabNalID=\d+, @Sifra_Smena=NULL", Sql.Log())
     End Sub
 End Class

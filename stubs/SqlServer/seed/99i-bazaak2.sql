@@ -120,3 +120,15 @@ VALUES (94, 'P', 2, 1, '2026-12-01', '7600', 100, 'Pazar G94', 'G94'), (94, 'P',
 -- 94 GmbH, 400 EUR.
 INSERT INTO Doznaki (Broj_Doznaka, Datum, Dat_Dosp, Sif_Nalogodav, Sif_Banka, Vo_Korist, KojaVal, Nalog_Opis, Izn_Val1, Izn_Val2)
 VALUES (940, '2026-12-03 00:00:00', '2026-12-23 00:00:00', '009401', '000002', 'Dobavuvac 94 GmbH' || char(13) || char(10) || 'Ring 4', 'EUR', 'Kafe 94', 300, 100);
+
+-- A work order of unit 94 (a-priem-proiz / a-treb-proiz, ProizvodstvoTests): order 94/94 makes 20
+-- of 940001 (coffee, half a kilo of sugar 940002 each, Sostav); goods taken over from it get the
+-- status not for sale (KatStatus 3 Karantin, seed/98e-whm.sql).
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
+    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Sifra_Proiz, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan)
+VALUES (94, 94, '2026-12-01 00:00:00', '2026-12-01 00:00:00', '2026-12-31 00:00:00', 'Kafe 94', '', 94, '2026-12-31 00:00:00',
+    'N', 'N', 0, 0, NULL, 0, 0, 0, 0, 0);
+INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, Proizv_EdVreme, Potros_EdVreme, Sir_Hilz, Opis_StaRab,
+    Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
+SELECT RabNalID, '940001', 20, 60, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 94 AND Broj_RabN = 94;
+INSERT INTO Sostav (Sifra_Art, Sifra_Sur, Ima_Kolic, Cena) VALUES ('940001', '940002', 0.5, 40);
