@@ -1091,3 +1091,10 @@ CREATE TABLE AkciiProd (DokrId INT, Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE,
 -- bazaak2: the serial numbers of a document's items (Konfig sorandbrstavr D; BazaDokr:
 -- sp_ZacuvajBrStavrArt / sp_PodigniBrStavrSite / sp_BrisiBrStavr).
 CREATE TABLE BrStavr (DokrId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, SeriskiBr NVARCHAR(50));
+-- bazaak2: the production records of a receipt from production (rolls, weights, times; BazaDokRabNal:
+-- SP_PodigniEvProizvod reads them with the document, sp_BrisiEvProizvod / sp_ZacuvajEvProizvod write
+-- them again on a change).
+CREATE TABLE EvProizvod (DokrId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL(18,4), KontrSer NVARCHAR(50),
+    Kolku_Edinici DECIMAL(18,4), Tezina_Bruto DECIMAL(18,4), Tezina_Dara DECIMAL(18,4), Tezina_Neto DECIMAL(18,4),
+    Sirina_Proiz DECIMAL(18,4), Dolzina_Proiz INT, Precnik_Proiz DECIMAL(18,4), Precnik_Amb DECIMAL(18,4), Broj_Prekini INT,
+    Sifra_Boja NVARCHAR(10), Vreme_Pocetok DATETIME, Vreme_Kraj DATETIME);

@@ -767,4 +767,37 @@ Public Class ProizvodstvoTests
         Assert.Contains("EXEC sp_DajKatStatusBezProd ", Sql.Log())
         Assert.Matches("EXEC sp_DajKolicArtZaPotrosok @Datum_Dok='[^']*', @RabNalID=\d+, @Sifra_Smena=NULL", Sql.Log())
     End Sub
+
+    ''' <summary>One value the stand-in's database answers to a query (what a screen stored).</summary>
+    Private Function Vrednost(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub IzmenetPriemGiZadrzuvaZapisiteOdProizvodstvoto()
+        ' a-priem-proiz: receipt 94/60/9 of work order 94/94 (seed/99i-bazaak2.sql, 2 of 940001 with
+        ' the production records of rolls R94-1 and R94-2) reopened, its quantity changed to 3 and
+        ' saved: the rolls are written again with it.
+        Dim Posle As String() = Nothing
+        VoDokument("a-priem-proiz",
+            Sub(m)
+                Vnesi(m, "txtSifOETros", "94")
+                Vnesi(m, "txtSifDok", "60")
+                Vnesi(m, "txtBrDok", "9")
+                VnesiRed(m, "lstStavki2", 1, {"kolic"}, {"txtKolic2"}, {"3"})
+                Zacuvaj(m)
+                Vnesi(m, "txtSifOETros", "94")
+                Vnesi(m, "txtSifDok", "60")
+                Vnesi(m, "txtBrDok", "9")
+                Posle = Redovi(m, "lstStavki2", "sifart", "kolic")
+            End Sub)
+        Assert.Equal({"940001|3"}, Posle)
+        Assert.Matches("EXEC sp_BrisiEvProizvod @DokrId=\d+", Sql.Log())
+        Assert.Matches("EXEC sp_ZacuvajEvProizvod @DokrId=\d+, @Sifra_Art='940001', @Kolic=1.0000, @Dolzina_Proiz=0, @KontrSer='R94-2'", Sql.Log())
+        Assert.Equal("R94-1 R94-2", Vrednost("SELECT group_concat(e.KontrSer, ' ') FROM EvProizvod e JOIN Dokr d ON d.DokrID = e.DokrId WHERE d.Sifra_oe = 94 AND d.Sifra_dok = 60 AND d.Broj_dok = 9"))
+    End Sub
 End Class

@@ -1,6 +1,6 @@
 -- Stand-in for SQL Server: procedure SP_PodigniEvProizvod @DokrId (BazaDokRabNal.PodigniEv: the
--- production records, rolls and weights, of a work order's document). The stand-in stores no
--- production records, so a document has none.
-SELECT NULL AS Sifra_Art, NULL AS KontrSer, NULL AS Kolic, NULL AS Kolku_Edinici, NULL AS Tezina_Bruto,
-       NULL AS Tezina_Dara, NULL AS Tezina_Neto, NULL AS Sirina_Proiz, NULL AS Dolzina_Proiz, NULL AS Precnik_Proiz,
-       NULL AS Precnik_Amb, NULL AS Broj_Prekini, NULL AS Sifra_Boja, NULL AS Vreme_Pocetok, NULL AS Vreme_Kraj WHERE 0;
+-- production records, rolls and weights, of a work order's document; a-treb-proiz, a-priem-proiz):
+-- the document's records (EvProizvod) in their order.
+SELECT Sifra_Art, KontrSer, Kolic, Kolku_Edinici, Tezina_Bruto, Tezina_Dara, Tezina_Neto, Sirina_Proiz, Dolzina_Proiz,
+       Precnik_Proiz, Precnik_Amb, Broj_Prekini, Sifra_Boja, Vreme_Pocetok, Vreme_Kraj
+FROM EvProizvod WHERE DokrId = @DokrId ORDER BY rowid;

@@ -132,3 +132,16 @@ INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, 
     Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
 SELECT RabNalID, '940001', 20, 60, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 94 AND Broj_RabN = 94;
 INSERT INTO Sostav (Sifra_Art, Sifra_Sur, Ima_Kolic, Cena) VALUES ('940001', '940002', 0.5, 40);
+
+-- A receipt from production with its production records (a-priem-proiz, ProizvodstvoTests):
+-- 94/60/9 of work order 94/94, 2 of coffee 940001 in rolls R94-1 (1.2 kg) and R94-2 (0.8 kg).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Opis, DanDokCena, Toc200, Rok)
+VALUES (94, 60, 9, 'V', '2', '2026-12-10', 'Priem kafe 94', 'N', 120, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 94, '60', 9, 1, '2026-12-10', '940001', 'V', 2, 60, 60, 60, 50, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 60 AND Broj_dok = 9;
+INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav, Grupa_DokRab, Opis, Kolic_Topli, CasRabLinija)
+SELECT d.DokrID, r.RabNalID, 94, '2026-12-10', 'P', 0, '', 0, 0 FROM Dokr d, RabNal r
+WHERE d.Sifra_oe = 94 AND d.Sifra_dok = 60 AND d.Broj_dok = 9 AND r.Sifra_oeRab = 94 AND r.Broj_RabN = 94;
+INSERT INTO EvProizvod (DokrId, Sifra_Art, Kolic, KontrSer, Kolku_Edinici, Tezina_Bruto, Tezina_Dara, Tezina_Neto, Dolzina_Proiz, Broj_Prekini)
+SELECT DokrID, '940001', 1, 'R94-1', 1, 1.3, 0.1, 1.2, 0, 0 FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 60 AND Broj_dok = 9
+UNION ALL SELECT DokrID, '940001', 1, 'R94-2', 1, 0.9, 0.1, 0.8, 0, 0 FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 60 AND Broj_dok = 9;
