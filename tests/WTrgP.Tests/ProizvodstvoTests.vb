@@ -800,4 +800,42 @@ Public Class ProizvodstvoTests
         Assert.Matches("EXEC sp_ZacuvajEvProizvod @DokrId=\d+, @Sifra_Art='940001', @Kolic=1.0000, @Dolzina_Proiz=0, @KontrSer='R94-2'", Sql.Log())
         Assert.Equal("R94-1 R94-2", Vrednost("SELECT group_concat(e.KontrSer, ' ') FROM EvProizvod e JOIN Dokr d ON d.DokrID = e.DokrId WHERE d.Sifra_oe = 94 AND d.Sifra_dok = 60 AND d.Broj_dok = 9"))
     End Sub
+
+    ''' <summary>Sets a Konfig column as a-konfigizm does (field, its size, value, action D).</summary>
+    Private Sub Konfig(ByVal Pole As String, ByVal Golemina As String, ByVal Vrednost As String)
+        Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+            Sub(k)
+                For Each p As String() In {({"txtPole", Pole}), ({"txtGolemina", Golemina}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                    Vnesi(k, p(0), p(1))
+                Next
+                CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TrebovanjeGoPredlagaFazataNaProcesot()
+        ' With Konfig rn_sopproces D (a-konfigizm), a-treb-proiz, requisition type 50 of unit 94:
+        ' the work order 94/94 typed proposes its process's requisition phase 942 (seed/99i-bazaak2.sql).
+        Dim Faza As String = ""
+        Konfig("rn_sopproces", "1", "D")
+        Try
+            VoDokument("a-treb-proiz",
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "94")
+                    Vnesi(m, "txtSifDok", "50")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrDok")
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Pole = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Pole.Text = "94"
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Faza = SqlStandIn.Kontrola(m, "txtSifra_PFaza").Text
+                End Sub)
+        Finally
+            Konfig("rn_sopproces", "1", "")
+        End Try
+        Assert.Equal("942", Faza)
+        Assert.Contains("EXEC sp_NajdiDefaultFazaZaRN @Sifra_OE='94', @Broj_RabN='94', @ProizIliTros='T'", Sql.Log())
+    End Sub
 End Class

@@ -145,3 +145,11 @@ WHERE d.Sifra_oe = 94 AND d.Sifra_dok = 60 AND d.Broj_dok = 9 AND r.Sifra_oeRab 
 INSERT INTO EvProizvod (DokrId, Sifra_Art, Kolic, KontrSer, Kolku_Edinici, Tezina_Bruto, Tezina_Dara, Tezina_Neto, Dolzina_Proiz, Broj_Prekini)
 SELECT DokrID, '940001', 1, 'R94-1', 1, 1.3, 0.1, 1.2, 0, 0 FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 60 AND Broj_dok = 9
 UNION ALL SELECT DokrID, '940001', 1, 'R94-2', 1, 0.9, 0.1, 0.8, 0, 0 FROM Dokr WHERE Sifra_oe = 94 AND Sifra_dok = 60 AND Broj_dok = 9;
+
+-- Production phases of the work order 94/94 (Konfig rn_sopproces D, ProizvodstvoTests): its
+-- process 94 receives in phase 941 and takes materials in phase 942.
+INSERT INTO ProizFazi VALUES (941, 'Priem kafe 94', 'V', 'D', 'D', 'D', 'N', 'D', 'D', 'N');
+INSERT INTO ProizFazi VALUES (942, 'Melenje 94', 'I', 'D', 'D', 'D', 'N', 'N', 'D', 'N');
+INSERT INTO ProizProces VALUES (94, 'Kafe 94');
+INSERT INTO ProizProcesFazi VALUES (94, 1, 942, 'Melenje', NULL, '', NULL, '', 941, 942);
+UPDATE RabNal SET Sifra_PProces = 94 WHERE Sifra_oeRab = 94 AND Broj_RabN = 94;
