@@ -23,7 +23,8 @@ Public Class MaterijalTests
     ' dialogs (MsgKraj, Izbor) are answered "Vo red"; every window that comes up is written down in
     ' Poraki, and message boxes are closed.
     ' Dijalog, when given, answers the program's own dialogs that have no KopceDA instead.
-    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T), Optional ByVal Dijalog As Action(Of Form) = Nothing)
+    ' PredDa, when given, fills in a dialog that has KopceDA before it is pressed.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T), Optional ByVal Dijalog As Action(Of Form) = Nothing, Optional ByVal PredDa As Action(Of Form) = Nothing)
         Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Using Odgovor As New Timer With {.Interval = 100}
@@ -32,6 +33,7 @@ Public Class MaterijalTests
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
                             Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f))))
                             If Da IsNot Nothing Then
+                                If PredDa IsNot Nothing Then PredDa(f)
                                 Da.PerformClick()
                             ElseIf Dijalog IsNot Nothing AndAlso f.GetType().Assembly Is GetType(WTrgP.MaskDokr).Assembly Then
                                 Dijalog(f)
@@ -682,4 +684,321 @@ Public Class MaterijalTests
             Return Convert.ToString(k.ExecuteScalar())
         End Using
     End Function
+
+    ' Sets a Konfig column as a-konfigizm does (field, its size, value, action D).
+    Private Sub Konfig(ByVal Pole As String, ByVal Golemina As String, ByVal Vrednost As String)
+        VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+            Sub(k)
+                For Each p As String() In {({"txtPole", Pole}), ({"txtGolemina", Golemina}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                    SqlStandIn.Kontrola(k, p(0)).Focus()
+                    Vnesi(k, Keys.Tab, p(1))
+                Next
+                CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+    End Sub
+
+    ' The item grid's cells of the given columns, row by row ("a|b|..."), the empty rows left out.
+    Private Shared Function StavkiVoMreza(ByVal Ekran As Form, ByVal ParamArray Koloni() As String) As String()
+        Dim Lista = CType(Objekt(Ekran, "MatStavki", "MojList"), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(Lista.Pole(k, r)).Trim()))).
+            Where(Function(s) s.Trim("|"c) <> "").ToArray()
+    End Function
+
+    <Fact>
+    Public Sub StavkataGiPredlagaCeniteIPopustiteNaEdinicata()
+        ' a-matdok in unit 94, article 940001 (seed/99i-bazaak2.sql): with Konfig cena_grupa_predl D
+        ' a receipt (type 20) proposes the sale price of unit 94's group GR94 (77), and Alt+M on the
+        ' item names the periodic price list 94 (72.50); on an invoice (type 10) to client 009401
+        ' with Konfig rabat_od_podgr D the discount is client type 94's for the subgroup (4), and
+        ' with cenkompodgr_spec D and cenkompodgr_kojapodel 1 the client's own for division 94 (6).
+        Dim Redovi As New List(Of String)
+        Dim Dokument = Sub(Tip As String, Komint As String, PoStavka As Action(Of Form))
+                           VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                               Sub(e)
+                                   OtvoriDokument(e, "94", Tip, Nothing)
+                                   Vnesi(e, Keys.Tab, Komint)
+                                   VnesiStavki(e, "940001", "2", "50")
+                                   Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic", "cena", "pcena", "rabat"))
+                                   If PoStavka IsNot Nothing Then PoStavka(e)
+                               End Sub)
+                       End Sub
+        Konfig("cena_grupa_predl", "1", "D")
+        Try
+            Dokument("20", "000002",
+                Sub(e)
+                    Dim Sifra As Control = Pole(e, "MatStavki", "txtSifraArt")
+                    Sifra.Focus()
+                    Sifra.Text = "940001"
+                    ' Alt+M reaches the screen first (KeyPreview), as the key does.
+                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(e, New Object() {New KeyEventArgs(Keys.M Or Keys.Alt)})
+                End Sub)
+        Finally
+            Konfig("cena_grupa_predl", "1", "")
+        End Try
+        Konfig("rabat_od_podgr", "1", "D")
+        Try
+            Dokument("10", "009401", Nothing)
+            Konfig("cenkompodgr_spec", "1", "D")
+            Konfig("cenkompodgr_kojapodel", "1", "1")
+            Dokument("10", "009401", Nothing)
+        Finally
+            Konfig("rabat_od_podgr", "1", "")
+            Konfig("cenkompodgr_spec", "1", "")
+            Konfig("cenkompodgr_kojapodel", "1", "")
+        End Try
+        Assert.Equal({"940001|2|50.00|77.00|0", "940001|2|50.00|60.00|4.0000", "940001|2|50.00|60.00|6.0000"}, Redovi.ToArray())
+        Assert.Contains(Poraki, Function(p) p.StartsWith("Vo per.cenovnik 94 od 01.01.2026 - 31.12.2026 so cena 72.50"))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_PodigniCenaZaGrOrg @sifra_oe='94', @sifra_art='940001'", Log)
+        Assert.Contains("EXEC sp_ArtEVoPerCenovnikPoOrgEd @Sifra_Art='940001', @Sifra_OE='94'", Log)
+        Assert.Contains("EXEC SP_DajRabatZaTipKup @tipkup='94', @sifra_art='940001'", Log)
+        Assert.Contains("EXEC SP_DajRabat_Kup_Podel @Sifra_Kup='009401', @Sifra_art='940001', @KojaPodel='1'", Log)
+    End Sub
+
+    ' A key pressed in a document screen: the screen sees it first (KeyPreview), as the key does.
+    Private Shared Sub Kopce(ByVal Ekran As Form, ByVal Taster As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Ekran, New Object() {New KeyEventArgs(Taster)})
+        Application.DoEvents()
+    End Sub
+
+    <Fact>
+    Public Sub PrenosotGiPredlagaStavkiteIPovtornoSeOtvora()
+        ' a-matdok, transfer type 941 from unit 94 to its warehouse 941 (seed/99i-bazaak2.sql): Alt+F4
+        ' up to 1000 proposes the 3 of 940001 the warehouse is short of; with Konfig opc_alt_f4 M it
+        ' takes over the warehouse's invoices (type 10) of December (3 for 180, 60 each); neither is
+        ' saved. Alt+O proposes 23, up to the warehouse's maximum of 20; saved, reopened.
+        Dim Redovi As New List(Of String)
+        Dim Broj As String = ""
+        Dim Prenos = Sub(Taster As Keys, Dijalog As Action(Of Form))
+                         VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                             Sub(e)
+                                 OtvoriDokument(e, "94", "941", Nothing)
+                                 Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                                 Vnesi(e, Keys.Tab, "941")
+                                 Kopce(e, Taster)
+                                 Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic", "cena"))
+                                 If Taster = (Keys.O Or Keys.Alt) Then CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                             End Sub, Dijalog)
+                     End Sub
+        Prenos(Keys.F4 Or Keys.Alt,
+            Sub(d)
+                CType(Objekt(d, "txtIznosDo"), Control).Text = "1000"
+                CType(Objekt(d, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Konfig("opc_alt_f4", "1", "M")
+        Try
+            Prenos(Keys.F4 Or Keys.Alt,
+                Sub(d)
+                    CType(Objekt(d, "txtSifDok"), Control).Text = "10"
+                    CType(Objekt(d, "txtDatOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                    CType(Objekt(d, "txtDatDo"), DateTimePicker).Value = New Date(2026, 12, 15)
+                    CType(Objekt(d, "cmdPrikazi"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("opc_alt_f4", "1", "")
+        End Try
+        Prenos(Keys.O Or Keys.Alt, Nothing)
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "94", "941", Broj)
+                Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic", "cena"))
+            End Sub)
+        Assert.Equal({"940001|3|60.00", "940001|3|60.00", "940001|23|60.00", "940001|23|60.00"}, Redovi.ToArray())
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_neg_vtora_poz_prva @Sifra_oe='94', @Sifra_Prim='941'", Log)
+        Assert.Contains("EXEC sp_Vrednost_PoArt @Sifra_Oe='941', @Sifra_Dok='10'", Log)
+        Assert.Contains("EXEC SP_PredlogTreb @Sifra_Oe_Dava='94', @Sifra_Oe_Prima='941'", Log)
+        Assert.Contains("EXEC SP_DokrId @Sifra_oe=941, @Sifra_dok=941, @Broj_Dok=" & Broj & ", @Sifra_Prim=94, @Imadodatna='P'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub FakturaSoPaketGoRazvivaPaketotIGoPamti()
+        ' With Konfig akciiprodtab D (a-konfigizm), a-matdok, invoice of unit 94 to client 009401: 2 of
+        ' the promotion package 940010 (AK94, seed/99i-bazaak2.sql) are expanded on saving into 4 of
+        ' coffee 940001 at 10 % off and 2 of sugar 940002 at 5 % off, and the document keeps that it
+        ' sold 2 packages; reopened it shows them, deleted it forgets them.
+        Dim Broj As String = "", Redovi As String() = Nothing
+        Konfig("akciiprodtab", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Vnesi(e, Keys.Tab, "009401")
+                    VnesiStavki(e, "940010", "2", "160")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", Broj)
+                    Redovi = StavkiVoMreza(e, "sifra_art", "kolic", "rabat", "artpaket")
+                    CType(SqlStandIn.Kontrola(e, "cmdBrisi"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("akciiprodtab", "1", "")
+        End Try
+        Assert.Equal({"940001|4|10.0000|940010", "940002|2|5.0000|940010"}, Redovi)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_AkcPromoSet_Podigni @Sifra_Art_Paket='940010'", Log)
+        Assert.Contains("@Sifra_Art_Paket='940010', @Kolic=2", Log)
+        Assert.Contains("EXEC sp_PodigniAkciiProd @DokrID=", Log)
+        Assert.Contains("EXEC sp_BrisiAkciiProd @DokrID=", Log)
+    End Sub
+
+    <Fact>
+    Public Sub FakturaOdNarackaGoPamtiRealiziranotoOdNarackata()
+        ' With Konfig TipNarBO 55 and az_stanaracreal D (a-konfigizm), a-matdok, invoice of unit 94 to
+        ' client 009401 taking over order 94/55/1 ("od profaktura": 10 of 940001, 4 of them delivered
+        ' already, seed/99i-bazaak2.sql): the item is the 6 still due; saved, the order is realised,
+        ' and a second invoice taking it over gets nothing more of it.
+        Dim Redovi As New List(Of String)
+        Dim Naracka = Sub(f As Form)
+                          If Not TypeOf f Is WTrgP.Izbor Then Return
+                          Dim Vnes = f.Controls.OfType(Of Control)().Where(Function(c) TypeOf c Is TextBox).OrderBy(Function(c) c.Top).ToList()
+                          For Each p In Vnes.Zip({"94", "55", "1"}, Function(c, v) New With {c, v})
+                              p.c.Focus()
+                              p.c.Text = p.v
+                          Next
+                      End Sub
+        Dim Faktura = Sub(Zacuvaj As Boolean)
+                          VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                              Sub(e)
+                                  OtvoriDokument(e, "94", "10", Nothing)
+                                  Vnesi(e, Keys.Tab, "009401")
+                                  CType(SqlStandIn.Kontrola(e, "cmdOdProfra"), Button).PerformClick()
+                                  Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic"))
+                                  If Zacuvaj Then CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                              End Sub, Nothing, Naracka)
+                      End Sub
+        Konfig("TipNarBO", "10", "55")
+        Konfig("az_stanaracreal", "1", "D")
+        Try
+            Faktura(True)
+            Faktura(False)
+        Finally
+            Konfig("TipNarBO", "10", "")
+            Konfig("az_stanaracreal", "1", "")
+        End Try
+        Assert.Equal({"940001|6", "940001|0"}, Redovi.ToArray())
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_Realizirano_PoNar @Sifra_OE='94', @Sifra_Nar='55', @Broj_Nar='1'", Log)
+        Assert.Matches("EXEC sp_ZacuvajStaNaracReal @NarId=\d+, @Sifra_Art='940001', @DokrId=\d+, @Kolic=6", Log)
+    End Sub
+
+    <Fact>
+    Public Sub IzmenetDokumentGiZadrzuvaSeriskiteBroeviIAmbalazata()
+        ' With Konfig sorandbrstavr D and amb_vo_art D (a-konfigizm), a-matdok: invoice 94/10/2
+        ' (seed/99i-bazaak2.sql, 1 of 940001 with serial number SB-94-0001) reopened loads its serial
+        ' numbers and packaging lines; its quantity changed to 2 and saved, the serial number is
+        ' written again with the items.
+        Dim Redovi As String() = Nothing
+        Konfig("sorandbrstavr", "1", "D")
+        Konfig("amb_vo_art", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", "2")
+                    Pole(e, "MatStavki", "txtSifraArt").Focus()
+                    Vnesi(e, Keys.Enter, Nothing, "2", Nothing)
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", "2")
+                    Redovi = StavkiVoMreza(e, "sifra_art", "kolic")
+                End Sub)
+        Finally
+            Konfig("sorandbrstavr", "1", "")
+            Konfig("amb_vo_art", "1", "")
+        End Try
+        Assert.Equal({"940001|2"}, Redovi)
+        Assert.DoesNotContain(Poraki, Function(p) p.Contains("Greska"))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_PodigniStaAmbal @dokrid=", Log)
+        Assert.Contains("EXEC sp_BrisiBrStavr @Sifra_oe=94, @Sifra_dok=10, @Broj_Dok=2", Log)
+        Assert.Matches("EXEC sp_ZacuvajBrStavrArt @DokrId=\d+, @Sifra_Art='940001', @SeriskiBr='SB-94-0001'", Log)
+        Assert.Matches("EXEC sp_PodigniBrStavrSite @DokrID=\d+", Log)
+    End Sub
+
+    <Fact>
+    Public Sub DokumentotSeOtvoraOdMagacinotIBriseSoKasata()
+        ' a-matdok, unit 94 (seed/99i-bazaak2.sql): with Konfig MagSt_so_tipd 942 the dispatch
+        ' 94/942/1, which has only warehouse items, opens with them summed per article; with
+        ' Upl_Odma_Dokr_Kasa D deleting invoice 94/10/4 also deletes its receipt in the cash book.
+        Dim Redovi As String() = Nothing
+        Konfig("MagSt_so_tipd", "10", "942")
+        Konfig("Upl_Odma_Dokr_Kasa", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "942", "1")
+                    Redovi = StavkiVoMreza(e, "sifra_art", "kolic")
+                End Sub)
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", "4")
+                    CType(SqlStandIn.Kontrola(e, "cmdBrisi"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("MagSt_so_tipd", "10", "")
+            Konfig("Upl_Odma_Dokr_Kasa", "1", "")
+        End Try
+        Assert.Equal({"940001|5", "940002|2"}, Redovi)
+        Assert.Matches("EXEC sp_DajZbStavOdMagStavr @DokrID=\d+", Sql.Log())
+        Assert.Matches("EXEC sp_BrisiKasStav_DokrID @DokrID=\d+", Sql.Log())
+        Assert.Equal("0", Procitaj("SELECT COUNT(*) FROM KasStav WHERE Sifra_Nal = 94 AND Opis = 'Naplata 94/10/4'"))
+    End Sub
+
+    ' Fills a choice dialog's (Izbor) fields from the top with the values.
+    Private Shared Function VoIzbor(ByVal ParamArray Vrednosti() As String) As Action(Of Form)
+        Return Sub(f)
+                   If Not TypeOf f Is WTrgP.Izbor Then Return
+                   Dim Vnes = f.Controls.OfType(Of Control)().Where(Function(c) TypeOf c Is TextBox).OrderBy(Function(c) c.Top).ToList()
+                   For i As Integer = 0 To Math.Min(Vrednosti.Length, Vnes.Count) - 1
+                       Vnes(i).Focus()
+                       Vnes(i).Text = Vrednosti(i)
+                   Next
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub NovDokumentPrevzemaZbirenIDokumentiPoDatum()
+        ' a-matdok, new invoice of unit 94 to client 009401 (seed/99i-bazaak2.sql): "Prevzemi" of the
+        ' collective invoice 94/943/1 brings the items of the invoices it gathers (4 of 940001, 3 of
+        ' 940002); "po datum" of unit 94's invoices (type 10) of 9.12.2026 brings invoice 94/10/5's
+        ' 3 of 940002 at 45.
+        Dim Redovi As New List(Of String)
+        ' Konfig prevzdok3 D: "Prevzemi" asks for the unit and type too.
+        Konfig("prevzdok3", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "009401")
+                    CType(SqlStandIn.Kontrola(e, "cmdPrevz"), Button).PerformClick()
+                    Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic"))
+                End Sub, Nothing, VoIzbor("94", "943", "1"))
+        Finally
+            Konfig("prevzdok3", "1", "")
+        End Try
+        VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "94", "10", Nothing)
+                Vnesi(e, Keys.Tab, "009401")
+                CType(SqlStandIn.Kontrola(e, "cmdPoDat"), Button).PerformClick()
+                Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic", "cena"))
+            End Sub,
+            Sub(d)
+                If Not TypeOf d Is WTrgP.NorrelorPoDat Then d.Close() : Return
+                Dim Pd = CType(d, WTrgP.NorrelorPoDat)
+                Pd.txtTipDok.Text = "10"
+                Pd.txtOrgEd.Text = "94"
+                Pd.txtDatumOd.Value = New Date(2026, 12, 9)
+                Pd.txtDatumDo.Value = New Date(2026, 12, 9)
+                CType(Objekt(d, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Assert.Equal({"940001|4", "940002|3", "940002|3|45.00"}, Redovi.ToArray())
+        Assert.Contains("EXEC sp_PodigniDokrZbStavr @Sifra_OE='94', @Sifra_Dok='943', @Broj_Dok=1", Sql.Log())
+        Assert.Contains("EXEC sp_ZbirniDokumenti @OdKade='D', @Sifra_oe='94', @Sifra_dok_lista='10'", Sql.Log())
+    End Sub
 End Class
