@@ -1083,3 +1083,13 @@ CREATE TABLE DevNaim (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBr
     Danok1 DECIMAL(18,4) DEFAULT 0, Danok2 DECIMAL(18,4) DEFAULT 0);
 CREATE TABLE DevNaimSt (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
     Opis NVARCHAR(100), Iznos DECIMAL(18,4) DEFAULT 0);
+-- izvmater: the simplified export declarations (a-vlizl, BazaEvDekl / MaskEvDekl; listed by a-pregvlzil,
+-- sp_PreglEvDekl): per year and number the date, time, packages, document text, vehicle, the R/A/W
+-- numbers, client, border crossing and the foreign invoice taken over (unit, type, number), and
+-- their items per customs tariff number with the net and gross weights, invoice and statistical values.
+CREATE TABLE EvDekl (Godina INT, Rbr INT, Datum_Dok DATETIME, Cas NVARCHAR(10), Br_Paketi INT DEFAULT 0,
+    BrojDok NVARCHAR(30), Reg_Vozilo NVARCHAR(20), R_Broj NVARCHAR(30), A_Broj NVARCHAR(30),
+    Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Gran_Premin NVARCHAR(50), W_Broj NVARCHAR(30), R_Broj_Dop NVARCHAR(30),
+    Sifra_Oe NVARCHAR(10), Sifra_Dok NVARCHAR(10), Broj_Dok NVARCHAR(20), PRIMARY KEY (Godina, Rbr));
+CREATE TABLE EvDeklSta (Godina INT, Rbr INT, CarBroj NVARCHAR(10) COLLATE NOCASE, NetoTez DECIMAL(18,4) DEFAULT 0,
+    BrutoTez DECIMAL(18,4) DEFAULT 0, FaktVred DECIMAL(18,4) DEFAULT 0, StatVred DECIMAL(18,4) DEFAULT 0);

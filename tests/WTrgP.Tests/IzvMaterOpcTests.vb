@@ -26,6 +26,14 @@ Public Class IzvMaterOpcTests
         p.SelectNextControl(c, True, True, True, True)
     End Sub
 
+    '''<summary>Sets a date field as a user does: it takes the focus, gets the date, and is left.</summary>
+    Private Shared Sub VnesiDatum(ByVal p As Form, ByVal Ime As String, ByVal Datum As Date)
+        Dim Pole = CType(SqlStandIn.Kontrola(p, Ime), WTrgP.DatumTextBox)
+        Pole.Focus()
+        Pole.Value = Datum
+        p.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
     Private Shared Sub Stikliraj(ByVal p As Form, ByVal Ime As String, ByVal Da As Boolean)
         Dim c As Control = SqlStandIn.Kontrola(p, Ime)
         If TypeOf c Is RadioButton Then CType(c, RadioButton).Checked = Da Else CType(c, CheckBox).Checked = Da
@@ -529,5 +537,29 @@ Public Class IzvMaterOpcTests
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"88 008801 590 1"}, Redici)
+    End Sub
+
+    ''' <summary>
+    ''' a-pregvlzil (default run) for November 2026: declaration 2026/8801 of invoice 10/8802, its
+    ''' item under 880001's tariff number, in the grid ("Ekran") and in the viewer ("Preview").
+    ''' </summary>
+    <Fact>
+    Public Sub PregledEvidencijaDeklaracii()
+        Dim Tabela As String() = Nothing, Pregled As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgPreglEvDekl)(Poraki, SqlStandIn.Meni("a-pregvlzil"),
+            Sub(p)
+                VnesiDatum(p, "txtDatumOd", New Date(2026, 11, 1))
+                VnesiDatum(p, "txtDatumDO", New Date(2026, 11, 30))
+                Prikazi(p, True)
+                Tabela = VoTabela("Rbr", "BrojDok", "Sifra_Kup", "CarBroj", "Ime", "NetoTez", "BrutoTez", "FaktVred", "StatVred")
+                Prikazi(p, False)
+                Pregled = VoPregled("Godina", "Rbr", "Reg_Vozilo", "Gran_Premin")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"8801 88-10-8802 008801 88011000 Artikl 88 20.0000 22.0000 400.0000 410.0000"}, Tabela)
+        Assert.Equal({"2026 8801 SK-8801-AB Tabanovce"}, Pregled)
     End Sub
 End Class
