@@ -541,7 +541,7 @@ Public Class IzvMaterOpcTests
 
     ''' <summary>
     ''' a-pregvlzil (default run) for November 2026: declaration 2026/8801 of invoice 10/8802, its
-    ''' item under 880001's tariff number, in the grid ("Ekran") and in the viewer ("Preview").
+    ''' item under tariff number 8801100000, in the grid ("Ekran") and in the viewer ("Preview").
     ''' </summary>
     <Fact>
     Public Sub PregledEvidencijaDeklaracii()
@@ -559,7 +559,7 @@ Public Class IzvMaterOpcTests
 
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
-        Assert.Equal({"8801 88-10-8802 008801 88011000 Artikl 88 20.0000 22.0000 400.0000 410.0000"}, Tabela)
+        Assert.Equal({"8801 88-10-8802 008801 8801100000 Artikli 88 20.0000 22.0000 400.0000 410.0000"}, Tabela)
         Assert.Equal({"2026 8801 SK-8801-AB Tabanovce"}, Pregled)
     End Sub
 End Class

@@ -1,11 +1,10 @@
 -- Rows only the report screens' option tests need (IzvMaterOpcTests), unit 88.
--- Unit 88, client 008801, article 880001 (tariff 001, 18 %; purchase price 40, sales price 100;
--- customs tariff number 88011000).
+-- Unit 88, client 008801, article 880001 (tariff 001, 18 %; purchase price 40, sales price 100).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (88, 'Magacin 88', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Aktiven) VALUES ('008801', 'Kupuvac 88', 'Ulica 88', 'Skopje', 'D');
-INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, Nabavna, Cena, CarBroj) VALUES
-    ('880001', 'Artikl 88', 'kom', '001', '000001', 'M', 'D', 40, 100, '88011000');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, Nabavna, Cena) VALUES
+    ('880001', 'Artikl 88', 'kom', '001', '000001', 'M', 'D', 40, 100);
 -- a-kartart: order 8801 (type 55) of client 008801 for 6 pieces of 880001 at 100, of which 4 were
 -- invoiced (invoice 10/8802, at purchase price 40); a receipt (20/8801) of 10 at 40 before it; a retail price change (902) of 6
 -- pieces from 100 to 110 on 2026-10-20 and a financial difference of 12 on entry on 2026-10-25.
@@ -71,9 +70,10 @@ VALUES (88, 48, 8802, 'I', '2026-11-25 00:00:00', 1, '880001', 4, 2, 'C', '001',
 -- a-ceni_po_grorged: 880001 sells at 105 in group G88 (the catalog says 100).
 INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('880001', 'G88', 105, 'D', 0, '');
 -- a-pregvlzil: simplified export declaration 2026/8801 of 2026-11-06 for invoice 10/8802 to 008801,
--- one item under 880001's tariff number (20 kg net, 22 gross, 400 invoiced, 410 statistical).
+-- one item under customs tariff number 8801100000 (20 kg net, 22 gross, 400 invoiced, 410 statistical).
+INSERT INTO CBroevi (CarBroj, Ime, Ime2, Stapka, SpecProc) VALUES ('8801100000', 'Artikli 88', '', 5, 0);
 INSERT INTO EvDekl (Godina, Rbr, Datum_Dok, Cas, Br_Paketi, BrojDok, Reg_Vozilo, R_Broj, A_Broj, Sifra_Kup,
     Gran_Premin, W_Broj, R_Broj_Dop, Sifra_Oe, Sifra_Dok, Broj_Dok)
 VALUES (2026, 8801, '2026-11-06 00:00:00', '10:30', 4, '88-10-8802', 'SK-8801-AB', 'R-8801', 'A-8801', '008801',
     'Tabanovce', 'W-8801', '', '88', '10', '8802');
-INSERT INTO EvDeklSta (Godina, Rbr, CarBroj, NetoTez, BrutoTez, FaktVred, StatVred) VALUES (2026, 8801, '88011000', 20, 22, 400, 410);
+INSERT INTO EvDeklSta (Godina, Rbr, CarBroj, NetoTez, BrutoTez, FaktVred, StatVred) VALUES (2026, 8801, '8801100000', 20, 22, 400, 410);
