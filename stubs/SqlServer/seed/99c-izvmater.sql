@@ -69,3 +69,11 @@ INSERT INTO DevStavKons (Sifra_Oe, Sifra_Dok, Broj_Kons, VlIzl, Datum_Mag, Rbr, 
 VALUES (88, 48, 8802, 'I', '2026-11-25 00:00:00', 1, '880001', 4, 2, 'C', '001', 18);
 -- a-ceni_po_grorged: 880001 sells at 105 in group G88 (the catalog says 100).
 INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('880001', 'G88', 105, 'D', 0, '');
+-- a-pregvlzil: simplified export declaration 2026/8801 of 2026-11-06 for invoice 10/8802 to 008801,
+-- one item under customs tariff number 8801100000 (20 kg net, 22 gross, 400 invoiced, 410 statistical).
+INSERT INTO CBroevi (CarBroj, Ime, Ime2, Stapka, SpecProc) VALUES ('8801100000', 'Artikli 88', '', 5, 0);
+INSERT INTO EvDekl (Godina, Rbr, Datum_Dok, Cas, Br_Paketi, BrojDok, Reg_Vozilo, R_Broj, A_Broj, Sifra_Kup,
+    Gran_Premin, W_Broj, R_Broj_Dop, Sifra_Oe, Sifra_Dok, Broj_Dok)
+VALUES (2026, 8801, '2026-11-06 00:00:00', '10:30', 4, '88-10-8802', 'SK-8801-AB', 'R-8801', 'A-8801', '008801',
+    'Tabanovce', 'W-8801', '', '88', '10', '8802');
+INSERT INTO EvDeklSta (Godina, Rbr, CarBroj, NetoTez, BrutoTez, FaktVred, StatVred) VALUES (2026, 8801, '8801100000', 20, 22, 400, 410);
