@@ -1083,3 +1083,8 @@ CREATE TABLE DevNaim (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBr
     Danok1 DECIMAL(18,4) DEFAULT 0, Danok2 DECIMAL(18,4) DEFAULT 0);
 CREATE TABLE DevNaimSt (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
     Opis NVARCHAR(100), Iznos DECIMAL(18,4) DEFAULT 0);
+-- izvmater2: a document's undelivered order lines (sp_ZacuvajStaNeReal's parameters: the document,
+-- its order, the article, ordered and delivered quantity, name, active flag), which the printed
+-- invoice lists with Konfig DaliNeispArt D (sp_NeisporArt_PoDokrID).
+CREATE TABLE StaNeReal (DokrId INT, NarId INT, Sifra_art NVARCHAR(20) COLLATE NOCASE, Kolic_Nar DECIMAL(18,4),
+    Kolic_Real DECIMAL(18,4), Opis NVARCHAR(100), AktNeakt NVARCHAR(1));

@@ -1,0 +1,162 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports CrystalDecisions.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The document prints and the Konfig-switched reports of the material area (IzvMater*) that called
+''' a procedure the stand-in lacked: each screen opened from its menu code, the document or the
+''' filters typed, the option chosen (a Konfig column set first as a-konfigizm would, and set back),
+''' then Prikazi; the rows read back from the report window. The rows come from
+''' seed/99j-izvmater2.sql (unit 95, March 2028, client 009510, articles 95xxxx).
+''' </summary>
+<Collection("WTrgP")>
+Public Class IzvMater2OpcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types a value into a field as a user does, moving the focus on so it is taken.</summary>
+    Private Shared Sub Vnesi(ByVal p As Form, ByVal Ime As String, ByVal Vrednost As String)
+        Dim c As Control = SqlStandIn.Kontrola(p, Ime)
+        c.Focus()
+        c.Text = Vrednost
+        p.SelectNextControl(c, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Stikliraj(ByVal p As Form, ByVal Ime As String, ByVal Da As Boolean)
+        Dim c As Control = SqlStandIn.Kontrola(p, Ime)
+        If TypeOf c Is RadioButton Then CType(c, RadioButton).Checked = Da Else CType(c, CheckBox).Checked = Da
+    End Sub
+
+    Private Shared Sub Klikni(ByVal p As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(p, Ime), Button).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' The viewer's pages (one page a table: the report's, then its subreports'), each as its rows of
+    ''' column name and value; the window is closed.
+    ''' </summary>
+    Private Shared Function Strani() As List(Of List(Of Dictionary(Of String, Object)))
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Pregled As CrystalReportViewer = Izv.Controls.OfType(Of CrystalReportViewer)().Single()
+        Dim Rez As New List(Of List(Of Dictionary(Of String, Object)))
+        Dim Strana As Integer = 1
+        Do
+            Pregled.ShowNthPage(Strana)
+            If Pregled.GetCurrentPageNumber() <> Strana Then Exit Do
+            Dim Mreza As DataGridView = Pregled.Controls.OfType(Of DataGridView)().Single()
+            Rez.Add(Mreza.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+                    Select(Function(r) Mreza.Columns.Cast(Of DataGridViewColumn)().ToDictionary(Function(k) k.Name, Function(k) r.Cells(k.Index).Value)).ToList())
+            Strana += 1
+        Loop
+        Izv.Close()
+        Return Rez
+    End Function
+
+    ''' <summary>The rows of the pages that have the given columns, those columns joined.</summary>
+    Private Shared Function Redovi(ByVal Tabeli As List(Of List(Of Dictionary(Of String, Object))), ParamArray Koloni() As String) As String()
+        Return Tabeli.SelectMany(Function(t) t).Where(Function(r) Koloni.All(Function(k) r.ContainsKey(k))).
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+    End Function
+
+    ''' <summary>The viewer's rows with the given columns (see Strani); the window is closed.</summary>
+    Private Shared Function VoPregled(ParamArray Koloni() As String) As String()
+        Return Redovi(Strani(), Koloni)
+    End Function
+
+    ''' <summary>How many times the stand-in has answered 2812 so far.</summary>
+    Private Function Neuspesni() As Integer
+        Return Sql.Log().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("error 2812"))
+    End Function
+
+    ''' <summary>Sets Konfig columns (name, value pairs; Nothing clears one) as a-konfigizm would.</summary>
+    Private Sub Konfig(ParamArray Pola() As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false")
+            v.Open()
+            For i As Integer = 0 To Pola.Length - 1 Step 2
+                Using k As New SqlClient.SqlCommand("UPDATE Konfig SET [" & Pola(i) & "] = @v", v)
+                    k.Parameters.AddWithValue("@v", If(CObj(Pola(i + 1)), DBNull.Value))
+                    k.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>a-ispfakt: unit 95, the type and number typed, Prikazi (to the viewer).</summary>
+    Private Shared Sub Faktura(ByVal p As Form, ByVal Tip As String, ByVal Broj As String)
+        Vnesi(p, "txtOrgEd", "95")
+        Vnesi(p, "txtSifraDok", Tip)
+        Vnesi(p, "txtBrDok", Broj)
+        Klikni(p, "cmdPrikazi")
+    End Sub
+
+    ''' <summary>
+    ''' a-ispfakt, the collective invoice 95/955/9501 (a type with Dali_Accru D): as an invoice and as a
+    ''' loading list ("Tovaren list"), both list the items of its two delivery notes.
+    ''' </summary>
+    <Fact>
+    Public Sub ZbirnaFakturaSePecatiKakoFakturaITovarenList()
+        Dim Fakt As String() = Nothing, Tovar As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-ispfakt"),
+            Sub(p)
+                Faktura(p, "955", "9501")
+                Fakt = VoPregled("Sifra_Art", "Kolic", "Ispratnica")
+                Stikliraj(p, "optTovList", True)
+                Klikni(p, "cmdPrikazi")
+                Tovar = VoPregled("Sifra_Art", "Kolic", "Ispratnica")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_PodigniDokrZbSite @Sifra_OE=95, @Sifra_Dok=955, @Broj_Dok=9501", Sql.Log())
+        Assert.Equal({"950003 8 954/9503", "950003 4 954/9504", "950001 10 954/9504"}, Fakt)
+        Assert.Equal(Fakt, Tovar)
+    End Sub
+
+    ''' <summary>
+    ''' a-ispfakt, invoice 95/10/9501 with the Konfig columns that add subreports under it: the order
+    ''' line left undelivered (DaliNeispArt), the ordered articles not realised (PrikNerealizArt), the
+    ''' packaging (PrikAmbal: 2 crates for 20 pieces) and the serial numbers (MatDokSoSerBr); then the
+    ''' vehicle invoice 95/10/9502 with VozDokrAltBr, its vehicle's data under it.
+    ''' </summary>
+    <Fact>
+    Public Sub FakturaSoPodizvestaiteOdKonfig()
+        Dim Neispor As String() = Nothing, Nereal As String() = Nothing, Amb As String() = Nothing, Ser As String() = Nothing
+        Dim Voz As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("DaliNeispArt", "D", "PrikNerealizArt", "D", "PrikAmbal", "D", "MatDokSoSerBr", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-ispfakt"),
+                Sub(p)
+                    Faktura(p, "10", "9501")
+                    Dim t = Strani()
+                    Neispor = Redovi(t, "Sifra_Art", "Kolic_Nar", "Kolic_Real")
+                    Nereal = Redovi(t, "Sifra_Art", "Naracano", "Nerealizirano")
+                    Amb = Redovi(t, "Sifra_Amb", "Kolic", "Tezina")
+                    Ser = Redovi(t, "Sifra_Art", "KontrSer", "KontrSerExt")
+                End Sub)
+            Konfig("DaliNeispArt", Nothing, "PrikNerealizArt", Nothing, "PrikAmbal", Nothing, "MatDokSoSerBr", Nothing, "VozDokrAltBr", "D")
+            Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-ispfakt"),
+                Sub(p)
+                    Faktura(p, "10", "9502")
+                    Voz = VoPregled("Sifra_Art", "BrSasija", "Registracija")
+                End Sub)
+        Finally
+            Konfig("DaliNeispArt", Nothing, "PrikNerealizArt", Nothing, "PrikAmbal", Nothing, "MatDokSoSerBr", Nothing, "VozDokrAltBr", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"950001 25.0000 20.0000"}, Neispor)
+        Assert.Equal({"950001 25 5"}, Nereal)
+        Assert.Equal({"950009 2 1"}, Amb)
+        Assert.Equal({"950001 SR-9501 EXT-9501"}, Ser)
+        Assert.Equal({"950002 SAS-9502 SK-9502-AA"}, Voz)
+    End Sub
+
+End Class
