@@ -159,4 +159,60 @@ Public Class IzvMater2OpcTests
         Assert.Equal({"950002 SAS-9502 SK-9502-AA"}, Voz)
     End Sub
 
+    ''' <summary>
+    ''' a-pregl-zbdok "Pec komdok hrana": unit 95's collective invoices of type 955 in March 2028, each
+    ''' printed as the commercial document for food: 95/955/9501 with its notes' 12 kg of meat 950003
+    ''' and 10 pieces of 950001.
+    ''' </summary>
+    <Fact>
+    Public Sub KomercijalenDokumentZaHranaOdZbirniteFakturi()
+        Dim Hrana As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgPregZbDokr)(Poraki, SqlStandIn.Meni("a-pregl-zbdok"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "95")
+                Vnesi(p, "txtTipDok", "955")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2028, 3, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2028, 3, 31)
+                Stikliraj(p, "chPecKomDokHrana", True)
+                Stikliraj(p, "btnPreview", True)
+                Klikni(p, "cmdPrikazi")
+                Hrana = VoPregled("Sifra_Art", "Kolic", "Tezina")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_KomercDokZaHrana @Sifra_OE=95, @Sifra_Dok=955, @Broj_Dok=9501", Sql.Log())
+        Assert.Equal({"950003 12 12", "950001 10 0"}, Hrana)
+    End Sub
+
+    ''' <summary>
+    ''' a-ispfakt to the draft printer (type 954 prints as a draft) with Konfig FraPodr A: the delivery
+    ''' note 95/954/9504 lists its items by the articles' names, Artikl 95 before Meso 95.
+    ''' </summary>
+    <Fact>
+    Public Sub DraftFakturaPoImeNaArtiklot()
+        Dim Datoteka As String = IO.Path.GetTempFileName()
+        Dim Pred As Integer = Neuspesni()
+        Konfig("fra_podr", "A")
+        Environment.SetEnvironmentVariable("PRNDRAFT_FILE", Datoteka)
+        Try
+            Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-ispfakt"),
+                Sub(p)
+                    Stikliraj(p, "btnPrint", True)
+                    Faktura(p, "954", "9504")
+                End Sub)
+        Finally
+            Environment.SetEnvironmentVariable("PRNDRAFT_FILE", Nothing)
+            Konfig("fra_podr", Nothing)
+        End Try
+        Dim Tekst As String = IO.File.ReadAllText(Datoteka)
+        IO.File.Delete(Datoteka)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_StavkiPoDokPoIme @Sifra_OE=95, @Sifra_Dok=954, @Broj_Dok=9504", Sql.Log())
+        Assert.InRange(Tekst.IndexOf("Artikl 95"), 0, Tekst.IndexOf("Meso 95"))
+    End Sub
+
 End Class

@@ -47,3 +47,5 @@ INSERT INTO DokrZb (DokrZbID, Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Rok_Dosp
 VALUES (9501, 95, 955, 9501, '2028-03-10', 15, '009510', 0, 1888, 288, 0, 'Zbirna 95');
 INSERT INTO DokrZbSta (Sifra_OE, Sifra_Dok, Broj_Dok, Rbr, DokrID) VALUES (95, 955, 9501, 1, 9503), (95, 955, 9501, 2, 9504);
 UPDATE Dokr SET DokrZbId = '9501' WHERE DokrID IN (9503, 9504);
+-- The delivery notes of type 954 print as drafts on the dot-matrix printer (Obrazec S).
+UPDATE TipDok SET Obrazec = 'S' WHERE Sifra_dok = 954;
