@@ -183,7 +183,7 @@ Public Class IzvMater2OpcTests
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("EXEC sp_KomercDokZaHrana @Sifra_OE=95, @Sifra_Dok=955, @Broj_Dok=9501", Sql.Log())
-        Assert.Equal({"950003 12 12", "950001 10 0"}, Hrana)
+        Assert.Equal({"950003 12 12", "950001 10 4"}, Hrana)
     End Sub
 
     ''' <summary>
@@ -213,6 +213,84 @@ Public Class IzvMater2OpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("EXEC sp_StavkiPoDokPoIme @Sifra_OE=95, @Sifra_Dok=954, @Broj_Dok=9504", Sql.Log())
         Assert.InRange(Tekst.IndexOf("Artikl 95"), 0, Tekst.IndexOf("Meso 95"))
+    End Sub
+
+    ''' <summary>Runs SQL as the operator (a row of a master table set as its maintenance screen would).</summary>
+    Private Sub Izvrsi(ByVal Naredba As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false")
+            v.Open()
+            Using k As New SqlClient.SqlCommand(Naredba, v)
+                k.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' a-kalk for unit 95 while it keeps expiry control (OrgEd DaliRokKontr D, set as a-orged would and
+    ''' set back): "Identif kart" prints the receipt 95/20/9505's identification cards, one per control
+    ''' series.
+    ''' </summary>
+    <Fact>
+    Public Sub IdentifikacioniKarticiNaPriemnica()
+        Dim Karticki As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Izvrsi("UPDATE OrgEd SET DaliRokKontr = 'D' WHERE Sifra_OE = 95")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-kalk"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "95")
+                    Vnesi(p, "txtSifraDok", "20")
+                    Vnesi(p, "txtBrDok", "9505")
+                    Stikliraj(p, "chIdentifKart", True)
+                    Klikni(p, "cmdPrikazi")
+                    Karticki = VoPregled("Sifra_Art", "Kolic", "KontrSer")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE OrgEd SET DaliRokKontr = NULL WHERE Sifra_OE = 95")
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"950001 6.0000 K-9505-A", "950001 4.0000 K-9505-B"}, Karticki)
+    End Sub
+
+    ''' <summary>
+    ''' a-pec_dev_fra "Pak lista": the foreign-currency invoice 95/110/9501's packing list, each item with
+    ''' its lot and net weight; a-pec_devprofakt without values, with Konfig DevNar_Dekl D: the order
+    ''' 95/60/9501 with its article's declaration for this buyer.
+    ''' </summary>
+    <Fact>
+    Public Sub DeviznaPakListaIDeklaracii()
+        Dim Pak As String() = Nothing, Dekl As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgDevFra)(Poraki, SqlStandIn.Meni("a-pec_dev_fra"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "95")
+                Vnesi(p, "txtSifraDok", "110")
+                Vnesi(p, "txtBrDok", "9501")
+                Stikliraj(p, "optPakL", True)
+                Klikni(p, "cmdPrikazi")
+                Pak = VoPregled("Sifra_Art", "LotBr", "Kolic", "Neto")
+            End Sub)
+        Konfig("DevNar_Dekl", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgDevFra)(Poraki, SqlStandIn.Meni("a-pec_devprofakt"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "95")
+                    Vnesi(p, "txtSifraNar", "60")
+                    Vnesi(p, "txtBrDok", "9501")
+                    Stikliraj(p, "chPrikVredn", False)
+                    Klikni(p, "cmdPrikazi")
+                    Dekl = VoPregled("Sifra_Art", "Ozn", "DeklTekst")
+                End Sub)
+        Finally
+            Konfig("DevNar_Dekl", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"950001 L-9501 20.0000 8", "950003 L-9502 5.0000 5"}, Pak)
+        Assert.Equal({"950003 D95 Svinsko meso, sveze"}, Dekl)
     End Sub
 
 End Class

@@ -49,3 +49,30 @@ INSERT INTO DokrZbSta (Sifra_OE, Sifra_Dok, Broj_Dok, Rbr, DokrID) VALUES (95, 9
 UPDATE Dokr SET DokrZbId = '9501' WHERE DokrID IN (9503, 9504);
 -- The delivery notes of type 954 print as drafts on the dot-matrix printer (Obrazec S).
 UPDATE TipDok SET Obrazec = 'S' WHERE Sifra_dok = 954;
+
+-- Receipt 95/20/9505 of 950001 in two control series (K-9505-A 6 pieces, K-9505-B 4 pieces): its
+-- identification cards (a-kalk, a unit that keeps expiry control).
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Kurs, Toc200) VALUES
+    (9505, 95, 20, 9505, 'V', '2', '2028-03-01', 'N', 1, 472);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn, KontrSer) VALUES
+    (9505, 95, '20', 9505, 1, '2028-03-01', '950001', 'V', 6, 40, 40, 40, '001', 18, 'K-9505-A'),
+    (9505, 95, '20', 9505, 2, '2028-03-01', '950001', 'V', 4, 40, 40, 40, '001', 18, 'K-9505-B');
+
+-- Foreign-currency invoice 95/110/9501 to 009510 (a-pec_dev_fra's packing list): 20 pieces of 950001
+-- (0.4 kg each) of lot L-9501, 5 kg of 950003 of lot L-9502.
+UPDATE KatArt SET Tezina = 0.4, BTezina = 0.5 WHERE Sifra_Art = '950001';
+UPDATE KatArt SET Tezina = 1, BTezina = 1.1 WHERE Sifra_Art = '950003';
+INSERT INTO DevFra (DevFraID, Sifra_oe, Sifra_dok, Broj_DevF, Datum_dok, Opis, KojaVal, Kurs, Sifra_Kup, Rok_Dosp, DevIznos)
+VALUES (9501, 95, 110, 9501, '2028-03-12', 'izvoz 95', '978', 61.5, '009510', 30, 45);
+INSERT INTO DevFraStavk (DevFraID, Sifra_Art, Kolic, DevCena, Uces, KontrSer) VALUES
+    (9501, '950001', 20, 2, 0, 'L-9501'), (9501, '950003', 5, 1, 0, 'L-9502');
+
+-- Foreign-currency order 95/60/9501 of 009510 (a-pec_devprofakt without values): 5 kg of 950003,
+-- whose declaration D95 is for this buyer; D96 is another buyer's.
+INSERT INTO DevNar (DevNarId, Sifra_oe, Sifra_Nar, Broj_DevN, Datum_Nar, Opis, KojaVal, Kurs, Sifra_Kup, Rok_Dosp, DevIznos)
+VALUES (9501, 95, 60, 9501, '2028-03-11', 'ponuda 95', '978', 61.5, '009510', 15, 5);
+INSERT INTO DevNarStavk (DevNarId, Sifra_Art, Kolic, DevCena, Uces) VALUES (9501, '950003', 5, 1, 0);
+INSERT INTO DeklArt (Sifra_Art, Ozn, DeklTekst, ImeArt, Upatstvo) VALUES
+    ('950003', 'D95', 'Svinsko meso, sveze', 'Meso 95', 'Da se cuva na 4 C'),
+    ('950003', 'D96', 'Svinsko meso, za drug kupuvac', 'Meso 95', 'Da se cuva na 4 C');
+INSERT INTO DeklArtKup (Sifra_Art, Ozn, Sifra_Kup) VALUES ('950003', 'D95', '009510'), ('950003', 'D96', '000001');
