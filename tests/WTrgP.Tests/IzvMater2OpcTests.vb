@@ -293,4 +293,117 @@ Public Class IzvMater2OpcTests
         Assert.Equal({"950003 D95 Svinsko meso, sveze"}, Dekl)
     End Sub
 
+    ''' <summary>Presses Prikazi with "Ekran" (grid) or "Preview" (viewer) chosen.</summary>
+    Private Shared Sub Prikazi(ByVal p As Form, ByVal VoTabela As Boolean)
+        Stikliraj(p, If(VoTabela, "btnEkran", "btnPreview"), True)
+        Klikni(p, "cmdPrikazi")
+    End Sub
+
+    ''' <summary>The grid's rows ("Ekran"), total rows left out: the given columns joined; the window is closed.</summary>
+    Private Shared Function VoTabela(ParamArray Koloni() As String) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().ToList()
+        Izv.Close()
+        Return Redovi.Where(Function(r) Not IsDBNull(r(Koloni(0)))).
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+    End Function
+
+    Private Shared Sub Datum(ByVal p As Form, ByVal Ime As String, ByVal Vrednost As Date)
+        CType(SqlStandIn.Kontrola(p, Ime), DateTimePicker).Value = Vrednost
+    End Sub
+
+    ''' <summary>
+    ''' a-promart with Konfig priknabcizl D ("Po nabceni" then shows, ticked): 950001's turnover in unit
+    ''' 95 in March 2028 valued at the items' purchase price 40 with its 18 % tax, in the grid.
+    ''' </summary>
+    <Fact>
+    Public Sub PrometNaArtikliPoNabavniCeni()
+        Dim Redici As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("priknabcizl", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgPromArt)(Poraki, SqlStandIn.Meni("a-promart"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "95")
+                    Datum(p, "txtOd", New Date(2028, 3, 1))
+                    Datum(p, "txtDo", New Date(2028, 3, 31))
+                    Vnesi(p, "txtArtOd", "950001")
+                    Vnesi(p, "txtArtDo", "950001")
+                    Stikliraj(p, "chVred", True)
+                    Prikazi(p, True)
+                    Redici = VoTabela("Sifra_Art", "Vlez", "Izlez", "Vr_Vlez", "Vr_Izlez")
+                End Sub)
+        Finally
+            Konfig("priknabcizl", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_stavr_prom_art_n_nab @Sifra_OE=95", Sql.Log())
+        Assert.Equal({"950001 10 30 472 1416"}, Redici)
+    End Sub
+
+    ''' <summary>
+    ''' a-det_preg_matdok "Samosubrep" with Konfig konto_vo_kata D: unit 95's documents also summed by the
+    ''' articles' accounts (6600: 950001 and its crates).
+    ''' </summary>
+    <Fact>
+    Public Sub DetalnaAnalizaPoKonta()
+        Dim Konta As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("konto_vo_kata", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgDetalenMatDok)(Poraki, SqlStandIn.Meni("a-det_preg_matdok"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "95")
+                    Stikliraj(p, "chSite", True)
+                    Stikliraj(p, "chSamoSubRep", True)
+                    Prikazi(p, False)
+                    Konta = VoPregled("Kto", "POsn", "Kolic", "Iznos")
+                End Sub)
+        Finally
+            Konfig("konto_vo_kata", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_Anal_MatDok_PoKonta ", Sql.Log())
+        Assert.Contains("6600 18 10 400", Konta)
+    End Sub
+
+    ''' <summary>
+    ''' a-trg_kniga for unit 95 (opened 2028-01-01, March 2028) with Konfig drzava BH, then CG: the book in
+    ''' each country's form lists the receipt 95/20/9505 and the invoice 95/10/9501 with their values.
+    ''' </summary>
+    <Fact>
+    Public Sub TrgovskaKnigaBHICG()
+        Dim Knigi As New List(Of String())
+        Dim Pred As Integer = Neuspesni()
+        Try
+            For Each Drzava As String In {"BH", "CG"}
+                Konfig("drzava", Drzava)
+                Sql.VoEkran(Of WTrgP.PodgIzvTrgKniga)(Poraki, SqlStandIn.Meni("a-trg_kniga"),
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "95")
+                        Datum(p, "txtOtv", New Date(2028, 1, 1))
+                        Datum(p, "txtPoc", New Date(2028, 3, 1))
+                        Datum(p, "txtKraj", New Date(2028, 3, 31))
+                        Prikazi(p, False)
+                        Knigi.Add(VoPregled("Sifra_Dok", "Broj_Dok", "Zadolzuvanje", "Razdolzuvanje"))
+                    End Sub)
+            Next
+        Finally
+            Konfig("drzava", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_KnigaTrg_BH ", Sql.Log())
+        Assert.Contains("EXEC sp_KnigaTrg_CG ", Sql.Log())
+        Assert.Contains("20 9505 472 0", Knigi(0))
+        Assert.Contains("10 9501 0 2383.6", Knigi(0))
+        Assert.Equal(Knigi(0), Knigi(1))
+    End Sub
+
 End Class

@@ -76,3 +76,7 @@ INSERT INTO DeklArt (Sifra_Art, Ozn, DeklTekst, ImeArt, Upatstvo) VALUES
     ('950003', 'D95', 'Svinsko meso, sveze', 'Meso 95', 'Da se cuva na 4 C'),
     ('950003', 'D96', 'Svinsko meso, za drug kupuvac', 'Meso 95', 'Da se cuva na 4 C');
 INSERT INTO DeklArtKup (Sifra_Art, Ozn, Sifra_Kup) VALUES ('950003', 'D95', '009510'), ('950003', 'D96', '000001');
+
+-- The accounts of the articles (Konfig konto_vo_kata D: the analytics of material documents by account).
+UPDATE KatArt SET kto = '6600' WHERE Sifra_Art IN ('950001', '950009');
+UPDATE KatArt SET kto = '6610' WHERE Sifra_Art IN ('950002', '950003');
