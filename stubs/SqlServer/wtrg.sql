@@ -1093,6 +1093,11 @@ CREATE TABLE EvDekl (Godina INT, Rbr INT, Datum_Dok DATETIME, Cas NVARCHAR(10), 
     Sifra_Oe NVARCHAR(10), Sifra_Dok NVARCHAR(10), Broj_Dok NVARCHAR(20), PRIMARY KEY (Godina, Rbr));
 CREATE TABLE EvDeklSta (Godina INT, Rbr INT, CarBroj NVARCHAR(10) COLLATE NOCASE, NetoTez DECIMAL(18,4) DEFAULT 0,
     BrutoTez DECIMAL(18,4) DEFAULT 0, FaktVred DECIMAL(18,4) DEFAULT 0, StatVred DECIMAL(18,4) DEFAULT 0);
+-- izvmater2: a document's undelivered order lines (sp_ZacuvajStaNeReal's parameters: the document,
+-- its order, the article, ordered and delivered quantity, name, active flag), which the printed
+-- invoice lists with Konfig DaliNeispArt D (sp_NeisporArt_PoDokrID).
+CREATE TABLE StaNeReal (DokrId INT, NarId INT, Sifra_art NVARCHAR(20) COLLATE NOCASE, Kolic_Nar DECIMAL(18,4),
+    Kolic_Real DECIMAL(18,4), Opis NVARCHAR(100), AktNeakt NVARCHAR(1));
 
 -- obr: the import definitions of the document screens' import button (Konfig Import_Dok 'D' in a-matdok,
 -- import_nar 'D' in the foreign calculation; ObrImpTxtKalk, import "nargen": sp_podigni_importDef). Per
