@@ -89,4 +89,41 @@ Public Class UnvOpcTests
         Assert.Contains("@Kto_Sint='911'", Log)
     End Sub
 
+    ''' <summary>A key pressed in the field (its KeyDown handlers).</summary>
+    Private Shared Sub Taster(ByVal Ekran As Form, ByVal Ime As String, ByVal Kopce As Keys)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, New Object() {New KeyEventArgs(Kopce)})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' a-virman where the clients' bank accounts are kept by code (Konfig kom_banki_sifr D): the payer
+    ''' 009101 lists its two accounts (SP_PregledKBanki); F10 in the payee's field puts what is due to
+    ''' supplier 009102 as the amount (sp_SaldoDob: 500 due less 100 paid; 300 not yet due).
+    ''' </summary>
+    <Fact>
+    Public Sub VirmanGiNudiSmetkiteIDospeanotoNaDobavuvacot()
+        Dim Smetki As String = "", Iznos As String = ""
+        Izvrsi("UPDATE Konfig SET kom_banki_sifr = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgVirman)(Poraki, SqlStandIn.Meni("a-virman"),
+                Sub(v)
+                    Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(v, "MojTabCel"), TabControl)
+                    Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabOsnoven"), TabPage)
+                    Application.DoEvents()
+                    Vnesi(v, "txtNalog", "9101")
+                    Smetki = String.Join("|", CType(SqlStandIn.Kontrola(v, "lstBan"), ComboBox).Items.Cast(Of Object)().Select(Function(o) o.ToString().Trim()))
+                    Vnesi(v, "txtPrimac", "9102")
+                    Taster(v, "txtPrimac", Keys.F10)
+                    Iznos = SqlStandIn.Kontrola(v, "txtIznos").Text
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET kom_banki_sifr = NULL")
+        End Try
+        Assert.Contains("300000000091011 Komercijalna banka Glavna", Smetki)
+        Assert.Contains("210000000091012 NLB banka", Smetki)
+        Assert.Equal(400D, Decimal.Parse(Iznos.Replace(",", ""), Globalization.CultureInfo.InvariantCulture))
+    End Sub
+
 End Class

@@ -9,3 +9,16 @@ INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('9110', 'Blagajna 91', '9
 INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, Opis) VALUES
     (10, 91, '2024-03-05', '2024-03-05', 91, '9110', 100, 0, 'Uplata 91'),
     (10, 91, '2024-03-05', '2024-03-05', 91, '9111', 0, 100, 'Isplata 91');
+
+-- a-virman: client 009101 with two bank accounts (Konfig kom_banki_sifr D lists them), supplier
+-- 009102 owed 500 due and 300 due in a hundred years, 100 of it paid.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven, ImaBanka) VALUES
+    ('009101', 'Kupuvac 91', 'Ulica 91', 'Skopje', '4030000009101', 'D', 'D'),
+    ('009102', 'Dobavuvac 91', 'Ulica 92', 'Skopje', '4030000009102', 'D', 'N');
+INSERT INTO KBanki (Sifra_Kup, Sifra_Ban, RbrBan, ZiroSka, ImeKor, IBAN) VALUES
+    ('009101', 300, 1, '300000000091011', 'Glavna', ''),
+    ('009101', 210, 2, '210000000091012', '', '');
+INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis) VALUES
+    (9101, 91, 20, 9101, '9101', 10, 91, '2024-01-10', '2200', '2', '009102', 0, 500, '2024-01-10', 30, 'Faktura 91'),
+    (9102, 91, 20, 9102, '9102', 10, 91, '2024-06-01', '2200', '2', '009102', 0, 300, '2024-06-01', 36500, 'Faktura 91 so dolg rok'),
+    (9103, 91, 30, 9103, '9103', 10, 91, '2024-02-01', '2200', '2', '009102', 100, 0, '2024-02-01', 0, 'Isplata 91');
