@@ -126,4 +126,142 @@ Public Class UnvOpcTests
         Assert.Equal(400D, Decimal.Parse(Iznos.Replace(",", ""), Globalization.CultureInfo.InvariantCulture))
     End Sub
 
+    ' Logs in, opens the menu code and hands its screen of type T to Akcija, as MaterijalTests does:
+    ' the program's own dialogs (MsgKraj, Izbor) are answered "Vo red", message boxes are written
+    ' down in Poraki and closed.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
+                        Sub(f)
+                            Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
+                            Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f))))
+                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub)
+        Assert.True(Glaven)
+    End Sub
+
+    Private Shared Function Aktivna(ByVal Ekran As Form) As Control
+        Dim c As Control = Ekran.ActiveControl
+        While TypeOf c Is ContainerControl AndAlso CType(c, ContainerControl).ActiveControl IsNot Nothing
+            c = CType(c, ContainerControl).ActiveControl
+        End While
+        Return c
+    End Function
+
+    ' What a screen keeps in its (private) fields, along the path of names.
+    Private Shared Function Objekt(ByVal Od As Object, ByVal ParamArray Pat() As String) As Object
+        For Each Ime As String In Pat
+            Dim Tip As Type = Od.GetType()
+            Dim Najdeno As Object = Nothing
+            Do While Najdeno Is Nothing AndAlso Tip IsNot Nothing
+                Dim p = Tip.GetProperty(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Dim f = Tip.GetField(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Najdeno = If(p IsNot Nothing, p.GetValue(Od, Nothing), If(f IsNot Nothing, f.GetValue(Od), Nothing))
+                Tip = Tip.BaseType
+            Loop
+            Od = Najdeno
+        Next
+        Return Od
+    End Function
+
+    Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(k) If(TypeOf k Is Label OrElse TypeOf k Is TextBox, {k.Text}, Natpisi(k)))
+    End Function
+
+    ' Keys as a user presses them in the field that has the focus: Tab moves on, Enter reaches its KeyDown.
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As Keys)
+        If Kopce = Keys.Tab Then
+            Ekran.SelectNextControl(Aktivna(Ekran), True, True, True, True)
+        Else
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Aktivna(Ekran), New Object() {New KeyEventArgs(Kopce)})
+        End If
+        Application.DoEvents()
+    End Sub
+
+    ' Types each value into the field that has the focus and presses Kopce after it.
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Kopce As Keys, ParamArray Vrednosti() As String)
+        For Each v As String In Vrednosti
+            If v IsNot Nothing Then Aktivna(Ekran).Text = v
+            Pritisni(Ekran, Kopce)
+        Next
+    End Sub
+
+    ' A material document: unit, type and number typed into its key fields (Nothing keeps the proposed number).
+    Private Shared Sub OtvoriDokument(ByVal Ekran As Form, ByVal Oe As String, ByVal Tip As String, ByVal Broj As String)
+        SqlStandIn.Kontrola(Ekran, "txtSifra_oe").Focus()
+        Vnesi(Ekran, Keys.Tab, Oe, Tip, Broj)
+    End Sub
+
+    ' Items typed into the document's grid: article, quantity and price each, then Enter to the next row.
+    Private Shared Sub VnesiStavki(ByVal Ekran As Form, ParamArray Stavki() As String)
+        Dim Sifra As Control = CType(Objekt(Ekran, "MatStavki", "txtSifraArt"), Control)
+        Sifra.Focus()
+        For i As Integer = 0 To Stavki.Length - 1 Step 3
+            Vnesi(Ekran, Keys.Enter, Stavki(i), Stavki(i + 1), Stavki(i + 2))
+            For k As Integer = 1 To 10
+                If Aktivna(Ekran) Is Sifra Then Exit For
+                Pritisni(Ekran, Keys.Enter)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' a-matdok with the client's balance shown beside it (Konfig prik_saldo_vednas D, limits per
+    ''' division LimitPoDiv D): client 009101 shows its balance and what is due (sp_ImaLimitPoDiv,
+    ''' sp_SaldoKom); a stored invoice printed again is marked for the fiscal printer anew (Konfig
+    ''' Mark_0_Vo_Pec_Dok D, sp_mark_0_pec_dok); counting open invoices instead (prik_saldo_vednas K)
+    ''' warns when the client's limit of 2 is reached (sp_BrojOtvFakZaKup).
+    ''' </summary>
+    <Fact>
+    Public Sub MaterijalenDokumentPokazuvaSaldoIOtvoreniFakturi()
+        Dim Saldo As String = "", Broj As String = "", OtvFakt As String = "", Pecateno As String = ""
+        Izvrsi("UPDATE Konfig SET prik_saldo_vednas = 'D', LimitPoDiv = 'D', Mark_0_Vo_Pec_Dok = 'D'")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "91", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Vnesi(e, Keys.Tab, "009101")
+                    Saldo = SqlStandIn.Kontrola(e, "lbltxtSaldo").Text
+                    VnesiStavki(e, "910001", "2", "100")
+                    Pritisni(e, "cmdPotv")
+                End Sub)
+            Pecateno = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "91", "10", Broj)
+                    Pritisni(e, "cmdPotvPec")
+                End Sub))
+            Izvrsi("UPDATE Konfig SET prik_saldo_vednas = 'K'")
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "91", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "009101")
+                    OtvFakt = SqlStandIn.Kontrola(e, "lbltxtSaldo").Text
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET prik_saldo_vednas = NULL, LimitPoDiv = NULL, Mark_0_Vo_Pec_Dok = NULL")
+        End Try
+        ' The invoice of 250 from January 2024, all of it due.
+        Assert.Equal("250.0000 (250.0000)", Saldo)
+        ' Printed, then marked to go to the fiscal printer again.
+        Assert.Contains("EXEC SP_IzmeniDokr @Sifra_oe=91, @Sifra_dok=10, @Broj_Dok=" & Broj, Pecateno)
+        Assert.Contains("EXEC sp_mark_0_pec_dok @Sifra_Oe='91', @Sifra_Dok='10', @Broj_Dok='" & Broj & "'", Pecateno)
+        ' That invoice and the new one of 236 (200 plus VAT): the limit reached.
+        Assert.Equal("2 otv.fakt (L:2.0000)", OtvFakt)
+        Assert.Contains("Mnogu otv fak", Poraki)
+    End Sub
+
 End Class

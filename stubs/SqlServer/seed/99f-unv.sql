@@ -10,11 +10,12 @@ INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal
     (10, 91, '2024-03-05', '2024-03-05', 91, '9110', 100, 0, 'Uplata 91'),
     (10, 91, '2024-03-05', '2024-03-05', 91, '9111', 0, 100, 'Isplata 91');
 
--- a-virman: client 009101 with two bank accounts (Konfig kom_banki_sifr D lists them), supplier
--- 009102 owed 500 due and 300 due in a hundred years, 100 of it paid.
-INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven, ImaBanka) VALUES
-    ('009101', 'Kupuvac 91', 'Ulica 91', 'Skopje', '4030000009101', 'D', 'D'),
-    ('009102', 'Dobavuvac 91', 'Ulica 92', 'Skopje', '4030000009102', 'D', 'N');
+-- a-virman: client 009101 (a limit of 2 open invoices) with two bank accounts (Konfig
+-- kom_banki_sifr D lists them), supplier 009102 owed 500 due and 300 due in a hundred years, 100 of
+-- it paid.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven, ImaBanka, Limit_Dolzi) VALUES
+    ('009101', 'Kupuvac 91', 'Ulica 91', 'Skopje', '4030000009101', 'D', 'D', 2),
+    ('009102', 'Dobavuvac 91', 'Ulica 92', 'Skopje', '4030000009102', 'D', 'N', 0);
 INSERT INTO KBanki (Sifra_Kup, Sifra_Ban, RbrBan, ZiroSka, ImeKor, IBAN) VALUES
     ('009101', 300, 1, '300000000091011', 'Glavna', ''),
     ('009101', 210, 2, '210000000091012', '', '');
@@ -22,3 +23,12 @@ INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, B
     (9101, 91, 20, 9101, '9101', 10, 91, '2024-01-10', '2200', '2', '009102', 0, 500, '2024-01-10', 30, 'Faktura 91'),
     (9102, 91, 20, 9102, '9102', 10, 91, '2024-06-01', '2200', '2', '009102', 0, 300, '2024-06-01', 36500, 'Faktura 91 so dolg rok'),
     (9103, 91, 30, 9103, '9103', 10, 91, '2024-02-01', '2200', '2', '009102', 100, 0, '2024-02-01', 0, 'Isplata 91');
+
+-- a-matdok: client 009101 owes 250 for an invoice due long ago (one open invoice) and has a limit
+-- for division 1 (Konfig LimitPoDiv); its article 910001 is also known by its own code.
+INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis) VALUES
+    (9104, 91, 10, 9104, '9104', 10, 91, '2024-01-15', '1200', '1', '009101', 250, 0, '2024-01-15', 15, 'Faktura 91 za kupuvac');
+INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('009101', 1, 1000);
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('910001', 'Artikl 91', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+INSERT INTO SifKupArt (Sifra_Kup, Sifra_art, Sifra_Art_Kup, Prik_Fakt) VALUES ('009101', '910001', 'K-91', 'D');
