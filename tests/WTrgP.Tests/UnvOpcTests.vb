@@ -223,11 +223,12 @@ Public Class UnvOpcTests
     ''' division LimitPoDiv D): client 009101 shows its balance and what is due (sp_ImaLimitPoDiv,
     ''' sp_SaldoKom); a stored invoice printed again is marked for the fiscal printer anew (Konfig
     ''' Mark_0_Vo_Pec_Dok D, sp_mark_0_pec_dok); counting open invoices instead (prik_saldo_vednas K)
-    ''' warns when the client's limit of 2 is reached (sp_BrojOtvFakZaKup).
+    ''' warns when the client's limit of 2 is reached (sp_BrojOtvFakZaKup); the arrows go through the
+    ''' unit's invoices (Konfig listaj_dokr_maska D, sp_ListajDokr).
     ''' </summary>
     <Fact>
     Public Sub MaterijalenDokumentPokazuvaSaldoIOtvoreniFakturi()
-        Dim Saldo As String = "", Broj As String = "", OtvFakt As String = "", Pecateno As String = ""
+        Dim Saldo As String = "", Broj As String = "", OtvFakt As String = "", Pecateno As String = "", Listani As String = ""
         Izvrsi("UPDATE Konfig SET prik_saldo_vednas = 'D', LimitPoDiv = 'D', Mark_0_Vo_Pec_Dok = 'D'")
         Try
             VoMaska(Of WTrgP.MaskDokr)("a-matdok",
@@ -244,15 +245,22 @@ Public Class UnvOpcTests
                     OtvoriDokument(e, "91", "10", Broj)
                     Pritisni(e, "cmdPotvPec")
                 End Sub))
-            Izvrsi("UPDATE Konfig SET prik_saldo_vednas = 'K'")
+            Izvrsi("UPDATE Konfig SET prik_saldo_vednas = 'K', listaj_dokr_maska = 'D'")
             VoMaska(Of WTrgP.MaskDokr)("a-matdok",
                 Sub(e)
                     OtvoriDokument(e, "91", "10", Nothing)
                     Vnesi(e, Keys.Tab, "009101")
                     OtvFakt = SqlStandIn.Kontrola(e, "lbltxtSaldo").Text
+                    Pritisni(e, "cmdPonisti")
+                    ' The arrows: the first invoice of the unit and the one after it.
+                    OtvoriDokument(e, "91", "10", Nothing)
+                    Pritisni(e, "cmdPrv")
+                    Listani = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Pritisni(e, "cmdNapred")
+                    Listani &= "," & SqlStandIn.Kontrola(e, "txtBroj_dok").Text
                 End Sub)
         Finally
-            Izvrsi("UPDATE Konfig SET prik_saldo_vednas = NULL, LimitPoDiv = NULL, Mark_0_Vo_Pec_Dok = NULL")
+            Izvrsi("UPDATE Konfig SET prik_saldo_vednas = NULL, LimitPoDiv = NULL, Mark_0_Vo_Pec_Dok = NULL, listaj_dokr_maska = NULL")
         End Try
         ' The invoice of 250 from January 2024, all of it due.
         Assert.Equal("250.0000 (250.0000)", Saldo)
@@ -262,6 +270,7 @@ Public Class UnvOpcTests
         ' That invoice and the new one of 236 (200 plus VAT): the limit reached.
         Assert.Equal("2 otv.fakt (L:2.0000)", OtvFakt)
         Assert.Contains("Mnogu otv fak", Poraki)
+        Assert.Equal("9100," & Broj, Listani)
     End Sub
 
 End Class

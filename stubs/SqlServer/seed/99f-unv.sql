@@ -32,3 +32,6 @@ INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('009101', 1, 1000)
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
     ('910001', 'Artikl 91', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
 INSERT INTO SifKupArt (Sifra_Kup, Sifra_art, Sifra_Art_Kup, Prik_Fakt) VALUES ('009101', '910001', 'K-91', 'D');
+-- An earlier invoice of unit 91, number 9100, with no client (the arrows of a-matdok reach it).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
+VALUES (91, 10, 9100, 'I', '1', '2024-01-05', 'N', 0, 0);
