@@ -273,4 +273,26 @@ Public Class UnvOpcTests
         Assert.Equal("9100," & Broj, Listani)
     End Sub
 
+    ''' <summary>
+    ''' a-barajdok over the general ledger (GLK): a part of the description and the amount find the
+    ''' postings of unit 91 (sp_BarajDok_GLK).
+    ''' </summary>
+    <Fact>
+    Public Sub BaranjeVoGlavnataKnigaGoNaogaKnizenjeto()
+        Dim Najdeno As String = ""
+        Sql.VoEkran(Of WTrgP.PodgBarajDok)(Poraki, SqlStandIn.Meni("a-barajdok"),
+            Sub(e)
+                CType(SqlStandIn.Kontrola(e, "rbGlk"), RadioButton).Checked = True
+                Vnesi(e, "txtDelExtBr", "plata 91")
+                Vnesi(e, "txtIznos_Od", "100")
+                Pritisni(e, "cmdPrik")
+                Dim Lista As Object = SqlStandIn.Kontrola(e, "lstStavDok")
+                For i As Integer = 1 To CInt(Lista.BrojNaRedici)
+                    If CStr(Lista.Pole("extbr", i)).Trim() = "" Then Continue For
+                    Najdeno &= Lista.Pole("intbr", i) & " " & Lista.Pole("extbr", i) & " " & Lista.Pole("dolzi", i) & " " & Lista.Pole("pobar", i) & " " & Lista.Pole("nalog", i) & " " & Lista.Pole("konto", i) & ";"
+                Next
+            End Sub)
+        Assert.Equal("B-9101 Uplata 91 100.00 0.00 10/91 9110;B-9102 Isplata 91 0.00 100.00 10/91 9111;", Najdeno)
+    End Sub
+
 End Class
