@@ -274,6 +274,24 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
+    ''' a-gknal: a row inserted before the second posting of journal 10/91 moves that posting down a
+    ''' row (sp_ZgolemiRbrNalog).
+    ''' </summary>
+    <Fact>
+    Public Sub VmetnatRedVoNalogotGiPomestuvaSlednite()
+        VoMaska(Of WTrgP.MaskGKNal)("a-gknal",
+            Sub(e)
+                Vnesi(e, "txtSifNal", "10")
+                Vnesi(e, "txtBrNal", "91")
+                CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "kto")
+                Application.DoEvents()
+                Pritisni(e, "cmdVmetniRed")
+            End Sub)
+        Assert.Contains("EXEC sp_ZgolemiRbrNalog @Sifra_Nal=10, @Broj_Nal=91, @RbrOd=2", Sql.Log())
+        Assert.Equal("9110:1,9111:3", Vrednost("SELECT group_concat(Kto_Anal || ':' || RbrNalog) FROM (SELECT Kto_Anal, RbrNalog FROM GStav WHERE Sifra_Nal = 10 AND Broj_Nal = 91 ORDER BY Kto_Anal)"))
+    End Sub
+
+    ''' <summary>
     ''' a-barajdok over the general ledger (GLK): a part of the description and the amount find the
     ''' postings of unit 91 (sp_BarajDok_GLK).
     ''' </summary>

@@ -6,10 +6,12 @@ VALUES (91, 'Edinica 91', 'G', 'M', 'N', 'N', 'Skopje');
 -- a-kartanal / a-kartsint: accounts 9110 and 9111 (synthetic 911) posted in unit 91, 9112 not.
 INSERT INTO Sint (Kto_Sint, ImeSint) VALUES ('911', 'Smetki 91');
 INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('9110', 'Blagajna 91', '911'), ('9111', 'Ziro 91', '911'), ('9112', 'Rezerva 91', '911');
--- Their postings, which a-barajdok (GLK) finds by their descriptions.
-INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, Opis, Opis2) VALUES
-    (10, 91, '2024-03-05', '2024-03-05', 91, '9110', 100, 0, 'Uplata 91', 'B-9101'),
-    (10, 91, '2024-03-05', '2024-03-05', 91, '9111', 0, 100, 'Isplata 91', 'B-9102');
+-- Their postings, rows 1 and 2 of journal 10/91, which a-barajdok (GLK) finds by their
+-- descriptions.
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (10, 91, '2024-03-05');
+INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, Opis, Opis2, RbrNalog) VALUES
+    (10, 91, '2024-03-05', '2024-03-05', 91, '9110', 100, 0, 'Uplata 91', 'B-9101', 1),
+    (10, 91, '2024-03-05', '2024-03-05', 91, '9111', 0, 100, 'Isplata 91', 'B-9102', 2);
 
 -- a-virman: client 009101 (a limit of 2 open invoices) with two bank accounts (Konfig
 -- kom_banki_sifr D lists them), supplier 009102 owed 500 due and 300 due in a hundred years, 100 of
