@@ -292,6 +292,23 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
+    ''' a-kartkup's reminder to client 009101 with "write to the diary" ticked: the reminder is entered
+    ''' in the diary under the number after the highest (sp_MaxIDDnevnik).
+    ''' </summary>
+    <Fact>
+    Public Sub OpomenataSeZapisuvaVoDnevnikot()
+        Dim Posleden As Integer = CInt(Vrednost("SELECT MAX(IdDnevnik) FROM Dnevnik"))
+        Sql.VoEkran(Of WTrgP.PodgKartIOS)(Poraki, SqlStandIn.Meni("a-kartkup"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "btnOpomena"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chZapisi"), CheckBox).Checked = True
+                Vnesi(p, "txtKomint", "9101")
+                Pritisni(p, "cmdPrikazi")
+            End Sub)
+        Assert.Equal("009101", Vrednost("SELECT Sifra_Kup FROM Dnevnik WHERE IdDnevnik = " & (Posleden + 1)))
+    End Sub
+
+    ''' <summary>
     ''' a-barajdok over the general ledger (GLK): a part of the description and the amount find the
     ''' postings of unit 91 (sp_BarajDok_GLK).
     ''' </summary>
