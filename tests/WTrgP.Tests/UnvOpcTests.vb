@@ -267,7 +267,7 @@ Public Class UnvOpcTests
         ' Printed, then marked to go to the fiscal printer again.
         Assert.Contains("EXEC SP_IzmeniDokr @Sifra_oe=91, @Sifra_dok=10, @Broj_Dok=" & Broj, Pecateno)
         Assert.Contains("EXEC sp_mark_0_pec_dok @Sifra_Oe='91', @Sifra_Dok='10', @Broj_Dok='" & Broj & "'", Pecateno)
-        ' That invoice and the new one of 236 (200 plus VAT): the limit reached.
+        ' That invoice and the new one of 210 (200 plus 5% VAT): the limit reached.
         Assert.Equal("2 otv.fakt (L:2.0000)", OtvFakt)
         Assert.Contains("Mnogu otv fak", Poraki)
         Assert.Equal("9100," & Broj, Listani)
@@ -306,6 +306,34 @@ Public Class UnvOpcTests
                 Pritisni(p, "cmdPrikazi")
             End Sub)
         Assert.Equal("009101", Vrednost("SELECT Sifra_Kup FROM Dnevnik WHERE IdDnevnik = " & (Posleden + 1)))
+    End Sub
+
+    ''' <summary>
+    ''' a-profak checking limits per division (Konfig komint_vednas_limit D, LimitPoDiv D): the pro-forma of 1050 for client
+    ''' 009101, whose limit for the division of article 910001 (SP_Daj_Diviz_Art: 91) is 1000
+    ''' (sp_DajLimitZaDiv), asks first about its overdue debt and then warns that the limit is passed
+    ''' by 50; answered yes, it is saved.
+    ''' </summary>
+    <Fact>
+    Public Sub ProfakturaNadLimitotNaDivizijataPrasuva()
+        Dim Broj As String = ""
+        Izvrsi("UPDATE Konfig SET LimitPoDiv = 'D', komint_vednas_limit = 'D'")
+        Try
+            VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "91", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_nar").Text
+                    Vnesi(e, Keys.Tab, "009101")
+                    VnesiStavki(e, "910001", "10", "100")
+                    Pritisni(e, "cmdPotv")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET LimitPoDiv = NULL, komint_vednas_limit = NULL")
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("Imadospdol"))
+        Assert.Contains(Poraki, Function(p) p.Contains("limit=1000") AndAlso p.Contains("za 50"))
+        Assert.Contains("EXEC SP_ZacuvajNaracki @Sifra_oe=91, @Sifra_nar=10, @Broj_nar=" & Broj & " OUTPUT", Sql.Log())
     End Sub
 
     ''' <summary>

@@ -28,12 +28,14 @@ INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, B
     (9103, 91, 30, 9103, '9103', 10, 91, '2024-02-01', '2200', '2', '009102', 100, 0, '2024-02-01', 0, 'Isplata 91');
 
 -- a-matdok: client 009101 owes 250 for an invoice due long ago (one open invoice) and has a limit
--- for division 1 (Konfig LimitPoDiv); its article 910001 is also known by its own code.
+-- of 1000 for division 91 (Konfig LimitPoDiv); its article 910001 of division 91 is also known by
+-- its own code.
 INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis) VALUES
     (9104, 91, 10, 9104, '9104', 10, 91, '2024-01-15', '1200', '1', '009101', 250, 0, '2024-01-15', 15, 'Faktura 91 za kupuvac');
-INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('009101', 1, 1000);
-INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
-    ('910001', 'Artikl 91', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (91, 'Divizija 91');
+INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('009101', 91, 1000);
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, sifra_div, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('910001', 'Artikl 91', 'kom', '002', '000001', 91, 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
 INSERT INTO SifKupArt (Sifra_Kup, Sifra_art, Sifra_Art_Kup, Prik_Fakt) VALUES ('009101', '910001', 'K-91', 'D');
 -- An earlier invoice of unit 91, number 9100, with no client (the arrows of a-matdok reach it).
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
