@@ -221,14 +221,14 @@ Public Class UnvOpcTests
     ''' <summary>
     ''' a-matdok with the client's balance shown beside it (Konfig prik_saldo_vednas D, limits per
     ''' division LimitPoDiv D): client 009101 shows its balance and what is due (sp_ImaLimitPoDiv,
-    ''' sp_SaldoKom); a stored invoice printed again is marked for the fiscal printer anew (Konfig
+    ''' sp_SaldoKom); the unit's quantity discount goes on the item (sp_NajdiKolicRabatSoPodelArt); a stored invoice printed again is marked for the fiscal printer anew (Konfig
     ''' Mark_0_Vo_Pec_Dok D, sp_mark_0_pec_dok); counting open invoices instead (prik_saldo_vednas K)
     ''' warns when the client's limit of 2 is reached (sp_BrojOtvFakZaKup); the arrows go through the
     ''' unit's invoices (Konfig listaj_dokr_maska D, sp_ListajDokr).
     ''' </summary>
     <Fact>
     Public Sub MaterijalenDokumentPokazuvaSaldoIOtvoreniFakturi()
-        Dim Saldo As String = "", Broj As String = "", OtvFakt As String = "", Pecateno As String = "", Listani As String = ""
+        Dim Saldo As String = "", Broj As String = "", OtvFakt As String = "", Pecateno As String = "", Listani As String = "", Zacuvano As String = ""
         Izvrsi("UPDATE Konfig SET prik_saldo_vednas = 'D', LimitPoDiv = 'D', Mark_0_Vo_Pec_Dok = 'D'")
         Try
             VoMaska(Of WTrgP.MaskDokr)("a-matdok",
@@ -237,8 +237,8 @@ Public Class UnvOpcTests
                     Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
                     Vnesi(e, Keys.Tab, "009101")
                     Saldo = SqlStandIn.Kontrola(e, "lbltxtSaldo").Text
-                    VnesiStavki(e, "910001", "2", "100")
-                    Pritisni(e, "cmdPotv")
+                    VnesiStavki(e, "910001", "20", "100")
+                    Zacuvano = Povici(Sub() Pritisni(e, "cmdPotv"))
                 End Sub)
             Pecateno = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
                 Sub(e)
@@ -264,10 +264,13 @@ Public Class UnvOpcTests
         End Try
         ' The invoice of 250 from January 2024, all of it due.
         Assert.Equal("250.0000 (250.0000)", Saldo)
+        ' 20 pieces: the unit's quantity discount of 10 to 49 pieces, 2 %.
+        Assert.Contains("@Sifra_art='910001', @Kolic=20,", Zacuvano)
+        Assert.Contains("@UcesKol=200,", Zacuvano)
         ' Printed, then marked to go to the fiscal printer again.
         Assert.Contains("EXEC SP_IzmeniDokr @Sifra_oe=91, @Sifra_dok=10, @Broj_Dok=" & Broj, Pecateno)
         Assert.Contains("EXEC sp_mark_0_pec_dok @Sifra_Oe='91', @Sifra_Dok='10', @Broj_Dok='" & Broj & "'", Pecateno)
-        ' That invoice and the new one of 210 (200 plus 5% VAT): the limit reached.
+        ' That invoice and the new one: the limit reached.
         Assert.Equal("2 otv.fakt (L:2.0000)", OtvFakt)
         Assert.Contains("Mnogu otv fak", Poraki)
         Assert.Equal("9100," & Broj, Listani)
@@ -309,10 +312,10 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
-    ''' a-profak checking limits per division (Konfig komint_vednas_limit D, LimitPoDiv D): the pro-forma of 1050 for client
-    ''' 009101, whose limit for the division of article 910001 (SP_Daj_Diviz_Art: 91) is 1000
+    ''' a-profak checking limits per division (Konfig komint_vednas_limit D, LimitPoDiv D): the
+    ''' pro-forma of 1029 for client 009101 (10 pieces at 100 less the unit's quantity discount of 2 %, plus 5 % VAT), whose limit for the division of article 910001 (SP_Daj_Diviz_Art: 91) is 1000
     ''' (sp_DajLimitZaDiv), asks first about its overdue debt and then warns that the limit is passed
-    ''' by 50; answered yes, it is saved.
+    ''' by 29; answered yes, it is saved.
     ''' </summary>
     <Fact>
     Public Sub ProfakturaNadLimitotNaDivizijataPrasuva()
@@ -332,7 +335,7 @@ Public Class UnvOpcTests
             Izvrsi("UPDATE Konfig SET LimitPoDiv = NULL, komint_vednas_limit = NULL")
         End Try
         Assert.Contains(Poraki, Function(p) p.Contains("Imadospdol"))
-        Assert.Contains(Poraki, Function(p) p.Contains("limit=1000") AndAlso p.Contains("za 50"))
+        Assert.Contains(Poraki, Function(p) p.Contains("limit=1000") AndAlso p.Contains("za 29"))
         Assert.Contains("EXEC SP_ZacuvajNaracki @Sifra_oe=91, @Sifra_nar=10, @Broj_nar=" & Broj & " OUTPUT", Sql.Log())
     End Sub
 

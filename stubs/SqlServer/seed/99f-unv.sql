@@ -1,7 +1,8 @@
 -- Stand-in for SQL Server, the helper procedures of the processing, transfer and printing screens
--- (issue 40, second half; UnvOpcTests): unit 91 and its rows.
-INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
-VALUES (91, 'Edinica 91', 'G', 'M', 'N', 'N', 'Skopje');
+-- (issue 40, second half; UnvOpcTests): unit 91 and its rows. The unit gives quantity discounts on
+-- its invoices (Rabati3 3, KolicUslRabat A; the ranges of seed 98g-akcii.sql).
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, Rabati3, KolicUslRabat)
+VALUES (91, 'Edinica 91', 'G', 'M', 'N', 'N', 'Skopje', '3', 'A');
 
 -- a-kartanal / a-kartsint: accounts 9110 and 9111 (synthetic 911) posted in unit 91, 9112 not.
 INSERT INTO Sint (Kto_Sint, ImeSint) VALUES ('911', 'Smetki 91');
