@@ -313,8 +313,9 @@ Public Class UnvOpcTests
 
     ''' <summary>
     ''' a-profak checking limits per division (Konfig komint_vednas_limit D, LimitPoDiv D): the
-    ''' pro-forma of 1029 for client 009101 (10 pieces at 100 less the unit's quantity discount of 2 %, plus 5 % VAT), whose limit for the division of article 910001 (SP_Daj_Diviz_Art: 91) is 1000
-    ''' (sp_DajLimitZaDiv), asks first about its overdue debt and then warns that the limit is passed
+    ''' pro-forma of 1029 for client 009101 (10 pieces at 100 less the unit's quantity discount of
+    ''' 2 %, plus 5 % VAT), whose limit for the division of article 910001 (SP_Daj_Diviz_Art: 91) is
+    ''' 1000 (sp_DajLimitZaDiv), asks first about its overdue debt and then warns that the limit is passed
     ''' by 29; answered yes, it is saved.
     ''' </summary>
     <Fact>
