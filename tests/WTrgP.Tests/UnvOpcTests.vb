@@ -221,7 +221,8 @@ Public Class UnvOpcTests
     ''' <summary>
     ''' a-matdok with the client's balance shown beside it (Konfig prik_saldo_vednas D, limits per
     ''' division LimitPoDiv D): client 009101 shows its balance and what is due (sp_ImaLimitPoDiv,
-    ''' sp_SaldoKom); the unit's quantity discount goes on the item (sp_NajdiKolicRabatSoPodelArt); a stored invoice printed again is marked for the fiscal printer anew (Konfig
+    ''' sp_SaldoKom); the article typed by its barcode (SP_ArtKod) gets the unit's quantity discount
+    ''' (sp_NajdiKolicRabatSoPodelArt); a stored invoice printed again is marked for the fiscal printer anew (Konfig
     ''' Mark_0_Vo_Pec_Dok D, sp_mark_0_pec_dok); counting open invoices instead (prik_saldo_vednas K)
     ''' warns when the client's limit of 2 is reached (sp_BrojOtvFakZaKup); the arrows go through the
     ''' unit's invoices (Konfig listaj_dokr_maska D, sp_ListajDokr).
@@ -237,7 +238,7 @@ Public Class UnvOpcTests
                     Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
                     Vnesi(e, Keys.Tab, "009101")
                     Saldo = SqlStandIn.Kontrola(e, "lbltxtSaldo").Text
-                    VnesiStavki(e, "910001", "20", "100")
+                    VnesiStavki(e, "+5310000091001", "20", "100")
                     Zacuvano = Povici(Sub() Pritisni(e, "cmdPotv"))
                 End Sub)
             Pecateno = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",

@@ -38,6 +38,8 @@ INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('009101', 91, 1000
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, sifra_div, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
     ('910001', 'Artikl 91', 'kom', '002', '000001', 91, 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
 INSERT INTO SifKupArt (Sifra_Kup, Sifra_art, Sifra_Art_Kup, Prik_Fakt) VALUES ('009101', '910001', 'K-91', 'D');
+-- Its barcode, typed as +5310000091001 into an article field.
+INSERT INTO ABARKOD (Sifra_Art, Nom, ZaKolic) VALUES ('910001', '5310000091001', 1);
 -- An earlier invoice of unit 91, number 9100, with no client (the arrows of a-matdok reach it).
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
 VALUES (91, 10, 9100, 'I', '1', '2024-01-05', 'N', 0, 0);
