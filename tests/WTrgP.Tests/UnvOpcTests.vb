@@ -136,7 +136,7 @@ Public Class UnvOpcTests
                     AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
                         Sub(f)
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
-                            Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f))))
+                            Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f) & String.Join(" ", Natpisi(f)), String.Join(" ", Natpisi(f))))
                             If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
                         End Sub)
                     Odgovor.Start()
@@ -222,7 +222,9 @@ Public Class UnvOpcTests
     ''' a-matdok with the client's balance shown beside it (Konfig prik_saldo_vednas D, limits per
     ''' division LimitPoDiv D): client 009101 shows its balance and what is due (sp_ImaLimitPoDiv,
     ''' sp_SaldoKom); the article typed by its barcode (SP_ArtKod) gets the unit's quantity discount
-    ''' (sp_NajdiKolicRabatSoPodelArt); a stored invoice printed again is marked for the fiscal printer anew (Konfig
+    ''' (sp_NajdiKolicRabatSoPodelArt); F7 on it shows its lowest purchase price in units 1 and 91 and
+    ''' its stock limits (Konfig f7_min_nab_c_koiorg, f7_opt_zal: SP_VratiCena_MinMax,
+    ''' SP_VratiZal_MinMaxOpt); a stored invoice printed again is marked for the fiscal printer anew (Konfig
     ''' Mark_0_Vo_Pec_Dok D, sp_mark_0_pec_dok); counting open invoices instead (prik_saldo_vednas K)
     ''' warns when the client's limit of 2 is reached (sp_BrojOtvFakZaKup); the arrows go through the
     ''' unit's invoices (Konfig listaj_dokr_maska D, sp_ListajDokr).
@@ -230,7 +232,7 @@ Public Class UnvOpcTests
     <Fact>
     Public Sub MaterijalenDokumentPokazuvaSaldoIOtvoreniFakturi()
         Dim Saldo As String = "", Broj As String = "", OtvFakt As String = "", Pecateno As String = "", Listani As String = "", Zacuvano As String = ""
-        Izvrsi("UPDATE Konfig SET prik_saldo_vednas = 'D', LimitPoDiv = 'D', Mark_0_Vo_Pec_Dok = 'D'")
+        Izvrsi("UPDATE Konfig SET prik_saldo_vednas = 'D', LimitPoDiv = 'D', Mark_0_Vo_Pec_Dok = 'D', f7_min_nab_c_koiorg = '1,91', f7_opt_zal = 'D'")
         Try
             VoMaska(Of WTrgP.MaskDokr)("a-matdok",
                 Sub(e)
@@ -239,6 +241,11 @@ Public Class UnvOpcTests
                     Vnesi(e, Keys.Tab, "009101")
                     Saldo = SqlStandIn.Kontrola(e, "lbltxtSaldo").Text
                     VnesiStavki(e, "+5310000091001", "20", "100")
+                    ' F7 on the item: the stock of all units, with the lowest purchase price and the limits.
+                    CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd).OdiNaRedicaKolona(1, "sifra_art")
+                    Application.DoEvents()
+                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(e, New Object() {New KeyEventArgs(Keys.F7)})
+                    Application.DoEvents()
                     Zacuvano = Povici(Sub() Pritisni(e, "cmdPotv"))
                 End Sub)
             Pecateno = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
@@ -261,10 +268,12 @@ Public Class UnvOpcTests
                     Listani &= "," & SqlStandIn.Kontrola(e, "txtBroj_dok").Text
                 End Sub)
         Finally
-            Izvrsi("UPDATE Konfig SET prik_saldo_vednas = NULL, LimitPoDiv = NULL, Mark_0_Vo_Pec_Dok = NULL, listaj_dokr_maska = NULL")
+            Izvrsi("UPDATE Konfig SET prik_saldo_vednas = NULL, LimitPoDiv = NULL, Mark_0_Vo_Pec_Dok = NULL, listaj_dokr_maska = NULL, f7_min_nab_c_koiorg = NULL, f7_opt_zal = NULL")
         End Try
         ' The invoice of 250 from January 2024, all of it due.
         Assert.Equal("250.0000 (250.0000)", Saldo)
+        ' F7: the receipt's 80 less 5 %, and unit 91's limits.
+        Assert.Contains(Poraki, Function(p) p.Contains("Min.nab.c: 76.0000") AndAlso p.Contains("Org: 91     Min: 2.0000    Max: 20.0000    Opt: 10.0000"))
         ' 20 pieces: the unit's quantity discount of 10 to 49 pieces, 2 %.
         Assert.Contains("@Sifra_art='910001', @Kolic=20,", Zacuvano)
         Assert.Contains("@UcesKol=200,", Zacuvano)

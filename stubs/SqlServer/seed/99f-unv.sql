@@ -43,3 +43,10 @@ INSERT INTO ABARKOD (Sifra_Art, Nom, ZaKolic) VALUES ('910001', '5310000091001',
 -- An earlier invoice of unit 91, number 9100, with no client (the arrows of a-matdok reach it).
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
 VALUES (91, 10, 9100, 'I', '1', '2024-01-05', 'N', 0, 0);
+-- A receipt of 910001 into unit 91 (30 pieces at 80, 5 % off: 76 net) and the article's stock limits
+-- there (F7 on an item shows them when Konfig f7_min_nab_c_koiorg / f7_opt_zal ask).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
+VALUES (91, 20, 9101, 'V', '2', '2024-01-04', 'N', 0, 2280);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
+SELECT DokrID, 91, 20, 9101, 1, '2024-01-04', '910001', 'V', 30, 80, 80, 100, 5, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 91 AND Sifra_dok = 20 AND Broj_dok = 9101;
+INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('910001', 91, 'D', 2, 20, 10);
