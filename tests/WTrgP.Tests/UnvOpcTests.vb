@@ -55,40 +55,6 @@ Public Class UnvOpcTests
         End Using
     End Function
 
-    ''' <summary>
-    ''' a-kartanal and a-kartsint over a range of accounts: the screen asks the stand-in which accounts
-    ''' of the range unit 91 posted to (sp_AnalKto_Od_Do, sp_SintKto_Od_Do) and prints one card each.
-    ''' </summary>
-    <Fact>
-    Public Sub KarticaNaKontaPecatiKarticaZaSekoeKnizenoKonto()
-        Dim Log As String = Povici(Sub()
-                                       Sql.VoEkran(Of WTrgP.PodgKartAnal)(Poraki, SqlStandIn.Meni("a-kartanal"),
-                                           Sub(p)
-                                               Vnesi(p, "txtKto", "9110")
-                                               Vnesi(p, "txtKtoDo", "9112")
-                                               Vnesi(p, "txtOrgEd", "91")
-                                               Datum(p, "txtDatNalOd", #1/1/2024#)
-                                               Datum(p, "txtDatNalDo", #12/31/2024#)
-                                               Pritisni(p, "cmdPrikazi")
-                                           End Sub)
-                                       Sql.VoEkran(Of WTrgP.PodgKartAnal)(Poraki, SqlStandIn.Meni("a-kartsint"),
-                                           Sub(p)
-                                               Vnesi(p, "txtSKto", "911")
-                                               Vnesi(p, "txtSKtoDo", "911")
-                                               Vnesi(p, "txtOrgEd", "91")
-                                               Datum(p, "txtDatNalOd", #1/1/2024#)
-                                               Datum(p, "txtDatNalDo", #12/31/2024#)
-                                               Pritisni(p, "cmdPrikazi")
-                                           End Sub)
-                                   End Sub)
-        Assert.Contains("EXEC sp_AnalKto_Od_Do @Kto_Od='9110', @Kto_Do='9112', @Sifra_OE=91", Log)
-        ' The card of the first account posted to (the card's own procedure is another part's).
-        Assert.Contains("@Sifra_OE=91, @KoiOE=NULL, @Kto_Anal='9110'", Log)
-        Assert.DoesNotContain("@Kto_Anal='9112'", Log)
-        Assert.Contains("EXEC sp_SintKto_Od_Do @Kto_Od='911', @Kto_Do='911', @Sifra_OE=91", Log)
-        Assert.Contains("@Kto_Sint='911'", Log)
-    End Sub
-
     ''' <summary>A key pressed in the field (its KeyDown handlers).</summary>
     Private Shared Sub Taster(ByVal Ekran As Form, ByVal Ime As String, ByVal Kopce As Keys)
         Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)

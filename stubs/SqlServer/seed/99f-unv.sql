@@ -4,7 +4,7 @@
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, Rabati3, KolicUslRabat)
 VALUES (91, 'Edinica 91', 'G', 'M', 'N', 'N', 'Skopje', '3', 'A');
 
--- a-kartanal / a-kartsint: accounts 9110 and 9111 (synthetic 911) posted in unit 91, 9112 not.
+-- Accounts 9110 and 9111 (synthetic 911) posted in unit 91, 9112 not.
 INSERT INTO Sint (Kto_Sint, ImeSint) VALUES ('911', 'Smetki 91');
 INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('9110', 'Blagajna 91', '911'), ('9111', 'Ziro 91', '911'), ('9112', 'Rezerva 91', '911');
 -- Their postings, rows 1 and 2 of journal 10/91, which a-barajdok (GLK) finds by their
