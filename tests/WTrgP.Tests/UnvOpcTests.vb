@@ -288,16 +288,17 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
-    ''' a-profak checking limits per division (Konfig komint_vednas_limit D, LimitPoDiv D): the
-    ''' pro-forma of 1029 for client 009101 (10 pieces at 100 less the unit's quantity discount of
-    ''' 2 %, plus 5 % VAT), whose limit for the division of article 910001 (SP_Daj_Diviz_Art: 91) is
-    ''' 1000 (sp_DajLimitZaDiv), asks first about its overdue debt and then warns that the limit is passed
-    ''' by 29; answered yes, it is saved.
+    ''' a-profak checking limits per division (Konfig komint_vednas_limit D, LimitPoDiv D) and giving the
+    ''' promotions of the client's division (PovRabatiVoGrid 2, AkciiPodelKup 1): 12 pieces of 910001
+    ''' at 100 for client 009101 (division 91) get the promotion's 10 % (sp_DajAkcRabatZaPodelKup) and
+    ''' the unit's quantity discount of 2 %, 1111.32 with 5 % VAT; its limit for the article's division
+    ''' (SP_Daj_Diviz_Art: 91) is 1000 (sp_DajLimitZaDiv), so the pro-forma asks first about its
+    ''' overdue debt and then warns that the limit is passed by 111.32; answered yes, it is saved.
     ''' </summary>
     <Fact>
     Public Sub ProfakturaNadLimitotNaDivizijataPrasuva()
         Dim Broj As String = ""
-        Izvrsi("UPDATE Konfig SET LimitPoDiv = 'D', komint_vednas_limit = 'D'")
+        Izvrsi("UPDATE Konfig SET LimitPoDiv = 'D', komint_vednas_limit = 'D', PovRabatiVoGrid = '2', AkciiPodelKup = '1'")
         Try
             VoMaska(Of WTrgP.MaskNar)("a-profak",
                 Sub(e)
@@ -305,14 +306,15 @@ Public Class UnvOpcTests
                     Vnesi(e, Keys.Tab, "91", "10", Nothing)
                     Broj = SqlStandIn.Kontrola(e, "txtBroj_nar").Text
                     Vnesi(e, Keys.Tab, "009101")
-                    VnesiStavki(e, "910001", "10", "100")
+                    VnesiStavki(e, "910001", "12", "100")
                     Pritisni(e, "cmdPotv")
                 End Sub)
         Finally
-            Izvrsi("UPDATE Konfig SET LimitPoDiv = NULL, komint_vednas_limit = NULL")
+            Izvrsi("UPDATE Konfig SET LimitPoDiv = NULL, komint_vednas_limit = NULL, PovRabatiVoGrid = NULL, AkciiPodelKup = NULL")
         End Try
         Assert.Contains(Poraki, Function(p) p.Contains("Imadospdol"))
-        Assert.Contains(Poraki, Function(p) p.Contains("limit=1000") AndAlso p.Contains("za 29"))
+        Assert.Contains(Poraki, Function(p) p.Contains("limit=1000") AndAlso p.Contains("za 111.32"))
+        Assert.Contains("@Sifra_art='910001', @Kolic=12, @DokCena=100.00, @MagCena=100.00, @POsn=5, @PTar='002', @Uces=11.8", Sql.Log())
         Assert.Contains("EXEC SP_ZacuvajNaracki @Sifra_oe=91, @Sifra_nar=10, @Broj_nar=" & Broj & " OUTPUT", Sql.Log())
     End Sub
 

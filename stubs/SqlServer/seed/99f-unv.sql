@@ -14,12 +14,12 @@ INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal
     (10, 91, '2024-03-05', '2024-03-05', 91, '9110', 100, 0, 'Uplata 91', 'B-9101', 1),
     (10, 91, '2024-03-05', '2024-03-05', 91, '9111', 0, 100, 'Isplata 91', 'B-9102', 2);
 
--- a-virman: client 009101 (a limit of 2 open invoices) with two bank accounts (Konfig
+-- a-virman: client 009101 (a limit of 2 open invoices, division 91) with two bank accounts (Konfig
 -- kom_banki_sifr D lists them), supplier 009102 owed 500 due and 300 due in a hundred years, 100 of
 -- it paid.
-INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven, ImaBanka, Limit_Dolzi) VALUES
-    ('009101', 'Kupuvac 91', 'Ulica 91', 'Skopje', '4030000009101', 'D', 'D', 2),
-    ('009102', 'Dobavuvac 91', 'Ulica 92', 'Skopje', '4030000009102', 'D', 'N', 0);
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven, ImaBanka, Limit_Dolzi, Kdrugo1) VALUES
+    ('009101', 'Kupuvac 91', 'Ulica 91', 'Skopje', '4030000009101', 'D', 'D', 2, '91'),
+    ('009102', 'Dobavuvac 91', 'Ulica 92', 'Skopje', '4030000009102', 'D', 'N', 0, NULL);
 INSERT INTO KBanki (Sifra_Kup, Sifra_Ban, RbrBan, ZiroSka, ImeKor, IBAN) VALUES
     ('009101', 300, 1, '300000000091011', 'Glavna', ''),
     ('009101', 210, 2, '210000000091012', '', '');
@@ -50,3 +50,6 @@ VALUES (91, 20, 9101, 'V', '2', '2024-01-04', 'N', 0, 2280);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
 SELECT DokrID, 91, 20, 9101, 1, '2024-01-04', '910001', 'V', 30, 80, 80, 100, 5, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 91 AND Sifra_dok = 20 AND Broj_dok = 9101;
 INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('910001', 91, 'D', 2, 20, 10);
+-- A promotion for client division 91: 910001 at 10 % off (Konfig AkciiPodelKup 1).
+INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr, Sifra_Podelba) VALUES ('AK91', 'Akcija 91', 'D', '2024-01-01', '2099-12-31', 91);
+INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES ('AK91', '910001', '910001', 1, 100, 10);
