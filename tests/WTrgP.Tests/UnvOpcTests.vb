@@ -319,6 +319,37 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
+    ''' a-vnes_cenpokomint where subgroup 000001 keeps one price (Konfig podgr_isti_ceni): client
+    ''' 009101's new price of 120 for 910001 goes, answered yes, also to 910002 of the same subgroup
+    ''' (SP_NajdiPodgr).
+    ''' </summary>
+    <Fact>
+    Public Sub CenataOdArtiklotOdiNaCelataPodgrupa()
+        Dim Redovi As String = ""
+        Izvrsi("UPDATE Konfig SET podgr_isti_ceni = '000001'")
+        Try
+            VoMaska(Of WTrgP.MaskCenovnik)("a-vnes_cenpokomint",
+                Sub(m)
+                    Vnesi(m, "txtKom", "009101")
+                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                    Lista.OdiNaRedicaKolona(1, "cena")
+                    SqlStandIn.Kontrola(m, "txtCena").Text = "120"
+                    Lista.OdiNaRedicaKolona(1, "pop")
+                    Application.DoEvents()
+                    Lista.OdiNaRedicaKolona(2, "art")
+                    Application.DoEvents()
+                    For r As Integer = 1 To 2
+                        Redovi &= Lista.Pole("art", r).Trim() & "|" & Lista.Pole("cena", r).Trim() & ";"
+                    Next
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET podgr_isti_ceni = NULL")
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("Smeneti ceni na 1 dodatni artikli"))
+        Assert.Equal("910001|120;910002|120;", Redovi)
+    End Sub
+
+    ''' <summary>
     ''' a-barajdok over the general ledger (GLK): a part of the description and the amount find the
     ''' postings of unit 91 (sp_BarajDok_GLK).
     ''' </summary>

@@ -53,3 +53,10 @@ INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) 
 -- A promotion for client division 91: 910001 at 10 % off (Konfig AkciiPodelKup 1).
 INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr, Sifra_Podelba) VALUES ('AK91', 'Akcija 91', 'D', '2024-01-01', '2099-12-31', 91);
 INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES ('AK91', '910001', '910001', 1, 100, 10);
+-- A second article of subgroup 000001, 910002, and client 009101's price list of both articles at
+-- 100 (a-vnes_cenpokomint; with Konfig podgr_isti_ceni 000001 a new price goes to the whole subgroup).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, lokacija, Datum_Art_Poc, Datum_Cena) VALUES
+    ('910002', 'Artikl 91 B', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, 'R91', '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+INSERT INTO Cenovnik (Sifra_Kup, Sifra_Art, Cena, SpeCena, Popust, SpePopust, KojCenovnik, Aktiven, PopustGot, DanCeni) VALUES
+    ('009101', '910001', 100, 0, 0, 0, '', 'D', 0, 'N'),
+    ('009101', '910002', 100, 0, 0, 0, '', 'D', 0, 'N');
