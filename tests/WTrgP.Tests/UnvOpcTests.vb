@@ -349,6 +349,40 @@ Public Class UnvOpcTests
         Assert.Equal("910001|120;910002|120;", Redovi)
     End Sub
 
+    ''' <summary>Picks a code in a code-list combo box (it fills on entry) and moves on.</summary>
+    Private Shared Sub Odberi(ByVal Ekran As Form, ByVal Ime As String, ByVal Sifra As String)
+        Dim Lista As ComboBox = CType(SqlStandIn.Kontrola(Ekran, Ime), ComboBox)
+        Lista.Focus()
+        Lista.SelectedItem = Lista.Items.Cast(Of WTrgP.OpstSifrovnik)().First(Function(s) s.Sifra.Trim() = Sifra)
+        Ekran.SelectNextControl(Lista, True, True, True, True)
+    End Sub
+
+    ''' <summary>
+    ''' a-katart with unique alternative codes (Konfig alt_sif_uniq D): a new article gets the code
+    ''' after the highest one, 0091000 of article 910001 (sp_Daj_Sledna_Alt_Sifra).
+    ''' </summary>
+    <Fact>
+    Public Sub NovArtiklGoDobivaSlednataAlternativnaSifra()
+        Dim Log As String = ""
+        Izvrsi("UPDATE Konfig SET alt_sif_uniq = 'D'")
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskArt)("a-katart",
+                Sub(m)
+                    Vnesi(m, "txtSifra", "910009")
+                    Vnesi(m, "txtIme", "Artikl 91 nov")
+                    Odberi(m, "lstSifTar", "002")
+                    Vnesi(m, "txtEdM", "kom")
+                    Vnesi(m, "txtMatUsl", "M")
+                    Odberi(m, "lstSifPodg", "000001")
+                    Pritisni(m, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET alt_sif_uniq = NULL")
+        End Try
+        Assert.Contains("EXEC SP_ZacuvajArtikl @Sifra_Art='910009'", Log)
+        Assert.Contains("@AltSifra='0091001'", Log)
+    End Sub
+
     ''' <summary>
     ''' a-barajdok over the general ledger (GLK): a part of the description and the amount find the
     ''' postings of unit 91 (sp_BarajDok_GLK).

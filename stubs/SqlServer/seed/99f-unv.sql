@@ -30,13 +30,13 @@ INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, B
 
 -- a-matdok: client 009101 owes 250 for an invoice due long ago (one open invoice) and has a limit
 -- of 1000 for division 91 (Konfig LimitPoDiv); its article 910001 of division 91 is also known by
--- its own code.
+-- its own code; its alternative code is 0091000.
 INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis) VALUES
     (9104, 91, 10, 9104, '9104', 10, 91, '2024-01-15', '1200', '1', '009101', 250, 0, '2024-01-15', 15, 'Faktura 91 za kupuvac');
 INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (91, 'Divizija 91');
 INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('009101', 91, 1000);
-INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, sifra_div, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
-    ('910001', 'Artikl 91', 'kom', '002', '000001', 91, 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, sifra_div, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, alt_sifra, Datum_Art_Poc, Datum_Cena) VALUES
+    ('910001', 'Artikl 91', 'kom', '002', '000001', 91, 'M', 'D', 0, 80, 100, 100, 118, '0091000', '2024-01-01 00:00:00', '2024-01-01 00:00:00');
 INSERT INTO SifKupArt (Sifra_Kup, Sifra_art, Sifra_Art_Kup, Prik_Fakt) VALUES ('009101', '910001', 'K-91', 'D');
 -- Its barcode, typed as +5310000091001 into an article field.
 INSERT INTO ABARKOD (Sifra_Art, Nom, ZaKolic) VALUES ('910001', '5310000091001', 1);
