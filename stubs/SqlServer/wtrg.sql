@@ -953,3 +953,7 @@ CREATE TRIGGER Matic_Podgrupi_Brisi INSTEAD OF DELETE ON Matic_Podgrupi BEGIN DE
 -- SELECT of the list's columns (sOpen; for KATART the list's TOP 1000 form), the code and name
 -- columns a typed filter and the order use (KIIME up to its comma, CIIME), a column prefix.
 CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen, prefix, CIIME, KIIME, KOD);
+
+-- unv: orders being split (a-podelnar, ObrPodelNar: sp_StaviVoProcesPodelbaNar takes the order while
+-- its screen holds it, sp_OslobodiProcesPodelbaNar lets it go), with who took it and when.
+CREATE TABLE NarVoPodelba (NarID INT PRIMARY KEY, Sifra_Oper NVARCHAR(30), Vreme DATETIME);
