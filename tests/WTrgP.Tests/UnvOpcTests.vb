@@ -384,6 +384,33 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
+    ''' a-servis_rn_priem in a car dealer's installation (Konfig autoauto D): client 009101's one vehicle
+    ''' becomes the work order's product (sp_Daj_1_Voz_Kup); supplier 009102 has none, which the program
+    ''' says.
+    ''' </summary>
+    <Fact>
+    Public Sub ServisniotNalogGoPredlagaVoziloto()
+        Dim Vozilo As String = ""
+        Izvrsi("UPDATE Konfig SET autoauto = 'D'")
+        Try
+            VoMaska(Of WTrgP.MaskRabNServis)("a-servis_rn_priem",
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "1")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Vnesi(m, "txtSifKup", "009101")
+                    Vozilo = SqlStandIn.Kontrola(m, "txtSifProiz").Text & "|" & SqlStandIn.Kontrola(m, "lblImeArt").Text
+                    Vnesi(m, "txtSifKup", "009102")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET autoauto = NULL")
+        End Try
+        Assert.Equal("910003|Vozilo 91", Vozilo)
+        Assert.Contains(Poraki, Function(p) p.Contains("Nema vozila za kup"))
+    End Sub
+
+    ''' <summary>
     ''' a-barajdok over the general ledger (GLK): a part of the description and the amount find the
     ''' postings of unit 91 (sp_BarajDok_GLK).
     ''' </summary>

@@ -60,3 +60,7 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, A
 INSERT INTO Cenovnik (Sifra_Kup, Sifra_Art, Cena, SpeCena, Popust, SpePopust, KojCenovnik, Aktiven, PopustGot, DanCeni) VALUES
     ('009101', '910001', 100, 0, 0, 0, '', 'D', 0, 'N'),
     ('009101', '910002', 100, 0, 0, 0, '', 'D', 0, 'N');
+-- Client 009101's one vehicle, 910003 (Konfig autoauto: a service work order proposes it).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('910003', 'Vozilo 91', 'kom', '001', '000001', 'M', 'D', 0, 0, 0, 0, 0, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+INSERT INTO Vozila (Sifra_Art, Registracija, BrSasija, BrMotor, GodProiz, Sifra_Kup) VALUES ('910003', 'SK-9101-AA', 'WVW91000000009101', 'M91', 2020, '009101');
