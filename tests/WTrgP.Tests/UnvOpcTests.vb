@@ -9,6 +9,8 @@ Imports Xunit
 Public Class UnvOpcTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
+    ''' <summary>The option a checklist of choices (IzborOpstChk) gets ticked before "Vo red", -1 none.</summary>
+    Private Cekiraj As Integer = -1
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
@@ -102,6 +104,11 @@ Public Class UnvOpcTests
                     AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
                         Sub(f)
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
+                            If TypeOf f Is WTrgP.IzborOpstChk Then
+                                For Each c As WTrgP.OpstCheckBox In f.Controls.OfType(Of WTrgP.OpstCheckBox)()
+                                    c.Checked = (c.KojPoRed = Cekiraj)
+                                Next
+                            End If
                             Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f) & String.Join(" ", Natpisi(f)), String.Join(" ", Natpisi(f))))
                             If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
                         End Sub)
@@ -112,6 +119,8 @@ Public Class UnvOpcTests
                         Akcija(Ekran)
                     Finally
                         Ekran.Close()
+                        ' The report windows the screen opened go too, so the next start sees none.
+                        Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().ToList().ForEach(Sub(f) f.Close())
                         Application.DoEvents()
                     End Try
                 End Using
@@ -408,6 +417,41 @@ Public Class UnvOpcTests
         End Try
         Assert.Equal("910003|Vozilo 91", Vozilo)
         Assert.Contains(Poraki, Function(p) p.Contains("Nema vozila za kup"))
+    End Sub
+
+    ''' <summary>
+    ''' a-analvoz on the grid: the row of vehicle 910004, "print the invoice" chosen, prints the delivery
+    ''' note 91/140/9110 that sold it (sp_najdi_faktura_za_art) on the plain form (sp_set_spec_forma_pec)
+    ''' with the row's text above the items, which is then put back (sp_set_tekstpred).
+    ''' </summary>
+    <Fact>
+    Public Sub VoziloPecatiFakturataSoKojaEProdadeno()
+        Dim Log As String = ""
+        Cekiraj = 2
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.PodgAnalVozila)("a-analvoz",
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "91")
+                    CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                    Datum(p, "txtOd", #1/1/2024#)
+                    Datum(p, "txtDo", #12/31/2024#)
+                    CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                    Pritisni(p, "cmdPrikazi")
+                    Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                    Dim Tabela As DataTable = CType(GetType(WTrgP.IzvPreglOpst).GetProperty("gTabelata", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Izv, Nothing), DataTable)
+                    Dim Red As Integer = Tabela.Rows.IndexOf(Tabela.Select("Sifra_Art = '910004'").Single())
+                    ' A double-click on the vehicle's row.
+                    GetType(WTrgP.IzvPreglOpst).GetMethod("TojNestoIzbra", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Izv, New Object() {Red, "Sifra_Art"})
+                    Application.DoEvents()
+                End Sub))
+        Finally
+            Cekiraj = -1
+        End Try
+        Assert.Contains("EXEC sp_najdi_faktura_za_art @Sifra_Art='910004'", Log)
+        Assert.Contains("EXEC sp_set_spec_forma_pec @Sifra_Oe=91, @Sifra_Dok=140, @Broj_Dok=9110, @Spec_Forma_Pec=''", Log)
+        Assert.Contains("EXEC sp_set_tekstpred @Sifra_Oe=91, @Sifra_Dok=140, @Broj_Dok=9110, @TekstPred='Garancija 2 godini'", Log)
+        Assert.Contains("EXEC sp_PodigniDokrSite @Sifra_OE=91, @Sifra_Dok=140, @Broj_Dok=9110", Log)
+        Assert.Equal("Garancija 2 godini", Vrednost("SELECT TekstPred FROM Dokr WHERE Sifra_oe = 91 AND Sifra_dok = 140 AND Broj_dok = 9110"))
     End Sub
 
     ''' <summary>

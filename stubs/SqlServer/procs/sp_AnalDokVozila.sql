@@ -3,9 +3,10 @@
 -- the chassis number (KontrSer, else the vehicle's BrSasija), engine, quantity and value; filters
 -- @Sifra_OE or group @KoiOE, directions (@VlezDali / @IzlezDali, all with @SiteVlIzlDali), @Sifra_Art,
 -- @KontrSer, the types in @Sifra_Dok_List (comma separated), the document dates and numbers, @Sifra_Kup
--- and @Sifra_Pat.
+-- and @Sifra_Pat. SerBr repeats the chassis number for the row's print choice (IzvPreglCD).
 SELECT d.Sifra_oe AS Sifra_OE, d.Sifra_dok AS Sifra_Dok, d.Broj_dok AS Broj_Dok, d.Datum_dok AS Datum_Dok, d.VlIzl,
-       d.Sifra_Kup, k.ImeKup, s.Sifra_Art, a.ImeArt, IFNULL(NULLIF(s.KontrSer, ''), v.BrSasija) AS KontrSer, v.BrMotor,
+       d.Sifra_Kup, k.ImeKup, s.Sifra_Art, a.ImeArt, IFNULL(NULLIF(s.KontrSer, ''), v.BrSasija) AS KontrSer,
+       IFNULL(NULLIF(s.KontrSer, ''), v.BrSasija) AS SerBr, v.BrMotor,
        v.GodProiz, s.Kolic, s.DokCena AS Cena, ROUND(s.Kolic * s.DokCena * (1 - IFNULL(s.Uces, 0) / 100.0), 2) AS Iznos
 FROM Stavr s
 JOIN Dokr d ON d.DokrID = s.DokrID
