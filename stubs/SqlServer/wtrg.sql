@@ -957,3 +957,7 @@ CREATE TABLE SITE1SIF (KIME NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, CIME, sOpen
 -- unv: orders being split (a-podelnar, ObrPodelNar: sp_StaviVoProcesPodelbaNar takes the order while
 -- its screen holds it, sp_OslobodiProcesPodelbaNar lets it go), with who took it and when.
 CREATE TABLE NarVoPodelba (NarID INT PRIMARY KEY, Sifra_Oper NVARCHAR(30), Vreme DATETIME);
+-- unv: the confirmation (of conformity) and warranty numbers a vehicle statement was printed with,
+-- per article and serial (chassis) number (UnvForsSer: sp_daj_potvrda_art_ser, sp_set_potvrda_art_ser).
+CREATE TABLE PotvrdaArtSer (Sifra_Art NVARCHAR(20) COLLATE NOCASE, KontrSer NVARCHAR(30) COLLATE NOCASE,
+    PotvrdaBr NVARCHAR(20), GarancBr NVARCHAR(30), PRIMARY KEY (Sifra_Art, KontrSer));

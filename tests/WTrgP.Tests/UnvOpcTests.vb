@@ -9,8 +9,8 @@ Imports Xunit
 Public Class UnvOpcTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
-    ''' <summary>The option a checklist of choices (IzborOpstChk) gets ticked before "Vo red", -1 none.</summary>
-    Private Cekiraj As Integer = -1
+    ''' <summary>The options a checklist of choices (IzborOpstChk) gets ticked before "Vo red".</summary>
+    Private Cekiraj As Integer() = {}
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
@@ -106,7 +106,7 @@ Public Class UnvOpcTests
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
                             If TypeOf f Is WTrgP.IzborOpstChk Then
                                 For Each c As WTrgP.OpstCheckBox In f.Controls.OfType(Of WTrgP.OpstCheckBox)()
-                                    c.Checked = (c.KojPoRed = Cekiraj)
+                                    c.Checked = Cekiraj.Contains(c.KojPoRed)
                                 Next
                             End If
                             Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f) & String.Join(" ", Natpisi(f)), String.Join(" ", Natpisi(f))))
@@ -420,14 +420,17 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
-    ''' a-analvoz on the grid: the row of vehicle 910004, "print the invoice" chosen, prints the delivery
-    ''' note 91/140/9110 that sold it (sp_najdi_faktura_za_art) on the plain form (sp_set_spec_forma_pec)
-    ''' with the row's text above the items, which is then put back (sp_set_tekstpred).
+    ''' a-analvoz on the grid: the row of vehicle 910004, "the statement of conformity" and "print the
+    ''' invoice" chosen: the statement proposes the vehicle's confirmation P-9104
+    ''' (sp_daj_potvrda_art_ser) and keeps it for the vehicle (sp_set_potvrda_art_ser; without Konfig
+    ''' MatDokSoSerBr D no chassis goes with it); the
+    ''' invoice is the delivery note 91/140/9110 that sold it (sp_najdi_faktura_za_art), printed on the
+    ''' plain form (sp_set_spec_forma_pec) with the row's text above the items, which is then put back
+    ''' (sp_set_tekstpred).
     ''' </summary>
     <Fact>
     Public Sub VoziloPecatiFakturataSoKojaEProdadeno()
         Dim Log As String = ""
-        Cekiraj = 2
         Try
             Log = Povici(Sub() VoMaska(Of WTrgP.PodgAnalVozila)("a-analvoz",
                 Sub(p)
@@ -440,13 +443,18 @@ Public Class UnvOpcTests
                     Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
                     Dim Tabela As DataTable = CType(GetType(WTrgP.IzvPreglOpst).GetProperty("gTabelata", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Izv, Nothing), DataTable)
                     Dim Red As Integer = Tabela.Rows.IndexOf(Tabela.Select("Sifra_Art = '910004'").Single())
-                    ' A double-click on the vehicle's row.
-                    GetType(WTrgP.IzvPreglOpst).GetMethod("TojNestoIzbra", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Izv, New Object() {Red, "Sifra_Art"})
-                    Application.DoEvents()
+                    ' Double-clicks on the vehicle's row: the statement, then the invoice.
+                    For Each Opcija As Integer In {0, 2}
+                        Cekiraj = {Opcija}
+                        GetType(WTrgP.IzvPreglOpst).GetMethod("TojNestoIzbra", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Izv, New Object() {Red, "Sifra_Art"})
+                        Application.DoEvents()
+                    Next
                 End Sub))
         Finally
-            Cekiraj = -1
+            Cekiraj = {}
         End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("P-9104"))
+        Assert.Equal("P-9104", Vrednost("SELECT PotvrdaBr FROM PotvrdaArtSer WHERE Sifra_Art = '910004' AND KontrSer = ''"))
         Assert.Contains("EXEC sp_najdi_faktura_za_art @Sifra_Art='910004'", Log)
         Assert.Contains("EXEC sp_set_spec_forma_pec @Sifra_Oe=91, @Sifra_Dok=140, @Broj_Dok=9110, @Spec_Forma_Pec=''", Log)
         Assert.Contains("EXEC sp_set_tekstpred @Sifra_Oe=91, @Sifra_Dok=140, @Broj_Dok=9110, @TekstPred='Garancija 2 godini'", Log)

@@ -64,11 +64,12 @@ INSERT INTO Cenovnik (Sifra_Kup, Sifra_Art, Cena, SpeCena, Popust, SpePopust, Ko
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
     ('910003', 'Vozilo 91', 'kom', '001', '000001', 'M', 'D', 0, 0, 0, 0, 0, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
 INSERT INTO Vozila (Sifra_Art, Registracija, BrSasija, BrMotor, GodProiz, Sifra_Kup) VALUES ('910003', 'SK-9101-AA', 'WVW91000000009101', 'M91', 2020, '009101');
--- A second vehicle, 910004, sold to client 009103 on delivery note 91/140/9110 (chassis in KontrSer).
+-- A second vehicle, 910004 (confirmation of conformity P-9104), sold to client 009103 on delivery
+-- note 91/140/9110 (chassis in KontrSer).
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven) VALUES ('009103', 'Kupuvac vozilo 91', 'Ulica 93', 'Skopje', '4030000009103', 'D');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
     ('910004', 'Vozilo 91 B', 'kom', '001', '000001', 'M', 'D', 0, 0, 0, 0, 0, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
-INSERT INTO Vozila (Sifra_Art, Registracija, BrSasija, BrMotor, GodProiz, Sifra_Kup) VALUES ('910004', 'SK-9103-AA', 'WVW91000000009103', 'M93', 2021, '009103');
+INSERT INTO Vozila (Sifra_Art, Registracija, BrSasija, BrMotor, GodProiz, PotvrdaSoobr, Sifra_Kup) VALUES ('910004', 'SK-9103-AA', 'WVW91000000009103', 'M93', 2021, 'P-9104', '009103');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc, Toc200, TekstPred)
 VALUES (91, 140, 9110, 'I', '1', '009103', '2024-05-02', 'N', 0, 1180, 'Garancija 2 godini');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena, KontrSer)
