@@ -463,6 +463,25 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
+    ''' a-toplistavred where the group lists go by name (Konfig podrcombopoime G): the groups are listed
+    ''' in the order of their names (sp_Podigni_Sifrovnik_PoIme).
+    ''' </summary>
+    <Fact>
+    Public Sub GrupiteSeRedatPoIme()
+        Dim Grupi As String = ""
+        Izvrsi("UPDATE Konfig SET podrcombopoime = 'G'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistavred"),
+                Sub(p)
+                    Grupi = String.Join("|", CType(SqlStandIn.Kontrola(p, "lstGrupa"), ListBox).Items.Cast(Of WTrgP.ArrListBox)().Select(Function(o) o.getIme))
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET podrcombopoime = NULL")
+        End Try
+        Assert.Equal("(945) Grupa 945|(002) Pijaloci|(001) Prehrana", Grupi)
+    End Sub
+
+    ''' <summary>
     ''' a-barajdok over the general ledger (GLK): a part of the description and the amount find the
     ''' postings of unit 91 (sp_BarajDok_GLK).
     ''' </summary>
