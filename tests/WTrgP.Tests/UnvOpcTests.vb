@@ -482,6 +482,30 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
+    ''' a-kartanal with the users' filter privileges on (Konfig privfiltoper D): operator may see account
+    ''' 9111 only, so the account field comes set to it and locked (sp_PodigniPrivFilt_Run).
+    ''' </summary>
+    <Fact>
+    Public Sub PrivilegijataGoZakluciKontoto()
+        Dim Konto As String = "", Zaklucen As Boolean
+        Izvrsi("UPDATE Konfig SET privfiltoper = 'D'")
+        Izvrsi("INSERT INTO Priv_User (NIme_User, TipPrivil, ImePrivil, PrivilSodrz, OpcMeni) VALUES ('operator', 'FiksnaVrednostPole', 'Kto_Anal', '9111', 'a-kartanal')")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgKartAnal)(Poraki, SqlStandIn.Meni("a-kartanal"),
+                Sub(p)
+                    Dim Pole As TextBox = CType(SqlStandIn.Kontrola(p, "txtKto"), TextBox)
+                    Konto = Pole.Text
+                    Zaklucen = Pole.ReadOnly
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET privfiltoper = NULL")
+            Izvrsi("DELETE FROM Priv_User WHERE NIme_User = 'operator' AND OpcMeni = 'a-kartanal'")
+        End Try
+        Assert.Equal("9111", Konto)
+        Assert.True(Zaklucen)
+    End Sub
+
+    ''' <summary>
     ''' a-barajdok over the general ledger (GLK): a part of the description and the amount find the
     ''' postings of unit 91 (sp_BarajDok_GLK).
     ''' </summary>
