@@ -961,3 +961,178 @@ CREATE TABLE NarVoPodelba (NarID INT PRIMARY KEY, Sifra_Oper NVARCHAR(30), Vreme
 -- per article and serial (chassis) number (UnvForsSer: sp_daj_potvrda_art_ser, sp_set_potvrda_art_ser).
 CREATE TABLE PotvrdaArtSer (Sifra_Art NVARCHAR(20) COLLATE NOCASE, KontrSer NVARCHAR(30) COLLATE NOCASE,
     PotvrdaBr NVARCHAR(20), GarancBr NVARCHAR(30), PRIMARY KEY (Sifra_Art, KontrSer));
+-- izvfin: the general ledger's lines (the ledger cards, the trial balance and the journal reviews,
+-- IzvNal): each posting of GStav with its own amounts, or, for a summary posting linked to client
+-- documents (AvtVrski), one line per linked document with the document's amounts, client, number,
+-- date, currency and division; with the account's synthetic account.
+CREATE VIEW GKStav AS
+SELECT g.GStID, g.Sifra_Nal, g.Broj_Nal, g.Datum_Nal, COALESCE(a.Datum_Dok, g.Datum_Dok) AS Datum_Dok,
+       COALESCE(g.Sifra_OE, a.Sifra_OE) AS Sifra_OE, g.Kto_Anal, COALESCE(n.Kto_Sint, substr(g.Kto_Anal, 1, 3)) AS Kto_Sint,
+       g.RbrNalog, COALESCE(NULLIF(g.Opis, ''), a.Opis, '') AS Opis, COALESCE(NULLIF(g.Opis2, ''), a.BrojDok, '') AS Opis2,
+       a.Sifra_Kup, a.Sifra_Dok, a.Broj_Dok, a.BrojDok,
+       CASE WHEN v.GStID IS NULL THEN g.Dolzi ELSE v.Dolzi END AS Dolzi,
+       CASE WHEN v.GStID IS NULL THEN g.Pobaruva ELSE v.Pobaruva END AS Pobaruva,
+       CASE WHEN v.GStID IS NULL THEN g.Dev_Dolzi ELSE COALESCE(a.Dev_Dolzi, v.Dev_Dolzi) END AS Dev_Dolzi,
+       CASE WHEN v.GStID IS NULL THEN g.Dev_Pobaruva ELSE COALESCE(a.Dev_Pobaruva, v.Dev_Pobaruva) END AS Dev_Pobaruva,
+       COALESCE(NULLIF(g.KojaVal, ''), a.KojaVal, '') AS KojaVal, COALESCE(g.Sifra_Div, a.Sifra_Div) AS Sifra_Div, g.Sts_Kniz
+FROM GStav g
+LEFT JOIN AvtVrski v ON v.GStID = g.GStID
+LEFT JOIN ANFINDOK a ON a.AnID = v.AnID
+LEFT JOIN Anal n ON n.Kto_Anal = g.Kto_Anal;
+
+-- izvfin: the card holders' deposits (BazaKartDepoz, MaskKartDepoz a-kartdepoz; the deposits'
+-- report a-izvdepoz, sp_IzvKartDepoz): per deposit its number, the client and the holder, the date,
+-- the amount received and the amount returned.
+CREATE TABLE KartDepoz (
+    Broj_Depoz INT PRIMARY KEY, Sifra_Kup NVARCHAR(10), Sifra_Kor NVARCHAR(20), Datum DATETIME,
+    Primen_Izn DECIMAL(18,2) DEFAULT 0, Vraten_Izn DECIMAL(18,2) DEFAULT 0
+);
+-- bazalz: the clothing code tables of the article (a-stilovi styles, a-velicini-t sizes,
+-- a-def-serii-t size scales with their ordered sizes) and the article's model, loyalty-term and
+-- contract-kind tables (a-tarmodel, a-verntraenje, a-viddog); records read through Matic_<T>,
+-- deleted through its trigger, looked up through lkp_<T>.
+CREATE TABLE Stil (Sifra_Stil NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeStil NVARCHAR(50));
+CREATE TABLE Velicina (Sifra_Velic INT PRIMARY KEY, ImeVelic NVARCHAR(30), SkrImeVelic NVARCHAR(10), OpcStandard NVARCHAR(15));
+CREATE TABLE VelicSkala (Sifra_VelSkala NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, Ime_VelSkala NVARCHAR(30));
+CREATE TABLE VelicSkalaStav (Sifra_VelSkala NVARCHAR(10) COLLATE NOCASE, RbrVoSkala INT, Sifra_Velic INT, PRIMARY KEY (Sifra_VelSkala, RbrVoSkala));
+CREATE TABLE TarModel (Sifra_TarModel NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Ime_TarModel NVARCHAR(30));
+CREATE TABLE VernTraenje (Sifra_Vernost INT PRIMARY KEY, Ime_Vernost NVARCHAR(30));
+CREATE TABLE VidDog (Sifra_VidDog NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Ime_VidDog NVARCHAR(30));
+CREATE VIEW Matic_Velicina AS SELECT *, Sifra_Velic AS Kluc FROM Velicina;
+CREATE VIEW Matic_TarModel AS SELECT *, Sifra_TarModel AS Kluc FROM TarModel;
+CREATE VIEW Matic_VernTraenje AS SELECT *, Sifra_Vernost AS Kluc FROM VernTraenje;
+CREATE VIEW Matic_VidDog AS SELECT *, Sifra_VidDog AS Kluc FROM VidDog;
+CREATE TRIGGER Matic_Velicina_Brisi INSTEAD OF DELETE ON Matic_Velicina BEGIN DELETE FROM Velicina WHERE Sifra_Velic = OLD.Kluc; END;
+CREATE TRIGGER Matic_TarModel_Brisi INSTEAD OF DELETE ON Matic_TarModel BEGIN DELETE FROM TarModel WHERE Sifra_TarModel = OLD.Kluc; END;
+CREATE TRIGGER Matic_VernTraenje_Brisi INSTEAD OF DELETE ON Matic_VernTraenje BEGIN DELETE FROM VernTraenje WHERE Sifra_Vernost = OLD.Kluc; END;
+CREATE TRIGGER Matic_VidDog_Brisi INSTEAD OF DELETE ON Matic_VidDog BEGIN DELETE FROM VidDog WHERE Sifra_VidDog = OLD.Kluc; END;
+CREATE VIEW lkp_Stil AS SELECT Sifra_Stil AS Sifra, ImeStil AS Ime, '' AS Ime2 FROM Stil;
+CREATE VIEW lkp_Velicina AS SELECT Sifra_Velic AS Sifra, ImeVelic AS Ime, SkrImeVelic AS Ime2 FROM Velicina;
+CREATE VIEW lkp_VelicSkala AS SELECT Sifra_VelSkala AS Sifra, Ime_VelSkala AS Ime, '' AS Ime2 FROM VelicSkala;
+CREATE VIEW lkp_TarModel AS SELECT Sifra_TarModel AS Sifra, Ime_TarModel AS Ime, '' AS Ime2 FROM TarModel;
+CREATE VIEW lkp_VernTraenje AS SELECT Sifra_Vernost AS Sifra, Ime_Vernost AS Ime, '' AS Ime2 FROM VernTraenje;
+CREATE VIEW lkp_VidDog AS SELECT Sifra_VidDog AS Sifra, Ime_VidDog AS Ime, '' AS Ime2 FROM VidDog;
+-- bazalz: the daily production plan of a unit (a-planproizdn, BazaPlanProizDn): per day, shift and
+-- article the quantity planned.
+CREATE TABLE PlanProizDn (Sifra_Oe INT, Datum_Pl DATE, Sifra_Smena NVARCHAR(2) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Kolicina DECIMAL(18,4));
+-- bazalz: the characteristics typed for the items of a record of processing (a-zprerab, F11 with
+-- PosebniMaski Selviria; BazaZapPrerab.bStaRabNKarakt), per work order.
+CREATE TABLE StaRabNKarakt (RabNalId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Karakt INT, DVredn_Karakt DECIMAL(18,4),
+    CVredn_Karakt NVARCHAR(50), KontrSer NVARCHAR(40), TokenKontr NVARCHAR(40));
+-- bazalz: the labour hours of a work order (Konfig zemjod: the service work order's hours panel,
+-- BazaRabN.RabCasoviStavki): worker, day, operation, hours and price of an hour.
+CREATE TABLE RabNalIzrab (RabNalID INT, Sifra_Rab INT, Datum DATETIME, Operacija NVARCHAR(50), RabCasovi DECIMAL(18,4), CenaCas DECIMAL(18,4));
+-- obr: the log of article code changes (a-prom-artsif, ObrPromSifArt: SP_promeni_sifra_artikal logs a
+-- change made, sp_ZacuvajPromKatSifra an attempt refused): old and new code, when, who, done or not.
+CREATE TABLE PromKatSifra (Sifra_Art_Star NVARCHAR(20) COLLATE NOCASE, Sifra_Art_Nov NVARCHAR(20) COLLATE NOCASE,
+    Datum DATETIME, Korisnik NVARCHAR(50), Uspesno NVARCHAR(1));
+
+-- obr: what waits to go to a unit's registers (a-promcen with "APT5" ticked, ObrPromCena.SmeniCenaVoAPT5:
+-- rk_Podatoci_Za_Prenos_EdenArt writes one article's row for the register service to pick up).
+CREATE TABLE PodatociZaPrenos (Sifra_OE INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, ImeArt NVARCHAR(100), EdMera NVARCHAR(10),
+    Sifra_Tar NVARCHAR(3), Cena DECIMAL DEFAULT 0, Datum DATETIME, PRIMARY KEY (Sifra_OE, Sifra_Art));
+
+-- obr: orders split off another (a-podelnar, ObrPodelNar: sp_ZacuvajNarPodnar; sp_DaliPodelenaNar reads
+-- it): the original order, the new sub-order, the order it was split from, the kind ('P' split, 'D'
+-- supplement, 'F' return), whether it wants a material document, and whether the link is active.
+CREATE TABLE NarPodnar (NarID_Orig INT, NarID_PodNar INT, NarID_OdKoja INT, TipPodNar NVARCHAR(1), DaliMat NVARCHAR(1),
+    Aktiven NVARCHAR(1) DEFAULT 'D');
+
+-- obr: the automatic postings' links as the program reads them when it reopens a posted document
+-- (a-otvkniz with Konfig daliavtkont 'D', ObrOtvKniz: FAvtVrski by DokrID or DokrZbID, and
+-- sp_PodigniFAvtVrski_AnID by AnID): the stand-in keeps them in AvtVrski (seed/30-finansii.sql).
+CREATE VIEW FAvtVrski AS SELECT * FROM AvtVrski;
+
+-- obr: the loyalty points of a document (the Margento terminal, ObrMargento from the document screen's
+-- "Margento" button, Konfig.xml DaliMargento D): whether its points were used (sp_zapisiIskorDokrMargento).
+CREATE TABLE MargentoDokr (DokrID INT PRIMARY KEY, Iskoristena NVARCHAR(1) DEFAULT 'N');
+-- izvkomerc: the groups of clients' trading objects (a-kobjekt's button of the groups, Konfig PrikgrKup:
+-- sp_Pregled_GrKup_OdObj lists them, sp_ZacuvajSGrKupObj / sp_BrisiObjektOdGrKup add and take out an
+-- object of a group of clients, GrKup); a client's own membership is SGrKup.
+CREATE TABLE SGrKupObj (Sif_GrKup NVARCHAR(6) COLLATE NOCASE, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT);
+-- izvkomerc: the groups of articles (BazaGrArt: Sif_GrArt, ImeGrArt, Aktivna) and their articles (SGrArt);
+-- a-katart's button of the groups lists them for an article (sp_Pregled_GrArt_OdArtikal) and F8 in that
+-- grid adds and takes out the article (sp_ZacuvajSGrArt, sp_BrisiArtikalOdGrArt).
+CREATE TABLE GrArt (Sif_GrArt NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeGrArt NVARCHAR(60), Aktivna NVARCHAR(1));
+CREATE TABLE SGrArt (Sif_GrArt NVARCHAR(6) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE);
+-- bazaak: serial numbers of the articles kept by serial number (KatArt RokKontrDali 'S'; Konfig
+-- matdoksoserbr D, a-matdok: SrvKatSerKlas, BazaKatSerKlas): one row per article and control
+-- serial number (KontrSer, "CD-<article>-00001"), with the chassis number (KontrSerExt), another
+-- number, a description, the year made, the colour (a Drugo3 code, Sifra_3), mass and power.
+-- The document's warehouse items (MagStavr, SpecOzn) say where each one is.
+CREATE TABLE KatSerKlas (Sifra_Art NVARCHAR(20) COLLATE NOCASE, KontrSer NVARCHAR(30) COLLATE NOCASE,
+    KontrSerExt NVARCHAR(30) COLLATE NOCASE, AltKontrSer NVARCHAR(30), Opis NVARCHAR(100), GodProiz INT,
+    Sifra_3 INT, Masa_Kgr DECIMAL(18,3) DEFAULT 0, Sila_KW DECIMAL(18,3) DEFAULT 0,
+    PRIMARY KEY (Sifra_Art, KontrSer));
+-- bazaak: the articles' declarations (Konfig dalideklart D: a-devnar checks the declaration mark
+-- typed on an item, BazaDeklArt): per article and mark (Ozn) the declaration's text, package,
+-- name, instructions and picture; its marking elements (Oznaka) and the buyers it is for (DeklArtKup).
+CREATE TABLE DeklArt (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, DeklTekst NVARCHAR(2000),
+    Sifra_KatPak NVARCHAR(10), ImeArt NVARCHAR(100), Upatstvo NVARCHAR(2000), FileTmp BLOB, PRIMARY KEY (Sifra_Art, Ozn));
+CREATE TABLE Oznaka (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, Ozn_Elem NVARCHAR(100));
+CREATE TABLE DeklArtKup (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Ozn NVARCHAR(20) COLLATE NOCASE, Sifra_Kup NVARCHAR(10) COLLATE NOCASE);
+-- bazaak: the kinds of points of sale an article has priority for (Konfig katprior_vidobj D,
+-- a-katart's check list of VidProdObj: BazaArtikl).
+CREATE TABLE KatPrior_VidObj (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_VPJ NVARCHAR(10) COLLATE NOCASE);
+-- bazaak: the makers' (OEM) numbers of an article (Konfig oemdali D, a-katart's OEM grid: BazaArtikl).
+CREATE TABLE KatartOEM (Sifra_Art NVARCHAR(20) COLLATE NOCASE, OEMBroj NVARCHAR(40) COLLATE NOCASE, OpisOEM NVARCHAR(100), RbrOEM INT);
+-- bazaak: a client's picture (Konfig slikakompodigni D, a-komint's picture box: BazaKomint).
+CREATE TABLE KomSliki (Sifra_Kup NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, SlikaKom BLOB, ImeFile NVARCHAR(260));
+-- bazaak: groups of packaging (a-gambal, from a-ambal's left menu: BazaGAmbal; KatAmb.Sifra_GAmb
+-- names one), how many packages a group holds.
+CREATE TABLE KatGAmb (Sifra_GAmb NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeGAmb NVARCHAR(50), SodrziAmb DECIMAL(18,4) DEFAULT 0);
+CREATE VIEW Matic_KatGAmb AS SELECT *, Sifra_GAmb AS Kluc FROM KatGAmb;
+CREATE TRIGGER Matic_KatGAmb_Brisi INSTEAD OF DELETE ON Matic_KatGAmb BEGIN DELETE FROM KatGAmb WHERE Sifra_GAmb = OLD.Kluc; END;
+CREATE VIEW lkp_KatGAmb AS SELECT Sifra_GAmb AS Sifra, ImeGAmb AS Ime, '' AS Ime2 FROM KatGAmb;
+-- bazaak: an import calculation's customs tariff numbers with their two taxes (DevNaim) and the
+-- descriptions and amounts under each (DevNaimSt): a-devkalk's tab "m-carb" (BazaDevKalk).
+CREATE TABLE DevNaim (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
+    Danok1 DECIMAL(18,4) DEFAULT 0, Danok2 DECIMAL(18,4) DEFAULT 0);
+CREATE TABLE DevNaimSt (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
+    Opis NVARCHAR(100), Iznos DECIMAL(18,4) DEFAULT 0);
+
+-- obr: the import definitions of the document screens' import button (Konfig Import_Dok 'D' in a-matdok,
+-- import_nar 'D' in the foreign calculation; ObrImpTxtKalk, import "nargen": sp_podigni_importDef). Per
+-- import and sheet range (Sheet "1", "2-4" or "2-K" for sheet 2 on; the first in the order Rbr that
+-- matches a sheet counts): the header lines to skip, how many blank rows end the sheet, the field whose
+-- blank cell makes a row blank, whether a text file is tab-delimited, and the command (%1 = the import's
+-- token) that gives the imported rows back to the screen. The program has no screen to enter them.
+CREATE TABLE ImportDef (ImeImp NVARCHAR(20) COLLATE NOCASE, Sheet NVARCHAR(10) COLLATE NOCASE, Rbr INT, NaslovLinii_Skokni INT DEFAULT 0,
+    PrazniLinii_E_Kraj INT DEFAULT 1, Pole_Neprazno NVARCHAR(30), DaliTabDel NVARCHAR(1) DEFAULT 'N', VratiSoKomanda NVARCHAR(2000),
+    PRIMARY KEY (ImeImp, Sheet));
+-- obr: the fields of an import definition in their order Rbr (the n of the value's Pole<n>C/N/D): the
+-- name, the Excel column (RbrPole) or a text line's first and last character, the kind (C text, N number,
+-- D date), the date's pattern and the decimal sign ('Z' a comma).
+CREATE TABLE ImportDefPole (ImeImp NVARCHAR(20) COLLATE NOCASE, Sheet NVARCHAR(10) COLLATE NOCASE, Rbr INT, ImePole NVARCHAR(30),
+    RbrPole INT, TipPole NVARCHAR(1), PocIndex INT, KrIndex INT, FormatDatum NVARCHAR(20), FormatDec NVARCHAR(1),
+    PRIMARY KEY (ImeImp, Sheet, Rbr));
+-- obr: the imported rows (sp_import_vrednosti): import, token of the run (one per sheet), row number,
+-- the file's name, when, the sheet, whether the row was read and what failed, and the values by field.
+CREATE TABLE ImportVrednosti (ImeImp NVARCHAR(20) COLLATE NOCASE, TokenStamp BIGINT, TokenMaster BIGINT, RbrZapis INT,
+    Ext_Vrska NVARCHAR(255) COLLATE NOCASE, Datum_Vnes DATETIME, SheetIme NVARCHAR(50), SheetIndex INT, DaliUspeh NVARCHAR(1),
+    OpisGreska NVARCHAR(1000),
+    Pole1C NVARCHAR(255), Pole2C NVARCHAR(255), Pole3C NVARCHAR(255), Pole4C NVARCHAR(255), Pole5C NVARCHAR(255),
+    Pole6C NVARCHAR(255), Pole7C NVARCHAR(255), Pole8C NVARCHAR(255), Pole9C NVARCHAR(255), Pole10C NVARCHAR(255),
+    Pole11C NVARCHAR(255), Pole12C NVARCHAR(255), Pole13C NVARCHAR(255), Pole14C NVARCHAR(255), Pole15C NVARCHAR(255),
+    Pole16C NVARCHAR(255), Pole17C NVARCHAR(255), Pole18C NVARCHAR(255), Pole19C NVARCHAR(255), Pole20C NVARCHAR(255),
+    Pole1N DECIMAL(18,6), Pole2N DECIMAL(18,6), Pole3N DECIMAL(18,6), Pole4N DECIMAL(18,6), Pole5N DECIMAL(18,6),
+    Pole6N DECIMAL(18,6), Pole7N DECIMAL(18,6), Pole8N DECIMAL(18,6), Pole9N DECIMAL(18,6), Pole10N DECIMAL(18,6),
+    Pole11N DECIMAL(18,6), Pole12N DECIMAL(18,6), Pole13N DECIMAL(18,6), Pole14N DECIMAL(18,6), Pole15N DECIMAL(18,6),
+    Pole16N DECIMAL(18,6), Pole17N DECIMAL(18,6), Pole18N DECIMAL(18,6), Pole19N DECIMAL(18,6), Pole20N DECIMAL(18,6),
+    Pole1D DATETIME, Pole2D DATETIME, Pole3D DATETIME, Pole4D DATETIME, Pole5D DATETIME,
+    Pole6D DATETIME, Pole7D DATETIME, Pole8D DATETIME, Pole9D DATETIME, Pole10D DATETIME,
+    Pole11D DATETIME, Pole12D DATETIME, Pole13D DATETIME, Pole14D DATETIME, Pole15D DATETIME,
+    Pole16D DATETIME, Pole17D DATETIME, Pole18D DATETIME, Pole19D DATETIME, Pole20D DATETIME);
+-- bazalz: the promotional (and group) sales price lists of a-sm-cenartprod (BazaTenokSmCenProdGrupen,
+-- the "otv-akc-cen" tab): name, validity, kind R/A and activity; the articles' prices of a list are
+-- the SmCenArtProd rows with its SmCenArtProdGrupenID.
+CREATE TABLE SMCenProdGrupen (SmCenArtProdGrupenID INTEGER PRIMARY KEY AUTOINCREMENT, SmCenProdAkc_Ime NVARCHAR(60),
+    Vazi_Od DATETIME, Vazi_Do DATETIME, TipRedAkc NCHAR(1), SmCenArtProdAktiven NCHAR(1));
+-- bazalz: the serial codes of labels made for a document's items (Konfig SerBrVoMagStavr, the
+-- labels' dialog of a-pecetik_serbr, BazaLotSer): code, article, position in its set and set size;
+-- the document's warehouse items (MagStavr) carry the same code in SpecOzn.
+CREATE TABLE LotSer (SpecOzn NVARCHAR(40) COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE, TugaOzn NVARCHAR(40),
+    RbrVoSet INT, Tip_Set INT, KolkuVoSet INT, Status_Spec NVARCHAR(10));
+-- bazalz: the promotion packages (sets) sold on an issued document (a-matdok with Konfig
+-- akciiprodtab: BazaDokr.bStavAkciiProd), how many of each; its rows hold the sets' articles.
+CREATE TABLE AkciiProd (DokrID INT, Sifra_Art_Paket NVARCHAR(20) COLLATE NOCASE, Kolic DECIMAL(18,4));

@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -22,7 +22,8 @@ Public Class MaterijalTests
     ' Logs in, opens the menu code and hands its screen of type T to Akcija. The program's own
     ' dialogs (MsgKraj, Izbor) are answered "Vo red"; every window that comes up is written down in
     ' Poraki, and message boxes are closed.
-    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+    ' Dijalog, when given, answers the program's own dialogs that have no KopceDA instead.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T), Optional ByVal Dijalog As Action(Of Form) = Nothing)
         Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
                 Using Odgovor As New Timer With {.Interval = 100}
@@ -30,7 +31,13 @@ Public Class MaterijalTests
                         Sub(f)
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
                             Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f), String.Join(" ", Natpisi(f))))
-                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                            If Da IsNot Nothing Then
+                                Da.PerformClick()
+                            ElseIf Dijalog IsNot Nothing AndAlso f.GetType().Assembly Is GetType(WTrgP.MaskDokr).Assembly Then
+                                Dijalog(f)
+                            Else
+                                f.Close()
+                            End If
                         End Sub)
                     Odgovor.Start()
                     SqlStandIn.Meni(Kod)()
@@ -511,4 +518,168 @@ Public Class MaterijalTests
         Assert.Contains("20/" & Priemnica & " 20 0", Redovi)
         Assert.Contains("10/" & Faktura & " 0 5", Redovi)
     End Sub
+
+    <Fact>
+    Public Sub SeriskiteBroeviSeDavaatPriPriemISePredlagaatPriIzdavanje()
+        ' With Konfig matdoksoserbr D (a-konfigizm), a-matdok in unit 92: a receipt (type 20) of 2
+        ' fridges 920001, kept by serial number, brings the serial numbers' dialog on saving with two
+        ' new numbers, confirmed; an invoice (type 10) of 1 proposes the first of them from the
+        ' unit's stock, confirmed.
+        Dim Seriski As New List(Of String)
+        Dim Konfig = Sub(Vrednost As String)
+                         VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+                             Sub(k)
+                                 For Each p As String() In {({"txtPole", "matdoksoserbr"}), ({"txtGolemina", "1"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                                     SqlStandIn.Kontrola(k, p(0)).Focus()
+                                     Vnesi(k, Keys.Tab, p(1))
+                                 Next
+                                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+                             End Sub)
+                     End Sub
+        Dim Dokument = Sub(Tip As String, Komint As String, Kolic As String, Cena As String)
+                           VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                               Sub(e)
+                                   OtvoriDokument(e, "92", Tip, Nothing)
+                                   Vnesi(e, Keys.Tab, Komint)
+                                   VnesiStavki(e, "920001", Kolic, Cena)
+                                   CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                               End Sub,
+                               Sub(d)
+                                   Dim Lista = CType(Objekt(d, "lstStavki"), WTrgP.NasLstEd)
+                                   Seriski.Add(String.Join(" ", Enumerable.Range(1, Lista.BrojNaRedici).Where(Function(r) Lista.Pole("kontrser", r).Trim() <> "").
+                                                           Select(Function(r) Lista.Pole("sifra_art", r).Trim() & ":" & Lista.Pole("kontrser", r).Trim())))
+                                   CType(Objekt(d, "btnPotvrdi"), Button).PerformClick()
+                               End Sub)
+                       End Sub
+        Konfig("D")
+        Try
+            Dokument("20", "000002", "2", "100")
+            Dokument("10", "000001", "1", "150")
+        Finally
+            Konfig("N")
+        End Try
+        Dim Log As String = Sql.Log()
+        Assert.Equal({"920001:CD-920001-00001 920001:CD-920001-00002", "920001:CD-920001-00001"}, Seriski.ToArray())
+        Assert.Contains("EXEC SP_ZacuvajKatSerKlas @Sifra_Art='920001', @KontrSer='CD-920001-00002'", Log)
+        Assert.Contains("EXEC SP_ZacuvajIzmeni_KatSerKlas @Sifra_Art='920001', @KontrSer='CD-920001-00001'", Log)
+        Assert.Contains("EXEC SP_Daj_KatSerKlas_Od_SoMag @Sifra_Oe='92', @Sifra_Art='920001', @Kolku=1", Log)
+    End Sub
+
+    <Fact>
+    Public Sub FakturaPodMinimalnataZalihaNaGrupataOpomenuva()
+        ' With Konfig OpomPodMinZalGrOE KNIZ92 (a-konfigizm), an invoice item that leaves the group's
+        ' stock at or below its minimum is warned about: a-matdok, unit 92, type 10, client 000001,
+        ' 8 of yogurt 920003 (10 in stock, minimum 5); the invoice is still saved.
+        Dim Konfig = Sub(Vrednost As String)
+                         VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+                             Sub(k)
+                                 For Each p As String() In {({"txtPole", "OpomPodMinZalGrOE"}), ({"txtGolemina", "6"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                                     SqlStandIn.Kontrola(k, p(0)).Focus()
+                                     Vnesi(k, Keys.Tab, p(1))
+                                 Next
+                                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+                             End Sub)
+                     End Sub
+        Konfig("KNIZ92")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "92", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "000001")
+                    VnesiStavki(e, "920003", "8", "50")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("")
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("Art:920003 Min.Zal:5"))
+        Assert.Contains("EXEC sp_ZalIMinZal @Sif_GrOrg='KNIZ92', @Sifra_Art='920003'", Sql.Log())
+        Assert.Contains("@Sifra_art='920003', @Kolic=8, @DokCena=50", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PriemNaArtiklKojEdinicataNeSmeeDaGoCuvaSeOdbiva()
+        ' With Konfig prov_optdozv Z (a-konfigizm), a receipt item of an article its unit may not
+        ' keep (OptZalPoOe Dozvoleno N) is refused: a-matdok, unit 92, type 20, client 000002, cheese
+        ' 920002 (refused with the program's message), then yogurt 920003 (kept); saved.
+        Dim Konfig = Sub(Vrednost As String)
+                         VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+                             Sub(k)
+                                 For Each p As String() In {({"txtPole", "prov_optdozv"}), ({"txtGolemina", "1"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                                     SqlStandIn.Kontrola(k, p(0)).Focus()
+                                     Vnesi(k, Keys.Tab, p(1))
+                                 Next
+                                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+                             End Sub)
+                     End Sub
+        Konfig("Z")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "92", "20", Nothing)
+                    Vnesi(e, Keys.Tab, "000002")
+                    Dim Sifra As Control = Pole(e, "MatStavki", "txtSifraArt")
+                    Sifra.Focus()
+                    Vnesi(e, Keys.Enter, "920002")
+                    Sifra.Text = ""
+                    VnesiStavki(e, "920003", "4", "30")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("")
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("Art:920002-Sirenje 92"))
+        Assert.Contains("EXEC SP_OptZal_Dozv @Sifra_Oe='92', @Sifra_Art='920003'", Sql.Log())
+        Assert.Contains("@Sifra_art='920003', @Kolic=4, @DokCena=30", Sql.Log())
+        Assert.DoesNotContain("@Sifra_art='920002', @Kolic=", Sql.Log())
+    End Sub
+    ' Runs SQL text on the stand-in, as the operator.
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PaketOdAkcijaSeRazvivaNaArtikliPriZacuvuvanje()
+        Dim Broj As String = "", Artikli As String = ""
+        ' Konfig akciiprodtab (read at the login): an invoice of unit 93 with 2 packages 930003 of
+        ' promotion AK93 is saved as its articles, 4 bread 930001 at 5 % off and 2 kg flour 930002,
+        ' and keeps the packages it sold; reopened and saved again it keeps them once.
+        Izvrsi("UPDATE Konfig SET akciiprodtab = 'D'")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "93", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Vnesi(e, Keys.Tab, "000001")
+                    VnesiStavki(e, "930003", "2", "80")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                    OtvoriDokument(e, "93", "10", Broj)
+                    Artikli = String.Join(",", Dokument(e).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET akciiprodtab = NULL")
+        End Try
+        ' The program asks only whether to go on with the change.
+        Assert.StartsWith("Prodolzi izm", Assert.Single(Poraki))
+        Assert.Equal("930001x4,930002x2", Artikli)
+        Assert.Contains("EXEC sp_AkcPromoSet_Podigni @Sifra_Art_Paket='930003'", Sql.Log())
+        Assert.Contains("@Sifra_art='930001', @Kolic=4,", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiAkciiProd @DokrID=", Sql.Log())
+        Dim Paketi As String = Procitaj("SELECT group_concat(p.Sifra_Art_Paket || 'x' || CAST(ABS(p.Kolic) AS INT)) FROM AkciiProd p JOIN Dokr d ON d.DokrID = p.DokrID WHERE d.Sifra_oe = 93 AND d.Sifra_dok = 10 AND d.Broj_dok = " & Broj)
+        Assert.Equal("930003x2", Paketi)
+    End Sub
+
+    ' One value read from the stand-in, as the operator.
+    Private Function Procitaj(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
 End Class

@@ -1,4 +1,4 @@
-Imports System.Data
+﻿Imports System.Data
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
@@ -984,5 +984,88 @@ Public Class PlaniranjeTests
         Assert.Empty(Poraki)
         Assert.Equal("Molzenje", Procitano)
         Assert.Contains("EXEC sp_ZacuvajProizProces @Sifra_PProces=1, @Ime_PProces='Molzenje'", Sql.Log())
+    End Sub
+    <Fact>
+    Public Sub DnevenPlanNaProizvodstvoSeZacuvuvaIPovtornoOtvora()
+        ' a-planproizdn: unit 93's plan for 1-7.5.2027, bread 930001 in shift 1 (120) and shift 2 (80)
+        ' on the first day, is saved with F8, typed again (dates and unit) to show both rows, then
+        ' deleted.
+        Dim Posle As String() = Nothing, PoBrisenje As Integer = -1
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+            Sub()
+                SqlStandIn.Meni("a-planproizdn")()
+                Dim m As Form = Application.OpenForms.OfType(Of WTrgP.MaskPlanProizDn)().Single()
+                Dim Kluc = Sub()
+                               For Each d In {({"txtDatum_Od", "1"}), ({"txtDatum_Do", "7"})}
+                                   Dim Datum = CType(SqlStandIn.Kontrola(m, d(0)), WTrgP.DatumTextBox)
+                                   Datum.Focus()
+                                   Datum.Value = New Date(2027, 5, CInt(d(1)))
+                                   m.SelectNextControl(Datum, True, True, True, True)
+                               Next
+                               Vnesi(m, "txtSifOE", "93")
+                           End Sub
+                Kluc()
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For Each r In {({"1", "1", "120"}), ({"2", "2", "80"})}
+                    Dim Red As Integer = CInt(r(0))
+                    l.OdiNaRedicaKolona(Red, "Sifra_Smena")
+                    SqlStandIn.Kontrola(m, "txtSifra_Smena").Text = r(1)
+                    l.OdiNaRedicaKolona(Red, "Sifra_Art")
+                    SqlStandIn.Kontrola(m, "txtSifra_Art").Text = "930001"
+                    l.OdiNaRedicaKolona(Red, "Kolicina")
+                    SqlStandIn.Kontrola(m, "txtKolicina").Text = r(2)
+                    l.OdiNaRedicaKolona(Red + 1, "Sifra_Smena")
+                Next
+                Klikni(m, "cmdPotv")
+                Kluc()
+                Posle = Enumerable.Range(1, l.BrojNaRedici).Where(Function(r) l.Pole("Sifra_Smena", r).Trim() <> "").
+                    Select(Function(r) String.Join("|", {"Sifra_Smena", "Ime_Smena", "Sifra_Art", "ImeArt", "Kolicina"}.Select(Function(k) l.Pole(k, r).Trim()))).ToArray()
+                Klikni(m, "cmdBrisi")
+                Kluc()
+                PoBrisenje = Enumerable.Range(1, l.BrojNaRedici).Count(Function(r) l.Pole("Sifra_Smena", r).Trim() <> "")
+                m.Close()
+            End Sub, Sub(p) Klikni(p, "KopceDA"))
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|Prva smena|930001|Leb 93|120", "2|Vtora smena|930001|Leb 93|80"}, Posle)
+        Assert.Equal(0, PoBrisenje)
+        Assert.Contains("EXEC sp_ZacuvajPlanProizDn @Sifra_Oe=93, @Datum_Pl='2027-05-01", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiPlanProizDn @Sifra_Oe=93, @Datum_Od='2027-05-01", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub GrlataZaPrenosIMarkiciteSePredlagaat()
+        Dim Predlog As String() = Nothing, Markici As String() = Nothing
+        ' a-vnes-dokr-stocar, unit 1, a move of animals (type 921, kind K) on 5 December 2026 from
+        ' the north farm, division 81: "predlozi prenos" fills the lines with the calves the farm
+        ' has (T-1001, T-1002 at 250); F12 on a line's ear tag lists the unit's tags in the division.
+        Sql.VoEkran(Of WTrgP.frmSelektBrMarkica)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-vnes-dokr-stocar", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtSifraDok", "921")
+                Vnesi(m, "txtBrDok", "1")
+                VnesiDatum(m, "txtDatumDok", New Date(2026, 12, 5))
+                Vnesi(m, "txtTrosMesto", "1")
+                Vnesi(m, "txtDivizija", "81")
+                Vnesi(m, "txtTip", "K")
+                Klikni(m, "cmdPredloziPrenos")
+                Dim l = CType(SqlStandIn.Kontrola(m, "lst"), WTrgP.NasLstEd)
+                Predlog = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"br-markica", "br-grla", "cena"}.Select(Function(k) l.Pole(k, r).Replace(".0000", "").Replace(".00", "")))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+                l.OdiNaRedicaKolona(l.BrojNaRedici, "br-markica")
+                Dim Markica As Control = SqlStandIn.Kontrola(m, "txtBrMarkica")
+                Markica.Focus()
+                GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Markica, New Object() {New KeyEventArgs(Keys.F12)})
+                Klikni(m, "cmdPonisti")
+                m.Dispose()
+            End Sub,
+            Sub(f)
+                Dim Lista = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                Markici = Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) String.Join("|", {"BrMarkica", "ImeDiv", "Broj"}.Select(Function(k) Lista.Pole(k, r).Trim()))).
+                    Where(Function(x) x.Trim("|"c) <> "").ToArray()
+            End Sub)
+        Assert.Equal({"T-1001|1|250", "T-1002|1|250"}, Predlog)
+        Assert.Contains("T-1001|Telinja|1", Markici)
+        Assert.Contains("EXEC sp_PredloziBrMarkici @Sifra_OE=1, @Sifra_Div=81", Sql.Log())
     End Sub
 End Class

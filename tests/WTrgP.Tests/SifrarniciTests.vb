@@ -1,4 +1,4 @@
-Imports System.Windows.Forms
+﻿Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
@@ -161,6 +161,9 @@ Public Class SifrarniciTests
     <InlineData("a-tipprodmesto", "2", "txtImeTipProdM=Market")>
     <InlineData("a-golprodmesto", "2", "ImeGolemina=Golemo")>
     <InlineData("a-fixtekst", "5", "txtIme=Pozdrav|txtFixTekst=Vi blagodarime")>
+    <InlineData("a-tarmodel", "M93", "txtIme=Model 93")>
+    <InlineData("a-verntraenje", "93", "txtIme=Dve godini")>
+    <InlineData("a-viddog", "D93", "txtIme=Godisen dogovor")>
     <InlineData("a-fixtekst-n", "105", "txtIme=Grupa pozdravi|txtFixTekst=Prijaten den")>
     <InlineData("a-kdr1", "6", "txtIme=Objekt A|txtKompr=D")>
     <InlineData("a-kdr2", "6", "txtIme=Grupa B")>
@@ -269,4 +272,214 @@ Public Class SifrarniciTests
         Assert.Equal({"901 Partner GmbH 1250"}, Redici)
     End Sub
 
+    ''' <summary>The rows of the list (Pregled) the screen opened in its grid, as Koloni joined by | (rows with the first one empty left out); the list closes.</summary>
+    Private Shared Function RedoviNaPregled(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Where(Function(r) Convert.ToString(r(Koloni(0))) <> "").Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    <Fact>
+    Public Sub StilVelicinaISkalaNaVeliciniSeZacuvuvaat()
+        ' The clothing code tables: style 93001 (a-stilovi), sizes 931 and 932 (a-velicini-t) and
+        ' scale 93S of those two sizes in that order (a-def-serii-t) are saved with F8 and typed
+        ' again; the style's name is changed and the scale deleted.
+        Dim Stil As String = Nothing, Velicina As String = Nothing, Skala As String = Nothing, PoBrisenje As String = Nothing
+        Dim ListaStilovi As String() = Nothing, ListaSkali As String() = Nothing
+        VoMaska("a-stilovi", Sub(m)
+                                 Vnesi(m, "txtSifra", "93001")
+                                 Vnesi(m, "txtIme", "Klasicen")
+                                 Pritisni(m, "cmdPotv")
+                                 Vnesi(m, "txtSifra", "93001")
+                                 Vnesi(m, "txtIme", "Klasicen kroj")
+                                 Pritisni(m, "cmdPotv")
+                                 Vnesi(m, "txtSifra", "93001")
+                                 Stil = SqlStandIn.Kontrola(m, "txtIme").Text
+                                 Pritisni(m, "cmdPreg")
+                                 ListaStilovi = RedoviNaPregled("Sifra_Stil", "ImeStil")
+                             End Sub)
+        VoMaska("a-velicini-t", Sub(m)
+                                    For Each v In {({"931", "Mala", "S", "EU"}), ({"932", "Sredna", "M", "EU"})}
+                                        Vnesi(m, "txtSifra", v(0))
+                                        Vnesi(m, "txtIme", v(1))
+                                        Vnesi(m, "txtSkrIme", v(2))
+                                        Vnesi(m, "txtOpcStandard", v(3))
+                                        Pritisni(m, "cmdPotv")
+                                    Next
+                                    Vnesi(m, "txtSifra", "932")
+                                    Velicina = String.Join("|", {"txtIme", "txtSkrIme", "txtOpcStandard"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                                End Sub)
+        VoMaska("a-def-serii-t", Sub(m)
+                                     Vnesi(m, "txtSifra_VelSkala", "93S")
+                                     Vnesi(m, "txtIme_VelSkala", "Zenska")
+                                     Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                                     For Each r In {1, 2}
+                                         Lista.OdiNaRedicaKolona(r, "sifra")
+                                         SqlStandIn.Kontrola(m, "txtSifra_Velic").Text = CStr(930 + r)
+                                     Next
+                                     Lista.OdiNaRedicaKolona(1, "sifra")
+                                     Pritisni(m, "cmdPotv")
+                                     Vnesi(m, "txtSifra_VelSkala", "93S")
+                                     Skala = SqlStandIn.Kontrola(m, "txtIme_VelSkala").Text & ":" & String.Join(",", Enumerable.Range(1, Lista.Items.Count).
+                                         Select(Function(r) (Lista.Pole("sifra", r).Trim() & " " & Lista.Pole("ime", r).Trim()).Trim()).Where(Function(t) t <> ""))
+                                     Pritisni(m, "cmdPreg")
+                                     ListaSkali = RedoviNaPregled("Sifra_VelSkala", "RbrVoSkala", "Sifra_Velic", "ImeVelic")
+                                     Pritisni(m, "cmdBrisi")
+                                     Vnesi(m, "txtSifra_VelSkala", "93S")
+                                     PoBrisenje = SqlStandIn.Kontrola(m, "txtIme_VelSkala").Text
+                                 End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("Klasicen kroj", Stil)
+        Assert.Equal("Sredna|M|EU", Velicina)
+        Assert.Equal("Zenska:931 Mala,932 Sredna", Skala)
+        Assert.Equal("", PoBrisenje)
+        Assert.Equal({"93001|Klasicen kroj"}, ListaStilovi)
+        Assert.Equal({"93S|1|931|Mala", "93S|2|932|Sredna"}, ListaSkali)
+        Assert.Contains("EXEC sp_ZacuvajVelicSkalaStav @Sifra_VelSkala='93S', @RbrVoSkala=2, @Sifra_Velic=932", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiVelicSkala @Sifra_VelSkala='93S'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub DodatniteListiNaArtiklotSeZacuvuvaatSoNego()
+        Dim Procitano As New List(Of String)
+        ' With Konfig katprior_vidobj D and oemdali D (a-konfigizm), a-katart shows the kinds of
+        ' points of sale (on its other tab) and the makers' numbers: cheese 920002 gets kind 921
+        ' checked and the numbers OEM-92-A and OEM-92-B and is saved; opened again, it shows them.
+        Dim Konfig = Sub(Pole As String, Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", Pole) : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("katprior_vidobj", "D") : Konfig("oemdali", "D")
+        Try
+            VoMaska("a-katart", Sub(m)
+                                    Vnesi(m, "txtSifra", "920002")
+                                    Dim Oem = CType(SqlStandIn.Kontrola(m, "lstOEM"), WTrgP.NasLstEd)
+                                    For Each r As Integer In {1, 2}
+                                        Oem.OdiNaRedicaKolona(r, "oem")
+                                        SqlStandIn.Kontrola(m, "txtOEM").Text = "OEM-92-" & Chr(64 + r)
+                                    Next
+                                    Oem.OdiNaRedicaKolona(1, "oem")
+                                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstKatPriorVidObj"), WTrgP.OpstChkListBox)
+                                    ' The list is on the screen's other tab: that tab is chosen first.
+                                    CType(Lista.Parent.Parent, TabControl).SelectedTab = CType(Lista.Parent, TabPage)
+                                    Application.DoEvents()
+                                    Lista.Focus()
+                                    For i As Integer = 0 To Lista.Items.Count - 1
+                                        If Convert.ToString(CallByName(Lista.Items(i), "getKod", CallType.Get)).Trim() = "921" Then Lista.SetItemChecked(i, True)
+                                    Next
+                                    m.SelectNextControl(Lista, True, True, True, True)
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifra", "920002")
+                                    Procitano.Add(String.Join(",", Lista.DajListaCekirani().Where(Function(c) c IsNot Nothing)))
+                                    Procitano.Add(String.Join(",", Enumerable.Range(1, Oem.BrojNaRedici).Select(Function(r) Oem.Pole("oem", r).Trim()).Where(Function(t) t <> "")))
+                                End Sub)
+        Finally
+            Konfig("katprior_vidobj", "N") : Konfig("oemdali", "N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"921", "OEM-92-A,OEM-92-B"}, Procitano.ToArray())
+        Assert.Contains("EXEC sp_ZacuvajKatPrior_VidObj @Sifra_Art='920002', @Sifra_VPJ='921'", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajKatartOEM @Sifra_Art='920002', @OEMBroj='OEM-92-B'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SlikataNaKomintentotSeCuvaIBrise()
+        Dim Sliki As New List(Of String)
+        ' With Konfig slikakompodigni D (a-konfigizm), a-komint shows client 920001's picture (2 x 1
+        ' pixels); saved, the client keeps it; "Brisi slika" from the picture's menu and saved, it
+        ' has none when opened again.
+        Dim Konfig = Sub(Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", "slikakompodigni") : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            VoMaska("a-komint", Sub(m)
+                                    Dim Slika = CType(SqlStandIn.Kontrola(m, "pboxSlika"), PictureBox)
+                                    Dim Vidi = Sub() Sliki.Add(If(Slika.Image Is Nothing, "-", Slika.Image.Width & "x" & Slika.Image.Height))
+                                    Vnesi(m, "txtSifra", "920001")
+                                    Vidi()
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifra", "920001")
+                                    Vidi()
+                                    Slika.ContextMenu.MenuItems.Cast(Of MenuItem)().Single(Function(i) i.Text = "Brisi slika").PerformClick()
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifra", "920001")
+                                    Vidi()
+                                End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"2x1", "2x1", "-"}, Sliki.ToArray())
+        Assert.Contains("EXEC sp_ZacuvajKomSliki @Sifra_Kup='920001'", Sql.Log())
+        Assert.Contains("EXEC sp_BrisiKomSliki @Sifra_Kup='920001'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub DvojnaAlternativnaSifraSePrasuva()
+        Dim Prasanja As New List(Of String)
+        ' With Konfig ProvDuplaAltSifra D (a-konfigizm), a-katart asks before keeping an alternative
+        ' code another article has: cheese 920002 gets ALT-92, which yogurt 920003 has; the question
+        ' names 920003 (answered yes, the code is kept and saved).
+        Dim Konfig = Sub(Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", "ProvDuplaAltSifra") : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-katart", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtSifra", "920002")
+                    Dim Alt As Control = SqlStandIn.Kontrola(m, "txtAltSifra")
+                    ' The field is on another tab of the screen: that tab is chosen first.
+                    Dim Strana As Control = Alt.Parent
+                    While Strana IsNot Nothing AndAlso Not TypeOf Strana Is TabPage : Strana = Strana.Parent : End While
+                    If Strana IsNot Nothing Then CType(Strana.Parent, TabControl).SelectedTab = CType(Strana, TabPage)
+                    Application.DoEvents()
+                    Vnesi(m, "txtAltSifra", "ALT-92")
+                    Application.DoEvents()
+                    Pritisni(m, "cmdPotv")
+                    m.Close()
+                End Sub,
+                Sub(d)
+                    Prasanja.Add(String.Join(" ", d.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(c.Controls.Cast(Of Control)())).OfType(Of Label)().Select(Function(l) l.Text)))
+                    Pritisni(d, "KopceDA")
+                End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Contains(Prasanja, Function(p) p.Contains("920003"))
+        Assert.Contains("EXEC sp_ProveriKatartAlt_Sifra @Sifra_Art='920002', @Alt_Sifra='ALT-92'", Sql.Log())
+        Assert.Contains("@AltSifra='ALT-92'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub KarakteristikiteNaSedmataPodelbaSePokazuvaatZaArtiklot()
+        Dim Redovi As String() = Nothing
+        ' a-katart: yogurt 920003 of seventh mark 927 shows that mark's characteristics, colour with
+        ' its value white and weight without one.
+        VoMaska("a-katart", Sub(m)
+                                Vnesi(m, "txtSifra", "920003")
+                                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstKarakt"), WTrgP.NasLstEd)
+                                Redovi = Enumerable.Range(0, Lista.Items.Count).Select(Function(r) String.Join("|", Enumerable.Range(1, 3).Select(Function(k) Lista.Items(r).SubItems(k).Text.Trim()))).
+                                    Where(Function(t) t.Trim("|"c) <> "").ToArray()
+                            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"921|Boja 92|bela", "922|Tezina 92|"}, Redovi)
+        Assert.Contains("EXEC sp_DajKaraktZaDrugo7 @Sifra_7=927, @Sifra_Art='920003'", Sql.Log())
+    End Sub
 End Class
