@@ -852,6 +852,7 @@ Public Class MaterijalTests
         ' already, seed/99i-bazaak2.sql): the item is the 6 still due; saved, the order is realised,
         ' and a second invoice taking it over gets nothing more of it.
         Dim Redovi As New List(Of String)
+        Dim Broj As String = ""
         Dim Naracka = Sub(f As Form)
                           If Not TypeOf f Is WTrgP.Izbor Then Return
                           Dim Vnes = f.Controls.OfType(Of Control)().Where(Function(c) TypeOf c Is TextBox).OrderBy(Function(c) c.Top).ToList()
@@ -864,6 +865,7 @@ Public Class MaterijalTests
                           VoMaska(Of WTrgP.MaskDokr)("a-matdok",
                               Sub(e)
                                   OtvoriDokument(e, "94", "10", Nothing)
+                                  If Zacuvaj Then Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
                                   Vnesi(e, Keys.Tab, "009401")
                                   CType(SqlStandIn.Kontrola(e, "cmdOdProfra"), Button).PerformClick()
                                   Redovi.AddRange(StavkiVoMreza(e, "sifra_art", "kolic"))
@@ -875,6 +877,12 @@ Public Class MaterijalTests
         Try
             Faktura(True)
             Faktura(False)
+            ' The saved invoice is deleted again: its 6 would leave unit 94 without coffee to transfer.
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "94", "10", Broj)
+                    CType(SqlStandIn.Kontrola(e, "cmdBrisi"), Button).PerformClick()
+                End Sub)
         Finally
             Konfig("TipNarBO", "10", "")
             Konfig("az_stanaracreal", "1", "")
