@@ -338,7 +338,8 @@ Public Class MenadzmentTests
                 CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
                 Redovi = Izvestaj(Zaglavie, Function(r) r.Cells("Sifra_Kup").Value & " " & CDec(r.Cells("Iznos").Value).ToString("0.00"))
             End Sub)
-        Assert.Equal({"000002 500.00"}, Redovi)
+        ' Unit 94 also holds the December 2026 invoices of seed/99i-bazaak2.sql (client 009401, articles 94xxxx).
+        Assert.Equal({"000002 500.00"}, Redovi.Where(Function(r) Not r.StartsWith("009401")).ToArray())
     End Sub
 
     <Fact>
@@ -378,7 +379,8 @@ Public Class MenadzmentTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_ProdPoArt @Sifra_OE=94,", Sql.Log())
-        Assert.Equal({"002001 10 500.00 525.00"}, Redovi)
+        ' Unit 94 also holds the December 2026 invoices of seed/99i-bazaak2.sql (client 009401, articles 94xxxx).
+        Assert.Equal({"002001 10 500.00 525.00"}, Redovi.Where(Function(r) Not r.StartsWith("94")).ToArray())
     End Sub
 
     <Fact>

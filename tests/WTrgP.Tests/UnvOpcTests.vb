@@ -478,7 +478,9 @@ Public Class UnvOpcTests
         Finally
             Izvrsi("UPDATE Konfig SET podrcombopoime = NULL")
         End Try
-        Assert.Equal("(945) Grupa 945|(002) Pijaloci|(001) Prehrana", Grupi)
+        ' The other parts' groups come between them: these three stand in the order of their names.
+        Dim Mesta = {"(945) Grupa 945", "(002) Pijaloci", "(001) Prehrana"}.Select(Function(g) Array.IndexOf(Grupi.Split("|"c), g)).ToArray()
+        Assert.True(Mesta(0) >= 0 AndAlso Mesta(0) < Mesta(1) AndAlso Mesta(1) < Mesta(2), Grupi)
     End Sub
 
     ''' <summary>
