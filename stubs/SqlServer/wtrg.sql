@@ -1083,3 +1083,11 @@ CREATE TABLE DevNaim (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBr
     Danok1 DECIMAL(18,4) DEFAULT 0, Danok2 DECIMAL(18,4) DEFAULT 0);
 CREATE TABLE DevNaimSt (Sifra_oe INT, Sifra_Dok NVARCHAR(10), Broj_Kalk INT, CarBroj NVARCHAR(10) COLLATE NOCASE,
     Opis NVARCHAR(100), Iznos DECIMAL(18,4) DEFAULT 0);
+-- bazaak: an article's size scale and whether its sizes and colours are forced (Konfig daliboivel D,
+-- a-katart's fields m-velicskala and m-dalivelicboja: BazaArtikl).
+CREATE TABLE KatVelicBoja (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Sifra_VelSkala NVARCHAR(10) COLLATE NOCASE,
+    ForsVelic NVARCHAR(1), ForsBoi NVARCHAR(1));
+-- bazaak: the registers' catalogue (Konfig odmavoarkakat D: a-katart puts an article there as soon
+-- as it is saved, rk_Polni_ArkaKat): the article's name, unit, tariff, price and barcode as KatArt has them.
+CREATE TABLE ArkaKat (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, ImeArt NVARCHAR(100), EdMera NVARCHAR(10),
+    Sifra_Tar NVARCHAR(3), Cena DECIMAL(18,4) DEFAULT 0, Nom NVARCHAR(50), Datum DATETIME);

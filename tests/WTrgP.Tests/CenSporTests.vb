@@ -1,4 +1,4 @@
-Imports System.Data
+﻿Imports System.Data
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -140,5 +140,63 @@ Public Class CenSporTests
         Assert.Equal({"580001 171", "580002 0"}, Posle)
         Assert.True(Uspeh)
         Assert.Contains("EXEC sp_sm_obrnabdog ", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub CeniPoGrupaSoOznakaDrugaNabavnaIPeriodicenCenovnik()
+        Dim Grupi As String = Nothing, Nabavna2 As String = Nothing, Cena As String = Nothing
+        ' a-CenGrOrg with Konfig CenGrOrgPoOznaka D, DrBazaSifKup 920001 and Ne902AkoPerCen D
+        ' (a-konfigizm): the groups' mark asked first (Z92) leaves only group KNIZ92; butter 920004
+        ' shows client 920001's contract price 45 as its second purchase price; its price in KNIZ92
+        ' set to 70 replaces that group's price only, and unit 92, where periodic price list 2 holds
+        ' the butter, gets no price change.
+        Dim Konfig = Sub(Pole As String, Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", Pole) : Vnesi(k, "txtGolemina", CStr(Math.Max(1, Vrednost.Length))) : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("CenGrOrgPoOznaka", "D") : Konfig("DrBazaSifKup", "920001") : Konfig("Ne902AkoPerCen", "D")
+        Try
+            Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-CenGrOrg", "", "", "", Nothing, Nothing)
+                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstCenGrOrg"), WTrgP.NasLstEd)
+                    Vnesi(m, "txtSifArt", "920004")
+                    Application.DoEvents()
+                    Grupi = String.Join(",", Enumerable.Range(1, Lista.BrojNaRedici).Select(Function(r) Lista.Pole("grorg", r).Trim()).Where(Function(t) t <> ""))
+                    Nabavna2 = SqlStandIn.Kontrola(m, "txtNabCena1").Text
+                    Lista.OdiNaRedicaKolona(1, "cena")
+                    SqlStandIn.Kontrola(m, "txtCena").Text = "70"
+                    ' The row takes the price once the grid goes to another row.
+                    Lista.OdiNaRedicaKolona(2, "cena")
+                    Pritisni(m, "cmdPotv")
+                    Vnesi(m, "txtSifArt", "920004")
+                    Application.DoEvents()
+                    Cena = Lista.Pole("cena", 1).Trim()
+                    m.Close()
+                End Sub,
+                Sub(d)
+                    If TypeOf d Is WTrgP.NorrelorOznGrOrg Then
+                        CType(d, WTrgP.NorrelorOznGrOrg).txtOzn.Text = "Z92"
+                    ElseIf TypeOf d Is WTrgP.MsgKraj Then
+                        Pritisni(d, "KopceDA")
+                    ElseIf TypeOf d IsNot WTrgP.MeniKvadr Then
+                        Poraki.Add(SqlStandIn.TekstNaPoraka(d))
+                    End If
+                End Sub)
+        Finally
+            Konfig("CenGrOrgPoOznaka", "N") : Konfig("DrBazaSifKup", "") : Konfig("Ne902AkoPerCen", "N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal("KNIZ92", Grupi)
+        Assert.Equal("45.00", Nabavna2)
+        Assert.Equal("70.00", Cena)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_PodigniArt_i_Cen1Kup @Sifra_Art='920004', @Sifra_Kup='920001'", Log)
+        Assert.Contains("EXEC sp_BrisiCenGrOrg1GrOrg @Sifra_art='920004', @Sif_GrOrg='KNIZ92'", Log)
+        Assert.Contains("EXEC sp_ArtEVoPerCenovnikPoOE @Sifra_Art='920004'", Log)
+        Assert.DoesNotContain("EXEC sp_902 @Sifra_oe='92', @Sifra_Art='920004'", Log)
     End Sub
 End Class

@@ -482,4 +482,120 @@ Public Class SifrarniciTests
         Assert.Equal({"921|Boja 92|bela", "922|Tezina 92|"}, Redovi)
         Assert.Contains("EXEC sp_DajKaraktZaDrugo7 @Sifra_7=927, @Sifra_Art='920003'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub VelicinataBojataILokacijataNaNovArtiklSeCuvaat()
+        Dim Procitano As New List(Of String)
+        ' With Konfig daliboivel D, sifavtodel D and odmavoarkakat D (a-konfigizm), a-katart keeps a
+        ' new service 000001 of subgroup 000001 with size scale 92S, forced sizes and free colours;
+        ' its first location is written down and it goes to the registers' catalogue at once. Opened
+        ' again it shows them; deleted, its settings go with it.
+        Dim Konfig = Sub(Pole As String, Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", Pole) : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("daliboivel", "D") : Konfig("sifavtodel", "D") : Konfig("odmavoarkakat", "D")
+        Try
+            VoMaska("a-katart", Sub(m)
+                                    ' A field on another tab of the screen: that tab is chosen first.
+                                    Dim NaStrana = Sub(Ime As String, Tekst As String)
+                                                       Dim Strana As Control = SqlStandIn.Kontrola(m, Ime).Parent
+                                                       While Strana IsNot Nothing AndAlso Not TypeOf Strana Is TabPage : Strana = Strana.Parent : End While
+                                                       If Strana IsNot Nothing Then CType(Strana.Parent, TabControl).SelectedTab = CType(Strana, TabPage)
+                                                       Application.DoEvents()
+                                                       Vnesi(m, Ime, Tekst)
+                                                   End Sub
+                                    Vnesi(m, "txtSifra", "000001")
+                                    Vnesi(m, "txtIme", "Usluga 92")
+                                    Odberi(m, "lstSifTar", "001")
+                                    Vnesi(m, "txtEdM", "kom")
+                                    Vnesi(m, "txtMatUsl", "U")
+                                    Odberi(m, "lstSifPodg", "000001")
+                                    NaStrana("txtSifra_VelSkala", "92S")
+                                    NaStrana("txtForsVelic", "D")
+                                    NaStrana("txtForsBoja", "N")
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifra", "000001")
+                                    Procitano.Add(String.Join("|", {"txtIme", "txtSifra_VelSkala", "lblIme_VelSkala", "txtForsVelic", "txtForsBoja"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text.Trim())))
+                                    Pritisni(m, "cmdBrisi")
+                                    Vnesi(m, "txtSifra", "000001")
+                                    Procitano.Add(SqlStandIn.Kontrola(m, "txtIme").Text & "|" & SqlStandIn.Kontrola(m, "txtSifra_VelSkala").Text)
+                                End Sub)
+        Finally
+            Konfig("daliboivel", "N") : Konfig("sifavtodel", "N") : Konfig("odmavoarkakat", "N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"Usluga 92|92S|Skala 92|D|N", "|"}, Procitano.ToArray())
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_ZacuvajKatVelicBoja @Sifra_Art='000001', @Sifra_VelSkala='92S', @ForsVelic='D', @ForsBoi='N'", Log)
+        Assert.Matches("EXEC sp_ZacuvajKatLokProm_Inic @Sifra_Art='000001'[^\n-]*\n", Log)
+        Assert.Matches("EXEC rk_Polni_ArkaKat @Sifra_Art='000001'\r?\n", Log)
+        Assert.Contains("EXEC sp_BrisiKatVelicBoja @Sifra_Art='000001'", Log)
+    End Sub
+
+    <Fact>
+    Public Sub ArtiklotSePrefrlaNaNovReferentenBroj()
+        Dim Iminja As New List(Of String)
+        Dim Predlog As String = Nothing
+        ' With Konfig altsifime_prvekr 2 and itidali D (a-konfigizm), a-katart's button "prom-ref-broj"
+        ' moves a saved article to a new code: 920009 (saved first) is offered -920009 and takes 920010
+        ' typed instead (confirmed); 920010 then opens with its name, 920009 is gone.
+        Dim Konfig = Sub(Pole As String, Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", Pole) : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("altsifime_prvekr", "2") : Konfig("itidali", "D")
+        Try
+            ' The program's dialogs: the new code's question (Izbor) and the confirmation (MsgKraj)
+            ' are answered yes, every other window is written down.
+            Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-katart", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtSifra", "920009")
+                    Vnesi(m, "txtIme", "Kaskaval 92")
+                    Odberi(m, "lstSifTar", "001")
+                    Vnesi(m, "txtEdM", "kg")
+                    Vnesi(m, "txtMatUsl", "M")
+                    Odberi(m, "lstSifPodg", "000001")
+                    Pritisni(m, "cmdPotv")
+                    Vnesi(m, "txtSifra", "920009")
+                    Pritisni(m, "cmdPromRefBroj")
+                    Vnesi(m, "txtSifra", "920010")
+                    Iminja.Add(SqlStandIn.Kontrola(m, "txtIme").Text)
+                    Pritisni(m, "cmdBrisi")
+                    Vnesi(m, "txtSifra", "920009")
+                    Iminja.Add(SqlStandIn.Kontrola(m, "txtIme").Text)
+                    m.Close()
+                End Sub,
+                Sub(d)
+                    If TypeOf d Is WTrgP.Izbor Then
+                        Dim Polinja As New List(Of Control)
+                        Dim Sobiraj As Action(Of Control) = Sub(c)
+                                                                 If TypeOf c Is TextBox Then Polinja.Add(c)
+                                                                 For Each v As Control In c.Controls : Sobiraj(v) : Next
+                                                             End Sub
+                        Sobiraj(d)
+                        Predlog = Polinja(0).Text
+                        Polinja(0).Text = "920010"
+                        d.DialogResult = DialogResult.Yes
+                    ElseIf TypeOf d Is WTrgP.MsgKraj Then
+                        Pritisni(d, "KopceDA")
+                    ElseIf TypeOf d IsNot WTrgP.MeniKvadr Then
+                        Poraki.Add(SqlStandIn.TekstNaPoraka(d))
+                    End If
+                End Sub)
+        Finally
+            Konfig("altsifime_prvekr", "N") : Konfig("itidali", "N")
+        End Try
+        Assert.Equal({"Uspesno prefleno na 920010"}, Poraki.Select(Function(p) p.Trim()).ToArray())
+        Assert.Equal("-920009", Predlog)
+        Assert.Equal({"Kaskaval 92", ""}, Iminja.ToArray())
+        Assert.Contains("EXEC sp_Delta_SifArt @sifra_art_Star='920009', @sifra_art_Nov='920010'", Sql.Log())
+    End Sub
 End Class

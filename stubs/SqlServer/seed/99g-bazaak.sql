@@ -83,3 +83,20 @@ INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('9201', 'Konto 92', '920'
 INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva) VALUES
     (92, 1, '2026-11-01', '2026-11-01', 92, '9201', 1000, 0), (92, 1, '2026-11-15', '2026-11-15', 92, '9201', 0, 300),
     (92, 1, '2026-12-20', '2026-12-20', 92, '9201', 50, 0);
+
+-- The clothing switches of a-katart (Konfig daliboivel D, SifrarniciTests): size scale 92S.
+INSERT INTO VelicSkala (Sifra_VelSkala, Ime_VelSkala) VALUES ('92S', 'Skala 92');
+
+-- Prices per group of units (a-CenGrOrg, CenSporTests): butter 920004; group KNIZ92 has the mark
+-- Z92 (Konfig CenGrOrgPoOznaka D), client 920001 gets the butter at 45 by its contract D-92 (Konfig
+-- DrBazaSifKup 920001: the second purchase price), and periodic price list type 2 holds it for unit
+-- 92 (Konfig Ne902AkoPerCen D: unit 92 gets no price change from there).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('920004', 'Puter 92', 'kg', '001', '000001', 'M', 'D', 'D', 1, 40, 60, 60, 60, 60, 60);
+UPDATE GrOrg SET Oznaka = 'Z92' WHERE Sif_GrOrg = 'KNIZ92';
+INSERT INTO CenDog (Sifra_Kup, TipKup, DogBr, Tip_Cenovnik, PocDatum, KrajDatum, Rok_Dosp, Prioritet, Aktiven, NaslovDok, OpisDog)
+VALUES ('920001', 'ALL', 'D-92', 'I', '2026-01-01', '2099-12-31', 15, 1, 'D', 'Dogovor 92', '');
+INSERT INTO CenDogSta (Sifra_Kup, TipKup, DogBr, Rbr, Sifra_Art, Cena, DanCena, Uces, Kolic_Dog, AktivenSta, Opis_Cena)
+VALUES ('920001', 'ALL', 'D-92', 1, '920004', 45, 'N', 0, 100, 'D', '');
+INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
+VALUES ('2', '2026-01-01 00:00:00', '2099-12-31 00:00:00', '920004', 58, 92, 0);
