@@ -633,4 +633,45 @@ Public Class MaterijalTests
         Assert.Contains("@Sifra_art='920003', @Kolic=4, @DokCena=30", Sql.Log())
         Assert.DoesNotContain("@Sifra_art='920002', @Kolic=", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub FakturaPoDogovorotNaKomintentotGoDavaDogovorenataCena()
+        Dim Dogovori As String() = Nothing
+        ' With Konfig cendog D (a-konfigizm), a-matdok lists the client's contracts in force: invoice
+        ' of unit 92, type 10, client 920001 offers none or D-92; with D-92 chosen, butter 920004
+        ' (2 kg) gets the contract's price 45 as it is typed, and the invoice is saved with it.
+        Dim Konfig = Sub(Vrednost As String)
+                         VoMaska(Of WTrgP.ObrKonfigIzm)("a-konfigizm",
+                             Sub(k)
+                                 For Each p As String() In {({"txtPole", "cendog"}), ({"txtGolemina", "1"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                                     SqlStandIn.Kontrola(k, p(0)).Focus()
+                                     Vnesi(k, Keys.Tab, p(1))
+                                 Next
+                                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+                             End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "92", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "920001")
+                    Dim Dog As ComboBox = CType(SqlStandIn.Kontrola(e, "lstDogBr"), ComboBox)
+                    Dogovori = Dog.Items.Cast(Of Object)().Select(Function(d) CStr(CallByName(d, "BrojDog", CallType.Get))).ToArray()
+                    Dog.Focus()
+                    Dog.SelectedIndex = Array.IndexOf(Dogovori, "D-92")
+                    e.SelectNextControl(Dog, True, True, True, True)
+                    Application.DoEvents()
+                    VnesiStavki(e, "920004", "2", Nothing)
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Equal({"", "D-92"}, Dogovori)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_Daj_Dog_Kup @Tip_Cenovnik='I', @Sifra_Kup='920001'", Log)
+        Assert.Contains("EXEC sp_Daj_Cen_Kup_Art_Dog @Sifra_Kup='920001', @Sifra_Art='920004', @DogBr='D-92'", Log)
+        Assert.Contains("@Sifra_art='920004', @Kolic=2, @DokCena=45", Log)
+    End Sub
 End Class
