@@ -467,6 +467,8 @@ Partial Public Class MaskDevFra
                         wAcStavki(wRBr).STimeBoja = ""
                         wAcStavki(wRBr).STSifVelic = ""
                         wAcStavki(wRBr).StImeVelic = ""
+                        wAcStavki(wRBr).SDaliVoIzjava = ""
+                        wAcStavki(wRBr).STEdmSto = ""
                     Loop
                     .Close()
                 End With

@@ -1091,3 +1091,7 @@ CREATE TABLE KatVelicBoja (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Si
 -- as it is saved, rk_Polni_ArkaKat): the article's name, unit, tariff, price and barcode as KatArt has them.
 CREATE TABLE ArkaKat (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, ImeArt NVARCHAR(100), EdMera NVARCHAR(10),
     Sifra_Tar NVARCHAR(3), Cena DECIMAL(18,4) DEFAULT 0, Nom NVARCHAR(50), Datum DATETIME);
+-- bazaak: the colours of clothing articles (Konfig daliboivel D: the colour columns of the items of
+-- a-devfri and a-devkalk, TugaSifra "Boja"; a lot "article colour:size" names one), as BazaBoja keeps them.
+CREATE TABLE Boja (Sifra_Boja INT PRIMARY KEY, ImeBoja NVARCHAR(30), SkrImeBoja NVARCHAR(10), OpcStandard NVARCHAR(15));
+CREATE VIEW lkp_Boja AS SELECT Sifra_Boja AS Sifra, ImeBoja AS Ime, '' AS Ime2 FROM Boja;

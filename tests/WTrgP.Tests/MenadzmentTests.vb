@@ -516,4 +516,82 @@ Public Class MenadzmentTests
         Assert.Contains("EXEC sp_BrisiDevNaim @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
         Assert.Contains("EXEC SP_BrisiDevKalk @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
     End Sub
+
+    ' Sets a Konfig column as a-konfigizm does.
+    Private Sub Konfig(ByVal Pole As String, ByVal Vrednost As String)
+        Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+            Sub(k)
+                SqlStandIn.Kontrola(k, "txtPole").Focus()
+                Vnesi(k, Keys.Tab, Pole, "1", Vrednost, "D")
+                CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DeviznaFakturaOdRabotenNalogIOdListataNaFakturi()
+        Dim Objekti As String = Nothing, OdNalog As String = Nothing, Lista As String() = Nothing, Otvorena As String = Nothing
+        ' With Konfig PrevzOdRabNVoDF D and daliboivel D (a-konfigizm), a-devfri: a new invoice of unit
+        ' 92, type 110 to buyer 920002 lists the buyer's objects; its button cmd-odrabnal takes what
+        ' work order 92/1 made (12 kg of butter 920004); saved. F12 on the number lists the unit's
+        ' invoices, newest first; the older one picked (92/110/1) opens with its item's lot: colour 92
+        ' Crvena 92, size 921 Golema 92.
+        Konfig("PrevzOdRabNVoDF", "D") : Konfig("daliboivel", "D")
+        Try
+            Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim e = CType(WTrgP.MeniAktSite.MeniAkt("a-devfri", "", "", "", Nothing, Nothing), WTrgP.MaskDevFra)
+                    SqlStandIn.Kontrola(e, "txtSifOE").Focus()
+                    Vnesi(e, Keys.Tab, "92", "110", Nothing, Nothing, "920002")
+                    Objekti = String.Join(",", CType(SqlStandIn.Kontrola(e, "lstObj"), ComboBox).Items.Cast(Of WTrgP.OpstSifrovnik)().Select(Function(o) o.Sifra.Trim()))
+                    SqlStandIn.Kontrola(e, "txtSifVal").Focus()
+                    Vnesi(e, Keys.Tab, "EUR", Nothing)
+                    CType(SqlStandIn.Kontrola(e, "cmdPrevzRabN"), Button).PerformClick()
+                    Application.DoEvents()
+                    OdNalog = String.Join(",", e.MojDevFra.MatDevFraStavki.Select(Function(st) st.StSifra_Art & "x" & st.StKolic.ToString("0")))
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                    Application.DoEvents()
+                    SqlStandIn.Kontrola(e, "txtSifOE").Focus()
+                    Vnesi(e, Keys.Tab, "92", "110")
+                    Pritisni(e, Keys.F12)
+                    Pritisni(e, Keys.Tab)
+                    Dim f As WTrgP.BazaDevFra = e.MojDevFra
+                    Otvorena = f.Sifra_Kup & " " & String.Join(",", f.MatDevFraStavki.Select(Function(st) st.StSifra_Art & "x" & st.StKolic.ToString("0") & " " & st.STSifBoja & " " & st.STimeBoja & "/" & st.STSifVelic & " " & st.StImeVelic))
+                    e.Close()
+                End Sub,
+                Sub(d)
+                    If TypeOf d Is WTrgP.Izbor Then
+                        ' The work order's unit and number.
+                        Dim Polinja As New List(Of Control)
+                        Dim Sobiraj As Action(Of Control) = Sub(c)
+                                                                 If TypeOf c Is TextBox Then Polinja.Add(c)
+                                                                 For Each v As Control In c.Controls : Sobiraj(v) : Next
+                                                             End Sub
+                        Sobiraj(d)
+                        Polinja(0).Text = "92"
+                        Polinja(1).Text = "1"
+                        d.DialogResult = DialogResult.Yes
+                    ElseIf TypeOf d Is WTrgP.frmMatic Then
+                        Dim l = CType(SqlStandIn.Kontrola(d, "lsvMatic"), WTrgP.NasLstEd)
+                        Lista = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("ImeKup", r).Trim() & "|" & l.Pole("Broj_nar", r).Trim()).Where(Function(t) t <> "|").ToArray()
+                        l.OdiNaRedicaKolona(Array.IndexOf(Lista, "Kupuvac 92|1") + 1, "NarID")
+                        l.GetType().GetMethod("JaviPrifateno", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(l, Nothing)
+                    ElseIf TypeOf d Is WTrgP.MsgKraj Then
+                        CType(SqlStandIn.Kontrola(d, "KopceDA"), Button).PerformClick()
+                    ElseIf TypeOf d IsNot WTrgP.MeniKvadr Then
+                        Poraki.Add(SqlStandIn.TekstNaPoraka(d))
+                    End If
+                End Sub)
+        Finally
+            Konfig("PrevzOdRabNVoDF", "N") : Konfig("daliboivel", "N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal("1,2", Objekti)
+        Assert.Equal("920004x12", OdNalog)
+        Assert.Equal({"Kupuvac 92|2", "Kupuvac 92|1"}, Lista)
+        Assert.Equal("920002 920004x3 92 Crvena 92/921 Golema 92", Otvorena)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_ArtGotovVkPoRabNal @Sifra_OERab='92', @Broj_RabN='1'", Log)
+        Assert.Contains("@Sifra_Art='920004', @Kolic=12,", Log)
+        Assert.Contains("EXEC sp_MatStavkiOdDevFra_Mag @DevFraID=", Log)
+    End Sub
 End Class

@@ -100,3 +100,28 @@ INSERT INTO CenDogSta (Sifra_Kup, TipKup, DogBr, Rbr, Sifra_Art, Cena, DanCena, 
 VALUES ('920001', 'ALL', 'D-92', 1, '920004', 45, 'N', 0, 100, 'D', '');
 INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
 VALUES ('2', '2026-01-01 00:00:00', '2099-12-31 00:00:00', '920004', 58, 92, 0);
+
+-- A currency invoice's helpers (a-devfri, MenadzmentTests): buyer 920002 has two objects (ImaObj D);
+-- work order 92/1 made 12 kg of butter 920004 (its receipt 92/60/1; Konfig PrevzOdRabNVoDF D takes
+-- them onto an invoice); invoice 92/110/1 of 3 kg of it has the lot "920004 92:921" on its material
+-- document (Konfig daliboivel D shows colour 92 Crvena 92 and size 921 Golema 92).
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, ImaObj) VALUES ('920002', 'Kupuvac 92', 'Ulica 92', 'Skopje', '', '', 'D', 'D');
+INSERT INTO KObj (Sifra_Kup, Sifra_Obj, ImeObj, Aktiven) VALUES ('920002', 1, 'Magacin 92', 'D'), ('920002', 2, 'Prodavnica 92', 'D');
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Opis, Sifra_OePrim, Pomosen, ImaDDV, FixTrosoci, Pom_Km)
+VALUES (92, 1, '2026-12-01 00:00:00', 'Puter 92', 92, 'N', 'N', 0, 0);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (92, 60, 1, 'V', '2', '2026-12-02', 'Priem puter 92', 'N', 0, 0, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
+SELECT DokrID, 92, '60', 1, 1, '2026-12-02', '920004', 'V', 12, 40, 40, 40, 40, 18, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 92 AND Sifra_dok = 60 AND Broj_dok = 1;
+INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
+SELECT d.DokrID, r.RabNalID, 92, '2026-12-02', 'G' FROM Dokr d, RabNal r WHERE d.Sifra_oe = 92 AND d.Sifra_dok = 60 AND d.Broj_dok = 1 AND r.Sifra_oeRab = 92 AND r.Broj_RabN = 1;
+INSERT INTO Velicina (Sifra_Velic, ImeVelic, SkrImeVelic, OpcStandard) VALUES (921, 'Golema 92', 'L', 'EU');
+INSERT INTO DevFra (Sifra_oe, Sifra_dok, Broj_DevF, Datum_dok, KojaVal, Kurs, Sifra_Kup, Kto, Sifra_nal, Broj_Dok)
+VALUES (92, 110, 1, '2026-12-03', '978', 61.5, '920002', '1210', 10, 1);
+INSERT INTO DevFraStavk (DevFraID, Sifra_Art, Kolic, DevCena, Uces, CenaIznos, PTar, POsn, DenCena, MagCena)
+SELECT DevFraID, '920004', 3, 2, 0, 'N', '001', 0, 123, 60 FROM DevFra WHERE Sifra_oe = 92 AND Sifra_dok = 110 AND Broj_DevF = 1;
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Kto, Datum_dok, Opis, DanDokCena, Toc200, Danok1, Rok)
+VALUES (92, 110, 1, 'I', '1', '920002', '1210', '2026-12-03', '', 'N', 369, 0, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena, LotBr)
+SELECT DokrID, 92, '110', 1, 1, '2026-12-03', '920004', 'I', 3, 123, 123, 60, 40, 0, '001', 'N', 'N', '920004 92:921' FROM Dokr WHERE Sifra_oe = 92 AND Sifra_dok = 110 AND Broj_dok = 1;
+INSERT INTO Boja (Sifra_Boja, ImeBoja, SkrImeBoja, OpcStandard) VALUES (92, 'Crvena 92', 'CR', 'EU');
