@@ -42,3 +42,38 @@ INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Zatv, Datum_Dog, Da
 VALUES (93, 1, '2027-05-06 00:00:00', NULL, '2027-05-06 00:00:00', '2027-05-20 00:00:00', 'Servis traktor', '000001', 'Petre', 'N', '930001', 'N');
 INSERT INTO RabNalIzrab (RabNalID, Sifra_Rab, Datum, Operacija, RabCasovi, CenaCas)
 SELECT RabNalID, 9301, '2027-05-10 00:00:00', 'Popravka', 3, 500 FROM RabNal WHERE Sifra_oeRab = 93 AND Broj_RabN = 1;
+-- Receipt 93/20/3 of 1.7.2027 made for labels with serial codes (Sifra_Za 2: with Konfig
+-- SerBrVoMagStavr a-pecetik_serbr opens the labels' dialog): 3 bread 930001 at 32, 2 kg flour 930002.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200)
+VALUES (93, 20, 3, 'V', '2', '000001', '2027-07-01', 'D', 1, 146);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena)
+SELECT DokrID, 93, '20', 3, 1, '2027-07-01', '930001', '000001', 'V', 3, 32, 32, 32, 5, '002', 'D' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 3
+UNION ALL
+SELECT DokrID, 93, '20', 3, 2, '2027-07-01', '930002', '000001', 'V', 2, 25, 25, 25, 5, '002', 'D' FROM Dokr WHERE Sifra_oe = 93 AND Sifra_dok = 20 AND Broj_dok = 3;
+-- Package 930003 (bread and flour) of unit 93's promotion AK93, running 2020-2099: a set is 2
+-- bread 930001 at 5 % off and 1 kg flour 930002 (with Konfig akciiprodtab an issued document's
+-- package row is expanded into them on save).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('930003', 'Paket 93', 'kom', '002', '000001', 'M', 'D', 'D', 1, 70, 80, 80, 80, 80, 80);
+INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK93', 'Paket leb i brasno', 'D', '2020-01-01', '2099-12-31');
+INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES
+    ('AK93', '930001', '930003', 2, 30, 5), ('AK93', '930002', '930003', 1, 25, 0);
+-- Unit 93's input scan list 1 of 2.7.2027 (a-magstavr with Konfig whm, "Od scan lista"): 3 kg flour
+-- 930002 of lot L-9301 on P-01 scanned twice and 2 bread 930001 on P-02; not taken into a document.
+-- The heads of the lists' pick-list (frmMatic "SCANLISTA": number, unit, date, document).
+INSERT INTO ScanLista (Sifra_Oe, Tip_Lista, Broj_Lista, Datum_Lista, DokrID) VALUES (93, 2, 1, '2027-07-02', NULL);
+INSERT INTO ScanListaSta (Sifra_Oe, Tip_Lista, Broj_Lista, Rbr, Sifra_Art, Kolic, LotBr, Lokacija) VALUES
+    (93, 2, 1, 1, '930002', 2, 'L-9301', 'P-01'), (93, 2, 1, 2, '930001', 2, 'L-9302', 'P-02'), (93, 2, 1, 3, '930002', 1, 'L-9301', 'P-01');
+INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
+    ('SCANLISTA', 'Skener listi', 'SELECT Broj_Lista AS Sifra, Sifra_Oe AS Edinica, Datum_Lista AS Datum_____, DokrID AS Dokument FROM ScanLista', '', 'Sifra_Oe', 'Broj_Lista,', '');
+-- Order type 93, which goes into invoices (type 10), and unit 93's order 93/93/1 of two days ago:
+-- 6 bread 930001 (a-magstavr takes it over into a new invoice with "..."). The heads of the orders'
+-- pick-list (frmMatic "NARACKI": ID, client, type, number, date).
+INSERT INTO TipNarac (Sifra_Nar, ImeNar, Naslov, Plus_Minus, VlIzl, DaliVredn, DaliKolic, DaliDev, Dozv_Neg, OdiVo_Sifra_Dok)
+VALUES (93, 'Naracka za faktura 93', 'NARACKA', '+', 'I', 'D', 'D', 'N', 'D', 10);
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Kasa, Rok)
+VALUES (93, 93, 1, '000001', date('now', '-2 day'), date('now'), 'N', 180, 'D', 'D', 1, 0, 0, 0);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '930001', 6, 30, 30, 5, '002', 0, 'D', 'D', 'kom' FROM Naracki WHERE Sifra_oe = 93 AND Sifra_nar = 93 AND Broj_nar = 1;
+INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
+    ('NARACKI', 'Naracki', 'SELECT NarID AS Sifra, ImeKup AS Komintent_______________, Sifra_nar AS Tip, Broj_nar AS Broj__, Datum_nar AS Datum_____ FROM Naracki LEFT JOIN Komint ON Komint.Sifra_Kup = Naracki.Sifra_Kup', '', 'ImeKup', 'NarID,', '');
