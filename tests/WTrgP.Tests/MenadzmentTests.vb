@@ -517,12 +517,15 @@ Public Class MenadzmentTests
         Assert.Contains("EXEC SP_BrisiDevKalk @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
     End Sub
 
-    ' Sets a Konfig column as a-konfigizm does.
+    ' Sets a Konfig column as a-konfigizm does, field by field: a column that has a value hides
+    ' the type and size fields, so the value's field no longer follows the name's.
     Private Sub Konfig(ByVal Pole As String, ByVal Vrednost As String)
         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
             Sub(k)
-                SqlStandIn.Kontrola(k, "txtPole").Focus()
-                Vnesi(k, Keys.Tab, Pole, "1", Vrednost, "D")
+                For Each p As String() In {({"txtPole", Pole}), ({"txtGolemina", "1"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                    SqlStandIn.Kontrola(k, p(0)).Focus()
+                    Vnesi(k, Keys.Tab, p(1))
+                Next
                 CType(SqlStandIn.Kontrola(k, "cmdObrabotka"), Button).PerformClick()
             End Sub)
     End Sub
