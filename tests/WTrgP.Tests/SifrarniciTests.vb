@@ -337,7 +337,8 @@ Public Class SifrarniciTests
         Assert.Equal("Zenska:931 Mala,932 Sredna", Skala)
         Assert.Equal("", PoBrisenje)
         Assert.Equal({"93001|Klasicen kroj"}, ListaStilovi)
-        Assert.Equal({"93S|1|931|Mala", "93S|2|932|Sredna"}, ListaSkali)
+        ' The list shows every scale; unit 92's 92S (seed/99g-bazaak.sql) stands beside this one.
+        Assert.Equal({"93S|1|931|Mala", "93S|2|932|Sredna"}, ListaSkali.Where(Function(r) r.StartsWith("93S")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajVelicSkalaStav @Sifra_VelSkala='93S', @RbrVoSkala=2, @Sifra_Velic=932", Sql.Log())
         Assert.Contains("EXEC sp_BrisiVelicSkala @Sifra_VelSkala='93S'", Sql.Log())
     End Sub
