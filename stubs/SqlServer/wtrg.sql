@@ -1105,6 +1105,18 @@ CREATE TABLE EvDeklSta (Godina INT, Rbr INT, CarBroj NVARCHAR(10) COLLATE NOCASE
 -- invoice lists with Konfig DaliNeispArt D (sp_NeisporArt_PoDokrID).
 CREATE TABLE StaNeReal (DokrId INT, NarId INT, Sifra_art NVARCHAR(20) COLLATE NOCASE, Kolic_Nar DECIMAL(18,4),
     Kolic_Real DECIMAL(18,4), Opis NVARCHAR(100), AktNeakt NVARCHAR(1));
+-- bazaak: an article's size scale and whether its sizes and colours are forced (Konfig daliboivel D,
+-- a-katart's fields m-velicskala and m-dalivelicboja: BazaArtikl).
+CREATE TABLE KatVelicBoja (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Sifra_VelSkala NVARCHAR(10) COLLATE NOCASE,
+    ForsVelic NVARCHAR(1), ForsBoi NVARCHAR(1));
+-- bazaak: the registers' catalogue (Konfig odmavoarkakat D: a-katart puts an article there as soon
+-- as it is saved, rk_Polni_ArkaKat): the article's name, unit, tariff, price and barcode as KatArt has them.
+CREATE TABLE ArkaKat (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, ImeArt NVARCHAR(100), EdMera NVARCHAR(10),
+    Sifra_Tar NVARCHAR(3), Cena DECIMAL(18,4) DEFAULT 0, Nom NVARCHAR(50), Datum DATETIME);
+-- bazaak: the colours of clothing articles (Konfig daliboivel D: the colour columns of the items of
+-- a-devfri and a-devkalk, TugaSifra "Boja"; a lot "article colour:size" names one), as BazaBoja keeps them.
+CREATE TABLE Boja (Sifra_Boja INT PRIMARY KEY, ImeBoja NVARCHAR(30), SkrImeBoja NVARCHAR(10), OpcStandard NVARCHAR(15));
+CREATE VIEW lkp_Boja AS SELECT Sifra_Boja AS Sifra, ImeBoja AS Ime, '' AS Ime2 FROM Boja;
 
 -- obr: the import definitions of the document screens' import button (Konfig Import_Dok 'D' in a-matdok,
 -- import_nar 'D' in the foreign calculation; ObrImpTxtKalk, import "nargen": sp_podigni_importDef). Per
