@@ -122,7 +122,8 @@ Public Class OpstiProcTests
         Assert.Equal({"(1200) Pobaruvanja od kupuvaci", "(2200) Obvrski kon dobavuvaci"}, Specif)
         Assert.Equal({"(1200) Pobaruvanja od kupuvaci"}, Kup)
         Assert.Equal({"(2200) Obvrski kon dobavuvaci"}, Dob)
-        Assert.Equal({"(000002) Dobavuvac"}, Popis)
+        ' Supplier 008901 is seed/99d-izvdrugi.sql's.
+        Assert.Equal({"(000002) Dobavuvac"}, Popis.Where(Function(p) Not p.StartsWith("(0089")).ToArray())
     End Sub
 
     <Fact>

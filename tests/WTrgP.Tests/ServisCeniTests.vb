@@ -264,7 +264,8 @@ Public Class ServisCeniTests
                 m.Dispose()
             End Sub)
         Assert.Single(Poraki)
-        Assert.Equal({"000001|0", "000002|6"}, Posle.Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+$", "")).ToArray())
+        ' Subgroup 940001 is seed/99i-bazaak2.sql's.
+        Assert.Equal({"000001|0", "000002|6"}, Posle.Where(Function(r) Not r.StartsWith("94")).Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+$", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Sifra_podelba='000002', @TipKup='M', @Cena=0, @Uces=6", Sql.Log())
     End Sub
 

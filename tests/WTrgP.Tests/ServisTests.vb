@@ -648,11 +648,11 @@ Public Class ServisTests
                 m.Close()
             End Sub, Sub(q) q.DialogResult = DialogResult.Yes)
         Assert.Empty(Poraki)
-        ' Unit 94 holds orders 1 and 2 (seed/93-servis.sql).
-        Assert.Equal("3", Broj)
+        ' Unit 94 holds orders 1 and 2 (seed/93-servis.sql) and 94 (seed/99i-bazaak2.sql).
+        Assert.Equal("95", Broj)
         Assert.Equal("000002|Petar|Montaza na klima", Procitano)
         Assert.True(Montaza)
-        Dim Zacuvaj As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=94, @Broj_RabN=3 OUTPUT"))
+        Dim Zacuvaj As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.Contains("EXEC SP_ZacuvajRabNal @Sifra_oeRab=94, @Broj_RabN=95 OUTPUT"))
         Assert.Contains("@Tip_Operacija='M'", Zacuvaj)
     End Sub
     <Fact>

@@ -16,7 +16,7 @@ INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal
 
 -- a-virman: client 009101 (a limit of 2 open invoices, division 91) with two bank accounts (Konfig
 -- kom_banki_sifr D lists them), supplier 009102 owed 500 due and 300 due in a hundred years, 100 of
--- it paid.
+-- it paid (the clients' documents are in journal 91/91).
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven, ImaBanka, Limit_Dolzi, Kdrugo1) VALUES
     ('009101', 'Kupuvac 91', 'Ulica 91', 'Skopje', '4030000009101', 'D', 'D', 2, '91'),
     ('009102', 'Dobavuvac 91', 'Ulica 92', 'Skopje', '4030000009102', 'D', 'N', 0, NULL);
@@ -24,15 +24,15 @@ INSERT INTO KBanki (Sifra_Kup, Sifra_Ban, RbrBan, ZiroSka, ImeKor, IBAN) VALUES
     ('009101', 300, 1, '300000000091011', 'Glavna', ''),
     ('009101', 210, 2, '210000000091012', '', '');
 INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis) VALUES
-    (9101, 91, 20, 9101, '9101', 10, 91, '2024-01-10', '2200', '2', '009102', 0, 500, '2024-01-10', 30, 'Faktura 91'),
-    (9102, 91, 20, 9102, '9102', 10, 91, '2024-06-01', '2200', '2', '009102', 0, 300, '2024-06-01', 36500, 'Faktura 91 so dolg rok'),
-    (9103, 91, 30, 9103, '9103', 10, 91, '2024-02-01', '2200', '2', '009102', 100, 0, '2024-02-01', 0, 'Isplata 91');
+    (9101, 91, 20, 9101, '9101', 91, 91, '2024-01-10', '2200', '2', '009102', 0, 500, '2024-01-10', 30, 'Faktura 91'),
+    (9102, 91, 20, 9102, '9102', 91, 91, '2024-06-01', '2200', '2', '009102', 0, 300, '2024-06-01', 36500, 'Faktura 91 so dolg rok'),
+    (9103, 91, 30, 9103, '9103', 91, 91, '2024-02-01', '2200', '2', '009102', 100, 0, '2024-02-01', 0, 'Isplata 91');
 
 -- a-matdok: client 009101 owes 250 for an invoice due long ago (one open invoice) and has a limit
 -- of 1000 for division 91 (Konfig LimitPoDiv); its article 910001 of division 91 is also known by
 -- its own code; its alternative code is 0091000.
 INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis) VALUES
-    (9104, 91, 10, 9104, '9104', 10, 91, '2024-01-15', '1200', '1', '009101', 250, 0, '2024-01-15', 15, 'Faktura 91 za kupuvac');
+    (9104, 91, 10, 9104, '9104', 91, 91, '2024-01-15', '1200', '1', '009101', 250, 0, '2024-01-15', 15, 'Faktura 91 za kupuvac');
 INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (91, 'Divizija 91');
 INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('009101', 91, 1000);
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, sifra_div, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, alt_sifra, Datum_Art_Poc, Datum_Cena) VALUES
