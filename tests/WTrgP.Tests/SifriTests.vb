@@ -83,7 +83,7 @@ Public Class SifriTests
     ' empty (or refuses a unit code of digits only) and saves nothing.
     <Theory>
     <InlineData("a-orged", "943", "txtIme=Bez oznaka", "NevnesenoPoleGM", "@Sifra_OE=943")>
-    <InlineData("a-tipdok", "943", "txtIme=Bez nalog", "NevnesenoPoleSif nal", "@Sifra_Dok=943")>
+    <InlineData("a-tipdok", "948", "txtIme=Bez nalog", "NevnesenoPoleSif nal", "@Sifra_Dok=948")>
     <InlineData("a-tipnal", "943", "txtIme=Bez knizenje", "NevnesenoPoleKnizi", "@Sifra_Nal=943")>
     <InlineData("a-edmeri", "943", "txtIme=Samo broevi", "", "@Edmera='943'")>
     Public Sub GreskaVoSifraNeSeZacuvuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String, ByVal Poraka As String, ByVal Param As String)
@@ -185,7 +185,8 @@ Public Class SifriTests
         ' a-pregpgr: the stored subgroups (seed 10) with their group's name, by group.
         Dim Redovi As String() = Pregled(Of WTrgP.PodgPodgrArt)("a-pregpgr", {}, {}, "Sifra_Podg", "Ime_Podg", "Ime_Gr")
         Assert.Empty(Poraki)
-        Assert.Equal({"000001 Brasno i secer Prehrana", "000002 Sokovi Pijaloci"}, Redovi)
+        ' Rows of code 94… are seed/99i-bazaak2.sql's.
+        Assert.Equal({"000001 Brasno i secer Prehrana", "000002 Sokovi Pijaloci"}, Redovi.Where(Function(r) Not r.StartsWith("94")).ToArray())
     End Sub
 
     <Fact>

@@ -329,7 +329,8 @@ Public Class UsloviTests
             End Sub, Sub(p) Poraka.Add(p.Poraka))
         Assert.Empty(Poraki)
         Assert.Empty(Poraka)
-        Assert.Equal({"71|3", "72|7"}, Posle.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        ' Rows of code 94… are seed/99i-bazaak2.sql's.
+        Assert.Equal({"71|3", "72|7"}, Posle.Where(Function(r) Not r.StartsWith("94")).Select(Function(r) r.Replace(".0000", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Sifra_podelba='000001', @TipKup='72', @Cena=0, @Uces=7", Sql.Log())
     End Sub
 
@@ -570,8 +571,10 @@ Public Class UsloviTests
         Next
         Assert.Empty(Poraki)
         Assert.Equal({"Nedozv rabat|"}, Poraka)
-        Assert.Equal({"000001|Brasno i secer|0|0", "000002|Sokovi|80|5"}, Podgr.Select(Function(r) Cisto(r)).ToArray())
-        Assert.Equal({"000002|Dobavuvac|6"}, Dob.Select(Function(r) Cisto(r)).ToArray())
+        ' Rows of code 94… are seed/99i-bazaak2.sql's.
+        Assert.Equal({"000001|Brasno i secer|0|0", "000002|Sokovi|80|5"}, Podgr.Where(Function(r) Not r.StartsWith("94")).Select(Function(r) Cisto(r)).ToArray())
+        ' Supplier 008901 is seed/99d-izvdrugi.sql's.
+        Assert.Equal({"000002|Dobavuvac|6"}, Dob.Where(Function(r) Not r.StartsWith("0089")).Select(Function(r) Cisto(r)).ToArray())
         Assert.Contains("EXEC sp_PodigniUsl_Komerc_Per @VlIzl='I', @Tip_Sif_Kup='K', @Sif_Kup_Gen='000001'", Sql.Log())
     End Sub
 
@@ -768,7 +771,8 @@ Public Class UsloviTests
         Assert.Empty(Poraki)
         ' Type 2: flour at 63 through December, against the catalogue's 65. (The review takes its
         ' dates back from their text, read day first: 12-12 reads the same either way.)
-        Assert.Equal({"2 2026-12-01 2026-12-31 001001 63 65"}, Redovi.Select(Function(r) Datumi(r)).ToArray())
+        ' Article 920004's price is seed/99g-bazaak.sql's.
+        Assert.Equal({"2 2026-12-01 2026-12-31 001001 63 65"}, Redovi.Select(Function(r) Datumi(r)).Where(Function(r) Not r.Contains(" 920004 ")).ToArray())
         Assert.Contains("EXEC sp_PregledPerCenCeni @Sifra_TipC=2, @Datum_Od='2026-12-12", Sql.Log())
     End Sub
 
@@ -797,7 +801,8 @@ Public Class UsloviTests
         ' another test changes).
         Dim Redovi As String() = Pecati(Of WTrgP.PodgBezParam)(SqlStandIn.Meni("a-pregl_tippercen"), {}, {}, "Sifra_oe", "Imeorg")
         Assert.Empty(Poraki)
-        Assert.Equal({"1", "2 Akciski ceni Centrala"}, Redovi.Select(Function(r) If(r.StartsWith("1 "), "1", r)).ToArray())
+        ' Rows of code 94… are seed/99i-bazaak2.sql's.
+        Assert.Equal({"1", "2 Akciski ceni Centrala"}, Redovi.Where(Function(r) Not r.StartsWith("94")).Select(Function(r) If(r.StartsWith("1 "), "1", r)).ToArray())
         Assert.Contains("EXEC sp_Matic_Pregled @Tabela='TipPerCenovnik'", Sql.Log())
     End Sub
 
