@@ -14,6 +14,10 @@ Public Class UnvOpcTests
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
+        ' The pointer goes to the screen's corner, away from the windows: Mono places each new main
+        ' window further down and right, and where the pointer rests on the end of option aa-pecdok
+        ' that its submenu covers, hovering swaps the focus between the two endlessly.
+        Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
     End Sub
 
     ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
