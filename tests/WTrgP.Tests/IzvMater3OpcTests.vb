@@ -1,0 +1,121 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports CrystalDecisions.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The report screens of the material area (IzvMater*, IzvWHM, IzvPopis, IzvPlan) whose option, Konfig
+''' setting or default run called a procedure the stand-in lacked: each screen opened from its menu code,
+''' the filters typed, the option chosen (a Konfig column set first as a-konfigizm would, and set back),
+''' then Prikazi; the rows read back from the report window. The rows come from
+''' seed/99k-izvmater3.sql (unit 97, May 2029, client 009701, articles 97xxxx).
+''' </summary>
+<Collection("WTrgP")>
+Public Class IzvMater3OpcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        ' The pointer goes to the screen's corner, away from the main menu's entries (see UnvOpcTests).
+        Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
+    End Sub
+
+    ''' <summary>Types a value into a field as a user does, moving the focus on so it is taken.</summary>
+    Private Shared Sub Vnesi(ByVal p As Form, ByVal Ime As String, ByVal Vrednost As String)
+        Dim c As Control = SqlStandIn.Kontrola(p, Ime)
+        c.Focus()
+        c.Text = Vrednost
+        p.SelectNextControl(c, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Stikliraj(ByVal p As Form, ByVal Ime As String, ByVal Da As Boolean)
+        Dim c As Control = SqlStandIn.Kontrola(p, Ime)
+        If TypeOf c Is RadioButton Then CType(c, RadioButton).Checked = Da Else CType(c, CheckBox).Checked = Da
+    End Sub
+
+    ''' <summary>The period May 2029 in the screen's date fields (txtOd, txtDo).</summary>
+    Private Shared Sub Datumi(ByVal p As Form)
+        CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2029, 5, 1)
+        CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2029, 5, 31)
+    End Sub
+
+    ''' <summary>Chooses the output (Ekran: the grid, else the viewer) and presses Prikazi.</summary>
+    Private Shared Sub Prikazi(ByVal p As Form, ByVal VoTabela As Boolean)
+        Stikliraj(p, If(VoTabela, "btnEkran", "btnPreview"), True)
+        CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+    End Sub
+
+    ''' <summary>The grid's rows ("Ekran"), total rows left out: the given columns joined; the window is closed.</summary>
+    Private Shared Function VoTabela(ParamArray Koloni() As String) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().ToList()
+        Izv.Close()
+        Return Redovi.Where(Function(r) Not IsDBNull(r(Koloni(0)))).
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r(k))))).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' The viewer's rows ("Preview") on every page (one page a table: the report's, then its
+    ''' subreports') that has the given columns, joined; the window is closed.
+    ''' </summary>
+    Private Shared Function VoPregled(ParamArray Koloni() As String) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Pregled As CrystalReportViewer = Izv.Controls.OfType(Of CrystalReportViewer)().Single()
+        Dim Rez As New List(Of String)
+        Dim Strana As Integer = 1
+        Do
+            Pregled.ShowNthPage(Strana)
+            If Pregled.GetCurrentPageNumber() <> Strana Then Exit Do
+            Dim Mreza As DataGridView = Pregled.Controls.OfType(Of DataGridView)().Single()
+            If Koloni.All(Function(k) Mreza.Columns.Contains(k)) Then
+                Rez.AddRange(Mreza.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+                    Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Convert.ToString(r.Cells(k).Value)))))
+            End If
+            Strana += 1
+        Loop
+        Izv.Close()
+        Return Rez.ToArray()
+    End Function
+
+    ''' <summary>Sets Konfig columns (name, value pairs; Nothing clears one) as a-konfigizm would.</summary>
+    Private Sub Konfig(ParamArray Pola() As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false")
+            v.Open()
+            For i As Integer = 0 To Pola.Length - 1 Step 2
+                Using k As New SqlClient.SqlCommand("UPDATE Konfig SET [" & Pola(i) & "] = @v", v)
+                    k.Parameters.AddWithValue("@v", If(CObj(Pola(i + 1)), DBNull.Value))
+                    k.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' a-anal_naracki with Konfig firmarpt LANRAVAN: the screen comes with that firm's defaults (open
+    ''' orders by article, Ekran); unit 97 and the stock group G97 typed, Prikazi lists order 9701's items
+    ''' with what is left and the stock beside them.
+    ''' </summary>
+    <Fact>
+    Public Sub AnalizaNarackiLanravan()
+        Dim Redovi As String() = Nothing
+        Konfig("firmarpt", "LANRAVAN")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgAnalNaracki)(Poraki, SqlStandIn.Meni("a-anal_naracki"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Datumi(p)
+                    Vnesi(p, "txtGrOrgTekZal", "G97")
+                    Prikazi(p, True)
+                    Redovi = VoTabela("Sifra_Art", "Kolic", "Ostanato", "TekZal")
+                End Sub)
+        Finally
+            Konfig("firmarpt", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Pregled_Narac_Art_LANRAVAN ", Sql.Log())
+        Assert.Equal({"970001 12.0000 12 30", "970002 4.0000 4 10"}, Redovi)
+    End Sub
+End Class
