@@ -118,4 +118,31 @@ Public Class IzvMater3OpcTests
         Assert.Contains("EXEC sp_Pregled_Narac_Art_LANRAVAN ", Sql.Log())
         Assert.Equal({"970001 12.0000 12 30", "970002 4.0000 4 10"}, Redovi)
     End Sub
+    ''' <summary>
+    ''' a-anal_naracki with Konfig AN_LimitPoDiv D: "Limit po div" ticked and "N" (over the limit) typed,
+    ''' order 9701 shows in division 97 with 009701's limit 1000, its balance 500 and the order's 1652.
+    ''' </summary>
+    <Fact>
+    Public Sub AnalizaNarackiSoLimitPoDivizija()
+        Dim Redovi As String() = Nothing
+        Konfig("AN_LimitPoDiv", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgAnalNaracki)(Poraki, SqlStandIn.Meni("a-anal_naracki"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Datumi(p)
+                    Stikliraj(p, "chLimitPoDiv", True)
+                    Vnesi(p, "txtKojLimit", "N")
+                    CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                    Redovi = VoTabela("Broj_Nar", "Sifra_Div", "Iznos", "Limit_Div", "Saldo_Div", "Nadminat")
+                End Sub)
+        Finally
+            Konfig("AN_LimitPoDiv", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Pregled_Narac_SaldoDiv ", Sql.Log())
+        Assert.Contains("@KoiNarLimit='N'", Sql.Log())
+        Assert.Equal({"9701 97 1652 1000.0000 500 D"}, Redovi)
+    End Sub
 End Class

@@ -19,3 +19,12 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 -- Order 97/55/9701 of 2029-05-03 from 009701: 12 × 970001 at 100, 4 × 970002 at 50 (open).
 INSERT INTO Naracki (NarID, Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar) VALUES (9701, 97, 55, 9701, '009701', '2029-05-03');
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, POsn) VALUES (9701, 1, '970001', 12, 100, 18), (9701, 2, '970002', 4, 50, 18);
+
+-- a-anal_naracki with Konfig AN_LimitPoDiv D: both articles are of division 97, where 009701 has a
+-- limit of 1000 and owes 500 (invoice 97/10/9702 booked in ANFINDOK); with order 9701 (1652 with
+-- tax) it is over the limit.
+INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (97, 'Divizija 97');
+UPDATE KatArt SET Sifra_Div = 97 WHERE Sifra_Art IN ('970001', '970002');
+INSERT INTO KomLimitDiv (Sifra_Kup, Sifra_Div, Iznos) VALUES ('009701', 97, 1000);
+INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Opis, Sifra_Div) VALUES
+    (9702, 97, 10, 9702, '9702', '1200', '1', '009701', 500, 0, '2029-04-20', 'Faktura 9702', '97');
