@@ -145,4 +145,29 @@ Public Class IzvMater3OpcTests
         Assert.Contains("@KoiNarLimit='N'", Sql.Log())
         Assert.Equal({"9701 97 1652 1000.0000 500 D"}, Redovi)
     End Sub
+    ''' <summary>
+    ''' a-anal_naracki with Konfig BO_Dob D, "Artikli" ticked, Ekran: the ordered articles against the
+    ''' partners, order 9701's two articles for 009701.
+    ''' </summary>
+    <Fact>
+    Public Sub AnalizaNarackiArtikliPoPartneri()
+        Dim Redovi As String() = Nothing
+        Konfig("BO_Dob", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgAnalNaracki)(Poraki, SqlStandIn.Meni("a-anal_naracki"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Datumi(p)
+                    Stikliraj(p, "chArtikli", True)
+                    Prikazi(p, True)
+                    Redovi = VoTabela("Sifra_Art", "Sifra_Kup", "Kolic", "Iznos")
+                End Sub)
+        Finally
+            Konfig("BO_Dob", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Pregled_Narac_Art_MTRX ", Sql.Log())
+        Assert.Equal({"970001 009701 12 1200", "970002 009701 4 200"}, Redovi)
+    End Sub
 End Class
