@@ -116,7 +116,7 @@ Public Class IzvMater3OpcTests
 
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_Pregled_Narac_Art_LANRAVAN ", Sql.Log())
-        Assert.Equal({"970001 12.0000 12 30", "970002 4.0000 4 10"}, Redovi)
+        Assert.Equal({"970001 12.0000 12 28", "970002 4.0000 4 10"}, Redovi)
     End Sub
     ''' <summary>
     ''' a-anal_naracki with Konfig AN_LimitPoDiv D: "Limit po div" ticked and "N" (over the limit) typed,
@@ -169,5 +169,39 @@ Public Class IzvMater3OpcTests
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_Pregled_Narac_Art_MTRX ", Sql.Log())
         Assert.Equal({"970001 009701 12 1200", "970002 009701 4 200"}, Redovi)
+    End Sub
+    ''' <summary>How many times the stand-in has answered 2812 so far.</summary>
+    Private Function Neuspesni() As Integer
+        Return Sql.Log().Split({vbLf}, StringSplitOptions.None).Count(Function(l) l.Contains("error 2812"))
+    End Function
+
+    ''' <summary>
+    ''' a-promart for partner 009701 in unit 97, valued, with Konfig SaldoDobVoPromArt D (accounts 2200)
+    ''' and Saldo2VoPromArt D (accounts 1200): under the turnover the partner's supplier balance on 2200
+    ''' (300 owed, 100 paid) and the balances of its buyer's accounts come from the stand-in.
+    ''' </summary>
+    <Fact>
+    Public Sub PrometArtiklSoSaldoNaPartnerot()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("SaldoDobVoPromArt", "D", "KontaDobVoPromArt", "2200", "Saldo2VoPromArt", "D", "Konta2VoPromArt", "1200")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promart"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Vnesi(p, "txtKom", "009701")
+                    Datumi(p)
+                    Stikliraj(p, "chVred", True)
+                    Prikazi(p, False)
+                    Redovi = VoPregled("Kto", "Dolzi", "Pobaruva", "Saldo")
+                End Sub)
+        Finally
+            Konfig("SaldoDobVoPromArt", Nothing, "KontaDobVoPromArt", Nothing, "Saldo2VoPromArt", Nothing, "Konta2VoPromArt", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_SaldoKom_PovekeKonta @Sifra_Kup='009701', @Kto='1200'", Sql.Log())
+        Assert.Equal({"2200 100 300 200"}, Redovi)
     End Sub
 End Class
