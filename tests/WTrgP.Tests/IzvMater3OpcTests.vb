@@ -204,4 +204,26 @@ Public Class IzvMater3OpcTests
         Assert.Contains("EXEC sp_SaldoKom_PovekeKonta @Sifra_Kup='009701', @Kto='1200'", Sql.Log())
         Assert.Equal({"2200 100 300 200"}, Redovi)
     End Sub
+    ''' <summary>
+    ''' a-promtar for the output ledger ("I") in unit 97 with "Podelba 1" ticked: under the turnover by tax
+    ''' rate, invoice 9705's 200 at 18 % in first division 97.
+    ''' </summary>
+    <Fact>
+    Public Sub PrometPoTarifiIzlezPoPodelba1()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promtar"),
+            Sub(p)
+                Vnesi(p, "txtKniga", "I")
+                Vnesi(p, "txtOrgEd", "97")
+                Datumi(p)
+                Stikliraj(p, "chSubRPod1", True)
+                Prikazi(p, False)
+                Redovi = VoPregled("Sifra_Drg1", "POsn", "BrDok", "Iznos")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"97 18 1 200"}, Redovi)
+    End Sub
 End Class

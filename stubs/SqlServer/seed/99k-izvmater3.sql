@@ -38,3 +38,8 @@ INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Z
 INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Toc200) VALUES (9705, 97, 10, 9705, 'I', '1', '009701', '2029-05-06', 236);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
     (9705, 97, '10', 9705, 1, '2029-05-06', '970001', '009701', 'I', 2, 100, 100, 40, '001', 18);
+
+-- a-promtar for issues, "Podelba 1": 970001 is of division 97 under first division 97.
+INSERT INTO DrgPodel1 (Sifra_Drg1, Ime_drg1) VALUES ('97', 'Podelba 97');
+INSERT INTO DrgPodel (Sifra_Drg, Ime, Sifra_drg1) VALUES (97, 'Brend 97', '97');
+UPDATE KatArt SET sifra_drg = 97 WHERE Sifra_Art = '970001';
