@@ -226,4 +226,31 @@ Public Class IzvMater3OpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"97 18 1 200"}, Redovi)
     End Sub
+    ''' <summary>
+    ''' a-analmatdok "Po art" with Konfig AmbalPoDok D and "Ambalaza" ticked: unit 97's packaging in May
+    ''' 2029, the 4 crates 970009 of receipt 9701 (2 kg).
+    ''' </summary>
+    <Fact>
+    Public Sub AnalizaMatDokSoAmbalaza()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("AmbalPoDok", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Datumi(p)
+                    Stikliraj(p, "chArtikli", True)
+                    Stikliraj(p, "chAmbPoDok", True)
+                    Prikazi(p, False)
+                    Redovi = VoPregled("Sifra_Amb", "Vlez", "Izlez", "Tezina")
+                End Sub)
+        Finally
+            Konfig("AmbalPoDok", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"970009 4 0 2"}, Redovi)
+    End Sub
 End Class

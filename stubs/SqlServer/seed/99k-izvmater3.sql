@@ -5,16 +5,19 @@ VALUES (97, 'Magacin 97', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Aktiven, Limit_Dolzi) VALUES ('009701', 'Kupuvac 97', 'Ulica 97', 'Skopje', 'D', 5000);
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, Nabavna, Cena) VALUES
     ('970001', 'Artikl 97', 'kom', '001', '000001', 'M', 'D', 40, 100),
-    ('970002', 'Artikl 97 B', 'kom', '001', '000001', 'M', 'D', 20, 50);
+    ('970002', 'Artikl 97 B', 'kom', '001', '000001', 'M', 'D', 20, 50),
+    ('970009', 'Gajba 97', 'kom', '001', '000001', 'M', 'D', 10, 10);
+INSERT INTO KatAmb (Sifra_Amb, ImeAmb, SodrziArt, VoGAmb, Povratna, DaliPlastika, Tezina_Amb) VALUES ('970009', 'Gajba 97', 10, 0, 'D', 'D', 0.5);
 -- Group G97 holds unit 97 (the stock shown beside the orders).
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('G97', 'Grupa 97', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G97', 97);
 
--- Receipt 97/20/9701 of 2029-05-02: 30 × 970001 at 40, 10 × 970002 at 20.
+-- Receipt 97/20/9701 of 2029-05-02: 30 × 970001 at 40, 10 × 970002 at 20, 4 crates 970009 at 10.
 INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok) VALUES (9701, 97, 20, 9701, 'V', '2', '2029-05-02');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
     (9701, 97, '20', 9701, 1, '2029-05-02', '970001', 'V', 30, 40, 40, 40, '001', 18),
-    (9701, 97, '20', 9701, 2, '2029-05-02', '970002', 'V', 10, 20, 20, 20, '001', 18);
+    (9701, 97, '20', 9701, 2, '2029-05-02', '970002', 'V', 10, 20, 20, 20, '001', 18),
+    (9701, 97, '20', 9701, 3, '2029-05-02', '970009', 'V', 4, 10, 10, 10, '001', 18);
 
 -- Order 97/55/9701 of 2029-05-03 from 009701: 12 × 970001 at 100, 4 × 970002 at 50 (open).
 INSERT INTO Naracki (NarID, Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar) VALUES (9701, 97, 55, 9701, '009701', '2029-05-03');
