@@ -34,10 +34,10 @@ Public Class IzvMater3OpcTests
         If TypeOf c Is RadioButton Then CType(c, RadioButton).Checked = Da Else CType(c, CheckBox).Checked = Da
     End Sub
 
-    ''' <summary>The period May 2029 in the screen's date fields (txtOd, txtDo).</summary>
-    Private Shared Sub Datumi(ByVal p As Form)
-        CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2029, 5, 1)
-        CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2029, 5, 31)
+    ''' <summary>A month of 2029 (May unless told) in the screen's date fields (txtOd, txtDo).</summary>
+    Private Shared Sub Datumi(ByVal p As Form, Optional ByVal Mesec As Integer = 5)
+        CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2029, Mesec, 1)
+        CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2029, Mesec, 1).AddMonths(1).AddDays(-1)
     End Sub
 
     ''' <summary>Chooses the output (Ekran: the grid, else the viewer) and presses Prikazi.</summary>
@@ -252,5 +252,31 @@ Public Class IzvMater3OpcTests
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"970009 4 0 2"}, Redovi)
+    End Sub
+    ''' <summary>
+    ''' a-pec_rnal_per, unit 97 for materials (type 971), finished goods (972) and waste (973), June 2029
+    ''' without tax: 5 kg of flour used, 20 loaves made, 1 wasted.
+    ''' </summary>
+    <Fact>
+    Public Sub RabotenNalogZaPeriod()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-pec_rnal_per"),
+            Sub(p)
+                Vnesi(p, "txtOrgEdR", "97")
+                Vnesi(p, "txtTDR1", "971")
+                Vnesi(p, "txtOrgEdG", "97")
+                Vnesi(p, "txtTDG1", "972")
+                Vnesi(p, "txtOrgEdS", "97")
+                Vnesi(p, "txtTDS1", "973")
+                Datumi(p, 6)
+                Stikliraj(p, "chDanok", False)
+                Prikazi(p, False)
+                Redovi = VoPregled("Vid", "Sifra_Art", "Kolic", "Iznos")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"R 970011 5 150", "G 970012 20 240", "S 970012 1 12"}, Redovi)
     End Sub
 End Class

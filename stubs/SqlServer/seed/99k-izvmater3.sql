@@ -46,3 +46,20 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 INSERT INTO DrgPodel1 (Sifra_Drg1, Ime_drg1) VALUES ('97', 'Podelba 97');
 INSERT INTO DrgPodel (Sifra_Drg, Ime, Sifra_drg1) VALUES (97, 'Brend 97', '97');
 UPDATE KatArt SET sifra_drg = 97 WHERE Sifra_Art = '970001';
+
+-- a-pec_rnal_per (work order for a period), June 2029 in unit 97: issue of materials 97/971/9711
+-- (5 kg of flour 970011 at 30), receipt of finished goods 97/972/9712 (20 loaves 970012 at 12) and
+-- waste 97/973/9713 (1 loaf).
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok, Dali_Accru) VALUES
+    (971, 'Trebovanje 97', 10, 'TREBOVANJE', 'D', 'N', '+', 'I', '3', '3', 'N', 'N', 'N', 'N', 2, 'N'),
+    (972, 'Priem gotov proizvod 97', 10, 'PRIEM', 'D', 'N', '+', 'V', '3', '3', 'N', 'N', 'N', 'N', 2, 'N'),
+    (973, 'Skart 97', 10, 'SKART', 'D', 'N', '+', 'I', '3', '3', 'N', 'N', 'N', 'N', 2, 'N');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, Nabavna, Cena) VALUES
+    ('970011', 'Brasno 97', 'kg', '001', '000001', 'M', 'D', 30, 30),
+    ('970012', 'Leb 97', 'kom', '001', '000001', 'M', 'D', 12, 12);
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok) VALUES
+    (9711, 97, 971, 9711, 'I', '3', '2029-06-04'), (9712, 97, 972, 9712, 'V', '3', '2029-06-04'), (9713, 97, 973, 9713, 'I', '3', '2029-06-05');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
+    (9711, 97, '971', 9711, 1, '2029-06-04', '970011', 'I', 5, 30, 30, 30, '001', 18),
+    (9712, 97, '972', 9712, 1, '2029-06-04', '970012', 'V', 20, 12, 12, 12, '001', 18),
+    (9713, 97, '973', 9713, 1, '2029-06-05', '970012', 'I', 1, 12, 12, 12, '001', 18);
