@@ -279,4 +279,23 @@ Public Class IzvMater3OpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"R 970011 5 150", "G 970012 20 240", "S 970012 1 12"}, Redovi)
     End Sub
+    ''' <summary>
+    ''' a-plan-rab-po-oper: plan 97/9701 loaded and confirmed with printing ("Potvrdi i pecati"): the
+    ''' printed plan is read from the stand-in without a fault (this machine has no printer, which the
+    ''' report engine then says).
+    ''' </summary>
+    <Fact>
+    Public Sub PlanPoOperaciiSePecati()
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.MaskPlanRabPoOper)(Poraki, SqlStandIn.Meni("a-plan-rab-po-oper"),
+            Sub(m)
+                Vnesi(m, "txtOrgEd", "97")
+                Vnesi(m, "txtBrPlan", "9701")
+                CType(SqlStandIn.Kontrola(m, "cmdPotvPec"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"No printers are installed."}, Poraki.Select(Function(t) t.Trim()).ToArray())
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_IzvPlanRabPoOper @Sifra_Oe=97, @Broj_Plan=9701", Sql.Log())
+    End Sub
 End Class

@@ -63,3 +63,10 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
     (9711, 97, '971', 9711, 1, '2029-06-04', '970011', 'I', 5, 30, 30, 30, '001', 18),
     (9712, 97, '972', 9712, 1, '2029-06-04', '970012', 'V', 20, 12, 12, 12, '001', 18),
     (9713, 97, '973', 9713, 1, '2029-06-05', '970012', 'I', 1, 12, 12, 12, '001', 18);
+
+-- a-plan-rab-po-oper: plan 97/9701 of 2029-05-10, one row: 8 hours and 40 pieces on cost centre 97
+-- (a field of unit 97) in division 97 on 2029-05-11.
+INSERT INTO TrosokMesto (Sifra_TrosM, ImeTrosM, Sifra_OE, Kapacitet, EdMera, Vid) VALUES (97, 'Pole 97', 97, 10, 'ha', 0);
+INSERT INTO PlanRabPoOper (Sifra_OE, Broj_Plan, Datum_Plan, Delov_God) VALUES (97, 9701, '2029-05-10 00:00:00', '2029');
+INSERT INTO PlanRabPoOperStav (Sifra_OE, Broj_Plan, RbrPozic, Datum_ZaReal, Sifra_Div, Sifra_TrosM, RabCasoviPlan, KolicinaPlan)
+VALUES (97, 9701, 1, '2029-05-11 00:00:00', 97, 97, 8, 40);
