@@ -298,4 +298,30 @@ Public Class IzvMater3OpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("EXEC sp_IzvPlanRabPoOper @Sifra_Oe=97, @Broj_Plan=9701", Sql.Log())
     End Sub
+    ''' <summary>
+    ''' a-odjava with Konfig BrzaOdjava D (the quick sign-off) in unit 97 from 31 May 2029, Ekran: each
+    ''' article's stock on that day and (the seed's documents all lying after today) nothing in or out since.
+    ''' </summary>
+    <Fact>
+    Public Sub BrzaOdjava()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("BrzaOdjava", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-odjava"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2029, 5, 31)
+                    Prikazi(p, True)
+                    Redovi = VoTabela("Sifra_Art", "PocSost", "Vlez", "Izlez", "KrajSost")
+                End Sub)
+        Finally
+            Konfig("BrzaOdjava", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_Odjava_View ", Sql.Log())
+        Assert.Equal({"970001 28 0 0 28", "970002 10 0 0 10", "970009 4 0 0 4", "970011 0 0 0 0", "970012 0 0 0 0"}, Redovi)
+    End Sub
 End Class
