@@ -324,4 +324,34 @@ Public Class IzvMater3OpcTests
         Assert.Contains("EXEC sp_Odjava_View ", Sql.Log())
         Assert.Equal({"970001 28 0 0 28", "970002 10 0 0 10", "970009 4 0 0 4", "970011 0 0 0 0", "970012 0 0 0 0"}, Redovi)
     End Sub
+    ''' <summary>
+    ''' a-kartart with Konfig SerBrDali D, article 970001 and serial number 97001 typed, May 2029: the card
+    ''' lists the receipt and the invoice carrying that number, the subreport the 2 sold to 009701.
+    ''' </summary>
+    <Fact>
+    Public Sub KarticaNaSeriskiBroj()
+        Dim Karta As String() = Nothing, Odjava As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("serbrdali", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-kartart"),
+                Sub(p)
+                    Vnesi(p, "txtArt", "970001")
+                    Vnesi(p, "txtSerBr", "97001")
+                    Datumi(p)
+                    Prikazi(p, False)
+                    Karta = VoPregled("Broj_Dok", "Vlez", "Izlez")
+                    Prikazi(p, False)
+                    Odjava = VoPregled("Sifra_Kup", "Kolic", "Iznos")
+                End Sub)
+        Finally
+            Konfig("serbrdali", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_KarticaNaSerBr @Sifra_Art='970001', @SeriskiBr='97001'", Sql.Log())
+        Assert.Equal({"9701 30 0", "9705 0 2"}, Karta)
+        Assert.Equal({"009701 2.0000 200"}, Odjava)
+    End Sub
 End Class

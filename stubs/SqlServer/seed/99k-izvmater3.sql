@@ -70,3 +70,7 @@ INSERT INTO TrosokMesto (Sifra_TrosM, ImeTrosM, Sifra_OE, Kapacitet, EdMera, Vid
 INSERT INTO PlanRabPoOper (Sifra_OE, Broj_Plan, Datum_Plan, Delov_God) VALUES (97, 9701, '2029-05-10 00:00:00', '2029');
 INSERT INTO PlanRabPoOperStav (Sifra_OE, Broj_Plan, RbrPozic, Datum_ZaReal, Sifra_Div, Sifra_TrosM, RabCasoviPlan, KolicinaPlan)
 VALUES (97, 9701, 1, '2029-05-11 00:00:00', 97, 97, 8, 40);
+
+-- Serial numbers (Konfig SerBrDali D): the 30 pieces of 970001 received on 9701 carry serial number
+-- 97001, and so do the 2 sold on invoice 9705.
+UPDATE Stavr SET KontrSer = '97001' WHERE DokrID IN (9701, 9705) AND Sifra_Art = '970001';
