@@ -354,4 +354,30 @@ Public Class IzvMater3OpcTests
         Assert.Equal({"9701 30 0", "9705 0 2"}, Karta)
         Assert.Equal({"009701 2.0000 200"}, Odjava)
     End Sub
+    ''' <summary>
+    ''' a-tekzal with Konfig SerBrDali D and "So ser br" ticked, unit 97 on 31 May 2029, Ekran: 970001's
+    ''' stock under serial number 97001 (30 in, 2 out).
+    ''' </summary>
+    <Fact>
+    Public Sub ZalihaPoSeriskiBroevi()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("serbrdali", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-tekzal"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Stikliraj(p, "chKarticki", True)
+                    CType(SqlStandIn.Kontrola(p, "txtDatum"), DateTimePicker).Value = New Date(2029, 5, 31)
+                    Prikazi(p, True)
+                    Redovi = VoTabela("Sifra_Art", "SeriskiBr", "Vlez", "Izlez", "Zaliha")
+                End Sub)
+        Finally
+            Konfig("serbrdali", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"970001 97001 30 2 28"}, Redovi)
+    End Sub
 End Class
