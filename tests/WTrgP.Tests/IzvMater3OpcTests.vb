@@ -116,7 +116,7 @@ Public Class IzvMater3OpcTests
 
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_Pregled_Narac_Art_LANRAVAN ", Sql.Log())
-        Assert.Equal({"970001 12.0000 12 28", "970002 4.0000 4 10"}, Redovi)
+        Assert.Equal({"970001 12.0000 12 26", "970002 4.0000 4 10"}, Redovi)
     End Sub
     ''' <summary>
     ''' a-anal_naracki with Konfig AN_LimitPoDiv D: "Limit po div" ticked and "N" (over the limit) typed,
@@ -379,5 +379,41 @@ Public Class IzvMater3OpcTests
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"970001 97001 30 2 28"}, Redovi)
+    End Sub
+    ''' <summary>
+    ''' a-promart with Konfig SerBrDali D and "So ser br" ticked, unit 97 in June 2029: the cards sold with a
+    ''' serial number (invoice 9706's 97001), "Dupli ser br" the number sold twice (on 9705 too, in May),
+    ''' "Bez ser br" the piece sold without one.
+    ''' </summary>
+    <Fact>
+    Public Sub PrometNaKarticki()
+        Dim Prodazba As String() = Nothing, Dupli As String() = Nothing, Bez As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("serbrdali", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promart"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Datumi(p, 6)
+                    Stikliraj(p, "chKarticki", True)
+                    Prikazi(p, False)
+                    Prodazba = VoPregled("Broj_Dok", "SeriskiBr", "Kolic")
+                    Stikliraj(p, "chDupliBr", True)
+                    Prikazi(p, False)
+                    Dupli = VoPregled("Broj_Dok", "SeriskiBr", "Pati")
+                    Stikliraj(p, "chDupliBr", False)
+                    Stikliraj(p, "chBezSerBr", True)
+                    Prikazi(p, False)
+                    Bez = VoPregled("Broj_Dok", "Sifra_Art", "Kolic")
+                End Sub)
+        Finally
+            Konfig("serbrdali", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"9706 97001 1.0000"}, Prodazba)
+        Assert.Equal({"9706 97001 2"}, Dupli)
+        Assert.Equal({"9706 970001 1.0000"}, Bez)
     End Sub
 End Class

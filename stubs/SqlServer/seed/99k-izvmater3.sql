@@ -74,3 +74,10 @@ VALUES (97, 9701, 1, '2029-05-11 00:00:00', 97, 97, 8, 40);
 -- Serial numbers (Konfig SerBrDali D): the 30 pieces of 970001 received on 9701 carry serial number
 -- 97001, and so do the 2 sold on invoice 9705.
 UPDATE Stavr SET KontrSer = '97001' WHERE DokrID IN (9701, 9705) AND Sifra_Art = '970001';
+
+-- a-promart "So ser br" (cards), June 2029: invoice 97/10/9706 to 009701 sells 970001 with serial
+-- number 97001 again (entered twice) and one piece without a serial number.
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Toc200) VALUES (9706, 97, 10, 9706, 'I', '1', '009701', '2029-06-10', 236);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn, KontrSer) VALUES
+    (9706, 97, '10', 9706, 1, '2029-06-10', '970001', '009701', 'I', 1, 100, 100, 40, '001', 18, '97001'),
+    (9706, 97, '10', 9706, 2, '2029-06-10', '970001', '009701', 'I', 1, 100, 100, 40, '001', 18, NULL);
