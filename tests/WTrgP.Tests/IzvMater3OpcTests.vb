@@ -416,4 +416,34 @@ Public Class IzvMater3OpcTests
         Assert.Equal({"9706 97001 2"}, Dupli)
         Assert.Equal({"9706 970001 1.0000"}, Bez)
     End Sub
+    ''' <summary>
+    ''' a-odjava with Konfig SerBrDali D and "So ser br" ticked, unit 97 in June 2029: the card sold under
+    ''' serial number 97001 to 009701; with "Export txt" the same as the text file's lines.
+    ''' </summary>
+    <Fact>
+    Public Sub OdjavaNaKarticki()
+        Dim Odjava As String() = Nothing, Txt As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("serbrdali", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-odjava"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Datumi(p, 6)
+                    Stikliraj(p, "chKarticki", True)
+                    Prikazi(p, False)
+                    Odjava = VoPregled("Sifra_Kup", "SeriskiBr", "Broj_Dok", "Iznos")
+                    Stikliraj(p, "chExportTxt", True)
+                    Prikazi(p, False)
+                    Txt = VoPregled("SeriskiBr", "Sifra_Art", "Sifra_Kup")
+                End Sub)
+        Finally
+            Konfig("serbrdali", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"009701 97001 9706 100"}, Odjava)
+        Assert.Equal({"97001 970001 009701"}, Txt)
+    End Sub
 End Class
