@@ -446,4 +446,33 @@ Public Class IzvMater3OpcTests
         Assert.Equal({"009701 97001 9706 100"}, Odjava)
         Assert.Equal({"97001 970001 009701"}, Txt)
     End Sub
+    ''' <summary>
+    ''' a-pec_rabnal with Konfig KojaFirma LANRAVAN and RN_SoPProces D: work order 97/9701 printed in that
+    ''' firm's layout, its requisition's flour at the purchase price and, under it, its phase record.
+    ''' </summary>
+    <Fact>
+    Public Sub RabotenNalogLanravanSoFazi()
+        Dim Stavki As String() = Nothing, Fazi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("kojafirma", "LANRAVAN", "RN_SoPProces", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgRabNalog)(Poraki, SqlStandIn.Meni("a-pec_rabnal"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Vnesi(p, "txtBrNalog", "9701")
+                    Prikazi(p, False)
+                    Stavki = VoPregled("Sifra_Art", "Kolic", "NabIznos")
+                    Prikazi(p, False)
+                    Fazi = VoPregled("Ime_PFaza", "Sifra_Art", "Kolic", "LotBr")
+                End Sub)
+        Finally
+            Konfig("kojafirma", Nothing, "RN_SoPProces", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_RabNalDok_Lanravan @Sifra_OERab=97, @Broj_RabN=9701", Sql.Log())
+        Assert.Equal({"970011 5.0000 150"}, Stavki)
+        Assert.Equal({"Mesenje 97 970012 20.0000 L97"}, Fazi)
+    End Sub
 End Class
