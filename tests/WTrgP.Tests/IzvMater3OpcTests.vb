@@ -475,4 +475,32 @@ Public Class IzvMater3OpcTests
         Assert.Equal({"970011 5.0000 150"}, Stavki)
         Assert.Equal({"Mesenje 97 970012 20.0000 L97"}, Fazi)
     End Sub
+    ''' <summary>
+    ''' a-pec_rabnal with Konfig CijRabNal set (the work order on the firm's own form): order 97/9701's
+    ''' requisition items and its header (client 009701, product 970012).
+    ''' </summary>
+    <Fact>
+    Public Sub RabotenNalogNaSopstvenObrazec()
+        Dim Stavki As String() = Nothing, Glava As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("CijRabNal", "X")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgRabNalog)(Poraki, SqlStandIn.Meni("a-pec_rabnal"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Vnesi(p, "txtBrNalog", "9701")
+                    Prikazi(p, False)
+                    Stavki = VoPregled("Sifra_Art", "Iznos_Stavka", "Iznos")
+                    Prikazi(p, False)
+                    Glava = VoPregled("Broj_RabN", "Sifra_Kup", "Sifra_Proiz")
+                End Sub)
+        Finally
+            Konfig("CijRabNal", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"970011 150 150"}, Stavki)
+        Assert.Equal({"9701 009701 970012"}, Glava)
+    End Sub
 End Class
