@@ -503,4 +503,25 @@ Public Class IzvMater3OpcTests
         Assert.Equal({"970011 150 150"}, Stavki)
         Assert.Equal({"9701 009701 970012"}, Glava)
     End Sub
+    ''' <summary>
+    ''' a-pec_rabnal "Nalog za proizvodstvo": work order 97/9701 printed with what it is to produce, 20
+    ''' loaves 970012 at 12.
+    ''' </summary>
+    <Fact>
+    Public Sub NalogZaProizvodstvo()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgRabNalog)(Poraki, SqlStandIn.Meni("a-pec_rabnal"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "97")
+                Vnesi(p, "txtBrNalog", "9701")
+                Stikliraj(p, "optNalProizv", True)
+                Prikazi(p, False)
+                Redovi = VoPregled("Broj_RabN", "Sifra_Art", "Kolic", "Iznos")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"9701 970012 20.0000 240"}, Redovi)
+    End Sub
 End Class

@@ -91,3 +91,5 @@ INSERT INTO ProizFazi (Sifra_PFaza, Ime_PFaza, VlIzlEv, DaliSifOE, DaliSifArt, D
 VALUES (97, 'Mesenje 97', 'E', 'D', 'D', 'D', 'N', 'D', 'D', 'N');
 INSERT INTO RabNalPPFazi (RabNalID, Sifra_Oe, Sifra_PFaza, RbrFaza, Datum_Dok, Stornirana, Sifra_Art, Kolic, Alt_Kolic, CenaNeto, LotBr, Vodecki, OpisRNPPfaza)
 VALUES (9701, 97, 97, 1, '2029-06-04 00:00:00', 'N', '970012', 20, 0, 12, 'L97', 'N', 'Mesenje');
+-- Its planned production (StaRabNal): 20 loaves 970012 at 12 from 5 kg of raw material.
+INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, Kolic_Repro, Opis_StaRab, Alt_Kolic) VALUES (9701, '970012', 20, 12, 5, 'Leb', 0);
