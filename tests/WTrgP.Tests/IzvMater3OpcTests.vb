@@ -505,23 +505,34 @@ Public Class IzvMater3OpcTests
     End Sub
     ''' <summary>
     ''' a-pec_rabnal "Nalog za proizvodstvo": work order 97/9701 printed with what it is to produce, 20
-    ''' loaves 970012 at 12.
+    ''' loaves 970012 at 12; with Konfig RN_SmenskiIzv D, "Smenski izv" for shift 1 of 4 June 2029 lists its flour issued that shift.
     ''' </summary>
     <Fact>
     Public Sub NalogZaProizvodstvo()
-        Dim Redovi As String() = Nothing
+        Dim Redovi As String() = Nothing, Smena As String() = Nothing
         Dim Pred As Integer = Neuspesni()
-        Sql.VoEkran(Of WTrgP.PodgRabNalog)(Poraki, SqlStandIn.Meni("a-pec_rabnal"),
-            Sub(p)
-                Vnesi(p, "txtOrgEd", "97")
-                Vnesi(p, "txtBrNalog", "9701")
-                Stikliraj(p, "optNalProizv", True)
-                Prikazi(p, False)
-                Redovi = VoPregled("Broj_RabN", "Sifra_Art", "Kolic", "Iznos")
-            End Sub)
+        Konfig("RN_SmenskiIzv", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgRabNalog)(Poraki, SqlStandIn.Meni("a-pec_rabnal"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Vnesi(p, "txtBrNalog", "9701")
+                    Stikliraj(p, "optNalProizv", True)
+                    Prikazi(p, False)
+                    Redovi = VoPregled("Broj_RabN", "Sifra_Art", "Kolic", "Iznos")
+                    Stikliraj(p, "optSmenskiIzv", True)
+                    Vnesi(p, "txtSifSmena", "1")
+                    CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2029, 6, 4)
+                    Prikazi(p, False)
+                    Smena = VoPregled("Ime_Smena", "Sifra_Art", "Kolic")
+                End Sub)
+        Finally
+            Konfig("RN_SmenskiIzv", Nothing)
+        End Try
 
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"9701 970012 20.0000 240"}, Redovi)
+        Assert.Equal({"Prva smena 970011 5.0000"}, Smena)
     End Sub
 End Class

@@ -83,10 +83,10 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
     (9706, 97, '10', 9706, 2, '2029-06-10', '970001', '009701', 'I', 1, 100, 100, 40, '001', 18, NULL);
 
 -- a-pec_rabnal: work order 97/9701 (bread 970012 for 009701) whose requisition is the issue of flour
--- 97/971/9711; its phase 97 (kneading) recorded 20 loaves on lot L97.
+-- 97/971/9711 (shift 1); its phase 97 (kneading) recorded 20 loaves on lot L97.
 INSERT INTO RabNal (RabNalID, Sifra_oeRab, Broj_RabN, Datum_Otv, Opis, Sifra_Kup, Sifra_Proiz, Pomosen) VALUES
     (9701, 97, 9701, '2029-06-01 00:00:00', 'Leb 97', '009701', '970012', 'N');
-INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav) VALUES (9711, 9701, 97, '2029-06-04 00:00:00', 'T');
+INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav, Sifra_Smena) VALUES (9711, 9701, 97, '2029-06-04 00:00:00', 'T', 1);
 INSERT INTO ProizFazi (Sifra_PFaza, Ime_PFaza, VlIzlEv, DaliSifOE, DaliSifArt, DaliKolic, DaliAltKolic, DaliCena, DaliLotBr, DaliVodecki)
 VALUES (97, 'Mesenje 97', 'E', 'D', 'D', 'D', 'N', 'D', 'D', 'N');
 INSERT INTO RabNalPPFazi (RabNalID, Sifra_Oe, Sifra_PFaza, RbrFaza, Datum_Dok, Stornirana, Sifra_Art, Kolic, Alt_Kolic, CenaNeto, LotBr, Vodecki, OpisRNPPfaza)
