@@ -1173,3 +1173,10 @@ CREATE TABLE EvProizvod (DokrId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Koli
     Kolku_Edinici DECIMAL(18,4), Tezina_Bruto DECIMAL(18,4), Tezina_Dara DECIMAL(18,4), Tezina_Neto DECIMAL(18,4),
     Sirina_Proiz DECIMAL(18,4), Dolzina_Proiz INT, Precnik_Proiz DECIMAL(18,4), Precnik_Amb DECIMAL(18,4), Broj_Prekini INT,
     Sifra_Boja NVARCHAR(10), Vreme_Pocetok DATETIME, Vreme_Kraj DATETIME);
+-- unv2: an article's kind for spreading the quantity discount over a document (SP_DajKolicRabTip:
+-- K an article of the quantity discount, B one barred from it); quantity-dependent prices
+-- (a-matdok with Konfig kolicuslceni: sp_DajKolicUslCeniArt, sp_DajKolicUslCena), for one client
+-- or for all (Sifra_Kup NULL), from quantity OdKolic on, in force from Datum_Od to Datum_Do.
+CREATE TABLE KolicRabTip (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, KolicRabTip NVARCHAR(1));
+CREATE TABLE KolicUslCeni (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Kup NVARCHAR(10), OdKolic DECIMAL(18,4),
+    Cena DECIMAL(18,4), Datum_Od DATETIME, Datum_Do DATETIME);

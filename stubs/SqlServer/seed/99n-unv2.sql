@@ -1,0 +1,18 @@
+-- Stand-in for SQL Server, the helper procedures the document screens call behind Konfig switches
+-- (issue 40, Unv*.vb helpers; Unv2OpcTests): unit 76 and its rows.
+-- The unit gives three discounts on its documents (Rabati3 3), none of them by quantity ranges.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, Rabati3)
+VALUES (76, 'Edinica 76', 'G', 'M', 'N', 'N', 'Skopje', '3');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven) VALUES
+    ('007601', 'Kupuvac 76', 'Ulica 76', 'Skopje', '4030000007601', 'D');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('760001', 'Artikl 76', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+-- 760001 is an article of the quantity discount (KolicRabTip K), 760002 an ordinary one; 760001
+-- costs 90 from 10 pieces on (KolicUslCeni, for every client).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('760002', 'Artikl 76 B', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+INSERT INTO KolicRabTip (Sifra_Art, KolicRabTip) VALUES ('760001', 'K');
+INSERT INTO KolicUslCeni (Sifra_Art, Sifra_Kup, OdKolic, Cena, Datum_Od, Datum_Do) VALUES ('760001', NULL, 10, 90, '2024-01-01', NULL);
+-- An earlier invoice of unit 76, number 7600: the unit's new documents are numbered from 7601.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
+VALUES (76, 10, 7600, 'I', '1', '2024-01-05', 'N', 0, 0);
