@@ -206,4 +206,30 @@ Public Class Unv2OpcTests
         Assert.Contains("@Sifra_art='760001', @Kolic=20, @DokCena=100,", Vtora)
         Assert.Contains(Poraki, Function(p) p.Contains("Vratena cena 100 na artikl 760001 Artikl 76"))
     End Sub
+    ''' <summary>
+    ''' a-matdok with discounts by article group (Konfig RabatPoPodelArt D) in unit 76 with quantity
+    ''' conditions (OrgEd KolicUslRabat D): client 007602 of type 76 gets the base discount of its type
+    ''' on article group 76, 7 % (sp_NajdiOsnRabatSoPodelArt), beside the quantity discount.
+    ''' </summary>
+    <Fact>
+    Public Sub OsnovenRabatPoGrupaNaArtiklotITipotNaKupuvacot()
+        Dim Log As String = ""
+        Izvrsi("UPDATE Konfig SET RabatPoPodelArt = 'D'")
+        Izvrsi("UPDATE OrgEd SET KolicUslRabat = 'D' WHERE Sifra_OE = 76")
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "76", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "007602")
+                    VnesiStavki(e, "760003", "20", "100")
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET RabatPoPodelArt = NULL")
+            Izvrsi("UPDATE OrgEd SET KolicUslRabat = NULL WHERE Sifra_OE = 76")
+        End Try
+        ' 20 packs: the general quantity range of 10 to 49, 2 %; and type 76's 7 % on group 76.
+        Assert.Contains("@Sifra_art='760003', @Kolic=20,", Log)
+        Assert.Contains("@UcesOsn=700, @UcesKol=200,", Log)
+    End Sub
 End Class

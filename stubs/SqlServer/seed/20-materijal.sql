@@ -23,7 +23,8 @@ CREATE TABLE Dokr (
     Broj_Proekt NVARCHAR(10), Datum_Ispor DATETIME, AltBroj NVARCHAR(30), SSCC_Oznaka NVARCHAR(30), VoBrNal_Glk INT,
     Sifra_Mas NVARCHAR(10), DokrIDDrFirma NVARCHAR(20),
     Datum_Vnes DATETIME DEFAULT (datetime('now', 'localtime')), Prenesen NVARCHAR(1), Dokr_Stat NVARCHAR(1),
-    Pec_Fisc INT DEFAULT 0, NarId_Zatv INT, Spck_Stat NVARCHAR(1), DokrZbId NVARCHAR(20), Prifaten NVARCHAR(1), Smst NVARCHAR(1)
+    Pec_Fisc INT DEFAULT 0, NarId_Zatv INT, Spck_Stat NVARCHAR(1), DokrZbId NVARCHAR(20), Prifaten NVARCHAR(1), Smst NVARCHAR(1),
+    Broj_Fisk_Str NVARCHAR(30)
 );
 
 -- Orders and pro-formas (a-profak, a-nar_prod: SP_ZacuvajNaracki writes BazaNaracki.ParamOpst's

@@ -16,3 +16,11 @@ INSERT INTO KolicUslCeni (Sifra_Art, Sifra_Kup, OdKolic, Cena, Datum_Od, Datum_D
 -- An earlier invoice of unit 76, number 7600: the unit's new documents are numbered from 7601.
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
 VALUES (76, 10, 7600, 'I', '1', '2024-01-05', 'N', 0, 0);
+-- Client 007602 of client type 76 and article 760003 of group 76 (KatArt.Drugo1, one piece a
+-- pack): type 76 gets 7 % base discount on group 76 (Konfig RabatPoPodelArt).
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven, Sifra_Tip) VALUES
+    ('007602', 'Kupuvac 76 B', 'Ulica 76', 'Skopje', '4030000007602', 'D', '76');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, imakomerc, Drugo1, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('760003', 'Artikl 76 C', 'kom', '002', '000001', 'M', 'D', 0, 1, 76, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Rok_Dosp, Uces, DanCena, DanMalCena)
+VALUES ('I', 'T', '76', 'P', '76', '2024-01-01 00:00:00', 0, 7, 'N', 'N');
