@@ -214,7 +214,7 @@ Public Class Unv2OpcTests
     <Fact>
     Public Sub OsnovenRabatPoGrupaNaArtiklotITipotNaKupuvacot()
         Dim Log As String = ""
-        Izvrsi("UPDATE Konfig SET RabatPoPodelArt = 'D'")
+        Izvrsi("UPDATE Konfig SET RabatPoPodelArt = 'D', PodelArtZaRabat = 'P'")
         Izvrsi("UPDATE OrgEd SET KolicUslRabat = 'D' WHERE Sifra_OE = 76")
         Try
             Log = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
@@ -225,11 +225,51 @@ Public Class Unv2OpcTests
                     Pritisni(e, "cmdPotv")
                 End Sub))
         Finally
-            Izvrsi("UPDATE Konfig SET RabatPoPodelArt = NULL")
+            Izvrsi("UPDATE Konfig SET RabatPoPodelArt = NULL, PodelArtZaRabat = NULL")
             Izvrsi("UPDATE OrgEd SET KolicUslRabat = NULL WHERE Sifra_OE = 76")
         End Try
         ' 20 packs: the general quantity range of 10 to 49, 2 %; and type 76's 7 % on group 76.
         Assert.Contains("@Sifra_art='760003', @Kolic=20,", Log)
         Assert.Contains("@UcesOsn=700, @UcesKol=200,", Log)
+    End Sub
+    ''' <summary>
+    ''' a-matdok with the commercial conditions giving the discount (Konfig TipCen XKR: by client, the
+    ''' discount; tipcenrab D: the subgroup's first): client 007601's discount on the article's
+    ''' subgroup (SP_Fix_DajRabatOdCenPoPodgr), unless it has one on the article itself
+    ''' (SP_Fix_ImaTocniUsloviKomintArt), else its dated condition on the article (SP_Fix_DajCenaZaDatum);
+    ''' with usl_ceni_fix_map's sixth letter R, client 007602's type's discount on the subgroup
+    ''' (sp_DajRabatZaTipKupDelPodg).
+    ''' </summary>
+    <Fact>
+    Public Sub RabatotSeZemaOdKomercijalniteUsloviNaKupuvacot()
+        Dim Prva As String = "", Vtora As String = ""
+        Izvrsi("UPDATE Konfig SET TipCen = 'XKR', tipcenrab = 'D'")
+        Try
+            Prva = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "76", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "007601")
+                    VnesiStavki(e, "760001", "1", "100", "760002", "1", "100", "760003", "1", "100")
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+            Izvrsi("UPDATE Konfig SET TipCen = NULL, tipcenrab = NULL, usl_ceni_fix_map = 'XXXXXR'")
+            Vtora = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "76", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "007602")
+                    VnesiStavki(e, "760003", "1", "100")
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET TipCen = NULL, tipcenrab = NULL, usl_ceni_fix_map = NULL")
+        End Try
+        ' 760001: the client's own 6 % on the article over 4 % on its subgroup; 760002: the subgroup's 4 %;
+        ' 760003: no subgroup row, the client's 5 % on the article.
+        Assert.Contains("@Sifra_art='760001', @Kolic=1, @DokCena=100.00,", Prva)
+        Assert.Matches("@Sifra_art='760001'[^\n]*@Uces=6.0000,", Prva)
+        Assert.Matches("@Sifra_art='760002'[^\n]*@Uces=4.0000,", Prva)
+        Assert.Matches("@Sifra_art='760003'[^\n]*@Uces=5.0000,", Prva)
+        ' Client 007602 of type 76: its type's 3 % on subgroup 000002.
+        Assert.Matches("@Sifra_art='760003'[^\n]*@Uces=3.0000,", Vtora)
     End Sub
 End Class

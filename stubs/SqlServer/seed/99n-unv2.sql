@@ -17,10 +17,17 @@ INSERT INTO KolicUslCeni (Sifra_Art, Sifra_Kup, OdKolic, Cena, Datum_Od, Datum_D
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
 VALUES (76, 10, 7600, 'I', '1', '2024-01-05', 'N', 0, 0);
 -- Client 007602 of client type 76 and article 760003 of group 76 (KatArt.Drugo1, one piece a
--- pack): type 76 gets 7 % base discount on group 76 (Konfig RabatPoPodelArt).
+-- pack): type 76 gets 7 % base discount on group 76 (Konfig RabatPoPodelArt, PodelArtZaRabat P).
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven, Sifra_Tip) VALUES
     ('007602', 'Kupuvac 76 B', 'Ulica 76', 'Skopje', '4030000007602', 'D', '76');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, imakomerc, Drugo1, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
-    ('760003', 'Artikl 76 C', 'kom', '002', '000001', 'M', 'D', 0, 1, 76, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+    ('760003', 'Artikl 76 C', 'kom', '002', '000002', 'M', 'D', 0, 1, 76, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
 INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Rok_Dosp, Uces, DanCena, DanMalCena)
 VALUES ('I', 'T', '76', 'P', '76', '2024-01-01 00:00:00', 0, 7, 'N', 'N');
+-- Client 007601's conditions: 4 % on subgroup 000001, 6 % on article 760001 itself, 5 % on 760003
+-- (subgroup 000002); client type 76's 3 % on subgroup 000002 (Konfig TipCen, usl_ceni_fix_map).
+INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Art_Gen, Datum_Od, Rok_Dosp, Uces, DanCena, DanMalCena) VALUES
+    ('I', 'K', '007601', '3', '000001', '2024-01-01 00:00:00', 0, 4, 'N', 'N'),
+    ('I', 'K', '007601', 'A', '760001', '2024-01-01 00:00:00', 0, 6, 'N', 'N'),
+    ('I', 'K', '007601', 'A', '760003', '2024-01-01 00:00:00', 0, 5, 'N', 'N'),
+    ('I', 'T', '76', '3', '000002', '2024-01-01 00:00:00', 0, 3, 'N', 'N');
