@@ -272,4 +272,35 @@ Public Class Unv2OpcTests
         ' Client 007602 of type 76: its type's 3 % on subgroup 000002.
         Assert.Matches("@Sifra_art='760003'[^\n]*@Uces=3.0000,", Vtora)
     End Sub
+    ''' <summary>
+    ''' a-matdok proposing the last prices: with Konfig spec_grp_cen_kom P (tend_ceni_mat I) an invoice
+    ''' to client 007601 proposes its last sale price of 760004, 111 (sp_PoslProdCenaZaKup); with
+    ''' Dom_Kalk_PoslNab D a receipt proposes the unit's last domestic purchase price, 70 (SP_PoslDomCena).
+    ''' </summary>
+    <Fact>
+    Public Sub PosledniteCeniSePredlagaatNaStavkata()
+        Dim Prva As String = "", Vtora As String = ""
+        Izvrsi("UPDATE Konfig SET spec_grp_cen_kom = 'P', tend_ceni_mat = 'I', Dom_Kalk_PoslNab = 'D'")
+        Try
+            Prva = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "76", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "007601")
+                    VnesiStavki(e, "760004", "1", Nothing)
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+            Vtora = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "76", "20", Nothing)
+                    Vnesi(e, Keys.Tab, "007601")
+                    VnesiStavki(e, "760004", "1", Nothing)
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET spec_grp_cen_kom = NULL, tend_ceni_mat = NULL, Dom_Kalk_PoslNab = NULL")
+        End Try
+        ' The price left as proposed: 111 of invoice 76/10/7599; 70 of receipt 76/20/7600.
+        Assert.Contains("@Sifra_art='760004', @Kolic=1, @DokCena=111.00,", Prva)
+        Assert.Contains("@Sifra_art='760004', @Kolic=1, @DokCena=70.00,", Vtora)
+    End Sub
 End Class

@@ -31,3 +31,13 @@ INSERT INTO Usl_Komerc_Per (VlIzl, Tip_Sif_Kup, Sif_Kup_Gen, Tip_Sif_Art, Sif_Ar
     ('I', 'K', '007601', 'A', '760001', '2024-01-01 00:00:00', 0, 6, 'N', 'N'),
     ('I', 'K', '007601', 'A', '760003', '2024-01-01 00:00:00', 0, 5, 'N', 'N'),
     ('I', 'T', '76', '3', '000002', '2024-01-01 00:00:00', 0, 3, 'N', 'N');
+-- Article 760004: bought by unit 76 at 70 from 007601 on receipt 76/20/7600 and sold to it at 111
+-- less 2 % on invoice 76/10/7599 (the last prices a-matdok proposes).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('760004', 'Artikl 76 D', 'kom', '002', '000002', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
+VALUES (76, 20, 7600, 'V', '2', '007601', '2024-02-01', 'N', 0, 700), (76, 10, 7599, 'I', '1', '007601', '2024-03-01', 'N', 0, 1087.8);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
+SELECT DokrID, 76, 20, 7600, 1, '2024-02-01', '760004', '007601', 'V', 10, 70, 70, 100, 0, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 76 AND Sifra_dok = 20 AND Broj_dok = 7600;
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
+SELECT DokrID, 76, 10, 7599, 1, '2024-03-01', '760004', '007601', 'I', 10, 111, 111, 100, 2, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 76 AND Sifra_dok = 10 AND Broj_dok = 7599;
