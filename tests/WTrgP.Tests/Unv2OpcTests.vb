@@ -303,4 +303,30 @@ Public Class Unv2OpcTests
         Assert.Contains("@Sifra_art='760004', @Kolic=1, @DokCena=111.00,", Prva)
         Assert.Contains("@Sifra_art='760004', @Kolic=1, @DokCena=70.00,", Vtora)
     End Sub
+    ''' <summary>
+    ''' a-matdok with the price configuration of the document types (Konfig konf_i_ceni D): a receipt
+    ''' of unit 76, whose combination a-konfceni does not allow, is refused ("nedkomb"); an invoice,
+    ''' without a row, opens (SP_NajdiKonfCeni).
+    ''' </summary>
+    <Fact>
+    Public Sub KonfiguracijataNaCeniNeDozvoluvaKombinacija()
+        Dim Prva As String = ""
+        Izvrsi("UPDATE Konfig SET konf_i_ceni = 'D'")
+        Izvrsi("INSERT INTO KonfCeni (sifra_dok, sifra_oe, sifra_prim, dalimoze, kojacena, kojacenam, vlezicena, vlezicena1) VALUES (20, 76, 0, 'N', '', '', 'D', 'D')")
+        Try
+            Prva = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "76", "20", Nothing)
+                    Pritisni(e, "cmdPonisti")
+                    OtvoriDokument(e, "76", "10", Nothing)
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET konf_i_ceni = NULL")
+            Izvrsi("DELETE FROM KonfCeni WHERE sifra_oe = 76")
+        End Try
+        Assert.Contains("EXEC SP_NajdiKonfCeni @sifra_dok=20, @sifra_oe=76, @sifra_prim=0,", Prva)
+        Assert.Contains("EXEC SP_NajdiKonfCeni @sifra_dok=10, @sifra_oe=76, @sifra_prim=0,", Prva)
+        ' Only the receipt's combination is refused.
+        Assert.Equal(1, Poraki.Where(Function(p) p.Contains("Nedkomb")).Count())
+    End Sub
 End Class
