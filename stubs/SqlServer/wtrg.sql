@@ -1180,3 +1180,10 @@ CREATE TABLE EvProizvod (DokrId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Koli
 CREATE TABLE KolicRabTip (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, KolicRabTip NVARCHAR(1));
 CREATE TABLE KolicUslCeni (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Kup NVARCHAR(10), OdKolic DECIMAL(18,4),
     Cena DECIMAL(18,4), Datum_Od DATETIME, Datum_Do DATETIME);
+-- unv2: the texts an invoice to a client prints at its foot (sp_DajSpecTextPoKom, Konfig
+-- spectextpokom D) and the excise rate in force from a date (sp_DajStapkaAkciza).
+CREATE TABLE SpecTextPoKom (Sifra_Kup NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, TextDolu2 NVARCHAR(1000), TextDolu3 NVARCHAR(1000));
+CREATE TABLE StapkaAkciza (Datum_Od DATETIME, StapkaAkciza DECIMAL(18,4));
+-- unv2: the locations whose part of an order a transfer already took over (SP_ZacuvajNarRealLok,
+-- SP_PodigniNarRealLok: a-matdok's "from order" with Konfig narpolokac D).
+CREATE TABLE NarRealLok (NarID INT, Lokacija NVARCHAR(20) COLLATE NOCASE, Vreme DATETIME, PRIMARY KEY (NarID, Lokacija));
