@@ -4,8 +4,8 @@ Imports Xunit
 
 ''' <summary>
 ''' Report options that ended in error 2812 (issue 39, part izvcd), chosen as a user does: the option,
-''' then Ekran (the rows in a grid). The rows are seed/99m-izvcd.sql's: unit 99's sales of October 2027
-''' and of October 2026.
+''' then Ekran (the rows in a grid) or Preview (the viewer). The rows are seed/99m-izvcd.sql's: unit 99's
+''' sales of October 2027 and of October 2026.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class IzvCDOpcTests
@@ -36,16 +36,25 @@ Public Class IzvCDOpcTests
     End Function
 
     ''' <summary>
-    ''' Chooses Ekran, presses Prikazi and reads the grid of the report window it opened, as the given
-    ''' columns joined by blanks (rows whose first column is empty, the grid's totals, left out); closes it.
+    ''' Chooses Ekran (Izlez "btnEkran") or Preview ("btnPreview"), presses Prikazi and reads the report
+    ''' window it opened (the grid's rows or the viewer's), as the given columns joined by blanks (rows
+    ''' whose first column is empty, the grid's totals, left out); closes it.
     ''' </summary>
-    Private Shared Function VoMreza(ByVal Ekran As Form, ByVal ParamArray Koloni As String()) As String()
-        Izberi(Ekran, "btnEkran")
+    Private Shared Function Prikazi(ByVal Ekran As Form, ByVal Izlez As String, ByVal ParamArray Koloni As String()) As String()
+        Izberi(Ekran, Izlez)
         CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
         Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
-        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
-        Dim Rezultat As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
-            Where(Function(r) Tekst(r(Koloni(0))) <> "").
+        Dim Redovi As IEnumerable(Of Func(Of String, Object))
+        If Izlez = "btnEkran" Then
+            Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+            Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                Select(Function(r) New Func(Of String, Object)(Function(k) r(k)))
+        Else
+            Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+            Redovi = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+                Select(Function(r) New Func(Of String, Object)(Function(k) r.Cells(k).Value))
+        End If
+        Dim Rezultat As String() = Redovi.Where(Function(r) Tekst(r(Koloni(0))) <> "").
             Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r(k))))).ToArray()
         Izv.Close()
         Return Rezultat
@@ -66,7 +75,7 @@ Public Class IzvCDOpcTests
     ' and water of 009902 5 for 315 (none before) and 20 for 420 (10 for 210 before).
     <Fact>
     Public Sub ProdazbaPoDobavuvaciSporedenaSoPrethodnataBaza()
-        Dim Redovi As String() = Nothing
+        Dim Redovi As String() = Nothing, Preview As String() = Nothing
         Izvrsi("UPDATE Konfig SET PrethBaza = 'wtrg2026'")
         Try
             Sql.VoEkran(Of WTrgP.PodgProd)(Poraki, SqlStandIn.Meni("a-prod_po_dob"),
@@ -77,13 +86,16 @@ Public Class IzvCDOpcTests
                     Izberi(p, "chPrethBaza")
                     Izberi(p, "chPrikRazl")
                     Izberi(p, "chGrupirajPodg")
-                    Redovi = VoMreza(p, "Sifra_Dob", "Sifra_Podg", "Kolic", "VrProdazna", "Kolic_Preth", "VrProdazna_Preth", "RazlProdazna")
+                    Dim Koloni As String() = {"Sifra_Dob", "Sifra_Podg", "Kolic", "VrProdazna", "Kolic_Preth", "VrProdazna_Preth", "RazlProdazna"}
+                    Redovi = Prikazi(p, "btnEkran", Koloni)
+                    Preview = Prikazi(p, "btnPreview", Koloni)
                 End Sub)
         Finally
             Izvrsi("UPDATE Konfig SET PrethBaza = NULL")
         End Try
         Assert.Empty(Poraki)
         Assert.Equal({"009901 990001 10 525 4 210 315", "009902 990002 20 420 10 210 210", "009902 990001 5 315 0 0 315"}, Redovi)
+        Assert.Equal(Redovi, Preview)
         Assert.Contains("EXEC sp_ProdPoDob_Sporedba", Sql.Log())
     End Sub
 End Class
