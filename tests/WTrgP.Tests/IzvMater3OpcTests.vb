@@ -535,4 +535,34 @@ Public Class IzvMater3OpcTests
         Assert.Equal({"9701 970012 20.0000 240"}, Redovi)
         Assert.Equal({"Prva smena 970011 5.0000"}, Smena)
     End Sub
+    ''' <summary>Invoice 97/10/9705's fiscal-print count (Dokr.Pec_Fisc) as the database holds it.</summary>
+    Private Function PecFisc9705() As Integer
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false")
+            v.Open()
+            Using k As New SqlClient.SqlCommand("SELECT Pec_Fisc FROM Dokr WHERE Sifra_oe = 97 AND Sifra_dok = 10 AND Broj_dok = 9705", v)
+                Return Convert.ToInt32(k.ExecuteScalar())
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' a-ispfakt "Otv fisc dok" for invoice 97/10/9705, printed once on the fiscal printer: the program gives
+    ''' its one message and the document is marked not printed again.
+    ''' </summary>
+    <Fact>
+    Public Sub OtvoriFiskalenDokument()
+        Dim Pred As Integer = PecFisc9705()
+        Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-ispfakt"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "97")
+                Vnesi(p, "txtSifraDok", "10")
+                Vnesi(p, "txtBrDok", "9705")
+                CType(SqlStandIn.Kontrola(p, "cmdOtvFiscDok"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal(1, Pred)
+        ' The program's one message (done).
+        Assert.Single(Poraki)
+        Assert.Equal(0, PecFisc9705())
+    End Sub
 End Class

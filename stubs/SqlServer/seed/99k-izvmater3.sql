@@ -37,8 +37,9 @@ INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Z
 INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Opis) VALUES
     (9703, 97, 20, 9703, '9703', '2200', '2', '009701', 0, 300, '2029-05-04', 'Priemnica 9703'),
     (9704, 97, 804, 9704, '9704', '2200', '2', '009701', 100, 0, '2029-05-05', 'Isplata 9704');
--- and sells it 2 pieces of 970001 on invoice 97/10/9705 (a document with the partner for a-promart).
-INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Toc200) VALUES (9705, 97, 10, 9705, 'I', '1', '009701', '2029-05-06', 236);
+-- and sells it 2 pieces of 970001 on invoice 97/10/9705 (a document with the partner for a-promart;
+-- printed once on the fiscal printer).
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Toc200, Pec_Fisc) VALUES (9705, 97, 10, 9705, 'I', '1', '009701', '2029-05-06', 236, 1);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
     (9705, 97, '10', 9705, 1, '2029-05-06', '970001', '009701', 'I', 2, 100, 100, 40, '001', 18);
 
