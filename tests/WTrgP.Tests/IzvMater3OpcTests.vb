@@ -565,4 +565,31 @@ Public Class IzvMater3OpcTests
         Assert.Single(Poraki)
         Assert.Equal(0, PecFisc9705())
     End Sub
+    ''' <summary>
+    ''' a-ispfakt with Konfig ItiDali D, "Packing list" for invoice 97/10/9705: its 2 pieces of 970001
+    ''' with their net and gross weight.
+    ''' </summary>
+    <Fact>
+    Public Sub PackingLista()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("itidali", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-ispfakt"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Vnesi(p, "txtSifraDok", "10")
+                    Vnesi(p, "txtBrDok", "9705")
+                    Stikliraj(p, "optPackListITI", True)
+                    CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                    Redovi = VoPregled("Sifra_Art", "Kolic", "Neto", "Bruto")
+                End Sub)
+        Finally
+            Konfig("itidali", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Equal({"970001 2.0000 1 1.2"}, Redovi)
+    End Sub
 End Class

@@ -94,3 +94,6 @@ INSERT INTO RabNalPPFazi (RabNalID, Sifra_Oe, Sifra_PFaza, RbrFaza, Datum_Dok, S
 VALUES (9701, 97, 97, 1, '2029-06-04 00:00:00', 'N', '970012', 20, 0, 12, 'L97', 'N', 'Mesenje');
 -- Its planned production (StaRabNal): 20 loaves 970012 at 12 from 5 kg of raw material.
 INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, Kolic_Repro, Opis_StaRab, Alt_Kolic) VALUES (9701, '970012', 20, 12, 5, 'Leb', 0);
+
+-- a-ispfakt "Packing list" (Konfig ItiDali D): a piece of 970001 weighs 0.5 kg net, 0.6 kg gross.
+UPDATE KatArt SET tezina = 0.5, BTezina = 0.6 WHERE Sifra_Art = '970001';
