@@ -592,4 +592,24 @@ Public Class IzvMater3OpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"970001 2.0000 1 1.2"}, Redovi)
     End Sub
+    ''' <summary>
+    ''' a-cenovnik for the unit group G97 (unit 97): the price list with each article's stock summed over
+    ''' the group's units.
+    ''' </summary>
+    <Fact>
+    Public Sub CenovnikZaGrupaOrgEdinici()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-cenovnik"),
+            Sub(p)
+                Vnesi(p, "txtGOrgEd", "G97")
+                Prikazi(p, False)
+                Redovi = VoPregled("Sifra_Art", "Zaliha")
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_Cenovnik_Gr_Orged ", Sql.Log())
+        Assert.Equal({"970001 26", "970002 10", "970009 4", "970011 -5", "970012 19"}, Redovi.Where(Function(r) r.StartsWith("97")).ToArray())
+    End Sub
 End Class
