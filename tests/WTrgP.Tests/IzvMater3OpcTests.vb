@@ -322,7 +322,7 @@ Public Class IzvMater3OpcTests
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("EXEC sp_Odjava_View ", Sql.Log())
-        Assert.Equal({"970001 28 0 0 28", "970002 10 0 0 10", "970009 4 0 0 4", "970011 0 0 0 0", "970012 0 0 0 0"}, Redovi)
+        Assert.Equal({"970001 28 0 0 28", "970002 10 0 0 10", "970009 4 0 0 4", "970011 0 0 0 0", "970012 0 0 0 0", "970020 0 0 0 0"}, Redovi)
     End Sub
     ''' <summary>
     ''' a-kartart with Konfig SerBrDali D, article 970001 and serial number 97001 typed, May 2029: the card
@@ -610,6 +610,33 @@ Public Class IzvMater3OpcTests
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("EXEC sp_Cenovnik_Gr_Orged ", Sql.Log())
-        Assert.Equal({"970001 26", "970002 10", "970009 4", "970011 -5", "970012 19"}, Redovi.Where(Function(r) r.StartsWith("97")).ToArray())
+        Assert.Equal({"970001 26", "970002 10", "970009 4", "970011 -5", "970012 19", "970020 -1"}, Redovi.Where(Function(r) r.StartsWith("97")).ToArray())
+    End Sub
+    ''' <summary>
+    ''' a-ispfakt with Konfig MatDokSoSerBr D, invoice 97/10/9707 on the vehicle form: the truck's item
+    ''' with its chassis number and registration.
+    ''' </summary>
+    <Fact>
+    Public Sub FakturaZaVoziloSoSeriskiBroevi()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("MatDokSoSerBr", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-ispfakt"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Vnesi(p, "txtSifraDok", "10")
+                    Vnesi(p, "txtBrDok", "9707")
+                    CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                    Redovi = VoPregled("Sifra_Art", "BrSasija", "Registracija")
+                End Sub)
+        Finally
+            Konfig("MatDokSoSerBr", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_StavkiPoDok_Ser @Sifra_OE=97, @Sifra_Dok=10, @Broj_Dok=9707", Sql.Log())
+        Assert.Equal({"970020 SAS-9707 SK-9707-AA"}, Redovi)
     End Sub
 End Class

@@ -97,3 +97,12 @@ INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, Kolic_Repro, Opis_StaRa
 
 -- a-ispfakt "Packing list" (Konfig ItiDali D): a piece of 970001 weighs 0.5 kg net, 0.6 kg gross.
 UPDATE KatArt SET tezina = 0.5, BTezina = 0.6 WHERE Sifra_Art = '970001';
+
+-- a-ispfakt with Konfig MatDokSoSerBr D: invoice 97/10/9707 of July 2029 sells the truck 970020 to
+-- 009701 on the vehicle form (Spec_Forma_Pec V).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, Nabavna, Cena) VALUES ('970020', 'Kamion 97', 'kom', '001', '000001', 'M', 'D', 9000, 10000);
+INSERT INTO Vozila (Sifra_Art, KomOznaka, BrSasija, BrMotor, GodProiz, Registracija) VALUES ('970020', 'Kamion 97', 'SAS-9707', 'MOT-9707', '2028', 'SK-9707-AA');
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Spec_Forma_Pec) VALUES
+    (9707, 97, 10, 9707, 'I', '1', '009701', '2029-07-02', 'N', 1, 11800, 'V');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
+    (9707, 97, '10', 9707, 1, '2029-07-02', '970020', '009701', 'I', 1, 10000, 10000, 9000, '001', 18);
