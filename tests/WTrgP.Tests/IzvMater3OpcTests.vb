@@ -477,11 +477,12 @@ Public Class IzvMater3OpcTests
     End Sub
     ''' <summary>
     ''' a-pec_rabnal with Konfig CijRabNal set (the work order on the firm's own form): order 97/9701's
-    ''' requisition items and its header (client 009701, product 970012).
+    ''' requisition items and its header (client 009701, product 970012); with Konfig zemjod D as well, the
+    ''' header with the labour booked on it and the labour's rows (3 hours at 200).
     ''' </summary>
     <Fact>
     Public Sub RabotenNalogNaSopstvenObrazec()
-        Dim Stavki As String() = Nothing, Glava As String() = Nothing
+        Dim Stavki As String() = Nothing, Glava As String() = Nothing, Glava2 As String() = Nothing, Casovi As String() = Nothing
         Dim Pred As Integer = Neuspesni()
         Konfig("CijRabNal", "X")
         Try
@@ -494,18 +495,32 @@ Public Class IzvMater3OpcTests
                     Prikazi(p, False)
                     Glava = VoPregled("Broj_RabN", "Sifra_Kup", "Sifra_Proiz")
                 End Sub)
+            Konfig("zemjod", "D")
+            Sql.VoEkran(Of WTrgP.PodgRabNalog)(Poraki, SqlStandIn.Meni("a-pec_rabnal"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Vnesi(p, "txtBrNalog", "9701")
+                    Prikazi(p, False)
+                    Glava2 = VoPregled("Broj_RabN", "RabCasovi", "IznosRabota")
+                    Prikazi(p, False)
+                    Casovi = VoPregled("Operacija", "RabCasovi", "Iznos")
+                End Sub)
         Finally
-            Konfig("CijRabNal", Nothing)
+            Konfig("CijRabNal", Nothing, "zemjod", Nothing)
         End Try
 
         Assert.Empty(Poraki)
         Assert.Equal(Pred, Neuspesni())
         Assert.Equal({"970011 150 150"}, Stavki)
         Assert.Equal({"9701 009701 970012"}, Glava)
+        Assert.Equal({"9701 3 600"}, Glava2)
+        Assert.Equal({"Mesenje 3.0000 600"}, Casovi)
     End Sub
+
     ''' <summary>
     ''' a-pec_rabnal "Nalog za proizvodstvo": work order 97/9701 printed with what it is to produce, 20
-    ''' loaves 970012 at 12; with Konfig RN_SmenskiIzv D, "Smenski izv" for shift 1 of 4 June 2029 lists its flour issued that shift.
+    ''' loaves 970012 at 12; with Konfig RN_SmenskiIzv D, "Smenski izv" for shift 1 of 4 June 2029 lists
+    ''' its flour issued that shift.
     ''' </summary>
     <Fact>
     Public Sub NalogZaProizvodstvo()

@@ -106,3 +106,5 @@ INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_
     (9707, 97, 10, 9707, 'I', '1', '009701', '2029-07-02', 'N', 1, 11800, 'V');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
     (9707, 97, '10', 9707, 1, '2029-07-02', '970020', '009701', 'I', 1, 10000, 10000, 9000, '001', 18);
+-- Its labour (RabNalIzrab, Konfig zemjod): 3 hours of kneading at 200 an hour on 4 June 2029.
+INSERT INTO RabNalIzrab (RabNalID, Sifra_Rab, Datum, Operacija, RabCasovi, CenaCas) VALUES (9701, NULL, '2029-06-04 00:00:00', 'Mesenje', 3, 200);

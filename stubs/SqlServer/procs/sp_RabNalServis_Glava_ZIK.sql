@@ -1,0 +1,14 @@
+-- Stand-in for SQL Server: procedure sp_RabNalServis_Glava_ZIK @Sifra_OeRab, @Broj_RabN [, @AutoAuto]
+-- (IzvMater.68.vb PecRabNLogo with Konfig zemjod D: the header subreport of the work order on the
+-- firm's own form): as sp_RabNalServis_Glava, work order @Sifra_OeRab / @Broj_RabN (RabNal) with its
+-- unit, client, dates, product, description and note, and the labour booked on it (RabNalIzrab):
+-- hours and their value.
+SELECT r.Sifra_oeRab AS Sifra_OERab, o.ImeOrg, r.Broj_RabN, r.Datum_Otv, r.Datum_Zatv, r.Datum_Rok, r.Sifra_Kup, k.ImeKup,
+       k.Adresa, k.SMesto, r.ImeKlient, r.Sifra_Proiz, p.ImeArt AS ImeProiz, r.Opis, r.Zabel, r.Sifra_Rab,
+       IFNULL(r.Garancija, 'N') AS Garancija, r.Tip_RabNal,
+       IFNULL((SELECT SUM(i.RabCasovi) FROM RabNalIzrab i WHERE i.RabNalID = r.RabNalID), 0) AS RabCasovi,
+       IFNULL((SELECT ROUND(SUM(i.RabCasovi * IFNULL(i.CenaCas, 0)), 2) FROM RabNalIzrab i WHERE i.RabNalID = r.RabNalID), 0) AS IznosRabota
+FROM RabNal r
+LEFT JOIN OrgEd o ON o.Sifra_OE = r.Sifra_oeRab LEFT JOIN Komint k ON k.Sifra_Kup = r.Sifra_Kup
+LEFT JOIN KatArt p ON p.Sifra_Art = r.Sifra_Proiz
+WHERE r.Sifra_oeRab = @Sifra_OeRab AND r.Broj_RabN = @Broj_RabN;
