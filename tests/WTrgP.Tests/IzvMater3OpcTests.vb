@@ -654,4 +654,25 @@ Public Class IzvMater3OpcTests
         Assert.Contains("EXEC sp_StavkiPoDok_Ser @Sifra_OE=97, @Sifra_Dok=10, @Broj_Dok=9707", Sql.Log())
         Assert.Equal({"970020 SAS-9707 SK-9707-AA"}, Redovi)
     End Sub
+
+    ''' <summary>
+    ''' a-vnes-dokr-stocar: livestock document 97/75/9708 loaded and confirmed with printing ("Potvrdi i
+    ''' pecati"): the printed document is read from the stand-in without a fault (no printer here, which
+    ''' the report engine then says).
+    ''' </summary>
+    <Fact>
+    Public Sub DokumentZaStocarstvoSePecati()
+        Dim Pred As Integer = Neuspesni()
+        Sql.VoEkran(Of WTrgP.MaskDokrStocar)(Poraki, SqlStandIn.Meni("a-vnes-dokr-stocar"),
+            Sub(m)
+                Vnesi(m, "txtOrgEd", "97")
+                Vnesi(m, "txtSifraDok", "75")
+                Vnesi(m, "txtBrDok", "9708")
+                CType(SqlStandIn.Kontrola(m, "cmdPotvPec"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal({"No printers are installed."}, Poraki.Select(Function(t) t.Trim()).ToArray())
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_Zemi_Dok_Od_DokrStocar @Sifra_Oe=97, @Sifra_Dok=75, @Broj_Dok=9708", Sql.Log())
+    End Sub
 End Class

@@ -108,3 +108,10 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
     (9707, 97, '10', 9707, 1, '2029-07-02', '970020', '009701', 'I', 1, 10000, 10000, 9000, '001', 18);
 -- Its labour (RabNalIzrab, Konfig zemjod): 3 hours of kneading at 200 an hour on 4 June 2029.
 INSERT INTO RabNalIzrab (RabNalID, Sifra_Rab, Datum, Operacija, RabCasovi, CenaCas) VALUES (9701, NULL, '2029-06-04 00:00:00', 'Mesenje', 3, 200);
+
+-- a-vnes-dokr-stocar: livestock document 97/75/9708 of 10 May 2029, a calf T-9701 (40 kg at 250, mother
+-- M-97) born on cost centre 97 in division 97.
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Sifra_Div, DanDokCena, DanMagCena)
+VALUES (9708, 97, 75, 9708, 'V', '2', '2029-05-10', '97', 'N', 'N');
+INSERT INTO DokrStocar (DokrID, Tip, VlIzl, Sifra_TrosM, Sifra_Div, Rbr, BrMarkica, Broj, Tezina, Cena, Sif_Rasa, BrMarkicaMajka, Datum)
+VALUES (9708, 'R', 'V', 97, 97, 1, 'T-9701', 1, 40, 250, 1, 'M-97', '2029-05-10');
