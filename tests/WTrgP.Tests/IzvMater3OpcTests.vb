@@ -675,4 +675,30 @@ Public Class IzvMater3OpcTests
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("EXEC sp_Zemi_Dok_Od_DokrStocar @Sifra_Oe=97, @Sifra_Dok=75, @Broj_Dok=9708", Sql.Log())
     End Sub
+
+    ''' <summary>
+    ''' a-pregl-cenpopodgr with Konfig PodelArtVoCenPoPodgr 1 (by client-type group), group G97 typed: its
+    ''' 7 % and 2 % on the articles of division 97.
+    ''' </summary>
+    <Fact>
+    Public Sub UsloviPoGrupaNaKupuvaci()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("PodelArtVoCenPoPodgr", "1")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-pregl-cenpopodgr"),
+                Sub(p)
+                    Vnesi(p, "txtTipKup", "G97")
+                    Prikazi(p, False)
+                    Redovi = VoPregled("TipKup", "Sifra_Podelba", "Ime_Podelba", "Uces", "Uces2")
+                End Sub)
+        Finally
+            Konfig("PodelArtVoCenPoPodgr", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_PreglCenPoPodgr_TipKup @Drugo1=NULL, @TipKup='G97'", Sql.Log())
+        Assert.Equal({"G97 97 Oznaka1 97 7.0000 2"}, Redovi)
+    End Sub
 End Class

@@ -115,3 +115,9 @@ INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_
 VALUES (9708, 97, 75, 9708, 'V', '2', '2029-05-10', '97', 'N', 'N');
 INSERT INTO DokrStocar (DokrID, Tip, VlIzl, Sifra_TrosM, Sifra_Div, Rbr, BrMarkica, Broj, Tezina, Cena, Sif_Rasa, BrMarkicaMajka, Datum)
 VALUES (9708, 'R', 'V', 97, 97, 1, 'T-9701', 1, 40, 250, 1, 'M-97', '2029-05-10');
+
+-- a-pregl-cenpopodgr with Konfig PodelArtVoCenPoPodgr 1: the client-type group G97 has 7 % (and 2 %
+-- more) off the articles of division 97 (Drugo1).
+INSERT INTO Gtipkup (TipKup, ImeTipKup) VALUES ('G97', 'Kupuvaci 97');
+INSERT INTO Drugo1 (Sifra_1, Ime_1) VALUES (97, 'Oznaka1 97');
+INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES ('97', 'G97', 'A', 7, 2);
