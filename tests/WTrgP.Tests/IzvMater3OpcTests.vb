@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Data
 Imports System.Windows.Forms
 Imports CrystalDecisions.Windows.Forms
@@ -12,11 +13,15 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class IzvMater3OpcTests
+    Implements IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Stampac As UrediTests.Stampac
     Private ReadOnly Poraki As New List(Of String)
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
         Sql = Fixture
+        Stampac = Printer
         ' The pointer goes to the screen's corner, away from the main menu's entries (see UnvOpcTests).
         Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
     End Sub
@@ -281,12 +286,12 @@ Public Class IzvMater3OpcTests
     End Sub
     ''' <summary>
     ''' a-plan-rab-po-oper: plan 97/9701 loaded and confirmed with printing ("Potvrdi i pecati"): the
-    ''' printed plan is read from the stand-in without a fault (this machine has no printer, which the
-    ''' report engine then says).
+    ''' printed plan is read from the stand-in without a fault and goes to the printer.
     ''' </summary>
     <Fact>
     Public Sub PlanPoOperaciiSePecati()
         Dim Pred As Integer = Neuspesni()
+        Dim Pecateni As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
         Sql.VoEkran(Of WTrgP.MaskPlanRabPoOper)(Poraki, SqlStandIn.Meni("a-plan-rab-po-oper"),
             Sub(m)
                 Vnesi(m, "txtOrgEd", "97")
@@ -294,7 +299,8 @@ Public Class IzvMater3OpcTests
                 CType(SqlStandIn.Kontrola(m, "cmdPotvPec"), Button).PerformClick()
             End Sub)
 
-        Assert.Equal({"No printers are installed."}, Poraki.Select(Function(t) t.Trim()).ToArray())
+        Assert.Empty(Poraki)
+        Assert.Equal(Pecateni + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("EXEC sp_IzvPlanRabPoOper @Sifra_Oe=97, @Broj_Plan=9701", Sql.Log())
     End Sub
@@ -657,12 +663,12 @@ Public Class IzvMater3OpcTests
 
     ''' <summary>
     ''' a-vnes-dokr-stocar: livestock document 97/75/9708 loaded and confirmed with printing ("Potvrdi i
-    ''' pecati"): the printed document is read from the stand-in without a fault (no printer here, which
-    ''' the report engine then says).
+    ''' pecati"): the printed document is read from the stand-in without a fault and goes to the printer.
     ''' </summary>
     <Fact>
     Public Sub DokumentZaStocarstvoSePecati()
         Dim Pred As Integer = Neuspesni()
+        Dim Pecateni As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
         Sql.VoEkran(Of WTrgP.MaskDokrStocar)(Poraki, SqlStandIn.Meni("a-vnes-dokr-stocar"),
             Sub(m)
                 Vnesi(m, "txtOrgEd", "97")
@@ -671,7 +677,8 @@ Public Class IzvMater3OpcTests
                 CType(SqlStandIn.Kontrola(m, "cmdPotvPec"), Button).PerformClick()
             End Sub)
 
-        Assert.Equal({"No printers are installed."}, Poraki.Select(Function(t) t.Trim()).ToArray())
+        Assert.Empty(Poraki)
+        Assert.Equal(Pecateni + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
         Assert.Equal(Pred, Neuspesni())
         Assert.Contains("EXEC sp_Zemi_Dok_Od_DokrStocar @Sifra_Oe=97, @Sifra_Dok=75, @Broj_Dok=9708", Sql.Log())
     End Sub
