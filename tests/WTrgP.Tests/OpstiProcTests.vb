@@ -122,8 +122,8 @@ Public Class OpstiProcTests
         Assert.Equal({"(1200) Pobaruvanja od kupuvaci", "(2200) Obvrski kon dobavuvaci"}, Specif)
         Assert.Equal({"(1200) Pobaruvanja od kupuvaci"}, Kup)
         Assert.Equal({"(2200) Obvrski kon dobavuvaci"}, Dob)
-        ' Supplier 008901 is seed/99d-izvdrugi.sql's.
-        Assert.Equal({"(000002) Dobavuvac"}, Popis.Where(Function(p) Not p.StartsWith("(0089")).ToArray())
+        ' The other seeds' units add suppliers of their own (008901, 009901 ...): only the first seed's codes count.
+        Assert.Equal({"(000002) Dobavuvac"}, Popis.Where(Function(p) p.StartsWith("(0000")).ToArray())
     End Sub
 
     <Fact>
