@@ -1173,3 +1173,13 @@ CREATE TABLE EvProizvod (DokrId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Koli
     Kolku_Edinici DECIMAL(18,4), Tezina_Bruto DECIMAL(18,4), Tezina_Dara DECIMAL(18,4), Tezina_Neto DECIMAL(18,4),
     Sirina_Proiz DECIMAL(18,4), Dolzina_Proiz INT, Precnik_Proiz DECIMAL(18,4), Precnik_Amb DECIMAL(18,4), Broj_Prekini INT,
     Sifra_Boja NVARCHAR(10), Vreme_Pocetok DATETIME, Vreme_Kraj DATETIME);
+-- baza3: the financial keys (a-gknal with Konfig finizvsys D; NorrelorGstFinKluc looks their names
+-- up: BazaFKluc) with their lines, and the keys a journal's posting on an account of class 4 or 7
+-- is spread by (BazaTenokGstFinKluc: one row a line of the posting's key text).
+CREATE TABLE FKluc (Sifra_Kluc INT PRIMARY KEY, ImeKluc NVARCHAR(100), Kto_Anal NVARCHAR(10) COLLATE NOCASE,
+    DPKluc NVARCHAR(1));
+CREATE TABLE FKlucDet (Sifra_Kluc INT, Rbr INT, Tip_Podatok NVARCHAR(10), Sifra_Podatok NVARCHAR(20) COLLATE NOCASE,
+    Procent_Kluc DECIMAL(18,4) DEFAULT 0, ZabelKluc NVARCHAR(100));
+CREATE TABLE GstFinKluc (GstID INT, RbrStavka INT, Sifra_Kluc INT, Iznos DECIMAL(18,2) DEFAULT 0,
+    Tip_Podatok NVARCHAR(10), Sifra_Podatok NVARCHAR(20) COLLATE NOCASE, ProcentKluc DECIMAL(18,4) DEFAULT 0,
+    ZabelKluc NVARCHAR(100), Sifra_Kl_Sleden INT, Iskluci NVARCHAR(1), PRIMARY KEY (GstID, RbrStavka));

@@ -656,4 +656,58 @@ Public Class FinansiiTests
         Assert.Equal("G94", Grupa)
         Assert.Contains("EXEC sp_BlagSumKPZaGrupa @Sifra_Nal='94', @Broj_Nal='1', @KasaGrupa='G94', @Sifra_Nac=NULL", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub KluceviteNaStavkataSeCuvaatSoNea()
+        ' Konfig finizvsys D: journal 78/1 in a-gknal (seed/99o-baza3.sql), the rent of 500 on
+        ' account 4780 spread by the financial keys 781 (300) and 782 (200): its description changed
+        ' and the row left, so it is saved with its keys; reopened, the posting has the same keys,
+        ' and passing its credit opens the keys' dialog with their names.
+        Dim Iminja As New List(Of String), Kluc As String = "", Opis As String = "", Povtorno As String = ""
+        Dim Konfig = Sub(Vrednost As String)
+                         VoProgram(Sub(g)
+                                       Dim e As WTrgP.ObrKonfigIzm = Otvori(Of WTrgP.ObrKonfigIzm)(g, "a-konfigizm")
+                                       Vnesi(e, "txtPole", "finizvsys") : Vnesi(e, "txtGolemina", "1") : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                                       Kopce(e, "cmdObrabotka")
+                                   End Sub)
+                     End Sub
+        Popolni = Sub(f)
+                      If TypeOf f Is WTrgP.NorrelorGstFinKluc Then
+                          Dim l As WTrgP.NasLstEd = Grid(f, "lstStavki")
+                          For r As Integer = 1 To l.BrojNaRedici
+                              If l.Pole("Sifra_Kluc", r).Trim() <> "" Then Iminja.Add(l.Pole("Sifra_Kluc", r).Trim() & " " & l.Pole("ImeKluc", r).Trim())
+                          Next
+                      End If
+                  End Sub
+        Konfig("D")
+        Try
+            VoProgram(Sub(g)
+                          Dim e As WTrgP.MaskGKNal = Otvori(Of WTrgP.MaskGKNal)(g, "a-gknal")
+                          Vnesi(e, "txtSifNal", "78") : Vnesi(e, "txtBrNal", "1")
+                          Grid(e, "lstStavki").OdiNaRedicaKolona(1, "opis")
+                          Application.DoEvents()
+                          Kluc = SqlStandIn.Kontrola(e, "txtFinKluc").Text
+                          Kelii(e, "Zakupnina 78 dekemvri")
+                          Grid(e, "lstStavki").OdiNaRedicaKolona(2, "kto")
+                          Application.DoEvents()
+                          Kopce(e, "cmdPonisti")
+                          Vnesi(e, "txtSifNal", "78") : Vnesi(e, "txtBrNal", "1")
+                          Grid(e, "lstStavki").OdiNaRedicaKolona(1, "dolzi")
+                          Application.DoEvents()
+                          Opis = Grid(e, "lstStavki").Pole("opis", 1)
+                          Povtorno = SqlStandIn.Kontrola(e, "txtFinKluc").Text
+                          Kelii(e, Nothing, Nothing)
+                      End Sub, "Dali moze")
+        Finally
+            Popolni = Nothing
+            Konfig("N")
+        End Try
+        Assert.Equal("781:300.00:::N::prodavnica|782:200.00:::N::magacin|", Kluc)
+        Assert.Equal({"781 Prodavnica 78", "782 Magacin 78"}, Iminja.Distinct().ToArray())
+        Assert.Equal("Zakupnina 78 dekemvri", Opis)
+        Assert.Equal(Kluc, Povtorno)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_BrisiGstFinKluc @GstID=", Log)
+        Assert.Contains("@RbrStavka=2, @Sifra_Kluc=782, @Iznos=200.00,", Log)
+    End Sub
 End Class

@@ -1,0 +1,15 @@
+-- Stand-in seed of issue 42's record screens, third pass (unit 78).
+-- Journal 78/1 (FinansiiTests, Konfig finizvsys D): the rent of 500 on account 4780, spread by the
+-- financial keys 781 (300) and 782 (200), then its payment from account 1078.
+INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal) VALUES (78, 'Nalog 78', 'D', 'N');
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (78, 1, '2026-12-01');
+INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('78', '1');
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('4780', 'Zakupnina 78', '478'), ('1078', 'Smetka 78', '107');
+INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal, Dolzi, Pobaruva, OdKade, Sts_Kniz, KolkuVrski, RbrNalog, Opis, Opis2) VALUES
+    (78, 1, '2026-12-01', '2026-12-01', 78, '4780', 500, 0, 'S', 'N', 0, 1, 'Zakupnina 78', ''),
+    (78, 1, '2026-12-01', '2026-12-01', 78, '1078', 0, 500, 'S', 'N', 0, 2, 'Plateno 78', '');
+INSERT INTO FKluc (Sifra_Kluc, ImeKluc, Kto_Anal, DPKluc) VALUES (781, 'Prodavnica 78', '4780', 'D'), (782, 'Magacin 78', '4780', 'D');
+INSERT INTO GstFinKluc (GstID, RbrStavka, Sifra_Kluc, Iznos, Tip_Podatok, Sifra_Podatok, ProcentKluc, ZabelKluc, Sifra_Kl_Sleden, Iskluci)
+SELECT GStID, 1, 781, 300, '', '', 0, 'prodavnica', NULL, 'N' FROM GStav WHERE Sifra_Nal = 78 AND Broj_Nal = 1 AND Kto_Anal = '4780';
+INSERT INTO GstFinKluc (GstID, RbrStavka, Sifra_Kluc, Iznos, Tip_Podatok, Sifra_Podatok, ProcentKluc, ZabelKluc, Sifra_Kl_Sleden, Iskluci)
+SELECT GStID, 2, 782, 200, '', '', 0, 'magacin', NULL, 'N' FROM GStav WHERE Sifra_Nal = 78 AND Broj_Nal = 1 AND Kto_Anal = '4780';
