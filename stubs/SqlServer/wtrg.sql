@@ -1183,3 +1183,6 @@ CREATE TABLE FKlucDet (Sifra_Kluc INT, Rbr INT, Tip_Podatok NVARCHAR(10), Sifra_
 CREATE TABLE GstFinKluc (GstID INT, RbrStavka INT, Sifra_Kluc INT, Iznos DECIMAL(18,2) DEFAULT 0,
     Tip_Podatok NVARCHAR(10), Sifra_Podatok NVARCHAR(20) COLLATE NOCASE, ProcentKluc DECIMAL(18,4) DEFAULT 0,
     ZabelKluc NVARCHAR(100), Sifra_Kl_Sleden INT, Iskluci NVARCHAR(1), PRIMARY KEY (GstID, RbrStavka));
+-- baza3: the cost lines of a customs document (a-devkalk's tab "m-cardok", TipDevKalk C: BazaFinDok's
+-- bStavkiCar), their description and amount, by the document's AnID.
+CREATE TABLE DevCar (AnId INT, Rbr INTEGER PRIMARY KEY AUTOINCREMENT, Opis NVARCHAR(100), Iznos DECIMAL(18,2) DEFAULT 0);

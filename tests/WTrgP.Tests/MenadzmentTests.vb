@@ -599,4 +599,55 @@ Public Class MenadzmentTests
         Assert.Contains("@Sifra_Art='920004', @Kolic=12,", Log)
         Assert.Contains("EXEC sp_MatStavkiOdDevFra_Mag @DevFraID=", Log)
     End Sub
+    <Fact>
+    Public Sub CarinskiteStavkiNaKalkulacijataSeCuvaatIOtvoraat()
+        ' a-devkalk, unit 2: a new calculation (50 kg of 001001 at 0.60 EUR) with its customs
+        ' document on the tab "m-cardok" (supplier 000002's 802 on 2200, 1500) and the customs
+        ' lines under it, duty 1000 and forwarding 500; saved (F8) and opened again: the customs tab
+        ' shows both lines.
+        Dim Broj As String = "", Stavki As New List(Of String)
+        Dim Carina = Function(e As WTrgP.MaskDevKalk) As WTrgP.MaskTabFinDok
+                         Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(e, "MojTabCel"), TabControl)
+                         Dim c As WTrgP.MaskTabFinDok = Tabovi.TabPages.OfType(Of WTrgP.MaskTabFinDok)().First(Function(t) t.PodTip = "C")
+                         Tabovi.SelectedTab = c
+                         Application.DoEvents()
+                         Return c
+                     End Function
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", Nothing, Nothing, Nothing, Nothing, "uvoz so carina", Nothing, Nothing, Nothing, "EUR")
+                Broj = SqlStandIn.Kontrola(e, "txtBrKalk").Text
+                SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+                Vnesi(e, Keys.Enter, "1001", "50", "0.6", Nothing)
+                Dim c As WTrgP.MaskTabFinDok = Carina(e)
+                For Each p As String() In {({"txtSifOE", "2"}), ({"txtSifDok", "802"}), ({"txtBrDok", Nothing}), ({"txtSifKom", "2"}), ({"txtExtBrDok", "C-78"}),
+                                            ({"txtIznos", "1500"}), ({"txtKto", "2200"}), ({"txtOpis", "Carina 78"})}
+                    Dim k As Control = Pole(c, p(0))
+                    k.Focus()
+                    Application.DoEvents()
+                    If p(1) IsNot Nothing Then k.Text = p(1)
+                    c.SelectNextControl(k, True, True, True, True)
+                    Application.DoEvents()
+                Next
+                Dim l As WTrgP.NasLstEd = CType(Pole(c, "lstStavki"), WTrgP.NasLstEd)
+                l.OdiNaRedicaKolona(1, "opis")
+                Application.DoEvents()
+                Vnesi(e, Keys.Enter, "Carinska dajbina", "1000", "Spedicija", "500")
+                ' F8 clicked: the focus leaves the customs tab, which takes its lines.
+                SqlStandIn.Kontrola(e, "cmdPotv").Focus()
+                Application.DoEvents()
+                CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+            End Sub)
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                Vnesi(e, Keys.Tab, "2", Nothing, Broj, Nothing)
+                Dim l As WTrgP.NasLstEd = CType(Pole(Carina(e), "lstStavki"), WTrgP.NasLstEd)
+                For r As Integer = 1 To l.BrojNaRedici
+                    If l.Pole("opis", r).Trim() <> "" Then Stavki.Add(l.Pole("opis", r).Trim() & "=" & l.Pole("iznos", r).Trim())
+                Next
+            End Sub)
+        Assert.Equal({"Carinska dajbina=1000.00", "Spedicija=500.00"}, Stavki.ToArray())
+        Dim Log As String = Sql.Log()
+        Assert.Contains("@opis='Spedicija', @Iznos=500", Log)
+    End Sub
 End Class

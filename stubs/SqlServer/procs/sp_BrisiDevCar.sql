@@ -1,3 +1,4 @@
--- Stand-in for SQL Server: procedure sp_BrisiDevCar @AnId (BazaFinDok.DodatnoBrisi: the customs
--- rows of a financial document, deleted with it). The customs rows (sp_ZacuvajDevCar) are not
--- stored by the stand-in, so there is nothing to delete.
+-- Stand-in for SQL Server: procedure sp_BrisiDevCar @AnId (BazaFinDok.DodatnoBrisi: a financial
+-- document deleted, or a-devkalk's customs document changed, before its lines are written again):
+-- the document's customs cost lines go from DevCar.
+DELETE FROM DevCar WHERE AnId = @AnId;
