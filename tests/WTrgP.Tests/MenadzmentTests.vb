@@ -650,4 +650,34 @@ Public Class MenadzmentTests
         Dim Log As String = Sql.Log()
         Assert.Contains("@opis='Spedicija', @Iznos=500", Log)
     End Sub
+    <Fact>
+    Public Sub KalkulacijataGiCuvaBojataIGoleminataNaStavkite()
+        ' Konfig daliboivel D (a-konfigizm), a-devkalk, unit 2: a new calculation with 50 of 001001
+        ' at 0.60 EUR in colour 78 and size 781 (seed/99o-baza3.sql), saved (F8) and opened again:
+        ' the item comes back with its colour's and size's names.
+        Dim Broj As String = "", Stavki As New List(Of String)
+        Konfig("daliboivel", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+                Sub(e)
+                    Vnesi(e, Keys.Tab, "2", Nothing, Nothing, Nothing, Nothing, "uvoz boi", Nothing, Nothing, Nothing, "EUR")
+                    Broj = SqlStandIn.Kontrola(e, "txtBrKalk").Text
+                    SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+                    Vnesi(e, Keys.Enter, "1001", "78", "781", "50", "0.6", Nothing)
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+            VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+                Sub(e)
+                    Vnesi(e, Keys.Tab, "2", Nothing, Broj, Nothing)
+                    Dim l As WTrgP.NasLstEd = CType(Pole(e, "lstStavki"), WTrgP.NasLstEd)
+                    For r As Integer = 1 To l.BrojNaRedici
+                        If l.Pole("sifart", r).Trim() <> "" Then Stavki.Add(String.Join("|", {"sifart", "boja", "imeboja", "vel", "imevel", "kolic"}.Select(Function(k) l.Pole(k, r).Trim())))
+                    Next
+                End Sub)
+        Finally
+            Konfig("daliboivel", "N")
+        End Try
+        Assert.Equal({"001001|78|Sina 78|781|Mala 78|50"}, Stavki.ToArray())
+        Assert.Contains("EXEC sp_MatStavkiOdDevKalk_Mag @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
+    End Sub
 End Class

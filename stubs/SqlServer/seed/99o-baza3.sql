@@ -13,3 +13,7 @@ INSERT INTO GstFinKluc (GstID, RbrStavka, Sifra_Kluc, Iznos, Tip_Podatok, Sifra_
 SELECT GStID, 1, 781, 300, '', '', 0, 'prodavnica', NULL, 'N' FROM GStav WHERE Sifra_Nal = 78 AND Broj_Nal = 1 AND Kto_Anal = '4780';
 INSERT INTO GstFinKluc (GstID, RbrStavka, Sifra_Kluc, Iznos, Tip_Podatok, Sifra_Podatok, ProcentKluc, ZabelKluc, Sifra_Kl_Sleden, Iskluci)
 SELECT GStID, 2, 782, 200, '', '', 0, 'magacin', NULL, 'N' FROM GStav WHERE Sifra_Nal = 78 AND Broj_Nal = 1 AND Kto_Anal = '4780';
+-- A colour and a size of unit 78 (MenadzmentTests: a-devkalk with Konfig daliboivel D keeps an
+-- item's colour and size in its warehouse items' lot).
+INSERT INTO Boja (Sifra_Boja, ImeBoja, SkrImeBoja, OpcStandard) VALUES (78, 'Sina 78', 'SN', 'EU');
+INSERT INTO Velicina (Sifra_Velic, ImeVelic, SkrImeVelic, OpcStandard) VALUES (781, 'Mala 78', 'S', 'EU');
