@@ -1139,4 +1139,44 @@ Public Class PostavkiTests
         Assert.Equal(String.Format("6600:1000/0:10/{0} 1300:180/0:10/{0} 2200:0/1180:10/{0}", Tekoven), Convert.ToString(Stavki))
         Assert.Equal(0D, Convert.ToDecimal(Saldo))
     End Sub
+    <Fact>
+    Public Sub ZatvoranjetoVoDenariSeZacuvuva()
+        ' Konfig DenZatv_Dev_Dozvoli D (a-konfigizm), a-finzatv: buyer 007801 on account 1200 in unit
+        ' 78 (seed/99o-baza3.sql: invoice F-7801 of 1000, payment of 1000) with "domestic currency"
+        ' checked, his items marked up to today and settled: the settlement is stored in denars, and
+        ' the items listed again are closed.
+        Dim Otvoreni As New List(Of String)
+        Dim Konfig = Sub(Vrednost As String) Otvori(Of WTrgP.ObrKonfigIzm)("operator", {"lozinka"}, "a-konfigizm",
+            Sub(e)
+                Vnesi(e, "txtPole", "DenZatv_Dev_Dozvoli")
+                Vnesi(e, "txtGolemina", "1")
+                Vnesi(e, "txtVrednost", Vrednost)
+                Vnesi(e, "txtAkcija", "D")
+                Klikni(e, "cmdObrabotka")
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Konfig("D")
+        Try
+            Otvori(Of WTrgP.ObrZatvFin)("operator", {"lozinka"}, "a-finzatv",
+                Sub(e)
+                    Vnesi(e, "txtSifra_kup", "007801")
+                    Vnesi(e, "txtKto", "1200")
+                    Vnesi(e, "txtKupDob", "K")
+                    Vnesi(e, "txtSifOE", "78")
+                    CType(SqlStandIn.Kontrola(e, "chPrikDenarski"), CheckBox).Checked = True
+                    Klikni(e, "cmdRaspr")
+                    Klikni(e, "cmdOznDoDat")
+                    Klikni(e, "cmdObrabotka")
+                    Dim l As WTrgP.NasLstEd = CType(SqlStandIn.Kontrola(e, "MojList"), WTrgP.NasLstEd)
+                    For r As Integer = 1 To l.BrojNaRedici
+                        If l.Pole("oedokbroj", r).Trim() <> "" Then Otvoreni.Add(l.Pole("oedokbroj", r).Trim() & "=" & l.Pole("otviznos", r).Trim())
+                    Next
+                    Klikni(e, "cmdKraj")
+                End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Equal({"78-801/7801=0", "78-803/7801=0"}, Otvoreni.ToArray())
+        Assert.Contains("EXEC sp_ZacuvajZatDen @AnId1=7801, @AnId2=7802, @Iznos=1000", Sql.Log())
+    End Sub
 End Class

@@ -17,3 +17,9 @@ SELECT GStID, 2, 782, 200, '', '', 0, 'magacin', NULL, 'N' FROM GStav WHERE Sifr
 -- item's colour and size in its warehouse items' lot).
 INSERT INTO Boja (Sifra_Boja, ImeBoja, SkrImeBoja, OpcStandard) VALUES (78, 'Sina 78', 'SN', 'EU');
 INSERT INTO Velicina (Sifra_Velic, ImeVelic, SkrImeVelic, OpcStandard) VALUES (781, 'Mala 78', 'S', 'EU');
+-- Buyer 007801's invoice F-7801 of 1000 and his payment of 1000 in unit 78 (FinansiiTests: with
+-- Konfig DenZatv_Dev_Dozvoli D, a-finzatv in domestic amounts settles them).
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('007801', 'Kupuvac 78', 'Ulica 78', 'Bitola', '', '', 'D');
+INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis) VALUES
+    (7801, 78, 801, 7801, 'F-7801', 78, 1, '2026-12-01', '1200', '1', '007801', 1000, 0, '2026-12-01', 30, 0, 'Faktura 78'),
+    (7802, 78, 803, 7801, '', 78, 1, '2026-12-01', '1200', '1', '007801', 0, 1000, '2026-12-05', 0, 0, 'Uplata 78');
