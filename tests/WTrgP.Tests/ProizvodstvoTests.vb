@@ -838,4 +838,48 @@ Public Class ProizvodstvoTests
         Assert.Equal("942", Faza)
         Assert.Contains("EXEC sp_NajdiDefaultFazaZaRN @Sifra_OE='94', @Broj_RabN='94', @ProizIliTros='T'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub TrebovanjeOdLotoviGoPonudujaLototNaZaliha()
+        ' a-treb-proiz, requisition type 50 of unit 78, which keeps lots (seed/99o-baza3.sql): on
+        ' work order 78/78, 5 kg of flour 780001; the quantity typed offers the lots in stock, L78-1
+        ' (30) and L78-2 (20); L78-2 chosen goes to the row, and the saved requisition opened again
+        ' has it.
+        Dim Broj As String = "", Lotovi As String() = Nothing, Posle As String() = Nothing
+        ' The lots' dialog and the question on reopening (MsgKraj, answered "Vo red") are answered here.
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim m As WTrgP.MaskDokRabNal = CType(WTrgP.MeniAktSite.MeniAkt("a-treb-proiz", "", "", "", Nothing, Nothing), WTrgP.MaskDokRabNal)
+                Vnesi(m, "txtSifOETros", "78")
+                Vnesi(m, "txtSifDok", "50")
+                Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrDok")
+                Pole.Focus()
+                Broj = Pole.Text
+                m.SelectNextControl(Pole, True, True, True, True)
+                Pole = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                Pole.Text = "78"
+                Pole.Focus()
+                m.SelectNextControl(Pole, True, True, True, True)
+                VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic", "cena"}, {"txtSifArt2", "txtKolic2", "txtCena2"}, {"780001", "5", "35"})
+                Zacuvaj(m)
+                Vnesi(m, "txtSifOETros", "78")
+                Vnesi(m, "txtSifDok", "50")
+                Vnesi(m, "txtBrDok", Broj)
+                Posle = Redovi(m, "lstStavki2", "sifart", "kolic", "lot")
+                m.Close()
+            End Sub,
+            Sub(f)
+                If TypeOf f Is WTrgP.MsgKraj Then CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                If Not TypeOf f Is WTrgP.frmSelektLot Then Return
+                Dim l As WTrgP.NasLstEd = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                Lotovi = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("LotBr", r).Trim() & "=" & l.Pole("Zaliha", r).Trim()).Where(Function(t) t <> "=").ToArray()
+                l.OdiNaRedicaKolona(2, "LotBr")
+                Application.DoEvents()
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.ActiveControl, New Object() {New KeyEventArgs(Keys.Enter)})
+                Application.DoEvents()
+            End Sub)
+        Assert.Equal({"L78-1=30", "L78-2=20"}, Lotovi)
+        Assert.Equal({"780001|5|L78-2"}, Posle)
+        Assert.Contains("EXEC sp_DajSoMagZaArt @Sifra_OE='78', @Sifra_Art='780001'", Sql.Log())
+        Assert.Contains("@Sifra_Art='780001', @Kolic=5, @Paketi=1, @SpecOzn='L78-2', @LotBr='L78-2'", Sql.Log())
+    End Sub
 End Class
