@@ -882,4 +882,31 @@ Public Class ProizvodstvoTests
         Assert.Contains("EXEC sp_DajSoMagZaArt @Sifra_OE='78', @Sifra_Art='780001'", Sql.Log())
         Assert.Contains("@Sifra_Art='780001', @Kolic=5, @Paketi=1, @SpecOzn='L78-2', @LotBr='L78-2'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub TrebovanjeGoZemaLototNaRabotniotNalog()
+        ' With Konfig RabNOELotNeVlezi 78 (a-konfigizm), a-treb-proiz, requisition type 50 of unit
+        ' 78: work order 78/78 typed, its raw material 780001 of lot L78-1 (seed/99o-baza3.sql) comes
+        ' to the row (its name and unit) with the lot's whole stock, 30 kg.
+        Dim Red As String = ""
+        Konfig("RabNOELotNeVlezi", "10", "78")
+        Try
+            VoDokument("a-treb-proiz",
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "78")
+                    Vnesi(m, "txtSifDok", "50")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrDok")
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Pole = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Pole.Text = "78"
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Red = String.Join("|", {"imeart", "edm", "kolic"}.Select(Function(k) CType(SqlStandIn.Kontrola(m, "lstStavki2"), WTrgP.NasLstEd).Pole(k, 1).Trim()))
+                End Sub)
+        Finally
+            Konfig("RabNOELotNeVlezi", "10", "")
+        End Try
+        Assert.Equal("Brasno 78|kg|30", Red)
+        Assert.Contains("EXEC sp_WhmSost_ArtLot @Sifra_OE='78', @Sifra_Art='780001', @LotBr='L78-1'", Sql.Log())
+    End Sub
 End Class

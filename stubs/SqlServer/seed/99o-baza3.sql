@@ -25,7 +25,8 @@ INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, B
     (7802, 78, 803, 7801, '', 78, 1, '2026-12-01', '1200', '1', '007801', 0, 1000, '2026-12-05', 0, 0, 'Uplata 78');
 -- Unit 78 keeps lots (OrgEd.LotoviIma S; ProizvodstvoTests: a requisition for a work order offers
 -- the lots in stock): flour 780001 came in with receipt 78/20/7801 in two lots, L78-1 (30) and
--- L78-2 (20); work order 78/78 is open.
+-- L78-2 (20); work order 78/78 is open, for raw material 780001 of lot L78-1 (a-treb-proiz with Konfig
+-- RabNOELotNeVlezi 78 takes the lot's stock).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, LotoviIma)
 VALUES (78, 'Proizvodstvo 78', 'G', 'M', 'N', 'N', 'Bitola', 'S');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
@@ -37,6 +38,7 @@ SELECT d.DokrID, m.Rbr, 78, 'V', '780001', m.Kolic, 1, m.Lot, '', '2027-12-01', 
 FROM Dokr d JOIN (SELECT 1 AS Rbr, 30 AS Kolic, 'L78-1' AS Lot UNION ALL SELECT 2, 20, 'L78-2') m
 WHERE d.Sifra_oe = 78 AND d.Sifra_dok = 20 AND d.Broj_dok = 7801;
 INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
-    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Sifra_Proiz, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan)
+    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Sifra_Proiz, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan,
+    Sifra_Art_Sur, Lot)
 VALUES (78, 78, '2026-12-01 00:00:00', '2026-12-01 00:00:00', '2026-12-31 00:00:00', 'Leb 78', '', 78, '2026-12-31 00:00:00',
-    'N', 'N', 0, 0, NULL, 0, 0, 0, 0, 0);
+    'N', 'N', 0, 0, NULL, 0, 0, 0, 0, 0, '780001', 'L78-1');
