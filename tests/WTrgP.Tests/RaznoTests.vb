@@ -297,4 +297,45 @@ Public Class RaznoTests
         Assert.Equal({"001001|Brasno T-400 1kg|55|2"}, Posle.Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray())
         Assert.Contains("EXEC SP_ZacuvajCenKartKor @Sifra_CeniKartKor='1', @Sifra_art='001001', @Cena=55, @Popust=2", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub GrupataSoIstFinansiskiKodNeSeZacuvuva()
+        ' Konfig finizvsys D (a-konfigizm), a-grorg: group G78B with the financial reports' code 78
+        ' and unit 78 ticked is refused, since group G78A (seed/99o-baza3.sql) has that code and unit;
+        ' with code 79 it is saved.
+        Dim Konfig = Sub(Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 For Each p As String() In {({"txtPole", "finizvsys"}), ({"txtGolemina", "1"}), ({"txtVrednost", Vrednost}), ({"txtAkcija", "D"})}
+                                     Vnesi(k, p(0), p(1))
+                                 Next
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Dim Kod As String = Nothing
+        Konfig("D")
+        Try
+            Poraki.Clear()
+            VoMaska("a-grorg", Sub(m)
+                                   Vnesi(m, "txtSifra", "G78B")
+                                   Vnesi(m, "txtIme", "Grupa 78 B")
+                                   Vnesi(m, "txtFinIzvKod", "78")
+                                   Dim Lista = CType(SqlStandIn.Kontrola(m, "lstOrgEd"), CheckedListBox)
+                                   Lista.Focus()
+                                   For i As Integer = 0 To Lista.Items.Count - 1
+                                       If CStr(CObj(Lista.Items(i)).getKod).Trim() = "78" Then Lista.SetItemChecked(i, True)
+                                   Next
+                                   m.SelectNextControl(Lista, True, True, True, True)
+                                   Pritisni(m, "cmdPotv")
+                                   Vnesi(m, "txtFinIzvKod", "79")
+                                   Pritisni(m, "cmdPotv")
+                                   Vnesi(m, "txtSifra", "G78B")
+                                   Kod = SqlStandIn.Kontrola(m, "txtFinIzvKod").Text
+                               End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("78 Postoi Vo G78A So kod 78"))
+        Assert.Equal("79", Kod)
+        Assert.Contains("EXEC sp_DajGrOrgSoFinIzvKod @FinIzvKod=78, @Sif_Grorg='G78B'", Sql.Log())
+    End Sub
 End Class

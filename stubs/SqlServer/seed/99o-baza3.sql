@@ -42,3 +42,7 @@ INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opi
     Sifra_Art_Sur, Lot)
 VALUES (78, 78, '2026-12-01 00:00:00', '2026-12-01 00:00:00', '2026-12-31 00:00:00', 'Leb 78', '', 78, '2026-12-31 00:00:00',
     'N', 'N', 0, 0, NULL, 0, 0, 0, 0, 0, '780001', 'L78-1');
+-- Group of units G78A with the financial reports' code 78 holds unit 78 (RaznoTests: with Konfig
+-- finizvsys D, a-grorg refuses another group with code 78 holding unit 78).
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, FinIzvKod) VALUES ('G78A', 'Grupa 78', 'N', 78);
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G78A', 78);
