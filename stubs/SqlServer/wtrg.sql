@@ -1173,6 +1173,20 @@ CREATE TABLE EvProizvod (DokrId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Koli
     Kolku_Edinici DECIMAL(18,4), Tezina_Bruto DECIMAL(18,4), Tezina_Dara DECIMAL(18,4), Tezina_Neto DECIMAL(18,4),
     Sirina_Proiz DECIMAL(18,4), Dolzina_Proiz INT, Precnik_Proiz DECIMAL(18,4), Precnik_Amb DECIMAL(18,4), Broj_Prekini INT,
     Sifra_Boja NVARCHAR(10), Vreme_Pocetok DATETIME, Vreme_Kraj DATETIME);
+-- unv2: an article's kind for spreading the quantity discount over a document (SP_DajKolicRabTip:
+-- K an article of the quantity discount, B one barred from it); quantity-dependent prices
+-- (a-matdok with Konfig kolicuslceni: sp_DajKolicUslCeniArt, sp_DajKolicUslCena), for one client
+-- or for all (Sifra_Kup NULL), from quantity OdKolic on, in force from Datum_Od to Datum_Do.
+CREATE TABLE KolicRabTip (Sifra_Art NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, KolicRabTip NVARCHAR(1));
+CREATE TABLE KolicUslCeni (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Kup NVARCHAR(10), OdKolic DECIMAL(18,4),
+    Cena DECIMAL(18,4), Datum_Od DATETIME, Datum_Do DATETIME);
+-- unv2: the texts an invoice to a client prints at its foot (sp_DajSpecTextPoKom, Konfig
+-- spectextpokom D) and the excise rate in force from a date (sp_DajStapkaAkciza).
+CREATE TABLE SpecTextPoKom (Sifra_Kup NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, TextDolu2 NVARCHAR(1000), TextDolu3 NVARCHAR(1000));
+CREATE TABLE StapkaAkciza (Datum_Od DATETIME, StapkaAkciza DECIMAL(18,4));
+-- unv2: the locations whose part of an order a transfer already took over (SP_ZacuvajNarRealLok,
+-- SP_PodigniNarRealLok: a-matdok's "from order" with Konfig narpolokac D).
+CREATE TABLE NarRealLok (NarID INT, Lokacija NVARCHAR(20) COLLATE NOCASE, Vreme DATETIME, PRIMARY KEY (NarID, Lokacija));
 -- baza3: the financial keys (a-gknal with Konfig finizvsys D; NorrelorGstFinKluc looks their names
 -- up: BazaFKluc) with their lines, and the keys a journal's posting on an account of class 4 or 7
 -- is spread by (BazaTenokGstFinKluc: one row a line of the posting's key text).
