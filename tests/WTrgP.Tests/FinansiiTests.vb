@@ -20,6 +20,8 @@ Public Class FinansiiTests
 
     ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
     Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
+        ' The X pointer off the main menu, whose entries' hover handlers swap the focus endlessly.
+        Fixture.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
         Sql = Fixture
         Stampac = Printer
     End Sub
