@@ -1187,3 +1187,16 @@ CREATE TABLE StapkaAkciza (Datum_Od DATETIME, StapkaAkciza DECIMAL(18,4));
 -- unv2: the locations whose part of an order a transfer already took over (SP_ZacuvajNarRealLok,
 -- SP_PodigniNarRealLok: a-matdok's "from order" with Konfig narpolokac D).
 CREATE TABLE NarRealLok (NarID INT, Lokacija NVARCHAR(20) COLLATE NOCASE, Vreme DATETIME, PRIMARY KEY (NarID, Lokacija));
+-- baza3: the financial keys (a-gknal with Konfig finizvsys D; NorrelorGstFinKluc looks their names
+-- up: BazaFKluc) with their lines, and the keys a journal's posting on an account of class 4 or 7
+-- is spread by (BazaTenokGstFinKluc: one row a line of the posting's key text).
+CREATE TABLE FKluc (Sifra_Kluc INT PRIMARY KEY, ImeKluc NVARCHAR(100), Kto_Anal NVARCHAR(10) COLLATE NOCASE,
+    DPKluc NVARCHAR(1));
+CREATE TABLE FKlucDet (Sifra_Kluc INT, Rbr INT, Tip_Podatok NVARCHAR(10), Sifra_Podatok NVARCHAR(20) COLLATE NOCASE,
+    Procent_Kluc DECIMAL(18,4) DEFAULT 0, ZabelKluc NVARCHAR(100));
+CREATE TABLE GstFinKluc (GstID INT, RbrStavka INT, Sifra_Kluc INT, Iznos DECIMAL(18,2) DEFAULT 0,
+    Tip_Podatok NVARCHAR(10), Sifra_Podatok NVARCHAR(20) COLLATE NOCASE, ProcentKluc DECIMAL(18,4) DEFAULT 0,
+    ZabelKluc NVARCHAR(100), Sifra_Kl_Sleden INT, Iskluci NVARCHAR(1), PRIMARY KEY (GstID, RbrStavka));
+-- baza3: the cost lines of a customs document (a-devkalk's tab "m-cardok", TipDevKalk C: BazaFinDok's
+-- bStavkiCar), their description and amount, by the document's AnID.
+CREATE TABLE DevCar (AnId INT, Rbr INTEGER PRIMARY KEY AUTOINCREMENT, Opis NVARCHAR(100), Iznos DECIMAL(18,2) DEFAULT 0);
