@@ -264,8 +264,8 @@ Public Class ServisCeniTests
                 m.Dispose()
             End Sub)
         Assert.Single(Poraki)
-        ' Subgroup 940001 is seed/99i-bazaak2.sql's.
-        Assert.Equal({"000001|0", "000002|6"}, Posle.Where(Function(r) Not r.StartsWith("94")).Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+$", "")).ToArray())
+        ' Only the first seed's subgroups: the other units' seeds add subgroups of their own (94…, 99…).
+        Assert.Equal({"000001|0", "000002|6"}, Posle.Where(Function(r) r.StartsWith("0000")).Select(Function(r) Text.RegularExpressions.Regex.Replace(r, "\.0+$", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Sifra_podelba='000002', @TipKup='M', @Cena=0, @Uces=6", Sql.Log())
     End Sub
 

@@ -185,8 +185,8 @@ Public Class SifriTests
         ' a-pregpgr: the stored subgroups (seed 10) with their group's name, by group.
         Dim Redovi As String() = Pregled(Of WTrgP.PodgPodgrArt)("a-pregpgr", {}, {}, "Sifra_Podg", "Ime_Podg", "Ime_Gr")
         Assert.Empty(Poraki)
-        ' Rows of code 94… are seed/99i-bazaak2.sql's.
-        Assert.Equal({"000001 Brasno i secer Prehrana", "000002 Sokovi Pijaloci"}, Redovi.Where(Function(r) Not r.StartsWith("94")).ToArray())
+        ' Only the first seed's subgroups: the other units' seeds add subgroups of their own (94…, 99…).
+        Assert.Equal({"000001 Brasno i secer Prehrana", "000002 Sokovi Pijaloci"}, Redovi.Where(Function(r) r.StartsWith("0000")).ToArray())
     End Sub
 
     <Fact>

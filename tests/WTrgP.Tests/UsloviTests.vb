@@ -571,10 +571,10 @@ Public Class UsloviTests
         Next
         Assert.Empty(Poraki)
         Assert.Equal({"Nedozv rabat|"}, Poraka)
-        ' Rows of code 94… are seed/99i-bazaak2.sql's.
-        Assert.Equal({"000001|Brasno i secer|0|0", "000002|Sokovi|80|5"}, Podgr.Where(Function(r) Not r.StartsWith("94")).Select(Function(r) Cisto(r)).ToArray())
-        ' Supplier 008901 is seed/99d-izvdrugi.sql's.
-        Assert.Equal({"000002|Dobavuvac|6"}, Dob.Where(Function(r) Not r.StartsWith("0089")).Select(Function(r) Cisto(r)).ToArray())
+        ' Only the first seed's subgroups: the other units' seeds add subgroups of their own (94…, 99…).
+        Assert.Equal({"000001|Brasno i secer|0|0", "000002|Sokovi|80|5"}, Podgr.Where(Function(r) r.StartsWith("0000")).Select(Function(r) Cisto(r)).ToArray())
+        ' Only the first seed's suppliers: the other units' seeds add suppliers of their own (0089…, 0099…).
+        Assert.Equal({"000002|Dobavuvac|6"}, Dob.Where(Function(r) r.StartsWith("0000")).Select(Function(r) Cisto(r)).ToArray())
         Assert.Contains("EXEC sp_PodigniUsl_Komerc_Per @VlIzl='I', @Tip_Sif_Kup='K', @Sif_Kup_Gen='000001'", Sql.Log())
     End Sub
 
