@@ -175,4 +175,33 @@ Public Class IzvLayoutTests
         Assert.Empty(Poraki)
         Assert.Equal({"Sif_GrOrg Ime_GrOrg Sifra_Art imeart sifra_podg sifra_tar Cena Dozv Nabavna Marza", "PL 001002 61 45 35.56"}, Rez)
     End Sub
+    ' a-prodsovrat for unit 87 in September 2027 (seed 99b-izvkomerc.sql): what each article sold
+    ' (coffee 15 for 900, tea 10 for 400, juice 25 for 500) and what came back (nothing), in the grid
+    ' of sp_Prodadeno_Vrateno.xml.
+    <Fact>
+    Public Sub ProdadenoIVratenoNaEkran()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgProdSoVrat)(Poraki, SqlStandIn.Meni("a-prodsovrat"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "87") : Vnesi(p, "txtOd", "2027-09-01") : Vnesi(p, "txtDo", "2027-09-30")
+                Rez = Ekran(p, "Sifra_Art", "Prodadeno", "Vrateno", "VrednProdadeno")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Sifra_Art imeart Edmera Prodadeno Vrateno VrednProdadeno VrednVrateno ProcVrateno", "008701 15 0 900", "008702 10 0 400", "008703 25 0 500"}, Rez)
+    End Sub
+    ' a-mes_izv_real of salesman 87 in September 2027 at 2 denars a euro (seed 99b-izvkomerc.sql):
+    ' grouped by salesman (the screen's first choice): coffee 15, tea 10 and juice 10 for 1500 (750
+    ' EUR), in the grid of sp_MesecIzvReal.xml (on the screen the layout takes no grouping suffix).
+    <Fact>
+    Public Sub MesecnaIzvestajRealizacijaNaEkran()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgMesecIzvReal)(Poraki, SqlStandIn.Meni("a-mes_izv_real"),
+            Sub(p)
+                Vnesi(p, "txtOd", "2027-09-01") : Vnesi(p, "txtDo", "2027-09-30")
+                Vnesi(p, "txtPat", "87") : Vnesi(p, "txtKurs", "2")
+                Rez = Ekran(p, "Sifra", "Kolic", "Iznos", "IznosEUR")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"Sifra Ime Kolic Iznos IznosEUR", "87 35 1500 750"}, Rez)
+    End Sub
 End Class
