@@ -184,24 +184,47 @@ Public Class IzvLayoutTests
         Sql.VoEkran(Of WTrgP.PodgProdSoVrat)(Poraki, SqlStandIn.Meni("a-prodsovrat"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "87") : Vnesi(p, "txtOd", "2027-09-01") : Vnesi(p, "txtDo", "2027-09-30")
+                Izberi(p, "chPoArt", False)
                 Rez = Ekran(p, "Sifra_Art", "Prodadeno", "Vrateno", "VrednProdadeno")
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"Sifra_Art imeart Edmera Prodadeno Vrateno VrednProdadeno VrednVrateno ProcVrateno", "008701 15 0 900", "008702 10 0 400", "008703 25 0 500"}, Rez)
     End Sub
-    ' a-mes_izv_real of salesman 87 in September 2027 at 2 denars a euro (seed 99b-izvkomerc.sql):
-    ' grouped by salesman (the screen's first choice): coffee 15, tea 10 and juice 10 for 1500 (750
-    ' EUR), in the grid of sp_MesecIzvReal.xml (on the screen the layout takes no grouping suffix).
+    ' a-mes_izv_real of salesman 87 in September 2027 at 2 denars a euro (seed 99b-izvkomerc.sql) with
+    ' Konfig flxgakt D, which sends Ekran the grouping F and starts the layout without the grouping's
+    ' suffix: by article coffee 15 for 900, tea 10 for 400, juice 10 for 200, in the grid of
+    ' sp_MesecIzvReal.xml.
     <Fact>
     Public Sub MesecnaIzvestajRealizacijaNaEkran()
         Dim Rez As String() = Nothing
-        Sql.VoEkran(Of WTrgP.PodgMesecIzvReal)(Poraki, SqlStandIn.Meni("a-mes_izv_real"),
+        Konfig("flxgakt", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgMesecIzvReal)(Poraki, SqlStandIn.Meni("a-mes_izv_real"),
+                Sub(p)
+                    Vnesi(p, "txtOd", "2027-09-01") : Vnesi(p, "txtDo", "2027-09-30")
+                    Vnesi(p, "txtPat", "87") : Vnesi(p, "txtKurs", "2")
+                    Rez = Ekran(p, "Sifra", "Kolic", "Iznos", "IznosEUR")
+                End Sub)
+        Finally
+            Konfig("flxgakt", "")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"Sifra Ime Kolic Iznos IznosEUR", "008701 15 900 450", "008702 10 400 200", "008703 10 200 100"}, Rez)
+    End Sub
+
+    ' a-etik_komint's on-screen list of the label data (cmdExcel) for clients 008701..008702 (seed
+    ' 99b-izvkomerc.sql): 008701 with its object 1 (Market 87), 008702 without objects as object 0,
+    ' both of salesman 87, in the grid of sp_PregledKomintObj.xml.
+    <Fact>
+    Public Sub EtiketiNaKomintentiNaEkran()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregKomint)(Poraki, SqlStandIn.Meni("a-etik_komint"),
             Sub(p)
-                Vnesi(p, "txtOd", "2027-09-01") : Vnesi(p, "txtDo", "2027-09-30")
-                Vnesi(p, "txtPat", "87") : Vnesi(p, "txtKurs", "2")
-                Rez = Ekran(p, "Sifra", "Kolic", "Iznos", "IznosEUR")
+                Vnesi(p, "txtKomintOd", "008701") : Vnesi(p, "txtKomintDo", "008702")
+                CType(SqlStandIn.Kontrola(p, "cmdExcel"), Button).PerformClick()
+                Rez = Mreza({"Sifra_Kup", "Sifra_Obj", "ImeObj", "Sifra_Pat"})
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"Sifra Ime Kolic Iznos IznosEUR", "87 35 1500 750"}, Rez)
+        Assert.Equal({"Sifra_Kup ImeKup Sifra_Obj ImeObj Sifra_Pat Adresa SMesto", "008701 1 Market 87 87", "008702 0  87"}, Rez)
     End Sub
 End Class
