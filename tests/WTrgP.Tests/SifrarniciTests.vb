@@ -628,4 +628,15 @@ Public Class SifrarniciTests
         Assert.Equal({"Kaskaval 92", ""}, Iminja.ToArray())
         Assert.Contains("EXEC sp_Delta_SifArt @sifra_art_Star='920009', @sifra_art_Nov='920010'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PregledNaSifrarnikGiListaSiteSifri()
+        ' a-rasa's Pregled lists every stored breed: the lookup's procedure gets no code then.
+        Dim Lista As String() = Nothing
+        VoMaska("a-rasa", Sub(m)
+                              Pritisni(m, "cmdPreg")
+                              Lista = RedoviNaPregled("Sif_Rasa", "ImeRasa")
+                          End Sub)
+        Assert.Contains("1|Holstajn", Lista)
+    End Sub
 End Class
