@@ -909,4 +909,32 @@ Public Class ProizvodstvoTests
         Assert.Equal("Brasno 78|kg|30", Red)
         Assert.Contains("EXEC sp_WhmSost_ArtLot @Sifra_OE='78', @Sifra_Art='780001', @LotBr='L78-1'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub TrebovanjeGoPredlagaPoslednataPrimenaSerija()
+        ' With Konfig PredlLotZaLokacVoTreb R46 (a-konfigizm), a-treb-proiz, requisition type 50 of
+        ' unit 46, which keeps lots by row (seed/99r-baza4.sql): on work order 46/46, flour 460001
+        ' kept at R46 typed gets the lot of its last receipt, L46-2.
+        Dim Lot As String = ""
+        Konfig("PredlLotZaLokacVoTreb", "50", "R46")
+        Try
+            VoDokument("a-treb-proiz",
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "46")
+                    Vnesi(m, "txtSifDok", "50")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrDok")
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Pole = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Pole.Text = "46"
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic"}, {"txtSifArt2", "txtKolic2"}, {"460001", "5"})
+                    Lot = CType(SqlStandIn.Kontrola(m, "lstStavki2"), WTrgP.NasLstEd).Pole("lot", 1).Trim()
+                End Sub)
+        Finally
+            Konfig("PredlLotZaLokacVoTreb", "50", "")
+        End Try
+        Assert.Equal("L46-2", Lot)
+        Assert.Contains("EXEC sp_NajdiPoslPrimenLot @Sifra_OE='46', @Sifra_Art='460001'", Sql.Log())
+    End Sub
 End Class
