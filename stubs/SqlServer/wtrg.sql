@@ -1200,3 +1200,10 @@ CREATE TABLE GstFinKluc (GstID INT, RbrStavka INT, Sifra_Kluc INT, Iznos DECIMAL
 -- baza3: the cost lines of a customs document (a-devkalk's tab "m-cardok", TipDevKalk C: BazaFinDok's
 -- bStavkiCar), their description and amount, by the document's AnID.
 CREATE TABLE DevCar (AnId INT, Rbr INTEGER PRIMARY KEY AUTOINCREMENT, Opis NVARCHAR(100), Iznos DECIMAL(18,2) DEFAULT 0);
+-- baza4: a-zprerab's own store of processing records when Konfig rabnal_gen_zap is D (BazaZapPrerab in
+-- Zap mode: SP_ZacuvajRabNal_Zap, SP_PodigniRabNal_Zap, SP_IzmeniRabNal_Zap, SP_BrisiRabNal_Zap,
+-- sp_DajMaxBrDokZP_Zap); their documents belong to the general work order picked on opening.
+CREATE TABLE RabNal_Zap (RabNalID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oeRab INT, Broj_RabN INT,
+    Datum_Otv DATETIME, Datum_Zatv DATETIME, Datum_Dog DATETIME, Datum_Rok DATETIME, Opis NVARCHAR(100),
+    Alt_BrojRN NVARCHAR(30), Dogovor NVARCHAR(50), Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Zabel NVARCHAR(200),
+    Sifra_OePrim INT, Pomosen NVARCHAR(1), BrGotovi INT, Sema_Fix INT, Sema_Surov_Gotov NVARCHAR(1), Lot NVARCHAR(30));

@@ -937,4 +937,74 @@ Public Class ProizvodstvoTests
         Assert.Equal("L46-2", Lot)
         Assert.Contains("EXEC sp_NajdiPoslPrimenLot @Sifra_OE='46', @Sifra_Art='460001'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ZapisnikPodOpstRabotenNalogSeZacuvuvaMenuvaIBrise()
+        ' With Konfig rabnal_gen_zap D (a-konfigizm, read as the program starts), a-zprerab first asks
+        ' for the general work order: 46/46 (seed/99r-baza4.sql) picked, unit 46's record (its own
+        ' number 1) makes 8 bread 460002 of 10 kg flour 460001; saved in the records' own store, typed
+        ' again it shows both lists; changed to 9 bread and saved again, then deleted: typed again it is
+        ' empty.
+        Dim Broj As String = "", Nalog As String = "", Proizvodi As String() = Nothing, Surovini As String() = Nothing, PoIzmena As String() = Nothing, PoBrisenje As String() = Nothing
+        Konfig("rabnal_gen_zap", "1", "D")
+        WTrgP.TekParam.RabNalGenZap = True
+        Try
+            Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-zprerab", "", "", "", Nothing, Nothing)
+                    Dim Do_ As Date = Now.AddSeconds(10)
+                    Do While Nalog = "" AndAlso Now < Do_
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(50)
+                        Nalog = SqlStandIn.Kontrola(m, "lbltxtBrojRabNal").Text.Trim()
+                    Loop
+                    Vnesi(m, "txtSifOETros", "46")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Broj = Pole.Text
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Vnesi(m, "txtSifOEProiz", "46")
+                    VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic"}, {"txtSifArt2", "txtKolic2"}, {"460001", "10"})
+                    VnesiRed(m, "lstStavki", 1, {"sifart", "kolic"}, {"txtSifArt", "txtKolic"}, {"460002", "8"})
+                    Zacuvaj(m)
+                    Vnesi(m, "txtSifOETros", "46")
+                    Vnesi(m, "txtBrRabNal", Broj)
+                    Proizvodi = Redovi(m, "lstStavki", "sifart", "kolic")
+                    Surovini = Redovi(m, "lstStavki2", "sifart", "kolic")
+                    VnesiRed(m, "lstStavki", 1, {"kolic"}, {"txtKolic"}, {"9"})
+                    Zacuvaj(m)
+                    Vnesi(m, "txtSifOETros", "46")
+                    Vnesi(m, "txtBrRabNal", Broj)
+                    PoIzmena = Redovi(m, "lstStavki", "sifart", "kolic")
+                    CType(SqlStandIn.Kontrola(m, "cmdBrisi"), Button).PerformClick()
+                    Vnesi(m, "txtSifOETros", "46")
+                    Vnesi(m, "txtBrRabNal", Broj)
+                    PoBrisenje = Redovi(m, "lstStavki", "sifart", "kolic")
+                    m.Close()
+                End Sub,
+                Sub(f)
+                    If TypeOf f Is WTrgP.MsgKraj Then CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                    If Not TypeOf f Is WTrgP.frmSelektRabNalGen Then Return
+                    Dim l As WTrgP.NasLstEd = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                    Dim Red As Integer = Enumerable.Range(1, l.BrojNaRedici).First(Function(r) l.Pole("Sifra_OERab", r).Trim() = "46" AndAlso l.Pole("Broj_RabN", r).Trim() = "46")
+                    l.OdiNaRedicaKolona(Red, "Sifra_OERab")
+                    Application.DoEvents()
+                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.ActiveControl, New Object() {New KeyEventArgs(Keys.Enter)})
+                    Application.DoEvents()
+                End Sub)
+        Finally
+            Konfig("rabnal_gen_zap", "1", "")
+            WTrgP.TekParam.RabNalGenZap = False
+        End Try
+        Assert.Equal("1", Broj)
+        Assert.Contains("46", Nalog)
+        Assert.Equal({"460002|8.0000"}, Proizvodi)
+        Assert.Equal({"460001|10.0000"}, Surovini)
+        Assert.Equal({"460002|9.0000"}, PoIzmena)
+        Assert.Empty(PoBrisenje)
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC SP_IzmeniRabNal_Zap @Sifra_oeRab=46, @Broj_RabN=1,", Log)
+        Assert.Contains("EXEC sp_DajMaxBrDokZP_Zap @Sifra_OETros='46'", Log)
+        Assert.Contains("EXEC SP_ZacuvajRabNal_Zap @Sifra_oeRab=46, @Broj_RabN=1 OUTPUT", Log)
+        Assert.Contains("EXEC SP_PodigniRabNal_Zap @Sifra_oeRab=46, @Broj_RabN=1", Log)
+        Assert.Contains("EXEC SP_BrisiRabNal_Zap @RabNalID=", Log)
+    End Sub
 End Class

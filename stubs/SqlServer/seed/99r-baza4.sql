@@ -5,8 +5,11 @@
 -- 2026-12-05 in lot L46-2 (20); work order 46/46 is open.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, LotoviIma)
 VALUES (46, 'Proizvodstvo 46', 'G', 'M', 'N', 'N', 'Bitola', 'D');
+-- Bread 460002 is made of it (ProizvodstvoTests: a-zprerab with Konfig rabnal_gen_zap D keeps its
+-- records under work order 46/46).
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Lokacija)
-VALUES ('460001', 'Brasno 46', 'kg', '001', '940001', 'M', 'D', 'D', 1, 30, 35, 35, 40, 40, 35, 'R46');
+VALUES ('460001', 'Brasno 46', 'kg', '001', '940001', 'M', 'D', 'D', 1, 30, 35, 35, 40, 40, 35, 'R46'),
+    ('460002', 'Leb 46', 'kom', '001', '940001', 'M', 'D', 'D', 1, 20, 25, 25, 30, 30, 25, '');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
 VALUES (46, 20, 4601, 'V', '2', '000002', 10, 1, '2026-12-01', 'N', 0), (46, 20, 4602, 'V', '2', '000002', 10, 1, '2026-12-05', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
