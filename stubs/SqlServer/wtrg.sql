@@ -1207,3 +1207,8 @@ CREATE TABLE RabNal_Zap (RabNalID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oeRab
     Datum_Otv DATETIME, Datum_Zatv DATETIME, Datum_Dog DATETIME, Datum_Rok DATETIME, Opis NVARCHAR(100),
     Alt_BrojRN NVARCHAR(30), Dogovor NVARCHAR(50), Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Zabel NVARCHAR(200),
     Sifra_OePrim INT, Pomosen NVARCHAR(1), BrGotovi INT, Sema_Fix INT, Sema_Surov_Gotov NVARCHAR(1), Lot NVARCHAR(30));
+-- baza4: the articles on a pallet (SSCC mark): per mark and row the article, lot, expiry and
+-- quantity (BazaMagStavr/BazaDokRabNal with Konfig dalisscc, dalissccedenartpriem,
+-- dalissccpovekeartpriem: sp_ZacuvajSSCC_Artikli, sp_IzmeniSSCC_Artikli, sp_BrisiSSCC_Artikli).
+CREATE TABLE SSCC_Artikli (SSCC_Oznaka NVARCHAR(40) COLLATE NOCASE, Rbr INT, GTIN NVARCHAR(20), Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    LotBr NVARCHAR(30), RokRed NVARCHAR(10), Kolic DECIMAL(18,4));
