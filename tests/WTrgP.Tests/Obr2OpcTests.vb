@@ -1,0 +1,100 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The procedures of the processing and printing screens that part obr2 wrote (issue 40), each
+''' through its screen as a user runs it, on the rows of seed/99p-obr2.sql (unit 51, clients 0051xx).
+''' </summary>
+<Collection("WTrgP")>
+Public Class Obr2OpcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+    Private ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-obr2-" & Process.GetCurrentProcess().Id) & Path.DirectorySeparatorChar
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
+        Directory.CreateDirectory(Papka & "bin")
+        ' The launcher "bcp" on PATH runs the stand-in bcp.exe, as a user sets it up (BcpTests).
+        Dim Bcp As String = Path.GetFullPath(Path.Combine(Sql.Papka, "..", "..", "..", "..", "..", "stubs", "Bcp", "bin", "Debug", "net48", "bcp.exe"))
+        File.WriteAllText(Papka & "bin/bcp", "#!/bin/sh" & vbLf & "exec mono """ & Bcp & """ ""$@""" & vbLf)
+        Process.Start("chmod", "+x """ & Papka & "bin/bcp""").WaitForExit()
+        Dim Pat As String = Environment.GetEnvironmentVariable("PATH")
+        If Not Pat.StartsWith(Papka & "bin:") Then Environment.SetEnvironmentVariable("PATH", Papka & "bin:" & Pat)
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal d As Date)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Pole Is DateTimePicker Then CType(Pole, DateTimePicker).Value = d Else CType(Pole, WTrgP.DatumTextBox).Value = d
+    End Sub
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Stikni(ByVal Ekran As Form, ByVal Ime As String, ByVal Da As Boolean)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), CheckBox).Checked = Da
+    End Sub
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Function Vrednost(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' a-virman with Konfig ExpVirZaBanka 'KOM,TUT': the list tab's export buttons write the orders of
+    ''' May 2028 paid from an account at that bank through bcp, per recipient when "grouped" is ticked
+    ''' (NalKomerc.txt: 005101's 100 and 250.50 to 005102 as one row, 40 to 005103), else per order
+    ''' (NalTutunska.txt: 005102's 75 to 005103).
+    ''' </summary>
+    <Fact>
+    Public Sub VirmanEksportiraNaloziteZaBankata()
+        Izvrsi("UPDATE Konfig SET ExpVirZaBanka = 'KOM,TUT'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgVirman)(Poraki, SqlStandIn.Meni("a-virman"),
+                Sub(v)
+                    SqlStandIn.ModPrv.GetField("PatekaRaskn").SetValue(Nothing, Papka)
+                    Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(v, "MojTabCel"), TabControl)
+                    Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabIzv"), TabPage)
+                    Application.DoEvents()
+                    Datum(v, "txtDatDokOd", New Date(2028, 5, 1))
+                    Datum(v, "txtDatDokDo", New Date(2028, 5, 31))
+                    Stikni(v, "optGrZbKomint", True)
+                    Pritisni(v, "cmdExportKom")
+                    Stikni(v, "optGrZbKomint", False)
+                    Pritisni(v, "cmdExportTut")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET ExpVirZaBanka = NULL")
+        End Try
+        Dim Kom As String() = File.ReadAllLines(Papka & "NalKomerc.txt")
+        Assert.Equal(2, Kom.Length)
+        Assert.StartsWith("300-0000051001-01" & vbTab & "Platec Obr2" & vbTab & "210-0000051002-02" & vbTab & "Primac Edno" & vbTab & "Tutunska banka" & vbTab & "2" & vbTab & "350.50", Kom(0))
+        Assert.StartsWith("300-0000051001-01" & vbTab & "Platec Obr2" & vbTab & "200-0000051003-03" & vbTab & "Primac Dve" & vbTab & "Stopanska banka" & vbTab & "1" & vbTab & "40.00" & vbTab & "Faktura 51-3", Kom(1))
+        Assert.Equal({"210-0000051002-02" & vbTab & "Primac Edno" & vbTab & "200-0000051003-03" & vbTab & "Primac Dve" & vbTab & "Stopanska banka" & vbTab & "1" & vbTab & "75.00" & vbTab & "Faktura 51-4" & vbTab & "51-4" & vbTab & "930" & vbTab & "05052028"},
+                     File.ReadAllLines(Papka & "NalTutunska.txt"))
+        Assert.Contains(Poraki, Function(p) p.Contains("FORMIRAN E FILE " & Papka & "NalKomerc.txt"))
+    End Sub
+
+End Class
