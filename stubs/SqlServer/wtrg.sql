@@ -1173,3 +1173,8 @@ CREATE TABLE EvProizvod (DokrId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Koli
     Kolku_Edinici DECIMAL(18,4), Tezina_Bruto DECIMAL(18,4), Tezina_Dara DECIMAL(18,4), Tezina_Neto DECIMAL(18,4),
     Sirina_Proiz DECIMAL(18,4), Dolzina_Proiz INT, Precnik_Proiz DECIMAL(18,4), Precnik_Amb DECIMAL(18,4), Broj_Prekini INT,
     Sifra_Boja NVARCHAR(10), Vreme_Pocetok DATETIME, Vreme_Kraj DATETIME);
+
+-- obr2: the entries' numbers in a unit's trade book (a-trg_kniga_disk's "form numbers",
+-- sp_ZapisiBroeviNaDok), one row a document of the book.
+CREATE TABLE TrgKnigaBroevi (Sifra_OE INT, Sifra_Dok NVARCHAR(10), Broj_Dok INT, Datum DATE, RBr INT, Knigata_OE INT,
+    PRIMARY KEY (Knigata_OE, Sifra_OE, Sifra_Dok, Broj_Dok));

@@ -97,4 +97,25 @@ Public Class Obr2OpcTests
         Assert.Contains(Poraki, Function(p) p.Contains("FORMIRAN E FILE " & Papka & "NalKomerc.txt"))
     End Sub
 
+    ''' <summary>
+    ''' a-trg_kniga_disk with "form numbers" ticked: the book of unit 51 opened on 1.5.2028 numbers its
+    ''' documents; those of 3.5. to 31.5. keep their number (sp_ZapisiBroeviNaDok): invoices 51/10/1 and
+    ''' 51/10/2 are entries 2 and 3 after receipt 51/20/1. No report comes.
+    ''' </summary>
+    <Fact>
+    Public Sub TrgovskaKnigaZapisuvaBroeviNaDokumentite()
+        Sql.VoEkran(Of WTrgP.PodgIzvTrgKniga)(Poraki, SqlStandIn.Meni("a-trg_kniga_disk"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "51")
+                Datum(p, "txtOtv", New Date(2028, 5, 1))
+                Datum(p, "txtPoc", New Date(2028, 5, 3))
+                Datum(p, "txtKraj", New Date(2028, 5, 31))
+                Stikni(p, "chFormBr", True)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+            End Sub)
+        Assert.Empty(Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)())
+        Assert.Equal("10/1:2 10/2:3", Vrednost("SELECT group_concat(Sifra_Dok || '/' || Broj_Dok || ':' || RBr, ' ') FROM (SELECT * FROM TrgKnigaBroevi WHERE Knigata_OE = 51 ORDER BY RBr)"))
+    End Sub
+
 End Class

@@ -15,3 +15,19 @@ INSERT INTO Virmani (Sifra_Virman, Sifra_Nal, Sifra_Prim, Pov_Nal, Pov_Prim, Ban
     ('PP30', '005101', '005102', '', '51-2', 'Komercijalna banka', 'Tutunska banka', '300-0000051001-01', '210-0000051002-02', 250.5, 'Faktura 51-2', '930', '1', '2028-05-04', '2028-05-04', 51),
     ('PP30', '005101', '005103', '', '51-3', 'Komercijalna banka', 'Stopanska banka', '300-0000051001-01', '200-0000051003-03', 40, 'Faktura 51-3', '930', '1', '2028-05-05', '2028-05-05', 51),
     ('PP30', '005102', '005103', '', '51-4', 'Tutunska banka', 'Stopanska banka', '210-0000051002-02', '200-0000051003-03', 75, 'Faktura 51-4', '930', '1', '2028-05-05', '2028-05-05', 51);
+
+-- Articles of unit 51 and its documents of May 2028: receipt 51/20/1 of 2.5. (10 boxes of 510001 at
+-- 100), invoices 51/10/1 of 4.5. and 51/10/2 of 20.5. (3 and 2 boxes at 150): a-trg_kniga_disk's book
+-- of unit 51 opened on 1.5.2028 numbers them 1, 2, 3 (sp_ZapisiBroeviNaDok).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena) VALUES
+    ('510001', 'Kutija Obr2', 'kom', '002', '000001', 'M', 'D', 'D', 1, 100, 100, 150, 150, 150, 150),
+    ('510002', 'Kesa Obr2', 'kom', '002', '000001', 'M', 'D', 'D', 1, 10, 10, 15, 15, 15, 15);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis) VALUES
+    (51, 20, 1, 'V', '2', '005101', '2028-05-02', 'N', 1, 1000, 'Priem Obr2'),
+    (51, 10, 1, 'I', '1', '005102', '2028-05-04', 'N', 1, 450, 'Faktura Obr2'),
+    (51, 10, 2, 'I', '1', '005103', '2028-05-20', 'N', 1, 300, 'Faktura Obr2');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 51, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '510001', d.Sifra_Kup, d.VlIzl, s.Kolic, s.Cena, s.Cena, s.Cena, 100, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 20 AS Sd, 1 AS Bd, 10 AS Kolic, 100 AS Cena UNION ALL SELECT 10, 1, 3, 150 UNION ALL SELECT 10, 2, 2, 150) s
+  ON d.Sifra_dok = s.Sd AND d.Broj_dok = s.Bd
+WHERE d.Sifra_oe = 51 AND d.Datum_dok >= '2028-05-01';
