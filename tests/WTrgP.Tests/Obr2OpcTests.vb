@@ -8,12 +8,15 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class Obr2OpcTests
+    Implements IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Labeli As UrediTests.Stampac
     Private ReadOnly Poraki As New List(Of String)
     Private ReadOnly Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-obr2-" & Process.GetCurrentProcess().Id) & Path.DirectorySeparatorChar
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
         Sql = Fixture
+        Labeli = Printer
         Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
         Directory.CreateDirectory(Papka & "bin")
         ' The launcher "bcp" on PATH runs the stand-in bcp.exe, as a user sets it up (BcpTests).
@@ -100,7 +103,7 @@ Public Class Obr2OpcTests
     ''' <summary>
     ''' a-trg_kniga_disk with "form numbers" ticked: the book of unit 51 opened on 1.5.2028 numbers its
     ''' documents; those of 3.5. to 31.5. keep their number (sp_ZapisiBroeviNaDok): invoices 51/10/1 and
-    ''' 51/10/2 are entries 2 and 3 after receipt 51/20/1. No report comes.
+    ''' 51/10/2 are entries 3 and 4 after receipt 51/20/1 and that day's price change. No report comes.
     ''' </summary>
     <Fact>
     Public Sub TrgovskaKnigaZapisuvaBroeviNaDokumentite()
@@ -115,7 +118,45 @@ Public Class Obr2OpcTests
                 Pritisni(p, "cmdPrikazi")
             End Sub)
         Assert.Empty(Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)())
-        Assert.Equal("10/1:2 10/2:3", Vrednost("SELECT group_concat(Sifra_Dok || '/' || Broj_Dok || ':' || RBr, ' ') FROM (SELECT * FROM TrgKnigaBroevi WHERE Knigata_OE = 51 ORDER BY RBr)"))
+        Assert.Equal("10/1:3 10/2:4", Vrednost("SELECT group_concat(Sifra_Dok || '/' || Broj_Dok || ':' || RBr, ' ') FROM (SELECT * FROM TrgKnigaBroevi WHERE Knigata_OE = 51 ORDER BY RBr)"))
+    End Sub
+
+    ''' <summary>
+    ''' Runs Pecati, which prints labels on the queue Labeli (UrediTests' CUPS queue); the text of the
+    ''' one job it printed, read with Ghostscript, as lines (as EtiketiTests does).
+    ''' </summary>
+    Private Function Ispecateno(ByVal Pecati As Action) As String()
+        Dim Pred As String() = Directory.GetFiles(Labeli.Spool, "d*")
+        Pecati()
+        Dim Novi As String() = Directory.GetFiles(Labeli.Spool, "d*").Except(Pred).ToArray()
+        Assert.True(Novi.Length = 1, "Printed jobs: " & Novi.Length & "; " & String.Join(" | ", Poraki))
+        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Novi(0)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Strana As String = Gs.StandardOutput.ReadToEnd()
+        Gs.WaitForExit()
+        Return Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(r) r.Trim()).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' a-pec_lab_prdok2 with "raised prices": of receipt 51/20/1 only the box 510001, whose price rose
+    ''' that day, gets its label (sp_PecEtik_RazlCeni); the bag, whose price fell, none.
+    ''' </summary>
+    <Fact>
+    Public Sub EtiketiSamoNaZgolemeniCeni()
+        Dim Strana As String() = Ispecateno(
+            Sub()
+                Sql.VoEkran(Of WTrgP.PodgPecEtik2)(Poraki, SqlStandIn.Meni("a-pec_lab_prdok2"),
+                    Sub(p)
+                        Vnesi(p, "txtOrgEd", "51")
+                        Vnesi(p, "txtSifraDok", "20")
+                        Vnesi(p, "txtBrDok", "1")
+                        CType(SqlStandIn.Kontrola(p, "optZgolCeni"), RadioButton).Checked = True
+                        CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                        Pritisni(p, "cmdPrikazi")
+                    End Sub)
+            End Sub)
+        Assert.Contains("EXEC sp_PecEtik_RazlCeni @ZgolNam='Z', @Sifra_OE=51, @Sifra_Dok=20, @Broj_Dok=1", Sql.Log())
+        Assert.Contains(Strana, Function(r) r.Contains("510001"))
+        Assert.DoesNotContain(Strana, Function(r) r.Contains("510002"))
     End Sub
 
 End Class
