@@ -159,4 +159,29 @@ Public Class Obr2OpcTests
         Assert.DoesNotContain(Strana, Function(r) r.Contains("510002"))
     End Sub
 
+    ''' <summary>
+    ''' a-zal-pelvelin in the viewer: unit 51's stock of 510001 to 510002 by colour and size (the items keep
+    ''' none: one blank row an article), the box 10 in less 3 and 2 out, the bag 20 in
+    ''' (sp_Zaliha_Datum_BoiGolemini).
+    ''' </summary>
+    <Fact>
+    Public Sub ZalihaPoBoiIGoleminiVoPregled()
+        Dim Redici As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgZalPoPelveLin)(Poraki, SqlStandIn.Meni("a-zal-pelvelin"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "51")
+                Vnesi(p, "txtArtOd", "510001")
+                Vnesi(p, "txtArtDo", "510002")
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Pregled As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Pregled.ShowNthPage(1)
+                Dim Mreza As DataGridView = Pregled.Controls.OfType(Of DataGridView)().Single()
+                Redici = Mreza.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells("Sifra_Art").Value.ToString() & " " & CDec(r.Cells("Zaliha").Value).ToString("0", Globalization.CultureInfo.InvariantCulture)).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Equal({"510001 5", "510002 20"}, Redici)
+    End Sub
+
 End Class
