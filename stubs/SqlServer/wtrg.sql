@@ -643,7 +643,8 @@ CREATE TABLE KonfNasObjMatic (
     Turni NCHAR(1),
     Vleci NCHAR(1),
     Sinhr_Bris NCHAR(1),
-    OdmaPrenos NCHAR(1)
+    OdmaPrenos NCHAR(1),
+    Poc_Char NVARCHAR(20), Kr_Char NVARCHAR(20), Poc_Int INT, Kr_Int INT
 );
 CREATE TABLE KonfDokPrenos (
     Tabela NVARCHAR(30),
@@ -1178,3 +1179,15 @@ CREATE TABLE EvProizvod (DokrId INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE, Koli
 -- sp_ZapisiBroeviNaDok), one row a document of the book.
 CREATE TABLE TrgKnigaBroevi (Sifra_OE INT, Sifra_Dok NVARCHAR(10), Broj_Dok INT, Datum DATE, RBr INT, Knigata_OE INT,
     PRIMARY KEY (Knigata_OE, Sifra_OE, Sifra_Dok, Broj_Dok));
+-- obr2: the register codes (PLU) the Flink_ME fiscal driver gives an article under a name (ArkaFisk,
+-- rk_DajKod_ArkaFisk), and the per-document report settings of Konfig propty (ProPTY, sp_podigni_propty:
+-- kind FAKT or DET_PREGL, the document type, the settings cProPTY, c2ProPTY, c3ProPTY).
+CREATE TABLE ArkaFisk (Sifra_Art NVARCHAR(20) COLLATE NOCASE, ImeArt NVARCHAR(100), Plu_Sifra NVARCHAR(20), Plu_Ime NVARCHAR(100),
+    PRIMARY KEY (Sifra_Art, ImeArt));
+CREATE TABLE ProPTY (ProPTY NVARCHAR(20), Sifra_Oe INT, Sifra_Dok INT, cProPTY NVARCHAR(50), c2ProPTY NVARCHAR(50), c3ProPTY NVARCHAR(50));
+-- obr2: which site keeps which documents (KonfNasObjDok, sp_NajdiKonfNasObjDok: a table's documents by
+-- unit, type and sender, 0 or NULL meaning any) and each site's general settings (KonfNasObjOpst,
+-- SP_PodigniKonfNasObjOpst: moze_glk 'D' lets the site post to the general ledger), for Konfig ImeOvojObj.
+CREATE TABLE KonfNasObjDok (Tabela NVARCHAR(30), Sifra_oe INT, Sifra_dok INT, Sifra_prim INT, Izvor NVARCHAR(30),
+    Azur_Izvor NCHAR(1), Azur_Drug NCHAR(1), Sinhr_Bris NCHAR(1), PrenosVoObj NVARCHAR(10), Vleci NCHAR(1), Turni NCHAR(1), Vo_Sifra_Dok INT);
+CREATE TABLE KonfNasObjOpst (Izvor NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, moze_glk NCHAR(1));
