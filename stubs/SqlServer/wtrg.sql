@@ -1191,3 +1191,20 @@ CREATE TABLE ProPTY (ProPTY NVARCHAR(20), Sifra_Oe INT, Sifra_Dok INT, cProPTY N
 CREATE TABLE KonfNasObjDok (Tabela NVARCHAR(30), Sifra_oe INT, Sifra_dok INT, Sifra_prim INT, Izvor NVARCHAR(30),
     Azur_Izvor NCHAR(1), Azur_Drug NCHAR(1), Sinhr_Bris NCHAR(1), PrenosVoObj NVARCHAR(10), Vleci NCHAR(1), Turni NCHAR(1), Vo_Sifra_Dok INT);
 CREATE TABLE KonfNasObjOpst (Izvor NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, moze_glk NCHAR(1));
+-- obr2: the commercial terms by sales channel and division of articles or of clients (Konfig
+-- Komerc_Usl_Tip PODELART_KANAL; SP_PodigniPodelArtKomUsl, sp_EdnaPodelArtKomUsl, sp_EdnaPodelArtKomUslKup):
+-- the default and highest discount and the price.
+CREATE TABLE PodelArtKomUsl (Sifra_Kanal INT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, PodelKupKomerc NVARCHAR(10) COLLATE NOCASE,
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, PodelArtKomerc NVARCHAR(10) COLLATE NOCASE, UcesDef DECIMAL(9,4), UcesMax DECIMAL(9,4), Cena DECIMAL(18,4));
+-- obr2: an article's sub-codes by colour and size (KatPodSifra, sp_NajdiArtOdKatPodSifra: with Konfig
+-- daliboivel 'D' a scanned code finds its article, colour and size); Nom is the sub-code's barcode.
+CREATE TABLE KatPodSifra (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_PodSif_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Boja INT, Sifra_Velic INT,
+    Nom NVARCHAR(30) COLLATE NOCASE);
+-- obr2: the log of e-mails the program sent (EMail, sp_ZacuvajEMail: a-email's PodgEMail and the report
+-- window's "mail", IBMail after each message went).
+CREATE TABLE EMail (EMailID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra NVARCHAR(20), Opis NVARCHAR(100), EMail_Od NVARCHAR(200),
+    EMail_Za NVARCHAR(1000), Cc NVARCHAR(1000), Bcc NVARCHAR(1000), Subject NVARCHAR(500), Body NVARCHAR(4000), Attachment NVARCHAR(1000),
+    Datum DATETIME, Sifra_Oper NVARCHAR(50));
+-- obr2: the pallets' SSCC marks given out (SSCC, sp_ZacuvajSSCC: the warehouse items of a-magstavr and the
+-- work orders' documents with Konfig dalisscc, a-sscc_gen's generated marks) and whether one is used.
+CREATE TABLE SSCC (SSCC_Oznaka NVARCHAR(40) PRIMARY KEY COLLATE NOCASE, Upotreben NVARCHAR(1), Datum DATETIME, Sifra_Oper NVARCHAR(50));
