@@ -49,6 +49,18 @@ Public Class Obr2OpcTests
         CType(SqlStandIn.Kontrola(Ekran, Ime), CheckBox).Checked = Da
     End Sub
 
+    ''' <summary>A field or property of the screen that is not a control (as DokObrTests does).</summary>
+    Private Shared Function Del(ByVal Obj As Object, ByVal Ime As String) As Object
+        Dim Tip As Type = Obj.GetType()
+        Do
+            Dim p As Reflection.PropertyInfo = Tip.GetProperty(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return p.GetValue(Obj, Nothing)
+            Dim f As Reflection.FieldInfo = Tip.GetField(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+            If f IsNot Nothing Then Return f.GetValue(Obj)
+            Tip = Tip.BaseType
+        Loop
+    End Function
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)
@@ -182,6 +194,46 @@ Public Class Obr2OpcTests
                 Izv.Close()
             End Sub)
         Assert.Equal({"510001 5", "510002 20"}, Redici)
+    End Sub
+
+    ''' <summary>
+    ''' a-matdok on site B (Konfig imeovojobj): unit 51's invoice 10/1, kept at this site, opens; its
+    ''' receipt 20/1, kept at the head office, is refused with the program's message and not opened
+    ''' (sp_NajdiKonfNasObjDok).
+    ''' </summary>
+    <Fact>
+    Public Sub DokumentSeOtvoraSamoNaObjektotKadeSeVodi()
+        Dim Faktura As String = "", Priem As String = ""
+        Izvrsi("UPDATE Konfig SET imeovojobj = 'B'")
+        Try
+            Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt("a-matdok", "", "", "", Nothing, Nothing)
+                    For Each p As String() In {({"txtSifra_oe", "51"}), ({"txtSifra_dok", "10"}), ({"txtBroj_dok", "1"})}
+                        Vnesi(Maska, p(0), p(1))
+                    Next
+                    Faktura = CType(Del(Maska, "MojDokr"), WTrgP.BazaDokr).SostObj.ToString() & " " & SqlStandIn.Kontrola(Maska, "txtSifra_kup").Text.Trim()
+                    Maska.Close()
+                    Maska = WTrgP.MeniAktSite.MeniAkt("a-matdok", "", "", "", Nothing, Nothing)
+                    For Each p As String() In {({"txtSifra_oe", "51"}), ({"txtSifra_dok", "20"}), ({"txtBroj_dok", "1"})}
+                        Vnesi(Maska, p(0), p(1))
+                    Next
+                    Priem = CType(Del(Maska, "MojDokr"), WTrgP.BazaDokr).SostObj.ToString()
+                    Maska.Close()
+                End Sub,
+                Sub(m)
+                    If m.IsMdiChild Then Return
+                    If TypeOf m Is WTrgP.MsgKraj Then CType(SqlStandIn.Kontrola(m, "KopceDA"), Button).PerformClick() : Return
+                    Poraki.Add(If(TypeOf m Is WTrgP.MsgOpst, SqlStandIn.Kontrola(m, "txtPoraka").Text, SqlStandIn.TekstNaPoraka(m)))
+                    m.Close()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET imeovojobj = NULL")
+        End Try
+        Assert.Equal(1, Poraki.Count)
+        Assert.Equal("DefiniranOdBaza 005102", Faktura)
+        Assert.Equal("Nedefiniran", Priem)
+        Assert.Contains("EXEC sp_NajdiKonfNasObjDok @Tabela='DOKR', @Sifra_dok=20, @Sifra_oe=51", Sql.Log())
     End Sub
 
 End Class

@@ -48,3 +48,10 @@ FROM Dokr d WHERE d.Sifra_oe = 51 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
 INSERT INTO RazlCeni (Sifra_OE, Sifra_Razl, Broj_Razl, Broj_TrgKniga, Datum_Razl, Sifra_Art, Kolic, PocetnaCena, KrajnaCena) VALUES
     (51, '902', 5101, 0, '2028-05-02', '510001', 10, 120, 150),
     (51, '902', 5101, 0, '2028-05-02', '510002', 20, 20, 15);
+
+-- Sites (Konfig imeovojobj, a one-letter code): unit 51's invoices (type 10) are kept at site B, its
+-- receipts (type 20) at the head office C; a-matdok on site B opens the one and refuses the other
+-- (sp_NajdiKonfNasObjDok).
+INSERT INTO KonfNasObjDok (Tabela, Sifra_oe, Sifra_dok, Sifra_prim, Izvor, Azur_Izvor, Azur_Drug, Sinhr_Bris, PrenosVoObj, Vleci, Turni, Vo_Sifra_Dok) VALUES
+    ('DOKR', 51, 10, 0, 'B', 'D', 'N', 'N', 'C', 'N', 'D', 10),
+    ('DOKR', 51, 20, 0, 'C', 'D', 'N', 'N', 'B', 'N', 'D', 20);
