@@ -236,4 +236,33 @@ Public Class Obr2OpcTests
         Assert.Contains("EXEC sp_NajdiKonfNasObjDok @Tabela='DOKR', @Sifra_dok=20, @Sifra_oe=51", Sql.Log())
     End Sub
 
+    ''' <summary>
+    ''' a-naracka_scan with "print by order date": of unit 51's orders 55/5101 to 55/5103 those of 6.5.2028
+    ''' (5101: 2 boxes, 5103: 4 boxes) each in the viewer, not 5102 of the day after (sp_Naracki_ZaDatum).
+    ''' </summary>
+    <Fact>
+    Public Sub NarackiPoDatumNaNaracka()
+        Dim Redovi As New List(Of String)
+        Sql.VoEkran(Of WTrgP.PodgNarackaScanPal)(Poraki, SqlStandIn.Meni("a-naracka_scan"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "51")
+                Vnesi(p, "txtSifraNarac", "55")
+                Vnesi(p, "txtBrNarac", "5101")
+                Vnesi(p, "txtBrNaracDo", "5103")
+                Stikni(p, "chPecPoDatNar", True)
+                Datum(p, "txtDatNar", New Date(2028, 5, 6))
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                For Each Izv As WTrgP.IzvPreglOpst In Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().ToList()
+                    Dim Pregled As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                    Pregled.ShowNthPage(1)
+                    Dim Mreza As DataGridView = Pregled.Controls.OfType(Of DataGridView)().Single()
+                    Redovi.AddRange(Mreza.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells("Sifra_Art").Value.ToString() & " " & CDec(r.Cells("Kolic").Value).ToString("0", Globalization.CultureInfo.InvariantCulture)))
+                    Izv.Close()
+                Next
+            End Sub)
+        Assert.Equal({"510001 2", "510001 4"}, Redovi.OrderBy(Function(r) r))
+        Assert.Contains("EXEC sp_Naracki_ZaDatum @Datum_Nar='2028-05-06", Sql.Log())
+    End Sub
+
 End Class

@@ -55,3 +55,16 @@ INSERT INTO RazlCeni (Sifra_OE, Sifra_Razl, Broj_Razl, Broj_TrgKniga, Datum_Razl
 INSERT INTO KonfNasObjDok (Tabela, Sifra_oe, Sifra_dok, Sifra_prim, Izvor, Azur_Izvor, Azur_Drug, Sinhr_Bris, PrenosVoObj, Vleci, Turni, Vo_Sifra_Dok) VALUES
     ('DOKR', 51, 10, 0, 'B', 'D', 'N', 'N', 'C', 'N', 'D', 10),
     ('DOKR', 51, 20, 0, 'C', 'D', 'N', 'N', 'B', 'N', 'D', 20);
+
+-- a-naracka_scan by order date (sp_Naracki_ZaDatum): unit 51's orders 55/5101 and 55/5103 of 6.5.2028
+-- (2 and 4 boxes) and 55/5102 of 7.5.2028 (1 bag).
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar) VALUES
+    (51, 55, 5101, '005102', '2028-05-06 00:00:00', 'N'),
+    (51, 55, 5102, '005103', '2028-05-07 00:00:00', 'N'),
+    (51, 55, 5103, '005103', '2028-05-06 00:00:00', 'N');
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera)
+SELECT n.NarID, 1, s.Art, s.Kolic, s.Cena, s.Cena, 5, '002', 0, k.ImeArt, k.EdMera
+FROM Naracki n JOIN (SELECT 5101 AS Br, '510001' AS Art, 2 AS Kolic, 150 AS Cena UNION ALL SELECT 5102, '510002', 1, 15
+    UNION ALL SELECT 5103, '510001', 4, 150) s ON s.Br = n.Broj_nar
+JOIN KatArt k ON k.Sifra_Art = s.Art
+WHERE n.Sifra_oe = 51 AND n.Sifra_nar = 55;
