@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.IO
 Imports System.Windows.Forms
 Imports Xunit
@@ -172,13 +173,13 @@ Public Class Obr2OpcTests
     End Sub
 
     ''' <summary>
-    ''' a-zal-pelvelin in the viewer: unit 51's stock of 510001 to 510002 by colour and size (the items keep
+    ''' a-zal-pelvelin in the viewer and in the grid: unit 51's stock of 510001 to 510002 by colour and size (the items keep
     ''' none: one blank row an article), the box 10 in less 3 and 2 out, the bag 20 in
     ''' (sp_Zaliha_Datum_BoiGolemini).
     ''' </summary>
     <Fact>
     Public Sub ZalihaPoBoiIGoleminiVoPregled()
-        Dim Redici As String() = Nothing
+        Dim Redici As String() = Nothing, Ekran As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgZalPoPelveLin)(Poraki, SqlStandIn.Meni("a-zal-pelvelin"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "51")
@@ -192,8 +193,16 @@ Public Class Obr2OpcTests
                 Dim Mreza As DataGridView = Pregled.Controls.OfType(Of DataGridView)().Single()
                 Redici = Mreza.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells("Sifra_Art").Value.ToString() & " " & CDec(r.Cells("Zaliha").Value).ToString("0", Globalization.CultureInfo.InvariantCulture)).ToArray()
                 Izv.Close()
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Izv = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Tabela As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Ekran = CType(Tabela.BindingContext(Tabela.DataSource, Tabela.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Not IsDBNull(r("Sifra_Art"))).Select(Function(r) r("Sifra_Art").ToString() & " " & CDec(r("Zaliha")).ToString("0", Globalization.CultureInfo.InvariantCulture)).ToArray()
+                Izv.Close()
             End Sub)
         Assert.Equal({"510001 5", "510002 20"}, Redici)
+        Assert.Equal({"510001 5", "510002 20"}, Ekran)
     End Sub
 
     ''' <summary>
