@@ -274,4 +274,47 @@ Public Class Obr2OpcTests
         Assert.Contains("EXEC sp_Naracki_ZaDatum @Datum_Nar='2028-05-06", Sql.Log())
     End Sub
 
+    ''' <summary>
+    ''' a-matdok with Konfig prevz_scanpal and scan_dokbr 'D': on a new invoice 51/10/5199 the scanner button lists the
+    ''' scanner's orders (type 951) not yet realised, unit 51's 5104 to 005102 but not the realised 5105
+    ''' (sp_List_Naracki); closed without a choice, the invoice (not a receipt) takes nothing, with the
+    ''' program's message.
+    ''' </summary>
+    <Fact>
+    Public Sub SkenerotGiNudiNerealiziraniteNaracki()
+        Dim Lista As New List(Of String)
+        Izvrsi("UPDATE Konfig SET prevz_scanpal = 'D', scan_dokbr = 'D'")
+        Try
+            Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt("a-matdok", "", "", "", Nothing, Nothing)
+                    For Each p As String() In {({"txtSifra_oe", "51"}), ({"txtSifra_dok", "10"}), ({"txtBroj_dok", "5199"})}
+                        Vnesi(Maska, p(0), p(1))
+                    Next
+                    Pritisni(Maska, "cmdScanpal")
+                    Maska.Close()
+                End Sub,
+                Sub(m)
+                    If m.IsMdiChild Then Return
+                    If TypeOf m Is WTrgP.PickListNar Then
+                        Dim l As Object = Del(m, "lsvMatic")
+                        For i As Integer = 1 To CInt(l.BrojNaRedici)
+                            If CStr(l.Pole("sifra_oe", i)).Trim() = "51" Then Lista.Add(CStr(l.Pole("dok", i)).Trim() & " " & CStr(l.Pole("identif", i)).Trim() & " " & CStr(l.Pole("imekup", i)).Trim())
+                        Next
+                    ElseIf TypeOf m Is WTrgP.MsgKraj Then
+                        CType(SqlStandIn.Kontrola(m, "KopceDA"), Button).PerformClick() : Return
+                    Else
+                        Poraki.Add(If(TypeOf m Is WTrgP.MsgOpst, SqlStandIn.Kontrola(m, "txtPoraka").Text, SqlStandIn.TekstNaPoraka(m)))
+                    End If
+                    m.Close()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET prevz_scanpal = NULL, scan_dokbr = NULL")
+        End Try
+        Assert.Equal(1, Lista.Count)
+        Assert.EndsWith("5104 Skener 5104 Primac Edno", Lista(0))
+        Assert.Equal({"Dokpriem"}, Poraki)
+        Assert.Contains("EXEC sp_List_Naracki @Sifra_Nar_List='(951)'", Sql.Log())
+    End Sub
+
 End Class

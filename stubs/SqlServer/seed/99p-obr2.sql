@@ -68,3 +68,9 @@ FROM Naracki n JOIN (SELECT 5101 AS Br, '510001' AS Art, 2 AS Kolic, 150 AS Cena
     UNION ALL SELECT 5103, '510001', 4, 150) s ON s.Br = n.Broj_nar
 JOIN KatArt k ON k.Sifra_Art = s.Art
 WHERE n.Sifra_oe = 51 AND n.Sifra_nar = 55;
+
+-- The scanner's orders of unit 51 (type 951) for a-matdok's take-over with Konfig scan_dokbr 'D'
+-- (sp_List_Naracki): 5104 of 8.5.2028 to 005102 is still open, 5105 is realised.
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Identif_Br, Realiziran) VALUES
+    (51, 951, 5104, '005102', '2028-05-08 00:00:00', 'Skener 5104', 'N'),
+    (51, 951, 5105, '005103', '2028-05-09 00:00:00', 'Skener 5105', 'D');
