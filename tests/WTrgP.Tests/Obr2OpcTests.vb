@@ -80,12 +80,19 @@ Public Class Obr2OpcTests
 
     ''' <summary>
     ''' a-virman with Konfig ExpVirZaBanka 'KOM,TUT': the list tab's export buttons write the orders of
-    ''' May 2028 paid from an account at that bank through bcp, per recipient when "grouped" is ticked
+    ''' May 2028 (entered here) paid from an account at that bank through bcp, per recipient when "grouped" is ticked
     ''' (NalKomerc.txt: 005101's 100 and 250.50 to 005102 as one row, 40 to 005103), else per order
     ''' (NalTutunska.txt: 005102's 75 to 005103).
     ''' </summary>
     <Fact>
     Public Sub VirmanEksportiraNaloziteZaBankata()
+        ' 005101 paid 005102 twice (100 and 250.50) and 005103 once (40) from its account at Komercijalna
+        ' banka (300) in May 2028, and 005102 paid 005103 75 from Tutunska banka (210).
+        Izvrsi("INSERT INTO Virmani (Sifra_Virman, Sifra_Nal, Sifra_Prim, Pov_Nal, Pov_Prim, Banka_Nal, Banka_Prim, Ska_Nal, Ska_Prim, Iznos, Cel, Sifra, Nacin, Dat_Dok, Dat_Val, Sifra_Oe) VALUES " &
+            "('PP30', '005101', '005102', '', '51-1', 'Komercijalna banka', 'Tutunska banka', '300-0000051001-01', '210-0000051002-02', 100, 'Faktura 51-1', '930', '1', '2028-05-03', '2028-05-03', 51), " &
+            "('PP30', '005101', '005102', '', '51-2', 'Komercijalna banka', 'Tutunska banka', '300-0000051001-01', '210-0000051002-02', 250.5, 'Faktura 51-2', '930', '1', '2028-05-04', '2028-05-04', 51), " &
+            "('PP30', '005101', '005103', '', '51-3', 'Komercijalna banka', 'Stopanska banka', '300-0000051001-01', '200-0000051003-03', 40, 'Faktura 51-3', '930', '1', '2028-05-05', '2028-05-05', 51), " &
+            "('PP30', '005102', '005103', '', '51-4', 'Tutunska banka', 'Stopanska banka', '210-0000051002-02', '200-0000051003-03', 75, 'Faktura 51-4', '930', '1', '2028-05-05', '2028-05-05', 51)")
         Izvrsi("UPDATE Konfig SET ExpVirZaBanka = 'KOM,TUT'")
         Try
             Sql.VoEkran(Of WTrgP.PodgVirman)(Poraki, SqlStandIn.Meni("a-virman"),
@@ -103,6 +110,7 @@ Public Class Obr2OpcTests
                 End Sub)
         Finally
             Izvrsi("UPDATE Konfig SET ExpVirZaBanka = NULL")
+            Izvrsi("DELETE FROM Virmani WHERE Sifra_Oe = 51")
         End Try
         Dim Kom As String() = File.ReadAllLines(Papka & "NalKomerc.txt")
         Assert.Equal(2, Kom.Length)

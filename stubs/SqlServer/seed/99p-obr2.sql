@@ -7,14 +7,8 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven
     ('005102', 'Primac Edno', 'Ul. 52', 'Bitola', '', 'D', 'D', '1', '210-0000051002-02', 'Tutunska banka'),
     ('005103', 'Primac Dve', 'Ul. 53', 'Ohrid', '', 'D', 'D', '1', '200-0000051003-03', 'Stopanska banka');
 
--- a-virman's bank exports (Konfig ExpVirZaBanka, sp_ExpVirKom/Tut/Sto): 005101 paid 005102 twice
--- (100 and 250.50) and 005103 once (40) from its account at Komercijalna banka (300) in May 2028,
--- and 005102 paid 005103 75 from Tutunska banka (210).
-INSERT INTO Virmani (Sifra_Virman, Sifra_Nal, Sifra_Prim, Pov_Nal, Pov_Prim, Banka_Nal, Banka_Prim, Ska_Nal, Ska_Prim, Iznos, Cel, Sifra, Nacin, Dat_Dok, Dat_Val, Sifra_Oe) VALUES
-    ('PP30', '005101', '005102', '', '51-1', 'Komercijalna banka', 'Tutunska banka', '300-0000051001-01', '210-0000051002-02', 100, 'Faktura 51-1', '930', '1', '2028-05-03', '2028-05-03', 51),
-    ('PP30', '005101', '005102', '', '51-2', 'Komercijalna banka', 'Tutunska banka', '300-0000051001-01', '210-0000051002-02', 250.5, 'Faktura 51-2', '930', '1', '2028-05-04', '2028-05-04', 51),
-    ('PP30', '005101', '005103', '', '51-3', 'Komercijalna banka', 'Stopanska banka', '300-0000051001-01', '200-0000051003-03', 40, 'Faktura 51-3', '930', '1', '2028-05-05', '2028-05-05', 51),
-    ('PP30', '005102', '005103', '', '51-4', 'Tutunska banka', 'Stopanska banka', '210-0000051002-02', '200-0000051003-03', 75, 'Faktura 51-4', '930', '1', '2028-05-05', '2028-05-05', 51);
+-- a-virman's bank exports (Konfig ExpVirZaBanka, sp_ExpVirKom/Tut/Sto) use payment orders of 005101 and
+-- 005102; Obr2OpcTests enters them itself, as Virmani's first saved order is VirID 1 in FinansiiTests.
 
 -- Articles of unit 51 and its documents of May 2028: receipt 51/20/1 of 2.5. (10 boxes of 510001 at
 -- 100), invoices 51/10/1 of 4.5. and 51/10/2 of 20.5. (3 and 2 boxes at 150): a-trg_kniga_disk's book
