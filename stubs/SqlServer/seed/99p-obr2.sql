@@ -26,6 +26,16 @@ FROM Dokr d JOIN (SELECT 20 AS Sd, 1 AS Bd, 10 AS Kolic, 100 AS Cena UNION ALL S
   ON d.Sifra_dok = s.Sd AND d.Broj_dok = s.Bd
 WHERE d.Sifra_oe = 51 AND d.Datum_dok >= '2028-05-01';
 
+-- The receipt 51/20/1 also brought 20 bags 510002; that day the unit's price of the box rose (120 to 150)
+-- and of the bag fell (20 to 15): a-pec_lab_prdok2 with "raised prices" prints the box's label only
+-- (sp_PecEtik_RazlCeni).
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 51, 20, 1, 2, d.Datum_dok, '510002', '005101', 'V', 20, 10, 10, 15, 10, 5, '002', 0, 'N'
+FROM Dokr d WHERE d.Sifra_oe = 51 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
+INSERT INTO RazlCeni (Sifra_OE, Sifra_Razl, Broj_Razl, Broj_TrgKniga, Datum_Razl, Sifra_Art, Kolic, PocetnaCena, KrajnaCena) VALUES
+    (51, '902', 5101, 0, '2028-05-02', '510001', 10, 120, 150),
+    (51, '902', 5101, 0, '2028-05-02', '510002', 20, 20, 15);
+
 -- Sites (Konfig imeovojobj, a one-letter code): unit 51's invoices (type 10) are kept at site B, its
 -- receipts (type 20) at the head office C; a-matdok on site B opens the one and refuses the other
 -- (sp_NajdiKonfNasObjDok).
