@@ -643,7 +643,8 @@ CREATE TABLE KonfNasObjMatic (
     Turni NCHAR(1),
     Vleci NCHAR(1),
     Sinhr_Bris NCHAR(1),
-    OdmaPrenos NCHAR(1)
+    OdmaPrenos NCHAR(1),
+    Poc_Char NVARCHAR(20), Kr_Char NVARCHAR(20), Poc_Int INT, Kr_Int INT
 );
 CREATE TABLE KonfDokPrenos (
     Tabela NVARCHAR(30),
@@ -1200,6 +1201,40 @@ CREATE TABLE GstFinKluc (GstID INT, RbrStavka INT, Sifra_Kluc INT, Iznos DECIMAL
 -- baza3: the cost lines of a customs document (a-devkalk's tab "m-cardok", TipDevKalk C: BazaFinDok's
 -- bStavkiCar), their description and amount, by the document's AnID.
 CREATE TABLE DevCar (AnId INT, Rbr INTEGER PRIMARY KEY AUTOINCREMENT, Opis NVARCHAR(100), Iznos DECIMAL(18,2) DEFAULT 0);
+
+-- obr2: the entries' numbers in a unit's trade book (a-trg_kniga_disk's "form numbers",
+-- sp_ZapisiBroeviNaDok), one row a document of the book.
+CREATE TABLE TrgKnigaBroevi (Sifra_OE INT, Sifra_Dok NVARCHAR(10), Broj_Dok INT, Datum DATE, RBr INT, Knigata_OE INT,
+    PRIMARY KEY (Knigata_OE, Sifra_OE, Sifra_Dok, Broj_Dok));
+-- obr2: the register codes (PLU) the Flink_ME fiscal driver gives an article under a name (ArkaFisk,
+-- rk_DajKod_ArkaFisk), and the per-document report settings of Konfig propty (ProPTY, sp_podigni_propty:
+-- kind FAKT or DET_PREGL, the document type, the settings cProPTY, c2ProPTY, c3ProPTY).
+CREATE TABLE ArkaFisk (Sifra_Art NVARCHAR(20) COLLATE NOCASE, ImeArt NVARCHAR(100), Plu_Sifra NVARCHAR(20), Plu_Ime NVARCHAR(100),
+    PRIMARY KEY (Sifra_Art, ImeArt));
+CREATE TABLE ProPTY (ProPTY NVARCHAR(20), Sifra_Oe INT, Sifra_Dok INT, cProPTY NVARCHAR(50), c2ProPTY NVARCHAR(50), c3ProPTY NVARCHAR(50));
+-- obr2: which site keeps which documents (KonfNasObjDok, sp_NajdiKonfNasObjDok: a table's documents by
+-- unit, type and sender, 0 or NULL meaning any) and each site's general settings (KonfNasObjOpst,
+-- SP_PodigniKonfNasObjOpst: moze_glk 'D' lets the site post to the general ledger), for Konfig ImeOvojObj.
+CREATE TABLE KonfNasObjDok (Tabela NVARCHAR(30), Sifra_oe INT, Sifra_dok INT, Sifra_prim INT, Izvor NVARCHAR(30),
+    Azur_Izvor NCHAR(1), Azur_Drug NCHAR(1), Sinhr_Bris NCHAR(1), PrenosVoObj NVARCHAR(10), Vleci NCHAR(1), Turni NCHAR(1), Vo_Sifra_Dok INT);
+CREATE TABLE KonfNasObjOpst (Izvor NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, moze_glk NCHAR(1));
+-- obr2: the commercial terms by sales channel and division of articles or of clients (Konfig
+-- Komerc_Usl_Tip PODELART_KANAL; SP_PodigniPodelArtKomUsl, sp_EdnaPodelArtKomUsl, sp_EdnaPodelArtKomUslKup):
+-- the default and highest discount and the price.
+CREATE TABLE PodelArtKomUsl (Sifra_Kanal INT, Sifra_Kup NVARCHAR(10) COLLATE NOCASE, PodelKupKomerc NVARCHAR(10) COLLATE NOCASE,
+    Sifra_Art NVARCHAR(20) COLLATE NOCASE, PodelArtKomerc NVARCHAR(10) COLLATE NOCASE, UcesDef DECIMAL(9,4), UcesMax DECIMAL(9,4), Cena DECIMAL(18,4));
+-- obr2: an article's sub-codes by colour and size (KatPodSifra, sp_NajdiArtOdKatPodSifra: with Konfig
+-- daliboivel 'D' a scanned code finds its article, colour and size); Nom is the sub-code's barcode.
+CREATE TABLE KatPodSifra (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_PodSif_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Boja INT, Sifra_Velic INT,
+    Nom NVARCHAR(30) COLLATE NOCASE);
+-- obr2: the log of e-mails the program sent (EMail, sp_ZacuvajEMail: a-email's PodgEMail and the report
+-- window's "mail", IBMail after each message went).
+CREATE TABLE EMail (EMailID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra NVARCHAR(20), Opis NVARCHAR(100), EMail_Od NVARCHAR(200),
+    EMail_Za NVARCHAR(1000), Cc NVARCHAR(1000), Bcc NVARCHAR(1000), Subject NVARCHAR(500), Body NVARCHAR(4000), Attachment NVARCHAR(1000),
+    Datum DATETIME, Sifra_Oper NVARCHAR(50));
+-- obr2: the pallets' SSCC marks given out (SSCC, sp_ZacuvajSSCC: the warehouse items of a-magstavr and the
+-- work orders' documents with Konfig dalisscc, a-sscc_gen's generated marks) and whether one is used.
+CREATE TABLE SSCC (SSCC_Oznaka NVARCHAR(40) PRIMARY KEY COLLATE NOCASE, Upotreben NVARCHAR(1), Datum DATETIME, Sifra_Oper NVARCHAR(50));
 -- baza4: a-zprerab's own store of processing records when Konfig rabnal_gen_zap is D (BazaZapPrerab in
 -- Zap mode: SP_ZacuvajRabNal_Zap, SP_PodigniRabNal_Zap, SP_IzmeniRabNal_Zap, SP_BrisiRabNal_Zap,
 -- sp_DajMaxBrDokZP_Zap); their documents belong to the general work order picked on opening.
