@@ -17,6 +17,9 @@ Public Class MaterijalTests
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
+        ' The X pointer off the main menu first (as UnvOpcTests): resting on an entry, its handlers
+        ' can hold a test under Mono.
+        Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
     End Sub
 
     ' Logs in, opens the menu code and hands its screen of type T to Akcija. The program's own
@@ -1050,5 +1053,42 @@ Public Class MaterijalTests
         Assert.Equal({"940001|4", "940002|3", "940002|3|45.00"}, Redovi.ToArray())
         Assert.Contains("EXEC sp_PodigniDokrZbStavr @Sifra_OE='94', @Sifra_Dok='943', @Broj_Dok=1", Sql.Log())
         Assert.Contains("EXEC sp_ZbirniDokumenti @OdKade='D', @Sifra_oe='94', @Sifra_dok_lista='10'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PriemnicaNePrimaPaletaKojaVekeJaPrimil()
+        ' With Konfig dalisscc D (a-konfigizm; the program reads it as it starts), a-magstavr, a new
+        ' receipt (20) of unit 46: flour 460001 typed on pallet 046000000000046013, which receipt
+        ' 46/20/4601 took in already (seed/99r-baza4.sql), is refused with the message naming it.
+        Dim Napisi = Sub(m As Form, Ime As String, Tekst As String)
+                         Dim k As Control = SqlStandIn.Kontrola(m, Ime)
+                         k.Focus()
+                         k.Text = Tekst
+                         m.SelectNextControl(k, True, True, True, True)
+                     End Sub
+        Konfig("dalisscc", "1", "D")
+        WTrgP.TekParam.DaliSSCC = "D"
+        Try
+            VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(m)
+                    Napisi(m, "txtSifOETros", "46")
+                    Napisi(m, "txtSifDok", "20")
+                    SqlStandIn.Kontrola(m, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Napisi(m, "txtSifra_kup", "000002")
+                    Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                    For Each p As String() In {({"sifart", "txtSifArt", "460001"}), ({"kolic", "txtKolic", "5"}), ({"sscc", "txtSSCC", "046000000000046013"})}
+                        l.OdiNaRedicaKolona(1, p(0))
+                        SqlStandIn.Kontrola(m, p(1)).Text = p(2)
+                    Next
+                    l.OdiNaRedicaKolona(1, "sifart")
+                    Application.DoEvents()
+                End Sub)
+        Finally
+            Konfig("dalisscc", "1", "")
+            WTrgP.TekParam.DaliSSCC = ""
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("46-20/4601"))
+        Assert.Contains("EXEC sp_PostoiSSCCVoMagStavrKakoVlezZaDok @SSCC_Oznaka='046000000000046013', @DokrID=NULL", Sql.Log())
     End Sub
 End Class
