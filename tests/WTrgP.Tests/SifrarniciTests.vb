@@ -639,4 +639,32 @@ Public Class SifrarniciTests
                           End Sub)
         Assert.Contains("1|Holstajn", Lista)
     End Sub
+    <Fact>
+    Public Sub KomintentSoObjektiSeBriseSoNiv()
+        ' With Konfig dm5 D (a-konfigizm), a-komint deletes client 004401 together with its two
+        ' objects; typed again, the code finds no client.
+        Dim Iminja As New List(Of String)
+        Dim Konfig = Sub(Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", "dm5") : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            VoMaska("a-komint", Sub(m)
+                                    Vnesi(m, "txtSifra", "004401")
+                                    Iminja.Add(SqlStandIn.Kontrola(m, "txtIme").Text.Trim())
+                                    Pritisni(m, "cmdBrisi")
+                                    Vnesi(m, "txtSifra", "004401")
+                                    Iminja.Add(SqlStandIn.Kontrola(m, "txtIme").Text.Trim())
+                                End Sub)
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"Kupuvac 44", ""}, Iminja.ToArray())
+        Assert.Contains("EXEC SP_BrisiKObjektI_Za_Kup @Sifra_Kup='004401'", Sql.Log())
+    End Sub
 End Class
