@@ -355,4 +355,58 @@ Public Class PopisTests
         Assert.Contains("EXEC sp_DajZbStavOdMagStavr @DokrID=", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub PopisnaListaPrevzemaStavkiPoBojaIVelicina()
+        ' With Konfig daliboivel D (a-konfigizm), a-lpopis "Prevzemi" for receipt 44/20/4401, whose
+        ' warehouse items hold shirt 440001 in lots "440001 44:441" (10 and 5) and "440001 44:442"
+        ' (7): the sheet gets one row per colour and size, 15 of size 441 and 7 of size 442.
+        Dim Redovi As String() = Nothing
+        Dim Konfig = Sub(Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", "daliboivel") : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Kopce(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+                Sub(g)
+                    Using Odgovor As New Timer With {.Interval = 100}
+                        Dim Odgovoreni As New HashSet(Of Form)
+                        AddHandler Odgovor.Tick,
+                            Sub()
+                                For Each d As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible AndAlso x.Modal AndAlso x IsNot g AndAlso Not Odgovoreni.Contains(x)).ToList()
+                                    Odgovoreni.Add(d)
+                                    If TypeOf d Is WTrgP.Izbor Then
+                                        ' Unit, type and number of the document, in the dialog's order.
+                                        Dim Polinja = Kontroli(d).OfType(Of TextBox)().Where(Function(c) c.Visible AndAlso Not c.ReadOnly).OrderBy(Function(c) c.Top).ThenBy(Function(c) c.Left).ToList()
+                                        For i As Integer = 0 To 2
+                                            Polinja(i).Text = {"44", "20", "4401"}(i)
+                                        Next
+                                        CType(SqlStandIn.Kontrola(d, "KopceDA"), Button).PerformClick()
+                                    Else
+                                        Poraki.Add(d.GetType().Name & ": " & SqlStandIn.TekstNaPoraka(d) & vbLf & String.Join(vbLf, Kontroli(d).Select(Function(c) c.Text)))
+                                        d.DialogResult = DialogResult.No
+                                    End If
+                                Next
+                            End Sub
+                        Odgovor.Start()
+                        Dim e As WTrgP.MaskLPopis = Otvori(Of WTrgP.MaskLPopis)(g, "a-lpopis")
+                        Vnesi(e, "txtSifOE", "44")
+                        Kopce(e, "cmdPrevzMagDok")
+                        Dim Lista As Object = SqlStandIn.Kontrola(e, "lstLPopis")
+                        Redovi = Enumerable.Range(1, CInt(Lista.BrojNaRedici)).Select(Function(r) CStr(Lista.Pole("art", r)) & "|" & CStr(Lista.Pole("boja", r)) & "|" & CStr(Lista.Pole("vel", r)) & "|" & CStr(Lista.Pole("kol", r))).Where(Function(r) r <> "|||").ToArray()
+                        e.Close()
+                        Application.DoEvents()
+                    End Using
+                End Sub))
+        Finally
+            Konfig("N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"440001|44|441|15", "440001|44|442|7"}, Redovi.Select(Function(r) r.Replace(".0000", "")).ToArray())
+        Assert.Contains("EXEC sp_DajZbStavOdMagStavrPelveLin @DokrID=", Sql.Log())
+    End Sub
+
 End Class
