@@ -1200,3 +1200,8 @@ CREATE TABLE GstFinKluc (GstID INT, RbrStavka INT, Sifra_Kluc INT, Iznos DECIMAL
 -- baza3: the cost lines of a customs document (a-devkalk's tab "m-cardok", TipDevKalk C: BazaFinDok's
 -- bStavkiCar), their description and amount, by the document's AnID.
 CREATE TABLE DevCar (AnId INT, Rbr INTEGER PRIMARY KEY AUTOINCREMENT, Opis NVARCHAR(100), Iznos DECIMAL(18,2) DEFAULT 0);
+-- baza5: a work order's lines by colour and size (Konfig daliboivel D: a-otv-rabnal's grid keeps one line
+-- per article, colour and size; BazaRabN saves them beside the order's items, StaRabNal, by the SRNID of
+-- the article's first item).
+CREATE TABLE StaRabNalPelveLin (RabNalID INT, SRNID INT, Sifra_Boja INT, Sifra_Velic INT, Kolic DECIMAL(18,4) DEFAULT 0,
+    RbrPL INTEGER PRIMARY KEY AUTOINCREMENT);

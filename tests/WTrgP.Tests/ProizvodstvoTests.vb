@@ -909,4 +909,42 @@ Public Class ProizvodstvoTests
         Assert.Equal("Brasno 78|kg|30", Red)
         Assert.Contains("EXEC sp_WhmSost_ArtLot @Sifra_OE='78', @Sifra_Art='780001', @LotBr='L78-1'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub RabotenNalogCuvaBojaIVelicina()
+        ' With Konfig daliboivel D (a-konfigizm), a-otv-rabnal opens an order of unit 44 for shirt
+        ' 440001 in colour 44, size 441 (10) and size 442 (6) and saves it; opened again it shows
+        ' both lines; size 442 changed to 8 and saved again, it shows 8.
+        Dim Broj As String = "", Prvo As String() = Nothing, Vtoro As String() = Nothing
+        Dim Koloni As String() = {"sifart", "boja", "vel", "kolic", "cena"}
+        Dim Polinja As String() = {"txtSifArt", "txtSifBoja", "txtSifVel", "txtKolic", "txtCena"}
+        Konfig("daliboivel", "1", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.MaskRabN)(Poraki, SqlStandIn.Meni("a-otv-rabnal"),
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Broj = Pole.Text
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Vnesi(m, "txtSifOEProiz", "44")
+                    VnesiRed(m, "lstStavki", 1, Koloni, Polinja, {"440001", "44", "441", "10", "400"})
+                    VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"440001", "44", "442", "6", "400"})
+                    Zacuvaj(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Vnesi(m, "txtBrRabNal", Broj)
+                    Prvo = Redovi(m, "lstStavki", "sifart", "boja", "vel", "kolic")
+                    VnesiRed(m, "lstStavki", 2, {"kolic"}, {"txtKolic"}, {"8"})
+                    Zacuvaj(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Vnesi(m, "txtBrRabNal", Broj)
+                    Vtoro = Redovi(m, "lstStavki", "sifart", "boja", "vel", "kolic")
+                End Sub)
+        Finally
+            Konfig("daliboivel", "1", "N")
+        End Try
+        Assert.Empty(Poraki.Where(Function(p) Not p.Contains("Artiklot go ima na poveke stavki")))
+        Assert.Equal({"440001|44|441|10.0000", "440001|44|442|6.0000"}, Prvo)
+        Assert.Equal({"440001|44|441|10.0000", "440001|44|442|8.0000"}, Vtoro)
+        Assert.Contains("EXEC sp_BrisiStaRabNalVelicBoja @RabNalID=", Sql.Log())
+    End Sub
+
 End Class
