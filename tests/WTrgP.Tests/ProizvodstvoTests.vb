@@ -947,4 +947,30 @@ Public Class ProizvodstvoTests
         Assert.Contains("EXEC sp_BrisiStaRabNalVelicBoja @RabNalID=", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub RabotenNalogSoDokumentNeMenuvaArtikl()
+        ' With Konfig RabNSamo1Art D (a-konfigizm), a-otv-rabnal opens order 44/4401 for shirt
+        ' 440002, already received on 44/20/4401; shirt 440003 typed over it and saved: the
+        ' program's refusal, and opened again the order keeps 440002.
+        Dim Posle As String() = Nothing
+        Konfig("RabNSamo1Art", "1", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.MaskRabN)(Poraki, SqlStandIn.Meni("a-otv-rabnal"),
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Vnesi(m, "txtBrRabNal", "4401")
+                    VnesiRed(m, "lstStavki", 1, {"sifart"}, {"txtSifArt"}, {"440003"})
+                    Zacuvaj(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Vnesi(m, "txtBrRabNal", "4401")
+                    Posle = Redovi(m, "lstStavki", "sifart", "kolic")
+                End Sub)
+        Finally
+            Konfig("RabNSamo1Art", "1", "N")
+        End Try
+        Assert.Single(Poraki)
+        Assert.Equal({"440002|20.0000"}, Posle)
+        Assert.Contains("EXEC sp_PodigniDokRabNal @RabNalID=", Sql.Log())
+    End Sub
+
 End Class

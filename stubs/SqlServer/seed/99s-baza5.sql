@@ -16,3 +16,19 @@ INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, Lo
 SELECT d.DokrID, m.Rbr, 44, 'V', '440001', m.Kolic, 1, m.Lot, '', '2027-12-01', '', 44
 FROM Dokr d JOIN (SELECT 1 AS Rbr, 10 AS Kolic, '440001 44:441' AS Lot UNION ALL SELECT 2, 7, '440001 44:442' UNION ALL SELECT 3, 5, '440001 44:441') m
 WHERE d.Sifra_oe = 44 AND d.Sifra_dok = 20 AND d.Broj_dok = 4401;
+-- a-otv-rabnal with Konfig RabNSamo1Art D: work order 44/4401 for shirt 440002 (division 44), already
+-- issued on receipt 44/20/4401 (DokRabNal); its article can not be changed to 440003.
+INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (44, 'Sivara 44');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Sifra_div)
+VALUES ('440002', 'Kosula bela 44', 'par', '001', '940001', 'M', 'D', 'D', 1, 300, 350, 350, 400, 400, 350, '44'),
+       ('440003', 'Kosula sina 44', 'par', '001', '940001', 'M', 'D', 'D', 1, 300, 350, 350, 400, 400, 350, '44');
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
+    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Sifra_Proiz, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan)
+VALUES (44, 4401, '2026-12-01 00:00:00', '2026-12-01 00:00:00', '2026-12-20 00:00:00', 'Kosuli 44', '', 44, '2026-12-20 00:00:00',
+    'N', 'N', 0, 0, NULL, 0, 0, 0, 0, 0);
+INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, Proizv_EdVreme, Potros_EdVreme, Sir_Hilz, Opis_StaRab,
+    Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
+SELECT RabNalID, '440002', 20, 400, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 44 AND Broj_RabN = 4401;
+INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
+SELECT d.DokrID, r.RabNalID, 44, d.Datum_dok, 'P' FROM Dokr d, RabNal r
+WHERE d.Sifra_oe = 44 AND d.Sifra_dok = 20 AND d.Broj_dok = 4401 AND r.Sifra_oeRab = 44 AND r.Broj_RabN = 4401;
