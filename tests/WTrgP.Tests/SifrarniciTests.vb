@@ -667,4 +667,37 @@ Public Class SifrarniciTests
         Assert.Equal({"Kupuvac 44", ""}, Iminja.ToArray())
         Assert.Contains("EXEC SP_BrisiKObjektI_Za_Kup @Sifra_Kup='004401'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub ArtiklSoForsiraniBoiDobivaOsnovnaPodsifra()
+        ' With Konfig daliboivel D and avt_form_katpodsifra D (a-konfigizm), a-katart saves shirt
+        ' 440001 with forced colours: the shirt gets its default sub-code, without a message.
+        Dim Konfig = Sub(Pole As String, Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(k)
+                                 Vnesi(k, "txtPole", Pole) : Vnesi(k, "txtGolemina", "1") : Vnesi(k, "txtVrednost", Vrednost) : Vnesi(k, "txtAkcija", "D")
+                                 Pritisni(k, "cmdObrabotka")
+                             End Sub)
+                     End Sub
+        Dim Boja As String = Nothing
+        Konfig("daliboivel", "D") : Konfig("avt_form_katpodsifra", "D")
+        Try
+            VoMaska("a-katart", Sub(m)
+                                    Vnesi(m, "txtSifra", "440001")
+                                    Dim Strana As Control = SqlStandIn.Kontrola(m, "txtForsBoja").Parent
+                                    While Strana IsNot Nothing AndAlso Not TypeOf Strana Is TabPage : Strana = Strana.Parent : End While
+                                    If Strana IsNot Nothing Then CType(Strana.Parent, TabControl).SelectedTab = CType(Strana, TabPage)
+                                    Application.DoEvents()
+                                    Vnesi(m, "txtForsBoja", "D")
+                                    Pritisni(m, "cmdPotv")
+                                    Vnesi(m, "txtSifra", "440001")
+                                    Boja = SqlStandIn.Kontrola(m, "txtForsBoja").Text.Trim()
+                                End Sub)
+        Finally
+            Konfig("daliboivel", "N") : Konfig("avt_form_katpodsifra", "N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal("D", Boja)
+        Assert.Contains("EXEC sp_ZacuvajIzmeniDefKatPodSifra @Sifra_Art='440001'", Sql.Log())
+    End Sub
+
 End Class
