@@ -339,7 +339,8 @@ Public Class PlanRealTests
         ' Process 91's phases: 91 and 92, and 93 once FaziNaProcesotSeZacuvuvaatIPovtornoOtvoraat has run.
         Assert.InRange(Fazi.Length, 2, 3)
         Assert.Equal("1", Rbr)
-        Assert.Equal({"2|91|Leb|1|Priem surovina|001001|40|L-91|Brasno primeno"}, Redovi)
+        ' Unit 97's phase record is seed/99k-izvmater3.sql's.
+        Assert.Equal({"2|91|Leb|1|Priem surovina|001001|40|L-91|Brasno primeno"}, Redovi.Where(Function(r) Not r.StartsWith("97|")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajRabNalPPFazi @RabNalID=", Sql.Log())
     End Sub
 End Class
