@@ -1235,6 +1235,11 @@ CREATE TABLE EMail (EMailID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra NVARCHAR(20
 -- obr2: the pallets' SSCC marks given out (SSCC, sp_ZacuvajSSCC: the warehouse items of a-magstavr and the
 -- work orders' documents with Konfig dalisscc, a-sscc_gen's generated marks) and whether one is used.
 CREATE TABLE SSCC (SSCC_Oznaka NVARCHAR(40) PRIMARY KEY COLLATE NOCASE, Upotreben NVARCHAR(1), Datum DATETIME, Sifra_Oper NVARCHAR(50));
+-- baza5: a work order's lines by colour and size (Konfig daliboivel D: a-otv-rabnal's grid keeps one line
+-- per article, colour and size; BazaRabN saves them beside the order's items, StaRabNal, by the SRNID of
+-- the article's first item).
+CREATE TABLE StaRabNalPelveLin (RabNalID INT, SRNID INT, Sifra_Boja INT, Sifra_Velic INT, Kolic DECIMAL(18,4) DEFAULT 0,
+    RbrPL INTEGER PRIMARY KEY AUTOINCREMENT);
 -- baza4: a-zprerab's own store of processing records when Konfig rabnal_gen_zap is D (BazaZapPrerab in
 -- Zap mode: SP_ZacuvajRabNal_Zap, SP_PodigniRabNal_Zap, SP_IzmeniRabNal_Zap, SP_BrisiRabNal_Zap,
 -- sp_DajMaxBrDokZP_Zap); their documents belong to the general work order picked on opening.

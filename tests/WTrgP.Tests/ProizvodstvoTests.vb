@@ -1007,4 +1007,68 @@ Public Class ProizvodstvoTests
         Assert.Contains("EXEC SP_PodigniRabNal_Zap @Sifra_oeRab=46, @Broj_RabN=1", Log)
         Assert.Contains("EXEC SP_BrisiRabNal_Zap @RabNalID=", Log)
     End Sub
+    <Fact>
+    Public Sub RabotenNalogCuvaBojaIVelicina()
+        ' With Konfig daliboivel D (a-konfigizm), a-otv-rabnal opens an order of unit 44 for shirt
+        ' 440001 in colour 44, size 441 (10) and size 442 (6) and saves it; opened again it shows
+        ' both lines; size 442 changed to 8 and saved again, it shows 8.
+        Dim Broj As String = "", Prvo As String() = Nothing, Vtoro As String() = Nothing
+        Dim Koloni As String() = {"sifart", "boja", "vel", "kolic", "cena"}
+        Dim Polinja As String() = {"txtSifArt", "txtSifBoja", "txtSifVel", "txtKolic", "txtCena"}
+        Konfig("daliboivel", "1", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.MaskRabN)(Poraki, SqlStandIn.Meni("a-otv-rabnal"),
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Broj = Pole.Text
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Vnesi(m, "txtSifOEProiz", "44")
+                    VnesiRed(m, "lstStavki", 1, Koloni, Polinja, {"440001", "44", "441", "10", "400"})
+                    VnesiRed(m, "lstStavki", 2, Koloni, Polinja, {"440001", "44", "442", "6", "400"})
+                    Zacuvaj(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Vnesi(m, "txtBrRabNal", Broj)
+                    Prvo = Redovi(m, "lstStavki", "sifart", "boja", "vel", "kolic")
+                    VnesiRed(m, "lstStavki", 2, {"kolic"}, {"txtKolic"}, {"8"})
+                    Zacuvaj(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Vnesi(m, "txtBrRabNal", Broj)
+                    Vtoro = Redovi(m, "lstStavki", "sifart", "boja", "vel", "kolic")
+                End Sub)
+        Finally
+            Konfig("daliboivel", "1", "N")
+        End Try
+        Assert.Empty(Poraki.Where(Function(p) Not p.Contains("Artiklot go ima na poveke stavki")))
+        Assert.Equal({"440001|44|441|10.0000", "440001|44|442|6.0000"}, Prvo)
+        Assert.Equal({"440001|44|441|10.0000", "440001|44|442|8.0000"}, Vtoro)
+        Assert.Contains("EXEC sp_BrisiStaRabNalVelicBoja @RabNalID=", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub RabotenNalogSoDokumentNeMenuvaArtikl()
+        ' With Konfig RabNSamo1Art D (a-konfigizm), a-otv-rabnal opens order 44/4401 for shirt
+        ' 440002, already received on 44/20/4401; shirt 440003 typed over it and saved: the
+        ' program's refusal, and opened again the order keeps 440002.
+        Dim Posle As String() = Nothing
+        Konfig("RabNSamo1Art", "1", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.MaskRabN)(Poraki, SqlStandIn.Meni("a-otv-rabnal"),
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Vnesi(m, "txtBrRabNal", "4401")
+                    VnesiRed(m, "lstStavki", 1, {"sifart"}, {"txtSifArt"}, {"440003"})
+                    Zacuvaj(m)
+                    Vnesi(m, "txtSifOETros", "44")
+                    Vnesi(m, "txtBrRabNal", "4401")
+                    Posle = Redovi(m, "lstStavki", "sifart", "kolic")
+                End Sub)
+        Finally
+            Konfig("RabNSamo1Art", "1", "N")
+        End Try
+        Assert.Single(Poraki)
+        Assert.Equal({"440002|20.0000"}, Posle)
+        Assert.Contains("EXEC sp_PodigniDokRabNal @RabNalID=", Sql.Log())
+    End Sub
+
 End Class
