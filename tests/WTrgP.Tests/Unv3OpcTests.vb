@@ -1,0 +1,172 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The helper procedures (Unv*.vb) the screens call behind a Konfig switch (issue 40, round 4), each
+''' through its screen as a user runs it, on the rows of seed/99t-unv3.sql (unit 45).
+''' </summary>
+<Collection("WTrgP")>
+Public Class Unv3OpcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+    ''' <summary>The options a checklist of choices (IzborOpstChk) gets ticked before "Vo red".</summary>
+    Private Cekiraj As Integer() = {}
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        ' The pointer goes to the screen's corner, away from the windows: Mono places each new main
+        ' window further down and right, and where the pointer rests on the end of option aa-pecdok
+        ' that its submenu covers, hovering swaps the focus between the two endlessly.
+        Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal d As Date)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Pole Is DateTimePicker Then CType(Pole, DateTimePicker).Value = d Else CType(Pole, WTrgP.DatumTextBox).Value = d
+    End Sub
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The log lines the stand-in wrote from now on while Akcija runs.</summary>
+    Private Function Povici(ByVal Akcija As Action) As String
+        Dim Pred As Integer = Sql.Log().Length
+        Akcija()
+        Return Sql.Log().Substring(Pred)
+    End Function
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Function Vrednost(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
+
+    ''' <summary>A key pressed in the field (its KeyDown handlers).</summary>
+    Private Shared Sub Taster(ByVal Ekran As Form, ByVal Ime As String, ByVal Kopce As Keys)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, New Object() {New KeyEventArgs(Kopce)})
+        Application.DoEvents()
+    End Sub
+    ' Logs in, opens the menu code and hands its screen of type T to Akcija, as MaterijalTests does:
+    ' the program's own dialogs (MsgKraj, Izbor) are answered "Vo red", message boxes are written
+    ' down in Poraki and closed.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
+                        Sub(f)
+                            Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
+                            If TypeOf f Is WTrgP.IzborOpstChk Then
+                                For Each c As WTrgP.OpstCheckBox In f.Controls.OfType(Of WTrgP.OpstCheckBox)()
+                                    c.Checked = Cekiraj.Contains(c.KojPoRed)
+                                Next
+                            End If
+                            Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f) & String.Join(" ", Natpisi(f)), String.Join(" ", Natpisi(f))))
+                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        ' The report windows the screen opened go too, so the next start sees none.
+                        Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().ToList().ForEach(Sub(f) f.Close())
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub)
+        Assert.True(Glaven)
+    End Sub
+
+    Private Shared Function Aktivna(ByVal Ekran As Form) As Control
+        Dim c As Control = Ekran.ActiveControl
+        While TypeOf c Is ContainerControl AndAlso CType(c, ContainerControl).ActiveControl IsNot Nothing
+            c = CType(c, ContainerControl).ActiveControl
+        End While
+        Return c
+    End Function
+
+    ' What a screen keeps in its (private) fields, along the path of names.
+    Private Shared Function Objekt(ByVal Od As Object, ByVal ParamArray Pat() As String) As Object
+        For Each Ime As String In Pat
+            Dim Tip As Type = Od.GetType()
+            Dim Najdeno As Object = Nothing
+            Do While Najdeno Is Nothing AndAlso Tip IsNot Nothing
+                Dim p = Tip.GetProperty(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Dim f = Tip.GetField(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Najdeno = If(p IsNot Nothing, p.GetValue(Od, Nothing), If(f IsNot Nothing, f.GetValue(Od), Nothing))
+                Tip = Tip.BaseType
+            Loop
+            Od = Najdeno
+        Next
+        Return Od
+    End Function
+
+    Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(k) If(TypeOf k Is Label OrElse TypeOf k Is TextBox, {k.Text}, Natpisi(k)))
+    End Function
+
+    ' Keys as a user presses them in the field that has the focus: Tab moves on, Enter reaches its KeyDown.
+    Private Shared Sub Odberi(ByVal Ekran As Form, ByVal Ime As String, ByVal Sifra As String)
+        Dim Lista As ComboBox = CType(SqlStandIn.Kontrola(Ekran, Ime), ComboBox)
+        Lista.Focus()
+        Lista.SelectedItem = Lista.Items.Cast(Of WTrgP.OpstSifrovnik)().First(Function(s) s.Sifra.Trim() = Sifra)
+        Ekran.SelectNextControl(Lista, True, True, True, True)
+    End Sub
+
+    ''' <summary>
+    ''' a-katart with Konfig DM5 D: a new article's code is ensured on saving (SP_Art_Obezb_Art); when
+    ''' 450010, typed while free, is taken meanwhile, the article gets the next free code, 450012 (450011
+    ''' taken too), which the program says and puts in the code field (the save then asks for the
+    ''' installation's further required fields).
+    ''' </summary>
+    <Fact>
+    Public Sub NovArtiklGoDobivaSlobodnaSifra()
+        Dim Log As String = "", Sifra As String = ""
+        Izvrsi("UPDATE Konfig SET DM5 = 'D'")
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskArt)("a-katart",
+                Sub(m)
+                    Vnesi(m, "txtSifra", "450010")
+                    Vnesi(m, "txtIme", "Artikl 45 nov")
+                    Odberi(m, "lstSifTar", "002")
+                    Vnesi(m, "txtEdM", "kom")
+                    Vnesi(m, "txtMatUsl", "M")
+                    Odberi(m, "lstSifPodg", "000001")
+                    Izvrsi("INSERT INTO KatArt (Sifra_Art, ImeArt) VALUES ('450010', 'Drug korisnik'), ('450011', 'Drug korisnik')")
+                    Pritisni(m, "cmdPotv")
+                    Sifra = SqlStandIn.Kontrola(m, "txtSifra").Text
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET DM5 = NULL")
+            Izvrsi("DELETE FROM KatArt WHERE Sifra_Art IN ('450010', '450011')")
+        End Try
+        Assert.Contains("EXEC SP_Art_Obezb_Art @sifra_art='450010'", Log)
+        Assert.Equal("450012", Sifra)
+        Assert.Contains(Poraki, Function(p) p.Contains("450012"))
+    End Sub
+End Class
