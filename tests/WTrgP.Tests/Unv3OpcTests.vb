@@ -131,6 +131,29 @@ Public Class Unv3OpcTests
     End Function
 
     ' Keys as a user presses them in the field that has the focus: Tab moves on, Enter reaches its KeyDown.
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As Keys)
+        If Kopce = Keys.Tab Then
+            Ekran.SelectNextControl(Aktivna(Ekran), True, True, True, True)
+        Else
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Aktivna(Ekran), New Object() {New KeyEventArgs(Kopce)})
+        End If
+        Application.DoEvents()
+    End Sub
+
+    ' Types each value into the field that has the focus and presses Kopce after it.
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Kopce As Keys, ParamArray Vrednosti() As String)
+        For Each v As String In Vrednosti
+            If v IsNot Nothing Then Aktivna(Ekran).Text = v
+            Pritisni(Ekran, Kopce)
+        Next
+    End Sub
+
+    ' A material document: unit, type and number typed into its key fields (Nothing keeps the proposed number).
+    Private Shared Sub OtvoriDokument(ByVal Ekran As Form, ByVal Oe As String, ByVal Tip As String, ByVal Broj As String)
+        SqlStandIn.Kontrola(Ekran, "txtSifra_oe").Focus()
+        Vnesi(Ekran, Keys.Tab, Oe, Tip, Broj)
+    End Sub
+
     Private Shared Sub Odberi(ByVal Ekran As Form, ByVal Ime As String, ByVal Sifra As String)
         Dim Lista As ComboBox = CType(SqlStandIn.Kontrola(Ekran, Ime), ComboBox)
         Lista.Focus()
@@ -168,5 +191,31 @@ Public Class Unv3OpcTests
         Assert.Contains("EXEC SP_Art_Obezb_Art @sifra_art='450010'", Log)
         Assert.Equal("450012", Sifra)
         Assert.Contains(Poraki, Function(p) p.Contains("450012"))
+    End Sub
+    ''' <summary>
+    ''' a-matdok with the stock of another database (Konfig ZalOdDrugaBaza_Dok, for unit 45 here and
+    ''' unit 45 there: sp_Lanvenex_Zal_Druga_Baza) and the second stock shown (ZalOdDrugaBazaPrik D,
+    ''' ff_zal_altsif): article 450001 shows its 12 pieces plus the 12 there, and as "Zal2" the 5 of
+    ''' 450002, its alternative code.
+    ''' </summary>
+    <Fact>
+    Public Sub StavkataPokazuvaZalihaOdDrugaBaza()
+        Dim Zaliha As String = "", Zal2 As String = ""
+        Izvrsi("UPDATE Konfig SET ZalOdDrugaBaza_Dok = 'wtrg', ZalOdDrugaBaza_Oe_Ovde = '45', ZalOdDrugaBaza_Oe_Tamu = '45', ZalOdDrugaBazaPrik = 'D'")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "45", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "004501")
+                    CType(Objekt(e, "MatStavki", "txtSifraArt"), Control).Focus()
+                    Vnesi(e, Keys.Enter, "450001")
+                    Zaliha = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd).Pole("zaliha", 1)
+                    Zal2 = CType(Objekt(e, "MatStavki", "lbltxtZal2"), Control).Text
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET ZalOdDrugaBaza_Dok = NULL, ZalOdDrugaBaza_Oe_Ovde = NULL, ZalOdDrugaBaza_Oe_Tamu = NULL, ZalOdDrugaBazaPrik = NULL")
+        End Try
+        Assert.Equal(24D, Decimal.Parse(Zaliha, Globalization.CultureInfo.InvariantCulture))
+        Assert.Equal("5", Zal2)
     End Sub
 End Class
