@@ -196,12 +196,13 @@ Public Class Unv3OpcTests
     ''' a-matdok with the stock of another database (Konfig ZalOdDrugaBaza_Dok, for unit 45 here and
     ''' unit 45 there: sp_Lanvenex_Zal_Druga_Baza) and the second stock shown (ZalOdDrugaBazaPrik D,
     ''' ff_zal_altsif): article 450001 shows its 12 pieces plus the 12 there, and as "Zal2" the 5 of
-    ''' 450002, its alternative code.
+    ''' 450002, its alternative code; F9 opens its card with the stock of unit group GR45 (Konfig
+    ''' def_grupa_org, SP_lanvenex_zal_gr), 12.
     ''' </summary>
     <Fact>
     Public Sub StavkataPokazuvaZalihaOdDrugaBaza()
-        Dim Zaliha As String = "", Zal2 As String = ""
-        Izvrsi("UPDATE Konfig SET ZalOdDrugaBaza_Dok = 'wtrg', ZalOdDrugaBaza_Oe_Ovde = '45', ZalOdDrugaBaza_Oe_Tamu = '45', ZalOdDrugaBazaPrik = 'D'")
+        Dim Zaliha As String = "", Zal2 As String = "", Karta As String = ""
+        Izvrsi("UPDATE Konfig SET ZalOdDrugaBaza_Dok = 'wtrg', ZalOdDrugaBaza_Oe_Ovde = '45', ZalOdDrugaBaza_Oe_Tamu = '45', ZalOdDrugaBazaPrik = 'D', def_grupa_org = 'GR45'")
         Try
             VoMaska(Of WTrgP.MaskDokr)("a-matdok",
                 Sub(e)
@@ -211,11 +212,16 @@ Public Class Unv3OpcTests
                     Vnesi(e, Keys.Enter, "450001")
                     Zaliha = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd).Pole("zaliha", 1)
                     Zal2 = CType(Objekt(e, "MatStavki", "lbltxtZal2"), Control).Text
+                    ' F9: the item's card, with the stock of the unit group beside it.
+                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(e, New Object() {New KeyEventArgs(Keys.F9)})
+                    Application.DoEvents()
+                    Karta = String.Join("|", Application.OpenForms.OfType(Of WTrgP.IzvPreglMater)().Select(Function(f) f.lblSpecInfo.Text))
                 End Sub)
         Finally
-            Izvrsi("UPDATE Konfig SET ZalOdDrugaBaza_Dok = NULL, ZalOdDrugaBaza_Oe_Ovde = NULL, ZalOdDrugaBaza_Oe_Tamu = NULL, ZalOdDrugaBazaPrik = NULL")
+            Izvrsi("UPDATE Konfig SET ZalOdDrugaBaza_Dok = NULL, ZalOdDrugaBaza_Oe_Ovde = NULL, ZalOdDrugaBaza_Oe_Tamu = NULL, ZalOdDrugaBazaPrik = NULL, def_grupa_org = NULL")
         End Try
         Assert.Equal(24D, Decimal.Parse(Zaliha, Globalization.CultureInfo.InvariantCulture))
         Assert.Equal("5", Zal2)
+        Assert.EndsWith("  12.0000", Karta)
     End Sub
 End Class

@@ -20,3 +20,7 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT DokrID, 45, 20, 4501, 2, '2024-01-04', '450002', 'V', 7, 80, 80, 100, 0, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 20 AND Broj_dok = 4501;
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
 SELECT DokrID, 45, 10, 4501, 1, '2024-01-05', '450002', 'I', 2, 100, 100, 100, 0, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 10 AND Broj_dok = 4501;
+-- Unit group GR45 of unit 45 (Konfig def_grupa_org: the stock of the group on the article card).
+CREATE TABLE IF NOT EXISTS SGrOrg (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_OE INT);
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR45', 'Grupa 45', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR45', 45);
