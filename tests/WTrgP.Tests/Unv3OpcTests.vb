@@ -224,4 +224,27 @@ Public Class Unv3OpcTests
         Assert.Equal("5", Zal2)
         Assert.EndsWith("  12.0000", Karta)
     End Sub
+    ''' <summary>
+    ''' a-kartart by purchase prices on screen for unit 45: the card of 450001 names its current
+    ''' purchase price, the unit's last receipt price of 80 less its 10 % (SP_lanvenex_nabavni), in its
+    ''' grid (sp_stavr_kart_art_nab.xml).
+    ''' </summary>
+    <Fact>
+    Public Sub KarticataJaPokazuvaTekovnataNabavnaCena()
+        Dim Opis As String = ""
+        Sql.VoEkran(Of WTrgP.PodgKartArt)(Poraki, SqlStandIn.Meni("a-kartart"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "45")
+                Vnesi(p, "txtArt", "450001")
+                CType(SqlStandIn.Kontrola(p, "optNabCeni"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Application.DoEvents()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Opis = Convert.ToString(Objekt(Izv, "gAvtor"))
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("Tek nabcena : 72.0000", Opis)
+    End Sub
 End Class

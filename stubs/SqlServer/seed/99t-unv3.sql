@@ -6,8 +6,8 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven) VALUES
     ('004501', 'Kupuvac 45', 'Ulica 45', 'Skopje', '4030000004501', 'D');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
     ('450001', 'Artikl 45', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
--- Article 450002 is kept under 450001's alternative code; unit 45 received 12 of 450001 and 7 of
--- 450002 and sold 2 of 450002 (receipt 45/20/4501, invoice 45/10/4501).
+-- Article 450002 is kept under 450001's alternative code; unit 45 received 12 of 450001 (at 80, 10 %
+-- off) and 7 of 450002 and sold 2 of 450002 (receipt 45/20/4501, invoice 45/10/4501).
 UPDATE KatArt SET alt_sifra = '450002' WHERE Sifra_Art = '450001';
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
     ('450002', 'Artikl 45 B', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
@@ -15,7 +15,7 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, Dan
     (45, 20, 4501, 'V', '1', '2024-01-04', 'N', 0, 0),
     (45, 10, 4501, 'I', '1', '2024-01-05', 'N', 0, 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
-SELECT DokrID, 45, 20, 4501, 1, '2024-01-04', '450001', 'V', 12, 80, 80, 100, 0, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 20 AND Broj_dok = 4501;
+SELECT DokrID, 45, 20, 4501, 1, '2024-01-04', '450001', 'V', 12, 80, 80, 100, 10, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 20 AND Broj_dok = 4501;
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
 SELECT DokrID, 45, 20, 4501, 2, '2024-01-04', '450002', 'V', 7, 80, 80, 100, 0, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 20 AND Broj_dok = 4501;
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
