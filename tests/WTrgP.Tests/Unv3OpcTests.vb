@@ -154,6 +154,19 @@ Public Class Unv3OpcTests
         Vnesi(Ekran, Keys.Tab, Oe, Tip, Broj)
     End Sub
 
+    ' Items typed into the document's grid: article, quantity and price each, then Enter to the next row.
+    Private Shared Sub VnesiStavki(ByVal Ekran As Form, ParamArray Stavki() As String)
+        Dim Sifra As Control = CType(Objekt(Ekran, "MatStavki", "txtSifraArt"), Control)
+        Sifra.Focus()
+        For i As Integer = 0 To Stavki.Length - 1 Step 3
+            Vnesi(Ekran, Keys.Enter, Stavki(i), Stavki(i + 1), Stavki(i + 2))
+            For k As Integer = 1 To 10
+                If Aktivna(Ekran) Is Sifra Then Exit For
+                Pritisni(Ekran, Keys.Enter)
+            Next
+        Next
+    End Sub
+
     Private Shared Sub Odberi(ByVal Ekran As Form, ByVal Ime As String, ByVal Sifra As String)
         Dim Lista As ComboBox = CType(SqlStandIn.Kontrola(Ekran, Ime), ComboBox)
         Lista.Focus()
@@ -246,5 +259,28 @@ Public Class Unv3OpcTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Contains("Tek nabcena : 72.0000", Opis)
+    End Sub
+    ''' <summary>
+    ''' a-matdok in unit 45, which keeps purchase prices by FIFO, with Konfig nabceni_odma_presm D: an
+    ''' invoice of 15 pieces of 450003 is saved with the FIFO purchase price 75.6 (12 x 72 + 3 x 90,
+    ''' SP_SrediNabCeniPoDok).
+    ''' </summary>
+    <Fact>
+    Public Sub FakturataDobivaNabavnaCenaPoFifo()
+        Dim Broj As String = ""
+        Izvrsi("UPDATE Konfig SET nabceni_odma_presm = 'D'")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "45", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Vnesi(e, Keys.Tab, "004501")
+                    VnesiStavki(e, "450003", "15", "100")
+                    Pritisni(e, "cmdPotv")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET nabceni_odma_presm = NULL")
+        End Try
+        Assert.Equal(75.6D, Decimal.Parse(Vrednost("SELECT NabCena FROM Stavr WHERE Sifra_OE = 45 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '450003'"), Globalization.CultureInfo.InvariantCulture))
     End Sub
 End Class

@@ -1,7 +1,8 @@
 -- Stand-in for SQL Server, the helper procedures (Unv*.vb) behind the screens' Konfig switches, round 4
 -- (issue 40; Unv3OpcTests): unit 45 and its rows.
-INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
-VALUES (45, 'Edinica 45', 'G', 'M', 'N', 'N', 'Skopje');
+-- The unit keeps its purchase prices by FIFO (NabFifo D).
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, NabFifo)
+VALUES (45, 'Edinica 45', 'G', 'M', 'N', 'N', 'Skopje', 'D');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven) VALUES
     ('004501', 'Kupuvac 45', 'Ulica 45', 'Skopje', '4030000004501', 'D');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
@@ -24,3 +25,14 @@ SELECT DokrID, 45, 10, 4501, 1, '2024-01-05', '450002', 'I', 2, 100, 100, 100, 0
 CREATE TABLE IF NOT EXISTS SGrOrg (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_OE INT);
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR45', 'Grupa 45', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR45', 45);
+-- Article 450003 came into unit 45 twice: 12 at a purchase price of 72, then 10 at 90 (receipts
+-- 45/20/4502, 45/20/4503): a sale of 15 costs 12 x 72 + 3 x 90 by FIFO, 75.6 a piece.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('450003', 'Artikl 45 C', 'kom', '002', '000001', 'M', 'D', 0, 90, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200) VALUES
+    (45, 20, 4502, 'V', '1', '2024-01-04', 'N', 0, 0),
+    (45, 20, 4503, 'V', '1', '2024-02-01', 'N', 0, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, Uces, POsn, PTar, DanDokCena)
+SELECT DokrID, 45, 20, 4502, 1, '2024-01-04', '450003', 'V', 12, 72, 72, 100, 72, 0, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 20 AND Broj_dok = 4502;
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, Uces, POsn, PTar, DanDokCena)
+SELECT DokrID, 45, 20, 4503, 1, '2024-02-01', '450003', 'V', 10, 90, 90, 100, 90, 0, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 20 AND Broj_dok = 4503;
