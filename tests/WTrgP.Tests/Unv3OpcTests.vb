@@ -283,4 +283,33 @@ Public Class Unv3OpcTests
         End Try
         Assert.Equal(75.6D, Decimal.Parse(Vrednost("SELECT NabCena FROM Stavr WHERE Sifra_OE = 45 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '450003'"), Globalization.CultureInfo.InvariantCulture))
     End Sub
+    ''' <summary>
+    ''' a-profak with Konfig DM5 D: an item's quantity is rounded to the multiple the article is ordered
+    ''' in (SP_ArtKod_Detali_I_Cen): 450004 x 8 becomes 6; 450005, whose ordering period is over, is
+    ''' refused.
+    ''' </summary>
+    <Fact>
+    Public Sub NarackataGoZaokruzuvaKolicestvoto()
+        Dim Kolic As String = "", Log As String = ""
+        Izvrsi("UPDATE Konfig SET DM5 = 'D'")
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "45", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "004501")
+                    CType(Objekt(e, "MatStavki", "txtSifraArt"), Control).Focus()
+                    Vnesi(e, Keys.Enter, "450004", "8")
+                    Kolic = CType(Objekt(e, "MatStavki", "txtKolic"), Control).Text
+                    Pritisni(e, Keys.Escape)
+                    CType(Objekt(e, "MatStavki", "txtSifraArt"), Control).Focus()
+                    Vnesi(e, Keys.Enter, "450005", "5")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET DM5 = NULL")
+        End Try
+        Assert.Equal("6", Kolic)
+        Assert.Contains("EXEC SP_ArtKod_Detali_I_Cen @Sifra_Oe='45', @Nom=NULL, @Sifra_Art='450005'", Log)
+        Assert.Contains(Poraki, Function(p) p.Contains("(kod:21)"))
+    End Sub
 End Class

@@ -36,3 +36,8 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT DokrID, 45, 20, 4502, 1, '2024-01-04', '450003', 'V', 12, 72, 72, 100, 72, 0, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 20 AND Broj_dok = 4502;
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, Uces, POsn, PTar, DanDokCena)
 SELECT DokrID, 45, 20, 4503, 1, '2024-02-01', '450003', 'V', 10, 90, 90, 100, 90, 0, 5, '002', 'N' FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 20 AND Broj_dok = 4503;
+-- Article 450004 is ordered in sixes (MultiFaktorNar); 450005 could be ordered only in 2024
+-- (Datum_Art_MozeNar_Poc .. _Kr).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena, MultiFaktorNar, Datum_Art_MozeNar_Poc, Datum_Art_MozeNar_Kr) VALUES
+    ('450004', 'Artikl 45 D', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00', 6, NULL, NULL),
+    ('450005', 'Artikl 45 E', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00', 0, '2024-01-01 00:00:00', '2024-12-31 00:00:00');
