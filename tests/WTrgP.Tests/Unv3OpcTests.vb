@@ -286,12 +286,13 @@ Public Class Unv3OpcTests
     ''' <summary>
     ''' a-profak with Konfig DM5 D: an item's quantity is rounded to the multiple the article is ordered
     ''' in (SP_ArtKod_Detali_I_Cen): 450004 x 8 becomes 6; 450005, whose ordering period is over, is
-    ''' refused.
+    ''' refused. With order type 10 in Konfig tipnar_nedeli_prik the item shows what client 004501
+    ''' bought of it in each of the last four weeks (sp_sm_asort_prod4): 4 and 7.
     ''' </summary>
     <Fact>
     Public Sub NarackataGoZaokruzuvaKolicestvoto()
-        Dim Kolic As String = "", Log As String = ""
-        Izvrsi("UPDATE Konfig SET DM5 = 'D'")
+        Dim Kolic As String = "", Log As String = "", Nedeli As String = ""
+        Izvrsi("UPDATE Konfig SET DM5 = 'D', tipnar_nedeli_prik = '10'")
         Try
             Log = Povici(Sub() VoMaska(Of WTrgP.MaskNar)("a-profak",
                 Sub(e)
@@ -301,14 +302,16 @@ Public Class Unv3OpcTests
                     CType(Objekt(e, "MatStavki", "txtSifraArt"), Control).Focus()
                     Vnesi(e, Keys.Enter, "450004", "8")
                     Kolic = CType(Objekt(e, "MatStavki", "txtKolic"), Control).Text
+                    Nedeli = String.Join(",", {"txtSifBoja", "lblImeBoja", "txtSifVel", "lblImeVel"}.Select(Function(k) CType(Objekt(e, "MatStavki", k), Control).Text))
                     Pritisni(e, Keys.Escape)
                     CType(Objekt(e, "MatStavki", "txtSifraArt"), Control).Focus()
                     Vnesi(e, Keys.Enter, "450005", "5")
                 End Sub))
         Finally
-            Izvrsi("UPDATE Konfig SET DM5 = NULL")
+            Izvrsi("UPDATE Konfig SET DM5 = NULL, tipnar_nedeli_prik = NULL")
         End Try
         Assert.Equal("6", Kolic)
+        Assert.Equal("4,7,0,0", Nedeli)
         Assert.Contains("EXEC SP_ArtKod_Detali_I_Cen @Sifra_Oe='45', @Nom=NULL, @Sifra_Art='450005'", Log)
         Assert.Contains(Poraki, Function(p) p.Contains("(kod:21)"))
     End Sub

@@ -41,3 +41,10 @@ SELECT DokrID, 45, 20, 4503, 1, '2024-02-01', '450003', 'V', 10, 90, 90, 100, 90
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena, MultiFaktorNar, Datum_Art_MozeNar_Poc, Datum_Art_MozeNar_Kr) VALUES
     ('450004', 'Artikl 45 D', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00', 6, NULL, NULL),
     ('450005', 'Artikl 45 E', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00', 0, '2024-01-01 00:00:00', '2024-12-31 00:00:00');
+-- Client 004501 bought 4 of 450004 three days ago and 7 ten days ago (invoices 45/10/4503, 4504).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc, Toc200) VALUES
+    (45, 10, 4503, 'I', '1', '004501', date('now', '-3 days'), 'N', 0, 0),
+    (45, 10, 4504, 'I', '1', '004501', date('now', '-10 days'), 'N', 0, 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
+SELECT DokrID, 45, 10, Broj_dok, 1, Datum_dok, '450004', '004501', 'I', CASE Broj_dok WHEN 4503 THEN 4 ELSE 7 END, 100, 100, 100, 0, 5, '002', 'N'
+FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 10 AND Broj_dok IN (4503, 4504);
