@@ -315,4 +315,20 @@ Public Class Unv3OpcTests
         Assert.Contains("EXEC SP_ArtKod_Detali_I_Cen @Sifra_Oe='45', @Nom=NULL, @Sifra_Art='450005'", Log)
         Assert.Contains(Poraki, Function(p) p.Contains("(kod:21)"))
     End Sub
+    ''' <summary>
+    ''' a-profak: order 45/10/4501 holds only 450001, but the warehouse also scanned 450002 for it, so
+    ''' saving it is refused with that article named (sp_ProvRazlSkenArtPoNar).
+    ''' </summary>
+    <Fact>
+    Public Sub NarackaBezSkeniranArtiklNeSeZacuvuva()
+        Dim Log As String = Povici(Sub() VoMaska(Of WTrgP.MaskNar)("a-profak",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                Vnesi(e, Keys.Tab, "45", "10", "4501")
+                Pritisni(e, "cmdPotv")
+            End Sub))
+        Assert.Contains("EXEC sp_ProvRazlSkenArtPoNar @NarID=", Log)
+        Assert.Contains(Poraki, Function(p) p.Contains("450002"))
+        Assert.DoesNotContain("EXEC SP_IzmeniNaracki", Log)
+    End Sub
 End Class

@@ -48,3 +48,11 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Dat
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, Uces, POsn, PTar, DanDokCena)
 SELECT DokrID, 45, 10, Broj_dok, 1, Datum_dok, '450004', '004501', 'I', CASE Broj_dok WHEN 4503 THEN 4 ELSE 7 END, 100, 100, 100, 0, 5, '002', 'N'
 FROM Dokr WHERE Sifra_oe = 45 AND Sifra_dok = 10 AND Broj_dok IN (4503, 4504);
+-- Order 45/10/4501 (a-profak) of client 004501 holds 450001; the warehouse scanned 450001 and 450002
+-- for it (MagStavr.NarID, the table of seed/70-uredi.sql).
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Rok)
+VALUES (45, 10, 4501, '004501', '2026-12-10', '2026-12-20', 'N', 100, 'N', 'N', 1, 0, 0);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '450001', 1, 100, 100, 5, '002', 0, 'N', 'N', 'kom' FROM Naracki WHERE Sifra_oe = 45 AND Sifra_nar = 10 AND Broj_nar = 4501;
+INSERT INTO MagStavr (Sifra_Oe, VlIzl, Sifra_Art, Kolic, NarID)
+SELECT 45, 'I', a.Sifra_Art, 1, n.NarID FROM Naracki n, KatArt a WHERE n.Sifra_oe = 45 AND n.Sifra_nar = 10 AND n.Broj_nar = 4501 AND a.Sifra_Art IN ('450001', '450002');
