@@ -208,8 +208,8 @@ Public Class Unv3OpcTests
     ''' <summary>
     ''' a-matdok with the stock of another database (Konfig ZalOdDrugaBaza_Dok, for unit 45 here and
     ''' unit 45 there: sp_Lanvenex_Zal_Druga_Baza) and the second stock shown (ZalOdDrugaBazaPrik D,
-    ''' ff_zal_altsif): article 450001 shows its 12 pieces plus the 12 there, and as "Zal2" the 5 of
-    ''' 450002, its alternative code; F9 opens its card with the stock of unit group GR45 (Konfig
+    ''' ff_zal_altsif): article 450001 shows its 12 pieces plus the 12 there, and as "Zal2" the 17 of
+    ''' its alternative code A4501 (its own 12 and 450002's 5); F9 opens its card with the stock of unit group GR45 (Konfig
     ''' def_grupa_org, SP_lanvenex_zal_gr), 12.
     ''' </summary>
     <Fact>
@@ -234,7 +234,7 @@ Public Class Unv3OpcTests
             Izvrsi("UPDATE Konfig SET ZalOdDrugaBaza_Dok = NULL, ZalOdDrugaBaza_Oe_Ovde = NULL, ZalOdDrugaBaza_Oe_Tamu = NULL, ZalOdDrugaBazaPrik = NULL, def_grupa_org = NULL")
         End Try
         Assert.Equal(24D, Decimal.Parse(Zaliha, Globalization.CultureInfo.InvariantCulture))
-        Assert.Equal("5", Zal2)
+        Assert.Equal("17", Zal2)
         Assert.EndsWith("  12.0000", Karta)
     End Sub
     ''' <summary>

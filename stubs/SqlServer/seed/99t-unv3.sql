@@ -7,11 +7,12 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven) VALUES
     ('004501', 'Kupuvac 45', 'Ulica 45', 'Skopje', '4030000004501', 'D');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
     ('450001', 'Artikl 45', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
--- Article 450002 is kept under 450001's alternative code; unit 45 received 12 of 450001 (at 80, 10 %
--- off) and 7 of 450002 and sold 2 of 450002 (receipt 45/20/4501, invoice 45/10/4501).
-UPDATE KatArt SET alt_sifra = '450002' WHERE Sifra_Art = '450001';
+-- Articles 450001 and 450002 share the alternative code A4501; unit 45 received 12 of 450001 (at 80,
+-- 10 % off) and 7 of 450002 and sold 2 of 450002 (receipt 45/20/4501, invoice 45/10/4501).
+UPDATE KatArt SET alt_sifra = 'A4501' WHERE Sifra_Art = '450001';
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
     ('450002', 'Artikl 45 B', 'kom', '002', '000001', 'M', 'D', 0, 80, 100, 100, 118, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+UPDATE KatArt SET alt_sifra = 'A4501' WHERE Sifra_Art = '450002';
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Pec_Fisc, Toc200) VALUES
     (45, 20, 4501, 'V', '1', '2024-01-04', 'N', 0, 0),
     (45, 10, 4501, 'I', '1', '2024-01-05', 'N', 0, 0);
