@@ -1252,3 +1252,8 @@ CREATE TABLE RabNal_Zap (RabNalID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oeRab
 -- dalissccpovekeartpriem: sp_ZacuvajSSCC_Artikli, sp_IzmeniSSCC_Artikli, sp_BrisiSSCC_Artikli).
 CREATE TABLE SSCC_Artikli (SSCC_Oznaka NVARCHAR(40) COLLATE NOCASE, Rbr INT, GTIN NVARCHAR(20), Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     LotBr NVARCHAR(30), RokRed NVARCHAR(10), Kolic DECIMAL(18,4));
+-- izv4: the parallel companies whose databases the reports can combine (sp_PodigniFirParal, the
+-- "Paralelni firmi" lists of a-kartanal, a-kartsint, a-brutobilans, a-tekzal and the others).
+CREATE TABLE FirParal (Rbr INT, ImeBaza NVARCHAR(50) COLLATE NOCASE, ImeFirma NVARCHAR(100), DaliKup NVARCHAR(1),
+    DaliArt NVARCHAR(1), DaliArtCeni NVARCHAR(1), DaliAnal NVARCHAR(1), DaliPodelKup NVARCHAR(1),
+    Sifra_Kup_Za_Izlezna_Faktura NVARCHAR(10), Sifra_Kup_Za_Vlezna_Faktura NVARCHAR(10), Sifra_Oe_Za_Vlezna_Faktura INT);
