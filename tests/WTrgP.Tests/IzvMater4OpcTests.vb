@@ -21,6 +21,16 @@ Public Class IzvMater4OpcTests
         Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
     End Sub
 
+    ''' <summary>Sets a Konfig column (Nothing clears it) as a-konfigizm would.</summary>
+    Private Sub Konfig(ByVal Pole As String, ByVal Vrednost As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand("UPDATE Konfig SET [" & Pole & "] = @v", v)
+            k.Parameters.AddWithValue("@v", If(CObj(Vrednost), DBNull.Value))
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)
@@ -178,5 +188,32 @@ Public Class IzvMater4OpcTests
         ' Unit 3: 300001 30 in, 5 out; 300002 10 in; in each database.
         Assert.Contains(Zaliha, Function(r) r.StartsWith("300001|Artikl 3|") AndAlso r.Contains("|25|25|0|50|100|5000"))
         Assert.Contains(Zaliha, Function(r) r.StartsWith("300002|Artikl 3 B|") AndAlso r.Contains("|10|10|0|20|20|400"))
+    End Sub
+    ''' <summary>
+    ''' a-kartart "So nabavna" on the screen with Konfig DaliAvic D for operator without the
+    ''' purchase-price right (PrivKoncept NabavniCeni N): article 300001 in unit 3, March 2030, in
+    ''' quantities only (sp_stavr_kartart_kup_kol): the receipt's 30 in and the invoice's 5 out to 000301.
+    ''' </summary>
+    <Fact>
+    Public Sub KarticaBezNabavniCeni()
+        Dim Kartica As List(Of String) = Nothing
+        Izvrsi("INSERT INTO PrivKoncept (Sifra_Kor, NabavniCeni, DozvoliDokCenaIzlez, DozvoliOtvZatvRabN) VALUES (1, 'N', 'D', 'D')")
+        Konfig("daliavic", "D")
+        Try
+            VoProgram(Sub(g)
+                          Dim p = Otvori(Of WTrgP.PodgOpst)(g, "a-kartart")
+                          Vnesi(p, "txtArt", "300001") : Vnesi(p, "txtOrgEd", "3")
+                          Datum(p, "txtOd", New Date(2030, 3, 1)) : Datum(p, "txtDo", New Date(2030, 3, 31))
+                          Izberi(p, "optNabVProdI") : Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Kartica = Izvestaj()
+                      End Sub)
+        Finally
+            Konfig("daliavic", Nothing)
+            Izvrsi("DELETE FROM PrivKoncept WHERE Sifra_Kor = 1 AND NabavniCeni = 'N'")
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_stavr_kartart_kup_kol ", Sql.Log())
+        Assert.Contains(Kartica, Function(r) r.Contains("|3|20|30001|||V|30|0|300001|Artikl 3|kom"))
+        Assert.Contains(Kartica, Function(r) r.Contains("|3|10|30002|000301|Kupuvac 3|I|0|5|300001|Artikl 3|kom"))
     End Sub
 End Class
