@@ -216,4 +216,27 @@ Public Class IzvMater4OpcTests
         Assert.Contains(Kartica, Function(r) r.Contains("|3|20|30001|||V|30|0|300001|Artikl 3|kom"))
         Assert.Contains(Kartica, Function(r) r.Contains("|3|10|30002|000301|Kupuvac 3|I|0|5|300001|Artikl 3|kom"))
     End Sub
+    ''' <summary>
+    ''' a-cenovnik with Konfig DaliStil D and "Po stilovi" ticked, unit 3, in the viewer
+    ''' (sp_lanvenex_zaliha_oe_stil): the price list by style, 300001 under style 00301 "Stil 3".
+    ''' </summary>
+    <Fact>
+    Public Sub CenovnikPoStilovi()
+        Dim Cenovnik As List(Of String) = Nothing
+        Konfig("dalistil", "D")
+        Try
+            VoProgram(Sub(g)
+                          Dim p = Otvori(Of WTrgP.PodgOpst)(g, "a-cenovnik")
+                          Vnesi(p, "txtOrgEd", "3")
+                          Izberi(p, "chPoStilovi") : Izberi(p, "btnPreview") : Kopce(p, "cmdPrikazi") : Cenovnik = Izvestaj()
+                      End Sub)
+        Finally
+            Konfig("dalistil", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_lanvenex_zaliha_oe_stil ", Sql.Log())
+        Assert.Contains(Cenovnik, Function(r) r.StartsWith("300001|Artikl 3|") AndAlso r.EndsWith("|00301|Stil 3"))
+        Assert.Contains(Cenovnik, Function(r) r.StartsWith("300002|Artikl 3 B|") AndAlso r.EndsWith("||"))
+    End Sub
 End Class

@@ -15,3 +15,6 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok) VALUES (30002, 3, 10, 30002, 'I', '1', '000301', '2030-03-05');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
     (30002, 3, '10', 30002, 1, '2030-03-05', '300001', 'I', 5, 100, 100, 40, '001', 18);
+-- a-cenovnik "Po stilovi" (Konfig DaliStil D): 300001 is of style 00301, 300002 of none.
+INSERT INTO Stil (Sifra_Stil, ImeStil) VALUES ('00301', 'Stil 3');
+UPDATE KatArt SET Alt_Ime2 = '00301' WHERE Sifra_Art = '300001';
