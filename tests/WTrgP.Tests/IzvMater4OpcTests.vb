@@ -133,7 +133,8 @@ Public Class IzvMater4OpcTests
 
     ''' <summary>Sets a date field as the user picks it.</summary>
     Private Shared Sub Datum(ByVal Ekran As Form, ByVal Pole As String, ByVal Vrednost As Date)
-        CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker).Value = Vrednost
+        Dim c As Control = SqlStandIn.Kontrola(Ekran, Pole)
+        If TypeOf c Is DateTimePicker Then CType(c, DateTimePicker).Value = Vrednost Else CType(c, WTrgP.DatumTextBox).Value = Vrednost
         Application.DoEvents()
     End Sub
 
@@ -238,5 +239,25 @@ Public Class IzvMater4OpcTests
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe_stil ", Sql.Log())
         Assert.Contains(Cenovnik, Function(r) r.StartsWith("300001|Artikl 3|") AndAlso r.EndsWith("|00301|Stil 3"))
         Assert.Contains(Cenovnik, Function(r) r.StartsWith("300002|Artikl 3 B|") AndAlso r.EndsWith("||"))
+    End Sub
+    ''' <summary>
+    ''' a-kartart-pelvelin (the card by colour and size) for 300001 in unit 3 from 3 to 31 March 2030,
+    ''' on the screen (sp_Kartica_Artikal_BoiGolemini): the invoice's 5 out to 000301 under no colour or
+    ''' size; the receipt of 2 March is before the period.
+    ''' </summary>
+    <Fact>
+    Public Sub KarticaPoBoiIGolemini()
+        Dim Kartica As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgOpst)(g, "a-kartart-pelvelin")
+                      Vnesi(p, "txtArt", "300001") : Vnesi(p, "txtOrgEd", "3")
+                      Datum(p, "txtOd", New Date(2030, 3, 3)) : Datum(p, "txtDo", New Date(2030, 3, 31))
+                      Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Kartica = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_Kartica_Artikal_BoiGolemini @Sifra_Art='300001', @Sifra_OE=3", Sql.Log())
+        Assert.Equal(1, Kartica.Where(Function(r) r.Contains("|300001|")).Count())
+        Assert.Contains(Kartica, Function(r) r.Contains("|3|10|30002|000301|Kupuvac 3|I|||||0|5|100|300001|Artikl 3|kom"))
     End Sub
 End Class
