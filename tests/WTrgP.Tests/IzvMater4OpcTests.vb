@@ -260,4 +260,50 @@ Public Class IzvMater4OpcTests
         Assert.Equal(1, Kartica.Where(Function(r) r.Contains("|300001|")).Count())
         Assert.Contains(Kartica, Function(r) r.Contains("|3|10|30002|000301|Kupuvac 3|I|||||0|5|100|300001|Artikl 3|kom"))
     End Sub
+    ''' <summary>What a screen keeps in its (private) fields, along the path of names (as MaterijalTests).</summary>
+    Private Shared Function Objekt(ByVal Od As Object, ByVal ParamArray Pat() As String) As Object
+        For Each Ime As String In Pat
+            Dim Tip As Type = Od.GetType()
+            Dim Najdeno As Object = Nothing
+            Do While Najdeno Is Nothing AndAlso Tip IsNot Nothing
+                Dim f = Tip.GetField(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+                Dim p = Tip.GetProperty(Ime, BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+                Najdeno = If(p IsNot Nothing, p.GetValue(Od, Nothing), If(f IsNot Nothing, f.GetValue(Od), Nothing))
+                Tip = Tip.BaseType
+            Loop
+            Od = Najdeno
+        Next
+        Return Od
+    End Function
+
+    ''' <summary>
+    ''' a-matdok with Konfig CijaFakt JLK: in a new receipt of unit 3 the item's article 300003 typed and
+    ''' its menu's "Kartica" chosen (the dialog's unit and start date, 3 and 2003, as they come): the
+    ''' article's card up to today (sp_KartArt_Dalrenia), the receipt's 12 in and the invoice's 4 out
+    ''' to 000301, the stock running 12, 8.
+    ''' </summary>
+    <Fact>
+    Public Sub KarticaOdStavkaNaDokument()
+        Dim Kartica As List(Of String) = Nothing
+        Konfig("cijafakt", "JLK")
+        Try
+            VoProgram(Sub(g)
+                          Dim e = Otvori(Of WTrgP.MaskDokr)(g, "a-matdok")
+                          Vnesi(e, "txtSifra_oe", "3") : Vnesi(e, "txtSifra_dok", "20")
+                          Dim Sifra As Control = CType(Objekt(e, "MatStavki", "txtSifraArt"), Control)
+                          Sifra.Focus()
+                          Sifra.Text = "300003"
+                          Sifra.ContextMenu.MenuItems(0).PerformClick()
+                          Application.DoEvents()
+                          Kartica = Izvestaj()
+                      End Sub)
+        Finally
+            Konfig("cijafakt", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_KartArt_Dalrenia @Sifra_oe='3', @KoiOe=NULL, @Sifra_Art='300003'", Sql.Log())
+        Assert.Contains(Kartica, Function(r) r.Contains("|3|20|30003|||V|12|0|15|300003|Artikl 3 C|kom|12"))
+        Assert.Contains(Kartica, Function(r) r.Contains("|3|10|30004|000301|Kupuvac 3|I|0|4|30|300003|Artikl 3 C|kom|8"))
+    End Sub
 End Class

@@ -18,3 +18,13 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 -- a-cenovnik "Po stilovi" (Konfig DaliStil D): 300001 is of style 00301, 300002 of none.
 INSERT INTO Stil (Sifra_Stil, ImeStil) VALUES ('00301', 'Stil 3');
 UPDATE KatArt SET Alt_Ime2 = '00301' WHERE Sifra_Art = '300001';
+-- a-matdok's item card with Konfig CijaFakt JLK (from 2003 to today): 300003 received in unit 3 ten
+-- days ago (3/20/30003: 12 at 15), 4 sold to 000301 five days ago (3/10/30004).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, Nabavna, Cena) VALUES
+    ('300003', 'Artikl 3 C', 'kom', '001', '000001', 'M', 'D', 15, 30);
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok) VALUES (30003, 3, 20, 30003, 'V', '2', date('now', '-10 days'));
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
+    (30003, 3, '20', 30003, 1, date('now', '-10 days'), '300003', 'V', 12, 15, 15, 15, '001', 18);
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok) VALUES (30004, 3, 10, 30004, 'I', '1', '000301', date('now', '-5 days'));
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
+    (30004, 3, '10', 30004, 1, date('now', '-5 days'), '300003', 'I', 4, 30, 30, 15, '001', 18);
