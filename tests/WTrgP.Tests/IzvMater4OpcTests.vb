@@ -219,12 +219,14 @@ Public Class IzvMater4OpcTests
     End Sub
     ''' <summary>
     ''' a-cenovnik with Konfig DaliStil D and "Po stilovi" ticked, unit 3, in the viewer
-    ''' (sp_lanvenex_zaliha_oe_stil): the price list by style, 300001 under style 00301 "Stil 3".
+    ''' (sp_lanvenex_zaliha_oe_stil): the price list by style, 300001 under style 00301 "Stil 3" (added
+    ''' here and taken away: SifrarniciTests lists every style).
     ''' </summary>
     <Fact>
     Public Sub CenovnikPoStilovi()
         Dim Cenovnik As List(Of String) = Nothing
         Konfig("dalistil", "D")
+        Izvrsi("INSERT INTO Stil (Sifra_Stil, ImeStil) VALUES ('00301', 'Stil 3')")
         Try
             VoProgram(Sub(g)
                           Dim p = Otvori(Of WTrgP.PodgOpst)(g, "a-cenovnik")
@@ -233,6 +235,7 @@ Public Class IzvMater4OpcTests
                       End Sub)
         Finally
             Konfig("dalistil", Nothing)
+            Izvrsi("DELETE FROM Stil WHERE Sifra_Stil = '00301'")
         End Try
 
         Assert.Empty(Poraki)
@@ -303,7 +306,7 @@ Public Class IzvMater4OpcTests
 
         Assert.Empty(Poraki)
         Assert.Contains("EXEC sp_KartArt_Dalrenia @Sifra_oe='3', @KoiOe=NULL, @Sifra_Art='300003'", Sql.Log())
-        Assert.Contains(Kartica, Function(r) r.Contains("|3|20|30003|||V|12|0|15|300003|Artikl 3 C|kom|12"))
-        Assert.Contains(Kartica, Function(r) r.Contains("|3|10|30004|000301|Kupuvac 3|I|0|4|30|300003|Artikl 3 C|kom|8"))
+        Assert.Contains(Kartica, Function(r) r.StartsWith("06/10/2025 00:00:00|3|20|30003|||V|12|0|15|300003|Artikl 3 C|kom|12"))
+        Assert.Contains(Kartica, Function(r) r.StartsWith("06/15/2025 00:00:00|3|10|30004|000301|Kupuvac 3|I|0|4|30|300003|Artikl 3 C|kom|8"))
     End Sub
 End Class
