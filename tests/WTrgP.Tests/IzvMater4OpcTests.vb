@@ -218,23 +218,27 @@ Public Class IzvMater4OpcTests
         Assert.Contains(Kartica, Function(r) r.Contains("|3|10|30002|000301|Kupuvac 3|I|0|5|300001|Artikl 3|kom"))
     End Sub
     ''' <summary>
-    ''' a-cenovnik with Konfig DaliStil D and "Po stilovi" ticked, unit 3, in the viewer
-    ''' (sp_lanvenex_zaliha_oe_stil): the price list by style, 300001 under style 00301 "Stil 3" (added
-    ''' here and taken away: SifrarniciTests lists every style).
+    ''' a-cenovnik for unit 3 with Konfig DaliStil and CenovnikDomasen D: "Po stilovi" ticked, in the
+    ''' viewer (sp_lanvenex_zaliha_oe_stil), the price list by style, 300001 under style 00301 "Stil 3"
+    ''' (added here and taken away: SifrarniciTests lists every style); then in English on the screen
+    ''' (the grid's layout sp_lanvenex_zaliha_oe_EN.xml).
     ''' </summary>
     <Fact>
     Public Sub CenovnikPoStilovi()
-        Dim Cenovnik As List(Of String) = Nothing
+        Dim Cenovnik As List(Of String) = Nothing, Angliski As List(Of String) = Nothing
         Konfig("dalistil", "D")
+        Konfig("cenovnikdomasen", "D")
         Izvrsi("INSERT INTO Stil (Sifra_Stil, ImeStil) VALUES ('00301', 'Stil 3')")
         Try
             VoProgram(Sub(g)
                           Dim p = Otvori(Of WTrgP.PodgOpst)(g, "a-cenovnik")
                           Vnesi(p, "txtOrgEd", "3")
                           Izberi(p, "chPoStilovi") : Izberi(p, "btnPreview") : Kopce(p, "cmdPrikazi") : Cenovnik = Izvestaj()
+                          Izberi(p, "chPoStilovi", False) : Izberi(p, "optEng") : Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi") : Angliski = Izvestaj()
                       End Sub)
         Finally
             Konfig("dalistil", Nothing)
+            Konfig("cenovnikdomasen", Nothing)
             Izvrsi("DELETE FROM Stil WHERE Sifra_Stil = '00301'")
         End Try
 
@@ -242,6 +246,7 @@ Public Class IzvMater4OpcTests
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe_stil ", Sql.Log())
         Assert.Contains(Cenovnik, Function(r) r.StartsWith("300001|Artikl 3|") AndAlso r.EndsWith("|00301|Stil 3"))
         Assert.Contains(Cenovnik, Function(r) r.StartsWith("300002|Artikl 3 B|") AndAlso r.EndsWith("||"))
+        Assert.Contains(Angliski, Function(r) r.StartsWith("300001|Artikl 3|"))
     End Sub
     ''' <summary>
     ''' a-kartart-pelvelin (the card by colour and size) for 300001 in unit 3 from 3 to 31 March 2030,
