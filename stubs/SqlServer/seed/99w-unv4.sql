@@ -1,0 +1,21 @@
+-- Stand-in for SQL Server, the helper procedures (Unv*.vb) behind the screens' Konfig switches, round 5
+-- (issue 40; Unv4OpcTests): unit 5 and its rows.
+-- Unit 5 takes the planned prices into its documents (OrgEd.Vleci_PlanskaC D) and belongs to group
+-- GR05, whose planned price of 050001 is 64.50 without VAT from 2024 (an older one of 2023 at 60).
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, Vleci_PlanskaC)
+VALUES (5, 'Edinica 5', 'G', 'M', 'N', 'N', 'Skopje', 'D');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven) VALUES
+    ('000501', 'Kupuvac 5', 'Ulica 5', 'Skopje', '4030000000501', 'D');
+-- Articles 050001 and 050002 are of style 050001 (KatArt.alt_ime2 with Konfig dalistil; the style
+-- itself is put in by the test that needs it, so that the style lists elsewhere stay as they are);
+-- 050003 has no style.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, alt_ime2, Datum_Art_Poc, Datum_Cena) VALUES
+    ('050001', 'Kosula 5 bela', 'kom', '002', '000001', 'M', 'D', 0, 50, 80, 80, 94.4, '050001', '2024-01-01 00:00:00', '2024-01-01 00:00:00'),
+    ('050002', 'Kosula 5 sina', 'kom', '002', '000001', 'M', 'D', 0, 50, 80, 80, 94.4, '050001', '2024-01-01 00:00:00', '2024-01-01 00:00:00'),
+    ('050003', 'Pantaloni 5', 'kom', '002', '000001', 'M', 'D', 0, 70, 100, 100, 118, NULL, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+CREATE TABLE IF NOT EXISTS SGrOrg (Sif_GrOrg NVARCHAR(6) COLLATE NOCASE, Sifra_OE INT);
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna, ZaedPlanCeni) VALUES ('GR05', 'Grupa 5', 'D', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR05', 5);
+INSERT INTO CeniPlanski (Sif_GrOrg, Vazi_Od, Sifra_Art, Cena, DanCena) VALUES
+    ('GR05', '2023-01-01 00:00:00', '050001', 60, 'N'),
+    ('GR05', '2024-01-01 00:00:00', '050001', 64.5, 'N');

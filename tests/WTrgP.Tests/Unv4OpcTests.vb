@@ -1,0 +1,248 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' The helper procedures (Unv*.vb) the screens call behind a Konfig switch (issue 40, round 5), each
+''' through its screen as a user runs it, on the rows of seed/99w-unv4.sql (unit 5).
+''' </summary>
+<Collection("WTrgP")>
+Public Class Unv4OpcTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+    ''' <summary>The options a checklist of choices (IzborOpstChk) gets ticked before "Vo red".</summary>
+    Private Cekiraj As Integer() = {}
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        ' The pointer goes to the screen's corner, away from the windows: Mono places each new main
+        ' window further down and right, and where the pointer rests on the end of option aa-pecdok
+        ' that its submenu covers, hovering swaps the focus between the two endlessly.
+        Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal d As Date)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Pole Is DateTimePicker Then CType(Pole, DateTimePicker).Value = d Else CType(Pole, WTrgP.DatumTextBox).Value = d
+    End Sub
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The log lines the stand-in wrote from now on while Akcija runs.</summary>
+    Private Function Povici(ByVal Akcija As Action) As String
+        Dim Pred As Integer = Sql.Log().Length
+        Akcija()
+        Return Sql.Log().Substring(Pred)
+    End Function
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Function Vrednost(ByVal Tekst As String) As String
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            Return Convert.ToString(k.ExecuteScalar())
+        End Using
+    End Function
+
+    ''' <summary>A key pressed in the field (its KeyDown handlers).</summary>
+    Private Shared Sub Taster(ByVal Ekran As Form, ByVal Ime As String, ByVal Kopce As Keys)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, New Object() {New KeyEventArgs(Kopce)})
+        Application.DoEvents()
+    End Sub
+    ' Logs in, opens the menu code and hands its screen of type T to Akcija, as MaterijalTests does:
+    ' the program's own dialogs (MsgKraj, Izbor) are answered "Vo red", message boxes are written
+    ' down in Poraki and closed.
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
+                        Sub(f)
+                            Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
+                            If TypeOf f Is WTrgP.IzborOpstChk Then
+                                For Each c As WTrgP.OpstCheckBox In f.Controls.OfType(Of WTrgP.OpstCheckBox)()
+                                    c.Checked = Cekiraj.Contains(c.KojPoRed)
+                                Next
+                            End If
+                            Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f) & String.Join(" ", Natpisi(f)), String.Join(" ", Natpisi(f))))
+                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        ' The report windows the screen opened go too, so the next start sees none.
+                        Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().ToList().ForEach(Sub(f) f.Close())
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub)
+        Assert.True(Glaven)
+    End Sub
+
+    Private Shared Function Aktivna(ByVal Ekran As Form) As Control
+        Dim c As Control = Ekran.ActiveControl
+        While TypeOf c Is ContainerControl AndAlso CType(c, ContainerControl).ActiveControl IsNot Nothing
+            c = CType(c, ContainerControl).ActiveControl
+        End While
+        Return c
+    End Function
+
+    ' What a screen keeps in its (private) fields, along the path of names.
+    Private Shared Function Objekt(ByVal Od As Object, ByVal ParamArray Pat() As String) As Object
+        For Each Ime As String In Pat
+            Dim Tip As Type = Od.GetType()
+            Dim Najdeno As Object = Nothing
+            Do While Najdeno Is Nothing AndAlso Tip IsNot Nothing
+                Dim p = Tip.GetProperty(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Dim f = Tip.GetField(Ime, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.DeclaredOnly)
+                Najdeno = If(p IsNot Nothing, p.GetValue(Od, Nothing), If(f IsNot Nothing, f.GetValue(Od), Nothing))
+                Tip = Tip.BaseType
+            Loop
+            Od = Najdeno
+        Next
+        Return Od
+    End Function
+
+    Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(k) If(TypeOf k Is Label OrElse TypeOf k Is TextBox, {k.Text}, Natpisi(k)))
+    End Function
+
+    ' Keys as a user presses them in the field that has the focus: Tab moves on, Enter reaches its KeyDown.
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As Keys)
+        If Kopce = Keys.Tab Then
+            Ekran.SelectNextControl(Aktivna(Ekran), True, True, True, True)
+        Else
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Aktivna(Ekran), New Object() {New KeyEventArgs(Kopce)})
+        End If
+        Application.DoEvents()
+    End Sub
+
+    ' Types each value into the field that has the focus and presses Kopce after it.
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Kopce As Keys, ParamArray Vrednosti() As String)
+        For Each v As String In Vrednosti
+            If v IsNot Nothing Then Aktivna(Ekran).Text = v
+            Pritisni(Ekran, Kopce)
+        Next
+    End Sub
+
+    ' A material document: unit, type and number typed into its key fields (Nothing keeps the proposed number).
+    Private Shared Sub OtvoriDokument(ByVal Ekran As Form, ByVal Oe As String, ByVal Tip As String, ByVal Broj As String)
+        SqlStandIn.Kontrola(Ekran, "txtSifra_oe").Focus()
+        Vnesi(Ekran, Keys.Tab, Oe, Tip, Broj)
+    End Sub
+
+    ' Items typed into the document's grid: article, quantity and price each, then Enter to the next row.
+    Private Shared Sub VnesiStavki(ByVal Ekran As Form, ParamArray Stavki() As String)
+        Dim Sifra As Control = CType(Objekt(Ekran, "MatStavki", "txtSifraArt"), Control)
+        Sifra.Focus()
+        For i As Integer = 0 To Stavki.Length - 1 Step 3
+            Vnesi(Ekran, Keys.Enter, Stavki(i), Stavki(i + 1), Stavki(i + 2))
+            For k As Integer = 1 To 10
+                If Aktivna(Ekran) Is Sifra Then Exit For
+                Pritisni(Ekran, Keys.Enter)
+            Next
+        Next
+    End Sub
+
+    Private Shared Sub Odberi(ByVal Ekran As Form, ByVal Ime As String, ByVal Sifra As String)
+        Dim Lista As ComboBox = CType(SqlStandIn.Kontrola(Ekran, Ime), ComboBox)
+        Lista.Focus()
+        Lista.SelectedItem = Lista.Items.Cast(Of WTrgP.OpstSifrovnik)().First(Function(s) s.Sifra.Trim() = Sifra)
+        Ekran.SelectNextControl(Lista, True, True, True, True)
+    End Sub
+
+
+    ''' <summary>
+    ''' a-kartart with Konfig dalistil D and style 050001 "Kosula 5": "/" on the typed text "Kosul" in
+    ''' the article field lists the styles of that name (sp_picklist_stilsifra: 050001 with its two
+    ''' articles); Enter on it lists the style's articles (sp_picklist_artodstil) and Enter on the first
+    ''' puts 050001 in the field. "/" on the selected code 050002 lists the articles of its style
+    ''' (sp_picklist_artodstilart).
+    ''' </summary>
+    <Fact>
+    Public Sub StilotGiNudiSvoiteArtikli()
+        Dim Listi As New List(Of String), Izbran As String = "", Log As String = ""
+        Izvrsi("UPDATE Konfig SET dalistil = 'D'")
+        Izvrsi("INSERT INTO Stil (Sifra_Stil, ImeStil) VALUES ('050001', 'Kosula 5')")
+        Try
+            Log = Povici(Sub() Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-kartart", "", "", "", Nothing, Nothing)
+                    Dim Art As TextBox = CType(SqlStandIn.Kontrola(m, "txtArt"), TextBox)
+                    Dim Kosa = Sub() GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Art, New Object() {New KeyPressEventArgs("/"c)})
+                    Art.Focus()
+                    Art.Text = "Kosul"
+                    Kosa()
+                    Application.DoEvents()
+                    Izbran = Art.Text
+                    Art.Text = "050002"
+                    Art.SelectAll()
+                    Kosa()
+                    Application.DoEvents()
+                    m.Close()
+                End Sub,
+                Sub(f)
+                    If TypeOf f Is WTrgP.IzvPreglPick Then
+                        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(f, "dgIzv"), DataGrid)
+                        Dim Tabela As DataTable = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().First().Row.Table
+                        Listi.Add(String.Join(",", Tabela.Rows.Cast(Of DataRow)().Where(Function(r) Not IsDBNull(r(0))).Select(Function(r) Convert.ToString(r(0)).Trim() & " " & Convert.ToString(r(1)).Trim())))
+                        GetType(Form).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, New Object() {New KeyEventArgs(Keys.Enter)})
+                    ElseIf Not f.IsMdiChild Then
+                        Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                    End If
+                End Sub))
+        Finally
+            Izvrsi("DELETE FROM Stil WHERE Sifra_Stil = '050001'")
+            Izvrsi("UPDATE Konfig SET dalistil = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"050001 Kosula 5", "050001 Kosula 5 bela,050002 Kosula 5 sina", "050001 Kosula 5 bela,050002 Kosula 5 sina"}, Listi)
+        Assert.Equal("050001", Izbran)
+        Assert.Contains("EXEC sp_picklist_stilsifra @Prebaraj='Kosul'", Log)
+        Assert.Contains("EXEC sp_picklist_artodstilart @Sifra_Art='050002'", Log)
+    End Sub
+
+    ''' <summary>
+    ''' a-matdok in unit 5, which takes planned prices into its documents (OrgEd.Vleci_PlanskaC D): an
+    ''' item of 050001 on an invoice dated today gets the planned price of its group GR05 in force, 64.50
+    ''' (SP_DajPlanCenaZaArt; the 2023 price 60 no longer holds).
+    ''' </summary>
+    <Fact>
+    Public Sub StavkataJaDobivaPlanskataCena()
+        Dim PCena As String = "", Log As String = ""
+        Log = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+            Sub(e)
+                OtvoriDokument(e, "5", "10", Nothing)
+                Vnesi(e, Keys.Tab, "000501")
+                CType(Objekt(e, "MatStavki", "txtSifraArt"), Control).Focus()
+                Vnesi(e, Keys.Enter, "050001")
+                PCena = CType(Objekt(e, "MatStavki", "txtPCena"), Control).Text
+                Pritisni(e, Keys.Escape)
+            End Sub))
+        Assert.Contains("EXEC SP_DajPlanCenaZaArt @Sifra_Oe='5', @Sifra_Art='050001'", Log)
+        Assert.Equal(64.5D, Decimal.Parse(PCena, Globalization.CultureInfo.InvariantCulture))
+    End Sub
+End Class
