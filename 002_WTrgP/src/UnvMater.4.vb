@@ -527,7 +527,7 @@ Partial Public Class UnvMater
 
         .Parameters.Clear()
         .Parameters.Add(New SqlParameter("@Sifra_Art", SifArt))
-        .Parameters.Add(New SqlParameter("@Sif_Depoz_Amb", SqlDbType.Bit, 1))
+        .Parameters.Add(New SqlParameter("@Sif_Depoz_Amb", SqlDbType.NVarChar, 20))
         .Parameters("@Sif_Depoz_Amb").Direction = ParameterDirection.Output
 
 

@@ -1252,3 +1252,18 @@ CREATE TABLE RabNal_Zap (RabNalID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oeRab
 -- dalissccpovekeartpriem: sp_ZacuvajSSCC_Artikli, sp_IzmeniSSCC_Artikli, sp_BrisiSSCC_Artikli).
 CREATE TABLE SSCC_Artikli (SSCC_Oznaka NVARCHAR(40) COLLATE NOCASE, Rbr INT, GTIN NVARCHAR(20), Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     LotBr NVARCHAR(30), RokRed NVARCHAR(10), Kolic DECIMAL(18,4));
+-- unv4: the deposit packaging of a deposit group (KatArt.Sif_Depoz_Amb): the packaging article
+-- and its deposit price (SP_PodigniDepozAmb_Site; a-matdok / a-dgen with Konfig DepozAmb_Dali).
+CREATE TABLE DepozAmb (Sif_Depoz_Amb NVARCHAR(20) PRIMARY KEY COLLATE NOCASE, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Cena_Depoz_Amb DECIMAL(18,4));
+-- unv4: the extra parameters of a list's UDF layout (sp_Daj_UDFStavki; a-komint's list with a UDF
+-- layout): per layout name the procedure, parameter, its value and type and the report title.
+CREATE TABLE UDFStavki (XML NVARCHAR(50) COLLATE NOCASE, Rbr INT, Procedura NVARCHAR(100), Param NVARCHAR(50),
+    VrednParam NVARCHAR(100), TipParam NVARCHAR(2), Naslov NVARCHAR(100));
+-- unv4: a document type's paper, printer and copies per unit and computer (sp_DajPaperSizeKonfLokPrn;
+-- the material documents' print with Konfig PecCustomPaperSize).
+CREATE TABLE KonfLokPrn (Sifra_OE INT, Sifra_Dok INT, ImePC NVARCHAR(50) COLLATE NOCASE, PaperName NVARCHAR(50),
+    ImePrinter NVARCHAR(100), BrKopii INT, PRIMARY KEY (Sifra_OE, Sifra_Dok, ImePC));
+-- unv4: the archived (scanned) files of a document (arh_PodigniArhDok_OdCFMA; the document lists'
+-- "archived document" with Konfig ArhivaSoCFMA): per document the file name and its contents.
+CREATE TABLE ArhDokCFMA (Sifra_OE INT, Sifra_Dok INT, Broj_Dok INT, Rbr INT, PatekaDoc NVARCHAR(260), SlikaDoc BLOB);

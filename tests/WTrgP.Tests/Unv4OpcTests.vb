@@ -245,4 +245,49 @@ Public Class Unv4OpcTests
         Assert.Contains("EXEC SP_DajPlanCenaZaArt @Sifra_Oe='5', @Sifra_Art='050001'", Log)
         Assert.Equal(64.5D, Decimal.Parse(PCena, Globalization.CultureInfo.InvariantCulture))
     End Sub
+    ''' <summary>
+    ''' a-matdok with Konfig DepozAmb_Dali T (the deposit packaging as the items' cost): an invoice of unit 5
+    ''' with 12 of beer 050003, whose deposit group D05 has crate 050004 at 1.50 (SP_PodigniDepozAmb_Site),
+    ''' is saved with the item's cost price 1.50.
+    ''' </summary>
+    <Fact>
+    Public Sub DepozitotNaAmbalazataOdiVoTrosokot()
+        Dim Broj As String = ""
+        Izvrsi("UPDATE Konfig SET DepozAmb_Dali = 'T'")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "5", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Vnesi(e, Keys.Tab, "000501")
+                    VnesiStavki(e, "050003", "12", "80")
+                    Pritisni(e, "cmdPotv")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET DepozAmb_Dali = NULL")
+        End Try
+        Assert.Equal(1.5D, Decimal.Parse(Vrednost("SELECT TrsCena FROM Stavr WHERE Sifra_OE = 5 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '050003'"), Globalization.CultureInfo.InvariantCulture))
+    End Sub
+
+    ''' <summary>
+    ''' a-devkalk with Konfig AzNPSSoKalk D: a calculation of unit 2 in EUR with 10 of 050005 at 2.50 EUR,
+    ''' saved, makes 2.50 the article's purchase price (sp_PromeniNPSKatArt).
+    ''' </summary>
+    <Fact>
+    Public Sub DeviznataKalkulacijaJaMenuvaNabavnataCena()
+        Izvrsi("UPDATE Konfig SET AzNPSSoKalk = 'D'")
+        Try
+            VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+                Sub(e)
+                    Vnesi(e, Keys.Tab, "2", Nothing, Nothing, Nothing, Nothing, "uvoz 5", Nothing, Nothing, Nothing, "EUR")
+                    SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+                    Vnesi(e, Keys.Enter, "050005", "10", "2.5", Nothing)
+                    Pritisni(e, "cmdPotv")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET AzNPSSoKalk = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal(2.5D, Decimal.Parse(Vrednost("SELECT Nabavna FROM KatArt WHERE Sifra_Art = '050005'"), Globalization.CultureInfo.InvariantCulture))
+    End Sub
 End Class

@@ -19,3 +19,10 @@ INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR05', 5);
 INSERT INTO CeniPlanski (Sif_GrOrg, Vazi_Od, Sifra_Art, Cena, DanCena) VALUES
     ('GR05', '2023-01-01 00:00:00', '050001', 60, 'N'),
     ('GR05', '2024-01-01 00:00:00', '050001', 64.5, 'N');
+-- Beer 050003 goes with the deposit crate of group D05: crate 050004 at a deposit of 1.50
+-- (DepozAmb; a-matdok with Konfig DepozAmb_Dali).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('050004', 'Gajba 5', 'kom', '002', '000001', 'M', 'D', 0, 1.5, 1.5, 1.5, 1.77, '2024-01-01 00:00:00', '2024-01-01 00:00:00'),
+    ('050005', 'Uvozen artikl 5', 'kom', '002', '000001', 'M', 'D', 0, 100, 150, 150, 177, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+UPDATE KatArt SET Sif_Depoz_Amb = 'D05', ImeArt = 'Pivo 5' WHERE Sifra_Art = '050003';
+INSERT INTO DepozAmb (Sif_Depoz_Amb, Sifra_Art, Cena_Depoz_Amb) VALUES ('D05', '050004', 1.5);
