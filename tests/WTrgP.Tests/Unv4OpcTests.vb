@@ -290,4 +290,34 @@ Public Class Unv4OpcTests
         Assert.Empty(Poraki)
         Assert.Equal(2.5D, Decimal.Parse(Vrednost("SELECT Nabavna FROM KatArt WHERE Sifra_Art = '050005'"), Globalization.CultureInfo.InvariantCulture))
     End Sub
+    ''' <summary>
+    ''' a-katart, article 050003 open, F4 ("copy the declaration from an article"): the dialog offers the
+    ''' article entered last that holds a declaration, 050006 (sp_Daj_Posl_Cepnat_Art).
+    ''' </summary>
+    <Fact>
+    Public Sub DeklaracijataSeNudiOdPoslednotoDeklariranoArtikl()
+        Dim Ponuden As String = "", Ime As String = ""
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-katart", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifra", "050003")
+                GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(m, New Object() {New KeyEventArgs(Keys.F4)})
+                Application.DoEvents()
+                m.Close()
+            End Sub,
+            Sub(f)
+                If TypeOf f Is WTrgP.NorrelorKojArt Then
+                    Ponuden = CType(f, WTrgP.NorrelorKojArt).txtArt.Text
+                    Ime = CType(f, WTrgP.NorrelorKojArt).lblImeArt.Text
+                ElseIf TypeOf f Is WTrgP.MsgKraj Then
+                    ' Closing the screen: "yes".
+                    Pritisni(f, "KopceDA")
+                ElseIf Not f.IsMdiChild Then
+                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                End If
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("050006", Ponuden)
+        Assert.Equal("Kosula 5 deklarirana", Ime.Trim())
+    End Sub
 End Class

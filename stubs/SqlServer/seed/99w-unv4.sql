@@ -26,3 +26,6 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, A
     ('050005', 'Uvozen artikl 5', 'kom', '002', '000001', 'M', 'D', 0, 100, 150, 150, 177, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
 UPDATE KatArt SET Sif_Depoz_Amb = 'D05', ImeArt = 'Pivo 5' WHERE Sifra_Art = '050003';
 INSERT INTO DepozAmb (Sif_Depoz_Amb, Sifra_Art, Cena_Depoz_Amb) VALUES ('D05', '050004', 1.5);
+-- 050006 is the article entered last that holds a declaration (a-katart F4 offers it to copy from).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, DeklArt, Datum_Art_Poc, Datum_Cena) VALUES
+    ('050006', 'Kosula 5 deklarirana', 'kom', '002', '000001', 'M', 'D', 0, 50, 80, 80, 94.4, 'Sostav: 100% pamuk', '2024-01-01 00:00:00', '2024-01-01 00:00:00');
