@@ -320,4 +320,43 @@ Public Class Unv4OpcTests
         Assert.Equal("050006", Ponuden)
         Assert.Equal("Kosula 5 deklarirana", Ime.Trim())
     End Sub
+    ''' <summary>
+    ''' a-kartart with Konfig tip_dozvorgart SIF (only the allowed articles) and group GR05 of unit 5
+    ''' allowed the codes 050001 to 050003: "Kosula" typed in the article field and F12 lists the
+    ''' allowed shirts 050001 and 050002, not 050006 (sp_PreglKatArtSamoDozvArt).
+    ''' </summary>
+    <Fact>
+    Public Sub ListataNaArtikliGiDavaSamoDozvoleniteArtikli()
+        Dim Lista As String() = Nothing, Log As String = ""
+        Izvrsi("UPDATE Konfig SET tip_dozvorgart = 'SIF'")
+        Izvrsi("INSERT INTO DozvOrgArt (Sif_GrOrg, Sifra_Od, Sifra_Do) VALUES ('GR05', '050001', '050003')")
+        Try
+            Log = Povici(Sub() Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-kartart", "", "", "", Nothing, Nothing)
+                    Dim Art As Control = SqlStandIn.Kontrola(m, "txtArt")
+                    Art.Focus()
+                    Art.Text = "Kosula"
+                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Art, New Object() {New KeyEventArgs(Keys.F12)})
+                    Application.DoEvents()
+                    m.Close()
+                End Sub,
+                Sub(f)
+                    If TypeOf f Is WTrgP.frmMatic Then
+                        Dim l = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                        Lista = Enumerable.Range(0, l.Items.Count).Select(Function(r) l.Items(r).SubItems(1).Text.Trim() & " " & l.Items(r).SubItems(2).Text.Trim()).Where(Function(t) t.Trim() <> "").ToArray()
+                    ElseIf TypeOf f Is WTrgP.MsgKraj Then
+                        Pritisni(f, "KopceDA")
+                    ElseIf Not f.IsMdiChild Then
+                        Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                    End If
+                End Sub))
+        Finally
+            Izvrsi("DELETE FROM DozvOrgArt WHERE Sif_GrOrg = 'GR05'")
+            Izvrsi("UPDATE Konfig SET tip_dozvorgart = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_PreglKatArtSamoDozvArt @Tip_DozvOrgArt='SIF', @strFiltri=", Log)
+        Assert.Equal({"050001 Kosula 5 bela", "050002 Kosula 5 sina"}, Lista)
+    End Sub
 End Class
