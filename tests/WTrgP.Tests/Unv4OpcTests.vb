@@ -359,4 +359,31 @@ Public Class Unv4OpcTests
         Assert.Contains("EXEC sp_PreglKatArtSamoDozvArt @Tip_DozvOrgArt='SIF', @strFiltri=", Log)
         Assert.Equal({"050001 Kosula 5 bela", "050002 Kosula 5 sina"}, Lista)
     End Sub
+    ''' <summary>
+    ''' a-profak with Konfig DM5 D: a new order of unit 5 to supplier 000501, "whole assortment" fills the
+    ''' items with what the supplier delivers, 050005 at its list price 120 (sp_sm_asort_dob).
+    ''' </summary>
+    <Fact>
+    Public Sub NarackataSePolniSoAsortimanotNaDobavuvacot()
+        Dim Stavki As String() = Nothing, Log As String = ""
+        Izvrsi("UPDATE Konfig SET DM5 = 'D'")
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "5", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "000501")
+                    Pritisni(e, "cmdCelAsort")
+                    Dim l = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd)
+                    Stavki = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("sifra_art", r).Trim()).Where(Function(t) t <> "").ToArray()
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET DM5 = NULL")
+        End Try
+        ' The assortment clears the order's "prices with VAT" box itself, which the box then refuses as
+        ' a change of a locked option (Konfig DokCenaDozvDanOpc): the program's own notice.
+        Assert.Equal({"Opc ne moze"}, Poraki)
+        Assert.Contains("EXEC sp_sm_asort_dob @Sifra_Kup='000501', @Sifra_Oe='5'", Log)
+        Assert.Equal({"050005"}, Stavki)
+    End Sub
 End Class

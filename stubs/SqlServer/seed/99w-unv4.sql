@@ -29,3 +29,7 @@ INSERT INTO DepozAmb (Sif_Depoz_Amb, Sifra_Art, Cena_Depoz_Amb) VALUES ('D05', '
 -- 050006 is the article entered last that holds a declaration (a-katart F4 offers it to copy from).
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, DeklArt, Datum_Art_Poc, Datum_Cena) VALUES
     ('050006', 'Kosula 5 deklarirana', 'kom', '002', '000001', 'M', 'D', 0, 50, 80, 80, 94.4, 'Sostav: 100% pamuk', '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+-- Supplier 000501 delivers 050005 at 120 less 10 % from 2024 (purchase price list, a-sm-cenartnab;
+-- an order's "whole assortment" with Konfig DM5).
+INSERT INTO SMCenArtNab (Sifra_Art, SMCenArtNab_Ime, CenaNab, Vazi_Od, Aktiven, Sifra_Kup, RabatProc1)
+VALUES ('050005', 'Dobavuvac 5', 120, '2024-01-01 00:00:00', 'D', '000501', 10);
