@@ -28,11 +28,6 @@ Public Class Unv4OpcTests
         Ekran.SelectNextControl(Pole, True, True, True, True)
     End Sub
 
-    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal d As Date)
-        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
-        If TypeOf Pole Is DateTimePicker Then CType(Pole, DateTimePicker).Value = d Else CType(Pole, WTrgP.DatumTextBox).Value = d
-    End Sub
-
     Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Kopce As String)
         CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
         Application.DoEvents()
@@ -61,13 +56,6 @@ Public Class Unv4OpcTests
         End Using
     End Function
 
-    ''' <summary>A key pressed in the field (its KeyDown handlers).</summary>
-    Private Shared Sub Taster(ByVal Ekran As Form, ByVal Ime As String, ByVal Kopce As Keys)
-        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
-        Pole.Focus()
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, New Object() {New KeyEventArgs(Kopce)})
-        Application.DoEvents()
-    End Sub
     ' Logs in, opens the menu code and hands its screen of type T to Akcija, as MaterijalTests does:
     ' the program's own dialogs (MsgKraj, Izbor) are answered "Vo red", message boxes are written
     ' down in Poraki and closed.
@@ -165,13 +153,6 @@ Public Class Unv4OpcTests
                 Pritisni(Ekran, Keys.Enter)
             Next
         Next
-    End Sub
-
-    Private Shared Sub Odberi(ByVal Ekran As Form, ByVal Ime As String, ByVal Sifra As String)
-        Dim Lista As ComboBox = CType(SqlStandIn.Kontrola(Ekran, Ime), ComboBox)
-        Lista.Focus()
-        Lista.SelectedItem = Lista.Items.Cast(Of WTrgP.OpstSifrovnik)().First(Function(s) s.Sifra.Trim() = Sifra)
-        Ekran.SelectNextControl(Lista, True, True, True, True)
     End Sub
 
 
