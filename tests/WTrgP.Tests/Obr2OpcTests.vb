@@ -1,4 +1,4 @@
-Imports System.Data
+﻿Imports System.Data
 Imports System.IO
 Imports System.Windows.Forms
 Imports Xunit
@@ -323,6 +323,33 @@ Public Class Obr2OpcTests
         Assert.EndsWith("5104 Skener 5104 Primac Edno", Lista(0))
         Assert.Equal({"Dokpriem"}, Poraki)
         Assert.Contains("EXEC sp_List_Naracki @Sifra_Nar_List='(951)'", Sql.Log())
+    End Sub
+
+    ''' <summary>
+    ''' a-naracka_scan with "po lokacija" ticked (Konfig PecNaracPoLok D ticks it): order 6/55/6001 is printed
+    ''' once per location of its items (sp_VratiLokacii), A6 with its 3 boxes, B6 with its 7 bags.
+    ''' </summary>
+    <Fact>
+    Public Sub NarackaPoLokacii()
+        Dim Redovi As New List(Of String)
+        Sql.VoEkran(Of WTrgP.PodgNarackaScanPal)(Poraki, SqlStandIn.Meni("a-naracka_scan"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "6")
+                Vnesi(p, "txtSifraNarac", "55")
+                Vnesi(p, "txtBrNarac", "6001")
+                Stikni(p, "chLok", True)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                For Each Izv As WTrgP.IzvPreglOpst In Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().ToList()
+                    Dim Pregled As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                    Pregled.ShowNthPage(1)
+                    Dim Mreza As DataGridView = Pregled.Controls.OfType(Of DataGridView)().Single()
+                    Redovi.Add(String.Join(",", Mreza.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells("Sifra_Art").Value.ToString() & " " & CDec(r.Cells("Kolic").Value).ToString("0", Globalization.CultureInfo.InvariantCulture))))
+                    Izv.Close()
+                Next
+            End Sub)
+        Assert.Equal({"600001 3", "600002 7"}, Redovi.OrderBy(Function(r) r))
+        Assert.Contains("EXEC sp_VratiLokacii @Sifra_OE=6, @Sifra_Nar=55, @Broj_Nar='6001'", Sql.Log())
     End Sub
 
 End Class

@@ -1,0 +1,15 @@
+-- baza6 (unit 6): rows the tests of the reached Konfig/option procedures read.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (6, 'Magacin 6', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('600001', 'Kutija 6', 'kom', '002', '000001', 'M', 'D', 'D', 1, 100, 100, 150, 150, 150, 150),
+       ('600002', 'Kesa 6', 'kom', '002', '000001', 'M', 'D', 'D', 1, 10, 10, 15, 15, 15, 15);
+-- a-naracka_scan "po lokacija" (sp_VratiLokacii): order 6/55/6001 keeps 3 boxes 600001 in location A6
+-- and 7 bags 600002 in B6.
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar) VALUES
+    (6, 55, 6001, '000001', '2026-12-10 00:00:00', 'N');
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera, Lokacija)
+SELECT n.NarID, s.RBr, s.Art, s.Kolic, s.Cena, s.Cena, 5, '002', 0, k.ImeArt, k.EdMera, s.Lok
+FROM Naracki n JOIN (SELECT 1 AS RBr, '600001' AS Art, 3 AS Kolic, 150 AS Cena, 'A6' AS Lok UNION ALL SELECT 2, '600002', 7, 15, 'B6') s
+JOIN KatArt k ON k.Sifra_Art = s.Art
+WHERE n.Sifra_oe = 6 AND n.Sifra_nar = 55 AND n.Broj_nar = 6001;
