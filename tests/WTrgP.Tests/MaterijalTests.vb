@@ -1091,4 +1091,25 @@ Public Class MaterijalTests
         Assert.Contains(Poraki, Function(p) p.Contains("46-20/4601"))
         Assert.Contains("EXEC sp_PostoiSSCCVoMagStavrKakoVlezZaDok @SSCC_Oznaka='046000000000046013', @DokrID=NULL", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ProfakturaSoSeriskiBroeviSeBrise()
+        ' a-profak, pro-forma 6/10/6002 whose box 600001 carries serial numbers 1 to 3 (KontrSer "SB>", as
+        ' the order screens give them with Konfig PocSifArtSoSerBr; seed/99x-baza6.sql) deleted: the
+        ' numbers are given back first (sp_BrisiBrStaNarac), then the order goes; reopened it is new.
+        Dim Stavki As String = "", PoBrisenje As String = ""
+        VoMaska(Of WTrgP.MaskNar)("a-profak",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                Vnesi(e, Keys.Tab, "6", "10", "6002")
+                Stavki = String.Join(",", CType(Objekt(e, "MojNar"), WTrgP.BazaNaracki).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
+                CType(SqlStandIn.Kontrola(e, "cmdBrisi"), Button).PerformClick()
+                SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                Vnesi(e, Keys.Tab, "6", "10", "6002")
+                PoBrisenje = CType(Objekt(e, "MojNar"), WTrgP.BazaNaracki).SostObj.ToString()
+            End Sub)
+        Assert.Equal("600001x3", Stavki)
+        Assert.Matches("EXEC sp_BrisiBrStaNarac @NarId=\d+", Sql.Log())
+        Assert.Equal("DefiniranNov", PoBrisenje)
+    End Sub
 End Class

@@ -13,3 +13,10 @@ SELECT n.NarID, s.RBr, s.Art, s.Kolic, s.Cena, s.Cena, 5, '002', 0, k.ImeArt, k.
 FROM Naracki n JOIN (SELECT 1 AS RBr, '600001' AS Art, 3 AS Kolic, 150 AS Cena, 'A6' AS Lok UNION ALL SELECT 2, '600002', 7, 15, 'B6') s
 JOIN KatArt k ON k.Sifra_Art = s.Art
 WHERE n.Sifra_oe = 6 AND n.Sifra_nar = 55 AND n.Broj_nar = 6001;
+-- a-profak with Konfig PocSifArtSoSerBr 6000 (the order screens ask the serial numbers of articles
+-- 6000...): pro-forma 6/10/6002 holds 3 boxes 600001 with serial numbers 1 to 3 (KontrSer "SB>from-to").
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar) VALUES
+    (6, 10, 6002, '000001', '2026-12-10 00:00:00', 'N');
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera, KontrSer)
+SELECT n.NarID, 1, '600001', 3, 150, 150, 5, '002', 0, 'Kutija 6', 'kom', 'SB>0000000001-0000000003'
+FROM Naracki n WHERE n.Sifra_oe = 6 AND n.Sifra_nar = 10 AND n.Broj_nar = 6002;
