@@ -1112,4 +1112,31 @@ Public Class MaterijalTests
         Assert.Matches("EXEC sp_BrisiBrStaNarac @NarId=\d+", Sql.Log())
         Assert.Equal("DefiniranNov", PoBrisenje)
     End Sub
+
+    <Fact>
+    Public Sub ProfakturaIspecatenaNeSeMenuva()
+        ' With Konfig nar_form_avt_minmaxopt D (read as the order screen opens), a-profak: pro-forma
+        ' 6/10/6003, printed already (Stat_Nar P), is refused with the program's message; 6/10/6004, still
+        ' in preparation, opens with its item (sp_ProvPoslStsNar; seed/99x-baza6.sql).
+        Dim PoIspecatena As String(), Stavki As String = ""
+        Konfig("nar_form_avt_minmaxopt", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "6", "10", "6003")
+                    Application.DoEvents()
+                    PoIspecatena = Poraki.ToArray()
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "6", "10", "6004")
+                    Stavki = String.Join(",", CType(Objekt(e, "MojNar"), WTrgP.BazaNaracki).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
+                End Sub)
+        Finally
+            Konfig("nar_form_avt_minmaxopt", "1", "")
+        End Try
+        Assert.Contains("Mark nar", PoIspecatena)
+        Assert.Equal(1, Poraki.Where(Function(p) p = "Mark nar").Count())
+        Assert.Equal("600002x4", Stavki)
+        Assert.Matches("EXEC sp_ProvPoslStsNar @NarID=\d+", Sql.Log())
+    End Sub
 End Class

@@ -20,3 +20,11 @@ INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_N
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera, KontrSer)
 SELECT n.NarID, 1, '600001', 3, 150, 150, 5, '002', 0, 'Kutija 6', 'kom', 'SB>0000000001-0000000003'
 FROM Naracki n WHERE n.Sifra_oe = 6 AND n.Sifra_nar = 10 AND n.Broj_nar = 6002;
+-- a-profak with Konfig nar_form_avt_minmaxopt D (sp_ProvPoslStsNar): pro-forma 6/10/6003 already printed
+-- (Stat_Nar P) may not be changed; 6/10/6004, still in preparation (N), may.
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar) VALUES
+    (6, 10, 6003, '000001', '2026-12-11 00:00:00', 'P'),
+    (6, 10, 6004, '000001', '2026-12-11 00:00:00', 'N');
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera)
+SELECT n.NarID, 1, '600002', n.Broj_nar - 6000, 15, 15, 5, '002', 0, 'Kesa 6', 'kom'
+FROM Naracki n WHERE n.Sifra_oe = 6 AND n.Sifra_nar = 10 AND n.Broj_nar IN (6003, 6004);
