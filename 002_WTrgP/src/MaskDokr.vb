@@ -63,10 +63,10 @@ Partial Public Class MaskDokr
     Private bFixOe As String
     Private bFixDok As String
     ''' <summary>
-    ''' Both fields start at DateTime.MinValue until assigned, so comparisons made before that see
-    ''' the earliest possible date.
+    ''' Both fields start at today's date (the date picker of the first take-over can not show
+    ''' DateTime.MinValue).
     ''' </summary>
-    Private bPoslDatOd As DateTime, bPoslDatDo As DateTime
+    Private bPoslDatOd As DateTime = Date.Today, bPoslDatDo As DateTime = Date.Today
     Private bBeseSostObj As SostDataObj
     ''' <summary>
     ''' Array fields declared without a size are Nothing until assigned. Reading Length or indexing

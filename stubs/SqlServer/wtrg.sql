@@ -1252,3 +1252,9 @@ CREATE TABLE RabNal_Zap (RabNalID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oeRab
 -- dalissccpovekeartpriem: sp_ZacuvajSSCC_Artikli, sp_IzmeniSSCC_Artikli, sp_BrisiSSCC_Artikli).
 CREATE TABLE SSCC_Artikli (SSCC_Oznaka NVARCHAR(40) COLLATE NOCASE, Rbr INT, GTIN NVARCHAR(20), Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     LotBr NVARCHAR(30), RokRed NVARCHAR(10), Kolic DECIMAL(18,4));
+-- baza6: the stocktaking documents at the clients' (per document the client and its object, per
+-- article the quantity on the document, the quantity counted and the quantity left there; MaskDokr's
+-- take-over with Konfig Prevz_Pecat D: sp_Pecat_Art_Po_PopisDok).
+CREATE TABLE PopisDok (Sifra_Oe INT, Sifra_Dok INT, Broj_Dok INT, RbrPopis INT, Datum_Dok DATETIME,
+    Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Kolic DECIMAL(18,4), Popis DECIMAL(18,4), Ostaveno DECIMAL(18,4));

@@ -1139,4 +1139,34 @@ Public Class MaterijalTests
         Assert.Equal("600002x4", Stavki)
         Assert.Matches("EXEC sp_ProvPoslStsNar @NarID=\d+", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub NovDokumentPrevzemaNedostigOdPopisKajKupuvac()
+        ' With Konfig Prevz_Pecat D, a-matdok, a new invoice of unit 6 to client 000601: "po datum" asks
+        ' only the dates (1. to 10.12.2026) and brings what the client's stocktaking documents of those
+        ' days count short (seed/99x-baza6.sql): 14 boxes 600001 less 10 counted, 4 at its price 150;
+        ' the bags, all counted, and the document of 20.12. bring nothing (sp_Pecat_Art_Po_PopisDok).
+        Dim Redovi As String() = Nothing
+        Konfig("prevz_pecat", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "6", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "000601")
+                    CType(SqlStandIn.Kontrola(e, "cmdPoDat"), Button).PerformClick()
+                    Redovi = StavkiVoMreza(e, "sifra_art", "kolic", "cena")
+                End Sub,
+                Sub(d)
+                    If Not TypeOf d Is WTrgP.NorrelorDatOdDo Then d.Close() : Return
+                    Dim Pd = CType(d, WTrgP.NorrelorDatOdDo)
+                    Pd.txtDatumOd.Value = New Date(2026, 12, 1)
+                    Pd.txtDatumDo.Value = New Date(2026, 12, 10)
+                    CType(Objekt(d, "cmdPrikazi"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("prevz_pecat", "1", "")
+        End Try
+        Assert.Equal({"600001|4|150.00"}, Redovi)
+        Assert.Contains("EXEC sp_Pecat_Art_Po_PopisDok @RbrPopis='1', @Sifra_Oe=2, @Sifra_Dok=1", Sql.Log())
+    End Sub
 End Class

@@ -28,3 +28,13 @@ INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_N
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera)
 SELECT n.NarID, 1, '600002', n.Broj_nar - 6000, 15, 15, 5, '002', 0, 'Kesa 6', 'kom'
 FROM Naracki n WHERE n.Sifra_oe = 6 AND n.Sifra_nar = 10 AND n.Broj_nar IN (6003, 6004);
+-- a-matdok's take-over with Konfig Prevz_Pecat D (sp_Pecat_Art_Po_PopisDok): client 000601's
+-- stocktaking documents (unit 2, type 1, count 1): on 5.12.2026 10 boxes 600001 of which 7 counted,
+-- 12 bags 600002 all counted; on 8.12.2026 4 more boxes, 3 counted; on 20.12.2026 (outside the
+-- range asked) 5 boxes, none counted.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES ('000601', 'Kupuvac 6', 'Ulica 6', 'Skopje', '', '', 'D');
+INSERT INTO PopisDok (Sifra_Oe, Sifra_Dok, Broj_Dok, RbrPopis, Datum_Dok, Sifra_Kup, Sifra_Obj, Sifra_Art, Kolic, Popis, Ostaveno) VALUES
+    (2, 1, 601, 1, '2026-12-05', '000601', NULL, '600001', 10, 7, 7),
+    (2, 1, 601, 1, '2026-12-05', '000601', NULL, '600002', 12, 12, 12),
+    (2, 1, 602, 1, '2026-12-08', '000601', NULL, '600001', 4, 3, 3),
+    (2, 1, 603, 1, '2026-12-20', '000601', NULL, '600001', 5, 0, 0);
