@@ -1169,4 +1169,48 @@ Public Class MaterijalTests
         Assert.Equal({"600001|4|150.00"}, Redovi)
         Assert.Contains("EXEC sp_Pecat_Art_Po_PopisDok @RbrPopis='1', @Sifra_Oe=2, @Sifra_Dok=1", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PrenosnicaSoStiloviDavaMagStavkiNaPrimacot()
+        ' With Konfig dalistil D (the program reads it as it starts), a-matdok, a new transfer of type 606
+        ' from unit 6 to unit 606 (seed/99x-baza6.sql) with 2 boxes 600001, saved: the receiving document
+        ' gets its stock lines from the transfer's items (sp_ZacuvajMagStavrOdStavr).
+        Dim Broj As String = "", Bese As String = WTrgP.TekParam.DaliStil
+        Konfig("dalistil", "1", "D")
+        WTrgP.TekParam.DaliStil = "D"
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "6", "606", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Dim Prima As Control = SqlStandIn.Kontrola(e, "txtSifra_prim")
+                    Prima.Focus()
+                    Vnesi(e, Keys.Tab, "606")
+                    VnesiStavki(e, "600001", "2", "150")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("dalistil", "1", "")
+            WTrgP.TekParam.DaliStil = Bese
+        End Try
+        ' The receiving document 606/606 of that number in a-magstavr: its stock line.
+        Dim Redovi As New List(Of String)
+        VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+            Sub(m)
+                For Each p As String() In {({"txtSifOETros", "606"}), ({"txtSifDok", "606"}), ({"txtBrDok", Broj})}
+                    Dim k As Control = SqlStandIn.Kontrola(m, p(0))
+                    k.Focus()
+                    k.Text = p(1)
+                    m.SelectNextControl(k, True, True, True, True)
+                Next
+                Application.DoEvents()
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For r As Integer = 1 To l.BrojNaRedici
+                    If l.Pole("sifart", r).Trim <> "" Then Redovi.Add(l.Pole("sifart", r).Trim & "|" & CDec(l.Pole("kolic", r)).ToString("0"))
+                Next
+            End Sub)
+        Assert.Equal({"600001|2"}, Redovi)
+        Assert.Contains("EXEC sp_ZacuvajMagStavrOdStavr @DokrId=", Sql.Log())
+        Assert.Contains("@Sifra_Oe='606', @Sifra_Dok='606', @Broj_Dok='" & Broj & "', @Sifra_Prim='6'", Sql.Log())
+    End Sub
 End Class

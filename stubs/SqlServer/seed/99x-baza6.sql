@@ -38,3 +38,9 @@ INSERT INTO PopisDok (Sifra_Oe, Sifra_Dok, Broj_Dok, RbrPopis, Datum_Dok, Sifra_
     (2, 1, 601, 1, '2026-12-05', '000601', NULL, '600002', 12, 12, 12),
     (2, 1, 602, 1, '2026-12-08', '000601', NULL, '600001', 4, 3, 3),
     (2, 1, 603, 1, '2026-12-20', '000601', NULL, '600001', 5, 0, 0);
+-- a-matdok with Konfig dalistil D (sp_ZacuvajMagStavrOdStavr): transfers of type 606 (Sifra_Za 3)
+-- from unit 6 to its second warehouse, unit 606.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (606, 'Magacin 606', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
+VALUES (606, 'Prenos 6', 10, 'PRENOSNICA', 'D', 'N', '+', 'I', '1', '3', 'N', 'N', 'N', 'N', 12);
