@@ -1213,4 +1213,26 @@ Public Class MaterijalTests
         Assert.Contains("EXEC sp_ZacuvajMagStavrOdStavr @DokrId=", Sql.Log())
         Assert.Contains("@Sifra_Oe='606', @Sifra_Dok='606', @Broj_Dok='" & Broj & "', @Sifra_Prim='6'", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub NarackaSePecatiPoLokacii()
+        ' With Konfig PecNaracPoLok D (read as the order screen prints), a-profak, order 6/55/6001 confirmed
+        ' and printed: it is printed once per location of its items (sp_VratiLokacii), A6 and B6, each with
+        ' that location's items (seed/99x-baza6.sql).
+        Konfig("PecNaracPoLok", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "6", "55", "6001")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotvPec"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("PecNaracPoLok", "1", "")
+        End Try
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_VratiLokacii @Sifra_OE=6, @Sifra_Nar=55, @Broj_Nar=6001", Log)
+        Assert.Contains("EXEC sp_StavkiPoNarac @Sifra_OE=6, @Sifra_Nar=55, @Broj_Nar=6001, @Lokacija='A6'", Log)
+        Assert.Contains("EXEC sp_StavkiPoNarac @Sifra_OE=6, @Sifra_Nar=55, @Broj_Nar=6001, @Lokacija='B6'", Log)
+    End Sub
 End Class

@@ -1,5 +1,6 @@
 -- Stand-in for SQL Server: procedure sp_VratiLokacii (a-naracka_scan with "po lokacija" ticked,
--- PodgNarackaScanPal.IzvrsiPrikaz; Konfig PecNaracPoLok D ticks it): the locations of the items
+-- PodgNarackaScanPal.IzvrsiPrikaz, Konfig PecNaracPoLok D ticks it; and an order screen's print,
+-- MaskNar.PecatiTekObjekt, with Konfig PecNaracPoLok D, which sends no location): the locations of the items
 -- (StaNaracki.Lokacija) of order @Sifra_OE/@Sifra_Nar/@Broj_Nar, one row a location, so the order is
 -- printed once per location; with @KF_Lokacija 'D' and a @Lokacija only that location (as
 -- sp_Naracki_ZaDatum).

@@ -4,10 +4,11 @@ VALUES (6, 'Magacin 6', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
 VALUES ('600001', 'Kutija 6', 'kom', '002', '000001', 'M', 'D', 'D', 1, 100, 100, 150, 150, 150, 150),
        ('600002', 'Kesa 6', 'kom', '002', '000001', 'M', 'D', 'D', 1, 10, 10, 15, 15, 15, 15);
--- a-naracka_scan "po lokacija" (sp_VratiLokacii): order 6/55/6001 keeps 3 boxes 600001 in location A6
--- and 7 bags 600002 in B6.
-INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar) VALUES
-    (6, 55, 6001, '000001', '2026-12-10 00:00:00', 'N');
+-- a-naracka_scan "po lokacija" and a-profak's print with Konfig PecNaracPoLok D (sp_VratiLokacii): the
+-- box 600001 is kept in location A6, the bag 600002 in B6; order 6/55/6001 has 3 boxes and 7 bags.
+UPDATE KatArt SET lokacija = CASE Sifra_Art WHEN '600001' THEN 'A6' ELSE 'B6' END WHERE Sifra_Art IN ('600001', '600002');
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Rok) VALUES
+    (6, 55, 6001, '000001', '2026-12-10 00:00:00', 'N', 0, 'N', 'N', 1, 0, 0);
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera, Lokacija)
 SELECT n.NarID, s.RBr, s.Art, s.Kolic, s.Cena, s.Cena, 5, '002', 0, k.ImeArt, k.EdMera, s.Lok
 FROM Naracki n JOIN (SELECT 1 AS RBr, '600001' AS Art, 3 AS Kolic, 150 AS Cena, 'A6' AS Lok UNION ALL SELECT 2, '600002', 7, 15, 'B6') s
@@ -15,16 +16,16 @@ JOIN KatArt k ON k.Sifra_Art = s.Art
 WHERE n.Sifra_oe = 6 AND n.Sifra_nar = 55 AND n.Broj_nar = 6001;
 -- a-profak with Konfig PocSifArtSoSerBr 6000 (the order screens ask the serial numbers of articles
 -- 6000...): pro-forma 6/10/6002 holds 3 boxes 600001 with serial numbers 1 to 3 (KontrSer "SB>from-to").
-INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar) VALUES
-    (6, 10, 6002, '000001', '2026-12-10 00:00:00', 'N');
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Rok) VALUES
+    (6, 10, 6002, '000001', '2026-12-10 00:00:00', 'N', 0, 'N', 'N', 1, 0, 0);
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera, KontrSer)
 SELECT n.NarID, 1, '600001', 3, 150, 150, 5, '002', 0, 'Kutija 6', 'kom', 'SB>0000000001-0000000003'
 FROM Naracki n WHERE n.Sifra_oe = 6 AND n.Sifra_nar = 10 AND n.Broj_nar = 6002;
 -- a-profak with Konfig nar_form_avt_minmaxopt D (sp_ProvPoslStsNar): pro-forma 6/10/6003 already printed
 -- (Stat_Nar P) may not be changed; 6/10/6004, still in preparation (N), may.
-INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar) VALUES
-    (6, 10, 6003, '000001', '2026-12-11 00:00:00', 'P'),
-    (6, 10, 6004, '000001', '2026-12-11 00:00:00', 'N');
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Rok) VALUES
+    (6, 10, 6003, '000001', '2026-12-11 00:00:00', 'P', 0, 'N', 'N', 1, 0, 0),
+    (6, 10, 6004, '000001', '2026-12-11 00:00:00', 'N', 0, 'N', 'N', 1, 0, 0);
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera)
 SELECT n.NarID, 1, '600002', n.Broj_nar - 6000, 15, 15, 5, '002', 0, 'Kesa 6', 'kom'
 FROM Naracki n WHERE n.Sifra_oe = 6 AND n.Sifra_nar = 10 AND n.Broj_nar IN (6003, 6004);
