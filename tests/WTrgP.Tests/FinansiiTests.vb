@@ -712,4 +712,43 @@ Public Class FinansiiTests
         Assert.Contains("EXEC sp_BrisiGstFinKluc @GstID=", Log)
         Assert.Contains("@RbrStavka=2, @Sifra_Kluc=782, @Iznos=200.00,", Log)
     End Sub
+
+    <Fact>
+    Public Sub UplataVoBlagajnaDobivaFakturaIENeizmenliva()
+        ' With Konfig fakt_od_kasa_AM D (a-konfigizm), a-kasa: a receipt of cash book 6 in statement 1 from
+        ' client 000601 (seed/99x-baza6.sql) of 118 on the buyers' account, saved and its documents printed:
+        ' the payment gets its invoice of type 10 (sp_VnesFaktOdUplati) and the entry is marked posted
+        ' (sp_OznProknizenKasStav), so opened again the program refuses to change it.
+        Dim Broj As String = ""
+        Dim Konfig = Sub(Vrednost As String)
+                         VoProgram(Sub(g)
+                                       Dim e As WTrgP.ObrKonfigIzm = Otvori(Of WTrgP.ObrKonfigIzm)(g, "a-konfigizm")
+                                       Vnesi(e, "txtPole", "fakt_od_kasa_AM") : Vnesi(e, "txtGolemina", "1") : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                                       Kopce(e, "cmdObrabotka")
+                                   End Sub)
+                     End Sub
+        Konfig("D")
+        Try
+            VoProgram(Sub(g)
+                          Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                          Vnesi(k, "txtSifNal", "6") : Vnesi(k, "txtPI", "P") : Vnesi(k, "txtBrDok", Nothing) : Vnesi(k, "txtBrNal", "1")
+                          Broj = SqlStandIn.Kontrola(k, "txtBrDok").Text
+                          Vnesi(k, "txtKto", "1200") : Vnesi(k, "txtSifKom", "000601") : Vnesi(k, "txtIznos", "118") : Vnesi(k, "txtOpis", "Avans 6")
+                          Kopce(k, "cmdPotv")
+                      End Sub, "okumenti")
+            Poraki.Clear()
+            VoProgram(Sub(g)
+                          Dim k As WTrgP.MaskKasStav = Otvori(Of WTrgP.MaskKasStav)(g, "a-kasa")
+                          Vnesi(k, "txtSifNal", "6") : Vnesi(k, "txtPI", "P") : Vnesi(k, "txtBrDok", Broj)
+                      End Sub)
+        Finally
+            Konfig("")
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("Proknizenkstav"))
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_VnesFaktOdUplati @Sifra_Dok=", Log)
+        ' The invoice made is printed with its client's line.
+        Assert.Matches("EXEC sp_StavkiPoDok @Sifra_OE=1, @Sifra_Dok=10, @Broj_Dok=\d+, [^\n]*@Sifra_Kup='000601'", Log)
+        Assert.Contains("EXEC sp_OznProknizenKasStav @Broj_Dok=" & Broj & ", @Sifra_Nal=6, @P_I='P'", Log)
+    End Sub
 End Class

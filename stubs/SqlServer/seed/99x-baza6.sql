@@ -45,3 +45,9 @@ INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, 
 VALUES (606, 'Magacin 606', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
 VALUES (606, 'Prenos 6', 10, 'PRENOSNICA', 'D', 'N', '+', 'I', '1', '3', 'N', 'N', 'N', 'N', 12);
+-- a-kasa with Konfig fakt_od_kasa_AM D (sp_VnesFaktOdUplati, sp_OznProknizenKasStav): cash book 6 with
+-- its open statement 1, for client 000601's payments.
+INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok, NorrelorDanokDev, Kto_Blag, Kto_Anal_Def_Blag)
+VALUES (6, 'Blagajna 6', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
+INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (6, 1, '2026-12-01');
+INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('6', '1');
