@@ -1071,4 +1071,41 @@ Public Class ProizvodstvoTests
         Assert.Contains("EXEC sp_PodigniDokRabNal @RabNalID=", Sql.Log())
     End Sub
 
+
+    <Fact>
+    Public Sub PriemSoGS1OznakaNaKartonot()
+        ' Under the firm mask GS1_128 (Konfig posebnimaskifirma) with Konfig TrebaZaKolicVoAbarKod D,
+        ' a-priem-proiz: unit 607 (keeping lots) receives 24 boxes 600001 from work order 607/6071
+        ' (seed/99x-baza6.sql): the lot line's GS1 mark names the carton's barcode 5300000060012 and its
+        ' 2 cartons of 12 (sp_NajdiBarKodPaket).
+        Dim Maska As WTrgP.PosebniMaskiMozni = WTrgP.TekParam.PosebniMaski, Kolic As String = WTrgP.TekParam.TrebaZaKolicVoAbarKod
+        Konfig("posebnimaskifirma", "50", "GS1_128")
+        Konfig("TrebaZaKolicVoAbarKod", "1", "D")
+        WTrgP.TekParam.PosebniMaski = WTrgP.PosebniMaskiMozni.GS1_128
+        WTrgP.TekParam.TrebaZaKolicVoAbarKod = "D"
+        Try
+            VoDokument("a-priem-proiz",
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "607")
+                    Vnesi(m, "txtSifDok", "60")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrDok")
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Pole = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Pole.Text = "6071"
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic"}, {"txtSifArt2", "txtKolic2"}, {"600001", "24"})
+                    Zacuvaj(m)
+                End Sub)
+        Finally
+            Konfig("posebnimaskifirma", "50", "")
+            Konfig("TrebaZaKolicVoAbarKod", "1", "")
+            WTrgP.TekParam.PosebniMaski = Maska
+            WTrgP.TekParam.TrebaZaKolicVoAbarKod = Kolic
+        End Try
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_NajdiBarKodPaket @Sifra_Art='600001'", Log)
+        Assert.Matches("EXEC sp_ZacuvajMagStavr @DokrId=\d+, @Rbr=1, @Sifra_Oe='607', [^\n]*@SpecOzn='0205300000060012[^']*372", Log)
+    End Sub
 End Class

@@ -51,3 +51,16 @@ INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok,
 VALUES (6, 'Blagajna 6', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
 INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (6, 1, '2026-12-01');
 INSERT INTO BrNal (Sifra_Nal, Broj_Nal) VALUES ('6', '1');
+-- a-priem-proiz under the firm mask GS1_128 with Konfig TrebaZaKolicVoAbarKod D (sp_NajdiBarKodPaket):
+-- unit 607 keeps lots; its open work order 607/6071 makes boxes 600001, whose carton (ABarPak) holds 12
+-- under barcode 5300000060012.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, LotoviIma)
+VALUES (607, 'Proizvodstvo 607', 'G', 'M', 'N', 'N', 'Skopje', 'D');
+INSERT INTO ABarPak (Sifra_Art, Nom, Sifra_KatPak, OpisPak, ZaKolic, NetoTez, BrutoTez) VALUES ('600001', '5300000060012', '6', 'Karton 6', 12, 0, 0);
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
+    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Sifra_Proiz, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan)
+VALUES (607, 6071, '2026-12-01 00:00:00', '2026-12-01 00:00:00', '2026-12-20 00:00:00', 'Kutii 6', '', 607, '2026-12-20 00:00:00',
+    'N', 'N', 0, 0, NULL, 0, 0, 0, 0, 0);
+INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, KontrSer, Kolic_Repro, Proizv_EdVreme, Potros_EdVreme, Sir_Hilz, Opis_StaRab,
+    Proc_Proiz_Od_Repro, Proc_Skart_Plan, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Ozn_Dekl, Alt_Kolic)
+SELECT RabNalID, '600001', 24, 150, '', 0, 0, 0, 0, '', 0, 0, 0, 0, 0, '', 0 FROM RabNal WHERE Sifra_oeRab = 607 AND Broj_RabN = 6071;
