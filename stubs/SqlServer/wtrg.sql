@@ -1272,3 +1272,9 @@ CREATE TABLE KonfLokPrn (Sifra_OE INT, Sifra_Dok INT, ImePC NVARCHAR(50) COLLATE
 -- unv4: the archived (scanned) files of a document (arh_PodigniArhDok_OdCFMA; the document lists'
 -- "archived document" with Konfig ArhivaSoCFMA): per document the file name and its contents.
 CREATE TABLE ArhDokCFMA (Sifra_OE INT, Sifra_Dok INT, Broj_Dok INT, Rbr INT, PatekaDoc NVARCHAR(260), SlikaDoc BLOB);
+-- baza6: the stocktaking documents at the clients' (per document the client and its object, per
+-- article the quantity on the document, the quantity counted and the quantity left there; MaskDokr's
+-- take-over with Konfig Prevz_Pecat D: sp_Pecat_Art_Po_PopisDok).
+CREATE TABLE PopisDok (Sifra_Oe INT, Sifra_Dok INT, Broj_Dok INT, RbrPopis INT, Datum_Dok DATETIME,
+    Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
+    Kolic DECIMAL(18,4), Popis DECIMAL(18,4), Ostaveno DECIMAL(18,4));

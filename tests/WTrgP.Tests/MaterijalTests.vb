@@ -1091,4 +1091,148 @@ Public Class MaterijalTests
         Assert.Contains(Poraki, Function(p) p.Contains("46-20/4601"))
         Assert.Contains("EXEC sp_PostoiSSCCVoMagStavrKakoVlezZaDok @SSCC_Oznaka='046000000000046013', @DokrID=NULL", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub ProfakturaSoSeriskiBroeviSeBrise()
+        ' a-profak, pro-forma 6/10/6002 whose box 600001 carries serial numbers 1 to 3 (KontrSer "SB>", as
+        ' the order screens give them with Konfig PocSifArtSoSerBr; seed/99x-baza6.sql) deleted: the
+        ' numbers are given back first (sp_BrisiBrStaNarac), then the order goes; reopened it is new.
+        Dim Stavki As String = "", PoBrisenje As String = ""
+        VoMaska(Of WTrgP.MaskNar)("a-profak",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                Vnesi(e, Keys.Tab, "6", "10", "6002")
+                Stavki = String.Join(",", CType(Objekt(e, "MojNar"), WTrgP.BazaNaracki).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
+                CType(SqlStandIn.Kontrola(e, "cmdBrisi"), Button).PerformClick()
+                SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                Vnesi(e, Keys.Tab, "6", "10", "6002")
+                PoBrisenje = CType(Objekt(e, "MojNar"), WTrgP.BazaNaracki).SostObj.ToString()
+            End Sub)
+        Assert.Equal("600001x3", Stavki)
+        Assert.Matches("EXEC sp_BrisiBrStaNarac @NarId=\d+", Sql.Log())
+        Assert.Equal("DefiniranNov", PoBrisenje)
+    End Sub
+
+    <Fact>
+    Public Sub ProfakturaIspecatenaNeSeMenuva()
+        ' With Konfig nar_form_avt_minmaxopt D (read as the order screen opens), a-profak: pro-forma
+        ' 6/10/6003, printed already (Stat_Nar P), is refused with the program's message; 6/10/6004, still
+        ' in preparation, opens with its item (sp_ProvPoslStsNar; seed/99x-baza6.sql).
+        Dim PoIspecatena As String(), Stavki As String = ""
+        Konfig("nar_form_avt_minmaxopt", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "6", "10", "6003")
+                    Application.DoEvents()
+                    PoIspecatena = Poraki.ToArray()
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "6", "10", "6004")
+                    Stavki = String.Join(",", CType(Objekt(e, "MojNar"), WTrgP.BazaNaracki).Stavki.Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
+                End Sub)
+        Finally
+            Konfig("nar_form_avt_minmaxopt", "1", "")
+        End Try
+        Assert.Contains("Mark nar", PoIspecatena)
+        Assert.Equal(1, Poraki.Where(Function(p) p = "Mark nar").Count())
+        Assert.Equal("600002x4", Stavki)
+        Assert.Matches("EXEC sp_ProvPoslStsNar @NarID=\d+", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub NovDokumentPrevzemaNedostigOdPopisKajKupuvac()
+        ' With Konfig Prevz_Pecat D, a-matdok, a new invoice of unit 6 to client 000601: "po datum" asks
+        ' only the dates (1. to 10.12.2026) and brings what the client's stocktaking documents of those
+        ' days count short (seed/99x-baza6.sql): 14 boxes 600001 less 10 counted, 4 at its price 150;
+        ' the bags, all counted, and the document of 20.12. bring nothing (sp_Pecat_Art_Po_PopisDok).
+        Dim Redovi As String() = Nothing
+        Konfig("prevz_pecat", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "6", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "000601")
+                    CType(SqlStandIn.Kontrola(e, "cmdPoDat"), Button).PerformClick()
+                    Redovi = StavkiVoMreza(e, "sifra_art", "kolic", "cena")
+                End Sub,
+                Sub(d)
+                    If Not TypeOf d Is WTrgP.NorrelorDatOdDo Then d.Close() : Return
+                    Dim Pd = CType(d, WTrgP.NorrelorDatOdDo)
+                    Pd.txtDatumOd.Value = New Date(2026, 12, 1)
+                    Pd.txtDatumDo.Value = New Date(2026, 12, 10)
+                    CType(Objekt(d, "cmdPrikazi"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("prevz_pecat", "1", "")
+        End Try
+        Assert.Equal({"600001|4|150.00"}, Redovi)
+        Assert.Contains("EXEC sp_Pecat_Art_Po_PopisDok @RbrPopis='1', @Sifra_Oe=2, @Sifra_Dok=1", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub PrenosnicaSoStiloviDavaMagStavkiNaPrimacot()
+        ' With Konfig dalistil D (the program reads it as it starts), a-matdok, a new transfer of type 606
+        ' from unit 6 to unit 606 (seed/99x-baza6.sql) with 2 boxes 600001, saved: the receiving document
+        ' gets its stock lines from the transfer's items (sp_ZacuvajMagStavrOdStavr).
+        Dim Broj As String = "", Bese As String = WTrgP.TekParam.DaliStil
+        Konfig("dalistil", "1", "D")
+        WTrgP.TekParam.DaliStil = "D"
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "6", "606", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Dim Prima As Control = SqlStandIn.Kontrola(e, "txtSifra_prim")
+                    Prima.Focus()
+                    Vnesi(e, Keys.Tab, "606")
+                    VnesiStavki(e, "600001", "2", "150")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("dalistil", "1", "")
+            WTrgP.TekParam.DaliStil = Bese
+        End Try
+        ' The receiving document 606/606 of that number in a-magstavr: its stock line.
+        Dim Redovi As New List(Of String)
+        VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+            Sub(m)
+                For Each p As String() In {({"txtSifOETros", "606"}), ({"txtSifDok", "606"}), ({"txtBrDok", Broj})}
+                    Dim k As Control = SqlStandIn.Kontrola(m, p(0))
+                    k.Focus()
+                    k.Text = p(1)
+                    m.SelectNextControl(k, True, True, True, True)
+                Next
+                Application.DoEvents()
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For r As Integer = 1 To l.BrojNaRedici
+                    If l.Pole("sifart", r).Trim <> "" Then Redovi.Add(l.Pole("sifart", r).Trim & "|" & CDec(l.Pole("kolic", r)).ToString("0"))
+                Next
+            End Sub)
+        Assert.Equal({"600001|2"}, Redovi)
+        Assert.Contains("EXEC sp_ZacuvajMagStavrOdStavr @DokrId=", Sql.Log())
+        Assert.Contains("@Sifra_Oe='606', @Sifra_Dok='606', @Broj_Dok='" & Broj & "', @Sifra_Prim='6'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub NarackaSePecatiPoLokacii()
+        ' With Konfig PecNaracPoLok D (read as the order screen prints), a-profak, order 6/55/6001 confirmed
+        ' and printed: it is printed once per location of its items (sp_VratiLokacii), A6 and B6, each with
+        ' that location's items (seed/99x-baza6.sql).
+        Konfig("PecNaracPoLok", "1", "D")
+        Try
+            VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "6", "55", "6001")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotvPec"), Button).PerformClick()
+                End Sub)
+        Finally
+            Konfig("PecNaracPoLok", "1", "")
+        End Try
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_VratiLokacii @Sifra_OE=6, @Sifra_Nar=55, @Broj_Nar=6001", Log)
+        Assert.Contains("EXEC sp_StavkiPoNarac @Sifra_OE=6, @Sifra_Nar=55, @Broj_Nar=6001, @Lokacija='A6'", Log)
+        Assert.Contains("EXEC sp_StavkiPoNarac @Sifra_OE=6, @Sifra_Nar=55, @Broj_Nar=6001, @Lokacija='B6'", Log)
+    End Sub
 End Class
