@@ -1252,3 +1252,8 @@ CREATE TABLE RabNal_Zap (RabNalID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oeRab
 -- dalissccpovekeartpriem: sp_ZacuvajSSCC_Artikli, sp_IzmeniSSCC_Artikli, sp_BrisiSSCC_Artikli).
 CREATE TABLE SSCC_Artikli (SSCC_Oznaka NVARCHAR(40) COLLATE NOCASE, Rbr INT, GTIN NVARCHAR(20), Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     LotBr NVARCHAR(30), RokRed NVARCHAR(10), Kolic DECIMAL(18,4));
+-- izv5: the bill of material by colour (a-sostav-t, MaskPelveLinSostav / BazaPelveLinSostav with Konfig
+-- daliboivel D: product and its colour, each raw material with its colour, quantity and colour mark;
+-- read by sp_PregledSostavPelveLin and Sp_RabNal_SuroviniPoSostavPelveLin).
+CREATE TABLE SostavPelveLin (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Boja INT, Sifra_Sur NVARCHAR(20) COLLATE NOCASE,
+    Sifra_Boja_Sur INT, Kolic DECIMAL(18,4), Oznaka_Boja NVARCHAR(10));
