@@ -180,4 +180,129 @@ Public Class IzvMater5OpcTests
         Assert.Equal({"404010 404 4041 4.0000 1600", "404010 404 4042 6.0000 2400"}, Nalog)
         Assert.Equal({"404011 404 15 20", "404012 405 60 0"}, Surovini.Select(Function(r) r.Replace(".0000", "").Replace(".0", "")).ToArray())
     End Sub
+    ''' <summary>
+    ''' a-zprerab with Konfig rabnal_gen_zap D (its own store of processing records): general work order 4/401
+    ''' picked, unit 4's record made of 15 m of cloth 404011 into 10 shirts 404010 is confirmed with
+    ''' "confirm and print" (one copy): the record's print goes to the printer with its consumption,
+    ''' its production, their lots and the rows without semi-products.
+    ''' </summary>
+    <Fact>
+    Public Sub ZapisnikZaPreraborkaSePecati()
+        Dim Broj As String = ""
+        Dim Pred As Integer = Neuspesni()
+        Dim Pecateni As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
+        Konfig("rabnal_gen_zap", "D")
+        WTrgP.TekParam.RabNalGenZap = True
+        Try
+            Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-zprerab", "", "", "", Nothing, Nothing)
+                    Dim Do_ As Date = Now.AddSeconds(10)
+                    Do While SqlStandIn.Kontrola(m, "lbltxtBrojRabNal").Text.Trim() = "" AndAlso Now < Do_
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(50)
+                    Loop
+                    Vnesi(m, "txtSifOETros", "4")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Broj = Pole.Text
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Vnesi(m, "txtSifOEProiz", "4")
+                    VnesiRed(m, "lstStavki2", 1, {"sifart", "kolic"}, {"txtSifArt2", "txtKolic2"}, {"404011", "15"})
+                    VnesiRed(m, "lstStavki", 1, {"sifart", "kolic"}, {"txtSifArt", "txtKolic"}, {"404010", "10"})
+                    Pritisni(m, "cmdPotvPec")
+                    m.Close()
+                End Sub,
+                Sub(f)
+                    If TypeOf f Is WTrgP.Izbor Then
+                        f.DialogResult = DialogResult.Yes
+                    ElseIf TypeOf f Is WTrgP.MsgKraj Then
+                        CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                    ElseIf TypeOf f Is WTrgP.frmSelektRabNalGen Then
+                        Dim l As WTrgP.NasLstEd = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                        Dim Red As Integer = Enumerable.Range(1, l.BrojNaRedici).First(Function(r) l.Pole("Sifra_OERab", r).Trim() = "4" AndAlso l.Pole("Broj_RabN", r).Trim() = "401")
+                        l.OdiNaRedicaKolona(Red, "Sifra_OERab")
+                        Application.DoEvents()
+                        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.ActiveControl, New Object() {New KeyEventArgs(Keys.Enter)})
+                        Application.DoEvents()
+                    Else
+                        Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                    End If
+                End Sub)
+        Finally
+            Konfig("rabnal_gen_zap", Nothing)
+            WTrgP.TekParam.RabNalGenZap = False
+        End Try
+        Assert.Equal("", String.Join("|", Poraki))
+        Assert.Equal(Pred, Neuspesni())
+        Dim Log As String = Sql.Log()
+        Assert.Contains("EXEC sp_RabNalDok_Zap @Sifra_OERab=4, @Broj_RabN=" & Broj & ", @Tip_RabStav='T'", Log)
+        Assert.Contains("EXEC sp_RabNalDok_LotBroevi_Zap @Sifra_OERab=4, @Broj_RabN=" & Broj & ", @Tip_RabStav='P'", Log)
+        Assert.Contains("EXEC sp_RabNalDokBezPolupr_Zap @Sifra_OERab=4, @Broj_RabN=" & Broj, Log)
+        Assert.Equal(Pecateni + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
+        ' The print's first read found the record's consumption document (type 191, saved just before)
+        ' and took its type's layout.
+        Dim Linii As String() = Log.Split({vbLf}, StringSplitOptions.None)
+        Dim Prva As Integer = Array.FindIndex(Linii, Function(l) l.EndsWith("EXEC sp_RabNalDok_Zap @Sifra_OERab=4, @Broj_RabN=" & Broj & ", @Tip_RabStav='T'"))
+        Assert.Contains("EXEC sp_PodigniMatic @Sifra=191, @Tabela='TipDok'", Linii(Prva + 1))
+    End Sub
+
+    ''' <summary>
+    ''' a-analvoz with Konfig MatDokSoSerBr D, on the grid: the row of van 404001 (sold on invoice 4/10/401
+    ''' under chassis SAS404001), "the statement of conformity" chosen and confirmation P-4042 typed: the
+    ''' statement by serial number shows the van with that chassis and number.
+    ''' </summary>
+    <Fact>
+    Public Sub VoziloIzjavaPoSeriskiBroj()
+        Dim Redovi As String() = Nothing
+        Dim Pred As Integer = Neuspesni()
+        Konfig("MatDokSoSerBr", "D")
+        Try
+            Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-analvoz", "", "", "", Nothing, Nothing)
+                    Vnesi(p, "txtOrgEd", "4")
+                    Stikliraj(p, "chSite", False)
+                    CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2029, 6, 1)
+                    CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2029, 6, 30)
+                    Stikliraj(p, "btnEkran", True)
+                    Pritisni(p, "cmdPrikazi")
+                    Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                    Dim Tabela As DataTable = CType(GetType(WTrgP.IzvPreglOpst).GetProperty("gTabelata", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(Izv, Nothing), DataTable)
+                    Dim Red As Integer = Tabela.Rows.IndexOf(Tabela.Select("Sifra_Art = '404001'").Single())
+                    GetType(WTrgP.IzvPreglOpst).GetMethod("TojNestoIzbra", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Izv, New Object() {Red, "Sifra_Art"})
+                    Application.DoEvents()
+                    Redovi = VoPregled("Sifra_Art", "KontrSer", "PotvrdaBr")
+                    Izv.Close()
+                    p.Close()
+                End Sub,
+                Sub(f)
+                    If TypeOf f Is WTrgP.IzborOpstChk Then
+                        For Each c As WTrgP.OpstCheckBox In f.Controls.OfType(Of WTrgP.OpstCheckBox)()
+                            c.Checked = (c.KojPoRed = 0)
+                        Next
+                        f.DialogResult = DialogResult.Yes
+                    ElseIf TypeOf f Is WTrgP.NorrelorNaslovIzv Then
+                        SqlStandIn.Kontrola(f, "txtPotvrda").Text = "P-4042"
+                    Else
+                        Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                    End If
+                End Sub)
+        Finally
+            Konfig("MatDokSoSerBr", Nothing)
+        End Try
+        Assert.Equal("", String.Join("|", Poraki))
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_PecatiIzjava_Ser @Sifra_Art='404001', @KontrSer='SAS404001'", Sql.Log())
+        Assert.Equal({"404001 SAS404001 P-4042"}, Redovi)
+    End Sub
+
+    '''<summary>Types one grid row cell by cell as a user does, then moves back to the first row.</summary>
+    Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        For i As Integer = 0 To Koloni.Length - 1
+            Lista.OdiNaRedicaKolona(Red, Koloni(i))
+            SqlStandIn.Kontrola(Ekran, Polinja(i)).Text = Vrednosti(i)
+        Next
+        Lista.OdiNaRedicaKolona(1, Koloni(0))
+    End Sub
 End Class

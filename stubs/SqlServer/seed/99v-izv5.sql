@@ -5,10 +5,10 @@ VALUES (4, 'Konfekcija 4', 'G', 'M', 'N', 'N', 'Ohrid');
 -- Van 404001 (a-vozila, confirm and print: the statement of conformity, sp_PecatiIzjava): its chassis
 -- SAS404001 and its confirmation of conformity P-4040.
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Cena) VALUES
-    ('404001', 'Kombi 4', 'kom', '001', '000001', 'M', 'D', 'D', 1, 0, 0),
-    ('404010', 'Kosula 4', 'kom', '001', '000001', 'M', 'D', 'D', 1, 300, 400),
-    ('404011', 'Platno 4', 'm', '001', '000001', 'M', 'D', 'D', 1, 50, 60),
-    ('404012', 'Kopce 4', 'kom', '001', '000001', 'M', 'D', 'D', 1, 2, 3);
+    ('404001', 'Kombi 4', 'kom', '001', '000401', 'M', 'D', 'D', 1, 0, 0),
+    ('404010', 'Kosula 4', 'kom', '001', '000401', 'M', 'D', 'D', 1, 300, 400),
+    ('404011', 'Platno 4', 'm', '001', '000401', 'M', 'D', 'D', 1, 50, 60),
+    ('404012', 'Kopce 4', 'kom', '001', '000401', 'M', 'D', 'D', 1, 2, 3);
 INSERT INTO Vozila (Sifra_Art, KomOznaka, BrSasija, BrMotor, GodProiz, GodModel, PotvrdaSoobr)
 VALUES ('404001', 'Kombi 4 L1', 'SAS404001', 'MOT404', '2028', '2028', 'P-4040');
 -- Shirt 404010 in blue 404 (a-sostav-t, Konfig daliboivel D: the bill of material by colour): 1.5 m of
@@ -27,3 +27,10 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sif
 VALUES (4, 20, 401, 'V', '2', '000002', 10, 1, '2029-06-01', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
 SELECT DokrID, 4, '20', 401, 1, '2029-06-01', '404011', 'V', 20, 50, 50, 50, 50, 0, '001', 'N', 'N' FROM Dokr WHERE Sifra_oe = 4 AND Sifra_dok = 20 AND Broj_dok = 401;
+-- Van 404001 sold on invoice 4/10/401 of 2029-06-10 under its chassis SAS404001 (a-analvoz with Konfig
+-- MatDokSoSerBr D: the row's statement of conformity by serial number, sp_PecatiIzjava_Ser) to client 000401.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven) VALUES ('000401', 'Kupuvac 4', 'Ulica 4', 'Ohrid', '4030000000401', 'D');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (4, 10, 401, 'I', '1', '000401', 10, 1, '2029-06-10', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena, KontrSer)
+SELECT DokrID, 4, 10, 401, 1, '2029-06-10', '404001', '000401', 'I', 1, 20000, 20000, 20000, 18, '001', 'N', 'SAS404001' FROM Dokr WHERE Sifra_oe = 4 AND Sifra_dok = 10 AND Broj_dok = 401;
