@@ -296,6 +296,47 @@ Public Class IzvMater5OpcTests
         Assert.Equal({"404001 SAS404001 P-4042"}, Redovi)
     End Sub
 
+    ''' <summary>
+    ''' a-magstavr, a new receipt (20) of unit 4 from client 000401: cloth 404011, 5 m in lot L4, typed with
+    ''' "identifikaciona kartica" ticked; F5 prints the item's identification card at once to the printer,
+    ''' with the article's name and the client's.
+    ''' </summary>
+    <Fact>
+    Public Sub IdentifikacionaKarticaOdPriemnica()
+        Dim Pred As Integer = Neuspesni()
+        Dim Pecateni As Integer = Directory.GetFiles(Stampac.Spool, "d*").Length
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-magstavr", "", "", "", Nothing, Nothing)
+                Vnesi(m, "txtSifOETros", "4")
+                Vnesi(m, "txtSifDok", "20")
+                SqlStandIn.Kontrola(m, "txtBrDok").Focus()
+                Application.DoEvents()
+                Vnesi(m, "txtSifra_kup", "000401")
+                Stikliraj(m, "chIdentifKart", True)
+                VnesiRed(m, "lstStavki", 1, {"sifart", "kolic", "lot"}, {"txtSifArt", "txtKolic", "txtLot"}, {"404011", "5", "L4"})
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                l.OdiNaRedicaKolona(1, "kolic")
+                Application.DoEvents()
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(m, New Object() {New KeyEventArgs(Keys.F5)})
+                Application.DoEvents()
+                m.Close()
+            End Sub,
+            Sub(f)
+                If TypeOf f Is WTrgP.MsgKraj Then
+                    CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                Else
+                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                End If
+            End Sub)
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_KontrolenList_Priem_Odma @SpecOzn=", Sql.Log())
+        Dim Povik As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Last(Function(l) l.Contains("EXEC sp_KontrolenList_Priem_Odma"))
+        Assert.Contains("@Sifra_Oe='4', @Lot='L4', @ImeArt='Platno 4', @Isporacatel='Kupuvac 4', @Kolic=5", Povik)
+        Assert.Contains("@SifArt='404011'", Povik)
+        Assert.Equal(Pecateni + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
+    End Sub
+
     '''<summary>Types one grid row cell by cell as a user does, then moves back to the first row.</summary>
     Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
         Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
