@@ -1257,3 +1257,6 @@ CREATE TABLE SSCC_Artikli (SSCC_Oznaka NVARCHAR(40) COLLATE NOCASE, Rbr INT, GTI
 -- read by sp_PregledSostavPelveLin and Sp_RabNal_SuroviniPoSostavPelveLin).
 CREATE TABLE SostavPelveLin (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Boja INT, Sifra_Sur NVARCHAR(20) COLLATE NOCASE,
     Sifra_Boja_Sur INT, Kolic DECIMAL(18,4), Oznaka_Boja NVARCHAR(10));
+-- izv5: the number of children a unit (a kindergarten) cares for by age, the older and the younger
+-- group, from a date on (sp_DajBrojDecaPoVozrast: a requisition's print with Konfig KojaFirma GradSnez).
+CREATE TABLE DecaPoVozrast (Sifra_Oe INT, Datum DATETIME, Pogolemi INT, Pomali INT, PRIMARY KEY (Sifra_Oe, Datum));

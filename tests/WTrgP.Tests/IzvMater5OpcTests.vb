@@ -337,6 +337,40 @@ Public Class IzvMater5OpcTests
         Assert.Equal(Pecateni + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
     End Sub
 
+    ''' <summary>
+    ''' a-ispfakt with Konfig KojaFirma GradSnez: invoice 4/10/401 of 10 June 2029 printed as a requisition
+    ''' ("Trebuvanje", Preview): the form carries the number of older and younger children unit 4 cared
+    ''' for on that date (12 and 8, counted from 1 June).
+    ''' </summary>
+    <Fact>
+    Public Sub TrebuvanjeSoBrojDecaPoVozrast()
+        Dim Zaglavie As String = ""
+        Dim Pred As Integer = Neuspesni()
+        Konfig("kojafirma", "GradSnez")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-ispfakt"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "4")
+                    Vnesi(p, "txtSifraDok", "10")
+                    Vnesi(p, "txtBrDok", "401")
+                    Stikliraj(p, "optTreb", True)
+                    Stikliraj(p, "btnPreview", True)
+                    Pritisni(p, "cmdPrikazi")
+                    Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                    Dim Pregled As CrystalReportViewer = Izv.Controls.OfType(Of CrystalReportViewer)().Single()
+                    Zaglavie = String.Join(vbLf, Pregled.Controls.OfType(Of Label)().Select(Function(l) l.Text))
+                    Izv.Close()
+                End Sub)
+        Finally
+            Konfig("kojafirma", Nothing)
+        End Try
+        Assert.Equal("", String.Join("|", Poraki))
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_DajBrojDecaPoVozrast @Sifra_Oe='4', @Datum=", Sql.Log())
+        Assert.Contains("Pogolemi = 12", Zaglavie)
+        Assert.Contains("Pomali = 8", Zaglavie)
+    End Sub
+
     '''<summary>Types one grid row cell by cell as a user does, then moves back to the first row.</summary>
     Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
         Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)

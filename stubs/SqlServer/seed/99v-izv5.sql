@@ -34,3 +34,6 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sif
 VALUES (4, 10, 401, 'I', '1', '000401', 10, 1, '2029-06-10', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, DanDokCena, KontrSer)
 SELECT DokrID, 4, 10, 401, 1, '2029-06-10', '404001', '000401', 'I', 1, 20000, 20000, 20000, 18, '001', 'N', 'SAS404001' FROM Dokr WHERE Sifra_oe = 4 AND Sifra_dok = 10 AND Broj_dok = 401;
+-- Unit 4's children by age (a-ispfakt "Trebuvanje" with Konfig KojaFirma GradSnez): 12 older and 8
+-- younger from 1 June 2029, 14 and 9 from 1 July.
+INSERT INTO DecaPoVozrast (Sifra_Oe, Datum, Pogolemi, Pomali) VALUES (4, '2029-06-01 00:00:00', 12, 8), (4, '2029-07-01 00:00:00', 14, 9);
