@@ -1260,3 +1260,8 @@ CREATE TABLE SostavPelveLin (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Boja I
 -- izv5: the number of children a unit (a kindergarten) cares for by age, the older and the younger
 -- group, from a date on (sp_DajBrojDecaPoVozrast: a requisition's print with Konfig KojaFirma GradSnez).
 CREATE TABLE DecaPoVozrast (Sifra_Oe INT, Datum DATETIME, Pogolemi INT, Pomali INT, PRIMARY KEY (Sifra_Oe, Datum));
+-- izv5: the loyalty clients a unit's documents are issued to (Konfig VnesKlientVoDokOdOE: a-matdok's client
+-- field, Dokr.Sifra_Kor; the points given on a document are its Dokr.AltBroj), with the points each has
+-- collected (sp_PreglDokKlient_Sumarno), and their code lookup.
+CREATE TABLE Klienti (Sifra_Kor NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeKlient NVARCHAR(50), Poeni DECIMAL(18,2) DEFAULT 0);
+CREATE VIEW lkp_Klienti AS SELECT Sifra_Kor AS Sifra, ImeKlient AS Ime, '' AS Ime2 FROM Klienti;

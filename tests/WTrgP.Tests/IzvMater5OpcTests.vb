@@ -371,6 +371,46 @@ Public Class IzvMater5OpcTests
         Assert.Contains("Pomali = 8", Zaglavie)
     End Sub
 
+    ''' <summary>
+    ''' a-matdok with Konfig VnesKlientVoDokOdOE 4 (client fields for unit 4): a new invoice (10) of unit 4,
+    ''' loyalty client 000401 typed: the screen shows the client's balance of points, the 100 collected less
+    ''' the 30 given on invoice 4/10/402.
+    ''' </summary>
+    <Fact>
+    Public Sub KlientSoSaldoNaPoeniVoDokument()
+        Dim Saldo As String = ""
+        Dim Pred As Integer = Neuspesni()
+        Konfig("VnesKlientVoDokOdOE", "4")
+        Try
+            Sql.VoEkran(Of Form)(Poraki,
+                Sub()
+                    Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-matdok", "", "", "", Nothing, Nothing)
+                    Vnesi(e, "txtSifra_oe", "4")
+                    Vnesi(e, "txtSifra_dok", "10")
+                    SqlStandIn.Kontrola(e, "txtBroj_dok").Focus()
+                    Application.DoEvents()
+                    Vnesi(e, "txtSifKlient", "000401")
+                    Application.DoEvents()
+                    Saldo = SqlStandIn.Kontrola(e, "lbltxtSaldo").Text
+                    Pritisni(e, "cmdPonisti")
+                    e.Close()
+                End Sub,
+                Sub(f)
+                    If TypeOf f Is WTrgP.MsgKraj Then
+                        CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                    Else
+                        Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                    End If
+                End Sub)
+        Finally
+            Konfig("VnesKlientVoDokOdOE", Nothing)
+        End Try
+        Assert.Equal("", String.Join("|", Poraki))
+        Assert.Equal(Pred, Neuspesni())
+        Assert.Contains("EXEC sp_PreglDokKlient_Sumarno @Sifra_Oe='4', @Datum_Dok_Do=", Sql.Log())
+        Assert.Equal("70", Saldo)
+    End Sub
+
     '''<summary>Types one grid row cell by cell as a user does, then moves back to the first row.</summary>
     Private Shared Sub VnesiRed(ByVal Ekran As Form, ByVal Mreza As String, ByVal Red As Integer, ByVal Koloni As String(), ByVal Polinja As String(), ByVal Vrednosti As String())
         Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)

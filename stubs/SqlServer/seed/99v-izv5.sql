@@ -37,3 +37,8 @@ SELECT DokrID, 4, 10, 401, 1, '2029-06-10', '404001', '000401', 'I', 1, 20000, 2
 -- Unit 4's children by age (a-ispfakt "Trebuvanje" with Konfig KojaFirma GradSnez): 12 older and 8
 -- younger from 1 June 2029, 14 and 9 from 1 July.
 INSERT INTO DecaPoVozrast (Sifra_Oe, Datum, Pogolemi, Pomali) VALUES (4, '2029-06-01 00:00:00', 12, 8), (4, '2029-07-01 00:00:00', 14, 9);
+-- Loyalty client 000401 of unit 4 (a-matdok with Konfig VnesKlientVoDokOdOE 4: the client's balance of
+-- points, sp_PreglDokKlient_Sumarno) has collected 100 points and was given 30 on invoice 4/10/402.
+INSERT INTO Klienti (Sifra_Kor, ImeKlient, Poeni) VALUES ('000401', 'Klient 4', 100);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc, Sifra_Kor, AltBroj, Kasa, Toc200)
+VALUES (4, 10, 402, 'I', '1', '000401', 10, 1, '2026-06-11', 'N', 0, '000401', '30', 15, 1230);
