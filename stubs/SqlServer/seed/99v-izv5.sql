@@ -19,10 +19,14 @@ INSERT INTO SostavPelveLin (Sifra_Art, Sifra_Boja, Sifra_Sur, Sifra_Boja_Sur, Ko
     ('404010', 404, '404011', 404, 1.5, 'S'), ('404010', 404, '404012', 405, 6, 'B');
 -- Work order 4/401 (a-pec_rabnal with Konfig daliboivel D): 10 blue shirts 404010 at 400, 4 in size
 -- 4041 and 6 in size 4042. Unit 4 holds 20 m of cloth 404011 (receipt 4/20/401).
-INSERT INTO RabNal (RabNalID, Sifra_oeRab, Broj_RabN, Datum_Otv, Opis, Sifra_Proiz, Pomosen) VALUES
-    (401, 4, 401, '2029-06-01 00:00:00', 'Kosuli 4', '404010', 'N');
-INSERT INTO StaRabNal (SRNID, RabNalID, Sifra_Art, Kolic, Cena, Kolic_Repro, Opis_StaRab, Alt_Kolic) VALUES (401, 401, '404010', 10, 400, 0, 'Kosuli', 0);
-INSERT INTO StaRabNalPelveLin (RabNalID, SRNID, Sifra_Boja, Sifra_Velic, Kolic) VALUES (401, 401, 404, 4041, 4), (401, 401, 404, 4042, 6);
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Opis, Sifra_Proiz, Pomosen) VALUES
+    (4, 401, '2029-06-01 00:00:00', 'Kosuli 4', '404010', 'N');
+INSERT INTO StaRabNal (RabNalID, Sifra_Art, Kolic, Cena, Kolic_Repro, Opis_StaRab, Alt_Kolic)
+SELECT RabNalID, '404010', 10, 400, 0, 'Kosuli', 0 FROM RabNal WHERE Sifra_oeRab = 4 AND Broj_RabN = 401;
+INSERT INTO StaRabNalPelveLin (RabNalID, SRNID, Sifra_Boja, Sifra_Velic, Kolic)
+SELECT s.RabNalID, s.SRNID, 404, v.Sifra_Velic, v.Kolic FROM StaRabNal s JOIN RabNal r ON r.RabNalID = s.RabNalID
+    JOIN (SELECT 4041 AS Sifra_Velic, 4 AS Kolic UNION ALL SELECT 4042, 6) v
+WHERE r.Sifra_oeRab = 4 AND r.Broj_RabN = 401;
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
 VALUES (4, 20, 401, 'V', '2', '000002', 10, 1, '2029-06-01', 'N', 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, DanDokCena, DanMagCena)
