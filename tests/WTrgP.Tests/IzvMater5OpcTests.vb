@@ -134,11 +134,12 @@ Public Class IzvMater5OpcTests
     ''' <summary>
     ''' a-sostav-t: shirt 404010 in white 405 gets its bill of material, 1.4 m of cloth 404011 and 6 buttons
     ''' 404012 in white, saved; typed again it shows both rows; Pregled then lists the bills of material by
-    ''' colour in the grid, the seeded blue one (1.5 m of blue cloth, 6 white buttons) and the new one.
+    ''' colour in the grid, the seeded blue one (1.5 m of blue cloth, 6 white buttons) and the new one; the
+    ''' buttons changed to 8 and saved, typed again it shows 8; deleted, typed again it is empty.
     ''' </summary>
     <Fact>
     Public Sub SostavPoBoiSeCuvaIPregleduva()
-        Dim Redovi As String() = Nothing, Procitani As String() = Nothing
+        Dim Redovi As String() = Nothing, Procitani As String() = Nothing, PoIzmena As String() = Nothing, PoBrisenje As String() = Nothing
         Dim Pred As Integer = Neuspesni()
         Sql.VoEkran(Of Form)(Poraki,
             Sub()
@@ -155,6 +156,18 @@ Public Class IzvMater5OpcTests
                     Where(Function(r) r.Trim("|"c) <> "").ToArray()
                 Pritisni(m, "cmdPreg")
                 Redovi = VoTabela("Sifra_Art", "Sifra_Boja", "Sifra_Sur", "Sifra_Boja_Sur", "Kolic").Where(Function(r) r.StartsWith("404")).ToArray()
+                Vnesi(m, "txtSifArt", "404010")
+                Vnesi(m, "txtSifBoja", "405")
+                VnesiRed(m, "lstSostav", 2, {"kol"}, {"txtKolicina"}, {"8"})
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtSifArt", "404010")
+                Vnesi(m, "txtSifBoja", "405")
+                PoIzmena = Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("sur", r).Trim() & "|" & Lista.Pole("kol", r).Trim()).
+                    Where(Function(r) r.Trim("|"c) <> "").ToArray()
+                Pritisni(m, "cmdBrisi")
+                Vnesi(m, "txtSifArt", "404010")
+                Vnesi(m, "txtSifBoja", "405")
+                PoBrisenje = Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("sur", r).Trim()).Where(Function(r) r <> "").ToArray()
                 m.Close()
             End Sub,
             Sub(f)
@@ -170,6 +183,8 @@ Public Class IzvMater5OpcTests
         Assert.Equal("404011||1.4000;404012|405|6.0000", String.Join(";", Procitani))
         Assert.Equal("404010 404 404011 404 1.5;404010 404 404012 405 6;404010 405 404011  1.4;404010 405 404012 405 6",
                      String.Join(";", Redovi.Select(Function(r) r.Replace(".0000", "").Replace("1.5000", "1.5").Replace("1.4000", "1.4"))))
+        Assert.Equal("404011|1.4000;404012|8.0000", String.Join(";", PoIzmena))
+        Assert.Empty(PoBrisenje)
     End Sub
 
     ''' <summary>
