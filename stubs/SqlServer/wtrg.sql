@@ -1278,3 +1278,16 @@ CREATE TABLE ArhDokCFMA (Sifra_OE INT, Sifra_Dok INT, Broj_Dok INT, Rbr INT, Pat
 CREATE TABLE PopisDok (Sifra_Oe INT, Sifra_Dok INT, Broj_Dok INT, RbrPopis INT, Datum_Dok DATETIME,
     Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     Kolic DECIMAL(18,4), Popis DECIMAL(18,4), Ostaveno DECIMAL(18,4));
+-- izv5: the bill of material by colour (a-sostav-t, MaskPelveLinSostav / BazaPelveLinSostav with Konfig
+-- daliboivel D: product and its colour, each raw material with its colour, quantity and colour mark;
+-- read by sp_PregledSostavPelveLin and Sp_RabNal_SuroviniPoSostavPelveLin).
+CREATE TABLE SostavPelveLin (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Boja INT, Sifra_Sur NVARCHAR(20) COLLATE NOCASE,
+    Sifra_Boja_Sur INT, Kolic DECIMAL(18,4), Oznaka_Boja NVARCHAR(10));
+-- izv5: the number of children a unit (a kindergarten) cares for by age, the older and the younger
+-- group, from a date on (sp_DajBrojDecaPoVozrast: a requisition's print with Konfig KojaFirma GradSnez).
+CREATE TABLE DecaPoVozrast (Sifra_Oe INT, Datum DATETIME, Pogolemi INT, Pomali INT, PRIMARY KEY (Sifra_Oe, Datum));
+-- izv5: the loyalty clients a unit's documents are issued to (Konfig VnesKlientVoDokOdOE: a-matdok's client
+-- field, Dokr.Sifra_Kor; the points given on a document are its Dokr.AltBroj), with the points each has
+-- collected (sp_PreglDokKlient_Sumarno), and their code lookup.
+CREATE TABLE Klienti (Sifra_Kor NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeKlient NVARCHAR(50), Poeni DECIMAL(18,2) DEFAULT 0);
+CREATE VIEW lkp_Klienti AS SELECT Sifra_Kor AS Sifra, ImeKlient AS Ime, '' AS Ime2 FROM Klienti;
