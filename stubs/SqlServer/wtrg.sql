@@ -1278,9 +1278,9 @@ CREATE TABLE ArhDokCFMA (Sifra_OE INT, Sifra_Dok INT, Broj_Dok INT, Rbr INT, Pat
 CREATE TABLE PopisDok (Sifra_Oe INT, Sifra_Dok INT, Broj_Dok INT, RbrPopis INT, Datum_Dok DATETIME,
     Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Obj INT, Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     Kolic DECIMAL(18,4), Popis DECIMAL(18,4), Ostaveno DECIMAL(18,4));
--- izv5: the bill of material by colour (a-sostav-t, MaskPelveLinSostav / BazaPelveLinSostav with Konfig
--- daliboivel D: product and its colour, each raw material with its colour, quantity and colour mark;
--- read by sp_PregledSostavPelveLin and Sp_RabNal_SuroviniPoSostavPelveLin).
+-- izv5: the bill of material by colour (Konfig daliboivel D: product and its colour, each raw material
+-- with its colour, quantity and colour mark; read by Sp_RabNal_SuroviniPoSostavPelveLin; a-sostav-t,
+-- which keeps it, opens only from the left menus of screens no menu code reaches).
 CREATE TABLE SostavPelveLin (Sifra_Art NVARCHAR(20) COLLATE NOCASE, Sifra_Boja INT, Sifra_Sur NVARCHAR(20) COLLATE NOCASE,
     Sifra_Boja_Sur INT, Kolic DECIMAL(18,4), Oznaka_Boja NVARCHAR(10));
 -- izv5: the number of children a unit (a kindergarten) cares for by age, the older and the younger

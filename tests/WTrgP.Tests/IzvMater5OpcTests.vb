@@ -132,62 +132,6 @@ Public Class IzvMater5OpcTests
     End Sub
 
     ''' <summary>
-    ''' a-sostav-t: shirt 404010 in white 405 gets its bill of material, 1.4 m of cloth 404011 and 6 buttons
-    ''' 404012 in white, saved; typed again it shows both rows; Pregled then lists the bills of material by
-    ''' colour in the grid, the seeded blue one (1.5 m of blue cloth, 6 white buttons) and the new one; the
-    ''' buttons changed to 8 and saved, typed again it shows 8; deleted, typed again it is empty.
-    ''' </summary>
-    <Fact>
-    Public Sub SostavPoBoiSeCuvaIPregleduva()
-        Dim Redovi As String() = Nothing, Procitani As String() = Nothing, PoIzmena As String() = Nothing, PoBrisenje As String() = Nothing
-        Dim Pred As Integer = Neuspesni()
-        Sql.VoEkran(Of Form)(Poraki,
-            Sub()
-                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-sostav-t", "", "", "", Nothing, Nothing)
-                Vnesi(m, "txtSifArt", "404010")
-                Vnesi(m, "txtSifBoja", "405")
-                VnesiRed(m, "lstSostav", 1, {"sur", "kol"}, {"txtSifSur", "txtKolicina"}, {"404011", "1.4"})
-                VnesiRed(m, "lstSostav", 2, {"sur", "boja", "kol"}, {"txtSifSur", "txtSifra_Boja_Sur", "txtKolicina"}, {"404012", "405", "6"})
-                Pritisni(m, "cmdPotv")
-                Vnesi(m, "txtSifArt", "404010")
-                Vnesi(m, "txtSifBoja", "405")
-                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd)
-                Procitani = Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("sur", r).Trim() & "|" & Lista.Pole("boja", r).Trim() & "|" & Lista.Pole("kol", r).Trim()).
-                    Where(Function(r) r.Trim("|"c) <> "").ToArray()
-                Pritisni(m, "cmdPreg")
-                Redovi = VoTabela("Sifra_Art", "Sifra_Boja", "Sifra_Sur", "Sifra_Boja_Sur", "Kolic").Where(Function(r) r.StartsWith("404")).ToArray()
-                Vnesi(m, "txtSifArt", "404010")
-                Vnesi(m, "txtSifBoja", "405")
-                VnesiRed(m, "lstSostav", 2, {"kol"}, {"txtKolicina"}, {"8"})
-                Pritisni(m, "cmdPotv")
-                Vnesi(m, "txtSifArt", "404010")
-                Vnesi(m, "txtSifBoja", "405")
-                PoIzmena = Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("sur", r).Trim() & "|" & Lista.Pole("kol", r).Trim()).
-                    Where(Function(r) r.Trim("|"c) <> "").ToArray()
-                Pritisni(m, "cmdBrisi")
-                Vnesi(m, "txtSifArt", "404010")
-                Vnesi(m, "txtSifBoja", "405")
-                PoBrisenje = Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("sur", r).Trim()).Where(Function(r) r <> "").ToArray()
-                m.Close()
-            End Sub,
-            Sub(f)
-                If TypeOf f Is WTrgP.MsgKraj Then
-                    CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
-                Else
-                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
-                End If
-            End Sub)
-        Assert.Equal("", String.Join("|", Poraki))
-        Assert.Equal(Pred, Neuspesni())
-        Assert.Contains("EXEC SP_ZacuvajSostavPelveLin @Sifra_Art='404010', @Sifra_Boja=405, @Sifra_sur='404012', @Sifra_Boja_Sur=405, @Kolic=6", Sql.Log())
-        Assert.Equal("404011||1.4000;404012|405|6.0000", String.Join(";", Procitani))
-        Assert.Equal("404010 404 404011 404 1.5;404010 404 404012 405 6;404010 405 404011  1.4;404010 405 404012 405 6",
-                     String.Join(";", Redovi.Select(Function(r) r.Replace(".0000", "").Replace("1.5000", "1.5").Replace("1.4000", "1.4"))))
-        Assert.Equal("404011|1.4000;404012|8.0000", String.Join(";", PoIzmena))
-        Assert.Empty(PoBrisenje)
-    End Sub
-
-    ''' <summary>
     ''' a-pec_rabnal with Konfig daliboivel D: work order 4/401 as "Nalog za proizvodstvo" lists its shirts
     ''' by size (4 and 6 at 400); "Potrebni surovini" with unit 4's stock: 15 m of blue cloth (20 in
     ''' stock) and 60 white buttons (none).
