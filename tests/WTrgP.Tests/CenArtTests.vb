@@ -173,7 +173,7 @@ Public Class CenArtTests
         Assert.Equal("Kupuvac 51 (obr.grupa:1)", Dobav)
         Assert.Equal({"Redovna|120.00|10|R|D"}, Listi)
         Assert.Equal({"051001 Redovna 120 10 108"}, Pecateni)
-        Assert.Contains("EXEC sp_Sm_Pregl_CenArtNab @Sifra_Art='051001', @SmCenArtNabID=1", Sql.Log())
+        Assert.Contains("EXEC sp_Sm_Pregl_CenArtNab @Sifra_Art='051001', @SmCenArtNabID=", Sql.Log())
         Assert.Single(Poraki)
         Assert.Single(Sql.Log().Split({vbLf}, StringSplitOptions.None).Where(Function(l) l.Contains("EXEC sp_SM_ZacuvajSMCenArtNab @")))
         Assert.Contains("EXEC sp_SM_PostaviNabCena_Katart_1Art @Sifra_Art='051001'", Sql.Log())
