@@ -70,7 +70,7 @@ Public Class UnvDokNarVrski
 
                 .Parameters.Clear()
                 .Parameters.Add(New SqlClient.SqlParameter("@NarID", wNarId))
-                .Parameters.Add(New SqlClient.SqlParameter("@Oslobodeno", SqlDbType.Bit, 1))
+                .Parameters.Add(New SqlClient.SqlParameter("@Oslobodeno", SqlDbType.Char, 1))
                 .Parameters("@Oslobodeno").Direction = ParameterDirection.Output
                 ' Variable-length output parameters need an explicit size. Any message longer than
                 ' 400 characters comes back cut to 400.
@@ -117,7 +117,7 @@ Public Class UnvDokNarVrski
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe2", wSifra_Oe))
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Nar2", wSifra_Dok))
                 .Parameters.Add(New SqlClient.SqlParameter("@Broj_Nar2", wBroj_Dok))
-                .Parameters.Add(New SqlClient.SqlParameter("@Oslobodeno", SqlDbType.Bit, 1))
+                .Parameters.Add(New SqlClient.SqlParameter("@Oslobodeno", SqlDbType.Char, 1))
                 .Parameters("@Oslobodeno").Direction = ParameterDirection.Output
                 .Parameters.Add(New SqlClient.SqlParameter("@OpisGrs", SqlDbType.VarChar, 400))
                 .Parameters("@OpisGrs").Direction = ParameterDirection.Output
@@ -210,7 +210,7 @@ Public Class UnvDokNarVrski
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", wSifra_Oe))
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Nar", wSifra_Nar))
                 .Parameters.Add(New SqlClient.SqlParameter("@Broj_Nar", wBroj_Nar))
-                .Parameters.Add(New SqlClient.SqlParameter("@Moze", SqlDbType.Bit, 1))
+                .Parameters.Add(New SqlClient.SqlParameter("@Moze", SqlDbType.Char, 1))
                 .Parameters("@Moze").Direction = ParameterDirection.Output
                 .Parameters.Add(New SqlClient.SqlParameter("@OpisGrs", SqlDbType.VarChar, 400))
                 .Parameters("@OpisGrs").Direction = ParameterDirection.Output
@@ -318,7 +318,7 @@ Public Class UnvDokNarVrski
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe2", wSifra_Oe))
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Nar2", wSifra_Dok))
                 .Parameters.Add(New SqlClient.SqlParameter("@Broj_Nar2", wBroj_Dok))
-                .Parameters.Add(New SqlClient.SqlParameter("@Oslobodeno", SqlDbType.Bit, 1))
+                .Parameters.Add(New SqlClient.SqlParameter("@Oslobodeno", SqlDbType.Char, 1))
                 .Parameters("@Oslobodeno").Direction = ParameterDirection.Output
                 .Parameters.Add(New SqlClient.SqlParameter("@OpisGrs", SqlDbType.VarChar, 400))
                 .Parameters("@OpisGrs").Direction = ParameterDirection.Output
@@ -359,7 +359,7 @@ Public Class UnvDokNarVrski
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", wSifra_Oe))
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Nar", wSifra_Nar))
                 .Parameters.Add(New SqlClient.SqlParameter("@Broj_Nar", wBroj_Nar))
-                .Parameters.Add(New SqlClient.SqlParameter("@Moze", SqlDbType.Bit, 1))
+                .Parameters.Add(New SqlClient.SqlParameter("@Moze", SqlDbType.Char, 1))
                 .Parameters("@Moze").Direction = ParameterDirection.Output
                 .Parameters.Add(New SqlClient.SqlParameter("@OpisGrs", SqlDbType.VarChar, 400))
                 .Parameters("@OpisGrs").Direction = ParameterDirection.Output
@@ -447,7 +447,7 @@ nov_txt:
                 .Parameters.Clear()
                 .Parameters.Add(New SqlClient.SqlParameter("@NarID1", wNarId1))
                 .Parameters.Add(New SqlClient.SqlParameter("@Realiziran", wRealiziran))
-                .Parameters.Add(New SqlClient.SqlParameter("@Moze", SqlDbType.Bit, 1))
+                .Parameters.Add(New SqlClient.SqlParameter("@Moze", SqlDbType.Char, 1))
                 .Parameters("@Moze").Direction = ParameterDirection.Output
                 .Parameters.Add(New SqlClient.SqlParameter("@OpisGrs", SqlDbType.VarChar, 400))
                 .Parameters("@OpisGrs").Direction = ParameterDirection.Output

@@ -201,7 +201,7 @@ Partial Public Class UnvMater
         .Parameters("@DokCena").Direction = ParameterDirection.Output
         .Parameters("@DokCena").Scale = 4
 
-        .Parameters.Add(New SqlParameter("@DanDokCena", SqlDbType.Bit, 1))
+        .Parameters.Add(New SqlParameter("@DanDokCena", SqlDbType.Char, 1))
         .Parameters("@DanDokCena").Direction = ParameterDirection.Output
 
         .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
@@ -584,10 +584,10 @@ Partial Public Class UnvMater
         .Parameters("@Cena").Direction = ParameterDirection.Output
         .Parameters("@Cena").Scale = 4
 
-        .Parameters.Add(New SqlParameter("@DanCena", SqlDbType.Bit, 1))
+        .Parameters.Add(New SqlParameter("@DanCena", SqlDbType.Char, 1))
         .Parameters("@DanCena").Direction = ParameterDirection.Output
 
-        .Parameters.Add(New SqlParameter("@ImaZapis", SqlDbType.Bit, 1))
+        .Parameters.Add(New SqlParameter("@ImaZapis", SqlDbType.Char, 1))
         .Parameters("@ImaZapis").Direction = ParameterDirection.Output
 
         .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
@@ -607,8 +607,8 @@ Partial Public Class UnvMater
           wDanCena = Konv.ObjVoStr(selCmd.Parameters("@DanCena").Value)
           wImaZapis = Konv.ObjVoStr(selCmd.Parameters("@ImaZapis").Value)
           ' wCena and wDanCena are overwritten whenever the return code is 0, so a False result
-          ' caused by @ImaZapis not being "D" can still change the caller's variables. On the
-          ' early return they stay untouched.
+          ' for an article without a planned price (@ImaZapis "N") can still change the caller's
+          ' variables. On the early return they stay untouched.
           If wImaZapis <> "D" Then uspeh = False
 
         End If

@@ -367,4 +367,47 @@ Public Class Unv4OpcTests
         Assert.Contains("EXEC sp_sm_asort_dob @Sifra_Kup='000501', @Sifra_Oe='5'", Log)
         Assert.Equal({"050005"}, Stavki)
     End Sub
+    ''' <summary>
+    ''' a-matdok with Konfig MoraDaImaPlanCena D (every item needs a planned price) in unit 5, which takes
+    ''' planned prices: an invoice with 050001, whose planned price is 64.50, is saved (SP_DajPlanCenaZaArt
+    ''' answers @ImaZapis "D").
+    ''' </summary>
+    <Fact>
+    Public Sub DokumentotSoPlanskaCenaSeZacuvuva()
+        Dim Log As String = ""
+        Izvrsi("UPDATE Konfig SET MoraDaImaPlanCena = 'D'")
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "5", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "000501")
+                    VnesiStavki(e, "050001", "1", Nothing)
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET MoraDaImaPlanCena = NULL")
+        End Try
+        Assert.Contains("EXEC SP_DajPlanCenaZaArt @Sifra_Oe='5', @Sifra_Art='050001'", Log)
+        Assert.Contains("@Sifra_art='050001', @Kolic=1,", Log)
+    End Sub
+    ''' <summary>
+    ''' a-profak with Konfig DM5 D: order 8/10/1, linked with invoice 8/10/1, may not be changed: the
+    ''' screen shows the reason sp_vm_moze_izm_nar gives (@Moze "N").
+    ''' </summary>
+    <Fact>
+    Public Sub PovrzanataNarackaNeSeMenuva()
+        Dim Log As String = ""
+        Izvrsi("UPDATE Konfig SET DM5 = 'D'")
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "8", "10", "1")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET DM5 = NULL")
+        End Try
+        Assert.Contains("EXEC sp_vm_moze_izm_nar @Sifra_Oe='8', @Sifra_Nar='10', @Broj_Nar='1'", Log)
+        Assert.Contains(Poraki, Function(p) p.Contains("Narackata 8/10/1 e realizirana"))
+    End Sub
 End Class

@@ -2,11 +2,11 @@
 -- OUTPUT, @DanCena OUTPUT, @ImaZapis OUTPUT (UnvMater.NajdiPlanskaCena; a-matdok's items with the
 -- unit's OrgEd.Vleci_PlanskaC, a-magstavr, a-devfra, a-dgen, the work orders and the processing
 -- records): the planned price (CeniPlanski, a-ceniplanski) of article @Sifra_Art in force on
--- @Datum_Cena for a group of units (SGrOrg) unit @Sifra_Oe belongs to, the latest from; @DanCena 1
--- when that price includes VAT, @ImaZapis 1 when there is such a price (0 and 0 otherwise).
+-- @Datum_Cena for a group of units (SGrOrg) unit @Sifra_Oe belongs to, the latest from; @DanCena 'D'
+-- when that price includes VAT, @ImaZapis 'D' when there is such a price ('N' and 'N' otherwise).
 SELECT COALESCE(c.Cena, 0) AS Cena,
-       CASE WHEN c.DanCena = 'D' THEN 1 ELSE 0 END AS DanCena,
-       CASE WHEN c.Sifra_Art IS NULL THEN 0 ELSE 1 END AS ImaZapis
+       CASE WHEN c.DanCena = 'D' THEN 'D' ELSE 'N' END AS DanCena,
+       CASE WHEN c.Sifra_Art IS NULL THEN 'N' ELSE 'D' END AS ImaZapis
 FROM (SELECT 1) x
 LEFT JOIN (SELECT p.Sifra_Art, p.Cena, p.DanCena FROM CeniPlanski p
            WHERE p.Sifra_Art = @Sifra_Art AND date(p.Vazi_Od) <= date(@Datum_Cena)
