@@ -30,10 +30,10 @@ Public Class UnvKomArt
                 .Parameters.Add(New SqlParameter("@Sifra_Kup", wSifraKup))
                 .Parameters.Add(New SqlParameter("@Sifra_Art", wSifArt))
 
-                .Parameters.Add(New SqlParameter("@ImaArt", SqlDbType.Bit, 1))
+                .Parameters.Add(New SqlParameter("@ImaArt", SqlDbType.Char, 1))
                 .Parameters("@ImaArt").Direction = ParameterDirection.Output
 
-                .Parameters.Add(New SqlParameter("@ImaKup", SqlDbType.Bit, 1))
+                .Parameters.Add(New SqlParameter("@ImaKup", SqlDbType.Char, 1))
                 .Parameters("@ImaKup").Direction = ParameterDirection.Output
 
 

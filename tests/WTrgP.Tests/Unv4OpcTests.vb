@@ -11,6 +11,8 @@ Public Class Unv4OpcTests
     Private ReadOnly Poraki As New List(Of String)
     ''' <summary>The options a checklist of choices (IzborOpstChk) gets ticked before "Vo red".</summary>
     Private Cekiraj As Integer() = {}
+    ''' <summary>A question whose text holds this gets No (KopceNE) instead of "Vo red".</summary>
+    Private OdgovorNe As String = Nothing
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
@@ -72,6 +74,7 @@ Public Class Unv4OpcTests
                                 Next
                             End If
                             Poraki.Add(If(Da Is Nothing, SqlStandIn.TekstNaPoraka(f) & String.Join(" ", Natpisi(f)), String.Join(" ", Natpisi(f))))
+                            If Da IsNot Nothing AndAlso OdgovorNe IsNot Nothing AndAlso Poraki.Last().Contains(OdgovorNe) Then Da = TryCast(Objekt(f, "KopceNE"), Button)
                             If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
                         End Sub)
                     Odgovor.Start()
@@ -409,5 +412,33 @@ Public Class Unv4OpcTests
         End Try
         Assert.Contains("EXEC sp_vm_moze_izm_nar @Sifra_Oe='8', @Sifra_Nar='10', @Broj_Nar='1'", Log)
         Assert.Contains(Poraki, Function(p) p.Contains("Narackata 8/10/1 e realizirana"))
+    End Sub
+    ''' <summary>
+    ''' a-matdok with Konfig alt_sifri_kom_se_dozv D: client 000501 has its own code for 050001 only
+    ''' (SifKupArt), so an item of 050002 on its invoice of unit 5 asks "Ne dog art kom"; answered No,
+    ''' the item is refused and the invoice is saved with 050001 alone (SP_Dali_Ima_SifKupArt answers
+    ''' @ImaArt "N", @ImaKup "D").
+    ''' </summary>
+    <Fact>
+    Public Sub ArtiklotBezSifraNaKomintentotSeOdbiva()
+        Dim Broj As String = ""
+        Izvrsi("UPDATE Konfig SET alt_sifri_kom_se_dozv = 'D'")
+        OdgovorNe = "Ne dog art kom"
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "5", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_dok").Text
+                    Vnesi(e, Keys.Tab, "000501")
+                    VnesiStavki(e, "050001", "1", Nothing)
+                    Vnesi(e, Keys.Enter, "050002")
+                    Pritisni(e, "cmdPotv")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET alt_sifri_kom_se_dozv = NULL")
+        End Try
+        Assert.Contains(Poraki, Function(p) p.Contains("Ne dog art kom"))
+        Assert.Equal("1", Vrednost("SELECT COUNT(*) FROM Stavr WHERE Sifra_OE = 5 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '050001'"))
+        Assert.Equal("0", Vrednost("SELECT COUNT(*) FROM Stavr WHERE Sifra_OE = 5 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '050002'"))
     End Sub
 End Class

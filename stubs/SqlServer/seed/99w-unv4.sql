@@ -33,3 +33,6 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, A
 -- an order's "whole assortment" with Konfig DM5).
 INSERT INTO SMCenArtNab (Sifra_Art, SMCenArtNab_Ime, CenaNab, Vazi_Od, Aktiven, Sifra_Kup, RabatProc1)
 VALUES ('050005', 'Dobavuvac 5', 120, '2024-01-01 00:00:00', 'D', '000501', 10);
+-- Client 000501 has its own code for 050001 only (SifKupArt; a-matdok with Konfig alt_sifri_kom_se_dozv
+-- asks before an item of another article goes on its outgoing document).
+INSERT INTO SifKupArt (Sifra_Kup, Sifra_art, Sifra_Art_Kup, Prik_Fakt) VALUES ('000501', '050001', 'K5-1', 'N');
