@@ -1252,3 +1252,7 @@ CREATE TABLE RabNal_Zap (RabNalID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra_oeRab
 -- dalissccpovekeartpriem: sp_ZacuvajSSCC_Artikli, sp_IzmeniSSCC_Artikli, sp_BrisiSSCC_Artikli).
 CREATE TABLE SSCC_Artikli (SSCC_Oznaka NVARCHAR(40) COLLATE NOCASE, Rbr INT, GTIN NVARCHAR(20), Sifra_Art NVARCHAR(20) COLLATE NOCASE,
     LotBr NVARCHAR(30), RokRed NVARCHAR(10), Kolic DECIMAL(18,4));
+-- baza7: the output a report screen opens on, per menu code and operator (Sifra_Oper NULL: every
+-- operator), with Konfig konfpregled D (PodgOpst.PregledKadeFlex: SP_Daj_KadeDefPregl; E preview,
+-- G the grid, P the printer).
+CREATE TABLE KadeDefPregl (Operacija NVARCHAR(50) COLLATE NOCASE, Sifra_Oper NVARCHAR(50) COLLATE NOCASE, KadeDefPregl NVARCHAR(1));

@@ -1,4 +1,4 @@
-Imports System.Data
+﻿Imports System.Data
 Imports System.Windows.Forms
 Imports CrystalDecisions.Windows.Forms
 Imports Xunit
@@ -403,6 +403,36 @@ Public Class AnaliziTests
         Assert.Contains("EXEC sp_Anal_RabNal @Sifra_OERab=1, @Datum_Od='2026-11-15 00:00:00.000'", Sql.Log())
         ' The open work order 1 of 12-01 for 100 loaves at 20 (seed/90-proizvodstvo.sql).
         Assert.Equal({"1 1 O 100 2000"}, Redici)
+    End Sub
+
+    <Fact>
+    Public Sub SoKonfPregledEkranotSeOtvoraNaIzlezotNaOperatorot()
+        ' Konfig konfpregled D (read at the login): a-analmatdok opens on the grid (Ekran), the output
+        ' kept for this operator and screen (seed/99y-baza7.sql), not on the preview.
+        Dim Ekran As Boolean, Preview As Boolean
+        Izvrsi("UPDATE Konfig SET konfpregled = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
+                Sub(p)
+                    Ekran = CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked
+                    Preview = CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET konfpregled = NULL")
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_Daj_KadeDefPregl @Operacija='a-analmatdok', @Sifra_Oper='operator'", Sql.Log())
+        Assert.True(Ekran)
+        Assert.False(Preview)
+    End Sub
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
     End Sub
 
 End Class
