@@ -1091,4 +1091,44 @@ Public Class MaterijalTests
         Assert.Contains(Poraki, Function(p) p.Contains("46-20/4601"))
         Assert.Contains("EXEC sp_PostoiSSCCVoMagStavrKakoVlezZaDok @SSCC_Oznaka='046000000000046013', @DokrID=NULL", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub PriemnicaNaNovaPaletaJaZapisuvaPaletataSoArtiklot()
+        ' With Konfig dalisscc D, a-magstavr, a new receipt (20) of unit 7: 5 kg of flour 070001 on a
+        ' new pallet 007000000000007015, saved: the program asks whether the pallet carries the article
+        ' already and, as it does not, keeps the pallet and the article on it.
+        Dim Napisi = Sub(m As Form, Ime As String, Tekst As String)
+                         Dim k As Control = SqlStandIn.Kontrola(m, Ime)
+                         k.Focus()
+                         k.Text = Tekst
+                         m.SelectNextControl(k, True, True, True, True)
+                     End Sub
+        Konfig("dalisscc", "1", "D")
+        WTrgP.TekParam.DaliSSCC = "D"
+        Try
+            VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(m)
+                    Napisi(m, "txtSifOETros", "7")
+                    Napisi(m, "txtSifDok", "20")
+                    SqlStandIn.Kontrola(m, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Napisi(m, "txtSifra_kup", "000002")
+                    Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                    For Each p As String() In {({"sifart", "txtSifArt", "070001"}), ({"kolic", "txtKolic", "5"}), ({"sscc", "txtSSCC", "007000000000007015"})}
+                        l.OdiNaRedicaKolona(1, p(0))
+                        SqlStandIn.Kontrola(m, p(1)).Text = p(2)
+                    Next
+                    l.OdiNaRedicaKolona(2, "sifart")
+                    Application.DoEvents()
+                    CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                    Application.DoEvents()
+                End Sub)
+        Finally
+            Konfig("dalisscc", "1", "")
+            WTrgP.TekParam.DaliSSCC = ""
+        End Try
+        Assert.Contains("EXEC sp_Daj_SSCCiArt @SSCC_Oznaka='007000000000007015', @Sifra_Art='070001'", Sql.Log())
+        Assert.Equal("1", Procitaj("SELECT COUNT(*) FROM SSCC WHERE SSCC_Oznaka = '007000000000007015'"))
+        Assert.Equal("070001 5", Procitaj("SELECT Sifra_Art || ' ' || CAST(Kolic AS INT) FROM SSCC_Artikli WHERE SSCC_Oznaka = '007000000000007015'"))
+    End Sub
 End Class

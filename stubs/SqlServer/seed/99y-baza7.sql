@@ -3,3 +3,11 @@
 -- With Konfig konfpregled D the article-turnover analysis (a-analmatdok) opens on the grid for the
 -- operator, on the preview for everyone else.
 INSERT INTO KadeDefPregl (Operacija, Sifra_Oper, KadeDefPregl) VALUES ('a-analmatdok', 'operator', 'G'), ('a-analmatdok', NULL, 'E');
+-- Unit 7, its group 07 and subgroup 070001, and its flour 070001 (MaterijalTests: a-magstavr with
+-- Konfig dalisscc D takes a receipt's flour in on a new pallet and marks the pallet's article).
+INSERT INTO Grupi (Sifra_Gr, Ime_Gr) VALUES ('07', 'Grupa 7');
+INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES ('070001', 'Podgrupa 7', '07');
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (7, 'Edinica 7', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Lokacija)
+VALUES ('070001', 'Brasno 7', 'kg', '001', '070001', 'M', 'D', 'D', 1, 30, 35, 35, 40, 40, 35, '');
