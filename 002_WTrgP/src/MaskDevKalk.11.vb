@@ -326,6 +326,7 @@ Partial Public Class MaskDevKalk
             .Parameters.Add(New SqlParameter("@sifra_art", wSifArt))
             .Parameters.Add(New SqlParameter("@dogcena", SegaDogCena))
             .Parameters("@dogcena").Scale = 4
+            .Parameters("@dogcena").Precision = 18
             .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
             ' The procedure's return value is the error code; anything other than 0 is a failure.
             .Parameters("@Greska").Direction = ParameterDirection.ReturnValue

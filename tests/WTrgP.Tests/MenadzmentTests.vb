@@ -680,4 +680,52 @@ Public Class MenadzmentTests
         Assert.Equal({"001001|78|Sina 78|781|Mala 78|50"}, Stavki.ToArray())
         Assert.Contains("EXEC sp_MatStavkiOdDevKalk_Mag @Sifra_oe=2, @Sifra_Dok='132', @Broj_Kalk=" & Broj, Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub AnalizaNaCeniDavaProdaznaCenaOdMarzata()
+        Dim Cena As String = "", Analiza As String = ""
+        ' With Konfig auto_devkalk_sysceni D (read as the screen opens) and def_proc_marza 25, a-devkalk,
+        ' unit 7: a new calculation in EUR, 10 kg of coffee 070002 (no sale price) at 1.00 EUR; its button
+        ' m-analiza shows the items with the default margin 25 %, and the new sale price 61.50 x 1.25 x
+        ' 1.18 = 90.71 is put on the item, rounded, and kept as the article's price (both answered yes).
+        Izvrsi("UPDATE Konfig SET auto_devkalk_sysceni = 'D', def_proc_marza = 25")
+        Try
+            VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+                Sub(e)
+                    Vnesi(e, Keys.Tab, "7", Nothing, Nothing, Nothing, Nothing, "uvoz", Nothing, Nothing, Nothing, "EUR")
+                    SqlStandIn.Kontrola(e, "txtSifArt").Focus()
+                    Vnesi(e, Keys.Enter, "70002", "10", "1", Nothing)
+                    Using Zatvori As New Timer With {.Interval = 200}
+                        AddHandler Zatvori.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Where(Function(f) f.Visible).ToList().ForEach(
+                            Sub(f)
+                                Try
+                                    Dim Tabela As DataTable = f.dsTek.Tables("Podredena")
+                                    Analiza = String.Join(",", Tabela.Rows.Cast(Of DataRow)().Where(Function(r) Convert.ToString(r("Sifra_Art")).Trim() <> "").
+                                        Select(Function(r) r("Sifra_Art") & " " & Convert.ToDecimal(r("OdnadvorMarza")).ToString("0") & " " & Convert.ToDecimal(r("cNovaProdCena")).ToString("0.00")))
+                                Finally
+                                    f.Close()
+                                End Try
+                            End Sub)
+                        Zatvori.Start()
+                        CType(Objekt(e, "cmdAnaliza"), Button).PerformClick()
+                    End Using
+                    Dim l = CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd)
+                    Cena = l.Pole("prodcena", 1).Trim()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET auto_devkalk_sysceni = NULL, def_proc_marza = NULL")
+        End Try
+        Assert.Contains("EXEC sp_devkalk_analiza", Sql.Log())
+        Assert.Equal("070002 25 90.71", Analiza)
+        Assert.Equal("91", Cena)
+        Assert.Contains("EXEC SP_IzmeniDogCena @sifra_art='070002', @dogcena=91", Sql.Log())
+    End Sub
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
 End Class

@@ -11,3 +11,7 @@ INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, 
 VALUES (7, 'Edinica 7', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Lokacija)
 VALUES ('070001', 'Brasno 7', 'kg', '001', '070001', 'M', 'D', 'D', 1, 30, 35, 35, 40, 40, 35, '');
+-- Coffee 070002 has no sale price yet (MenadzmentTests: a-devkalk's price analysis gives it one from
+-- the default margin, Konfig def_proc_marza).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Lokacija)
+VALUES ('070002', 'Kafe 7', 'kg', '001', '070001', 'M', 'D', 'D', 1, 0, 0, 0, 0, 0, 0, '');
