@@ -1256,3 +1256,8 @@ CREATE TABLE SSCC_Artikli (SSCC_Oznaka NVARCHAR(40) COLLATE NOCASE, Rbr INT, GTI
 -- operator), with Konfig konfpregled D (PodgOpst.PregledKadeFlex: SP_Daj_KadeDefPregl; E preview,
 -- G the grid, P the printer).
 CREATE TABLE KadeDefPregl (Operacija NVARCHAR(50) COLLATE NOCASE, Sifra_Oper NVARCHAR(50) COLLATE NOCASE, KadeDefPregl NVARCHAR(1));
+-- baza7: a client's discounts by division of articles (Tip_Podelba V: Sifra_Podelba a division of
+-- Divizii), the client's conditions a document of a unit with OsnUslProd D takes with Konfig
+-- podelartzarabat (MaskDokr, BazaUslKolRabKomint: sp_PodigniUslKolRabKomint).
+CREATE TABLE UslKolRabKomint (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Podelba NVARCHAR(20) COLLATE NOCASE,
+    Tip_Podelba NVARCHAR(1), Rabat DECIMAL(18,4) DEFAULT 0);

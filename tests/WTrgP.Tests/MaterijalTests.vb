@@ -1131,4 +1131,25 @@ Public Class MaterijalTests
         Assert.Equal("1", Procitaj("SELECT COUNT(*) FROM SSCC WHERE SSCC_Oznaka = '007000000000007015'"))
         Assert.Equal("070001 5", Procitaj("SELECT Sifra_Art || ' ' || CAST(Kolic AS INT) FROM SSCC_Artikli WHERE SSCC_Oznaka = '007000000000007015'"))
     End Sub
+
+    <Fact>
+    Public Sub FakturaNaEdinicaSoUsloviGoZemaPopustotNaKupuvacotZaDivizijata()
+        Dim Popust As Decimal = -1
+        ' Konfig podelartzarabat V (read at the login): a-matdok, a new invoice (10) of unit 7, which
+        ' sells in division 7 on the clients' conditions: client 070001 brings its 12 % of division 7
+        ' (not the 3 % of division 71) as the document's quantity discount (seed/99y-baza7.sql).
+        Izvrsi("UPDATE Konfig SET podelartzarabat = 'V'")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "7", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "070001")
+                    Popust = e.SegaKomintUcesKol
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET podelartzarabat = NULL")
+        End Try
+        Assert.Contains("EXEC sp_PodigniUslKolRabKomint @Sifra_Kup='070001', @Tip_Podelba='V'", Sql.Log())
+        Assert.Equal(12D, Popust)
+    End Sub
 End Class
