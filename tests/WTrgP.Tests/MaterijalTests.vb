@@ -1152,4 +1152,42 @@ Public Class MaterijalTests
         Assert.Contains("EXEC sp_PodigniUslKolRabKomint @Sifra_Kup='070001', @Tip_Podelba='V'", Sql.Log())
         Assert.Equal(12D, Popust)
     End Sub
+
+    <Fact>
+    Public Sub PriemnicaOdRabotenNalogGoDavaRandmanotNaStavkite()
+        ' Konfig MagSt_VoStavr_TipD 60 (read as the screen opens): a-magstavr on the receipt 7/60/701 of
+        ' work order 7/7 in unit 7, which takes the supplier from the items: 5 of coffee 070002 typed
+        ' and saved become the document's item; the order's requisition consumed 40 of flour weighing
+        ' 0.5 (20), so the item's yield is 5 x 100 / 20 = 25 % (seed/99y-baza7.sql).
+        Dim Napisi = Sub(m As Form, Ime As String, Tekst As String)
+                         Dim k As Control = SqlStandIn.Kontrola(m, Ime)
+                         k.Focus()
+                         k.Text = Tekst
+                         m.SelectNextControl(k, True, True, True, True)
+                     End Sub
+        Izvrsi("UPDATE Konfig SET MagSt_VoStavr_TipD = '60'")
+        Try
+        VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+            Sub(m)
+                Napisi(m, "txtSifOETros", "7")
+                Napisi(m, "txtSifDok", "60")
+                Napisi(m, "txtBrDok", "701")
+                Application.DoEvents()
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For Each p As String() In {({"sifart", "txtSifArt", "070002"}), ({"kolic", "txtKolic", "5"})}
+                    l.OdiNaRedicaKolona(1, p(0))
+                    SqlStandIn.Kontrola(m, p(1)).Text = p(2)
+                Next
+                l.OdiNaRedicaKolona(2, "sifart")
+                Application.DoEvents()
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Application.DoEvents()
+            End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET MagSt_VoStavr_TipD = NULL")
+        End Try
+        Assert.Contains("EXEC sp_DajVkTezTrosZaRabNal @DokrID=", Sql.Log())
+        ' The yield is kept in hundredths of a per cent.
+        Assert.Equal("070002 5 2500", Procitaj("SELECT s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.Proc_Rand AS INT) FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 60 AND d.Broj_dok = 701"))
+    End Sub
 End Class

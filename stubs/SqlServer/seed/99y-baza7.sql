@@ -10,8 +10,10 @@ INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES ('070001', 'Podgrup
 -- The unit sells in division 7 on the clients' own conditions (OsnUslProd D): client 070001 has 12 %
 -- off in division 7, 3 % in division 71 (MaterijalTests: a-matdok with Konfig podelartzarabat V).
 INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (7, 'Divizija 7');
-INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, OsnUslProd, Sifra_Div)
-VALUES (7, 'Edinica 7', 'G', 'M', 'N', 'N', 'Skopje', 'D', 7);
+-- It takes the supplier from the items (Dobav_Stavr V; MaterijalTests: a-magstavr reckons a work order's
+-- receipt's yield).
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, OsnUslProd, Sifra_Div, Dobav_Stavr)
+VALUES (7, 'Edinica 7', 'G', 'M', 'N', 'N', 'Skopje', 'D', 7, 'V');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena) VALUES
     ('070001', 'Kupuvac 7', 'Ulica 7', 'Skopje', '', '4030000000007', 'D', '1');
 INSERT INTO UslKolRabKomint (Sifra_Kup, Sifra_Podelba, Tip_Podelba, Rabat) VALUES ('070001', '7', 'V', 12), ('070001', '71', 'V', 3);
@@ -21,3 +23,19 @@ VALUES ('070001', 'Brasno 7', 'kg', '001', '070001', 'M', 'D', 'D', 1, 30, 35, 3
 -- the default margin, Konfig def_proc_marza).
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Lokacija)
 VALUES ('070002', 'Kafe 7', 'kg', '001', '070001', 'M', 'D', 'D', 1, 0, 0, 0, 0, 0, 0, '');
+-- Work order 7/7 (coffee 070002 from flour 070001, which weighs 0.5 a unit): its requisition 7/50/701
+-- took 40 of it out (20 by weight), its receipt 7/60/701 has no items yet (MaterijalTests: a-magstavr
+-- gives the receipt's items their yield against that weight).
+UPDATE KatArt SET tezina = 0.5 WHERE Sifra_Art = '070001';
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,
+    Pomosen, ImaDDV, FixTrosoci, Pom_Km, Kolic_Energ_Aktuel, Kolic_Energ_Alt_Aktuel, Kolic_Skart_Aktuel, Potros_EdVreme, Proc_Skart_Plan)
+VALUES (7, 7, '2026-12-01 00:00:00', '2026-12-01 00:00:00', '2026-12-31 00:00:00', 'Kafe 7', '', 7, '2026-12-31 00:00:00',
+    'N', 'N', 0, 0, 0, 0, 0, 0, 0);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (7, 50, 701, 'I', '1', 10, 0, '2026-12-02', 'N', 0), (7, 60, 701, 'V', '2', 10, 0, '2026-12-02', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '070001', 'I', 40, 30, 30, 30, 30, 18, '001', 0, 'N'
+FROM Dokr d WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 50 AND d.Broj_dok = 701;
+INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
+SELECT d.DokrID, r.RabNalID, 7, d.Datum_dok, CASE d.Sifra_dok WHEN 50 THEN 'T' ELSE 'P' END
+FROM Dokr d JOIN RabNal r ON r.Sifra_oeRab = 7 AND r.Broj_RabN = 7 WHERE d.Sifra_oe = 7 AND d.Sifra_dok IN (50, 60) AND d.Broj_dok = 701;
