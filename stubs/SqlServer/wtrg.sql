@@ -1261,3 +1261,8 @@ CREATE TABLE KadeDefPregl (Operacija NVARCHAR(50) COLLATE NOCASE, Sifra_Oper NVA
 -- podelartzarabat (MaskDokr, BazaUslKolRabKomint: sp_PodigniUslKolRabKomint).
 CREATE TABLE UslKolRabKomint (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Podelba NVARCHAR(20) COLLATE NOCASE,
     Tip_Podelba NVARCHAR(1), Rabat DECIMAL(18,4) DEFAULT 0);
+-- baza7: the bands of purchase prices and the fixed margin (and participation) each carries
+-- (BazaLstPartic; SP_DajIzn_MarzaZaCena: a-matdok's receipt with Konfig fix_marza_fond adds the band's
+-- margin to an article's price to give its sale price).
+CREATE TABLE LstPartic (Iznos_Od DECIMAL(18,4), Iznos_Do DECIMAL(18,4), Izn_Partic DECIMAL(18,4) DEFAULT 0,
+    Izn_Marza DECIMAL(18,4) DEFAULT 0, Preth_Marza DECIMAL(18,4) DEFAULT 0);

@@ -1190,4 +1190,25 @@ Public Class MaterijalTests
         ' The yield is kept in hundredths of a per cent.
         Assert.Equal("070002 5 2500", Procitaj("SELECT s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.Proc_Rand AS INT) FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 60 AND d.Broj_dok = 701"))
     End Sub
+
+    <Fact>
+    Public Sub PriemnicaSoFiksnaMarzaGoDavaProdaznataCenaOdOpsegot()
+        ' Konfig fix_marza_fond 2 (read as the screen opens): a-matdok, a new receipt (20) of unit 7
+        ' from supplier 000002: 10 of medicine 807001 at 80 falls in the band up to 100, whose fixed
+        ' margin 15 gives the sale price 95 (seed/99y-baza7.sql).
+        Izvrsi("UPDATE Konfig SET fix_marza_fond = 2")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "7", "20", Nothing)
+                    Vnesi(e, Keys.Tab, "000002")
+                    VnesiStavki(e, "807001", "10", "80")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET fix_marza_fond = NULL")
+        End Try
+        Assert.Contains("EXEC SP_DajIzn_MarzaZaCena @Cena=80", Sql.Log())
+        Assert.Equal("807001 10 80 95", Procitaj("SELECT s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.DokCena AS INT) || ' ' || CAST(s.MagCena AS INT) FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 20 AND s.Sifra_Art = '807001'"))
+    End Sub
 End Class

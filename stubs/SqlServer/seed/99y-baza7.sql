@@ -39,3 +39,9 @@ FROM Dokr d WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 50 AND d.Broj_dok = 701;
 INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
 SELECT d.DokrID, r.RabNalID, 7, d.Datum_dok, CASE d.Sifra_dok WHEN 50 THEN 'T' ELSE 'P' END
 FROM Dokr d JOIN RabNal r ON r.Sifra_oeRab = 7 AND r.Broj_RabN = 7 WHERE d.Sifra_oe = 7 AND d.Sifra_dok IN (50, 60) AND d.Broj_dok = 701;
+-- Price bands of the fixed margin: up to 100 adds 15, from 100.01 to 1000 adds 40; medicine 807001
+-- (a code of 8, as the fund's articles; MaterijalTests: a receipt of unit 7 with Konfig fix_marza_fond
+-- gives its sale price from the band).
+INSERT INTO LstPartic (Iznos_Od, Iznos_Do, Izn_Partic, Izn_Marza, Preth_Marza) VALUES (0, 100, 0, 15, 0), (100.01, 1000, 0, 40, 0);
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Lokacija)
+VALUES ('807001', 'Lek 7', 'kom', '001', '070001', 'M', 'D', 'D', 1, 0, 0, 0, 0, 0, 0, '');
