@@ -1291,3 +1291,22 @@ CREATE TABLE DecaPoVozrast (Sifra_Oe INT, Datum DATETIME, Pogolemi INT, Pomali I
 -- collected (sp_PreglDokKlient_Sumarno), and their code lookup.
 CREATE TABLE Klienti (Sifra_Kor NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeKlient NVARCHAR(50), Poeni DECIMAL(18,2) DEFAULT 0);
 CREATE VIEW lkp_Klienti AS SELECT Sifra_Kor AS Sifra, ImeKlient AS Ime, '' AS Ime2 FROM Klienti;
+-- baza7: the output a report screen opens on, per menu code and operator (Sifra_Oper NULL: every
+-- operator), with Konfig konfpregled D (PodgOpst.PregledKadeFlex: SP_Daj_KadeDefPregl; E preview,
+-- G the grid, P the printer).
+CREATE TABLE KadeDefPregl (Operacija NVARCHAR(50) COLLATE NOCASE, Sifra_Oper NVARCHAR(50) COLLATE NOCASE, KadeDefPregl NVARCHAR(1));
+-- baza7: a client's discounts by division of articles (Tip_Podelba V: Sifra_Podelba a division of
+-- Divizii), the client's conditions a document of a unit with OsnUslProd D takes with Konfig
+-- podelartzarabat (MaskDokr, BazaUslKolRabKomint: sp_PodigniUslKolRabKomint).
+CREATE TABLE UslKolRabKomint (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Podelba NVARCHAR(20) COLLATE NOCASE,
+    Tip_Podelba NVARCHAR(1), Rabat DECIMAL(18,4) DEFAULT 0);
+-- baza7: the bands of purchase prices and the fixed margin (and participation) each carries
+-- (BazaLstPartic; SP_DajIzn_MarzaZaCena: a-matdok's receipt with Konfig fix_marza_fond adds the band's
+-- margin to an article's price to give its sale price).
+CREATE TABLE LstPartic (Iznos_Od DECIMAL(18,4), Iznos_Do DECIMAL(18,4), Izn_Partic DECIMAL(18,4) DEFAULT 0,
+    Izn_Marza DECIMAL(18,4) DEFAULT 0, Preth_Marza DECIMAL(18,4) DEFAULT 0);
+-- baza7: the articles a material becomes in another pattern (BazaEkvivDezen: a group, the code with
+-- the pattern, the pattern and the article it maps to; SP_Najdi_EkvivArt_PoDezen: a-zprerab's "po
+-- sostav" on a product whose lot is a 3-digit pattern).
+CREATE TABLE EkvivDezen (GrupaEkviv NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Osn NVARCHAR(20) COLLATE NOCASE, Rbr INT,
+    Dezen NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Map NVARCHAR(20) COLLATE NOCASE);
