@@ -1310,3 +1310,12 @@ CREATE TABLE LstPartic (Iznos_Od DECIMAL(18,4), Iznos_Do DECIMAL(18,4), Izn_Part
 -- sostav" on a product whose lot is a 3-digit pattern).
 CREATE TABLE EkvivDezen (GrupaEkviv NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Osn NVARCHAR(20) COLLATE NOCASE, Rbr INT,
     Dezen NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Map NVARCHAR(20) COLLATE NOCASE);
+-- PodZStoka: the origin, slaughter and cutting data of a lot of livestock (BazaPodZStoka, by ear tag
+-- BrMarkica = the lot): read for the GS1 labels of a-magstavr, the work orders and the processing
+-- records (Konfig PosebniMaskiFirmaTemp GS1_128, articles with a label type); its own screen
+-- (MaskPodZStoka, launcher VnesStoka) is reached by no menu code, so nothing fills it here.
+CREATE TABLE PodZStoka (BrMarkica NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, Dat_Izdavanje DATETIME, Dat_Ragjanje DATETIME,
+    Pol NVARCHAR(1), Rasa NVARCHAR(20), BrMarkicaMajka NVARCHAR(30), Sifra_KupOdgoj NVARCHAR(10), Sifra_Obj INT,
+    BrSertifZdrav NVARCHAR(30), Sifra_KupSertif NVARCHAR(10), Dat_Sertif DATETIME, Dat_Kolenje DATETIME,
+    RodenoVo NVARCHAR(50), OdgledanoVo NVARCHAR(50), ZaklanoVo NVARCHAR(50), RasecenoVo NVARCHAR(50),
+    Dat_Rasekuv DATETIME, Uvoznik NVARCHAR(100));
