@@ -324,7 +324,7 @@ Public Class IzvWHM
          .Connection = cn
          .CommandTimeout = TekOpc.TimeOutStd
          .CommandType = CommandType.StoredProcedure
-         .CommandText = InstrSP
+         .CommandText = NazivSP
          .Parameters.Clear()
          ' Convert.ToInt16 and ToInt32 throw FormatException on non-numeric text and
          ' OverflowException out of range, for example a unit code above 32767.
@@ -333,7 +333,7 @@ Public Class IzvWHM
          .Parameters.Add(New SqlParameter("@Sifra_Dok", Konv.ObjVoInt(SifraDok)))
       End With
 
-      VvF = New IzvPreglWHM(CrRep, InstrSP, Naslov, Upat, TekstUp)
+      VvF = New IzvPreglWHM(CrRep, NazivSP, Naslov, Upat, TekstUp)
       VvF.Text = Naslov
       VvF.OutPutNa = EkranPrinter
       VvF.PostTekRep(Comm)

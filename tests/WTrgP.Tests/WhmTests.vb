@@ -14,6 +14,7 @@ Public Class WhmTests
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
+        Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
     End Sub
 
     ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
@@ -521,6 +522,35 @@ Public Class WhmTests
         Assert.Contains("EXEC sp_PodigniStavr_DokrIDArt @DokrID=", Sql.Log())
         Assert.Equal("930001 5 32", Izvrsi("SELECT group_concat(s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.DokCena AS INT)) FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID " &
                                            "WHERE d.Sifra_oe = 93 AND d.Sifra_dok = 20 AND d.Broj_dok = 3"))
+    End Sub
+
+    <Fact>
+    Public Sub MagacinskiDokumentSoCeniGiPecatiCeniteNaStavkite()
+        ' a-mag_priemizlez with "Pecati ceni" ticked, unit 1's receipt 20/1 previewed: the price
+        ' layout's rows carry the sugar's price from the document's item (45).
+        Dim Redovi As String() = Nothing, Poraka As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-mag_priemizlez", "", "", "", Nothing, Nothing)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chPecCeni"), CheckBox).Checked = True
+                Vnesi(p, "txtOrgEd", "1")
+                Vnesi(p, "txtSifraDok", "20")
+                Vnesi(p, "txtBrDok", "1")
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Pregled As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                Pregled.ShowNthPage(1)
+                Dim Mreza As DataGridView = Pregled.Controls.OfType(Of DataGridView)().Single()
+                Redovi = Mreza.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+                    Select(Function(r) String.Join(" ", {"Sifra_Art", "Lokacija", "Kolic", "DokCena"}.Select(Function(k) If(Not Mreza.Columns.Contains(k), "-", If(TypeOf r.Cells(k).Value Is String, r.Cells(k).Value, Convert.ToDecimal(r.Cells(k).Value).ToString("0.##", Globalization.CultureInfo.InvariantCulture)))))).ToArray()
+                Izv.Close()
+                p.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka))
+        Assert.Empty(Poraki)
+        Assert.Empty(Poraka)
+        Assert.Equal({"001002 A-01 60 45", "001002 A-02 40 45"}, Redovi)
+        Assert.Contains("EXEC sp_PodigniMagStavr_OeDokBroj_Ceni @Sifra_OE=1, @Broj_Dok=1, @Sifra_Dok=20", Sql.Log())
     End Sub
 
 End Class
