@@ -13,6 +13,7 @@ Public Class ProizvodstvoTests
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
+        Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
     End Sub
 
     ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
@@ -1107,5 +1108,38 @@ Public Class ProizvodstvoTests
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC sp_NajdiBarKodPaket @Sifra_Art='600001'", Log)
         Assert.Matches("EXEC sp_ZacuvajMagStavr @DokrId=\d+, @Rbr=1, @Sifra_Oe='607', [^\n]*@SpecOzn='0205300000060012[^']*372", Log)
+    End Sub
+    <Fact>
+    Public Sub PredloziGiDavaSuroviniteNaZalihaPoSostavot()
+        ' With Konfig MapArtPrerab D (a-konfigizm), a-zprerab shows "Predlozi": unit 7 makes bread
+        ' 070004, whose recipe takes yeast 070003 (seed/99y-baza7.sql: 25 taken in on 2026-12-03); the
+        ' button fills the consumed list with the yeast in stock and the bread's quantity with it.
+        Dim Surovini As String() = Nothing, Proizvodi As String() = Nothing
+        Konfig("MapArtPrerab", "1", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+                Sub()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-zprerab", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtSifOETros", "7")
+                    Dim Pole As Control = SqlStandIn.Kontrola(m, "txtBrRabNal")
+                    Pole.Focus()
+                    m.SelectNextControl(Pole, True, True, True, True)
+                    Vnesi(m, "txtSifOEProiz", "7")
+                    VnesiRed(m, "lstStavki", 1, {"sifart", "kolic"}, {"txtSifArt", "txtKolic"}, {"070004", "1"})
+                    Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdPoMapArt"), Button)
+                    Kopce.Focus()
+                    Application.DoEvents()
+                    Kopce.PerformClick()
+                    Application.DoEvents()
+                    Surovini = Redovi(m, "lstStavki2", "sifart", "kolic")
+                    Proizvodi = Redovi(m, "lstStavki", "sifart", "kolic")
+                    m.Close()
+                End Sub, Sub(k) CType(SqlStandIn.Kontrola(k, "KopceDA"), Button).PerformClick())
+        Finally
+            Konfig("MapArtPrerab", "1", "")
+        End Try
+        Assert.Contains("EXEC sp_DajZalihaZaLaden @Koi_Art_Proizv='070004', @Sifra_Oe_Zal='7'", Sql.Log())
+        Assert.Equal({"070003|25"}, Surovini)
+        Assert.Equal({"070004|25"}, Proizvodi)
     End Sub
 End Class

@@ -45,3 +45,14 @@ FROM Dokr d JOIN RabNal r ON r.Sifra_oeRab = 7 AND r.Broj_RabN = 7 WHERE d.Sifra
 INSERT INTO LstPartic (Iznos_Od, Iznos_Do, Izn_Partic, Izn_Marza, Preth_Marza) VALUES (0, 100, 0, 15, 0), (100.01, 1000, 0, 40, 0);
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Lokacija)
 VALUES ('807001', 'Lek 7', 'kom', '001', '070001', 'M', 'D', 'D', 1, 0, 0, 0, 0, 0, 0, '');
+-- Bread 070004 is made of yeast 070003 (0.2 a loaf); unit 7 took in 25 of the yeast on 2026-12-03
+-- (ProizvodstvoTests: a-zprerab with Konfig MapArtPrerab D, "Predlozi" proposes the yeast in stock).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Lokacija)
+VALUES ('070003', 'Kvasec 7', 'kom', '001', '070001', 'M', 'D', 'D', 1, 10, 10, 10, 12, 12, 10, ''),
+       ('070004', 'Leb 7', 'kom', '001', '070001', 'M', 'D', 'D', 1, 20, 20, 20, 25, 25, 20, '');
+INSERT INTO Sostav (Sifra_Art, Sifra_Sur, Ima_Kolic, Za_Kolku) VALUES ('070004', '070003', 0.2, 1);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (7, 10, 703, 'V', '2', 10, 0, '2026-12-03', 'N', 0);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '070003', 'V', 25, 10, 10, 10, 10, 18, '001', 0, 'N'
+FROM Dokr d WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 10 AND d.Broj_dok = 703;
