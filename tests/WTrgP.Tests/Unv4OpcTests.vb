@@ -441,4 +441,33 @@ Public Class Unv4OpcTests
         Assert.Equal("1", Vrednost("SELECT COUNT(*) FROM Stavr WHERE Sifra_OE = 5 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '050001'"))
         Assert.Equal("0", Vrednost("SELECT COUNT(*) FROM Stavr WHERE Sifra_OE = 5 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '050002'"))
     End Sub
+    ''' <summary>
+    ''' a-pregkomint with the user-defined layout "Komintenti 5" (UDFIzv, seed/99w-unv4.sql; the list's own grid layout) chosen for
+    ''' client 000501: the list's procedure gets the layout's extra parameter (sp_Daj_UDFStavki) and
+    ''' the grid, titled by the layout, shows the client.
+    ''' </summary>
+    <Fact>
+    Public Sub KomintentiSoKorisnickiIzvestaj()
+        Dim Redovi As String() = Nothing, Naslov As String = ""
+        Dim Log As String = Povici(Sub() Sql.VoEkran(Of WTrgP.PodgPregKomint)(Poraki, SqlStandIn.Meni("a-pregkomint"),
+            Sub(p)
+                Vnesi(p, "txtKomintOd", "000501")
+                Vnesi(p, "txtKomintDo", "000501")
+                Dim Izbor As ComboBox = CType(SqlStandIn.Kontrola(p, "cboUDF"), ComboBox)
+                Izbor.Focus()
+                Izbor.SelectedIndex = 1
+                p.SelectNextControl(Izbor, True, True, True, True)
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Naslov = Izv.Text
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Where(Function(r) Not IsDBNull(r("Sifra_Kup"))).Select(Function(r) Convert.ToString(r("Sifra_Kup")) & " " & Convert.ToString(r("ImeKup"))).ToArray()
+                Izv.Close()
+            End Sub))
+        Assert.Contains("EXEC sp_Daj_UDFStavki @XML='sp_PregledKomint'", Log)
+        Assert.Matches("EXEC sp_PregledKomint [^\n]*@Komint_Od='000501'[^\n]*@KFPodN='N'", Log)
+        Assert.Equal("Komintenti na edinica 5", Naslov)
+        Assert.Equal({"000501 Kupuvac 5"}, Redovi)
+    End Sub
 End Class

@@ -36,3 +36,9 @@ VALUES ('050005', 'Dobavuvac 5', 120, '2024-01-01 00:00:00', 'D', '000501', 10);
 -- Client 000501 has its own code for 050001 only (SifKupArt; a-matdok with Konfig alt_sifri_kom_se_dozv
 -- asks before an item of another article goes on its outgoing document).
 INSERT INTO SifKupArt (Sifra_Kup, Sifra_art, Sifra_Art_Kup, Prik_Fakt) VALUES ('000501', '050001', 'K5-1', 'N');
+-- A user-defined report of the clients list (a-pregkomint's choice "Komintenti 5", on the list's own
+-- grid layout sp_PregledKomint): it sends the list's procedure @KFPodN 'N' besides the screen's
+-- filters and titles the window (Unv4OpcTests: sp_Daj_UDFStavki).
+INSERT INTO UDFIzv (Meni, Naslov, Procedura, XML) VALUES ('a-pregkomint', 'Komintenti 5', 'sp_PregledKomint', 'sp_PregledKomint');
+INSERT INTO UDFStavki (XML, Rbr, Procedura, Param, VrednParam, TipParam, Naslov)
+VALUES ('sp_PregledKomint', 1, 'sp_PregledKomint', 'KFPodN', 'N', 'TX', 'Komintenti na edinica 5');
