@@ -522,10 +522,8 @@ Partial Public Class IzvPreglOpst
         For i = 0 To printDoc.PrinterSettings.PaperSizes.Count - 1
             ' Paper names are matched case-insensitively, and the first match wins.
             If (printDoc.PrinterSettings.PaperSizes.Item(i).PaperName.ToLower = ImePaperKind.ToLower) Then
-                ' The private kind field of PaperSize is read through reflection instead of the
-                ' Kind property, so this depends on that field existing in the framework's
-                ' PaperSize.
-                DajPaperID = CType(printDoc.PrinterSettings.PaperSizes.Item(i).GetType.GetField("kind", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance).GetValue(printDoc.PrinterSettings.PaperSizes.Item(i)), Integer)
+                ' RawKind gives the paper's own number, also where Kind would say Custom.
+                DajPaperID = printDoc.PrinterSettings.PaperSizes.Item(i).RawKind
 
                 Exit Function
             End If

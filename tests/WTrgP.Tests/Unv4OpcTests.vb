@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -7,15 +8,19 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class Unv4OpcTests
+    Implements IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Stampac As UrediTests.Stampac
     Private ReadOnly Poraki As New List(Of String)
     ''' <summary>The options a checklist of choices (IzborOpstChk) gets ticked before "Vo red".</summary>
     Private Cekiraj As Integer() = {}
     ''' <summary>A question whose text holds this gets No (KopceNE) instead of "Vo red".</summary>
     Private OdgovorNe As String = Nothing
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
         Sql = Fixture
+        Stampac = Printer
         ' The pointer goes to the screen's corner, away from the windows: Mono places each new main
         ' window further down and right, and where the pointer rests on the end of option aa-pecdok
         ' that its submenu covers, hovering swaps the focus between the two endlessly.
@@ -469,5 +474,43 @@ Public Class Unv4OpcTests
         Assert.Matches("EXEC sp_PregledKomint [^\n]*@Komint_Od='000501'[^\n]*@KFPodN='N'", Log)
         Assert.Equal("Komintenti na edinica 5", Naslov)
         Assert.Equal({"000501 Kupuvac 5"}, Redovi)
+    End Sub
+    ''' <summary>
+    ''' a-magstavr with a custom paper size kept (CustomPaper: Konfig PecCustomPaperSize) and, for unit
+    ''' 5's receipts (type 20) on this computer, printer Labeli (KonfLokPrn): the identification card of
+    ''' the typed item (F5 with "identif. karticka" ticked) asks sp_DajPaperSizeKonfLokPrn and goes
+    ''' to that printer.
+    ''' </summary>
+    <Fact>
+    Public Sub IdentifikacionaKartickaOdiNaPecatacotNaKompjuterot()
+        Dim Log As String = ""
+        Dim Pred As String() = Directory.GetFiles(Stampac.Spool, "d*")
+        ' The card printer is a queue of the tests' CUPS with its paper sizes (a PPD), as a real one has.
+        Process.Start(New ProcessStartInfo("lpadmin", "-p Karticki -E -v file:/dev/null -P /usr/share/ppd/cupsfilters/Generic-PDF_Printer-PDF.ppd") With {.UseShellExecute = False}).WaitForExit()
+        Izvrsi("INSERT INTO CustomPaper (Ime, Sirina, Visina) VALUES ('A5', 148, 210)")
+        Izvrsi("INSERT INTO KonfLokPrn (Sifra_OE, Sifra_Dok, ImePC, PaperName, ImePrinter, BrKopii) VALUES (5, 20, '" & Environment.MachineName.ToLower() & "', 'A5', 'Karticki', 1)")
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(e)
+                    Vnesi(e, "txtSifOETros", "5")
+                    Vnesi(e, "txtSifDok", "20")
+                    SqlStandIn.Kontrola(e, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Vnesi(e, "txtSifra_kup", "000501")
+                    Dim l = CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd)
+                    l.OdiNaRedicaKolona(1, "sifart")
+                    SqlStandIn.Kontrola(e, "txtSifArt").Text = "050001"
+                    l.OdiNaRedicaKolona(1, "kolic")
+                    SqlStandIn.Kontrola(e, "txtKolic").Text = "2"
+                    CType(Objekt(e, "chIdentifKart"), CheckBox).Checked = True
+                    GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(e, New Object() {New KeyEventArgs(Keys.F5)})
+                    Application.DoEvents()
+                End Sub))
+        Finally
+            Izvrsi("DELETE FROM KonfLokPrn WHERE Sifra_OE = 5")
+            Izvrsi("DELETE FROM CustomPaper WHERE Ime = 'A5'")
+        End Try
+        Assert.Contains("EXEC sp_DajPaperSizeKonfLokPrn @Sifra_OE=5, @Sifra_dok=20", Log)
+        Assert.Single(Directory.GetFiles(Stampac.Spool, "d*").Except(Pred))
     End Sub
 End Class
