@@ -16,6 +16,8 @@ Public Class Unv4OpcTests
     Private Cekiraj As Integer() = {}
     ''' <summary>A question whose text holds this gets No (KopceNE) instead of "Vo red".</summary>
     Private OdgovorNe As String = Nothing
+    ''' <summary>The warehouse unit typed into the WMS unit choice (NorrelorOrg) before "Vo red".</summary>
+    Private OrgWms As String = Nothing
 
     ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
     Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
@@ -72,6 +74,11 @@ Public Class Unv4OpcTests
                 Using Odgovor As New Timer With {.Interval = 100}
                     AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
                         Sub(f)
+                            If OrgWms IsNot Nothing AndAlso TypeOf f Is WTrgP.NorrelorOrg Then
+                                CType(Objekt(f, "txtSifOe"), Control).Text = OrgWms
+                                CType(Objekt(f, "cmdPrikazi"), Button).PerformClick()
+                                Return
+                            End If
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
                             If TypeOf f Is WTrgP.IzborOpstChk Then
                                 For Each c As WTrgP.OpstCheckBox In f.Controls.OfType(Of WTrgP.OpstCheckBox)()
@@ -512,5 +519,48 @@ Public Class Unv4OpcTests
         End Try
         Assert.Contains("EXEC sp_DajPaperSizeKonfLokPrn @Sifra_OE=5, @Sifra_dok=20", Log)
         Assert.Single(Directory.GetFiles(Stampac.Spool, "d*").Except(Pred))
+    End Sub
+    ''' <summary>
+    ''' a-magstavr with Konfig poc_dat_whm10 (warehouse locations): unit 5 keeps 3 of 050001 at A-01,
+    ''' lot L5-1, status 1 (seed/99w-unv4.sql); an outgoing document taking 4 from there, its warehouse
+    ''' unit 5 chosen on saving, is refused: the stock there would be -1 (sp_DajWhmSost).
+    ''' </summary>
+    <Fact>
+    Public Sub IzlezPovekeOdZalihataNaLokacijataSeOdbiva()
+        Dim Log As String = ""
+        Izvrsi("UPDATE Konfig SET poc_dat_whm10 = '2020-01-01'")
+        OrgWms = "5"
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(e)
+                    Vnesi(e, "txtSifOETros", "5")
+                    Vnesi(e, "txtSifDok", "10")
+                    SqlStandIn.Kontrola(e, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Vnesi(e, "txtSifra_kup", "000501")
+                    Dim l = CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd)
+                    l.OdiNaRedicaKolona(1, "sifart")
+                    SqlStandIn.Kontrola(e, "txtSifArt").Text = "050001"
+                    l.OdiNaRedicaKolona(1, "kolic")
+                    SqlStandIn.Kontrola(e, "txtKolic").Text = "4"
+                    l.OdiNaRedicaKolona(1, "lokac")
+                    SqlStandIn.Kontrola(e, "txtLokac").Text = "A-01"
+                    l.OdiNaRedicaKolona(1, "katstatus")
+                    SqlStandIn.Kontrola(e, "txtKatStatus").Text = "1"
+                    l.OdiNaRedicaKolona(1, "lot")
+                    SqlStandIn.Kontrola(e, "txtLot").Text = "L5-1"
+                    l.OdiNaRedicaKolona(1, "rokred")
+                    SqlStandIn.Kontrola(e, "txtRokRed").Text = "271231"
+                    l.OdiNaRedicaKolona(2, "sifart")
+                    Application.DoEvents()
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET poc_dat_whm10 = NULL")
+            OrgWms = Nothing
+        End Try
+        Assert.Contains("EXEC sp_DajWhmSost @sifra_oe='5', @sifra_art='050001', @LotBr='L5-1', @Lokac_ID='A-01', @Sifra_KatStatus='1'", Log)
+        Assert.Contains(Poraki, Function(p) p.Contains("5/050001 Loc A-01") AndAlso p.Contains("-1.0000"))
+        Assert.DoesNotContain("EXEC sp_ZacuvajMagStavr", Log)
     End Sub
 End Class

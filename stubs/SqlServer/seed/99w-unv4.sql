@@ -42,3 +42,9 @@ INSERT INTO SifKupArt (Sifra_Kup, Sifra_art, Sifra_Art_Kup, Prik_Fakt) VALUES ('
 INSERT INTO UDFIzv (Meni, Naslov, Procedura, XML) VALUES ('a-pregkomint', 'Komintenti 5', 'sp_PregledKomint', 'sp_PregledKomint');
 INSERT INTO UDFStavki (XML, Rbr, Procedura, Param, VrednParam, TipParam, Naslov)
 VALUES ('sp_PregledKomint', 1, 'sp_PregledKomint', 'KFPodN', 'N', 'TX', 'Komintenti na edinica 5');
+-- Unit 5 keeps 3 of 050001 at location A-01, lot L5-1, status 1 in its warehouse (receipt 5/20/9001's
+-- warehouse item; Unv4OpcTests: a-magstavr with Konfig poc_dat_whm10 refuses taking 4 out, sp_DajWhmSost).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (5, 20, 9001, 'V', '2', 10, 0, '2026-12-01', 'N', 0);
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
+SELECT d.DokrID, 1, 5, 'V', '050001', 3, 0, 'L5-1', '1', 'A-01', '271231', 'D', 5 FROM Dokr d WHERE d.Sifra_oe = 5 AND d.Sifra_dok = 20 AND d.Broj_dok = 9001;
