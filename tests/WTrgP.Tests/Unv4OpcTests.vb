@@ -18,6 +18,8 @@ Public Class Unv4OpcTests
     Private OdgovorNe As String = Nothing
     ''' <summary>The warehouse unit typed into the WMS unit choice (NorrelorOrg) before "Vo red".</summary>
     Private OrgWms As String = Nothing
+    ''' <summary>The values typed into a choice of fields (Izbor) in their order before "Vo red".</summary>
+    Private IzborVrednosti As String() = Nothing
 
     ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
     Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
@@ -74,6 +76,14 @@ Public Class Unv4OpcTests
                 Using Odgovor As New Timer With {.Interval = 100}
                     AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
                         Sub(f)
+                            If IzborVrednosti IsNot Nothing AndAlso TypeOf f Is WTrgP.Izbor Then
+                                Dim Polinja = Poleto(f).ToList()
+                                For i As Integer = 0 To IzborVrednosti.Length - 1
+                                    Polinja(i).Text = IzborVrednosti(i)
+                                Next
+                                f.DialogResult = DialogResult.Yes
+                                Return
+                            End If
                             If OrgWms IsNot Nothing AndAlso TypeOf f Is WTrgP.NorrelorOrg Then
                                 CType(Objekt(f, "txtSifOe"), Control).Text = OrgWms
                                 CType(Objekt(f, "cmdPrikazi"), Button).PerformClick()
@@ -127,6 +137,10 @@ Public Class Unv4OpcTests
             Od = Najdeno
         Next
         Return Od
+    End Function
+
+    Private Shared Function Poleto(ByVal c As Control) As IEnumerable(Of TextBox)
+        Return c.Controls.Cast(Of Control)().OrderBy(Function(k) k.TabIndex).SelectMany(Function(k) If(TypeOf k Is TextBox, {CType(k, TextBox)}, Poleto(k)))
     End Function
 
     Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
@@ -562,5 +576,45 @@ Public Class Unv4OpcTests
         Assert.Contains("EXEC sp_DajWhmSost @sifra_oe='5', @sifra_art='050001', @LotBr='L5-1', @Lokac_ID='A-01', @Sifra_KatStatus='1'", Log)
         Assert.Contains(Poraki, Function(p) p.Contains("5/050001 Loc A-01") AndAlso p.Contains("-1.0000"))
         Assert.DoesNotContain("EXEC sp_ZacuvajMagStavr", Log)
+    End Sub
+    ''' <summary>
+    ''' a-magstavr with Konfig poc_dat_whm10: a new outgoing document of unit 5 takes over client 000501's
+    ''' order 5/10/9001 ("prevzemi naracka", seed/99w-unv4.sql); its item given location A-02, lot L5-2,
+    ''' status 1 and expiry, saved (warehouse unit 5), the order is tied to the document (sp_Vrzi_Nar_Dokr).
+    ''' </summary>
+    <Fact>
+    Public Sub NarackataPrevzemenaVoDokumentSeVrzuvaSoNego()
+        Dim Log As String = "", Broj As String = ""
+        Izvrsi("UPDATE Konfig SET poc_dat_whm10 = '2020-01-01'")
+        OrgWms = "5"
+        IzborVrednosti = {"5", "10", "9001"}
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(e)
+                    Vnesi(e, "txtSifOETros", "5")
+                    Vnesi(e, "txtSifDok", "10")
+                    SqlStandIn.Kontrola(e, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Broj = SqlStandIn.Kontrola(e, "txtBrDok").Text.Trim()
+                    Pritisni(e, Keys.Tab)
+                    Pritisni(e, "cmdPrevzNar")
+                    Dim l = CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd)
+                    For Each p As String() In {({"lokac", "txtLokac", "A-02"}), ({"katstatus", "txtKatStatus", "1"}), ({"lot", "txtLot", "L5-2"}), ({"rokred", "txtRokRed", "271231"})}
+                        l.OdiNaRedicaKolona(1, p(0))
+                        SqlStandIn.Kontrola(e, p(1)).Text = p(2)
+                    Next
+                    l.OdiNaRedicaKolona(2, "sifart")
+                    Application.DoEvents()
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET poc_dat_whm10 = NULL")
+            OrgWms = Nothing
+            IzborVrednosti = Nothing
+        End Try
+        Dim DokrID As String = Vrednost("SELECT DokrID FROM Dokr WHERE Sifra_oe = 5 AND Sifra_dok = 10 AND Broj_dok = " & Broj)
+        Assert.Empty(Poraki)
+        Assert.Matches("EXEC sp_Vrzi_Nar_Dokr @DokrID=" & DokrID & ", @NarID=\d+", Log)
+        Assert.Equal(DokrID, Vrednost("SELECT DokrID FROM Naracki WHERE Sifra_oe = 5 AND Sifra_nar = 10 AND Broj_nar = 9001"))
     End Sub
 End Class

@@ -48,3 +48,12 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Bro
 VALUES (5, 20, 9001, 'V', '2', 10, 0, '2026-12-01', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
 SELECT d.DokrID, 1, 5, 'V', '050001', 3, 0, 'L5-1', '1', 'A-01', '271231', 'D', 5 FROM Dokr d WHERE d.Sifra_oe = 5 AND d.Sifra_dok = 20 AND d.Broj_dok = 9001;
+-- Client 000501's order 5/10/9001 for 2 of 050001, waiting; the unit keeps 3 of it at A-02, lot L5-2
+-- (Unv4OpcTests: a-magstavr with Konfig poc_dat_whm10 takes the order over and ties it to the
+-- document on saving, sp_Vrzi_Nar_Dokr).
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Rok)
+VALUES (5, 10, 9001, '000501', '2026-12-10', '2026-12-20', 'N', 0, 'N', 'N', 1, 0, 0);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
+SELECT NarID, 1, '050001', 2, 100, 100, 18, '001', 0, 'N', 'N', 'kom' FROM Naracki WHERE Sifra_oe = 5 AND Sifra_nar = 10 AND Broj_nar = 9001;
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
+SELECT d.DokrID, 2, 5, 'V', '050001', 3, 0, 'L5-2', '1', 'A-02', '271231', 'D', 5 FROM Dokr d WHERE d.Sifra_oe = 5 AND d.Sifra_dok = 20 AND d.Broj_dok = 9001;
