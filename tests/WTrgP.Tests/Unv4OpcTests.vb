@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -7,15 +8,23 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class Unv4OpcTests
+    Implements IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Stampac As UrediTests.Stampac
     Private ReadOnly Poraki As New List(Of String)
     ''' <summary>The options a checklist of choices (IzborOpstChk) gets ticked before "Vo red".</summary>
     Private Cekiraj As Integer() = {}
     ''' <summary>A question whose text holds this gets No (KopceNE) instead of "Vo red".</summary>
     Private OdgovorNe As String = Nothing
+    ''' <summary>The warehouse unit typed into the WMS unit choice (NorrelorOrg) before "Vo red".</summary>
+    Private OrgWms As String = Nothing
+    ''' <summary>The values typed into a choice of fields (Izbor) in their order before "Vo red".</summary>
+    Private IzborVrednosti As String() = Nothing
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
         Sql = Fixture
+        Stampac = Printer
         ' The pointer goes to the screen's corner, away from the windows: Mono places each new main
         ' window further down and right, and where the pointer rests on the end of option aa-pecdok
         ' that its submenu covers, hovering swaps the focus between the two endlessly.
@@ -67,6 +76,19 @@ Public Class Unv4OpcTests
                 Using Odgovor As New Timer With {.Interval = 100}
                     AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
                         Sub(f)
+                            If IzborVrednosti IsNot Nothing AndAlso TypeOf f Is WTrgP.Izbor Then
+                                Dim Polinja = Poleto(f).ToList()
+                                For i As Integer = 0 To IzborVrednosti.Length - 1
+                                    Polinja(i).Text = IzborVrednosti(i)
+                                Next
+                                f.DialogResult = DialogResult.Yes
+                                Return
+                            End If
+                            If OrgWms IsNot Nothing AndAlso TypeOf f Is WTrgP.NorrelorOrg Then
+                                CType(Objekt(f, "txtSifOe"), Control).Text = OrgWms
+                                CType(Objekt(f, "cmdPrikazi"), Button).PerformClick()
+                                Return
+                            End If
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
                             If TypeOf f Is WTrgP.IzborOpstChk Then
                                 For Each c As WTrgP.OpstCheckBox In f.Controls.OfType(Of WTrgP.OpstCheckBox)()
@@ -115,6 +137,10 @@ Public Class Unv4OpcTests
             Od = Najdeno
         Next
         Return Od
+    End Function
+
+    Private Shared Function Poleto(ByVal c As Control) As IEnumerable(Of TextBox)
+        Return c.Controls.Cast(Of Control)().OrderBy(Function(k) k.TabIndex).SelectMany(Function(k) If(TypeOf k Is TextBox, {CType(k, TextBox)}, Poleto(k)))
     End Function
 
     Private Shared Function Natpisi(ByVal c As Control) As IEnumerable(Of String)
@@ -440,5 +466,155 @@ Public Class Unv4OpcTests
         Assert.Contains(Poraki, Function(p) p.Contains("Ne dog art kom"))
         Assert.Equal("1", Vrednost("SELECT COUNT(*) FROM Stavr WHERE Sifra_OE = 5 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '050001'"))
         Assert.Equal("0", Vrednost("SELECT COUNT(*) FROM Stavr WHERE Sifra_OE = 5 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '050002'"))
+    End Sub
+    ''' <summary>
+    ''' a-pregkomint with the user-defined layout "Komintenti 5" (UDFIzv, seed/99w-unv4.sql; the list's own grid layout) chosen for
+    ''' client 000501: the list's procedure gets the layout's extra parameter (sp_Daj_UDFStavki) and
+    ''' the grid, titled by the layout, shows the client.
+    ''' </summary>
+    <Fact>
+    Public Sub KomintentiSoKorisnickiIzvestaj()
+        Dim Redovi As String() = Nothing, Naslov As String = ""
+        Dim Log As String = Povici(Sub() Sql.VoEkran(Of WTrgP.PodgPregKomint)(Poraki, SqlStandIn.Meni("a-pregkomint"),
+            Sub(p)
+                Vnesi(p, "txtKomintOd", "000501")
+                Vnesi(p, "txtKomintDo", "000501")
+                Dim Izbor As ComboBox = CType(SqlStandIn.Kontrola(p, "cboUDF"), ComboBox)
+                Izbor.Focus()
+                Izbor.SelectedIndex = 1
+                p.SelectNextControl(Izbor, True, True, True, True)
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Naslov = Izv.Text
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Where(Function(r) Not IsDBNull(r("Sifra_Kup"))).Select(Function(r) Convert.ToString(r("Sifra_Kup")) & " " & Convert.ToString(r("ImeKup"))).ToArray()
+                Izv.Close()
+            End Sub))
+        Assert.Contains("EXEC sp_Daj_UDFStavki @XML='sp_PregledKomint'", Log)
+        Assert.Matches("EXEC sp_PregledKomint [^\n]*@Komint_Od='000501'[^\n]*@KFPodN='N'", Log)
+        Assert.Equal("Komintenti na edinica 5", Naslov)
+        Assert.Equal({"000501 Kupuvac 5"}, Redovi)
+    End Sub
+    ''' <summary>
+    ''' a-magstavr with a custom paper size kept (CustomPaper: Konfig PecCustomPaperSize) and, for unit
+    ''' 5's receipts (type 20) on this computer, printer Labeli (KonfLokPrn): the identification card of
+    ''' the typed item (F5 with "identif. karticka" ticked) asks sp_DajPaperSizeKonfLokPrn and goes
+    ''' to that printer.
+    ''' </summary>
+    <Fact>
+    Public Sub IdentifikacionaKartickaOdiNaPecatacotNaKompjuterot()
+        Dim Log As String = ""
+        Dim Pred As String() = Directory.GetFiles(Stampac.Spool, "d*")
+        ' The card printer is a queue of the tests' CUPS with its paper sizes (a PPD), as a real one has.
+        Process.Start(New ProcessStartInfo("lpadmin", "-p Karticki -E -v file:/dev/null -P /usr/share/ppd/cupsfilters/Generic-PDF_Printer-PDF.ppd") With {.UseShellExecute = False}).WaitForExit()
+        Izvrsi("INSERT INTO CustomPaper (Ime, Sirina, Visina) VALUES ('A5', 148, 210)")
+        Izvrsi("INSERT INTO KonfLokPrn (Sifra_OE, Sifra_Dok, ImePC, PaperName, ImePrinter, BrKopii) VALUES (5, 20, '" & Environment.MachineName.ToLower() & "', 'A5', 'Karticki', 1)")
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(e)
+                    Vnesi(e, "txtSifOETros", "5")
+                    Vnesi(e, "txtSifDok", "20")
+                    SqlStandIn.Kontrola(e, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Vnesi(e, "txtSifra_kup", "000501")
+                    Dim l = CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd)
+                    l.OdiNaRedicaKolona(1, "sifart")
+                    SqlStandIn.Kontrola(e, "txtSifArt").Text = "050001"
+                    l.OdiNaRedicaKolona(1, "kolic")
+                    SqlStandIn.Kontrola(e, "txtKolic").Text = "2"
+                    CType(Objekt(e, "chIdentifKart"), CheckBox).Checked = True
+                    GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(e, New Object() {New KeyEventArgs(Keys.F5)})
+                    Application.DoEvents()
+                End Sub))
+        Finally
+            Izvrsi("DELETE FROM KonfLokPrn WHERE Sifra_OE = 5")
+            Izvrsi("DELETE FROM CustomPaper WHERE Ime = 'A5'")
+        End Try
+        Assert.Contains("EXEC sp_DajPaperSizeKonfLokPrn @Sifra_OE=5, @Sifra_dok=20", Log)
+        Assert.Single(Directory.GetFiles(Stampac.Spool, "d*").Except(Pred))
+    End Sub
+    ''' <summary>
+    ''' a-magstavr with Konfig poc_dat_whm10 (warehouse locations): unit 5 keeps 3 of 050001 at A-01,
+    ''' lot L5-1, status 1 (seed/99w-unv4.sql); an outgoing document taking 4 from there, its warehouse
+    ''' unit 5 chosen on saving, is refused: the stock there would be -1 (sp_DajWhmSost).
+    ''' </summary>
+    <Fact>
+    Public Sub IzlezPovekeOdZalihataNaLokacijataSeOdbiva()
+        Dim Log As String = ""
+        Izvrsi("UPDATE Konfig SET poc_dat_whm10 = '2020-01-01'")
+        OrgWms = "5"
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(e)
+                    Vnesi(e, "txtSifOETros", "5")
+                    Vnesi(e, "txtSifDok", "10")
+                    SqlStandIn.Kontrola(e, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Vnesi(e, "txtSifra_kup", "000501")
+                    Dim l = CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd)
+                    l.OdiNaRedicaKolona(1, "sifart")
+                    SqlStandIn.Kontrola(e, "txtSifArt").Text = "050001"
+                    l.OdiNaRedicaKolona(1, "kolic")
+                    SqlStandIn.Kontrola(e, "txtKolic").Text = "4"
+                    l.OdiNaRedicaKolona(1, "lokac")
+                    SqlStandIn.Kontrola(e, "txtLokac").Text = "A-01"
+                    l.OdiNaRedicaKolona(1, "katstatus")
+                    SqlStandIn.Kontrola(e, "txtKatStatus").Text = "1"
+                    l.OdiNaRedicaKolona(1, "lot")
+                    SqlStandIn.Kontrola(e, "txtLot").Text = "L5-1"
+                    l.OdiNaRedicaKolona(1, "rokred")
+                    SqlStandIn.Kontrola(e, "txtRokRed").Text = "271231"
+                    l.OdiNaRedicaKolona(2, "sifart")
+                    Application.DoEvents()
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET poc_dat_whm10 = NULL")
+            OrgWms = Nothing
+        End Try
+        Assert.Contains("EXEC sp_DajWhmSost @sifra_oe='5', @sifra_art='050001', @LotBr='L5-1', @Lokac_ID='A-01', @Sifra_KatStatus='1'", Log)
+        Assert.Contains(Poraki, Function(p) p.Contains("5/050001 Loc A-01") AndAlso p.Contains("-1.0000"))
+        Assert.DoesNotContain("EXEC sp_ZacuvajMagStavr", Log)
+    End Sub
+    ''' <summary>
+    ''' a-magstavr with Konfig poc_dat_whm10: a new outgoing document of unit 5 takes over client 000501's
+    ''' order 5/10/9001 ("prevzemi naracka", seed/99w-unv4.sql); its item given location A-02, lot L5-2,
+    ''' status 1 and expiry, saved (warehouse unit 5), the order is tied to the document (sp_Vrzi_Nar_Dokr).
+    ''' </summary>
+    <Fact>
+    Public Sub NarackataPrevzemenaVoDokumentSeVrzuvaSoNego()
+        Dim Log As String = "", Broj As String = ""
+        Izvrsi("UPDATE Konfig SET poc_dat_whm10 = '2020-01-01'")
+        OrgWms = "5"
+        IzborVrednosti = {"5", "10", "9001"}
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(e)
+                    Vnesi(e, "txtSifOETros", "5")
+                    Vnesi(e, "txtSifDok", "10")
+                    SqlStandIn.Kontrola(e, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Broj = SqlStandIn.Kontrola(e, "txtBrDok").Text.Trim()
+                    Pritisni(e, Keys.Tab)
+                    Pritisni(e, "cmdPrevzNar")
+                    Dim l = CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd)
+                    For Each p As String() In {({"lokac", "txtLokac", "A-02"}), ({"katstatus", "txtKatStatus", "1"}), ({"lot", "txtLot", "L5-2"}), ({"rokred", "txtRokRed", "271231"})}
+                        l.OdiNaRedicaKolona(1, p(0))
+                        SqlStandIn.Kontrola(e, p(1)).Text = p(2)
+                    Next
+                    l.OdiNaRedicaKolona(2, "sifart")
+                    Application.DoEvents()
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET poc_dat_whm10 = NULL")
+            OrgWms = Nothing
+            IzborVrednosti = Nothing
+        End Try
+        Dim DokrID As String = Vrednost("SELECT DokrID FROM Dokr WHERE Sifra_oe = 5 AND Sifra_dok = 10 AND Broj_dok = " & Broj)
+        Assert.Empty(Poraki)
+        Assert.Matches("EXEC sp_Vrzi_Nar_Dokr @DokrID=" & DokrID & ", @NarID=\d+", Log)
+        Assert.Equal(DokrID, Vrednost("SELECT DokrID FROM Naracki WHERE Sifra_oe = 5 AND Sifra_nar = 10 AND Broj_nar = 9001"))
     End Sub
 End Class
