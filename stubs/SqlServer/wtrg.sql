@@ -1305,11 +1305,6 @@ CREATE TABLE UslKolRabKomint (Sifra_Kup NVARCHAR(10) COLLATE NOCASE, Sifra_Podel
 -- margin to an article's price to give its sale price).
 CREATE TABLE LstPartic (Iznos_Od DECIMAL(18,4), Iznos_Do DECIMAL(18,4), Izn_Partic DECIMAL(18,4) DEFAULT 0,
     Izn_Marza DECIMAL(18,4) DEFAULT 0, Preth_Marza DECIMAL(18,4) DEFAULT 0);
--- baza7: the articles a material becomes in another pattern (BazaEkvivDezen: a group, the code with
--- the pattern, the pattern and the article it maps to; SP_Najdi_EkvivArt_PoDezen: a-zprerab's "po
--- sostav" on a product whose lot is a 3-digit pattern).
-CREATE TABLE EkvivDezen (GrupaEkviv NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Osn NVARCHAR(20) COLLATE NOCASE, Rbr INT,
-    Dezen NVARCHAR(10) COLLATE NOCASE, Sifra_Art_Map NVARCHAR(20) COLLATE NOCASE);
 -- PodZStoka: the origin, slaughter and cutting data of a lot of livestock (BazaPodZStoka, by ear tag
 -- BrMarkica = the lot): read for the GS1 labels of a-magstavr, the work orders and the processing
 -- records (Konfig PosebniMaskiFirmaTemp GS1_128, articles with a label type); its own screen
