@@ -13,6 +13,8 @@ Public Class Unv4OpcTests
     Private Cekiraj As Integer() = {}
     ''' <summary>A question whose text holds this gets No (KopceNE) instead of "Vo red".</summary>
     Private OdgovorNe As String = Nothing
+    ''' <summary>What a user types into a dialog before it is answered (returns False for the ones it leaves).</summary>
+    Private Popolni As Func(Of Form, Boolean) = Function(f) False
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
@@ -67,6 +69,7 @@ Public Class Unv4OpcTests
                 Using Odgovor As New Timer With {.Interval = 100}
                     AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
                         Sub(f)
+                            If Popolni(f) Then Return
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
                             If TypeOf f Is WTrgP.IzborOpstChk Then
                                 For Each c As WTrgP.OpstCheckBox In f.Controls.OfType(Of WTrgP.OpstCheckBox)()
@@ -440,5 +443,45 @@ Public Class Unv4OpcTests
         Assert.Contains(Poraki, Function(p) p.Contains("Ne dog art kom"))
         Assert.Equal("1", Vrednost("SELECT COUNT(*) FROM Stavr WHERE Sifra_OE = 5 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '050001'"))
         Assert.Equal("0", Vrednost("SELECT COUNT(*) FROM Stavr WHERE Sifra_OE = 5 AND Sifra_Dok = 10 AND Broj_Dok = " & Broj & " AND Sifra_Art = '050002'"))
+    End Sub
+
+    ''' <summary>
+    ''' a-nar_pat (order of a sales rep, rep 1001) with Konfig nar_po_asort_spec D and paknarsys D: in
+    ''' unit 10, type 10, for client 100001, "po asortiman" with subgroup 100001 typed into the article
+    ''' filter lists that subgroup's articles 100001 and 100002 (sp_filt_asort).
+    ''' </summary>
+    <Fact>
+    Public Sub NarackataNaPatnikotSePolniOdFilterotNaArtikli()
+        Dim Stavki As String() = Nothing, Log As String = ""
+        Izvrsi("UPDATE Konfig SET nar_po_asort_spec = 'D', paknarsys = 'D'")
+        Popolni = Function(f)
+                      If TypeOf f Is WTrgP.Izbor AndAlso f.Controls.OfType(Of WTrgP.TugaSifra)().Any() Then
+                          f.Controls.OfType(Of WTrgP.TugaSifra)().First().Text = "1001"
+                          CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                          Return True
+                      End If
+                      If TypeOf f Is WTrgP.NasPanelFiltArt Then
+                          SqlStandIn.Kontrola(f, "txtPodgrupa").Text = "100001"
+                          CType(SqlStandIn.Kontrola(f, "cmdPotvrdi"), Button).PerformClick()
+                          Return True
+                      End If
+                      Return False
+                  End Function
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskNarPat)("a-nar_pat",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "10", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "100001")
+                    Pritisni(e, "cmdSpecAsort")
+                    Dim l = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd)
+                    Stavki = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("sifra_art", r).Trim()).Where(Function(t) t <> "").ToArray()
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET nar_po_asort_spec = NULL, paknarsys = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Matches("EXEC sp_filt_asort @Sifra_Oe='10'.*@Sifra_Podg='100001'", Log)
+        Assert.Equal({"100001", "100002"}, Stavki)
     End Sub
 End Class
