@@ -484,4 +484,42 @@ Public Class Unv4OpcTests
         Assert.Matches("EXEC sp_filt_asort @Sifra_Oe='10'.*@Sifra_Podg='100001'", Log)
         Assert.Equal({"100001", "100002"}, Stavki)
     End Sub
+
+    ''' <summary>
+    ''' a-nar_pat with Konfig paknarsys D and import_nar D (rep 1001, unit 10, type 10, client 100001):
+    ''' taking over pro-forma 10/10/1 brings its item 100001 with the free stock of unit 10 (25 in
+    ''' Stavr less 4 reserved) and the 4 reserved by the open pro-forma (sp_daj_zal_rez).
+    ''' </summary>
+    <Fact>
+    Public Sub PrevzemenataProfakturaJaPokazuvaSlobodnataZaliha()
+        Dim Zal As String = "", Rez As String = "", Log As String = ""
+        Izvrsi("UPDATE Konfig SET paknarsys = 'D', import_nar = 'D', prof_prevz_oe = '10', prof_prevz_dok = '10'")
+        Popolni = Function(f)
+                      If Not TypeOf f Is WTrgP.Izbor Then Return False
+                      Dim Polinja = f.Controls.OfType(Of TextBox)().OrderBy(Function(c) c.TabIndex).ToList()
+                      Polinja.Last().Text = If(Polinja.Count = 1, "1001", "1")
+                      CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                      Return True
+                  End Function
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskNarPat)("a-nar_pat",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "10", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "100001")
+                    Pritisni(e, "cmdOdProfra")
+                    Dim l = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd)
+                    Dim r = Enumerable.Range(1, l.BrojNaRedici).First(Function(i) l.Pole("sifra_art", i).Trim() = "100001")
+                    Zal = l.Pole("zalx", r).Trim()
+                    Rez = l.Pole("rezx", r).Trim()
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET paknarsys = NULL, import_nar = NULL, prof_prevz_oe = NULL, prof_prevz_dok = NULL")
+        End Try
+        ' Client 100001 already has the open pro-forma: the program's own question, answered yes.
+        Assert.Equal({"Veke ima nar  (vkupno  1).  Da se prodolzi?"}, Poraki)
+        Assert.Contains("EXEC sp_daj_zal_rez @Sifra_Oe='10', @Sifra_Art='100001'", Log)
+        Assert.Equal("21", Zal)
+        Assert.Equal("4", Rez)
+    End Sub
 End Class

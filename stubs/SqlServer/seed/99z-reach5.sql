@@ -17,7 +17,7 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, A
 INSERT INTO Stavr (Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena) VALUES
     (10, 1, 100001, 1, '2026-12-01', '100001', 'V', 30, 40, 40, 40, 40, 18, '002', 0, 'N'),
     (10, 10, 100001, 1, '2026-12-02', '100001', 'I', 5, 60, 60, 40, 40, 18, '002', 0, 'N');
-INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs)
-VALUES (10, 10, 1, '100001', '2026-12-10', '2026-12-20', 'N', 240, 'N', 'N', 1);
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Kasa, Rok)
+VALUES (10, 10, 1, '100001', '2026-12-10', '2026-12-20', 'N', 240, 'N', 'N', 1, 0, 0, 0);
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
 SELECT NarID, 1, '100001', 4, 60, 40, 18, '002', 0, 'N', 'N', 'kom' FROM Naracki WHERE Sifra_oe = 10 AND Sifra_nar = 10 AND Broj_nar = 1;
