@@ -1291,3 +1291,7 @@ CREATE TABLE DecaPoVozrast (Sifra_Oe INT, Datum DATETIME, Pogolemi INT, Pomali I
 -- collected (sp_PreglDokKlient_Sumarno), and their code lookup.
 CREATE TABLE Klienti (Sifra_Kor NVARCHAR(10) PRIMARY KEY COLLATE NOCASE, ImeKlient NVARCHAR(50), Poeni DECIMAL(18,2) DEFAULT 0);
 CREATE VIEW lkp_Klienti AS SELECT Sifra_Kor AS Sifra, ImeKlient AS Ime, '' AS Ime2 FROM Klienti;
+-- reach5: the links of an order with the order or document it was made from (BazaTenokSmDokNarVrski;
+-- a-profak with Konfig DM5, an order taken over from a pro-forma, sp_SM_ZacuvajDokNarVrski).
+CREATE TABLE SM_DokNarVrski (SM_DokNarVrskiID INTEGER PRIMARY KEY AUTOINCREMENT, TipVrska NVARCHAR(20), NarID_Orig INT,
+    DokrID_Orig INT, NarID_Real INT, DokrID_Real INT, Realiziran NVARCHAR(1));

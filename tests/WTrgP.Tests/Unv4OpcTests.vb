@@ -522,4 +522,37 @@ Public Class Unv4OpcTests
         Assert.Equal("21", Zal)
         Assert.Equal("4", Rez)
     End Sub
+
+    ''' <summary>
+    ''' a-profak with Konfig DM5 D: a new order of unit 10, type 10, for client 100001 that takes over
+    ''' pro-forma 10/10/1 and is saved stores its link with that pro-forma (sp_SM_ZacuvajDokNarVrski;
+    ''' the screen never sets the link's kind, so it goes as "NEPOZNATA").
+    ''' </summary>
+    <Fact>
+    Public Sub NarackataOdProfakturaJaZacuvuvaVrskata()
+        Dim Broj As String = "", Log As String = ""
+        Izvrsi("UPDATE Konfig SET DM5 = 'D', prof_prevz_oe = '10', prof_prevz_dok = '10'")
+        Popolni = Function(f)
+                      If Not TypeOf f Is WTrgP.Izbor Then Return False
+                      f.Controls.OfType(Of TextBox)().OrderBy(Function(c) c.TabIndex).Last().Text = "1"
+                      CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                      Return True
+                  End Function
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "10", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_nar").Text.Trim()
+                    Vnesi(e, Keys.Tab, "100001")
+                    Pritisni(e, "cmdOdProfra")
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET DM5 = NULL, prof_prevz_oe = NULL, prof_prevz_dok = NULL")
+        End Try
+        Assert.Contains("EXEC sp_SM_ZacuvajDokNarVrski @TipVrska='NEPOZNATA'", Log)
+        Assert.Equal("NEPOZNATA", Vrednost("SELECT v.TipVrska FROM SM_DokNarVrski v JOIN Naracki o ON o.NarID = v.NarID_Orig JOIN Naracki r ON r.NarID = v.NarID_Real " &
+                                           "WHERE o.Sifra_oe = 10 AND o.Sifra_nar = 10 AND o.Broj_nar = 1 AND r.Sifra_oe = 10 AND r.Sifra_nar = 10 AND r.Broj_nar = " & Broj))
+    End Sub
 End Class
