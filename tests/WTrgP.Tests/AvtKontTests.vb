@@ -182,6 +182,21 @@ Public Class AvtKontTests
     End Sub
 
     <Fact>
+    Public Sub DokumentSeDeliPoDiviziiIKontaNaArtikli()
+        Dim Delovi As String = ""
+        ' Receipt 10/20/1 of unit 10 with articles of divisions 1001 and 1002 on accounts 10610 and 10620,
+        ' its rule posting by the articles' accounts (Po_Art_Kto D, mapped to 10611 and 10621).
+        Dim Rezultat As String = Knizi("20", "1", "D", OrgEd:="10")
+        VoProgram(Sub(g) Delovi = Convert.ToString(Procitaj("SELECT GROUP_CONCAT(r, ' ') FROM (SELECT g.Kto_Anal || ':' || d.Dolzi || '/' || d.Pobaruva || ':' || d.Sifra_Div AS r " &
+                                                             "FROM GstAnDiv d JOIN GStav g ON g.GStID = d.GStID JOIN AvtVrski v ON v.GStID = g.GStID " &
+                                                             "WHERE v.DokrID = (SELECT DokrID FROM Dokr WHERE Sifra_oe = 10 AND Sifra_dok = 20 AND Broj_dok = 1) ORDER BY g.Kto_Anal, d.Sifra_Div)")))
+        Assert.StartsWith("A`urirano za dokument 10/20 - 1 dokumenti vo nalog 10/", Rezultat)
+        Assert.Contains("EXEC sp_IznPoTarPoDokPoDivOdArtPoKto @DokrID=", Sql.Log())
+        ' Each article's goods on its own account, under its own division.
+        Assert.Equal("10611:200/0:1001 10621:100/0:1002", Delovi)
+    End Sub
+
+    <Fact>
     Public Sub DokumentSoArtikalBezDivizija()
         Dim Neazuriran As Object = Nothing
         ' The mistake: receipt 20/2 holds article 66013 of no division next to one of division 661.
