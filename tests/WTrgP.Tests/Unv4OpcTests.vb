@@ -530,7 +530,7 @@ Public Class Unv4OpcTests
     ''' </summary>
     <Fact>
     Public Sub NarackataOdProfakturaJaZacuvuvaVrskata()
-        Dim Broj As String = "", Log As String = ""
+        Dim Broj As String = "", Log As String = "", Vrska As String = ""
         Izvrsi("UPDATE Konfig SET DM5 = 'D', prof_prevz_oe = '10', prof_prevz_dok = '10'")
         Popolni = Function(f)
                       If Not TypeOf f Is WTrgP.Izbor Then Return False
@@ -548,11 +548,16 @@ Public Class Unv4OpcTests
                     Pritisni(e, "cmdOdProfra")
                     Pritisni(e, "cmdPotv")
                 End Sub))
+            Vrska = Vrednost("SELECT v.TipVrska FROM SM_DokNarVrski v JOIN Naracki o ON o.NarID = v.NarID_Orig JOIN Naracki r ON r.NarID = v.NarID_Real " &
+                             "WHERE o.Sifra_oe = 10 AND o.Sifra_nar = 10 AND o.Broj_nar = 1 AND r.Sifra_oe = 10 AND r.Sifra_nar = 10 AND r.Broj_nar = " & Broj)
         Finally
             Izvrsi("UPDATE Konfig SET DM5 = NULL, prof_prevz_oe = NULL, prof_prevz_dok = NULL")
+            ' The saved order goes again, so that the pro-forma stays client 100001's only open order.
+            Izvrsi("DELETE FROM SM_DokNarVrski WHERE NarID_Real IN (SELECT NarID FROM Naracki WHERE Sifra_oe = 10 AND Broj_nar <> 1)")
+            Izvrsi("DELETE FROM StaNaracki WHERE NarID IN (SELECT NarID FROM Naracki WHERE Sifra_oe = 10 AND Broj_nar <> 1)")
+            Izvrsi("DELETE FROM Naracki WHERE Sifra_oe = 10 AND Broj_nar <> 1")
         End Try
         Assert.Contains("EXEC sp_SM_ZacuvajDokNarVrski @TipVrska='NEPOZNATA'", Log)
-        Assert.Equal("NEPOZNATA", Vrednost("SELECT v.TipVrska FROM SM_DokNarVrski v JOIN Naracki o ON o.NarID = v.NarID_Orig JOIN Naracki r ON r.NarID = v.NarID_Real " &
-                                           "WHERE o.Sifra_oe = 10 AND o.Sifra_nar = 10 AND o.Broj_nar = 1 AND r.Sifra_oe = 10 AND r.Sifra_nar = 10 AND r.Broj_nar = " & Broj))
+        Assert.Equal("NEPOZNATA", Vrska)
     End Sub
 End Class
