@@ -1235,4 +1235,124 @@ Public Class MaterijalTests
         Assert.Contains("EXEC sp_StavkiPoNarac @Sifra_OE=6, @Sifra_Nar=55, @Broj_Nar=6001, @Lokacija='A6'", Log)
         Assert.Contains("EXEC sp_StavkiPoNarac @Sifra_OE=6, @Sifra_Nar=55, @Broj_Nar=6001, @Lokacija='B6'", Log)
     End Sub
+
+    <Fact>
+    Public Sub PriemnicaNaNovaPaletaJaZapisuvaPaletataSoArtiklot()
+        ' With Konfig dalisscc D, a-magstavr, a new receipt (20) of unit 7: 5 kg of flour 070001 on a
+        ' new pallet 007000000000007015, saved: the program asks whether the pallet carries the article
+        ' already and, as it does not, keeps the pallet and the article on it.
+        Dim Napisi = Sub(m As Form, Ime As String, Tekst As String)
+                         Dim k As Control = SqlStandIn.Kontrola(m, Ime)
+                         k.Focus()
+                         k.Text = Tekst
+                         m.SelectNextControl(k, True, True, True, True)
+                     End Sub
+        Konfig("dalisscc", "1", "D")
+        WTrgP.TekParam.DaliSSCC = "D"
+        Try
+            VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(m)
+                    Napisi(m, "txtSifOETros", "7")
+                    Napisi(m, "txtSifDok", "20")
+                    SqlStandIn.Kontrola(m, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Napisi(m, "txtSifra_kup", "000002")
+                    Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                    For Each p As String() In {({"sifart", "txtSifArt", "070001"}), ({"kolic", "txtKolic", "5"}), ({"sscc", "txtSSCC", "007000000000007015"})}
+                        l.OdiNaRedicaKolona(1, p(0))
+                        SqlStandIn.Kontrola(m, p(1)).Text = p(2)
+                    Next
+                    l.OdiNaRedicaKolona(2, "sifart")
+                    Application.DoEvents()
+                    CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                    Application.DoEvents()
+                End Sub)
+        Finally
+            Konfig("dalisscc", "1", "")
+            WTrgP.TekParam.DaliSSCC = ""
+        End Try
+        Assert.Contains("EXEC sp_Daj_SSCCiArt @SSCC_Oznaka='007000000000007015', @Sifra_Art='070001'", Sql.Log())
+        Assert.Equal("1", Procitaj("SELECT COUNT(*) FROM SSCC WHERE SSCC_Oznaka = '007000000000007015'"))
+        Assert.Equal("070001 5", Procitaj("SELECT Sifra_Art || ' ' || CAST(Kolic AS INT) FROM SSCC_Artikli WHERE SSCC_Oznaka = '007000000000007015'"))
+    End Sub
+
+    <Fact>
+    Public Sub FakturaNaEdinicaSoUsloviGoZemaPopustotNaKupuvacotZaDivizijata()
+        Dim Popust As Decimal = -1
+        ' Konfig podelartzarabat V (read at the login): a-matdok, a new invoice (10) of unit 7, which
+        ' sells in division 7 on the clients' conditions: client 070001 brings its 12 % of division 7
+        ' (not the 3 % of division 71) as the document's quantity discount (seed/99y-baza7.sql).
+        Izvrsi("UPDATE Konfig SET podelartzarabat = 'V'")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "7", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "070001")
+                    Popust = e.SegaKomintUcesKol
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET podelartzarabat = NULL")
+        End Try
+        Assert.Contains("EXEC sp_PodigniUslKolRabKomint @Sifra_Kup='070001', @Tip_Podelba='V'", Sql.Log())
+        Assert.Equal(12D, Popust)
+    End Sub
+
+    <Fact>
+    Public Sub PriemnicaOdRabotenNalogGoDavaRandmanotNaStavkite()
+        ' Konfig MagSt_VoStavr_TipD 60 (read as the screen opens): a-magstavr on the receipt 7/60/701 of
+        ' work order 7/7 in unit 7, which takes the supplier from the items: 5 of coffee 070002 typed
+        ' and saved become the document's item; the order's requisition consumed 40 of flour weighing
+        ' 0.5 (20), so the item's yield is 5 x 100 / 20 = 25 % (seed/99y-baza7.sql).
+        Dim Napisi = Sub(m As Form, Ime As String, Tekst As String)
+                         Dim k As Control = SqlStandIn.Kontrola(m, Ime)
+                         k.Focus()
+                         k.Text = Tekst
+                         m.SelectNextControl(k, True, True, True, True)
+                     End Sub
+        Izvrsi("UPDATE Konfig SET MagSt_VoStavr_TipD = '60'")
+        Try
+        VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+            Sub(m)
+                Napisi(m, "txtSifOETros", "7")
+                Napisi(m, "txtSifDok", "60")
+                Napisi(m, "txtBrDok", "701")
+                Application.DoEvents()
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                For Each p As String() In {({"sifart", "txtSifArt", "070002"}), ({"kolic", "txtKolic", "5"})}
+                    l.OdiNaRedicaKolona(1, p(0))
+                    SqlStandIn.Kontrola(m, p(1)).Text = p(2)
+                Next
+                l.OdiNaRedicaKolona(2, "sifart")
+                Application.DoEvents()
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Application.DoEvents()
+            End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET MagSt_VoStavr_TipD = NULL")
+        End Try
+        Assert.Contains("EXEC sp_DajVkTezTrosZaRabNal @DokrID=", Sql.Log())
+        ' The yield is kept in hundredths of a per cent.
+        Assert.Equal("070002 5 2500", Procitaj("SELECT s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.Proc_Rand AS INT) FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 60 AND d.Broj_dok = 701"))
+    End Sub
+
+    <Fact>
+    Public Sub PriemnicaSoFiksnaMarzaGoDavaProdaznataCenaOdOpsegot()
+        ' Konfig fix_marza_fond 2 (read as the screen opens): a-matdok, a new receipt (20) of unit 7
+        ' from supplier 000002: 10 of medicine 807001 at 80 falls in the band up to 100, whose fixed
+        ' margin 15 gives the sale price 95 (seed/99y-baza7.sql).
+        Izvrsi("UPDATE Konfig SET fix_marza_fond = 2")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "7", "20", Nothing)
+                    Vnesi(e, Keys.Tab, "000002")
+                    VnesiStavki(e, "807001", "10", "80")
+                    CType(SqlStandIn.Kontrola(e, "cmdPotv"), Button).PerformClick()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET fix_marza_fond = NULL")
+        End Try
+        Assert.Contains("EXEC SP_DajIzn_MarzaZaCena @Cena=80", Sql.Log())
+        Assert.Equal("807001 10 80 95", Procitaj("SELECT s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.DokCena AS INT) || ' ' || CAST(s.MagCena AS INT) FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 20 AND s.Sifra_Art = '807001'"))
+    End Sub
 End Class
