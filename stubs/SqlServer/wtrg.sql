@@ -1314,3 +1314,7 @@ CREATE TABLE PodZStoka (BrMarkica NVARCHAR(30) PRIMARY KEY COLLATE NOCASE, Dat_I
     BrSertifZdrav NVARCHAR(30), Sifra_KupSertif NVARCHAR(10), Dat_Sertif DATETIME, Dat_Kolenje DATETIME,
     RodenoVo NVARCHAR(50), OdgledanoVo NVARCHAR(50), ZaklanoVo NVARCHAR(50), RasecenoVo NVARCHAR(50),
     Dat_Rasekuv DATETIME, Uvoznik NVARCHAR(100));
+-- reach5: the links of an order with the order or document it was made from (BazaTenokSmDokNarVrski;
+-- a-profak with Konfig DM5, an order taken over from a pro-forma, sp_SM_ZacuvajDokNarVrski).
+CREATE TABLE SM_DokNarVrski (SM_DokNarVrskiID INTEGER PRIMARY KEY AUTOINCREMENT, TipVrska NVARCHAR(20), NarID_Orig INT,
+    DokrID_Orig INT, NarID_Real INT, DokrID_Real INT, Realiziran NVARCHAR(1));

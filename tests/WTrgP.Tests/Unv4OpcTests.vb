@@ -20,6 +20,8 @@ Public Class Unv4OpcTests
     Private OrgWms As String = Nothing
     ''' <summary>The values typed into a choice of fields (Izbor) in their order before "Vo red".</summary>
     Private IzborVrednosti As String() = Nothing
+    ''' <summary>What a user types into a dialog before it is answered (returns False for the ones it leaves).</summary>
+    Private Popolni As Func(Of Form, Boolean) = Function(f) False
 
     ''' <summary>Printer is UrediTests' CUPS queue Labeli, which keeps each printed job in its spool.</summary>
     Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
@@ -89,6 +91,7 @@ Public Class Unv4OpcTests
                                 CType(Objekt(f, "cmdPrikazi"), Button).PerformClick()
                                 Return
                             End If
+                            If Popolni(f) Then Return
                             Dim Da As Button = TryCast(Objekt(f, "KopceDA"), Button)
                             If TypeOf f Is WTrgP.IzborOpstChk Then
                                 For Each c As WTrgP.OpstCheckBox In f.Controls.OfType(Of WTrgP.OpstCheckBox)()
@@ -616,5 +619,121 @@ Public Class Unv4OpcTests
         Assert.Empty(Poraki)
         Assert.Matches("EXEC sp_Vrzi_Nar_Dokr @DokrID=" & DokrID & ", @NarID=\d+", Log)
         Assert.Equal(DokrID, Vrednost("SELECT DokrID FROM Naracki WHERE Sifra_oe = 5 AND Sifra_nar = 10 AND Broj_nar = 9001"))
+    End Sub
+
+    ''' <summary>
+    ''' a-nar_pat (order of a sales rep, rep 1001) with Konfig nar_po_asort_spec D and paknarsys D: in
+    ''' unit 10, type 10, for client 100001, "po asortiman" with subgroup 100001 typed into the article
+    ''' filter lists that subgroup's articles 100001 and 100002 (sp_filt_asort).
+    ''' </summary>
+    <Fact>
+    Public Sub NarackataNaPatnikotSePolniOdFilterotNaArtikli()
+        Dim Stavki As String() = Nothing, Log As String = ""
+        Izvrsi("UPDATE Konfig SET nar_po_asort_spec = 'D', paknarsys = 'D'")
+        Popolni = Function(f)
+                      If TypeOf f Is WTrgP.Izbor AndAlso f.Controls.OfType(Of WTrgP.TugaSifra)().Any() Then
+                          f.Controls.OfType(Of WTrgP.TugaSifra)().First().Text = "1001"
+                          CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                          Return True
+                      End If
+                      If TypeOf f Is WTrgP.NasPanelFiltArt Then
+                          SqlStandIn.Kontrola(f, "txtPodgrupa").Text = "100001"
+                          CType(SqlStandIn.Kontrola(f, "cmdPotvrdi"), Button).PerformClick()
+                          Return True
+                      End If
+                      Return False
+                  End Function
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskNarPat)("a-nar_pat",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "10", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "100001")
+                    Pritisni(e, "cmdSpecAsort")
+                    Dim l = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd)
+                    Stavki = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("sifra_art", r).Trim()).Where(Function(t) t <> "").ToArray()
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET nar_po_asort_spec = NULL, paknarsys = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Matches("EXEC sp_filt_asort @Sifra_Oe='10'.*@Sifra_Podg='100001'", Log)
+        Assert.Equal({"100001", "100002"}, Stavki)
+    End Sub
+
+    ''' <summary>
+    ''' a-nar_pat with Konfig paknarsys D and import_nar D (rep 1001, unit 10, type 10, client 100001):
+    ''' taking over pro-forma 10/10/1 brings its item 100001 with the free stock of unit 10 (25 in
+    ''' Stavr less 4 reserved) and the 4 reserved by the open pro-forma (sp_daj_zal_rez).
+    ''' </summary>
+    <Fact>
+    Public Sub PrevzemenataProfakturaJaPokazuvaSlobodnataZaliha()
+        Dim Zal As String = "", Rez As String = "", Log As String = ""
+        Izvrsi("UPDATE Konfig SET paknarsys = 'D', import_nar = 'D', prof_prevz_oe = '10', prof_prevz_dok = '10'")
+        Popolni = Function(f)
+                      If Not TypeOf f Is WTrgP.Izbor Then Return False
+                      Dim Polinja = f.Controls.OfType(Of TextBox)().OrderBy(Function(c) c.TabIndex).ToList()
+                      Polinja.Last().Text = If(Polinja.Count = 1, "1001", "1")
+                      CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                      Return True
+                  End Function
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskNarPat)("a-nar_pat",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "10", "10", Nothing)
+                    Vnesi(e, Keys.Tab, "100001")
+                    Pritisni(e, "cmdOdProfra")
+                    Dim l = CType(Objekt(e, "MatStavki", "MojList"), WTrgP.NasLstEd)
+                    Dim r = Enumerable.Range(1, l.BrojNaRedici).First(Function(i) l.Pole("sifra_art", i).Trim() = "100001")
+                    Zal = l.Pole("zalx", r).Trim()
+                    Rez = l.Pole("rezx", r).Trim()
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET paknarsys = NULL, import_nar = NULL, prof_prevz_oe = NULL, prof_prevz_dok = NULL")
+        End Try
+        ' Client 100001 already has the open pro-forma: the program's own question, answered yes.
+        Assert.Equal({"Veke ima nar  (vkupno  1).  Da se prodolzi?"}, Poraki)
+        Assert.Contains("EXEC sp_daj_zal_rez @Sifra_Oe='10', @Sifra_Art='100001'", Log)
+        Assert.Equal("21", Zal)
+        Assert.Equal("4", Rez)
+    End Sub
+
+    ''' <summary>
+    ''' a-profak with Konfig DM5 D: a new order of unit 10, type 10, for client 100001 that takes over
+    ''' pro-forma 10/10/1 and is saved stores its link with that pro-forma (sp_SM_ZacuvajDokNarVrski;
+    ''' the screen never sets the link's kind, so it goes as "NEPOZNATA").
+    ''' </summary>
+    <Fact>
+    Public Sub NarackataOdProfakturaJaZacuvuvaVrskata()
+        Dim Broj As String = "", Log As String = "", Vrska As String = ""
+        Izvrsi("UPDATE Konfig SET DM5 = 'D', prof_prevz_oe = '10', prof_prevz_dok = '10'")
+        Popolni = Function(f)
+                      If Not TypeOf f Is WTrgP.Izbor Then Return False
+                      f.Controls.OfType(Of TextBox)().OrderBy(Function(c) c.TabIndex).Last().Text = "1"
+                      CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                      Return True
+                  End Function
+        Try
+            Log = Povici(Sub() VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "10", "10", Nothing)
+                    Broj = SqlStandIn.Kontrola(e, "txtBroj_nar").Text.Trim()
+                    Vnesi(e, Keys.Tab, "100001")
+                    Pritisni(e, "cmdOdProfra")
+                    Pritisni(e, "cmdPotv")
+                End Sub))
+            Vrska = Vrednost("SELECT v.TipVrska FROM SM_DokNarVrski v JOIN Naracki o ON o.NarID = v.NarID_Orig JOIN Naracki r ON r.NarID = v.NarID_Real " &
+                             "WHERE o.Sifra_oe = 10 AND o.Sifra_nar = 10 AND o.Broj_nar = 1 AND r.Sifra_oe = 10 AND r.Sifra_nar = 10 AND r.Broj_nar = " & Broj)
+        Finally
+            Izvrsi("UPDATE Konfig SET DM5 = NULL, prof_prevz_oe = NULL, prof_prevz_dok = NULL")
+            ' The saved order goes again, so that the pro-forma stays client 100001's only open order.
+            Izvrsi("DELETE FROM SM_DokNarVrski WHERE NarID_Real IN (SELECT NarID FROM Naracki WHERE Sifra_oe = 10 AND Broj_nar <> 1)")
+            Izvrsi("DELETE FROM StaNaracki WHERE NarID IN (SELECT NarID FROM Naracki WHERE Sifra_oe = 10 AND Broj_nar <> 1)")
+            Izvrsi("DELETE FROM Naracki WHERE Sifra_oe = 10 AND Broj_nar <> 1")
+        End Try
+        Assert.Contains("EXEC sp_SM_ZacuvajDokNarVrski @TipVrska='NEPOZNATA'", Log)
+        Assert.Equal("NEPOZNATA", Vrska)
     End Sub
 End Class
