@@ -227,4 +227,29 @@ Public Class IzvLayoutTests
         Assert.Empty(Poraki)
         Assert.Equal({"Sifra_Kup ImeKup Sifra_Obj ImeObj Sifra_Pat Adresa SMesto", "008701 1 Market 87 87", "008702 0  87"}, Rez)
     End Sub
+    ' a-promart with Konfig SerBrDali D and "So ser br" ticked, unit 97 in June 2029 (seed
+    ' 99k-izvmater3.sql): the card 970001 sold on invoice 9706 under serial number 97001, in the grid
+    ' of sp_ProdazbaNaKarticki.xml; with "Dupli ser br" that serial number entered twice, in the grid
+    ' of sp_DuploVneseni_SeriskiBr.xml.
+    <Fact>
+    Public Sub ProdazbaNaKartickiNaEkran()
+        Dim Prodazba As String() = Nothing, Dupli As String() = Nothing
+        Konfig("serbrdali", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promart"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "97")
+                    Vnesi(p, "txtOd", "2029-06-01") : Vnesi(p, "txtDo", "2029-06-30")
+                    Izberi(p, "chKarticki")
+                    Prodazba = Ekran(p, "Broj_Dok", "SeriskiBr", "Kolic")
+                    Izberi(p, "chDupliBr")
+                    Dupli = Ekran(p, "Broj_Dok", "SeriskiBr", "Pati")
+                End Sub)
+        Finally
+            Konfig("serbrdali", Nothing)
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"Datum_Dok Sifra_OE Sifra_Dok Broj_Dok Sifra_Kup ImeKup SMesto Sifra_Art imeart SeriskiBr Kolic Cena Iznos", "9706 97001 1"}, Prodazba)
+        Assert.Equal({"Sifra_Art imeart SeriskiBr Pati Datum_Dok Sifra_OE Sifra_Dok Broj_Dok Sifra_Kup ImeKup Kolic", "9706 97001 2"}, Dupli)
+    End Sub
 End Class
