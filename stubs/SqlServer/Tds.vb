@@ -387,7 +387,7 @@ Friend Class TipInfo
             Case MONEYN
                 Dim p As Long = CLng(Math.Round(Convert.ToDecimal(v, Ic) * 10000D))
                 o.Bajt(Dolzina)
-                If Dolzina = 4 Then o.Cel(CInt(p)) Else o.Cel(CInt(p >> 32)) : o.Cel(CInt(p And &HFFFFFFFFL))
+                If Dolzina = 4 Then o.Cel(CInt(p)) Else o.Cel(CInt(p >> 32)) : o.Cel(CInt(p << 32 >> 32))
             Case DECIMALN, NUMERICN
                 Dim d As SqlDecimal = SqlDecimal.ConvertToPrecScale(New SqlDecimal(Convert.ToDecimal(v, Ic)), Prec, Skala)
                 o.Bajt(17) : o.Bajt(If(d.IsPositive, 1, 0))
@@ -465,7 +465,7 @@ Friend Class TipInfo
         If d.Contains("INT") Then Return New TipInfo(INTN, 4)
         If d.Contains("BIT") OrElse d.Contains("BOOL") Then Return New TipInfo(BITN, 1)
         If d.StartsWith("DEC") OrElse d.StartsWith("NUMERIC") OrElse d.Contains("MONEY") Then
-            Dim p As Byte = 18, s As Byte = 4
+            Dim p As Byte = If(d.Contains("MONEY"), CByte(19), CByte(18)), s As Byte = 4
             Dim m As RegularExpressions.Match = RegularExpressions.Regex.Match(d, "\(\s*(\d+)\s*(?:,\s*(\d+))?\s*\)")
             If m.Success Then
                 p = CByte(m.Groups(1).Value)
