@@ -331,7 +331,7 @@ Public Class EtiketiTests
     <Fact>
     Public Sub EtiketiNaTekovnaZalihaPoNovo()
         ' a-pec_lab_tekzal2 (PodgPecEtik2 for the stock): unit 59's juice 002001 in stock, one label
-        ' at the catalog's retail 90, by the shipped template.
+        ' at its current price 75 (the one a-promcen shows), by the shipped template.
         Dim Kazani As New List(Of String)
         Dim Strana As String() = Ispecateno(
             Sub()
@@ -346,7 +346,7 @@ Public Class EtiketiTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Empty(Kazani)
-        Assert.Equal({"SOK PORTOKAL 1L", "90        00", "den.", "5310000000036           002001"}, Strana)
+        Assert.Equal({"SOK PORTOKAL 1L", "75        00", "den.", "5310000000036           002001"}, Strana)
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=59", Sql.Log())
     End Sub
 
