@@ -1,12 +1,12 @@
 -- Seed of the warehouse area, part two (issue 22, WHM): packing types (a-tippakuv), ...
 -- Packing types (a-tippakuv, BazaTipKatPakuv through sp_PodigniMatic / Sp_BrisiMatic 'TIPKATPAKUV'):
 -- a code of up to three characters, its name and the kind of packing (0, 1 or 2). Codes compare
--- without case, as on the server's collation.
+-- without case, as on the server's collation; the lookup takes them as numbers (the field sends '001').
 CREATE TABLE TipKatPakuv (
     Sifra_KatPak NVARCHAR(3) PRIMARY KEY COLLATE NOCASE, ImeKatPak NVARCHAR(30), Sifra_Pak INT
 );
 INSERT INTO TipKatPakuv (Sifra_KatPak, ImeKatPak, Sifra_Pak) VALUES ('1', 'Kutija', 2);
-CREATE VIEW lkp_TipKatPakuv AS SELECT Sifra_KatPak AS Sifra, ImeKatPak AS Ime, '' AS Ime2 FROM TipKatPakuv;
+CREATE VIEW lkp_TipKatPakuv AS SELECT CAST(Sifra_KatPak AS INTEGER) AS Sifra, ImeKatPak AS Ime, '' AS Ime2 FROM TipKatPakuv;
 CREATE VIEW Matic_TipKatPakuv AS SELECT *, Sifra_KatPak AS Kluc FROM TipKatPakuv;
 CREATE TRIGGER Matic_TipKatPakuv_Brisi INSTEAD OF DELETE ON Matic_TipKatPakuv BEGIN DELETE FROM TipKatPakuv WHERE Sifra_KatPak = OLD.Kluc; END;
 
