@@ -270,7 +270,7 @@ Partial Public Class ObrOpst
         splitVert.Dock = DockStyle.Left
         splitVert.MinExtra = 0
         splitVert.MinSize = 0
-        If ImaDodOpc() Then
+        If ImaDodOpc() OrElse DodOpcSoKey Then
             ' Docking follows z-order: pnlLev, added last, docks left first, the splitter goes next
             ' to it, and pnlDesen fills the rest.
             pnlLev.Dock = DockStyle.Left
