@@ -721,7 +721,7 @@ Public Class PodgPecEtik2
         Dim Podredi2 As Podreduvanje
 
         Dim strPoDok As String
-        Dim strNisPar As String
+        Dim strNisPar As String = ""
         Dim strRBrOd As String
 
         Dim eKojaZaliha As KojaZaliha
@@ -836,9 +836,9 @@ Public Class PodgPecEtik2
             End If
 
             ' Drops the trailing comma of the quoted list. For example, boxes with texts A and B
-            ' give "'A','B',", which becomes "'A','B'". At least one of the three boxes must be
-            ' checked; otherwise strNisPar is Nothing here.
-            strNisPar = strNisPar.Remove(Len(strNisPar) - 1, 1)
+            ' give "'A','B',", which becomes "'A','B'". With none checked it stays empty, and
+            ' PecEtikNov asks for a change code.
+            If strNisPar <> "" Then strNisPar = strNisPar.Remove(Len(strNisPar) - 1, 1)
 
             strBrDok = txtBrDok.Text
             strBrDokDo = txtBrDokDo.Text
