@@ -553,6 +553,15 @@ Partial Public Class MaskGKNal
         Return True
     End Function
 
+    ''' <summary>
+    ''' Tab vo kelija na stavkite ne odi na slednata kontrola (toa bi go napustilo redot), tuku do
+    ''' kelijata, koja go zema kako Enter: kon slednata kelija na redot.
+    ''' </summary>
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+        If keyData = Keys.Tab AndAlso bGridAktiven Then Return False
+        Return MyBase.ProcessDialogKey(keyData)
+    End Function
+
 #End Region
 
 #Region " Danocna maska "

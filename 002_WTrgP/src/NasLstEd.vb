@@ -1292,10 +1292,11 @@ Public Class NasLstEd : Inherits ListView
             End If
             e.Handled = True
 
-        ElseIf e.KeyCode = Keys.Enter Then
+        ElseIf e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Tab Then
             bPoslednaNasoka = PoslednaNasoka.Desno
             ' In a read-only grid or row, Enter accepts the row for the form. Otherwise it moves
-            ' like Right, without the caret check.
+            ' like Right, without the caret check. Tab reaches here only where the form passes it
+            ' to the box (MaskGKNal) and moves as Enter does.
             If Not DaliMozeEdit OrElse Not RedicaMozeEdit Then
                 JaviPrifateno()
             Else
@@ -1434,8 +1435,8 @@ Public Class NasLstEd : Inherits ListView
     End Sub
 
     Private Sub txtPlovi_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
-        ' Enter is fully handled in KeyDown, so its character is suppressed here.
-        If e.KeyChar = ChrW(13) Then
+        ' Enter and Tab are fully handled in KeyDown, so their characters are suppressed here.
+        If e.KeyChar = ChrW(13) OrElse e.KeyChar = ChrW(9) Then
             e.Handled = True
         ElseIf Not DaliMozeEdit OrElse Not RedicaMozeEdit Then
             e.Handled = True
