@@ -1435,8 +1435,8 @@ Public Class NasLstEd : Inherits ListView
     End Sub
 
     Private Sub txtPlovi_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
-        ' Enter and Tab are fully handled in KeyDown, so their characters are suppressed here.
-        If e.KeyChar = ChrW(13) OrElse e.KeyChar = ChrW(9) Then
+        ' Enter is fully handled in KeyDown, so its character is suppressed here.
+        If e.KeyChar = ChrW(13) Then
             e.Handled = True
         ElseIf Not DaliMozeEdit OrElse Not RedicaMozeEdit Then
             e.Handled = True
