@@ -1292,10 +1292,11 @@ Public Class NasLstEd : Inherits ListView
             End If
             e.Handled = True
 
-        ElseIf e.KeyCode = Keys.Enter Then
+        ElseIf e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Tab Then
             bPoslednaNasoka = PoslednaNasoka.Desno
             ' In a read-only grid or row, Enter accepts the row for the form. Otherwise it moves
-            ' like Right, without the caret check.
+            ' like Right, without the caret check. Tab reaches here only where the form passes it
+            ' to the box (MaskGKNal) and moves as Enter does.
             If Not DaliMozeEdit OrElse Not RedicaMozeEdit Then
                 JaviPrifateno()
             Else
