@@ -72,11 +72,11 @@ INSERT INTO RazlFix VALUES ('002001', '2026-12-01', '1', 70, 75, 'D');
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (2, 'Uvoz-izvoz', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc, KojaVal, Kurs, PTrosok)
-VALUES (2, 20, 1, 'V', '2', 10, 3, '2026-10-20', 'N', 0, 'EUR', 61.5, 246), (2, 10, 1, 'I', '1', 10, 4, '2026-10-25', 'N', 0, 'EUR', 61.6, 0);
+VALUES (2, 20, 1, 'V', '2', 10, 3, '2026-10-20', 'N', 0, '978', 61.5, 246), (2, 10, 1, 'I', '1', 10, 4, '2026-10-25', 'N', 0, '978', 61.6, 0);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '001001', d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
 FROM Dokr d JOIN (SELECT 20 AS Dok, 50 AS Kolic, 0.6 AS Cena UNION ALL SELECT 10, 20, 1.2) i ON i.Dok = d.Sifra_dok
-WHERE d.Sifra_oe = 2 AND d.Broj_dok = 1 AND d.KojaVal = 'EUR';
+WHERE d.Sifra_oe = 2 AND d.Broj_dok = 1 AND d.KojaVal = '978';
 
 -- The trade book's entries (a-trg_kniga: sp_KnigaTrg, a-trg_kniga_disk: sp_KnigaTrg_Diskont): one a
 -- stored material document of a unit with its value with tax taken in (Zadolzuvanje, its tax

@@ -12,11 +12,11 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven
     ('008602', 'Dobavuvac 86', 'Ulica 87', 'Strumica', '', '4030000000087', 'D');
 INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (86, 'Divizija 86'), (87, 'Divizija 87');
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Dev_Pobaruva, Kurs, KojaVal, Datum_Dok, Rok, Danok1, Opis, Sifra_Div) VALUES
-    (86, 801, 8600, 'F-8600', 10, 86, '2026-10-01', '1200', '1', '008601', 123, 0, 2, 0, 61.5, 'EUR', '2026-10-01', 30, 0, 'Faktura 8600', '86'),
-    (86, 801, 8601, 'F-8601', 10, 86, '2026-11-02', '1200', '1', '008601', 1230, 0, 20, 0, 61.5, 'EUR', '2026-11-02', 30, 180, 'Faktura 8601', '86'),
-    (86, 801, 8602, 'F-8602', 10, 86, '2026-11-10', '1200', '1', '008601', 615, 0, 10, 0, 61.5, 'EUR', '2026-11-10', 15, 0, 'Faktura 8602', '87'),
-    (86, 803, 8601, '', 10, 86, '2026-11-20', '1200', '1', '008601', 0, 615, 0, 10, 61.5, 'EUR', '2026-11-20', 0, 0, 'Uplata po F-8601', '86'),
-    (86, 802, 8601, 'D-8601', 10, 86, '2026-11-05', '2200', '2', '008602', 0, 2460, 0, 40, 61.5, 'EUR', '2026-11-05', 15, 360, 'Faktura od Dobavuvac 86', '86');
+    (86, 801, 8600, 'F-8600', 10, 86, '2026-10-01', '1200', '1', '008601', 123, 0, 2, 0, 61.5, '978', '2026-10-01', 30, 0, 'Faktura 8600', '86'),
+    (86, 801, 8601, 'F-8601', 10, 86, '2026-11-02', '1200', '1', '008601', 1230, 0, 20, 0, 61.5, '978', '2026-11-02', 30, 180, 'Faktura 8601', '86'),
+    (86, 801, 8602, 'F-8602', 10, 86, '2026-11-10', '1200', '1', '008601', 615, 0, 10, 0, 61.5, '978', '2026-11-10', 15, 0, 'Faktura 8602', '87'),
+    (86, 803, 8601, '', 10, 86, '2026-11-20', '1200', '1', '008601', 0, 615, 0, 10, 61.5, '978', '2026-11-20', 0, 0, 'Uplata po F-8601', '86'),
+    (86, 802, 8601, 'D-8601', 10, 86, '2026-11-05', '2200', '2', '008602', 0, 2460, 0, 40, 61.5, '978', '2026-11-05', 15, 360, 'Faktura od Dobavuvac 86', '86');
 -- F-8602 was sold by sales rep 86.
 INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (86, 'Patnik 86', 'D');
 UPDATE ANFINDOK SET Sifra_Pat = '86' WHERE Sifra_OE = 86 AND Sifra_Dok = 801 AND Broj_Dok = 8602;
@@ -50,7 +50,7 @@ INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal, MoraSubAn, NorrelorDanok,
     (86, 'Blagajna 86', 'D', 'D', 'D', 'N', 'N', '1020', '1200');
 INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (86, 1, '2026-11-20');
 INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, TipBlag, Broj_Nal, Dod_Datum, Kto_Anal, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Dev_Pobar, Kurs, KojaVal, Opis, Lice, Sifra_OE)
-VALUES (86, 'P', 1, '', 1, '2026-11-20', '1200', '008601', 615, 0, 10, 0, 61.5, 'EUR', 'Uplata vo evra', 'Kupuvac 86', 86);
+VALUES (86, 'P', 1, '', 1, '2026-11-20', '1200', '008601', 615, 0, 10, 0, 61.5, '978', 'Uplata vo evra', 'Kupuvac 86', 86);
 -- Unit group G86 (unit 86) and a travel cost of unit 86 on 12.11.2026.
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('G86', 'Grupa 86', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('G86', 86);
