@@ -38,6 +38,7 @@ CREATE TABLE NacPlak (
 );
 INSERT INTO NacPlak (Sifra_Nac, ImeNac, Fisc_Nacin, Gotovina) VALUES (1, 'Gotovina', 'P', 'D');
 INSERT INTO NacPlak (Sifra_Nac, ImeNac, Fisc_Nacin, Samo_Pomalo_Ska) VALUES (2, 'Platezna kartica', 'D', 'D');
+INSERT INTO NacPlak (Sifra_Nac, ImeNac, Fisc_Nacin, DaliKredit) VALUES (3, 'Kredit', 'N', 'D');
 CREATE VIEW lkp_NacPlak AS SELECT Sifra_Nac AS Sifra, ImeNac AS Ime, '' AS Ime2 FROM NacPlak;
 CREATE VIEW Matic_NacPlak AS SELECT n.*, '' AS Ime_Int_Kart, '' AS ImeOrg, n.Sifra_Nac AS Kluc FROM NacPlak n;
 CREATE TRIGGER Matic_NacPlak_Brisi INSTEAD OF DELETE ON Matic_NacPlak BEGIN DELETE FROM NacPlak WHERE Sifra_Nac = OLD.Kluc; END;
