@@ -264,8 +264,8 @@ Public Class AnaliziTests
     ''' EUR at 61.5 and 246 den. of costs).
     ''' </summary>
     <Theory>
-    <InlineData("a-anal_devfakt", "Sifra_OE Broj_Dok KojaVal DevIznos Iznos", "2 1 EUR 24 1478.4")>
-    <InlineData("a-anal_devkalk", "Sifra_OE Broj_Dok KojaVal DevIznos Iznos NabVrednost", "2 1 EUR 30 1845 2091")>
+    <InlineData("a-anal_devfakt", "Sifra_OE Broj_Dok KojaVal DevIznos Iznos", "2 1 978 24 1478.4")>
+    <InlineData("a-anal_devkalk", "Sifra_OE Broj_Dok KojaVal DevIznos Iznos NabVrednost", "2 1 978 30 1845 2091")>
     Public Sub DevizniDokumentiVoTabela(ByVal Kod As String, ByVal Koloni As String, ByVal Redica As String)
         Dim Redici As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni(Kod),

@@ -160,10 +160,10 @@ Public Class IzvFinOpcTests
 
         Assert.Empty(Poraki)
         ' F-8600, F-8601 and F-8602 (32 EUR, 1968 den.) and the payment of 10 EUR (615 den.).
-        Assert.Contains("008601|Kupuvac 86|EUR|1968|615|1353|32|10|22|22|4", Pregled)
-        Assert.Contains(Ekran, Function(r) r.StartsWith("008601|Kupuvac 86|EUR|1968|615|1353|32|10|22|22|4"))
+        Assert.Contains("008601|Kupuvac 86|978|1968|615|1353|32|10|22|22|4", Pregled)
+        Assert.Contains(Ekran, Function(r) r.StartsWith("008601|Kupuvac 86|978|1968|615|1353|32|10|22|22|4"))
         ' Division 86 without F-8602.
-        Assert.Contains(DevDiv, Function(r) r.StartsWith("008601|Kupuvac 86|86|Divizija 86|EUR|1353|615|738|22|10|12|12|3"))
+        Assert.Contains(DevDiv, Function(r) r.StartsWith("008601|Kupuvac 86|86|Divizija 86|978|1353|615|738|22|10|12|12|3"))
         Assert.Contains(Div, Function(r) r.StartsWith("008601|Kupuvac 86|86|Divizija 86|1353|615|738|738|3"))
         Assert.DoesNotContain(Div, Function(r) r.Contains("Divizija 87"))
         ' F-8600 of 1.10. before the period, F-8601, F-8602 and the payment within it.
@@ -211,7 +211,7 @@ Public Class IzvFinOpcTests
 
         Assert.Empty(Poraki)
         ' F-8601: 20 EUR, 10 of them paid.
-        Assert.Contains(Dev, Function(r) r.StartsWith("86|1|801|Faktura kon kupuvac|8601|F-8601|") AndAlso r.EndsWith("|EUR|61.500000|1230.00|0.00|20.00|0.00|10|0|10"))
+        Assert.Contains(Dev, Function(r) r.StartsWith("86|1|801|Faktura kon kupuvac|8601|F-8601|") AndAlso r.EndsWith("|978|61.500000|1230.00|0.00|20.00|0.00|10|0|10"))
         Assert.Contains(DevEkran, Function(r) r.StartsWith("86|1|803|Uplata od kupuvac|8601||"))
         ' The statement: what is open, without the payment that closed in full.
         Assert.Contains(Ios, Function(r) r.StartsWith("86|1|801|Faktura kon kupuvac|8602|F-8602|"))
@@ -271,9 +271,9 @@ Public Class IzvFinOpcTests
 
         Assert.Empty(Poraki)
         ' The summary posting of journal 10/86 as its three documents, the balance running.
-        Assert.Contains(Kartica, Function(r) r.StartsWith("10|86|") AndAlso r.Contains("|1200|Pobaruvanja od kupuvaci|120|86|Edinica 86|Faktura 8602|F-8602|008601|Kupuvac 86|801|8602|87|615|0|EUR|10|0|1845"))
-        Assert.Contains(SubAnal, Function(r) r.Contains("|Uplata po F-8601||008601|Kupuvac 86|803|8601|86|0|615|EUR|0|10|"))
-        Assert.Contains(Divizii, Function(r) r.Contains("|F-8602|008601|Kupuvac 86|801|8602|87|Divizija 87|615|0|EUR|10|0|615|"))
+        Assert.Contains(Kartica, Function(r) r.StartsWith("10|86|") AndAlso r.Contains("|1200|Pobaruvanja od kupuvaci|120|86|Edinica 86|Faktura 8602|F-8602|008601|Kupuvac 86|801|8602|87|615|0|978|10|0|1845"))
+        Assert.Contains(SubAnal, Function(r) r.Contains("|Uplata po F-8601||008601|Kupuvac 86|803|8601|86|0|615|978|0|10|"))
+        Assert.Contains(Divizii, Function(r) r.Contains("|F-8602|008601|Kupuvac 86|801|8602|87|Divizija 87|615|0|978|10|0|615|"))
         Assert.Contains(Sint, Function(r) r.Contains("|1200|Pobaruvanja od kupuvaci|120|86|Edinica 86|Faktura 8601|F-8601|"))
     End Sub
 
@@ -292,7 +292,7 @@ Public Class IzvFinOpcTests
                  End Sub, "divizspec", "D")
 
         Assert.Empty(Poraki)
-        Assert.Contains(Nalog, Function(r) r.StartsWith("10|86|") AndAlso r.Contains("|1200|Pobaruvanja od kupuvaci|120|Pobaruvanja od kupuvaci|86|Edinica 86|008601|Kupuvac 86|801|8602|") AndAlso r.Contains("|615|0|EUR|10|0|87|"))
+        Assert.Contains(Nalog, Function(r) r.StartsWith("10|86|") AndAlso r.Contains("|1200|Pobaruvanja od kupuvaci|120|Pobaruvanja od kupuvaci|86|Edinica 86|008601|Kupuvac 86|801|8602|") AndAlso r.Contains("|615|0|978|10|0|87|"))
         Assert.Contains(Nalog, Function(r) r.Contains("|7686|Prihodi od uslugi 86|768||86|Edinica 86|||||") AndAlso r.Contains("|Prihod 86||0|1845|"))
         Assert.Contains(Divizii, Function(r) r.Contains("|801|8602|") AndAlso r.Contains("|87|Divizija 87|"))
     End Sub
@@ -383,7 +383,7 @@ Public Class IzvFinOpcTests
 
         Assert.Empty(Poraki)
         Assert.Contains(Stavki, Function(r) r.StartsWith("1|P|1|11/20/2026 00:00:00|1200|008601|Kupuvac 86|Kupuvac 86|Uplata vo evra||615.00|0.00|0|1|D"))
-        Assert.Equal({"EUR|0|615|0|615|0|10|0|10"}, Sumi)
+        Assert.Equal({"978|0|615|0|615|0|10|0|10"}, Sumi)
     End Sub
 
     <Fact>
