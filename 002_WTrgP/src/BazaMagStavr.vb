@@ -1193,7 +1193,7 @@ Public Class BazaMagStavr
         End Try
     End Function
     ''' <summary>
-    ''' Fills one element per row. STRbr is not read and stays 0.
+    ''' Fills one element per row, with its stored item number (STRbr).
     ''' </summary>
     Private Shared Sub UnvDodeliStavkiOdEvReader(ByVal sqlRead As SqlDataReader, ByRef bacMagStavr() As MagStavrStav)
         Dim Dokument As String = ""
@@ -1218,6 +1218,7 @@ Public Class BazaMagStavr
             Broj += 1
             ReDim Preserve bacMagStavr(Broj)
             With bacMagStavr(Broj)
+                .STRbr = TekParam.ZemiIntOdReader("Rbr", sqlRead)
                 .Sifra_Art = ObjVoStr(sqlRead("Sifra_Art"))
                 ' Example with stored kolic -5. If the document code is not in TipDRazlZnakKolic,
                 ' or that setting is empty, the line reads 5. If the code is listed, Znak -1 gives

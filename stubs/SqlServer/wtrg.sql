@@ -1235,6 +1235,8 @@ CREATE TABLE EMail (EMailID INTEGER PRIMARY KEY AUTOINCREMENT, Sifra NVARCHAR(20
 -- obr2: the pallets' SSCC marks given out (SSCC, sp_ZacuvajSSCC: the warehouse items of a-magstavr and the
 -- work orders' documents with Konfig dalisscc, a-sscc_gen's generated marks) and whether one is used.
 CREATE TABLE SSCC (SSCC_Oznaka NVARCHAR(40) PRIMARY KEY COLLATE NOCASE, Upotreben NVARCHAR(1), Datum DATETIME, Sifra_Oper NVARCHAR(50));
+-- The pallet field's lookup (SP_lkpSleden_SSCC: a-mag_sost's pallet) reads a mark by itself.
+CREATE VIEW lkp_SSCC AS SELECT SSCC_Oznaka AS Sifra, SSCC_Oznaka AS Ime, '' AS Ime2 FROM SSCC;
 -- baza5: a work order's lines by colour and size (Konfig daliboivel D: a-otv-rabnal's grid keeps one line
 -- per article, colour and size; BazaRabN saves them beside the order's items, StaRabNal, by the SRNID of
 -- the article's first item).

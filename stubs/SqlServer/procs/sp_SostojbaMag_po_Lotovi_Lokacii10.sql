@@ -5,11 +5,11 @@
 -- article, lot, use-by range, status, group, subgroup, supplier @Kto, division @Sifra_Div; @KoiArt R
 -- not zero, P positive, N negative, 0 zero, NULL all; @Zbirno 'N' keeps each SSCC on its own row
 -- ('D' sums them); @RazlMax keeps the rows whose use-by date is at most that many days away
--- (DenaDoRok, days from today).
+-- (DenaDoRok, days from today; RokRed is yymmdd, as the program writes it).
 SELECT m.Sifra_Art, k.ImeArt, k.EdMera, m.LotBr, m.Lokacija, m.RokRed, m.Sifra_KatStatus, s.ImeKatStatus,
        CASE WHEN @Zbirno = 'N' THEN m.SSCC_Oznaka ELSE NULL END AS SSCC_Oznaka,
        p.Sifra_Gr, k.Sifra_Podg, k.kto AS Kto, k.sifra_div AS Sifra_Div,
-       CAST(julianday(m.RokRed) - julianday(date('now')) AS INTEGER) AS DenaDoRok,
+       CAST(julianday('20' || substr(m.RokRed, 1, 2) || '-' || substr(m.RokRed, 3, 2) || '-' || substr(m.RokRed, 5, 2)) - julianday(date('now')) AS INTEGER) AS DenaDoRok,
        SUM(m.Kolic) AS Kolic, SUM(m.Paketi) AS Paketi
 FROM MagStavr m LEFT JOIN KatArt k ON k.Sifra_Art = m.Sifra_Art
     LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg
@@ -25,7 +25,7 @@ WHERE (@Sifra_Oe IS NULL OR m.Sifra_Oe = @Sifra_Oe)
   AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr)
   AND (@Kto IS NULL OR k.kto = @Kto)
   AND (@Sifra_Div IS NULL OR k.sifra_div = @Sifra_Div)
-  AND (@RazlMax IS NULL OR julianday(m.RokRed) - julianday(date('now')) <= CAST(@RazlMax AS REAL))
+  AND (@RazlMax IS NULL OR julianday('20' || substr(m.RokRed, 1, 2) || '-' || substr(m.RokRed, 3, 2) || '-' || substr(m.RokRed, 5, 2)) - julianday(date('now')) <= CAST(@RazlMax AS REAL))
 GROUP BY m.Sifra_Art, k.ImeArt, k.EdMera, m.LotBr, m.Lokacija, m.RokRed, m.Sifra_KatStatus, s.ImeKatStatus,
          CASE WHEN @Zbirno = 'N' THEN m.SSCC_Oznaka ELSE NULL END, p.Sifra_Gr, k.Sifra_Podg, k.kto, k.sifra_div
 HAVING @KoiArt IS NULL OR (@KoiArt = 'R' AND SUM(m.Kolic) <> 0) OR (@KoiArt = 'P' AND SUM(m.Kolic) > 0)

@@ -61,17 +61,17 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Bro
 VALUES (41, 20, 1, 'V', '2', 10, 41, '2026-12-01', 'N', 0), (41, 860, 1, 'I', '2', 10, NULL, '2026-12-02', 'N', 0),
        (41, 20, 2, 'V', '2', 10, NULL, '2026-12-03', 'N', 0), (41, 20, 3, 'V', '2', 10, NULL, '2026-12-04', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
-SELECT d.DokrID, m.Rbr, 41, 'V', '002001', m.Kolic, m.Kolic / 10, 'L-4101', '1', m.Lok, '2027-12-01', 'D', 41
+SELECT d.DokrID, m.Rbr, 41, 'V', '002001', m.Kolic, m.Kolic / 10, 'L-4101', '1', m.Lok, '271201', 'D', 41
 FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, 30 AS Kolic, 'M-01' AS Lok
                   UNION ALL SELECT 860, 1, -10, 'M-01' UNION ALL SELECT 860, 2, 10, 'M-02') m ON m.Dok = d.Sifra_dok
 WHERE d.Sifra_oe = 41 AND d.Broj_dok = 1;
 -- The receipt 20/1 is booked (journal 10/41); the receipt 20/2 of 5 kg of flour on M-01 is not,
 -- and a-brisenje-dok may delete it.
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
-SELECT DokrID, 1, 41, 'V', '001001', 5, 0, 'L-4102', '1', 'M-01', '2027-12-03', 'D', 41 FROM Dokr WHERE Sifra_oe = 41 AND Sifra_dok = 20 AND Broj_dok = 2;
+SELECT DokrID, 1, 41, 'V', '001001', 5, 0, 'L-4102', '1', 'M-01', '271203', 'D', 41 FROM Dokr WHERE Sifra_oe = 41 AND Sifra_dok = 20 AND Broj_dok = 2;
 -- The receipt 20/3 put 4 kg of flour on M-02 in status 1; a-magstatus changes its items' status.
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
-SELECT DokrID, 1, 41, 'V', '001001', 4, 0, 'L-4103', '1', 'M-02', '2027-12-04', 'D', 41 FROM Dokr WHERE Sifra_oe = 41 AND Sifra_dok = 20 AND Broj_dok = 3;
+SELECT DokrID, 1, 41, 'V', '001001', 4, 0, 'L-4103', '1', 'M-02', '271204', 'D', 41 FROM Dokr WHERE Sifra_oe = 41 AND Sifra_dok = 20 AND Broj_dok = 3;
 
 -- Scan lists of warehouse unit 41 (the hand scanners' lists, read by a-anal_scan_lista): input list
 -- (type 2) 1 of 1.12.2026 scanned 30 l of juice on M-01 and was taken into the receipt 20/1;

@@ -80,7 +80,7 @@ INSERT INTO DevStavKons VALUES
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Opis)
 VALUES (49, 20, 1, 'V', '2', '000002', '2024-06-20 00:00:00', 'Priem 49');
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
-SELECT d.DokrID, m.Rbr, 49, 'V', m.Art, m.Kolic, m.Paketi, 'L-49', 'A-01', '2025-06-20', 'D', 49
+SELECT d.DokrID, m.Rbr, 49, 'V', m.Art, m.Kolic, m.Paketi, 'L-49', 'A-01', '250620', 'D', 49
 FROM Dokr d JOIN (SELECT 1 AS Rbr, '001001' AS Art, 30 AS Kolic, 3 AS Paketi UNION ALL SELECT 2, '002001', 12, 2) m
 WHERE d.Sifra_oe = 49 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
 

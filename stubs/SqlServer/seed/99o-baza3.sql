@@ -34,7 +34,7 @@ VALUES ('780001', 'Brasno 78', 'kg', '001', '940001', 'M', 'D', 'D', 1, 30, 35, 
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
 VALUES (78, 20, 7801, 'V', '2', '000002', 10, 1, '2026-12-01', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
-SELECT d.DokrID, m.Rbr, 78, 'V', '780001', m.Kolic, 1, m.Lot, '', '2027-12-01', '', 78
+SELECT d.DokrID, m.Rbr, 78, 'V', '780001', m.Kolic, 1, m.Lot, '', '271201', '', 78
 FROM Dokr d JOIN (SELECT 1 AS Rbr, 30 AS Kolic, 'L78-1' AS Lot UNION ALL SELECT 2, 20, 'L78-2') m
 WHERE d.Sifra_oe = 78 AND d.Sifra_dok = 20 AND d.Broj_dok = 7801;
 INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,

@@ -15,7 +15,7 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sif
 VALUES (46, 20, 4601, 'V', '2', '000002', 10, 1, '2026-12-01', 'N', 0), (46, 20, 4602, 'V', '2', '000002', 10, 1, '2026-12-05', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM, SSCC_Oznaka)
 SELECT d.DokrID, 1, 46, 'V', '460001', CASE d.Broj_dok WHEN 4601 THEN 30 ELSE 20 END, 1,
-    CASE d.Broj_dok WHEN 4601 THEN 'L46-1' ELSE 'L46-2' END, '', '2027-12-01', '', 46,
+    CASE d.Broj_dok WHEN 4601 THEN 'L46-1' ELSE 'L46-2' END, '', '271201', '', 46,
     CASE d.Broj_dok WHEN 4601 THEN '046000000000046013' END
 FROM Dokr d WHERE d.Sifra_oe = 46 AND d.Sifra_dok = 20 AND d.Broj_dok IN (4601, 4602);
 INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Dog, Datum_Rok, Opis, Zabel, Sifra_OePrim, Dat_Ocek_Zatv,

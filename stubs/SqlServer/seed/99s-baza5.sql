@@ -13,7 +13,7 @@ INSERT INTO Velicina (Sifra_Velic, ImeVelic, SkrImeVelic, OpcStandard) VALUES (4
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
 VALUES (44, 20, 4401, 'V', '2', '000002', 10, 1, '2026-12-01', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
-SELECT d.DokrID, m.Rbr, 44, 'V', '440001', m.Kolic, 1, m.Lot, '', '2027-12-01', '', 44
+SELECT d.DokrID, m.Rbr, 44, 'V', '440001', m.Kolic, 1, m.Lot, '', '271201', '', 44
 FROM Dokr d JOIN (SELECT 1 AS Rbr, 10 AS Kolic, '440001 44:441' AS Lot UNION ALL SELECT 2, 7, '440001 44:442' UNION ALL SELECT 3, 5, '440001 44:441') m
 WHERE d.Sifra_oe = 44 AND d.Sifra_dok = 20 AND d.Broj_dok = 4401;
 -- a-otv-rabnal with Konfig RabNSamo1Art D: work order 44/4401 for shirt 440002 (division 44), already
