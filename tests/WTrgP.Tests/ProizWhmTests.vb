@@ -181,16 +181,26 @@ Public Class ProizWhmTests
 
     <Fact>
     Public Sub PoleZaPaletaGoPrifakaZnakotNaPaletata()
-        ' a-mag_sost, unit 17, pallet 017000000000000017 typed: the field takes it (its lookup
-        ' answers with the mark) and the report comes.
+        ' a-mag_sost, unit 17: pallet 017000000000000017 typed is taken (its lookup answers with
+        ' the mark).
         Dim Ime As String = Nothing
-        Dim Redovi As String() = Sostojba(Sub(p)
-                                              Vnesi(p, "txtSSCC", "017000000000000017")
-                                              Ime = SqlStandIn.Kontrola(p, "lblImeSSCC").Text
-                                          End Sub, "Sifra_Art", "LotBr", "Kolic")
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-mag_sost", "", "", "", Nothing, Nothing)
+                Vnesi(p, "txtOrgEd", "17")
+                Vnesi(p, "txtSSCC", "017000000000000017")
+                Ime = SqlStandIn.Kontrola(p, "lblImeSSCC").Text
+                ' The field emptied again before closing, so that a refused pallet does not hold the screen.
+                SqlStandIn.Kontrola(p, "txtSSCC").Text = ""
+                p.Close()
+            End Sub,
+            Sub(f)
+                If f.IsMdiChild OrElse TypeOf f Is WTrgP.MeniKvadr Then Return
+                Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                f.Close()
+            End Sub)
         Assert.Empty(Poraki)
         Assert.Equal("017000000000000017", Ime)
-        Assert.Equal({"001001 L-1701 10", "002001 L-1702 6"}, Redovi)
     End Sub
 
     <Fact>

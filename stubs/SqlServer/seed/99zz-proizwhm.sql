@@ -30,3 +30,7 @@ SELECT d.DokrID, m.Rbr, 17, 'V', m.Art, m.Kolic, 0, m.Lot, '1', 'P-17', m.Rok, m
 FROM Dokr d JOIN (SELECT 1 AS Rbr, '001001' AS Art, 10 AS Kolic, 'L-1701' AS Lot, '200101' AS Rok, NULL AS SSCC
                   UNION ALL SELECT 2, '002001', 6, 'L-1702', '991231', '017000000000000017') m
 WHERE d.Sifra_oe = 17 AND d.Sifra_dok = 20 AND d.Broj_dok = 1701;
+-- The pallets' pick-list (frmMatic "SSCC": a-magstavr's F12 on the pallet, the pallet field's list):
+-- the mark, whether it is used and when it was given out.
+INSERT OR IGNORE INTO SITE1SIF (KIME, CIME, sOpen, prefix, CIIME, KIIME, KOD) VALUES
+    ('SSCC', 'SSCC paleti', 'SELECT SSCC_Oznaka AS Sifra_____________, Upotreben AS Upotr, Datum AS Datum_____ FROM SSCC', '', 'SSCC_Oznaka', 'SSCC_Oznaka,', '');
