@@ -219,6 +219,8 @@ Public Class MaskRabNalPPFazi
             txtLotBr.Text = Konv.ObjVoStr(.bLotBr)
             txtVodecki.Text = Konv.ObjVoStr(.bVodecki)
             txtOpisFaza.Text = Konv.ObjVoStr(.bOpisRNPPfaza)
+            ' A reload (the unit or order validated again) resets the phase number; the chosen phase's stays.
+            .bRbrFaza = Konv.ObjVoInt(lblImeRbrFaza.Text)
         End With
 
     End Sub

@@ -109,21 +109,25 @@ Public Class ProizWhmTests
     <Fact>
     Public Sub FazaSeZacuvuvaSoRedniotBrojNaOdbranataFaza()
         ' a-rabnal-pp-fazi, unit 17, order 17/171 from the list (process 91), its second phase 92
-        ' (Rbr 2), 40 kneaded, saved: the entry keeps phase number 2.
+        ' (Rbr 2); the unit's field passed again (the record reloads), 40 kneaded, saved: the entry
+        ' keeps phase number 2.
         Dim Lista As New List(Of String), Rbr As String = ""
         VoEkranSoNalog("a-rabnal-pp-fazi", Lista,
             Sub(m)
                 Vnesi(m, "txtSifOETros", "17")
-                SqlStandIn.Kontrola(m, "txtBrRabNal").Focus()
                 Dim Faza = CType(SqlStandIn.Kontrola(m, "cmbFazi"), ComboBox)
                 Faza.Focus()
                 Faza.SelectedIndex = 1
                 m.SelectNextControl(Faza, True, True, True, True)
                 Rbr = SqlStandIn.Kontrola(m, "lblImeRbrFaza").Text
+                Dim Oe As Control = SqlStandIn.Kontrola(m, "txtSifOETros")
+                Oe.Focus()
+                m.SelectNextControl(Oe, True, True, True, True)
                 Vnesi(m, "txtKolic", "40")
                 Klikni(m, "cmdPotv")
             End Sub)
         Assert.Empty(Poraki)
+        Assert.Equal({"17/171"}, Lista)
         Assert.Equal("2", Rbr)
         Assert.Equal("2", Vrednost("SELECT f.RbrFaza FROM RabNalPPFazi f JOIN RabNal r ON r.RabNalID = f.RabNalID WHERE r.Sifra_oeRab = 17 AND r.Broj_RabN = 171 AND f.Sifra_PFaza = 92"))
     End Sub
@@ -217,19 +221,19 @@ Public Class ProizWhmTests
         ' Konfig dalisscc D (the pallets kept on the items), read as the program starts.
         Izvrsi("UPDATE Konfig SET dalisscc = 'D'")
         Try
-        Sql.VoEkran(Of WTrgP.MaskMagStatus)(Poraki, SqlStandIn.Meni("a-magstatus"),
-            Sub(m)
-                Vnesi(m, "txtSifOE", "17")
-                Vnesi(m, "txtSifDok", "20")
-                Vnesi(m, "txtBrDok", "1701")
-                VnesiRed(m, "lstStavki", 2, {"status"}, {"txtKatStatus"}, {"3"})
-                Klikni(m, "cmdPotv")
-                Vnesi(m, "txtSifOE", "17")
-                Vnesi(m, "txtSifDok", "20")
-                Vnesi(m, "txtBrDok", "1701")
-                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
-                Posle = Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("sifart", r).Trim() & "|" & Lista.Pole("status", r).Trim()).Where(Function(s) s <> "|").ToArray()
-            End Sub)
+            Sql.VoEkran(Of WTrgP.MaskMagStatus)(Poraki, SqlStandIn.Meni("a-magstatus"),
+                Sub(m)
+                    Vnesi(m, "txtSifOE", "17")
+                    Vnesi(m, "txtSifDok", "20")
+                    Vnesi(m, "txtBrDok", "1701")
+                    VnesiRed(m, "lstStavki", 2, {"status"}, {"txtKatStatus"}, {"3"})
+                    Klikni(m, "cmdPotv")
+                    Vnesi(m, "txtSifOE", "17")
+                    Vnesi(m, "txtSifDok", "20")
+                    Vnesi(m, "txtBrDok", "1701")
+                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                    Posle = Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("sifart", r).Trim() & "|" & Lista.Pole("status", r).Trim()).Where(Function(s) s <> "|").ToArray()
+                End Sub)
         Finally
             Izvrsi("UPDATE Konfig SET dalisscc = NULL")
         End Try
