@@ -186,25 +186,33 @@ Public Class ProizWhmTests
     <Fact>
     Public Sub PoleZaPaletaGoPrifakaZnakotNaPaletata()
         ' a-mag_sost, unit 17: pallet 017000000000000017 typed is taken (its lookup answers with
-        ' the mark).
-        Dim Ime As String = Nothing
+        ' the mark); F12 on the field lists the pallets (frmMatic "SSCC", as a-magstavr's picker).
+        Dim Ime As String = Nothing, Lista As New List(Of String)
         Sql.VoEkran(Of Form)(Poraki,
             Sub()
                 Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-mag_sost", "", "", "", Nothing, Nothing)
                 Vnesi(p, "txtOrgEd", "17")
                 Vnesi(p, "txtSSCC", "017000000000000017")
                 Ime = SqlStandIn.Kontrola(p, "lblImeSSCC").Text
-                ' The field emptied again before closing, so that a refused pallet does not hold the screen.
-                SqlStandIn.Kontrola(p, "txtSSCC").Text = ""
+                ' The field emptied again (so that a refused pallet does not hold the screen), F12 lists the pallets.
+                Dim Pole As Control = SqlStandIn.Kontrola(p, "txtSSCC")
+                Pole.Text = ""
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, New Object() {New KeyEventArgs(Keys.F12)})
                 p.Close()
             End Sub,
             Sub(f)
                 If f.IsMdiChild OrElse TypeOf f Is WTrgP.MeniKvadr Then Return
-                Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                If TypeOf f Is WTrgP.frmMatic Then
+                    Dim l As WTrgP.NasLstEd = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                    Lista.AddRange(l.Items.Cast(Of ListViewItem)().SelectMany(Function(r) r.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(c) c.Text.Trim())))
+                Else
+                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                End If
                 f.Close()
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal("017000000000000017", Ime)
+        Assert.Contains("017000000000000017", Lista)
     End Sub
 
     <Fact>
