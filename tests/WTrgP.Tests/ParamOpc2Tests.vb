@@ -1,0 +1,187 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Report options that the stand-in's procedures accepted and dropped (issue 53, procedures M–Z),
+''' chosen as a user does: the option, then Ekran (the rows in a grid).
+''' </summary>
+<Collection("WTrgP")>
+Public Class ParamOpc2Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+        Sql.VoUi(Sub() Cursor.Position = Drawing.Point.Empty)
+    End Sub
+
+    Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Ime As String, Optional ByVal Vklucen As Boolean = True)
+        Dim Kopce As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Kopce Is RadioButton Then CType(Kopce, RadioButton).Checked = Vklucen Else CType(Kopce, CheckBox).Checked = Vklucen
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String)
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
+        l.SetItemChecked(i, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Tekst(ByVal Vrednost As Object) As String
+        If TypeOf Vrednost Is Decimal OrElse TypeOf Vrednost Is Double Then Return CDec(Vrednost).ToString("0.##")
+        Return Convert.ToString(Vrednost).Trim()
+    End Function
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Pole Is DateTimePicker Then
+            CType(Pole, DateTimePicker).Value = Date.Parse(Tekst)
+            Return
+        End If
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Chooses Preview, presses Prikazi and reads the viewer's rows as Red gives them; closes it.</summary>
+    Private Shared Function Preview(ByVal Forma As Form, ByVal Red As Func(Of DataGridViewRow, String)) As String()
+        Izberi(Forma, "btnPreview")
+        CType(SqlStandIn.Kontrola(Forma, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Red).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    ''' <summary>
+    ''' Chooses Ekran, presses Prikazi and reads the grid it opened as the given columns joined by blanks
+    ''' (rows whose first column is empty, the grid's totals, left out); closes it.
+    ''' </summary>
+    Private Shared Function Ekran(ByVal Forma As Form, ByVal ParamArray Koloni As String()) As String()
+        Izberi(Forma, "btnEkran")
+        CType(SqlStandIn.Kontrola(Forma, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Rezultat As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+            Where(Function(r) Tekst(r(Koloni(0))) <> "").
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r(k))))).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    ''' <summary>Runs one statement on the stand-in (the site's settings in Konfig), as IzvCDOpcTests does.</summary>
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ' a-prod_po_dob, unit 1, 1 to 10 December 2026: flour, sugar and juice of supplier 000002 went out for
+    ' 2655 at purchase prices; "Vkl finrazl" counts the juice's financial difference 1/3 (written down
+    ' by 40 on 1.12) in the purchase value and the difference; a location no article has leaves nothing.
+    <Fact>
+    Public Sub ProdazbaPoDobavuvaciSoFinansiskiteRazliki()
+        Dim Bez As String() = Nothing, So As String() = Nothing, NaLokacija As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgProd)(Poraki, SqlStandIn.Meni("a-prod_po_dob"),
+            Sub(p)
+                Cekiraj(p, "lstOrgEd", "1")
+                CType(SqlStandIn.Kontrola(p, "txtDatOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDatDo"), DateTimePicker).Value = New Date(2026, 12, 10)
+                Bez = Ekran(p, "Sifra_Dob", "Kolic", "VrNabavna", "Razlika")
+                Izberi(p, "chVklFinRazl")
+                So = Ekran(p, "Sifra_Dob", "Kolic", "VrNabavna", "Razlika")
+                SqlStandIn.Kontrola(p, "txtLok").Text = "R18"
+                NaLokacija = Ekran(p, "Sifra_Dob", "Kolic", "VrNabavna", "Razlika")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"000002 62 2655 1005"}, Bez)
+        Assert.Equal({"000002 62 2615 1045"}, So)
+        Assert.Contains("@SoFinRazl='D'", Sql.Log())
+        Assert.Empty(NaLokacija)
+    End Sub
+
+    ' The same with "Prethodna baza" and "Prikazi razlika" (sp_ProdPoDob_Sporedba), in a site whose
+    ' Konfig PrethBaza names last year's database.
+    <Fact>
+    Public Sub ProdazbaPoDobavuvaciSporedenaSoFinansiskiteRazliki()
+        Dim Bez As String() = Nothing, So As String() = Nothing
+        Izvrsi("UPDATE Konfig SET PrethBaza = 'wtrg2025'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgProd)(Poraki, SqlStandIn.Meni("a-prod_po_dob"),
+                Sub(p)
+                    Cekiraj(p, "lstOrgEd", "1")
+                    CType(SqlStandIn.Kontrola(p, "txtDatOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                    CType(SqlStandIn.Kontrola(p, "txtDatDo"), DateTimePicker).Value = New Date(2026, 12, 10)
+                    Izberi(p, "chPrethBaza")
+                    Izberi(p, "chPrikRazl")
+                    Bez = Ekran(p, "Sifra_Dob", "Kolic", "VrNabavna", "Razlika")
+                    Izberi(p, "chVklFinRazl")
+                    So = Ekran(p, "Sifra_Dob", "Kolic", "VrNabavna", "Razlika")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET PrethBaza = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"000002 62 2655 1005"}, Bez)
+        Assert.Equal({"000002 62 2615 1045"}, So)
+        Assert.Contains("EXEC sp_ProdPoDob_Sporedba", Sql.Log())
+    End Sub
+
+    Private Shared Function Ruta(ByVal r As DataGridViewRow) As String
+        Return r.Cells("Sifra_Pat").Value & " " & CDate(r.Cells("Datum").Value).ToString("dd.MM") & " " & r.Cells("Sifra_Kup").Value
+    End Function
+
+    ' a-preglruti with the group of salesmen G87 (87 and 88), all dates: their routes of September 2027,
+    ' not salesman 71's of July.
+    <Fact>
+    Public Sub PregledNaRutitePoGrupaPatnici()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgRuti)(Poraki, SqlStandIn.Meni("a-preglruti"),
+            Sub(p)
+                Vnesi(p, "txtGrPat", "G87")
+                Rez = Preview(p, AddressOf Ruta)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"87 06.09 008701", "87 06.09 008702", "87 07.09 008701", "88 06.09 008703"}, Rez)
+    End Sub
+
+    ' a-detalruti, 1.7 to 30.9.2027, group G87 and the client division 87 (client 008701), then the
+    ' same division ticked "kontra": the group's other clients.
+    <Fact>
+    Public Sub DetalenPregledNaRutitePoGrupaIPodelba()
+        Dim Podelba As String() = Nothing, Kontra As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgRuti)(Poraki, SqlStandIn.Meni("a-detalruti"),
+            Sub(p)
+                Vnesi(p, "txtDatOd", "2027-07-01")
+                Vnesi(p, "txtDatDo", "2027-09-30")
+                Vnesi(p, "txtGrPat", "G87")
+                Vnesi(p, "txtPod1", "87")
+                Podelba = Preview(p, AddressOf Ruta)
+                Izberi(p, "chKPod1")
+                Kontra = Preview(p, AddressOf Ruta)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"87 06.09 008701", "87 07.09 008701"}, Podelba)
+        Assert.Equal({"87 06.09 008702", "88 06.09 008703"}, Kontra)
+    End Sub
+
+    ' a-preglrutiplan on 15.9.2027 for the group G87: salesman 87's Wednesday plan, not salesman 18's.
+    <Fact>
+    Public Sub PlanNaRutitePoGrupaPatnici()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgRuti)(Poraki, SqlStandIn.Meni("a-preglrutiplan"),
+            Sub(p)
+                Vnesi(p, "txtDatOd", "2027-09-15")
+                Vnesi(p, "txtGrPat", "G87")
+                Rez = Preview(p, Function(r) r.Cells("Sifra_Pat").Value & " " & r.Cells("DenOdNedela").Value & " " & r.Cells("Sifra_Kup").Value)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"87 3 008701"}, Rez)
+    End Sub
+End Class
