@@ -184,4 +184,57 @@ Public Class ParamOpc2Tests
         Assert.Empty(Poraki)
         Assert.Equal({"87 3 008701"}, Rez)
     End Sub
+
+    ' a-mcsostdat on 12.12.2026 for a group of salesmen: salesman 71's record at client 000001 is in his
+    ' group G77's state, not in group G87's.
+    <Fact>
+    Public Sub SostojbaKajKlientitePoGrupaPatnici()
+        Dim Grupi As New List(Of String())
+        Sql.VoEkran(Of WTrgP.PodgPregTrans)(Poraki, SqlStandIn.Meni("a-mcsostdat"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 12, 12)
+                For Each Grupa As String In {"G77", "G87"}
+                    Vnesi(p, "txtGrPat", Grupa)
+                    Grupi.Add(Preview(p, Function(r) r.Cells("Sifra_Pat").Value & " " & r.Cells("Sifra_Kup").Value))
+                Next
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"71 000001"}, Grupi(0))
+        Assert.Empty(Grupi(1))
+    End Sub
+
+    ' a-plan_pvo for Thursday 20.5.2027: the bread 009502 is of group 001, so group 002's order has none.
+    <Fact>
+    Public Sub NalogZaProizvodstvoPoGrupa()
+        Dim Grupi As New List(Of String())
+        Sql.VoEkran(Of WTrgP.PodgPlanPvoIsporaka)(Poraki, SqlStandIn.Meni("a-plan_pvo"),
+            Sub(p)
+                Vnesi(p, "txtOd", "2027-05-20")
+                For Each Grupa As String In {"001", "002"}
+                    Vnesi(p, "txtGr", Grupa)
+                    Grupi.Add(Preview(p, Function(r) CStr(r.Cells("Sifra_Art").Value)))
+                Next
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("009502", Grupi(0))
+        Assert.DoesNotContain("009502", Grupi(1))
+    End Sub
+
+    ' a-plan_isp, unit 95, 20.5.2027: order 95/55/1's 25 loaves; the bread has no supplier, so the order
+    ' for supplier 000002 holds nothing.
+    <Fact>
+    Public Sub NalogZaIsporakaPoDobavuvac()
+        Dim Site As String() = Nothing, Dobavuvac As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPlanPvoIsporaka)(Poraki, SqlStandIn.Meni("a-plan_isp"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "95")
+                Vnesi(p, "txtOd", "2027-05-20")
+                Site = Preview(p, Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value)
+                Vnesi(p, "txtDob", "000002")
+                Dobavuvac = Preview(p, Function(r) r.Cells("Sifra_Kup").Value & " " & r.Cells("Sifra_Art").Value)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"000095 009502"}, Site)
+        Assert.Empty(Dobavuvac)
+    End Sub
 End Class

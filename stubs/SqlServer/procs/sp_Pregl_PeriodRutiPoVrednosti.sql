@@ -5,6 +5,8 @@
 -- those): the days on the road, the clients planned and visited (the salesman made a document for the
 -- client that day), the share visited, the documents made on those visits, their value (Dokr.Toc200),
 -- the value per visit and the value in the currency at rate @Kurs (the value itself without a rate).
+-- @SoVred is always 'D' (sent only with "Vrednosti", which is what picks this procedure): the values
+-- are always given.
 WITH R AS (
     SELECT r.Sifra_Pat, r.Datum, r.Sifra_Kup,
            (SELECT COUNT(*) FROM Dokr d WHERE d.Sifra_Kup = r.Sifra_Kup AND d.Sifra_Pat = r.Sifra_Pat AND date(d.Datum_dok) = date(r.Datum)) AS Br_Dok,

@@ -4,6 +4,8 @@
 -- 'D' keeps the clients outside that division instead), city, agent, client type letter (@TipKup) and
 -- type (@Sifra_Tip), price, region, level, active and may-deliver flags; @SoPromet 'D' keeps the
 -- clients with a document since @Promet_Datum_Od. @Podred 'S' orders by code, otherwise by name.
+-- @PovekeBanki (the site's PovekeSmetki: clients with several bank accounts) changes nothing: the
+-- list shows no bank account.
 SELECT k.Sifra_Kup, k.ImeKup, IFNULL(k.Adresa, '') AS Adresa, IFNULL(k.SMesto, '') AS SMesto,
        IFNULL(k.Telefon, '') AS Telefon, IFNULL(k.Danocen, '') AS Danocen, IFNULL(k.Sifra_Pat, '') AS Sifra_Pat,
        IFNULL(k.Aktiven, 'D') AS Aktiven
