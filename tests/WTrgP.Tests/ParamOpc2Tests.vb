@@ -24,6 +24,12 @@ Public Class ParamOpc2Tests
 
     Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String)
         Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        ' The list's tab is opened first, as a user clicks it.
+        Dim Strana As Control = l.Parent
+        Do Until Strana Is Nothing OrElse TypeOf Strana Is TabPage
+            Strana = Strana.Parent
+        Loop
+        If Strana IsNot Nothing Then CType(Strana.Parent, TabControl).SelectedTab = CType(Strana, TabPage) : Application.DoEvents()
         Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
         l.SetItemChecked(i, True)
         Application.DoEvents()
@@ -236,5 +242,33 @@ Public Class ParamOpc2Tests
         Assert.Empty(Poraki)
         Assert.Equal({"000095 009502"}, Site)
         Assert.Empty(Dobavuvac)
+    End Sub
+
+    ' a-toplistaopt, 1 to 20 December 2026, units 2 and 7 ticked: unit 1's sales of sugar 001002 are not
+    ' theirs; "articles without sales" lists it with none sold; the article mark 94 keeps 940001, the
+    ' location R91 keeps 910002.
+    <Fact>
+    Public Sub OptimalnaZalihaNaIzbraniteEdinici()
+        Dim Bez As String() = Nothing, SoArtBezProd As String() = Nothing, Oznaka As String() = Nothing, Lokacija As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistaopt"),
+            Sub(p)
+                Cekiraj(p, "lstOrgEd", "2")
+                Cekiraj(p, "lstOrgEd", "7")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 12, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 20)
+                Bez = Ekran(p, "Sifra_Art", "Prodadeno")
+                Izberi(p, "chArtBezProd")
+                SoArtBezProd = Ekran(p, "Sifra_Art", "Prodadeno")
+                Vnesi(p, "txtDrugo1", "94")
+                Oznaka = Ekran(p, "Sifra_Art", "Prodadeno")
+                Vnesi(p, "txtDrugo1", "")
+                Vnesi(p, "txtLok", "R91")
+                Lokacija = Ekran(p, "Sifra_Art", "Prodadeno")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.DoesNotContain(Bez, Function(r) r.StartsWith("001002 "))
+        Assert.Contains("001002 0", SoArtBezProd)
+        Assert.Equal({"940001 0"}, Oznaka)
+        Assert.Equal({"910002 0"}, Lokacija)
     End Sub
 End Class

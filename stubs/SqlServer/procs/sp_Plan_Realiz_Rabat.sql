@@ -3,6 +3,7 @@
 -- per article, the planned quantity of the period's months (plan @ImePlan, or every plan) and the
 -- outgoing items (VlIzl 'I') of the period, their value and discount (@SoDanok 'D' with tax).
 -- Units (@Sifra_Oe), groups and subgroups are lists ('' or NULL for all).
+-- @Kto and @Sifra_Brand always come empty: PodgPlanRabat sends no supplier and places no brand list.
 SELECT z.Sifra_Art, a.ImeArt, a.EdMera, SUM(z.PlanKol) AS PlanKol, SUM(z.RealKol) AS RealKol, SUM(z.RealVred) AS RealVred,
        SUM(z.Rabat) AS Rabat,
        CASE WHEN SUM(z.PlanKol) <> 0 THEN ROUND(SUM(z.RealKol) * 100.0 / SUM(z.PlanKol), 2) ELSE 0 END AS ProcReal
