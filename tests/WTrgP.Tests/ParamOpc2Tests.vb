@@ -271,4 +271,25 @@ Public Class ParamOpc2Tests
         Assert.Equal({"940001 0"}, Oznaka)
         Assert.Equal({"910002 0"}, Lokacija)
     End Sub
+
+    ' a-spor_pvo_narac, units of group IS, May 2027, the bread 009502: it has no brand, so brand 1 leaves
+    ' nothing to compare.
+    <Fact>
+    Public Sub SporedbaNaNarackitePoBrand()
+        Dim Site As String() = Nothing, Brand As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgProdVratZito)(Poraki, SqlStandIn.Meni("a-spor_pvo_narac"),
+            Sub(p)
+                Vnesi(p, "txtGOrgEd", "IS")
+                Vnesi(p, "txtArtOd", "009502")
+                Vnesi(p, "txtArtDo", "009502")
+                Vnesi(p, "txtOd", "2027-05-01")
+                Vnesi(p, "txtDo", "2027-05-31")
+                Site = Preview(p, Function(r) CStr(r.Cells("Sifra_Art").Value))
+                Vnesi(p, "txtBrandOd", "1")
+                Brand = Preview(p, Function(r) CStr(r.Cells("Sifra_Art").Value))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"009502"}, Site)
+        Assert.Empty(Brand)
+    End Sub
 End Class

@@ -2,7 +2,8 @@
 -- IzvMater.PromFixCeni): the RazlFix rows holding from @Datum_Od up to before @Datum_Do, of the
 -- articles @Sifra_Art_Od to @Sifra_Art_Do, the subgroup, the article's location and supplier (@Kto),
 -- of price @Tip when given; @ZgolNam 'Z' the raised prices, 'N' the lowered ones. @Podred groups by
--- article ('S'), supplier ('D') or subgroup ('P'): the group's code is Grupa.
+-- article ('S'), supplier ('D') or subgroup ('P'): the group's code is Grupa. @Sif_GrOrg (the group of
+-- units whose fixed prices) selects nothing: the stand-in's RazlFix keeps no group of units.
 SELECT r.Sifra_Art, a.ImeArt, a.EdMera, r.Datum_VaziOd, r.TIP AS Tip, r.Stara_Cena, r.Nova_Cena,
        r.Nova_Cena - r.Stara_Cena AS Razlika, a.Sifra_Podg, p.Ime_Podg, a.Kto, k.ImeKup,
        CASE @Podred WHEN 'D' THEN a.Kto WHEN 'P' THEN a.Sifra_Podg ELSE '' END AS Grupa

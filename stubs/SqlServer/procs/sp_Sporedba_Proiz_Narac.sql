@@ -2,6 +2,7 @@
 -- by article, what the units (@KoiOE a list "95, 96") had ordered for delivery in the period (order
 -- items, Naraceno) against what they sent out on goods documents of the period (Izvrseno: the types
 -- listed in @TipDokProd, otherwise every outgoing goods document) and the difference (Razlika).
+-- Of the articles of the range, subgroup, group, location and brand (@Sifra_Brand, KatArt.Sifra_drg).
 WITH Kol AS (
     SELECT s.Sifra_Art, s.Kolic AS Naraceno, 0 AS Izvrseno
     FROM Naracki n JOIN StaNaracki s ON s.NarID = n.NarID
@@ -23,5 +24,6 @@ LEFT JOIN Podgrupi g ON g.Sifra_Podg = a.Sifra_Podg
 WHERE (@Sifra_Art_Od IS NULL OR c.Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do IS NULL OR c.Sifra_Art <= @Sifra_Art_Do)
   AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr)
   AND (@Lokacija IS NULL OR CAST(a.Lokacija AS TEXT) = CAST(@Lokacija AS TEXT))
+  AND (@Sifra_Brand IS NULL OR a.Sifra_drg = @Sifra_Brand)
 GROUP BY c.Sifra_Art
 ORDER BY CASE WHEN @Podred = 'A' THEN a.ImeArt ELSE c.Sifra_Art END;
