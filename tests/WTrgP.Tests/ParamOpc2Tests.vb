@@ -24,15 +24,19 @@ Public Class ParamOpc2Tests
 
     Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String)
         Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
-        ' The list's tab is opened first, as a user clicks it.
-        Dim Strana As Control = l.Parent
+        OtvoriTab(l)
+        Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
+        l.SetItemChecked(i, True)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Opens the tab that holds the control, as a user clicks it.</summary>
+    Private Shared Sub OtvoriTab(ByVal Pole As Control)
+        Dim Strana As Control = Pole.Parent
         Do Until Strana Is Nothing OrElse TypeOf Strana Is TabPage
             Strana = Strana.Parent
         Loop
         If Strana IsNot Nothing Then CType(Strana.Parent, TabControl).SelectedTab = CType(Strana, TabPage) : Application.DoEvents()
-        Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
-        l.SetItemChecked(i, True)
-        Application.DoEvents()
     End Sub
 
     Private Shared Function Tekst(ByVal Vrednost As Object) As String
@@ -291,5 +295,30 @@ Public Class ParamOpc2Tests
         Assert.Empty(Poraki)
         Assert.Equal({"009502"}, Site)
         Assert.Empty(Brand)
+    End Sub
+
+    ' a-cen_so_zal, unit 47 on 20.3.2024: flour and sugar of brand 1 and supplier 000002, with no article
+    ' mark; brand 2, supplier 000001 and the mark 94 each leave none.
+    <Fact>
+    Public Sub CenovnikSoZalihaPoPodelbi()
+        Dim Rez As New List(Of String())
+        Sql.VoEkran(Of WTrgP.PodgCenSoZal)(Poraki, SqlStandIn.Meni("a-cen_so_zal"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "47"
+                Izberi(p, "chNaDatum")
+                CType(SqlStandIn.Kontrola(p, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2024, 3, 20)
+                Dim Artikli As Func(Of DataGridViewRow, String) = Function(r) CStr(r.Cells("Sifra_Art").Value)
+                For Each Izbor As String() In {({"txtBrandOd", "1"}), ({"txtBrandOd", "2"}), ({"txtBrandOd", ""}), ({"txtKom", "000001"}), ({"txtKom", ""}),
+                                               ({"txtDrugo1", "94"})}
+                    OtvoriTab(SqlStandIn.Kontrola(p, Izbor(0)))
+                    Vnesi(p, Izbor(0), Izbor(1))
+                    If Izbor(1) <> "" Then Rez.Add(Preview(p, Artikli))
+                Next
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001", "001002"}, Rez(0))
+        Assert.Empty(Rez(1))
+        Assert.Empty(Rez(2))
+        Assert.Empty(Rez(3))
     End Sub
 End Class

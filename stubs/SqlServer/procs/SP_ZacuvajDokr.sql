@@ -1,7 +1,8 @@
 -- Stand-in for SQL Server: procedure SP_ZacuvajDokr, a new material document header (BazaDokr.ParamOpst;
 -- the transfer screens and the register send the same parameters). A number already taken in the
 -- unit and type gets the next free one, unless @Maxobidi = 1 (one try only): then the insert fails.
--- Answers @dokrid and @Broj_Dok.
+-- Answers @dokrid and @Broj_Dok. What to print (@Pec_Dok), the number of copies (@Br_Kopii) and the
+-- operator's option (@OperatorOpc) are print settings the stand-in's Dokr keeps no column for.
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, Sifra_Prim, Imadodatna, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Identif_Br,
     Ispratnica, Opis, Sifra_Kup, Sifra_Obj, Sifra_Mest, Datum_dok, Uces, Kasa, KasaPoDDV, Rok, Sifra_Pat, SerBr, KojaSmetka,
     Kto, Kurs, KojaVal, Toc200, Marza, Magvr, MagvrDan, Danok1, Danok2, Pdanok1, Pdanok2, PTrosok, DanDokCena, DanMagCena,

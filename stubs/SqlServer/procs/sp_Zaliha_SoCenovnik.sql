@@ -1,8 +1,10 @@
 -- Stand-in for SQL Server: procedure sp_Zaliha_SoCenovnik (IzvMater.CenovnikSoZaliha, a-cen_so_zal): the
 -- price list with the stock: per unit of @Koi_OE and article with movements up to @Datum (today when
 -- NULL; AnalStavr), its stock and the catalogue's two prices (KatArt Cena and MalCena, the retail one
--- without its tax when @SoDanok is 'N'), with the article range, group and subgroup; @Tip_Podr 'A'
--- orders by name.
+-- without its tax when @SoDanok is 'N'), with the article range, group, subgroup, supplier (@Kto),
+-- brand and marks @ADrugo1..5; @Tip_Podr 'A' orders by name. @Koi_Artikli is always 'S' (every
+-- article: the screen keeps the stock choice to itself) and @Datum_Od changes nothing: the stock at
+-- @Datum counts every movement before it.
 SELECT s.Sifra_OE, s.Sifra_Art, MIN(a.ImeArt) AS ImeArt, MIN(a.EdMera) AS EdMera,
        SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) AS Zaliha, MIN(a.Cena) AS Cena1,
        ROUND(MIN(a.MalCena) / CASE WHEN @SoDanok = 'N' THEN 1 + IFNULL(MIN(t.ProcOsn), 0) / 100.0 ELSE 1 END, 2) AS Cena2
@@ -12,5 +14,8 @@ WHERE ',' || replace(replace(@Koi_OE, ' ', ''), '''', '') || ',' LIKE '%,' || s.
   AND (@Sifra_Art_Od IS NULL OR s.Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do IS NULL OR s.Sifra_Art <= @Sifra_Art_Do)
   AND (@Sifra_Gr IS NULL OR ',' || @Sifra_Gr || ',' LIKE '%,' || s.Sifra_Gr || ',%')
   AND (@Sifra_Podg IS NULL OR ',' || @Sifra_Podg || ',' LIKE '%,' || s.Sifra_Podg || ',%')
+  AND (@Kto IS NULL OR a.Kto = @Kto) AND (@Sifra_Brand IS NULL OR a.Sifra_drg = @Sifra_Brand)
+  AND (@ADrugo1 IS NULL OR a.Drugo1 = @ADrugo1) AND (@ADrugo2 IS NULL OR a.Drugo2 = @ADrugo2) AND (@ADrugo3 IS NULL OR a.Drugo3 = @ADrugo3)
+  AND (@ADrugo4 IS NULL OR a.Drugo4 = @ADrugo4) AND (@ADrugo5 IS NULL OR a.Drugo5 = @ADrugo5)
 GROUP BY s.Sifra_OE, s.Sifra_Art
 ORDER BY s.Sifra_OE, CASE WHEN @Tip_Podr = 'A' THEN MIN(a.ImeArt) ELSE s.Sifra_Art END;
