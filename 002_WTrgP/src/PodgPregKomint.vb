@@ -954,16 +954,16 @@ Public Class PodgPregKomint
 
         ' The object is looked up only when both customer and object codes are filled. An unknown
         ' object clears both object columns, so no row keeps an object code without a name.
-        If lstKom.Pole("Sifra", lstKom.TekRed).Trim <> "" AndAlso lstKom.Pole("Obj", lstKom.TekRed).Trim <> "" Then
+        If lstKom.Pole("Sifra", lstKom.TekRed + 1).Trim <> "" AndAlso lstKom.Pole("Obj", lstKom.TekRed + 1).Trim <> "" Then
             Kup = New BazaKObj
-            sif = lstKom.Pole("Sifra", lstKom.TekRed).Trim
-            ObjKup = lstKom.Pole("Obj", lstKom.TekRed).Trim
+            sif = lstKom.Pole("Sifra", lstKom.TekRed + 1).Trim
+            ObjKup = lstKom.Pole("Obj", lstKom.TekRed + 1).Trim
 
             If Kup.Podigni(sif, ObjKup, PodigniOpcii.Postoecki, Greski) = True Then
-                lstKom.Stavi("ImeObj", lstKom.TekRed, Kup.ImeObj.Trim)
+                lstKom.Stavi("ImeObj", lstKom.TekRed + 1, Kup.ImeObj.Trim)
             Else
-                lstKom.Stavi("Obj", lstKom.TekRed, "")
-                lstKom.Stavi("ImeObj", lstKom.TekRed, "")
+                lstKom.Stavi("Obj", lstKom.TekRed + 1, "")
+                lstKom.Stavi("ImeObj", lstKom.TekRed + 1, "")
             End If
         End If
     End Sub
