@@ -368,6 +368,8 @@ Public Class DataGridMojColumnStyle
         ' The early returns below leave the text box hidden and InEdit unchanged when navigation
         ' is off or the request is not for the grid's current cell.
         Application.DoEvents()
+        ' The messages let through above may have closed the grid's window (Escape's release).
+        If MojText.IsDisposed Then Return
 
         If Not GridCel.DozvoliNavigacija Then
             Return
