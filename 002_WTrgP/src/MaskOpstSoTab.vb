@@ -89,11 +89,11 @@ Public Class MaskOpstSoTab
             NekoTab = PomaliNiz(i)
             ' Every page must be an OpstTabPage, or this assignment fails.
             If Array.IndexOf(bAcKodovi, NekoTab.PodTip) >= 0 Then
-                ' The selection moves off a tab before it is removed.
+                ' The selection moves off a tab before it is removed, to the tab before it still there.
                 If i = 0 Then
                     MojTabCel.SelectedIndex = 0
                 Else
-                    MojTabCel.SelectedTab = PomaliNiz(i - 1)
+                    MojTabCel.SelectedIndex = MojTabCel.TabPages.IndexOf(NekoTab) - 1
                 End If
                 MojTabCel.TabPages.Remove(NekoTab)
             End If

@@ -68,4 +68,55 @@ Public Class GridEscTests
         Assert.True(Zatvorena)
         Assert.True(Ostana)
     End Sub
+
+    ''' <summary>
+    ''' Opens a screen from the menu and hands it to Akcija; the program's questions are answered
+    ''' yes (its KopceDA) and message boxes are written down in Poraki and closed.
+    ''' </summary>
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild).ToList().ForEach(
+                        Sub(f)
+                            Dim Da As Button = TryCast(f.GetType().GetProperty("KopceDA", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)?.GetValue(f, Nothing), Button)
+                            Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                            If Da IsNot Nothing Then Da.PerformClick() Else f.Close()
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub))
+    End Sub
+
+    ' a-devkalk, calculation 11/132/1 (seed 99zz-grid.sql: its invoice on "m-devusl", its customs
+    ' lines on "m-cardok") opened, then opened again as typed: the screen drops its document tabs and
+    ' adds them anew. Each tab clicked then shows its own page and no other.
+    <Fact>
+    Public Sub KalkulacijaOtvorenaPovtornoPokazuvaSekojTab()
+        Dim Vidlivi As New List(Of String)
+        VoMaska(Of WTrgP.MaskDevKalk)("a-devkalk",
+            Sub(e)
+                Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(e, "MojTabCel"), TabControl)
+                For Pati As Integer = 1 To 2
+                    Tabovi.SelectedIndex = 0
+                    Vnesi(e, "txtSifOE", "11")
+                    Vnesi(e, "txtSifDok", "132")
+                    Vnesi(e, "txtBrKalk", "1")
+                Next
+                For Each Strana As TabPage In Tabovi.TabPages
+                    Tabovi.SelectedTab = Strana
+                    Application.DoEvents()
+                    Vidlivi.Add(Strana.Text & ":" & String.Join(",", Tabovi.TabPages.Cast(Of TabPage)().Where(Function(t) t.Visible).Select(Function(t) t.Text)))
+                Next
+            End Sub)
+        Assert.Equal({"Devkalk:Devkalk", "Carb:Carb", "Zbirno:Zbirno", "Devusl:Devusl", "Cardok:Cardok", "Devmat:Devmat", "Domusl:Domusl"}, Vidlivi.ToArray())
+    End Sub
 End Class
