@@ -129,8 +129,9 @@ SELECT DokrID, 1, '102', 1, 2, '2026-12-01', '001002', '000001', 'V', 50, 45, 45
 
 -- A buyer's order (type 55, a-nar_prod) waiting to be delivered, for the order follow-up
 -- (a-pregl_narac): flour and juice for the seeded buyer.
-INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs)
-VALUES (1, 55, 1, '000001', '2026-12-10', '2026-12-20', 'N', 295, 'D', 'D', 1);
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs,
+    Uces, Kasa, Rok, SiteTros, Prevoz, Osiguruv, Carina, Spedicija)
+VALUES (1, 55, 1, '000001', '2026-12-10', '2026-12-20', 'N', 295, 'D', 'D', 1, 0, 0, 0, 0, 0, 0, 0, 0);
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
 SELECT NarID, 1, '001001', 4, 55, 55, 5, '002', 0, 'D', 'D', 'kg' FROM Naracki WHERE Sifra_oe = 1 AND Sifra_nar = 55 AND Broj_nar = 1;
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
