@@ -4,7 +4,7 @@
 -- warehouse unit @sifra_oe holds of article @sifra_art at location @Lokac_ID in lot @LotBr with
 -- status @Sifra_KatStatus (and, when given, on pallet @SSCC_Oznaka), from its warehouse items
 -- (MagStavr).
-SELECT COALESCE(SUM(Kolic), 0) AS Sostojba FROM MagStavr
+SELECT COALESCE(SUM(CASE WHEN VlIzl = 'I' THEN -Kolic ELSE Kolic END), 0) AS Sostojba FROM MagStavr
 WHERE Sifra_Oe_WHM = CAST(@sifra_oe AS INTEGER) AND Sifra_Art = @sifra_art
   AND IFNULL(Lokacija, '') = IFNULL(@Lokac_ID, '') AND IFNULL(LotBr, '') = IFNULL(@LotBr, '')
   AND IFNULL(Sifra_KatStatus, '') = IFNULL(@Sifra_KatStatus, '')

@@ -1,9 +1,9 @@
 -- Stand-in for SQL Server: procedure sp_SostojbaMag_po_Lotovi_Lokacii, the current stock by article,
--- lot and location from the warehouse items (MagStavr, Kolic signed), with the screen's filters
+-- lot and location from the warehouse items (MagStavr, issues, VlIzl I, counted out), with the screen's filters
 -- (a-mag_sost, IzvWHM.SostPoLot): unit, location, article, lot, expiry range, status, group,
 -- subgroup; @KoiArt R not zero, P positive, N negative, 0 zero, NULL all.
 SELECT m.Sifra_Art, k.ImeArt, k.EdMera, m.LotBr, m.Lokacija, m.RokRed, m.Sifra_KatStatus,
-    SUM(m.Kolic) AS Kolic, SUM(m.Paketi) AS Paketi
+    SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) AS Kolic, SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Paketi ELSE m.Paketi END) AS Paketi
 FROM MagStavr m LEFT JOIN KatArt k ON k.Sifra_Art = m.Sifra_Art
     LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg
 WHERE (@Sifra_Oe IS NULL OR m.Sifra_Oe = @Sifra_Oe)
@@ -15,6 +15,6 @@ WHERE (@Sifra_Oe IS NULL OR m.Sifra_Oe = @Sifra_Oe)
   AND (@Sifra_Podg IS NULL OR k.Sifra_Podg = @Sifra_Podg)
   AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr)
 GROUP BY m.Sifra_Art, k.ImeArt, k.EdMera, m.LotBr, m.Lokacija, m.RokRed, m.Sifra_KatStatus
-HAVING @KoiArt IS NULL OR (@KoiArt = 'R' AND SUM(m.Kolic) <> 0) OR (@KoiArt = 'P' AND SUM(m.Kolic) > 0)
-    OR (@KoiArt = 'N' AND SUM(m.Kolic) < 0) OR (@KoiArt = '0' AND SUM(m.Kolic) = 0)
+HAVING @KoiArt IS NULL OR (@KoiArt = 'R' AND SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) <> 0) OR (@KoiArt = 'P' AND SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) > 0)
+    OR (@KoiArt = 'N' AND SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) < 0) OR (@KoiArt = '0' AND SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) = 0)
 ORDER BY m.Sifra_Art, m.LotBr, m.Lokacija;

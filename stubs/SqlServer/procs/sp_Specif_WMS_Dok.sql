@@ -2,8 +2,8 @@
 -- the unit's warehouse documents took in and gave out, by document type and article, from the
 -- warehouse items (in: quantities above zero, out: below), filtered as sp_Anal_WMS_Dok is.
 SELECT d.Sifra_dok AS Sifra_Dok, t.ImeDok, m.Sifra_Art, k.ImeArt, k.EdMera,
-       SUM(CASE WHEN m.Kolic > 0 THEN m.Kolic ELSE 0 END) AS Vlez, SUM(CASE WHEN m.Kolic < 0 THEN -m.Kolic ELSE 0 END) AS Izlez,
-       SUM(m.Kolic) AS Saldo, COUNT(DISTINCT d.DokrID) AS BrDok
+       SUM(max(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END, 0)) AS Vlez, SUM(max(-(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END), 0)) AS Izlez,
+       SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) AS Saldo, COUNT(DISTINCT d.DokrID) AS BrDok
 FROM MagStavr m JOIN Dokr d ON d.DokrID = m.DokrID
      LEFT JOIN TipDok t ON t.Sifra_dok = d.Sifra_dok LEFT JOIN KatArt k ON k.Sifra_Art = m.Sifra_Art
      LEFT JOIN Operatori o ON o.Sifra_Oper = m.Sifra_Oper

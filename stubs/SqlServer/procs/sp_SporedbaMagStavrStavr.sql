@@ -6,7 +6,7 @@ SELECT z.Sifra_Art, a.ImeArt, a.EdMera, SUM(z.KolMat) AS KolMat, SUM(z.KolLot) A
 FROM (SELECT s.Sifra_Art, d.Sifra_oe, d.Datum_dok, CASE WHEN s.VlIzl = 'I' THEN -s.Kolic ELSE s.Kolic END AS KolMat, 0 AS KolLot
       FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID
       UNION ALL
-      SELECT m.Sifra_Art, d.Sifra_oe, d.Datum_dok, 0, m.Kolic FROM MagStavr m JOIN Dokr d ON d.DokrID = m.DokrID) z
+      SELECT m.Sifra_Art, d.Sifra_oe, d.Datum_dok, 0, CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END FROM MagStavr m JOIN Dokr d ON d.DokrID = m.DokrID) z
 LEFT JOIN KatArt a ON a.Sifra_Art = z.Sifra_Art
 WHERE (@Sifra_Oe IS NULL OR z.Sifra_oe = @Sifra_Oe) AND (@Datum_Do IS NULL OR z.Datum_dok < date(@Datum_Do, '+1 day'))
   AND (@Sifra_Art_Od IS NULL OR z.Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do IS NULL OR z.Sifra_Art <= @Sifra_Art_Do)

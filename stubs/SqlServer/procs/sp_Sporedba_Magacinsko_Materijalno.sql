@@ -1,7 +1,7 @@
 -- Stand-in for SQL Server: procedure sp_Sporedba_Magacinsko_Materijalno, the material documents of
 -- a unit against their warehouse items (a-mag_sporedba, IzvWHM.SporMagMater): the quantity of
 -- each document (by article when @PoArt = 'D') in its items (Stavr, signed by VlIzl) and in the
--- warehouse items (MagStavr, signed), and the difference; @SamoRazliki 'D' only where they differ.
+-- warehouse items (MagStavr, signed by VlIzl), and the difference; @SamoRazliki 'D' only where they differ.
 -- @TipDok is a list of document types.
 SELECT d.Sifra_oe AS Sifra_OE, d.Sifra_dok AS Sifra_Dok, d.Broj_dok AS Broj_Dok, d.Datum_dok AS Datum_Dok, d.VlIzl,
        CASE WHEN @PoArt = 'D' THEN s.Sifra_Art ELSE '' END AS Sifra_Art,
@@ -9,7 +9,7 @@ SELECT d.Sifra_oe AS Sifra_OE, d.Sifra_dok AS Sifra_Dok, d.Broj_dok AS Broj_Dok,
        SUM(s.KolMat) AS KolMat, SUM(s.KolMag) AS KolMag, SUM(s.KolMat) - SUM(s.KolMag) AS Razlika
 FROM Dokr d JOIN (
     SELECT DokrID, Sifra_Art, CASE WHEN VlIzl = 'I' THEN -Kolic ELSE Kolic END AS KolMat, 0 AS KolMag FROM Stavr
-    UNION ALL SELECT DokrID, Sifra_Art, 0, Kolic FROM MagStavr) s ON s.DokrID = d.DokrID
+    UNION ALL SELECT DokrID, Sifra_Art, 0, CASE WHEN VlIzl = 'I' THEN -Kolic ELSE Kolic END FROM MagStavr) s ON s.DokrID = d.DokrID
 LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art
 WHERE d.Sifra_oe = @Sifra_Oe AND (@Sifra_Art IS NULL OR s.Sifra_Art = @Sifra_Art)
   AND (@TipDok IS NULL OR ',' || REPLACE(REPLACE(@TipDok, ' ', ''), '''', '') || ',' LIKE '%,' || d.Sifra_dok || ',%')

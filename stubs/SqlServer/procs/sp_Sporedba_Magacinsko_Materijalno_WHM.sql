@@ -3,7 +3,7 @@
 -- IzvWHM.SporMagMater): the material documents of unit @Sifra_Oe_Mat (all units when NULL) against
 -- the warehouse items their unit @Sifra_Oe_Whm keeps (MagStavr.Sifra_Oe_WHM, or the item's unit):
 -- the quantity of each document (by article when @PoArt = 'D') in its items (Stavr, signed by
--- VlIzl) and in the warehouse items (MagStavr, signed), and the difference; @SamoRazliki 'D' only
+-- VlIzl) and in the warehouse items (MagStavr, signed by VlIzl), and the difference; @SamoRazliki 'D' only
 -- where they differ. @TipDok is a list of document types. Sifra_Oe is the row's material unit (the
 -- grid's row opens the comparison options by it).
 SELECT d.Sifra_oe AS Sifra_Oe, @Sifra_Oe_Whm AS Sifra_Oe_Whm, d.Sifra_dok AS Sifra_Dok, d.Broj_dok AS Broj_Dok,
@@ -13,7 +13,7 @@ SELECT d.Sifra_oe AS Sifra_Oe, @Sifra_Oe_Whm AS Sifra_Oe_Whm, d.Sifra_dok AS Sif
        SUM(s.KolMat) AS KolMat, SUM(s.KolMag) AS KolMag, SUM(s.KolMat) - SUM(s.KolMag) AS Razlika
 FROM Dokr d JOIN (
     SELECT DokrID, Sifra_Art, CASE WHEN VlIzl = 'I' THEN -Kolic ELSE Kolic END AS KolMat, 0 AS KolMag FROM Stavr
-    UNION ALL SELECT DokrID, Sifra_Art, 0, Kolic FROM MagStavr
+    UNION ALL SELECT DokrID, Sifra_Art, 0, CASE WHEN VlIzl = 'I' THEN -Kolic ELSE Kolic END FROM MagStavr
     WHERE @Sifra_Oe_Whm IS NULL OR COALESCE(Sifra_Oe_WHM, Sifra_Oe) = @Sifra_Oe_Whm) s ON s.DokrID = d.DokrID
 LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art
 WHERE (@Sifra_Oe_Mat IS NULL OR d.Sifra_oe = @Sifra_Oe_Mat) AND (@Sifra_Art IS NULL OR s.Sifra_Art = @Sifra_Art)

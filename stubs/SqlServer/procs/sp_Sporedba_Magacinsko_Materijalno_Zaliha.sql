@@ -7,7 +7,7 @@ FROM (SELECT s.Sifra_Art, CASE WHEN s.VlIzl = 'I' THEN -s.Kolic ELSE s.Kolic END
       FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID
       WHERE d.Sifra_oe = @Sifra_Oe AND d.Datum_dok < date(@Datum_Do, '+1 day')
       UNION ALL
-      SELECT m.Sifra_Art, 0, m.Kolic, 1 FROM MagStavr m JOIN Dokr d ON d.DokrID = m.DokrID
+      SELECT m.Sifra_Art, 0, CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END, 1 FROM MagStavr m JOIN Dokr d ON d.DokrID = m.DokrID
       WHERE d.Sifra_oe = @Sifra_Oe AND d.Datum_dok < date(@Datum_Do, '+1 day')) z
 LEFT JOIN KatArt a ON a.Sifra_Art = z.Sifra_Art
 WHERE @Sifra_Art IS NULL OR z.Sifra_Art = @Sifra_Art

@@ -2,7 +2,7 @@
 -- (control number) on a date from the warehouse items (a-zalart_kontrbr, IzvMater.ZalihaDatumLot):
 -- unit (@Sifra_OE or the list @KoiOE), article range, subgroup, lot; @Datum NULL is today's stock;
 -- @KoiArt S all, P positive, N negative, E zero, R not zero.
-SELECT m.Sifra_Art, a.ImeArt, a.EdMera, m.LotBr, MIN(m.RokRed) AS RokRed, SUM(m.Kolic) AS Kolic, SUM(m.Paketi) AS Paketi
+SELECT m.Sifra_Art, a.ImeArt, a.EdMera, m.LotBr, MIN(m.RokRed) AS RokRed, SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) AS Kolic, SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Paketi ELSE m.Paketi END) AS Paketi
 FROM MagStavr m JOIN Dokr d ON d.DokrID = m.DokrID LEFT JOIN KatArt a ON a.Sifra_Art = m.Sifra_Art
 WHERE (@Datum IS NULL OR d.Datum_dok < date(@Datum, '+1 day'))
   AND (@Sifra_OE IS NULL OR m.Sifra_Oe = @Sifra_OE)
@@ -10,6 +10,6 @@ WHERE (@Datum IS NULL OR d.Datum_dok < date(@Datum, '+1 day'))
   AND (@Sifra_Art_Od IS NULL OR m.Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do IS NULL OR m.Sifra_Art <= @Sifra_Art_Do)
   AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg) AND (@LotBroj IS NULL OR m.LotBr = @LotBroj)
 GROUP BY m.Sifra_Art, a.ImeArt, a.EdMera, m.LotBr
-HAVING IFNULL(@KoiArt, 'S') = 'S' OR (@KoiArt = 'P' AND SUM(m.Kolic) > 0) OR (@KoiArt = 'N' AND SUM(m.Kolic) < 0)
-    OR (@KoiArt = 'E' AND SUM(m.Kolic) = 0) OR (@KoiArt = 'R' AND SUM(m.Kolic) <> 0)
+HAVING IFNULL(@KoiArt, 'S') = 'S' OR (@KoiArt = 'P' AND SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) > 0) OR (@KoiArt = 'N' AND SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) < 0)
+    OR (@KoiArt = 'E' AND SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) = 0) OR (@KoiArt = 'R' AND SUM(CASE WHEN m.VlIzl = 'I' THEN -m.Kolic ELSE m.Kolic END) <> 0)
 ORDER BY m.Sifra_Art, m.LotBr;

@@ -1,7 +1,7 @@
 -- Stand-in for SQL Server: procedure sp_kontrolen_kol, the control review of the warehouse by quantity
 -- (a-promart "Kont preg" with "Samo kolic", IzvMater.KontPreg): per article the stock that the
--- documents' items (Stavr) give and the stock that the warehouse items (MagStavr, Kolic with the
--- document's sign) give in unit @Sifra_OE (or the unit group @KoiOE) dated @Datum_Dok_Od to
+-- documents' items (Stavr) give and the stock that the warehouse items (MagStavr, issues, VlIzl
+-- I, counted out) give in unit @Sifra_OE (or the unit group @KoiOE) dated @Datum_Dok_Od to
 -- @Datum_Dok_Do (open ends when null; MagStavr by its document's date), and their difference
 -- (Razlika); the document types listed in @TipDok, client @Sifra_Kup, the article range, group,
 -- subgroup, location and brand (@Sifra_Drg) filter; @SamoRazliki 'D' keeps only articles with a
@@ -18,7 +18,7 @@ SELECT * FROM (
                AND (@TipDok IS NULL OR ',' || REPLACE(@TipDok, '''', '') || ',' LIKE '%,' || s.Sifra_Dok || ',%')
                AND (@Sifra_Kup IS NULL OR s.Sifra_Kup = @Sifra_Kup)
              GROUP BY s.Sifra_Art) d ON d.Sifra_Art = a.Sifra_Art
-  LEFT JOIN (SELECT ms.Sifra_Art, SUM(ms.Kolic) AS Kolic
+  LEFT JOIN (SELECT ms.Sifra_Art, SUM(CASE WHEN ms.VlIzl = 'I' THEN -ms.Kolic ELSE ms.Kolic END) AS Kolic
              FROM MagStavr ms LEFT JOIN Dokr dk ON dk.DokrID = ms.DokrID
              WHERE (@Sifra_OE IS NULL OR ms.Sifra_Oe = @Sifra_OE) AND (@KoiOE IS NULL OR ms.Sifra_Oe IN (SELECT Sifra_OE FROM SGrOrg WHERE Sif_GrOrg = @KoiOE))
                AND (@Datum_Dok_Od IS NULL OR date(dk.Datum_dok) >= date(@Datum_Dok_Od)) AND (@Datum_Dok_Do IS NULL OR date(dk.Datum_dok) <= date(@Datum_Dok_Do))

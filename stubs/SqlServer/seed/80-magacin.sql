@@ -35,7 +35,7 @@ INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, Lo
 SELECT d.DokrID, m.Rbr, 1, d.VlIzl, '001002', m.Kolic, m.Paketi, 'L-2611', m.Lok, '2027-11-01', 'D', 1
 FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, 60 AS Kolic, 6 AS Paketi, 'A-01' AS Lok
                   UNION ALL SELECT 20, 2, 40, 4, 'A-02'
-                  UNION ALL SELECT 10, 1, -20, -2, 'A-01') m ON m.Dok = d.Sifra_dok
+                  UNION ALL SELECT 10, 1, 20, 2, 'A-01') m ON m.Dok = d.Sifra_dok
 WHERE d.Sifra_oe = 1 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.Datum_dok IN ('2026-11-10', '2026-12-05');
 
 -- Statuses of the goods in the warehouse (a-katstatus, BazaKatStatus through the shared
@@ -53,7 +53,7 @@ CREATE TRIGGER Matic_KatStatus_Brisi INSTEAD OF DELETE ON Matic_KatStatus BEGIN 
 -- on location U-01 (lot L-2610), the invoice 10/1 took 20 from there. The WMS count (a-popis-whm,
 -- ObrPopisWHM) levels such balances to zero with a warehouse document of type 861.
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
-SELECT d.DokrID, 1, 2, d.VlIzl, '001001', CASE WHEN d.Sifra_dok = 20 THEN 50 ELSE -20 END, 0, 'L-2610', 'U-01', '2027-10-01', 'D', 2
+SELECT d.DokrID, 1, 2, d.VlIzl, '001001', CASE WHEN d.Sifra_dok = 20 THEN 50 ELSE 20 END, 0, 'L-2610', 'U-01', '2027-10-01', 'D', 2
 FROM Dokr d WHERE d.Sifra_oe = 2 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.KojaVal = 'EUR';
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
 VALUES (861, 'Izramnuvanje WMS', 10, 'IZRAMNUVANJE', 'N', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 2);

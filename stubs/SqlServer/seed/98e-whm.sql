@@ -56,9 +56,9 @@ INSERT INTO WhmLokacija (Sifra_Oe, Lokac_ID, Solsalix_ID, Lokac_Ime, Lokac_BarKo
     (41, 'M-02', 'M', 'Regal M polica 2', '2100000000422', 'D', 'D');
 INSERT INTO KatStatus (Sifra_KatStatus, ImeKatStatus, MozeProdazba, Nivo_Cena) VALUES (3, 'Karantin', 'N', '1');
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
-VALUES (860, 'Promena status WMS', 10, 'PROMENA NA LOKACIJA / STATUS', 'N', 'N', '+', 'I', '1', '2', 'N', 'N', 'N', 'N', 2);
+VALUES (860, 'Promena status WMS', 10, 'PROMENA NA LOKACIJA / STATUS', 'N', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 2);
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
-VALUES (41, 20, 1, 'V', '2', 10, 41, '2026-12-01', 'N', 0), (41, 860, 1, 'I', '2', 10, NULL, '2026-12-02', 'N', 0),
+VALUES (41, 20, 1, 'V', '2', 10, 41, '2026-12-01', 'N', 0), (41, 860, 1, 'V', '2', 10, NULL, '2026-12-02', 'N', 0),
        (41, 20, 2, 'V', '2', 10, NULL, '2026-12-03', 'N', 0), (41, 20, 3, 'V', '2', 10, NULL, '2026-12-04', 'N', 0);
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
 SELECT d.DokrID, m.Rbr, 41, 'V', '002001', m.Kolic, m.Kolic / 10, 'L-4101', '1', m.Lok, '2027-12-01', 'D', 41

@@ -19,7 +19,7 @@ SELECT d.DokrID, m.Rbr, 89, d.VlIzl, m.Art, m.Kolic, m.Pak, m.Lot, '1', 'M-89', 
 FROM Dokr d JOIN (SELECT 20 AS Dok, 1 AS Rbr, '890001' AS Art, 40 AS Kolic, 4 AS Pak, 'L-8901' AS Lot, '2028-03-01' AS Rok, NULL AS SSCC
                   UNION ALL SELECT 20, 2, '890002', 6, 1, 'L-8902', '2028-06-01', '389000000000000011'
                   UNION ALL SELECT 20, 3, '890002', 6, 1, 'L-8902', '2028-06-01', '389000000000000028'
-                  UNION ALL SELECT 10, 1, '890001', -15, -1.5, 'L-8901', '2028-03-01', NULL) m ON m.Dok = d.Sifra_dok
+                  UNION ALL SELECT 10, 1, '890001', 15, 1.5, 'L-8901', '2028-03-01', NULL) m ON m.Dok = d.Sifra_dok
 WHERE d.Sifra_oe = 89 AND d.Broj_dok = 1;
 -- Their material items (a-mag_sporedba, sp_Sporedba_Magacinsko_Materijalno_WHM): the issue 10/1 was
 -- booked for 16 kg of rice, one more than the warehouse took.
