@@ -47,6 +47,15 @@ Public Class PodelNarTests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>A dialog's button by its name, Nothing when it has none.</summary>
+    Private Shared Function Kopce(ByVal Ekran As Form, ByVal Ime As String) As Button
+        Try
+            Return TryCast(SqlStandIn.Kontrola(Ekran, Ime), Button)
+        Catch ex As NullReferenceException
+            Return Nothing
+        End Try
+    End Function
+
     ''' <summary>The rows a query gives, each as its columns joined by blanks.</summary>
     Private Function Procitaj(ByVal Tekst As String) As String()
         Dim Redovi As New List(Of String)
@@ -90,5 +99,82 @@ Public Class PodelNarTests
                               "JOIN Naracki n ON n.NarID = p.NarID_PodNar WHERE o.Sifra_oe = 14 ORDER BY n.Broj_nar"))
         Assert.DoesNotContain("ne postoi", Povtorno)
         Assert.Equal("", String.Join("|", Poraki))
+    End Sub
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ' a-magstavr with Konfig poc_dat_whm10 and whm D, unit 14: after the receipt of 5 of 140001, lot
+    ' L14-1, into A-01 and the issue of 4 from there, a new issue of 140001 offers in its lot list
+    ' (opened on leaving the quantity) L14-1 at A-01 with the 1 left; closing the screen is
+    ' confirmed.
+    <Fact>
+    Public Sub IzlezotJaNamaluvaZalihataNaLokacijata()
+        Dim Lotovi As String() = Nothing
+        Izvrsi("UPDATE Konfig SET poc_dat_whm10 = '2020-01-01', whm = 'D'")
+        Try
+            Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+                Sub(g)
+                    Using Odgovor As New Timer With {.Interval = 100}
+                        AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild).ToList().ForEach(
+                            Sub(f)
+                                If TypeOf f Is WTrgP.frmSelektWHMLot Then
+                                    Dim l = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                                    If Lotovi Is Nothing Then Lotovi = Enumerable.Range(1, l.Items.Count).
+                                        Select(Function(r) l.Pole("LotBr", r).Trim() & " " & l.Pole("Lokacija", r).Trim() & " " & l.Pole("Zaliha", r).Trim()).
+                                        Where(Function(r) r.Trim() <> "").ToArray()
+                                    f.Close()
+                                    Return
+                                End If
+                                Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                Dim Odg As Button = Kopce(f, "KopceDA")
+                                If Odg IsNot Nothing Then Odg.PerformClick() Else f.Close()
+                            End Sub)
+                        Odgovor.Start()
+                        SqlStandIn.Meni("a-magstavr")()
+                        Application.DoEvents()
+                        Dim e As Form = g.MdiChildren.OfType(Of WTrgP.MaskMagStavr)().Single()
+                        Vnesi(e, "txtSifOETros", "14") : Vnesi(e, "txtSifDok", "10")
+                        SqlStandIn.Kontrola(e, "txtBrDok").Focus()
+                        Application.DoEvents()
+                        Vnesi(e, "txtSifra_kup", "000001")
+                        VoMreza(e, "lstStavki", 1, "sifart", "140001")
+                        VoMreza(e, "lstStavki", 1, "kolic", "1")
+                        e.Close()
+                        Application.DoEvents()
+                    End Using
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET poc_dat_whm10 = NULL, whm = NULL")
+        End Try
+        Assert.Equal({"L14-1 A-01 1"}, Lotovi)
+    End Sub
+
+    ' a-kartart, 140001 in unit 14 from 15.11 to 16.12.2026 on Ekran: the grid opens with the opening
+    ' balance (100 in, valued as the screen asks: 5775 at the sales price with tax) above the two
+    ' items (50 in at 40, 30 out at 55), and its totals include it.
+    <Fact>
+    Public Sub KarticaNaEkranSoPocetnaSostojba()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKartArt)(Poraki, SqlStandIn.Meni("a-kartart"),
+            Sub(p)
+                Vnesi(p, "txtArt", "140001") : Vnesi(p, "txtOrgEd", "14")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 15)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 16)
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Klikni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+                    Where(Function(r) Not IsDBNull(r("cKolicV"))).Select(Function(r) String.Join(" ", {"cKolicV", "cKolicI", "cVrednV", "cVrednI"}.Select(Function(k) If(IsDBNull(r(k)), "", CDec(r(k)).ToString("0.##"))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"100 0 5775 0", "50 0 2000 0", "0 30 0 1650", "150 30 7775 1650"}, Redovi)
     End Sub
 End Class

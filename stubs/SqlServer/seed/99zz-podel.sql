@@ -17,3 +17,20 @@ INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PT
 SELECT NarID, 1, '001001', 5, 55, 55, 5, '002', 0, 'D', 'D', 'kg' FROM Naracki WHERE Sifra_oe = 14 AND Sifra_nar = 55 AND Broj_nar = 1;
 INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, DanDokCena, DanMagCena, EdMera)
 SELECT NarID, 2, '002001', 2, 75, 75, 18, '001', 0, 'D', 'D', 'l' FROM Naracki WHERE Sifra_oe = 14 AND Sifra_nar = 55 AND Broj_nar = 1;
+-- Unit 14's own article.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, kolkudrg, Nabavna, Cena, DogCena, MalCena, Datum_Art_Poc, Datum_Cena) VALUES
+    ('140001', 'Oriz 14', 'kg', '002', '000001', 'M', 'D', 0, 40, 55, 55, 57.75, '2024-01-01 00:00:00', '2024-01-01 00:00:00');
+-- a-magstavr with Konfig poc_dat_whm10: unit 14's receipt 14/20/1 put 5 of 140001, lot L14-1,
+-- status 1, on location A-01, and its issue 14/10/1 took 4 of them from there, each saved as the
+-- program writes them (an issue's quantity positive, VlIzl I): A-01 keeps 1 of L14-1.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc)
+VALUES (14, 20, 1, 'V', '2', 10, 0, '2026-12-01', 'N', 0), (14, 10, 1, 'I', '1', 10, 0, '2026-12-02', 'N', 0);
+INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Sifra_KatStatus, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
+SELECT d.DokrID, 1, 14, d.VlIzl, '140001', CASE d.Sifra_dok WHEN 20 THEN 5 ELSE 4 END, 0, 'L14-1', '1', 'A-01', '271231', 'D', 14
+FROM Dokr d WHERE d.Sifra_oe = 14 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20);
+-- a-kartart, 140001 in unit 14: received 100 at 40 on 5.11.2026 (before a card from 15.11), 50 at
+-- 40 on 1.12 and issued 30 at 55 on 5.12.
+INSERT INTO Stavr (Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena) VALUES
+    (14, 20, 2, 1, '2026-11-05', '140001', 'V', 100, 40, 40, 40, 40, 5, '002', 0, 'N'),
+    (14, 20, 3, 1, '2026-12-01', '140001', 'V', 50, 40, 40, 40, 40, 5, '002', 0, 'N'),
+    (14, 10, 2, 1, '2026-12-05', '140001', 'I', 30, 55, 55, 40, 40, 5, '002', 0, 'N');
