@@ -106,6 +106,65 @@ Public Class ParamOpc1Tests
         Assert.Equal({"001601 0 0 4 120", "001602 0 0 2 80"}, Objekt)
     End Sub
 
+    ' The same where Konfig firmaxml is RALLAZA (a-konfigizm sets it), which runs the firm's own
+    ' procedure: unit 16 ticked in the list and salesman 16 of the document (16/10/1 and 2).
+    <Fact>
+    Public Sub KumulativnaProdazbaSoOdmetnatiOdobrenijaPoOrgEdIPatnik()
+        Dim Redovi As String() = Nothing
+        Izvrsi("UPDATE Konfig SET firmaxml = 'RALLAZA'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgKumulProd)(Poraki, SqlStandIn.Meni("a-kumul_prod"),
+                Sub(p)
+                    Cekiraj(p, "lstOrgEd", "16")
+                    Vnesi(p, "txtOd", "2026-01-01")
+                    Vnesi(p, "txtDo", "2030-05-31")
+                    Vnesi(p, "txtPat", "16")
+                    Redovi = Prikazi(p, "Sifra", "DenKolic", "DenVrednost", "KumKolic", "KumVrednost")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET firmaxml = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"001601 0 0 14 420", "001602 0 0 2 80"}, Redovi)
+        Assert.Contains("EXEC sp_Kumul_IzvZaProd_POdmetnat", Sql.Log())
+    End Sub
+
+    ' a-analfindok for unit 16 ticked in the list, from 2026 to May 2030: both invoices; buyer type T16
+    ' (001601's); salesman 16 of the document (F-1601), and with "Ist tek" T the buyer's present
+    ' salesman (001602's is 16: both).
+    <Fact>
+    Public Sub AnalitikaNaFinDokPoOrgEdTipIPatnik()
+        Dim Site, Tip, Patnik, Tekoven As String()
+        Dim Koloni As String() = {"sifra_kup", "broj_dok", "dolzi"}
+        Sql.VoEkran(Of WTrgP.PodgAnalFinDok)(Poraki, SqlStandIn.Meni("a-analfindok"),
+            Sub(p)
+                Cekiraj(p, "lstOrgEd", "16")
+                Vnesi(p, "txtOd", "2026-01-01")
+                Vnesi(p, "txtDo", "2030-05-31")
+                Site = Prikazi(p, Koloni)
+                Vnesi(p, "txtTipKup", "T16")
+                Tip = Prikazi(p, Koloni)
+                Vnesi(p, "txtTipKup", "")
+                Vnesi(p, "txtPat", "16")
+                Patnik = Prikazi(p, Koloni)
+                Vnesi(p, "txtIstTek", "T")
+                Tekoven = Prikazi(p, Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001601 1601 300", "001602 1602 200"}, Site)
+        Assert.Equal({"001601 1601 300"}, Tip)
+        Assert.Equal({"001601 1601 300"}, Patnik)
+        Assert.Equal({"001601 1601 300", "001602 1602 200"}, Tekoven)
+    End Sub
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
     ' a-brand_pomes by article for unit 16 ticked in the list, from 2026 to May 2030, in the order of the
     ' names (the list of orders scrolled to its second row): 'Alfa 16' before 'Zeta 16'; May's column
     ' and the quantity in pieces ("Prik kolic"), in kg ("Prik tez") and in brand units (the default).
