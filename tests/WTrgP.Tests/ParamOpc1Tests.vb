@@ -157,6 +157,32 @@ Public Class ParamOpc1Tests
         Assert.Equal({"001601 1601 300", "001602 1602 200"}, Tekoven)
     End Sub
 
+    ' a-toplistavred for unit 16 ticked in the list, from 2026 to May 2030: buyer type T16 (001601's
+    ' invoices 16/10/1 and 2); salesman 16 of the document (the same), and with "Ist tek" T the
+    ' buyer's present salesman (all three).
+    <Fact>
+    Public Sub TopListaNaArtikliPoOrgEdTipIPatnik()
+        Dim Tip, Patnik, Tekoven As String()
+        Dim Koloni As String() = {"Sifra_Art", "Kolic", "Vrednost"}
+        Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistavred"),
+            Sub(p)
+                Cekiraj(p, "lstOrgEd", "16")
+                Vnesi(p, "txtOd", "2026-01-01")
+                Vnesi(p, "txtDo", "2030-05-31")
+                Vnesi(p, "txtTipKup", "T16")
+                Tip = Prikazi(p, Koloni)
+                Vnesi(p, "txtTipKup", "")
+                Vnesi(p, "txtPat", "16")
+                Patnik = Prikazi(p, Koloni)
+                Vnesi(p, "txtIstTek", "T")
+                Tekoven = Prikazi(p, Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001601 14 420", "001602 2 80"}, Tip)
+        Assert.Equal({"001601 14 420", "001602 2 80"}, Patnik)
+        Assert.Equal({"001601 14 420", "001602 7 280"}, Tekoven)
+    End Sub
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)
