@@ -183,6 +183,27 @@ Public Class ParamOpc1Tests
         Assert.Equal({"001601 14 420", "001602 7 280"}, Tekoven)
     End Sub
 
+    ' a-toplistakup for unit 16 ticked in the list, from 2026 to May 2030: salesman 16 of the document
+    ' (001601's two invoices), and with "Ist tek" T the buyer's present salesman (001602's too).
+    <Fact>
+    Public Sub TopListaNaKupuvaciPoOrgEdIPatnik()
+        Dim Patnik, Tekoven As String()
+        Dim Koloni As String() = {"Sifra_Kup", "BrIzlezi", "Kolic", "Vrednost"}
+        Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistakup"),
+            Sub(p)
+                Cekiraj(p, "lstOrgEd", "16")
+                Vnesi(p, "txtOd", "2026-01-01")
+                Vnesi(p, "txtDo", "2030-05-31")
+                Vnesi(p, "txtPat", "16")
+                Patnik = Prikazi(p, Koloni)
+                Vnesi(p, "txtIstTek", "T")
+                Tekoven = Prikazi(p, Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001601 2 16 500"}, Patnik)
+        Assert.Equal({"001601 2 16 500", "001602 1 5 200"}, Tekoven)
+    End Sub
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)
