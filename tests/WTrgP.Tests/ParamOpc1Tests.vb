@@ -204,6 +204,26 @@ Public Class ParamOpc1Tests
         Assert.Equal({"001601 2 16 500", "001602 1 5 200"}, Tekoven)
     End Sub
 
+    ' a-prodnapl_komint for unit 16 ticked in the list, from 2026 to May 2030: salesman 16 of the
+    ' document (F-1601), and with "Ist tek" T the buyer's present salesman (F-1602 too).
+    <Fact>
+    Public Sub ProdazbaINaplataPoOrgEdIPatnik()
+        Dim Patnik, Tekoven As String()
+        Sql.VoEkran(Of WTrgP.PodgProdNapl)(Poraki, SqlStandIn.Meni("a-prodnapl_komint"),
+            Sub(p)
+                Cekiraj(p, "lstOrgEd", "16")
+                Vnesi(p, "txtOd", "2026-01-01")
+                Vnesi(p, "txtDo", "2030-05-31")
+                Vnesi(p, "txtPat", "16")
+                Patnik = Prikazi(p, "Sifra_Kup", "Fakturirano")
+                Vnesi(p, "txtIstTek", "T")
+                Tekoven = Prikazi(p, "Sifra_Kup", "Fakturirano")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001601 300"}, Patnik)
+        Assert.Equal({"001601 300", "001602 200"}, Tekoven)
+    End Sub
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)
