@@ -224,6 +224,25 @@ Public Class ParamOpc1Tests
         Assert.Equal({"001601 300", "001602 200"}, Tekoven)
     End Sub
 
+    ' a-kartkup for 001601 from 2026 to May 2030: its invoice F-1601 and the invoices 16/10/1 and 2; with
+    ' division 16 only F-1601.
+    <Fact>
+    Public Sub KarticaNaKupuvacPoDivizija()
+        Dim Site, Divizija As String()
+        Sql.VoEkran(Of WTrgP.PodgKartIOS)(Poraki, SqlStandIn.Meni("a-kartkup"),
+            Sub(p)
+                Vnesi(p, "txtKomint", "001601")
+                Vnesi(p, "txtOd", "2026-01-01")
+                Vnesi(p, "txtDo", "2030-05-31")
+                Site = Prikazi(p, "broj_dok", "dolzi")
+                Vnesi(p, "txtDivizija", "16")
+                Divizija = Prikazi(p, "broj_dok", "dolzi")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1601 300", "1 300", "2 200"}, Site)
+        Assert.Equal({"1601 300"}, Divizija)
+    End Sub
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)

@@ -2,7 +2,10 @@
 -- the supplier card a-kartdob and the statement; MaskKomp: a compensation's open items). The
 -- client's documents (view KomintDok: financial and material documents) of the buyer's side
 -- (@Sifra_Za 1) or the supplier's (2), by document, posting and due date, unit, account (of the
--- financial documents), journal type and sales person, with what is paid of each; by date. The
+-- financial documents), journal type, sales person (@Sifra_Pat, or the salesmen's group @KoiPat),
+-- division @Sifra_Div and the units of the unit group @Koi_OE (SGrOrg), with what is paid of each;
+-- by date. @KoiFri (S card, N statement), @KojaStrana and @RetroIos choose the layout of the same
+-- rows. The
 -- settling of open items (ObrZatvFin, a-finzatv) also reads the days to pay, the rate and AnID.
 SELECT Sifra_OE AS sifra_oe, Sifra_Dok AS sifra_dok, ImeDok AS imedok, Broj_Dok AS broj_dok, BrojDok AS brojdok,
        Datum_Dok AS datum_dok, Datum_Dosp AS datum_dosp, Datum_Nal AS datum_nal, Sifra_Nal AS sifra_nal, Broj_Nal AS broj_nal,
@@ -19,4 +22,7 @@ WHERE Sifra_Kup = @Sifra_Kup AND (@Sifra_Za IS NULL OR Sifra_Za = CAST(@Sifra_Za
   AND (@Kto IS NULL OR Izvor = 'M' OR Kto = @Kto)
   AND (@Sifra_Nal IS NULL OR Sifra_Nal = CAST(@Sifra_Nal AS INTEGER))
   AND (@Sifra_Pat IS NULL OR Sifra_Pat = @Sifra_Pat)
+  AND (@Koi_OE IS NULL OR Sifra_OE IN (SELECT Sifra_OE FROM SGrOrg WHERE Sif_GrOrg = @Koi_OE))
+  AND (@KoiPat IS NULL OR CAST(Sifra_Pat AS INT) IN (SELECT CAST(Sifra_Pat AS INT) FROM SGrPat WHERE Sif_GrPat = @KoiPat))
+  AND (@Sifra_Div IS NULL OR CAST(Sifra_Div AS INT) = CAST(@Sifra_Div AS INT))
 ORDER BY Datum_Dok, Izvor, DokID;

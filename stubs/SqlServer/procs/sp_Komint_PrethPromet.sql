@@ -1,7 +1,8 @@
 -- Stand-in for SQL Server: procedure sp_Komint_PrethPromet (IzvFin.KartIOS, a card or statement
 -- from a date on): the client's turnover before the dates asked (the same documents as
 -- sp_KartIOS_Komint) in the outputs @Dolzi, @Pobaruva, @Plateno_Dolzi, @Plateno_Pobar and the
--- negative amounts @DolziNeg, @PobaruvaNeg.
+-- negative amounts @DolziNeg, @PobaruvaNeg; by the same unit group @Koi_OE, salesmen's group
+-- @KoiPat and division @Sifra_Div. @KoiFri (S card, N statement) changes nothing in the sums.
 SELECT COALESCE(SUM(CASE WHEN Dolzi > 0 THEN Dolzi ELSE 0 END), 0) AS Dolzi,
        COALESCE(SUM(CASE WHEN Pobaruva > 0 THEN Pobaruva ELSE 0 END), 0) AS Pobaruva,
        COALESCE(SUM(Plateno_Dolzi), 0) AS Plateno_Dolzi, COALESCE(SUM(Plateno_Pobar), 0) AS Plateno_Pobar,
@@ -15,4 +16,7 @@ WHERE Sifra_Kup = @Sifra_Kup AND (@Sifra_Za IS NULL OR Sifra_Za = CAST(@Sifra_Za
   AND (@Sifra_OE IS NULL OR Sifra_OE = CAST(@Sifra_OE AS INTEGER))
   AND (@Kto IS NULL OR Izvor = 'M' OR Kto = @Kto)
   AND (@Sifra_Nal IS NULL OR Sifra_Nal = CAST(@Sifra_Nal AS INTEGER))
-  AND (@Sifra_Pat IS NULL OR Sifra_Pat = @Sifra_Pat);
+  AND (@Sifra_Pat IS NULL OR Sifra_Pat = @Sifra_Pat)
+  AND (@Koi_OE IS NULL OR Sifra_OE IN (SELECT Sifra_OE FROM SGrOrg WHERE Sif_GrOrg = @Koi_OE))
+  AND (@KoiPat IS NULL OR CAST(Sifra_Pat AS INT) IN (SELECT CAST(Sifra_Pat AS INT) FROM SGrPat WHERE Sif_GrPat = @KoiPat))
+  AND (@Sifra_Div IS NULL OR CAST(Sifra_Div AS INT) = CAST(@Sifra_Div AS INT));
