@@ -32,8 +32,8 @@ FROM Dokr d JOIN (SELECT 1 AS Br, 1 AS RBr, '001601' AS Art, 10 AS Kolic, 30 AS 
 WHERE d.Sifra_oe = 16 AND d.Sifra_dok = 10;
 
 -- Financial documents of unit 16 (a-analfindok, a-kartkup): invoices F-1601 of 10.5.2030 to 001601
--- (300, by salesman 16, division 16) and F-1602 of 31.5.2030 to 001602 (200, by 17).
+-- (300, by salesman 16, division 16) and F-1602 of 31.5.2030 to 001602 (200, by 17), in no journal.
 INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (16, 'Divizija 16');
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Sifra_Pat, Opis, Sifra_Div) VALUES
-    (16, 801, 1601, 'F-1601', 10, 16, '2030-05-10', '1200', '1', '001601', 300, 0, '2030-05-10', 30, '16', 'Faktura 1601', '16'),
-    (16, 801, 1602, 'F-1602', 10, 16, '2030-05-31', '1200', '1', '001602', 200, 0, '2030-05-31', 30, '17', 'Faktura 1602', NULL);
+    (16, 801, 1601, 'F-1601', NULL, NULL, NULL, '1200', '1', '001601', 300, 0, '2030-05-10', 30, '16', 'Faktura 1601', '16'),
+    (16, 801, 1602, 'F-1602', NULL, NULL, NULL, '1200', '1', '001602', 200, 0, '2030-05-31', 30, '17', 'Faktura 1602', NULL);
