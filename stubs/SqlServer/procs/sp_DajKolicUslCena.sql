@@ -3,6 +3,8 @@
 -- Konfig kolicuslceni D whose payment term is at most kolicuslcenirok days): the price of
 -- @Sifra_Art for the document's total quantity @ZaKolic on the document's date (KolicUslCeni, the
 -- client's own rows before those for all, the highest quantity step reached); 0 when none.
+-- @Rok (the document's payment term) is the caller's condition for asking at all, which it has
+-- already applied (Konfig kolicuslcenirok).
 SELECT COALESCE((SELECT Cena FROM KolicUslCeni
                  WHERE Sifra_Art = @Sifra_Art AND (Sifra_Kup IS NULL OR Sifra_Kup = @Sifra_Kup)
                    AND OdKolic <= CAST(@ZaKolic AS REAL)

@@ -5,6 +5,8 @@
 -- flat-rate compensation (POsn % of the amount) and the sum to pay. Filters: the supplier's
 -- collection point (@KDrugo1, Komint.Kdrugo1), private persons (@Priv_Lice, Komint.Priv_Lice) and an
 -- excluded type of the intake receipts the note was made of (@KSifra_Dok).
+-- @Datum_Presm (the day of the calculation) is always @Datum_Do from this screen and selects
+-- nothing beyond the period.
 SELECT d.Sifra_Kup, k.ImeKup, k.SMesto, s.Sifra_Art, a.ImeArt, a.EdMera, SUM(s.Kolic) AS Kolic,
     (SELECT AVG(m.Vrednost) FROM MerenjaZaArt m WHERE m.Sifra_Kup = d.Sifra_Kup AND m.Sifra_Art = s.Sifra_Art
         AND m.Datum >= date(@Datum_OD) AND m.Datum <= date(@Datum_Do)) AS Mast,
