@@ -2,6 +2,7 @@
 -- receipts (type 88) of the suppliers @Sifra_Kup_Od..@Sifra_Kup_Do (a NULL bound is open) in the
 -- period, one row an item with the fat measured that day (MerenjaZaArt) and the amount; @KDrugo1
 -- keeps the suppliers of one collection point (Komint.Kdrugo1); @SamoPregl 'D' only reviews.
+-- @SamoPregl is always D from this screen (a review): the same rows, nothing is marked.
 SELECT d.Sifra_Kup, k.ImeKup, d.Sifra_oe, d.Broj_dok, date(d.Datum_dok) AS Datum_Dok, s.Sifra_Art, a.ImeArt, s.Kolic,
     (SELECT m.Vrednost FROM MerenjaZaArt m WHERE m.Sifra_Kup = d.Sifra_Kup AND m.Sifra_Art = s.Sifra_Art AND m.Datum = date(d.Datum_dok)) AS Mast,
     s.Cena, ROUND(s.Kolic * s.Cena, 2) AS Iznos
