@@ -243,6 +243,27 @@ Public Class ParamOpc1Tests
         Assert.Equal({"1601 300"}, Divizija)
     End Sub
 
+    ' a-analmatdok for unit 16 in May 2030: by date the receipt 16/20/1 from 001602 (town G17) comes
+    ' first; "Po grad" puts 001601's invoices (town G16) before it.
+    <Fact>
+    Public Sub AnalitikaNaMatDokPoGrad()
+        Dim PoDatum, PoGrad As String()
+        Dim Koloni As String() = {"Sifra_Dok", "Broj_Dok", "Sifra_Kup"}
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                Vnesi(p, "txtOrgEd", "16")
+                Vnesi(p, "txtOd", "2030-05-01")
+                Vnesi(p, "txtDo", "2030-05-31")
+                PoDatum = Prikazi(p, Koloni)
+                Izberi(p, "optPoGrad")
+                PoGrad = Prikazi(p, Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"20 1 001602", "10 1 001601", "10 2 001601", "10 3 001602"}, PoDatum)
+        Assert.Equal({"10 1 001601", "10 2 001601", "20 1 001602", "10 3 001602"}, PoGrad)
+    End Sub
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)

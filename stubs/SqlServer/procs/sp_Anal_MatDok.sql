@@ -5,6 +5,7 @@
 -- lets everything through): unit (@Sifra_OE, or the list @KoiOE), type (@Sifra_Dok, or the list @TipDok),
 -- journal type, number and date ranges, client, direction (@VlIzl), receiving unit, object, sale place,
 -- agent, preparer, division, carrier, contract number and fiscal receipt (@PecFisc 'D' printed, 'N' not).
+-- @PoGradovi D ("Po grad") orders the documents by the client's town first.
 SELECT Sifra_OE, ImeOrg, Sifra_Dok, ImeDok, Broj_Dok, Datum_Dok, VlIzl, Sifra_Nal, Broj_Nal, Sifra_Kup, ImeKup, SMesto,
        Spremil, Datum_Vnes, SUM(Kolic) AS Kolic,
        SUM(Iznos) + CASE WHEN @BezOdbRabat LIKE 'D%' THEN SUM(Rabat) ELSE 0 END AS Iznos,
@@ -24,4 +25,4 @@ WHERE (@Sifra_OE IS NULL OR Sifra_OE = @Sifra_OE) AND (@KoiOE IS NULL OR ',' || 
   AND (@DogBr IS NULL OR DogBr = @DogBr)
   AND (@PecFisc IS NULL OR (@PecFisc = 'D' AND Pec_Fisc <> 0) OR (@PecFisc = 'N' AND Pec_Fisc = 0))
 GROUP BY DokrID
-ORDER BY Datum_Dok, Sifra_OE, Sifra_Dok, Broj_Dok;
+ORDER BY CASE WHEN @PoGradovi = 'D' THEN SMesto END, Datum_Dok, Sifra_OE, Sifra_Dok, Broj_Dok;

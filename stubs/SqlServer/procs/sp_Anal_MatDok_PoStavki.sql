@@ -7,6 +7,7 @@
 -- @KoiOE), type (@Sifra_Dok, or the list @TipDok), journal type, number and date ranges, client,
 -- direction, receiving unit, object, sale place, agent, preparer, division, carrier, contract number
 -- and fiscal receipt (@PecFisc).
+-- @PoGradovi D ("Po grad") orders the documents by the client's town first.
 SELECT Sifra_OE, ImeOrg, Sifra_Dok, ImeDok, Broj_Dok, Datum_Dok, VlIzl, Sifra_Nal, Broj_Nal, Sifra_Kup, ImeKup, SMesto,
        Spremil, Datum_Vnes, SUM(Kolic) AS Kolic,
        SUM(Iznos) + CASE WHEN @BezOdbRabat LIKE 'D%' THEN SUM(Rabat) ELSE 0 END AS Iznos,
@@ -29,4 +30,4 @@ WHERE Sifra_Art IS NOT NULL
   AND (@Sifra_Art_Od IS NULL OR Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do IS NULL OR Sifra_Art <= @Sifra_Art_Do)
   AND (@Sifra_Gr IS NULL OR Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR Sifra_Podg = @Sifra_Podg)
 GROUP BY DokrID
-ORDER BY Datum_Dok, Sifra_OE, Sifra_Dok, Broj_Dok;
+ORDER BY CASE WHEN @PoGradovi = 'D' THEN SMesto END, Datum_Dok, Sifra_OE, Sifra_Dok, Broj_Dok;

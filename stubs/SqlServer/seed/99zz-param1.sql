@@ -37,3 +37,11 @@ INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (16, 'Divizija 16');
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Sifra_Pat, Opis, Sifra_Div) VALUES
     (16, 801, 1601, 'F-1601', NULL, NULL, NULL, '1200', '1', '001601', 300, 0, '2030-05-10', 30, '16', 'Faktura 1601', '16'),
     (16, 801, 1602, 'F-1602', NULL, NULL, NULL, '1200', '1', '001602', 200, 0, '2030-05-31', 30, '17', 'Faktura 1602', NULL);
+
+-- A receipt (type 20) of 5.5.2030 from 001602 (town G17), 1 of 001601 at 20: a-analmatdok "Po grad"
+-- puts it after the invoices to 001601 (town G16).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (16, 20, 1, 'V', '2', '001602', '2030-05-05', 'N', 1, 20, 'Priem 16-1');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 16, '20', 1, 1, d.Datum_dok, '001601', '001602', 'V', 1, 20, 20, 20, 20, 5, '002', 0, 'N'
+FROM Dokr d WHERE d.Sifra_oe = 16 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
