@@ -54,7 +54,7 @@ CREATE TRIGGER Matic_KatStatus_Brisi INSTEAD OF DELETE ON Matic_KatStatus BEGIN 
 -- ObrPopisWHM) levels such balances to zero with a warehouse document of type 861.
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, RokRed, WHMSys, Sifra_Oe_WHM)
 SELECT d.DokrID, 1, 2, d.VlIzl, '001001', CASE WHEN d.Sifra_dok = 20 THEN 50 ELSE 20 END, 0, 'L-2610', 'U-01', '271001', 'D', 2
-FROM Dokr d WHERE d.Sifra_oe = 2 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.KojaVal = 'EUR';
+FROM Dokr d WHERE d.Sifra_oe = 2 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20) AND d.KojaVal = '978';
 INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
 VALUES (861, 'Izramnuvanje WMS', 10, 'IZRAMNUVANJE', 'N', 'N', '+', 'V', '1', '2', 'N', 'N', 'N', 'N', 2);
 
