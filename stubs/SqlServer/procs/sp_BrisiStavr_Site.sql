@@ -1,3 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_BrisiStavr_Site, deletes every item of a material document
 -- (unit, type, number) before a change writes them again.
+-- @Sifra_Prim, @Imadodatna: the rest of the key; here unit, type and number name one document
+-- (SP_ZacuvajDokr gives a taken number the next free one).
 DELETE FROM Stavr WHERE DokrID IN (SELECT DokrID FROM Dokr WHERE Sifra_oe = @Sifra_oe AND Sifra_dok = @Sifra_dok AND Broj_dok = @Broj_Dok);

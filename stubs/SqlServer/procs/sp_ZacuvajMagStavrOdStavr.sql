@@ -4,6 +4,7 @@
 -- is, unit @Sifra_Oe the receiving one, @Sifra_Prim the sending one): the receiving document's stock
 -- lines (MagStavr, in 'V' to unit @Sifra_Oe) made from the items of the sending document @DokrId
 -- (Stavr), one line an item, unless the receiving document has stock lines already.
+-- @Sifra_Dok, @Broj_Dok, @Sifra_Prim: the receiving document's key, which @DokrIdPrima already names.
 INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, LotBr, Lokacija, WHMSys, Sifra_Oe_WHM)
 SELECT @DokrIdPrima, s.RBr, CAST(@Sifra_Oe AS INTEGER), 'V', s.Sifra_Art, abs(s.Kolic), 0, '', '', '', CAST(@Sifra_Oe AS INTEGER)
 FROM Stavr s

@@ -4,6 +4,7 @@
 -- realises that much of the order's article (StaNaracReal), and the order's marks follow: the
 -- item's realised quantity (Realiz_Kolic) and Realiziran (D all of it, P part, N none), the
 -- order's Realiziran (D all its items, P some, N none).
+-- @NarIDOtkaz: sent only by BazaNaracki for ObrOtkaziNar (an order's cancellation), which no menu code opens.
 INSERT INTO StaNaracReal (NarId, Sifra_Art, DokrId, Kolic, Kolic_BO, Sifra_Nar, Datum_Real, Opis_Real, Ozn_Real)
 VALUES (@NarId, rtrim(@Sifra_Art), @DokrId, @Kolic, @Kolic_BO, @Sifra_Nar, @Datum_Real, @Opis_Real, @Ozn_Real);
 UPDATE StaNaracki SET Realiz_Kolic = (SELECT IFNULL(SUM(r.Kolic), 0) FROM StaNaracReal r WHERE r.NarId = StaNaracki.NarID AND r.Sifra_Art = StaNaracki.Sifra_Art)
