@@ -415,8 +415,9 @@ Public Class MenadzmentTests
                 End Sub)
         Next
         Assert.Empty(Poraki)
-        ' The retail type and the management reports' T51 (seed/98m-stt.sql); G97 is seed/99k-izvmater3.sql's.
-        Assert.Equal({"M Maloprodazba", "T51 Trgovija 51"}, Tipovi.Where(Function(r) Not r.StartsWith("G97")).ToArray())
+        ' The retail type and the management reports' T51 (seed/98m-stt.sql); G97 is seed/99k-izvmater3.sql's,
+        ' T16 seed/99zz-param1.sql's.
+        Assert.Equal({"M Maloprodazba", "T51 Trgovija 51"}, Tipovi.Where(Function(r) Not r.StartsWith("G97") AndAlso Not r.StartsWith("T16")).ToArray())
         Assert.Equal({"1 Domasno"}, Oznaki)
         Assert.Contains("EXEC sp_Matic_Pregled @Tabela='Drugo2", Sql.Log())
     End Sub
