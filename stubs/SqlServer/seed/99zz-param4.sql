@@ -1,0 +1,13 @@
+-- Report options of issue 53 (sp_Prod_PoOE, a-toplistaorg's groupings): unit 20 sold in October 2027
+-- flour on invoice 20/10/1 (10 at 50, buyer 020001, salesman 201 of group G20, carrier 000001) and
+-- on invoice 20/10/2 (4 at 50, buyer 020002, salesman 202, carrier 000002).
+INSERT INTO OrgEd (Sifra_OE, ImeOrg) VALUES (20, 'Edinica 20');
+INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (201, 'Patnik 201', 'D'), (202, 'Patnik 202', 'D');
+INSERT INTO GrPat (Sif_GrPat, Ime_GrPat) VALUES ('G20', 'Grupa 20');
+INSERT INTO SGrPat (Sif_GrPat, Sifra_Pat) VALUES ('G20', 201);
+INSERT INTO Komint (Sifra_Kup, ImeKup, Aktiven, Sifra_Pat) VALUES ('020001', 'Kupuvac 20/1', 'D', '201'), ('020002', 'Kupuvac 20/2', 'D', '202');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Sifra_Prev, Datum_dok, DanDokCena)
+VALUES (20, 10, 1, 'I', '1', '020001', '201', '000001', '2027-10-05', 'N'), (20, 10, 2, 'I', '1', '020002', '202', '000002', '2027-10-06', 'N');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, DanDokCena)
+SELECT DokrID, 20, '10', Broj_dok, 1, Datum_dok, '001001', Sifra_Kup, 'I', CASE Broj_dok WHEN 1 THEN 10 ELSE 4 END, 50, 50, 40, 40, 'N'
+FROM Dokr WHERE Sifra_oe = 20 AND Sifra_dok = 10 AND Broj_dok IN (1, 2);
