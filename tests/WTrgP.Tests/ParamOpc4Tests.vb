@@ -98,4 +98,27 @@ Public Class ParamOpc4Tests
         Assert.Equal({"000001 Brz prevoz 10 500", "000002 Kombi prevoz 4 200"}, PoPrev)
         Assert.Equal({"000002 Kombi prevoz 4 200"}, Patnik202)
     End Sub
+    ' a-prod_ponabC, unit 20 in November 2027: flour (purchase price 40) sold under it, 3 at 35 to 020001
+    ' (salesman 201) and 2 at 30 to 020002 (salesman 202, buyers' division 20); the salesman 202 and
+    ' the division 20 keep the second sale.
+    <Fact>
+    Public Sub ProdazbaPodNabavnaCenaPoKomercijalistIPodelba()
+        Dim Site As String() = Nothing, Patnik As String() = Nothing, Podelba As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgProdPoNabC)(Poraki, SqlStandIn.Meni("a-prod_ponabC"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "20")
+                Vnesi(p, "txtOd", "2027-11-01")
+                Vnesi(p, "txtDo", "2027-11-30")
+                Site = Ekran(p, "Broj_Dok", "Sifra_Kup", "Kolic", "Razlika")
+                Vnesi(p, "txtPat", "202")
+                Patnik = Ekran(p, "Broj_Dok", "Sifra_Kup", "Kolic", "Razlika")
+                Vnesi(p, "txtPat", "")
+                Vnesi(p, "txtPod1", "20")
+                Podelba = Ekran(p, "Broj_Dok", "Sifra_Kup", "Kolic", "Razlika")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"3 020001 3 -15", "4 020002 2 -20"}, Site)
+        Assert.Equal({"4 020002 2 -20"}, Patnik)
+        Assert.Equal({"4 020002 2 -20"}, Podelba)
+    End Sub
 End Class

@@ -11,3 +11,13 @@ VALUES (20, 10, 1, 'I', '1', '020001', '201', '000001', '2027-10-05', 'N'), (20,
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, DanDokCena)
 SELECT DokrID, 20, '10', Broj_dok, 1, Datum_dok, '001001', Sifra_Kup, 'I', CASE Broj_dok WHEN 1 THEN 10 ELSE 4 END, 50, 50, 40, 40, 'N'
 FROM Dokr WHERE Sifra_oe = 20 AND Sifra_dok = 10 AND Broj_dok IN (1, 2);
+-- a-prod_ponabC: in November 2027 unit 20 sold flour (purchase price 40) under it: 3 at 35 to 020001
+-- (salesman 201) on 20/10/3 and 2 at 30 to 020002 (salesman 202, buyers' division 20) on 20/10/4.
+INSERT INTO KDrugo1 (Sifra_1K, Ime_1K) VALUES (20, 'Podelba 20');
+UPDATE Komint SET Kdrugo1 = 20 WHERE Sifra_Kup = '020002';
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Datum_dok, DanDokCena)
+VALUES (20, 10, 3, 'I', '1', '020001', '201', '2027-11-03', 'N'), (20, 10, 4, 'I', '1', '020002', '202', '2027-11-04', 'N');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, DanDokCena)
+SELECT DokrID, 20, '10', Broj_dok, 1, Datum_dok, '001001', Sifra_Kup, 'I', CASE Broj_dok WHEN 3 THEN 3 ELSE 2 END,
+       CASE Broj_dok WHEN 3 THEN 35 ELSE 30 END, CASE Broj_dok WHEN 3 THEN 35 ELSE 30 END, 40, 40, 'N'
+FROM Dokr WHERE Sifra_oe = 20 AND Sifra_dok = 10 AND Broj_dok IN (3, 4);
