@@ -121,4 +121,22 @@ Public Class ParamOpc4Tests
         Assert.Equal({"4 020002 2 -20"}, Patnik)
         Assert.Equal({"4 020002 2 -20"}, Podelba)
     End Sub
+    ' a-anal_finodb, November 2027: the approval 20-311/20 to buyer 020001 was written by salesman 202,
+    ' the buyer's salesman is 201: salesman 201 finds it only as the buyer's current one ("T").
+    <Fact>
+    Public Sub AnalitikaNaOdobrenijataPoTekovenKomercijalist()
+        Dim Istoriski As String() = Nothing, Tekovni As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgFinOZ)(Poraki, SqlStandIn.Meni("a-anal_finodb"),
+            Sub(p)
+                Vnesi(p, "txtOd", "2027-11-01")
+                Vnesi(p, "txtDo", "2027-11-30")
+                Vnesi(p, "txtPat", "201")
+                Istoriski = Preview(p, "Sifra_Kup", "Broj_Dok", "BrojDokF")
+                Vnesi(p, "txtIstTek", "T")
+                Tekovni = Preview(p, "Sifra_Kup", "Broj_Dok", "BrojDokF")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Istoriski)
+        Assert.Equal({"020001 20 F-2020"}, Tekovni)
+    End Sub
 End Class

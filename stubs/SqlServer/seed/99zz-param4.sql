@@ -21,3 +21,11 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT DokrID, 20, '10', Broj_dok, 1, Datum_dok, '001001', Sifra_Kup, 'I', CASE Broj_dok WHEN 3 THEN 3 ELSE 2 END,
        CASE Broj_dok WHEN 3 THEN 35 ELSE 30 END, CASE Broj_dok WHEN 3 THEN 35 ELSE 30 END, 40, 40, 'N'
 FROM Dokr WHERE Sifra_oe = 20 AND Sifra_dok = 10 AND Broj_dok IN (3, 4);
+-- a-anal_finodb: unit 20's approval 20-311/20 of 10.11.2027 to buyer 020001 (whose salesman is 201),
+-- written by salesman 202, 5% of the invoice F-2020 of 500.
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Za, Sifra_Kup, Sifra_Pat, Dolzi, Pobaruva, Datum_Dok, Opis) VALUES
+    (20, 801, 20, 'F-2020', '1200', '1', '020001', '202', 500, 0, '2027-11-01', 'Faktura 2020'),
+    (20, 311, 20, '', '1200', '1', '020001', '202', -25, 0, '2027-11-10', 'Odobrenie 2020');
+INSERT INTO StaOdobr (AnID_Odob, AnID_Fak, Proc_Odobr, Iznos_Fra)
+SELECT o.AnID, f.AnID, 5, 500 FROM ANFINDOK o, ANFINDOK f
+WHERE o.Sifra_OE = 20 AND o.Sifra_Dok = 311 AND o.Broj_Dok = 20 AND f.Sifra_OE = 20 AND f.Sifra_Dok = 801 AND f.Broj_Dok = 20;
