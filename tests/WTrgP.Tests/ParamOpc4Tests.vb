@@ -139,4 +139,28 @@ Public Class ParamOpc4Tests
         Assert.Empty(Istoriski)
         Assert.Equal({"020001 20 F-2020"}, Tekovni)
     End Sub
+    ' a-anal-odobr-art, unit 20 in November 2027, a row a document: the approvals 20/49/1 to 020001
+    ' (salesman 201) and 20/49/2 to 020002 (salesman 202, clients' division 20); the salesman 201 keeps
+    ' the first, the division 20 the second.
+    <Fact>
+    Public Sub AnalitikaNaOdobrenijataPoArtikliPoKomercijalistIPodelba()
+        Dim Site As String() = Nothing, Patnik As String() = Nothing, Podelba As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgAnalOdobrArt)(Poraki, SqlStandIn.Meni("a-anal-odobr-art"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "20")
+                Vnesi(p, "txtOd", "2027-11-01")
+                Vnesi(p, "txtDo", "2027-11-30")
+                Izberi(p, "optZb")
+                Site = Ekran(p, "Broj_Dok", "Sifra_Kup", "OdobrNeto")
+                Vnesi(p, "txtPat", "201")
+                Patnik = Ekran(p, "Broj_Dok", "Sifra_Kup", "OdobrNeto")
+                Vnesi(p, "txtPat", "")
+                Vnesi(p, "txtPod1", "20")
+                Podelba = Ekran(p, "Broj_Dok", "Sifra_Kup", "OdobrNeto")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1 020001 10", "2 020002 5"}, Site)
+        Assert.Equal({"1 020001 10"}, Patnik)
+        Assert.Equal({"2 020002 5"}, Podelba)
+    End Sub
 End Class

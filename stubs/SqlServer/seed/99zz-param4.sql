@@ -29,3 +29,11 @@ INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Za, Sif
 INSERT INTO StaOdobr (AnID_Odob, AnID_Fak, Proc_Odobr, Iznos_Fra)
 SELECT o.AnID, f.AnID, 5, 500 FROM ANFINDOK o, ANFINDOK f
 WHERE o.Sifra_OE = 20 AND o.Sifra_Dok = 311 AND o.Broj_Dok = 20 AND f.Sifra_OE = 20 AND f.Sifra_Dok = 801 AND f.Broj_Dok = 20;
+-- a-anal-odobr-art: unit 20's approvals of 12.11.2027 (type 49): 20/49/1 to 020001 by salesman 201,
+-- 2 % on 10 flour at 50 (10), and 20/49/2 to 020002 (division 20) by salesman 202, 2 % on 5 (5).
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, Imadodatna, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Datum_dok)
+VALUES (20, 49, 1, 'Z', 'I', 'K', '020001', '201', '2027-11-12 00:00:00'), (20, 49, 2, 'Z', 'I', 'K', '020002', '202', '2027-11-12 00:00:00');
+INSERT INTO StaDokrOdobr
+SELECT DokrID, 20, 49, Broj_dok, 'Z', 'I', Datum_dok, 'O', 'KBO', 'N', 'D', 1, '001001', NULL, CASE Broj_dok WHEN 1 THEN 10 ELSE 5 END,
+       50, 2, 1, CASE Broj_dok WHEN 1 THEN 10 ELSE 5 END, 0, CASE Broj_dok WHEN 1 THEN 10 ELSE 5 END
+FROM Dokr WHERE Sifra_oe = 20 AND Sifra_dok = 49;
