@@ -163,4 +163,19 @@ Public Class ParamOpc4Tests
         Assert.Equal({"1 020001 10"}, Patnik)
         Assert.Equal({"2 020002 5"}, Podelba)
     End Sub
+    ' a-pregart with "Prikazi hierarhii" (the articles by categories) for 057001..057002: each article
+    ' with its category and the two above it.
+    <Fact>
+    Public Sub ArtikliPoKategorii()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgArt)(Poraki, SqlStandIn.Meni("a-pregart"),
+            Sub(p)
+                Vnesi(p, "txtArtOd", "057001")
+                Vnesi(p, "txtArtDo", "057002")
+                Izberi(p, "chPrikHier")
+                Redovi = Preview(p, "Sifra_Art", "Ime_KHier", "Ime_KHier2", "Ime_KHier3")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"057001 Cokoladni 57 Slatki 57 Konditori 57", "057002 Bonboni 57 Slatki 57 Konditori 57"}, Redovi)
+    End Sub
 End Class
