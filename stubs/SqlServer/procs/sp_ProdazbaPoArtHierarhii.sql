@@ -10,7 +10,8 @@
 -- @Datum_Do, KumulPromet from 1 January to @Datum_Do, PrethGod* the same a year earlier,
 -- Proc* the change in %; for 'P' only the cells sold in the period. The measure @PrikaziSto: K quantity, V value, P packages (imakomerc),
 -- L litres (Volumen), otherwise weight (tezina). Filters: articles, buyers, group, subgroup,
--- location, type, regions, salesman, brand (sifra_drg), Drugo1..5.
+-- location, type, regions, salesman, brand (sifra_drg), Drugo1..5. @Koi_Iminja 'A' ("alt. ime"):
+-- the alternative names of the hierarchy, article, buyer kind and buyer where they have one.
 SELECT Sifra_Red, Ime_Red, Sifra_Red_2, Ime_Red_2, Sifra_Kolona, Ime_Kolona,
        SUM(CASE WHEN Datum >= date(@Datum_Od) THEN Mera ELSE 0 END) AS TekPromet,
        SUM(CASE WHEN Datum >= strftime('%Y-01-01', @Datum_Do) THEN Mera ELSE 0 END) AS KumulPromet,
@@ -22,11 +23,13 @@ SELECT Sifra_Red, Ime_Red, Sifra_Red_2, Ime_Red_2, Sifra_Kolona, Ime_Kolona,
 FROM (
   SELECT date(s.Datum_Dok) AS Datum,
          CASE WHEN @KojIzv IN ('K', 'R') THEN p.Sifra_Gr ELSE COALESCE(a.Sifra_KHier, a.Sifra_Podg) END AS Sifra_Red,
-         CASE WHEN @KojIzv IN ('K', 'R') THEN COALESCE(gr.Ime_Gr, '') ELSE COALESCE(h.Ime_KHier, p.Ime_Podg, '') END AS Ime_Red,
+         CASE WHEN @KojIzv IN ('K', 'R') THEN COALESCE(gr.Ime_Gr, '') ELSE COALESCE(CASE WHEN @Koi_Iminja = 'A' THEN NULLIF(h.Alt_ImeKHier, '') END, h.Ime_KHier, p.Ime_Podg, '') END AS Ime_Red,
          CASE WHEN @KojIzv = 'P' THEN a.Sifra_Art ELSE COALESCE(a.Sifra_KHier, a.Sifra_Podg) END AS Sifra_Red_2,
-         CASE WHEN @KojIzv = 'P' THEN a.ImeArt ELSE COALESCE(h.Ime_KHier, p.Ime_Podg, '') END AS Ime_Red_2,
+         CASE WHEN @KojIzv = 'P' THEN COALESCE(CASE WHEN @Koi_Iminja = 'A' THEN NULLIF(a.alt_ime, '') END, a.ImeArt)
+              ELSE COALESCE(CASE WHEN @Koi_Iminja = 'A' THEN NULLIF(h.Alt_ImeKHier, '') END, h.Ime_KHier, p.Ime_Podg, '') END AS Ime_Red_2,
          CASE @KojIzv WHEN 'K' THEN k.Sifra_Tip WHEN 'T' THEN k.TipKup WHEN 'R' THEN k.Sifra_reg ELSE k.Sifra_Kup END AS Sifra_Kolona,
-         COALESCE(CASE @KojIzv WHEN 'K' THEN tk.ImeTip WHEN 'T' THEN g.ImeTipKup WHEN 'R' THEN rg.ImeRegion ELSE k.ImeKup END, '') AS Ime_Kolona,
+         COALESCE(CASE @KojIzv WHEN 'K' THEN COALESCE(CASE WHEN @Koi_Iminja = 'A' THEN NULLIF(tk.Alt_ImeTip, '') END, tk.ImeTip) WHEN 'T' THEN g.ImeTipKup
+                  WHEN 'R' THEN rg.ImeRegion ELSE COALESCE(CASE WHEN @Koi_Iminja = 'A' THEN NULLIF(k.Alt_ImeKup, '') END, k.ImeKup) END, '') AS Ime_Kolona,
          s.Kolic * CASE @PrikaziSto WHEN 'K' THEN 1 WHEN 'V' THEN s.Cena
                    WHEN 'P' THEN 1.0 / NULLIF(a.imakomerc, 0) WHEN 'L' THEN a.Volumen ELSE a.tezina END AS Mera
   FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art JOIN Komint k ON k.Sifra_Kup = s.Sifra_Kup

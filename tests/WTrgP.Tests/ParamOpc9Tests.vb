@@ -1,0 +1,57 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Report options that the stand-in's procedures accepted and dropped (issue 53, the ninth share of
+''' procedures), chosen on their screens as a user does.
+''' </summary>
+<Collection("WTrgP")>
+Public Class ParamOpc9Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Presses Prikazi with Excel saving into a new folder; the used rows of that workbook, cells joined by spaces.</summary>
+    Private Shared Function VoExcel(ByVal Ekran As Form) As String()
+        Dim Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-p9-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Papka)
+        Environment.SetEnvironmentVariable("EXCEL_FOLDER", Papka)
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
+        Using k As New ClosedXML.Excel.XLWorkbook(Directory.GetFiles(Papka, "*.xlsx").Single())
+            Return k.Worksheet(1).RowsUsed().Select(Function(r) String.Join(" ", r.CellsUsed().Where(Function(c) Not c.HasFormula).Select(Function(c) c.GetString().Trim()).Where(Function(s) s <> ""))).Where(Function(s) s <> "").ToArray()
+        End Using
+    End Function
+
+    ' a-sol, unit 57, March 2024 (seed/98s-sttizv.sql): chocolate of hierarchy 5711 to Market 57 and
+    ' sweets of 5712 to Diskont 57; "alt. ime" ticked shows the hierarchies' and articles' alternative names.
+    <Fact>
+    Public Sub SoldSoAlternativniIminja()
+        Dim Bez As String() = Nothing, So As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSalesToTrade)(Poraki, SqlStandIn.Meni("a-sol"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "57")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2024, 3, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value = New Date(2024, 3, 31)
+                CType(SqlStandIn.Kontrola(p, "optKolic"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chAltIme"), CheckBox).Checked = False
+                Bez = VoExcel(p)
+                CType(SqlStandIn.Kontrola(p, "chAltIme"), CheckBox).Checked = True
+                So = VoExcel(p)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"5711 Cokoladni 57 57001 Cokolado 57 20", "5712 Bonboni 57 57002 Bonboni 57 60"}, Bez.Skip(4).ToArray())
+        Assert.Equal({"5711 Chocolate 57 57001 Chocolate bar 57 20", "5712 Candies 57 57002 Candies 57 60"}, So.Skip(4).ToArray())
+        Assert.Contains("@Koi_Iminja='A'", Sql.Log())
+    End Sub
+End Class
