@@ -33,6 +33,18 @@ Public Class ParamOpc9Tests
         End Using
     End Function
 
+    ''' <summary>Chooses Ekran, presses Prikazi and reads the grid's column Kolona (empty rows left out); closes it.</summary>
+    Private Shared Function Ekran(ByVal Forma As Form, ByVal Kolona As String) As String()
+        CType(SqlStandIn.Kontrola(Forma, "btnEkran"), RadioButton).Checked = True
+        CType(SqlStandIn.Kontrola(Forma, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Rezultat As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Select(Function(r) Convert.ToString(r(Kolona)).Trim()).Where(Function(x) x <> "").ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
     ' a-sol, unit 57, March 2024 (seed/98s-sttizv.sql): chocolate of hierarchy 5711 to Market 57 and
     ' sweets of 5712 to Diskont 57; "alt. ime" ticked shows the hierarchies' and articles' alternative names.
     <Fact>
@@ -53,5 +65,30 @@ Public Class ParamOpc9Tests
         Assert.Equal({"5711 Cokoladni 57 57001 Cokolado 57 20", "5712 Bonboni 57 57002 Bonboni 57 60"}, Bez.Skip(4).ToArray())
         Assert.Equal({"5711 Chocolate 57 57001 Chocolate bar 57 20", "5712 Candies 57 57002 Candies 57 60"}, So.Skip(4).ToArray())
         Assert.Contains("@Koi_Iminja='A'", Sql.Log())
+    End Sub
+    ' a-proizv_spec_pak, articles 250001 to 250002 (seed/99zz-param9.sql): the brand, the brand group
+    ' and the article marks keep their articles' packaging.
+    <Fact>
+    Public Sub SpecifikacijaNaPakuvanjePoBrendIOznaki()
+        Dim Site As String() = Nothing, Brend As String() = Nothing, Grupa As String() = Nothing, Oznaka As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPrKatSpecPakuv)(Poraki, SqlStandIn.Meni("a-proizv_spec_pak"),
+            Sub(p)
+                Vnesi(p, "txtArtOd", "250001")
+                Vnesi(p, "txtArtDo", "250002")
+                Site = Ekran(p, "Sifra_Art")
+                Vnesi(p, "txtBrandOd", "26")
+                Brend = Ekran(p, "Sifra_Art")
+                Vnesi(p, "txtBrandOd", "")
+                Vnesi(p, "txtZBrand", "25")
+                Grupa = Ekran(p, "Sifra_Art")
+                Vnesi(p, "txtZBrand", "")
+                Vnesi(p, "txtDrugo7", "25")
+                Oznaka = Ekran(p, "Sifra_Art")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"250001", "250002"}, Site)
+        Assert.Equal({"250002"}, Brend)
+        Assert.Equal({"250001"}, Grupa)
+        Assert.Equal({"250002"}, Oznaka)
     End Sub
 End Class
