@@ -2,6 +2,7 @@
 -- groups, SGrOrg) or of a group (@Koi_OE) (a-pregceniplan, IzvMater.PregPlanC): @IzmNaDatum 'D'
 -- the lists starting on @Datum, otherwise each article's latest price valid on @Datum; with the
 -- article's tax when @SoDanok = 'D'; @Podred A by name, otherwise by code.
+-- @SamoPoslCena changes nothing: the screen always sends 'N'; which prices show is @IzmNaDatum's choice.
 SELECT c.Sif_GrOrg, g.Ime_GrOrg, c.Vazi_Od, c.Sifra_Art, a.ImeArt, a.EdMera,
        CASE WHEN @SoDanok = 'D' THEN ROUND(c.Cena * (1 + IFNULL(t.ProcOsn, 0) / 100.0), 2) ELSE c.Cena END AS Cena, c.DanCena
 FROM CeniPlanski c JOIN GrOrg g ON g.Sif_GrOrg = c.Sif_GrOrg
