@@ -33,14 +33,15 @@ Public Class ParamOpc9Tests
         End Using
     End Function
 
-    ''' <summary>Chooses Ekran, presses Prikazi and reads the grid's column Kolona (empty rows left out); closes it.</summary>
-    Private Shared Function Ekran(ByVal Forma As Form, ByVal Kolona As String) As String()
+    ''' <summary>Chooses Ekran, presses Prikazi and reads the grid's columns Koloni joined by blanks (rows whose first is empty left out); closes it.</summary>
+    Private Shared Function Ekran(ByVal Forma As Form, ByVal ParamArray Koloni As String()) As String()
         CType(SqlStandIn.Kontrola(Forma, "btnEkran"), RadioButton).Checked = True
         CType(SqlStandIn.Kontrola(Forma, "cmdPrikazi"), Button).PerformClick()
         Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
         Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
         Dim Rezultat As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
-            Select(Function(r) Convert.ToString(r(Kolona)).Trim()).Where(Function(x) x <> "").ToArray()
+            Where(Function(r) Convert.ToString(r(Koloni(0))).Trim() <> "").
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) If(TypeOf r(k) Is Decimal OrElse TypeOf r(k) Is Double, CDec(r(k)).ToString("0.##"), Convert.ToString(r(k)).Trim())))).ToArray()
         Izv.Close()
         Return Rezultat
     End Function
@@ -90,5 +91,26 @@ Public Class ParamOpc9Tests
         Assert.Equal({"250002"}, Brend)
         Assert.Equal({"250001"}, Grupa)
         Assert.Equal({"250002"}, Oznaka)
+    End Sub
+    ' a-preg_sost_GR, bread 003001's recipe R1 at the last purchase price in unit 1: "cena so danok"
+    ' adds each material's tax to its price and value.
+    <Fact>
+    Public Sub RecepturaSoDanok()
+        Dim Bez As String() = Nothing, So As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSostavGR)(Poraki, SqlStandIn.Meni("a-preg_sost_GR"),
+            Sub(p)
+                Vnesi(p, "txtArt", "003001")
+                Vnesi(p, "txtKontrSer", "R1")
+                CType(SqlStandIn.Kontrola(p, "optPoslNab"), RadioButton).Checked = True
+                Vnesi(p, "txtSifOE", "1")
+                CType(SqlStandIn.Kontrola(p, "chSoDanok"), CheckBox).Checked = False
+                Bez = Ekran(p, "Sifra_Sur", "Cena", "Iznos")
+                CType(SqlStandIn.Kontrola(p, "chSoDanok"), CheckBox).Checked = True
+                So = Ekran(p, "Sifra_Sur", "Cena", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001 38.5 2310", "001002 45 90"}, Bez)
+        ' 5 % tax on flour and sugar.
+        Assert.Equal({"001001 40.43 2425.5", "001002 47.25 94.5"}, So)
     End Sub
 End Class
