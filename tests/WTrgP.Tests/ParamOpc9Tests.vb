@@ -113,4 +113,24 @@ Public Class ParamOpc9Tests
         ' 5 % tax on flour and sugar.
         Assert.Equal({"001001 40.43 2425.5", "001002 47.25 94.5"}, So)
     End Sub
+    ' a-kusok_visok_popis, unit 25's count of 30.11.2026 (seed/99zz-param9.sql): the location keeps
+    ' its articles, with "kontra" the others.
+    <Fact>
+    Public Sub KusokVisokPoLokacija()
+        Dim Site As String() = Nothing, NaLok As String() = Nothing, Kontra As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPopis)(Poraki, SqlStandIn.Meni("a-kusok_visok_popis"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "25")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 11, 30)
+                Site = Ekran(p, "Sifra_Art", "Popis", "KnigSost")
+                Vnesi(p, "txtLok", "L25")
+                NaLok = Ekran(p, "Sifra_Art", "Popis", "KnigSost")
+                CType(SqlStandIn.Kontrola(p, "chLok"), CheckBox).Checked = True
+                Kontra = Ekran(p, "Sifra_Art", "Popis", "KnigSost")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"250001 9 10", "250002 6 5"}, Site)
+        Assert.Equal({"250001 9 10"}, NaLok)
+        Assert.Equal({"250002 6 5"}, Kontra)
+    End Sub
 End Class

@@ -2,7 +2,8 @@
 -- the shortage / surplus documents of a-zpopis): the processed count of a unit (@Sifra_OE, or the
 -- units of group @Grupa_OrgEd) on day @Datum, per article counted and book quantity, the price,
 -- the values and the difference. @KusokVisok keeps K short, V over, T equal rows (any of the
--- letters given; NULL or blank all); articles @Sifra_art_Od..@Sifra_art_Do, group, subgroup.
+-- letters given; NULL or blank all); articles @Sifra_art_Od..@Sifra_art_Do, group, subgroup, the
+-- article's location @Lokacija (@KFLokacija 'D': every other location).
 SELECT c.*, c.Popis - c.KnigSost AS Razlika,
        CASE WHEN c.Popis < c.KnigSost THEN c.KnigSost - c.Popis ELSE 0 END AS Kusok,
        CASE WHEN c.Popis > c.KnigSost THEN c.Popis - c.KnigSost ELSE 0 END AS Visok,
@@ -21,6 +22,7 @@ FROM (
       AND date(p.Datum) = date(@Datum)
       AND (@Sifra_art_Od IS NULL OR r.Sifra_art >= @Sifra_art_Od) AND (@Sifra_art_Do IS NULL OR r.Sifra_art <= @Sifra_art_Do)
       AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR k.Sifra_Podg = @Sifra_Podg)
+      AND (@Lokacija IS NULL OR (IFNULL(k.lokacija, '') = @Lokacija) = (IFNULL(@KFLokacija, 'N') <> 'D'))
 ) c
 WHERE trim(IFNULL(@KusokVisok, '')) = ''
    OR (c.Popis < c.KnigSost AND instr(@KusokVisok, 'K') > 0) OR (c.Popis > c.KnigSost AND instr(@KusokVisok, 'V') > 0)
