@@ -3,6 +3,7 @@
 -- products the receipts tied to them took in (DokRabNal 'P', unit @Sifra_OE_Proizv, types listed in
 -- @Sifra_Dok_Prenos "60,61") and the materials issued to them ('T', unit @Sifra_OE_Repro, type
 -- @Sifra_Dok_Trosok), in the period (a NULL filter lets everything through), with their value.
+-- @PrikOpisi changes nothing: the order's Opis is always returned; the report window (PrikOpis) shows it or not.
 SELECT r.Sifra_oeRab, r.Broj_RabN, r.Opis, l.Tip_RabStav, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, date(d.Datum_dok) AS Datum_Dok,
     s.Sifra_Art, k.ImeArt, k.EdMera, s.Kolic, s.Cena, ROUND(s.Kolic * s.Cena, 2) AS Iznos
 FROM DokRabNal l JOIN RabNal r ON r.RabNalID = l.RabNalID JOIN Dokr d ON d.DokrID = l.DokrID JOIN Stavr s ON s.DokrID = d.DokrID
