@@ -2,6 +2,7 @@
 -- @Sifra_Kup_Od, @Sifra_Kup_Do, @Den, @BezRelacija (a-pec_nednarac, IzvPlan.PecNedNarac): the standing
 -- weekly orders for one day of the week (@Den 1 Monday ... 7 Sunday) by buyer and article, for the
 -- buyers in the code and region ranges.
+-- @Sifra_Oe changes nothing: the standing orders (PlanPer) are kept per buyer and object, not per unit.
 SELECT p.Sifra_Kup, k.ImeKup, k.Adresa, IFNULL(g.ImeGrad, k.SMesto) AS ImeGrad, p.Sifra_Obj, p.Sifra_Art, a.ImeArt, a.EdMera,
        CASE @Den WHEN 1 THEN p.Den1 WHEN 2 THEN p.Den2 WHEN 3 THEN p.Den3 WHEN 4 THEN p.Den4 WHEN 5 THEN p.Den5
                  WHEN 6 THEN p.Den6 ELSE p.Den7 END AS Kolic
