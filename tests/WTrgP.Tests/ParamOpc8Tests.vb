@@ -20,10 +20,25 @@ Public Class ParamOpc8Tests
     Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
         Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
         Assert.True(Pole.Visible, Ime)
+        If TypeOf Pole Is DateTimePicker Then
+            CType(Pole, DateTimePicker).Value = Date.Parse(Tekst)
+            Return
+        End If
         Pole.Focus()
         Pole.Text = Tekst
         Ekran.SelectNextControl(Pole, True, True, True, True)
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>Ticks (or clears) the code Kod in a checked list, as a user clicks its box.</summary>
+    Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String, Optional ByVal Vklucen As Boolean = True)
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        Assert.True(l.Visible, Lista)
+        For i As Integer = 0 To l.Items.Count - 1
+            l.SelectedIndex = i
+            If Convert.ToString(l.SelectedValue).Trim() = Kod Then l.SetItemChecked(i, Vklucen) : Application.DoEvents() : Return
+        Next
+        Assert.Fail(Kod & " not in " & Lista)
     End Sub
 
     ''' <summary>
@@ -64,5 +79,27 @@ Public Class ParamOpc8Tests
         Assert.Equal({"240001 15310000000241", "240002 15310000000242"}, Site)
         Assert.Equal({"240001 15310000000241"}, SoOznaka)
         Assert.Equal({"240002 15310000000242"}, SoDivizija)
+    End Sub
+
+    ' a-zbpr_ambkup, unit 24 on 31.12.2026: crates out to clients 240001 (3) and 240002 (5); the client
+    ' type G97 keeps 240001, the mark KDrugo2 945 keeps 240002.
+    <Fact>
+    Public Sub AmbalazaKajKupuvaciPoTipIPodelba()
+        Dim Site As String() = Nothing, SoTip As String() = Nothing, SoPodelba As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPreglAmb)(Poraki, SqlStandIn.Meni("a-zbpr_ambkup"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "24")
+                Vnesi(p, "txtOd", "2026-12-31")
+                Site = Ekran(p, "Sifra_Kup", "SostAmb")
+                Cekiraj(p, "lstTipKup", "G97")
+                SoTip = Ekran(p, "Sifra_Kup", "SostAmb")
+                Cekiraj(p, "lstTipKup", "G97", False)
+                Vnesi(p, "txtPod2", "945")
+                SoPodelba = Ekran(p, "Sifra_Kup", "SostAmb")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"240001 3", "240002 5"}, Site)
+        Assert.Equal({"240001 3"}, SoTip)
+        Assert.Equal({"240002 5"}, SoPodelba)
     End Sub
 End Class
