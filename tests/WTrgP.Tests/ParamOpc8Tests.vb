@@ -102,4 +102,23 @@ Public Class ParamOpc8Tests
         Assert.Equal({"240001 3"}, SoTip)
         Assert.Equal({"240002 5"}, SoPodelba)
     End Sub
+
+    ' a-zbpr_amboe, unit 24 on 31.12.2026: 8 crates out on their own; "polna ambalaza" adds the 2 crates
+    ' the 20 cartons 240001 went out in.
+    <Fact>
+    Public Sub AmbalazaPoOeSoPolnaAmbalaza()
+        Dim Bez As String() = Nothing, So As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPreglAmb)(Poraki, SqlStandIn.Meni("a-zbpr_amboe"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "24")
+                Vnesi(p, "txtOd", "2026-12-31")
+                Bez = Ekran(p, "Sifra_Amb", "SostAmb")
+                CType(SqlStandIn.Kontrola(p, "chVklAmbOdDok"), CheckBox).Checked = True
+                Application.DoEvents()
+                So = Ekran(p, "Sifra_Amb", "SostAmb")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"950009 8"}, Bez)
+        Assert.Equal({"950009 10"}, So)
+    End Sub
 End Class
