@@ -121,4 +121,49 @@ Public Class ParamOpc8Tests
         Assert.Equal({"950009 8"}, Bez)
         Assert.Equal({"950009 10"}, So)
     End Sub
+
+    ' a-zb-mark-prev in a site that enters payments with the delivery notes (Konfig VnesiUplPriTovListi
+    ' D): unit 24's invoices of December 2026 with a carrier; "without payment" leaves out 24/10/24001,
+    ' paid in cash.
+    <Fact>
+    Public Sub SoPrevoznikBezUplata()
+        Dim Site As String() = Nothing, BezUplata As String() = Nothing
+        Izvrsi("UPDATE Konfig SET VnesiUplPriTovListi = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrZbMarkPrev)(Poraki, SqlStandIn.Meni("a-zb-mark-prev"),
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifOe").Text = "24"
+                    Vnesi(e, "txtSifDok", "10")
+                    Vnesi(e, "txtDatumPrev", "2026-12-01")
+                    Vnesi(e, "txtDatPrevDo", "2026-12-31")
+                    CType(SqlStandIn.Kontrola(e, "cmdSiteMarkirani"), Button).PerformClick()
+                    Site = Redovi(e, "MojList", "oedokbroj")
+                    Assert.True(SqlStandIn.Kontrola(e, "cmdBezUplSoPrev").Visible)
+                    CType(SqlStandIn.Kontrola(e, "cmdBezUplSoPrev"), Button).PerformClick()
+                    BezUplata = Redovi(e, "MojList", "oedokbroj")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET VnesiUplPriTovListi = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal(2, Site.Length)
+        Assert.Equal(1, BezUplata.Length)
+        Assert.Contains("24002", BezUplata(0))
+    End Sub
+
+    ''' <summary>The list's rows as "col1|col2|..." of the given columns.</summary>
+    Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
+        Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
+        Return Enumerable.Range(1, Lista.Items.Count).Select(Function(r) String.Join("|", Koloni.Select(Function(k) Lista.Pole(k, r).Trim()))).
+            Where(Function(x) x.Trim("|"c) <> "").ToArray()
+    End Function
+
+    ''' <summary>Runs one statement on the stand-in (the site's settings in Konfig), as ParamOpc2Tests does.</summary>
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
 End Class

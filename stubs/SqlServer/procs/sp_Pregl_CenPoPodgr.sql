@@ -2,7 +2,7 @@
 -- @Podelba_Do, @Sifra_Gr, @Marza_Od, @Marza_Do, @Tip_Podr (IzvMatic.AvtoCenPodgr, a-cen_popodg):
 -- the subgroups' discounts per client type (a-cenpodgr, CenPoPodgr kind P of a type of TipKomint)
 -- in the ranges of types and subgroups, of a group and with the discount from/to, by type then
--- subgroup.
+-- subgroup. @Tip_Podr changes nothing: the program always sends 'TS', this order (type, subgroup).
 SELECT p.TipKup, t.ImeTip, p.Sifra_Podelba AS Sifra_Podg, g.Ime_Podg, g.Sifra_Gr, r.Ime_Gr,
        p.Uces, IFNULL(p.Uces2, 0) AS Uces2, IFNULL(p.Cena, 0) AS Cena
 FROM CenPoPodgr p JOIN TipKomint t ON t.Sifra_Tip = p.TipKup

@@ -2,7 +2,7 @@
 -- a-zatv-den-isp): the delivery documents of a unit (@Sifra_Oe) or of a group of units (@KoiOe,
 -- SGrOrg) of up to four types in a period, with their buyer, city and carrier. @BezPrevoznik 'D'
 -- gives those without a carrier, 'N' those with one (@Sifra_Prev when given), 'S' all;
--- @Sifra_Pat and @Smena narrow them further. Weight and volume from the items' articles.
+-- @BezKasiP 'D' leaves out those with a cash receipt (KasStav.DokrId); @Sifra_Pat and @Smena narrow them further. Weight and volume from the items' articles.
 SELECT d.DokrID AS DokrId, d.Sifra_oe, d.Sifra_dok AS Sifra_Dok, d.Broj_dok AS Broj_Dok, d.Datum_dok AS Datum_Dok,
        d.Toc200, d.Sifra_Kup, d.Sifra_Obj, k.ImeKup, '' AS ImeObj, IFNULL(g.ImeGrad, k.SMesto) AS ImeGrad,
        k.Adresa, d.Sifra_Pat, IFNULL(k1.Ime_1K, '') AS Ime_1K, IFNULL(d.Broj_nal, 0) AS Broj_Nal, d.Sifra_Prev, p.ImePrev, IFNULL(d.Opis, '') AS Opis,
@@ -23,5 +23,6 @@ WHERE (@Sifra_Oe IS NULL OR d.Sifra_oe = CAST(@Sifra_Oe AS INTEGER))
   AND (@Sifra_Pat IS NULL OR d.Sifra_Pat = @Sifra_Pat)
   AND (@KDrugo1 IS NULL OR k.Kdrugo1 = @KDrugo1)
   AND (@Smena IS NULL OR d.Ispratnica = @Smena)
+  AND (IFNULL(@BezKasiP, 'N') <> 'D' OR NOT EXISTS (SELECT 1 FROM KasStav c WHERE c.DokrId = d.DokrID))
 ORDER BY CASE @Podred WHEN 'P' THEN d.Sifra_Prev WHEN 'K' THEN d.Sifra_Kup WHEN 'D' THEN d.Datum_dok ELSE IFNULL(g.ImeGrad, k.SMesto) END,
          d.Sifra_oe, d.Sifra_dok, d.Broj_dok;

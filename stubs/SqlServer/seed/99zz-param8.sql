@@ -15,9 +15,13 @@ VALUES (24, 'Magacin 24', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Aktiven, TipKup, Kdrugo2) VALUES
     ('240001', 'Kupuvac 24', 'Ulica 24', 'Skopje', 'D', 'G97', NULL),
     ('240002', 'Kupuvac 24 B', 'Ulica 24', 'Skopje', 'D', NULL, 945);
-INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200) VALUES
-    (24001, 24, 10, 24001, 'I', '1', '240001', '2026-12-05', 'N', 1, 30),
-    (24002, 24, 10, 24002, 'I', '1', '240002', '2026-12-05', 'N', 1, 50);
+-- Both went with carrier 000001; a-zb-mark-prev's "without payment" leaves out 24001, paid in cash
+-- (cash journal 24).
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Sifra_Prev) VALUES
+    (24001, 24, 10, 24001, 'I', '1', '240001', '2026-12-05', 'N', 1, 50, '000001'),
+    (24002, 24, 10, 24002, 'I', '1', '240002', '2026-12-05', 'N', 1, 50, '000001');
+INSERT INTO KasStav (Sifra_Nal, P_I, Broj_Dok, Dod_Datum, Kto_Anal, Sifra_Kup, Dolzi, Opis, Sifra_OE, DokrId)
+VALUES (24, 'P', 24001, '2026-12-05', '100', '240001', 50, 'Faktura 24/10/24001', 24, 24001);
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn, BrAmbal) VALUES
     (24001, 24, '10', 24001, 1, '2026-12-05', '950009', '240001', 'I', 3, 10, 10, 10, '001', 18, NULL),
     (24001, 24, '10', 24001, 2, '2026-12-05', '240001', '240001', 'I', 20, 1, 1, 1, '001', 18, 2),
