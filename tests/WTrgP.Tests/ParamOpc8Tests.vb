@@ -151,6 +151,30 @@ Public Class ParamOpc8Tests
         Assert.Contains("24002", BezUplata(0))
     End Sub
 
+    ' a-sumpregl_podok, unit 24, 5.12.2026: two invoices (type 10); the operator "ana" keeps the one she
+    ' prepared, "by entry date" the one entered that day (24002 was entered on 7.12).
+    <Fact>
+    Public Sub SumarenPoOperatorIDatumNaVnes()
+        Dim Site As String() = Nothing, SoOperator As String() = Nothing, PoVnes As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSumPrTipDok)(Poraki, SqlStandIn.Meni("a-sumpregl_podok"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "24")
+                Vnesi(p, "txtOd", "2026-12-05")
+                Vnesi(p, "txtDo", "2026-12-05")
+                Site = Ekran(p, "Sifra_Dok", "BrojDok")
+                Vnesi(p, "txtOperator", "ana")
+                SoOperator = Ekran(p, "Sifra_Dok", "BrojDok")
+                Vnesi(p, "txtOperator", "")
+                CType(SqlStandIn.Kontrola(p, "chDatVnes"), CheckBox).Checked = True
+                Application.DoEvents()
+                PoVnes = Ekran(p, "Sifra_Dok", "BrojDok")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"10 2"}, Site)
+        Assert.Equal({"10 1"}, SoOperator)
+        Assert.Equal({"10 1"}, PoVnes)
+    End Sub
+
     ''' <summary>The list's rows as "col1|col2|..." of the given columns.</summary>
     Private Shared Function Redovi(ByVal Ekran As Form, ByVal Mreza As String, ByVal ParamArray Koloni As String()) As String()
         Dim Lista = CType(SqlStandIn.Kontrola(Ekran, Mreza), WTrgP.NasLstEd)
