@@ -36,7 +36,8 @@ Public Class ParamOpc8Tests
         Assert.True(l.Visible, Lista)
         For i As Integer = 0 To l.Items.Count - 1
             l.SelectedIndex = i
-            If Convert.ToString(l.SelectedValue).Trim() = Kod Then l.SetItemChecked(i, Vklucen) : Application.DoEvents() : Return
+            Dim Stavka = TryCast(l.Items(i), WTrgP.ArrListBox)
+            If If(Stavka IsNot Nothing, Convert.ToString(Stavka.getKod), Convert.ToString(l.SelectedValue)).Trim() = Kod Then l.SetItemChecked(i, Vklucen) : Application.DoEvents() : Return
         Next
         Assert.Fail(Kod & " not in " & Lista)
     End Sub
@@ -173,6 +174,28 @@ Public Class ParamOpc8Tests
         Assert.Equal({"10 2"}, Site)
         Assert.Equal({"10 1"}, SoOperator)
         Assert.Equal({"10 1"}, PoVnes)
+    End Sub
+
+    ' a-ocek_realiz "Po skala" on 1.12.2026, buyers of unit 24, sales rep 71: invoice 24002 was made by 71,
+    ' but its client's rep is 81 now; "T" (the client's present rep, as the screen opens) leaves it out,
+    ' "I" (the document's) keeps it.
+    <Fact>
+    Public Sub OcekuvanaRealizacijaPoSkalaPoPatnikTekovenIliIstoriski()
+        Dim Tekoven As String() = Nothing, Istoriski As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOcekRealiz)(Poraki, SqlStandIn.Meni("a-ocek_realiz"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "24")
+                Vnesi(p, "txtKniga", "1")
+                CType(SqlStandIn.Kontrola(p, "chPoSkala"), CheckBox).Checked = True
+                Vnesi(p, "txtOd", "2026-12-01")
+                Cekiraj(p, "lstPat", "71")
+                Tekoven = Ekran(p, "sifra_kup", "vkupno")
+                Vnesi(p, "txtIstTek", "I")
+                Istoriski = Ekran(p, "sifra_kup", "vkupno")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Tekoven)
+        Assert.Equal({"240002 50"}, Istoriski)
     End Sub
 
     ''' <summary>The list's rows as "col1|col2|..." of the given columns.</summary>

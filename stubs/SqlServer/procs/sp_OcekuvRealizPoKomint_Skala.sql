@@ -3,7 +3,7 @@
 -- suppliers) what is still open of its documents (view KomintDok) on @DatumPresm, split by when it
 -- falls due: already due (dospeano), then within each step of the scale (@KojaSkala 1: 15, 30, 60,
 -- 90 and 120 days; 2: 1, 2, 3, 4 and 5 months) and later (posle); by unit, client range, account,
--- sales reps (@Koi_Pat) and client type; @PoIOS D only the documents dated up to @DatumPresm.
+-- sales reps (@Koi_Pat: the document's, with @KomercKako T the client's present one) and client type; @PoIOS D only the documents dated up to @DatumPresm.
 WITH d AS (
     SELECT Sifra_Kup, ImeKup, Datum_Dosp,
            (Dolzi - Plateno_Dolzi - (Pobaruva - Plateno_Pobar)) * CASE WHEN Sifra_Za = '2' THEN -1 ELSE 1 END AS Iznos,
@@ -18,7 +18,8 @@ WITH d AS (
       AND (@Sifra_OE IS NULL OR Sifra_OE = CAST(@Sifra_OE AS INTEGER))
       AND (@Sifra_KupOd IS NULL OR Sifra_Kup >= @Sifra_KupOd) AND (@Sifra_KupDo IS NULL OR Sifra_Kup <= @Sifra_KupDo)
       AND (@Kto IS NULL OR Kto = @Kto)
-      AND (@Koi_Pat IS NULL OR ',' || replace(replace(@Koi_Pat, '''', ''), ' ', '') || ',' LIKE '%,' || Sifra_Pat || ',%')
+      AND (@Koi_Pat IS NULL OR ',' || replace(replace(@Koi_Pat, '''', ''), ' ', '') || ',' LIKE '%,' ||
+           CASE WHEN @KomercKako = 'T' THEN (SELECT m.Sifra_Pat FROM Komint m WHERE m.Sifra_Kup = k.Sifra_Kup) ELSE Sifra_Pat END || ',%')
       AND (@TipKup IS NULL OR EXISTS (SELECT 1 FROM Komint m WHERE m.Sifra_Kup = k.Sifra_Kup AND m.TipKup = @TipKup))
 )
 SELECT Sifra_Kup AS sifra_kup, MAX(ImeKup) AS imekup,
