@@ -1,0 +1,14 @@
+-- Stand-in seed: the report options that take effect (issue 53, part param6): unit 22 'Parametri 22'
+-- and its packaging of June 2030, which no other area's report sees. Packaging 002201 'Zeta amb 22'
+-- and 002202 'Alfa amb 22' (the names in the other order than the codes); invoice 22/10/1 to buyer
+-- 000001 by carrier 000001: 3 of 002201 and 5 of 002202.
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (22, 'Parametri 22', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO KatAmb (Sifra_Amb, ImeAmb, SodrziArt, VoGAmb, Povratna, DaliPlastika, Tezina_Amb) VALUES
+    ('002201', 'Zeta amb 22', 0, 0, 'D', 'D', 1), ('002202', 'Alfa amb 22', 0, 0, 'D', 'D', 1);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Prev, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (22, 10, 1, 'I', '1', '000001', '000001', '2030-06-10', 'N', 1, 80, 'Prodazba 22-1');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 22, '10', 1, i.RBr, d.Datum_dok, i.Art, d.Sifra_Kup, 'I', i.Kolic, 10, 10, 10, 10, 0, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 1 AS RBr, '002201' AS Art, 3 AS Kolic UNION ALL SELECT 2, '002202', 5) i
+WHERE d.Sifra_oe = 22 AND d.Sifra_dok = 10 AND d.Broj_dok = 1;
