@@ -1,7 +1,8 @@
 -- Stand-in for SQL Server: procedure sp_Daj_Dok_NeFakt (a-zb-prev-form, ObrZbPrevForm.ZemiIspratnici):
 -- the delivery notes of the units of group @Sifra_GrOrg, of up to four types, in a period, carried by
 -- @Sifra_Prev, that no collective invoice holds yet (DokrZbSta), with their buyer, terms, taxes and
--- the order they came from.
+-- the order they came from. @SoAnalizaNarac (the screen always sends 'D': with that order) needs
+-- no more.
 SELECT d.DokrID AS DokrId, d.Sifra_oe, d.Sifra_dok AS Sifra_Dok, d.Broj_dok AS Broj_Dok, d.Datum_dok AS Datum_Dok,
        d.Toc200, d.Danok1, d.Danok2, d.Kasa, d.Rok, d.Spec_Forma_Pec AS spec_forma_pec, d.KojaSmetka AS kojasmetka,
        d.Sifra_Kup, d.Sifra_Obj, k.ImeKup, '' AS ImeObj, IFNULL(g.ImeGrad, k.SMesto) AS ImeGrad, d.Sifra_Pat,
