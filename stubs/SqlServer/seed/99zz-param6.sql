@@ -12,3 +12,10 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT d.DokrID, 22, '10', 1, i.RBr, d.Datum_dok, i.Art, d.Sifra_Kup, 'I', i.Kolic, 10, 10, 10, 10, 0, '002', 0, 'N'
 FROM Dokr d JOIN (SELECT 1 AS RBr, '002201' AS Art, 3 AS Kolic UNION ALL SELECT 2, '002202', 5) i
 WHERE d.Sifra_oe = 22 AND d.Sifra_dok = 10 AND d.Broj_dok = 1;
+-- Brands 22 and 23, of the brand group 0022 and of none, with an article each: 002203 'Brend 22 art'
+-- (wholesale 50) and 002204 'Brend 23 art' (wholesale 60).
+INSERT INTO DrgPodel1 (Sifra_Drg1, Ime_drg1) VALUES ('0022', 'Brendovi 22');
+INSERT INTO DrgPodel (Sifra_Drg, Ime, Sifra_drg1) VALUES (22, 'Brend 22', '0022'), (23, 'Brend 23', NULL);
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Sifra_drg) VALUES
+    ('002203', 'Brend 22 art', 'kom', '002', '000001', 'M', 'D', 'D', 1, 40, 40, 50, 55, 55, 50, 22),
+    ('002204', 'Brend 23 art', 'kom', '002', '000001', 'M', 'D', 'D', 1, 45, 45, 60, 65, 65, 60, 23);
