@@ -144,7 +144,7 @@ Public Class PrenosTests
         Using Kniga As New ClosedXML.Excel.XLWorkbook(Directory.GetFiles(Papka, "*.xlsx").Single())
             Dim Kelii As String() = Kniga.Worksheet(1).CellsUsed().Select(Function(c) c.GetString()).ToArray()
             Assert.Contains("Vlez", Kelii)
-            Assert.Contains("Iznos", Kelii)
+            Assert.Contains("Vredn. vlez", Kelii)
             Assert.Equal({"17", "3", "5"}, Kelii.Where(Function(k) k = "3" OrElse k = "5" OrElse k = "17").OrderBy(Function(k) k).ToArray())
         End Using
     End Sub
