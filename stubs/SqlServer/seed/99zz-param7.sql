@@ -1,0 +1,15 @@
+-- Seed of the stand-in SQL Server (issue 53, part param7): unit 23's rows for the report options
+-- tests (ParamOpc7Tests).
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (23, 'Parametri 23', 'G', 'M', 'N', 'N', 'Skopje');
+-- Unit group GR23 (unit 23 only); holder 00002301 of unit 23 and its loan 23/1: one unpaid
+-- instalment of 700 due 1.1.2027.
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR23', 'Grupa 23', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR23', 23);
+INSERT INTO KartKor (Sifra_OE, Sifra_Kor, ImeKor, SMesto, LK, Aktiven, Nov_Limit, Sifra_Kup, Sifra_TipKartKor)
+VALUES (23, '00002301', 'Kreditna 23', 'Skopje', '0101990455023', 'D', 9000, '000001', '0008');
+INSERT INTO Kredit (Sifra_oe, Broj_kredit, Sifra_Kor, Datum_Kredit, DatumPoc_Kredit, Broj_rati, VkupenProcQualerex,
+    Nacin_presm, VkupnaGlavnica, VkupnaKamata, PlatenoVednas, Kurs, OpisKredit, Status_kredit, ProcQualerex)
+VALUES (23, 1, '00002301', '2026-11-01', '2027-01-01', 1, 0, 1, 700, 0, 0, 1, 'Masina', 1, 0);
+INSERT INTO KreditTransakc (Sifra_oe, Broj_kredit, Rbr_KreditTrans, Dolzi, Pobaruva, Kurs, Datum_Dosp, Plateno_Dolzi, Plateno_Pobaruva)
+VALUES (23, 1, 1, 700, 0, 1, '2027-01-01', 0, 0);

@@ -1,0 +1,66 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
+''' param7), chosen as a user does. The rows are seed/99zz-param7.sql's (unit 23, unit group GR23).
+''' </summary>
+<Collection("WTrgP")>
+Public Class ParamOpc7Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Sets a date field and moves on.</summary>
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal Den As Date)
+        Dim Pole As Object = SqlStandIn.Kontrola(Ekran, Ime)
+        CType(Pole, Control).Focus()
+        Pole.Value = Den
+        Ekran.SelectNextControl(CType(Pole, Control), True, True, True, True)
+    End Sub
+
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>The review grid the screen opened, its rows as the given columns joined by "|" (closed after reading).</summary>
+    Private Shared Function Izvestaj(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Select(Function(r) String.Join("|", Koloni.Select(Function(k) Convert.ToString(r(k)).Replace(".0000", "").Replace(".00", "")))).Where(Function(r) Not r.StartsWith("|")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ' a-kreditskaladatum with unit group GR23: only unit 23's loan 23/1 (its instalment 45 days late
+    ' on 15.2.2027), not unit 1's loans.
+    <Fact>
+    Public Sub KreditiPoSkalaZaGrupaNaOrgEd()
+        Dim Skala As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKreditSkalaDatum)(Poraki, SqlStandIn.Meni("a-kreditskaladatum"),
+            Sub(p)
+                Datum(p, "txtDatum_Kredit_Do", New Date(2026, 12, 31))
+                Datum(p, "txtDatum_Presm", New Date(2027, 2, 15))
+                Vnesi(p, "txtGOrgEd", "GR23")
+                Vnesi(p, "txtNadPodX", "30")
+                Pritisni(p, "cmdPrikazi")
+                Skala = Izvestaj("Sifra_oe", "Broj_kredit", "Denovi", "Neplateno", "Skala")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"23|1|45|700|-1"}, Skala)
+    End Sub
+End Class
