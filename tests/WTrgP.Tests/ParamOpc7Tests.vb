@@ -63,4 +63,21 @@ Public Class ParamOpc7Tests
         Assert.Empty(Poraki)
         Assert.Equal({"23|1|45|700|-1"}, Skala)
     End Sub
+
+    ' a-mcpregtrans over all dates for salesmen's group P23: only salesman 23's record, not
+    ' salesman 71's (93-servis.sql).
+    <Fact>
+    Public Sub MerchandiserZapisiZaGrupaPatnici()
+        Dim Zapisi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPregTrans)(Poraki, SqlStandIn.Meni("a-mcpregtrans"),
+            Sub(p)
+                Vnesi(p, "txtGrPat", "P23")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                Pritisni(p, "cmdPrikazi")
+                Zapisi = Izvestaj("Datum", "Sifra_Pat", "Sifra_Kup", "Vrednost")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"2026-12-20|23|000002|Dolu"}, Zapisi)
+    End Sub
 End Class

@@ -13,3 +13,9 @@ INSERT INTO Kredit (Sifra_oe, Broj_kredit, Sifra_Kor, Datum_Kredit, DatumPoc_Kre
 VALUES (23, 1, '00002301', '2026-11-01', '2027-01-01', 1, 0, 1, 700, 0, 0, 1, 'Masina', 1, 0);
 INSERT INTO KreditTransakc (Sifra_oe, Broj_kredit, Rbr_KreditTrans, Dolzi, Pobaruva, Kurs, Datum_Dosp, Plateno_Dolzi, Plateno_Pobaruva)
 VALUES (23, 1, 1, 700, 0, 1, '2027-01-01', 0, 0);
+-- Salesman 23 in salesmen's group P23; his merchandiser's record at client 000002's shop
+-- (a-mcpregtrans; MCStavki, 93-servis.sql): shelf low on 2026-12-20.
+INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (23, 'Patnik 23', 'D');
+INSERT INTO GrPat (Sif_GrPat, Ime_GrPat) VALUES ('P23', 'Patnici 23');
+INSERT INTO SGrPat (Sif_GrPat, Sifra_Pat) VALUES ('P23', 23);
+INSERT INTO MCStavki VALUES ('2026-12-20 00:00:00', 23, '000002', 1, 1, NULL);
