@@ -80,4 +80,29 @@ Public Class ParamOpc7Tests
         Assert.Empty(Poraki)
         Assert.Equal({"2026-12-20|23|000002|Dolu"}, Zapisi)
     End Sub
+
+    ' a-izv_prom_ceni for unit 23 over all dates: "positive stock" keeps 001001 only, "zero stock"
+    ' 001002 only; all stock ordered by date (the order list scrolled to its third line) puts
+    ' 002001 of 10.12. first.
+    <Fact>
+    Public Sub PromeniNaCeniPoZalihaIPodreduvanje()
+        Dim Poz As String() = Nothing, Nula As String() = Nothing, PoDatum As String() = Nothing
+        For Each Izbor As String In {"optPoz", "optNula", "optSite"}
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-izv_prom_ceni"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "23")
+                    CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = True
+                    CType(SqlStandIn.Kontrola(p, Izbor), RadioButton).Checked = True
+                    If Izbor = "optSite" Then CType(SqlStandIn.Kontrola(p, "lstPodr"), ListBox).TopIndex = 2
+                    CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                    Pritisni(p, "cmdPrikazi")
+                    Dim Redovi As String() = Izvestaj("Sifra_Art", "Kolic")
+                    If Izbor = "optPoz" Then Poz = Redovi Else If Izbor = "optNula" Then Nula = Redovi Else PoDatum = Redovi
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001|5"}, Poz)
+        Assert.Equal({"001002|0"}, Nula)
+        Assert.Equal({"002001|-2", "001002|0", "001001|5"}, PoDatum)
+    End Sub
 End Class

@@ -6,7 +6,12 @@
 -- and declaration. The price-change report (a-izv_prom_ceni, IzvMater.IzvRazlCeni) also gives the
 -- units @KoiOE ("1,2") instead of one, the group and subgroup, and reads the date and the change
 -- of the stock's value (Razlika). The newer label screen (PecEtikNov, a-pec_lab_razl2) also reads
--- the second alternative name and the subgroup's name.
+-- the second alternative name and the subgroup's name. The report's stock choice @KoiArt keeps the
+-- changes whose quantity is not zero (R), positive (P), negative (N) or zero (E), S all; @Podred
+-- orders by name (A) or date (D), otherwise by code.
+-- Left alone: @Sifra_Kup, @Lokacija, @Sifra_Oper, @Orig_Dok, @Orig_Broj_Od, @Orig_Broj_Do,
+-- @SamoAkcProd (RazlCeni keeps no client, location, operator, source document or promotion),
+-- @SoDanok, @SoStavki, @VratiKup (the layout's captions and columns: the template reads them).
 SELECT r.RDokID, r.Sifra_Razl, r.Broj_Razl, r.Broj_TrgKniga, r.Sifra_Art, a.ImeArt, a.ImeArt2,
        a.Nom AS Nomen, r.Kolic, r.PocetnaCena, r.KrajnaCena, a.DogCena, a.Alt_Ime, a.DeklArt,
        a.ImaKomerc, r.Datum_Razl, ROUND(r.Kolic * (r.KrajnaCena - r.PocetnaCena), 2) AS Razlika,
@@ -20,4 +25,6 @@ WHERE (r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) OR (@Sifra_OE IS NULL AND ',' || 
   AND (@Sifra_Art_Od IS NULL OR r.Sifra_Art >= @Sifra_Art_Od)
   AND (@Sifra_Art_Do IS NULL OR r.Sifra_Art <= @Sifra_Art_Do)
   AND (@ZgolNam IS NULL OR (@ZgolNam = 'Z' AND r.KrajnaCena > r.PocetnaCena) OR (@ZgolNam = 'N' AND r.KrajnaCena < r.PocetnaCena))
-ORDER BY r.Sifra_Art, r.RDokID;
+  AND (IFNULL(@KoiArt, 'S') = 'S' OR (@KoiArt = 'R' AND r.Kolic <> 0) OR (@KoiArt = 'P' AND r.Kolic > 0)
+    OR (@KoiArt = 'N' AND r.Kolic < 0) OR (@KoiArt = 'E' AND r.Kolic = 0))
+ORDER BY CASE @Podred WHEN 'A' THEN a.ImeArt WHEN 'D' THEN r.Datum_Razl END, r.Sifra_Art, r.RDokID;

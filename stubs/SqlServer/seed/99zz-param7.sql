@@ -19,3 +19,8 @@ INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (23, 'Patnik 23', 'D');
 INSERT INTO GrPat (Sif_GrPat, Ime_GrPat) VALUES ('P23', 'Patnici 23');
 INSERT INTO SGrPat (Sif_GrPat, Sifra_Pat) VALUES ('P23', 23);
 INSERT INTO MCStavki VALUES ('2026-12-20 00:00:00', 23, '000002', 1, 1, NULL);
+-- Unit 23's price changes 902/2301 (RazlCeni, 70-uredi.sql): 001001 on 2026-12-12 with 5 in stock,
+-- 001002 on 2026-12-11 with none, 002001 on 2026-12-10 with -2.
+INSERT INTO RazlCeni (Sifra_OE, Sifra_Razl, Broj_Razl, Broj_TrgKniga, Datum_Razl, Sifra_Art, Kolic, PocetnaCena, KrajnaCena)
+VALUES (23, '902', 2301, 1, '2026-12-12', '001001', 5, 55, 60), (23, '902', 2301, 1, '2026-12-11', '001002', 0, 60, 66),
+       (23, '902', 2301, 1, '2026-12-10', '002001', -2, 75, 80);
