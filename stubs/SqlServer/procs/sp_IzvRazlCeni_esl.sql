@@ -3,6 +3,8 @@
 -- UnvMater.ElekLabeliRazl): the RazlCeni rows of the change types in @Sifra_Razl, on the dates
 -- @Datum_Od to @Datum_Do and for the articles @Sifra_Art_Od to @Sifra_Art_Do when given; @ZgolNam
 -- 'Z' keeps the raised prices, 'N' the lowered ones; with the label's address (IDLabela).
+-- Left alone: @KoiOE (always NULL: @Sifra_OE is the unit), @Podred (always 'S': by code, as here),
+-- @Sifra_Kup (RazlCeni keeps no client).
 SELECT r.RDokID, r.Sifra_Razl, r.Broj_Razl, r.Sifra_Art, a.ImeArt, r.Kolic, r.PocetnaCena, r.KrajnaCena,
        r.Datum_Razl, e.AdrTaggy AS IDLabela
 FROM RazlCeni r JOIN KatArt a ON a.Sifra_Art = r.Sifra_Art
