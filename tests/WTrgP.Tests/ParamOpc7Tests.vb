@@ -105,4 +105,32 @@ Public Class ParamOpc7Tests
         Assert.Equal({"001002|0"}, Nula)
         Assert.Equal({"002001|-2", "001002|0", "001001|5"}, PoDatum)
     End Sub
+
+    ' a-izv_zanaplata for unit 23 in December 2026: client class 1 number 23 counts client 002301's
+    ' sale (200), with "Kontra" ticked the others' (002302: 30).
+    <Fact>
+    Public Sub NaplataPoKlasaNaKomintent()
+        Dim Klasa As String() = Nothing, Kontra As String() = Nothing
+        For Each Bez As Boolean In {False, True}
+            Sql.VoEkran(Of WTrgP.PodgIzvNaplata)(Poraki, SqlStandIn.Meni("a-izv_zanaplata"),
+                Sub(p)
+                    SqlStandIn.Kontrola(p, "txtOrgEd").Text = "23"
+                    SqlStandIn.Kontrola(p, "txtProc").Text = "5"
+                    CType(SqlStandIn.Kontrola(p, "txtDatOd"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 1)
+                    CType(SqlStandIn.Kontrola(p, "txtDatDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                    Vnesi(p, "txtPod1", "23")
+                    CType(SqlStandIn.Kontrola(p, "chPod1"), CheckBox).Checked = Bez
+                    Pritisni(p, "cmdPrikazi")
+                    Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                    Dim Redovi As String() = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().Single().
+                        Rows.Cast(Of DataGridViewRow)().Where(Function(r) Convert.ToString(r.Cells("Sifra_OE").Value) <> "").
+                        Select(Function(r) Convert.ToString(r.Cells("Sifra_OE").Value) & "|" & Convert.ToString(r.Cells("Prodazba").Value)).ToArray()
+                    Izv.Close()
+                    If Bez Then Kontra = Redovi Else Klasa = Redovi
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"23|200"}, Klasa)
+        Assert.Equal({"23|30"}, Kontra)
+    End Sub
 End Class
