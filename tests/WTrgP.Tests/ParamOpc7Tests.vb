@@ -83,7 +83,7 @@ Public Class ParamOpc7Tests
 
     ' a-izv_prom_ceni for unit 23 over all dates: "positive stock" keeps 001001 only, "zero stock"
     ' 001002 only; all stock ordered by date (the order list scrolled to its third line) puts
-    ' 002001 of 10.12. first.
+    ' 002001 of 10.6.2031 first.
     <Fact>
     Public Sub PromeniNaCeniPoZalihaIPodreduvanje()
         Dim Poz As String() = Nothing, Nula As String() = Nothing, PoDatum As String() = Nothing
@@ -106,7 +106,7 @@ Public Class ParamOpc7Tests
         Assert.Equal({"002001|-2", "001002|0", "001001|5"}, PoDatum)
     End Sub
 
-    ' a-izv_zanaplata for unit 23 in December 2026: client class 1 number 23 counts client 002301's
+    ' a-izv_zanaplata for unit 23 in June 2031: client class 1 number 23 counts client 002301's
     ' sale (200), with "Kontra" ticked the others' (002302: 30).
     <Fact>
     Public Sub NaplataPoKlasaNaKomintent()
@@ -116,8 +116,8 @@ Public Class ParamOpc7Tests
                 Sub(p)
                     SqlStandIn.Kontrola(p, "txtOrgEd").Text = "23"
                     SqlStandIn.Kontrola(p, "txtProc").Text = "5"
-                    CType(SqlStandIn.Kontrola(p, "txtDatOd"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 1)
-                    CType(SqlStandIn.Kontrola(p, "txtDatDo"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 31)
+                    CType(SqlStandIn.Kontrola(p, "txtDatOd"), WTrgP.DatumTextBox).Value = New Date(2031, 6, 1)
+                    CType(SqlStandIn.Kontrola(p, "txtDatDo"), WTrgP.DatumTextBox).Value = New Date(2031, 6, 30)
                     Vnesi(p, "txtPod1", "23")
                     CType(SqlStandIn.Kontrola(p, "chPod1"), CheckBox).Checked = Bez
                     Pritisni(p, "cmdPrikazi")
