@@ -2,6 +2,7 @@
 -- daily financial report of a unit): per day, the unit's material documents (Dokr) of each type
 -- with their count, amount, tax and base, by document date, document and journal type; the outputs
 -- @ImePret and @SMesto carry the unit's name and place (OrgEd), @EDB is left empty.
+-- Left alone: @PoKojDatum ('F': by the fiscal receipt's date; Dokr keeps no such date).
 SELECT date(d.Datum_dok) AS datum, d.Sifra_dok AS sifra_dok, COALESCE(t.ImeDok, '') AS imedok, COUNT(*) AS broj_dok,
        SUM(d.Toc200) AS iznos, SUM(COALESCE(d.Danok1, 0) + COALESCE(d.Danok2, 0)) AS danok,
        SUM(d.Toc200) - SUM(COALESCE(d.Danok1, 0) + COALESCE(d.Danok2, 0)) AS osnovica,
