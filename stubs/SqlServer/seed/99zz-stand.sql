@@ -13,6 +13,6 @@ INSERT INTO ANFINDOK (AnID, Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, B
     (1302, 13, 30, 1302, '1302', 10, 13, '2026-11-05', '1200', '1', '001301', 0, 2578, '2026-11-05', 0, 'Uplata 13'),
     (1303, 13, 10, 1303, '1303', 10, 13, '2026-11-06', '1200', '1', '001302', 250000.5, 0, '2026-11-06', 0, 'Faktura 13 golema');
 
--- Typed dates may be up to 1000 days ahead (Konfig max_dni_nanapred, 5 when not set), so that the
--- examples' dates of the seeds (up to July 2029) can be typed; a date further ahead is still put back.
-UPDATE Konfig SET max_dni_nanapred = 1000;
+-- Typed dates may be up to 2000 days ahead (Konfig max_dni_nanapred, 5 when not set), so that the
+-- examples' dates of the seeds (up to June 2031) can be typed; a date further ahead is still put back.
+UPDATE Konfig SET max_dni_nanapred = 2000;
