@@ -1,0 +1,116 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
+''' param5), chosen as a user does: the option, then Preview and Prikazi. The rows are
+''' seed/99zz-param5.sql's: unit 21's invoices of March 2031.
+''' </summary>
+<Collection("WTrgP")>
+Public Class ParamOpc5Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Pole Is DateTimePicker Then
+            CType(Pole, DateTimePicker).Value = Date.Parse(Tekst)
+            Return
+        ElseIf TypeOf Pole Is WTrgP.DatumTextBox Then
+            CType(Pole, WTrgP.DatumTextBox).Value = Date.Parse(Tekst)
+            Return
+        End If
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Ime As String)
+        Dim Kopce As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Kopce Is RadioButton Then CType(Kopce, RadioButton).Checked = True Else CType(Kopce, CheckBox).Checked = True
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Ticks (or clears) the item of code Kod in a checked list.</summary>
+    Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String, Optional ByVal Vklucen As Boolean = True)
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
+        l.SetItemChecked(i, Vklucen)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Tekst(ByVal Vrednost As Object) As String
+        If TypeOf Vrednost Is Decimal OrElse TypeOf Vrednost Is Double Then Return CDec(Vrednost).ToString("0.##")
+        Return Convert.ToString(Vrednost).Trim()
+    End Function
+
+    ''' <summary>
+    ''' Chooses Preview, presses Prikazi and reads the viewer it opened: the given columns of each row
+    ''' joined by blanks (rows whose first column is empty left out); closes it.
+    ''' </summary>
+    Private Shared Function Prikazi(ByVal Ekran As Form, ByVal ParamArray Koloni As String()) As String()
+        Izberi(Ekran, "btnPreview")
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+            Where(Function(r) Tekst(r.Cells(Koloni(0)).Value) <> "").
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r.Cells(k).Value)))).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    ' a-analmatdok by article (Po art) for unit 21 in March 2031: both kinds give 002101 (5) and 002102
+    ' (2); services only (Art cleared) 002102; "Bez komint" and "Bez patnik" only 21/10/2's 4 of 002101;
+    ' level 97 21/10/2, its "kontra" 21/10/1; operator 21 and "Datum vnes" (21/10/2 keyed in April) 21/10/1.
+    <Fact>
+    Public Sub AnalitikaNaMatDokPoArtikliUslugiBezKomintentNivoIOperator()
+        Dim Site, Uslugi, BezKomint, BezPatnik, Nivo, Kontra, Oper, DatVnes As String()
+        Dim Koloni As String() = {"Sifra_Art", "Kolic"}
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                Vnesi(p, "txtOrgEd", "21")
+                Vnesi(p, "txtOd", "2031-03-01")
+                Vnesi(p, "txtDo", "2031-03-31")
+                Izberi(p, "chArtikli")
+                Site = Prikazi(p, Koloni)
+                CType(SqlStandIn.Kontrola(p, "chArt"), CheckBox).Checked = False
+                Uslugi = Prikazi(p, Koloni)
+                Izberi(p, "chArt")
+                Izberi(p, "chNemaKomint")
+                BezKomint = Prikazi(p, Koloni)
+                CType(SqlStandIn.Kontrola(p, "chNemaKomint"), CheckBox).Checked = False
+                Izberi(p, "chNemaPatnik")
+                BezPatnik = Prikazi(p, Koloni)
+                CType(SqlStandIn.Kontrola(p, "chNemaPatnik"), CheckBox).Checked = False
+                Vnesi(p, "txtNivo", "97")
+                Nivo = Prikazi(p, Koloni)
+                Izberi(p, "chKFNivo")
+                Kontra = Prikazi(p, Koloni)
+                Vnesi(p, "txtNivo", "")
+                Vnesi(p, "txtOperator", "21")
+                Oper = Prikazi(p, Koloni)
+                Vnesi(p, "txtOperator", "")
+                Izberi(p, "chDatVnes")
+                DatVnes = Prikazi(p, Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"002101 5", "002102 2"}, Site)
+        Assert.Equal({"002102 2"}, Uslugi)
+        Assert.Equal({"002101 4"}, BezKomint)
+        Assert.Equal({"002101 4"}, BezPatnik)
+        Assert.Equal({"002101 4"}, Nivo)
+        Assert.Equal({"002101 1", "002102 2"}, Kontra)
+        Assert.Equal({"002101 1", "002102 2"}, Oper)
+        Assert.Equal({"002101 1", "002102 2"}, DatVnes)
+    End Sub
+
+End Class
