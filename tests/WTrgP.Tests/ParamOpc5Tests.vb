@@ -67,6 +67,20 @@ Public Class ParamOpc5Tests
         Return Rezultat
     End Function
 
+    ''' <summary>Chooses Preview, presses Prikazi and reads the page of the procedure's table: the given columns.</summary>
+    Private Shared Function Tarifi(ByVal Ekran As Form, ByVal Procedura As String, ByVal ParamArray Koloni As String()) As String()
+        Izberi(Ekran, "btnPreview")
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Viewer.ShowNthPage(Izv.dsTek.Tables.IndexOf(Procedura) + 1)
+        Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+            Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r.Cells(k).Value)))).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
     ' a-analmatdok by article (Po art) for unit 21 in March 2031: both kinds give 002101 (5) and 002102
     ' (2); services only (Art cleared) 002102; "Bez komint" and "Bez patnik" only 21/10/2's 4 of 002101;
     ' level 97 21/10/2, its "kontra" 21/10/1; operator 21 and "Datum vnes" (21/10/2 keyed in April) 21/10/1.
@@ -111,6 +125,51 @@ Public Class ParamOpc5Tests
         Assert.Equal({"002101 1", "002102 2"}, Kontra)
         Assert.Equal({"002101 1", "002102 2"}, Oper)
         Assert.Equal({"002101 1", "002102 2"}, DatVnes)
+    End Sub
+
+    ' a-det_preg_matdok, outgoing, tax rates of unit 21 in March 2031: 7 pieces at 5 %; "Datum vnes" 21/10/1's 3
+    ' (21/10/2 was keyed in April).
+    <Fact>
+    Public Sub DetalnaAnalizaPoTarifiPoDatumVnes()
+        Dim Site, DatVnes As String()
+        Sql.VoEkran(Of WTrgP.PodgDetalenMatDok)(Poraki, SqlStandIn.Meni("a-det_preg_matdok"),
+            Sub(p)
+                Vnesi(p, "txtVlIz", "I")
+                Vnesi(p, "txtOrgEd", "21")
+                Vnesi(p, "txtOd", "2031-03-01")
+                Vnesi(p, "txtDo", "2031-03-31")
+                Site = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+                Izberi(p, "chDatVnes")
+                DatVnes = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"5 7"}, Site)
+        Assert.Equal({"5 3"}, DatVnes)
+    End Sub
+
+    ' a-promtar, outgoing, unit 21 in March 2031, journal type 10: its tax rates hold 21/10/2's 4 pieces;
+    ' with "kontra" the others' 3 (21/10/1); grouped by unit, the rows carry unit 21.
+    <Fact>
+    Public Sub PrometPoTarifiBezTipNaNalogIPoOrgEd()
+        Dim Nalog, Kontra, PoOE As String()
+        Sql.VoEkran(Of WTrgP.PodgPromTar)(Poraki, SqlStandIn.Meni("a-promtar"),
+            Sub(p)
+                Vnesi(p, "txtKniga", "I")
+                Vnesi(p, "txtOrgEd", "21")
+                Vnesi(p, "txtOd", "2031-03-01")
+                Vnesi(p, "txtDo", "2031-03-31")
+                Vnesi(p, "txtSifNal", "10")
+                Nalog = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+                Izberi(p, "chKTipNal")
+                Kontra = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+                Vnesi(p, "txtSifNal", "")
+                Izberi(p, "chGrpPoOrgEd")
+                PoOE = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "Sifra_OE", "POsn", "Kolic")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"5 4"}, Nalog)
+        Assert.Equal({"5 3"}, Kontra)
+        Assert.Equal({"21 5 7"}, PoOE)
     End Sub
 
 End Class

@@ -3,8 +3,12 @@
 -- (a-promtar, IzvMater.PromTar): the items of the documents sp_Anal_MatDok lists (the same filters),
 -- summed per tax rate (PTar, POsn): value without tax, discount, tax and value with tax; for the
 -- turnover by tax rate (IzvPreglMater.FormirajTabela) also as MagIznos, MagIznosDan and Danok1, with
--- the purchase value (NabIznos, NabVr) and its tax (PDanok1).
-SELECT PTar, POsn, POsn AS POsnPren, SUM(Kolic) AS Kolic, SUM(Iznos) AS Iznos, SUM(Rabat) AS Rabat, SUM(Danok) AS Danok,
+-- the purchase value (NabIznos, NabVr) and its tax (PDanok1). @KFSifra_Nal 'D' (a-promtar's "kontra"
+-- by the journal type) leaves out journal type @Sifra_Nal instead; @PoKojDatum 'V' ("Datum vnes") puts
+-- the date range on the entry date; @PoOrgEd 'D' (a-promtar by unit) sums per unit and tax rate.
+-- @PoTarifi: fixed by each caller (D a-promtar, N a-det_preg_matdok); the sums are per tax rate for both.
+-- @Datum_Nal_Od/Do: Dokr keeps no posting date.
+SELECT CASE WHEN @PoOrgEd = 'D' THEN Sifra_OE END AS Sifra_OE, PTar, POsn, POsn AS POsnPren, SUM(Kolic) AS Kolic, SUM(Iznos) AS Iznos, SUM(Rabat) AS Rabat, SUM(Danok) AS Danok,
        SUM(Iznos) + SUM(Danok) AS IznosSoDanok, SUM(Iznos) AS MagIznos, SUM(Iznos) + SUM(Danok) AS MagIznosDan,
        SUM(Danok) AS Danok1, 0 AS Danok2, ROUND(SUM(Kolic * NabCena), 2) AS NabIznos, ROUND(SUM(Kolic * NabCena), 2) AS NabVr,
        ROUND(SUM(Kolic * NabCena * POsn / 100.0), 2) AS PDanok1, 0 AS PDanok2
@@ -12,10 +16,11 @@ FROM AnalStavr
 WHERE Sifra_Art IS NOT NULL
   AND (@Sifra_OE IS NULL OR Sifra_OE = @Sifra_OE) AND (@KoiOE IS NULL OR ',' || @KoiOE || ',' LIKE '%,' || Sifra_OE || ',%')
   AND (@Sifra_Dok IS NULL OR Sifra_Dok = @Sifra_Dok) AND (@TipDok IS NULL OR ',' || @TipDok || ',' LIKE '%,' || Sifra_Dok || ',%')
-  AND (@Sifra_Nal IS NULL OR Sifra_Nal = @Sifra_Nal)
+  AND (@Sifra_Nal IS NULL OR IFNULL(Sifra_Nal = @Sifra_Nal, 0) <> (IFNULL(@KFSifra_Nal, 'N') = 'D'))
   AND (@Broj_Nal_Od IS NULL OR Broj_Nal >= @Broj_Nal_Od) AND (@Broj_Nal_Do IS NULL OR Broj_Nal <= @Broj_Nal_Do)
   AND (@Broj_Dok_Od IS NULL OR Broj_Dok >= @Broj_Dok_Od) AND (@Broj_Dok_Do IS NULL OR Broj_Dok <= @Broj_Dok_Do)
-  AND (@Datum_Dok_Od IS NULL OR Datum_Dok >= date(@Datum_Dok_Od)) AND (@Datum_Dok_Do IS NULL OR Datum_Dok < date(@Datum_Dok_Do, '+1 day'))
+  AND (@Datum_Dok_Od IS NULL OR CASE WHEN @PoKojDatum = 'V' THEN Datum_Vnes ELSE Datum_Dok END >= date(@Datum_Dok_Od))
+  AND (@Datum_Dok_Do IS NULL OR CASE WHEN @PoKojDatum = 'V' THEN Datum_Vnes ELSE Datum_Dok END < date(@Datum_Dok_Do, '+1 day'))
   AND (@Sifra_Kup IS NULL OR Sifra_Kup = @Sifra_Kup) AND (@VlIzl IS NULL OR VlIzl = @VlIzl)
   AND (@Sifra_Za IS NULL OR Sifra_Za = @Sifra_Za) AND (@Sifra_Prim IS NULL OR Sifra_Prim = @Sifra_Prim)
   AND (@Sifra_Obj IS NULL OR Sifra_Obj = @Sifra_Obj) AND (@Sifra_Mest IS NULL OR Sifra_Mest = @Sifra_Mest)
@@ -23,5 +28,5 @@ WHERE Sifra_Art IS NOT NULL
   AND (@Sifra_Div IS NULL OR Sifra_Div = @Sifra_Div) AND (@Sifra_Prev IS NULL OR Sifra_Prev = @Sifra_Prev)
   AND (@DogBr IS NULL OR DogBr = @DogBr)
   AND (@PecFisc IS NULL OR (@PecFisc = 'D' AND Pec_Fisc <> 0) OR (@PecFisc = 'N' AND Pec_Fisc = 0))
-GROUP BY POsn, PTar
-ORDER BY POsn DESC;
+GROUP BY CASE WHEN @PoOrgEd = 'D' THEN Sifra_OE END, POsn, PTar
+ORDER BY CASE WHEN @PoOrgEd = 'D' THEN Sifra_OE END, POsn DESC;
