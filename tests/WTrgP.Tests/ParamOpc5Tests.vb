@@ -68,7 +68,7 @@ Public Class ParamOpc5Tests
     End Function
 
     ''' <summary>Chooses Preview, presses Prikazi and reads the page of the procedure's table: the given columns.</summary>
-    Private Shared Function Tarifi(ByVal Ekran As Form, ByVal Procedura As String, ByVal ParamArray Koloni As String()) As String()
+    Private Shared Function VoPregled(ByVal Ekran As Form, ByVal Procedura As String, ByVal ParamArray Koloni As String()) As String()
         Izberi(Ekran, "btnPreview")
         CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
         Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
@@ -138,9 +138,9 @@ Public Class ParamOpc5Tests
                 Vnesi(p, "txtOrgEd", "21")
                 Vnesi(p, "txtOd", "2031-03-01")
                 Vnesi(p, "txtDo", "2031-03-31")
-                Site = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+                Site = VoPregled(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
                 Izberi(p, "chDatVnes")
-                DatVnes = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+                DatVnes = VoPregled(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"5 7"}, Site)
@@ -159,17 +159,44 @@ Public Class ParamOpc5Tests
                 Vnesi(p, "txtOd", "2031-03-01")
                 Vnesi(p, "txtDo", "2031-03-31")
                 Vnesi(p, "txtSifNal", "10")
-                Nalog = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+                Nalog = VoPregled(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
                 Izberi(p, "chKTipNal")
-                Kontra = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+                Kontra = VoPregled(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
                 Vnesi(p, "txtSifNal", "")
                 Izberi(p, "chGrpPoOrgEd")
-                PoOE = Tarifi(p, "sp_Anal_MatDok_PoTarifi", "Sifra_OE", "POsn", "Kolic")
+                PoOE = VoPregled(p, "sp_Anal_MatDok_PoTarifi", "Sifra_OE", "POsn", "Kolic")
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"5 4"}, Nalog)
         Assert.Equal({"5 3"}, Kontra)
         Assert.Equal({"21 5 7"}, PoOE)
+    End Sub
+
+    ' a-AMD_vreme, unit 21 in March 2031: 21/10/1 and 21/10/2; level 97 21/10/2; operator 21 and
+    ' "Datum vnes" (21/10/2 keyed in April) 21/10/1.
+    <Fact>
+    Public Sub AnalitikaSoVremePoNivoOperatorIDatumVnes()
+        Dim Site, Nivo, Oper, DatVnes As String()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-AMD_vreme"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "21")
+                Vnesi(p, "txtOd", "2031-03-01")
+                Vnesi(p, "txtDo", "2031-03-31")
+                Site = VoPregled(p, "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "Broj_Dok")
+                Vnesi(p, "txtNivo", "97")
+                Nivo = VoPregled(p, "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "Broj_Dok")
+                Vnesi(p, "txtNivo", "")
+                Vnesi(p, "txtOperator", "21")
+                Oper = VoPregled(p, "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "Broj_Dok")
+                Vnesi(p, "txtOperator", "")
+                Izberi(p, "chDatVnes")
+                DatVnes = VoPregled(p, "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "Broj_Dok")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"10 1", "10 2"}, Site)
+        Assert.Equal({"10 2"}, Nivo)
+        Assert.Equal({"10 1"}, Oper)
+        Assert.Equal({"10 1"}, DatVnes)
     End Sub
 
 End Class
