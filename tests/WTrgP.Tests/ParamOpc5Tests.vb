@@ -172,25 +172,27 @@ Public Class ParamOpc5Tests
         Assert.Equal({"21 5 7"}, PoOE)
     End Sub
 
-    ' a-AMD_vreme, unit 21 in March 2031: 21/10/1 and 21/10/2; level 97 21/10/2; operator 21 and
-    ' "Datum vnes" (21/10/2 keyed in April) 21/10/1.
-    <Fact>
-    Public Sub AnalitikaSoVremePoNivoOperatorIDatumVnes()
+    ' a-AMD_vreme and a-AMD-brz, each for unit 21 in March 2031: 21/10/1 and 21/10/2; level 97 21/10/2;
+    ' operator 21 and "Datum vnes" (21/10/2 keyed in April) 21/10/1.
+    <Theory>
+    <InlineData("a-AMD_vreme", "sp_Anal_MatDok_SoVreme")>
+    <InlineData("a-AMD-brz", "sp_AMD_BRZ")>
+    Public Sub AnalitikaSoVremeIBrzaPoNivoOperatorIDatumVnes(ByVal Kod As String, ByVal Procedura As String)
         Dim Site, Nivo, Oper, DatVnes As String()
-        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-AMD_vreme"),
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni(Kod),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "21")
                 Vnesi(p, "txtOd", "2031-03-01")
                 Vnesi(p, "txtDo", "2031-03-31")
-                Site = VoPregled(p, "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "Broj_Dok")
+                Site = VoPregled(p, Procedura, "Sifra_Dok", "Broj_Dok")
                 Vnesi(p, "txtNivo", "97")
-                Nivo = VoPregled(p, "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "Broj_Dok")
+                Nivo = VoPregled(p, Procedura, "Sifra_Dok", "Broj_Dok")
                 Vnesi(p, "txtNivo", "")
                 Vnesi(p, "txtOperator", "21")
-                Oper = VoPregled(p, "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "Broj_Dok")
+                Oper = VoPregled(p, Procedura, "Sifra_Dok", "Broj_Dok")
                 Vnesi(p, "txtOperator", "")
                 Izberi(p, "chDatVnes")
-                DatVnes = VoPregled(p, "sp_Anal_MatDok_SoVreme", "Sifra_Dok", "Broj_Dok")
+                DatVnes = VoPregled(p, Procedura, "Sifra_Dok", "Broj_Dok")
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"10 1", "10 2"}, Site)
