@@ -201,4 +201,26 @@ Public Class ParamOpc5Tests
         Assert.Equal({"10 1"}, DatVnes)
     End Sub
 
+    ' a-anal_komp for unit 21 (due dates to the end of 2031): 001601 owes 530 as buyer (F-2101, F-2102 and
+    ' invoice 21/10/1's 30) and is owed 1000; the buyer's documents of 10.3 to 31.3.2031 only 230.
+    <Fact>
+    Public Sub AnalizaZaKompenzacijaPoDatumNaDokKupuvac()
+        Dim Site, PoDatum As String()
+        Dim Koloni As String() = {"sifra_kup", "saldo_kup", "saldo_dob", "za_kompenzacija"}
+        Sql.VoEkran(Of WTrgP.PodgZaKompenz)(Poraki, SqlStandIn.Meni("a-anal_komp"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "21")
+                Vnesi(p, "txtDatDokOd", "2031-12-31")
+                Vnesi(p, "txtDatDokDo", "2031-12-31")
+                Site = VoPregled(p, "sp_AnalZaKompez", Koloni)
+                Vnesi(p, "txtDatDokKupOd", "2031-03-10")
+                Vnesi(p, "txtDatDokKupDo", "2031-03-31")
+                CType(SqlStandIn.Kontrola(p, "chDatDokKup"), CheckBox).Checked = False
+                PoDatum = VoPregled(p, "sp_AnalZaKompez", Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001601 530 1000 530"}, Site)
+        Assert.Equal({"001601 230 1000 230"}, PoDatum)
+    End Sub
+
 End Class

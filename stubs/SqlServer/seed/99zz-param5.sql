@@ -17,3 +17,10 @@ FROM Dokr d JOIN (SELECT 1 AS Br, 1 AS RBr, '002101' AS Art, 1 AS Kolic
                   UNION ALL SELECT 1, 2, '002102', 2
                   UNION ALL SELECT 2, 1, '002101', 4) i ON i.Br = d.Broj_dok
 WHERE d.Sifra_oe = 21 AND d.Sifra_dok = 10;
+
+-- Financial documents of unit 21 (a-anal_komp): 001601's invoices F-2101 of 5.3.2031 (300) and F-2102
+-- of 25.3.2031 (200) as buyer, and its invoice F-2103 of 1.3.2031 (1000) as supplier.
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis) VALUES
+    (21, 801, 2101, 'F-2101', '1200', '1', '001601', 300, 0, '2031-03-05', 30, 'Faktura 2101'),
+    (21, 801, 2102, 'F-2102', '1200', '1', '001601', 200, 0, '2031-03-25', 30, 'Faktura 2102'),
+    (21, 801, 2103, 'F-2103', '2200', '2', '001601', 0, 1000, '2031-03-01', 30, 'Faktura 2103');
