@@ -4,9 +4,10 @@
 -- @PocDatum to @KrDatum and the stock then (its document items, Stavr, VlIzl 'V' in, 'I' out), at
 -- the article's price (KatArt.Cena, with its tariff's VAT when @SoDDV is 'D') and value, and an
 -- empty column for the counted quantity (Popisano). Filters: article range, supplier @Kto, group,
--- subgroup, location, tariff, brand (sifra_drg), marks @Drugo1 .. @Drugo5; @Koi_Artikli R stock not
--- zero, P positive, N negative, 0 zero (none: all). @Podred S by code, A by name, L by location,
--- K by tariff. @Lista_Ime (Konfig Spec_Pop_Lista_Ime) only names the list.
+-- subgroup, location, tariff, brand (sifra_drg), collective brand @Sifra_ZBrand (the brands whose
+-- DrgPodel.Sifra_drg1 it is), marks @Drugo1 .. @Drugo5; @Koi_Artikli R stock not zero, P positive,
+-- N negative, 0 zero (none: all). @Podred S by code, A by name, L by location, K by tariff.
+-- @Lista_Ime (Konfig Spec_Pop_Lista_Ime) only names the list.
 WITH P AS (
     SELECT s.Sifra_Art,
         SUM(CASE WHEN date(s.Datum_Dok) < date(@PocDatum) THEN CASE WHEN s.VlIzl = 'I' THEN -s.Kolic ELSE s.Kolic END ELSE 0 END) AS PocZaliha,
@@ -26,6 +27,7 @@ WHERE (@Sifra_Art_Od IS NULL OR a.Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do
   AND (@Kto IS NULL OR a.kto = @Kto) AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr)
   AND (@Sifra_Podg IS NULL OR a.sifra_podg = @Sifra_Podg) AND (@Lokacija IS NULL OR a.lokacija = @Lokacija)
   AND (@Sifra_Tar IS NULL OR a.sifra_tar = @Sifra_Tar) AND (@Sifra_Brand IS NULL OR a.sifra_drg = @Sifra_Brand)
+  AND (@Sifra_ZBrand IS NULL OR a.sifra_drg IN (SELECT Sifra_Drg FROM DrgPodel WHERE CAST(Sifra_drg1 AS INTEGER) = CAST(@Sifra_ZBrand AS INTEGER)))
   AND (@Drugo1 IS NULL OR a.Drugo1 = @Drugo1) AND (@Drugo2 IS NULL OR a.Drugo2 = @Drugo2) AND (@Drugo3 IS NULL OR a.Drugo3 = @Drugo3)
   AND (@Drugo4 IS NULL OR a.Drugo4 = @Drugo4) AND (@Drugo5 IS NULL OR a.Drugo5 = @Drugo5)
   AND (@Koi_Artikli IS NULL OR (@Koi_Artikli = 'R' AND P.PocZaliha + P.Vlez - P.Izlez <> 0)
