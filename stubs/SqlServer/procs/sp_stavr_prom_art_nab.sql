@@ -5,6 +5,7 @@
 -- unit @Sifra_OE (or those of the unit group @KoiOE; all when both are null) dated up to @Datum_Dok_Do
 -- (from @Datum_Dok_Od when given), of client @Sifra_Kup and object @Sifra_Obj when given; 0 when
 -- there are none. The card sends the day before its from-date as @Datum_Dok_Do.
+-- @Datum_Nal_Od/@Datum_Nal_Do (journal dates) pick nothing: the items (Stavr) here carry no journal.
 SELECT COALESCE(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic END), 0) AS Vlez,
        COALESCE(SUM(CASE WHEN s.VlIzl = 'I' THEN s.Kolic END), 0) AS Izlez,
        COALESCE(ROUND(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic * s.NabCena * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END END), 4), 0) AS Vr_Vlez,
