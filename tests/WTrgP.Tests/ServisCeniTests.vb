@@ -175,7 +175,8 @@ Public Class ServisCeniTests
                 Redovi = Pecati(p, "Sifra_Art", "Osn_Cena", "Uces", "Cena")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"001002 60 3 58.2", "002001 75 5 71.25"}, Redovi)
+        ' Unit 16's sugars 001601 and 001602 (seed/99zz-param1.sql) stand in the range too.
+        Assert.Equal({"001002 60 3 58.2", "002001 75 5 71.25"}, Redovi.Where(Function(r) Not r.StartsWith("0016")).ToArray())
         Assert.Contains("EXEC sp_cen_kombiniran @Sifra_Kup='000048'", Sql.Log())
     End Sub
 
