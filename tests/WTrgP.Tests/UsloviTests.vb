@@ -522,7 +522,8 @@ Public Class UsloviTests
                 ' Flour has 54 / 64 from 12-01: the 15th shows it, the others have none yet.
                 VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
                 Pred15 = Redovi(m, "lstStavki", "sifra", "cena", "malcena")
-                VnesiRed(m, "lstStavki", 3, {"cena", "malcena"}, {"txtCena", "txtMalCena"}, {"74", "88"})
+                ' The juice's row (other seeds' articles may come before it).
+                VnesiRed(m, "lstStavki", Array.FindIndex(Pred15, Function(x) x.StartsWith("002001|")) + 1, {"cena", "malcena"}, {"txtCena", "txtMalCena"}, {"74", "88"})
                 CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
                 VnesiDatum(m, "txtDatOd", New Date(2026, 12, 15))
                 Posle = Redovi(m, "lstStavki", "sifra", "ime", "cena", "malcena")
