@@ -89,15 +89,23 @@ Public Class CenArtTests
 
     ''' <summary>Prints from the screen: option Opcija (from 1) of the print choice is ticked and confirmed; the report's rows as the given columns.</summary>
     Private Shared Function PecatiIzbor(ByVal Ekran As Form, ByVal Opcija As Integer, ParamArray Koloni As String()) As String()
-        Using Odgovor As New Timer With {.Interval = 20}
-            AddHandler Odgovor.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.IzborOpstGrp)().ToList().ForEach(
-                Sub(f)
-                    f.Controls.OfType(Of WTrgP.OpstRadioButton)().Where(Function(r) r.KojPoRed = Opcija - 1).ToList().ForEach(Sub(r) r.Checked = True)
-                    f.DialogResult = DialogResult.Yes
-                End Sub)
-            Odgovor.Start()
-            CType(SqlStandIn.Kontrola(Ekran, "cmdPecati"), Button).PerformClick()
-        End Using
+        ' The choice is answered as soon as the dialog's own loop runs (a message posted to the
+        ' screen, posted again until the dialog is up), before the messages' timer could take it.
+        Dim Kraj As Date = Date.Now.AddSeconds(30)
+        Dim Odgovori As Action = Nothing
+        Odgovori = Sub()
+                       Dim Izbor = Application.OpenForms.OfType(Of WTrgP.IzborOpstGrp)().Where(Function(f) f.Visible).ToList()
+                       If Izbor.Count = 0 Then
+                           If Date.Now < Kraj Then Ekran.BeginInvoke(Odgovori)
+                           Return
+                       End If
+                       Izbor.ForEach(Sub(f)
+                                         f.Controls.OfType(Of WTrgP.OpstRadioButton)().Where(Function(r) r.KojPoRed = Opcija - 1).ToList().ForEach(Sub(r) r.Checked = True)
+                                         f.DialogResult = DialogResult.Yes
+                                     End Sub)
+                   End Sub
+        Ekran.BeginInvoke(Odgovori)
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPecati"), Button).PerformClick()
         Return RedoviNaPregled(Koloni).Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray()
     End Function
 
