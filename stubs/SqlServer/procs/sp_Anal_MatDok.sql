@@ -5,7 +5,9 @@
 -- lets everything through): unit (@Sifra_OE, or the list @KoiOE), type (@Sifra_Dok, or the list @TipDok),
 -- journal type, number and date ranges, client, direction (@VlIzl), receiving unit, object, sale place,
 -- agent, preparer, division, carrier, contract number and fiscal receipt (@PecFisc 'D' printed, 'N' not).
--- @PoGradovi D ("Po grad") orders the documents by the client's town first.
+-- @PoGradovi D ("Po grad") orders the documents by the client's town first. @Datum_Nal_Od/Do: the date
+-- of the journal (Nalozi) the document is posted in; @KoiOE_Prim (a-det_preg_matdok's receiving units'
+-- group) the receiving units of that group (SGrOrg).
 SELECT Sifra_OE, ImeOrg, Sifra_Dok, ImeDok, Broj_Dok, Datum_Dok, VlIzl, Sifra_Nal, Broj_Nal, Sifra_Kup, ImeKup, SMesto,
        Spremil, Datum_Vnes, SUM(Kolic) AS Kolic,
        SUM(Iznos) + CASE WHEN @BezOdbRabat LIKE 'D%' THEN SUM(Rabat) ELSE 0 END AS Iznos,
@@ -24,5 +26,8 @@ WHERE (@Sifra_OE IS NULL OR Sifra_OE = @Sifra_OE) AND (@KoiOE IS NULL OR ',' || 
   AND (@Sifra_Div IS NULL OR Sifra_Div = @Sifra_Div) AND (@Sifra_Prev IS NULL OR Sifra_Prev = @Sifra_Prev)
   AND (@DogBr IS NULL OR DogBr = @DogBr)
   AND (@PecFisc IS NULL OR (@PecFisc = 'D' AND Pec_Fisc <> 0) OR (@PecFisc = 'N' AND Pec_Fisc = 0))
+  AND (@Datum_Nal_Od IS NULL AND @Datum_Nal_Do IS NULL OR EXISTS (SELECT 1 FROM Nalozi n WHERE n.Sifra_Nal = AnalStavr.Sifra_Nal AND n.Broj_Nal = AnalStavr.Broj_Nal
+       AND date(n.Datum_Nal) BETWEEN date(IFNULL(@Datum_Nal_Od, '0001-01-01')) AND date(IFNULL(@Datum_Nal_Do, '9999-12-31'))))
+  AND (@KoiOE_Prim IS NULL OR Sifra_Prim IN (SELECT Sifra_OE FROM SGrOrg WHERE Sif_GrOrg = @KoiOE_Prim))
 GROUP BY DokrID
 ORDER BY CASE WHEN @PoGradovi = 'D' THEN SMesto END, Datum_Dok, Sifra_OE, Sifra_Dok, Broj_Dok;

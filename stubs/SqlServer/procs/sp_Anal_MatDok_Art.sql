@@ -7,7 +7,7 @@
 -- 'D' only the documents without client, salesman or division; the document's level (@Sifra_Nivo,
 -- all other levels with @KFSifra_Nivo 'D'), its operator (@Sifra_Oper: Dokr's Sifra_Kor), and
 -- @PoKojDatum 'V' ("Datum vnes") the date range on the entry date.
--- @Datum_Nal_Od/Do: Dokr keeps no posting date.
+-- @Datum_Nal_Od/Do: the date of the journal (Nalozi) the document is posted in.
 SELECT Sifra_Art, ImeArt, EdMera, Sifra_Gr, Sifra_Podg, Ime_Podg, SUM(Kolic) AS Kolic,
        ROUND(SUM(Iznos) / NULLIF(SUM(Kolic), 0), 4) AS Cena,
        ROUND(100.0 * SUM(Rabat) / NULLIF(SUM(Iznos) + SUM(Rabat), 0), 2) AS Uces,
@@ -39,5 +39,7 @@ WHERE Sifra_Art IS NOT NULL
   AND (IFNULL(@NemaDivizija, 'N') <> 'D' OR IFNULL(Sifra_Div, '') = '')
   AND (@Sifra_Nivo IS NULL OR (DokrID IN (SELECT DokrID FROM Dokr WHERE Sifra_Nivo = @Sifra_Nivo)) <> (IFNULL(@KFSifra_Nivo, 'N') = 'D'))
   AND (@Sifra_Oper IS NULL OR DokrID IN (SELECT DokrID FROM Dokr WHERE Sifra_Kor = @Sifra_Oper))
+  AND (@Datum_Nal_Od IS NULL AND @Datum_Nal_Do IS NULL OR EXISTS (SELECT 1 FROM Nalozi n WHERE n.Sifra_Nal = AnalStavr.Sifra_Nal AND n.Broj_Nal = AnalStavr.Broj_Nal
+       AND date(n.Datum_Nal) BETWEEN date(IFNULL(@Datum_Nal_Od, '0001-01-01')) AND date(IFNULL(@Datum_Nal_Do, '9999-12-31'))))
 GROUP BY Sifra_Art
 ORDER BY Sifra_Art;

@@ -6,7 +6,8 @@
 -- Filters as sp_Anal_MatDok's (a null one lets everything through): unit (@Sifra_OE, or the list
 -- @KoiOE), type (@Sifra_Dok, or the list @TipDok), journal type, number and date ranges, client,
 -- direction, receiving unit, object, sale place, agent, preparer, division, carrier, contract number
--- and fiscal receipt (@PecFisc).
+-- and fiscal receipt (@PecFisc); the date of the journal (Nalozi) the document is posted in
+-- (@Datum_Nal_Od/Do) and the articles' supplier @Kto (KatArt.Kto, a-analmatdok's "Dobav").
 SELECT Sifra_Gr, Sifra_Podg, Ime_Podg, SUM(Kolic) AS Kolic,
        SUM(Iznos) + CASE WHEN @VratiCenaSoDanok = 'D' THEN SUM(Danok) ELSE 0 END AS Iznos
 FROM AnalStavr
@@ -26,5 +27,8 @@ WHERE Sifra_Art IS NOT NULL
   AND (@PecFisc IS NULL OR (@PecFisc = 'D' AND Pec_Fisc <> 0) OR (@PecFisc = 'N' AND Pec_Fisc = 0))
   AND (@Sifra_Art_Od IS NULL OR Sifra_Art >= @Sifra_Art_Od) AND (@Sifra_Art_Do IS NULL OR Sifra_Art <= @Sifra_Art_Do)
   AND (@Sifra_Gr IS NULL OR Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR Sifra_Podg = @Sifra_Podg)
+  AND (@Kto IS NULL OR Sifra_Art IN (SELECT Sifra_Art FROM KatArt WHERE Kto = @Kto))
+  AND (@Datum_Nal_Od IS NULL AND @Datum_Nal_Do IS NULL OR EXISTS (SELECT 1 FROM Nalozi n WHERE n.Sifra_Nal = AnalStavr.Sifra_Nal AND n.Broj_Nal = AnalStavr.Broj_Nal
+       AND date(n.Datum_Nal) BETWEEN date(IFNULL(@Datum_Nal_Od, '0001-01-01')) AND date(IFNULL(@Datum_Nal_Do, '9999-12-31'))))
 GROUP BY Sifra_Podg
 ORDER BY Sifra_Gr, Sifra_Podg;

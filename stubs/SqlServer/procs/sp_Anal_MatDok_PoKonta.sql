@@ -3,7 +3,7 @@
 -- accounts are kept in the article catalogue, KatArt.kto): the items of the documents sp_Anal_MatDok
 -- lists (the same filters as sp_Anal_MatDok_PoTarifi; @Kto keeps one account) summed per article
 -- account and, with @PoPOsn 'D', per tax rate: quantity, value without tax, discount, tax, value with
--- tax and the purchase value.
+-- tax and the purchase value; the journal dates and @KoiOE_Prim as sp_Anal_MatDok_PoTarifi's.
 SELECT IFNULL(k.kto, '') AS Kto, CASE WHEN @PoPOsn = 'D' THEN s.POsn END AS POsn, SUM(s.Kolic) AS Kolic, SUM(s.Iznos) AS Iznos,
        SUM(s.Rabat) AS Rabat, SUM(s.Danok) AS Danok, SUM(s.Iznos) + SUM(s.Danok) AS IznosSoDanok,
        ROUND(SUM(s.Kolic * s.NabCena), 2) AS NabVr
@@ -22,5 +22,8 @@ WHERE s.Sifra_Art IS NOT NULL AND (@Kto IS NULL OR k.kto = @Kto)
   AND (@Sifra_Div IS NULL OR s.Sifra_Div = @Sifra_Div) AND (@Sifra_Prev IS NULL OR Sifra_Prev = @Sifra_Prev)
   AND (@DogBr IS NULL OR DogBr = @DogBr)
   AND (@PecFisc IS NULL OR (@PecFisc = 'D' AND Pec_Fisc <> 0) OR (@PecFisc = 'N' AND Pec_Fisc = 0))
+  AND (@Datum_Nal_Od IS NULL AND @Datum_Nal_Do IS NULL OR EXISTS (SELECT 1 FROM Nalozi n WHERE n.Sifra_Nal = s.Sifra_Nal AND n.Broj_Nal = s.Broj_Nal
+       AND date(n.Datum_Nal) BETWEEN date(IFNULL(@Datum_Nal_Od, '0001-01-01')) AND date(IFNULL(@Datum_Nal_Do, '9999-12-31'))))
+  AND (@KoiOE_Prim IS NULL OR s.Sifra_Prim IN (SELECT Sifra_OE FROM SGrOrg WHERE Sif_GrOrg = @KoiOE_Prim))
 GROUP BY IFNULL(k.kto, ''), CASE WHEN @PoPOsn = 'D' THEN s.POsn END
 ORDER BY 1, 2 DESC;

@@ -7,7 +7,10 @@
 -- by the journal type) leaves out journal type @Sifra_Nal instead; @PoKojDatum 'V' ("Datum vnes") puts
 -- the date range on the entry date; @PoOrgEd 'D' (a-promtar by unit) sums per unit and tax rate.
 -- @PoTarifi: fixed by each caller (D a-promtar, N a-det_preg_matdok); the sums are per tax rate for both.
--- @Datum_Nal_Od/Do: Dokr keeps no posting date.
+-- @Datum_Nal_Od/Do: the date of the journal (Nalozi) the document is posted in; @KoiOE_Prim
+-- (a-det_preg_matdok's receiving units' group) the receiving units of that group (SGrOrg).
+-- @SoRazlCeni (a-promtar by unit, "Prom. ceni"): whether the report shows the price changes
+-- (IzvPreglMater.PromTar); the items' sums per tax rate do not depend on it.
 SELECT CASE WHEN @PoOrgEd = 'D' THEN Sifra_OE END AS Sifra_OE, PTar, POsn, POsn AS POsnPren, SUM(Kolic) AS Kolic, SUM(Iznos) AS Iznos, SUM(Rabat) AS Rabat, SUM(Danok) AS Danok,
        SUM(Iznos) + SUM(Danok) AS IznosSoDanok, SUM(Iznos) AS MagIznos, SUM(Iznos) + SUM(Danok) AS MagIznosDan,
        SUM(Danok) AS Danok1, 0 AS Danok2, ROUND(SUM(Kolic * NabCena), 2) AS NabIznos, ROUND(SUM(Kolic * NabCena), 2) AS NabVr,
@@ -28,5 +31,8 @@ WHERE Sifra_Art IS NOT NULL
   AND (@Sifra_Div IS NULL OR Sifra_Div = @Sifra_Div) AND (@Sifra_Prev IS NULL OR Sifra_Prev = @Sifra_Prev)
   AND (@DogBr IS NULL OR DogBr = @DogBr)
   AND (@PecFisc IS NULL OR (@PecFisc = 'D' AND Pec_Fisc <> 0) OR (@PecFisc = 'N' AND Pec_Fisc = 0))
+  AND (@Datum_Nal_Od IS NULL AND @Datum_Nal_Do IS NULL OR EXISTS (SELECT 1 FROM Nalozi n WHERE n.Sifra_Nal = AnalStavr.Sifra_Nal AND n.Broj_Nal = AnalStavr.Broj_Nal
+       AND date(n.Datum_Nal) BETWEEN date(IFNULL(@Datum_Nal_Od, '0001-01-01')) AND date(IFNULL(@Datum_Nal_Do, '9999-12-31'))))
+  AND (@KoiOE_Prim IS NULL OR Sifra_Prim IN (SELECT Sifra_OE FROM SGrOrg WHERE Sif_GrOrg = @KoiOE_Prim))
 GROUP BY CASE WHEN @PoOrgEd = 'D' THEN Sifra_OE END, POsn, PTar
 ORDER BY CASE WHEN @PoOrgEd = 'D' THEN Sifra_OE END, POsn DESC;

@@ -6,7 +6,7 @@
 -- journal type, number and date ranges, client, direction (@VlIzl), receiving unit, object, sale place,
 -- agent, preparer, division, carrier, contract number and fiscal receipt (@PecFisc 'D' printed, 'N' not),
 -- the document's level (@Sifra_Nivo) and operator (@Sifra_Oper: Dokr's Sifra_Kor); @PoKojDatum 'V'
--- ("Datum vnes") puts the date range on the entry date. @Datum_Nal_Od/Do: Dokr keeps no posting date.
+-- ("Datum vnes") puts the date range on the entry date. @Datum_Nal_Od/Do: the date of the journal (Nalozi) the document is posted in.
 SELECT DokrID, Sifra_OE, ImeOrg, Sifra_Dok, ImeDok, Broj_Dok, Datum_Dok, VlIzl, Sifra_Nal, Broj_Nal, Sifra_Kup, ImeKup, SMesto,
        Spremil, Datum_Vnes, SUM(Kolic) AS Kolic,
        SUM(Iznos) + CASE WHEN @BezOdbRabat LIKE 'D%' THEN SUM(Rabat) ELSE 0 END AS Iznos,
@@ -28,5 +28,7 @@ WHERE (@Sifra_OE IS NULL OR Sifra_OE = @Sifra_OE) AND (@KoiOE IS NULL OR ',' || 
   AND (@PecFisc IS NULL OR (@PecFisc = 'D' AND Pec_Fisc <> 0) OR (@PecFisc = 'N' AND Pec_Fisc = 0))
   AND (@Sifra_Nivo IS NULL OR DokrID IN (SELECT DokrID FROM Dokr WHERE Sifra_Nivo = @Sifra_Nivo))
   AND (@Sifra_Oper IS NULL OR DokrID IN (SELECT DokrID FROM Dokr WHERE Sifra_Kor = @Sifra_Oper))
+  AND (@Datum_Nal_Od IS NULL AND @Datum_Nal_Do IS NULL OR EXISTS (SELECT 1 FROM Nalozi n WHERE n.Sifra_Nal = AnalStavr.Sifra_Nal AND n.Broj_Nal = AnalStavr.Broj_Nal
+       AND date(n.Datum_Nal) BETWEEN date(IFNULL(@Datum_Nal_Od, '0001-01-01')) AND date(IFNULL(@Datum_Nal_Do, '9999-12-31'))))
 GROUP BY DokrID
 ORDER BY Datum_Vnes, DokrID;

@@ -1,0 +1,107 @@
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
+''' param11), chosen as a user does: the option, then Preview and Prikazi. The rows are
+''' seed/99zz-param11.sql's: unit 28's invoices of March 2032.
+''' </summary>
+<Collection("WTrgP")>
+Public Class ParamOpc11Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Pole Is DateTimePicker Then
+            CType(Pole, DateTimePicker).Value = Date.Parse(Tekst)
+            Return
+        ElseIf TypeOf Pole Is WTrgP.DatumTextBox Then
+            CType(Pole, WTrgP.DatumTextBox).Value = Date.Parse(Tekst)
+            Return
+        End If
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Ime As String)
+        Dim Kopce As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Kopce Is RadioButton Then CType(Kopce, RadioButton).Checked = True Else CType(Kopce, CheckBox).Checked = True
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Tekst(ByVal Vrednost As Object) As String
+        If TypeOf Vrednost Is Decimal OrElse TypeOf Vrednost Is Double Then Return CDec(Vrednost).ToString("0.##")
+        Return Convert.ToString(Vrednost).Trim()
+    End Function
+
+    ''' <summary>Chooses Preview, presses Prikazi and reads the page of the procedure's table: the given columns.</summary>
+    Private Shared Function VoPregled(ByVal Ekran As Form, ByVal Procedura As String, ByVal ParamArray Koloni As String()) As String()
+        Izberi(Ekran, "btnPreview")
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Viewer.ShowNthPage(Izv.dsTek.Tables.IndexOf(Procedura) + 1)
+        Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+            Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r.Cells(k).Value)))).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    ' a-analmatdok, a-AMD_vreme and a-AMD-brz for unit 28 in March 2032: 28/10/1 and 28/10/2; with the
+    ' journal dates of March 2032 only 28/10/1 (its journal 28/1 of 2.3.2032; 28/2 is of April).
+    <Theory>
+    <InlineData("a-analmatdok", "sp_Anal_MatDok")>
+    <InlineData("a-AMD_vreme", "sp_Anal_MatDok_SoVreme")>
+    <InlineData("a-AMD-brz", "sp_AMD_BRZ")>
+    Public Sub AnalitikaNaMatDokPoDatumNaNalog(ByVal Kod As String, ByVal Procedura As String)
+        Dim Site, PoNalog As String()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni(Kod),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "28")
+                Vnesi(p, "txtOd", "2032-03-01")
+                Vnesi(p, "txtDo", "2032-03-31")
+                Site = VoPregled(p, Procedura, "Sifra_Dok", "Broj_Dok")
+                Vnesi(p, "txtDatNalOd", "2032-03-01")
+                Vnesi(p, "txtDatNalDo", "2032-03-31")
+                PoNalog = VoPregled(p, Procedura, "Sifra_Dok", "Broj_Dok")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"10 1", "10 2"}, Site)
+        Assert.Equal({"10 1"}, PoNalog)
+    End Sub
+
+    ' a-det_preg_matdok, outgoing, tax rates of unit 28 in March 2032: 5 pieces at 5 %; received by the
+    ' units of group GR28 only 28/10/2's 3; in the journals of March 2032 only 28/10/1's 2.
+    <Fact>
+    Public Sub DetalnaAnalizaPoTarifiPoPrimacIDatumNaNalog()
+        Dim Site, Primac, PoNalog As String()
+        Sql.VoEkran(Of WTrgP.PodgDetalenMatDok)(Poraki, SqlStandIn.Meni("a-det_preg_matdok"),
+            Sub(p)
+                Vnesi(p, "txtVlIz", "I")
+                Vnesi(p, "txtOrgEd", "28")
+                Vnesi(p, "txtOd", "2032-03-01")
+                Vnesi(p, "txtDo", "2032-03-31")
+                Site = VoPregled(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+                Vnesi(p, "txtPrGOrgEd", "GR28")
+                Primac = VoPregled(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+                Vnesi(p, "txtPrGOrgEd", "")
+                Vnesi(p, "txtDatNalOd", "2032-03-01")
+                Vnesi(p, "txtDatNalDo", "2032-03-31")
+                PoNalog = VoPregled(p, "sp_Anal_MatDok_PoTarifi", "POsn", "Kolic")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"5 5"}, Site)
+        Assert.Equal({"5 3"}, Primac)
+        Assert.Equal({"5 2"}, PoNalog)
+    End Sub
+
+End Class
