@@ -37,6 +37,14 @@ Public Class ParamOpc11Tests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Ticks (or clears) the item of code Kod in a checked list.</summary>
+    Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String, Optional ByVal Vklucen As Boolean = True)
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
+        l.SetItemChecked(i, Vklucen)
+        Application.DoEvents()
+    End Sub
+
     Private Shared Function Tekst(ByVal Vrednost As Object) As String
         If TypeOf Vrednost Is Decimal OrElse TypeOf Vrednost Is Double Then Return CDec(Vrednost).ToString("0.##")
         Return Convert.ToString(Vrednost).Trim()
@@ -102,6 +110,69 @@ Public Class ParamOpc11Tests
         Assert.Equal({"5 5"}, Site)
         Assert.Equal({"5 3"}, Primac)
         Assert.Equal({"5 2"}, PoNalog)
+    End Sub
+
+    ' a-toplistavred "Nabavki" for unit 28 in May 2032: article 002801 bought 10 times (6 from 002801, 4
+    ' from 002802); with town G28 ticked only 002802's 4.
+    <Fact>
+    Public Sub TopListaNaNabavkiPoGrad()
+        Dim Site, Grad As String()
+        Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistavred"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "28")
+                Vnesi(p, "txtOd", "2032-05-01")
+                Vnesi(p, "txtDo", "2032-05-31")
+                Izberi(p, "chNabavki")
+                Site = VoPregled(p, "sp_Art_TopLista_Nabavki", "Sifra_Art", "Kolic")
+                Cekiraj(p, "lstGradovi", "G28")
+                Grad = VoPregled(p, "sp_Art_TopLista_Nabavki", "Sifra_Art", "Kolic")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"002801 10"}, Site)
+        Assert.Equal({"002801 4"}, Grad)
+    End Sub
+
+    ' a-anal_devfakt for unit 28 in June 2032: invoice 28/10/3 of 30 EUR; "Po tarifi" splits it into 10 at
+    ' 5 % (002801) and 20 at 18 % (002802).
+    <Fact>
+    Public Sub AnalitikaNaDevizniFakturiPoTarifi()
+        Dim Site, PoTarifi As String()
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-anal_devfakt"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "28")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                Vnesi(p, "txtOd", "2032-06-01")
+                Vnesi(p, "txtDo", "2032-06-30")
+                Site = VoPregled(p, "sp_Anal_DevFra", "Broj_Dok", "DevIznos")
+                Izberi(p, "chPoTarifi")
+                PoTarifi = VoPregled(p, "sp_Anal_DevFra", "Broj_Dok", "DevIznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"3 30"}, Site)
+        Assert.Equal({"3 10", "3 20"}, PoTarifi)
+    End Sub
+
+    ' a-analvoz for unit 28 in July 2032: the van's invoice 28/10/4 and its transfer 28/10/5; with only
+    ' "Pren. izlez" ticked the transfer.
+    <Fact>
+    Public Sub AnalitikaNaVozilaPrenosIzlez()
+        Dim Site, Prenos As String()
+        Sql.VoEkran(Of WTrgP.PodgAnalVozila)(Poraki, SqlStandIn.Meni("a-analvoz"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "28")
+                CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                Vnesi(p, "txtOd", "2032-07-01")
+                Vnesi(p, "txtDo", "2032-07-31")
+                Site = VoPregled(p, "sp_AnalDokVozila", "Sifra_Dok", "Broj_Dok")
+                For Each Ime As String In {"optVlez", "optIzlez", "optPrenVlez"}
+                    CType(SqlStandIn.Kontrola(p, Ime), CheckBox).Checked = False
+                Next
+                Izberi(p, "optPrenIzlez")
+                Prenos = VoPregled(p, "sp_AnalDokVozila", "Sifra_Dok", "Broj_Dok")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"10 4", "10 5"}, Site)
+        Assert.Equal({"10 5"}, Prenos)
     End Sub
 
 End Class

@@ -3,6 +3,7 @@
 -- representative @Sifra_Pat; NULL for all) against the inventory lists of unit @Sifra_OE dated
 -- @Datum_Od..@Datum_Do, numbered @BrojInvP_Od..@BrojInvP_Do: @Popisani 'D' those found on a
 -- list, @NePopisani 'D' those not found, @PrikSitePM 'D' all, each with the times found.
+-- @SoStavki: always 'D' from its only caller (PodgPopisInventar).
 SELECT c.* FROM (
     SELECT m.Sifra_Mest, IFNULL(m.Opis, '') AS Opis, m.Sifra_Kup, IFNULL(k.ImeKup, '') AS ImeKup, m.Sif_TipProdM, m.Sifra_Pat,
            (SELECT COUNT(*) FROM InvPopis i

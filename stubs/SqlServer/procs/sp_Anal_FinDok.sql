@@ -6,7 +6,8 @@
 -- @Sifra_Nivo, kind @Sifra_Tip and divisions @Pod1..5 (the code range, type, level and divisions
 -- each left out instead with its @KF... D) (@SamoBezExtBr D: only those without an external number),
 -- with the client's and the type's names, what is paid and what is open; @DaliDev D when they are in
--- foreign currency.
+-- foreign currency. @NeVoKasStav: sent only by ObrStaviUplVoNal and ObrIzvadiUplOdKasa, which no menu code
+-- opens.
 SELECT f.Sifra_OE AS sifra_oe, f.ImeOrg AS imeorg, f.Sifra_Dok AS sifra_dok, f.ImeDok AS imedok, f.Broj_Dok AS broj_dok,
        f.BrojDok AS brojdok, f.Datum_Dok AS datum_dok, f.Datum_Dosp AS datum_dosp, f.Sifra_Nal AS sifra_nal, f.Broj_Nal AS broj_nal,
        f.Datum_Nal AS datum_nal, f.Sifra_Kup AS sifra_kup, f.ImeKup AS imekup, f.Kto AS kto, f.Opis AS opis,

@@ -3,6 +3,8 @@
 -- conditions of the clients in the range, each discount they have: their own (a-cenkompodgr,
 -- CenPoPodgr with the client's code as TipKup, Izvor K: A category, B subgroup, C group) and those
 -- of their client type (a-cenpodgr, Izvor T: P subgroup, B brand) not overridden by their own.
+-- @Kto, @Sifra_Art_Od/Do, @Sifra_Gr, @Lokacija, @Sifra_Tar, @Sifra_Brand, @Sifra_ZBrand: the caller sends
+-- them only when filled, and a-cenkompodgr-site (PodgCenPoKomint "C") shows none of those fields.
 WITH u AS (
     SELECT c.Sifra_Kup, c.ImeKup, c.TipKup, 'K' AS Izvor, x.Tip_Podelba, x.Sifra_Podelba, x.Uces, x.Uces2
     FROM Komint c JOIN CenPoPodgr x ON x.TipKup = c.Sifra_Kup

@@ -20,3 +20,36 @@ SELECT d.DokrID, 28, '10', d.Broj_dok, 1, d.Datum_dok, '002801', d.Sifra_Kup, 'I
        CASE d.Broj_dok WHEN 1 THEN 100 ELSE 10 END, CASE d.Broj_dok WHEN 1 THEN 100 ELSE 10 END, 0, 0, 5, '002', 0, 'N'
 FROM Dokr d WHERE d.Sifra_oe = 28 AND d.Sifra_dok = 10;
 UPDATE Dokr SET Sifra_Prim = 28 WHERE Sifra_oe = 28 AND Sifra_dok = 10 AND Broj_dok = 2;
+-- Supplier 002802 of town G28; unit 28's receipts 20/1 from 002801 (6 x 10) and 20/2 from 002802
+-- (4 x 10) of article 002801 on 5.5.2032 (a-toplistavred "Nabavki").
+INSERT INTO Grad (Sifra_Grad, ImeGrad) VALUES ('G28', 'Grad 28');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, Sifra_Grad)
+VALUES ('002802', 'Dobavuvac 2802', 'Ulica 28', 'Grad 28', '', '4030000002802', 'D', 'G28');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (28, 20, 1, 'V', '2', '002801', '2032-05-05', 'N', 1, 60, 'Priem 28-1'),
+       (28, 20, 2, 'V', '2', '002802', '2032-05-05', 'N', 1, 40, 'Priem 28-2');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 28, '20', d.Broj_dok, 1, d.Datum_dok, '002801', d.Sifra_Kup, 'V', CASE d.Broj_dok WHEN 1 THEN 6 ELSE 4 END,
+       10, 10, 10, 10, 5, '002', 0, 'N'
+FROM Dokr d WHERE d.Sifra_oe = 28 AND d.Sifra_dok = 20;
+-- Article 002802 (18 %); unit 28's invoice 10/3 to 002801 of 5.6.2032 in euros (978) at 61.5: 1 x 10 of
+-- 002801 at 5 % and 2 x 10 of 002802 at 18 % (a-anal_devfakt "Po tarifi").
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('002802', 'Artikal 28b', 'kom', '001', '000001', 'M', 'D', 'D', 1, 10, 10, 10, 10, 10, 10);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, KojaVal, Toc200, Opis)
+VALUES (28, 10, 3, 'I', '1', '002801', '2032-06-05', 'N', 61.5, '978', 30, 'Izvoz 28-3');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 28, '10', 3, r.RBr, d.Datum_dok, r.Art, d.Sifra_Kup, 'I', r.Kolic, 10, 10, 0, 0, r.POsn, r.PTar, 0, 'N'
+FROM Dokr d, (SELECT 1 AS RBr, '002801' AS Art, 1 AS Kolic, 5 AS POsn, '002' AS PTar UNION ALL SELECT 2, '002802', 2, 18, '001') r
+WHERE d.Sifra_oe = 28 AND d.Sifra_dok = 10 AND d.Broj_dok = 3;
+-- Van 002803 (chassis SAS2803): unit 28's invoice 10/4 to 002801 and its transfer 10/5 to unit 1
+-- (receiving unit Sifra_Prim 1), each of one van, on 5.7.2032 (a-analvoz "Pren. izlez").
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('002803', 'Kombi 28', 'kom', '002', '000001', 'M', 'D', 'D', 1, 1000, 1000, 1000, 1000, 1000, 1000);
+INSERT INTO Vozila (Sifra_Art, KomOznaka, BrSasija, BrMotor, GodProiz) VALUES ('002803', 'Kombi 28', 'SAS2803', 'MOT28', '2031');
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Prim, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (28, 10, 4, 'I', '1', '002801', NULL, '2032-07-05', 'N', 1, 1000, 'Prodazba vozilo 28'),
+       (28, 10, 5, 'I', '1', NULL, 1, '2032-07-05', 'N', 1, 1000, 'Prenos vozilo 28');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 28, '10', d.Broj_dok, 1, d.Datum_dok, '002803', d.Sifra_Kup, 'I', 1, 1000, 1000, 1000, 1000, 5, '002', 0, 'N'
+FROM Dokr d WHERE d.Sifra_oe = 28 AND d.Sifra_dok = 10 AND d.Broj_dok IN (4, 5);
