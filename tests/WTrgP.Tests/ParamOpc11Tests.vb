@@ -45,6 +45,11 @@ Public Class ParamOpc11Tests
         Application.DoEvents()
     End Sub
 
+    Private Shared Sub Pritisni(ByVal Ekran As Form, ByVal Ime As String)
+        CType(SqlStandIn.Kontrola(Ekran, Ime), Button).PerformClick()
+        Application.DoEvents()
+    End Sub
+
     Private Shared Function Tekst(ByVal Vrednost As Object) As String
         If TypeOf Vrednost Is Decimal OrElse TypeOf Vrednost Is Double Then Return CDec(Vrednost).ToString("0.##")
         Return Convert.ToString(Vrednost).Trim()
@@ -113,10 +118,11 @@ Public Class ParamOpc11Tests
     End Sub
 
     ' a-toplistavred "Nabavki" for unit 28 in May 2032: article 002801 bought 10 times (6 from 002801, 4
-    ' from 002802); with town G28 ticked only 002802's 4.
+    ' from 002802); with town G28 ticked only 002802's 4; salesman 28 the same 4 (receipt 28/20/2's),
+    ' and with "Ist tek" T 002801's 6 (its present salesman is 28).
     <Fact>
-    Public Sub TopListaNaNabavkiPoGrad()
-        Dim Site, Grad As String()
+    Public Sub TopListaNaNabavkiPoGradIPatnik()
+        Dim Site, Grad, Patnik, Tekoven As String()
         Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistavred"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "28")
@@ -126,10 +132,17 @@ Public Class ParamOpc11Tests
                 Site = VoPregled(p, "sp_Art_TopLista_Nabavki", "Sifra_Art", "Kolic")
                 Cekiraj(p, "lstGradovi", "G28")
                 Grad = VoPregled(p, "sp_Art_TopLista_Nabavki", "Sifra_Art", "Kolic")
+                Cekiraj(p, "lstGradovi", "G28", False)
+                Vnesi(p, "txtPat", "28")
+                Patnik = VoPregled(p, "sp_Art_TopLista_Nabavki", "Sifra_Art", "Kolic")
+                Vnesi(p, "txtIstTek", "T")
+                Tekoven = VoPregled(p, "sp_Art_TopLista_Nabavki", "Sifra_Art", "Kolic")
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"002801 10"}, Site)
         Assert.Equal({"002801 4"}, Grad)
+        Assert.Equal({"002801 4"}, Patnik)
+        Assert.Equal({"002801 6"}, Tekoven)
     End Sub
 
     ' a-anal_devfakt for unit 28 in June 2032: invoice 28/10/3 of 30 EUR; "Po tarifi" splits it into 10 at
@@ -173,6 +186,29 @@ Public Class ParamOpc11Tests
         Assert.Empty(Poraki)
         Assert.Equal({"10 4", "10 5"}, Site)
         Assert.Equal({"10 5"}, Prenos)
+    End Sub
+
+    ' a-gknal, journal 10: a posting on 1200 of unit 28 for client 002802 with number F-2801, checked with
+    ' Ctrl+P: the number is in journal 28/1 for 002802 (Dobavuvac 2802), 002801's F-2801 is not named.
+    <Fact>
+    Public Sub NalogProverkaNaBrojNaDokumentZaKomintent()
+        Sql.VoEkran(Of WTrgP.MaskGKNal)(Poraki, SqlStandIn.Meni("a-gknal"),
+            Sub(e)
+                Vnesi(e, "txtSifNal", "10")
+                CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(1, "kto")
+                For Each v As String In {"1200", Nothing, "28", "2802", Nothing, "F-2801"}
+                    Dim c As Control = e.ActiveControl
+                    If v IsNot Nothing Then c.Text = v
+                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, New Object() {New KeyEventArgs(Keys.Enter)})
+                    Application.DoEvents()
+                Next
+                GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(e, New Object() {New KeyEventArgs(Keys.P Or Keys.Control)})
+                Application.DoEvents()
+                Pritisni(e, "cmdPonisti")
+            End Sub)
+        Dim Poraka As String = Poraki.Single(Function(p) p.Contains("Vakov broj dok."))
+        Assert.Contains("Dobavuvac 2802", Poraka)
+        Assert.DoesNotContain("Kupuvac 2801", Poraka)
     End Sub
 
 End Class

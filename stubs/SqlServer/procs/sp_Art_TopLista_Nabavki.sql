@@ -3,11 +3,11 @@
 -- items VlIzl V, of the purchase types @TipDokNab if given) in the period, with how many documents,
 -- the quantity, the average purchase price and the value (price less discount), filtered by unit
 -- (@Sifra_OE or the list @KoiOE), articles, suppliers (@Kto or the range @Sifra_Kup_Od..Do), subgroup
--- and group, the suppliers' towns @Koi_Gradovi and client group @GrKup, the documents' object @Sifra_Obj;
+-- and group, the suppliers' towns @Koi_Gradovi and client group @GrKup, the documents' object @Sifra_Obj
+-- and salesmen @Sifra_Pat (the document's, with @KomercKako T the supplier's present one);
 -- @Kolku keeps the first ones in the order @Podred: S code, A name, 1 documents, 2 quantity, anything
 -- else value. Named only: @SoPodgrupi, @SoBrand, @SoPod4 (layout groupings of the same rows),
--- @ZalihaOdOE (a stock column the report adds, not kept here), @KomercKako (whose salesman a salesman
--- filter means; this list has none).
+-- @ZalihaOdOE (a stock column the report adds, not kept here).
 WITH V AS (
     SELECT s.Sifra_Art, COALESCE(s.DokrID, s.DokID) AS Dok, s.Kolic,
            s.Kolic * COALESCE(NULLIF(s.DokCena, 0), s.Cena) * (1 - COALESCE(s.Uces, 0) / 100.0) AS Vred
@@ -27,7 +27,9 @@ WITH V AS (
       AND (@Sifra_Podg IS NULL OR k.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr)
       AND (@Koi_Gradovi IS NULL OR instr(',' || replace(replace(@Koi_Gradovi, '''', ''), ' ', '') || ',', ',' || m.Sifra_Grad || ',') > 0)
       AND (@GrKup IS NULL OR s.Sifra_Kup IN (SELECT Sifra_Kup FROM SGrKupObj WHERE Sif_GrKup = @GrKup))
-      AND (@Sifra_Obj IS NULL OR d.Sifra_Obj = CAST(@Sifra_Obj AS INT)))
+      AND (@Sifra_Obj IS NULL OR d.Sifra_Obj = CAST(@Sifra_Obj AS INT))
+      AND (@Sifra_Pat IS NULL OR instr(',' || replace(replace(@Sifra_Pat, '''', ''), ' ', '') || ',',
+           ',' || CAST(CASE WHEN @KomercKako = 'T' THEN m.Sifra_Pat ELSE d.Sifra_Pat END AS INT) || ',') > 0))
 SELECT V.Sifra_Art, k.ImeArt AS ImeArt, k.EdMera AS EdMera, COUNT(DISTINCT V.Dok) AS BrVlezovi, SUM(V.Kolic) AS Kolic,
        ROUND(CASE WHEN SUM(V.Kolic) = 0 THEN 0 ELSE SUM(V.Vred) / SUM(V.Kolic) END, 4) AS NabCena,
        ROUND(SUM(V.Vred), 2) AS Vrednost

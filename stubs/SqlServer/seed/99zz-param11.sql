@@ -21,13 +21,16 @@ SELECT d.DokrID, 28, '10', d.Broj_dok, 1, d.Datum_dok, '002801', d.Sifra_Kup, 'I
 FROM Dokr d WHERE d.Sifra_oe = 28 AND d.Sifra_dok = 10;
 UPDATE Dokr SET Sifra_Prim = 28 WHERE Sifra_oe = 28 AND Sifra_dok = 10 AND Broj_dok = 2;
 -- Supplier 002802 of town G28; unit 28's receipts 20/1 from 002801 (6 x 10) and 20/2 from 002802
--- (4 x 10) of article 002801 on 5.5.2032 (a-toplistavred "Nabavki").
+-- (4 x 10, salesman 28) of article 002801 on 5.5.2032 (a-toplistavred "Nabavki"); salesman 28 is
+-- 002801's present one.
 INSERT INTO Grad (Sifra_Grad, ImeGrad) VALUES ('G28', 'Grad 28');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, Sifra_Grad)
 VALUES ('002802', 'Dobavuvac 2802', 'Ulica 28', 'Grad 28', '', '4030000002802', 'D', 'G28');
-INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
-VALUES (28, 20, 1, 'V', '2', '002801', '2032-05-05', 'N', 1, 60, 'Priem 28-1'),
-       (28, 20, 2, 'V', '2', '002802', '2032-05-05', 'N', 1, 40, 'Priem 28-2');
+INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (28, 'Patnik 28', 'D');
+UPDATE Komint SET Sifra_Pat = 28 WHERE Sifra_Kup = '002801';
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (28, 20, 1, 'V', '2', '002801', NULL, '2032-05-05', 'N', 1, 60, 'Priem 28-1'),
+       (28, 20, 2, 'V', '2', '002802', '28', '2032-05-05', 'N', 1, 40, 'Priem 28-2');
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, 28, '20', d.Broj_dok, 1, d.Datum_dok, '002801', d.Sifra_Kup, 'V', CASE d.Broj_dok WHEN 1 THEN 6 ELSE 4 END,
        10, 10, 10, 10, 5, '002', 0, 'N'
@@ -53,3 +56,8 @@ VALUES (28, 10, 4, 'I', '1', '002801', NULL, '2032-07-05', 'N', 1, 1000, 'Prodaz
 INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 SELECT d.DokrID, 28, '10', d.Broj_dok, 1, d.Datum_dok, '002803', d.Sifra_Kup, 'I', 1, 1000, 1000, 1000, 1000, 5, '002', 0, 'N'
 FROM Dokr d WHERE d.Sifra_oe = 28 AND d.Sifra_dok = 10 AND d.Broj_dok IN (4, 5);
+-- The buyers' invoices F-2801 of 002801 and of 002802 (unit 28, 1200 debit 100, journal 28/1 of
+-- 2.3.2032): the journal entry's number check (a-gknal, Ctrl+P) for client 002802.
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis) VALUES
+    (28, 801, 2801, 'F-2801', 28, 1, '2032-03-02', '1200', '1', '002801', 100, 0, '2032-03-02', 0, 0, 'Faktura 2801'),
+    (28, 801, 2802, 'F-2801', 28, 1, '2032-03-02', '1200', '1', '002802', 100, 0, '2032-03-02', 0, 0, 'Faktura 2801');
