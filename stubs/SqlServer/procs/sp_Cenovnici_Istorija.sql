@@ -7,6 +7,8 @@
 -- clients' general conditions (IzvMater.PrOpstiUsloviKomint, a-opst_usl_kom) send no @VlIzl,
 -- @Tip_Sif_Art '' (all goods, by payment term) and with no client neither @Tip_Sif_Kup nor
 -- @Sif_Kup_Gen: then every client's.
+-- @Kto (the supplier) goes only to sp_Cenovnik_NaDatum: with the history IzvMater.PrCenArtPer sends
+-- @Datum_Do instead, so nothing reaches here for it.
 SELECT u.Tip_Sif_Kup, u.Sif_Kup_Gen, k.ImeKup, u.Sif_Art_Gen AS Sifra_Art, a.ImeArt, a.EdMera, a.Sifra_Podg, p.Sifra_Gr, a.Kto, u.Datum_Od,
        COALESCE(u.Datum_Do, (SELECT datetime(MIN(n.Datum_Od), '-1 day') FROM Usl_Komerc_Per n
            WHERE n.VlIzl = u.VlIzl AND n.Tip_Sif_Kup = u.Tip_Sif_Kup AND n.Sif_Kup_Gen = u.Sif_Kup_Gen

@@ -3,6 +3,9 @@
 -- of the suppliers @Sifra_Kup_Od to @Sifra_Kup_Do and collection point @KDrugo1 (NULL: any), by
 -- supplier (a-obrzbpri, ObrZbPri; IzvPopis.DokZaZbirni): price, quantity and the fat measured that
 -- day (Vrednost, MerenjaZaArt).
+-- @Datum_Od goes only to sp_DajDokZaDokrVoZbirniSR (Konfig Drzava SR); @SamoPregl is always 'N'
+-- (ObrZbPri); @Sifra_OE_CeniPlanski is sent only for a unit with planned prices (OrgEd
+-- VleciPlanskaC D), which the stand-in's units do not keep: the receipts' own prices stand.
 SELECT d.Sifra_Kup, s.Sifra_Art, d.DokrID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, d.Datum_dok, s.Cena, s.Kolic, s.MagCena,
     COALESCE((SELECT AVG(m.Vrednost) FROM MerenjaZaArt m WHERE m.Sifra_Kup = d.Sifra_Kup AND m.Sifra_Art = s.Sifra_Art
         AND m.Datum = date(d.Datum_dok)), 0) AS Vrednost

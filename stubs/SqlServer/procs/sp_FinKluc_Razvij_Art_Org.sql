@@ -8,6 +8,8 @@
 -- ORGTROS (the unit where the cost arose, a row the drill-down develops) and ORG by unit, GRORG by
 -- unit group, KONTO by account; the ledger's postings carry no article, so the article groupings
 -- (ARTTROS, GRUPA, PODOBLAST) and @RazvijFiltArt find no costs.
+-- @PoOrg / @PoArt ('D') repeat what @GroupBy chooses (units or articles); @Sifra_Gr and
+-- @Sifra_PodOblast filter the articles, which the ledger's postings do not carry.
 WITH Knizenja AS (
     SELECT Kto_Anal AS Kto, Sifra_OE, Datum_Nal, Dolzi, Pobaruva FROM GStav WHERE IFNULL(OdKade, '') <> 'V'
     UNION ALL SELECT Kto, Sifra_OE, Datum_Nal, Dolzi, Pobaruva FROM ANFINDOK

@@ -8,6 +8,7 @@
 -- payment's (for the book the invoice's); posting and due dates, journal and document type, unit,
 -- account, sales rep, client range and division the invoice's; @KoiUpl P only invoices paid up to
 -- @TolerKusok denars, N the unpaid, D those paid in part, S all.
+-- @KoiFri goes only to sp_IzvZaNaplata (by invoices, outside EOS): IzvFin.KngFktNaplata never sends it here.
 SELECT f.Sifra_Kup AS sifra_kup, f.ImeKup AS imekup, COALESCE(f.Sifra_Pat, '') AS sifra_pat, f.Sifra_OE AS sifra_oe, f.ImeOrg AS imeorg,
        COALESCE(f.Sifra_Div, '') AS sifra_div, f.Sifra_Dok AS sifra_dok, f.ImeDok AS imedok, f.Broj_Dok AS broj_dok, f.BrojDok AS brojdok,
        f.Datum_Dok AS datum_dok, f.Datum_Dosp AS datum_dosp, f.Dolzi + f.Pobaruva AS iznos, f.Danok1 + f.Danok2 AS danok,
