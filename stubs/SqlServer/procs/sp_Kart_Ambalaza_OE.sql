@@ -4,12 +4,16 @@
 -- partners: one row a document of the period with what went out (Zadolz) and what came back
 -- (Razdolz), @KojIzv 'D' the suppliers' side (what came in is Zadolz, only Sifra_Za 2), 'K' only the
 -- buyers' documents; in the outputs the sums before the period (@PrethZadolz, @PrethRazdolz) and
--- @VoGamb, how many pieces make the group packaging.
+-- @VoGamb, how many pieces make the group packaging. @VkluciAmbOdDok 'D' also counts the full packaging:
+-- the packages (BrAmbal) of the goods' lines under the article's packaging (KatArt.Sifra_Amb).
+-- @Sifra_Kup, @KupDob, @Amb_GAmb and @Sifra_Obj go only to the card by client (sp_Kart_Ambalaza).
 WITH Dv AS (
     SELECT d.Sifra_oe, d.Sifra_dok, d.Broj_dok, d.Datum_dok, d.Sifra_Kup, k.ImeKup, s.Sifra_Art AS Sifra_Amb, a.ImeAmb, a.VoGAmb,
            CASE WHEN (d.VlIzl = 'I') = (IFNULL(@KojIzv, '') <> 'D') THEN s.Kolic ELSE 0 END AS Zadolz,
            CASE WHEN (d.VlIzl = 'I') = (IFNULL(@KojIzv, '') <> 'D') THEN 0 ELSE s.Kolic END AS Razdolz
-    FROM Stavr s
+    FROM (SELECT DokrID, Sifra_Art, Kolic FROM Stavr
+          UNION ALL SELECT g.DokrID, ka.Sifra_Amb, g.BrAmbal FROM Stavr g JOIN KatArt ka ON ka.Sifra_Art = g.Sifra_Art
+          WHERE @VkluciAmbOdDok = 'D' AND IFNULL(g.BrAmbal, 0) <> 0) s
     JOIN Dokr d ON d.DokrID = s.DokrID
     JOIN KatAmb a ON a.Sifra_Amb = s.Sifra_Art
     LEFT JOIN Komint k ON k.Sifra_Kup = d.Sifra_Kup
