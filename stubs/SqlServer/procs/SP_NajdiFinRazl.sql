@@ -3,7 +3,11 @@
 -- @Sifra_Art_Do) the average purchase price of what came in from @Datum_Poc (all earlier when NULL)
 -- to @Datum_Do, and what the goods sent out from @Datum_Od to @Datum_Do cost more at that average
 -- than at the purchase prices they carry (Razlika); with @AzurNabCStavr 'D' their items take the
--- average as purchase price. Articles with no difference are left out.
+-- average as purchase price. Articles with no difference are left out; by code, with @Podr 'V'
+-- ("podr. po vrednost") by the difference. @AzurProsCena is not read: the stand-in keeps no
+-- stored average price to set. @KoiOe, @Sifra_Oe_Baza, @KolkuVrtenja, @Datum_Do1, @Azur_DokMagCena
+-- and @Azur_DokMag_TipDok are never sent to it: ObrFinRazl sends them to SP_NajdiFinRazl_Grupa and
+-- SP_UprosRedosled.
 DROP TABLE IF EXISTS temp.ProsCena;
 CREATE TEMP TABLE ProsCena AS
 SELECT s.Sifra_Art, SUM(s.Kolic * s.NabCena) / SUM(s.Kolic) AS Cena
@@ -23,4 +27,4 @@ UPDATE Stavr SET NabCena = (SELECT p.Cena FROM temp.ProsCena p WHERE p.Sifra_Art
 WHERE @AzurNabCStavr = 'D' AND Sifra_OE = CAST(@Sifra_Oe AS INTEGER) AND VlIzl = 'I'
   AND Sifra_Art IN (SELECT Sifra_Art FROM temp.ProsCena)
   AND Datum_Dok >= date(@Datum_Od) AND Datum_Dok < date(@Datum_Do, '+1 day');
-SELECT Sifra_Art, Razlika FROM temp.FinRazl WHERE Razlika <> 0 ORDER BY Sifra_Art;
+SELECT Sifra_Art, Razlika FROM temp.FinRazl WHERE Razlika <> 0 ORDER BY CASE WHEN @Podr = 'V' THEN Razlika END, Sifra_Art;

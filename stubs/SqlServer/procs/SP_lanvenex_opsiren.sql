@@ -3,6 +3,8 @@
 -- from KatArt and Tarifi, whether the unit's prices include tax (OrgEd.CeniSoDanok), and the
 -- quantities in (vlez) and out (izlez) of the article in the unit from the stored items (Stavr).
 -- Returns 1 when the article is not stored, so the outputs are not taken.
+-- @sifra_oe1..@sifra_oe3 are never sent to it: MaskDGen sends them only to SP_lanvenex_opsiren4
+-- (Konfig ZalZbirenMag D or 2).
 SELECT k.ImeArt AS imeart, k.ImeArt2 AS imeart2, k.Lokacija, k.EdMera AS edmera, k.Alt_Ime AS alt_ime,
        k.Alt_Ime2 AS alt_ime2, k.Alt_EdMera AS alt_edmera, k.Kto AS kto, k.Proc_Marza AS proc_marza,
        k.SMatUsl AS smatusl, t.ProcOsn AS procosn,

@@ -3,6 +3,9 @@
 -- currency (FinDok with KojaVal) of the buyer's side (@Sifra_Za 1) or the supplier's (2), by
 -- document and posting date, unit, account, currency and division, each in denars and in its
 -- currency with what is paid of it; the statement (N) only those still open in the currency.
+-- The settling of open items (ObrZatvFin, a-finzatv, on a currency account) also sends the sales
+-- person @Sifra_Pat and the order @Podred ('D' by due date, otherwise by document date); it sends
+-- @Koi_OE only to the domestic sp_KartIOS_Komint.
 SELECT Sifra_OE AS sifra_oe, Sifra_Za AS sifra_za, Sifra_Dok AS sifra_dok, ImeDok AS imedok, Broj_Dok AS broj_dok, BrojDok AS brojdok,
        Datum_Dok AS datum_dok, Datum_Dosp AS datum_dosp, Datum_Nal AS datum_nal, Sifra_Nal AS sifra_nal, Broj_Nal AS broj_nal,
        Sifra_Kup AS sifra_kup, ImeKup AS imekup, Kto AS kto, Sifra_Div AS sifra_div, Opis AS opis, KojaVal AS kojaval, Kurs AS kurs,
@@ -17,5 +20,6 @@ WHERE Sifra_Kup = @Sifra_Kup AND COALESCE(KojaVal, '') <> '' AND (@KojaVal IS NU
   AND (@Sifra_OE IS NULL OR Sifra_OE = CAST(@Sifra_OE AS INTEGER))
   AND (@Kto IS NULL OR Kto = @Kto)
   AND (@Sifra_Div IS NULL OR Sifra_Div = CAST(@Sifra_Div AS TEXT))
+  AND (@Sifra_Pat IS NULL OR Sifra_Pat = @Sifra_Pat)
   AND (COALESCE(@KoiFri, 'S') <> 'N' OR Dev_Dolzi - Dev_Plat_Dolzi - (Dev_Pobaruva - Dev_Plat_Pobar) <> 0)
-ORDER BY Datum_Dok, AnID;
+ORDER BY CASE WHEN @Podred = 'D' THEN Datum_Dosp END, Datum_Dok, AnID;

@@ -4,6 +4,8 @@
 -- row carrying over the book from @Datum_Otv; with @PrikaziSoMarza 'D' the margin of what was
 -- given out (its value without tax less its purchase value). The carried totals are the OUTPUT
 -- parameters, as sp_KnigaTrg's.
+-- @MoraPecFisk (Konfig DiskOeMoraPecFisk N: sales need not be printed on the fiscal printer) is not
+-- read: the book lists every sale alike, printed or not.
 WITH s AS (
     SELECT * FROM TrgKnigaStavki
     WHERE (Sifra_OE = @Sifra_OE OR ',' || @Koi_Oe_Diskont || ',' LIKE '%,' || Sifra_OE || ',%')

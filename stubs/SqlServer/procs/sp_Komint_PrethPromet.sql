@@ -3,6 +3,9 @@
 -- sp_KartIOS_Komint) in the outputs @Dolzi, @Pobaruva, @Plateno_Dolzi, @Plateno_Pobar and the
 -- negative amounts @DolziNeg, @PobaruvaNeg; by the same unit group @Koi_OE, salesmen's group
 -- @KoiPat and division @Sifra_Div. @KoiFri (S card, N statement) changes nothing in the sums.
+-- @Baza2 goes only to sp_Komint_PrethPromet_DveBazi (a second database the stand-in has not). @Kto2
+-- and @KFKto2 come only from the buyer-and-supplier card (IzvFin.KartKupDob, "i kako dob."), which
+-- sends @Sifra_Za '0', a side no document of the stand-in carries, so its sums stay 0 either way.
 SELECT COALESCE(SUM(CASE WHEN Dolzi > 0 THEN Dolzi ELSE 0 END), 0) AS Dolzi,
        COALESCE(SUM(CASE WHEN Pobaruva > 0 THEN Pobaruva ELSE 0 END), 0) AS Pobaruva,
        COALESCE(SUM(Plateno_Dolzi), 0) AS Plateno_Dolzi, COALESCE(SUM(Plateno_Pobar), 0) AS Plateno_Pobar,

@@ -3,6 +3,7 @@
 -- the dates asked (@Datum_Dok_Do / @Datum_Nal_Do the day before the period), per currency, in
 -- denars (Dolzi, Pobaruva: the card's previous balance) and in the currency, of the documents
 -- sp_KartIOS_Komint_Dev lists, by side, unit, account, currency and division.
+-- @KoiFri (S card, N statement) changes nothing in the sums: both start from the same balance.
 SELECT KojaVal AS kojaval, COALESCE(SUM(Dolzi), 0) AS Dolzi, COALESCE(SUM(Pobaruva), 0) AS Pobaruva,
        COALESCE(SUM(Dev_Dolzi), 0) AS Dev_Dolzi, COALESCE(SUM(Dev_Pobaruva), 0) AS Dev_Pobaruva,
        COALESCE(SUM(Dev_Dolzi), 0) - COALESCE(SUM(Dev_Pobaruva), 0) AS Dev_Saldo

@@ -3,6 +3,7 @@
 -- client's turnover up to the end of the period (@Datum_Dok_Do / @Datum_Nal_Do), per currency, in
 -- denars and in the currency, of the documents sp_KartIOS_Komint_Dev lists, by side, unit, account,
 -- currency and division.
+-- @KoiFri (S card, N statement) changes nothing in the sums: both end on the same balance.
 SELECT KojaVal AS kojaval, COALESCE(SUM(Dolzi), 0) AS Dolzi, COALESCE(SUM(Pobaruva), 0) AS Pobaruva,
        COALESCE(SUM(Dev_Dolzi), 0) AS Dev_Dolzi, COALESCE(SUM(Dev_Pobaruva), 0) AS Dev_Pobaruva,
        COALESCE(SUM(Dev_Dolzi), 0) - COALESCE(SUM(Dev_Pobaruva), 0) AS Dev_Saldo

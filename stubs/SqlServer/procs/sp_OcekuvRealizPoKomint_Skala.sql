@@ -4,6 +4,8 @@
 -- falls due: already due (dospeano), then within each step of the scale (@KojaSkala 1: 15, 30, 60,
 -- 90 and 120 days; 2: 1, 2, 3, 4 and 5 months) and later (posle); by unit, client range, account,
 -- sales reps (@Koi_Pat: the document's, with @KomercKako T the client's present one) and client type; @PoIOS D only the documents dated up to @DatumPresm.
+-- @DatumOd and @DatumDo are never sent to it: by the scale the screen sends @DatumPresm instead
+-- (IzvFin.OcekRealiz); the range goes to sp_OcekuvRealizPoKomint.
 WITH d AS (
     SELECT Sifra_Kup, ImeKup, Datum_Dosp,
            (Dolzi - Plateno_Dolzi - (Pobaruva - Plateno_Pobar)) * CASE WHEN Sifra_Za = '2' THEN -1 ELSE 1 END AS Iznos,

@@ -6,8 +6,11 @@
 -- a-promcen shows and sets (KatArt.Cena, with tax as the unit's OrgEd.CeniSoDanok says); the labels of the
 -- stock (PecEtikNov, a-pec_lab_tekzal2) also read the barcode (Nomen), names and declaration.
 -- Filters: @Koi_Artikli S non-zero, P positive, N negative, 0 zero stock; the article range, supplier
--- (@Kto), group, subgroup, tariff, location, active flag and a part of the name; @Iskluci 'D' leaves
--- out excluded articles; without @SiteArt 'D' only articles with items in the unit.
+-- (@Kto), group, subgroup (@PocnuvaSo 'D': the subgroups starting with the first @KolkuMesta
+-- characters of @Sifra_Podg), tariff, brand, brand group (@Sifra_ZBrand, DrgPodel), the divisions
+-- Drugo1..5, location, active flag and a part of the name; @Iskluci 'D' leaves out excluded
+-- articles; without @SiteArt 'D' only articles with items in the unit. @SoPodgrupi 'D' only tells
+-- that the layout groups by subgroup, whose code and name every row already carries.
 -- @Tip_Podr orders: A by name, G by group, P by subgroup, L by location, otherwise by code.
 SELECT * FROM (
   SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, g.Ime_Gr, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg,
@@ -38,7 +41,14 @@ SELECT * FROM (
   LEFT JOIN Tarifi t ON t.Sifra_Tar = a.Sifra_Tar
   WHERE (@Sifra_Od IS NULL OR a.Sifra_Art >= @Sifra_Od) AND (@Sifra_Do IS NULL OR a.Sifra_Art <= @Sifra_Do)
     AND (@Kto IS NULL OR a.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_gr = @Sifra_Gr)
-    AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Tar IS NULL OR a.Sifra_Tar = @Sifra_Tar)
+    AND (@Sifra_Podg IS NULL OR (IFNULL(@PocnuvaSo, 'N') = 'D'
+         AND substr(a.Sifra_Podg, 1, CAST(@KolkuMesta AS INT)) = substr(@Sifra_Podg, 1, CAST(@KolkuMesta AS INT)))
+         OR (IFNULL(@PocnuvaSo, 'N') <> 'D' AND a.Sifra_Podg = @Sifra_Podg))
+    AND (@Sifra_Tar IS NULL OR a.Sifra_Tar = @Sifra_Tar)
+    AND (@Sifra_Brand IS NULL OR a.Sifra_Drg = @Sifra_Brand)
+    AND (@Sifra_ZBrand IS NULL OR a.Sifra_Drg IN (SELECT Sifra_Drg FROM DrgPodel WHERE CAST(Sifra_drg1 AS INTEGER) = CAST(@Sifra_ZBrand AS INTEGER)))
+    AND (@Drugo1 IS NULL OR a.Drugo1 = @Drugo1) AND (@Drugo2 IS NULL OR a.Drugo2 = @Drugo2) AND (@Drugo3 IS NULL OR a.Drugo3 = @Drugo3)
+    AND (@Drugo4 IS NULL OR a.Drugo4 = @Drugo4) AND (@Drugo5 IS NULL OR a.Drugo5 = @Drugo5)
     AND (@Lokacija IS NULL OR a.Lokacija = @Lokacija) AND (@Aktiven IS NULL OR IFNULL(a.Aktiven, 'D') = @Aktiven)
     AND (@ImeArtDel IS NULL OR a.ImeArt LIKE '%' || @ImeArtDel || '%')
     AND (@Iskluci IS NULL OR @Iskluci <> 'D' OR IFNULL(a.Iskluci, 'N') <> 'D')

@@ -3,7 +3,8 @@
 -- names, barcode (Nomen), packing, tax rate, its prices from the catalog (Cena the retail price or
 -- else the last item's price, with tax: DanCena 'D'), its stock from the stored items (Stavr) and
 -- the label's address (IDLabela). Filters: @Koi_Artikli S non-zero, P positive, N negative stock;
--- the article range, supplier (@Kto), group, subgroup and location.
+-- the article range, supplier (@Kto), group, subgroup and location. By code: @Tip_Podr, its only
+-- caller's order, is always S (by code).
 SELECT * FROM (
   SELECT a.Sifra_Art, IFNULL(a.Nom, '') AS Nomen, a.ImeArt, IFNULL(a.ImeArt2, '') AS ImeArt2,
          IFNULL(NULLIF(a.ImaKomerc, 0), 1) AS ImaKomerc, IFNULL(a.ImaBroevi, 0) AS ImaBroevi, IFNULL(t.ProcOsn, 0) AS ProcOsn,

@@ -1,8 +1,9 @@
 -- Stand-in for SQL Server: procedure sp_lanvenex_zaliha_oe_stil (IzvMater.Cenovnik, the price list
 -- a-cenovnik with "Po stilovi" ticked, Konfig DaliStil D; the report crCenovnikStil): the rows of
 -- sp_lanvenex_zaliha_oe for unit @Sifra_OE (per article its inputs, outputs and stock from Stavr, its
--- prices from KatArt and the stock's value; the same article filters, @Koi_Artikli, @Iskluci,
--- @SiteArt) with each article's style (with DaliStil the article's second alternative name,
+-- prices from KatArt and the stock's value; the same article filters with the subgroup's start
+-- @PocnuvaSo/@KolkuMesta, brand, brand group and Drugo1..5, @Koi_Artikli, @Iskluci, @SiteArt;
+-- @SoPodgrupi only names the layout) with each article's style (with DaliStil the article's second alternative name,
 -- KatArt.Alt_Ime2, holds the style's code; its name from Stil), by style and then by @Tip_Podr.
 SELECT * FROM (
   SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, g.Ime_Gr, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg,
@@ -35,7 +36,14 @@ SELECT * FROM (
   LEFT JOIN Stil st ON st.Sifra_Stil = a.Alt_Ime2
   WHERE (@Sifra_Od IS NULL OR a.Sifra_Art >= @Sifra_Od) AND (@Sifra_Do IS NULL OR a.Sifra_Art <= @Sifra_Do)
     AND (@Kto IS NULL OR a.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_gr = @Sifra_Gr)
-    AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Tar IS NULL OR a.Sifra_Tar = @Sifra_Tar)
+    AND (@Sifra_Podg IS NULL OR (IFNULL(@PocnuvaSo, 'N') = 'D'
+         AND substr(a.Sifra_Podg, 1, CAST(@KolkuMesta AS INT)) = substr(@Sifra_Podg, 1, CAST(@KolkuMesta AS INT)))
+         OR (IFNULL(@PocnuvaSo, 'N') <> 'D' AND a.Sifra_Podg = @Sifra_Podg))
+    AND (@Sifra_Tar IS NULL OR a.Sifra_Tar = @Sifra_Tar)
+    AND (@Sifra_Brand IS NULL OR a.Sifra_Drg = @Sifra_Brand)
+    AND (@Sifra_ZBrand IS NULL OR a.Sifra_Drg IN (SELECT Sifra_Drg FROM DrgPodel WHERE CAST(Sifra_drg1 AS INTEGER) = CAST(@Sifra_ZBrand AS INTEGER)))
+    AND (@Drugo1 IS NULL OR a.Drugo1 = @Drugo1) AND (@Drugo2 IS NULL OR a.Drugo2 = @Drugo2) AND (@Drugo3 IS NULL OR a.Drugo3 = @Drugo3)
+    AND (@Drugo4 IS NULL OR a.Drugo4 = @Drugo4) AND (@Drugo5 IS NULL OR a.Drugo5 = @Drugo5)
     AND (@Lokacija IS NULL OR a.Lokacija = @Lokacija) AND (@Aktiven IS NULL OR IFNULL(a.Aktiven, 'D') = @Aktiven)
     AND (@ImeArtDel IS NULL OR a.ImeArt LIKE '%' || @ImeArtDel || '%')
     AND (@Iskluci IS NULL OR @Iskluci <> 'D' OR IFNULL(a.Iskluci, 'N') <> 'D')

@@ -1,0 +1,31 @@
+-- Seed of the stand-in SQL Server (issue 53, part param13): unit 30's rows for the report options
+-- tests (ParamOpc13Tests).
+INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
+VALUES (30, 'Parametri 30', 'G', 'M', 'N', 'N', 'Skopje');
+INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (30, 'Patnik 30', 'D');
+-- Articles of group 30: 030001 (subgroup 300001, location L30), 030002 (300002, M30) and 030003
+-- (303001, L30), each with an extra barcode and 10 pieces taken into unit 30 on 1.7.2031.
+INSERT INTO Grupi (Sifra_Gr, Ime_Gr) VALUES ('30', 'Grupa 30');
+INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES
+    ('300001', 'Podgrupa 3001', '30'), ('300002', 'Podgrupa 3002', '30'), ('303001', 'Podgrupa 3030', '30');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Lokacija) VALUES
+    ('030001', 'Artikl 30/1', 'kom', '002', '300001', 'M', 'D', 'D', 1, 8, 8, 10, 10, 10, 10, 'L30'),
+    ('030002', 'Artikl 30/2', 'kom', '002', '300002', 'M', 'D', 'D', 1, 8, 8, 10, 10, 10, 10, 'M30'),
+    ('030003', 'Artikl 30/3', 'kom', '002', '303001', 'M', 'D', 'D', 1, 8, 8, 10, 10, 10, 10, 'L30');
+INSERT INTO ABARKOD (Sifra_Art, Nom, ZaKolic) VALUES
+    ('030001', '5300000300011', 1), ('030002', '5300000300028', 1), ('030003', '5300000300035', 1);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Datum_Vnes, DanDokCena, Kurs, Toc200, Opis)
+VALUES (30, 20, 1, 'V', '2', NULL, '2031-07-01', '2031-07-01 09:00:00', 'N', 1, 240, 'Priem 30-1');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 30, '20', 1, i.RBr, d.Datum_dok, i.Art, 'V', 10, 8, 8, 8, 8, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 1 AS RBr, '030001' AS Art UNION ALL SELECT 2, '030002' UNION ALL SELECT 3, '030003') i
+WHERE d.Sifra_oe = 30 AND d.Sifra_dok = 20 AND d.Broj_dok = 1;
+
+-- Client 003001 of unit 30 in July 2031, on account 1200: invoice F-3001 by salesman 30 (300) and
+-- F-3002 by no salesman (200), and F-3003 in euros (10 EUR, 615) by salesman 30.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven) VALUES
+    ('003001', 'Kupuvac 30', 'Ulica 30', 'Skopje', '', '4030000003001', 'D');
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Kurs, KojaVal, Sifra_Pat, Datum_Dok, Rok, Opis) VALUES
+    (30, 801, 3001, 'F-3001', 10, 1, '2031-07-05', '1200', '1', '003001', 300, 0, 0, 0, '', '30', '2031-07-05', 30, 'Faktura 3001'),
+    (30, 801, 3002, 'F-3002', 10, 1, '2031-07-10', '1200', '1', '003001', 200, 0, 0, 0, '', NULL, '2031-07-10', 30, 'Faktura 3002'),
+    (30, 801, 3003, 'F-3003', 10, 1, '2031-07-15', '1200', '1', '003001', 615, 0, 10, 61.5, '978', '30', '2031-07-15', 30, 'Faktura 3003');

@@ -1,0 +1,130 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
+''' param13), chosen as a user does: the option, then Preview and Prikazi. The rows are
+''' seed/99zz-param13.sql's: unit 30's articles and client 003001's invoices of July 2031.
+''' </summary>
+<Collection("WTrgP")>
+Public Class ParamOpc13Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Pole Is DateTimePicker Then
+            CType(Pole, DateTimePicker).Value = Date.Parse(Tekst)
+            Return
+        ElseIf TypeOf Pole Is WTrgP.DatumTextBox Then
+            CType(Pole, WTrgP.DatumTextBox).Value = Date.Parse(Tekst)
+            Return
+        End If
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Ime As String)
+        Dim Kopce As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Kopce Is RadioButton Then CType(Kopce, RadioButton).Checked = True Else CType(Kopce, CheckBox).Checked = True
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Tekst(ByVal Vrednost As Object) As String
+        If TypeOf Vrednost Is Decimal OrElse TypeOf Vrednost Is Double Then Return CDec(Vrednost).ToString("0.##")
+        Return Convert.ToString(Vrednost).Trim()
+    End Function
+
+    ''' <summary>Chooses Preview, presses Prikazi and reads the page of the procedure's table: the given columns.</summary>
+    Private Shared Function VoPregled(ByVal Ekran As Form, ByVal Procedura As String, ByVal ParamArray Koloni As String()) As String()
+        Izberi(Ekran, "btnPreview")
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Viewer.ShowNthPage(Izv.dsTek.Tables.IndexOf(Procedura) + 1)
+        Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+            Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r.Cells(k).Value)))).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    ''' <summary>Sets a column of the firm's settings (Konfig), as the configuration of an installation holds it.</summary>
+    Private Sub Konfig(ByVal Pole As String, ByVal Vrednost As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand("UPDATE Konfig SET [" & Pole & "] = @v", v)
+            k.Parameters.AddWithValue("@v", Vrednost)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ' a-kartkup for 003001 in July 2031: the turnover per account holds its three invoices (1115);
+    ' with salesman 30 F-3001 and F-3003 (915); the foreign-currency card's only F-3003 (615).
+    <Fact>
+    Public Sub KarticaPrometPoKontaPoPatnikIVoDevizi()
+        Dim Site, Patnik, Devizi As String()
+        Sql.VoEkran(Of WTrgP.PodgKartIOS)(Poraki, SqlStandIn.Meni("a-kartkup"),
+            Sub(p)
+                Vnesi(p, "txtKomint", "003001")
+                Vnesi(p, "txtOd", "2031-07-01")
+                Vnesi(p, "txtDo", "2031-07-31")
+                Site = VoPregled(p, "sp_Komint_PrometPoKta", "kto", "dolzi")
+                Vnesi(p, "txtPat", "30")
+                Patnik = VoPregled(p, "sp_Komint_PrometPoKta", "kto", "dolzi")
+                Vnesi(p, "txtPat", "")
+                Izberi(p, "btnDevKart")
+                Devizi = VoPregled(p, "sp_Komint_PrometPoKta", "kto", "dolzi")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1200 1115"}, Site)
+        Assert.Equal({"1200 915"}, Patnik)
+        Assert.Equal({"1200 615"}, Devizi)
+    End Sub
+
+    ' a-pregart of 030001..030003 at location L30: the barcodes under the list are 030001's and
+    ' 030003's, not those of 030002 (M30).
+    <Fact>
+    Public Sub KatalogBarKodoviPoLokacija()
+        Dim BarKodovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgArt)(Poraki, SqlStandIn.Meni("a-pregart"),
+            Sub(p)
+                Vnesi(p, "txtArtOd", "030001")
+                Vnesi(p, "txtArtDo", "030003")
+                Vnesi(p, "txtLok", "L30")
+                BarKodovi = VoPregled(p, "sp_Katart_BarKod", "Sifra_Art", "Nom")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"030001 5300000300011", "030003 5300000300035"}, BarKodovi)
+    End Sub
+
+    ' a-tekzal of unit 30 where Konfig PodgPocnuvaSo D offers "starts with": subgroup 300001 with its
+    ' first 4 characters holds 030001 and 030002 (subgroups 3000..), not 030003 (303001).
+    <Fact>
+    Public Sub TekovnaZalihaPodgrupaPocnuvaSo()
+        Dim Zaliha As String() = Nothing
+        Konfig("PodgPocnuvaSo", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-tekzal"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "30")
+                    Vnesi(p, "txtPodg", "300001")
+                    Izberi(p, "chPocnuvaSo")
+                    Vnesi(p, "txtKolkuMesta", "4")
+                    Zaliha = VoPregled(p, "sp_lanvenex_zaliha_oe", "Sifra_Art", "Zaliha")
+                End Sub)
+        Finally
+            Konfig("PodgPocnuvaSo", "")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"030001 10", "030002 10"}, Zaliha)
+    End Sub
+End Class
