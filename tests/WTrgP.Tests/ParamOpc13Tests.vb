@@ -90,6 +90,35 @@ Public Class ParamOpc13Tests
         Assert.Equal({"1200 615"}, Devizi)
     End Sub
 
+    ' a-finzatv for 003001 on the currency account 12030 in euros: by document date G-3004, G-3005; by
+    ' due date G-3005 (due 10.8.2026) first; with salesman 30 only G-3004.
+    <Fact>
+    Public Sub ZatvoranjeVoDeviziPoDatumDospIPatnik()
+        Dim PoDatum, PoDosp, Patnik As String()
+        Sql.VoEkran(Of WTrgP.ObrZatvFin)(Poraki, SqlStandIn.Meni("a-finzatv"),
+            Sub(e)
+                Dim Stavki = Function() As String()
+                                 CType(SqlStandIn.Kontrola(e, "cmdRaspr"), Button).PerformClick()
+                                 Application.DoEvents()
+                                 Dim l As WTrgP.NasLstEd = CType(SqlStandIn.Kontrola(e, "MojList"), WTrgP.NasLstEd)
+                                 Return Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) l.Pole("brojdok", r).Trim()).Where(Function(b) b <> "").ToArray()
+                             End Function
+                Vnesi(e, "txtSifra_kup", "003001")
+                Vnesi(e, "txtKto", "12030")
+                Vnesi(e, "txtKojaVal", "978")
+                PoDatum = Stavki()
+                Izberi(e, "rDatumDosp")
+                PoDosp = Stavki()
+                Izberi(e, "rDatumDok")
+                Vnesi(e, "txtSifra_Pat", "30")
+                Patnik = Stavki()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"G-3004", "G-3005"}, PoDatum)
+        Assert.Equal({"G-3005", "G-3004"}, PoDosp)
+        Assert.Equal({"G-3004"}, Patnik)
+    End Sub
+
     ' a-pregart of 030001..030003 at location L30: the barcodes under the list are 030001's and
     ' 030003's, not those of 030002 (M30).
     <Fact>

@@ -4,11 +4,11 @@
 -- document and posting date, unit, account, currency and division, each in denars and in its
 -- currency with what is paid of it; the statement (N) only those still open in the currency.
 -- The settling of open items (ObrZatvFin, a-finzatv, on a currency account) also sends the sales
--- person @Sifra_Pat and the order @Podred ('D' by due date, otherwise by document date); it sends
--- @Koi_OE only to the domestic sp_KartIOS_Komint.
+-- person @Sifra_Pat and the order @Podred ('D' by due date, otherwise by document date), and reads
+-- each item's days to pay and AnID; it sends @Koi_OE only to the domestic sp_KartIOS_Komint.
 SELECT Sifra_OE AS sifra_oe, Sifra_Za AS sifra_za, Sifra_Dok AS sifra_dok, ImeDok AS imedok, Broj_Dok AS broj_dok, BrojDok AS brojdok,
        Datum_Dok AS datum_dok, Datum_Dosp AS datum_dosp, Datum_Nal AS datum_nal, Sifra_Nal AS sifra_nal, Broj_Nal AS broj_nal,
-       Sifra_Kup AS sifra_kup, ImeKup AS imekup, Kto AS kto, Sifra_Div AS sifra_div, Opis AS opis, KojaVal AS kojaval, Kurs AS kurs,
+       Sifra_Kup AS sifra_kup, ImeKup AS imekup, Kto AS kto, Sifra_Div AS sifra_div, Opis AS opis, Rok AS rok, AnID AS anid, KojaVal AS kojaval, Kurs AS kurs,
        Dolzi AS dolzi, Pobaruva AS pobaruva, Dev_Dolzi AS dev_dolzi, Dev_Pobaruva AS dev_pobaruva,
        Dev_Plat_Dolzi AS dev_plat_dolzi, Dev_Plat_Pobar AS dev_plat_pobar,
        Dev_Dolzi - Dev_Plat_Dolzi - (Dev_Pobaruva - Dev_Plat_Pobar) AS dev_otvoreno

@@ -29,3 +29,10 @@ INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Na
     (30, 801, 3001, 'F-3001', 10, 1, '2031-07-05', '1200', '1', '003001', 300, 0, 0, 0, '', '30', '2031-07-05', 30, 'Faktura 3001'),
     (30, 801, 3002, 'F-3002', 10, 1, '2031-07-10', '1200', '1', '003001', 200, 0, 0, 0, '', NULL, '2031-07-10', 30, 'Faktura 3002'),
     (30, 801, 3003, 'F-3003', 10, 1, '2031-07-15', '1200', '1', '003001', 615, 0, 10, 61.5, '978', '30', '2031-07-15', 30, 'Faktura 3003');
+
+-- Account 12030 of foreign-currency claims; on it 003001's euro invoices of unit 30 G-3004 of
+-- 1.8.2026 by salesman 30 (due 30.9.) and G-3005 of 5.8.2026 by no salesman (due 10.8.).
+INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint, DaliOrg, DaliKupuv, DaliDev) VALUES ('12030', 'Devizni kupuvaci 30', '120', 'D', 'K', 'D');
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Kurs, KojaVal, Sifra_Pat, Datum_Dok, Rok, Opis) VALUES
+    (30, 801, 3004, 'G-3004', 10, 1, '2026-08-01', '12030', '1', '003001', 615, 0, 10, 61.5, '978', '30', '2026-08-01', 60, 'Faktura 3004'),
+    (30, 801, 3005, 'G-3005', 10, 1, '2026-08-05', '12030', '1', '003001', 1230, 0, 20, 61.5, '978', NULL, '2026-08-05', 5, 'Faktura 3005');
