@@ -57,6 +57,16 @@ Public Class ParamOpc13Tests
         Return Rezultat
     End Function
 
+    ''' <summary>The review grid the screen opened, its rows as the given columns joined by "|" (closed after reading).</summary>
+    Private Shared Function Izvestaj(ByVal ParamArray Koloni As String()) As String()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Redovi As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+            Select(Function(r) String.Join("|", Koloni.Select(Function(k) Tekst(r(k))))).Where(Function(r) Not r.StartsWith("|")).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
     ''' <summary>Sets a column of the firm's settings (Konfig), as the configuration of an installation holds it.</summary>
     Private Sub Konfig(ByVal Pole As String, ByVal Vrednost As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
@@ -117,6 +127,38 @@ Public Class ParamOpc13Tests
         Assert.Equal({"G-3004", "G-3005"}, PoDatum)
         Assert.Equal({"G-3005", "G-3004"}, PoDosp)
         Assert.Equal({"G-3004"}, Patnik)
+    End Sub
+
+    ' a-knfakt "Trosok" of unit 30 in September 2031 (documents and journals) on the screen (Konfig listtipnaltros 10): the
+    ' receipt 30/20/2 and D-3006; where Konfig Dokr_Vo_KnigaDDV is N only D-3006.
+    <Fact>
+    Public Sub KnigaNaTrosociBezMaterijalniDokumenti()
+        Dim Site As String() = Nothing, BezDokr As String() = Nothing
+        Konfig("listtipnaltros", "10")
+        Try
+            For Each Dokr As String In {"", "N"}
+                Konfig("Dokr_Vo_KnigaDDV", Dokr)
+                Sql.VoEkran(Of WTrgP.PodgKnigaFakt)(Poraki, SqlStandIn.Meni("a-knfakt"),
+                    Sub(p)
+                        CType(SqlStandIn.Kontrola(p, "chSite"), CheckBox).Checked = False
+                        Vnesi(p, "txtOd", "2031-09-01")
+                        Vnesi(p, "txtDo", "2031-09-30")
+                        Vnesi(p, "txtDatNalOd", "2031-09-01")
+                        Vnesi(p, "txtDatNalDo", "2031-09-30")
+                        Vnesi(p, "txtOrgEd", "30")
+                        Izberi(p, "optTros")
+                        CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                        Dim Redovi As String() = Izvestaj("brojdok", "osnovica")
+                        If Dokr = "" Then Site = Redovi Else BezDokr = Redovi
+                    End Sub)
+            Next
+        Finally
+            Konfig("Dokr_Vo_KnigaDDV", "")
+            Konfig("listtipnaltros", "")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"2|100", "D-3006|200"}, Site)
+        Assert.Equal({"D-3006|200"}, BezDokr)
     End Sub
 
     ' a-pregart of 030001..030003 at location L30: the barcodes under the list are 030001's and

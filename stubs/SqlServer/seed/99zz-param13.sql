@@ -36,3 +36,11 @@ INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint, DaliOrg, DaliKupuv, DaliDev) VALU
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Kurs, KojaVal, Sifra_Pat, Datum_Dok, Rok, Opis) VALUES
     (30, 801, 3004, 'G-3004', 10, 1, '2026-08-01', '12030', '1', '003001', 615, 0, 10, 61.5, '978', '30', '2026-08-01', 60, 'Faktura 3004'),
     (30, 801, 3005, 'G-3005', 10, 1, '2026-08-05', '12030', '1', '003001', 1230, 0, 20, 61.5, '978', NULL, '2026-08-05', 5, 'Faktura 3005');
+
+-- The cost book (a-knfakt "Trosok", journal 10 a cost journal): 003001's receipt 30/20/2 of
+-- 10.9.2031 (118 with 18 VAT) and its invoice D-3006 of 12.9.2031 (236 with 36 VAT), both in
+-- journal 10 as supplier.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_nal, Datum_dok, Datum_Vnes, DanDokCena, Kurs, Toc200, Danok1, Opis)
+VALUES (30, 20, 2, 'V', '2', '003001', 10, '2031-09-10', '2031-09-10 09:00:00', 'N', 1, 118, 18, 'Priem 30-2');
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis) VALUES
+    (30, 802, 3006, 'D-3006', 10, 1, '2031-09-12', '2200', '2', '003001', 0, 236, '2031-09-12', 15, 36, 'Faktura 3006');
