@@ -161,6 +161,34 @@ Public Class ParamOpc13Tests
         Assert.Equal({"D-3006|200"}, BezDokr)
     End Sub
 
+    ' a-upr_kart for unit 30 in November 2031: the differences handed to the new financial
+    ' difference by code, 030001's 60 then 030002's 40; ordered by value 030002's first.
+    <Fact>
+    Public Sub FinansiskaRazlikaPodrerenaPoVrednost()
+        Dim PoSifra As String() = Nothing, PoVrednost As String() = Nothing
+        For Each Vrednost As Boolean In {False, True}
+            Sql.VoEkran(Of WTrgP.ObrFinRazl)(Poraki, SqlStandIn.Meni("a-upr_kart"),
+                Sub(o)
+                    Vnesi(o, "txtOrgEd", "30")
+                    Vnesi(o, "txtPocDat", "2031-11-01")
+                    Vnesi(o, "txtKrDat", "2031-11-30")
+                    CType(SqlStandIn.Kontrola(o, "chPodrVrednost"), CheckBox).Checked = Vrednost
+                    CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                    Dim m As WTrgP.MaskFinRazl = o.MdiParent.MdiChildren.OfType(Of WTrgP.MaskFinRazl)().Single()
+                    Vnesi(m, "txtSifOE", "30")
+                    Vnesi(m, "txtBrDok", SqlStandIn.Kontrola(m, "txtBrDok").Text)
+                    Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                    Dim Stavki As String() = Enumerable.Range(1, Lista.Items.Count).Select(Function(r) Lista.Pole("sifart", r).Trim() & "|" & Tekst(CDec(Val(Lista.Pole("izlez", r).Replace(",", ""))))).
+                        Where(Function(s) Not s.StartsWith("|")).ToArray()
+                    m.Close()
+                    If Vrednost Then PoVrednost = Stavki Else PoSifra = Stavki
+                End Sub)
+        Next
+        Assert.Empty(Poraki)
+        Assert.Equal({"030001|60", "030002|40"}, PoSifra)
+        Assert.Equal({"030002|40", "030001|60"}, PoVrednost)
+    End Sub
+
     ' a-pregart of 030001..030003 at location L30: the barcodes under the list are 030001's and
     ' 030003's, not those of 030002 (M30).
     <Fact>

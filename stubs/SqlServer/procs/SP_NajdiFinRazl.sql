@@ -5,9 +5,9 @@
 -- than at the purchase prices they carry (Razlika); with @AzurNabCStavr 'D' their items take the
 -- average as purchase price. Articles with no difference are left out; by code, with @Podr 'V'
 -- ("podr. po vrednost") by the difference. @AzurProsCena is not read: the stand-in keeps no
--- stored average price to set. @KoiOe, @Sifra_Oe_Baza, @KolkuVrtenja, @Datum_Do1, @Azur_DokMagCena
--- and @Azur_DokMag_TipDok are never sent to it: ObrFinRazl sends them to SP_NajdiFinRazl_Grupa and
--- SP_UprosRedosled.
+-- stored average price to set. @Azur_DokMagCena and @Azur_DokMag_TipDok come always NULL (ObrFinRazl
+-- fills them only for SP_UprosRedosled); @KoiOe, @Sifra_Oe_Baza, @KolkuVrtenja and @Datum_Do1 are
+-- never sent to it (SP_NajdiFinRazl_Grupa's and SP_UprosRedosled's).
 DROP TABLE IF EXISTS temp.ProsCena;
 CREATE TEMP TABLE ProsCena AS
 SELECT s.Sifra_Art, SUM(s.Kolic * s.NabCena) / SUM(s.Kolic) AS Cena

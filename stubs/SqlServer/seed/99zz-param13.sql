@@ -44,3 +44,17 @@ INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sif
 VALUES (30, 20, 2, 'V', '2', '003001', 10, '2031-09-10', '2031-09-10 09:00:00', 'N', 1, 118, 18, 'Priem 30-2');
 INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Danok1, Opis) VALUES
     (30, 802, 3006, 'D-3006', 10, 1, '2031-09-12', '2200', '2', '003001', 0, 236, '2031-09-12', 15, 36, 'Faktura 3006');
+
+-- Unit 30's November 2031 (a-upr_kart): receipt 30/20/3 of 2.11. (10 of 030001 at 20, 10 of 030002
+-- at 16) and sale 30/10/1 of 5.11. (10 of each at their purchase price 8): at the averages of 14
+-- and 12 the goods sent out cost 60 and 40 more.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, Datum_Vnes, DanDokCena, Kurs, Toc200, Opis)
+VALUES (30, 20, 3, 'V', '2', NULL, '2031-11-02', '2031-11-02 09:00:00', 'N', 1, 360, 'Priem 30-3'),
+       (30, 10, 1, 'I', '1', NULL, '2031-11-05', '2031-11-05 09:00:00', 'N', 1, 200, 'Prodazba 30-1');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 30, CAST(d.Sifra_dok AS TEXT), d.Broj_dok, i.RBr, d.Datum_dok, i.Art, d.VlIzl, 10, i.Cena, i.Cena, i.Nab, i.Nab, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 20 AS Dok, 3 AS Br, 1 AS RBr, '030001' AS Art, 20 AS Cena, 20 AS Nab
+                  UNION ALL SELECT 20, 3, 2, '030002', 16, 16
+                  UNION ALL SELECT 10, 1, 1, '030001', 10, 8
+                  UNION ALL SELECT 10, 1, 2, '030002', 10, 8) i ON i.Dok = d.Sifra_dok AND i.Br = d.Broj_dok
+WHERE d.Sifra_oe = 30 AND d.Datum_dok = '2031-11-02' OR d.Sifra_oe = 30 AND d.Datum_dok = '2031-11-05';
