@@ -43,13 +43,13 @@ Public Class ParamOpc13Tests
         Return Convert.ToString(Vrednost).Trim()
     End Function
 
-    ''' <summary>Chooses Preview, presses Prikazi and reads the page of the procedure's table: the given columns.</summary>
+    ''' <summary>Chooses Preview, presses Prikazi and reads the page of the procedure's table (Nothing: the report's own): the given columns.</summary>
     Private Shared Function VoPregled(ByVal Ekran As Form, ByVal Procedura As String, ByVal ParamArray Koloni As String()) As String()
         Izberi(Ekran, "btnPreview")
         CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
         Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
         Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
-        Viewer.ShowNthPage(Izv.dsTek.Tables.IndexOf(Procedura) + 1)
+        Viewer.ShowNthPage(If(Procedura Is Nothing, 1, Izv.dsTek.Tables.IndexOf(Procedura) + 1))
         Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
             Where(Function(r) Not r.IsNewRow).
             Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r.Cells(k).Value)))).ToArray()
@@ -187,6 +187,30 @@ Public Class ParamOpc13Tests
         Assert.Empty(Poraki)
         Assert.Equal({"030001|60", "030002|40"}, PoSifra)
         Assert.Equal({"030002|40", "030001|60"}, PoVrednost)
+    End Sub
+
+    ' a-cenovnik of unit 30 with brand 30: only 030001; the same by styles (Konfig DaliStil D,
+    ' "Po stilovi" ticked).
+    <Fact>
+    Public Sub CenovnikPoBrandIPoStilovi()
+        Dim Brand As String() = Nothing, Stilovi As String() = Nothing
+        Konfig("DaliStil", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-cenovnik"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "30")
+                    Vnesi(p, "txtBrandOd", "30")
+                    Brand = VoPregled(p, Nothing, "Sifra_Art")
+                    Izberi(p, "chPoStilovi")
+                    Stilovi = VoPregled(p, Nothing, "Sifra_Art")
+                End Sub)
+        Finally
+            Konfig("DaliStil", "")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"030001"}, Brand)
+        Assert.Equal({"030001"}, Stilovi)
+        Assert.Contains("EXEC sp_lanvenex_zaliha_oe_stil @Sifra_OE=30", Sql.Log())
     End Sub
 
     ' a-pregart of 030001..030003 at location L30: the barcodes under the list are 030001's and

@@ -58,3 +58,7 @@ FROM Dokr d JOIN (SELECT 20 AS Dok, 3 AS Br, 1 AS RBr, '030001' AS Art, 20 AS Ce
                   UNION ALL SELECT 10, 1, 1, '030001', 10, 8
                   UNION ALL SELECT 10, 1, 2, '030002', 10, 8) i ON i.Dok = d.Sifra_dok AND i.Br = d.Broj_dok
 WHERE d.Sifra_oe = 30 AND d.Datum_dok = '2031-11-02' OR d.Sifra_oe = 30 AND d.Datum_dok = '2031-11-05';
+
+-- Brand 30 (a-cenovnik's brand filter): 030001's.
+INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (30, 'Brend 30');
+UPDATE KatArt SET Sifra_Drg = 30 WHERE Sifra_Art = '030001';
