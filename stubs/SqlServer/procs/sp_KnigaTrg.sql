@@ -5,12 +5,12 @@
 -- also the OUTPUT parameters the report's header shows: @ProdVredn the fiscal sales, @VkalkDan and
 -- @ObvrskaDan the tax taken in and given out, @VrednProd the value given out, @NabVred its
 -- purchase value and @Uplata_Dr the value taken in.
--- Not read: @PrenStornoVlez (cancelled inputs carried over as outputs), @PecFisc_PoDatPec (Konfig
--- KnTrg_PecFisc, the fiscal sales by the day printed), @RazlCeniSamoTKdok (price changes only of
--- documents marked for the trade book), @Iskluci_Sifri_Prim (Konfig iskluci_sifri_prim, receipts
--- of those codes left out) and @PoNabCenaStavr (values at the items' purchase price): the view's
--- entries keep no cancellations, print days, trade-book marks or receipt codes, and its purchase
--- value is already the items' (NabCena).
+-- Not read: @PrenStornoVlez (the screen's "p-pren_svlez", ticked unless cleared), @PecFisc_PoDatPec
+-- (Konfig KnTrg_PecFisc), @RazlCeniSamoTKdok ("m-samotrgkniga": price changes only of documents
+-- kept for the trade book) and @PoNabCenaStavr (Konfig TrgKniga_PoNabCenaStavr): the view's entries
+-- carry no cancellation, fiscal print day or trade-book mark to choose by, and their purchase value
+-- is already the items'. @Iskluci_Sifri_Prim (Konfig iskluci_sifri_prim) is a firm's list the
+-- program passes on without telling what its codes are.
 WITH s AS (
     SELECT * FROM TrgKnigaStavki
     WHERE Sifra_OE = @Sifra_OE AND (@Datum_Otv IS NULL OR Datum >= date(@Datum_Otv)) AND (@Datum_Do IS NULL OR Datum <= date(@Datum_Do))

@@ -3,8 +3,9 @@
 -- sp_lanvenex_zaliha_oe for unit @Sifra_OE (per article its inputs, outputs and stock from Stavr, its
 -- prices from KatArt and the stock's value; the same article filters with the subgroup's start
 -- @PocnuvaSo/@KolkuMesta, brand, brand group and Drugo1..5, @Koi_Artikli, @Iskluci, @SiteArt;
--- @SoPodgrupi only names the layout) with each article's style (with DaliStil the article's second alternative name,
--- KatArt.Alt_Ime2, holds the style's code; its name from Stil), by style and then by @Tip_Podr.
+-- @SoPodgrupi only names the layout) with each article's style (with DaliStil the article's
+-- second alternative name, KatArt.Alt_Ime2, holds the style's code; its name from Stil), by style
+-- and then by @Tip_Podr.
 SELECT * FROM (
   SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, g.Ime_Gr, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg,
          a.Sifra_Tar AS Sifra_Tar, IFNULL(t.ProcOsn, 0) AS ProcOsn, a.Lokacija AS Lokacija, a.Kto AS Kto,
