@@ -3,6 +3,7 @@
 -- document @Sifra_OE/@Sifra_Dok/@Broj_Dok (from sender @Sifra_Prim when given) as SP_StavkiPoDok gives
 -- them, only of the articles whose price in that unit changed on the document's day (RazlCeni of the
 -- unit dated the document's date): up (KrajnaCena above PocetnaCena) with @ZgolNam 'Z', down with 'N'.
+-- @Imadodatna is always NULL from both callers (PecEtik, PecEtikNov).
 SELECT s.*, k.ImeArt AS ImeArt, k.EdMera AS SEdMera, IFNULL(k.SMatUsl, 'M') AS SMatUsl, IFNULL(k.Tezina, 0) AS Tezina,
        IFNULL(k.Alt_Sifra, '') AS Alt_Sifra, IFNULL(d.Kasa, 0) AS Kasa, IFNULL(d.Kurs, 1) AS Kurs,
        ROUND(s.Kolic * s.DokCena * (1 - IFNULL(s.Uces, 0) / 100.0), 2) AS Iznos,

@@ -4,7 +4,7 @@
 -- points): per loyalty client (Klienti) from @Sif_KlientOd to @Sif_KlientDo, the outgoing documents of
 -- unit @Sifra_Oe issued to it (Dokr.Sifra_Kor) in the date range, less document @DokrID_Iskluci: how
 -- many, their value, the points the client has collected (Klienti.Poeni) and the points given on them
--- (Dokr.AltBroj).
+-- (Dokr.AltBroj). @PoKojDatum and @Sifra_Oper come only from PodgDokKlient, which no menu code opens.
 SELECT k.Sifra_Kor, k.ImeKlient, COUNT(d.DokrID) AS BrojDok, IFNULL(SUM(d.Toc200), 0) AS Iznos,
     IFNULL(k.Poeni, 0) AS Poeni, IFNULL(SUM(CAST(IFNULL(NULLIF(TRIM(d.AltBroj), ''), '0') AS INTEGER)), 0) AS DadeniPoeni
 FROM Klienti k

@@ -2,7 +2,8 @@
 -- a-preglnalog "Po divizii" with Konfig divizspec D or T, and MaskGKNal's print): the lines of
 -- sp_Pregl_Nalog_SubAn (journal @Sifra_Nal / @Broj_Nal's ledger lines, view GKStav, of the unit
 -- asked) with their division's name, by division; the outputs @Datum_Nalog and @DaliDev as its
--- columns.
+-- columns. @Datum_Nalog_Od, @Datum_Nalog_Do and @SoGrOrg (always 'N') come only from the date-range
+-- layout (KojIzv DTN: no menu code opens it, and it has no "Po divizii" box).
 SELECT s.Sifra_Nal AS Sifra_Nal, s.Broj_Nal AS Broj_Nal, s.Datum_Nal AS Datum_Nal, s.RbrNalog AS RbrNalog,
        s.Kto_Anal AS Kto_Anal, COALESCE(n.ImeAnal, '') AS ImeAnal, s.Kto_Sint AS Kto_Sint, COALESCE(i.ImeSint, '') AS ImeSint,
        s.Sifra_OE AS Sifra_OE, COALESCE(o.ImeOrg, '') AS ImeOrg, COALESCE(s.Sifra_Kup, '') AS Sifra_Kup, COALESCE(k.ImeKup, '') AS ImeKup,
