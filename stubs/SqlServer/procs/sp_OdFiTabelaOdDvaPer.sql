@@ -2,8 +2,12 @@
 -- "Sporedba na dva perioda", shown with Konfig KojaFirma ELLEBEX): the user-defined financial table
 -- @FiID computed as sp_OdFiTabela does (the journal postings GStav without the client summary rows,
 -- and ANFINDOK; accounts' debit, credit or balance with their signs; sum rows of other rows), of
--- unit @Za_OrgEd or all, for two periods side by side: Iznos the period @Datum_Od..@Datum_Do, Iznos2
--- the period @Datum_Od2..@Datum_Do2, Razlika the second less the first.
+-- unit @Za_OrgEd or the units of group @Za_GrOrgEd (SGrOrg) or all, for two periods side by side:
+-- Iznos the period @Datum_Od..@Datum_Do, Iznos2 the period @Datum_Od2..@Datum_Do2, Razlika the
+-- second less the first. Not read: @Po_Meseci, @So_MinatPer and @So_Kumul (the one-period layout's
+-- month, last-year and cumulative columns, which this comparison has not), @DivizijaOd (Konfig
+-- divizspec; the table's rows choose no division) and @Konto_Raspr (the account of the screen's
+-- distribution key, "Kluc rasp": the stand-in keeps no rule that spreads a table's costs by it).
 WITH Prozorci AS (
     SELECT 'T' AS Koj, date(@Datum_Od) AS Od, date(@Datum_Do) AS Do
     UNION ALL SELECT 'T2', date(@Datum_Od2), date(@Datum_Do2)
@@ -16,6 +20,7 @@ WITH Prozorci AS (
                    FROM Knizenja g
                    WHERE (g.Kto = k.Kto_Anal OR (IFNULL(k.Egzaktno_Kto, 'N') <> 'D' AND g.Kto LIKE k.Kto_Anal || '%'))
                      AND (@Za_OrgEd IS NULL OR g.Sifra_OE = @Za_OrgEd)
+                     AND (@Za_GrOrgEd IS NULL OR g.Sifra_OE IN (SELECT Sifra_OE FROM SGrOrg WHERE Sif_GrOrg = @Za_GrOrgEd))
                      AND (k.TekPocVk = 'P' AND date(g.Datum_Nal) < w.Od
                           OR k.TekPocVk = 'T' AND date(g.Datum_Nal) >= w.Od AND date(g.Datum_Nal) <= w.Do
                           OR IFNULL(k.TekPocVk, 'V') NOT IN ('P', 'T') AND date(g.Datum_Nal) <= w.Do)

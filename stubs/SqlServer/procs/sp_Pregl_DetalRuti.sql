@@ -4,10 +4,14 @@
 -- how many and their value (Toc200); @Poseteni 'D'/'N' only the visited or the missed ones, @DenOdNedelata
 -- one weekday (1 Monday .. 7 Sunday). @Sifra_GrPat keeps the salesmen of that group (SGrPat),
 -- @Podelba1 the clients of that first client division (Komint.Kdrugo1; @KFPod1 'D' all but them).
+-- @RazlProdMest 'D' (the clients' points of sale apart) counts for a route's object only the
+-- documents made for that object (Dokr.Sifra_Obj).
 WITH R AS (
     SELECT r.Sifra_Pat, r.Datum, r.Rbr, r.Sifra_Kup,
-           (SELECT COUNT(*) FROM Dokr d WHERE d.Sifra_Kup = r.Sifra_Kup AND d.Sifra_Pat = r.Sifra_Pat AND date(d.Datum_dok) = date(r.Datum)) AS Br_Dok,
-           (SELECT IFNULL(SUM(d.Toc200), 0) FROM Dokr d WHERE d.Sifra_Kup = r.Sifra_Kup AND d.Sifra_Pat = r.Sifra_Pat AND date(d.Datum_dok) = date(r.Datum)) AS Iznos
+           (SELECT COUNT(*) FROM Dokr d WHERE d.Sifra_Kup = r.Sifra_Kup AND d.Sifra_Pat = r.Sifra_Pat AND date(d.Datum_dok) = date(r.Datum)
+                                   AND (IFNULL(@RazlProdMest, 'N') <> 'D' OR d.Sifra_Obj IS r.Sifra_Obj)) AS Br_Dok,
+           (SELECT IFNULL(SUM(d.Toc200), 0) FROM Dokr d WHERE d.Sifra_Kup = r.Sifra_Kup AND d.Sifra_Pat = r.Sifra_Pat AND date(d.Datum_dok) = date(r.Datum)
+                                   AND (IFNULL(@RazlProdMest, 'N') <> 'D' OR d.Sifra_Obj IS r.Sifra_Obj)) AS Iznos
     FROM RutiZaDatum r
     WHERE (@Sifra_Pat IS NULL OR r.Sifra_Pat = rtrim(@Sifra_Pat))
       AND (@Sifra_GrPat IS NULL OR r.Sifra_Pat IN (SELECT Sifra_Pat FROM SGrPat WHERE Sif_GrPat = rtrim(@Sifra_GrPat)))
