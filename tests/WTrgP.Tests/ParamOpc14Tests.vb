@@ -10,6 +10,7 @@ Imports Xunit
 Public Class ParamOpc14Tests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
+    Private ReadOnly Prasanja As New List(Of String)
 
     Public Sub New(ByVal Fixture As SqlStandIn)
         Sql = Fixture
@@ -135,4 +136,99 @@ Public Class ParamOpc14Tests
         Assert.Empty(Poraki)
         Assert.Equal({"1 Prihodi 31 500 0 -500"}, Grupa)
     End Sub
+
+    ' a-profak with Konfig PodigPodrStaNar A (read as the order screen opens): pro-forma 31/10/3101
+    ' opens with its items by the article's name, barley (Arpa 31) before wheat (Zito 31).
+    <Fact>
+    Public Sub NarackaSoStavkiPoImeNaArtikal()
+        Dim Stavki As String = ""
+        Izvrsi("UPDATE Konfig SET PodigPodrStaNar = 'A'")
+        Try
+            VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    For Each Vrednost As String In {"31", "10", "3101"}
+                        Aktivna(e).Text = Vrednost
+                        e.SelectNextControl(Aktivna(e), True, True, True, True)
+                        Application.DoEvents()
+                    Next
+                    Dim Nar As Object = e.GetType().GetProperty("MojNar", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(e)
+                    Stavki = String.Join(",", If(CType(Nar, WTrgP.BazaNaracki).Stavki, {}).Select(Function(s) s.STSifra_Art & "x" & s.STKolic.ToString("0")))
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET PodigPodrStaNar = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"Prodolzi izm"}, Prasanja)
+        Assert.Equal("031002x6,031001x4", Stavki)
+    End Sub
+
+    ' a-ispfakt with Konfig DajTezAmb D: invoice 31/10/3102 on the screen carries the weight of its
+    ' packaging, 4 crates 031009 of 2.5 kg (the report's parameter Tezina).
+    <Fact>
+    Public Sub FakturaSoTezinaNaAmbalazata()
+        Dim Zaglavie As String = ""
+        Izvrsi("UPDATE Konfig SET DajTezAmb = 'D'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgFraKalk)(Poraki, SqlStandIn.Meni("a-ispfakt"),
+                Sub(p)
+                    SqlStandIn.Kontrola(p, "txtOrgEd").Focus()
+                    For Each Vrednost As String In {"31", "10", "3102"}
+                        Aktivna(p).Text = Vrednost
+                        p.SelectNextControl(Aktivna(p), True, True, True, True)
+                        Application.DoEvents()
+                    Next
+                    CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                    Application.DoEvents()
+                    Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                    Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+                    Zaglavie = String.Join(vbLf, Viewer.Controls.OfType(Of Label)().Select(Function(l) l.Text))
+                    Izv.Close()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET DajTezAmb = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Matches("(?m)^\s*Tezina = 10(\.0+)?\s*$", Zaglavie)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the menu code's screen in the program's main window and runs Akcija on it; the program's
+    ''' questions (MsgKraj) are answered Da and go to Prasanja, other windows to Poraki.
+    ''' </summary>
+    Private Sub VoMaska(Of T As Form)(ByVal Kod As String, ByVal Akcija As Action(Of T))
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Using Odgovor As New Timer With {.Interval = 100}
+                    AddHandler Odgovor.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f IsNot g AndAlso Not f.IsMdiChild AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst).ToList().ForEach(
+                        Sub(f)
+                            If TypeOf f Is WTrgP.MsgKraj Then
+                                Prasanja.Add(CObj(f).Poraka)
+                                CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                            Else
+                                Poraki.Add(f.GetType().Name & ": " & SqlStandIn.TekstNaPoraka(f))
+                                f.Close()
+                            End If
+                        End Sub)
+                    Odgovor.Start()
+                    SqlStandIn.Meni(Kod)()
+                    Dim Ekran As T = g.MdiChildren.OfType(Of T)().Single()
+                    Try
+                        Akcija(Ekran)
+                    Finally
+                        Ekran.Close()
+                        Application.DoEvents()
+                    End Try
+                End Using
+            End Sub))
+    End Sub
+
+    ''' <summary>The field that has the focus (inside the screen's containers).</summary>
+    Private Shared Function Aktivna(ByVal Ekran As Form) As Control
+        Dim c As Control = Ekran.ActiveControl
+        While TypeOf c Is ContainerControl AndAlso CType(c, ContainerControl).ActiveControl IsNot Nothing
+            c = CType(c, ContainerControl).ActiveControl
+        End While
+        Return c
+    End Function
 End Class

@@ -3,7 +3,8 @@
 -- the filters @Sifra_Gr, @Sifra_Podg, @Sifra_Drg; D the suppliers of the articles, KatArt.Kto;
 -- '' all goods, one row per payment term, ObrKomercUsl; any other the subgroups) with its conditions for the buyer (@VlIzl, @Tip_Sif_Kup, @Sif_Kup_Gen)
 -- valid on @Datum_Od: the row of that date, or with @ZemiOdPrethCen 'D' the latest one before it.
--- @DajSamoArt 'D' gives only the codes that have conditions.
+-- @DajSamoArt 'D' gives only the codes that have conditions. Its only caller (MaskUslKomercPer) always
+-- sends @Ostanati 'N' and @Sif_GrOrg_ZaZal NULL, and never @SamoZaDadKup: none of them is read.
 SELECT g.Sif_Art_Gen, g.ImeArt, COALESCE(u.Rok_Dosp, 0) AS Rok_Dosp, u.Datum_Do, COALESCE(u.Uces, 0) AS Uces,
        COALESCE(u.Dod_Uces, 0) AS Dod_Uces, COALESCE(u.Cena, 0) AS Cena, COALESCE(u.MalCena, 0) AS MalCena,
        CASE WHEN COALESCE(u.Cena, 0) <> 0 THEN round((u.MalCena / u.Cena - 1) * 100, 2) ELSE 0 END AS Proc_Marza,

@@ -31,3 +31,26 @@ INSERT INTO GStav (Sifra_Nal, Broj_Nal, Datum_Nal, Datum_Dok, Sifra_OE, Kto_Anal
     (10, 3101, '2031-03-10', '2031-03-10', 31, '7631', 0, 500, 'S', 'N', 0, 1, 'Prihod 31', '', NULL),
     (10, 3101, '2031-03-10', '2031-03-10', 1, '7631', 0, 300, 'S', 'N', 0, 2, 'Prihod 31 na 1', '', NULL),
     (10, 3101, '2031-03-10', '2031-03-10', 1, '7631', 300, 0, 'S', 'N', 0, 3, 'Storno 31 na 1', '', NULL);
+-- a-profak with Konfig PodigPodrStaNar A: pro-forma 31/10/3101 holds wheat 031001 (Zito 31) on its
+-- first line and barley 031002 (Arpa 31) on its second.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('031001', 'Zito 31', 'kg', '002', '000001', 'M', 'D', 'D', 1, 10, 10, 15, 15, 15, 15),
+       ('031002', 'Arpa 31', 'kg', '002', '000001', 'M', 'D', 'D', 1, 10, 10, 12, 12, 12, 12);
+INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, Uces, Rok) VALUES
+    (31, 10, 3101, '003101', '2031-03-10 00:00:00', 'N', 0, 'N', 'N', 1, 0, 0);
+INSERT INTO StaNaracki (NarID, RBr, Sifra_Art, Kolic, DokCena, MagCena, POsn, PTar, Uces, ImeMat, EdMera)
+SELECT n.NarID, s.RBr, s.Art, s.Kolic, 15, 15, 5, '002', 0, k.ImeArt, k.EdMera
+FROM Naracki n JOIN (SELECT 1 AS RBr, '031001' AS Art, 4 AS Kolic UNION ALL SELECT 2, '031002', 6) s
+JOIN KatArt k ON k.Sifra_Art = s.Art
+WHERE n.Sifra_oe = 31 AND n.Sifra_nar = 10 AND n.Broj_nar = 3101;
+-- a-ispfakt with Konfig DajTezAmb D: invoice 31/10/3102 of 11.3.2031 holds 2 kg of wheat 031001 and
+-- 4 crates 031009 (a packaging article of 2.5 kg a piece): 10 kg of packaging.
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
+VALUES ('031009', 'Gajba 31', 'kom', '002', '000001', 'M', 'D', 'D', 1, 50, 50, 50, 50, 50, 50);
+INSERT INTO KatAmb (Sifra_Amb, ImeAmb, SodrziArt, VoGAmb, Povratna, DaliPlastika, Tezina_Amb) VALUES ('031009', 'Gajba 31', 0, 0, 'D', 'N', 2.5);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Datum_dok, DanDokCena, Kurs, Toc200, Opis)
+VALUES (31, 10, 3102, 'I', '1', '003101', '2031-03-11', 'N', 1, 231, 'Prodazba 31 so gajbi');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 31, '10', 3102, i.RBr, '2031-03-11', i.Art, '003101', 'I', i.Kolic, i.Cena, i.Cena, 0, 0, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 1 AS RBr, '031001' AS Art, 2 AS Kolic, 15 AS Cena UNION ALL SELECT 2, '031009', 4, 50) i
+WHERE d.Sifra_oe = 31 AND d.Sifra_dok = 10 AND d.Broj_dok = 3102;
