@@ -2,6 +2,7 @@
 -- (IzvExcel.VirmanIzv, a-virman's list tab): the orders of the ordering party, recipient, their
 -- banks, print, value and document dates (inclusive), amount range, document and form
 -- (@KoiVirmani PP10/PP30/PP40/PP50) given, NULL meaning any; a row's VirID reopens the order.
+-- Named only: @PodrediPo (always K, by recipient, from its only caller ObrKnizIzvod).
 SELECT v.VirID, v.Sifra_Virman, v.Sifra_Nal, IFNULL(n.ImeKup, '') AS ImeNal, v.Sifra_Prim, IFNULL(p.ImeKup, '') AS ImePrim,
        v.Iznos, v.Pov_Nal, v.Pov_Prim, v.Cel, v.Dat_Pec, v.Dat_Upl, v.Dat_Val
 FROM Virmani v LEFT JOIN Komint n ON n.Sifra_Kup = v.Sifra_Nal LEFT JOIN Komint p ON p.Sifra_Kup = v.Sifra_Prim

@@ -2,7 +2,9 @@
 -- a-promart with Konfig SerBrDali D, "So ser br" and "Bez ser br" ticked): the cards sold without a
 -- serial number, the output items (Stavr, direction I) with no KontrSer of articles that carry serial
 -- numbers on other items, between the optional dates in unit @Sifra_OE (or the list @Koi_OE), of the
--- article range and partner given: each with its document, partner, quantity and value.
+-- article range and partner given: each with its document, partner, quantity and value. Named only:
+-- @SeriskiBrOd / @SeriskiBrDo (a-promart's serial number range, which these items, sold without one,
+-- never fall in).
 SELECT s.Datum_Dok, s.Sifra_OE, s.Sifra_Dok, s.Broj_Dok, s.Sifra_Kup, k.ImeKup, s.Sifra_Art, a.ImeArt,
        s.Kolic, s.Cena, ROUND(s.Kolic * s.Cena, 2) AS Iznos
 FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art LEFT JOIN Komint k ON k.Sifra_Kup = s.Sifra_Kup

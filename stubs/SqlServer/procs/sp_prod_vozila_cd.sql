@@ -2,7 +2,8 @@
 -- sold (outgoing documents' lines of articles with a row in Vozila): unit, document, buyer, vehicle,
 -- chassis number (KontrSer, else the vehicle's BrSasija), quantity and value; filters @Sifra_OE or the
 -- unit group @Lista_OE, the dates, the article range @Sifra_Od-@Sifra_Do, the buyer @Kto, group and
--- subgroup.
+-- subgroup. Named only: @Zbiren (D picks the summary layout, sp_prod_vozila_cd_zbiren.xml, which reads
+-- the same columns).
 SELECT d.Sifra_oe AS Sifra_OE, o.ImeOrg, d.Sifra_dok AS Sifra_Dok, d.Broj_dok AS Broj_Dok, d.Datum_dok AS Datum_Dok,
        d.Sifra_Kup, k.ImeKup, k.SMesto, s.Sifra_Art, a.ImeArt, IFNULL(NULLIF(s.KontrSer, ''), v.BrSasija) AS KontrSer,
        s.Kolic, ROUND(s.Kolic * s.DokCena * (1 - IFNULL(s.Uces, 0) / 100.0), 2) AS Iznos
