@@ -1,6 +1,8 @@
 -- Stand-in for SQL Server: procedure sp_PregledKorisnici (PodgKorisnici "P", a-pregl_kor): the
 -- loyalty card holders of the units (@Sifra_OE; @KoiOE a list such as '1,2'), of the buyer, card
--- type, activity and code range given, each with the value of the register's sales to the card
+-- type, activity and code range given, joined (DodadenNa) from @Dat_Zacl_Od to @Dat_Zacl_Do, born
+-- (Datum_Rag) on a day of the month @Den_Raganje_Od..@Den_Raganje_Do and in a month
+-- @Mesec_Raganje_Od..@Mesec_Raganje_Do, each with the value of the register's sales to the card
 -- (document items VlIzl I of documents with Dokr.Sifra_Kor) from @Dat_Promet_Od to
 -- @Dat_Promet_Do: @KorSoPromet P ("with sales", as the screens send it) only those with sales, N
 -- only those without, otherwise all;
@@ -19,6 +21,11 @@ WITH Kor AS (
       AND (@Sifra_Kup IS NULL OR k.Sifra_Kup = @Sifra_Kup) AND (@Aktiven IS NULL OR k.Aktiven = @Aktiven)
       AND (@Sifra_TipKartKor IS NULL OR k.Sifra_TipKartKor = @Sifra_TipKartKor)
       AND (@Sifra_Kor_Od IS NULL OR k.Sifra_Kor >= @Sifra_Kor_Od) AND (@Sifra_Kor_Do IS NULL OR k.Sifra_Kor <= @Sifra_Kor_Do)
+      AND (@Dat_Zacl_Od IS NULL OR date(k.DodadenNa) >= date(@Dat_Zacl_Od)) AND (@Dat_Zacl_Do IS NULL OR date(k.DodadenNa) <= date(@Dat_Zacl_Do))
+      AND (@Den_Raganje_Od IS NULL OR CAST(strftime('%d', k.Datum_Rag) AS INT) >= @Den_Raganje_Od)
+      AND (@Den_Raganje_Do IS NULL OR CAST(strftime('%d', k.Datum_Rag) AS INT) <= @Den_Raganje_Do)
+      AND (@Mesec_Raganje_Od IS NULL OR CAST(strftime('%m', k.Datum_Rag) AS INT) >= @Mesec_Raganje_Od)
+      AND (@Mesec_Raganje_Do IS NULL OR CAST(strftime('%m', k.Datum_Rag) AS INT) <= @Mesec_Raganje_Do)
 ),
 Red AS (SELECT c.Sifra_OE, c.Sifra_Kor, c.ImeKor, c.SMesto, c.LK, c.Aktiven, c.Sifra_Kup, COALESCE(m.ImeKup, '') AS ImeKup,
        c.Sifra_TipKartKor, COALESCE(t.Ime_TipKartKor, '') AS ImeKartKor, c.Nov_Limit, c.Promet

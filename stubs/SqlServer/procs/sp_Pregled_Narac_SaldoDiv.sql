@@ -5,7 +5,9 @@
 -- financial documents ANFINDOK of that division: debit less credit), balance plus order, and whether
 -- that passes the limit. @KoiNarLimit D: only clients with a limit in the division; N: only the ones
 -- over it. Filters as sp_Pregled_Narac: order type, unit (@Sifra_OE or the list @KoiOE), number,
--- order, entry and delivery dates, client, object, the type's direction (@VlIzl), agent, @Realiz.
+-- order, entry and delivery dates, client, object, the type's direction (@VlIzl), agent or agents'
+-- group @GrPat (SGrPat), @Realiz. Named only: @NarIdTrail (IzvSMR's linked-documents title; its
+-- callers never tick "Limit po div", so it never reaches this procedure).
 WITH Nar AS (
     SELECT n.NarID, n.Sifra_oe, n.Sifra_nar, n.Broj_nar, n.Datum_nar, n.Sifra_Kup, a.sifra_div AS Sifra_Div,
            ROUND(SUM(IFNULL(s.Kolic, 0) * IFNULL(s.DokCena, 0) * (1 - IFNULL(s.Uces, 0) / 100.0)
@@ -22,6 +24,7 @@ WITH Nar AS (
       AND (@Datum_Ispor_Od IS NULL OR n.Dat_Isporaka >= date(@Datum_Ispor_Od)) AND (@Datum_Ispor_Do IS NULL OR n.Dat_Isporaka < date(@Datum_Ispor_Do, '+1 day'))
       AND (@Sifra_Kup IS NULL OR n.Sifra_Kup = @Sifra_Kup) AND (@Sifra_Obj IS NULL OR n.Sifra_Obj = @Sifra_Obj)
       AND (@VlIzl IS NULL OR t.VlIzl = @VlIzl) AND (@Sifra_Pat IS NULL OR n.Sifra_Pat = @Sifra_Pat)
+      AND (@GrPat IS NULL OR CAST(n.Sifra_Pat AS INT) IN (SELECT CAST(Sifra_Pat AS INT) FROM SGrPat WHERE Sif_GrPat = @GrPat))
       AND (@Realiz IS NULL OR @Realiz = 'S' OR IFNULL(n.Realiziran, 'N') = @Realiz)
     GROUP BY n.NarID, a.sifra_div),
 Saldo AS (
