@@ -176,8 +176,8 @@ Public Class IzvLayoutTests
         Assert.Equal({"Sif_GrOrg Ime_GrOrg Sifra_Art imeart sifra_podg sifra_tar Cena Dozv Nabavna Marza", "PL 001002 61 45 35.56"}, Rez)
     End Sub
     ' a-prodsovrat for unit 87 in September 2027 (seed 99b-izvkomerc.sql): what each article sold
-    ' (coffee 15 for 900, tea 10 for 400, juice 25 for 500) and what came back (nothing), in the grid
-    ' of sp_Prodadeno_Vrateno.xml.
+    ' (tea 10 for 400, coffee 15 for 900, juice 25 for 500: by name, the screen's first order) and what
+    ' came back (nothing), in the grid of sp_Prodadeno_Vrateno.xml.
     <Fact>
     Public Sub ProdadenoIVratenoNaEkran()
         Dim Rez As String() = Nothing
@@ -188,7 +188,7 @@ Public Class IzvLayoutTests
                 Rez = Ekran(p, "Sifra_Art", "Prodadeno", "Vrateno", "VrednProdadeno")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"Sifra_Art imeart Edmera Prodadeno Vrateno VrednProdadeno VrednVrateno ProcVrateno", "008701 15 0 900", "008702 10 0 400", "008703 25 0 500"}, Rez)
+        Assert.Equal({"Sifra_Art imeart Edmera Prodadeno Vrateno VrednProdadeno VrednVrateno ProcVrateno", "008702 10 0 400", "008701 15 0 900", "008703 25 0 500"}, Rez)
     End Sub
     ' a-mes_izv_real of salesman 87 in September 2027 at 2 denars a euro (seed 99b-izvkomerc.sql) with
     ' Konfig flxgakt D, which sends Ekran the grouping F and starts the layout without the grouping's
