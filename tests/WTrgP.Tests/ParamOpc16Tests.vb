@@ -147,4 +147,32 @@ Public Class ParamOpc16Tests
         Assert.Empty(Poraki)
         Assert.Equal({"033001|-2|100|110"}, Promeni)
     End Sub
+    ' a-promtar for the output ledger ("I") without "Stavki", unit 33 in March 2033: 33/10/1 and 33/10/2
+    ' (300 and 30 at 5 %), in the sums and in "Podelba 1"; with the journal dates of March only
+    ' 33/10/1, whose journal 33/1 is of 10.3 (33/10/2's 33/2 is of 10.4).
+    <Fact>
+    Public Sub PrometPoTarifiPoDatumNaNalog()
+        Dim Site, SitePod, Mart, MartPod As String()
+        Sql.VoEkran(Of WTrgP.PodgPromTar)(Poraki, SqlStandIn.Meni("a-promtar"),
+            Sub(p)
+                Vnesi(p, "txtKniga", "I")
+                Vnesi(p, "txtOrgEd", "33")
+                Vnesi(p, "txtOd", "2033-03-01")
+                Vnesi(p, "txtDo", "2033-03-31")
+                Stikliraj(p, "chStavki", False)
+                Stikliraj(p, "chSubRPod1", True)
+                Site = VoPregled(p, "sp_PrometTarifiSum", "POsn", "BrDok", "Iznos")
+                SitePod = VoPregled(p, "sp_Promet_Tarifi_Podelba1", "POsn", "BrDok", "Iznos")
+                Vnesi(p, "txtDatNalOd", "2033-03-01")
+                Vnesi(p, "txtDatNalDo", "2033-03-31")
+                Stikliraj(p, "chSite1", False)
+                Mart = VoPregled(p, "sp_PrometTarifiSum", "POsn", "BrDok", "Iznos")
+                MartPod = VoPregled(p, "sp_Promet_Tarifi_Podelba1", "POsn", "BrDok", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"5 2 330"}, Site)
+        Assert.Equal({"5 2 330"}, SitePod)
+        Assert.Equal({"5 1 300"}, Mart)
+        Assert.Equal({"5 1 300"}, MartPod)
+    End Sub
 End Class

@@ -4,7 +4,8 @@
 -- DrgPodel.Sifra_drg1 → DrgPodel1) and, with @PoTarifi D, by tax rate: number of documents, value
 -- without tax, discount, tax and value with tax. Filters: direction @VlIzl, unit @Sifra_OE (or the
 -- list @KoiOE), document type, journal type (@KFSifra_Nal D: every one but @Sifra_Nal), document dates,
--- number ranges, client, agent and Sifra_Za when given.
+-- number ranges, client, agent and Sifra_Za when given; journal dates @Datum_Nal_Od/@Datum_Nal_Do: only
+-- the documents booked in a journal (Nalozi of Sifra_nal/Broj_nal) dated between them.
 SELECT CASE WHEN @PoTarifi = 'D' THEN s.PTar END AS PTar, CASE WHEN @PoTarifi = 'D' THEN s.POsn END AS POsn,
        IFNULL(p.Sifra_drg1, '') AS Sifra_Drg1, IFNULL(p1.Ime_drg1, '') AS Ime_Drg1,
        COUNT(DISTINCT s.DokrID) AS BrDok, SUM(s.Iznos) AS Iznos, SUM(s.Rabat) AS Rabat, SUM(s.Danok) AS Danok,
@@ -21,5 +22,7 @@ WHERE (@Sifra_OE IS NULL OR s.Sifra_OE = @Sifra_OE) AND (@KoiOE IS NULL OR ',' |
   AND (@Broj_Nal_Od IS NULL OR s.Broj_Nal >= @Broj_Nal_Od) AND (@Broj_Nal_Do IS NULL OR s.Broj_Nal <= @Broj_Nal_Do)
   AND (@Sifra_Kup IS NULL OR s.Sifra_Kup = @Sifra_Kup) AND (@Sifra_Prim IS NULL OR s.Sifra_Prim = @Sifra_Prim)
   AND (@Sifra_Za IS NULL OR s.Sifra_Za = @Sifra_Za) AND (@Sifra_Pat IS NULL OR s.Sifra_Pat = @Sifra_Pat)
+  AND (@Datum_Nal_Od IS NULL AND @Datum_Nal_Do IS NULL OR EXISTS (SELECT 1 FROM Nalozi n WHERE n.Sifra_Nal = s.Sifra_Nal AND n.Broj_Nal = s.Broj_Nal
+       AND (@Datum_Nal_Od IS NULL OR date(n.Datum_Nal) >= date(@Datum_Nal_Od)) AND (@Datum_Nal_Do IS NULL OR date(n.Datum_Nal) <= date(@Datum_Nal_Do))))
 GROUP BY CASE WHEN @PoTarifi = 'D' THEN s.POsn END, CASE WHEN @PoTarifi = 'D' THEN s.PTar END, p.Sifra_drg1
 ORDER BY POsn DESC, Sifra_Drg1;
