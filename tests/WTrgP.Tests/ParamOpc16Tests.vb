@@ -175,4 +175,25 @@ Public Class ParamOpc16Tests
         Assert.Equal({"5 1 300"}, Mart)
         Assert.Equal({"5 1 300"}, MartPod)
     End Sub
+    ' a-ceni_otst for unit 33, closed in May 2033: order 33/1's products 033004 and 033005 taken in at 60
+    ' and 6 against 25 apiece of material; with the products' mark Drugo1 33 only 033004.
+    <Fact>
+    Public Sub OtstapuvanjeNaCeniPoOznakaNaProizvod()
+        Dim Site, Drugo As String()
+        Sql.VoEkran(Of WTrgP.PodgKaloRazl)(Poraki, SqlStandIn.Meni("a-ceni_otst"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "33")
+                Vnesi(p, "txtOd", "2033-05-01")
+                Vnesi(p, "txtDo", "2033-05-31")
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Site = Izvestaj("Sifra_Art", "Kolic", "Cena", "CenaPresm", "Razlika")
+                Vnesi(p, "txtDrugo1", "33")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Drugo = Izvestaj("Sifra_Art", "Kolic", "Cena", "CenaPresm", "Razlika")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"033004|2|60|25|35", "033005|2|6|25|-19"}, Site)
+        Assert.Equal({"033004|2|60|25|35"}, Drugo)
+    End Sub
 End Class

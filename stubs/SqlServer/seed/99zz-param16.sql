@@ -33,3 +33,22 @@ WHERE d.Sifra_oe = 33 AND d.Sifra_dok = 10;
 -- Unit group GR33 (unit 33 only), for a-promcenaproc's prices raised by unit group.
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR33', 'Grupa 33', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR33', 33);
+-- Work order 33/1 (a-ceni_otst), closed 20.5.2033: receipt 33/60/1 of 10.5 took in 2 of product 033004
+-- (mark Drugo1 33) at 60 and 2 of 033005 at 6; requisition 33/50/1 of 5.5 issued 4 of material 033006
+-- at 25 (100, 25 a product).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Drugo1) VALUES
+    ('033004', 'Proizvod 3304', 'kom', '002', '000001', 'M', 'D', 'D', 1, 60, 60, 60, 60, 60, 60, 33),
+    ('033005', 'Proizvod 3305', 'kom', '002', '000001', 'M', 'D', 'D', 1, 6, 6, 6, 6, 6, 6, NULL),
+    ('033006', 'Surovina 3306', 'kom', '002', '000001', 'M', 'D', 'D', 1, 25, 25, 25, 25, 25, 25, NULL);
+INSERT INTO RabNal (Sifra_oeRab, Broj_RabN, Datum_Otv, Datum_Zatv, Opis, Sifra_OePrim) VALUES (33, 1, '2033-05-02 00:00:00', '2033-05-20 00:00:00', 'Nalog 33', 33);
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Kurs, Opis)
+VALUES (33, 60, 1, 'V', '2', '2033-05-10', 'N', 1, 'Priem 33'), (33, 50, 1, 'I', '1', '2033-05-05', 'N', 1, 'Trebovanje 33');
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+SELECT d.DokrID, 33, d.Sifra_dok, 1, i.RBr, d.Datum_dok, i.Art, d.VlIzl, i.Kolic, i.Cena, i.Cena, i.Cena, i.Cena, 5, '002', 0, 'N'
+FROM Dokr d JOIN (SELECT 60 AS Dok, 1 AS RBr, '033004' AS Art, 2 AS Kolic, 60 AS Cena
+                  UNION ALL SELECT 60, 2, '033005', 2, 6
+                  UNION ALL SELECT 50, 1, '033006', 4, 25) i ON i.Dok = d.Sifra_dok
+WHERE d.Sifra_oe = 33 AND d.Sifra_dok IN (50, 60);
+INSERT INTO DokRabNal (DokrID, RabNalID, Sifra_Oe, Datum_Dok, Tip_RabStav)
+SELECT d.DokrID, r.RabNalID, 33, d.Datum_dok, CASE d.Sifra_dok WHEN 60 THEN 'P' ELSE 'T' END
+FROM Dokr d JOIN RabNal r ON r.Sifra_oeRab = 33 AND r.Broj_RabN = 1 WHERE d.Sifra_oe = 33 AND d.Sifra_dok IN (50, 60);
