@@ -3,7 +3,8 @@
 -- @Datum_Do (document items VlIzl I of documents for buyers, TipDok.Sifra_Za @Sifra_Za, of type
 -- @TipDokProd if given), month by month (M01 .. M12) with the total quantity and value; filtered
 -- by unit, articles, buyers, group, subgroup, supplier (@Kto) and brand; in the order @Podred (A
--- name, otherwise code).
+-- name, otherwise code). Named only: @Kurs and @TipDok_Mat, sent by ObrExpPellaria's sales export alone,
+-- a screen no menu code opens.
 SELECT CASE @PoOeKup WHEN 'O' THEN CAST(s.Sifra_OE AS TEXT) ELSE COALESCE(s.Sifra_Kup, d.Sifra_Kup, '') END AS Sifra,
        COALESCE(CASE @PoOeKup WHEN 'O' THEN o.ImeOrg ELSE m.ImeKup END, '') AS Ime,
        ROUND(SUM(CASE strftime('%m', s.Datum_Dok) WHEN '01' THEN v.Vred ELSE 0 END), 2) AS M01,

@@ -4,7 +4,8 @@
 -- a client (Rbr its place by value), with the quantity and value; filters of article range, group,
 -- subgroup, brand (sifra_drg) and client; @RazbijSostav 'D' counts a sold article that has a bill of
 -- material (Sostav) as its materials (quantity per Za_Kolku pieces). @Podred A orders the ten by
--- name, S by code, P by the sales.
+-- name, S by code, P by the sales. Named only: @ImePlan and @Sifra_OEPlan, the plan the screen requires:
+-- plans are kept by article (PlanAzSta), the ten are clients, so no plan stands beside them.
 WITH K AS (
     SELECT s.Sifra_Kup, SUM(s.Kolic * COALESCE(c.Ima_Kolic / IFNULL(NULLIF(c.Za_Kolku, 0), 1), 1)) AS Kolic, SUM(s.Kolic * s.Cena) AS Vrednost
     FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art LEFT JOIN Podgrupi g ON g.Sifra_Podg = a.sifra_podg

@@ -3,7 +3,9 @@
 -- production unit @Sifra_OE_Pvo (NULL: any) opened from @Datum, numbers @Broj_RabN_Od to
 -- @Broj_RabN_Do, with what the receipts tied to the order (DokRabNal 'P') took in, what is left and
 -- its share, and the article's stock in unit @Sifra_OE_Zal; only items with at least @ProcZaPrik %
--- left; Grupa is the article code's first @KolkuMesta characters.
+-- left; Grupa is the article code's first @KolkuMesta characters. Named only: @NedProd (D: "weekly plan of
+-- work with sales and stock"), which chooses the title and the layout's code (PvoTek NPR); the rows,
+-- with the stock, are the same.
 SELECT Grupa, Sifra_oeRab, Broj_RabN, Datum_Otv, Sifra_Art, ImeArt, EdMera, Planirano, Proizvedeno,
     Planirano - Proizvedeno AS Ostanuva, ROUND((Planirano - Proizvedeno) * 100.0 / Planirano, 2) AS ProcOstanuva, Zaliha
 FROM (SELECT substr(s.Sifra_Art, 1, @KolkuMesta) AS Grupa, r.Sifra_oeRab, r.Broj_RabN, r.Datum_Otv, s.Sifra_Art, a.ImeArt, a.EdMera,

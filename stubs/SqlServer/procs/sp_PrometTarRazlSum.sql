@@ -3,7 +3,8 @@
 -- PocVred and KrVred columns: the retail price differences (RazlProd) of the unit (@Sifra_OE, or the list
 -- @KoiOE) between @Datum_Od and @Datum_Do, in the article range, summed per tax rate: the stock's
 -- value at the old prices (PocVred) and at the new ones (KrVred), the increases (Vr_Vlez) and
--- decreases (Vr_Izlez), with tax when @SoDanok is 'D'.
+-- decreases (Vr_Izlez), with tax when @SoDanok is 'D'. Named only: @KFSifra_Nal (the screen's "all but
+-- the journal type", but this sub-report is sent no journal type to leave out).
 SELECT PTar, POsn, ROUND(SUM(Kolic * StaraCena * Koef), 2) AS PocVred, ROUND(SUM(Kolic * NovaCena * Koef), 2) AS KrVred,
        ROUND(SUM(CASE WHEN VlIzl = 'V' THEN Iznos_Razl * Koef ELSE 0 END), 2) AS Vr_Vlez,
        ROUND(SUM(CASE WHEN VlIzl = 'I' THEN Iznos_Razl * Koef ELSE 0 END), 2) AS Vr_Izlez

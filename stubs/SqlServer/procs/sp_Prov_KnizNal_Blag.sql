@@ -2,7 +2,9 @@
 -- the check of the cash and bank statements posted into the general ledger: per statement of type
 -- @Sifra_Nal (numbers, dates and unit as given) that has entries, the money in and out that the
 -- statement holds against what its journal posted on the type's cash account (Kto_Blag), and the
--- difference; with @DaliNeslozeni 'D' only the statements that do not agree.
+-- difference; with @DaliNeslozeni 'D' only the statements that do not agree. Named only: @KnizBlagPoStavki
+-- (the settings KnizBlagPoStavki/KasStavDetal: the cash book posted item by item or summed), which
+-- changes no statement's totals that the check compares.
 SELECT * FROM (
     SELECT n.Sifra_Nal, n.Broj_Nal, n.Datum_Nal, t.Kto_Blag,
            (SELECT IFNULL(SUM(k.Dolzi), 0) FROM KasStav k WHERE k.Sifra_Nal = n.Sifra_Nal AND k.Broj_Nal = n.Broj_Nal
