@@ -5,7 +5,8 @@
 -- and catalog prices (PecEtik: a document's labels, a-pec_lab_prdok; PecEtikNov, a-pec_lab_prdok2, also
 -- the second alternative name, the subgroup's name and the header's dispatch note). @Sifra_Kup, when given, keeps the client's documents only.
 -- @DokrID, when given, picks the document by its ID instead (a-zprerab's "Prevzemi", which also reads the
--- article's tariff as Sifra_Tar).
+-- article's tariff as Sifra_Tar). @Sifra_Prim and @Imadodatna are named only: the header is read by
+-- unit, type and number alone (SP_PodigniDokr), and a transfer's parallel copy by SP_DokrId.
 SELECT s.*, k.ImeArt AS ImeArt, k.EdMera AS SEdMera, IFNULL(k.SMatUsl, 'M') AS SMatUsl, IFNULL(k.Tezina, 0) AS Tezina,
        IFNULL(k.Alt_Sifra, '') AS Alt_Sifra, '' AS ImeBoja, '' AS ImeVelic, IFNULL(k.MKProiz, '') AS MkProiz, '' AS Tekst_Kasa_AnFin, IFNULL(d.Kasa, 0) AS Kasa, IFNULL(d.Kurs, 1) AS Kurs,
        ROUND(s.Kolic * s.DokCena * (1 - IFNULL(s.Uces, 0) / 100.0), 2) AS Iznos,

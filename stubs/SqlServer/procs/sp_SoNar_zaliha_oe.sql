@@ -2,7 +2,7 @@
 -- IzvMater.ZalihaPoNar): per article ordered in the open (not realised) orders of the unit (@Sifra_OE,
 -- or the list @KoiOE), the quantity still to deliver (Naracano), the stock in the unit @Sifra_OEZal
 -- (the ordering unit when null) and what is left (Ostanuva). Filters: article range, supplier, group,
--- subgroup, tariff, location; @Koi_Artikli S non-zero, P positive, N negative, 0 zero Ostanuva.
+-- subgroup, tariff, location, the order group @Sifra_GrNar (TipNarac.Sifra_GrNar); @Koi_Artikli S non-zero, P positive, N negative, 0 zero Ostanuva.
 -- @Tip_Podr orders: A by name, G by group, P by subgroup, L by location, otherwise by code.
 SELECT *, Zaliha - Naracano AS Ostanuva FROM (
   SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, a.Sifra_Podg AS Sifra_Podg,
@@ -10,8 +10,8 @@ SELECT *, Zaliha - Naracano AS Ostanuva FROM (
          IFNULL((SELECT SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) FROM Stavr s
                  WHERE s.Sifra_Art = a.Sifra_Art AND s.Sifra_OE = IFNULL(@Sifra_OEZal, @Sifra_OE)), 0) AS Zaliha
   FROM (SELECT st.Sifra_Art, SUM(st.Kolic - IFNULL(st.Realiz_Kolic, 0)) AS Naracano
-        FROM Naracki na JOIN StaNaracki st ON st.NarID = na.NarID
-        WHERE IFNULL(na.Realiziran, 'N') <> 'D' AND IFNULL(st.Realiziran, 'N') <> 'D'
+        FROM Naracki na JOIN StaNaracki st ON st.NarID = na.NarID LEFT JOIN TipNarac tn ON tn.Sifra_Nar = na.Sifra_nar
+        WHERE IFNULL(na.Realiziran, 'N') <> 'D' AND IFNULL(st.Realiziran, 'N') <> 'D' AND (@Sifra_GrNar IS NULL OR tn.Sifra_GrNar = @Sifra_GrNar)
           AND (@Sifra_OE IS NULL OR na.Sifra_oe = @Sifra_OE) AND (@KoiOE IS NULL OR ',' || @KoiOE || ',' LIKE '%,' || na.Sifra_oe || ',%')
         GROUP BY st.Sifra_Art) n
   JOIN KatArt a ON a.Sifra_Art = n.Sifra_Art

@@ -5,7 +5,8 @@
 -- day; with @RazbijSostav 'D' an ordered article that has a bill of material (Sostav) counts as its raw
 -- materials. Besides the article filters of sp_SoNar_zaliha_oe: brand (@Sifra_Brand, KatArt.sifra_drg),
 -- @KFLokacija (a location left out) and @Iskluci 'D' leaving out excluded articles; @Sifra_ZBrand (a
--- brand group) has no table here.
+-- brand group) has no table here. @MoraKatSts and @Sifra_KatStatus are named only: ObrZatvNarZal
+-- sends them, and no menu code opens it.
 SELECT *, Zaliha - Naracano AS Ostanuva FROM (
   SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, a.Sifra_Podg AS Sifra_Podg,
          a.Lokacija AS Lokacija, n.Naracano,

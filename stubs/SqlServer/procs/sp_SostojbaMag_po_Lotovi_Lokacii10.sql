@@ -5,7 +5,8 @@
 -- article, lot, use-by range, status, group, subgroup, supplier @Kto, division @Sifra_Div; @KoiArt R
 -- not zero, P positive, N negative, 0 zero, NULL all; @Zbirno 'N' keeps each SSCC on its own row
 -- ('D' sums them); @RazlMax keeps the rows whose use-by date is at most that many days away
--- (DenaDoRok, days from today; RokRed is yymmdd, as the program writes it).
+-- (DenaDoRok, days from today; RokRed is yymmdd, as the program writes it). @SoProsProd is named
+-- only: both callers send D always.
 SELECT m.Sifra_Art, k.ImeArt, k.EdMera, m.LotBr, m.Lokacija, m.RokRed, m.Sifra_KatStatus, s.ImeKatStatus,
        CASE WHEN @Zbirno = 'N' THEN m.SSCC_Oznaka ELSE NULL END AS SSCC_Oznaka,
        p.Sifra_Gr, k.Sifra_Podg, k.kto AS Kto, k.sifra_div AS Sifra_Div,

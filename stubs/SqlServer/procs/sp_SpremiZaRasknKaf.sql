@@ -3,7 +3,9 @@
 -- by norms (GotovPro 'D'): per item and material, the item's quantity times the material's quantity
 -- for Za_Kolku, issued from the unit's first unit of materials (GotovSurovOrg, else the unit
 -- itself) at the material's purchase price; @Sifra_ArtNemaRaskn returns an article of the document
--- that has no norm there (empty when all have one).
+-- that has no norm there (empty when all have one). @Sifra_OEPr, @Datum, @BrVrtenja, @KoiNacPlak,
+-- @SamoOdGSostav and @RasknNorPoNNab are named only: ObrRaskNormOdPromet sends them here in its
+-- mode K, which no menu code opens (a-raskn-norm-prom's mode P runs sp_SpremiZaRasknKafPromet).
 SELECT COALESCE((SELECT g.Sifra_OE_Sur FROM GotovSurovOrg g WHERE g.Sifra_OE_Got = d.Sifra_oe ORDER BY g.Reden LIMIT 1), d.Sifra_oe) AS Sifra_OE,
     n.Sifra_Sur AS Sifra_art, ROUND(s.Kolic * n.Kolicina / COALESCE(NULLIF(n.Za_Kolku, 0), 1), 4) AS Kolic,
     'N' AS DanDokCena, k.Nabavna AS DokCena, COALESCE(t.ProcOsn, 0) AS POsn, k.Sifra_Tar AS Sifra_tar

@@ -1,0 +1,215 @@
+Imports System.Data
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
+''' param17), chosen as a user does: the option, then Prikazi. The rows are seed/99zz-param17.sql's:
+''' unit 34's documents of August and September 2029 and its buyers 003401..003403.
+''' </summary>
+<Collection("WTrgP")>
+Public Class ParamOpc17Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Pole Is DateTimePicker Then
+            CType(Pole, DateTimePicker).Value = Date.Parse(Tekst)
+            Return
+        ElseIf TypeOf Pole Is WTrgP.DatumTextBox Then
+            CType(Pole, WTrgP.DatumTextBox).Value = Date.Parse(Tekst)
+            Return
+        End If
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Ime As String, Optional ByVal Vklucen As Boolean = True)
+        Dim Kopce As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Kopce Is RadioButton Then CType(Kopce, RadioButton).Checked = Vklucen Else CType(Kopce, CheckBox).Checked = Vklucen
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Ticks (or clears) the item of code Kod in a checked list.</summary>
+    Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String, Optional ByVal Vklucen As Boolean = True)
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        Dim i As Integer = Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod)
+        l.SetItemChecked(i, Vklucen)
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Tekst(ByVal Vrednost As Object) As String
+        If TypeOf Vrednost Is Decimal OrElse TypeOf Vrednost Is Double Then Return CDec(Vrednost).ToString("0.##")
+        Return Convert.ToString(Vrednost).Trim()
+    End Function
+
+    ''' <summary>
+    ''' Presses Prikazi and reads the viewer it opened: the given columns of each row joined by
+    ''' blanks (rows whose first column is empty left out); closes it.
+    ''' </summary>
+    Private Shared Function Prikazi(ByVal Ekran As Form, ByVal ParamArray Koloni As String()) As String()
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Viewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().
+            Where(Function(r) Tekst(r.Cells(Koloni(0)).Value) <> "").
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r.Cells(k).Value))).Trim()).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    ' a-spis_fakt for unit 34 in September 2029: invoices 34/10/1 (003401, salesman 34) and 34/10/2
+    ' (003402, salesman 340). Buyer division 1 34, article division 1 34, town G34, type T34, kind 34
+    ' and level 34 keep 34/10/1; region R341 keeps 34/10/2; salesman 340 with "Ist tek" T (the
+    ' buyer's present salesman, the screen's default) both; "Prik pren" adds the transfer 34/341/1.
+    <Fact>
+    Public Sub SpisokNaFakturiPoPodelbiGradRegionTipPatnikIPrenosnici()
+        Dim Site, Pod, Drugo, Grad, Region, TipKup, Vid, Nivo, Tekoven, Prenos As String()
+        Dim Koloni As String() = {"Sifra_Dok", "Broj_Dok", "Sifra_Kup"}
+        Sql.VoEkran(Of WTrgP.PodgProdArt)(Poraki, SqlStandIn.Meni("a-spis_fakt"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "34")
+                Vnesi(p, "txtOd", "2029-09-01")
+                Vnesi(p, "txtDo", "2029-09-30")
+                Site = Prikazi(p, Koloni)
+                Vnesi(p, "txtPod1", "34")
+                Pod = Prikazi(p, Koloni)
+                Vnesi(p, "txtPod1", "")
+                Vnesi(p, "txtDrugo1", "34")
+                Drugo = Prikazi(p, Koloni)
+                Vnesi(p, "txtDrugo1", "")
+                Cekiraj(p, "lstGradovi", "G34")
+                Grad = Prikazi(p, Koloni)
+                Cekiraj(p, "lstGradovi", "G34", False)
+                Cekiraj(p, "lstReg", "R341")
+                Region = Prikazi(p, Koloni)
+                Cekiraj(p, "lstReg", "R341", False)
+                Vnesi(p, "txtTipKup", "T34")
+                TipKup = Prikazi(p, Koloni)
+                Vnesi(p, "txtTipKup", "")
+                Vnesi(p, "txtSifraTip", "34")
+                Vid = Prikazi(p, Koloni)
+                Vnesi(p, "txtSifraTip", "")
+                Vnesi(p, "txtNivo", "34")
+                Nivo = Prikazi(p, Koloni)
+                Vnesi(p, "txtNivo", "")
+                Vnesi(p, "txtPat", "340")
+                Vnesi(p, "txtIstTek", "T")
+                Tekoven = Prikazi(p, Koloni)
+                Vnesi(p, "txtPat", "")
+                Izberi(p, "chPrikPren")
+                Prenos = Prikazi(p, Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Dim Prva As String() = {"10 1 003401"}
+        Assert.Equal({"10 1 003401", "10 2 003402"}, Site)
+        Assert.Equal(Prva, Pod)
+        Assert.Equal(Prva, Drugo)
+        Assert.Equal(Prva, Grad)
+        Assert.Equal({"10 2 003402"}, Region)
+        Assert.Equal(Prva, TipKup)
+        Assert.Equal(Prva, Vid)
+        Assert.Equal(Prva, Nivo)
+        Assert.Equal({"10 1 003401", "10 2 003402"}, Tekoven)
+        Assert.Equal({"10 1 003401", "10 2 003402", "341 1"}, Prenos)
+    End Sub
+
+    ' a-stasani_fakt for September 2029, "Aktiven" and "Moze ispor" (D D on opening) cleared:
+    ' F-3401 (003401, salesman 34), F-3402 (003402, 340, not active), F-3403 (003403, 340, may not
+    ' be supplied). Division 1 34, town G34, kind 34 and level 34 keep 003401; region R341 the
+    ' other two; "Aktiven" N 003402; "Moze ispor" N 003403; salesman 340 with "Ist tek" T (the
+    ' buyer's present one: 340 for 003401 and 003402).
+    <Fact>
+    Public Sub StasaniFakturiPoPodelbaGradRegionAktivniIPatnik()
+        Dim Site, Pod, Grad, Region, Vid, Nivo, Aktivni, Ispor, Tekoven As String()
+        Sql.VoEkran(Of WTrgP.PodgStasaniFakt)(Poraki, SqlStandIn.Meni("a-stasani_fakt"),
+            Sub(p)
+                Vnesi(p, "txtOd", "2029-09-01")
+                Vnesi(p, "txtDo", "2029-09-30")
+                Vnesi(p, "txtAktKom", "")
+                Vnesi(p, "txtMozeIspor", "")
+                Site = Prikazi(p, "Sifra_Kup")
+                Vnesi(p, "txtPod1", "34")
+                Pod = Prikazi(p, "Sifra_Kup")
+                Vnesi(p, "txtPod1", "")
+                Cekiraj(p, "lstGradovi", "G34")
+                Grad = Prikazi(p, "Sifra_Kup")
+                Cekiraj(p, "lstGradovi", "G34", False)
+                Cekiraj(p, "lstReg", "R341")
+                Region = Prikazi(p, "Sifra_Kup")
+                Cekiraj(p, "lstReg", "R341", False)
+                Vnesi(p, "txtSifraTip", "34")
+                Vid = Prikazi(p, "Sifra_Kup")
+                Vnesi(p, "txtSifraTip", "")
+                Vnesi(p, "txtNivo", "34")
+                Nivo = Prikazi(p, "Sifra_Kup")
+                Vnesi(p, "txtNivo", "")
+                Vnesi(p, "txtAktKom", "N")
+                Aktivni = Prikazi(p, "Sifra_Kup")
+                Vnesi(p, "txtAktKom", "")
+                Vnesi(p, "txtMozeIspor", "N")
+                Ispor = Prikazi(p, "Sifra_Kup")
+                Vnesi(p, "txtMozeIspor", "")
+                Vnesi(p, "txtPat", "340")
+                Vnesi(p, "txtIstTek", "T")
+                Tekoven = Prikazi(p, "Sifra_Kup")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"003401", "003402", "003403"}, Site)
+        Assert.Equal({"003401"}, Pod)
+        Assert.Equal({"003401"}, Grad)
+        Assert.Equal({"003402", "003403"}, Region)
+        Assert.Equal({"003401"}, Vid)
+        Assert.Equal({"003401"}, Nivo)
+        Assert.Equal({"003402"}, Aktivni)
+        Assert.Equal({"003403"}, Ispor)
+        Assert.Equal({"003401", "003402"}, Tekoven)
+    End Sub
+
+    ' a-zal_ponar for unit 34: the open orders hold 4 of 034001 (type 341, order group 34) and 6 of
+    ' 034002 (type 342, group 341); order group 34 keeps 034001 only.
+    <Fact>
+    Public Sub ZalihaPoNarackiPoGrupaNaNaracki()
+        Dim Site As String() = Nothing, Grupa As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-zal_ponar"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "34")
+                Izberi(p, "btnPreview")
+                Site = Prikazi(p, "Sifra_Art", "Naracano")
+                Vnesi(p, "txtGrNar", "34")
+                Grupa = Prikazi(p, "Sifra_Art", "Naracano")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"034001 4", "034002 6"}, Site)
+        Assert.Equal({"034001 4"}, Grupa)
+    End Sub
+
+    ' a-sost_kons for buyer 003401 in August 2029: 10 of 034001 went in under division 34, 4 of
+    ' 034002 under division 341; division 34 keeps the first.
+    <Fact>
+    Public Sub KonsignacijaPoDivizija()
+        Dim Site As String() = Nothing, Divizija As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSostKons)(Poraki, SqlStandIn.Meni("a-sost_kons"),
+            Sub(p)
+                Vnesi(p, "txtSifraOd", "003401")
+                Vnesi(p, "txtOrgEd", "34")
+                Vnesi(p, "txtOd", "2029-08-01")
+                Vnesi(p, "txtDo", "2029-08-31")
+                Izberi(p, "btnPreview")
+                Site = Prikazi(p, "Sifra_Art", "Sostojba")
+                Vnesi(p, "txtDivizija", "34")
+                Divizija = Prikazi(p, "Sifra_Art", "Sostojba")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"034001 10", "034002 4"}, Site)
+        Assert.Equal({"034001 10"}, Divizija)
+    End Sub
+End Class
