@@ -66,6 +66,23 @@ Public Class ParamOpc17Tests
         Return Rezultat
     End Function
 
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    ''' <summary>Presses Prikazi and reads one table of the report window's data (a subreport's too): the column Kolona of its rows (total rows, empty there, left out); closes the window.</summary>
+    Private Shared Function Tabela(ByVal Ekran As Form, ByVal Ime As String, ByVal Kolona As String) As String()
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Rezultat As String() = Izv.dsTek.Tables(Ime).Rows.Cast(Of DataRow)().Select(Function(r) Tekst(r(Kolona))).Where(Function(v) v <> "").ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
     ' a-spis_fakt for unit 34 in September 2029: invoices 34/10/1 (003401, salesman 34) and 34/10/2
     ' (003402, salesman 340). Buyer division 1 34, article division 1 34, town G34, type T34, kind 34
     ' and level 34 keep 34/10/1; region R341 keeps 34/10/2; salesman 340 with "Ist tek" T (the
@@ -211,5 +228,43 @@ Public Class ParamOpc17Tests
         Assert.Empty(Poraki)
         Assert.Equal({"034001 10", "034002 4"}, Site)
         Assert.Equal({"034001 10"}, Divizija)
+    End Sub
+
+    ' a-specifkup for buyers 003401..003403: "Prik. so pocetno saldo" (the list's fourth entry) with
+    ' town G34, or division 1 34, keeps 003401 in the opening balances; with Konfig KojaFirma VELLAZO,
+    ' "Nefakturirani ispratnici" with salesmen's group P34 keeps 003401 (F-3401 and 34/10/1 are
+    ' salesman 34's), with region R341 the other two.
+    <Fact>
+    Public Sub SpecifikacijaNaKupuvaciPoGradPodelbaIGrupaNaPatnici()
+        Dim PocGrad, PocPod, NefPat, NefReg As String()
+        Izvrsi("UPDATE Konfig SET KojaFirma = 'VELLAZO'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgSpecKom)(Poraki, SqlStandIn.Meni("a-specifkup"),
+                Sub(p)
+                    Vnesi(p, "txtSifraOd", "003401")
+                    Vnesi(p, "txtSifraDo", "003403")
+                    CType(SqlStandIn.Kontrola(p, "lstKojaSpec"), ListBox).TopIndex = 3
+                    Cekiraj(p, "lstGradovi", "G34")
+                    PocGrad = Tabela(p, "sp_Specif_Komint_Sum", "sifra_kup")
+                    Cekiraj(p, "lstGradovi", "G34", False)
+                    Vnesi(p, "txtPod1", "34")
+                    PocPod = Tabela(p, "sp_Specif_Komint_Sum", "sifra_kup")
+                    Vnesi(p, "txtPod1", "")
+                    CType(SqlStandIn.Kontrola(p, "lstKojaSpec"), ListBox).TopIndex = 0
+                    Izberi(p, "chNefaktIspr")
+                    Vnesi(p, "txtGPat", "P34")
+                    NefPat = Tabela(p, "sp_Specif_Komint_NefaktIspr", "sifra_kup")
+                    Vnesi(p, "txtGPat", "")
+                    Cekiraj(p, "lstReg", "R341")
+                    NefReg = Tabela(p, "sp_Specif_Komint_NefaktIspr", "sifra_kup")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET KojaFirma = ''")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"003401"}, PocGrad)
+        Assert.Equal({"003401"}, PocPod)
+        Assert.Equal({"003401"}, NefPat)
+        Assert.Equal({"003402", "003403"}, NefReg)
     End Sub
 End Class

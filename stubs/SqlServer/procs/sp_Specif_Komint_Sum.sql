@@ -4,7 +4,9 @@
 -- opening balance: before @Datum_Dok_Od and @Datum_Nal_Od), within it (up to @Datum_Dok_Do and
 -- @Datum_Nal_Do) and the balance at its end; by client code and name range, unit (@Sifra_OE or the
 -- units of group @Koi_OE, SGrOrg), accounts (@KoiKta, separated by commas), sales person, division
--- and the range of the final balance.
+-- and the range of the final balance; the client's towns @Koi_Gradovi, regions @Koi_Regioni, type
+-- @Tipkup, kind @Sifra_Tip and divisions @Pod1..7 (Komint.Kdrugo1..7), each left out instead with
+-- its @KFPod D.
 SELECT * FROM (
     SELECT k.Sifra_Kup AS sifra_kup, MAX(k.ImeKup) AS imekup,
            SUM(CASE WHEN (@Datum_Dok_Od IS NOT NULL AND k.Datum_Dok < @Datum_Dok_Od) OR (@Datum_Nal_Od IS NOT NULL AND k.Datum_Nal < @Datum_Nal_Od) THEN k.Dolzi ELSE 0 END) AS poc_dolzi,
@@ -12,7 +14,7 @@ SELECT * FROM (
            SUM(CASE WHEN (@Datum_Dok_Od IS NOT NULL AND k.Datum_Dok < @Datum_Dok_Od) OR (@Datum_Nal_Od IS NOT NULL AND k.Datum_Nal < @Datum_Nal_Od) THEN 0 ELSE k.Dolzi END) AS dolzi,
            SUM(CASE WHEN (@Datum_Dok_Od IS NOT NULL AND k.Datum_Dok < @Datum_Dok_Od) OR (@Datum_Nal_Od IS NOT NULL AND k.Datum_Nal < @Datum_Nal_Od) THEN 0 ELSE k.Pobaruva END) AS pobaruva,
            SUM(k.Dolzi) - SUM(k.Pobaruva) AS saldo
-    FROM KomintDok k
+    FROM KomintDok k LEFT JOIN Komint m ON m.Sifra_Kup = k.Sifra_Kup
     WHERE (@Sifra_Za IS NULL OR k.Sifra_Za = CAST(@Sifra_Za AS TEXT))
       AND (@Datum_Dok_Do IS NULL OR k.Datum_Dok <= @Datum_Dok_Do) AND (@Datum_Nal_Do IS NULL OR k.Datum_Nal <= @Datum_Nal_Do)
       AND (@Sifra_Kup_Od IS NULL OR k.Sifra_Kup >= @Sifra_Kup_Od) AND (@Sifra_Kup_Do IS NULL OR k.Sifra_Kup <= @Sifra_Kup_Do)
@@ -22,6 +24,16 @@ SELECT * FROM (
       AND (@KoiKta IS NULL OR k.Izvor = 'M' OR ',' || replace(replace(@KoiKta, '''', ''), ' ', '') || ',' LIKE '%,' || k.Kto || ',%')
       AND (@Sifra_Pat IS NULL OR k.Sifra_Pat = CAST(@Sifra_Pat AS TEXT))
       AND (@Sifra_Div IS NULL OR k.Sifra_Div = CAST(@Sifra_Div AS TEXT))
+      AND (@Koi_Gradovi IS NULL OR instr(',' || replace(replace(@Koi_Gradovi, '''', ''), ' ', '') || ',', ',' || m.Sifra_Grad || ',') > 0)
+      AND (@Koi_Regioni IS NULL OR instr(',' || replace(replace(@Koi_Regioni, '''', ''), ' ', '') || ',', ',' || m.Sifra_reg || ',') > 0)
+      AND (@Tipkup IS NULL OR m.TipKup = @Tipkup) AND (@Sifra_Tip IS NULL OR CAST(m.Sifra_Tip AS INT) = CAST(@Sifra_Tip AS INT))
+      AND (@Pod1 IS NULL OR COALESCE(CAST(m.Kdrugo1 AS INT) = @Pod1, 0) = (COALESCE(@KFPod1, '') <> 'D'))
+      AND (@Pod2 IS NULL OR COALESCE(CAST(m.Kdrugo2 AS INT) = @Pod2, 0) = (COALESCE(@KFPod2, '') <> 'D'))
+      AND (@Pod3 IS NULL OR COALESCE(CAST(m.Kdrugo3 AS INT) = @Pod3, 0) = (COALESCE(@KFPod3, '') <> 'D'))
+      AND (@Pod4 IS NULL OR COALESCE(CAST(m.Kdrugo4 AS INT) = @Pod4, 0) = (COALESCE(@KFPod4, '') <> 'D'))
+      AND (@Pod5 IS NULL OR COALESCE(CAST(m.Kdrugo5 AS INT) = @Pod5, 0) = (COALESCE(@KFPod5, '') <> 'D'))
+      AND (@Pod6 IS NULL OR COALESCE(CAST(m.Kdrugo6 AS INT) = @Pod6, 0) = (COALESCE(@KFPod6, '') <> 'D'))
+      AND (@Pod7 IS NULL OR COALESCE(CAST(m.Kdrugo7 AS INT) = @Pod7, 0) = (COALESCE(@KFPod7, '') <> 'D'))
     GROUP BY k.Sifra_Kup)
 WHERE (@Saldo_Od IS NULL OR saldo >= @Saldo_Od) AND (@Saldo_Do IS NULL OR saldo <= @Saldo_Do)
 ORDER BY sifra_kup;

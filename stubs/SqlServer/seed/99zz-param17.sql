@@ -67,3 +67,10 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 SELECT d.DokrID, 34, 148, d.Broj_dok, 1, d.Datum_dok, CASE d.Broj_dok WHEN 1 THEN '034001' ELSE '034002' END, '003401', 'I',
        CASE d.Broj_dok WHEN 1 THEN 10 ELSE 4 END, 10, 10, 10, 8, 5, '002', 0, 'N'
 FROM Dokr d WHERE d.Sifra_oe = 34 AND d.Sifra_dok = 148;
+
+-- Salesmen's group P34 (salesman 34) and unit group GR34 (unit 34): a-specifkup's "G. patnici"
+-- and unit group.
+INSERT INTO GrPat (Sif_GrPat, Ime_GrPat) VALUES ('P34', 'Patnici 34');
+INSERT INTO SGrPat (Sif_GrPat, Sifra_Pat) VALUES ('P34', 34);
+INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR34', 'Grupa 34', 'D');
+INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR34', 34);
