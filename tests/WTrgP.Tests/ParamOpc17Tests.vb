@@ -267,4 +267,26 @@ Public Class ParamOpc17Tests
         Assert.Equal({"003401"}, NefPat)
         Assert.Equal({"003402", "003403"}, NefReg)
     End Sub
+
+    ' a-speckom_zanaplata for buyers 003401..003403: division 1 34 ticked in its list keeps 003401
+    ' (330: F-3401, 34/10/1 and the consignments 34/148/1 and 2); division 34 typed keeps the
+    ' consignment 34/148/1 (100).
+    <Fact>
+    Public Sub SpecifikacijaZaNaplataPoPodelbaIDivizija()
+        Dim Pod As String() = Nothing, Div As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSpecKomNaplata)(Poraki, SqlStandIn.Meni("a-speckom_zanaplata"),
+            Sub(p)
+                Vnesi(p, "txtSifraOd", "003401")
+                Vnesi(p, "txtSifraDo", "003403")
+                Izberi(p, "btnPreview")
+                Cekiraj(p, "lstPod1", "34")
+                Pod = Prikazi(p, "Sifra_Kup", "ZaNaplata")
+                Cekiraj(p, "lstPod1", "34", False)
+                Vnesi(p, "txtDivizija", "34")
+                Div = Prikazi(p, "Sifra_Kup", "ZaNaplata")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"003401 330"}, Pod)
+        Assert.Equal({"003401 100"}, Div)
+    End Sub
 End Class
