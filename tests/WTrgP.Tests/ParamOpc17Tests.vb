@@ -289,4 +289,41 @@ Public Class ParamOpc17Tests
         Assert.Equal({"003401 330"}, Pod)
         Assert.Equal({"003401 100"}, Div)
     End Sub
+
+    ''' <summary>Presses Prikazi and reads the interest list the viewer shows: each row's cells joined by "|"; closes it.</summary>
+    Private Shared Function KamatnaLista(ByVal Ekran As Form) As String()
+        CType(SqlStandIn.Kontrola(Ekran, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Tabela As DataGridView = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of DataGridView)().First()
+        Dim Redovi As String() = Tabela.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Tekst(c.Value)))).ToArray()
+        Izv.Close()
+        Return Redovi
+    End Function
+
+    ' a-klpokart for buyer 003404's partly paid invoices of October 2029, reckoned to 30.11.2029 at the
+    ' rates kept under 4299: in denars F-3404 with 2460 paid on 25.10. and 3690 open; in foreign
+    ' currency ("Devizno", 978) the same invoice with 40 and 60 EUR (the rates 12 % and the screen's
+    ' 10 points).
+    <Fact>
+    Public Sub KamatnaListaVoDevizi()
+        Dim Denari As String() = Nothing, Devizi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgPresmQualerexKart)(Poraki, SqlStandIn.Meni("a-klpokart"),
+            Sub(p)
+                Izberi(p, "btnPreview")
+                Vnesi(p, "txtOd", "2029-10-01")
+                Vnesi(p, "txtDo", "2029-10-31")
+                Vnesi(p, "txtDatQualerex", "2029-11-30")
+                Vnesi(p, "txtKomint", "003404")
+                Vnesi(p, "txtKomintDo", "003404")
+                Vnesi(p, "txtBrQualerexLista", "4299")
+                Denari = KamatnaLista(p)
+                Izberi(p, "chkDaliDevizno")
+                Vnesi(p, "txtValuta", "978")
+                Devizi = KamatnaLista(p)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"34-801/3404|2029-10-05|10|2029-10-15|2029-10-25|2460|10|22|14.83", "34-801/3404|2029-10-05|10|2029-10-15|2029-11-30|3690|46|22|102.31"}, Denari)
+        Assert.Equal({"34-801/3404|2029-10-05|10|2029-10-15|2029-10-25|40|10|22|0.24", "34-801/3404|2029-10-05|10|2029-10-15|2029-11-30|60|46|22|1.66"}, Devizi)
+    End Sub
 End Class

@@ -74,3 +74,15 @@ INSERT INTO GrPat (Sif_GrPat, Ime_GrPat) VALUES ('P34', 'Patnici 34');
 INSERT INTO SGrPat (Sif_GrPat, Sifra_Pat) VALUES ('P34', 34);
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR34', 'Grupa 34', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR34', 34);
+
+-- Buyer 003404 (a-klpokart in foreign currency): F-3404 of 5.10.2029, 100 EUR (6150 den., due in 10
+-- days), of which 40 EUR (2460 den.) paid on 25.10.2029 (813/3404), and F-3405 of 6.10.2029 in
+-- denars (500, due in 10 days), unpaid.
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, Sifra_Grad, Sifra_Pat)
+VALUES ('003404', 'Kupuvac 3404', 'Ulica 343', 'Grad 34', '', '4030000003404', 'D', '1', 'G34', 34);
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Dev_Dolzi, Dev_Pobaruva, Kurs, KojaVal, Datum_Dok, Rok, Sifra_Pat, Opis) VALUES
+    (34, 801, 3404, 'F-3404', '1200', '1', '003404', 6150, 0, 100, 0, 61.5, '978', '2029-10-05', 10, '34', 'Faktura 3404'),
+    (34, 801, 3405, 'F-3405', '1200', '1', '003404', 500, 0, 0, 0, 0, '', '2029-10-06', 10, '34', 'Faktura 3405'),
+    (34, 813, 3404, 'U-3404', '1200', '1', '003404', 0, 2460, 0, 40, 61.5, '978', '2029-10-25', 0, '34', 'Uplata 3404');
+INSERT INTO Zatv (AnId1, AnId2, Iznos, Iznos_Dev)
+SELECT u.AnID, f.AnID, 2460, 40 FROM ANFINDOK u, ANFINDOK f WHERE u.BrojDok = 'U-3404' AND f.BrojDok = 'F-3404';
