@@ -192,10 +192,10 @@ Public Class ParamOpc17Tests
     End Sub
 
     ' a-zal_ponar for unit 34: the open orders hold 4 of 034001 (type 341, order group 34) and 6 of
-    ' 034002 (type 342, group 341); order group 34 keeps 034001 only.
+    ' 034002 (type 342, group 341); order group 34 keeps 034001 only, brand 34 034002 only.
     <Fact>
-    Public Sub ZalihaPoNarackiPoGrupaNaNaracki()
-        Dim Site As String() = Nothing, Grupa As String() = Nothing
+    Public Sub ZalihaPoNarackiPoGrupaNaNarackiIBrand()
+        Dim Site As String() = Nothing, Grupa As String() = Nothing, Brand As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-zal_ponar"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "34")
@@ -203,10 +203,14 @@ Public Class ParamOpc17Tests
                 Site = Prikazi(p, "Sifra_Art", "Naracano")
                 Vnesi(p, "txtGrNar", "34")
                 Grupa = Prikazi(p, "Sifra_Art", "Naracano")
+                Vnesi(p, "txtGrNar", "")
+                Vnesi(p, "txtBrandOd", "34")
+                Brand = Prikazi(p, "Sifra_Art", "Naracano")
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"034001 4", "034002 6"}, Site)
         Assert.Equal({"034001 4"}, Grupa)
+        Assert.Equal({"034002 6"}, Brand)
     End Sub
 
     ' a-sost_kons for buyer 003401 in August 2029: 10 of 034001 went in under division 34, 4 of

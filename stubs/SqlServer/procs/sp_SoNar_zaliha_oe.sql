@@ -2,8 +2,11 @@
 -- IzvMater.ZalihaPoNar): per article ordered in the open (not realised) orders of the unit (@Sifra_OE,
 -- or the list @KoiOE), the quantity still to deliver (Naracano), the stock in the unit @Sifra_OEZal
 -- (the ordering unit when null) and what is left (Ostanuva). Filters: article range, supplier, group,
--- subgroup, tariff, location, the order group @Sifra_GrNar (TipNarac.Sifra_GrNar); @Koi_Artikli S non-zero, P positive, N negative, 0 zero Ostanuva.
+-- subgroup, tariff, location, brand @Sifra_Brand (KatArt.sifra_drg), the order group @Sifra_GrNar
+-- (TipNarac.Sifra_GrNar); @Koi_Artikli S non-zero, P positive, N negative, 0 zero Ostanuva.
 -- @Tip_Podr orders: A by name, G by group, P by subgroup, L by location, otherwise by code.
+-- Named only: @Sifra_ZBrand (brand groups, not kept here) and @KFLokacija (the screen's "Kontra" box for
+-- the location is hidden: always NULL).
 SELECT *, Zaliha - Naracano AS Ostanuva FROM (
   SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, a.Sifra_Podg AS Sifra_Podg,
          a.Lokacija AS Lokacija, n.Naracano,
@@ -19,7 +22,7 @@ SELECT *, Zaliha - Naracano AS Ostanuva FROM (
   WHERE (@Sifra_Od IS NULL OR a.Sifra_Art >= @Sifra_Od) AND (@Sifra_Do IS NULL OR a.Sifra_Art <= @Sifra_Do)
     AND (@Kto IS NULL OR a.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_gr = @Sifra_Gr)
     AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg) AND (@Sifra_Tar IS NULL OR a.Sifra_Tar = @Sifra_Tar)
-    AND (@Lokacija IS NULL OR a.Lokacija = @Lokacija)
+    AND (@Lokacija IS NULL OR a.Lokacija = @Lokacija) AND (@Sifra_Brand IS NULL OR a.sifra_drg = @Sifra_Brand)
 ) x
 WHERE @Koi_Artikli IS NULL OR (@Koi_Artikli = 'S' AND Zaliha - Naracano <> 0) OR (@Koi_Artikli = 'P' AND Zaliha - Naracano > 0)
    OR (@Koi_Artikli = 'N' AND Zaliha - Naracano < 0) OR (@Koi_Artikli = '0' AND Zaliha - Naracano = 0)

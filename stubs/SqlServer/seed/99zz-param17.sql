@@ -3,7 +3,7 @@
 -- and 340. Buyers: 003401 (town G34, region R34, type T34, kind 34, level 34, division 1 34, its
 -- present salesman 340), 003402 (town G341, region R341, salesman 340, not active) and 003403 (town
 -- G341, region R341, salesman 34, may not be supplied: MozeIsporaka N). Articles 034001 'Artikl 34'
--- (article division 1 34) and 034002 'Artikl 341'.
+-- (article division 1 34) and 034002 'Artikl 341' (brand 34).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (34, 'Parametri 34', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (34, 'Patnik 34', 'D'), (340, 'Patnik 340', 'D');
@@ -19,9 +19,10 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven
     ('003401', 'Kupuvac 3401', 'Ulica 34', 'Grad 34', '', '4030000003401', 'D', '1', 'G34', 'R34', 'T34', '34', '34', 34, 340, 'D'),
     ('003402', 'Kupuvac 3402', 'Ulica 341', 'Grad 341', '', '4030000003402', 'N', '1', 'G341', 'R341', NULL, NULL, NULL, NULL, 340, 'D'),
     ('003403', 'Kupuvac 3403', 'Ulica 342', 'Grad 341', '', '4030000003403', 'D', '1', 'G341', 'R341', NULL, NULL, NULL, NULL, 34, 'N');
-INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Drugo1) VALUES
-    ('034001', 'Artikl 34', 'kom', '002', '000001', 'M', 'D', 'D', 1, 8, 8, 10, 12, 12, 10, 34),
-    ('034002', 'Artikl 341', 'kom', '002', '000001', 'M', 'D', 'D', 1, 15, 15, 20, 24, 24, 20, NULL);
+INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (34, 'Brend 34');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena, Drugo1, Sifra_drg) VALUES
+    ('034001', 'Artikl 34', 'kom', '002', '000001', 'M', 'D', 'D', 1, 8, 8, 10, 12, 12, 10, 34, NULL),
+    ('034002', 'Artikl 341', 'kom', '002', '000001', 'M', 'D', 'D', 1, 15, 15, 20, 24, 24, 20, NULL, 34);
 
 -- Invoices (type 10, a-spis_fakt): 34/10/1 of 10.9.2029 to 003401 by salesman 34, 5 of 034001 at
 -- 10; 34/10/2 of 20.9.2029 to 003402 by 340, 2 of 034002 at 20; and a transfer to unit 1 (type 341,
