@@ -1,7 +1,8 @@
 -- Stand-in for SQL Server: procedure sp_StavkiPoDok_Mag (BazaDokr, with Konfig daliboivel D: a material
 -- document's items, also when a-devfri or a-devkalk opens its document; the labels of PecEtik2): the
 -- items as SP_StavkiPoDok gives them (with their lot, Stavr.LotBr: "article colour:size"), and the
--- names of the lot's colour and size (Boja, Velicina).
+-- names of the lot's colour and size (Boja, Velicina). @Sifra_Prim and @ImaDodatna are named only, as in
+-- SP_StavkiPoDok: the header is read by unit, type and number alone.
 SELECT s.*, k.ImeArt AS ImeArt, k.EdMera AS SEdMera, IFNULL(k.SMatUsl, 'M') AS SMatUsl, IFNULL(k.Tezina, 0) AS Tezina,
        IFNULL(k.Alt_Sifra, '') AS Alt_Sifra,
        (SELECT b.ImeBoja FROM Boja b WHERE instr(s.LotBr, ' ') > 0 AND instr(s.LotBr, ':') > instr(s.LotBr, ' ')
