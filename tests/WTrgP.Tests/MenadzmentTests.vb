@@ -416,8 +416,8 @@ Public Class MenadzmentTests
         Next
         Assert.Empty(Poraki)
         ' The retail type and the management reports' T51 (seed/98m-stt.sql); G97 is seed/99k-izvmater3.sql's,
-        ' T16 seed/99zz-param1.sql's.
-        Assert.Equal({"M Maloprodazba", "T51 Trgovija 51"}, Tipovi.Where(Function(r) Not r.StartsWith("G97") AndAlso Not r.StartsWith("T16")).ToArray())
+        ' T16 seed/99zz-param1.sql's, T34 seed/99zz-param17.sql's.
+        Assert.Equal({"M Maloprodazba", "T51 Trgovija 51"}, Tipovi.Where(Function(r) Not r.StartsWith("G97") AndAlso Not r.StartsWith("T16") AndAlso Not r.StartsWith("T34")).ToArray())
         Assert.Equal({"1 Domasno"}, Oznaki)
         Assert.Contains("EXEC sp_Matic_Pregled @Tabela='Drugo2", Sql.Log())
     End Sub
