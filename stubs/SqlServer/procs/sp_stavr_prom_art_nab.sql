@@ -4,7 +4,8 @@
 -- price, Stavr.NabCena, with the item's tax when @SoDDV is 'D') of article @Sifra_Art's items in
 -- unit @Sifra_OE (or those of the unit group @KoiOE; all when both are null) dated up to @Datum_Dok_Do
 -- (from @Datum_Dok_Od when given), of client @Sifra_Kup and object @Sifra_Obj when given; 0 when
--- there are none. The card sends the day before its from-date as @Datum_Dok_Do.
+-- there are none, without transfers (documents of Sifra_Za 3) when @SoPrenosnici is 'N' ("Neprik
+-- pren"). The card sends the day before its from-date as @Datum_Dok_Do.
 -- @Datum_Nal_Od/@Datum_Nal_Do (journal dates) pick nothing: the items (Stavr) here carry no journal.
 SELECT COALESCE(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic END), 0) AS Vlez,
        COALESCE(SUM(CASE WHEN s.VlIzl = 'I' THEN s.Kolic END), 0) AS Izlez,
@@ -16,4 +17,5 @@ WHERE s.Sifra_Art = @Sifra_Art
   AND (@Datum_Dok_Od IS NULL OR date(s.Datum_Dok) >= date(@Datum_Dok_Od))
   AND (@Datum_Dok_Do IS NULL OR date(s.Datum_Dok) <= date(@Datum_Dok_Do))
   AND (@Sifra_Kup IS NULL OR s.Sifra_Kup = @Sifra_Kup)
-  AND (@Sifra_Obj IS NULL OR d.Sifra_Obj = @Sifra_Obj);
+  AND (@Sifra_Obj IS NULL OR d.Sifra_Obj = @Sifra_Obj)
+  AND (IFNULL(@SoPrenosnici, 'D') <> 'N' OR IFNULL(d.Sifra_Za, '') <> '3');

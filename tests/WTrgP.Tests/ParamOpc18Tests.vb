@@ -1,0 +1,119 @@
+Imports System.Windows.Forms
+Imports CrystalDecisions.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
+''' param18), chosen as a user does. The rows are seed/99zz-param18.sql's (unit 35, unit group GR35).
+''' </summary>
+<Collection("WTrgP")>
+Public Class ParamOpc18Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Sets a date field as a user does: it takes the focus, gets the date, and is left.</summary>
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal Den As Date)
+        Dim Pole = CType(SqlStandIn.Kontrola(Ekran, Ime), WTrgP.DatumTextBox)
+        Pole.Focus()
+        Pole.Value = Den
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Izberi(ByVal Ekran As Form, ByVal Ime As String, Optional ByVal Vklucen As Boolean = True)
+        Dim Kopce As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        If TypeOf Kopce Is RadioButton Then CType(Kopce, RadioButton).Checked = Vklucen Else CType(Kopce, CheckBox).Checked = Vklucen
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Function Tekst(ByVal Vrednost As Object) As String
+        If TypeOf Vrednost Is Decimal OrElse TypeOf Vrednost Is Double Then Return CDec(Vrednost).ToString("0.##")
+        Return Convert.ToString(Vrednost).Trim()
+    End Function
+
+    ''' <summary>
+    ''' Chooses Preview, presses Prikazi and reads the viewer: the given columns of each row joined by
+    ''' blanks, after the report's parameters (its labels) joined by "|"; closes it.
+    ''' </summary>
+    Private Shared Function Preview(ByVal Forma As Form, ByRef Parametri As String, ByVal ParamArray Koloni As String()) As String()
+        Izberi(Forma, "btnPreview")
+        CType(SqlStandIn.Kontrola(Forma, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Pregled As CrystalReportViewer = Izv.Controls.OfType(Of CrystalReportViewer)().Single()
+        Parametri = String.Join("|", Pregled.Controls.OfType(Of Label)().Select(Function(l) l.Text))
+        Dim Rez As String() = Pregled.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r.Cells(k).Value)))).ToArray()
+        Izv.Close()
+        Return Rez
+    End Function
+
+    ' a-kartart of 035001 in unit 35 over all dates: "Neprik pren" leaves out the transfer 35/35/1;
+    ' client 003501's object 2 keeps invoice 35/10/2; the journal dates of April 2032 keep what journal
+    ' 35/2 booked, and open the card with what journal 35/1 booked (10 in, 2 out); "Planski ceni"
+    ' values each item at GR35's planned price, 118 less 18 % tax; "Po nabceni" from May 2032 without
+    ' transfers opens with 5 out, not 6; the unit group PL (unit 1) has none of it, GR35 all.
+    <Fact>
+    Public Sub KarticaArtiklPoPrenosniciObjektNalogPlanskiCeniIGrupa()
+        Dim Par As String = "", NalPar As String = "", NabPar As String = ""
+        Dim Site, BezPren, Objekt, Nalog, Planski, GrupaPL, GrupaGR35 As String()
+        Dim Koloni As String() = {"Sifra_Dok", "Broj_Dok", "Vlez", "Izlez", "Cena"}
+        Sql.VoEkran(Of WTrgP.PodgKartArt)(Poraki, SqlStandIn.Meni("a-kartart"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "35")
+                Vnesi(p, "txtArt", "035001")
+                Izberi(p, "chSite")
+                Izberi(p, "chRazCeni", False)
+                Site = Preview(p, Par, Koloni)
+                Izberi(p, "chNePrikPren")
+                BezPren = Preview(p, Par, Koloni)
+                Izberi(p, "chNePrikPren", False)
+                Vnesi(p, "txtKomint", "003501")
+                CType(SqlStandIn.Kontrola(p, "lstObj"), ComboBox).SelectedIndex = 1
+                Objekt = Preview(p, Par, Koloni)
+                Vnesi(p, "txtKomint", "")
+                Datum(p, "txtDatNalOd", New Date(2032, 4, 1))
+                Datum(p, "txtDatNalDo", New Date(2032, 4, 30))
+                Nalog = Preview(p, NalPar, Koloni)
+                Izberi(p, "chSite1")
+                Izberi(p, "optMagCeni")
+                Planski = Preview(p, Par, Koloni)
+                Izberi(p, "optNabCeni")
+                Izberi(p, "chNePrikPren")
+                Izberi(p, "chSite", False)
+                Datum(p, "txtOd", New Date(2032, 5, 1))
+                Datum(p, "txtDo", New Date(2032, 5, 31))
+                Preview(p, NabPar, Koloni)
+                Izberi(p, "chNePrikPren", False)
+                Izberi(p, "chSite")
+                Izberi(p, "optStandard")
+                Izberi(p, "chRazCeni", False)
+                Vnesi(p, "txtOrgEd", "")
+                Vnesi(p, "txtGOrgEd", "PL")
+                GrupaPL = Preview(p, Par, Koloni)
+                Vnesi(p, "txtGOrgEd", "GR35")
+                GrupaGR35 = Preview(p, Par, Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"20 1 10 0 50", "10 1 0 2 80", "10 2 0 3 80", "35 1 0 1 50"}, Site)
+        Assert.Equal({"20 1 10 0 50", "10 1 0 2 80", "10 2 0 3 80"}, BezPren)
+        Assert.Equal({"10 2 0 3 80"}, Objekt)
+        Assert.Equal({"10 2 0 3 80", "35 1 0 1 50"}, Nalog)
+        Assert.Contains("Izlez = 2.0000", NalPar)
+        Assert.Equal({"20 1 10 0 100", "10 1 0 2 100", "10 2 0 3 100", "35 1 0 1 100"}, Planski)
+        Assert.Contains("Izlez = 5.0000", NabPar)
+        Assert.Empty(GrupaPL)
+        Assert.Equal(Site, GrupaGR35)
+    End Sub
+End Class
