@@ -43,6 +43,18 @@ Public Class ParamOpc18Tests
         Return Convert.ToString(Vrednost).Trim()
     End Function
 
+    ''' <summary>Chooses Ekran, presses Prikazi and reads the grid: the given columns of each row joined by blanks; closes it.</summary>
+    Private Shared Function Ekran(ByVal Forma As Form, ByVal ParamArray Koloni As String()) As String()
+        Izberi(Forma, "btnEkran")
+        CType(SqlStandIn.Kontrola(Forma, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Rez As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Where(Function(r) Tekst(r(Koloni(0))) <> "").Select(Function(r) String.Join(" ", Koloni.Select(Function(k) Tekst(r(k))))).ToArray()
+        Izv.Close()
+        Return Rez
+    End Function
+
     ''' <summary>
     ''' Chooses Preview, presses Prikazi and reads the viewer: the given columns of each row joined by
     ''' blanks, after the report's parameters (its labels) joined by "|"; closes it.
@@ -115,5 +127,77 @@ Public Class ParamOpc18Tests
         Assert.Contains("Izlez = 5.0000", NabPar)
         Assert.Empty(GrupaPL)
         Assert.Equal(Site, GrupaGR35)
+    End Sub
+
+    ' a-stt_pokomerc for unit 35 in March and April 2032: salesman 35's sales, per brand: 5 of 035001
+    ' (no brand, 400) and 4 of 035002 (brand 35, 120); client class 1 number 35 (client 003501) keeps
+    ' 035001's; hierarchy H35 keeps 035002's; "Prik tezini" counts kg: 10 and 2.
+    <Fact>
+    Public Sub ProdazbaPoKomercijalistiPoKlasaHierarhijaITezina()
+        Dim Par As String = ""
+        Dim Site, Klasa, Hier, Tezina As String()
+        Dim Koloni As String() = {"Sifra_Pat", "Sifra_Brand", "Kolic", "Vrednost"}
+        Sql.VoEkran(Of WTrgP.PodgSTTKomercReg)(Poraki, SqlStandIn.Meni("a-stt_pokomerc"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "35")
+                Datum(p, "txtOd", New Date(2032, 3, 1))
+                Datum(p, "txtDo", New Date(2032, 4, 30))
+                Vnesi(p, "txtPat", "35")
+                Site = Preview(p, Par, Koloni)
+                Vnesi(p, "txtPod1", "35")
+                Klasa = Preview(p, Par, Koloni)
+                Vnesi(p, "txtPod1", "")
+                Dim Hierarhii = CType(SqlStandIn.Kontrola(p, "lstSifHier"), ComboBox)
+                Hierarhii.SelectedIndex = Enumerable.Range(0, Hierarhii.Items.Count).First(Function(i) Hierarhii.Items(i).ToString().Contains("H35"))
+                Hier = Preview(p, Par, Koloni)
+                Hierarhii.SelectedIndex = -1
+                Izberi(p, "chPrikTezini")
+                Tezina = Preview(p, Par, Koloni)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"35  5 400", "35 35 4 120"}, Site)
+        Assert.Equal({"35  5 400"}, Klasa)
+        Assert.Equal({"35 35 4 120"}, Hier)
+        Assert.Equal({"35  10 400", "35 35 2 120"}, Tezina)
+    End Sub
+
+    ' a-tekzal for unit 35 without "Stavki": the stock per subgroup, 003501 (035001: 4) then 003502
+    ' (035002: -4); in the order "Ime" (the order list scrolled to its second line) 003502 'Alfa 35'
+    ' first; tariff 002 keeps 003502 only.
+    <Fact>
+    Public Sub TekovnaZalihaBezStavkiPoImeITarifa()
+        Dim PoSifra, PoIme, Tarifa As String()
+        Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-tekzal"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "35")
+                Izberi(p, "chStavki", False)
+                PoSifra = Ekran(p, "Sifra_Podg", "BrArt", "Zaliha")
+                CType(SqlStandIn.Kontrola(p, "lstPodr"), ListBox).TopIndex = 1
+                PoIme = Ekran(p, "Sifra_Podg", "BrArt", "Zaliha")
+                CType(SqlStandIn.Kontrola(p, "lstPodr"), ListBox).TopIndex = 0
+                Vnesi(p, "txtTar", "002")
+                Tarifa = Ekran(p, "Sifra_Podg", "BrArt", "Zaliha")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"003501 1 4", "003502 1 -4"}, PoSifra)
+        Assert.Equal({"003502 1 -4", "003501 1 4"}, PoIme)
+        Assert.Equal({"003502 1 -4"}, Tarifa)
+    End Sub
+
+    ' a-mmo-1 for unit 35 with "Prik promet" for April 2032: 035001's stock 4 and what went out in
+    ' April, 4 (invoice 35/10/2 and transfer 35/35/1).
+    <Fact>
+    Public Sub TrebovanjeSoPrometVoPeriod()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgZalMMO)(Poraki, SqlStandIn.Meni("a-mmo-1"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "35")
+                Izberi(p, "chPrikaziPromet")
+                Datum(p, "txtOd", New Date(2032, 4, 1))
+                Datum(p, "txtDo", New Date(2032, 4, 30))
+                Redovi = Ekran(p, "Sifra_Art", "Zaliha", "Promet")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"035001 4 4"}, Redovi)
     End Sub
 End Class

@@ -3,13 +3,17 @@
 -- @Sifra_OE or the units @KoiOE, in the date range, of the checked types @TipDokProd, salesman
 -- (the document's Sifra_Pat), article range, client range, group, subgroup and brand; one row a
 -- salesman and brand with the quantity, the value and the month's estimate (value / @Denovi working
--- days so far x @VkDenovi working days of the month).
+-- days so far x @VkDenovi working days of the month). Also the client's classes @Pod1..@Pod5
+-- (Komint.Kdrugo1..5) and the article hierarchy's start @Sif_KHierLike (KatArt.Sifra_KHier); with
+-- @PrikaziSto 'T' ("Prik tezini") the quantity is in kg (KatArt.tezina a piece). @PoArtHier comes
+-- with it ('D' with 'T', 'N' with 'K') and chooses nothing more here.
 SELECT d.Sifra_Pat, p.ImePat, a.sifra_drg AS Sifra_Brand, b.Ime AS ImeBrand,
-       SUM(s.Kolic) AS Kolic, ROUND(SUM(s.Kolic * s.Cena), 2) AS Vrednost,
+       SUM(s.Kolic * CASE WHEN @PrikaziSto = 'T' THEN IFNULL(a.tezina, 0) ELSE 1 END) AS Kolic, ROUND(SUM(s.Kolic * s.Cena), 2) AS Vrednost,
        ROUND(CASE WHEN IFNULL(@Denovi, 0) > 0 THEN SUM(s.Kolic * s.Cena) * @VkDenovi / @Denovi ELSE SUM(s.Kolic * s.Cena) END, 2) AS Procena
 FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID
 LEFT JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art LEFT JOIN Podgrupi g ON g.Sifra_Podg = a.sifra_podg
 LEFT JOIN DrgPodel b ON b.Sifra_Drg = a.sifra_drg LEFT JOIN Patnici p ON CAST(p.Sifra_Pat AS TEXT) = d.Sifra_Pat
+LEFT JOIN Komint m ON m.Sifra_Kup = d.Sifra_Kup
 WHERE s.VlIzl = 'I'
   AND (@Sifra_OE IS NULL OR s.Sifra_OE = @Sifra_OE)
   AND (@KoiOE IS NULL OR ',' || REPLACE(REPLACE(@KoiOE, ' ', ''), '''', '') || ',' LIKE '%,' || s.Sifra_OE || ',%')
@@ -20,5 +24,9 @@ WHERE s.VlIzl = 'I'
   AND (@Sifra_Kup_Od IS NULL OR s.Sifra_Kup >= @Sifra_Kup_Od) AND (@Sifra_Kup_Do IS NULL OR s.Sifra_Kup <= @Sifra_Kup_Do)
   AND (@Sifra_Gr IS NULL OR g.Sifra_Gr = @Sifra_Gr) AND (@Sifra_Podg IS NULL OR a.sifra_podg = @Sifra_Podg)
   AND (@Sifra_Brand IS NULL OR a.sifra_drg = @Sifra_Brand)
+  AND (@Pod1 IS NULL OR CAST(m.Kdrugo1 AS INT) = @Pod1) AND (@Pod2 IS NULL OR CAST(m.Kdrugo2 AS INT) = @Pod2)
+  AND (@Pod3 IS NULL OR CAST(m.Kdrugo3 AS INT) = @Pod3) AND (@Pod4 IS NULL OR CAST(m.Kdrugo4 AS INT) = @Pod4)
+  AND (@Pod5 IS NULL OR CAST(m.Kdrugo5 AS INT) = @Pod5)
+  AND (@Sif_KHierLike IS NULL OR a.Sifra_KHier LIKE @Sif_KHierLike || '%')
 GROUP BY d.Sifra_Pat, p.ImePat, a.sifra_drg, b.Ime
 ORDER BY d.Sifra_Pat, a.sifra_drg;

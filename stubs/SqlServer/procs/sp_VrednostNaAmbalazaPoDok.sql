@@ -5,7 +5,10 @@
 -- Filters (a null one lets everything through): unit @Sifra_OE or the list @Koi_OE, the document
 -- dates, the list of document types @TipDokProd, client, sales rep (@Sifra_Pat) and the clients'
 -- cities (@Koi_Gradovi, a list of Komint.Sifra_Grad). The client classes (@KPod1..7, @Koi_Regioni,
--- @Sifra_Tip, @TipKup, @Sifra_Nivo) and @KomercKako have nothing here to act on.
+-- @Sifra_Tip, @TipKup, @Sifra_Nivo) and @KomercKako have nothing here to act on. The caller
+-- (IzvMater.ProdPeriodPP) sends this report kind no article range, @Lokacija, @APod1..7, @Sifra_Drg,
+-- @Sifra_Drg1, @ZamenetiArt, @Sifra_Gr, @Sifra_Podg, @Sifra_Nal, @Broj_Nal, @PrikPrenosnici or
+-- @PoArtikli: those go to its other report kinds' procedures only.
 SELECT s.Sifra_OE, s.Sifra_Dok, s.ImeDok, s.Broj_Dok, s.Datum_Dok, s.Sifra_Kup, s.ImeKup,
        SUM(s.Kolic) AS Kolic, ROUND(SUM(s.Kolic * IFNULL(m.Tezina_Amb, 0)), 3) AS Tezina,
        SUM(s.Iznos) AS Iznos, SUM(s.Iznos) + SUM(s.Danok) AS IznosSoDanok

@@ -3,7 +3,8 @@
 -- (a-zv_realizacija, IzvKomerc.InterRealiz): per article the quantity and value (without tax) of
 -- the month @Mesec/@Godina and the quantity from January to that month, of the unit @Sifra_OE or
 -- the units of the list @KoiOE, filtered by article range, the article's account @Kto, group,
--- subgroups (a list), tariff and location.
+-- subgroups (a list), tariff and location. @SoDDV and @VratiSto: the screen (IzvKomerc.InterRealiz)
+-- sends them only to the monthly procedure (sp_ZV_InternaRealizacija_Mesecna), never here.
 SELECT s.Sifra_Art, a.ImeArt, a.EdMera,
        SUM(CASE WHEN e.Ext = 1 AND strftime('%m', s.Datum_Dok) + 0 = @Mesec + 0 THEN s.Kolic ELSE 0 END) AS KolEkst,
        SUM(CASE WHEN e.Ext = 1 AND strftime('%m', s.Datum_Dok) + 0 = @Mesec + 0 THEN s.Kolic * s.Cena ELSE 0 END) AS VredEkst,
