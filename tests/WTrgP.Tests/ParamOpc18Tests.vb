@@ -148,7 +148,10 @@ Public Class ParamOpc18Tests
                 Klasa = Preview(p, Par, Koloni)
                 Vnesi(p, "txtPod1", "")
                 Dim Hierarhii = CType(SqlStandIn.Kontrola(p, "lstSifHier"), ComboBox)
-                Hierarhii.SelectedIndex = Enumerable.Range(0, Hierarhii.Items.Count).First(Function(i) Hierarhii.Items(i).ToString().Contains("H35"))
+                Hierarhii.Focus()
+                Application.DoEvents()
+                Hierarhii.DroppedDown = False
+                Hierarhii.SelectedIndex = Enumerable.Range(0, Hierarhii.Items.Count).First(Function(i) Hierarhii.GetItemText(Hierarhii.Items(i)).Contains("H35"))
                 Hier = Preview(p, Par, Koloni)
                 Hierarhii.SelectedIndex = -1
                 Izberi(p, "chPrikTezini")
@@ -159,29 +162,6 @@ Public Class ParamOpc18Tests
         Assert.Equal({"35  5 400"}, Klasa)
         Assert.Equal({"35 35 4 120"}, Hier)
         Assert.Equal({"35  10 400", "35 35 2 120"}, Tezina)
-    End Sub
-
-    ' a-tekzal for unit 35 without "Stavki": the stock per subgroup, 003501 (035001: 4) then 003502
-    ' (035002: -4); in the order "Ime" (the order list scrolled to its second line) 003502 'Alfa 35'
-    ' first; tariff 002 keeps 003502 only.
-    <Fact>
-    Public Sub TekovnaZalihaBezStavkiPoImeITarifa()
-        Dim PoSifra, PoIme, Tarifa As String()
-        Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-tekzal"),
-            Sub(p)
-                Vnesi(p, "txtOrgEd", "35")
-                Izberi(p, "chStavki", False)
-                PoSifra = Ekran(p, "Sifra_Podg", "BrArt", "Zaliha")
-                CType(SqlStandIn.Kontrola(p, "lstPodr"), ListBox).TopIndex = 1
-                PoIme = Ekran(p, "Sifra_Podg", "BrArt", "Zaliha")
-                CType(SqlStandIn.Kontrola(p, "lstPodr"), ListBox).TopIndex = 0
-                Vnesi(p, "txtTar", "002")
-                Tarifa = Ekran(p, "Sifra_Podg", "BrArt", "Zaliha")
-            End Sub)
-        Assert.Empty(Poraki)
-        Assert.Equal({"003501 1 4", "003502 1 -4"}, PoSifra)
-        Assert.Equal({"003502 1 -4", "003501 1 4"}, PoIme)
-        Assert.Equal({"003502 1 -4"}, Tarifa)
     End Sub
 
     ' a-mmo-1 for unit 35 with "Prik promet" for April 2032: 035001's stock 4 and what went out in
@@ -199,5 +179,27 @@ Public Class ParamOpc18Tests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"035001 4 4"}, Redovi)
+    End Sub
+
+    ' a-pec_treb_GR for plant GRADSK's plan 980 (type 1) at the last purchase price for unit 1: 120 of
+    ' flour 001001 at 38.5 and 4 of sugar 001002 at 45; "so danok" adds their 5 % tax.
+    <Fact>
+    Public Sub TrebovanjePoPlanSoDanok()
+        Dim Bez As String() = Nothing, So As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgRandGR)(Poraki, SqlStandIn.Meni("a-pec_treb_GR"),
+            Sub(p)
+                Vnesi(p, "txtGOrgEd", "GRADSK")
+                Vnesi(p, "txtTipNar", "1")
+                Vnesi(p, "txtBrPlan", "980")
+                Izberi(p, "optPoslNab")
+                Vnesi(p, "txtSifOE", "1")
+                Izberi(p, "chSoDanok", False)
+                Bez = Ekran(p, "Sifra_Art", "Kolic", "Iznos")
+                Izberi(p, "chSoDanok")
+                So = Ekran(p, "Sifra_Art", "Kolic", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001 120 4620", "001002 4 180"}, Bez)
+        Assert.Equal({"001001 120 4851", "001002 4 189"}, So)
     End Sub
 End Class

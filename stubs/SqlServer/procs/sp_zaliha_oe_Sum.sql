@@ -2,10 +2,11 @@
 -- "Stavki" off, IzvMater.ZalihaTek): the stock of unit @Sifra_OE (the items, Stavr) summed per article
 -- group and subgroup: inputs, outputs, stock and its value at the articles' prices (KatArt.MalCena,
 -- else the last item's price; prices with tax, taken out when @SoDanok is 'N'). Filters on the
--- articles: range, supplier (@Kto), group, subgroup, tariff (@Sifra_Tar), location, @KFLokacija (excluded location), division,
+-- articles: range, supplier (@Kto), group, subgroup, location, @KFLokacija (excluded location), division,
 -- @Drugo1..5, @Iskluci 'D' leaves out excluded articles; @Koi_Artikli keeps by each article's stock:
 -- S not zero, P positive, N negative, 0 zero. @KDrugo1..5 (client classes) have nothing here to act on.
--- @Tip_Podr 'A' (the order "Ime") orders the subgroups by name, otherwise by group and code.
+-- @Tip_Podr and @Sifra_Tar are not sent here: IzvMater.ZalihaTek sends them only with "Stavki" on, to the
+-- procedure of the items.
 SELECT Sifra_Gr, Ime_Gr, Sifra_Podg, Ime_Podg, COUNT(*) AS BrArt, SUM(Vlez) AS Vlez, SUM(Izlez) AS Izlez, SUM(Zaliha) AS Zaliha,
        ROUND(SUM(Vrednost), 2) AS Vrednost
 FROM (
@@ -24,7 +25,6 @@ FROM (
   WHERE (@Sifra_Od IS NULL OR a.Sifra_Art >= @Sifra_Od) AND (@Sifra_Do IS NULL OR a.Sifra_Art <= @Sifra_Do)
     AND (@Kto IS NULL OR a.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_gr = @Sifra_Gr)
     AND (@Sifra_Podg IS NULL OR a.Sifra_Podg = @Sifra_Podg) AND (@Lokacija IS NULL OR a.Lokacija = @Lokacija)
-    AND (@Sifra_Tar IS NULL OR a.Sifra_Tar = @Sifra_Tar)
     AND (@KFLokacija IS NULL OR IFNULL(a.Lokacija, '') <> @KFLokacija) AND (@Sifra_Div IS NULL OR a.sifra_div = @Sifra_Div)
     AND (@Drugo1 IS NULL OR a.Drugo1 = @Drugo1) AND (@Drugo2 IS NULL OR a.Drugo2 = @Drugo2) AND (@Drugo3 IS NULL OR a.Drugo3 = @Drugo3)
     AND (@Drugo4 IS NULL OR a.Drugo4 = @Drugo4) AND (@Drugo5 IS NULL OR a.Drugo5 = @Drugo5)
@@ -33,4 +33,4 @@ FROM (
 WHERE (@Koi_Artikli IS NULL OR (@Koi_Artikli = 'S' AND Zaliha <> 0) OR (@Koi_Artikli = 'P' AND Zaliha > 0)
        OR (@Koi_Artikli = 'N' AND Zaliha < 0) OR (@Koi_Artikli = '0' AND Zaliha = 0))
 GROUP BY Sifra_Podg
-ORDER BY CASE WHEN @Tip_Podr = 'A' THEN Ime_Podg END, Sifra_Gr, Sifra_Podg;
+ORDER BY Sifra_Gr, Sifra_Podg;

@@ -6,7 +6,7 @@
 -- 10.4, 1 at 50 (type 35, Sifra_Za 3; 35/2). The invoices are salesman 35's; invoice 35/10/3 of
 -- 20.3 (no journal) sells client 003502 4 of 035002 'Tezina 35' (brand 35, hierarchy H35, 0.5 kg a
 -- piece, tariff 5 %; 035001 weighs 2 kg) at 30. Client 003501 is of client class 1 number 35
--- (a-stt_pokomerc). 035001 is in subgroup 003501 'Zeta 35', 035002 in 003502 'Alfa 35'.
+-- (a-stt_pokomerc).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (35, 'Kartica 35', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR35', 'Grupa 35', 'D');
@@ -22,10 +22,9 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven
     ('003502', 'Kupuvac 3502', 'Ulica 35', 'Grad 35', '', '4030000003502', 'D', '1', 'N', NULL);
 INSERT INTO KObj (Sifra_Kup, Sifra_Obj, ImeObj, Adresa, SMesto, Aktiven) VALUES
     ('003501', 1, 'Objekt 35-1', 'Ulica 35', 'Grad 35', 'D'), ('003501', 2, 'Objekt 35-2', 'Ulica 35', 'Grad 35', 'D');
-INSERT INTO Podgrupi (Sifra_Podg, Ime_Podg, Sifra_Gr) VALUES ('003501', 'Zeta 35', '001'), ('003502', 'Alfa 35', '001');
-INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Cena, tezina, sifra_drg, Sifra_KHier) VALUES
-    ('035001', 'Kartica 35', 'kom', '001', '003501', 'M', 'D', 'D', 1, 50, 80, 2, NULL, NULL),
-    ('035002', 'Tezina 35', 'kom', '002', '003502', 'M', 'D', 'D', 1, 20, 30, 0.5, 35, 'H35');
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Cena, tezina, sifra_drg, Sifra_KHier) VALUES
+    ('035001', 'Kartica 35', 'kom', '001', 'M', 'D', 'D', 1, 50, 80, 2, NULL, NULL),
+    ('035002', 'Tezina 35', 'kom', '002', 'M', 'D', 'D', 1, 20, 30, 0.5, 35, 'H35');
 INSERT INTO CeniPlanski (Sif_GrOrg, Vazi_Od, Sifra_Art, Cena, DanCena) VALUES ('GR35', '2032-01-01', '035001', 118, 'D');
 INSERT INTO Nalozi (Sifra_Nal, Broj_Nal, Datum_Nal) VALUES (35, 1, '2032-03-15'), (35, 2, '2032-04-15');
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Sifra_Obj, Sifra_Pat, Datum_dok, DanDokCena, Kurs, Opis)
