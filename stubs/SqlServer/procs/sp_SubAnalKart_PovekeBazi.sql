@@ -5,6 +5,10 @@
 -- running balance, per client by @Podred B number, N posting date, D document date) of this
 -- database, wtrg, and of the databases listed, each with its database's name (ImeBaza). The
 -- stand-in keeps one database: a listed database adds lines only when it names wtrg.
+-- Named here as they change nothing: @KojaVal comes empty (a-kartanal's "So subanalitika" and the
+-- currency exclude each other, and the currency is cleared); @Sifra_TrosM, @Sifra_TrosV, @Sifra_4Tros
+-- are sent only by division, which calls sp_SubAnalKart_Divizii instead; @Tek_Godina, the year of
+-- the database, picks nothing in the stand-in's one database.
 SELECT s.ImeBaza AS ImeBaza, s.Sifra_Nal AS Sifra_Nal, s.Broj_Nal AS Broj_Nal, s.Datum_Nal AS Datum_Nal, s.Datum_Dok AS Datum_Dok, s.RbrNalog AS RbrNalog,
        s.Kto_Anal AS Kto_Anal, COALESCE(n.ImeAnal, '') AS ImeAnal, s.Kto_Sint AS Kto_Sint, s.Sifra_OE AS Sifra_OE,
        COALESCE(o.ImeOrg, '') AS ImeOrg, s.Opis AS Opis, s.Opis2 AS Opis2, COALESCE(s.Sifra_Kup, '') AS Sifra_Kup,
