@@ -5,6 +5,8 @@
 -- articles: range, supplier (@Kto), group, subgroup, location, @KFLokacija (excluded location), division,
 -- @Drugo1..5, @Iskluci 'D' leaves out excluded articles; @Koi_Artikli keeps by each article's stock:
 -- S not zero, P positive, N negative, 0 zero. @KDrugo1..5 (client classes) have nothing here to act on.
+-- @Tip_Podr and @Sifra_Tar are not sent here: IzvMater.ZalihaTek sends them only with "Stavki" on, to the
+-- procedure of the items.
 SELECT Sifra_Gr, Ime_Gr, Sifra_Podg, Ime_Podg, COUNT(*) AS BrArt, SUM(Vlez) AS Vlez, SUM(Izlez) AS Izlez, SUM(Zaliha) AS Zaliha,
        ROUND(SUM(Vrednost), 2) AS Vrednost
 FROM (
