@@ -51,7 +51,7 @@ Public Class SqlStandIn
         Server.BeginOutputReadLine()
         Server.BeginErrorReadLine()
         ' Ready once it accepts a connection.
-        Dim Kraj As Date = Date.Now.AddSeconds(30)
+        Dim Kraj As Date = Date.Now.AddSeconds(120)
         Do
             Try
                 Using k As New TcpClient("127.0.0.1", Port)
