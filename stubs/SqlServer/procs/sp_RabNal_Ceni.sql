@@ -3,7 +3,7 @@
 -- closed in the period (numbers @Broj_RabN_Od..@Broj_RabN_Do, product @Sifra_Art; NULL: any), the
 -- products received (DokRabNal 'P') with their price, the value of all materials issued to the
 -- order ('T') spread over them by quantity, and the difference per unit; the products' marks
--- @Drugo1..@Drugo7 (KatArt.Drugo1..7) filter. Named only: @DaliTezina (D: the weight view), which the
+-- @Drugo1..@Drugo7 (KatArt.Drugo1..7) filter. Named only: @DaliTezina (D: the box "show weight"), which the
 -- caller also hands to the layout as its own flag; the rows stay the order's quantities and prices.
 SELECT x.*, ROUND(x.Cena - x.CenaPresm, 4) AS Razlika,
     CASE WHEN x.CenaPresm = 0 THEN 0 ELSE ROUND((x.Cena - x.CenaPresm) * 100.0 / x.CenaPresm, 2) END AS ProcRazlika
