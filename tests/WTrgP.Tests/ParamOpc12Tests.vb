@@ -7,11 +7,14 @@ Imports Xunit
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc12Tests
+    Implements IClassFixture(Of UrediTests.Stampac)
     Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Labeli As UrediTests.Stampac
     Private ReadOnly Poraki As New List(Of String)
 
-    Public Sub New(ByVal Fixture As SqlStandIn)
+    Public Sub New(ByVal Fixture As SqlStandIn, ByVal Printer As UrediTests.Stampac)
         Sql = Fixture
+        Labeli = Printer
     End Sub
 
     ''' <summary>Types Tekst into a field (a date into a date field) and moves on, so that its Validated handler takes it.</summary>
@@ -100,7 +103,8 @@ Public Class ParamOpc12Tests
     End Sub
 
     ' a-kart_orged, unit 29 in July 2031: with the transfers (ticked as the screen opens) the
-    ' invoice, the transfer 941 and the consignment; without them the transfer is left out.
+    ' invoice, the transfer 941, the consignment and the two financial invoices; without them the
+    ' transfer is left out.
     <Fact>
     Public Sub KarticaNaOrgEdBezPrenosnici()
         Dim So As String() = Nothing, Bez As String() = Nothing
@@ -113,8 +117,8 @@ Public Class ParamOpc12Tests
                 Bez = Prikazi(p, "sifra_dok", "dolzi", "pobaruva")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"10 100 0", "941 0 40", "148 200 0"}, So)
-        Assert.Equal({"10 100 0", "148 200 0"}, Bez)
+        Assert.Equal({"10 100 0", "941 0 40", "148 200 0", "801 300 0", "802 0 120"}, So)
+        Assert.Equal({"10 100 0", "148 200 0", "801 300 0", "802 0 120"}, Bez)
     End Sub
 
     ' a-kartart_altkol with prices, meat 029004 in plant GR29 (unit 29): 100 a kg with its 18 % tax (ticked as
@@ -175,5 +179,80 @@ Public Class ParamOpc12Tests
         Assert.Equal({"Uspesno", "Uspesno"}, Tekst)
         Assert.Contains("EXEC SP_ZacuvajRPopis @IDPopis=2901, @Sifra_art='029006', @Popis=18, @KnigSost=20, @Cena=25", Sql.Log())
         Assert.Contains("EXEC SP_ZacuvajRPopis @IDPopis=2902, @Sifra_art='029006', @Popis=18, @KnigSost=20, @Cena=33", Sql.Log())
+    End Sub
+
+    ' a-kartkup for 002902 "also as supplier" on account 1200 with the supplier's account 2200 in July
+    ' 2031: its invoice F-2901 and the supplier's D-2902; "kontra" on the second account leaves D-2902 out.
+    <Fact>
+    Public Sub KarticaKupuvacIDobavuvacNaDvaKonta()
+        Dim Dvete As String() = Nothing, Kontra As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKartIOS)(Poraki, SqlStandIn.Meni("a-kartkup"),
+            Sub(p)
+                Vnesi(p, "txtKomint", "002902")
+                Vnesi(p, "txtOd", "2031-07-01") : Vnesi(p, "txtDo", "2031-07-31")
+                Stikliraj(p, "chKupDob", True)
+                Vnesi(p, "txtKto", "1200") : Vnesi(p, "txtKtoKontra", "2200")
+                Dvete = Prikazi(p, "brojdok", "dolzi", "pobaruva")
+                Stikliraj(p, "chKFKtoKontra", True)
+                Kontra = Prikazi(p, "brojdok", "dolzi", "pobaruva")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"F-2901 300 0", "D-2902 0 120"}, Dvete)
+        Assert.Equal({"F-2901 300 0"}, Kontra)
+    End Sub
+
+    ''' <summary>Sets Konfig's Pole to Vrednost through a-konfigizm.</summary>
+    Private Sub Konfig(ByVal Pole As String, ByVal Vrednost As String)
+        Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+            Sub(e)
+                Vnesi(e, "txtPole", Pole) : Vnesi(e, "txtGolemina", "1") : Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                Pritisni(e, "cmdObrabotka")
+            End Sub)
+    End Sub
+
+    ' a-azurdok with Konfig likvid_mag D: of unit 29's receipts 20/2905 and 20/2906 only the
+    ' liquidated 2905 is posted.
+    <Fact>
+    Public Sub AzuriranjeSamoLikvidirani()
+        Dim Poraka As String = Nothing
+        Konfig("likvid_mag", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.obrKniz)(Poraki, SqlStandIn.Meni("a-azurdok"),
+                Sub(e)
+                    Vnesi(e, "txtOrgEd", "29") : Vnesi(e, "txtSifDok", "20")
+                    Vnesi(e, "txtBrDokOd", "2905") : Vnesi(e, "txtBrDokDo", "2906")
+                    Vnesi(e, "txtDatOd", "2031-07-01") : Vnesi(e, "txtDatDo", "2031-07-31")
+                    Pritisni(e, "cmdObrabotka")
+                    Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                End Sub)
+        Finally
+            Konfig("likvid_mag", "N")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.StartsWith("A`urirano za dokument 29/20 - 1 dokumenti vo nalog", Poraka)
+    End Sub
+
+    ' a-etik-rok-lot in English script (optEng): the GS1 label of coffee 029007's box carries the
+    ' article's alternative name, "Ground coffee 29", not "Kafe 29 mleano".
+    <Fact>
+    Public Sub GS1EtiketaSoAlternativnoIme()
+        Dim Pred As String() = IO.Directory.GetFiles(Labeli.Spool, "d*")
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim p As Form = CType(WTrgP.MeniAktSite.MeniAkt("a-etik-rok-lot", "", "", "", Nothing, Nothing), Form)
+                Vnesi(p, "txtArtOd", "029007") : Vnesi(p, "txtKatPak", "1") : Vnesi(p, "txtKolic", "1")
+                Stikliraj(p, "optEng", True)
+                CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                Pritisni(p, "cmdPrikazi")
+                Pritisni(p, "cmdKraj")
+            End Sub,
+            Sub(d) If TypeOf d IsNot WTrgP.MeniKvadr Then Poraki.Add(d.GetType().Name & " " & SqlStandIn.TekstNaPoraka(d)))
+        Dim Novi As String() = IO.Directory.GetFiles(Labeli.Spool, "d*").Except(Pred).ToArray()
+        Assert.Empty(Poraki)
+        Assert.Single(Novi)
+        Dim Gs As Process = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- " & Novi(0)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim Strana As String = Gs.StandardOutput.ReadToEnd()
+        Gs.WaitForExit()
+        Assert.Equal("Ground coffee 29", Strana.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).First().Trim())
     End Sub
 End Class

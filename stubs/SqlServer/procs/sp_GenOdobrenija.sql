@@ -4,6 +4,14 @@
 -- @TolerDenaDocni days, leaving open no more than @TolerRazlUpl; one row per invoice with that
 -- payment, the invoice's gross amount at its VAT rate (Osn1, POsn1), what is paid (Izn_Plat) and
 -- the buyer's percentage (Spec_Rabat), sorted by buyer.
+-- @DenoviOdob1, @DenoviOdobMal, @DodRabat, @Odobr2Rabati, @Sifra_Reg, @DenaMaxRabPlakOdOrg and
+-- @RabatOdKomint go only to the other approval procedures (sp_GenOdobrenija_Dva_RabatiSP, _Dva_Rabati,
+-- _RabatOdKomint); @ProcOdob only fills ProcOdobr, which this path never reads (the screen applies its own
+-- percentage); @GrpOdobKup is the screen's grouping per buyer, done by the program; @KoiCeniKup (Konfig
+-- Spec_Forma_Pec_Koic's letters) and @DaliIAneks1 (a firm's annex, KojaFirma CALNOREL) name marks the
+-- stand-in's invoices do not keep. Konfig Odobr_PoUplati's @PoUplati ('N', 'F': approvals by invoice
+-- instead of by payment, with @Koi_Oe_Fri the invoices' units and @KoiDokStornoNeOdobr the reversal
+-- types) is not applied: the stand-in computes the approvals by payment only.
 SELECT f.Sifra_Kup, p.AnID AS AnID_Upl, f.AnID AS AnID_Fak, f.Sifra_OE AS Sifra_OEF, f.Sifra_Dok AS Sifra_DokF,
        f.Broj_Dok AS Broj_DokF, p.Datum_Dok AS Datum_Upl, f.Datum_Dok AS Datum_Fak, f.Rok, f.Dolzi AS Iznos_Fak,
        CASE WHEN f.Danok1 <> 0 AND f.Dolzi <> f.Danok1 THEN ROUND(f.Danok1 * 100.0 / (f.Dolzi - f.Danok1), 2) ELSE 0 END AS POsn1,

@@ -42,3 +42,19 @@ INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_
 INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, Sifra_dokK, Sifra_dokV, Broj_dok_k, Broj_dok_v)
 VALUES (2901, 29, '2031-07-30', 'Popis 29', 'N', 'N', 'D', 991, 992, 0, 0), (2902, 29, '2031-07-31', 'Popis 29 b', 'N', 'N', 'D', 991, 992, 0, 0);
 INSERT INTO LPopis (IDPopis, Broj, Rbr, Sifra_art, Popis) VALUES (2901, 1, 1, '029006', 18), (2902, 1, 1, '029006', 18);
+-- Partner 002902, buyer and supplier: invoice F-2901 to it on account 1200 (10.7) and its invoice
+-- D-2902 on account 2200 (12.7).
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Aktiven) VALUES ('002902', 'Partner 29', 'Ulica 29', 'Skopje', 'D');
+INSERT INTO ANFINDOK (Sifra_OE, Sifra_Dok, Broj_Dok, BrojDok, Sifra_Nal, Broj_Nal, Datum_Nal, Kto, Sifra_Za, Sifra_Kup, Dolzi, Pobaruva, Datum_Dok, Rok, Opis) VALUES
+    (29, 801, 2901, 'F-2901', NULL, NULL, NULL, '1200', '1', '002902', 300, 0, '2031-07-10', 30, 'Faktura 2901'),
+    (29, 802, 2902, 'D-2902', NULL, NULL, NULL, '2200', '2', '002902', 0, 120, '2031-07-12', 30, 'Faktura od 2902');
+-- Receipts 20/2905 (liquidated) and 20/2906 of 8.7, not yet posted (a-azurdok).
+INSERT INTO Dokr (DokrID, Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, Kurs, Toc200, Likvid) VALUES
+    (29008, 29, 20, 2905, 'V', '2', '2031-07-08', 'N', 1, 10, 'D'), (29009, 29, 20, 2906, 'V', '2', '2031-07-08', 'N', 1, 20, NULL);
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, NabCena, PTar, POsn) VALUES
+    (29008, 29, '20', 2905, 1, '2031-07-08', '029002', 'V', 1, 10, 10, 10, '002', 5),
+    (29009, 29, '20', 2906, 1, '2031-07-08', '029002', 'V', 2, 10, 10, 10, '002', 5);
+-- Coffee 029007 with its alternative name and a box of 6 (packing 1) for the GS1 label (a-etik-rok-lot).
+INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nom, alt_ime)
+VALUES ('029007', 'Kafe 29 mleano', 'kom', '001', '000001', 'M', 'D', 'D', 1, '5310000002907', 'Ground coffee 29');
+INSERT INTO ABarPak (Sifra_Art, Nom, Sifra_KatPak, OpisPak, ZaKolic, NetoTez, BrutoTez) VALUES ('029007', '15310000002904', '1', 'Kutija 29', 6, 3, 3.2);
