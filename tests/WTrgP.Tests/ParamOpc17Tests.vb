@@ -84,7 +84,7 @@ Public Class ParamOpc17Tests
     End Function
 
     ' a-spis_fakt for unit 34 in September 2029: invoices 34/10/1 (003401, salesman 34) and 34/10/2
-    ' (003402, salesman 340). Buyer division 1 34, article division 1 34, town G34, type T34, kind 34
+    ' (003402, salesman 340). Buyer division 1 34, article division 1 34, town G34, type T34, kind 834
     ' and level 34 keep 34/10/1; region R341 keeps 34/10/2; salesman 340 with "Ist tek" T (the
     ' buyer's present salesman, the screen's default) both; "Prik pren" adds the transfer 34/341/1.
     <Fact>
@@ -112,7 +112,7 @@ Public Class ParamOpc17Tests
                 Vnesi(p, "txtTipKup", "T34")
                 TipKup = Prikazi(p, Koloni)
                 Vnesi(p, "txtTipKup", "")
-                Vnesi(p, "txtSifraTip", "34")
+                Vnesi(p, "txtSifraTip", "834")
                 Vid = Prikazi(p, Koloni)
                 Vnesi(p, "txtSifraTip", "")
                 Vnesi(p, "txtNivo", "34")
@@ -141,7 +141,7 @@ Public Class ParamOpc17Tests
 
     ' a-stasani_fakt for September 2029, "Aktiven" and "Moze ispor" (D D on opening) cleared:
     ' F-3401 (003401, salesman 34), F-3402 (003402, 340, not active), F-3403 (003403, 340, may not
-    ' be supplied). Division 1 34, town G34, kind 34 and level 34 keep 003401; region R341 the
+    ' be supplied). Division 1 34, town G34, kind 834 and level 34 keep 003401; region R341 the
     ' other two; "Aktiven" N 003402; "Moze ispor" N 003403; salesman 340 with "Ist tek" T (the
     ' buyer's present one: 340 for 003401 and 003402).
     <Fact>
@@ -163,7 +163,7 @@ Public Class ParamOpc17Tests
                 Cekiraj(p, "lstReg", "R341")
                 Region = Prikazi(p, "Sifra_Kup")
                 Cekiraj(p, "lstReg", "R341", False)
-                Vnesi(p, "txtSifraTip", "34")
+                Vnesi(p, "txtSifraTip", "834")
                 Vid = Prikazi(p, "Sifra_Kup")
                 Vnesi(p, "txtSifraTip", "")
                 Vnesi(p, "txtNivo", "34")

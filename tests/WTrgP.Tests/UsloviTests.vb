@@ -329,8 +329,8 @@ Public Class UsloviTests
             End Sub, Sub(p) Poraka.Add(p.Poraka))
         Assert.Empty(Poraki)
         Assert.Empty(Poraka)
-        ' Rows of code 94… are seed/99i-bazaak2.sql's.
-        Assert.Equal({"71|3", "72|7"}, Posle.Where(Function(r) Not r.StartsWith("94")).Select(Function(r) r.Replace(".0000", "")).ToArray())
+        ' Rows of code 94… are seed/99i-bazaak2.sql's, 834 seed/99zz-param17.sql's.
+        Assert.Equal({"71|3", "72|7"}, Posle.Where(Function(r) Not r.StartsWith("94") AndAlso Not r.StartsWith("834|")).Select(Function(r) r.Replace(".0000", "")).ToArray())
         Assert.Contains("EXEC sp_ZacuvajCenPoPodgr @Sifra_podelba='000001', @TipKup='72', @Cena=0, @Uces=7", Sql.Log())
     End Sub
 

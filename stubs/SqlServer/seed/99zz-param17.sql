@@ -1,6 +1,6 @@
 -- Stand-in seed: the report options that take effect (issue 53, part param17): unit 34 'Parametri 34'
 -- and its documents of August and September 2029, which no other area's report sees. Salesmen 34
--- and 340. Buyers: 003401 (town G34, region R34, type T34, kind 34, level 34, division 1 34, its
+-- and 340. Buyers: 003401 (town G34, region R34, type T34, kind 834, level 34, division 1 34, its
 -- present salesman 340), 003402 (town G341, region R341, salesman 340, not active) and 003403 (town
 -- G341, region R341, salesman 34, may not be supplied: MozeIsporaka N). Articles 034001 'Artikl 34'
 -- (article division 1 34) and 034002 'Artikl 341' (brand 34).
@@ -10,13 +10,13 @@ INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (34, 'Patnik 34', 'D'), 
 INSERT INTO Grad (Sifra_Grad, ImeGrad) VALUES ('G34', 'Grad 34'), ('G341', 'Grad 341');
 INSERT INTO GRegion (Sifra_Reg, ImeRegion) VALUES ('R34', 'Region 34'), ('R341', 'Region 341');
 INSERT INTO Gtipkup (TipKup, ImeTipKup) VALUES ('T34', 'Tip 34');
-INSERT INTO TipKomint (Sifra_Tip, ImeTip) VALUES ('34', 'Vid 34');
+INSERT INTO TipKomint (Sifra_Tip, ImeTip) VALUES ('834', 'Vid 34');
 INSERT INTO Nivo (Sifra_Nivo, ImeNivo) VALUES ('34', 'Nivo 34');
 INSERT INTO KDrugo1 (Sifra_1K, Ime_1K) VALUES (34, 'Podelba 34');
 INSERT INTO Drugo1 (Sifra_1, Ime_1) VALUES (34, 'Art. podelba 34');
 INSERT INTO Divizii (Sifra_Div, ImeDiv) VALUES (34, 'Divizija 34'), (341, 'Divizija 341');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, Sifra_Grad, Sifra_reg, TipKup, Sifra_Tip, Sifra_Nivo, Kdrugo1, Sifra_Pat, MozeIsporaka) VALUES
-    ('003401', 'Kupuvac 3401', 'Ulica 34', 'Grad 34', '', '4030000003401', 'D', '1', 'G34', 'R34', 'T34', '34', '34', 34, 340, 'D'),
+    ('003401', 'Kupuvac 3401', 'Ulica 34', 'Grad 34', '', '4030000003401', 'D', '1', 'G34', 'R34', 'T34', '834', '34', 34, 340, 'D'),
     ('003402', 'Kupuvac 3402', 'Ulica 341', 'Grad 341', '', '4030000003402', 'N', '1', 'G341', 'R341', NULL, NULL, NULL, NULL, 340, 'D'),
     ('003403', 'Kupuvac 3403', 'Ulica 342', 'Grad 341', '', '4030000003403', 'D', '1', 'G341', 'R341', NULL, NULL, NULL, NULL, 34, 'N');
 INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (34, 'Brend 34');
