@@ -129,6 +129,39 @@ Public Class ParamOpc18Tests
         Assert.Equal(Site, GrupaGR35)
     End Sub
 
+    ' a-kartart of 035001 in unit 35 where the site keeps control numbers (Konfig rokkontr K): "So
+    ' kontrser" with number 35A keeps the receipt 35/20/1 of that number.
+    <Fact>
+    Public Sub KarticaArtiklPoKontrolenBroj()
+        Dim Redovi As String() = Nothing, Par As String = ""
+        Izvrsi("UPDATE Konfig SET rokkontr = 'K'")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgKartArt)(Poraki, SqlStandIn.Meni("a-kartart"),
+                Sub(p)
+                    Vnesi(p, "txtOrgEd", "35")
+                    Vnesi(p, "txtArt", "035001")
+                    Izberi(p, "chSite")
+                    Izberi(p, "chRazCeni", False)
+                    Izberi(p, "chPrikKontrSer")
+                    Vnesi(p, "txtKontrSer", "35A")
+                    Redovi = Preview(p, Par, "Sifra_Dok", "Broj_Dok", "KontrSer")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET rokkontr = NULL")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"20 1 KK>35A"}, Redovi)
+    End Sub
+
+    ''' <summary>Runs one statement on the stand-in (the site's settings in Konfig), as ParamOpc1Tests does.</summary>
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
     ' a-stt_pokomerc for unit 35 in March and April 2032: salesman 35's sales, per brand: 5 of 035001
     ' (no brand, 400) and 4 of 035002 (brand 35, 120); client class 1 number 35 (client 003501) keeps
     ' 035001's; hierarchy H35 keeps 035002's; "Prik tezini" counts kg: 10 and 2.

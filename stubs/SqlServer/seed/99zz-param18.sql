@@ -1,9 +1,9 @@
 -- Report options of issue 53 (ParamOpc18Tests), unit 35 'Kartica 35' (unit group GR35): article
 -- 035001 'Kartica 35' (tariff 18 %, planned price 118 with tax from 1.1.2032 for GR35) and its
 -- documents of 2032, booked in journals 35/1 of 15.3.2032 and 35/2 of 15.4.2032 (a-kartart's journal
--- dates): receipt 35/20/1 of 1.3, 10 at 50 (journal 35/1); invoice 35/10/1 of 10.3 to 003501 object 1,
+-- dates): receipt 35/20/1 of 1.3, 10 at 50, control number 35A (journal 35/1); invoice 35/10/1 of 10.3 to 003501 object 1,
 -- 2 at 80 (35/1); invoice 35/10/2 of 5.4 to 003501 object 2, 3 at 80 (35/2); transfer 35/35/1 of
--- 10.4, 1 at 50 (type 35, Sifra_Za 3; 35/2). The invoices are salesman 35's; invoice 35/10/3 of
+-- 10.4, 1 at 50 (Sifra_Za 3; 35/2). The invoices are salesman 35's; invoice 35/10/3 of
 -- 20.3 (no journal) sells client 003502 4 of 035002 'Tezina 35' (brand 35, hierarchy H35, 0.5 kg a
 -- piece, tariff 5 %; 035001 weighs 2 kg) at 30. Client 003501 is of client class 1 number 35
 -- (a-stt_pokomerc).
@@ -11,8 +11,6 @@ INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, 
 VALUES (35, 'Kartica 35', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR35', 'Grupa 35', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR35', 35);
-INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, NaslovDok, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, DaliFisc, ImaDanok, Zaokr_Suma_Dok)
-VALUES (35, 'Prenos 35', 10, 'PRENOSNICA', 'D', 'N', '+', 'I', '1', '3', 'N', 'N', 'N', 'D', 12);
 INSERT INTO Patnici (Sifra_Pat, ImePat, Aktiven) VALUES (35, 'Patnik 35', 'D');
 INSERT INTO KDrugo1 (Sifra_1K, Ime_1K) VALUES (35, 'Klasa 35');
 INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (35, 'Brend 35');
@@ -32,10 +30,11 @@ VALUES (35, 20, 1, 'V', '2', 35, 1, NULL, NULL, NULL, '2032-03-01', 'N', 1, 'Pri
        (35, 10, 1, 'I', '1', 35, 1, '003501', 1, '35', '2032-03-10', 'N', 1, 'Prodazba 35-1'),
        (35, 10, 2, 'I', '1', 35, 2, '003501', 2, '35', '2032-04-05', 'N', 1, 'Prodazba 35-2'),
        (35, 35, 1, 'I', '3', 35, 2, NULL, NULL, NULL, '2032-04-10', 'N', 1, 'Prenos 35');
-INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena, KontrSer)
 SELECT d.DokrID, 35, d.Sifra_dok, d.Broj_dok, 1, d.Datum_dok, '035001', d.Sifra_Kup, d.VlIzl,
        CASE d.Sifra_dok WHEN 20 THEN 10 WHEN 35 THEN 1 ELSE d.Broj_dok + 1 END, CASE WHEN d.Sifra_dok = 10 THEN 80 ELSE 50 END,
-       CASE WHEN d.Sifra_dok = 10 THEN 80 ELSE 50 END, CASE WHEN d.Sifra_dok = 10 THEN 80 ELSE 50 END, 50, 18, '001', 0, 'N'
+       CASE WHEN d.Sifra_dok = 10 THEN 80 ELSE 50 END, CASE WHEN d.Sifra_dok = 10 THEN 80 ELSE 50 END, 50, 18, '001', 0, 'N',
+       CASE WHEN d.Sifra_dok = 20 THEN 'KK>35A' END
 FROM Dokr d WHERE d.Sifra_oe = 35 ORDER BY d.DokrID;
 INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_Kup, Sifra_Pat, Datum_dok, DanDokCena, Kurs, Opis)
 VALUES (35, 10, 3, 'I', '1', '003502', '35', '2032-03-20', 'N', 1, 'Prodazba 35-3');
