@@ -8,8 +8,8 @@
 -- Sifra_Za 3); @CenaPl_POsnOdArt_BezDDV 'D' ("Planski ceni") values each item at its unit's planned
 -- price of its date (CeniPlanski, as SP_DajPlanCenaZaArt), without the article's tax when that price
 -- has it, where there is one. @PrikZbFakt 'D' ("Zb fakt") only asks the report to show the summary
--- invoice a document went into: it picks, orders and computes nothing. @Vlez, @Izlez, @Vr_Vlez, @Vr_Izlez are sp_stavr_prom_art's outputs on the
--- caller's reused command, not sent here.
+-- invoice a document went into: it picks, orders and computes nothing. @Vlez, @Izlez, @Vr_Vlez and
+-- @Vr_Izlez are sp_stavr_prom_art's outputs on the caller's reused command, not sent here.
 -- The card is not told "Prod cena" or "so DDV" (its report picks by its ProdCena and VI
 -- parameters), so each item also comes at the sales price (ProdCena: a receipt at the article's
 -- price, KatArt.Cena, an output at its own) with its value without and with the tariff's tax.
