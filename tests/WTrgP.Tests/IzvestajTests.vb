@@ -45,17 +45,17 @@ Public Class IzvestajTests
         ' receipt 20/3 of 2025 that a-azurdok posts (seed/60-postavki.sql), unit 47's receipt and two
         ' invoices (seed/98j-prodizv.sql), unit 49's delivery and return (seed/98l-menodob.sql) and
         ' unit 52's invoice to a card holder (seed/98o-pregledi.sql) and unit 51's receipt and
-        ' five sales (seed/98m-stt.sql), unit 17's receipt 20/1701 (seed/99zz-proizwhm.sql) and unit 20's four
-        ' invoices (seed/99zz-param4.sql).
-        Assert.Equal(22, Redovi)
+        ' five sales (seed/98m-stt.sql), unit 17's receipt 20/1701 (seed/99zz-proizwhm.sql), unit 20's four
+        ' invoices (seed/99zz-param4.sql) and unit 31's invoice 10/3101 (seed/99zz-param14.sql).
+        Assert.Equal(23, Redovi)
         Assert.Contains("EXEC sp_stavr_kart_art", Sql.Log())
         Assert.StartsWith("%PDF", File.ReadAllText(Pdf).Substring(0, 8))
         ' The export writes .xlsx content also under the .xls name the program gives.
         Using Kniga As New XLWorkbook(New MemoryStream(File.ReadAllBytes(Xls)))
             Dim List As IXLWorksheet = Kniga.Worksheet("sp_stavr_kart_art")
             Assert.Equal({"Datum_Dok", "Sifra_Dok", "Broj_Dok"}, List.Row(1).CellsUsed().Take(3).Select(Function(c) c.GetString()).ToArray())
-            ' The newest first: unit 20's invoices 10/4 and 10/3 of November 2027, then its 10/2 of October 2027.
-            Assert.Equal({"10 4", "10 3", "10 2"}, List.Rows(2, 4).Select(Function(r) r.Cell(2).GetString() & " " & r.Cell(3).GetString()).ToArray())
+            ' The newest first: unit 31's invoice 10/3101 of March 2031, then unit 20's 10/4 and 10/3 of November 2027.
+            Assert.Equal({"10 3101", "10 4", "10 3"}, List.Rows(2, 4).Select(Function(r) r.Cell(2).GetString() & " " & r.Cell(3).GetString()).ToArray())
         End Using
     End Sub
 End Class

@@ -119,8 +119,9 @@ Public Class OpstiProcTests
                 Dob = Lista(p, "lstKontaDob")
             End Sub)
         VoMaska(Of WTrgP.PodgPopis)("a-zaliha_popis", Sub(p) Popis = Lista(p, "lstDob"))
-        Assert.Equal({"(1200) Pobaruvanja od kupuvaci", "(2200) Obvrski kon dobavuvaci"}, Specif)
-        Assert.Equal({"(1200) Pobaruvanja od kupuvaci"}, Kup)
+        ' Unit 30's account of foreign-currency claims (12030, seed/99zz-param13.sql) is left out.
+        Assert.Equal({"(1200) Pobaruvanja od kupuvaci", "(2200) Obvrski kon dobavuvaci"}, Specif.Where(Function(k) Not k.StartsWith("(12030)")).ToArray())
+        Assert.Equal({"(1200) Pobaruvanja od kupuvaci"}, Kup.Where(Function(k) Not k.StartsWith("(12030)")).ToArray())
         Assert.Equal({"(2200) Obvrski kon dobavuvaci"}, Dob)
         ' The other seeds' units add suppliers of their own (008901, 009901 ...): only the first seed's codes count.
         Assert.Equal({"(000002) Dobavuvac"}, Popis.Where(Function(p) p.StartsWith("(0000")).ToArray())
