@@ -182,10 +182,11 @@ Public Class ParamOpc12Tests
     End Sub
 
     ' a-kartkup for 002902 "also as supplier" on account 1200 with the supplier's account 2200 in July
-    ' 2031: its invoice F-2901 and the supplier's D-2902; "kontra" on the second account leaves D-2902 out.
+    ' 2031: its invoice F-2901 and the supplier's D-2902; "kontra" on the second account leaves D-2902 out;
+    ' from 13.7 on, both make the opening balance.
     <Fact>
     Public Sub KarticaKupuvacIDobavuvacNaDvaKonta()
-        Dim Dvete As String() = Nothing, Kontra As String() = Nothing
+        Dim Dvete As String() = Nothing, Kontra As String() = Nothing, Zaglavie As String = Nothing
         Sql.VoEkran(Of WTrgP.PodgKartIOS)(Poraki, SqlStandIn.Meni("a-kartkup"),
             Sub(p)
                 Vnesi(p, "txtKomint", "002902")
@@ -195,10 +196,20 @@ Public Class ParamOpc12Tests
                 Dvete = Prikazi(p, "brojdok", "dolzi", "pobaruva")
                 Stikliraj(p, "chKFKtoKontra", True)
                 Kontra = Prikazi(p, "brojdok", "dolzi", "pobaruva")
+                ' From 13.7 on, both documents are the opening balance the preview's header shows.
+                Stikliraj(p, "chKFKtoKontra", False)
+                Vnesi(p, "txtOd", "2031-07-13")
+                Stikliraj(p, "btnPreview", True)
+                Pritisni(p, "cmdPrikazi")
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Zaglavie = String.Join(vbLf, Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single().Controls.OfType(Of Label)().Select(Function(l) l.Text))
+                Izv.Close()
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"F-2901 300 0", "D-2902 0 120"}, Dvete)
         Assert.Equal({"F-2901 300 0"}, Kontra)
+        Assert.Contains("  Dolzi = 300.00" & vbLf, Zaglavie.Replace(vbCrLf, vbLf))
+        Assert.Contains("  Pobaruva = 120.00" & vbLf, Zaglavie.Replace(vbCrLf, vbLf))
     End Sub
 
     ''' <summary>Sets Konfig's Pole to Vrednost through a-konfigizm.</summary>
