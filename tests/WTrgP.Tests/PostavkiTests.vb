@@ -643,7 +643,8 @@ Public Class PostavkiTests
         Dim Kupuvaci As Integer
         Otvori(Of WTrgP.PodgSpecNal)("operator", {"lozinka"}, "a-specnal",
             Sub(e)
-                Kupuvaci = Convert.ToInt32(Procitaj("SELECT COUNT(*) FROM ANFINDOK WHERE Sifra_Nal = 10 AND Sifra_Za = '1'"))
+                ' Of this year up to today, as the screen asks (unit 31's journal 10/3101 of 2031 is later).
+                Kupuvaci = Convert.ToInt32(Procitaj("SELECT COUNT(*) FROM ANFINDOK WHERE Sifra_Nal = 10 AND Sifra_Za = '1' AND date(Datum_Nal) BETWEEN date('now', 'localtime', 'start of year') AND date('now', 'localtime')"))
                 Vnesi(e, "txtTipKomint", "1")
                 Vnesi(e, "txtTipNal", "10")
                 Klikni(e, "cmdPrikazi")
