@@ -5,7 +5,7 @@ Imports Xunit
 ''' <summary>
 ''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
 ''' param20), chosen as a user does: the option, then Prikazi. The buyers 003401..003403 are
-''' seed/99zz-param17.sql's.
+''' seed/99zz-param17.sql's, unit 39's invoices and buyers 003901, 003902 seed/99zz-param20.sql's.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc20Tests
@@ -86,5 +86,33 @@ Public Class ParamOpc20Tests
         Assert.Empty(Poraki)
         Assert.Equal({"003401"}, Grad)
         Assert.Equal({"003401"}, Pod)
+    End Sub
+
+    ' a-spis_fakt "Vredn plastamb" for unit 39 in March 2029: crates on 39/10/1 (003901) and 39/10/2
+    ' (003902); the buyer's division 1 34 or level 34 keeps 39/10/1, region R341 39/10/2.
+    <Fact>
+    Public Sub VrednostNaAmbalazaPoPodelbaRegionINivo()
+        Dim Site, Pod, Region, Nivo As String()
+        Sql.VoEkran(Of WTrgP.PodgProdArt)(Poraki, SqlStandIn.Meni("a-spis_fakt"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "39")
+                Vnesi(p, "txtOd", "2029-03-01")
+                Vnesi(p, "txtDo", "2029-03-31")
+                CType(SqlStandIn.Kontrola(p, "chDajTezAmb"), CheckBox).Checked = True
+                Site = Tabela(p, "sp_VrednostNaAmbalazaPoDok", "Broj_Dok")
+                Vnesi(p, "txtPod1", "34")
+                Pod = Tabela(p, "sp_VrednostNaAmbalazaPoDok", "Broj_Dok")
+                Vnesi(p, "txtPod1", "")
+                Cekiraj(p, "lstReg", "R341")
+                Region = Tabela(p, "sp_VrednostNaAmbalazaPoDok", "Broj_Dok")
+                Cekiraj(p, "lstReg", "R341", False)
+                Vnesi(p, "txtNivo", "34")
+                Nivo = Tabela(p, "sp_VrednostNaAmbalazaPoDok", "Broj_Dok")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1", "2"}, Site)
+        Assert.Equal({"1"}, Pod)
+        Assert.Equal({"2"}, Region)
+        Assert.Equal({"1"}, Nivo)
     End Sub
 End Class
