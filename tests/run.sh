@@ -1,6 +1,8 @@
 #!/bin/bash
-# Builds everything (WTrg.slnx) and runs every test project under Mono; ends with "N passed, N failed".
+# Builds everything (WTrg.slnx) and runs every test project under Mono; ends with "N passed, N failed"
+# and the run's time. Each class's line of totals is followed by its time in seconds.
 cd "$(dirname "$0")/.."
+START=$SECONDS
 export MONO_IOMAP=all
 LOG=$(mktemp)
 dotnet build WTrg.slnx -nologo -v:q -clp:NoSummary > "$LOG" 2>&1
@@ -41,6 +43,7 @@ PY
   for cls in $(grep -ho "^Public Class [A-Za-z0-9_]*Tests\b" "$proj"*.vb | awk '{print $3}'); do
     # TEST_KLASI="A B" runs only those test classes.
     [ -z "${TEST_KLASI:-}" ] || [[ " $TEST_KLASI " == *" $cls "* ]] || continue
+    T0=$SECONDS
     for try in 1 2; do
       OUT=$(cd "$(dirname "$dll")" && xvfb-run -a timeout -k 10 300 mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" 2>&1)
       T=$(echo "$OUT" | grep -oE "Total: [0-9]+" | tail -1 | grep -oE "[0-9]+")
@@ -50,6 +53,7 @@ PY
     done
     echo "$OUT" | grep -E "\[FAIL\]|^\s+(Assert|System\.|[0-9]+ of [0-9]+|a-)" | head -40
     echo "$OUT" | grep -E "Total: " | tail -1
+    echo "$cls: $((SECONDS - T0)) s"
     F=$(echo "$OUT" | grep -oE "Failed: [0-9]+" | tail -1 | grep -oE "[0-9]+")
     E=$(echo "$OUT" | grep -oE "Errors: [0-9]+" | tail -1 | grep -oE "[0-9]+")
     [ -n "$T" ] || { T=0; F=0; E=1; }
@@ -57,4 +61,5 @@ PY
   done
 done
 echo "$PASS passed, $FAIL failed"
+echo "run time: $(((SECONDS - START) / 60)) min $(((SECONDS - START) % 60)) s"
 [ "$FAIL" -eq 0 ] && [ "$PASS" -gt 0 ]

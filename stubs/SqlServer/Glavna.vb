@@ -1,7 +1,8 @@
 ' Stand-in for SQL Server: the program's database server. It listens on 127.0.0.1 at the port
 ' given on the command line and answers System.Data.SqlClient over TDS (Sesija.vb). The data
 ' live in SQLite (Mono.Data.Sqlite): the file is made anew at every start from wtrg.sql, the
-' schema and seed of the "wtrg" database, and the parts of the seed in seed/. Procedures are
+' schema and seed of the "wtrg" database, and the parts of the seed in seed/ (built once a day
+' into a template in the temp folder while they stay the same, and copied). Procedures are
 ' files of SQLite statements in procs/. Every request is appended to the log file.
 '
 '   mono SqlServer.exe <port> <logfile> [dbfile]
@@ -59,21 +60,56 @@ Module Glavna
         Loop
     End Function
 
-    ' Makes the SQLite file anew from the schema and seed file.
+    ' Makes the SQLite file anew from the schema and seed file. The database they give is built once
+    ' (a template in the temp folder whose name carries a hash of this program, the schema, the
+    ' seed and today's date, as the seed's dates are reckoned from today) and copied for each start.
     Private Sub KreirajBaza(ByVal PatekaBaza As String, ByVal PatekaSema As String)
         For Each f As String In {PatekaBaza, PatekaBaza & "-wal", PatekaBaza & "-shm", PatekaBaza & "-journal"}
             If File.Exists(f) Then File.Delete(f)
         Next
+        ' The schema, then each part of the seed in seed/, in the order of their names.
+        Dim Seme As String = Path.Combine(Path.GetDirectoryName(PatekaSema), "seed")
+        Dim Datoteki As String() = {PatekaSema}.Concat(If(Directory.Exists(Seme), Directory.GetFiles(Seme, "*.sql"), {}).OrderBy(Function(x) x, StringComparer.Ordinal)).ToArray()
+        Dim Otpecatok As String
+        Using h As System.Security.Cryptography.SHA256 = System.Security.Cryptography.SHA256.Create()
+            For Each f As String In {GetType(Glavna).Assembly.Location}.Concat(Datoteki)
+                Dim b As Byte() = Text.Encoding.UTF8.GetBytes(Path.GetFileName(f) & vbLf)
+                h.TransformBlock(b, 0, b.Length, Nothing, 0)
+                b = File.ReadAllBytes(f)
+                h.TransformBlock(b, 0, b.Length, Nothing, 0)
+            Next
+            h.TransformFinalBlock(New Byte() {}, 0, 0)
+            Otpecatok = Date.Now.ToString("yyyyMMdd") & Date.UtcNow.ToString("yyyyMMdd") & "-" & BitConverter.ToString(h.Hash, 0, 12).Replace("-", "")
+        End Using
+        Dim Osnova As String = Path.Combine(Path.GetTempPath(), ImeBaza & "-osnova-" & Otpecatok & ".sqlite")
+        If Not File.Exists(Osnova) Then
+            ' Built under a name of its own, then renamed: a stand-in starting meanwhile builds its own.
+            Dim Nova As String = Osnova & "." & Process.GetCurrentProcess().Id & ".tmp"
+            Using v As New SqliteConnection("Data Source=" & Nova & ";Version=3")
+                v.Open()
+                Using k As SqliteCommand = v.CreateCommand()
+                    For Each f As String In Datoteki
+                        k.CommandText = String.Join(";" & vbLf, Sesija.RazdeliIzrazi(File.ReadAllText(f)).Select(AddressOf BezGolemiMaliKoloni))
+                        k.ExecuteNonQuery()
+                    Next
+                End Using
+            End Using
+            SqliteConnection.ClearAllPools()
+            Try
+                File.Move(Nova, Osnova)
+            Catch ex As IOException
+                File.Delete(Nova)
+            End Try
+            ' Templates of other days are no longer used.
+            For Each f As String In Directory.GetFiles(Path.GetTempPath(), ImeBaza & "-osnova-*.sqlite")
+                If Not Path.GetFileName(f).StartsWith(ImeBaza & "-osnova-" & Otpecatok.Substring(0, 16)) Then File.Delete(f)
+            Next
+        End If
+        File.Copy(Osnova, PatekaBaza)
         VrskaString = "Data Source=" & PatekaBaza & ";Version=3"
         Using v As New SqliteConnection(VrskaString)
             v.Open()
             Using k As SqliteCommand = v.CreateCommand()
-                ' The schema, then each part of the seed in seed/, in the order of their names.
-                Dim Seme As String = Path.Combine(Path.GetDirectoryName(PatekaSema), "seed")
-                For Each f As String In {PatekaSema}.Concat(If(Directory.Exists(Seme), Directory.GetFiles(Seme, "*.sql"), {}).OrderBy(Function(x) x, StringComparer.Ordinal))
-                    k.CommandText = String.Join(";" & vbLf, Sesija.RazdeliIzrazi(File.ReadAllText(f)).Select(AddressOf BezGolemiMaliKoloni))
-                    k.ExecuteNonQuery()
-                Next
                 ' WAL lets one session read while another holds a transaction open.
                 k.CommandText = "PRAGMA journal_mode=WAL"
                 k.ExecuteNonQuery()
