@@ -427,7 +427,7 @@ Partial Public Class IzvPreglOpst
         i1 = InStrRev(Opis, "+Chr(13)+", , vbBinaryCompare)
         i2 = Len(Opis)
         If Opis <> "" Then
-            If (i1 + 8 = i2) Then Opis = Mid(Opis, 1, Len(Opis) - 9)
+            If i1 > 0 AndAlso (i1 + 8 = i2) Then Opis = Mid(Opis, 1, Len(Opis) - 9)
         End If
         ProveriOpis = Opis
     End Function

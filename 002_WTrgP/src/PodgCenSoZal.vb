@@ -228,6 +228,7 @@ Public Class PodgCenSoZal
             DatumPri = txtDatum.Value.ToString
             str1 = DatumPri
         End If
+        If chLok.CheckState = CheckState.Checked Then VoPredh = DaNe.Da
         VidiKoiOE()
         IzvMater.CenovnikSoZaliha(KadeIzv, KoiOE, txtArtOd.Text, txtArtDo.Text, _
         txtGr.Text, txtPodg.Text, txtLok.Text, VoPredh, txtKom.Text, Podreduv, KoiZal, _

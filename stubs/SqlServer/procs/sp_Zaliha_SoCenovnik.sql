@@ -2,9 +2,10 @@
 -- price list with the stock: per unit of @Koi_OE and article with movements up to @Datum (today when
 -- NULL; AnalStavr), its stock and the catalogue's two prices (KatArt Cena and MalCena, the retail one
 -- without its tax when @SoDanok is 'N'), with the article range, group, subgroup, supplier (@Kto),
--- brand and marks @ADrugo1..5; @Tip_Podr 'A' orders by name. @Koi_Artikli is always 'S' (every
--- article: the screen keeps the stock choice to itself) and @Datum_Od changes nothing: the stock at
--- @Datum counts every movement before it.
+-- brand, marks @ADrugo1..5 and the article's location @Lokacija (KatArt.Lokacija; @KFLokacija 'D':
+-- every other location); @Tip_Podr 'A' orders by name. @Koi_Artikli: S every article (what the
+-- screen sends: it keeps the stock choice to itself), R stock other than 0, P positive, N negative,
+-- 0 zero. @Datum_Od changes nothing: the stock at @Datum counts every movement before it.
 SELECT s.Sifra_OE, s.Sifra_Art, MIN(a.ImeArt) AS ImeArt, MIN(a.EdMera) AS EdMera,
        SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) AS Zaliha, MIN(a.Cena) AS Cena1,
        ROUND(MIN(a.MalCena) / CASE WHEN @SoDanok = 'N' THEN 1 + IFNULL(MIN(t.ProcOsn), 0) / 100.0 ELSE 1 END, 2) AS Cena2
@@ -17,5 +18,7 @@ WHERE ',' || replace(replace(@Koi_OE, ' ', ''), '''', '') || ',' LIKE '%,' || s.
   AND (@Kto IS NULL OR a.Kto = @Kto) AND (@Sifra_Brand IS NULL OR a.Sifra_drg = @Sifra_Brand)
   AND (@ADrugo1 IS NULL OR a.Drugo1 = @ADrugo1) AND (@ADrugo2 IS NULL OR a.Drugo2 = @ADrugo2) AND (@ADrugo3 IS NULL OR a.Drugo3 = @ADrugo3)
   AND (@ADrugo4 IS NULL OR a.Drugo4 = @ADrugo4) AND (@ADrugo5 IS NULL OR a.Drugo5 = @ADrugo5)
+  AND (@Lokacija IS NULL OR (IFNULL(a.Lokacija, '') = @Lokacija) <> (IFNULL(@KFLokacija, 'N') = 'D'))
 GROUP BY s.Sifra_OE, s.Sifra_Art
+HAVING CASE @Koi_Artikli WHEN 'R' THEN Zaliha <> 0 WHEN 'P' THEN Zaliha > 0 WHEN 'N' THEN Zaliha < 0 WHEN '0' THEN Zaliha = 0 ELSE 1 END
 ORDER BY s.Sifra_OE, CASE WHEN @Tip_Podr = 'A' THEN MIN(a.ImeArt) ELSE s.Sifra_Art END;
