@@ -189,8 +189,8 @@ Public Class BazaRabNalPPFazi
 
     End Function
     ''' <summary>
-    ''' Only the four key columns are read, and only when DaliSifra is True. The other fields are
-    ''' not filled from the reader. Exceptions are shown and swallowed.
+    ''' The four key columns are read only when DaliSifra is True; the other fields always.
+    ''' Exceptions are shown and swallowed.
     ''' </summary>
     Protected Overrides Sub Smesti(ByVal sqlRead As System.Data.SqlClient.SqlDataReader, ByVal DaliSifra As Boolean)
 
@@ -205,6 +205,16 @@ Public Class BazaRabNalPPFazi
                     bSifra_PProces = Konv.ObjVoInt(.Item("Sifra_PProces"))
                     bSifra_PFaza = Konv.ObjVoInt(.Item("Sifra_PFaza"))
                 End If
+                bRbrFaza = Konv.ObjVoInt(.Item("RbrFaza"))
+                bDatum_Dok = Konv.ObjVoDate(.Item("Datum_Dok"))
+                bStornirana = Konv.ObjVoStr(.Item("Stornirana"))
+                bSifra_Art = Konv.ObjVoStr(.Item("Sifra_Art"))
+                bKolic = Konv.ObjVoDec(.Item("Kolic"))
+                bAlt_Kolic = Konv.ObjVoDec(.Item("Alt_Kolic"))
+                bCenaNeto = Konv.ObjVoDec(.Item("CenaNeto"))
+                bLotBr = Konv.ObjVoStr(.Item("LotBr"))
+                bVodecki = Konv.ObjVoStr(.Item("Vodecki"))
+                bOpisRNPPfaza = Konv.ObjVoStr(.Item("OpisRNPPfaza"))
 
             End With
 

@@ -67,4 +67,52 @@ Public Class Ekrani57Tests
         Assert.Equal({"030001", "030003"}, Lok)
         Assert.Equal({"030002"}, Kontra)
     End Sub
+
+    ' a-rabnal-pp-fazi, unit 17, order 17/171 from the list, phase 92: 25 and a text saved; the screen
+    ' opened again on 17/171/92 shows them, and Zapisi keeps them.
+    <Fact>
+    Public Sub FazaOtvorenaPovtornoGiPokazuvaKolicinataITekstot()
+        Dim Pokazano As String = "", Zapisano As String = ""
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                For i As Integer = 1 To 2
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-rabnal-pp-fazi", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtSifOETros", "17")
+                    Dim Faza = CType(SqlStandIn.Kontrola(m, "cmbFazi"), ComboBox)
+                    Faza.Focus()
+                    Faza.SelectedIndex = 1
+                    m.SelectNextControl(Faza, True, True, True, True)
+                    If i = 1 Then
+                        Vnesi(m, "txtKolic", "25")
+                        Vnesi(m, "txtOpisFaza", "Testo za 25")
+                    Else
+                        Pokazano = SqlStandIn.Kontrola(m, "txtKolic").Text & "|" & SqlStandIn.Kontrola(m, "txtOpisFaza").Text
+                    End If
+                    Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button)
+                    Kopce.Focus()
+                    Kopce.PerformClick()
+                    m.Close()
+                Next
+            End Sub,
+            Sub(f)
+                If TypeOf f Is WTrgP.MsgKraj Then
+                    CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                ElseIf TypeOf f Is WTrgP.frmSelektRabNalGen Then
+                    Dim l As WTrgP.NasLstEd = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                    l.OdiNaRedicaKolona(Enumerable.Range(1, l.BrojNaRedici).First(Function(r) l.Pole("Broj_RabN", r).Trim() = "171"), "Sifra_OERab")
+                    Application.DoEvents()
+                    GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f.ActiveControl, New Object() {New KeyEventArgs(Keys.Enter)})
+                ElseIf Not f.IsMdiChild Then
+                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                End If
+            End Sub)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand("SELECT f.Kolic || '|' || f.OpisRNPPfaza FROM RabNalPPFazi f JOIN RabNal r ON r.RabNalID = f.RabNalID WHERE r.Sifra_oeRab = 17 AND r.Broj_RabN = 171 AND f.Sifra_PFaza = 92", v)
+            v.Open()
+            Zapisano = Convert.ToString(k.ExecuteScalar())
+        End Using
+        Assert.Empty(Poraki)
+        Assert.Matches("^25(\.0+)?\|Testo za 25$", Pokazano)
+        Assert.Matches("^25(\.0+)?\|Testo za 25$", Zapisano)
+    End Sub
 End Class
