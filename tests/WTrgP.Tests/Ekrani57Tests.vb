@@ -115,4 +115,27 @@ Public Class Ekrani57Tests
         Assert.Matches("^25(\.0+)?\|Testo za 25$", Pokazano)
         Assert.Matches("^25(\.0+)?\|Testo za 25$", Zapisano)
     End Sub
+
+    ' a-toplistaorg, unit 20 in October 2027, grouped by buyer ("Komint"), Ekran: a row a buyer.
+    <Fact>
+    Public Sub TopListaPoKupuvacNaEkran()
+        Dim Redovi As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgTopLista)(Poraki, SqlStandIn.Meni("a-toplistaorg"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "20")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2027, 10, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2027, 10, 31)
+                Izberi(p, "optPoKomint")
+                Izberi(p, "btnEkran")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().
+                    Where(Function(r) Tekst(r("Sifra_OE")) <> "").
+                    Select(Function(r) String.Join(" ", {"Sifra_OE", "ImeOrg", "Kolic", "Vrednost"}.Select(Function(c) Tekst(r(c))))).ToArray()
+                Izv.Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"020001 Kupuvac 20/1 10 500", "020002 Kupuvac 20/2 4 200"}, Redovi)
+    End Sub
 End Class
