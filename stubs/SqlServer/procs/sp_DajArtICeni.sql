@@ -1,9 +1,12 @@
 -- Stand-in for SQL Server: procedure sp_DajArtICeni (ObrPromCeniGrupno.Predlozi): the articles to
--- reprice with their price, purchase price, VAT rate and whether the unit's prices include it;
+-- reprice with their price (the current one in unit @Sifra_OECeni: its newest price change, RazlCeni,
+-- else KatArt.Cena), purchase price, VAT rate and whether the unit's prices include it;
 -- chosen by supplier (KatArt.Kto), group, subgroup, or the items of one document.
 -- @Sif_GrOrgCeni (the unit group whose prices are changed) chooses no articles; whether the prices
 -- include VAT is read from the unit @Sifra_OECeni.
-SELECT k.Sifra_Art, k.ImeArt, k.EdMera, k.Cena, k.Nabavna, t.ProcOsn AS Posn,
+SELECT k.Sifra_Art, k.ImeArt, k.EdMera,
+       COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OECeni AS INTEGER) AND r.Sifra_Art = k.Sifra_Art
+                 ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), k.Cena) AS Cena, k.Nabavna, t.ProcOsn AS Posn,
        IFNULL((SELECT o.CeniSoDanok FROM OrgEd o WHERE o.Sifra_OE = CAST(@Sifra_OECeni AS INTEGER)), 'N') AS DanCena
 FROM KatArt k LEFT JOIN Tarifi t ON t.Sifra_Tar = k.Sifra_Tar LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg
 WHERE (@Kto IS NULL OR k.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr)

@@ -1,7 +1,8 @@
 -- Stand-in for SQL Server: procedure sp_lanvenex_zaliha_oe_esl, the articles of unit @Sifra_OE that
 -- carry an electronic label (ElekLabeli; a-zal-elek-labeli, UnvMater.ElekLabeliZal): per article its
--- names, barcode (Nomen), packing, tax rate, its prices from the catalog (Cena the retail price or
--- else the last item's price, with tax: DanCena 'D'), its stock from the stored items (Stavr) and
+-- names, barcode (Nomen), packing, tax rate, its prices from the catalog (Cena the unit's current price:
+-- its newest price change, RazlCeni, else KatArt.Cena, with tax as the unit's OrgEd.CeniSoDanok says;
+-- else the retail price or the last item's price, with tax: DanCena 'D'), its stock from the stored items (Stavr) and
 -- the label's address (IDLabela). Filters: @Koi_Artikli S non-zero, P positive, N negative stock;
 -- the article range, supplier (@Kto), group, subgroup and location. By code: @Tip_Podr, its only
 -- caller's order, is always S (by code).
@@ -10,14 +11,18 @@ SELECT * FROM (
          IFNULL(NULLIF(a.ImaKomerc, 0), 1) AS ImaKomerc, IFNULL(a.ImaBroevi, 0) AS ImaBroevi, IFNULL(t.ProcOsn, 0) AS ProcOsn,
          IFNULL(a.DeklArt, '') AS DeklArt, IFNULL(a.Alt_Ime, '') AS Alt_ime, IFNULL(p.Ime_Podg, '') AS Ime_Podg,
          IFNULL(a.Alt_Ime2, '') AS Alt_ime2, '' AS Ime_3, '' AS Ime_4, IFNULL(a.RokTraDen, 0) AS RokTraDen, IFNULL(a.VoPDA, '') AS VoPDA,
-         COALESCE(NULLIF(a.MalCena, 0),
+         COALESCE(rc.KrajnaCena, NULLIF(a.Cena, 0), NULLIF(a.MalCena, 0),
                   (SELECT COALESCE(NULLIF(s.DokCena, 0), s.Cena) FROM Stavr s WHERE s.Sifra_Art = a.Sifra_Art AND s.Sifra_OE = e.Sifra_OE
-                   ORDER BY s.Datum_Dok DESC, s.DokID DESC LIMIT 1), 0) AS Cena, 'D' AS DanCena,
+                   ORDER BY s.Datum_Dok DESC, s.DokID DESC LIMIT 1), 0) AS Cena,
+         CASE WHEN COALESCE(rc.KrajnaCena, NULLIF(a.Cena, 0)) IS NULL THEN 'D'
+              ELSE IFNULL((SELECT o.CeniSoDanok FROM OrgEd o WHERE o.Sifra_OE = e.Sifra_OE), 'D') END AS DanCena,
          IFNULL(a.DogCena, 0) AS DogCena, IFNULL(a.MalCena, 0) AS MalCena, IFNULL(a.GotCena, 0) AS GotCena, IFNULL(a.SpeCena, 0) AS SpeCena,
          (SELECT IFNULL(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END), 0) FROM Stavr s
           WHERE s.Sifra_Art = a.Sifra_Art AND s.Sifra_OE = e.Sifra_OE) AS Zaliha,
          e.AdrTaggy AS IDLabela
   FROM ElekLabeli e JOIN KatArt a ON a.Sifra_Art = e.Sifra_Art
+  LEFT JOIN RazlCeni rc ON rc.RDokID = (SELECT r.RDokID FROM RazlCeni r WHERE r.Sifra_OE = e.Sifra_OE AND r.Sifra_Art = a.Sifra_Art
+          ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1)
   LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
   LEFT JOIN Tarifi t ON t.Sifra_Tar = a.Sifra_Tar
   WHERE e.Sifra_OE = CAST(@Sifra_OE AS INTEGER)
