@@ -133,8 +133,8 @@ Public Class EtiketiTests
     <Fact>
     Public Sub ElektronskiLabeliPoZaliha()
         ' a-zal-elek-labeli: unit 59's labelled articles in stock (juice 002001, label 5901, at the
-        ' catalog's retail 90) go to the shelf-label device: label 5901 gets the digits of 90.00 (15
-        ' a blank place).
+        ' unit's current price 95, its change of 12.5.2024) go to the shelf-label device: label 5901
+        ' gets the digits of 95.00 (15 a blank place).
         Dim Ured As String() = VoUred(
             Sub()
                 Sql.VoEkran(Of WTrgP.PodgElekLabeli)(Poraki, SqlStandIn.Meni("a-zal-elek-labeli"),
@@ -146,7 +146,7 @@ Public Class EtiketiTests
                     End Sub)
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal(Prakjanje("INS 1 5901 15 15 9 0 0 0 1 -> 1", "label 5901 got 90.00 (sector 1)"), Ured)
+        Assert.Equal(Prakjanje("INS 1 5901 15 15 9 5 0 0 1 -> 1", "label 5901 got 95.00 (sector 1)"), Ured)
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe_esl @Sifra_OE=59, @Koi_Artikli='S', @Tip_Podr='S', @Sifra_Od='002001', @Sifra_Do='002001'", Sql.Log())
     End Sub
 
@@ -331,7 +331,7 @@ Public Class EtiketiTests
     <Fact>
     Public Sub EtiketiNaTekovnaZalihaPoNovo()
         ' a-pec_lab_tekzal2 (PodgPecEtik2 for the stock): unit 59's juice 002001 in stock, one label
-        ' at its current price 75 (the one a-promcen shows), by the shipped template.
+        ' at its current price 95 (unit 59's change of 12.5.2024, the one a-promcen shows), by the shipped template.
         Dim Kazani As New List(Of String)
         Dim Strana As String() = Ispecateno(
             Sub()
@@ -346,7 +346,7 @@ Public Class EtiketiTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Empty(Kazani)
-        Assert.Equal({"SOK PORTOKAL 1L", "75        00", "den.", "5310000000036           002001"}, Strana)
+        Assert.Equal({"SOK PORTOKAL 1L", "95        00", "den.", "5310000000036           002001"}, Strana)
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=59", Sql.Log())
     End Sub
 

@@ -143,7 +143,7 @@ Public Class ObrOpcTests
         ' a-promcen in the workstation's unit 1 (Konfig.xml MojaOrgEd) with Konfig Promc_NabC 'D' (purchase
         ' price typed too), vrzi_dogc_org 1 (unit 1's price is the agreed price) and OgrPromArtIma 'P' (the
         ' operator may change prices of subgroup 000001 only), "APT5" ticked: juice (000002) is refused; oil
-        ' gets 118, purchase price 85, the agreed price 118, and its row waits for unit 1's registers.
+        ' gets 118 in unit 1, purchase price 85, the agreed price 118, and its row waits for unit 1's registers.
         Dim Posle As String = Nothing, Prenos As String = Nothing, Prazno As String = Nothing
         Izvrsi("UPDATE Konfig SET Promc_NabC = 'D', vrzi_dogc_org = '1', OgrPromArtIma = 'P'")
         Izvrsi("INSERT INTO Priv_User (NIme_User, TipPrivil, PodTipPrivil, PrivilSodrz) VALUES ('operator', 'PromCena', 'P', '000001')")
@@ -158,7 +158,7 @@ Public Class ObrOpcTests
                     Vnesi(e, "txtNovaCena", "118")
                     Vnesi(e, "txtNabCena", "85")
                     Klikni(e, "cmdObrabotka")
-                    Posle = Procitaj("SELECT Cena || ' ' || Nabavna || ' ' || DogCena FROM KatArt WHERE Sifra_Art = '900031'")
+                    Posle = Procitaj("SELECT r.KrajnaCena || ' ' || k.Nabavna || ' ' || k.DogCena FROM KatArt k JOIN RazlCeni r ON r.Sifra_Art = k.Sifra_Art AND r.Sifra_OE = 1 WHERE k.Sifra_Art = '900031'")
                     Prenos = Procitaj("SELECT Sifra_Art || ' ' || ImeArt || ' ' || Cena FROM PodatociZaPrenos WHERE Sifra_OE = 1")
                 End Sub)
         Finally
