@@ -1,0 +1,50 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' README's examples as written (issue 59): a-export and a-raskn in the program's own folder
+''' c:\izvestai\, a-zb-prev-form's tax, a-tipdok's seeded type 945.
+''' </summary>
+<Collection("WTrgP")>
+Public Class Primeri59Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>Types Tekst into a field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Kopce As String)
+        CType(SqlStandIn.Kontrola(Ekran, Kopce), Button).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub EksportotGiPisuvaFajloviteVoPapkataIzvestai()
+        ' bcp on PATH: a launcher of the stand-in bcp.exe, as README sets it up.
+        Dim Bin As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-bcp59-" & Process.GetCurrentProcess().Id)
+        Directory.CreateDirectory(Bin)
+        File.WriteAllText(Bin & "/bcp", "#!/bin/sh" & vbLf & "exec mono """ & Path.GetFullPath(Path.Combine(Sql.Papka, "../../../../../stubs/Bcp/bin/Debug/net48/bcp.exe")) & """ ""$@""" & vbLf)
+        Process.Start("chmod", "+x " & Bin & "/bcp").WaitForExit()
+        Environment.SetEnvironmentVariable("PATH", Bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+        ' Konfig org_ed_so_ceni_kasa_xml 65, then Zapiši.
+        Sql.VoEkran(Of WTrgP.ObrExp)(Poraki, Sub()
+                                                WTrgP.Zemi.OrgEdSoCeniKasaXML = 65
+                                                SqlStandIn.Meni("a-export")()
+                                            End Sub, Sub(o) Klikni(o, "cmdObrabotka"))
+        Dim Lanvenex As String() = File.ReadAllLines("c:/izvestai/Lanvenex1.txt")
+        For Each f As String In {"grupi1", "podgrup1", "Abarkod1", "Katart1", "Lanvenex1"}
+            File.Delete("c:/izvestai/" & f & ".txt")
+        Next
+        Assert.Equal({"65" & vbTab & "65001" & vbTab & "65.000000" & vbTab & "40.000000"}, Lanvenex)
+    End Sub
+
+End Class
