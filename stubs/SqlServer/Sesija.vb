@@ -545,13 +545,16 @@ Friend Class Sesija
     ' of the file (on the server's side, as BACKUP's) into the table, the fields in the table's
     ' column order, an empty field NULL; \n, \t and \r in a terminator are those characters, and a
     ' row ended by \n may end in \r\n too (the defaults are \t and \n, as SQL Server's). The file
-    ' and the terminators may be parameters, as a procedure's dynamic SQL would put them.
+    ' and the terminators may be parameters, as a procedure's dynamic SQL would put them. A path
+    ' without a root (c:\izvestai\…, which Mono takes as the folder c:/izvestai/ of the working
+    ' folder) is the client's, as the program wrote it: it is read from the client's working folder.
     Private Function Bulk(ByVal Izraz As String, ByVal Params As List(Of Parametar)) As String
         Dim g As Match = Regex.Match(Izraz, "^BULK\s+INSERT\s+(\S+)\s+FROM\s+(@\w+|N?'(?:[^']|'')*')(?:\s+WITH\s*\((.*)\))?$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         If Not g.Success Then Return Izraz
         Dim Tekst = Function(x As String) If(x.StartsWith("@"), Convert.ToString(Params.Find(Function(p) String.Equals(p.Ime, x, StringComparison.OrdinalIgnoreCase))?.Vrednost), x.TrimStart("N"c).Trim("'"c).Replace("''", "'"))
         Dim Opcija = Function(Ime As String, Osnovna As String) Tekst(Regex.Match(g.Groups(3).Value & " " & Ime & "='" & Osnovna & "'", Ime & "\s*=\s*(@\w+|N?'(?:[^']|'')*')", RegexOptions.IgnoreCase).Groups(1).Value).Replace("\n", vbLf).Replace("\t", vbTab).Replace("\r", vbCr)
         Dim Fajl As String = Tekst(g.Groups(2).Value).Replace("\"c, "/"c)
+        If Not Path.IsPathRooted(Fajl) Then Fajl = If(KlientPapka(), "") & Fajl
         Zapisi(Spid, "  bulk insert into " & g.Groups(1).Value & " from " & Path.GetFullPath(Fajl))
         If Not File.Exists(Fajl) Then Throw New IOException("Cannot bulk load. The file """ & Tekst(g.Groups(2).Value) & """ does not exist.")
         Dim Redovi As New List(Of String)
@@ -560,6 +563,24 @@ Friend Class Sesija
             If Red <> "" Then Redovi.Add("(" & String.Join(", ", Red.Split({Opcija("FIELDTERMINATOR", "\t")}, StringSplitOptions.None).Select(Function(v) If(v = "", "NULL", "'" & v.Replace("'", "''") & "'"))) & ")")
         Next
         Return "INSERT INTO " & g.Groups(1).Value & If(Redovi.Count = 0, " SELECT * FROM " & g.Groups(1).Value & " WHERE 0", " VALUES " & String.Join(", ", Redovi))
+    End Function
+
+    ' The working folder of the client's process (the stand-in serves this machine only): the one
+    ' that holds the socket of this connection's other end (its inode in /proc/net/tcp, then in a
+    ' process's /proc/<pid>/fdinfo). Nothing where /proc does not tell it.
+    Private Function KlientPapka() As String
+        Dim Kraj = Function(e As Net.EndPoint) ":" & CType(e, Net.IPEndPoint).Port.ToString("X4")
+        Dim Inode As String = If(File.Exists("/proc/net/tcp"), File.ReadLines("/proc/net/tcp").Select(Function(r) r.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)).
+            FirstOrDefault(Function(c) c(1).EndsWith(Kraj(Klient.Client.RemoteEndPoint)) AndAlso c(2).EndsWith(Kraj(Klient.Client.LocalEndPoint)))?(9), Nothing)
+        If Inode Is Nothing Then Return Nothing
+        For Each Proc As String In Directory.GetDirectories("/proc").Where(Function(d) Path.GetFileName(d).All(AddressOf Char.IsDigit))
+            Try
+                If Directory.GetFiles(Proc & "/fdinfo").Any(Function(f) File.ReadAllText(f).Contains("ino:" & vbTab & Inode & vbLf)) Then Return Proc & "/cwd/"
+            Catch ex As IOException
+            Catch ex As UnauthorizedAccessException
+            End Try
+        Next
+        Return Nothing
     End Function
 
     ' TDS current-command codes SqlClient counts rows for.

@@ -47,4 +47,27 @@ Public Class Primeri59Tests
         Assert.Equal({"65" & vbTab & "65001" & vbTab & "65.000000" & vbTab & "40.000000"}, Lanvenex)
     End Sub
 
+    <Fact>
+    Public Sub RasknizuvanjetoGoCitaFajlotOdPapkataNaProgramata()
+        ' The program in another working folder than the stand-in's (README: the stand-in started
+        ' from the repository's root), the register's empty file in its c:\izvestai\.
+        Dim Papka As String = Path.Combine(Path.GetTempPath(), "WTrgP.Tests-raskn59-" & Process.GetCurrentProcess().Id)
+        Directory.CreateDirectory(Papka & "/c:/izvestai")
+        File.WriteAllText(Papka & "/c:/izvestai/WProm0.txt", "")
+        Dim Tekst As String = ""
+        Environment.CurrentDirectory = Papka
+        Try
+            Sql.VoEkran(Of WTrgP.ObrRasknKasa)(Poraki, SqlStandIn.Meni("a-raskn"),
+                Sub(o)
+                    Klikni(o, "cmdObrabotka")
+                    Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                End Sub)
+        Finally
+            Environment.CurrentDirectory = Sql.Papka
+            Directory.Delete(Papka, True)
+        End Try
+        Assert.Contains("Zemeni podatoci od proda`ba vo TMP. od WProm0.txt", Tekst)
+        Assert.Contains("Vneseno. za market 50, datum 20/05/24 - dokument 101", Tekst)
+    End Sub
+
 End Class
