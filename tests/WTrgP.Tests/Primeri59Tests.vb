@@ -70,4 +70,23 @@ Public Class Primeri59Tests
         Assert.Contains("Vneseno. za market 50, datum 20/05/24 - dokument 101", Tekst)
     End Sub
 
+    <Fact>
+    Public Sub ZbirnataFakturaGoNosiDanokotNaDveteIspratnici()
+        Sql.VoEkran(Of WTrgP.ObrZbPrevForm)(Poraki, SqlStandIn.Meni("a-zb-prev-form"),
+            Sub(e)
+                Vnesi(e, "txtSifGOe", "IS")
+                Vnesi(e, "txtSifraPrev", "000002")
+                CType(SqlStandIn.Kontrola(e, "txtDatumOd"), DateTimePicker).Value = New Date(2027, 5, 1)
+                CType(SqlStandIn.Kontrola(e, "txtDatumDo"), DateTimePicker).Value = New Date(2027, 5, 31)
+                Klikni(e, "cmdRaspr")
+                Klikni(e, "cmdSite")
+                Klikni(e, "cmdObrabotka")
+                e.Close()
+            End Sub)
+        ' Notes 140/3 and 140/4: 1800 and 2400 with 5 % tax in the price, 85.71 + 114.29.
+        Dim Zacuvana As String = Sql.Log().Split({vbLf}, StringSplitOptions.None).Last(Function(l) l.Contains("EXEC sp_ZacuvajDokrZb @"))
+        Assert.Contains("@Toc200=4200", Zacuvana)
+        Assert.Contains("@Danok2=200", Zacuvana)
+    End Sub
+
 End Class

@@ -58,8 +58,8 @@ VALUES (95, 140, 1, 'I', '1', '000095', NULL, '2027-05-10', 'D', 1, 600, 28.57, 
        (95, 140, 3, 'I', '1', '000095', '000002', '2027-05-13', 'D', 1, 1800, 85.71, 15, 'Ispratnica 3', 0),
        (95, 140, 4, 'I', '1', '000095', '000002', '2027-05-14', 'D', 1, 2400, 114.29, 15, 'Ispratnica 4', 0),
        (95, 140, 5, 'I', '1', '000095', '000002', '2027-04-20', 'D', 1, 3000, 142.86, 15, 'Ispratnica 5', 0);
-INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
-SELECT DokrID, 95, '140', Broj_dok, 1, Datum_dok, '009502', '000095', 'I', Broj_dok * 10, 60, 60, 60, 45, 5, '002', 0, 'D'
+INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, POsnPren, PTar, Uces, DanDokCena)
+SELECT DokrID, 95, '140', Broj_dok, 1, Datum_dok, '009502', '000095', 'I', Broj_dok * 10, 60, 60, 60, 45, 5, 5, '002', 0, 'D'
 FROM Dokr WHERE Sifra_oe = 95 AND Sifra_dok = 140;
 INSERT INTO DokrZb (Sifra_OE, Sifra_Dok, Broj_Dok, Datum_Dok, Rok_Dosp, Sifra_Kup, Kasa, Kto, Toc200, Danok1, Danok2, Sifra_Prev, Datum_Ispor)
 VALUES (95, 145, 1, '2027-04-20', 15, '000095', 0, '1200', 3000, 0, 142.86, '000002', '2027-04-21');
