@@ -89,4 +89,15 @@ Public Class Primeri59Tests
         Assert.Contains("@Danok2=200", Zacuvana)
     End Sub
 
+    <Fact>
+    Public Sub SeedovaniotTipDokumentSeZacuvuvaPovtorno()
+        Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki, Sub()
+                                                 Dim Maska As Form = WTrgP.MeniAktSite.MeniAkt("a-tipdok", "", "", "", Nothing, Nothing)
+                                                 Vnesi(Maska, "txtSifra", "945")
+                                                 Klikni(Maska, "cmdPotv")
+                                                 Maska.Close()
+                                             End Sub, Sub(m) Klikni(m, "KopceDA"))
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC SP_IzmeniTipDok @Sifra_Dok=945,", Sql.Log())
+    End Sub
 End Class

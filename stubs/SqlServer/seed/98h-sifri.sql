@@ -4,7 +4,8 @@ INSERT INTO Patnici (Sifra_Pat, ImePat) VALUES (945, 'Patnik 945');
 INSERT INTO Tarifi (Sifra_Tar, ImeTar, ProcOsn) VALUES ('945', 'Tarifa 945', 0);
 INSERT INTO Grupi (Sifra_Gr, Ime_Gr) VALUES ('945', 'Grupa 945');
 INSERT INTO OrgEd (Sifra_OE, ImeOrg) VALUES (945, 'Edinica 945');
-INSERT INTO TipDok (Sifra_dok, ImeDok) VALUES (945, 'Dokument 945');
+INSERT INTO TipDok (Sifra_dok, ImeDok, Sifra_Nal, DaliMater, Dev, Plus_Minus, Vl_Izl, TipDok, Sifra_Za, DaliFin, DaliMarza, ProTar, VoDDV_Knig, VoTrg_Knig, KoeKto, AnalKupDob)
+VALUES (945, 'Dokument 945', 945, 'N', 'N', '+', 'I', '1', '1', 'N', 'N', 'DN', 'N', 'N', '1200', 'N');
 INSERT INTO TipNal (Sifra_Nal, ImeNal) VALUES (945, 'Nalog 945');
 INSERT INTO GrNar (Sifra_GrNar, ImeGrNar) VALUES (945, 'Grupa naracki 945');
 INSERT INTO DrgPodel (Sifra_Drg, Ime) VALUES (945, 'Brend 945');
