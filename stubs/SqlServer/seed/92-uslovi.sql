@@ -171,9 +171,10 @@ INSERT INTO TipPerCenVaziZa (Sifra_TipC, Sif_GrOrg, Sifra_OE) VALUES ('2', NULL,
 INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
 VALUES ('2', '2026-12-01 00:00:00', '2026-12-31 00:00:00', '001001', 63, NULL, 0);
 
--- A stored promotion for its review (a-pregl_akcii): sugar at 55, 2 % off, in December.
+-- A stored promotion for its review (a-pregl_akcii): sugar at 55, 2 % off, in December, in package
+-- 002001 (a package may not be its base article: MaskAkciiPromo's "NemozeArtSet").
 INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK9', 'Dekemvriska akcija', 'D', '2026-12-01', '2026-12-31');
-INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES ('AK9', '001002', '001002', 20, 55, 2);
+INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat) VALUES ('AK9', '001002', '002001', 20, 55, 2);
 
 -- Prices per group of organizational units (MaskCenGrOrg a-CenGrOrg, BazaCenGrOrg: sp_lkpCenGrOrg /
 -- sp_ZacuvajCenGrOrg; reviewed by a-ceni_po_grorged, sp_Pregl_CenGrOrg): an article's price in a
