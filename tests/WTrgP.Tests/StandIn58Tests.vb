@@ -1,0 +1,76 @@
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Issue 58 (items 2 to 7): the recipes' price choice, the travel costs' end date, the credit
+''' status lists, posting the register's bills, unit 14's documents and the scale reopened.
+''' </summary>
+<Collection("WTrgP")>
+Public Class StandIn58Tests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    Private Shared Sub Vnesi(ByVal Ekran As Form, ByVal Ime As String, ByVal Tekst As String)
+        Dim Pole As Control = SqlStandIn.Kontrola(Ekran, Ime)
+        Pole.Focus()
+        Pole.Text = Tekst
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Ime As String, ByVal D As Date)
+        Dim Pole = CType(SqlStandIn.Kontrola(Ekran, Ime), DateTimePicker)
+        Pole.Focus()
+        Pole.Value = D
+        Ekran.SelectNextControl(Pole, True, True, True, True)
+    End Sub
+
+    ''' <summary>Chooses Ekran, presses Prikazi and reads the grid's columns Koloni joined by blanks (rows whose first is empty left out); closes it.</summary>
+    Private Shared Function Ekran(ByVal Forma As Form, ByVal ParamArray Koloni As String()) As String()
+        CType(SqlStandIn.Kontrola(Forma, "btnEkran"), RadioButton).Checked = True
+        CType(SqlStandIn.Kontrola(Forma, "cmdPrikazi"), Button).PerformClick()
+        Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().LastOrDefault()
+        If Izv Is Nothing Then Return {}
+        Dim Mreza As DataGrid = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+        Dim Rezultat As String() = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of System.Data.DataRowView)().
+            Where(Function(r) Convert.ToString(r(Koloni(0))).Trim() <> "").
+            Select(Function(r) String.Join(" ", Koloni.Select(Function(k) If(TypeOf r(k) Is Decimal OrElse TypeOf r(k) Is Double, CDec(r(k)).ToString("0.##"), Convert.ToString(r(k)).Trim())))).ToArray()
+        Izv.Close()
+        Return Rezultat
+    End Function
+
+    Private Shared Function Procitaj(ByVal Upit As String) As Object
+        Dim cn As SqlClient.SqlConnection = CType(SqlStandIn.ModPrv.GetField("cn").GetValue(Nothing), SqlClient.SqlConnection)
+        Using k As New SqlClient.SqlCommand(Upit, cn)
+            Return k.ExecuteScalar()
+        End Using
+    End Function
+
+    ' a-preg_sost_GR, bread 003001's recipe R1 in unit 1 (group PL): the planned price is the
+    ' group's planned price list (sugar 62 from 1.1.2026, flour none), the average purchase price
+    ' that of unit 1's receipts (flour 100 at 38.5 and 50 at 39).
+    <Fact>
+    Public Sub RecepturaPoPlanskaIProsecnaNabavnaCena()
+        Dim Planska As String() = Nothing, Prosecna As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgSostavGR)(Poraki, SqlStandIn.Meni("a-preg_sost_GR"),
+            Sub(p)
+                Vnesi(p, "txtArt", "003001")
+                Vnesi(p, "txtKontrSer", "R1")
+                Vnesi(p, "txtSifOE", "1")
+                CType(SqlStandIn.Kontrola(p, "chSoDanok"), CheckBox).Checked = False
+                CType(SqlStandIn.Kontrola(p, "optPlanska"), RadioButton).Checked = True
+                Planska = Ekran(p, "Sifra_Sur", "Cena", "Iznos")
+                CType(SqlStandIn.Kontrola(p, "optProsNab"), RadioButton).Checked = True
+                Prosecna = Ekran(p, "Sifra_Sur", "Cena", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001 0 0", "001002 62 124"}, Planska)
+        Assert.Equal({"001001 38.67 2320", "001002 45 90"}, Prosecna)
+    End Sub
+
+End Class
