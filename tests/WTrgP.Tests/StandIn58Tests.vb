@@ -73,4 +73,22 @@ Public Class StandIn58Tests
         Assert.Equal({"001001 38.67 2320", "001002 45 90"}, Prosecna)
     End Sub
 
+    ' a-preg_doktros, unit 86 up to 11.11.2026: the program sends the day after, 12.11, which is
+    ' past the range; up to 12.11 the fuel of that day is listed.
+    <Fact>
+    Public Sub TrosociNaPatniciDoKrajotNaOpsegot()
+        Dim Do11 As String() = Nothing, Do12 As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgIzvNaplata)(Poraki, SqlStandIn.Meni("a-preg_doktros"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "86")
+                Datum(p, "txtDatOd", New Date(2026, 1, 1))
+                Datum(p, "txtDatDo", New Date(2026, 11, 11))
+                Do11 = Ekran(p, "Opis", "Iznos")
+                Datum(p, "txtDatDo", New Date(2026, 11, 12))
+                Do12 = Ekran(p, "Opis", "Iznos")
+            End Sub)
+        Assert.DoesNotContain("Gorivo 86 1500", Do11)
+        Assert.Contains("Gorivo 86 1500", Do12)
+    End Sub
+
 End Class
