@@ -91,4 +91,22 @@ Public Class StandIn58Tests
         Assert.Contains("Gorivo 86 1500", Do12)
     End Sub
 
+    ' a-specifkredit: "Status" lists the open credit statuses, "Zatv" the closed one (DaliZatvoren D).
+    <Fact>
+    Public Sub StatusiNaKreditOtvoreniIZatvoreni()
+        Dim Status As String() = Nothing, Zatv As String() = Nothing
+        Dim Stavki = Function(p As Form, Ime As String)
+                         Dim l = CType(SqlStandIn.Kontrola(p, Ime), CheckedListBox)
+                         Return l.Items.Cast(Of Object)().Select(Function(i) l.GetItemText(i).Trim()).ToArray()
+                     End Function
+        Sql.VoEkran(Of WTrgP.PodgSpecifKredit)(Poraki, SqlStandIn.Meni("a-specifkredit"),
+            Sub(p)
+                Status = Stavki(p, "lstStatus")
+                Zatv = Stavki(p, "lstStatusZatv")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"(1) Redovno", "(89) Status 89"}, Status)
+        Assert.Equal({"(9) Zatvoren"}, Zatv)
+    End Sub
+
 End Class
