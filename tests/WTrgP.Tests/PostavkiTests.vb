@@ -999,9 +999,9 @@ Public Class PostavkiTests
         Dim Tekoven As Integer
         Dim Poraki As List(Of String) = Otvori(Of WTrgP.obrKniz)("operator", {"lozinka"}, "a-azurdok",
             Sub(e)
-                ' The invoices (10) have no account to post to: the program says so.
+                ' The shortages by count (991) have no account to post to: the program says so.
                 Vnesi(e, "txtOrgEd", "1")
-                Vnesi(e, "txtSifDok", "10")
+                Vnesi(e, "txtSifDok", "991")
                 Klikni(e, "cmdObrabotka")
                 ' Unit 2's receipt 20/2 of last year into the current journal of type 10, then the
                 ' same once more.

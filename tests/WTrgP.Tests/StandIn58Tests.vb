@@ -109,4 +109,26 @@ Public Class StandIn58Tests
         Assert.Equal({"(9) Zatvoren"}, Zatv)
     End Sub
 
+    ' a-azurdok, unit 87's register bills 100/1 to 100/3 of 4.10.2027: posted on the type's account.
+    <Fact>
+    Public Sub SmetkiOdKasaSeAzuriraat()
+        Dim Tekst As String = Nothing
+        Dim Nalozi As Object = Nothing
+        Sql.VoEkran(Of WTrgP.obrKniz)(Poraki, SqlStandIn.Meni("a-azurdok"),
+            Sub(e)
+                Vnesi(e, "txtOrgEd", "87")
+                Vnesi(e, "txtSifDok", "100")
+                Vnesi(e, "txtBrDokOd", "1")
+                Vnesi(e, "txtBrDokDo", "3")
+                Datum(e, "txtDatOd", New Date(2025, 1, 1))
+                Datum(e, "txtDatDo", New Date(2027, 12, 31))
+                CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button).PerformClick()
+                Tekst = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                Nalozi = Procitaj("SELECT COUNT(*) FROM Dokr WHERE Sifra_oe = 87 AND Sifra_dok = 100 AND Broj_nal > 0")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.StartsWith("A`urirano", Tekst)
+        Assert.Equal(3, Convert.ToInt32(Nalozi))
+    End Sub
+
 End Class
