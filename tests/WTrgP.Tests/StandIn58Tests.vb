@@ -131,4 +131,29 @@ Public Class StandIn58Tests
         Assert.Equal(3, Convert.ToInt32(Nalozi))
     End Sub
 
+    ' a-kartart "So nabavna" (the items with their documents), 140001 in unit 14 from 15.11 to
+    ' 16.12.2026: the receipt 14/20/3 of 50 and the issue 14/10/2 of 30.
+    <Fact>
+    Public Sub KarticaSoNabavnaNaEdinica14()
+        Dim Redovi As String() = Nothing, Broj As String = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKartArt)(Poraki, SqlStandIn.Meni("a-kartart"),
+            Sub(p)
+                Vnesi(p, "txtArt", "140001") : Vnesi(p, "txtOrgEd", "14")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 15)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2026, 12, 16)
+                CType(SqlStandIn.Kontrola(p, "optNabVProdI"), RadioButton).Checked = True
+                Redovi = Ekran(p, "Broj_Dok", "Sifra_Dok", "Vlez", "Izlez")
+            End Sub)
+        ' A new receipt of unit 14 in a-magstavr is offered the number after 14/20/3.
+        Sql.VoEkran(Of WTrgP.MaskMagStavr)(Poraki, SqlStandIn.Meni("a-magstavr"),
+            Sub(m)
+                Vnesi(m, "txtSifOETros", "14")
+                Vnesi(m, "txtSifDok", "20")
+                Broj = SqlStandIn.Kontrola(m, "txtBrDok").Text.Trim()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"3 20 50 0", "2 10 0 30"}, Redovi)
+        Assert.Equal("4", Broj)
+    End Sub
+
 End Class

@@ -29,8 +29,13 @@ INSERT INTO MagStavr (DokrID, Rbr, Sifra_Oe, VlIzl, Sifra_Art, Kolic, Paketi, Lo
 SELECT d.DokrID, 1, 14, d.VlIzl, '140001', CASE d.Sifra_dok WHEN 20 THEN 5 ELSE 4 END, 0, 'L14-1', '1', 'A-01', '271231', 'D', 14
 FROM Dokr d WHERE d.Sifra_oe = 14 AND d.Broj_dok = 1 AND d.Sifra_dok IN (10, 20);
 -- a-kartart, 140001 in unit 14: received 100 at 40 on 5.11.2026 (before a card from 15.11), 50 at
--- 40 on 1.12 and issued 30 at 55 on 5.12.
+-- 40 on 1.12 and issued 30 at 55 on 5.12, each item under its document 14/20/2, 14/20/3, 14/10/2.
+INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Datum_dok, DanDokCena, Pec_Fisc, Toc200)
+VALUES (14, 20, 2, 'V', '2', 10, 0, '2026-11-05', 'N', 0, 4000), (14, 20, 3, 'V', '2', 10, 0, '2026-12-01', 'N', 0, 2000),
+       (14, 10, 2, 'I', '1', 10, 0, '2026-12-05', 'N', 0, 1650);
 INSERT INTO Stavr (Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena) VALUES
     (14, 20, 2, 1, '2026-11-05', '140001', 'V', 100, 40, 40, 40, 40, 5, '002', 0, 'N'),
     (14, 20, 3, 1, '2026-12-01', '140001', 'V', 50, 40, 40, 40, 40, 5, '002', 0, 'N'),
     (14, 10, 2, 1, '2026-12-05', '140001', 'I', 30, 55, 55, 40, 40, 5, '002', 0, 'N');
+UPDATE Stavr SET DokrID = (SELECT d.DokrID FROM Dokr d WHERE d.Sifra_oe = 14 AND d.Sifra_dok = Stavr.Sifra_Dok AND d.Broj_dok = Stavr.Broj_Dok)
+WHERE Sifra_OE = 14 AND DokrID IS NULL;
