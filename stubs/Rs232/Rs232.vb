@@ -82,8 +82,9 @@ Public Class Rs232
                     Red.Add(B(i))
                 Next
             Loop
-        Catch ex As Exception When TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is IO.IOException
-            ' Closed meanwhile.
+        Catch ex As Exception When Red.IsAddingCompleted OrElse TypeOf ex Is IO.IOException
+            ' Closed meanwhile (Close completes the queue before it disposes the stream, which a
+            ' Read still under way then ends with whatever it throws), or the device is gone.
         End Try
     End Sub
 
