@@ -140,7 +140,7 @@ Public Class BazaTrosPatn
             .CommandText = "sp_PodigniTrosPatn" : .Parameters.Clear()
             .Parameters.Add(New SqlParameter("@Sifra_Oe", bSifra_Oe))
             .Parameters.Add(New SqlParameter("@Datum_Od", CDate(bPocDat)))
-            .Parameters.Add(New SqlParameter("@Datum_Do", CDate(bKrDat)))
+            .Parameters.Add(New SqlParameter("@Datum_Do", CDate(bKrDat).AddDays(1)))
         End With
 
         sqlRead = MojCmd.ExecuteReader()

@@ -92,13 +92,13 @@ Public Class RaznoTests
 
     <Fact>
     Public Sub TrosociZaPatuvanjeSeZacuvuvaatIGiListaPregledot()
-        ' a-trospatn: unit 1 from 1 to 30 November 2026, a fuel cost of 1500 on the 15th at 120500 km, its date typed
-        ' as the grid takes it (the culture's short date); saved, the same unit and range typed again
-        ' shows it (the reloaded grid writes dates as dd/MM/yyyy).
+        ' a-trospatn: unit 1 from 1 to 15 November 2026, a fuel cost of 1500 on the 15th (the range's last
+        ' day) at 120500 km, its date typed as the grid takes it (the culture's short date); saved, the same
+        ' unit and range typed again shows it (the reloaded grid writes dates as dd/MM/yyyy).
         Dim Posle As String() = Nothing, Pregled As String() = Nothing
         Dim Kluc = Sub(m As Form)
                        VnesiDatum(m, "txtPocDat", New Date(2026, 11, 1))
-                       VnesiDatum(m, "txtKrDat", New Date(2026, 11, 30))
+                       VnesiDatum(m, "txtKrDat", New Date(2026, 11, 15))
                        Vnesi(m, "txtSifra_oe", "1")
                    End Sub
         VoMaska("a-trospatn", Sub(m)
