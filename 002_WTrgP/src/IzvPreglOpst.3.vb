@@ -182,8 +182,10 @@ Partial Public Class IzvPreglOpst : Inherits System.Windows.Forms.Form
             'grid e komliciran, treba i toa da prodebaguvam
             ' za sega..ova sto najdobro moze da bide...
         End Try
-        ' New timers are created on every call. The resize timer starts disabled.
-        bTimer = New Timer
+        ' New timers are created on every call. The resize timer starts disabled. bTimer is one of the
+        ' window's components, so a window closed before it ticks leaves no tick (with its SendWait's
+        ' DoEvents) to run later inside another window.
+        bTimer = New Timer(components)
         bTimer.Interval = 300
         bTimer.Enabled = True
         bTimerResize = New Timer
