@@ -537,9 +537,10 @@ Public Class DataGridMojColumnStyle
         PaintText(g, Bounds, sMesto, AlignToRight, RowNum)
     End Sub
 
-    Protected Overloads Sub Paint(ByVal g As Graphics, ByVal Bounds As System.Drawing.Rectangle, ByVal Source As CurrencyManager, ByVal RowNum As Integer, ByVal BackBrush As System.Drawing.Brush, ByVal ForeBrush As System.Drawing.Brush, ByVal AlignToRight As Boolean)
-        Dim sMesto As String = Me.GetText(MyBase.GetColumnValueAtRow(Source, RowNum))
-        PaintText(g, Bounds, sMesto, BackBrush, ForeBrush, AlignToRight, RowNum)
+    ' The grid paints each cell through this overload. .NET's base hands it to Paint above; Mono's
+    ' draws nothing, so it is handed on here as .NET does.
+    Protected Overloads Overrides Sub Paint(ByVal g As Graphics, ByVal Bounds As System.Drawing.Rectangle, ByVal Source As CurrencyManager, ByVal RowNum As Integer, ByVal BackBrush As System.Drawing.Brush, ByVal ForeBrush As System.Drawing.Brush, ByVal AlignToRight As Boolean)
+        Paint(g, Bounds, Source, RowNum, AlignToRight)
     End Sub
 
     'editing startup

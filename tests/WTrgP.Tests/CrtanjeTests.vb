@@ -1,0 +1,53 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Xunit
+
+''' <summary>
+''' Issues 57 and 59: what WTrgP draws under Mono, read back from the controls' own painting
+''' (DrawToBitmap): the report grid's rows, the left panel's entries, the screens' buttons.
+''' </summary>
+<Collection("WTrgP")>
+Public Class CrtanjeTests
+    Private ReadOnly Sql As SqlStandIn
+    Private ReadOnly Poraki As New List(Of String)
+
+    Public Sub New(ByVal Fixture As SqlStandIn)
+        Sql = Fixture
+    End Sub
+
+    ''' <summary>How many colours the control draws inside Oblast: one where no text is drawn.</summary>
+    Private Shared Function Boi(ByVal c As Control, ByVal Oblast As Rectangle) As Integer
+        Using b As New Bitmap(c.Width, c.Height)
+            c.DrawToBitmap(b, New Rectangle(0, 0, c.Width, c.Height))
+            Dim Site As New HashSet(Of Integer)
+            For x As Integer = Oblast.Left + 1 To Oblast.Right - 2
+                For y As Integer = Oblast.Top + 1 To Oblast.Bottom - 2
+                    Site.Add(b.GetPixel(x, y).ToArgb())
+                Next
+            Next
+            Return Site.Count
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub EkranotNaIzvestajotGiCrtaRedovitePovtorno()
+        Dim Boja As Integer, Redovi As Integer
+        Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-tekzal"),
+            Sub(p)
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Dim Izv = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                Dim Mreza = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                Redovi = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).Count
+                ' Shown, then painted again: the second row's article code is still drawn.
+                Mreza.Refresh()
+                Application.DoEvents()
+                Boja = Boi(Mreza, Mreza.GetCellBounds(1, 1))
+                Izv.Close()
+            End Sub)
+
+        Assert.True(Redovi > 1)
+        Assert.True(Boja > 2, "colours in the cell: " & Boja)
+    End Sub
+End Class
