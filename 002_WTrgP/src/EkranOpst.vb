@@ -1636,9 +1636,10 @@ Public Class EkranOpst
 
 
     ''' <summary>
-    ''' Refreshes the side menu from DefMeniLevo each time the form is entered.
+    ''' Refreshes the side menu from DefMeniLevo each time the form is entered or activated (Mono
+    ''' raises no Enter for an MDI child).
     ''' </summary>
-    Private Sub EkranOpst_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Enter
+    Private Sub EkranOpst_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Enter, MyBase.Activated
         ' heder za ekrani MozeNizOpcii
         MeniLevo.MeniLevoPrik(DefMeniLevo())
 

@@ -69,7 +69,8 @@ Public Class MeniLevo
         Counter = 1
         MojFontLabelOpc = New System.Drawing.Font(TekProm.fontTekNum, KonfGoleminaFont)
         MojFontLabelKat = New System.Drawing.Font(TekProm.fontTekNum, KonfGoleminaFont, System.Drawing.FontStyle.Bold)
-        ElemSize = New System.Drawing.Size(KonfOpcSirina, KonfOpcVisina)
+        ' At least a line of the font high: Mono draws no text whose line does not fit its box.
+        ElemSize = New System.Drawing.Size(KonfOpcSirina, Math.Max(KonfOpcVisina, MojFontLabelKat.Height))
 
         ' An empty array gives -1 here, so the loop does not run.
         MaxElMeni = UBound(Moznosti)

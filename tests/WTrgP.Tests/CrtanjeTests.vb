@@ -50,4 +50,28 @@ Public Class CrtanjeTests
         Assert.True(Redovi > 1)
         Assert.True(Boja > 2, "colours in the cell: " & Boja)
     End Sub
+
+    <Fact>
+    Public Sub LeviotPanelGoPokazuvaMenitoNaEkranot()
+        Dim Boja As Integer = -1, Ekrani As New List(Of String)
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                ' The trial balance becomes the active screen: its list (a-gknal …) comes to the left.
+                SqlStandIn.Meni("a-brutobilans")()
+                Application.DoEvents()
+                Dim Stavka = SqlStandIn.Kontrola(g, "pnlLevoPrv").Controls.OfType(Of LinkLabel)().FirstOrDefault(Function(l) l.Name = "a-gknal")
+                If Stavka Is Nothing Then Return
+                Boja = Boi(Stavka, New Rectangle(0, 0, Stavka.Width, Stavka.Height))
+                ' A click on the entry opens its screen.
+                GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Stavka, {EventArgs.Empty})
+                Application.DoEvents()
+                Ekrani.AddRange(g.MdiChildren.Select(Function(f) f.GetType().Name))
+                For Each f As Form In g.MdiChildren
+                    f.Dispose()
+                Next
+            End Sub))
+
+        Assert.True(Boja > 2, "colours in the entry: " & Boja)
+        Assert.Contains("MaskGKNal", Ekrani)
+    End Sub
 End Class

@@ -1,8 +1,8 @@
 -- Stand-in seed of issue 50 (MeniLevoTests): the codes that reach MeniAkt only from the left menus
 -- of screens (MeniAktSite.Akt.vb, "Codes that reach MeniAkt from the left menus ..."), which the
--- seeded operator never sees (with KonfMeni rows MeniParam sets Zemi.MeniOznPC, and the left menus
--- stay hidden). Each code whose host screen a menu code opens is put, as seed/98zl-konfmeni.sql puts
--- the submenus, under the top menu that holds its host's code. The journals' screens (a-gknal,
+-- seeded operator sees in the left panel (no KonfMeniUser row: Zemi.MeniOznPC stays empty and
+-- MeniLevoPrik runs) and here in the menus too. Each code whose host screen a menu code opens is
+-- put, as seed/98zl-konfmeni.sql puts the submenus, under the top menu that holds its host's code. The journals' screens (a-gknal,
 -- a-preglnalog, a-kartanal, a-kartsint, a-brutobilans) are hosted by Pregled nalozi (a-pregl_nalozi),
 -- which stands on the toolbar among the buttons of Финансиско пословање.
 INSERT INTO KonfMeni (podmeni, moznost, aktdane, linijapred, predmoznost) VALUES
