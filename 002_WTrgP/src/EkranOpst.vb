@@ -311,6 +311,9 @@ Public Class EkranOpst
     Private Sub PostaviFont()
         ' Labels use the numeric font family at the label size.
         FontOpst = New Font(TekProm.fontTek, KonfDefTockiFont)
+        ' A font this machine lacks (MAC C Swiss off Windows) comes as a taller stand-in, whose line
+        ' Mono draws in no button or field of the screens' height: the Latin font then.
+        If FontOpst.Name <> TekProm.fontTek Then FontOpst = New Font(TekProm.fontTekNum, KonfDefTockiFont)
         FontNum = New Font(TekProm.fontTekNum, KonfDefTockiFont)
         FontLabela = New Font(TekProm.fontTekNum, KonfDefTockiLabela)
     End Sub

@@ -74,4 +74,22 @@ Public Class CrtanjeTests
         Assert.True(Boja > 2, "colours in the entry: " & Boja)
         Assert.Contains("MaskGKNal", Ekrani)
     End Sub
+
+    <Fact>
+    Public Sub KopcinjataNaEkranotGiPokazuvaatNatpisite()
+        Dim Boja As New List(Of Integer)
+        Sql.VoEkran(Of WTrgP.ObrZbPrevForm)(Poraki, SqlStandIn.Meni("a-zb-prev-form"),
+            Sub(p)
+                For Each Ime As String In {"cmdRaspr", "cmdSite", "cmdNiedno"}
+                    Dim k As Control = SqlStandIn.Kontrola(p, Ime)
+                    ' Inside the button's edges: its face alone, or its caption on it.
+                    Boja.Add(Boi(k, New Rectangle(4, 4, k.Width - 8, k.Height - 8)))
+                Next
+                ' Closing validates the empty second type box, which the screen refuses with its message.
+                p.Close()
+            End Sub)
+
+        Assert.Equal(3, Boja.Count)
+        Assert.True(Boja.All(Function(b) b > 2), "colours on the buttons: " & String.Join(", ", Boja))
+    End Sub
 End Class
