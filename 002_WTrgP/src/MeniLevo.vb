@@ -95,6 +95,9 @@ Public Class MeniLevo
                     .Font = MojFontLabelOpc
                     .ForeColor = Color.Navy
                     .Text = MeniAktSite.MeniMapIme(Moznosti(indx))
+                    ' The menus' "&" shown as the tiles show it: Mono's LinkLabel draws a name with
+                    ' a mnemonic in Cyrillic as scattered letters.
+                    .UseMnemonic = False
                     .Name = Moznosti(indx)
                 End With
             Else
