@@ -2,9 +2,10 @@
 -- of screens (MeniAktSite.Akt.vb, "Codes that reach MeniAkt from the left menus ..."), which the
 -- seeded operator sees in the left panel (no KonfMeniUser row: Zemi.MeniOznPC stays empty and
 -- MeniLevoPrik runs) and here in the menus too. Each code whose host screen a menu code opens is
--- put, as seed/98zl-konfmeni.sql puts the submenus, under the top menu that holds its host's code. The journals' screens (a-gknal,
--- a-preglnalog, a-kartanal, a-kartsint, a-brutobilans) are hosted by Pregled nalozi (a-pregl_nalozi),
--- which stands on the toolbar among the buttons of Финансиско пословање.
+-- put, as seed/98zl-konfmeni.sql puts the submenus, under the top menu that holds its host's code.
+-- The journals' screens (a-gknal, a-preglnalog, a-kartanal, a-kartsint, a-brutobilans) are hosted by
+-- Pregled nalozi (a-pregl_nalozi), which stands on the toolbar among the buttons of Финансиско
+-- пословање.
 INSERT INTO KonfMeni (podmeni, moznost, aktdane, linijapred, predmoznost) VALUES
     -- Артикли (a-meni2): packaging groups, beside the packaging code table (a-ambal).
     ('a-meni2', 'a-gambal', 'D', 'D', ''),
