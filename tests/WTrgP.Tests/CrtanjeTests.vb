@@ -29,6 +29,15 @@ Public Class CrtanjeTests
         End Using
     End Function
 
+    ''' <summary>How many pixel columns of the control hold ink (a colour other than its corner's).</summary>
+    Private Shared Function Koloni(ByVal c As Control) As Integer
+        Using b As New Bitmap(c.Width, c.Height)
+            c.DrawToBitmap(b, New Rectangle(0, 0, c.Width, c.Height))
+            Dim Pozadina As Color = b.GetPixel(c.Width - 1, c.Height - 1)
+            Return Enumerable.Range(0, c.Width).Count(Function(x) Enumerable.Range(0, c.Height).Any(Function(y) b.GetPixel(x, y) <> Pozadina))
+        End Using
+    End Function
+
     <Fact>
     Public Sub EkranotNaIzvestajotGiCrtaRedovitePovtorno()
         Dim Boja As Integer, Redovi As Integer
@@ -53,16 +62,22 @@ Public Class CrtanjeTests
 
     <Fact>
     Public Sub LeviotPanelGoPokazuvaMenitoNaEkranot()
-        Dim Boja As Integer = -1, Ekrani As New List(Of String)
+        Dim Necrtani As New List(Of String), Ekrani As New List(Of String)
         Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
             Sub(g)
-                ' The trial balance becomes the active screen: its list (a-gknal …) comes to the left.
+                Dim Panel As Control = SqlStandIn.Kontrola(g, "pnlLevoPrv")
+                ' After login the tiles' entries (&Тековен залихи …): each name drawn whole, ink
+                ' across at least half its width.
+                Application.DoEvents()
+                Necrtani.AddRange(Panel.Controls.OfType(Of LinkLabel)().Where(Function(l) l.Text <> "" AndAlso
+                    Koloni(l) * 2 <= TextRenderer.MeasureText(l.Text, l.Font).Width).Select(Function(l) l.Text))
+                If Not Panel.Controls.OfType(Of LinkLabel)().Any() Then Necrtani.Add("(no entries)")
+                ' The trial balance becomes the active screen: its list (a-gknal …) comes to the left,
+                ' and a click on an entry opens its screen.
                 SqlStandIn.Meni("a-brutobilans")()
                 Application.DoEvents()
-                Dim Stavka = SqlStandIn.Kontrola(g, "pnlLevoPrv").Controls.OfType(Of LinkLabel)().FirstOrDefault(Function(l) l.Name = "a-gknal")
+                Dim Stavka = Panel.Controls.OfType(Of LinkLabel)().FirstOrDefault(Function(l) l.Name = "a-gknal")
                 If Stavka Is Nothing Then Return
-                Boja = Boi(Stavka, New Rectangle(0, 0, Stavka.Width, Stavka.Height))
-                ' A click on the entry opens its screen.
                 GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Stavka, {EventArgs.Empty})
                 Application.DoEvents()
                 Ekrani.AddRange(g.MdiChildren.Select(Function(f) f.GetType().Name))
@@ -71,7 +86,7 @@ Public Class CrtanjeTests
                 Next
             End Sub))
 
-        Assert.True(Boja > 2, "colours in the entry: " & Boja)
+        Assert.Empty(Necrtani)
         Assert.Contains("MaskGKNal", Ekrani)
     End Sub
 
