@@ -19,11 +19,13 @@ else
 fi
 [ "$OTHER" -eq 0 ] || { echo "$ERRS" | grep -v "002_WTrgP/src/WTrgP.vbproj\]$" | head -50; echo "build failed"; exit 1; }
 XUNIT=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
-PASS=0; FAIL=0
-# Each test class runs in its own Mono process, one after another. A run that ends without
-# xunit's summary (a native crash of Mono's graphics libraries) is tried once more; a process
-# still running after 5 minutes (one that hangs on exit after its summary, or in Mono's graphics
-# code) is ended and tried once more; no class takes more than two minutes.
+# The test classes run in TEST_PROCESI runs side by side (one per core unless set), each class in
+# its own Mono process. Run k has its own copy of each test folder (bin/Debug/net48-k beside the
+# built one, which run 1 uses), its own temp folder and home, its own X displays and its own port
+# for the web services stand-in, so that what one class writes never meets another's.
+N=${TEST_PROCESI:-$(nproc)}
+R=$(mktemp -d)
+: > "$R/red"
 for proj in tests/*/; do
   name=$(basename "$proj")
   dll="$proj/bin/Debug/net48/$name.dll"
@@ -40,25 +42,73 @@ settings = re.search(r"<appSettings>.*?</appSettings>", open(sys.argv[2], encodi
 runner = runner.replace("<runtime>", "<runtime>\n    <legacyUnhandledExceptionPolicy enabled=\"1\" />")
 print(runner.replace("</configuration>", "  " + settings + "\n</configuration>"))
 PY
+  for k in $(seq 2 "$N"); do
+    rm -rf "$proj/bin/Debug/net48-$k"
+    cp -a "$proj/bin/Debug/net48" "$proj/bin/Debug/net48-$k"
+    sed -i "s/127\.0\.0\.1:18080/127.0.0.1:$((18079 + k))/" "$proj/bin/Debug/net48-$k/xunit.console.exe.config"
+  done
   for cls in $(grep -ho "^Public Class [A-Za-z0-9_]*Tests\b" "$proj"*.vb | awk '{print $3}'); do
     # TEST_KLASI="A B" runs only those test classes.
     [ -z "${TEST_KLASI:-}" ] || [[ " $TEST_KLASI " == *" $cls "* ]] || continue
+    echo "$proj $name $cls" >> "$R/red"
+  done
+done
+# A run that ends without xunit's summary (a native crash of Mono's graphics libraries) is tried
+# once more; a process still running after 5 minutes (one that hangs on exit after its summary, or
+# in Mono's graphics code) is ended and tried once more (and Xvfb with it, should it not end). Mono's
+# report of a native crash at times stops in an assertion of its own (threads.c) and the process
+# then sits: 30 s after the report began, it is ended. The output goes to a file, and whatever a
+# class's run started and left behind (a stand-in, socat, cupsd) is ended after it, so that nothing
+# left running holds the run up or takes a later class's port.
+Zavrsi() {
+  local p
+  for p in /proc/[0-9]*; do
+    grep -qsxz "TEST_IZVRSUVANJE=$1" "$p/environ" && kill -9 "${p#/proc/}" 2>/dev/null
+  done
+}
+Rabota() {
+  local k=$1 proj name cls folder T0 T F E OUT try id pid pad
+  export TMPDIR="$R/tmp$k" HOME="$R/home$k"
+  mkdir -p "$TMPDIR" "$HOME"
+  folder=net48; [ "$k" -eq 1 ] || folder=net48-$k
+  while read -r proj name cls < <(flock "$R/red.lock" sh -c 'head -1 "$1"; sed -i 1d "$1"' - "$R/red") && [ -n "$cls" ]; do
     T0=$SECONDS
     for try in 1 2; do
-      OUT=$(cd "$(dirname "$dll")" && xvfb-run -a timeout -k 10 300 mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" 2>&1)
+      id="$k-$cls-$try"
+      (cd "$proj/bin/Debug/$folder" && env TEST_IZVRSUVANJE="$id" timeout -k 10 330 xvfb-run -a -n $((100 * k)) timeout -k 10 300 mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" > "$R/$cls.out" 2>&1) &
+      pid=$!; pad=0
+      while kill -0 "$pid" 2>/dev/null; do
+        sleep 1
+        grep -q "Native Crash Reporting" "$R/$cls.out" && pad=$((pad + 1)) && [ "$pad" -ge 30 ] && Zavrsi "$id"
+      done
+      wait "$pid"
+      Zavrsi "$id"
+      OUT=$(cat "$R/$cls.out")
       T=$(echo "$OUT" | grep -oE "Total: [0-9]+" | tail -1 | grep -oE "[0-9]+")
       [ -n "$T" ] && break
-      echo "$OUT" | grep -v "^\s*0x" | tail -15
-      echo "$name.$cls: no summary (run $try)"
+      { echo "$OUT" | grep -v "^\s*0x" | tail -15; echo "$name.$cls: no summary (run $try)"; } >> "$R/$cls.txt"
     done
-    echo "$OUT" | grep -E "\[FAIL\]|^\s+(Assert|System\.|[0-9]+ of [0-9]+|a-)" | head -40
-    echo "$OUT" | grep -E "Total: " | tail -1
-    echo "$cls: $((SECONDS - T0)) s"
+    {
+      echo "$OUT" | grep -E "\[FAIL\]|^\s+(Assert|System\.|[0-9]+ of [0-9]+|a-)" | head -40
+      echo "$OUT" | grep -E "Total: " | tail -1
+      echo "$cls: $((SECONDS - T0)) s"
+    } >> "$R/$cls.txt"
+    flock "$R/izlez" cat "$R/$cls.txt"
     F=$(echo "$OUT" | grep -oE "Failed: [0-9]+" | tail -1 | grep -oE "[0-9]+")
     E=$(echo "$OUT" | grep -oE "Errors: [0-9]+" | tail -1 | grep -oE "[0-9]+")
     [ -n "$T" ] || { T=0; F=0; E=1; }
-    PASS=$((PASS + T - F)); FAIL=$((FAIL + F + E))
+    echo "$T $F $E" > "$R/$cls.rez"
   done
+}
+for k in $(seq 1 "$N"); do
+  Rabota "$k" &
+done
+wait
+PASS=0; FAIL=0
+for f in "$R"/*.rez; do
+  [ -f "$f" ] || continue
+  read -r T F E < "$f"
+  PASS=$((PASS + T - F)); FAIL=$((FAIL + F + E))
 done
 echo "$PASS passed, $FAIL failed"
 echo "run time: $(((SECONDS - START) / 60)) min $(((SECONDS - START) % 60)) s"

@@ -79,7 +79,7 @@ Public Class PrenosTests
                     Next
                 End Sub)
         Finally
-            Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "'").WaitForExit()
+            Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "/usg1'").WaitForExit()
         End Try
 
         Assert.Contains(Status, Function(s) s.Contains("qw1komin"))
