@@ -54,10 +54,10 @@ PY
   done
 done
 # A run that ends without xunit's summary (a native crash of Mono's graphics libraries) is tried
-# once more; a process still running after 5 minutes (one that hangs on exit after its summary, or
-# in Mono's graphics code) is ended and tried once more (and Xvfb with it, should it not end). Mono's
-# report of a native crash at times stops in an assertion of its own (threads.c) and the process
-# then sits: 30 s after the report began, it is ended. The output goes to a file, and whatever a
+# once more; a process still running after 10 minutes (one that hangs in Mono's graphics code) is
+# ended and tried once more (and Xvfb with it, should it not end). One that hangs on exit is ended
+# 20 s after its summary. Mono's report of a native crash at times stops in an assertion of its own
+# (threads.c) and the process then sits: 30 s after the report began, it is ended. The output goes to a file, and whatever a
 # class's run started and left behind (a stand-in, socat, cupsd) is ended after it, so that nothing
 # left running holds the run up or takes a later class's port.
 Zavrsi() {
@@ -67,7 +67,7 @@ Zavrsi() {
   done
 }
 Rabota() {
-  local k=$1 proj name cls folder T0 T F E OUT try id pid pad
+  local k=$1 proj name cls folder T0 T F E OUT try id pid pad kraj
   export TMPDIR="$R/tmp$k" HOME="$R/home$k"
   mkdir -p "$TMPDIR" "$HOME"
   folder=net48; [ "$k" -eq 1 ] || folder=net48-$k
@@ -75,11 +75,12 @@ Rabota() {
     T0=$SECONDS
     for try in 1 2; do
       id="$k-$cls-$try"
-      (cd "$proj/bin/Debug/$folder" && env TEST_IZVRSUVANJE="$id" timeout -k 10 330 xvfb-run -a -n $((100 * k)) timeout -k 10 300 mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" > "$R/$cls.out" 2>&1) &
-      pid=$!; pad=0
+      (cd "$proj/bin/Debug/$folder" && env TEST_IZVRSUVANJE="$id" timeout -k 10 630 xvfb-run -a -n $((100 * k)) timeout -k 10 600 mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" > "$R/$cls.out" 2>&1) &
+      pid=$!; pad=0; kraj=0
       while kill -0 "$pid" 2>/dev/null; do
         sleep 1
         grep -q "Native Crash Reporting" "$R/$cls.out" && pad=$((pad + 1)) && [ "$pad" -ge 30 ] && Zavrsi "$id"
+        grep -qE "Total: [0-9]+" "$R/$cls.out" && kraj=$((kraj + 1)) && [ "$kraj" -ge 20 ] && Zavrsi "$id"
       done
       wait "$pid"
       Zavrsi "$id"
