@@ -74,7 +74,7 @@ Rabota() {
   while read -r proj name cls < <(flock "$R/red.lock" sh -c 'head -1 "$1"; sed -i 1d "$1"' - "$R/red") && [ -n "$cls" ]; do
     T0=$SECONDS
     for try in 1 2; do
-      id="$k-$cls-$try"
+      id="$$-$k-$cls-$try"
       (cd "$proj/bin/Debug/$folder" && env TEST_IZVRSUVANJE="$id" timeout -k 10 630 xvfb-run -a -n $((100 * k)) timeout -k 10 600 mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" > "$R/$cls.out" 2>&1) &
       pid=$!; pad=0; kraj=0
       while kill -0 "$pid" 2>/dev/null; do
