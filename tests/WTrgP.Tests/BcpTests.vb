@@ -102,10 +102,8 @@ Public Class BcpTests
     <Fact>
     Public Sub KonsolidacijataGiPisuvaZalihiteNaEdinicataZaSkenerot()
         Dim Tekst As String = ""
-        ' The installation's c:\scanpal and c:\Scanpal: this Mono takes them as the folders
-        ' c:/scanpal and c:/Scanpal of the working folder (backslashes as folders, case kept).
-        Directory.CreateDirectory("c:/scanpal")
-        Directory.CreateDirectory("c:/Scanpal")
+        ' The installation's c:\Scanpal: this Mono takes it as the folder c:/Scanpal of the working
+        ' folder (backslashes as folders, case kept), the C:/Scanpal/ that ships beside the exe (issue 65).
         VoEkran(Of WTrgP.ObrKonScanpal)("a-konscanpal",
             Sub(o)
                 SqlStandIn.Kontrola(o, "txtSifOE").Text = "65"
