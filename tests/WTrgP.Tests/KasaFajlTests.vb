@@ -165,13 +165,11 @@ Public Class KasaFajlTests
     ''' Runs a-od-scanpal for unit 62 on the day given: the installation's c:\scanpal\wzemi.bat
     ''' (Mono's Shell looks for it as c:/scanpal/wzemi.bat, then starts the file of the literal
     ''' name, so both are written) and the scanner's table primi.dbf (field zapis: the article's code and the quantity counted)
-    ''' in C:\Scanpal\, which this Mono takes as names in the working folder (it maps no
-    ''' Windows paths); the screen's messages.
+    ''' in C:\Scanpal\, the C:/Scanpal/ that ships beside the exe (issue 65); the screen's messages.
     ''' </summary>
     Private Function OdSkener(ByVal Datum As Date, ByVal ParamArray Zapisi As String()) As String
-        Dim Mapa As String = Path.Combine(Environment.CurrentDirectory, "C:\Scanpal\")
         Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\scanpal\wzemi.bat")
-        Process.Start("sh", "-c ""mkdir -p '" & Mapa & "' && printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "' && mkdir -p c:/scanpal && cp '" & Bat & "' c:/scanpal/wzemi.bat""").WaitForExit()
+        Process.Start("sh", "-c ""printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "' && mkdir -p c:/scanpal && cp '" & Bat & "' c:/scanpal/wzemi.bat""").WaitForExit()
         ' The scanner's dBASE III table: one character field of 20.
         Using w As New BinaryWriter(File.Create(Papka & "primi.dbf"))
             w.Write(New Byte() {3, 127, 3, 20}) : w.Write(Zapisi.Length) : w.Write(CShort(65)) : w.Write(CShort(21)) : w.Write(New Byte(19) {})
@@ -182,9 +180,8 @@ Public Class KasaFajlTests
             Next
             w.Write(CByte(&H1A))
         End Using
-        ' Copied by an outside program into the folder of that name, which the driver lists, and
-        ' into C:/Scanpal, where this Mono's file calls (backslashes as folders) open it.
-        Process.Start("sh", "-c ""mkdir -p C:/Scanpal && cp '" & Papka & "primi.dbf' C:/Scanpal/ && mv '" & Papka & "primi.dbf' '" & Mapa & "'""").WaitForExit()
+        ' Copied by an outside program into the scanner's folder.
+        File.Move(Papka & "primi.dbf", "C:/Scanpal/primi.dbf")
         ' An installation whose scanner leaves its table in c:\scanpal: scanpal_xp neither D nor X
         ' (the seed's X reads a scanner on a serial line).
         Dim Xp As String = Vrednost("SELECT scanpal_xp FROM Konfig")
@@ -200,7 +197,7 @@ Public Class KasaFajlTests
                 End Sub)
         Finally
             Vrednost("UPDATE Konfig SET scanpal_xp = '" & Xp & "'")
-            Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "' c:/scanpal/wzemi.bat C:/Scanpal/primi.dbf").WaitForExit()
+            Process.Start("rm", "-rf '" & Bat & "' c:/scanpal/wzemi.bat C:/Scanpal/primi.dbf").WaitForExit()
         End Try
         Return Tekst
     End Function
