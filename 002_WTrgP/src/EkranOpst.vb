@@ -1121,6 +1121,8 @@ Public Class EkranOpst
     End Sub
 
     Public Sub ZavrsiGroupCheckBox(ByVal Sirina As Integer)
+        ' A group given no box (its titles blank) closes under its caption, as one box less than one.
+        If PrvoPole Then TekY = KonfOffPrvoPoleYRadio - KonfOffSlednoPoleYRadio
         TekY = TekY + KonfOffPosleYRadio + TekYOff
         TekGroup.Size = New Size(Sirina, TekY)
         PocY = PocY + TekY

@@ -158,7 +158,7 @@ Partial Public Class MaskTrosPatn : Inherits MaskOpst
         If Not MojTros.StavkiTros Is Nothing Then
             For i = 0 To UBound(MojTros.StavkiTros)
                 With MojTros.StavkiTros(i)
-                    lstStavki.DodajRedica(New String() {.Sif_Tros, .Opis, Format(.Datum_Dok, "dd/MM/yyyy").ToString, .Iznos.ToString, Konv.ObjVoStr(.KrKM)})
+                    lstStavki.DodajRedica(New String() {.Sif_Tros, .Opis, .Datum_Dok.ToShortDateString, .Iznos.ToString, Konv.ObjVoStr(.KrKM)})
                 End With
             Next
         End If
