@@ -94,7 +94,7 @@ Public Class RaznoTests
     Public Sub TrosociZaPatuvanjeSeZacuvuvaatIGiListaPregledot()
         ' a-trospatn: unit 1 from 1 to 15 November 2026, a fuel cost of 1500 on the 15th (the range's last
         ' day) at 120500 km, its date typed as the grid takes it (the culture's short date); saved, the same
-        ' unit and range typed again shows it (the reloaded grid writes dates as dd/MM/yyyy).
+        ' unit and range typed again shows it (the reloaded grid writes dates the same way).
         Dim Posle As String() = Nothing, Pregled As String() = Nothing
         Dim Kluc = Sub(m As Form)
                        VnesiDatum(m, "txtPocDat", New Date(2026, 11, 1))
@@ -109,7 +109,7 @@ Public Class RaznoTests
                                   Posle = Redovi(m, "lstStavki", "sifTros", "opis", "datum", "iznos", "krkm")
                               End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"1|Gorivo Skopje-Bitola|15/11/2026|1500|120500"}, Posle.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
+        Assert.Equal({"1|Gorivo Skopje-Bitola|" & New Date(2026, 11, 15).ToShortDateString() & "|1500|120500"}, Posle.Select(Function(r) r.Replace(".00", "").Replace(",00", "")).ToArray())
         Assert.Contains("EXEC SP_ZacuvajTrosPatn @Sifra_Oe='1', @Iznos=1500", Sql.Log())
         ' a-preg_doktros lists the stored cost for unit 1 in November, with its total.
         Sql.VoEkran(Of WTrgP.PodgIzvNaplata)(Poraki, SqlStandIn.Meni("a-preg_doktros"),
