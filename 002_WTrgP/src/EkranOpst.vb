@@ -1639,6 +1639,13 @@ Public Class EkranOpst
 
 
     ''' <summary>
+    ''' The left panel's list for this screen; mdiPrv shows it when the screen comes in front.
+    ''' </summary>
+    Friend Sub PrikaziMeniLevo()
+        MeniLevo.MeniLevoPrik(DefMeniLevo())
+    End Sub
+
+    ''' <summary>
     ''' Refreshes the side menu from DefMeniLevo each time the form is entered or activated (Mono
     ''' raises no Enter for an MDI child).
     ''' </summary>

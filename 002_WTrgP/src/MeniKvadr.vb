@@ -65,7 +65,7 @@ Public Class MeniKvadr
 #End Region
 
 #Region " Overridnuvanja "
-    Private Sub MeniKvadr_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Enter, MyBase.Activated
+    Friend Sub MeniKvadr_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Enter, MyBase.Activated
         oForm.LevPanelGolemina(True)
         MeniLevo.SetirajParam(TekProm.TipoviMaski.Gusta)
         MeniLevo.MeniLevoPrik(DefMeniLevo)

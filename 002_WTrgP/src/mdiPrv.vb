@@ -58,7 +58,7 @@ Public Class mdiPrv
 
         ' The MDI client must be in front, so it is laid out last and fills what the bars leave.
         For Each Kontr As Control In Me.Controls
-            If TypeOf Kontr Is MdiClient Then Kontr.BringToFront()
+            If TypeOf Kontr Is MdiClient Then Kontr.BringToFront() : AddHandler Kontr.Layout, AddressOf MdiKlient_Layout
         Next
 
         MeniMdi.MeniNacrtaj(Me)
@@ -80,6 +80,23 @@ Public Class mdiPrv
     ''' </summary>
     Private Sub mdiPrv_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         RemoveHandler MeniAktSite.Kraj, AddressOf KrajOdMeni
+    End Sub
+
+    ''' <summary>
+    ''' The screen whose list the left panel took last here.
+    ''' </summary>
+    Private LevoOd As Form
+
+    ''' <summary>
+    ''' The MDI client lays out each time its front screen changes. Mono raises no Activated for a
+    ''' screen entered by a click, nor for the one left in front when another closes, so the left
+    ''' panel takes the active screen's list (the tiles' own for the tiles) here.
+    ''' </summary>
+    Private Sub MdiKlient_Layout(ByVal sender As Object, ByVal e As LayoutEventArgs)
+        If ActiveMdiChild Is LevoOd Then Exit Sub
+        LevoOd = ActiveMdiChild
+        If TypeOf LevoOd Is EkranOpst Then CType(LevoOd, EkranOpst).PrikaziMeniLevo()
+        If LevoOd Is kvadr Then kvadr.MeniKvadr_Enter(kvadr, EventArgs.Empty)
     End Sub
 
     Private Sub KrajOdMeni()

@@ -221,4 +221,49 @@ Public Class MeniLevoTests
         Assert.Contains("@Sifra_Nac='3', @Iznos=88.50,", Sql.Log())
         Assert.Contains("MaskKredit", Ekrani)
     End Sub
+    ''' <summary>
+    ''' A click into a field as Mono's X11 driver delivers it: the button press goes up to the screen
+    ''' (WM_PARENTNOTIFY), then to the field itself.
+    ''' </summary>
+    Private Shared Sub Klikni(ByVal Pole As Control)
+        Dim WndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim Ekran As Form = Pole.FindForm()
+        WndProc.Invoke(Ekran, {Message.Create(Ekran.Handle, &H210, New IntPtr(&H201), IntPtr.Zero)})
+        WndProc.Invoke(Pole, {Message.Create(Pole.Handle, &H201, New IntPtr(1), New IntPtr(5 << 16 Or 5))})
+        WndProc.Invoke(Pole, {Message.Create(Pole.Handle, &H202, IntPtr.Zero, New IntPtr(5 << 16 Or 5))})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Issue 63: the left panel shows the active screen's list. a-kumul_prod and a-brutobilans
+    ''' open; a click into a-kumul_prod (behind) brings its list; closing it brings the list of
+    ''' a-brutobilans, and closing that the tiles' own.
+    ''' </summary>
+    <Fact>
+    Public Sub LeviotPanelGoSlediAktivniotEkran()
+        Dim Listi As New List(Of String)
+        VoProgram(Function(d) False,
+            Sub(g)
+                Dim Lista = Sub() Listi.Add(String.Join(" ", g.pnlLevoPrv.Controls.OfType(Of LinkLabel)().Select(Function(l) l.Name)))
+                Dim Kumul As WTrgP.PodgKumulProd = Otvori(Of WTrgP.PodgKumulProd)(g, "a-kumul_prod")
+                Dim Bilans As WTrgP.PodgBrutoBilans = Otvori(Of WTrgP.PodgBrutoBilans)(g, "a-brutobilans")
+                Lista()
+                Klikni(SqlStandIn.Kontrola(Kumul, "txtArtOd"))
+                Lista()
+                Kumul.Close()
+                Application.DoEvents()
+                Lista()
+                Bilans.Close()
+                Application.DoEvents()
+                Lista()
+            End Sub)
+
+        Assert.Equal(4, Listi.Count)
+        Assert.Contains("a-gknal", Listi(0))
+        Assert.Contains("a-pregorg", Listi(1))
+        Assert.DoesNotContain("a-gknal", Listi(1))
+        Assert.Contains("a-gknal", Listi(2))
+        Assert.Contains("a-tekzal", Listi(3))
+        Assert.DoesNotContain("a-gknal", Listi(3))
+    End Sub
 End Class
