@@ -7,7 +7,7 @@
 -- and its error code: 21 ("may not be ordered") when an order (@DaliPriem N) falls outside its ordering
 -- period (Datum_Art_MozeNar_Poc .. _Kr), else 0. No row for an unknown article.
 SELECT a.Sifra_Art AS sifra_art, a.ImeArt AS imeart, a.Sifra_Tar, COALESCE(a.imakomerc, 0) AS ImaKomerc, 0 AS Uces,
-       COALESCE(a.Nabavna, 0) AS Nabavna, COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_Oe AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), a.Cena, 0) AS DokCena, COALESCE(t.ProcOsn, 0) AS ProcOsn, a.EdMera,
+       COALESCE(a.Nabavna, 0) AS Nabavna, COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_Oe AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), a.Cena, 0) AS DokCena, COALESCE(t.ProcOsn, 0) AS ProcOsn, a.EdMera,
        COALESCE(a.Aktiven, 'D') AS DozvArt, a.kto AS Sifra_Dob,
        COALESCE((SELECT SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic WHEN s.VlIzl = 'I' THEN -s.Kolic ELSE 0 END) FROM Stavr s
                  WHERE s.Sifra_OE = CAST(@Sifra_Oe AS INTEGER) AND s.Sifra_Art = a.Sifra_Art), 0) AS Zaliha,

@@ -1,6 +1,6 @@
 -- Stand-in for SQL Server: procedure SP_lanvenex_opsiren @sifra_art, @sifra_oe and its outputs
 -- (UnvMater.NajdiCeniITar): the article's name, unit, tariff and rate, prices and other settings
--- from KatArt and Tarifi (cena the unit's current price: its newest price change, RazlCeni, else
+-- from KatArt and Tarifi (cena the unit's current price: its price change saved last, RazlCeni, else
 -- KatArt.Cena), whether the unit's prices include tax (OrgEd.CeniSoDanok), and the
 -- quantities in (vlez) and out (izlez) of the article in the unit from the stored items (Stavr).
 -- Returns 1 when the article is not stored, so the outputs are not taken.
@@ -11,7 +11,7 @@ SELECT k.ImeArt AS imeart, k.ImeArt2 AS imeart2, k.Lokacija, k.EdMera AS edmera,
        k.SMatUsl AS smatusl, t.ProcOsn AS procosn,
        (SELECT COALESCE(SUM(s.Kolic), 0) FROM Stavr s WHERE s.Sifra_Art = k.Sifra_Art AND s.Sifra_OE = @sifra_oe AND s.VlIzl = 'V') AS vlez,
        (SELECT COALESCE(SUM(s.Kolic), 0) FROM Stavr s WHERE s.Sifra_Art = k.Sifra_Art AND s.Sifra_OE = @sifra_oe AND s.VlIzl = 'I') AS izlez,
-       COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@sifra_oe AS INTEGER) AND r.Sifra_Art = k.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), k.Cena) AS cena, k.DogCena AS dogcena, k.MalCena AS malcena, k.GotCena AS gotcena, k.SpeCena AS specena,
+       COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@sifra_oe AS INTEGER) AND r.Sifra_Art = k.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), k.Cena) AS cena, k.DogCena AS dogcena, k.MalCena AS malcena, k.GotCena AS gotcena, k.SpeCena AS specena,
        k.Fakturna AS fakturna, k.Nabavna AS nabavna, k.Nabavna AS nnabcena, k.Sifra_Tar AS sifra_tar,
        (SELECT o.CeniSoDanok FROM OrgEd o WHERE o.Sifra_OE = @sifra_oe) AS dancena, k.PopusMar AS popusmar,
        k.Sifra_Podg AS sifra_podg, k.ImaKomerc AS imakomerc, k.Tezina AS tezina, k.SpecRabat, k.SpecRabatOd,

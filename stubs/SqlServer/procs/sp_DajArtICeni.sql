@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_DajArtICeni (ObrPromCeniGrupno.Predlozi): the articles to
--- reprice with their price (the current one in unit @Sifra_OECeni: its newest price change, RazlCeni,
+-- reprice with their price (the current one in unit @Sifra_OECeni: its price change saved last, RazlCeni,
 -- else KatArt.Cena), purchase price, VAT rate and whether the unit's prices include it;
 -- chosen by supplier (KatArt.Kto), group, subgroup, or the items of one document.
 -- @Sif_GrOrgCeni (the unit group whose prices are changed) chooses no articles; whether the prices
@@ -9,7 +9,7 @@ SELECT k.Sifra_Art, k.ImeArt, k.EdMera, c.Cena, k.Nabavna, t.ProcOsn AS Posn,
 FROM KatArt k LEFT JOIN Tarifi t ON t.Sifra_Tar = k.Sifra_Tar LEFT JOIN Podgrupi p ON p.Sifra_Podg = k.Sifra_Podg
 -- (a column of either table, so the price keeps its decimal type)
 JOIN (SELECT r.Sifra_Art, r.KrajnaCena AS Cena FROM RazlCeni r WHERE r.RDokID = (SELECT n.RDokID FROM RazlCeni n
-        WHERE n.Sifra_OE = CAST(@Sifra_OECeni AS INTEGER) AND n.Sifra_Art = r.Sifra_Art ORDER BY n.Datum_Razl DESC, n.RDokID DESC LIMIT 1)
+        WHERE n.Sifra_OE = CAST(@Sifra_OECeni AS INTEGER) AND n.Sifra_Art = r.Sifra_Art ORDER BY n.RDokID DESC LIMIT 1)
       UNION ALL SELECT k2.Sifra_Art, k2.Cena FROM KatArt k2 WHERE NOT EXISTS (SELECT 1 FROM RazlCeni n
         WHERE n.Sifra_OE = CAST(@Sifra_OECeni AS INTEGER) AND n.Sifra_Art = k2.Sifra_Art)) c ON c.Sifra_Art = k.Sifra_Art
 WHERE (@Kto IS NULL OR k.Kto = @Kto) AND (@Sifra_Gr IS NULL OR p.Sifra_Gr = @Sifra_Gr)

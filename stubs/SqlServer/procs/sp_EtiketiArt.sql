@@ -1,7 +1,7 @@
 -- Stand-in for SQL Server: procedure sp_EtiketiArt, one article's label (PodgPecLabeli, labels of
 -- chosen articles, a-pec_lab_tekzal with "po izbor"): the catalog's code @Sifra_Art, barcode (Nom),
 -- names, packing (ImaKomerc), tax rate, and its prices; Cena is the current price in unit @Sifra_OE
--- (its newest price change, RazlCeni, else KatArt.Cena; with tax as the unit's OrgEd.CeniSoDanok
+-- (its price change saved last, RazlCeni, else KatArt.Cena; with tax as the unit's OrgEd.CeniSoDanok
 -- says), else the retail price or the last price of the article's items there, with tax (DanCena 'D').
 SELECT a.Sifra_Art, IFNULL(a.Nom, '') AS Nom, a.ImeArt, IFNULL(a.ImeArt2, '') AS ImeArt2,
        IFNULL(NULLIF(a.ImaKomerc, 0), 1) AS ImaKomerc, IFNULL(t.ProcOsn, 0) AS ProcOsn,
@@ -14,5 +14,5 @@ SELECT a.Sifra_Art, IFNULL(a.Nom, '') AS Nom, a.ImeArt, IFNULL(a.ImeArt2, '') AS
        IFNULL(a.SpeCena, 0) AS SpeCena
 FROM KatArt a LEFT JOIN Tarifi t ON t.Sifra_Tar = a.Sifra_Tar
 LEFT JOIN RazlCeni rc ON rc.RDokID = (SELECT r.RDokID FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art
-          ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1)
+          ORDER BY r.RDokID DESC LIMIT 1)
 WHERE a.Sifra_Art = @Sifra_Art;

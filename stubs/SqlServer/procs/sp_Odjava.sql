@@ -1,7 +1,7 @@
 -- Stand-in for SQL Server: procedure sp_Odjava, the stock sign-off with the sales up to today (a-odjava
 -- "Zemi prod do denes", IzvMater.Odjava): per article the stock in unit @Sifra_OE (or the unit group
 -- @KoiOE) on @Datum_Dok_Od (the items, Stavr, up to that day; all when null), the price (the unit's current one:
--- its newest price change, RazlCeni, else KatArt.Cena, with the tariff's tax when @SoDDV is 'D') and the stock's value at it, the outputs
+-- its price change saved last, RazlCeni, else KatArt.Cena, with the tariff's tax when @SoDDV is 'D') and the stock's value at it, the outputs
 -- after that day up to today (ProdDoDenes) and the stock left today (ZalihaDenes). Articles: the
 -- range, group, subgroup, location, brand (@Sifra_Brand, KatArt.sifra_drg), division, @Drugo1..7,
 -- active flag (@Aktiven), supplier @Sifra_Kup (the catalog's, KatArt.kto, when @DobavOd is 'K', else
@@ -11,8 +11,8 @@
 SELECT * FROM (
   SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg,
          IFNULL(z.Zaliha, 0) AS Zaliha,
-         ROUND(COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), a.Cena, 0) * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(t.ProcOsn, 0) / 100.0 ELSE 1 END, 4) AS Cena,
-         ROUND(IFNULL(z.Zaliha, 0) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), a.Cena, 0) * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(t.ProcOsn, 0) / 100.0 ELSE 1 END, 2) AS Vrednost,
+         ROUND(COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), a.Cena, 0) * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(t.ProcOsn, 0) / 100.0 ELSE 1 END, 4) AS Cena,
+         ROUND(IFNULL(z.Zaliha, 0) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), a.Cena, 0) * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(t.ProcOsn, 0) / 100.0 ELSE 1 END, 2) AS Vrednost,
          IFNULL(z.Prod, 0) AS ProdDoDenes, IFNULL(z.Zaliha, 0) - IFNULL(z.Prod, 0) + IFNULL(z.VlezPosle, 0) AS ZalihaDenes,
          z.Sifra_Art IS NOT NULL AS ImaStavki
   FROM KatArt a

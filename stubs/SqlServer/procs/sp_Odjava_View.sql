@@ -2,7 +2,7 @@
 -- BrzaOdjava D, the quick sign-off; its grid and report are the turnover's, sp_stavr_prom_art_n):
 -- per article the stock in unit @Sifra_OE (or the unit group @KoiOE) on @Datum_Dok_Od (the items,
 -- Stavr, up to that day; none before when null), what came in and went out after it up to today, the
--- stock today, and their values at the unit's current price (its newest price change, RazlCeni, else KatArt.Cena, with the tariff's tax when
+-- stock today, and their values at the unit's current price (its price change saved last, RazlCeni, else KatArt.Cena, with the tariff's tax when
 -- @SoDDV is 'D'). Articles as sp_Odjava: range, group, subgroup, location, brand, division,
 -- @Drugo1..7, active flag, supplier @Sifra_Kup (the catalog's, KatArt.kto, when @DobavOd is 'K', else
 -- the items' client); without @SiteArt 'D' only articles with items; @KoiArt keeps by the stock on the
@@ -12,7 +12,7 @@ SELECT Sifra_Art, ImeArt, EdMera, PocSost, Vlez, Izlez, PocSost + Vlez - Izlez A
 FROM (
   SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera,
          IFNULL(z.PocSost, 0) AS PocSost, IFNULL(z.Vlez, 0) AS Vlez, IFNULL(z.Izlez, 0) AS Izlez,
-         COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), a.Cena, 0) * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(t.ProcOsn, 0) / 100.0 ELSE 1 END AS Cena,
+         COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), a.Cena, 0) * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(t.ProcOsn, 0) / 100.0 ELSE 1 END AS Cena,
          z.Sifra_Art IS NOT NULL AS ImaStavki
   FROM KatArt a
   LEFT JOIN (SELECT s.Sifra_Art,

@@ -1,15 +1,15 @@
 -- Stand-in for SQL Server: procedure sp_ZalihaNaKarticki (IzvMater.57.vb ZalArtSoSerBr; a-tekzal with
 -- Konfig SerBrDali D and "So ser br" ticked): the stock on @Datum by article and serial number: the
 -- stored document items (Stavr) carrying a serial number (KontrSer) up to that day in unit @Sifra_OE
--- (or the units of the list @Koi_OE), in less out, with the unit's current price (its newest price change, RazlCeni, else KatArt.Cena) and value.
+-- (or the units of the list @Koi_OE), in less out, with the unit's current price (its price change saved last, RazlCeni, else KatArt.Cena) and value.
 -- Articles: range @Sifra_Od..@Sifra_Do, group, subgroup, location, brand (sifra_drg), division,
 -- supplier @Kto (KatArt.kto), @Drugo1..5; serial numbers @SeriskiBrOd..@SeriskiBrDo; @Koi_Artikli
 -- keeps by the stock: S not zero, P positive, N negative, 0 zero.
 SELECT * FROM (
   SELECT s.Sifra_Art, a.ImeArt, a.EdMera, s.KontrSer AS SeriskiBr,
          SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE 0 END) AS Vlez, SUM(CASE WHEN s.VlIzl = 'I' THEN s.Kolic ELSE 0 END) AS Izlez,
-         SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) AS Zaliha, COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), a.Cena, 0) AS Cena,
-         ROUND(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), a.Cena, 0), 2) AS Vrednost
+         SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) AS Zaliha, COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), a.Cena, 0) AS Cena,
+         ROUND(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), a.Cena, 0), 2) AS Vrednost
   FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art
   LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
   WHERE IFNULL(s.KontrSer, '') <> '' AND date(s.Datum_Dok) <= date(@Datum)

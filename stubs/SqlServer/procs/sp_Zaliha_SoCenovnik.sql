@@ -1,6 +1,6 @@
 -- Stand-in for SQL Server: procedure sp_Zaliha_SoCenovnik (IzvMater.CenovnikSoZaliha, a-cen_so_zal): the
 -- price list with the stock: per unit of @Koi_OE and article with movements up to @Datum (today when
--- NULL; AnalStavr), its stock, the unit's current price (its newest price change, RazlCeni, else KatArt.Cena) and the
+-- NULL; AnalStavr), its stock, the unit's current price (its price change saved last, RazlCeni, else KatArt.Cena) and the
 -- catalogue's retail price (MalCena, the retail one
 -- without its tax when @SoDanok is 'N'), with the article range, group, subgroup, supplier (@Kto),
 -- brand, marks @ADrugo1..5 and the article's location @Lokacija (KatArt.Lokacija; @KFLokacija 'D':
@@ -8,7 +8,7 @@
 -- screen sends: it keeps the stock choice to itself), R stock other than 0, P positive, N negative,
 -- 0 zero. @Datum_Od changes nothing: the stock at @Datum counts every movement before it.
 SELECT s.Sifra_OE, s.Sifra_Art, MIN(a.ImeArt) AS ImeArt, MIN(a.EdMera) AS EdMera,
-       SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) AS Zaliha, COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = s.Sifra_OE AND r.Sifra_Art = s.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), MIN(a.Cena)) AS Cena1,
+       SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE -s.Kolic END) AS Zaliha, COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = s.Sifra_OE AND r.Sifra_Art = s.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), MIN(a.Cena)) AS Cena1,
        ROUND(MIN(a.MalCena) / CASE WHEN @SoDanok = 'N' THEN 1 + IFNULL(MIN(t.ProcOsn), 0) / 100.0 ELSE 1 END, 2) AS Cena2
 FROM AnalStavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art LEFT JOIN Tarifi t ON t.Sifra_Tar = a.Sifra_Tar
 WHERE ',' || replace(replace(@Koi_OE, ' ', ''), '''', '') || ',' LIKE '%,' || s.Sifra_OE || ',%'

@@ -7,13 +7,13 @@
 -- or with @OdKade N from the orders' items (StaNaracki of Naracki), by document date (or entry date
 -- with @PoDatVnes D), client, number range, carrier, subgroup and group when given; with the
 -- article's name, unit and tax, that unit's current price as MagCena when a unit's price is asked for
--- (its newest price change, RazlCeni, else KatArt.Cena);
+-- (its price change saved last, RazlCeni, else KatArt.Cena);
 -- ordered by name with @podr I, else by code. @Greska 0.
 SELECT u.Sifra_Art AS Sifra_art, k.ImeArt, k.EdMera, k.sifra_tar AS Sifra_Tar, IFNULL(t.ProcOsn, 0) AS ProcOsn,
        SUM(u.Kolic) AS Kolicina, u.DokCena AS Dokcena, u.DokCena AS Cena, MAX(u.DanDokCena) AS DanCena,
        CASE WHEN COALESCE(@DajSoaCenaOdOE, @DajCenaOdOE) IS NOT NULL THEN COALESCE((SELECT r.KrajnaCena FROM RazlCeni r
             WHERE r.Sifra_OE = CAST(COALESCE(@DajSoaCenaOdOE, @DajCenaOdOE) AS INTEGER) AND r.Sifra_Art = u.Sifra_Art
-            ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), k.Cena) ELSE u.DokCena END AS MagCena,
+            ORDER BY r.RDokID DESC LIMIT 1), k.Cena) ELSE u.DokCena END AS MagCena,
        SUM(u.Alt_Kolic) AS AltKolicSpec, u.Uces, MAX(u.UcesOsn) AS UcesOsn, MAX(u.UcesKol) AS UcesKol, MAX(u.UcesDod) AS UcesDod
 FROM (SELECT s.Sifra_Art, s.Kolic, s.DokCena, s.DanDokCena, IFNULL(s.Alt_Kolic, 0) AS Alt_Kolic,
              CASE WHEN @Dali_Rabat IS NOT NULL THEN IFNULL(s.Uces, 0) ELSE 0 END AS Uces, s.UcesOsn, s.UcesKol, s.UcesDod

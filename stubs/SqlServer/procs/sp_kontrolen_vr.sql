@@ -3,7 +3,7 @@
 -- group @KoiOE) dated @Datum_Dok_Od to @Datum_Dok_Do (open ends when null), of the document types
 -- listed in @TipDok and client @Sifra_Kup when given: quantities in, out and on stock, the booked
 -- value (items at their prices: in VrVlez, out VrIzlez, Saldo the difference), the price the stock
--- is checked at (@CenaOdLanvenex 'D' or 'S': the unit's current one, its newest price change (RazlCeni), else KatArt.Cena; 'N': the article's last
+-- is checked at (@CenaOdLanvenex 'D' or 'S': the unit's current one, its price change saved last (RazlCeni), else KatArt.Cena; 'N': the article's last
 -- item price in the unit), the stock's value at it (VrZaliha) and the difference (Razlika = Saldo -
 -- VrZaliha); prices and values with the item's tax when @SoDDV is 'D'. The article range, group,
 -- subgroup, location and brand (@Sifra_Drg) filter the articles; @SamoRazliki 'D' keeps only
@@ -18,7 +18,7 @@ SELECT * FROM (
                SUM(CASE WHEN s.VlIzl = 'I' THEN s.Kolic ELSE 0 END) AS Izlez,
                SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic * s.Cena * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END ELSE 0 END) AS VrVlez,
                SUM(CASE WHEN s.VlIzl = 'I' THEN s.Kolic * s.Cena * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(s.POsn, 0) / 100.0 ELSE 1 END ELSE 0 END) AS VrIzlez,
-               CASE WHEN IFNULL(@CenaOdLanvenex, 'D') IN ('D', 'S') THEN COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = s.Sifra_OE AND r.Sifra_Art = s.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), a.Cena, 0)
+               CASE WHEN IFNULL(@CenaOdLanvenex, 'D') IN ('D', 'S') THEN COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = s.Sifra_OE AND r.Sifra_Art = s.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), a.Cena, 0)
                     ELSE (SELECT s2.Cena FROM Stavr s2 WHERE s2.Sifra_Art = s.Sifra_Art AND (@Sifra_OE IS NULL OR s2.Sifra_OE = @Sifra_OE) ORDER BY s2.Datum_Dok DESC, s2.DokID DESC LIMIT 1) END
                * CASE WHEN @SoDDV = 'D' THEN 1 + IFNULL(t.ProcOsn, 0) / 100.0 ELSE 1 END AS Cena
         FROM Stavr s JOIN KatArt a ON a.Sifra_Art = s.Sifra_Art LEFT JOIN Tarifi t ON t.Sifra_Tar = a.Sifra_Tar

@@ -17,8 +17,8 @@ WITH Razb AS (
 SELECT * FROM (
   SELECT z.Sifra_OE, o.ImeOrg, a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, a.Sifra_Podg AS Sifra_Podg,
          IFNULL(t.ProcOsn, 0) AS ProcOsn, z.Vlez, z.Izlez, z.Vlez - z.Izlez AS Zaliha,
-         COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = z.Sifra_OE AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), NULLIF(a.Cena, 0), NULLIF(a.MalCena, 0), 0) AS Cena,
-         ROUND((z.Vlez - z.Izlez) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = z.Sifra_OE AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), NULLIF(a.Cena, 0), NULLIF(a.MalCena, 0), 0), 2) AS Vrednost
+         COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = z.Sifra_OE AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), NULLIF(a.Cena, 0), NULLIF(a.MalCena, 0), 0) AS Cena,
+         ROUND((z.Vlez - z.Izlez) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = z.Sifra_OE AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), NULLIF(a.Cena, 0), NULLIF(a.MalCena, 0), 0), 2) AS Vrednost
   FROM (SELECT s.Sifra_OE, s.Sifra_Art, SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic ELSE 0 END) AS Vlez,
                SUM(CASE WHEN s.VlIzl = 'I' THEN s.Kolic ELSE 0 END) AS Izlez
         FROM Razb s

@@ -3,7 +3,7 @@
 -- article its inputs, outputs and stock (Zaliha) from the stored items (Stavr), its prices from the
 -- catalog (KatArt; the report's price formulas read Cena, DanCena, ProcOsn, ImaKomerc, Dogcena,
 -- Malcena, Gotcena, SpeCena, Nabavna, NNabCena) and the stock's value at Cena, the current price that
--- a-promcen shows and sets (the unit's newest price change, RazlCeni, else KatArt.Cena, with tax as the
+-- a-promcen shows and sets (the unit's price change saved last, RazlCeni, else KatArt.Cena, with tax as the
 -- unit's OrgEd.CeniSoDanok says); the labels of the
 -- stock (PecEtikNov, a-pec_lab_tekzal2) also read the barcode (Nomen), names and declaration.
 -- Filters: @Koi_Artikli S non-zero, P positive, N negative, 0 zero stock; the article range, supplier
@@ -17,12 +17,12 @@ SELECT * FROM (
   SELECT a.Sifra_Art, a.ImeArt AS ImeArt, a.EdMera AS EdMera, p.Sifra_gr AS Sifra_Gr, g.Ime_Gr, a.Sifra_Podg AS Sifra_Podg, p.Ime_Podg,
          a.Sifra_Tar AS Sifra_Tar, IFNULL(t.ProcOsn, 0) AS ProcOsn, a.Lokacija AS Lokacija, a.Kto AS Kto,
          IFNULL(z.Vlez, 0) AS Vlez, IFNULL(z.Izlez, 0) AS Izlez, IFNULL(z.Vlez, 0) - IFNULL(z.Izlez, 0) AS Zaliha,
-         COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), NULLIF(a.Cena, 0), z.PoslCena, 0) AS Cena, IFNULL((SELECT o.CeniSoDanok FROM OrgEd o WHERE o.Sifra_OE = @Sifra_OE), 'D') AS DanCena,
+         COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), NULLIF(a.Cena, 0), z.PoslCena, 0) AS Cena, IFNULL((SELECT o.CeniSoDanok FROM OrgEd o WHERE o.Sifra_OE = @Sifra_OE), 'D') AS DanCena,
          IFNULL(NULLIF(a.ImaKomerc, 0), 1) AS ImaKomerc,
          IFNULL(a.DogCena, 0) AS Dogcena, IFNULL(a.MalCena, 0) AS Malcena, IFNULL(a.GotCena, 0) AS Gotcena,
          IFNULL(a.SpeCena, 0) AS SpeCena, IFNULL(a.Nabavna, 0) AS Nabavna,
          COALESCE(z.PoslNab, a.Nabavna, 0) AS NNabCena, IFNULL(z.ProsNab, 0) AS ProsNabCena,
-         ROUND((IFNULL(z.Vlez, 0) - IFNULL(z.Izlez, 0)) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), NULLIF(a.Cena, 0), z.PoslCena, 0), 2) AS Vrednost,
+         ROUND((IFNULL(z.Vlez, 0) - IFNULL(z.Izlez, 0)) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), NULLIF(a.Cena, 0), z.PoslCena, 0), 2) AS Vrednost,
          z.Sifra_Art IS NOT NULL AS ImaStavki,
          IFNULL(a.Nom, '') AS Nomen, IFNULL(a.ImeArt2, '') AS ImeArt2, IFNULL(a.ImaBroevi, 0) AS ImaBroevi, IFNULL(a.DeklArt, '') AS DeklArt, IFNULL(a.Alt_Ime, '') AS Alt_ime,
          IFNULL(a.Alt_Ime2, '') AS Alt_ime2, '' AS Ime_3, '' AS Ime_4, IFNULL(a.RokTraDen, 0) AS RokTraDen, IFNULL(a.VoPDA, '') AS VoPDA

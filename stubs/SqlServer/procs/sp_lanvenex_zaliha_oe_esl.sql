@@ -1,7 +1,7 @@
 -- Stand-in for SQL Server: procedure sp_lanvenex_zaliha_oe_esl, the articles of unit @Sifra_OE that
 -- carry an electronic label (ElekLabeli; a-zal-elek-labeli, UnvMater.ElekLabeliZal): per article its
 -- names, barcode (Nomen), packing, tax rate, its prices from the catalog (Cena the unit's current price:
--- its newest price change, RazlCeni, else KatArt.Cena, with tax as the unit's OrgEd.CeniSoDanok says;
+-- its price change saved last, RazlCeni, else KatArt.Cena, with tax as the unit's OrgEd.CeniSoDanok says;
 -- else the retail price or the last item's price, with tax: DanCena 'D'), its stock from the stored items (Stavr) and
 -- the label's address (IDLabela). Filters: @Koi_Artikli S non-zero, P positive, N negative stock;
 -- the article range, supplier (@Kto), group, subgroup and location. By code: @Tip_Podr, its only
@@ -22,7 +22,7 @@ SELECT * FROM (
          e.AdrTaggy AS IDLabela
   FROM ElekLabeli e JOIN KatArt a ON a.Sifra_Art = e.Sifra_Art
   LEFT JOIN RazlCeni rc ON rc.RDokID = (SELECT r.RDokID FROM RazlCeni r WHERE r.Sifra_OE = e.Sifra_OE AND r.Sifra_Art = a.Sifra_Art
-          ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1)
+          ORDER BY r.RDokID DESC LIMIT 1)
   LEFT JOIN Podgrupi p ON p.Sifra_Podg = a.Sifra_Podg
   LEFT JOIN Tarifi t ON t.Sifra_Tar = a.Sifra_Tar
   WHERE e.Sifra_OE = CAST(@Sifra_OE AS INTEGER)

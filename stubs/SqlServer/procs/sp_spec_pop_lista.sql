@@ -2,7 +2,7 @@
 -- period, shown when Konfig Spec_Pop_Lista is 'D'; IzvCD.BlnPopListaProPer): the counting list of
 -- unit @Sifra_OE with each article's stock before @PocDatum, what came in and went out from
 -- @PocDatum to @KrDatum and the stock then (its document items, Stavr, VlIzl 'V' in, 'I' out), at
--- the article's current price in the unit (its newest price change, RazlCeni, else KatArt.Cena, with its tariff's VAT when @SoDDV is 'D') and value, and an
+-- the article's current price in the unit (its price change saved last, RazlCeni, else KatArt.Cena, with its tariff's VAT when @SoDDV is 'D') and value, and an
 -- empty column for the counted quantity (Popisano). Filters: article range, supplier @Kto, group,
 -- subgroup, location, tariff, brand (sifra_drg), collective brand @Sifra_ZBrand (the brands whose
 -- DrgPodel.Sifra_drg1 it is), marks @Drugo1 .. @Drugo5; @Koi_Artikli R stock not zero, P positive,
@@ -18,8 +18,8 @@ WITH P AS (
     GROUP BY s.Sifra_Art)
 SELECT a.Sifra_Art, a.ImeArt, a.EdMera, a.lokacija AS Lokacija, a.sifra_tar AS Sifra_Tar, P.PocZaliha, P.Vlez, P.Izlez,
        P.PocZaliha + P.Vlez - P.Izlez AS Zaliha,
-       ROUND(COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), a.Cena) * CASE WHEN @SoDDV = 'D' THEN 1 + COALESCE(t.ProcOsn, 0) / 100.0 ELSE 1 END, 2) AS Cena,
-       ROUND((P.PocZaliha + P.Vlez - P.Izlez) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.Datum_Razl DESC, r.RDokID DESC LIMIT 1), a.Cena) * CASE WHEN @SoDDV = 'D' THEN 1 + COALESCE(t.ProcOsn, 0) / 100.0 ELSE 1 END, 2) AS Vrednost,
+       ROUND(COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), a.Cena) * CASE WHEN @SoDDV = 'D' THEN 1 + COALESCE(t.ProcOsn, 0) / 100.0 ELSE 1 END, 2) AS Cena,
+       ROUND((P.PocZaliha + P.Vlez - P.Izlez) * COALESCE((SELECT r.KrajnaCena FROM RazlCeni r WHERE r.Sifra_OE = CAST(@Sifra_OE AS INTEGER) AND r.Sifra_Art = a.Sifra_Art ORDER BY r.RDokID DESC LIMIT 1), a.Cena) * CASE WHEN @SoDDV = 'D' THEN 1 + COALESCE(t.ProcOsn, 0) / 100.0 ELSE 1 END, 2) AS Vrednost,
        NULL AS Popisano
 FROM P JOIN KatArt a ON a.Sifra_Art = P.Sifra_Art
 LEFT JOIN Tarifi t ON t.Sifra_Tar = a.sifra_tar LEFT JOIN Podgrupi g ON g.Sifra_Podg = a.sifra_podg
