@@ -730,7 +730,9 @@ Public Class MaskOpst
     End Sub
 
     Private Sub cmdKraj_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdKraj.Click
-        ZavrsiForma()
+        ' A dialog ends through Close (its Closing handler runs ZavrsiForma): under Mono only that
+        ' ends ShowDialog and gives back the windows it disabled; Dispose alone does not.
+        If Modal Then Close() Else ZavrsiForma()
     End Sub
 
     Private Sub cmdPreg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPreg.Click

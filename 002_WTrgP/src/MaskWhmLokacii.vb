@@ -296,9 +296,11 @@ Public Class MaskWhmLokacii
         Dim MojaMaska As New MaskWhmLokacija(TmpLokac, "a-lokkonf", txtOrgEd.Text.Trim(), txtLokacID.Text.Trim())
 
         MojaMaska.ShowDialog()
-        ' After the dialog closes, its barcode and section replace whatever was typed in the row.
+        ' After the dialog closes, its barcode and section replace whatever was typed in the row;
+        ' the D is used up, so the editor opens once per D.
         txtLokacBarkod.Text = MojaMaska.BarKod
         txtSolsalixId.Text = MojaMaska.SolsalixId
+        txtEdit.Text = ""
 
     End Sub
 

@@ -214,8 +214,9 @@ Public Class MaskWhmSekcii
         Dim OF1 As New MaskWhmSekcija(tekSolsalix, "a-sekkonf", txtOrgEd.Text, txtSolsalixID.Text)
         OF1.ShowDialog()
         ' Copy back the barcode set in the detail editor; it is written with the row when the
-        ' cursor leaves it.
+        ' cursor leaves it. The D is used up, so the editor opens once per D.
         txtSolsalixBarkod.Text = OF1.BarKod
+        txtEdit.Text = ""
     End Sub
 
     Private Sub txtOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOrgEd.Validated
