@@ -16,7 +16,7 @@ Public Class Dijalozi63Tests
 
     ''' <summary>
     ''' Starts the program, opens the grid screen Kod for unit 1, types D in row 1's Edit cell and
-    ''' leaves it. Each editor (of type T) that comes up is closed with its Kraj, the question about
+    ''' leaves it with Tab. Each editor (of type T) that comes up is closed with its Kraj, the question about
     ''' unsaved changes answered "Vo red" (the texts of the questions go to Prasanja). Then Akcija
     ''' runs on the grid screen. Returns how many times the editor came up.
     ''' </summary>
@@ -46,8 +46,9 @@ Public Class Dijalozi63Tests
                     m.SelectNextControl(OrgEd, True, True, True, True)
                     Dim Lista = CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd)
                     Lista.OdiNaRedicaKolona(1, "edit")
-                    SqlStandIn.Kontrola(m, "txtEdit").Text = "D"
-                    Lista.OdiNaRedicaKolona(1, "ime")
+                    Dim Edit As Control = SqlStandIn.Kontrola(m, "txtEdit")
+                    Edit.Text = "D"
+                    m.SelectNextControl(Edit, True, True, True, True)
                     Akcija(m)
                     m.Close()
                 End Using
