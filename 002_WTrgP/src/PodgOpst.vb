@@ -632,8 +632,11 @@ Partial Public Class PodgOpst
 
     Protected Overrides Sub SrediNaEnter()       'FOUND IN PODGOPST
         Me.Height = TocnaVisina()
-        ' Unlike NamestiGrupaPrikaziNa, this places the group unconditionally, 20 above
-        ' cmdPrikazi.
+        ' Unlike NamestiGrupaPrikaziNa, this places the group 20 above cmdPrikazi even where it lay
+        ' lower; where a group of the screen's own in its column reaches lower than that, the form
+        ' grows so that it starts 5 below that group.
+        Dim Dolu As Integer = pnlLev.Controls.OfType(Of GroupBox)().Where(Function(g) g IsNot grpKadePrikazi AndAlso g.Visible AndAlso g.Left < grpKadePrikazi.Right AndAlso g.Right > grpKadePrikazi.Left).Select(Function(g) g.Bottom + 5).DefaultIfEmpty(0).Max()
+        Me.Height += Math.Max(0, Dolu + grpKadePrikazi.Height + KonfOffOdKopcinjaNagore - cmdPrikazi.Location.Y)
         grpKadePrikazi.Location = New Point(grpKadePrikazi.Location.X, cmdPrikazi.Location.Y - KonfOffOdKopcinjaNagore - grpKadePrikazi.Height)
     End Sub
     Protected Overrides Function DefMeniLevo() As String()       'FOUND IN PODGOPST

@@ -5,7 +5,7 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 63, items 2 and 3: a-trospatn's loaded row saved with its own date, and a-cen_so_zal's
-''' "Prik na" group chosen with the mouse where the screen shows it.
+''' and a-mag_sost's "Prik na" group chosen with the mouse where the screen shows it.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class Ekrani63Tests
@@ -102,5 +102,22 @@ Public Class Ekrani63Tests
         Assert.Empty(Poraki)
         Assert.NotNull(Redovi)
         Assert.Contains("030001", Redovi)
+    End Sub
+
+    ' a-mag_sost (Ekran is its default): Print, then Ekran, each clicked where the screen shows it;
+    ' its "Grp po" group ends above "Prik na", so both are chosen.
+    <Fact>
+    Public Sub SostavNaMagDokumentEkranIzbranSoKlik()
+        Dim Print As Boolean = False, Ekran As Boolean = False
+        Sql.VoEkran(Of WTrgP.PodgWHM)(Poraki, SqlStandIn.Meni("a-mag_sost"),
+            Sub(p)
+                KlikniNaMesto(p, "btnPrint")
+                Print = CType(SqlStandIn.Kontrola(p, "btnPrint"), RadioButton).Checked
+                KlikniNaMesto(p, "btnEkran")
+                Ekran = CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked
+            End Sub)
+        Assert.True(Print, "Print")
+        Assert.True(Ekran, "Ekran")
+        Assert.Empty(Poraki)
     End Sub
 End Class
