@@ -634,8 +634,8 @@ Partial Public Class PodgOpst
         Me.Height = TocnaVisina()
         ' Unlike NamestiGrupaPrikaziNa, this places the group 20 above cmdPrikazi even where it lay
         ' lower; where a group of the screen's own in its column reaches lower than that, the form
-        ' grows so that it starts 5 below that group.
-        Dim Dolu As Integer = pnlLev.Controls.OfType(Of GroupBox)().Where(Function(g) g IsNot grpKadePrikazi AndAlso g.Visible AndAlso g.Left < grpKadePrikazi.Right AndAlso g.Right > grpKadePrikazi.Left).Select(Function(g) g.Bottom + 5).DefaultIfEmpty(0).Max()
+        ' grows so that it starts 5 below that group (a screen that hides it stays as it is).
+        Dim Dolu As Integer = pnlLev.Controls.OfType(Of GroupBox)().Where(Function(g) grpKadePrikazi.Visible AndAlso g IsNot grpKadePrikazi AndAlso g.Visible AndAlso g.Left < grpKadePrikazi.Right AndAlso g.Right > grpKadePrikazi.Left).Select(Function(g) g.Bottom + 5).DefaultIfEmpty(0).Max()
         Me.Height += Math.Max(0, Dolu + grpKadePrikazi.Height + KonfOffOdKopcinjaNagore - cmdPrikazi.Location.Y)
         grpKadePrikazi.Location = New Point(grpKadePrikazi.Location.X, cmdPrikazi.Location.Y - KonfOffOdKopcinjaNagore - grpKadePrikazi.Height)
     End Sub
