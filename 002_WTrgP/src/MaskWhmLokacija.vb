@@ -113,6 +113,7 @@ Public Class MaskWhmLokacija
     txtOrgEd.Text = MojaLokacija.Sifra_OE
     txtLokacID.Text = MojaLokacija.Lokac_ID
     txtSolsalixID.Text = MojaLokacija.Solsalix_Id
+    If MojaLokacija.SostObj = SostDataObj.DefiniranOdBaza Then sSolsalixId = MojaLokacija.Solsalix_Id
     txtLokacIme.Text = MojaLokacija.Lokac_Ime.Trim
     txtLokacOpis.Text = MojaLokacija.Lokac_Opis
     txtAktiven.Text = MojaLokacija.Lokac_Akt
@@ -123,6 +124,7 @@ Public Class MaskWhmLokacija
     txtlokacW.Text = MojaLokacija.Lokac_W
 
     txtLokacBarkod.Text = MojaLokacija.Lokac_Barkod
+    If MojaLokacija.SostObj = SostDataObj.DefiniranOdBaza Then sBarKod = MojaLokacija.Lokac_Barkod
     txtlokac_DaliPovekeArt.Text = MojaLokacija.Lokac_DaliPovekeArt
     txtLokac_DaliPovekeLot.Text = MojaLokacija.Lokac_DaliPovekeLot
     txtLokac_Pick.Text = MojaLokacija.Lokac_Pick
@@ -159,10 +161,11 @@ Public Class MaskWhmLokacija
   End Function
   Private Sub txtSolsalixID_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSolsalixID.Validated
     ' The text is read back from the object so the field shows whatever form the object kept. It
-    ' is also kept for the SolsalixId property.
+    ' is also kept for the SolsalixId property, but not the empty field of a screen reset after a
+    ' save (Mono validates every field on closing).
     MojaLokacija.Solsalix_Id = txtSolsalixID.Text
     txtSolsalixID.Text = MojaLokacija.Solsalix_Id
-    sSolsalixId = MojaLokacija.Solsalix_Id
+    If MojaLokacija.SostObj <> SostDataObj.Nedefiniran Then sSolsalixId = MojaLokacija.Solsalix_Id
   End Sub
 
   Private Sub txtLokacID_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLokacID.Validated
@@ -175,10 +178,11 @@ Public Class MaskWhmLokacija
   End Sub
 
   Private Sub txtLokacBarKod_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLokacBarkod.Validated
-    ' The value is read back from the object and kept for the BarKod property.
+    ' The value is read back from the object and kept for the BarKod property, but not the empty
+    ' field of a screen reset after a save (Mono validates every field on closing).
     MojaLokacija.Lokac_Barkod = txtLokacBarkod.Text
     txtLokacBarkod.Text = MojaLokacija.Lokac_Barkod
-    sBarKod = MojaLokacija.Lokac_Barkod
+    If MojaLokacija.SostObj <> SostDataObj.Nedefiniran Then sBarKod = MojaLokacija.Lokac_Barkod
   End Sub
   Private Sub txtLokacIme_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLokacIme.Validated
     MojaLokacija.Lokac_Ime = txtLokacIme.Text

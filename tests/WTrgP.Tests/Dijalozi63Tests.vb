@@ -90,6 +90,45 @@ Public Class Dijalozi63Tests
         Assert.Equal("2100000000019|A", Vrateno)
     End Sub
 
+    <Fact>
+    Public Sub LokacijaZapisanaPaZatvorenaSoKrajGiVrakaZapisanite()
+        ' Issue 68 item 1: in row A-02's editor a new description and barcode are typed and saved
+        ' (Zapisi, cmdPotv), which resets the editor; then Kraj, and the row is left for row 1.
+        Dim Poraki As New List(Of String), Vrateno As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskWhmLokacija)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-lokkonf", "", "", "", Nothing, Nothing)
+                Dim OrgEd As Control = SqlStandIn.Kontrola(m, "txtOrgEd")
+                OrgEd.Focus()
+                OrgEd.Text = "1"
+                m.SelectNextControl(OrgEd, True, True, True, True)
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd)
+                Lista.OdiNaRedicaKolona(2, "edit")
+                Dim Edit As Control = SqlStandIn.Kontrola(m, "txtEdit")
+                Edit.Text = "D"
+                m.SelectNextControl(Edit, True, True, True, True)
+                Vrateno = SqlStandIn.Kontrola(m, "txtLokacBarkod").Text & "|" & SqlStandIn.Kontrola(m, "txtSolsalixId").Text
+                Lista.OdiNaRedicaKolona(1, "lokcid")
+                m.Close()
+            End Sub,
+            Sub(d)
+                For Each Pole In {"txtLokacOpis|Opis lok 2", "txtLokacBarkod|2100000000637"}
+                    Dim Kontr As Control = SqlStandIn.Kontrola(d, Pole.Split("|"c)(0))
+                    Kontr.Focus()
+                    Kontr.Text = Pole.Split("|"c)(1)
+                    d.SelectNextControl(Kontr, True, True, True, True)
+                Next
+                d.ActiveControl = SqlStandIn.Kontrola(d, "cmdPotv")
+                CType(SqlStandIn.Kontrola(d, "cmdPotv"), Button).PerformClick()
+                CType(SqlStandIn.Kontrola(d, "cmdKraj"), Button).PerformClick()
+            End Sub)
+        ' The save reached the database; the row shows the barcode and section saved, and leaving
+        ' it asks nothing (before, both came back blank and "Vn bar kod" was shown).
+        Assert.Contains(Sql.Log().Split({vbLf}, StringSplitOptions.None), Function(l) l.Contains("EXEC sp_IzmeniWhmLokacija ") AndAlso l.Contains("@Lokac_ID='A-02'") AndAlso l.Contains("@Lokac_BarKod='2100000000637'") AndAlso l.Contains("@Lokac_Opis='Opis lok 2'"))
+        Assert.Equal("2100000000637|A", Vrateno)
+        Assert.Empty(Poraki)
+    End Sub
+
     <StructLayout(LayoutKind.Explicit, Size:=192)>
     Private Structure XButtonEvent
         <FieldOffset(0)> Public Type As Integer
