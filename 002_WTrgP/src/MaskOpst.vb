@@ -188,6 +188,18 @@ Public Class MaskOpst
         e.Cancel = Not ZavrsiForma()
     End Sub
 
+    ''' <summary>
+    ''' True while Mono's Close validates every field before Closing (.NET's Close calls no
+    ''' ValidateChildren: a dialog's validates no field): the key fields' handlers then load nothing.
+    ''' </summary>
+    Protected bVoZatvoranje As Boolean
+
+    Public Overloads Overrides Function ValidateChildren() As Boolean
+        bVoZatvoranje = True
+        ValidateChildren = MyBase.ValidateChildren()
+        bVoZatvoranje = False
+    End Function
+
 #End Region ' Azuriranje zatvoranje na forma
 
 #Region "Pocnuva forma, Tekst, Potvrdi"

@@ -166,11 +166,14 @@ Public Class MaskWhmLokacija
   End Sub
 
   Private Sub txtLokacID_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLokacID.Validated
+    ' Not on closing: loading the record again would drop what was typed (Mono).
+    If bVoZatvoranje Then Exit Sub
     MojaLokacija.Lokac_ID = txtLokacID.Text
     txtLokacID.Text = MojaLokacija.Lokac_ID
   End Sub
 
   Private Sub txtOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOrgEd.Validated
+    If bVoZatvoranje Then Exit Sub
     MojaLokacija.Sifra_OE = txtOrgEd.Text
   End Sub
 

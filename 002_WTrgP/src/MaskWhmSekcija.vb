@@ -210,6 +210,8 @@ Public Class MaskWhmSekcija
     End Sub
 
     Private Sub txtSolsalixID_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSolsalixID.Validated
+        ' Not on closing: loading the record again would drop what was typed (Mono).
+        If bVoZatvoranje Then Exit Sub
         txtSolsalixID.Text.ToUpper()
         MojaSekcija.Solsalix_ID = txtSolsalixID.Text
         ' Reading back from the object makes the field show exactly what the Solsalix_ID setter
@@ -218,6 +220,7 @@ Public Class MaskWhmSekcija
     End Sub
 
     Private Sub txtOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOrgEd.Validated
+        If bVoZatvoranje Then Exit Sub
         MojaSekcija.Sifra_OE = txtOrgEd.Text
     End Sub
 

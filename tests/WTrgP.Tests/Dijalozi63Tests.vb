@@ -80,6 +80,67 @@ Public Class Dijalozi63Tests
         Assert.Equal(1, Red)
     End Sub
 
+    ''' <summary>
+    ''' Issue 68 item 2: a-sekkonf's editor (unit 1, D in row 1's Edit cell, Tab), a click into the
+    ''' Opis and " XYZ" typed after it, then Kraj answered Ne: the editor stays open with what was
+    ''' typed. Then Kraj again, answered Vo red, closes it.
+    ''' </summary>
+    <Fact>
+    Public Sub SekcijaSoIzmenaKrajNeGoOstavaVnesenoto()
+        Dim Prasanja As New List(Of String), PoNe As String = Nothing, OtvorenPoNe As Boolean = False
+        Dim Glaven As Boolean = Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                Dim Cekor As Integer = 0, Tik As Integer = 0, Videni As New List(Of Form)
+                Using ZaUrednik As New Timer With {.Interval = 200}, ZaPrasanje As New Timer With {.Interval = 200}
+                    AddHandler ZaUrednik.Tick,
+                        Sub()
+                            Dim Urednik As Form = Application.OpenForms.OfType(Of WTrgP.MaskWhmSekcija)().FirstOrDefault(Function(f) f.Visible)
+                            If Urednik Is Nothing OrElse Cekor <> 0 Then Return
+                            Dim Opis = CType(SqlStandIn.Kontrola(Urednik, "txtSolsalixOpis"), TextBox)
+                            Dim Kraj = CType(SqlStandIn.Kontrola(Urednik, "cmdKraj"), Button)
+                            If Opis.Focused AndAlso Not Opis.ReadOnly Then
+                                Cekor = 1
+                                Opis.SelectionStart = Opis.TextLength
+                                Opis.SelectedText = " XYZ"
+                                Kraj.PerformClick()
+                                PoNe = Opis.Text
+                                OtvorenPoNe = Urednik.Visible AndAlso Not Urednik.IsDisposed
+                                If OtvorenPoNe Then Kraj.PerformClick()
+                            ElseIf Tik Mod 10 = 0 Then
+                                ' A click into the Opis, through the X server as a mouse gives it
+                                ' (again every 2 s until the field has the focus and is open).
+                                Klikni(Opis.PointToScreen(New Drawing.Point(Opis.Width \ 2, Opis.Height \ 2)))
+                            End If
+                            Tik += 1
+                        End Sub
+                    ' The first question is answered Ne, any later one Vo red.
+                    AddHandler ZaPrasanje.Tick, Sub() Application.OpenForms.OfType(Of WTrgP.MsgKraj)().Where(Function(f) f.Visible AndAlso Not Videni.Contains(f)).ToList().ForEach(
+                        Sub(f)
+                            Videni.Add(f)
+                            Prasanja.Add(CObj(f).Poraka)
+                            CType(SqlStandIn.Kontrola(f, If(Prasanja.Count = 1, "KopceNE", "KopceDA")), Button).PerformClick()
+                        End Sub)
+                    ZaUrednik.Start() : ZaPrasanje.Start()
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-sekkonf", "", "", "", Nothing, Nothing)
+                    Dim OrgEd As Control = SqlStandIn.Kontrola(m, "txtOrgEd")
+                    OrgEd.Focus()
+                    OrgEd.Text = "1"
+                    m.SelectNextControl(OrgEd, True, True, True, True)
+                    CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd).OdiNaRedicaKolona(1, "edit")
+                    Dim Edit As Control = SqlStandIn.Kontrola(m, "txtEdit")
+                    Edit.Text = "D"
+                    m.SelectNextControl(Edit, True, True, True, True)
+                    m.Close()
+                End Using
+            End Sub)
+        Assert.True(Glaven)
+        ' Asked after the first Kraj (answered Ne) and after the second (Vo red); after Ne the editor
+        ' was open and kept the text typed (before, the record was loaded again: the Opis empty).
+        Assert.Equal(2, Prasanja.Count)
+        Assert.True(OtvorenPoNe)
+        Assert.Equal(" XYZ", PoNe)
+    End Sub
+
     <Fact>
     Public Sub LokacijaZatvorenaSoKrajGiVrakaBarkodotISekcijata()
         Dim Prasanja As New List(Of String), Vrateno As String = Nothing
