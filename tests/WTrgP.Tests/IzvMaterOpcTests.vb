@@ -101,6 +101,8 @@ Public Class IzvMaterOpcTests
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
                 Vnesi(p, "txtArt", "880001")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chPoFaktNar", True)
                 Prikazi(p, True)
                 PoNar = VoTabela("Broj_Nar", "Sifra_Kup", "Naracano", "Fakturirano", "Ostanato")
@@ -175,6 +177,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "optZbirno", True)
                 Prikazi(p, True)
                 Zbir = VoTabela("Sifra_Dok", "BrDok", "Kolic", "Iznos")
@@ -204,6 +208,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgORCPoDok)(Poraki, SqlStandIn.Meni("a-ORC_podok"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "optDokum", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Broj_Dok", "Iznos", "Nabavna", "Razlika")
@@ -223,6 +229,8 @@ Public Class IzvMaterOpcTests
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
                 Stikliraj(p, "chUsl", True)
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Prikazi(p, False)
                 Redici = VoPregled("Broj_Dok", "Sifra_Art", "Kolic", "Iznos", "IznosSoDanok")
             End Sub)
@@ -240,6 +248,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-anal-dok-stocar"),
             Sub(p)
                 Vnesi(p, "txtOrged", "88")
+                VnesiDatum(p, "txtDatumOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDatumDo", New Date(2026, 12, 31))
                 Stikliraj(p, "optPoKategorii", True)
                 Prikazi(p, False)
                 Redici = VoPregled("Sifra_OE", "Tip", "Broj", "Tezina", "Iznos")
@@ -258,6 +268,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-anal_devkalk"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chArtikli", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Art", "Kolic", "DevIznos", "Iznos")
@@ -276,6 +288,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-izv_prom_ceni"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chPretar", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Broj_Razl", "Sifra_Art", "StaraVrednost", "NovaVrednost", "NovDanok", "Razlika")
@@ -298,6 +312,7 @@ Public Class IzvMaterOpcTests
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
                 Stikliraj(p, "chProdDoDenes", True)
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Art", "Zaliha", "ProdDoDenes", "ZalihaDenes")
             End Sub)
@@ -315,6 +330,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-preg_cenpokomint"),
             Sub(p)
                 Stikliraj(p, "optIzmCenovnici", True)
+                VnesiDatum(p, "txtDatOd", New Date(2026, 12, 1))
+                VnesiDatum(p, "txtDatDo", New Date(2026, 12, 31))
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Kup", "Sifra_Art", "StaraCena", "Cena", "Korisnik")
             End Sub)
@@ -332,6 +349,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promtar"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chStavki", False)
                 Prikazi(p, True)
                 Redici = VoTabela("PTar", "POsn", "BrDok", "Iznos", "Danok")
@@ -350,6 +369,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-spis_fakt"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chDajTezAmb", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Broj_Dok", "Kolic", "Tezina", "Iznos", "IznosSoDanok")
@@ -371,6 +392,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promart"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chKontPr", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Art", "Zaliha", "Saldo", "VrZaliha", "Razlika")
@@ -418,6 +441,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-det_preg_matdok"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chSamoSubRep", True)
                 Prikazi(p, False)
                 Tarifi = VoPregled("PTar", "POsn", "Iznos")
@@ -437,6 +462,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-potr_repro"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Art", "Kolic", "NabVrednost")
             End Sub)
@@ -529,6 +556,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-aktivnosti"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chPrikPoObj", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_OE", "Sifra_Kup", "Prodazba", "BrDok")

@@ -169,6 +169,13 @@ Public Class WhmTests
                         CType(Pole, CheckBox).Checked = (Vrednosti(i) = "D")
                         Continue For
                     End If
+                    ' A date field (given as yyyy-MM-dd) takes the focus, gets the date, and is left.
+                    If TypeOf Pole Is WTrgP.DatumTextBox Then
+                        Pole.Focus()
+                        CType(Pole, WTrgP.DatumTextBox).Value = Date.ParseExact(Vrednosti(i), "yyyy-MM-dd", System.Globalization.CultureInfo.InvariantCulture)
+                        p.SelectNextControl(Pole, True, True, True, True)
+                        Continue For
+                    End If
                     Vnesi(p, Polinja(i), Vrednosti(i))
                 Next
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
@@ -383,7 +390,7 @@ Public Class WhmTests
 
     <Fact>
     Public Sub AnalizaNaSkenListi()
-        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-anal_scan_lista", {"txtOrgEd", "txtScLista"}, {"41", "2"}, "Broj_Lista", "Sifra_Art", "KolScan", "Sifra_Dok", "Broj_Dok", "Razlika")
+        Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-anal_scan_lista", {"txtOrgEd", "txtScLista", "txtOd", "txtDo"}, {"41", "2", "2026-01-01", "2026-12-31"}, "Broj_Lista", "Sifra_Art", "KolScan", "Sifra_Dok", "Broj_Dok", "Razlika")
         Assert.Empty(Poraki)
         ' List 1 went into the receipt 20/1 whole; list 2 is in no document yet.
         Assert.Equal({"1 002001 30 20 1 0", "2 001001 6   6"}, Redovi)
