@@ -7,7 +7,9 @@ Imports Xunit
 ''' The choices of the material reports' screens (IzvMater*) that called a procedure the stand-in
 ''' lacked: each screen opened from its menu code, the filters typed, the option chosen, then
 ''' "Ekran" (grid) or "Preview" (viewer) and Prikazi; the rows read back from the report window.
-''' The rows come from seed/99c-izvmater.sql (unit 88, article 880001, client 008801).
+''' The rows come from seed/99c-izvmater.sql (unit 88, article 880001, client 008801), dated
+''' October to December 2026; the screens' periods start at 1 January of this year (a-preg_cenpokomint's
+''' at the 1st of this month) and end today, so the tests type the dates of 2026.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class IzvMaterOpcTests
@@ -301,8 +303,8 @@ Public Class IzvMaterOpcTests
     End Sub
 
     ''' <summary>
-    ''' a-odjava "Zemi prod do denes" from the screen's first day (1 January): unit 88's stock on that
-    ''' day (none), what went out after it up to today and the stock today.
+    ''' a-odjava "Zemi prod do denes" from 1 January 2026 (the end date is today, its field disabled):
+    ''' unit 88's stock on that day (none), what went out after it up to today and the stock today.
     ''' </summary>
     <Fact>
     Public Sub OdjavaSoProdazbaDoDenes()

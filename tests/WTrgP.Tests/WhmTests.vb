@@ -390,6 +390,7 @@ Public Class WhmTests
 
     <Fact>
     Public Sub AnalizaNaSkenListi()
+        ' The screen's Datdok runs from 1 January of this year to today: the lists' year (2026) is typed.
         Dim Redovi As String() = Pregled(Of WTrgP.PodgWHM)("a-anal_scan_lista", {"txtOrgEd", "txtScLista", "txtOd", "txtDo"}, {"41", "2", "2026-01-01", "2026-12-31"}, "Broj_Lista", "Sifra_Art", "KolScan", "Sifra_Dok", "Broj_Dok", "Razlika")
         Assert.Empty(Poraki)
         ' List 1 went into the receipt 20/1 whole; list 2 is in no document yet.
