@@ -7,7 +7,9 @@ Imports Xunit
 ''' The choices of the material reports' screens (IzvMater*) that called a procedure the stand-in
 ''' lacked: each screen opened from its menu code, the filters typed, the option chosen, then
 ''' "Ekran" (grid) or "Preview" (viewer) and Prikazi; the rows read back from the report window.
-''' The rows come from seed/99c-izvmater.sql (unit 88, article 880001, client 008801).
+''' The rows come from seed/99c-izvmater.sql (unit 88, article 880001, client 008801), dated
+''' October to December 2026; the screens' periods start at 1 January of this year (a-preg_cenpokomint's
+''' at the 1st of this month) and end today, so the tests type the dates of 2026.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class IzvMaterOpcTests
@@ -101,6 +103,8 @@ Public Class IzvMaterOpcTests
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
                 Vnesi(p, "txtArt", "880001")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chPoFaktNar", True)
                 Prikazi(p, True)
                 PoNar = VoTabela("Broj_Nar", "Sifra_Kup", "Naracano", "Fakturirano", "Ostanato")
@@ -175,6 +179,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-analmatdok"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "optZbirno", True)
                 Prikazi(p, True)
                 Zbir = VoTabela("Sifra_Dok", "BrDok", "Kolic", "Iznos")
@@ -204,6 +210,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgORCPoDok)(Poraki, SqlStandIn.Meni("a-ORC_podok"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "optDokum", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Broj_Dok", "Iznos", "Nabavna", "Razlika")
@@ -223,6 +231,8 @@ Public Class IzvMaterOpcTests
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
                 Stikliraj(p, "chUsl", True)
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Prikazi(p, False)
                 Redici = VoPregled("Broj_Dok", "Sifra_Art", "Kolic", "Iznos", "IznosSoDanok")
             End Sub)
@@ -240,6 +250,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-anal-dok-stocar"),
             Sub(p)
                 Vnesi(p, "txtOrged", "88")
+                VnesiDatum(p, "txtDatumOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDatumDo", New Date(2026, 12, 31))
                 Stikliraj(p, "optPoKategorii", True)
                 Prikazi(p, False)
                 Redici = VoPregled("Sifra_OE", "Tip", "Broj", "Tezina", "Iznos")
@@ -258,6 +270,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-anal_devkalk"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chArtikli", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Art", "Kolic", "DevIznos", "Iznos")
@@ -276,6 +290,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-izv_prom_ceni"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chPretar", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Broj_Razl", "Sifra_Art", "StaraVrednost", "NovaVrednost", "NovDanok", "Razlika")
@@ -287,8 +303,8 @@ Public Class IzvMaterOpcTests
     End Sub
 
     ''' <summary>
-    ''' a-odjava "Zemi prod do denes" from the screen's first day (1 January): unit 88's stock on that
-    ''' day (none), what went out after it up to today and the stock today.
+    ''' a-odjava "Zemi prod do denes" from 1 January 2026 (the end date is today, its field disabled):
+    ''' unit 88's stock on that day (none), what went out after it up to today and the stock today.
     ''' </summary>
     <Fact>
     Public Sub OdjavaSoProdazbaDoDenes()
@@ -298,6 +314,7 @@ Public Class IzvMaterOpcTests
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
                 Stikliraj(p, "chProdDoDenes", True)
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Art", "Zaliha", "ProdDoDenes", "ZalihaDenes")
             End Sub)
@@ -315,6 +332,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-preg_cenpokomint"),
             Sub(p)
                 Stikliraj(p, "optIzmCenovnici", True)
+                VnesiDatum(p, "txtDatOd", New Date(2026, 12, 1))
+                VnesiDatum(p, "txtDatDo", New Date(2026, 12, 31))
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Kup", "Sifra_Art", "StaraCena", "Cena", "Korisnik")
             End Sub)
@@ -332,6 +351,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promtar"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chStavki", False)
                 Prikazi(p, True)
                 Redici = VoTabela("PTar", "POsn", "BrDok", "Iznos", "Danok")
@@ -350,6 +371,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-spis_fakt"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chDajTezAmb", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Broj_Dok", "Kolic", "Tezina", "Iznos", "IznosSoDanok")
@@ -371,6 +394,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promart"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chKontPr", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Art", "Zaliha", "Saldo", "VrZaliha", "Razlika")
@@ -418,6 +443,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-det_preg_matdok"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chSamoSubRep", True)
                 Prikazi(p, False)
                 Tarifi = VoPregled("PTar", "POsn", "Iznos")
@@ -437,6 +464,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-potr_repro"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_Art", "Kolic", "NabVrednost")
             End Sub)
@@ -529,6 +558,8 @@ Public Class IzvMaterOpcTests
         Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-aktivnosti"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "88")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
+                VnesiDatum(p, "txtDo", New Date(2026, 12, 31))
                 Stikliraj(p, "chPrikPoObj", True)
                 Prikazi(p, True)
                 Redici = VoTabela("Sifra_OE", "Sifra_Kup", "Prodazba", "BrDok")
