@@ -75,15 +75,17 @@ Public Class BcpTests
 
     <Fact>
     Public Sub PrefrlanjetoVoObjektotGiPisuvaArtikliteSostojbataICeniteNaEdinicata()
-        ' The user's own unit is 65; the articles changed or received in the last 1000 days,
-        ' without the loyalty cards.
+        ' The user's own unit is 65; the articles changed or received in the last so many days,
+        ' without the loyalty cards. The screen counts the days back from today: 1000 at the real
+        ' clock (17.12.2026), later as many as reach back past unit 65's receipt of 10.6.2024.
+        Dim BrDena As Integer = Math.Max(1000, (Date.Today - New Date(2024, 6, 10)).Days + 30)
         Dim Moja As String = WTrgP.Zemi.MojaOrgEd
         Dim Tekst As String = ""
         Try
             VoEkran(Of WTrgP.ObrPrefMaticVoObj)("a-matkonobj",
                 Sub(o)
                     Assert.Equal("65", SqlStandIn.Kontrola(o, "txtOrgEd1").Text)
-                    SqlStandIn.Kontrola(o, "txtBrDena").Text = "1000"
+                    SqlStandIn.Kontrola(o, "txtBrDena").Text = CStr(BrDena)
                     CType(SqlStandIn.Kontrola(o, "chKart"), CheckBox).Checked = False
                     CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
                     Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text

@@ -258,7 +258,10 @@ Public Class ObrOpcTests
 
     ''' <summary>Runs a-vnes_finodb with Konfig set by Konfig for client 009001's payments of Den (no print).</summary>
     Private Sub Odobrenija(ByVal Konfig As String, ByVal Den As Date)
-        Izvrsi("UPDATE Konfig SET " & Konfig)
+        ' The screen takes invoices from its greyed start date, 1 January of this year unless Konfig
+        ' PocDatFakZaOdob names a day: 1.1.2027, so that the invoices of September 2027 count in
+        ' later years too.
+        Izvrsi("UPDATE Konfig SET PocDatFakZaOdob = '2027-01-01', " & Konfig)
         Try
             Sql.VoEkran(Of WTrgP.ObrOdobrenija)(Poraki, SqlStandIn.Meni("a-vnes_finodb"),
                 Sub(o)
@@ -269,7 +272,7 @@ Public Class ObrOpcTests
                     Klikni(o, "cmdObrabotka")
                 End Sub)
         Finally
-            Izvrsi("UPDATE Konfig SET DaliKomSpecRabat = NULL, SpecFormaPecSpecRabatKomint = NULL, DenaMaxRabPlakOdOrg = NULL, OdobrDenaMalRabat = NULL, OdobrDenaGolemRabat = NULL, ProcOdob = NULL")
+            Izvrsi("UPDATE Konfig SET PocDatFakZaOdob = NULL, DaliKomSpecRabat = NULL, SpecFormaPecSpecRabatKomint = NULL, DenaMaxRabPlakOdOrg = NULL, OdobrDenaMalRabat = NULL, OdobrDenaGolemRabat = NULL, ProcOdob = NULL")
         End Try
     End Sub
 

@@ -31,12 +31,12 @@ CREATE VIEW lkp_GrKup AS SELECT Sif_GrKup AS Sifra, ImeGrKup AS Ime, '' AS Ime2 
 INSERT INTO GrKup (Sif_GrKup, ImeGrKup, Aktivna) VALUES ('58', 'Dobavuvaci 58', 'D');
 INSERT INTO SGrKup (Sif_GrKup, Sifra_Kup) VALUES ('58', '580001');
 
--- a-obrnabdog: article 580001's agreed purchase price 200 less 10 % (its list of 2023-2027 from
+-- a-obrnabdog: article 580001's agreed purchase price 200 less 10 % (its list from 2023 on, from
 -- supplier 580001) and the supplier's agreement of 5 % on its group 1. The ids are negative so
 -- that the lists the tests add keep their ids from 1.
 INSERT INTO SMCenArtNab (SMCenArtNabID, Sifra_Art, SMCenArtNab_Ime, CenaNab, Vazi_Od, Vazi_Do, TipRedAkc, Aktiven, Sifra_Kup, RabatProc1, RabatProc2, RabatProc3, RabatProc4, RabatProc5)
-VALUES (-58, '580001', 'Dogovor 58', 200, '2023-01-01 00:00:00', '2027-12-31 00:00:00', 'R', 'D', '580001', 10, 0, 0, 0, 0);
+VALUES (-58, '580001', 'Dogovor 58', 200, '2023-01-01 00:00:00', '2099-12-31 00:00:00', 'R', 'D', '580001', 10, 0, 0, 0, 0);
 INSERT INTO SMCenDob (SMCenDobID, Sifra_Kup, SMCenDob_Ime, Vazi_Od, Vazi_Do, Rok_Plak, TipRedAkc, Aktiven)
-VALUES (-58, '580001', 'Dogovor 58', '2023-01-01 00:00:00', '2027-12-31 00:00:00', 30, 'R', 'D');
+VALUES (-58, '580001', 'Dogovor 58', '2023-01-01 00:00:00', '2099-12-31 00:00:00', 30, 'R', 'D');
 INSERT INTO SMCenDob_Sta (SMCenDobID, Sifra_Kup, Broj_PresmGrupa, Sifra_Plak, RabatProc1, RabatProc2, RabatProc3, RabatProc4, RabatProc5)
 VALUES (-58, '580001', 1, 0, 5, 0, 0, 0, 0);
