@@ -228,10 +228,15 @@ Public Class PlanRealTests
     End Sub
     <Fact>
     Public Sub PregledNaServisniNaloziZatvoreni()
-        Dim Redovi As String() = Nothing
+        Dim Redovi As String() = Nothing, Od As Date, DoDat As Date
         Sql.VoEkran(Of WTrgP.PodgPreglServisZIK)(Poraki, SqlStandIn.Meni("a-pregl-rabn-serv-zik"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "94")
+                ' The opening dates show the year's first day to today; the seed's orders were
+                ' opened in December 2026, so the period starts with that year's first day.
+                Od = CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value
+                DoDat = CType(SqlStandIn.Kontrola(p, "txtDo"), WTrgP.DatumTextBox).Value
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 1, 1)
                 CType(SqlStandIn.Kontrola(p, "optZatv"), RadioButton).Checked = True
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
@@ -245,7 +250,9 @@ Public Class PlanRealTests
         Assert.Empty(Poraki)
         ' Unit 94's closed order (seed/93-servis.sql); its open ones are left out.
         Assert.Equal({"94|2|000001|Ana|002001|Servis po garancija"}, Redovi)
-        ' The screen opens from the year's first day to today.
+        ' The screen opens from the year's first day to today; the period sent is 1.1.2026 to today.
+        Assert.Equal(New Date(Date.Today.Year, 1, 1), Od.Date)
+        Assert.Equal(Date.Today, DoDat.Date)
         Assert.Matches("EXEC sp_Pregl_RabNal_Servis_ZIK @Sifra_Oe=94, @DatumOtv_Od='\d{4}-01-01 00:00:00.000', @DatumOtv_Do='[-0-9]+ 00:00:00.000', @Sifra_Mas=NULL, @Sifra_Rab=NULL, @Otv_Zatv='Z'", Sql.Log())
     End Sub
     <Fact>

@@ -113,6 +113,8 @@ Public Class PlaniranjeTests
                 Vnesi(p, "txtOrgEd", "1")
                 Klikni(p, "cmdPrikazi")
                 Vnesi(p, "txtImePlan", "PRODAZBA")
+                ' The year shows this year; the seeded plan is 2026's.
+                VnesiDatum(p, "txtGodina", New Date(2026, 1, 1))
                 Dim Meseci = CType(SqlStandIn.Kontrola(p, "lstMesec"), CheckedListBox)
                 Meseci.SetItemChecked(0, True)
                 Meseci.SetItemChecked(3, True)

@@ -73,11 +73,14 @@ Public Class ServisCeniTests
     <Fact>
     Public Sub PregledNaServisniNalozi()
         Dim Redovi As String() = Nothing
-        ' a-servis_rn_pregl: unit 94's open orders of client 000001 with their parts' value.
+        ' a-servis_rn_pregl: unit 94's open orders of client 000001 with their parts' value. The
+        ' opening dates show the year's first day to today; the orders were opened in December
+        ' 2026, so the period starts with that year's first day.
         Sql.VoEkran(Of WTrgP.PodgPreglServis)(Poraki, SqlStandIn.Meni("a-servis_rn_pregl"),
             Sub(p)
                 Vnesi(p, "txtOrgEd", "94")
                 Vnesi(p, "txtKomint", "000001")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 1, 1)
                 Pritisni(p, "cmdPrikazi")
                 Redovi = RedoviNaPregled("Broj_RabN", "Sifra_Kup", "Sifra_Proiz", "Garancija")
             End Sub)
