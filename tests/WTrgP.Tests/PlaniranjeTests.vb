@@ -407,15 +407,18 @@ Public Class PlaniranjeTests
     <Fact>
     Public Sub NabavniCeniNaGotovProizvodSeZacuvuvaatIPovtornoOtvoraat()
         Dim Posle As String() = Nothing
+        ' The program takes a year within one of today's: this year's November (2026's with the
+        ' seed's clock).
+        Dim Godina As String = Date.Today.Year.ToString()
         Sql.VoEkran(Of WTrgP.MaskCenNabPoArt)(Poraki, SqlStandIn.Meni("a-nabcena_gotproiz"),
             Sub(m)
                 ' A year far off is refused with the program's message.
                 Vnesi(m, "txtGodina", "2019")
-                Vnesi(m, "txtGodina", "2026")
+                Vnesi(m, "txtGodina", Godina)
                 Vnesi(m, "txtMesec", "11")
                 VnesiRed(m, "lstCeniPoArt", 1, {"sifra", "surovini", "energ", "plata"}, {"txtSifra_Art", "txtCena_Surovini", "txtCena_Energ", "txtCena_Plata"}, {"001001", "30", "2", "4"})
                 Klikni(m, "cmdPotv")
-                Vnesi(m, "txtGodina", "2026")
+                Vnesi(m, "txtGodina", Godina)
                 Vnesi(m, "txtMesec", "11")
                 Dim l = CType(SqlStandIn.Kontrola(m, "lstCeniPoArt"), WTrgP.NasLstEd)
                 Posle = Enumerable.Range(1, l.BrojNaRedici).Select(Function(r) String.Join("|", {"sifra", "ime", "surovini", "energ", "plata"}.Select(Function(k) l.Pole(k, r)))).
@@ -423,7 +426,7 @@ Public Class PlaniranjeTests
             End Sub)
         Assert.Equal({"Proveri ja godinata"}, Poraki.Select(Function(p) p.Trim()).ToArray())
         Assert.Equal({"001001|Brasno T-400 1kg|30|2|4"}, Posle.Select(Function(x) x.Replace(".0000", "").Replace(".00", "")).ToArray())
-        Assert.Contains("EXEC sp_ZacuvajCenNabPoArt @Sifra_Art='001001', @Godina=2026, @Mesec=11, @Cena_Surovini=30", Sql.Log())
+        Assert.Contains("EXEC sp_ZacuvajCenNabPoArt @Sifra_Art='001001', @Godina=" & Godina & ", @Mesec=11, @Cena_Surovini=30", Sql.Log())
     End Sub
 
     <Fact>
