@@ -115,7 +115,11 @@ Public Class FinIzvTests
 
     <Fact>
     Public Sub KnigaNaVlezniFakturi()
-        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKnigaFakt)("a-knfakt", Nothing)
+        ' Document and journal dates from 1.1.2026 (the screen's default is 1 January of this year).
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKnigaFakt)("a-knfakt",
+            Sub(p)
+                Datum(p, "txtOd", New Date(2026, 1, 1)) : Datum(p, "txtDatNalOd", New Date(2026, 1, 1))
+            End Sub)
         Assert.Contains(Redovi, Function(r) r.StartsWith("46|802|Faktura od dobavuvac|1|D-46|") AndAlso r.EndsWith("|004601|Partner 46|2200|472|400|72|0|40|1"))
         Assert.DoesNotContain(Redovi, Function(r) r.Contains("|F-4601|"))
     End Sub
@@ -127,6 +131,8 @@ Public Class FinIzvTests
                 ' The mistake: no account.
                 Kopce(p, "cmdPrikazi")
                 Vnesi(p, "txtKto", "1200")
+                ' Journal dates from 1.1.2026 (the screen's default is 1 January of this year).
+                Datum(p, "txtDatNalOd", New Date(2026, 1, 1))
             End Sub)
         Assert.Contains(Poraki, Function(p) p.Contains("Vn kto"))
         ' Journal 10/1: F-100 (1180) and its payment (500) on 1200, the ledger holds the invoice only.
@@ -135,7 +141,8 @@ Public Class FinIzvTests
 
     <Fact>
     Public Sub SporedbaMaterijalnoFinansisko()
-        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgSporMatFin)("a-spor_matfin", Nothing)
+        ' Journal dates from 1.1.2026 (the screen's default is 1 January of this year).
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgSporMatFin)("a-spor_matfin", Sub(p) Datum(p, "txtDatOd", New Date(2026, 1, 1)))
         Assert.Contains(Redovi, Function(r) r.StartsWith("1|102|1|") AndAlso r.EndsWith("|000001|4750.0000|0|4750"))
     End Sub
 
@@ -148,14 +155,16 @@ Public Class FinIzvTests
 
     <Fact>
     Public Sub AnalizaNaKompenzacii()
-        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgAnalKompenz)("a-komp_anal", Nothing)
+        ' Dates from 1.1.2026 (the screen's default is 1 January of this year).
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgAnalKompenz)("a-komp_anal", Sub(p) Datum(p, "txtOd", New Date(2026, 1, 1)))
         Assert.Contains("4601|06/20/2026 00:00:00|004601|Partner 46|Kompenzacija 46|100|100", Redovi)
     End Sub
 
     <Fact>
     Public Sub NaplataNaFakturi()
-        ' F-4601: 1180, of it 300 paid and 100 compensated.
-        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKnigaFaktNapl)("a-napl", Nothing)
+        ' F-4601: 1180, of it 300 paid and 100 compensated; document dates from 1.1.2026 (the
+        ' screen's default is 1 January of this year).
+        Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKnigaFaktNapl)("a-napl", Sub(p) Datum(p, "txtOd", New Date(2026, 1, 1)))
         Assert.Contains("004601|Partner 46|46|801|Faktura kon kupuvac|1|F-4601|06/10/2026 00:00:00|2026-07-10|1180|400|780", Redovi)
     End Sub
 
@@ -257,6 +266,8 @@ Public Class FinIzvTests
                 ' The mistake: no unit.
                 Kopce(p, "cmdPrikazi")
                 Vnesi(p, "txtOrgEd", "1")
+                ' Document dates from 1.1.2026 (the screen's default is 1 January of this year).
+                Datum(p, "txtOd", New Date(2026, 1, 1))
             End Sub)
         Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
         Assert.Contains("1|801|Faktura kon kupuvac|1|F-100|12/01/2026 00:00:00|000001|Kupuvac|1200|1180|0|0|0|0", Redovi)
@@ -288,6 +299,8 @@ Public Class FinIzvTests
                 ' The mistake: no unit.
                 Kopce(p, "cmdPrikazi")
                 Vnesi(p, "txtOrgEd", "1")
+                ' Document dates from 1.12.2026 (the screen's default is the first of this month).
+                Datum(p, "txtOd", New Date(2026, 12, 1))
             End Sub)
         Assert.Contains(Poraki, Function(p) p.Contains("Nema vnesena organizaciona edinica"))
         ' Unit 1's documents by day and type, under the unit's name and place.

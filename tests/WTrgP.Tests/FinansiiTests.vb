@@ -233,8 +233,11 @@ Public Class FinansiiTests
                       Dim p As WTrgP.PodgKartIOS = Otvori(Of WTrgP.PodgKartIOS)(g, "a-kartkup")
                       ' The mistake: the card asked for without a buyer.
                       Kopce(p, "cmdPrikazi")
+                      ' Documents from 1.1.2026 (the screen's default is 1 January of this year).
+                      CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 1, 1)
                       Vnesi(p, "txtKomint", "1") : Kopce(p, "cmdPrikazi") : Kup = Izvestaj()
                       Dim d As WTrgP.PodgKartIOS = Otvori(Of WTrgP.PodgKartIOS)(g, "a-kartdob")
+                      CType(SqlStandIn.Kontrola(d, "txtOd"), DateTimePicker).Value = New Date(2026, 1, 1)
                       Vnesi(d, "txtKomint", "2") : Kopce(d, "cmdPrikazi") : Dob = Izvestaj()
                   End Sub)
 
@@ -269,6 +272,8 @@ Public Class FinansiiTests
         Dim Redovi As List(Of String) = Nothing
         VoProgram(Sub(g)
                       Dim p As WTrgP.PodgAnalFinDok = Otvori(Of WTrgP.PodgAnalFinDok)(g, "a-analfindok")
+                      ' Documents from 1.1.2026 (the screen's default is 1 January of this year).
+                      CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 1, 1)
                       Kopce(p, "cmdPrikazi") : Redovi = Izvestaj()
                   End Sub)
 
@@ -330,6 +335,8 @@ Public Class FinansiiTests
                       ' The analytics of the cash book (a-anal_kasovi) on that account, grouped by account.
                       Dim a As WTrgP.PodgAnalKasovi = Otvori(Of WTrgP.PodgAnalKasovi)(g, "a-anal_kasovi")
                       Vnesi(a, "txtTipNal", "30") : Vnesi(a, "txtKto", "6600")
+                      ' Statements from 1.1.2026 (the screen's default is 1 January of this year; 30/1 is of 1.12.2026).
+                      CType(SqlStandIn.Kontrola(a, "txtDatNalOd"), DateTimePicker).Value = New Date(2026, 1, 1)
                       CType(SqlStandIn.Kontrola(a, "optPoKonto"), RadioButton).Checked = True
                       CType(SqlStandIn.Kontrola(a, "chGrup"), CheckBox).Checked = True
                       Kopce(a, "cmdPrikazi") : Analiza = Izvestaj()
@@ -522,30 +529,48 @@ Public Class FinansiiTests
     Public Sub FinOdobrenijaSeGenerirajatIOtvoraat()
         Dim Poraka As String = "", Rezultat As String = "", Otvoreno As String = "", Stavki As New List(Of String)
         Dim Pecateno As List(Of String) = Nothing, Analitika As List(Of String) = Nothing
-        VoProgram(Sub(g)
-                      Dim o As WTrgP.ObrOdobrenija = Otvori(Of WTrgP.ObrOdobrenija)(g, "a-vnes_finodb")
-                      ' Payments from November on; not printed.
-                      CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 11, 1)
-                      Vnesi(o, "txtPecOdob", "N")
-                      ' The mistake: the processing started without the account.
-                      Vnesi(o, "txtKto", "") : Kopce(o, "cmdObrabotka")
-                      Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
-                      Vnesi(o, "txtKto", "1200") : Kopce(o, "cmdObrabotka")
-                      Rezultat = SqlStandIn.Kontrola(o, "TekstPoraki").Text
-                      ' The approval 1-311/1 reopened on the single approval's screen.
-                      Dim m As WTrgP.MaskFinOdobr = Otvori(Of WTrgP.MaskFinOdobr)(g, "a-poed-vnes_finodb")
-                      Vnesi(m, "txtSifOE", "1") : Vnesi(m, "txtSifDok", "311") : Vnesi(m, "txtBrDok", "1")
-                      Otvoreno = String.Join("|", {"txtSifKom", "txtKto", "txtIznos", "txtDDV1"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
-                      Dim l As WTrgP.NasLstEd = Grid(m, "lstStavki")
-                      For r As Integer = 1 To l.BrojNaRedici
-                          If l.Pole("brdok", r) <> "" Then Stavki.Add(l.Pole("brdok", r) & "|" & l.Pole("izndok", r) & "|" & l.Pole("nezatv", r))
-                      Next
-                      ' Printed on the screen (a-pec_finodb) and in the approvals' analytics of this year (a-anal_finodb).
-                      Dim p As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-pec_finodb")
-                      Vnesi(p, "txtOrgEd", "1") : Vnesi(p, "txtSifraDok", "311") : Vnesi(p, "txtBrDok", "1") : Kopce(p, "cmdPrikazi") : Pecateno = Izvestaj()
-                      Dim a As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-anal_finodb")
-                      Kopce(a, "cmdPrikazi") : Analitika = Izvestaj()
-                  End Sub, "Prodolzi")
+        ' The screen takes invoices from its (greyed) start date, 1 January of this year unless Konfig
+        ' PocDatFakZaOdob gives one: set through a-konfigizm to 1.1.2026, so that F-190 of November
+        ' 2026 counts in later years too; the next login reads it.
+        Dim Konfig = Sub(Vrednost As String)
+                         VoProgram(Sub(g)
+                                       Dim e As WTrgP.ObrKonfigIzm = Otvori(Of WTrgP.ObrKonfigIzm)(g, "a-konfigizm")
+                                       Vnesi(e, "txtPole", "PocDatFakZaOdob")
+                                       ' A field with no value yet asks for its type (char proposed) and size.
+                                       If SqlStandIn.Kontrola(e, "cboDataType").Visible Then Vnesi(e, "cboDataType", Nothing) : Vnesi(e, "txtGolemina", "10")
+                                       Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                                       Kopce(e, "cmdObrabotka")
+                                   End Sub)
+                     End Sub
+        Konfig("2026-01-01")
+        Try
+            VoProgram(Sub(g)
+                          Dim o As WTrgP.ObrOdobrenija = Otvori(Of WTrgP.ObrOdobrenija)(g, "a-vnes_finodb")
+                          ' Payments from November on; not printed.
+                          CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                          Vnesi(o, "txtPecOdob", "N")
+                          ' The mistake: the processing started without the account.
+                          Vnesi(o, "txtKto", "") : Kopce(o, "cmdObrabotka")
+                          Poraka = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                          Vnesi(o, "txtKto", "1200") : Kopce(o, "cmdObrabotka")
+                          Rezultat = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                          ' The approval 1-311/1 reopened on the single approval's screen.
+                          Dim m As WTrgP.MaskFinOdobr = Otvori(Of WTrgP.MaskFinOdobr)(g, "a-poed-vnes_finodb")
+                          Vnesi(m, "txtSifOE", "1") : Vnesi(m, "txtSifDok", "311") : Vnesi(m, "txtBrDok", "1")
+                          Otvoreno = String.Join("|", {"txtSifKom", "txtKto", "txtIznos", "txtDDV1"}.Select(Function(k) SqlStandIn.Kontrola(m, k).Text))
+                          Dim l As WTrgP.NasLstEd = Grid(m, "lstStavki")
+                          For r As Integer = 1 To l.BrojNaRedici
+                              If l.Pole("brdok", r) <> "" Then Stavki.Add(l.Pole("brdok", r) & "|" & l.Pole("izndok", r) & "|" & l.Pole("nezatv", r))
+                          Next
+                          ' Printed on the screen (a-pec_finodb) and in the approvals' analytics of this year (a-anal_finodb).
+                          Dim p As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-pec_finodb")
+                          Vnesi(p, "txtOrgEd", "1") : Vnesi(p, "txtSifraDok", "311") : Vnesi(p, "txtBrDok", "1") : Kopce(p, "cmdPrikazi") : Pecateno = Izvestaj()
+                          Dim a As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-anal_finodb")
+                          Kopce(a, "cmdPrikazi") : Analitika = Izvestaj()
+                      End Sub, "Prodolzi")
+        Finally
+            Konfig("")
+        End Try
 
         Assert.Equal("MORA DA SE VNESE KONTO", Poraka)
         Assert.Contains("VNESENI SE 1 STAVKI", Rezultat)

@@ -636,6 +636,8 @@ Public Class IzvFinOpcTests
                       Dim p = Otvori(Of WTrgP.PodgKnigaFakt)(g, "a-knfakt")
                       Izberi(p, "chSite", False)
                       Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                      ' Journal dates in November too (the screen's default is 1 January of this year to today).
+                      Datum(p, "txtDatNalOd", New Date(2026, 11, 1)) : Datum(p, "txtDatNalDo", New Date(2026, 11, 30))
                       Vnesi(p, "txtOrgEd", "86") : Izberi(p, "btnEkran")
                       For Each i As String In Izbori
                           For Each o As String In i.Split(","c)
@@ -743,6 +745,8 @@ Public Class IzvFinOpcTests
         VoProgram(Sub(g)
                       Dim k = Otvori(Of WTrgP.PodgKartOrgEd)(g, "a-kart_orged")
                       Vnesi(k, "txtKomint", "008601") : Vnesi(k, "txtKomintDo", "008601") : Vnesi(k, "txtOrgEd", "86")
+                      ' Documents from 1.1.2026 (the screen's default is 1 January of this year).
+                      Datum(k, "txtOd", New Date(2026, 1, 1))
                       Izberi(k, "btnEkran") : Kopce(k, "cmdPrikazi") : Kartica = Izvestaj()
                   End Sub)
 

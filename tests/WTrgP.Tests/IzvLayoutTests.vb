@@ -141,6 +141,8 @@ Public Class IzvLayoutTests
                               Sub(p)
                                   Izberi(p, "chSite", False)
                                   Vnesi(p, "txtOd", "2026-11-01") : Vnesi(p, "txtDo", "2026-11-30") : Vnesi(p, "txtOrgEd", "86")
+                                  ' Journal dates in November too (the screen's default is 1 January of this year to today).
+                                  Vnesi(p, "txtDatNalOd", "2026-11-01") : Vnesi(p, "txtDatNalDo", "2026-11-30")
                                   For Each i As String In Izbori
                                       Izberi(p, i)
                                       Knigi.Add(Ekran(p, "brojdok", "sifra_kup", "iznos", "danok1"))

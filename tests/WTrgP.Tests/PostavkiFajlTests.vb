@@ -179,6 +179,8 @@ Public Class PostavkiFajlTests
         Dim Redovi As String() = {}
         Sql.VoEkran(Of WTrgP.PodgSpecPromKor)(Poraki, SqlStandIn.Meni("a-spec_prod_po_kor_jalvarex"),
             Sub(p)
+                ' Documents from 1.1.2026 (the screen's default is 1 January of this year).
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2026, 1, 1)
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
                 Klikni(p, "cmdPrikazi")
                 Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()

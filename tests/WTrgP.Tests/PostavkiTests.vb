@@ -643,10 +643,13 @@ Public Class PostavkiTests
         Dim Kupuvaci As Integer
         Otvori(Of WTrgP.PodgSpecNal)("operator", {"lozinka"}, "a-specnal",
             Sub(e)
-                ' Of this year up to today, as the screen asks (unit 31's journal 10/3101 of 2031 is later).
-                Kupuvaci = Convert.ToInt32(Procitaj("SELECT COUNT(*) FROM ANFINDOK WHERE Sifra_Nal = 10 AND Sifra_Za = '1' AND date(Datum_Nal) BETWEEN date('now', 'localtime', 'start of year') AND date('now', 'localtime')"))
+                ' Of 2026, typed as journal dates (the screen's default is 1 January of this year to
+                ' today; unit 31's journal 10/3101 of 2031 is later).
+                Kupuvaci = Convert.ToInt32(Procitaj("SELECT COUNT(*) FROM ANFINDOK WHERE Sifra_Nal = 10 AND Sifra_Za = '1' AND date(Datum_Nal) BETWEEN '2026-01-01' AND '2026-12-31'"))
                 Vnesi(e, "txtTipKomint", "1")
                 Vnesi(e, "txtTipNal", "10")
+                VnesiDatum(e, "txtDatNalOd", New Date(2026, 1, 1))
+                VnesiDatum(e, "txtDatNalDo", New Date(2026, 12, 31))
                 Klikni(e, "cmdPrikazi")
                 Redovi.Add(RedoviVoIzvestaj())
                 Klikni(e, "cmdKraj")
@@ -657,6 +660,8 @@ Public Class PostavkiTests
                 Vnesi(e, "txtTipNal", "10")
                 Vnesi(e, "txtBrNalOd", "2")
                 Vnesi(e, "txtBrNalDo", "2")
+                ' Journals from 1.1.2026 (the screen's default is 1 January of this year).
+                VnesiDatum(e, "txtDatNalOd", New Date(2026, 1, 1))
                 Klikni(e, "cmdPrikazi")
                 Redovi.Add(RedoviVoIzvestaj())
                 Klikni(e, "cmdKraj")
@@ -1072,6 +1077,8 @@ Public Class PostavkiTests
                             Otvori(Of WTrgP.PodgProvBlag)("operator", {"lozinka"}, "a-prov_knz_nal_blag",
                                 Sub(p)
                                     Vnesi(p, "txtTipNal", "31")
+                                    ' Journals from 1.1.2026 (the screen's default is 1 January of this year).
+                                    VnesiDatum(p, "txtDatNalOd", New Date(2026, 1, 1))
                                     Stikliraj(p, "chNesloz")
                                     Klikni(p, "cmdPrikazi")
                                     Redovi = RedoviVoIzvestaj()

@@ -49,6 +49,8 @@ Public Class ZatvOtkupTests
                 CType(SqlStandIn.Kontrola(o, "btnZatv"), RadioButton).Checked = True
                 Vnesi(o, "txtSifNal", "10")
                 Vnesi(o, "txtBrNal", "1")
+                ' Journals dated from 1.1.2026 (the screen's default is 1 January of this year to yesterday).
+                CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 1, 1)
                 Kopce(o, "cmdObrabotka")
                 Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
                 Status = Procitaj("SELECT Sts_Kniz FROM Nalozi WHERE Sifra_Nal = 10 AND Broj_Nal = 1")
@@ -62,17 +64,36 @@ Public Class ZatvOtkupTests
     <Fact>
     Public Sub FinOdobrenijaGoNaoguvaKontotoIFakturata()
         Dim Konto As String = "", Tekst As String = ""
-        Sql.VoEkran(Of WTrgP.ObrOdobrenija)(Poraki, SqlStandIn.Meni("a-vnes_finodb"),
-            Sub(o)
-                ' The screen looks up the account after "120" (sp_lkpSleden @Nacin 'SLEDEN'): 1200,
-                ' on which buyer 000003's invoice F-190 of November was paid within its term.
-                Konto = SqlStandIn.Kontrola(o, "txtKto").Text
-                CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 11, 1)
-                Vnesi(o, "txtPecOdob", "N")
-                CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
-                Application.DoEvents()
-                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
-            End Sub)
+        ' The screen takes invoices from its (greyed) start date, 1 January of this year unless Konfig
+        ' PocDatFakZaOdob gives one: set through a-konfigizm to 1.1.2026, so that F-190 of November
+        ' 2026 counts in later years too; the next login reads it.
+        Dim Konfig = Sub(Vrednost As String)
+                         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
+                             Sub(e)
+                                 Vnesi(e, "txtPole", "PocDatFakZaOdob")
+                                 ' A field with no value yet asks for its type (char proposed) and size.
+                                 If SqlStandIn.Kontrola(e, "cboDataType").Visible Then Vnesi(e, "cboDataType", "char") : Vnesi(e, "txtGolemina", "10")
+                                 Vnesi(e, "txtVrednost", Vrednost) : Vnesi(e, "txtAkcija", "D")
+                                 Kopce(e, "cmdObrabotka")
+                                 Application.DoEvents()
+                             End Sub)
+                     End Sub
+        Konfig("2026-01-01")
+        Try
+            Sql.VoEkran(Of WTrgP.ObrOdobrenija)(Poraki, SqlStandIn.Meni("a-vnes_finodb"),
+                Sub(o)
+                    ' The screen looks up the account after "120" (sp_lkpSleden @Nacin 'SLEDEN'): 1200,
+                    ' on which buyer 000003's invoice F-190 of November was paid within its term.
+                    Konto = SqlStandIn.Kontrola(o, "txtKto").Text
+                    CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                    Vnesi(o, "txtPecOdob", "N")
+                    CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                    Application.DoEvents()
+                    Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+                End Sub)
+        Finally
+            Konfig("")
+        End Try
         Assert.Equal("1200", Konto)
         Assert.Contains("VNESENI SE 1 STAVKI", Tekst)
         Assert.Contains("@Sifra_Kup='000003', @Dolzi=-59, @Pobaruva=0", Sql.Log())
