@@ -546,8 +546,10 @@ Public Class FinansiiTests
         Try
             VoProgram(Sub(g)
                           Dim o As WTrgP.ObrOdobrenija = Otvori(Of WTrgP.ObrOdobrenija)(g, "a-vnes_finodb")
-                          ' Payments from November on; not printed.
+                          ' Payments of November 2026 (the screen's default ends today, where later seeds' payments
+                          ' come in; the approval takes the end date); not printed.
                           CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                          CType(SqlStandIn.Kontrola(o, "txtDatDo"), DateTimePicker).Value = New Date(2026, 11, 30)
                           Vnesi(o, "txtPecOdob", "N")
                           ' The mistake: the processing started without the account.
                           Vnesi(o, "txtKto", "") : Kopce(o, "cmdObrabotka")
@@ -562,10 +564,13 @@ Public Class FinansiiTests
                           For r As Integer = 1 To l.BrojNaRedici
                               If l.Pole("brdok", r) <> "" Then Stavki.Add(l.Pole("brdok", r) & "|" & l.Pole("izndok", r) & "|" & l.Pole("nezatv", r))
                           Next
-                          ' Printed on the screen (a-pec_finodb) and in the approvals' analytics of this year (a-anal_finodb).
+                          ' Printed on the screen (a-pec_finodb) and in the approvals' analytics of November 2026
+                          ' (a-anal_finodb; the screen's default is 1 January of this year to today).
                           Dim p As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-pec_finodb")
                           Vnesi(p, "txtOrgEd", "1") : Vnesi(p, "txtSifraDok", "311") : Vnesi(p, "txtBrDok", "1") : Kopce(p, "cmdPrikazi") : Pecateno = Izvestaj()
                           Dim a As WTrgP.PodgFinOZ = Otvori(Of WTrgP.PodgFinOZ)(g, "a-anal_finodb")
+                          CType(SqlStandIn.Kontrola(a, "txtOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                          CType(SqlStandIn.Kontrola(a, "txtDo"), DateTimePicker).Value = New Date(2026, 11, 30)
                           Kopce(a, "cmdPrikazi") : Analitika = Izvestaj()
                       End Sub, "Prodolzi")
         Finally

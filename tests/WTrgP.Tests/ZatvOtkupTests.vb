@@ -83,9 +83,11 @@ Public Class ZatvOtkupTests
             Sql.VoEkran(Of WTrgP.ObrOdobrenija)(Poraki, SqlStandIn.Meni("a-vnes_finodb"),
                 Sub(o)
                     ' The screen looks up the account after "120" (sp_lkpSleden @Nacin 'SLEDEN'): 1200,
-                    ' on which buyer 000003's invoice F-190 of November was paid within its term.
+                    ' on which buyer 000003's invoice F-190 of November was paid within its term; payments of
+                    ' November 2026 (the screen's default ends today, where later seeds' payments come in).
                     Konto = SqlStandIn.Kontrola(o, "txtKto").Text
                     CType(SqlStandIn.Kontrola(o, "txtDatOd"), DateTimePicker).Value = New Date(2026, 11, 1)
+                    CType(SqlStandIn.Kontrola(o, "txtDatDo"), DateTimePicker).Value = New Date(2026, 11, 30)
                     Vnesi(o, "txtPecOdob", "N")
                     CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
                     Application.DoEvents()
