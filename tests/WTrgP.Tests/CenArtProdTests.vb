@@ -47,10 +47,10 @@ Public Class CenArtProdTests
         Ekran.SelectNextControl(Pole, True, True, True, True)
     End Sub
 
-    ''' <summary>Fills the new price's validity and price and saves it.</summary>
-    Private Shared Sub Zacuvaj(ByVal Ekran As Form, ByVal Cena As String)
-        CType(SqlStandIn.Kontrola(Ekran, "txtWVaziOd"), DateTimePicker).Value = New Date(2027, 1, 1)
-        CType(SqlStandIn.Kontrola(Ekran, "txtWVaziDo"), DateTimePicker).Value = New Date(2027, 12, 31)
+    ''' <summary>Fills the new price's validity (the whole of year Godina) and price and saves it.</summary>
+    Private Shared Sub Zacuvaj(ByVal Ekran As Form, ByVal Cena As String, ByVal Godina As Integer)
+        CType(SqlStandIn.Kontrola(Ekran, "txtWVaziOd"), DateTimePicker).Value = New Date(Godina, 1, 1)
+        CType(SqlStandIn.Kontrola(Ekran, "txtWVaziDo"), DateTimePicker).Value = New Date(Godina, 12, 31)
         SqlStandIn.Kontrola(Ekran, "txtWNovaCenaProd").Text = Cena
         CType(SqlStandIn.Kontrola(Ekran, "cmdObrabotka"), Button).PerformClick()
     End Sub
@@ -58,15 +58,17 @@ Public Class CenArtProdTests
     <Fact>
     Public Sub ProdaznaCenaNaArtiklotSeZacuvuvaIOtvora()
         Dim Pred As String = "", Cena As String = "", Od As Date, Dob As Date, Id As String = ""
-        ' A new regular price of 670001 at 120 for 2027 is saved; reopening and choosing it in the
-        ' choice window shows it; changing it to 0 gives the program's own message, unsaved.
+        ' A new regular price of 670001 at 120 for next year (2027 on 17.12.2026: the program refuses
+        ' a new price that starts before today) is saved; reopening and choosing it in the choice
+        ' window shows it; changing it to 0 gives the program's own message, unsaved.
+        Dim Godina As Integer = Date.Today.Year + 1
         Sql.VoEkran(Of WTrgP.ObrSMCenArtProdGen)(Poraki, SqlStandIn.Meni("a-sm-cenartprod"),
             Sub(o)
                 SoIzbor(o, "btnNovRedoven",
                     Sub()
                         VnesiArt(o, "670001")
                         Pred = SqlStandIn.Kontrola(o, "lbltxtWTekNabCena").Text
-                        Zacuvaj(o, "120")
+                        Zacuvaj(o, "120", Godina)
                     End Sub)
             End Sub)
         Assert.Empty(Poraki)
@@ -85,8 +87,8 @@ Public Class CenArtProdTests
             End Sub)
         Assert.Equal("80.00", Pred)
         Assert.Equal("120.00", Cena)
-        Assert.Equal(New Date(2027, 1, 1), Od.Date)
-        Assert.Equal(New Date(2027, 12, 31), Dob.Date)
+        Assert.Equal(New Date(Godina, 1, 1), Od.Date)
+        Assert.Equal(New Date(Godina, 12, 31), Dob.Date)
         Assert.Equal("1", Id)
         Assert.Single(Poraki)
         Assert.DoesNotContain("EXEC sp_SM_IzmeniSMCenArtProd", Sql.Log())

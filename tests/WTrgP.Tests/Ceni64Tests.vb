@@ -56,6 +56,16 @@ Public Class Ceni64Tests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>Types a date into a date field and moves on, so that its Validated handler takes it.</summary>
+    Private Shared Sub Datum(ByVal Ekran As Form, ByVal Pole As String, ByVal D As Date)
+        Dim k = CType(SqlStandIn.Kontrola(Ekran, Pole), DateTimePicker)
+        k.Focus()
+        Application.DoEvents()
+        k.Value = D
+        Ekran.SelectNextControl(k, True, True, True, True)
+        Application.DoEvents()
+    End Sub
+
     Private Shared Sub Klikni(ByVal Ekran As Form, ByVal Kopce As String)
         Dim b As Button = CType(SqlStandIn.Kontrola(Ekran, Kopce), Button)
         b.Focus()
@@ -132,6 +142,7 @@ Public Class Ceni64Tests
     ''' <summary>
     ''' a-preg_sost_GR, cake 642001's recipe R64 at the planned prices of unit 642's group: the
     ''' cream's 63 stored with tax is 60 without it, the box's 20 stored without is 23.6 with it.
+    ''' The recipe is of 1.12.2026; the period starts on 1.1 of this year unless typed.
     ''' </summary>
     <Fact>
     Public Sub RecepturaPoPlanskaCenaSoIBezDanok()
@@ -139,6 +150,7 @@ Public Class Ceni64Tests
         VoMaska(Of WTrgP.PodgSostavGR)("a-preg_sost_GR",
             Sub(p)
                 Vnesi(p, "txtArt", "642001")
+                Datum(p, "txtOd", New Date(2026, 1, 1))
                 Vnesi(p, "txtKontrSer", "R64")
                 Vnesi(p, "txtSifOE", "642")
                 Izberi(p, "optPlanska")

@@ -792,7 +792,7 @@ Public Class MaterijalTests
             Konfig("cenkompodgr_kojapodel", "1", "")
         End Try
         Assert.Equal({"940001|2|50.00|77.00|0", "940001|2|50.00|60.00|4.0000", "940001|2|50.00|60.00|6.0000"}, Redovi.ToArray())
-        Assert.Contains(Poraki, Function(p) p.StartsWith("Vo per.cenovnik 94 od 01.01.2026 - 31.12.2026 so cena 72.50"))
+        Assert.Contains(Poraki, Function(p) p.StartsWith("Vo per.cenovnik 94 od 01.01.2026 - 31.12.2050 so cena 72.50"))
         Dim Log As String = Sql.Log()
         Assert.Contains("EXEC SP_PodigniCenaZaGrOrg @sifra_oe='94', @sifra_art='940001'", Log)
         Assert.Contains("EXEC sp_ArtEVoPerCenovnikPoOrgEd @Sifra_Art='940001', @Sifra_OE='94'", Log)

@@ -489,9 +489,11 @@ Public Class NormativiTests
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgSostavGR)(Poraki, SqlStandIn.Meni("a-preg_sost_GR"),
             Sub(p)
-                ' Bread 003001's recipe R1 valued at the last purchase price, without the unit: the
-                ' program's message; then unit 1.
+                ' Bread 003001's recipe R1 (of 1.12.2026; the period starts on 1.1 of this year unless
+                ' typed) valued at the last purchase price, without the unit: the program's message;
+                ' then unit 1.
                 Vnesi(p, "txtArt", "003001")
+                VnesiDatum(p, "txtOd", New Date(2026, 1, 1))
                 Vnesi(p, "txtKontrSer", "R1")
                 CType(SqlStandIn.Kontrola(p, "optPoslNab"), RadioButton).Checked = True
                 CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True

@@ -92,7 +92,8 @@ Public Class ParamOpc9Tests
         Assert.Equal({"250001"}, Grupa)
         Assert.Equal({"250002"}, Oznaka)
     End Sub
-    ' a-preg_sost_GR, bread 003001's recipe R1 at the last purchase price in unit 1: "cena so danok"
+    ' a-preg_sost_GR, bread 003001's recipe R1 (of 1.12.2026: the period, from 1.1 of this year
+    ' unless typed, is typed from 1.1.2026) at the last purchase price in unit 1: "cena so danok"
     ' adds each material's tax to its price and value.
     <Fact>
     Public Sub RecepturaSoDanok()
@@ -100,6 +101,7 @@ Public Class ParamOpc9Tests
         Sql.VoEkran(Of WTrgP.PodgSostavGR)(Poraki, SqlStandIn.Meni("a-preg_sost_GR"),
             Sub(p)
                 Vnesi(p, "txtArt", "003001")
+                CType(SqlStandIn.Kontrola(p, "txtOd"), WTrgP.DatumTextBox).Value = New Date(2026, 1, 1)
                 Vnesi(p, "txtKontrSer", "R1")
                 CType(SqlStandIn.Kontrola(p, "optPoslNab"), RadioButton).Checked = True
                 Vnesi(p, "txtSifOE", "1")

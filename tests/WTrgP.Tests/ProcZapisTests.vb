@@ -135,8 +135,10 @@ Public Class ProcZapisTests
     <Fact>
     Public Sub ProdaznataCenaSeMenuva()
         Dim Cena As String = ""
-        ' a-sm-cenartprod: beans 830002 get a regular price of 120 for 2027; chosen again in the
-        ' price list choice it is changed to 130 and saved; chosen once more it shows 130.
+        ' a-sm-cenartprod: beans 830002 get a regular price of 120 for next year (2027 on 17.12.2026:
+        ' the program refuses a new price that starts before today); chosen again in the price list
+        ' choice it is changed to 130 and saved; chosen once more it shows 130.
+        Dim Godina As Integer = Date.Today.Year + 1
         Dim Cenovnik = Sub(Kopce As String, Nova As String)
                            Sql.VoEkran(Of WTrgP.ObrSMCenArtProdGen)(Poraki, SqlStandIn.Meni("a-sm-cenartprod"),
                                Sub(o)
@@ -145,8 +147,8 @@ Public Class ProcZapisTests
                                            Vnesi(o, "txtWArt", "830002")
                                            Cena = SqlStandIn.Kontrola(o, "txtWNovaCenaProd").Text
                                            If Nova Is Nothing Then Exit Sub
-                                           CType(SqlStandIn.Kontrola(o, "txtWVaziOd"), DateTimePicker).Value = New Date(2027, 1, 1)
-                                           CType(SqlStandIn.Kontrola(o, "txtWVaziDo"), DateTimePicker).Value = New Date(2027, 12, 31)
+                                           CType(SqlStandIn.Kontrola(o, "txtWVaziOd"), DateTimePicker).Value = New Date(Godina, 1, 1)
+                                           CType(SqlStandIn.Kontrola(o, "txtWVaziDo"), DateTimePicker).Value = New Date(Godina, 12, 31)
                                            SqlStandIn.Kontrola(o, "txtWNovaCenaProd").Text = Nova
                                            Pritisni(o, "cmdObrabotka")
                                        End Sub)

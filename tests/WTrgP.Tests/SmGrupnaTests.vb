@@ -104,11 +104,14 @@ Public Class SmGrupnaTests
     <Fact>
     Public Sub GrupnaPromenaNaProdazniCeniSeZacuvuvaIOtvora()
         Dim Predlog As String() = Nothing, Istorija1 As String() = Nothing, Istorija2 As String() = Nothing
-        ' Layout 69's articles at a 20% margin as regular prices for 2027; 690001's price of 70
-        ' (2024-2027, stored here: a seeded list would take the id that CenArtProdTests' new list
-        ' expects) is closed at the end of 2026.
+        ' Layout 69's articles at a 20% margin as regular prices for next year (2027 on 17.12.2026);
+        ' 690001's price of 70 (2024 to the end of next year, stored here: a seeded list would take
+        ' the id that CenArtProdTests' new list expects; the proposal takes the price valid today,
+        ' and the program closes only a price that ends by the new one's end) is closed at the end
+        ' of this year.
+        Dim Godina As Integer = Date.Today.Year + 1
         Izvrsi("INSERT INTO SmCenArtProd (Sifra_Art, SmCenArtProd_Ime, CenaProd, Vazi_Od, Vazi_Do, TipRedAkc, SmCenArtProdAktiven, SmCenArtProdGrupenID, OpisCenArtProd, DatumNabC) " &
-               "VALUES ('690001', '', 70, '2024-01-01', '2027-12-31', 'R', 'D', 0, '', '2024-01-01')")
+               "VALUES ('690001', '', 70, '2024-01-01', '" & Godina & "-12-31', 'R', 'D', 0, '', '2024-01-01')")
         SoGrupna(Sub(o)
                      Tab(o, "MojTabAnaliza")
                      Vnesi(o, "txtSifra_LayOutX", "69")
@@ -117,8 +120,8 @@ Public Class SmGrupnaTests
                      Klikni(o, "cmdSetMarzaX")
                      Predlog = Redovi(o, "lstCenGrOrgX", "art", "teknabc", "cena", "marza", "cenar")
                      CType(SqlStandIn.Kontrola(o, "optRedovenX"), RadioButton).Checked = True
-                     CType(SqlStandIn.Kontrola(o, "txtXVaziOd"), DateTimePicker).Value = New Date(2027, 1, 1)
-                     CType(SqlStandIn.Kontrola(o, "txtXVaziDo"), DateTimePicker).Value = New Date(2027, 12, 31)
+                     CType(SqlStandIn.Kontrola(o, "txtXVaziOd"), DateTimePicker).Value = New Date(Godina, 1, 1)
+                     CType(SqlStandIn.Kontrola(o, "txtXVaziDo"), DateTimePicker).Value = New Date(Godina, 12, 31)
                      Klikni(o, "cmdObrabotka")
                  End Sub)
         Sql.VoEkran(Of WTrgP.ObrSMCenArtProdGen)(Poraki, SqlStandIn.Meni("a-sm-cenartprod"),
@@ -131,8 +134,8 @@ Public Class SmGrupnaTests
             End Sub)
         Assert.Empty(Poraki)
         Assert.Equal({"690001|50|70|20.00|66", "690002|20|25|20.00|27"}, Predlog)
-        Assert.Equal({"70.00|01/01/2024|12/31/2026|R", "66.00|01/01/2027|12/31/2027|R"}, Istorija1)
-        Assert.Equal({"27.00|01/01/2027|12/31/2027|R"}, Istorija2)
+        Assert.Equal({"70.00|01/01/2024|12/31/" & (Godina - 1) & "|R", "66.00|01/01/" & Godina & "|12/31/" & Godina & "|R"}, Istorija1)
+        Assert.Equal({"27.00|01/01/" & Godina & "|12/31/" & Godina & "|R"}, Istorija2)
         Assert.Contains("EXEC sp_SM_PodigniProd_Filter @Sifra_LayOut='69'", Sql.Log())
         Assert.Contains("EXEC SP_SM_Zatvori_Vaznost_Cen @SMCenArtProdID=", Sql.Log())
     End Sub
@@ -160,7 +163,7 @@ Public Class SmGrupnaTests
                 Uslovi = Redovi(o, "lstCenDob_DDD", "vaziod", "vazido", "presm", "rabat1", "kaskadno", "rabat2", "rabat3", "redakc")
             End Sub)
         Assert.Empty(Poraki)
-        Assert.Equal({"01/01/2024|12/31/2027|1|5|D|2|1|R"}, Uslovi)
+        Assert.Equal({"01/01/2024|12/31/2050|1|5|D|2|1|R"}, Uslovi)
         Assert.Contains("EXEC SP_SM_DajAktUsl_Sta @Sifra_Art='690003'", Sql.Log())
     End Sub
 
@@ -168,15 +171,17 @@ Public Class SmGrupnaTests
     Public Sub TabelarnaProdaznaCenaSoDm5SeZacuvuvaIOtvora()
         Dim Cena As String = "", Od As Date, Dob As Date
         ' With Konfig DM5 D (read at the login) a-sm-cenartprod opens the tabular screen: a new
-        ' regular price of 690004 at 120 for 2027 is saved; reopening and choosing it shows it;
-        ' changing it to 0 gives the screen's own message, unsaved.
+        ' regular price of 690004 at 120 for next year (2027 on 17.12.2026: the screen refuses a new
+        ' price that starts before today) is saved; reopening and choosing it shows it; changing it
+        ' to 0 gives the screen's own message, unsaved.
+        Dim Godina As Integer = Date.Today.Year + 1
         Izvrsi("UPDATE Konfig SET dm5 = 'D'")
         Try
             VoCeni(Of WTrgP.ObrSMCenArtProdTab)("btnNovRedoven",
                 Sub(o)
                     Vnesi(o, "txtWArt", "690004")
-                    CType(SqlStandIn.Kontrola(o, "txtWVaziOd"), DateTimePicker).Value = New Date(2027, 1, 1)
-                    CType(SqlStandIn.Kontrola(o, "txtWVaziDo"), DateTimePicker).Value = New Date(2027, 12, 31)
+                    CType(SqlStandIn.Kontrola(o, "txtWVaziOd"), DateTimePicker).Value = New Date(Godina, 1, 1)
+                    CType(SqlStandIn.Kontrola(o, "txtWVaziDo"), DateTimePicker).Value = New Date(Godina, 12, 31)
                     Vnesi(o, "txtWNovaCenaProd", "120")
                     Klikni(o, "cmdObrabotka")
                 End Sub)
@@ -195,8 +200,8 @@ Public Class SmGrupnaTests
         Assert.Empty(Poraki)
         Assert.Equal({"Art nema prod cena"}, Kazani)
         Assert.Equal("120.00", Cena)
-        Assert.Equal(New Date(2027, 1, 1), Od.Date)
-        Assert.Equal(New Date(2027, 12, 31), Dob.Date)
+        Assert.Equal(New Date(Godina, 1, 1), Od.Date)
+        Assert.Equal(New Date(Godina, 12, 31), Dob.Date)
         Assert.Contains("EXEC sp_SM_ZacuvajSMCenArtProd @Sifra_Art='690004'", Sql.Log())
         Assert.DoesNotContain("EXEC sp_SM_IzmeniSMCenArtProd @Sifra_Art='690004'", Sql.Log())
     End Sub

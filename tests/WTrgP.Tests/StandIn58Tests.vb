@@ -51,7 +51,8 @@ Public Class StandIn58Tests
         End Using
     End Function
 
-    ' a-preg_sost_GR, bread 003001's recipe R1 in unit 1 (group PL): the planned price is the
+    ' a-preg_sost_GR, bread 003001's recipe R1 of 1.12.2026 (the period, from 1.1 of this year
+    ' unless typed, is typed from 1.1.2026) in unit 1 (group PL): the planned price is the
     ' group's planned price list (sugar 62 from 1.1.2026, flour none), the average purchase price
     ' that of unit 1's receipts (flour 100 at 38.5 and 50 at 39).
     <Fact>
@@ -60,6 +61,7 @@ Public Class StandIn58Tests
         Sql.VoEkran(Of WTrgP.PodgSostavGR)(Poraki, SqlStandIn.Meni("a-preg_sost_GR"),
             Sub(p)
                 Vnesi(p, "txtArt", "003001")
+                Datum(p, "txtOd", New Date(2026, 1, 1))
                 Vnesi(p, "txtKontrSer", "R1")
                 Vnesi(p, "txtSifOE", "1")
                 CType(SqlStandIn.Kontrola(p, "chSoDanok"), CheckBox).Checked = False

@@ -16,7 +16,7 @@ INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, A
     ('690003', 'Caj 69 100g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 40, 40, 50, 50, 50, 50, 1),
     ('690004', 'Kafe 69 200g', 'kom', '002', '000001', 'M', 'D', 'D', 1, 80, 80, 100, 100, 100, 100, 1);
 
--- Supplier 690001, from whom unit 69 received 690003 in 2024, and its price list for 2024-2027
+-- Supplier 690001, from whom unit 69 received 690003 in 2024, and its price list for 2024-2050
 -- with 5 % + 2 % + 1 % in cascade on group 1 (the article's). The id is negative so that the
 -- lists the tests add keep their ids from 1.
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena) VALUES
@@ -24,6 +24,6 @@ INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven
 INSERT INTO Stavr (Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena)
 VALUES (69, 1, 1, 1, '2024-03-01', '690003', '690001', 'V', 10, 40, 40, 40, 40, 0, '002', 0, 'N');
 INSERT INTO SMCenDob (SMCenDobID, Sifra_Kup, SMCenDob_Ime, Vazi_Od, Vazi_Do, Rok_Plak, TipRedAkc, Aktiven)
-VALUES (-69, '690001', 'Uslovi 69', '2024-01-01 00:00:00', '2027-12-31 00:00:00', 30, 'R', 'D');
+VALUES (-69, '690001', 'Uslovi 69', '2024-01-01 00:00:00', '2050-12-31 00:00:00', 30, 'R', 'D');
 INSERT INTO SMCenDob_Sta (SMCenDobID, Sifra_Kup, Broj_PresmGrupa, Sifra_Plak, RabatProc1, Dod_HierRab1, RabatProc2, Dod_HierRab2, RabatProc3, Dod_HierRab3, RabatProc4, RabatProc5)
 VALUES (-69, '690001', 1, 0, 5, 'D', 2, 'D', 1, 'D', 0, 0);

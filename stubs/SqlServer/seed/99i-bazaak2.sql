@@ -14,7 +14,7 @@ VALUES ('940001', 'Kafe 94', 'kg', '001', '940001', 'M', 'D', 'D', 1, 50, 60, 60
 -- sells 940001 at 77 (Konfig cena_grupa_predl D); client type 94 has 4 % (and 1 %) off
 -- subgroup 940001 (Konfig rabat_od_podgr D); client 009401 has 6 % off the articles of division 94
 -- (Drugo1; Konfig cenkompodgr_spec D, cenkompodgr_kojapodel 1); periodic price list 94 of unit 94
--- has 940001 at 72.50 through 2026 (Alt+M).
+-- has 940001 at 72.50 from 2026 to 2050 (Alt+M).
 INSERT INTO GrOrg (Sif_GrOrg, Ime_GrOrg, Aktivna) VALUES ('GR94', 'Grupa edinici 94', 'D');
 INSERT INTO SGrOrg (Sif_GrOrg, Sifra_OE) VALUES ('GR94', 94);
 INSERT INTO CenGrOrg (Sifra_Art, Sif_GrOrg, Cena, Dozv, CenaR, Ispraten) VALUES ('940001', 'GR94', 77, 'D', 0, '');
@@ -23,7 +23,7 @@ INSERT INTO CenPoPodgr (Sifra_Podelba, TipKup, Tip_Podelba, Uces, Uces2) VALUES 
 INSERT INTO TipPerCenovnik (Sifra_TipC, ImeTipC, Prioritet, TipCen, DanCeni, Zaokr_ZC) VALUES ('94', 'Akcija 94', 1, '1', 'N', '0');
 INSERT INTO TipPerCenVaziZa (Sifra_TipC, Sif_GrOrg, Sifra_OE) VALUES ('94', NULL, 94);
 INSERT INTO PerCenCeni (Sifra_TipC, Datum_Od, Datum_Do, Sifra_Art, Cena, Sifra_OE, NabCena)
-VALUES ('94', '2026-01-01 00:00:00', '2026-12-31 00:00:00', '940001', 72.5, NULL, 0);
+VALUES ('94', '2026-01-01 00:00:00', '2050-12-31 00:00:00', '940001', 72.5, NULL, 0);
 INSERT INTO Drugo1 (Sifra_1, Ime_1) VALUES (94, 'Oznaka1 94');
 
 -- Transfers between units (a-matdok, MaterijalTests): type 941 moves goods from unit 94 to its
@@ -42,11 +42,11 @@ SELECT DokrID, 941, '10', 1, 1, '2026-12-02', '940001', 'I', 3, 60, 60, 50, 50, 
 INSERT INTO OptZalPoOe (Sifra_Art, Sifra_OE, Dozvoleno, MinZal, MaxZal, OptZal) VALUES ('940001', 941, 'D', 5, 20, 10);
 
 -- A promotion package (Konfig akciiprodtab D, MaterijalTests): package 940010 of promotion AK94
--- (December 2026) is 2 of coffee 940001 at 10 % off and 1 of sugar 940002 at 5 % off.
+-- (from December 2026 to 2050) is 2 of coffee 940001 at 10 % off and 1 of sugar 940002 at 5 % off.
 INSERT INTO KatArt (Sifra_Art, ImeArt, EdMera, Sifra_Tar, Sifra_Podg, SMatUsl, Aktiven, SeVodiNaZaliha, Koef, Nabavna, Fakturna, DogCena, MalCena, GotCena, Cena)
 VALUES ('940002', 'Secer 94', 'kg', '002', '940001', 'M', 'D', 'D', 1, 40, 45, 45, 50, 50, 45),
        ('940010', 'Paket kafe i secer 94', 'kom', '001', '940001', 'M', 'D', 'N', 1, 0, 160, 160, 160, 160, 160);
-INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK94', 'Paket 94', 'D', '2026-12-01', '2026-12-31');
+INSERT INTO AkciiPromo (Ozn_Akcija, Opis_Akcija, Aktivna, Datum_Poc, Datum_Kr) VALUES ('AK94', 'Paket 94', 'D', '2026-12-01', '2050-12-31');
 INSERT INTO AkciiPromoSta (Ozn_Akcija, Sifra_Art_Osnoven, Sifra_Art_Paket, Kolicina, Cena, Rabat)
 VALUES ('AK94', '940001', '940010', 2, 60, 10), ('AK94', '940002', '940010', 1, 45, 5);
 
