@@ -47,6 +47,7 @@ Public Class DataGridIfc
 				   ModPoc.PatekaKonfig & sIme & ".xml")
 	' With no resolver, external DTDs and entities named in the file are not fetched.
 	objXMLDocTMP.XmlResolver = Nothing
+	Try
 	Do While (objXMLDocTMP.Read())
 		If objXMLDocTMP.NodeType = Xml.XmlNodeType.Element Then
 			If objXMLDocTMP.HasAttributes Then
@@ -224,7 +225,9 @@ Public Class DataGridIfc
 			objXMLDocTMP.MoveToElement()
 		End If
 	Loop
+	Finally
 	objXMLDocTMP.Close()
+	End Try
 
   End Function
 
