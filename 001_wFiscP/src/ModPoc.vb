@@ -332,9 +332,9 @@ End Structure
                     Else
 
                         If Not ProveriHartija(Odgovor, BafPovrP) Then
-                            uspeh = False
                             KaziNemaHartija(BafPovrP)
                             If Not NorrelorPovtObid() Then
+                                uspeh = False
                                 Exit While
                             End If
 
@@ -394,17 +394,15 @@ End Structure
                         End If
                     Else
                         If Not ProveriHartija(RezultatOdFisk, BafPovrP) Then
-                            uspeh = False
                             KaziNemaHartija(BafPovrP)
-                            If NorrelorPovtObid() Then
-                                Continue While
-                            Else
+                            If Not NorrelorPovtObid() Then
+                                uspeh = False
                                 Exit While
                             End If
                         End If
 
-                        ' This is reached only after the paper check passes, so a row that ends in
-                        ' paper-out does not set PlakTotal.
+                        ' This is reached only after the paper check passes or the operator chooses
+                        ' to continue, so a row that ends with stop does not set PlakTotal.
                         PlakTotal = True
                     End If
                 End While
@@ -438,9 +436,9 @@ End Structure
                                 End If
                             Else
                                 If Not ProveriHartija(RezultatOdFisk, BafPovrP) Then
-                                    uspeh = False
                                     KaziNemaHartija(BafPovrP)
                                     If Not NorrelorPovtObid() Then
+                                        uspeh = False
                                         Exit While
                                     End If
                                 End If
@@ -583,10 +581,12 @@ End Structure
 
                 uspeh = FiscPrn.PecatiBezNuliranje(Odgovor, RezultatOdFisk)
 
-                ' The printer's return value is overwritten, so once the port is open the report
-                ' always counts as a success.
-                Komandata_e_Ispratena()
-                uspeh = True
+                ' A failed report prompts for retry or stop.
+                If uspeh Then
+                    Komandata_e_Ispratena()
+                ElseIf Not NorrelorPovtObid() Then
+                    Exit While
+                End If
             End While
         End If
 
@@ -607,10 +607,13 @@ End Structure
 
                 Dim RezultatOdFisk, Odgovor As String
 
-                ' As with the control report, the return value of the zeroing call is discarded.
+                ' As with the control report, a failed zeroing call prompts for retry or stop.
                 uspeh = FiscPrn.PecatiSoNuliranje(Odgovor, RezultatOdFisk)
-                Komandata_e_Ispratena()
-                uspeh = True
+                If uspeh Then
+                    Komandata_e_Ispratena()
+                ElseIf Not NorrelorPovtObid() Then
+                    Exit While
+                End If
             End While
         End If
 
@@ -986,9 +989,8 @@ End Structure
                     Exit While
                 End If
 
-                ' The report call's result is overwritten, so the retry prompt below is never
-                ' reached. Only an unhandled command leaves uspeh False.
-                uspeh = True
+                ' A failed report call reaches the retry prompt below. An unhandled command
+                ' leaves uspeh False.
 
                 If Not uspeh Then
                     If NorrelorPovtObid() Then
