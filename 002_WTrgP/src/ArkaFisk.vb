@@ -13,7 +13,7 @@ Public Class ArkaFisk
 
         wImeArt = ImeArtSredenoZaFisc(wImeArt)
 
-        DajKodArkaFisk(wSifArt, wImeArt, wSifArt, wImeArt)
+        Return DajKodArkaFisk(wSifArt, wImeArt, wSifArt, wImeArt)
 
     End Function
 
@@ -88,7 +88,7 @@ Public Class ArkaFisk
 
     Public Shared Function BrisiArkaFisk() As Boolean
         Dim cmd As New SqlClient.SqlCommand
-        Dim rv As Boolean = True
+        Dim rv As Boolean = False
         Try
             With cmd
                 .Connection = cn
