@@ -62,6 +62,7 @@ Public Class BarAnalizaGS1
                 .SerBr = ""
                 .NetoTezina = 0
                 .IntBroj = ""
+                .DodatnaInformacija = ""
 
                 While PozElem < Dolz
                     i = 0
@@ -108,7 +109,7 @@ Public Class BarAnalizaGS1
                             ePamet = i - (PozElem + wDel)
                         End If
                         .DodatnaInformacija = Mid(wBarKod, PozElem + wDel, ePamet)
-                    ElseIf twKodelemnt = "37" Then 'Kolic
+                    ElseIf twKodelemnt = "37" OrElse twKodelemnt = "30" Then 'Kolic
                         i = InStr(PozElem, wBarKod, Chr(29))
                         If i = 0 Then
                             wOK = False
@@ -118,7 +119,7 @@ Public Class BarAnalizaGS1
                         End If
                         .Kolic = Konv.TxtVoDec(Mid(wBarKod, PozElem + wDel, ePamet))
 
-                    ElseIf twKodelemnt.StartsWith("3") Then ' Neto Tezina
+                    ElseIf twKodelemnt.StartsWith("3") AndAlso twKodelemnt <> "39" Then ' Neto Tezina
                         ePamet = 6
 
                         tNetoInt = Konv.TxtVoInt(sPam.Substring(3, 1))
@@ -146,7 +147,7 @@ Public Class BarAnalizaGS1
                     ElseIf twKodelemnt = "91" Then '' GS1 bira kolic 20 digit
                         ePamet = 20
                     Else
-                        If twKodelemnt.StartsWith("8") Then
+                        If twKodelemnt.StartsWith("8") OrElse twKodelemnt = "39" Then
                             wDel = 4 ' a ima gdje 3 ? odgovori (za sega linija 3)
                         End If
                         'AI 4_ _ _
@@ -174,13 +175,13 @@ Public Class BarAnalizaGS1
                     End If
                     ' The bracketed identifier has to be as long as the one skipped, so 4- and
                     ' 3-digit identifiers take sPam or its first three characters.
-                    If twKodelemnt = "31" OrElse _
+                    If wDel = 4 OrElse twKodelemnt = "31" OrElse _
                                       sPam = "8001" OrElse _
                                    sPam = "8005" OrElse sPam = "8100" OrElse _
                                    sPam = "8101" OrElse sPam = "8102" Then
 
                         ZapisSoZagradi &= "(" & sPam & ")" & Mid(wBarKod, PozElem + wDel, ePamet)
-                    ElseIf twKodelemnt = "41" OrElse twKodelemnt = "24" Then
+                    ElseIf wDel = 3 OrElse twKodelemnt = "41" OrElse twKodelemnt = "24" Then
                         ZapisSoZagradi &= "(" & sPam.Substring(0, 3) & ")" & Mid(wBarKod, PozElem + wDel, ePamet)
                     Else
                         ZapisSoZagradi &= "(" & twKodelemnt & ")" & Mid(wBarKod, PozElem + wDel, ePamet)
@@ -252,37 +253,36 @@ IscrpiKlop:
             If wZapis.DatProizv IsNot Nothing AndAlso wZapis.DatProizv.Trim <> "" Then
                 ' A date that fails DaliEDatum07 is left out without any message.
                 If DaliEDatum07(wZapis.DatProizv) Then
-                    wBarKodotGS1 &= "11" & wZapis.DatProizv
-                    ZapisZagradi &= "(11)" & wZapis.DatProizv
+                    wBarKodotGS1 &= "11" & wZapis.DatProizv.Trim
+                    ZapisZagradi &= "(11)" & wZapis.DatProizv.Trim
                 End If
             End If
 
             If wZapis.DatPakuv IsNot Nothing AndAlso wZapis.DatPakuv.Trim <> "" Then
 
                 If DaliEDatum07(wZapis.DatPakuv) Then
-                    wBarKodotGS1 &= "13" & wZapis.DatPakuv
-                    ZapisZagradi &= "(13)" & wZapis.DatPakuv
+                    wBarKodotGS1 &= "13" & wZapis.DatPakuv.Trim
+                    ZapisZagradi &= "(13)" & wZapis.DatPakuv.Trim
                 End If
             End If
             If wZapis.RokTraenje IsNot Nothing AndAlso wZapis.RokTraenje.Trim <> "" Then
 
                 If DaliEDatum07(wZapis.RokTraenje) Then
-                    wBarKodotGS1 &= "15" & wZapis.RokTraenje
-                    ZapisZagradi &= "(15)" & wZapis.RokTraenje
+                    wBarKodotGS1 &= "15" & wZapis.RokTraenje.Trim
+                    ZapisZagradi &= "(15)" & wZapis.RokTraenje.Trim
                 End If
             End If
             If wZapis.RokIzmin IsNot Nothing AndAlso wZapis.RokIzmin.Trim <> "" Then
 
                 If DaliEDatum07(wZapis.RokIzmin) Then
-                    wBarKodotGS1 &= "17" & wZapis.RokIzmin
-                    ZapisZagradi &= "(17)" & wZapis.RokIzmin
+                    wBarKodotGS1 &= "17" & wZapis.RokIzmin.Trim
+                    ZapisZagradi &= "(17)" & wZapis.RokIzmin.Trim
                 End If
             End If
             If wZapis.Kolic > 0 Then
-                ' Convert.ToInt16 rounds to the nearest even integer (2.5 gives 2). It throws
-                ' OverflowException above 32767, and that exception is not caught here.
-                wBarKodotGS1 &= "37" & Convert.ToInt16(wZapis.Kolic).ToString & Chr(29)
-                ZapisZagradi &= "(37)" & Convert.ToInt16(wZapis.Kolic).ToString
+                ' Convert.ToInt64 rounds to the nearest even integer (2.5 gives 2).
+                wBarKodotGS1 &= "37" & Convert.ToInt64(wZapis.Kolic).ToString & Chr(29)
+                ZapisZagradi &= "(37)" & Convert.ToInt64(wZapis.Kolic).ToString
             End If
 
             If wZapis.NetoTezina > 0 Then
