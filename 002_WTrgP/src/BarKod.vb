@@ -88,6 +88,11 @@ Public Class BarKod
 
                 MojRead.Close()
 
+                ' The return value is set only after the reader is closed.
+                If Convert.ToInt64(.Parameters("@Greska").Value) <> 0 Then
+                    wSifra = ""
+                    UIBnd = -1
+                End If
 
                 ' More than one article for the same barcode opens a pick list. A single match is
                 ' returned directly.
@@ -95,6 +100,8 @@ Public Class BarKod
             End With
         Catch Kontra As System.Exception
             If MojRead IsNot Nothing AndAlso Not MojRead.IsClosed Then MojRead.Close()
+            MsgBox(Kontra.Message)
+            Return ""
         End Try
 
         ' When no lookup finds an article, the code is read as a scale barcode, and the article
