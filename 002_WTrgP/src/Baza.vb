@@ -184,7 +184,11 @@ Public Class BazaPelveLinSostav
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlCommand, ByVal SebePodigni As Boolean)
         With MojCmd
             .CommandText = "sp_PodigniSostavPelveLin"
-            ParamKluc(MojCmd)
+            If SebePodigni OrElse sOdArt <> "" OrElse sOdBoja <> "" Then
+                ParamKluc(MojCmd)
+            Else
+                ParamKluc_OdParam(MojCmd)
+            End If
         End With
     End Sub
 
@@ -323,7 +327,10 @@ Public Class BazaPelveLinSostav
         End Get
         Set(ByVal Value As SostavPelveLin())
             If Value Is Nothing Then
-                bStavki = Nothing
+                If bStavki Is Nothing OrElse bStavki.Length > 0 Then
+                    ObrabCepnat(True)
+                End If
+                ReDim bStavki(-1)
             Else
                 Dim i As Integer
                 Dim iMax As Integer = UBound(Value)
