@@ -253,7 +253,7 @@ Public Class BazaABarPak
             MsgBox("DodBrs: " + Kontra.Message)
         End Try
 
-        Return True
+        Return DaliUspesno
     End Function
 
     Private Sub ParamKluc(ByVal MojCmd As SqlClient.SqlCommand)
