@@ -404,9 +404,10 @@ Public Class BazaAkciiPromo
             Return bAkciiSta
         End Get
         Set(ByVal Value As AkciiPromoStavki())
-            ' Nothing clears the items to Nothing, not to an empty array.
+            ' Nothing clears the items to an empty array.
             If Value Is Nothing Then
-                bAkciiSta = Nothing
+                If bAkciiSta Is Nothing OrElse bAkciiSta.Length > 0 Then ObrabCepnat(True)
+                ReDim bAkciiSta(-1)
                 Exit Property
             End If
             Dim IzNiza() As AkciiPromoStavki
@@ -414,10 +415,11 @@ Public Class BazaAkciiPromo
             IU = UBound(Value)
             ReDim IzNiza(IU)
             Array.Copy(Value, IzNiza, IU + 1)
-            ' A different length recreates the array, so every new element that differs from a
-            ' default one is copied and marks a change.
+            ' A different length recreates the array and marks a change, then every new element
+            ' that differs from a default one is copied.
             If bAkciiSta Is Nothing OrElse IzNiza.Length <> bAkciiSta.Length Then
                 ReDim bAkciiSta(IU)
+                ObrabCepnat(True)
             End If
             For i = 0 To IU
                 If Not IzNiza(i).Equals(bAkciiSta(i)) Then
