@@ -289,7 +289,7 @@ Public Class BazaAltSifArt
             MsgBox("DodBrs: " & ex.Message)
         End Try
 
-        Return True
+        Return bGreska
     End Function
 
     Private Sub ParamKluc(ByVal MojCmd As SqlClient.SqlCommand)
@@ -364,6 +364,7 @@ Public Class BazaAltSifArt
             For i = 0 To UBValue
                 bStavki(i) = Value(i)
             Next
+            ObrabCepnat(True)
         End Set
     End Property
 
