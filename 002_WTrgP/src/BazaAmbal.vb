@@ -143,9 +143,8 @@ Public Class BazaAmbal
                 bSifra_Amb = Convert.ToString(sqlRead("Sifra_Amb")).Trim
             End If
             bImeAmb = Convert.ToString(sqlRead("ImeAmb")).Trim
-            ' Unlike the other numeric columns, this one goes through Convert.ToDecimal, which
-            ' throws on DBNull.
-            bSodrziArt = Convert.ToDecimal(sqlRead("SodrziArt"))
+            ' Like the other numeric columns, this one goes through ObjVoDec.
+            bSodrziArt = ObjVoDec(sqlRead("SodrziArt"))
             bVoGAmb = ObjVoDec(sqlRead("VoGAmb"))
             bSifra_GAmb = ObjVoStr(sqlRead("Sifra_GAmb")).Trim
             bPovratna = ObjVoStr(sqlRead("Povratna")).Trim
