@@ -206,7 +206,7 @@ GreskaExit:
 
     ''' <summary>
     ''' True as soon as one Gstav row uses the account code. If the query fails, the message box is
-    ''' shown and False is returned, so VoRed then lets the flag change through.
+    ''' shown and True is returned, so VoRed then refuses the flag change.
     ''' </summary>
     Private Shared Function ProvImaKnizenja(ByVal pSifra As String) As Boolean
         Dim rdrRead As SqlClient.SqlDataReader = Nothing
@@ -237,6 +237,7 @@ GreskaExit:
             If Konektiran = True Then
                 rdrRead.Close()
             End If
+            ImaVred = True
             MsgBox(SqlExc.Message & SqlExc.Source & SqlExc.GetBaseException.ToString)
 
         End Try
