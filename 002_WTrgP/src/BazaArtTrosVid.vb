@@ -256,11 +256,12 @@ Public Class BazaArtTrosVid
     End Property
     Public Property Stavki() As TrosokStr()
         Get
-            Return bStavki
+            If bStavki Is Nothing Then Return Nothing
+            Return CType(bStavki.Clone(), TrosokStr())
         End Get
         Set(value As TrosokStr())
             ' Assigning Nothing clears the rows without marking the record changed.
-            If value Is Nothing Then bStavki = Nothing : Exit Property
+            If value Is Nothing Then ReDim bStavki(-1) : Exit Property
 
             Dim i, u As Integer
             u = UBound(value)
@@ -271,6 +272,7 @@ Public Class BazaArtTrosVid
             ' is copied and the record is marked changed.
             If bStavki Is Nothing OrElse novTrosok.Length <> bStavki.Length Then
                 ReDim bStavki(u)
+                ObrabCepnat(True)
             End If
 
             For i = 0 To u
