@@ -324,7 +324,7 @@ Public Class BazaArtikl
         bDatum_Art_Kr = NapraviDatumVreme("31/12/2050", "00:00:00")
         bDatum_Art_MozeNar_Poc = Date.Today
         bDatum_Art_MozeNar_Kr = NapraviDatumVreme("31/12/2050", "00:00:00")
-        bStatusArt = ""
+        If TekParam.DM5 <> "D" Then bStatusArt = ""
         bDatum_Art_MozePriem_Poc = Date.Today
         bDatum_Art_MozePriem_Kr = NapraviDatumVreme("31/12/2050", "00:00:00")
         bBroj_PresmGrupa = 0
@@ -629,21 +629,23 @@ Public Class BazaArtikl
         Return True
     End Function
     ''' <summary>
-    ''' Writes every entry of bKarakt as it stands, one row each.
+    ''' Writes one row for each entry of bKarakt, skipping a blank entry with code 0 and no text.
     ''' </summary>
     Private Function ZacuvajKarakt(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
         If bKarakt Is Nothing Then Return True
         Dim i As Integer
         With MojCmd
             For i = 0 To UBound(bKarakt)
-                ' zacuvaj go
-                .CommandType = CommandType.StoredProcedure
-                .CommandText = "sp_ZacuvajKatKarakt"
-                .Parameters.Clear()
-                .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Art", bSifra_Art))
-                .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Karakt", bKarakt(i).Sifra_Karakt))
-                .Parameters.Add(New SqlClient.SqlParameter("@Karakt", bKarakt(i).Karakt))
-                .ExecuteNonQuery()
+                If bKarakt(i).Sifra_Karakt <> 0 OrElse ObjVoStr(bKarakt(i).Karakt).Trim <> "" Then
+                    ' zacuvaj go
+                    .CommandType = CommandType.StoredProcedure
+                    .CommandText = "sp_ZacuvajKatKarakt"
+                    .Parameters.Clear()
+                    .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Art", bSifra_Art))
+                    .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Karakt", bKarakt(i).Sifra_Karakt))
+                    .Parameters.Add(New SqlClient.SqlParameter("@Karakt", bKarakt(i).Karakt))
+                    .ExecuteNonQuery()
+                End If
             Next
         End With
 
@@ -1299,9 +1301,9 @@ Public Class BazaArtikl
         Dim Nevneseno As String = resTek.GetStrRob("nevneseno")
         Dim Polesifra As String = resTek.GetStrRob("pole")
         Dim Poraka As String = ""
-        ' bSifra_Art must hold at least one character here. Its first character decides whether
+        ' An empty bSifra_Art counts as not numeric. Otherwise its first character decides whether
         ' the code counts as numeric.
-        Dim Prv As Char = Convert.ToChar(bSifra_Art.Substring(0, 1))
+        Dim Prv As Char = If(bSifra_Art <> "", bSifra_Art.Chars(0), " "c)
         Dim DaliBroj As Boolean
         If Prv >= "0"c And Prv <= "9"c Then
             DaliBroj = True
@@ -1413,7 +1415,7 @@ Public Class BazaArtikl
         Dim Rsc As SqlClient.SqlDataReader
         Try
             '' proverka dali ima istiot barkod kaj edinecen proizvod
-            If bBroj > 0 Then
+            If bBroj >= 0 Then
                 For i As Integer = 0 To (bBroj + 1)
                     If bBar(i).Nom <> "" Then
                         For k As Integer = (i + 1) To (bBroj + 1)
@@ -2355,9 +2357,9 @@ Public Class BazaArtikl
                     End If
                 Next
             Else
-                ' With a single entry Brojcinja - 1 is -1, which leaves an empty extra list.
-                If najni.Length <> (bBarKodiDrg.Length - 1) Then
-                    ReDim bBarKodiDrg(Brojcinja - 1)
+                ' With a single entry or none the extra list is left empty.
+                If (najni.Length - 1) <> bBarKodiDrg.Length Then
+                    ReDim bBarKodiDrg(Math.Max(Brojcinja, 0) - 1)
                 End If
                 ' An empty value (UBound -1) clears the main barcode.
                 If Brojcinja < 0 Then
@@ -2811,7 +2813,7 @@ Public Class BazaArtikl
             Brojcinja = UBound(Value)
             Dim najni(Brojcinja) As Karakteristiki
             Array.Copy(Value, najni, Brojcinja + 1)
-            If najni.Length <> bKarakt.Length Then
+            If bKarakt Is Nothing OrElse najni.Length <> bKarakt.Length Then
                 ReDim bKarakt(Brojcinja)
             End If
             For i As Integer = 0 To Brojcinja
