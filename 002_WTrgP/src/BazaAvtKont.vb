@@ -197,7 +197,11 @@ Public Class BazaAvtKont
         With MojCmd
             .CommandText = "sp_PodigniAvtKont"
 
-            ParamKluc(MojCmd)
+            If SebePodigni Then
+                ParamKluc(MojCmd)
+            Else
+                ParamKluc_OdParam(MojCmd)
+            End If
         End With
     End Sub
 
@@ -368,6 +372,7 @@ Public Class BazaAvtKont
 
                 If bStavki Is Nothing OrElse ValT.Length <> bStavki.Length Then
                     ReDim bStavki(Ubnt)
+                    ObrabCepnat(True)
                 End If
 
                 Dim I As Integer
