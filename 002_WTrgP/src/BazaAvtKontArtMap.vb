@@ -245,7 +245,8 @@ Public Class BazaAvtKontArtMap
 
         Set(ByVal Value As StrArtKontMap())
             If Value Is Nothing Then
-                bStavki = Nothing
+                If bStavki IsNot Nothing AndAlso bStavki.Length > 0 Then ObrabCepnat(True)
+                ReDim bStavki(-1)
             Else
                 ' The elements are structures, so the copy holds values and later changes to the
                 ' caller's array do not reach bStavki. An empty array gives Ubnt = -1 and an empty
