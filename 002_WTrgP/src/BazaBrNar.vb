@@ -21,7 +21,7 @@ Public Class BazaBrNar
     End Sub
 
     Protected Overrides Sub SmestiKluc(ByVal Sifra As String)
-        bSifOE = Sifra_OE
+        bSifOE = Sifra
         bSifNar = Sifra_Nar
     End Sub
 
@@ -125,7 +125,7 @@ Public Class BazaBrNar
     Private Sub ParamKluc_OdParam(ByVal MojCmd As SqlCommand)
         With MojCmd
             .Parameters.Add(New SqlParameter("@Sifra_oe", Convert.ToInt16(pSifOE)))
-            .Parameters.Add(New SqlParameter("@Sifra_dok", Convert.ToInt16(pSifNar)))
+            .Parameters.Add(New SqlParameter("@Sifra_nar", Convert.ToInt16(pSifNar)))
         End With
     End Sub
 
