@@ -149,6 +149,7 @@ Public Class BazaBrand
             End If
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
