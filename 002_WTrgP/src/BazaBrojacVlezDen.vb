@@ -60,8 +60,7 @@ Public Class BazaBrojacVlezDen
     Protected Overrides Sub ParamIzm(ByVal MojCmd As System.Data.SqlClient.SqlCommand)
         With MojCmd
             .CommandText = "SP_IzmeniBrojacVlezDen"
-            ParamKluc(MojCmd)
-            .ExecuteNonQuery()
+            ParamOpst(MojCmd)
         End With
     End Sub
     Protected Sub ParamOpst(ByVal MojCmd As System.Data.SqlClient.SqlCommand)
