@@ -140,6 +140,7 @@ Public Class BazaCekovi
       ' is copied into bStavki first.
       sqlRead = wCmd.ExecuteReader
 
+      Try
       While (sqlRead.Read)
          ns = ns + 1
 
@@ -164,8 +165,9 @@ Public Class BazaCekovi
          bStavki(ni).ImeBanka = Convert.ToString(sqlRead("ImeBanka"))
          bStavki(ni).Opis = Convert.ToString(sqlRead("Opis"))
       End While
-
-      sqlRead.Close()
+      Finally
+         sqlRead.Close()
+      End Try
 
       ' This trims the array to the rows actually read. With no rows, ns stays -1 and the result
       ' is an empty array rather than Nothing, so UBound gives -1 and loops over it do not run.
@@ -279,7 +281,7 @@ Public Class BazaCekovi
          MsgBox("DodBrs: " & ex.Message)
       End Try
 
-      Return True
+      Return DobraGreska
    End Function
 #End Region
 
@@ -309,9 +311,11 @@ Public Class BazaCekovi
                            ByVal OpcPostoi As PodigniOpcii, _
                            ByRef NasaGreska As Greski) As Boolean
 
-      ' The date is passed only through pDatum_Vnes, which ParamPodigni reads when SebePodigni is
-      ' False. The ByRef argument is never written back.
+      ' The date is passed through pDatum_Vnes, which ParamPodigni reads when SebePodigni is
+      ' False, and is also kept in bDatum_Vnes for the cheque rows. The ByRef argument is never
+      ' written back.
       pDatum_Vnes = wDatum_Vnes
+      bDatum_Vnes = wDatum_Vnes
       Podigni = Podigni(False, OpcPostoi, NasaGreska)
    End Function
 
@@ -342,7 +346,7 @@ Public Class BazaCekovi
       End Get
       Set(ByVal Value As StCekovi())
          If Value Is Nothing Then
-            bStavki = Nothing
+            ReDim bStavki(-1)
          Else
             Dim i, ui As Integer
             ui = UBound(Value)
@@ -488,9 +492,8 @@ Public Class BazaCBroevi
          ' fixed-width padding.
          bImeCBroj = Convert.ToString(sqlRead("Ime")).Trim
          bImeCBroj2 = Convert.ToString(sqlRead("Ime2")).Trim
-         ' A null Stapka raises an exception that is caught below. SpecProc is then not read and
-         ' keeps its previous value.
-         bStapka = Convert.ToDecimal(sqlRead("Stapka"))
+         ' Both rates are read through Konv.ObjVoDec.
+         bStapka = Konv.ObjVoDec(sqlRead("Stapka"))
          bSpecProc = Konv.ObjVoDec(sqlRead("SpecProc"))
 
 
