@@ -233,6 +233,10 @@ Public Class BazaCenGrOrg
                     Catch exRoll As Exception
                     End Try
                     MessageBox.Show(ex.Message)
+                Finally
+                    If Not SqlCn2 Is Nothing Then
+                        SqlCn2.Close()
+                    End If
                 End Try
             End If
         End If
@@ -254,9 +258,10 @@ Public Class BazaCenGrOrg
         Dim i As Integer
         With MojCmd
             .CommandType = CommandType.StoredProcedure
-            ' With a group marker set, only the groups held in bCeni are deleted, and bCeni must
-            ' be loaded. Without a marker, every group price of the article is removed.
+            ' With a group marker set, only the groups held in bCeni are deleted, and nothing is
+            ' deleted when bCeni is empty. Without a marker, every group price of the article is removed.
             If bOznGrOrg <> "" Then
+                If Not bCeni Is Nothing Then
                 For i = 0 To UBound(bCeni)
                     If bCeni(i).Sifra <> "" Then
                         .CommandText = "sp_BrisiCenGrOrg1GrOrg"
@@ -266,6 +271,7 @@ Public Class BazaCenGrOrg
                         .ExecuteNonQuery()
                     End If
                 Next
+                End If
             Else
                 'brisi gi site ceni po grupi org.ed. za artiklot
                 .CommandText = "sp_BrisiCenGrOrg"
@@ -482,11 +488,15 @@ Public Class BazaCenGrOrg
     Private Sub SmestiCeni(ByVal sqlReadbark As SqlClient.SqlDataReader)
         Dim br As Integer = -1
 
-        ' Rows are collected into a 51-slot array and then trimmed to the number read. An empty
+        ' Rows are collected into an array that starts with 51 slots and grows as needed, and then
+        ' trimmed to the number read. An empty
         ' result leaves bCeni as Nothing, which the save and validation code test for.
         ReDim bCeni(50)
         While sqlReadbark.Read
             br = br + 1
+            If br > UBound(bCeni) Then
+                ReDim Preserve bCeni(br + 50)
+            End If
 
             bCeni(br).Sifra = Convert.ToString(sqlReadbark("Sif_GrOrg"))
             bCeni(br).Ime = Convert.ToString(sqlReadbark("Ime_GrOrg"))
