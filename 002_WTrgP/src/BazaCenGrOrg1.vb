@@ -235,6 +235,7 @@ Public Class BazaCenGrOrg1
     Public Overloads Function Podigni(ByVal Sif_GrOrg As String, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         ' Podigni, posebno pismeno za ovoj objekt
         pSifGrOrg = Sif_GrOrg
+        bSifGrOrg = Sif_GrOrg
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function
 
