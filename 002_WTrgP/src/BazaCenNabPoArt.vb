@@ -153,6 +153,7 @@ Public Class BazaCenNabPoArt
                 DodBrs = (Greska = 0)
             End With
         Catch exp As Exception
+            MsgBox("DodBrs: " & exp.Message)
         End Try
     End Function
 
@@ -193,18 +194,19 @@ Public Class BazaCenNabPoArt
                 .Connection = cnTek
                 .CommandType = CommandType.StoredProcedure
                 .CommandText = "sp_PodigniCenNabPoArt"
-                ParamOpst(MojCmd)
+                If bOdParam Then ParamKluc_OdParam(MojCmd) Else ParamOpst(MojCmd)
                 .Parameters.Add(New SqlParameter("@Sifra_Podg", IIf(bSifra_Podg = "", DBNull.Value, bSifra_Podg)))
                 .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
                 .Parameters("@Greska").Direction = ParameterDirection.Output
             End With
             sqlRead = MojCmd.ExecuteReader
-            If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
+            DodeliStavkiOdReader(sqlRead)
+            sqlRead.Close()
+            ' The procedure may leave @Greska unset (NULL); that counts as no error.
+            If Konv.ObjVoInt(MojCmd.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Dodaj ")
                 Exit Sub
             End If
-            DodeliStavkiOdReader(sqlRead)
-            sqlRead.Close()
         Catch exp As Exception
             Uspeh = False
             MessageBox.Show(exp.GetBaseException.ToString & " " & exp.Message)
@@ -275,6 +277,7 @@ Public Class BazaCenNabPoArt
 
     Private pGodina As Integer
     Private pMesec As Integer
+    Private bOdParam As Boolean
     ''' <summary>
     ''' The key is kept in pGodina and pMesec rather than in bGodina and bMesec, because
     ''' ParamPodigni reads them when the load is not triggered by this object itself. They must be
@@ -284,7 +287,9 @@ Public Class BazaCenNabPoArt
             ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pGodina = Godina
         pMesec = Mesec
+        bOdParam = True
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
+        bOdParam = False
         RaiseEvent DodeliOdObj()
     End Function
 
@@ -485,18 +490,21 @@ Public Class BazaCenKartKor
         End With
         Citac = MojCmd.ExecuteReader
 
-        While Not Citac.Read = False
-            Tr += 1
-            If Tr > Lim Then
-                Lim = Lim + 100 : ReDim Preserve bStavki(Lim)
-            End If
-            TekSt = Tr
-            bStavki(TekSt).SifArt = Convert.ToString(Citac.Item("Sifra_art"))
-            bStavki(TekSt).ImeArt = Convert.ToString(Citac.Item("ImeArt"))
-            bStavki(TekSt).Cena = Convert.ToDecimal(Citac.Item("Cena"))
-            bStavki(TekSt).Popust = Convert.ToDecimal(Citac.Item("Popust"))
-        End While
-        Citac.Close()
+        Try
+            While Not Citac.Read = False
+                Tr += 1
+                If Tr > Lim Then
+                    Lim = Lim + 100 : ReDim Preserve bStavki(Lim)
+                End If
+                TekSt = Tr
+                bStavki(TekSt).SifArt = Convert.ToString(Citac.Item("Sifra_art"))
+                bStavki(TekSt).ImeArt = Convert.ToString(Citac.Item("ImeArt"))
+                bStavki(TekSt).Cena = Convert.ToDecimal(Citac.Item("Cena"))
+                bStavki(TekSt).Popust = Convert.ToDecimal(Citac.Item("Popust"))
+            End While
+        Finally
+            Citac.Close()
+        End Try
         ' This trims the buffer to the rows actually read. With no rows Tr is -1, which leaves an
         ' empty array, not Nothing.
         ReDim Preserve bStavki(Tr)
@@ -573,13 +581,14 @@ Public Class BazaCenKartKor
                 .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
                 .Parameters("@Greska").Direction = ParameterDirection.Output
                 .ExecuteNonQuery()
-                Greska = Convert.ToInt32(.Parameters("@Greska").Value)
+                ' The procedure may leave @Greska unset (NULL); that counts as no error.
+                Greska = Konv.ObjVoInt(.Parameters("@Greska").Value)
                 DodBrs = (Greska = 0)
             End With
         Catch exp As Exception
             MsgBox("DodBrs: " & exp.Message)
         End Try
-        Return True
+        Return DodBrs
     End Function
 
     Private Sub ParamKluc(ByVal MojCmd As SqlCommand)
