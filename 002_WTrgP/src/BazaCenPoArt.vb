@@ -168,7 +168,7 @@ Inherits BazaOpstObj
             If SebePodigni Then
                 .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Tip_Cena", bKojCen))
             Else
-                .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Tip_Cena", bKojCen))
+                .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Tip_Cena", pKojCen))
             End If
 
         End With
@@ -265,7 +265,7 @@ Inherits BazaOpstObj
             MsgBox("DodBrs: " & eDoc.Message)
         End Try
 
-        Return True
+        Return bUspeh
     End Function
 
     Private Sub ParamKluc(ByVal MojCmd As System.Data.SqlClient.SqlCommand)
@@ -286,6 +286,7 @@ Inherits BazaOpstObj
 
     Public Overloads Function Podigni(ByRef wKojCen As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pKojCen = wKojCen
+        bKojCen = wKojCen
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function
 
