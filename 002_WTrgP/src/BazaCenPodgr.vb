@@ -369,6 +369,7 @@ Public Class BazaCenPodgr
         End Get
         Set(ByVal Value As StavkiCeni())
             If Value Is Nothing Then
+                If bRabati IsNot Nothing Then ObrabCepnat(True)
                 bRabati = Nothing
             Else
                 Dim i As Integer
@@ -384,6 +385,7 @@ Public Class BazaCenPodgr
                     ReDim bRabati(ugMax)
                 ElseIf ugVal.Length <> bRabati.Length Then
                     ReDim bRabati(ugMax)
+                    ObrabCepnat(True)
                 End If
                 For i = 0 To ugMax
                     If Not ugVal(i).Equals(bRabati(i)) Then
