@@ -139,6 +139,9 @@ Public Class BazaCenPodgrKat
                 sqlRead.Close()
             Catch exA As Exception
             End Try
+            ' The partly read rates must not be saved back, so the object is left undefined.
+            eSostojba = SostDataObj.Nedefiniran
+            Throw
         End Try
     End Sub
 
