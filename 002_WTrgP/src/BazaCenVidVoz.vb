@@ -222,7 +222,7 @@ Public Class BazaCenVidVoz	'++
 			MsgBox("DodBrs: " & ex.Message)
 
 		End Try
-		Return True
+		Return pGreska
 
 	End Function
 	Public Overrides Function KompletenKluc(ByVal GledajBroj As Boolean) As Boolean
