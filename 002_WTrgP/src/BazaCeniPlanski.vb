@@ -119,7 +119,10 @@ Public Class BazaCeniPlanski
         With MojCmd
             .CommandText = "sp_PodigniCeniPlanski"
             'dodava sifra
-            ParamZaednicki(MojCmd)
+            If SebePodigni Then pSifGrOrg = bSifGrOrg : pVazi_Od = bVazi_Od
+            .Parameters.Clear()
+            .Parameters.Add(New SqlClient.SqlParameter("@Sif_GrOrg", pSifGrOrg))
+            .Parameters.Add(New SqlClient.SqlParameter("@Vazi_Od", pVazi_Od))
         End With
 
     End Sub
@@ -211,7 +214,7 @@ Public Class BazaCeniPlanski
         Try
 
             If DaliSifra Then
-                bSifGrOrg = Convert.ToString(sqlRead("Sifra_Art")).Trim
+                bSifGrOrg = pSifGrOrg
                 bVazi_Od = Convert.ToDateTime(sqlRead("Vazi_Od"))
             End If
         Catch Ex As Exception
