@@ -355,7 +355,7 @@ Public Class BazaCenovnik
         Catch ex As Exception
             MsgBox("DodBrs: " & ex.Message)
         End Try
-        Return True
+        Return Uspeh
     End Function
 
     Private Sub ParamKluc(ByVal MojCmd As SqlCommand)
