@@ -281,6 +281,7 @@ Public Class BazaCenovnikDog
 
         With MojCmd
             ' An empty bStavki has UBound -1, so no rows are written.
+            If bStavki Is Nothing Then Return True
             For Tekov = 0 To UBound(bStavki)
                 ' Rows with an empty Sifra_Art are not saved. ImeArt, EdMera, KatBr and ProcOsn
                 ' are only read on load and never sent.
@@ -314,13 +315,14 @@ Public Class BazaCenovnikDog
                 ParamKluc(MojCmd)
                 .ExecuteNonQuery()
             End With
+            uvid = True
         Catch ex As Exception
             MsgBox("DodBrs: " & ex.Message)
         End Try
 
-        ' A failed delete only shows a message box; True is returned in every case, so DodatnoIzm
-        ' and DodatnoBrisi continue.
-        Return True
+        ' A failed delete shows a message box and returns False, so DodatnoIzm and DodatnoBrisi
+        ' stop.
+        Return uvid
     End Function
 
 
@@ -356,11 +358,14 @@ Public Class BazaCenovnikDog
     Public Overloads Function Podigni(ByRef wSifra_Kup As String, ByRef wTipKup As String, _
            ByRef wDogBr As String, ByVal OpcPostoi As PodigniOpcii, _
             ByRef NasaGreska As Greski) As Boolean
-        ' The inputs are held in the p fields, not the b fields used by ParamKluc. DodeliOdObj is
+        ' The inputs are held in the p fields and copied to the b fields used by ParamKluc. DodeliOdObj is
         ' raised whether or not the load succeeded.
         pSifra_Kup = wSifra_Kup
         pTipKup = wTipKup
         pDogBr = wDogBr
+        bSifra_Kup = wSifra_Kup
+        bTipKup = wTipKup
+        bDogBr = wDogBr
         Podigni = Podigni(False, OpcPostoi, NasaGreska)  'samo zacuvuvanje, ne konstruiranje na objektot
         RaiseEvent DodeliOdObj()
     End Function
