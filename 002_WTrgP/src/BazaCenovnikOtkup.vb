@@ -228,6 +228,8 @@ Inherits BazaOpstObj
     Public Overloads Function Podigni(ByVal Sifra_Art As String, ByVal Vazi_Od As Date, ByVal DrNepotrebno As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_Art = Sifra_Art
         pVazi_Od = Vazi_Od
+        SmestiKluc(pSifra_Art)
+        bVazi_Od = pVazi_Od
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function
 
