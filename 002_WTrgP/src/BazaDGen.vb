@@ -271,11 +271,17 @@ Public Class BazaDGen
         Dim Greska As Greski
         If DodBrs(MojCmd) = False Then Return False
         If MojDokrTros.SostObj = SostDataObj.DefiniranOdBaza Then
-            If Not MojDokrTros.Brisi(Greska, MojCmd.Transaction) Then Return False
+            If Not MojDokrTros.Brisi(Greska, MojCmd.Transaction) Then
+                If PrvaGreska.Poraka = "" Then PrvaGreska = Greska
+                Return False
+            End If
         End If
         If bOgr.DaliDvaDok = True Then
             If MojDokrProiz.SostObj = SostDataObj.DefiniranOdBaza Then
-                If Not MojDokrProiz.Brisi(Greska, MojCmd.Transaction) Then Return False
+                If Not MojDokrProiz.Brisi(Greska, MojCmd.Transaction) Then
+                    If PrvaGreska.Poraka = "" Then PrvaGreska = Greska
+                    Return False
+                End If
             End If
         End If
         Return True
@@ -317,6 +323,8 @@ Public Class BazaDGen
                     bSifraPrimProiz = MojDokrProiz.Sifra_prim
                 End If
             End If
+        Else
+            MojDokrProiz.Odnovo()
         End If
     End Sub
     ''' <summary>
@@ -349,7 +357,7 @@ Public Class BazaDGen
     ''' Sets the key on the document, which loads it when the key is complete. Broj_dok is set last,
     ''' so the earlier assignments do not trigger a load on a partial key.
     ''' </summary>
-    Private Function Podigni_1_Dokr(ByVal cnTek As SqlConnection, ByVal MojDokrOpst As BazaDokr, ByVal wSifOe As String, ByVal wSifDok As String, ByVal wDanCena As String, ByVal wDanMagCena As String) As Boolean
+    Private Function Podigni_1_Dokr(ByVal cnTek As SqlConnection, ByVal MojDokrOpst As BazaDokr, ByVal wSifOe As String, ByVal wSifDok As String, ByRef wDanCena As String, ByRef wDanMagCena As String) As Boolean
         With MojDokrOpst
             .Odnovo()
             .ForsNov = False
@@ -361,7 +369,7 @@ Public Class BazaDGen
                 wDanMagCena = .DanMagCena
             End If
         End With
-        Return True
+        Return MojDokrOpst.SostObj = SostDataObj.DefiniranOdBaza
     End Function
     ''' <summary>
     ''' Rejects an undefined object, and rejects a new object whose issuing or receiving document
