@@ -102,6 +102,8 @@ Public Class BazaDefNormi
 
 		Catch ex As Exception
 			MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString())
+			eSostojba = SostDataObj.Nedefiniran
+			Throw
 		End Try
 
 	End Sub
@@ -122,6 +124,7 @@ Public Class BazaDefNormi
 		Dim ddrPom As SqlDataReader
 		ddrPom = cmdPom.ExecuteReader()
 		Dim L As Integer
+		Try
 		While ddrPom.Read
 			i += 1
 			' The array grows in steps of 100 slots. For example, 150 rows start with 101 slots
@@ -138,12 +141,19 @@ Public Class BazaDefNormi
 		' Trims the array to the rows actually read, so 150 rows leave 0..149. With no rows, i =
 		' -1 leaves an empty array.
 		ReDim Preserve bStavkiDefNormi(i)
-		ddrPom.Close()
+		Finally
+			ddrPom.Close()
+		End Try
 	End Sub
 	Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlCommand, ByVal SebePodigni As Boolean)
 		With MojCmd
 			.CommandText = "sp_PodigniDefNormi"
-			ParamKluc(MojCmd)
+			If SebePodigni Then
+				ParamKluc(MojCmd)
+			Else
+				.Parameters.Clear()
+				ParamKluc_OdParam(MojCmd)
+			End If
 		End With
 	End Sub
 	Protected Overrides Function DodatnoNov(ByVal MojCmd As SqlCommand) As Boolean
@@ -247,14 +257,15 @@ Public Class BazaDefNormi
 				' Copies the caller's rows, so later edits to the caller's array do not reach this
 				' object.
 				Array.Copy(Value, niza, g + 1)
-				' Resizing drops the old rows, so after a length change every new row compares as
-				' different and is marked as a change.
+				' Resizing drops the old rows and marks the object as changed, so after a length
+				' change every new row compares as different and is marked as a change.
 				If bStavkiDefNormi Is Nothing OrElse niza.Length <> bStavkiDefNormi.Length Then
 					ReDim bStavkiDefNormi(g)
+					ObrabCepnat(True)
 				End If
 				For i = 0 To g
-					' Only rows that differ mark the object as changed, and ObrabCepnat runs once
-					' per differing row.
+					' Within the loop, only rows that differ mark the object as changed, and
+					' ObrabCepnat runs once per differing row.
 					If Not niza(i).Equals(bStavkiDefNormi(i)) Then
 						bStavkiDefNormi(i) = niza(i)
 						ObrabCepnat(True)
