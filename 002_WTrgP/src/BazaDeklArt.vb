@@ -83,10 +83,10 @@ Public Class BazaDeklArt
 		End With
 	End Sub
 	Private Function CistoDodatnoNov(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
-		' When the marking list is Nothing, this returns before the customer loop, so customer
-		' links are not saved either.
-		If bOzn_Elem Is Nothing Then Return True
+		' When the marking list is Nothing, only the marking loop is skipped; customer links are
+		' still saved.
 		Dim i As Integer
+		If Not bOzn_Elem Is Nothing Then
 		With MojCmd
 			.CommandText = "sp_ZacuvajOznaka"
 			' UBound of an empty array is -1, so the loop body never runs.
@@ -100,6 +100,7 @@ Public Class BazaDeklArt
 				End If
 			Next
 		End With
+		End If
 
 
 		If bStaKup Is Nothing Then Return True
@@ -222,11 +223,11 @@ Public Class BazaDeklArt
 			End With
 
 			Dr = MojCmd.ExecuteReader()
-			If Convert.ToInt32(MojCmd.Parameters.Item("@Greska").Value) <> 0 Then MsgBox("Greska - Dodaj ") : Exit Sub
 			Call DodeliStavkiOdReaderOzn(Dr)
 			' The first reader must be closed before the second ExecuteReader on the same
 			' connection.
 			Dr.Close()
+			If Convert.ToInt32(MojCmd.Parameters.Item("@Greska").Value) <> 0 Then MsgBox("Greska - Dodaj ") : Exit Sub
 
 			With MojCmd
 				.Connection = cn
@@ -239,9 +240,9 @@ Public Class BazaDeklArt
 				.Parameters.Item("@Greska").Direction = ParameterDirection.ReturnValue
 			End With
 			Dr = MojCmd.ExecuteReader()
-			If Convert.ToInt32(MojCmd.Parameters.Item("@Greska").Value) <> 0 Then MsgBox("Greska - Dodaj ") : Exit Sub
 			Call DodeliStavkiOdReaderKup(Dr)
 			Dr.Close()
+			If Convert.ToInt32(MojCmd.Parameters.Item("@Greska").Value) <> 0 Then MsgBox("Greska - Dodaj ") : Exit Sub
 
 		Catch bla As Exception
 			MessageBox.Show(bla.GetBaseException.ToString & " " & bla.Message)
