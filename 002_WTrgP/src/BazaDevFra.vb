@@ -285,10 +285,11 @@ Public Class BazaDevFra
         Dim IntBr As Integer = MojDokr.Znak
         If IntBr = 0 Then IntBr = 1
 
+        If bMatDevFraStav Is Nothing Then Return True
+
         With MojCmd
             ' The same command is reused for every line, and its parameters are cleared on each
-            ' pass. An empty array writes no lines. The array must not be Nothing, because UBound
-            ' would fail.
+            ' pass. An empty or Nothing array writes no lines.
             For i As Int32 = 0 To UBound(bMatDevFraStav)
                 .Parameters.Clear()
                 .CommandText = "sp_ZacuvajDevFraStavk"
@@ -311,7 +312,7 @@ Public Class BazaDevFra
                 .Parameters.Add(New SqlClient.SqlParameter("@POsn", bMatDevFraStav(i).StPOsn))
                 .Parameters.Add(New SqlClient.SqlParameter("@DenCena", bMatDevFraStav(i).StDenCena))
                 .Parameters.Add(New SqlClient.SqlParameter("@ImeMat", bMatDevFraStav(i).STImeMat))
-                If (bMatDevFraStav(i).STKontrSer.Trim = "") Then
+                If (Trim(bMatDevFraStav(i).STKontrSer) = "") Then
                     .Parameters.Add(New SqlClient.SqlParameter("@KontrSer", DBNull.Value))
                 Else
                     .Parameters.Add(New SqlClient.SqlParameter("@KontrSer", bMatDevFraStav(i).STKontrSer.Trim))
@@ -415,8 +416,11 @@ Public Class BazaDevFra
                 End If
             End With
         Catch ex As Exception
-
-
+            Dim posBrsGreska As New Greski
+            posBrsGreska.Poraka = ex.Message
+            If PrvaGreska.Poraka = "" Then
+                PrvaGreska = posBrsGreska
+            End If
         End Try
 
         Return bRet
@@ -510,13 +514,13 @@ Public Class BazaDevFra
 
             sqlRead = MojCmd.ExecuteReader(CommandBehavior.Default)
 
+            DodeliStavkiOdReader(sqlRead)
+            sqlRead.Close()
+
             If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Nema Stavki")
                 Exit Sub
             End If
-
-            DodeliStavkiOdReader(sqlRead)
-            sqlRead.Close()
 
             ' After loading the lines, the linked stock document is reset to the invoice key.
             ' Prenesen and SMST are then taken from it.
@@ -884,7 +888,7 @@ Public Class BazaDevFra
             bSifra_oe = lSifra_oe
             bSifra_dok = lSifra_dok
             bBrojDevF = lBrojDevF
-            Podigni(True, PodigniOpcii.Postoecki, posGreska)
+            If Not Podigni(True, PodigniOpcii.Postoecki, posGreska) Then Return False
 
 
         Catch ex As Exception
