@@ -425,6 +425,7 @@ Public Class BazaDevKalk
                 End If
             End With
         Catch ex As Exception
+            Sostojba = False
         End Try
         Return Sostojba
     End Function
@@ -518,16 +519,16 @@ Public Class BazaDevKalk
 
             readerX = MojCmd.ExecuteReader
 
+            DodeliStavkiOdReader(readerX)
+
+            readerX.Close()
+
             If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) Then
                 MsgBox("Greska - Nema Stavki", _
                       MsgBoxStyle.OkOnly, Nothing)
 
                 Exit Sub
             End If
-
-            DodeliStavkiOdReader(readerX)
-
-            readerX.Close()
 
             With MojCmd
                 .Connection = cnTek
@@ -541,16 +542,16 @@ Public Class BazaDevKalk
 
             readerX = MojCmd.ExecuteReader
 
+            DodeliNaimOdReader(readerX)
+
+            readerX.Close()
+
             If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) Then
                 MsgBox("Greska - Naimenuvanja", _
                       MsgBoxStyle.OkOnly, Nothing)
 
                 Exit Sub
             End If
-
-            DodeliNaimOdReader(readerX)
-
-            readerX.Close()
 
             'stavki za naimenuvanja
             Dim i As Integer
@@ -570,15 +571,15 @@ Public Class BazaDevKalk
 
                 readerX = MojCmd.ExecuteReader
 
+                DodeliNaimStOdReader(readerX, bDevNaim(i).CarBroj)
+                readerX.Close()
+
                 If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) Then
                     MsgBox("Greska - Stavki Naimenuvanja", _
                             MsgBoxStyle.OkOnly, Nothing)
 
                     Exit Sub
                 End If
-
-                DodeliNaimStOdReader(readerX, bDevNaim(i).CarBroj)
-                readerX.Close()
             Next
 
             ' The warehouse document is reloaded under the same key so that Prenesen, SMST,
@@ -603,6 +604,9 @@ Public Class BazaDevKalk
             If Not readerX Is Nothing Then
                 If Not readerX.IsClosed Then readerX.Close()
             End If
+            ' The partly read details must not be saved back, so the object is left undefined.
+            eSostojba = SostDataObj.Nedefiniran
+            Throw
         End Try
     End Sub
     Protected Overrides Sub PodigniExtraDodatno(ByVal cnTek As SqlConnection)
@@ -939,6 +943,8 @@ Public Class BazaDevKalk
             bRealBroj = ObjVoStr(sqlRead("Broj_Nar"))
         Catch ex As Exception
             MsgBox("Smesti: " & ex.Message & ex.Source & ex.GetBaseException.ToString)
+            eSostojba = SostDataObj.Nedefiniran
+            Throw
         End Try
 
     End Sub
@@ -1871,6 +1877,7 @@ Public Class BazaDevKalk
                         .StDanProdCena = "N"
                     End If
 
+                    .StProdCena = wCena
                     .StPTar = wPTar
                     .StPOsn = wPDanok1
                     .StPosnPren = wPDanok1
