@@ -527,17 +527,17 @@ Inherits BazaOpstObj
 
             sqlRead = MojCmd.ExecuteReader()
 
+            DodeliStavkiOdReader(sqlRead)
+
+            ' Reader Zatvoren so ovie komandi
+            sqlRead.Close()
+
             If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
 
                 MsgBox("Greska - Nema Stavki")
                 Exit Sub
 
             End If
-
-            DodeliStavkiOdReader(sqlRead)
-
-            ' Reader Zatvoren so ovie komandi
-            sqlRead.Close()
 
             ' Treba da se resetira naracoot i broenje
             With MojNarac
