@@ -288,18 +288,20 @@ Public Class BazaDivizii
                 sqlRead = .ExecuteReader
                 Dim i As Integer
 
-                If CInt(.Parameters.Item("@Greska").Value) = 0 Then
-                    While sqlRead.Read
-                        DivB = DivB + 1
-                        ' The array grows by one element per row, so its length always equals the
-                        ' number of rows read.
-                        ReDim Preserve DivizS(DivB)
-                        i = DivB
-                        DivizS(i).Sifra_Div = Konv.ObjVoStr(sqlRead!Sifra_Div).Trim
-                        DivizS(i).ImeDiv = Konv.ObjVoStr(sqlRead!ImeDiv).Trim
-                    End While
-                End If
+                While sqlRead.Read
+                    DivB = DivB + 1
+                    ' The array grows by one element per row, so its length always equals the
+                    ' number of rows read.
+                    ReDim Preserve DivizS(DivB)
+                    i = DivB
+                    DivizS(i).Sifra_Div = Konv.ObjVoStr(sqlRead!Sifra_Div).Trim
+                    DivizS(i).ImeDiv = Konv.ObjVoStr(sqlRead!ImeDiv).Trim
+                End While
                 sqlRead.Close()
+                ' The return value is only available once the reader is closed.
+                If CInt(.Parameters.Item("@Greska").Value) <> 0 Then
+                    ReDim DivizS(-1)
+                End If
             End With
         Catch errs As Exception
             Try
