@@ -302,9 +302,10 @@ Public Class BazaDokRabNal
     End Sub
 
     ''' <summary>
-    ''' Insert path, in order: header, then per-line SSCC labels, then multi-article labels, then
-    ''' warehouse lines, then cost recalculation. Produced-item records are not written on this
-    ''' path. Exceptions from the header or warehouse calls propagate. Otherwise the result is True.
+    ''' Insert path, in order: header, then produced-item records, then per-line SSCC labels, then
+    ''' multi-article labels, then warehouse lines, then cost recalculation. Exceptions from the
+    ''' header, produced-item or warehouse calls propagate. A failed label write returns False;
+    ''' otherwise the result is True.
     ''' </summary>
     Protected Overrides Function ZacuvajExtraDodatno(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
 
@@ -318,15 +319,17 @@ Public Class BazaDokRabNal
 
         End With
 
+        If Not ZacuvajEvStavki(MojCmd) Then Return False
+
         If TekParam.DaliSSCCEdenArtPriem = "D" Then
-            ZacuvajSSCC(MojCmd)
+            If Not ZacuvajSSCC(MojCmd) Then Return False
         End If
 
         If TekParam.DaliSSCCPovekeArtPriem = "D" Then
 
-            ZacuvajSSCC_Artikli(MojCmd)
+            If Not ZacuvajSSCC_Artikli(MojCmd) Then Return False
 
-            IzmeniSSCC(MojCmd, "D")
+            If Not IzmeniSSCC(MojCmd, "D") Then Return False
         End If
 
         ' "D" or "S" always rewrites the warehouse lines. Any other value except "X" does so only
@@ -433,15 +436,15 @@ Public Class BazaDokRabNal
 
             Rapp = MojCmd.ExecuteReader
 
-            ' Not checked here: the return value is read while the reader is still open.
+            DodeliStavkiOdEvReader(Rapp)
+
+            Rapp.Close()
+
+            ' The return value is available only after the reader is closed.
             If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Podigni EvProizvod")
                 Exit Sub
             End If
-
-            DodeliStavkiOdEvReader(Rapp)
-
-            Rapp.Close()
             Uspeh = True
 
         Catch ex As Exception
@@ -544,8 +547,9 @@ Public Class BazaDokRabNal
         OK = BazaMagStavr.UnvBrisiMagStavr(MojCmd, DokrID)
 
         ' With no work order at load time, this becomes an insert. The warehouse lines were
-        ' already deleted above, so the insert rewrites them.
+        ' already deleted above, and loaded produced items are deleted first.
         If bImaseRabN = False Then
+            If bImaseEv AndAlso Not BrisiImaseEv(MojCmd) Then Return False
             Return ZacuvajExtraDodatno(MojCmd)
         End If
 
@@ -595,9 +599,9 @@ Public Class BazaDokRabNal
             End If
         End If
 
-        ' Only the "D" branch depends on OK. "S" and the WHM10 branch still write after an earlier
-        ' step failed, and the recalculation below runs whatever OK is.
-        If (OK AndAlso bAzMagStavr = "D") OrElse bAzMagStavr = "S" OrElse (bAzMagStavr <> "X" AndAlso TekParam.WHMNov10 = True AndAlso TekParam.PocDatWHM10 > Konv.DefDatum) Then
+        ' Warehouse lines are written only if every earlier step succeeded. The recalculation
+        ' below runs whatever OK is.
+        If OK AndAlso ((bAzMagStavr = "D") OrElse bAzMagStavr = "S" OrElse (bAzMagStavr <> "X" AndAlso TekParam.WHMNov10 = True AndAlso TekParam.PocDatWHM10 > Konv.DefDatum)) Then
 
             OK = BazaMagStavr.UnvZacuvajMagStavr(MojCmd, DokrID, Sifra_oe, VlIzl, bMagStavr, LotoviEvid, Znak)
         End If
@@ -617,14 +621,14 @@ Public Class BazaDokRabNal
 
     ''' <summary>
     ''' Order: produced items, header, warehouse lines, then this document's label articles, after
-    ''' which the label is marked unused ("N"). Results of the helper calls are ignored. True unless
-    ''' an exception escapes.
+    ''' which the label is marked unused ("N"). A failed produced-item delete returns False; other
+    ''' helper results are ignored. Otherwise True unless an exception escapes.
     ''' </summary>
     Protected Overrides Function BrisiExtraDodatnoNajprvo(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
 
 
         If bImaseEv Then
-            BrisiImaseEv(MojCmd)
+            If Not BrisiImaseEv(MojCmd) Then Return False
         End If
 
         With MojCmd
@@ -651,7 +655,8 @@ Public Class BazaDokRabNal
     End Function
 
     ''' <summary>
-    ''' Swallows exceptions. False means an exception or a nonzero return code.
+    ''' Shows an exception's message without rethrowing it. False means an exception or a
+    ''' nonzero return code.
     ''' </summary>
     Protected Function BrisiImaseEv(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
 
@@ -683,7 +688,7 @@ Public Class BazaDokRabNal
             End With
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
         Return OK
