@@ -216,17 +216,17 @@ Partial Public Class BazaDokr
     Protected Overrides Function DodatnoNov(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
         Dim GGreska As Boolean = False
 
-        ' This is the fixed save order. The results of the missing-line, packaging, closed-order
-        ' and fulfilment steps are not folded into GGreska. From ZacuvajKPromet onward, each step
+        ' This is the fixed save order. The results of the missing-line, packaging and
+        ' fulfilment steps are not folded into GGreska. From ZacuvajKPromet onward, each step
         ' runs only if everything before it succeeded.
         GGreska = CistoDodatnoNov(MojCmd, False)
         If GGreska Then
             ZacuvajNedost(MojCmd)
             ZacuvajAmbStavki(MojCmd, False)
-            ZacuvajZatvNarStav(MojCmd)
+            GGreska = ZacuvajZatvNarStav(MojCmd)
             ZacuvajStaNaracReal(MojCmd)
-            ' GGreska is already True here, so the result equals that of ZacuvajKPromet.
-            GGreska = GGreska And ZacuvajKPromet(MojCmd)
+            ' GGreska holds the closed-order result here, and ZacuvajKPromet runs only if it succeeded.
+            GGreska = GGreska AndAlso ZacuvajKPromet(MojCmd)
 
             If GGreska And TekParam.Zemjod = "D" Then GGreska = ZacuvajDokRasprStavki(MojCmd)
 
@@ -482,7 +482,7 @@ Partial Public Class BazaDokr
             If DaliParal Then
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Prim", Convert.ToInt16(bSifra_oe)))
             Else
-                If bSifra_prim.Trim = "" Then
+                If Trim(VistSifra_prim) = "" Then
                     .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Prim", DBNull.Value))
                 Else
                     .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Prim", Convert.ToInt16(VistSifra_prim)))
@@ -552,12 +552,12 @@ Partial Public Class BazaDokr
                 .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                 objRead = .ExecuteReader
+                DodeliStavkiOdReader(objRead)
+                objRead.Close()
                 If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then
                     MsgBox("Greska - Podigni STAVR")
                     Exit Sub
                 End If
-                DodeliStavkiOdReader(objRead)
-                objRead.Close()
             End With
 
             GGreska = True
