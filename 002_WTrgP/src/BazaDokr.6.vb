@@ -364,6 +364,11 @@ Partial Public Class BazaDokr
             End If
 
         Catch e As Exception
+            If Rs IsNot Nothing AndAlso Not Rs.IsClosed Then
+                Rs.Close()
+            End If
+            ' No caller catches, so the error is shown here: the lines may be unreduced.
+            MsgBox("NamaliZaRealizKolic: " & e.Message)
         End Try
 
     End Sub
