@@ -221,7 +221,7 @@ Partial Public Class BazaDokr
             If bAzur AndAlso UplDok <> "0" AndAlso UplDok <> "" AndAlso _
                BeseSostojba = SostDataObj.DefiniranNov Then
                 Dim bNovaUPL As Boolean
-                bNovaUPL = VnesiUplata(Me.Sifra_oe, Me.Sifra_dok, Me.Broj_dok, UplDok, 100)
+                bNovaUPL = VnesiUplata(Me.Sifra_oe, Me.Sifra_dok, Me.Broj_dok, UplDok, Me.Toc200)
             End If
         End If
 
