@@ -307,15 +307,14 @@ Public Class BazaDokrOdobr
 
 				sqlRead = MojCmd.ExecuteReader(CommandBehavior.Default)
 
+				DodeliStavkiOdEvReader(sqlRead)
+
+				sqlRead.Close()
+
 				If CType(MojCmd.Parameters("@Greska").Value, Integer) <> 0 Then
 					MsgBox("Greska - Podigni StaDokrOdobr")
 					Exit Sub
 				End If
-
-
-				DodeliStavkiOdEvReader(sqlRead)
-
-				sqlRead.Close()
 			End With
 		Catch ex As Exception
 			MessageBox.Show(ex.GetBaseException.ToString & " " & ex.Message)
