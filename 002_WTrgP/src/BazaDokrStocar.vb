@@ -21,6 +21,7 @@ Public Class BazaDokrStocar
 		Public Datum As Date
 	End Structure
 	Private bStavki() As DokStocar
+	Private bStavkiPodignati As Boolean = True
 
 	'	### sebe si di shtimova gjith klasave prej vezhbj kta bo osnova (21.12.07)
 	Public Sub New()
@@ -46,6 +47,7 @@ Public Class BazaDokrStocar
 		bSifra_Art = ""
 		' An empty array, not Nothing, so a later save writes no lines.
 		bStavki = New DokStocar() {}
+		bStavkiPodignati = True
 
 	End Sub
 
@@ -57,6 +59,7 @@ Public Class BazaDokrStocar
 	Protected Overrides Function IzmeniExtraDodatno(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
 		' Old lines are deleted before re-inserting, so an edit does not duplicate lines. The
 		' receiving document is covered too.
+		If Not bStavkiPodignati Then Return False
 		Return BrisiExtraDodatnoNajprvo(MojCmd) AndAlso CistoZacuvajExtraDodatno(MojCmd)
 	End Function
 
@@ -108,7 +111,7 @@ Public Class BazaDokrStocar
 
 	' (18.2.18)
 	Protected Overrides Sub PodigniVoPodKlasaDodatno(ByVal cnTek As SqlConnection)
-		PodigniDokrStocar(cnTek)
+		bStavkiPodignati = PodigniDokrStocar(cnTek)
 	End Sub
 
 	' (15.11.13) zatvori go recordset
