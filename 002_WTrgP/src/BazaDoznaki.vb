@@ -462,7 +462,7 @@ Public Class BazaDoznaki : Inherits BazaOpstObj
     End Function
 
     ''' <summary>
-    ''' Copies one row into the fields. The key is read from the column named BrojDoznaka, and only
+    ''' Copies one row into the fields. The key is read from the column named Broj_Doznaka, and only
     ''' when DaliSifra is True. When it is False the current number is kept and only the data fields
     ''' are replaced.
     ''' </summary>
@@ -473,7 +473,7 @@ Public Class BazaDoznaki : Inherits BazaOpstObj
         ' load was partial.
         Try
             If DaliSifra Then
-                bBroj_Doznaka = Convert.ToInt32(sqlRead("BrojDoznaka"))
+                bBroj_Doznaka = Convert.ToInt32(sqlRead("Broj_Doznaka"))
             End If
             ' Text columns are trimmed on load, so leading and trailing spaces stored in the row
             ' do not reach the properties or the next save.
@@ -522,7 +522,7 @@ Public Class BazaDoznaki : Inherits BazaOpstObj
             bNeOtpAkr = Konv.ObjVoStr(sqlRead("NeOtpAkr")).Trim
             bOtpAkr = Konv.ObjVoStr(sqlRead("OtpAkr")).Trim
             bNePrenAkr = Konv.ObjVoStr(sqlRead("NePrenAkr")).Trim
-            bPrenAkr = Konv.ObjVoStr(sqlRead("PrenAkr"))
+            bPrenAkr = Konv.ObjVoStr(sqlRead("PrenAkr")).Trim
             bNeKonfAkr = Konv.ObjVoStr(sqlRead("NeKonfAkr")).Trim
             bKonfAkr = Konv.ObjVoStr(sqlRead("KonfAkr")).Trim
             bStrBanka = Konv.ObjVoStr(sqlRead("StrBanka")).Trim
