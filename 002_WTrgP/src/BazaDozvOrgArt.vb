@@ -173,7 +173,12 @@ Public Class BazaDozvOrgArt
         With MojCmd
             ' Ovde specificniot kod sto treba da go naprajte
             .CommandText = "sp_PodigniDozvorgArt"
-			Call ParamKluc(MojCmd)
+			If SebePodigni Then
+				Call ParamKluc(MojCmd)
+			Else
+				.Parameters.Clear()
+				Call ParamKluc_OdParam(MojCmd)
+			End If
 			.Parameters.Add(New SqlParameter("@Tip_DozvOrgArt", bTip_DozvOrgArt))
 
 		End With
