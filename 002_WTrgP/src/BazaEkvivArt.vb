@@ -240,7 +240,7 @@ Public Class BazaEkvivArt
 		Catch exc As Exception
 			MsgBox("DodBrs: " & exc.Message)
 		End Try
-		Return True
+		Return Uspesno
 	End Function
 
 	Private Sub ParamKluc(ByVal MojCmd As System.Data.SqlClient.SqlCommand)
