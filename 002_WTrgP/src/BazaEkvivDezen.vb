@@ -246,7 +246,7 @@ Public Class BazaEkvivDezen
 		Catch exc As Exception
 			MsgBox("DodBrs: " & exc.Message)
 		End Try
-		Return True
+		Return Uspesno
 	End Function
 
 	Private Sub ParamKluc(ByVal MojCmd As System.Data.SqlClient.SqlCommand)
