@@ -203,9 +203,10 @@ Public Class BazaEvDekl
             bW_Broj = Konv.ObjVoStr(sqlRead.Item("W_broj")).Trim
             bR_Broj_Dop = Konv.ObjVoStr(sqlRead.Item("R_Broj_Dop")).Trim
         Catch Ex As Exception
-            ' The error is shown and swallowed. Fields read before the failure keep their new
+            ' The error is shown and rethrown. Fields read before the failure keep their new
             ' values.
             MsgBox(Ex.Message & Ex.Source & Ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
@@ -354,6 +355,7 @@ Public Class BazaEvDekl
         Catch ex As Exception
             ' The error is shown and not rethrown.
             MsgBox("DodBrs: " & ex.Message)
+            Return False
         End Try
         Return True
     End Function
