@@ -75,6 +75,7 @@ Public Class BazaFKluc
             ' The same command is reused for each line, so parameters are cleared every time.
             ' Lines with an empty Tip_Podatok or Sifra_Podatok are skipped without error, and
             ' nothing is saved when the key is empty.
+            If bStavki Is Nothing Then Return True
             For i = 0 To UBound(bStavki)
                 If bSifra_Kluc <> "" AndAlso bStavki(i).Tip_Podatok <> "" AndAlso _
                     bStavki(i).Sifra_Podatok <> "" Then
