@@ -117,7 +117,12 @@ Public Class BazaFiRaspr
 	Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlCommand, ByVal SebePodigni As Boolean)
 		With MojCmd
 			.CommandText = "sp_PodigniFiRaspredelba"
-			ParamZaednicki(MojCmd)
+			If SebePodigni Then
+				ParamZaednicki(MojCmd)
+			Else
+				.Parameters.Clear()
+				.Parameters.Add(New SqlParameter("@Sifra_FiRsp", pSifRsp))
+			End If
 		End With
 	End Sub
 	
@@ -179,7 +184,7 @@ Public Class BazaFiRaspr
 		
 		If Not bRaspredelbi Is Nothing Then
 			For I = 0 To UBound(bRaspredelbi)
-				If bRaspredelbi(I).Iznos < 0 Then
+				If bRaspredelbi(I).Proc_Marza < 0 Then
 					NasaGreska.Poraka = resTek.GetStrRob("m-cena") & " " & resTek.GetStrRob("nenegat")
 					Return False
 				End If
