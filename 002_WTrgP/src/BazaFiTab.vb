@@ -386,6 +386,7 @@ Public Class BazaFiTab
             If Not MojRead Is Nothing Then
                 If Not MojRead.IsClosed Then MojRead.Close()
             End If
+            Throw
         End Try
     End Sub
 
