@@ -989,7 +989,7 @@ Public Class BazaFinDok
                 bSifOpiz = sqlRead("sifra_opiz")
             End If
 
-            bDanokNeOdb = Konv.ObjVoDec(sqlRead("sifra_opiz"))
+            bDanokNeOdb = Konv.ObjVoDec(sqlRead("DanokNeOdb"))
 
             sImeOE = sqlRead("ImeOrg")
             sImeDok = sqlRead("ImeDok")
