@@ -35,6 +35,8 @@ End Structure
   ' Polinja za klucot pri podiganje od parametri
   Private pSifra_oe As String
   Private pBroj_dok As String
+  ' Dali posledno podiganje bese spored parametrite
+  Private pOdParam As Boolean
   
 Private bFinRazlStavki() As FinRazlStavki
     
@@ -67,6 +69,7 @@ Protected Overrides Sub KlucReset()
     With MojCmd
       .CommandText = "SP_PodigniRazlFin"
       .Parameters.Clear()
+      pOdParam = Not SebePodigni
       If SebePodigni Then
         ParamKluc(MojCmd)
       Else
@@ -232,17 +235,21 @@ Protected Overrides Sub KlucReset()
         .CommandType = CommandType.StoredProcedure
         .CommandText = "SP_PodigniRazlFin"
         .Parameters.Clear()
-        ParamKluc(cmCmd)
+        If pOdParam Then
+          ParamKluc_OdParam(cmCmd)
+        Else
+          ParamKluc(cmCmd)
+        End If
         .Parameters.Add(New SqlClient.SqlParameter("@Greska", SqlDbType.Int))
         .Parameters("@Greska").Direction = ParameterDirection.Output
       End With
       sqlRead = cmCmd.ExecuteReader(CommandBehavior.Default)
+      DodeliStavkiOdReader(sqlRead)
+      sqlRead.Close()
       If Convert.ToInt32(cmCmd.Parameters("@Greska").Value) <> 0 Then
         MsgBox("Greska - Stavki")
         Exit Sub
       End If
-      DodeliStavkiOdReader(sqlRead)
-      sqlRead.Close()
 
     Catch exPod As Exception
       MessageBox.Show(exPod.GetBaseException.ToString & " " & exPod.Message)
