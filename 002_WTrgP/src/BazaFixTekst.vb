@@ -160,7 +160,7 @@ Public Class BazaFixTekst : Inherits BazaOpstObj
     Protected Overrides Sub Smesti(ByVal sqlRead As SqlClient.SqlDataReader, ByVal DaliSifra As Boolean)
         Try
             If DaliSifra Then
-                bSifraFixTekst = System.Convert.ToInt16(sqlRead.Item("Sifra_FixTekst"))
+                bSifraFixTekst = System.Convert.ToInt32(sqlRead.Item("Sifra_FixTekst"))
             End If
 
 
