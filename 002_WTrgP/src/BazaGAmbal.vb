@@ -117,7 +117,7 @@ Public Class BazaGAmbal
                 ' column keep their new values.
                 If DaliSifra Then bSifra_GAmb = Convert.ToString(.Item("Sifra_GAmb")).Trim()
                 bImeGAmb = Convert.ToString(.Item("ImeGAmb")).Trim()
-                bSodrziAmb = Convert.ToDecimal(.Item("SodrziAmb"))
+                If IsDBNull(.Item("SodrziAmb")) Then bSodrziAmb = 0 Else bSodrziAmb = Convert.ToDecimal(.Item("SodrziAmb"))
             End With
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
