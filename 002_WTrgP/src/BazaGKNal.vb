@@ -44,6 +44,10 @@ Public Class BazaGKNal
         SlBrFakDob = -1
         SlBrUplKup = -1
         SlBrUplDob = -1
+        SlBrDevFakKup = -1
+        SlBrDevFakDob = -1
+        SlBrDevUplKup = -1
+        SlBrDevUplDob = -1
 
         BrisiPodObjekti()
     End Sub
@@ -567,6 +571,10 @@ Public Class BazaGKNal
     Private SlBrFakDob As Integer
     Private SlBrUplKup As Integer
     Private SlBrUplDob As Integer
+    Private SlBrDevFakKup As Integer
+    Private SlBrDevFakDob As Integer
+    Private SlBrDevUplKup As Integer
+    Private SlBrDevUplDob As Integer
 
     Public Property GStav() As BazaGStav()
         Get
@@ -648,6 +656,10 @@ Public Class BazaGKNal
         Dim DiPrazen As Boolean
         Dim MaksB As Integer
 
+        If MojGStavUI Is Nothing Then
+            MojGStav = Nothing
+            Exit Sub
+        End If
         Maks = UBound(MojGStavUI)
         If Maks < 0 Then
             MojGStav = Nothing
@@ -940,6 +952,18 @@ Public Class BazaGKNal
                 ElseIf TekTipDok = TDUplDob Then
                     SlBrUplDob += 1
                     SerBr = SlBrUplDob
+                ElseIf TekTipDok = TDDevFakKup Then
+                    SlBrDevFakKup += 1
+                    SerBr = SlBrDevFakKup
+                ElseIf TekTipDok = TDDevFakDob Then
+                    SlBrDevFakDob += 1
+                    SerBr = SlBrDevFakDob
+                ElseIf TekTipDok = TDDevUplKup Then
+                    SlBrDevUplKup += 1
+                    SerBr = SlBrDevUplKup
+                ElseIf TekTipDok = TDDevUplDob Then
+                    SlBrDevUplDob += 1
+                    SerBr = SlBrDevUplDob
                 End If
                 .ForsNov = True
                 .Sifra_OE = TekOrgEd
