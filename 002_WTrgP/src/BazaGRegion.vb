@@ -119,6 +119,7 @@ Public Class BazaGRegion
             bImeReg = Convert.ToString(sqlRead("ImeRegion")).Trim
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
 	End Sub
 
