@@ -150,6 +150,7 @@ Public Class BazaGSostav
             End With
         Catch x As System.Exception
             MsgBox(x.Message & x.Source & x.GetBaseException().ToString())
+            Throw
         End Try
 
     End Sub
@@ -211,7 +212,11 @@ Public Class BazaGSostav
 		
 		With MojCmd
 			.CommandText = "sp_PodigniGSostav"
-			ParamKluc(MojCmd)
+			If SebePodigni Then
+				ParamKluc(MojCmd)
+			Else
+				ParamKluc_OdParam(MojCmd)
+			End If
 		End With
 	End Sub
 	
@@ -373,7 +378,7 @@ Public Class BazaGSostav
 
             ' Nothing empties the list without calling ObrabCepnat.
             If Value Is Nothing Then
-                bStavki = Nothing
+                ReDim bStavki(-1)
                 Exit Property
             End If
 
@@ -384,11 +389,12 @@ Public Class BazaGSostav
             ReDim mNiza(Upper)
             Array.Copy(Value, mNiza, Upper + 1)
 
-            ' When the length changes, the array is replaced by default elements. Each incoming
-            ' element is then compared with a default, and ObrabCepnat is called once for every
-            ' element that differs.
+            ' When the length changes, the array is replaced by default elements and ObrabCepnat
+            ' is called. Each incoming element is then compared with the stored one, and
+            ' ObrabCepnat is called once for every element that differs.
             If bStavki Is Nothing OrElse mNiza.Length <> bStavki.Length Then
                 ReDim bStavki(Upper)
+                ObrabCepnat(True)
             End If
 
             For i = 0 To Upper
