@@ -494,8 +494,7 @@ Public Class BazaGStav
 
     ''' <summary>
     ''' DaliSifra False keeps the current key and copies only the data fields. A read error is shown
-    ''' in a message box and swallowed, and fields after the failing column keep their earlier
-    ''' values.
+    ''' in a message box and then rethrown to the caller.
     ''' </summary>
     Protected Overrides Sub Smesti(ByVal sqlRead As System.Data.SqlClient.SqlDataReader, ByVal DaliSifra As Boolean)
         Dim TmpAnID As Integer = -1
@@ -544,6 +543,7 @@ Public Class BazaGStav
             bFGrKluc = Konv.ObjVoStr(sqlRead("FGr_Kluc")).Trim
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
@@ -688,12 +688,14 @@ Public Class BazaGStav
 
                     TmpOK = True
                     ' The document is saved first so its AnID exists before the link row that
-                    ' refers to it. If that save fails, only this link is skipped and the loop
-                    ' goes on.
+                    ' refers to it. If that save fails, the method returns False and no further
+                    ' links are written.
                     If MoiFinDok(I).SostObj <> SostDataObj.Nedefiniran Then
                         TmpOK = MoiFinDok(I).Zacuvaj(NasaGreska, MojCmd.Transaction)
                         If TmpOK Then
                             bStVrski(I).sAnID = MoiFinDok(I).AnID
+                        Else
+                            Return False
                         End If
                     End If
 
@@ -802,11 +804,10 @@ Public Class BazaGStav
     ''' </summary>
     Protected Overrides Function DodatnoIzm(ByVal MojCmd As System.Data.SqlClient.SqlCommand) As Boolean
         'prvo briši gi site vrski od avtomatizmi.
-        DodatnoBrisiOdIzm(MojCmd)
+        If Not DodatnoBrisiOdIzm(MojCmd) Then Return False
 
         'potoa dodadi gi ponovo site vrski na avtomatizmi.
-        DodatnoNov(MojCmd)
-        Return True
+        Return DodatnoNov(MojCmd)
     End Function
 
     Private Function DodatnoBrisiOdIzm(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
@@ -876,11 +877,13 @@ Public Class BazaGStav
     End Function
     Private pGStID As Integer
     ''' <summary>
-    ''' The id is stored in pGStID, which ParamKluc_OdParam uses, and the load is started with its
-    ''' first argument False. SebePodigni passes True for the same load.
+    ''' The id is stored in pGStID, which ParamKluc_OdParam uses, and in bGStID, which the load
+    ''' uses. The load is started with its first argument False. SebePodigni passes True for the
+    ''' same load.
     ''' </summary>
     Public Overloads Function Podigni(ByRef ID As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pGStID = Konv.TxtVoInt(ID)
+        bGStID = pGStID
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function
     Private Function SebePodigni() As Boolean
