@@ -95,12 +95,13 @@ Public Class BazaGTipKup
 
     Protected Overrides Sub Smesti(ByVal sqlRead As System.Data.SqlClient.SqlDataReader, ByVal DaliSifra As Boolean)
         Try
-            ' Values are trimmed on load. A DBNull column makes CStr throw, which lands in the
-            ' message box, and the earlier fields keep their values.
+            ' Values are trimmed on load. A DBNull column makes CStr throw; the message box is
+            ' shown and the error is passed on so the load does not succeed.
             If DaliSifra Then bTipKup = CStr(sqlRead("TipKup")).Trim
             bIme = CStr(sqlRead("ImeTipKup")).Trim
         Catch Vc As Exception
             MsgBox(Vc.Message & Vc.Source & Vc.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
     '
