@@ -92,7 +92,7 @@ Public Class BazaGolProdMesto
             If DaliSifra Then bSifra_Golemina = CInt(sqlRead("Sifra_Golemina"))
             ' The name is trimmed on load, as in the ImeGolemina setter, so later comparisons
             ' match.
-            bImeGolemina = CStr(sqlRead("ImeGolemina")).Trim
+            bImeGolemina = Convert.ToString(sqlRead("ImeGolemina")).Trim
         Catch a As Exception
             MsgBox(a.Message & a.Source & a.GetBaseException.ToString)
         End Try
