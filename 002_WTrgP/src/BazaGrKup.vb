@@ -158,19 +158,12 @@ Public Class BazaGrKup
     End Function
 
     Private Function BrisiKomintStavki(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
-        ' A Nothing list issues no delete call.
-        If bStavkiKomint Is Nothing Then Return True
-
+        ' The stored member rows are deleted by group code, whatever the in-memory list holds.
         With MojCmd
-            For i As Integer = 0 To UBound(bStavkiKomint)
-                If bStavkiKomint(i).Sifra_Kup <> "" Then
-                    .CommandText = "SP_BrisiSGrKup"
-                    .Parameters.Clear()
-                    .Parameters.Add(New SqlParameter("@Sif_GrKup", bSif_GrKup))
-                    .ExecuteNonQuery()
-
-                End If
-            Next i
+            .CommandText = "SP_BrisiSGrKup"
+            .Parameters.Clear()
+            .Parameters.Add(New SqlParameter("@Sif_GrKup", bSif_GrKup))
+            .ExecuteNonQuery()
         End With
 
         Return True
@@ -200,8 +193,11 @@ Public Class BazaGrKup
 
         sqlRead = sqlCmd1.ExecuteReader()
 
-        SmestiOrgEd(sqlRead)
-        sqlRead.Close()
+        Try
+            SmestiOrgEd(sqlRead)
+        Finally
+            sqlRead.Close()
+        End Try
 
     End Sub
 
@@ -406,13 +402,16 @@ Public Class BazaGrKup
         Dim i As Integer = -1
         Dim BrojOrgEd As Integer
 
-        ' Holds at most 301 codes (indices 0..300). The array is trimmed to the actual count
-        ' afterwards.
+        ' Starts with 301 slots (indices 0..300) and grows as needed. The array is trimmed to the
+        ' actual count afterwards.
         ReDim Me.b(300)
 
 
         While sqlReadbark.Read
             i += 1
+            If i > UBound(b) Then
+                ReDim Preserve b(i + 100)
+            End If
             BrojOrgEd = i
             b(BrojOrgEd) = Convert.ToString(sqlReadbark("Sifra_Div"))
 
