@@ -142,8 +142,11 @@ Public Class BazaGrKupObj
         ' PodigniKomintStavki filters by bSif_GrKup, so the key must already be stored.
         PodigniKomintStavki(cnTek)
         sqlRead = MojCmd.ExecuteReader()
-        SmestiOrgEd(sqlRead)
-        sqlRead.Close()
+        Try
+            SmestiOrgEd(sqlRead)
+        Finally
+            sqlRead.Close()
+        End Try
     End Sub
 
     Private Sub PodigniKomintStavki(ByVal cnTek As SqlConnection)
@@ -268,11 +271,16 @@ Public Class BazaGrKupObj
 
     Private Sub SmestiOrgEd(ByVal sqlReadbark As SqlDataReader)
         Dim MojRed As Integer = -1
-        ' There is room for 301 codes, indexes 0 to 300, and a 302nd row raises
-        ' IndexOutOfRangeException. No rows leave the same single empty slot as DrugoReset.
-        ReDim bDivizija(300)
+        Dim MaxRed As Integer = 300
+        ' The array starts with 301 slots, indexes 0 to 300, grows 100 slots at a time and is
+        ' trimmed to the rows read. No rows leave the same single empty slot as DrugoReset.
+        ReDim bDivizija(MaxRed)
         While (sqlReadbark.Read())
             MojRed += 1
+            If MojRed > MaxRed Then
+                MaxRed += 100
+                ReDim Preserve bDivizija(MaxRed)
+            End If
             bDivizija(MojRed) = CType(sqlReadbark.Item("Sifra_Div"), String)
         End While
         If MojRed < 0 Then
