@@ -122,11 +122,11 @@ Public Class BazaGrNar
 			' When DaliSifra is False the current key stays and only the other fields are
 			' refreshed.
 			If DaliSifra Then bSifra_GrNar = CInt(sqlRead.Item("Sifra_GrNar"))
-			' A NULL column makes CStr throw. The catch shows a message box, and fields read
-			' before the failure keep their new values.
-			bImeGrNar = CStr(sqlRead.Item("ImeGrNar")).Trim
-			bVlIzlNar = CStr(sqlRead.Item("VlIzlNar")).Trim
-			bSifNarZatv = CStr(sqlRead.Item("SifNarZatv")).Trim
+			' A NULL column is read as an empty string. On other errors the catch shows a message
+			' box, and fields read before the failure keep their new values.
+			bImeGrNar = sqlRead.Item("ImeGrNar").ToString.Trim
+			bVlIzlNar = sqlRead.Item("VlIzlNar").ToString.Trim
+			bSifNarZatv = sqlRead.Item("SifNarZatv").ToString.Trim
 		Catch ex As Exception
 			MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
 		End Try
@@ -144,9 +144,9 @@ Public Class BazaGrNar
 		With MojCmd
 			.CommandText = "sp_PodigniMatic"
 			.Parameters.Clear()
-			' CShort accepts only -32768 to 32767. Larger key text raises OverflowException, and
-			' non-numeric text raises InvalidCastException.
-			.Parameters.Add(New SqlParameter("@Sifra", CShort(pSifra_GrNar)))
+			' CInt accepts the full Integer key range, and non-numeric text raises
+			' InvalidCastException.
+			.Parameters.Add(New SqlParameter("@Sifra", CInt(pSifra_GrNar)))
 			.Parameters.Add(New SqlParameter("@Tabela", "GrNar"))
 		End With
 	End Sub
