@@ -116,9 +116,12 @@ Public Class BazaGrOrg
         End With
 
         sqlRead = MojCmd.ExecuteReader()
-        SmestiOrgEd(sqlRead)
-        ' The reader is closed here so the shared connection can run the next command.
-        sqlRead.Close()
+        Try
+            SmestiOrgEd(sqlRead)
+        Finally
+            ' The reader is closed here so the shared connection can run the next command.
+            sqlRead.Close()
+        End Try
 
     End Sub
 
@@ -323,14 +326,15 @@ Public Class BazaGrOrg
     End Sub
 
     ''' <summary>
-    ''' Fills the member unit codes from the reader of sp_lkpSGrOrg. Room is made for 301 codes
-    ''' (indices 0 to 300), and the array is then cut down to the number of rows read.
+    ''' Fills the member unit codes from the reader of sp_lkpSGrOrg. Room is first made for 301 codes
+    ''' (indices 0 to 300) and grown when more rows come, and the array is then cut down to the number of rows read.
     ''' </summary>
     Private Sub SmestiOrgEd(ByVal sqlReadbark As SqlClient.SqlDataReader)
         Dim I As Integer = -1
         ReDim bSifraOE(300)
         Do While sqlReadbark.Read
             I += 1
+            If I > UBound(bSifraOE) Then ReDim Preserve bSifraOE(I * 2)
             bSifraOE(I) = sqlReadbark("Sifra_oe")
         Loop
         ' With no rows the array is set back to one empty entry, the same shape DrugoReset leaves.
@@ -454,10 +458,11 @@ Public Class BazaGrOrg
             ReDim PomNiza(MaksInd)
             Array.Copy(Value, PomNiza, MaksInd + 1)
 
-            ' A different length re-creates bSifraOE with every entry cleared, so each new entry
-            ' then counts as a change. Entries are trimmed when stored.
+            ' A different length re-creates bSifraOE with every entry cleared and marks the object
+            ' changed. Entries are trimmed when stored.
             If PomNiza.Length <> bSifraOE.Length Then
                 ReDim bSifraOE(MaksInd)
+                ObrabCepnat(True)
             End If
             For I = 0 To MaksInd
                 If PomNiza(I) <> bSifraOE(I) Then
