@@ -89,8 +89,12 @@ Public Class BazaGrPat : Inherits BazaOpstObj
             .Parameters.Add(New SqlParameter("@Sif_GrPat", pSif_GrPat))
         End With
         SqlReadbark = MojCmd.ExecuteReader
-        SmestiOrgEd(SqlReadbark)
-        SqlReadbark.Close()
+        Try
+            SmestiOrgEd(SqlReadbark)
+        Finally
+            SqlReadbark.Close()
+            MojCmd.Dispose()
+        End Try
     End Sub
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlCommand, ByRef pSif_GrPat As String)
         'Overrided
@@ -190,7 +194,7 @@ Public Class BazaGrPat : Inherits BazaOpstObj
     ''' Smestuvanje na patnicite od grupata
     ''' </summary>
     Private Sub SmestiOrgEd(ByVal sqlReadbark As SqlClient.SqlDataReader)
-        'Najgolem broj na patnici vo grupata
+        'Pocetna golemina na nizata za patnicite vo grupata
         Dim MAXORGED As Integer = 200
         ' This starts at -1 so that after n rows it holds n-1. For example, 3 rows leave 2, and
         ' the array is trimmed to 3 entries.
@@ -198,6 +202,9 @@ Public Class BazaGrPat : Inherits BazaOpstObj
         ReDim bSifraPat(MAXORGED)
         While sqlReadbark.Read
             inti = inti + 1
+            If inti > UBound(bSifraPat) Then
+                ReDim Preserve bSifraPat(inti + MAXORGED)
+            End If
             bSifraPat(inti) = Convert.ToString(sqlReadbark("Sifra_Pat"))
         End While
         ' With no rows, one empty slot is kept, so UBound loops still run and find nothing.
@@ -245,10 +252,11 @@ Public Class BazaGrPat : Inherits BazaOpstObj
             Golemina = UBound(Value)
             ReDim Nova(Golemina)
             Array.Copy(Value, Nova, Golemina + 1)
-            ' On a size change the field is re-dimensioned blank, so every position compares as
-            ' changed and is overwritten.
+            ' On a size change the field is re-dimensioned blank and the object is marked
+            ' changed; positions that differ are overwritten.
             If Nova.Length <> bSifraPat.Length Then
                 ReDim bSifraPat(Golemina)
+                ObrabCepnat(True)
             End If
             For inti = 0 To Golemina
                 If Not Nova(inti) = bSifraPat(inti) Then
