@@ -49,7 +49,7 @@ Public Class BazaGrpGrpOrg
                 ' Rows whose code is empty or only spaces are skipped. RbrGrOrg is saved as
                 ' given, so a skipped row leaves a gap in the order numbers; nothing is
                 ' renumbered.
-                If sGrupiOrg(nI).Sif_GrOrg.Trim <> "" Then
+                If Trim(sGrupiOrg(nI).Sif_GrOrg) <> "" Then
                     nBroj += 1
                     .CommandText = "sp_ZacuvajGrpGrpOrg"
                     .Parameters.Clear()
