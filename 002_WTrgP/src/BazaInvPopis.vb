@@ -171,7 +171,12 @@ Public Class BazaInvPopis
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlClient.SqlCommand, ByVal SebePodigni As Boolean)
         With MojCmd
             .CommandText = "sp_PodigniInvPopis"
-            ParamKluc(MojCmd)
+            If SebePodigni Then
+                ParamKluc(MojCmd)
+            Else
+                .Parameters.Clear()
+                ParamKluc_OdParam(MojCmd)
+            End If
         End With
     End Sub
 
@@ -363,7 +368,7 @@ Public Class BazaInvPopis
             Dim A As InvPopis()
             Dim iPlus As Integer
             If Velicina Is Nothing Then
-                bStavkiInvPopis = Nothing
+                ReDim bStavkiInvPopis(-1)
             Else
                 wTo = UBound(Velicina)
                 ReDim A(wTo)
