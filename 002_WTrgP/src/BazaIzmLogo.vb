@@ -471,10 +471,12 @@ Public Class BazaIzmLogo
                 If bTipObr.Trim = "0" Then bTipObr = ""
             End If
 
-            ' A null Picture column does not clear the array. Whatever image the object
-            ' already held stays after the load.
+            ' A null Picture column clears the array, so no earlier image stays after the
+            ' load.
             If sqlRead("Picture") IsNot DBNull.Value Then
                 bPicture = CType(sqlRead("Picture"), Byte())
+            Else
+                bPicture = Nothing
             End If
 
             bImeFile = Konv.ObjVoStr(sqlRead("ImeFile"))
@@ -588,8 +590,8 @@ Public Class BazaIzmLogo
             If bDecCena.Trim = "" Or bDecCena Is DBNull.Value Then bDecCena = "2"
 
             bKasa = Konv.ObjVoStr(sqlRead("Kasa"))
-            If bIznSoBukvi.Trim = "" Or bIznSoBukvi Is DBNull.Value Then bIznSoBukvi = "3"
             bIznSoBukvi = Konv.ObjVoStr(sqlRead("IznSoBukvi"))
+            If bIznSoBukvi.Trim = "" Or bIznSoBukvi Is DBNull.Value Then bIznSoBukvi = "N"
             bPrikBarKod = Konv.ObjVoStr(sqlRead("PrikBarKod"))
             If bPrikBarKod.Trim = "" Or bPrikBarKod Is DBNull.Value Then bPrikBarKod = "N"
             bPrikKontrBr = Konv.ObjVoStr(sqlRead("PrikKontrBr"))
@@ -652,10 +654,11 @@ Public Class BazaIzmLogo
             bPaperSize = Konv.ObjVoStr(sqlRead("PaperSize"))
 
         Catch ex As Exception
-            ' Any failure part-way through only shows a message box and is not rethrown.
+            ' Any failure part-way through shows a message box and is rethrown.
             ' Fields read before the failure hold the new row, the rest keep their previous
-            ' values, and the caller is not told.
+            ' values, and the caller sees that the load failed.
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
     ''' <summary>
