@@ -181,7 +181,7 @@ Public Class BazaKLista
         With MojCmd
             .CommandText = "sp_PodigniKlistaD"
             .Parameters.Clear()
-            ParamKluc(MojCmd)
+            If SebePodigni Then ParamKluc(MojCmd) Else ParamKluc_OdParam(MojCmd)
         End With
     End Sub
 
@@ -363,6 +363,7 @@ Public Class BazaKLista
         End Get
         Set(ByVal Value As KLista())
             If Value Is Nothing Then
+                If Not bStavkiKLista Is Nothing AndAlso bStavkiKLista.Length > 0 Then ObrabCepnat(True)
                 bStavkiKLista = Nothing
                 Exit Property
             End If
@@ -380,6 +381,7 @@ Public Class BazaKLista
             ' ReDim resets every element to its default. After a length change, each new element
             ' that differs from that default is flagged.
             If bStavkiKLista Is Nothing OrElse lokVrednDzv.Length <> bStavkiKLista.Length Then
+                If Not bStavkiKLista Is Nothing AndAlso lokVrednDzv.Length < bStavkiKLista.Length Then ObrabCepnat(True)
                 ReDim bStavkiKLista(lokStavkiDzv)
             End If
 
