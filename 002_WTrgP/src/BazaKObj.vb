@@ -348,7 +348,7 @@ Public Class BazaKObj
 
             .Parameters.Add(New SqlClient.SqlParameter("@Telefon", bTelefon))
             .Parameters.Add(New SqlClient.SqlParameter("@Tel1", bTel1))
-            .Parameters.Add(New SqlClient.SqlParameter("@Tel2", ""))
+            .Parameters.Add(New SqlClient.SqlParameter("@Tel2", bTel2))
             .Parameters.Add(New SqlClient.SqlParameter("@TelMobil", bTelMob))
             .Parameters.Add(New SqlClient.SqlParameter("@Fax", bFax))
             .Parameters.Add(New SqlClient.SqlParameter("@Telex", ""))
@@ -375,7 +375,7 @@ Public Class BazaKObj
             ' then uses the procedure's declared default for an omitted parameter.
             If Not bSifKDrugo11 = "" Then .Parameters.Add(New SqlClient.SqlParameter("@KDrugo11", Konv.ObjVoInt(bSifKDrugo11)))
             If Not bSifKDrugo12 = "" Then .Parameters.Add(New SqlClient.SqlParameter("@KDrugo12", Konv.ObjVoInt(bSifKDrugo12)))
-            .Parameters.Add(New SqlClient.SqlParameter("@Sifra_nivo", DBNull.Value))
+            .Parameters.Add(New SqlClient.SqlParameter("@Sifra_nivo", IIf(bSifNivo = "", DBNull.Value, bSifNivo)))
             .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Tip", IIf(bSifTip = "", DBNull.Value, bSifTip)))
             .Parameters.Add(New SqlClient.SqlParameter("@Star_kup", IIf(bStar_kup = "", DBNull.Value, bStar_kup)))
 
