@@ -160,7 +160,7 @@ Public Class BazaKartKor : Inherits BazaOpstObj
 
             ' An empty array has UBound -1, so the loop does not run.
             For I = 0 To UBound(acKorDetaliStr)
-                If acKorDetaliStr(I).Sifra_Kor.Trim <> "" AndAlso acKorDetaliStr(I).Rbr_Detal <> 0 AndAlso acKorDetaliStr(I).Tip_Detal <> "" Then
+                If Trim(acKorDetaliStr(I).Sifra_Kor) <> "" AndAlso acKorDetaliStr(I).Rbr_Detal <> 0 AndAlso acKorDetaliStr(I).Tip_Detal <> "" Then
                     .Parameters.Clear()
                     .Parameters.Add(New SqlParameter("@Sifra_Kor", acKorDetaliStr(I).Sifra_Kor))
                     .Parameters.Add(New SqlParameter("@Tip_Detal", acKorDetaliStr(I).Tip_Detal))
