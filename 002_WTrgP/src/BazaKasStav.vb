@@ -550,8 +550,11 @@ Public Class BazaKasStav
             End If
         End With
         drPom = cmdOtv.ExecuteReader
-        SmestiStavki(drPom)
-        drPom.Close()
+        Try
+            SmestiStavki(drPom)
+        Finally
+            drPom.Close()
+        End Try
 
         ' Podigni detal
         Dim cmdDetal As New SqlClient.SqlCommand
