@@ -50,6 +50,7 @@ Public Class BazaKasStav1
     Protected Overrides Function DodatnoNov(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
         With MojCmd
             Dim I As Integer
+            If bKasStav Is Nothing Then Return True
             For I = 0 To UBound(bKasStav)
                 ' A line whose Broj_Dok is 0 is treated as empty and is not saved.
                 If bKasStav(I).Broj_Dok <> 0 Then
@@ -339,6 +340,7 @@ Public Class BazaKasStav1
         End Get
         Set(ByVal Value As KasStav())
             If Value Is Nothing Then
+                If bKasStav IsNot Nothing Then ObrabCepnat(True)
                 bKasStav = Nothing
             Else
                 Dim I As Integer, LenV As Integer = UBound(Value), np_Smetka(LenV) As KasStav
@@ -346,7 +348,7 @@ Public Class BazaKasStav1
                 Array.Copy(Value, np_Smetka, LenV + 1)
                 ' When the line count changes, the array is recreated, so every incoming line
                 ' counts as a change.
-                If bKasStav Is Nothing OrElse np_Smetka.Length <> bKasStav.Length Then ReDim bKasStav(LenV)
+                If bKasStav Is Nothing OrElse np_Smetka.Length <> bKasStav.Length Then ReDim bKasStav(LenV) : ObrabCepnat(True)
                 For I = 0 To LenV
                     ' The object is marked changed only for lines that differ, so assigning
                     ' identical lines leaves it unchanged.
