@@ -157,7 +157,11 @@ Public Class BazaKatAsortListi
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlClient.SqlCommand, ByVal SebePodigni As Boolean)
         With MojCmd
             .CommandText = "sp_PodigniKatAsortListi"
-            ParamKluc(MojCmd)
+            If SebePodigni Then
+                ParamKluc(MojCmd)
+            Else
+                ParamKluc_OdParam(MojCmd)
+            End If
             .Parameters.Add(New SqlParameter("@KatAsortPoSto", bKatAsortPoSto))
         End With
     End Sub
@@ -173,7 +177,7 @@ Public Class BazaKatAsortListi
                     ParamKluc(MojCmd)
                     .Parameters.Add(New SqlParameter("@Sifra1", bKatAsortLst1(I).Sifra1))
                     ' An empty second code is saved as NULL.
-                    .Parameters.Add(New SqlParameter("@Sifra2", IIf(bKatAsortLst1(I).Sifra2.Trim = "", DBNull.Value, bKatAsortLst1(I).Sifra2)))
+                    .Parameters.Add(New SqlParameter("@Sifra2", IIf(Trim(bKatAsortLst1(I).Sifra2) = "", DBNull.Value, bKatAsortLst1(I).Sifra2)))
                     .Parameters.Add(New SqlParameter("@Reden_broj", bKatAsortLst1(I).Reden_Broj))
                     .ExecuteNonQuery()
                 End If
@@ -266,6 +270,7 @@ Public Class BazaKatAsortListi
                 ' compared one by one, and only rows that differ mark the record as changed.
                 If bKatAsortLst1 Is Nothing OrElse tBoc.Length <> bKatAsortLst1.Length Then
                     ReDim bKatAsortLst1(N)
+                    ObrabCepnat(True)
                 End If
 
                 For I = 0 To N
