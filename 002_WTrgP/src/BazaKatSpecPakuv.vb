@@ -134,6 +134,7 @@ Public Class BazaKatSpecPakuv
         End With
 
         sqlRead = cm.ExecuteReader()
+        Try
 
         ' When rows were taken from another article through DrugPodigni, the key goes back to the
         ' original article once the reader is open, so a later save writes those rows under it.
@@ -163,7 +164,10 @@ Public Class BazaKatSpecPakuv
 
         End While
 
-        sqlRead.Close()
+        Finally
+            sqlRead.Close()
+            cm.Dispose()
+        End Try
         ' Trims the unused slots, so UBound equals the index of the last row read.
         ReDim Preserve bStavki(istc)
 
@@ -259,7 +263,7 @@ Public Class BazaKatSpecPakuv
             MsgBox("DodBrs: " & ex.Message)
         End Try
 
-        Return True
+        Return Vrak
     End Function
     Private Sub ParamKluc(ByVal MojCmd As SqlClient.SqlCommand)
         With MojCmd
