@@ -406,9 +406,12 @@ Public Class BazaKnigaTrg
             Return bUplata_DR
         End Get
         Set(ByVal Value As Decimal)
-            ' Unlike the other setters, this one neither compares nor calls ObrabCepnat. Changing
-            ' it alone does not flag the object.
-            bUplata_DR = Value
+            ' Like the other setters, this one compares and calls ObrabCepnat. Changing
+            ' it alone flags the object.
+            If Value <> bUplata_DR Then
+                bUplata_DR = Value
+                ObrabCepnat(True)
+            End If
         End Set
     End Property
 
