@@ -231,13 +231,14 @@ Public Class BazaKomLimitDiv
 		End Get
 		Set(ByVal Value As KomDiv())
 			' The incoming array is copied, so later edits to the caller's array do not touch the
-			' stored rows. Only rows that differ from the stored ones mark the object as changed.
+			' stored rows. Rows that differ from the stored ones, or a change in the number of rows,
+			' mark the object as changed.
 			' When the length differs, the stored array is rebuilt empty, so every non-default row
 			' counts as changed.
-			If Value Is Nothing Then bStavki = Nothing : Exit Property
+			If Value Is Nothing Then ReDim Value(-1)
 			Dim i As Integer, j As Integer = UBound(Value), Stara(j) As KomDiv
 			Array.Copy(Value, Stara, j + 1)
-			If bStavki Is Nothing OrElse Stara.Length <> bStavki.Length Then ReDim bStavki(j)
+			If bStavki Is Nothing OrElse Stara.Length <> bStavki.Length Then ReDim bStavki(j) : ObrabCepnat(True)
 			For i = 0 To j
 				If Not Stara(i).Equals(bStavki(i)) Then bStavki(i) = Stara(i) : ObrabCepnat(True)
 			Next
