@@ -261,7 +261,7 @@ Public Class BazaKomint
 
     ''' <summary>
     ''' Bank rows are always deleted. Rep rows are deleted unless KomintPat is "N". The picture row
-    ''' is deleted only when a picture was loaded.
+    ''' is deleted only when a picture was loaded or one is held in memory.
     ''' </summary>
     Protected Overrides Function DodatnoBrisi(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
         'Jan 2008
@@ -276,11 +276,11 @@ Public Class BazaKomint
 
     'Nov 21.12.2007
     Private Function BrisiKomSliki(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
-        ' The picture row is deleted only when this object actually read a picture on load. With
-        ' DigniSlikaDali off, bImaseSlika stays False. An update then neither deletes the stored
-        ' picture nor, while bSlika is Nothing, writes one, so the stored picture is left as it
-        ' was.
-        If Not bImaseSlika Then Return True
+        ' The picture row is deleted only when this object read a picture on load or holds one
+        ' to write. With DigniSlikaDali off, bImaseSlika stays False. An update then neither
+        ' deletes the stored picture nor, while bSlika is Nothing, writes one, so the stored
+        ' picture is left as it was.
+        If Not bImaseSlika AndAlso bSlika Is Nothing Then Return True
         With MojCmd
             .CommandType = CommandType.StoredProcedure
             .CommandText = "sp_BrisiKomSliki"
