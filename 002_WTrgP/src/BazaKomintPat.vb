@@ -87,6 +87,7 @@ Public Class BazaKomintPat
 		With MojCmd
 			.CommandText = "sp_PodigniKomintPatPat"
 			ParamZaednicki(MojCmd)
+			If Not SebePodigni Then .Parameters("@Sifra_Pat").Value = pSifPat
 		End With
 	End Sub
 	''' <summary>
