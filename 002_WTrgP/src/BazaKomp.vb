@@ -157,6 +157,7 @@ Public Class BazaKomp
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
 
                 .ExecuteNonQuery()
+                If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then Return False
             End With
         Next i
         Return True
@@ -293,14 +294,15 @@ Public Class BazaKomp
             End With
 
             sqlRead = sqlComm.ExecuteReader()
+            Dim lStari() As StaKomp = bStaKomp
+            DodeliStavkiOdReader(sqlRead)
+            sqlRead.Close()
             Dim lGreska As Integer = Convert.ToInt32(sqlComm.Parameters("@Greska").Value)
 
             If lGreska <> 0 Then
+                bStaKomp = lStari
                 MsgBox("Greska - Dodaj STAKOMPENZ")
                 Return
-            Else
-                DodeliStavkiOdReader(sqlRead)
-                sqlRead.Close()
             End If
 
         Catch ex As Exception
