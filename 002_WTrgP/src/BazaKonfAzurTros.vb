@@ -242,6 +242,7 @@ Public Class BazaKonfAzurTros
                 ' A change in length clears every slot to its default. Each slot that differs from
                 ' the new value is then overwritten and marks the object as changed.
                 If bStavki Is Nothing OrElse temp.Length <> bStavki.Length Then
+                    If bStavki IsNot Nothing Then ObrabCepnat(True)
                     ReDim bStavki(ubStavki)
                 End If
 
