@@ -471,13 +471,13 @@ Public Class BazaKonsDok
 
             DrDok = MojCmd.ExecuteReader(CommandBehavior.Default)
 
+            DodeliStavkiOdReader(DrDok)
+            DrDok.Close()
+
             If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Nema Stavki")
                 Exit Sub
             End If
-
-            DodeliStavkiOdReader(DrDok)
-            DrDok.Close()
 
             Podigni_1_Dokr(cnTek)
 
