@@ -332,6 +332,7 @@ Public Class BazaKredit
         End With
 
         sqlVr = cmdTrgKred.ExecuteReader
+        Try
         With sqlVr
             Do While .Read
                 pos = pos + 1
@@ -364,7 +365,9 @@ Public Class BazaKredit
 
         End With
 
-        sqlVr.Close()
+        Finally
+            sqlVr.Close()
+        End Try
 
     End Sub
 
@@ -573,7 +576,7 @@ Public Class BazaKredit
 
     Private Sub ParamKluc_OdParam(ByVal MojCmd As System.Data.SqlClient.SqlCommand)
         With MojCmd
-            .Parameters.Add(New SqlParameter("@Broj", pSifOe))
+            .Parameters.Add(New SqlParameter("@Sifra_oe", pSifOe))
             .Parameters.Add(New SqlParameter("@Broj_kredit", pBroj_Kredit))
         End With
     End Sub
