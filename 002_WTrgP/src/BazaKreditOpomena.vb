@@ -178,7 +178,7 @@ Public Class BazaKreditOpomena
 
     Private Sub ParamKluc_OdParam(ByVal MojCmd As System.Data.SqlClient.SqlCommand)
         With MojCmd
-            .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Broj", pSifOe))
+            .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Sifra_oe", pSifOe))
             .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Broj_kredit", pBroj_Kredit))
             .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Broj_Opomena", pBroj_Opomena))
         End With
