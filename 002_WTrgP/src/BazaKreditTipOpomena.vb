@@ -97,13 +97,14 @@ Public Class BazaKreditTipOpomena
             bImeTipOpomena = Convert.ToString(sqlRead("ImeTipOpomena")).Trim
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlCommand, ByRef pSifra_tar As String)
         ' pSifra_tar is ByRef, so whatever SifraAdj leaves in it is both sent to the procedure and
         ' returned to the caller.
-        Sifrovnici.SifraAdj("KreditStatus", pSifra_tar)
+        Sifrovnici.SifraAdj("KreditTipOpomena", pSifra_tar)
         With MojCmd
             .CommandText = "sp_PodigniMatic"
             .Parameters.Clear()
