@@ -145,7 +145,7 @@ Public Class BazaKreditTrans
     End Sub
     Private Sub ParamKluc_OdParam(ByVal MojCmd As SqlCommand)
         With MojCmd
-            .Parameters.Add(New SqlParameter("@Broj", pSifOe))
+            .Parameters.Add(New SqlParameter("@Sifra_oe", pSifOe))
             .Parameters.Add(New SqlParameter("@Broj_kredit", pBroj_Kredit))
             .Parameters.Add(New SqlParameter("@Rbr_KreditTrans", pRbr_KreditTrans))
         End With
@@ -165,13 +165,16 @@ Public Class BazaKreditTrans
         End If
 
         Dim Porack As String
-        Dim i As Integer = 0
-        Dim wSifOe As Integer = bacVrskiZatv(i).Sifra_Oe
-        Dim wBrojKredit As Integer = bacVrskiZatv(i).Broj_Kredit
-        Dim j As Integer = bacVrskiZatv(i).Rbr_KreditTrans
-        Dim Iznos As Decimal = bacVrskiZatv(i).Iznos
-        Dim Datum_Zatv As Date = bacVrskiZatv(i).Datum_Zatv
-        Dim rVal As Boolean = BazaTenokKreditVrskaZatv.ZacuvajKreditVrskaZatv(MojCmd, TxtVoInt(bSifOE), bBroj_kredit, bRbr_KreditTrans, wSifOe, wBrojKredit, j, Iznos, Datum_Zatv, Porack)
+        Dim rVal As Boolean = True
+        For i As Integer = 0 To bacVrskiZatv.Length - 1
+            Dim wSifOe As Integer = bacVrskiZatv(i).Sifra_Oe
+            Dim wBrojKredit As Integer = bacVrskiZatv(i).Broj_Kredit
+            Dim j As Integer = bacVrskiZatv(i).Rbr_KreditTrans
+            Dim Iznos As Decimal = bacVrskiZatv(i).Iznos
+            Dim Datum_Zatv As Date = bacVrskiZatv(i).Datum_Zatv
+            rVal = BazaTenokKreditVrskaZatv.ZacuvajKreditVrskaZatv(MojCmd, TxtVoInt(bSifOE), bBroj_kredit, bRbr_KreditTrans, wSifOe, wBrojKredit, j, Iznos, Datum_Zatv, Porack)
+            If Not rVal Then Exit For
+        Next
         Return rVal
     End Function
 
