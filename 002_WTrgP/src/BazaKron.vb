@@ -266,7 +266,7 @@ Public Class BazaTrosPatn
             MsgBox("DodBrs: " & ex.Message)
         End Try
 
-        Return (True)
+        Return (rVal2)
     End Function
 
     Public Overrides Function KompletenKluc(ByVal GledajBroj As Boolean) As Boolean
@@ -333,7 +333,7 @@ Public Class BazaTrosPatn
 
             ' Nothing clears the list instead of leaving the old rows in place.
             If Value Is Nothing Then
-                bStavki = Nothing : Exit Property
+                bStavki = New StTrosPatn() {} : Exit Property
             End If
 
             Nas = UBound(Value)
@@ -483,7 +483,7 @@ Public Class BazaTrosokVid
         With MojCmd
             .CommandText = "sp_PodigniMatic"
             .Parameters.Clear()
-            .Parameters.Add(New SqlParameter("@Sifra", Konv.TxtVoInt16(pSifra_TrosV)))
+            .Parameters.Add(New SqlParameter("@Sifra", Konv.TxtVoInt(pSifra_TrosV)))
             .Parameters.Add(New SqlParameter("@Tabela", "TROSOKVID"))
         End With
     End Sub
