@@ -283,6 +283,8 @@ Public Class BazaLPopis
         Dim X As Integer
         Dim KontrSer As String
 
+        If bStavkiLPopis Is Nothing Then Return True
+
         With MojCmd
             For X = 0 To UBound(bStavkiLPopis)
                 ' Lines without an item code are skipped, not saved.
@@ -563,6 +565,7 @@ Public Class BazaLPopis
             ' marks the object changed, and identical input leaves the state untouched.
             If bStavkiLPopis Is Nothing OrElse wTab.Length <> bStavkiLPopis.Length Then
                 ReDim bStavkiLPopis(wUBVal)
+                ObrabCepnat(True)
             End If
 
             For vInd = 0 To wUBVal
