@@ -203,6 +203,8 @@ Public Class BazaLayOutElem
             End With
         Catch ex As Exception
 
+            MessageBox.Show(ex.GetBaseException.ToString & " " & ex.Message)
+
         End Try
 
     End Function
@@ -302,15 +304,15 @@ Public Class BazaLayOutElem
 
             sqlRead = MojCmd.ExecuteReader(CommandBehavior.Default)
 
-            If System.Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
-                MsgBox("Greska - Dodaj ")
-                Exit Sub
-            End If
-
             ' The unit array is replaced as a whole by what the procedure returns.
             DodeliStavkiOdReader(sqlRead)
 
             sqlRead.Close()
+
+            If System.Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
+                MsgBox("Greska - Dodaj ")
+                Exit Sub
+            End If
 
         Catch ex As Exception
 
