@@ -278,6 +278,7 @@ Public Class BazaLstPartic
                 If bStavkiParic Is Nothing OrElse ValMat.Length <> bStavkiParic.Length _
                 Then
                     ReDim bStavkiParic(bound)
+                    ObrabCepnat(True)
                 End If
 
                 For brojac = 0 To bound
