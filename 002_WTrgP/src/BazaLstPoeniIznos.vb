@@ -258,7 +258,7 @@ Public Class BazaLstPoeniIznos
 
 #Region " Properties "
     ''' <summary>
-    ''' A different length reallocates the store. Elements are then compared one by one, and only
+    ''' A different length reallocates the store and marks the object changed. Elements are then compared one by one, and only
     ''' differing ones are replaced, each marking the object changed.
     ''' </summary>
     Public Property StavkiLstPoeniIznos() As LstPoeniIznos()
@@ -267,6 +267,9 @@ Public Class BazaLstPoeniIznos
         End Get
         Set(ByVal Value As LstPoeniIznos())
             If Value Is Nothing Then
+                If bStavkiParic IsNot Nothing Then
+                    ObrabCepnat(True)
+                End If
                 bStavkiParic = Nothing
             Else
                 Dim bound As Integer
@@ -281,6 +284,7 @@ Public Class BazaLstPoeniIznos
                 If bStavkiParic Is Nothing OrElse ValMat.Length <> bStavkiParic.Length _
                 Then
                     ReDim bStavkiParic(bound)
+                    ObrabCepnat(True)
                 End If
 
                 For brojac = 0 To bound
