@@ -83,9 +83,10 @@ Public Class BazaMagDokRabNal
             UnvPodigniMagStavr(cnTek, DokrID, MagStavr)
         Catch Ex As Exception
             Uspesno = False
-            ' Errors are shown to the user and not rethrown, so the caller goes on as if the load
-            ' had finished.
+            ' Errors are shown to the user and then rethrown, so the caller does not go on as if the
+            ' load had finished.
             MessageBox.Show(Ex.GetBaseException().ToString & " " & Ex.Message)
+            Throw
         End Try
     End Sub
 #End Region
