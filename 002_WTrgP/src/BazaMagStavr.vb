@@ -1080,14 +1080,14 @@ Public Class BazaMagStavr
                 .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                 UnvReader = MojCmd.ExecuteReader
-                If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
-                    MsgBox("Greska - Podigni MagStavr")
-                    Return False
-                End If
 
                 UnvDodeliStavkiOdEvReader(UnvReader, bacMagStavr)
 
                 UnvReader.Close()
+                If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
+                    MsgBox("Greska - Podigni MagStavr")
+                    Return False
+                End If
                 Return True
             End With
         Catch ex As Exception
@@ -1111,13 +1111,13 @@ Public Class BazaMagStavr
                 .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                 UnvReader = MojCmd.ExecuteReader
+                UnvDodeliStavkiOdEvReader(UnvReader, bacMagStavr)
+
+                UnvReader.Close()
                 If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
                     MsgBox("Greska - Podigni MagStavr")
                     Return False
                 End If
-                UnvDodeliStavkiOdEvReader(UnvReader, bacMagStavr)
-
-                UnvReader.Close()
                 Return True
             End With
         Catch ex As Exception
@@ -1422,8 +1422,8 @@ Public Class BazaMagStavr
             ' with no rows adds no lines. An exception shows the message and falls back to
             ' generating the lines.
             If DaliImaAltkolicina AndAlso wDokrID > 0 Then
+                Dim MojPom2Cmd As New SqlClient.SqlCommand, PomReader As SqlDataReader = Nothing
                 Try
-                    Dim MojPom2Cmd As New SqlClient.SqlCommand, PomReader As SqlDataReader
 
                     With MojPom2Cmd
                         .Connection = cn
@@ -1446,7 +1446,7 @@ Public Class BazaMagStavr
                             .STRbr = wKolkuMag + iBrStav + 1
                             .STVlIzl = wVlIzl
                             .Sifra_Art = wSifArt
-                            .Kolic = ObjVoDec(PomReader("Kolic"))
+                            .Kolic = Math.Abs(ObjVoDec(PomReader("Kolic")))
                             .Paketi = ObjVoDec(PomReader("Paketi"))
                             .SpecOzn = ObjVoStr(PomReader("SpecOzn"))
                             .LotBr = ObjVoStr(PomReader("LotBr"))
@@ -1454,6 +1454,9 @@ Public Class BazaMagStavr
                             .SifraKatPak = ObjVoStr(PomReader("Sifra_KatPak"))
                             .SifraKatStatus = ObjVoStr(PomReader("Sifra_KatStatus"))
                             .LokacPrima = ObjVoStr(PomReader("LokacPrima"))
+                            .RokRed = ObjVoStr(PomReader("RokRed"))
+                            .WHMSys = ObjVoStr(PomReader("WHMSys"))
+                            .Sifra_Oe_WHM = ObjVoInt(PomReader("Sifra_Oe_WHM"))
                             .AltSerBr = ObjVoStr(PomReader("AltSerBr"))
                             ' An AltSerBr that TxtVoDec reads as 0 becomes "1".
                             If TxtVoDec(.AltSerBr) = 0 Then .AltSerBr = "1"
@@ -1468,6 +1471,7 @@ Public Class BazaMagStavr
                     PodignatoPoAltKol = True
 
                 Catch ex As Exception
+                    If PomReader IsNot Nothing AndAlso PomReader.IsClosed = False Then PomReader.Close()
                     MessageBox.Show(ex.Message)
 
                 End Try
