@@ -503,15 +503,22 @@ Public Class BazaMagZapPrerab : Inherits BazaOpstObj
             bRabNalID = CType(sqlRead("RabNalID"), Int32)
             bOpis = CType(sqlRead("Opis"), String)
             bZabel = CType(sqlRead("Zabel"), String)
-            bSifraOeProiz = CType(sqlRead("sifra_oePrim"), String)
+            bSifraOeProiz = Convert.ToString(sqlRead("sifra_oePrim"))
             bAltBrojRN = CType(sqlRead("Alt_BrojRN"), String)
             bDogovor = CType(sqlRead("Dogovor"), String)
-            bSifra_Kup = CType(sqlRead("sifra_kup"), String)
+            bSifra_Kup = Convert.ToString(sqlRead("sifra_kup"))
             bDatum_Otv = Konv.ObjVoDate(sqlRead("datum_otv"))
             bDatum_Zatv = Konv.ObjVoDate(sqlRead("datum_zatv"))
             bDatum_Dog = Konv.ObjVoDate(sqlRead("datum_dog"))
             bDatum_Rok = Konv.ObjVoDate(sqlRead("datum_rok"))
             bBrGotovi = Konv.ObjVoInt(sqlRead("BrGotovi"))
+            If IsDBNull(sqlRead("Pomosen")) Then
+                bPomosen = "N"
+            Else
+                bPomosen = CType(sqlRead("Pomosen"), String)
+            End If
+            bSemaFix = Konv.ObjVoInt(sqlRead("Sema_Fix"))
+            bSemaSurovGotov = Convert.ToString(sqlRead("Sema_Surov_Gotov"))
 
         Catch ex As Exception
             MsgBox("Smesti: " & ex.Message & ex.Source & ex.GetBaseException.ToString)
@@ -619,6 +626,7 @@ Public Class BazaMagZapPrerab : Inherits BazaOpstObj
         Dim NemaGreska As Greski
         Dim bazaOe As New BazaOrgEd
         If bazaOe.Podigni(bSifraOeProiz, PodigniOpcii.Postoecki, NemaGreska) Then
+            bOEDanCenaProiz = bazaOe.CeniSoDanok
             bOEAltKolicProiz = bazaOe.AltKolicDali
             bLotoviEvidProiz = bazaOe.LotoviEvid
         End If
