@@ -91,7 +91,11 @@ Public Class BazaMarketi
             Return False
         End If
 
-        ' Only the name is required. Server, database and the two counts may stay empty or zero.
+        ' Only the name is required. Server and database may stay empty; the two counts must be
+        ' whole numbers in the Int16 range.
+        Dim nBroj As Short
+        If Not Short.TryParse(bBrVrab, nBroj) Then Govna = resTek.GetStrRob("p-br_vrab")
+        If Not Short.TryParse(bMKvadr, nBroj) Then Govna = resTek.GetStrRob("p-m_kvadr")
         If bImeMarketi = "" Then Govna = resTek.GetStrRob("m-ime_mark")
         If Govna <> "" Then
             NasaGreska.Poraka = sNema & sPole & Govna
@@ -129,6 +133,7 @@ Public Class BazaMarketi
             End If
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As System.Data.SqlClient.SqlCommand, ByRef pSifra_market As String)
