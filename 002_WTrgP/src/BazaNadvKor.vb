@@ -34,6 +34,8 @@ Public Class BazaNadvKor
         bLozinka1 = ""
         bSifra_Kup = ""
         bAktiven = ""
+        bAktiven_Od = Nothing
+        bAktiven_Do = Nothing
         RaiseEvent DodeliOdObj()
     End Sub
 
