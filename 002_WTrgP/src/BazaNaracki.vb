@@ -702,13 +702,13 @@ Public Class BazaNaracki
                 .Parameters.Add(New SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                 .Parameters.Item("@Greska").Direction = ParameterDirection.Output
                 mojRead = mojCmd.ExecuteReader()
-                Dim Greska As Int32 = CInt(mojCmd.Parameters.Item("@Greska").Value)
+                Me.DodeliStavkiOdReader(mojRead)
+                mojRead.Close()
+                Dim Greska As Int32 = Konv.ObjVoInt(mojCmd.Parameters.Item("@Greska").Value)
                 If Greska <> 0 Then
                     MsgBox("Greska - Dodaj STANARAC")
                     Exit Sub
                 End If
-                Me.DodeliStavkiOdReader(mojRead)
-                mojRead.Close()
             End With
         Catch ex As Exception
             RetVal = False
@@ -1117,8 +1117,10 @@ Public Class BazaNaracki
         End If
 
         bCenaIznos = ""
-        bTekstPosle = ""
-        bTekstPred = ""
+        If Not DaliKomint Then
+            bTekstPosle = ""
+            bTekstPred = ""
+        End If
         If DaliStavki Then
             Me.KopirajStavki(DrugObj, DaliUslugi, DaliPrevzRabatStavki)
         End If
