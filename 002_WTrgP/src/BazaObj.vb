@@ -403,7 +403,7 @@ Public Class BazaNalozi
 
     ''' <summary>
     ''' When DaliSifra is False, only data columns are refreshed. Errors are shown in a message box
-    ''' and not rethrown.
+    ''' and then rethrown.
     ''' </summary>
     Protected Overrides Sub Smesti(ByVal sqlRead As SqlClient.SqlDataReader, ByVal DaliSifra As Boolean)
         Try
@@ -420,6 +420,7 @@ Public Class BazaNalozi
             bZafaten = Konv.ObjVoStr(sqlRead.Item("Zafaten"))
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
