@@ -276,6 +276,7 @@ Public Class BazaOgrArt
             ' this object. When the length differs, bStavki is rebuilt blank, and each differing
             ' row is copied in and marks the object changed.
             If Value Is Nothing Then
+                If Not bStavki Is Nothing AndAlso bStavki.Length > 0 Then ObrabCepnat(True)
                 bStavki = Nothing
             Else
                 Dim pomstavkiogr() As StavkiOgrArt
@@ -285,6 +286,7 @@ Public Class BazaOgrArt
                 Array.Copy(Value, pomstavkiogr, g + 1)
 
                 If bStavki Is Nothing OrElse pomstavkiogr.GetLength(0) <> bStavki.GetLength(0) Then
+                    If Not bStavki Is Nothing Then ObrabCepnat(True)
                     ReDim bStavki(g)
                 End If
 
