@@ -899,6 +899,14 @@ Public MustInherit Class BazaOpstObj
             System.Windows.Forms.MessageBox.Show("Server:       " & ex.Server & vbCr & _
                      "Greska Broj:  " & ex.Number & vbCr & _
                      "Greska Tekst: " & [cstr] & ex.Message)
+        Catch exDrugo As Exception
+            If DaliGolTrans = False Then
+                Try
+                    MojaTransakcija.Rollback()
+                Catch
+                End Try
+            End If
+            Throw
         End Try
 
         If DODaliOK = True AndAlso GolTrans Is Nothing Then
@@ -990,14 +998,14 @@ Public MustInherit Class BazaOpstObj
             ' first row is read.
             SQLRead = NovCmd.ExecuteReader(CommandBehavior.Default + CommandBehavior.SingleRow)
 
-            If Convert.ToInt32(NovCmd.Parameters("@Greska").Value) <> 0 Then
-                DaliOK = False
-                Return DaliOK
-            End If
-
             If SQLRead.Read = False Then
                 ' t.e. not exists
                 SQLRead.Close()
+
+                If Convert.ToInt32(NovCmd.Parameters("@Greska").Value) <> 0 Then
+                    DaliOK = False
+                    Return DaliOK
+                End If
 
                 If OpcPostoi = PodigniOpcii.PostoiNepostoi OrElse OpcPostoi = PodigniOpcii.Nepostoecki Then
                     If bResetirajDrugoPriNov Then
@@ -1057,17 +1065,22 @@ Public MustInherit Class BazaOpstObj
                         Return DaliOK
                     End If
 
-                    DaliOK = True
-                    eSostojba = SostDataObj.DefiniranOdBaza
-                    eCepnat = False
-
-                    If bFiksiranaSostojba <> FiksiraniSostojbi.NeFiksiran Then eCepnat = True
-
                     ' The reader is closed before the Dodatno hooks. A SqlConnection without
                     ' multiple active result sets allows one open reader at a time, and the
                     ' hooks get the same connection.
                     Smesti(SQLRead, False)
                     SQLRead.Close()
+
+                    If Convert.ToInt32(NovCmd.Parameters("@Greska").Value) <> 0 Then
+                        DaliOK = False
+                        Return DaliOK
+                    End If
+
+                    DaliOK = True
+                    eSostojba = SostDataObj.DefiniranOdBaza
+                    eCepnat = False
+
+                    If bFiksiranaSostojba <> FiksiraniSostojbi.NeFiksiran Then eCepnat = True
 
                     PodigniDodatno(Sifra, cnTek)
                     PodigniExtraDodatno(Sifra, cnTek)
@@ -1087,6 +1100,10 @@ Public MustInherit Class BazaOpstObj
         Catch ex As Exception
             ' Any exception, SQL errors included, gives False with ImaException set. The text
             ' goes to a message box, not to NasaGreska.Poraka.
+            Try
+                If SQLRead IsNot Nothing AndAlso Not SQLRead.IsClosed Then SQLRead.Close()
+            Catch
+            End Try
             DaliOK = False
             NasaGreska.ImaException = True
             MessageBox.Show(ex.GetBaseException().ToString & " " & ex.Message)
@@ -1170,14 +1187,14 @@ Public MustInherit Class BazaOpstObj
 
             SQLRead = NovCmd.ExecuteReader(CommandBehavior.Default + CommandBehavior.SingleRow)
 
-            If Convert.ToInt32(NovCmd.Parameters("@Greska").Value) <> 0 Then
-                DaliOK = False
-                Return DaliOK
-            End If
-
             If SQLRead.Read = False Then
                 ' t.e. not exists
                 SQLRead.Close()
+
+                If Convert.ToInt32(NovCmd.Parameters("@Greska").Value) <> 0 Then
+                    DaliOK = False
+                    Return DaliOK
+                End If
 
                 If OpcPostoi = PodigniOpcii.PostoiNepostoi OrElse OpcPostoi = PodigniOpcii.Nepostoecki Then
                     If bResetirajDrugoPriNov Then
@@ -1223,15 +1240,20 @@ Public MustInherit Class BazaOpstObj
                         Return DaliOK
                     End If
 
+                    ' Smesti gets DaliSifra = True only when SebePodigni is False.
+                    Smesti(SQLRead, Not SebePodigni)
+                    SQLRead.Close()
+
+                    If Convert.ToInt32(NovCmd.Parameters("@Greska").Value) <> 0 Then
+                        DaliOK = False
+                        Return DaliOK
+                    End If
+
                     DaliOK = True
                     eSostojba = SostDataObj.DefiniranOdBaza
                     eCepnat = False
 
                     If bFiksiranaSostojba <> FiksiraniSostojbi.NeFiksiran Then eCepnat = True
-
-                    ' Smesti gets DaliSifra = True only when SebePodigni is False.
-                    Smesti(SQLRead, Not SebePodigni)
-                    SQLRead.Close()
 
                     PodigniDodatno(cnTek)
                     PodigniExtraDodatno(cnTek)
@@ -1249,6 +1271,10 @@ Public MustInherit Class BazaOpstObj
                 NasaGreska.Poraka = resTek.GetStrRob("postoi")
             End If
         Catch ex As Exception
+            Try
+                If SQLRead IsNot Nothing AndAlso Not SQLRead.IsClosed Then SQLRead.Close()
+            Catch
+            End Try
             DaliOK = False
             NasaGreska.ImaException = True
             MessageBox.Show(ex.GetBaseException().ToString & " " & ex.Message)
