@@ -168,7 +168,11 @@ Public Class BazaOptZalOe
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlCommand, ByVal SebePodigni As Boolean)
         With MojCmd
             .CommandText = "sp_PodigniOptZalPoOe"
-            ParamKluc(MojCmd)
+            If SebePodigni Then
+                ParamKluc(MojCmd)
+            Else
+                ParamKluc_OdParam(MojCmd)
+            End If
         End With
     End Sub
 
@@ -188,7 +192,7 @@ Public Class BazaOptZalOe
                 PMinZal = bOptZalOE1Art(braRed).Minimalna
                 PMaxZal = bOptZalOE1Art(braRed).Maximalna
                 POptZal = bOptZalOE1Art(braRed).Optimalna
-                pDozvo = bOptZalOE1Art(braRed).Dozvoleno.Trim
+                pDozvo = Trim(bOptZalOE1Art(braRed).Dozvoleno)
                 PMustStkc = bOptZalOE1Art(braRed).MustStock
 
                 ' A row is written only if it has a unit code and either a non-blank allowance
@@ -309,10 +313,11 @@ Public Class BazaOptZalOe
                 Dim pomVredOp(uubVred) As OptZalOE
                 'da ne promeni nizata vo object
                 Array.Copy(Vrednost, pomVredOp, uubVred + 1)
-                ' When the length differs, the array is reallocated with default entries, and each
-                ' incoming element is then compared against those defaults.
+                ' When the length differs, the array is reallocated with default entries, the object
+                ' is marked as changed, and each incoming element is then compared against those defaults.
                 If bOptZalOE1Art Is Nothing OrElse pomVredOp.Length <> bOptZalOE1Art.Length Then
                     ReDim bOptZalOE1Art(uubVred)
+                    ObrabCepnat(True)
                 End If
 
                 For navR = 0 To uubVred
