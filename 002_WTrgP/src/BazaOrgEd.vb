@@ -158,6 +158,8 @@ Public Class BazaOrgEd
         End If
         ' Everything from here on is cleared on every reset, whatever OstaviVrednosti says.
         bSifMark = ""
+        bOrgDaliFin = ""
+        bProcSpecPopust = 0
         bDaliRokKontr = ""
         bAltKolicDali = ""
         bDobavStavrKoga = ""
@@ -415,7 +417,7 @@ Public Class BazaOrgEd
     ''' <summary>
     ''' Returns True if at least one row in Dokr, AnFinDok or LanveNex carries this unit code. The
     ''' tables are checked in that order, and the search stops at the first hit. Any error shows a
-    ''' message box and leaves the result False.
+    ''' message box and makes the result True.
     ''' </summary>
     Public Shared Function ProvImaDokum(ByVal pSifra As String) As Boolean
         Dim SqlRead As SqlDataReader
@@ -490,6 +492,7 @@ Public Class BazaOrgEd
             ' itself failed.
             If CnZafatena Then SqlRead.Close()
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            ProvImaDokum = True
         End Try
 
     End Function
@@ -689,9 +692,9 @@ Public Class BazaOrgEd
 
             .CommandText = "sp_PodigniMatic"
             .Parameters.Clear()
-            ' A code passed as text must fit Int16, from -32768 to 32767, otherwise
-            ' Convert.ToInt16 throws before the query runs.
-            .Parameters.Add(New SqlParameter("@Sifra", Convert.ToInt16(pSifra_OE)))
+            ' A code passed as text must fit Int32, otherwise
+            ' Convert.ToInt32 throws before the query runs.
+            .Parameters.Add(New SqlParameter("@Sifra", Convert.ToInt32(pSifra_OE)))
             .Parameters.Add(New SqlParameter("@Tabela", "Orged"))
 
 
