@@ -360,10 +360,10 @@ Public Class BazaDrugoX
             Return
         End If
 
-        Try 'exceptions
-            Dim MojCmd As New SqlClient.SqlCommand
-            Dim dtrMoj As System.Data.SqlClient.SqlDataReader
+        Dim MojCmd As New SqlClient.SqlCommand
+        Dim dtrMoj As System.Data.SqlClient.SqlDataReader = Nothing
 
+        Try 'exceptions
             With MojCmd
                 .Connection = cnTek
 
@@ -399,6 +399,11 @@ Public Class BazaDrugoX
             MsgBox(lerror.Message, MsgBoxStyle.Critical, "SQL Exception")
         Catch lerror As Exception
             MsgBox(lerror.Message, MsgBoxStyle.Critical, "Exception")
+        Finally
+            If Not dtrMoj Is Nothing Then
+                dtrMoj.Close()
+            End If
+            MojCmd.Dispose()
         End Try
 
     End Sub
@@ -444,7 +449,7 @@ Public Class BazaDrugoX
                 End If
             End If
             If bKoeDrugo = "2" Then
-                If TekParam.AvtoDelPL Then
+                If TekParam.AvtoDelPL AndAlso TekParam.PosebniMaski <> PosebniMaskiMozni.HartijaKo Then
 
                     .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Sirina", bSirina))
 
