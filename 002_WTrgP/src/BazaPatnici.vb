@@ -233,6 +233,7 @@ Public Class BazaPatnici
 			bOE_OSB = Konv.ObjVoStr(sqlRead.Item("OE_OSB"))
 		Catch e As System.Exception
 			MsgBox(e.Message & e.Source & e.GetBaseException.ToString)
+			Throw
 		End Try
 
 	End Sub
