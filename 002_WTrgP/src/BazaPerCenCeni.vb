@@ -245,6 +245,8 @@ Public Class BazaPerCenCeni
 
         sqlRead = MojCmd.ExecuteReader
 
+        Try
+
 
         ' Rows are stored in blocks of 100 slots to avoid resizing on every read. With 250 rows
         ' the array grows to 0..200 and then 0..300, and is finally trimmed to 0..249.
@@ -281,7 +283,12 @@ Public Class BazaPerCenCeni
         ' array rather than Nothing.
         ReDim Preserve bStavkiArt(prevC)
 
-        sqlRead.Close()
+        Finally
+
+            sqlRead.Close()
+            MojCmd.Dispose()
+
+        End Try
 
     End Sub
 
@@ -294,7 +301,11 @@ Public Class BazaPerCenCeni
             .CommandText = "sp_PodigniPerCenCeni1"
             .Parameters.Clear()
 
-            ParamKluc(MojCmd)
+            If SebePodigni Then
+                ParamKluc(MojCmd)
+            Else
+                ParamKluc_OdParam(MojCmd)
+            End If
 
         End With
 
@@ -484,13 +495,13 @@ Public Class BazaPerCenCeni
 
     Public Property Sifra_OE() As String
         Get
-            Return bSifOE
+            Return bSifra_OE
         End Get
         Set(ByVal Value As String)
 
-            If bSifOE = Value.Trim Then Return
+            If bSifra_OE = Value.Trim Then Return
 
-            bSifOE = Value.Trim
+            bSifra_OE = Value.Trim
 
             ObrabCepnat(True)
 
@@ -511,7 +522,7 @@ Public Class BazaPerCenCeni
             'Nedostasuvaat elementi vo listata (ne negirani, ne brisani)?
             If Value Is Nothing Then
 
-                bStavkiArt = Nothing
+                ReDim bStavkiArt(-1)
                 Return
             End If
 
