@@ -187,7 +187,11 @@ Public Class BazaPerCenCeniRedov
         With MojCmd
             .CommandText = "sp_PodigniPerCenCeni1Redov"
             .Parameters.Clear()
-            ParamKluc(MojCmd)
+            If (SebePodigni) Then
+                ParamKluc(MojCmd)
+            Else
+                ParamKluc_OdParam(MojCmd)
+            End If
         End With
     End Sub
 
@@ -308,7 +312,7 @@ Public Class BazaPerCenCeniRedov
         Set(ByVal Value As PromCeniOdDat())
             If (Value Is Nothing) Then
                 ' Clearing with Nothing does not mark the object as changed.
-                bStavkiArt = Nothing
+                ReDim bStavkiArt(-1)
             Else
                 Dim MaxNov As Integer
                 Dim TempArr As PromCeniOdDat()
@@ -316,11 +320,12 @@ Public Class BazaPerCenCeniRedov
                 MaxNov = UBound(Value)
                 ReDim TempArr(MaxNov)
                 System.Array.Copy(Value, TempArr, MaxNov + 1)
-                ' The array is rebuilt only when the length changes. A fresh array starts with
-                ' default elements, so only elements that differ from the default mark the object
-                ' as changed.
+                ' The array is rebuilt only when the length changes, and a change of length marks
+                ' the object as changed. A fresh array starts with default elements, so elements
+                ' that differ from the default also mark the object as changed.
                 If bStavkiArt Is Nothing OrElse TempArr.Length <> bStavkiArt.Length Then
                     ReDim bStavkiArt(MaxNov)
+                    ObrabCepnat(True)
                 End If
                 For I = 0 To MaxNov
                     ' The field-by-field comparison flags only lines that really differ. Assigning
