@@ -190,7 +190,8 @@ Public Class BazaPlanPer
                 'ako ne raboti samo so prazen vo setnuvanje  dodadeno 04.05.2004
                 If sifra_art <> "" Then
                     'ako ne zinten samo nulsi 
-                    If dec1 <> 0 OrElse dec2 <> 0 OrElse dec3 <> 0 OrElse dec4 <> 0 OrElse dec5 <> 0 OrElse dec6 <> 0 OrElse dec7 <> 0 Then '04.05.2003
+                    If dec1 <> 0 OrElse dec2 <> 0 OrElse dec3 <> 0 OrElse dec4 <> 0 OrElse dec5 <> 0 OrElse dec6 <> 0 OrElse dec7 <> 0 _
+                        OrElse bStavkiArt(IMak).Den8 <> 0 OrElse bStavkiArt(IMak).Den9 <> 0 OrElse bStavkiArt(IMak).Den10 <> 0 Then '04.05.2003
                         With MojCmd
                             .CommandText = "sp_ZacuvajPlanPer"
                             .Parameters.Clear()
@@ -260,9 +261,11 @@ Public Class BazaPlanPer
 
     Public Overloads Function Podigni(ByVal Sifra_Kup As String, ByVal Sifra_obj As String, ByVal OpcPostoi As PodigniOpcii, _
         ByRef NasaGreska As Greski) As Boolean
-        ' The codes go into the p fields, not the b key fields, before the base load runs.
+        ' The codes go into the p fields and the b key fields before the base load runs.
         pSifra_Kup = Sifra_Kup
         pSifra_Obj = Sifra_obj
+        bSifra_Kup = Sifra_Kup
+        bSifra_Obj = Sifra_obj
 
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function
