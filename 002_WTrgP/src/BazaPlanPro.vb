@@ -148,6 +148,7 @@ Public Class BazaPlanPro
                     .Parameters("@Greska").Direction = Data.ParameterDirection.ReturnValue
 
                     .ExecuteNonQuery()
+                    If CInt(.Parameters("@Greska").Value) <> 0 Then Return False
 
                 Next
 
@@ -253,13 +254,13 @@ Public Class BazaPlanPro
 
             End With
             MojRead = SqlCmdPod.ExecuteReader()
+            DodeliStavkiOdReader(MojRead)
+            MojRead.Close()
 
             If CInt(SqlCmdPod.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Dodaj StaPlanAC")
                 Exit Sub
             End If
-            DodeliStavkiOdReader(MojRead)
-            MojRead.Close()
         Catch ex As Exception
             Uspeh = False
             MessageBox.Show(ex.GetBaseException.ToString & " " & ex.Message)
@@ -268,6 +269,7 @@ Public Class BazaPlanPro
                     MojRead.Close()
                 End If
             End If
+            Throw
         End Try
     End Sub
 
@@ -352,7 +354,8 @@ Public Class BazaPlanPro
 
     ''' <summary>
     ''' The key fields are overwritten only when DaliSifra is set. If a read fails, the fields
-    ''' assigned before the failure keep their new values and only a message is shown.
+    ''' assigned before the failure keep their new values, a message is shown and the exception is
+    ''' passed on.
     ''' </summary>
     Protected Overrides Sub Smesti(ByVal sqlRead As SqlDataReader, ByVal DaliSifra As Boolean)
         Try
@@ -374,6 +377,7 @@ Public Class BazaPlanPro
             bStatusPlan = Konv.ObjVoStr(sqlRead("Status_Plan"))
         Catch ex As Exception
             MsgBox("Smesti: " & ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
@@ -596,8 +600,9 @@ Public Class BazaPlanPro
             Return bStatusPlan
         End Get
         Set(ByVal value As String)
+            value = value.Trim
             If value <> bStatusPlan Then
-                bStatusPlan = value.Trim
+                bStatusPlan = value
                 ObrabCepnat(True)
             End If
         End Set
