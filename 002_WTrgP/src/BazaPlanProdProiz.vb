@@ -366,7 +366,7 @@ Public Class BazaPlanProdProiz
 		With MojCmd
 			.Parameters.Clear()
 			' Here the plan code is sent as an integer, while ParamKluc sends it as a string.
-			.Parameters.Add(New SqlParameter("@Sifra_Plan", Konv.ObjVoInt(bSifra_Plan)))
+			.Parameters.Add(New SqlParameter("@Sifra_Plan", pSifra_Plan))
 		End With
 	End Sub
 	
