@@ -170,7 +170,7 @@ Public Class BazaPlanProizDn
             bStavkiPlanProizDn(VoRed).Ime_Smena = ObjVoStr(sqlRead("Ime_Smena"))
             bStavkiPlanProizDn(VoRed).Sifra_Art = ObjVoStr(sqlRead("Sifra_Art"))
             bStavkiPlanProizDn(VoRed).ImeArt = ObjVoStr(sqlRead("ImeArt"))
-            bStavkiPlanProizDn(VoRed).Kolicina = ObjVoInt(sqlRead("Kolicina"))
+            bStavkiPlanProizDn(VoRed).Kolicina = ObjVoDec(sqlRead("Kolicina"))
         Loop
 
         ' Trims the array to the rows actually read. With no rows, BrojRed stays -1 and the result
@@ -320,6 +320,7 @@ Public Class BazaPlanProizDn
                 ' old rows stay in place for the comparison below.
                 If bStavkiPlanProizDn Is Nothing OrElse LatestStavki.Length <> bStavkiPlanProizDn.Length Then
                     ReDim bStavkiPlanProizDn(StavkiHigh)
+                    Call ObrabCepnat(True)
                 End If
 
                 For inxstavka = 0 To StavkiHigh
@@ -331,9 +332,8 @@ Public Class BazaPlanProizDn
                             .Sifra_Art = LatestStavki(inxstavka).Sifra_Art
                             .ImeArt = LatestStavki(inxstavka).ImeArt
                             .Kolicina = LatestStavki(inxstavka).Kolicina
-                            ' Flags a change only for rows that differ from what is stored. An
-                            ' empty array, or one holding only default rows, replaces the items
-                            ' without calling ObrabCepnat.
+                            ' Flags a change for rows that differ from what is stored. A change
+                            ' in the number of rows is flagged when the array is reallocated.
                             Call ObrabCepnat(True)
                         End With
                     End If

@@ -1031,7 +1031,7 @@ Public Class PlaniranjeTests
                 m.Close()
             End Sub, Sub(p) Klikni(p, "KopceDA"))
         Assert.Empty(Poraki)
-        Assert.Equal({"1|Prva smena|930001|Leb 93|120", "2|Vtora smena|930001|Leb 93|80"}, Posle)
+        Assert.Equal({"1|Prva smena|930001|Leb 93|120.0000", "2|Vtora smena|930001|Leb 93|80.0000"}, Posle)
         Assert.Equal(0, PoBrisenje)
         Assert.Contains("EXEC sp_ZacuvajPlanProizDn @Sifra_Oe=93, @Datum_Pl='2027-05-01", Sql.Log())
         Assert.Contains("EXEC sp_BrisiPlanProizDn @Sifra_Oe=93, @Datum_Od='2027-05-01", Sql.Log())
