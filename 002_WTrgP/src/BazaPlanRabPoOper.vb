@@ -222,9 +222,9 @@ Public Class BazaPlanRabPoOper
             Return False
         Else
             If bSifra_OE = 0 Then
-                GreskaTxt = resTek.GetStrRob("")
+                GreskaTxt = resTek.GetStrRob("p-OE")
             ElseIf bBroj_Plan = 0 Then
-                GreskaTxt = resTek.GetStrRob("")
+                GreskaTxt = resTek.GetStrRob("p-br_plan")
             End If
         End If
 
