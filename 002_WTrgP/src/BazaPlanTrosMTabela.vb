@@ -317,7 +317,7 @@ Public Class BazaPlanTrosMTabela : Inherits BazaOpstObj
             ' Errors are shown and swallowed here.
             MsgBox("DodBrs: " + ex.Message)
         End Try
-        Return True
+        Return DBres
 
     End Function
 
