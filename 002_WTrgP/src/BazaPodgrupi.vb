@@ -531,9 +531,10 @@ Public Class BazaPodgrupi : Inherits BazaOpstObj
                 tImeGrupa = Konv.ObjVoStr(sqlRead.Item("Ime_Gr"))
                 tImePodgrWeb = Konv.ObjVoStr(sqlRead.Item("Ime_PodgrWeb"))
             Else
-                ' This runs after Grupa_Marza was read above, so bGrpMarza ends as 0 whenever
-                ' ImeTugaSifra is off.
-                PrazniTugiSifri()
+                ' Only the linked names are cleared here, so Grupa_Marza read above is kept
+                ' when ImeTugaSifra is off.
+                tImeGrupa = ""
+                tImePodgrWeb = ""
             End If
         Catch Tek As Exception
             MsgBox(Tek.Message & Tek.Source & Tek.GetBaseException.ToString)
