@@ -230,8 +230,9 @@ Public Class BazaPopis
 
         Catch ex As Exception
             ' On a read error the fields already read keep their new values and the rest keep
-            ' their old ones.
+            ' their old ones, so the error is passed on and the load does not count as done.
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
