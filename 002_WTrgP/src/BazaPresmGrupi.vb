@@ -100,7 +100,7 @@ Public Class BazaPresmGrupi
             With MojCmd
                 ' For a zero-length array UBound is -1, so the loop does not run.
                 For i = 0 To UBound(bStavki)
-                    If bStavki(i).Broj_PresmGrupa.ToString <> "" OrElse bStavki(i).Broj_PresmGrupa <> 0 Then
+                    If bStavki(i).Broj_PresmGrupa.ToString <> "" AndAlso bStavki(i).Broj_PresmGrupa <> 0 Then
                         .Parameters.Clear()
                         .CommandText = "sp_ZacuvajPresmGrupa"
                         ParamOpst(MojCmd)
@@ -113,6 +113,7 @@ Public Class BazaPresmGrupi
             End With
             Return True
         End If
+        Return True
     End Function
 
     Protected Overrides Function DodatnoNov(ByVal MojCmd As System.Data.SqlClient.SqlCommand) As Boolean
@@ -242,16 +243,16 @@ Public Class BazaPresmGrupi
             End With
 
 
+            Dim Stari() As StaPresmGrupi = bStavki
             MojReader = MojCmd.ExecuteReader
-            If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
-                MsgBox("Greska - Dodaj ")
-                Exit Sub
-            End If
-
-
             DodeliStavkiOdReader(MojReader)
 
             MojReader.Close()
+            If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
+                bStavki = Stari
+                MsgBox("Greska - Dodaj ")
+                Exit Sub
+            End If
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.GetBaseException.ToString & " " & ex.Message)
             If Not (MojReader Is Nothing) AndAlso Not MojReader.IsClosed Then
