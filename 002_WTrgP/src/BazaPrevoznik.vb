@@ -380,8 +380,9 @@ Public Class BazaPrevoznik
             Return bVidVozilo
         End Get
         Set(ByVal Value As String)
-            If Value <> bVidVozilo Then
-                bVidVozilo = Value.Trim
+            Dim Lok As String = Trim(Value)
+            If Lok <> bVidVozilo Then
+                bVidVozilo = Lok
                 ObrabCepnat(True)
             End If
         End Set
@@ -393,8 +394,9 @@ Public Class BazaPrevoznik
             Return bIdentif_Br
         End Get
         Set(ByVal Value As String)
-            If Value <> bIdentif_Br Then
-                bIdentif_Br = Value.Trim
+            Dim Lok As String = Trim(Value)
+            If Lok <> bIdentif_Br Then
+                bIdentif_Br = Lok
                 ObrabCepnat(True)
             End If
         End Set
