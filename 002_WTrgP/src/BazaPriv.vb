@@ -49,8 +49,8 @@ Public Class BazaPriv
     End Sub
 
 	Public Overrides Sub DrugoReset()
-		RaiseEvent DodeliOdObj()
 		DefaultPrivilegii()
+		RaiseEvent DodeliOdObj()
 	End Sub
 
 	Protected Overrides Sub DodatnoRaise()
@@ -262,10 +262,11 @@ IzlezAzurPriv:
 					If Not bSitePrivil(I) Is Nothing Then
                         For J = 1 To UBound(bSitePrivil(I))
                             ' A row is written only when Gener_Moze differs from the operation
-                            ' default, or when that default is neither "D" nor "N". Example:
+                            ' default, when that default is neither "D" nor "N", or when a default
+                            ' "N" carries a separate right set to "D". Example:
                             ' default "D" with Gener_Moze "D" is skipped; default "D" with
                             ' Gener_Moze "N" is written.
-                            If Not (bSitePrivil(I)(J).Operac_DefMoze = bSitePrivil(I)(J).Gener_Moze And (bSitePrivil(I)(J).Operac_DefMoze = "D" Or bSitePrivil(I)(J).Operac_DefMoze = "N")) Then
+                            If Not (bSitePrivil(I)(J).Operac_DefMoze = bSitePrivil(I)(J).Gener_Moze And (bSitePrivil(I)(J).Operac_DefMoze = "D" Or (bSitePrivil(I)(J).Operac_DefMoze = "N" And (bSitePrivil(I)(J).Gener_NeMoze = "D" Or (bSitePrivil(I)(J).Vnes <> "D" And bSitePrivil(I)(J).Izmena <> "D" And bSitePrivil(I)(J).Brisenje <> "D" And bSitePrivil(I)(J).Pregled <> "D"))))) Then
                                 ' Separate rights are saved with an empty Gener_Moze, which
                                 ' AzurPrivOdPrivilegii reads back as separate rights.
                                 If Not (bSitePrivil(I)(J).Gener_Moze = "D" Or bSitePrivil(I)(J).Gener_NeMoze = "D") Then
@@ -334,6 +335,7 @@ IzlezAzurPriv:
 		ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
 
 		pGrupa = Grupa
+		bGrupa = Grupa
 
         Dim VoRedul As Boolean = Podigni(False, OpcPostoi, NasaGreska)
         Return VoRedul
