@@ -301,7 +301,8 @@ Public Class BazaPrivKoncept
         Dim wCnt As Integer
 
         ' Defaults come first. Every entry gets "D" except IzborKonto, GrOrgIzv and GrOrgF12Art,
-        ' which get "". If the procedure returns no row, these defaults are the result.
+        ' which get "", and DozvoliDokCenaIzlez and DozvoliOtvZatvRabN, which get "N". If the
+        ' procedure returns no row, these defaults are the result.
         For wCnt = 0 To UBound(acPrivKoncept)
             'Prvo procitaj i stavi gi vrednostite na Defaultno ili Ne
             If wCnt <> Korisnik.PrivKoncept.IzborKonto AndAlso _
@@ -311,6 +312,8 @@ Public Class BazaPrivKoncept
                 acPrivKoncept(wCnt) = ""
             End If
         Next
+        acPrivKoncept(CInt(Korisnik.PrivKoncept.DozvoliDokCenaIzlez)) = "N"
+        acPrivKoncept(CInt(Korisnik.PrivKoncept.DozvoliOtvZatvRabN)) = "N"
 
         With wCmd
             ' This uses the shared connection cn, which must already be open for ExecuteReader.
