@@ -325,7 +325,7 @@ Public Class BazaPrivOrgTip
     End Property
 
     Public Overloads Function Podigni(ByVal Grupa As String, ByVal StaviPrazniSamoZaMesto As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
-        pGrupa = Grupa
+        bGrupa = Grupa
         Podigni = Podigni(False, OpcPostoi, NasaGreska)
     End Function
 
