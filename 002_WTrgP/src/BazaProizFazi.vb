@@ -147,9 +147,10 @@ Yes_VoRed:
             bDaliVodecki = Konv.ObjVoStr(sqlRead!DaliVodecki)
 
         Catch ex As Exception
-            ' Any read error is shown and swallowed. Fields assigned before the failing column
+            ' Any read error is shown and passed on to the caller. Fields assigned before the failing column
             ' hold the new row's values, and the rest keep their old ones.
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
 
         End Try
     End Sub
