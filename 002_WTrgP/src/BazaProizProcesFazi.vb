@@ -258,6 +258,7 @@ Public Class BazaProizProcesFazi
 
     Public Overloads Function Podigni(ByVal wSifra_PProces As Integer, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         pSifra_PProces = wSifra_PProces
+        bSifra_PProces = CStr(wSifra_PProces)
         ' DodeliOdObj is raised whether the load succeeded or not.
         Podigni = MyBase.Podigni(False, OpcPostoi, NasaGreska)
         RaiseEvent DodeliOdObj()
@@ -289,7 +290,10 @@ Public Class BazaProizProcesFazi
         Set(ByVal Value As ProcesFazi())
             Dim i As Integer
             If Value Is Nothing Then
-                bStavki = Nothing
+                If bStavki IsNot Nothing AndAlso bStavki.Length > 0 Then
+                    ObrabCepnat(True)
+                End If
+                ReDim bStavki(-1)
             Else
                 Dim UB As Integer
                 UB = UBound(Value)
@@ -301,6 +305,7 @@ Public Class BazaProizProcesFazi
                 ' element differs and is stored.
                 If bStavki Is Nothing OrElse TmpValue.Length <> bStavki.Length Then
                     ReDim bStavki(UB)
+                    ObrabCepnat(True)
                 End If
                 For i = 0 To UB
                     ' Structure Equals compares fields. Only elements that really differ are
