@@ -197,6 +197,7 @@ Public Class BazaPromet
         '
         Dim i As Integer
 
+        If bStavki IsNot Nothing Then
         With MojCmd
             For i = 0 To UBound(bStavki)
                 .Parameters.Clear()
@@ -217,6 +218,7 @@ Public Class BazaPromet
                 .ExecuteNonQuery()
             Next
         End With
+        End If
 
         CistoZacuvajPlkProm(MojCmd)
 
@@ -389,12 +391,12 @@ Public Class BazaPromet
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
             End With
 
+            Dim StariStavki() As PrometStavki = bStavki
             CitRead = NovCmd.ExecuteReader()
+            DodeliStavkiOdReader(CitRead)
+            CitRead.Close()
 
-            If Convert.ToInt32(NovCmd.Parameters("@Greska").Value) = 0 Then
-                DodeliStavkiOdReader(CitRead)
-                CitRead.Close()
-            End If
+            If Convert.ToInt32(NovCmd.Parameters("@Greska").Value) <> 0 Then bStavki = StariStavki
 
             ' Podigni KPlkProm
             PodigniPlkPromStavki(cnTek)
@@ -462,6 +464,7 @@ Public Class BazaPromet
             i = i + 1
             ReDim Preserve bStavki(i)
             With bStavki(i)
+                .STRBr = Konv.ObjVoInt(sqlRead.Item("Rbr"))
                 .STSifra_Art = sqlRead.Item("sifra_art").ToString
                 .STKolic = Convert.ToDecimal(sqlRead.Item("kolic"))
                 .STCena = Konv.ObjVoDec(sqlRead.Item("cena"))
@@ -496,6 +499,7 @@ Public Class BazaPromet
                 .STSifra_Kup = Konv.ObjVoStr(sqlRead.Item("Sifra_Kup"))
                 .STBroj_Nac = Konv.ObjVoStr(sqlRead.Item("Broj_Nac"))
                 .STOpis = Konv.ObjVoStr(sqlRead.Item("Opis"))
+                .STKamata = Konv.ObjVoDec(sqlRead.Item("Kamata"))
             End With
         Loop
     End Sub
@@ -910,7 +914,7 @@ Public Class BazaPromet
         Dim i As Integer
 
         PresmSuma = 0
-        If bPlkPromStavki Is Nothing Then PresmSuma = 0 : Exit Function
+        If bStavki Is Nothing Then PresmSuma = 0 : Exit Function
 
         s = UBound(bStavki)
         For i = 0 To s
