@@ -262,7 +262,7 @@ Public Class BazaRPopis
         With MojCmd
             .CommandText = "sp_PodigniPopisID"
             .Parameters.Clear()
-            .Parameters.Add(New SqlParameter("@Sifra_OE", CShort(bIDPopis)))
+            If SebePodigni Then ParamKluc(MojCmd) Else ParamKluc_OdParam(MojCmd)
         End With
     End Sub
 
@@ -272,6 +272,7 @@ Public Class BazaRPopis
     ''' </summary>
     Protected Overrides Function DodatnoNov(ByVal MojCmd As SqlCommand) As Boolean
         Dim PromZbir As Integer
+        If bStavkiRPopis Is Nothing Then Return True
         With MojCmd
 
             For PromZbir = 0 To UBound(bStavkiRPopis)
@@ -459,6 +460,7 @@ Public Class BazaRPopis
             'Ako se razlikuvaat brojki na nastavki, nanovo go pravi nizot
             If bStavkiRPopis Is Nothing OrElse KopijaStavki.Length <> bStavkiRPopis.Length Then
                 ReDim bStavkiRPopis(KrajPom)
+                ObrabCepnat(True)
             End If
 
             'POSLE ja zacuvuva vo objektot
