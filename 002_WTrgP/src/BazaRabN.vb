@@ -838,14 +838,15 @@ Public Class BazaRabN
                 End With
                 SqlRead = MojCmd.ExecuteReader(CommandBehavior.Default)
 
+                ' Replaces the whole item array. No rows gives a zero-length array.
+                DodeliStavkiOdReader(SqlRead)
+                SqlRead.Close()
+
+                ' The return value is available only after the reader is closed.
                 If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
                     MsgBox("Greska - Stavki")
                     Return
                 End If
-
-                ' Replaces the whole item array. No rows gives a zero-length array.
-                DodeliStavkiOdReader(SqlRead)
-                SqlRead.Close()
 
                     If TekParam.DaliPelveLin = "D" Then
                         'RabNalStavPelveLin
@@ -882,6 +883,7 @@ Public Class BazaRabN
                 If Not SqlRead Is Nothing Then
                     If Not SqlRead.IsClosed Then SqlRead.Close()
                 End If
+                Throw
             End Try
 
         End Sub
@@ -2288,19 +2290,16 @@ Public Class BazaRabN
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
 
                     sqlRead = .ExecuteReader(CommandBehavior.Default)
-                    If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
+                    If sqlRead.Read Then
+                        wRabNalId = Convert.ToInt32(sqlRead("RabNalID"))
                         wPostoi = True
-                    Else
-                        wPostoi = False
                     End If
+                    sqlRead.Close()
 
-                    If wPostoi Then
-                        If sqlRead.Read Then
-                            wRabNalId = Convert.ToInt32(sqlRead("RabNalID"))
-                        Else
-                            wPostoi = False
-                        End If
-                        sqlRead.Close()
+                    ' The return value is available only after the reader is closed.
+                    If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then
+                        wPostoi = False
+                        wRabNalId = 0
                     End If
 
                 End With
@@ -2756,8 +2755,8 @@ Public Class BazaRabN
                 .Sifra_dok = wTipd.ToString
                 .Broj_dok = bBrojRabN
                 bStavkiStavr = .Stavki
-                If TekParam.AutoAuto AndAlso Not .Stavki Is Nothing AndAlso .Stavki.Length > 0 AndAlso _
-                  Not TekParam.AutoAuto Then bProcRabat = .Stavki(0).STUces
+                If TekParam.AutoAuto AndAlso Not .Stavki Is Nothing AndAlso .Stavki.Length > 0 Then _
+                  bProcRabat = .Stavki(0).STUces
             End With
 
             Return True
