@@ -226,14 +226,14 @@ Public Class BazaRabNalFazi
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
             End With
             sqlRead = NovCmd.ExecuteReader
-            ' A non-zero return code stops before any item is read, so the items from the previous
-            ' load stay in place.
+            DodeliStavkiOdReader(sqlRead)
+            sqlRead.Close()
+            ' The return code is only available once the reader is closed, so it is checked after
+            ' the items are read.
             If Convert.ToInt32(NovCmd.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Stavki")
                 Exit Sub
             End If
-            DodeliStavkiOdReader(sqlRead)
-            sqlRead.Close()
 
         Catch ex As Exception
             Dim DobraTransakcija As Boolean = False
@@ -288,8 +288,11 @@ Public Class BazaRabNalFazi
 
     Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Broj_RabN As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
 
-        pSifra_oe = Sifra_oe
-        pBrojRabN = Broj_RabN
+        bSifraOe = Sifra_oe
+        bBrojRabN = Broj_RabN
+        If Not NajdiRabNalId(bSifraOe, bBrojRabN, bRabNalID) Then
+            bRabNalID = 0
+        End If
         Dim PomBulean As Boolean = Podigni(False, OpcPostoi, NasaGreska)
         ' Raised after every load attempt, whether it succeeded or failed.
         RaiseEvent DodeliOdObj()
