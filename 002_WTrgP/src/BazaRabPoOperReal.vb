@@ -254,8 +254,9 @@ Public Class BazaRabPoOperReal
             sqlRead.Close()
             ReDim Preserve bStavki_RabPoOperStavReal(I)
         Catch Err As Exception
-            ' On an error the trim above is skipped, so the array keeps its grown length and the
-            ' unread slots hold default items. The error is shown, not rethrown.
+            ' On an error the array is cut back to the items fully read before the failing row.
+            ' The error is shown, not rethrown.
+            ReDim Preserve bStavki_RabPoOperStavReal(Math.Max(I - 1, -1))
             MessageBox.Show(Err.GetBaseException.ToString & " " & Err.Message)
 
             If Not sqlRead Is Nothing Then
@@ -420,9 +421,6 @@ Public Class BazaRabPoOperReal
         End Get
         Set(ByVal Value As String)
             bBroj_Plan = Value
-            If KompletenKluc(True) = True Then
-                SebePodigni()
-            End If
         End Set
     End Property
 
@@ -476,6 +474,7 @@ Public Class BazaRabPoOperReal
                 ' the items are compared in place.
                 If bStavki_RabPoOperStavReal Is Nothing OrElse NewValue.Length <> bStavki_RabPoOperStavReal.Length Then
                     ReDim bStavki_RabPoOperStavReal(IMaks)
+                    ObrabCepnat(True)
                 End If
                 For Brojac = 0 To IMaks
                     ' Only items that differ by value are stored, and each one marks the object as
