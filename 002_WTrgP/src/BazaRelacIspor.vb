@@ -228,7 +228,7 @@ Public Class BazaRelacIspor
 
 	Private Sub ParamKluc_OdParam(ByVal MojCmd As SqlCommand)
 		With MojCmd
-			.Parameters.Add(New SqlParameter("@Sifra_RelIspor", bSifra_RelIspor))
+			.Parameters.Add(New SqlParameter("@Sifra", pSifra_RelIspor))
 		End With
 	End Sub
 
@@ -289,9 +289,9 @@ Public Class BazaRelacIspor
 		Set(ByVal Value As RelacIsporStav())
 			Dim MaxIndex, i As Integer
 			Dim NizPom() As RelacIsporStav
-			' Nothing clears the items completely instead of leaving an empty array.
+			' Nothing clears the items, leaving an empty array.
 			If Value Is Nothing Then
-				Erase bStavki
+				ReDim bStavki(-1)
 				Exit Property
 			End If
 			MaxIndex = UBound(Value)
