@@ -202,8 +202,7 @@ Public Class BazaRutiPlan
     ''' </summary>
     Protected Overrides Function DodatnoIzm(ByVal MojCmd As SqlCommand) As Boolean
 
-        DodBrs(MojCmd)
-        DodatnoIzm = DodatnoNov(MojCmd)
+        DodatnoIzm = DodBrs(MojCmd) AndAlso DodatnoNov(MojCmd)
 
     End Function
 
@@ -459,7 +458,7 @@ Public Class BazaRutiPlan
 
             'VOID
             If Value Is Nothing Then
-                bStavki = Nothing
+                ReDim bStavki(-1)
                 Exit Property
             End If
 
@@ -474,6 +473,7 @@ Public Class BazaRutiPlan
                 ' After the array is recreated, every element is compared against a fresh default
                 ' slot.
                 ReDim bStavki(KrajPom)
+                ObrabCepnat(True)
             End If
 
             'POSLE ja zacuvuva vo objektot
@@ -483,7 +483,7 @@ Public Class BazaRutiPlan
 
                     bStavki(PromZbir) = KopijaStavki(PromZbir)
 
-                    ' Called once for each element that differs, not once per assignment.
+                    ' Called once for each element that differs, and once more when the length changes.
                     ObrabCepnat(True)
 
                 End If
