@@ -131,7 +131,7 @@ Public Class BazaRutiPlanDob
 	''' and removals follow the array.
 	''' </summary>
 	Protected Overrides Function DodatnoIzm(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
-		Call DodBrs(MojCmd)
+		If Not DodBrs(MojCmd) Then Return False
 		DodatnoIzm = DodatnoNov(MojCmd)
 	End Function
 
@@ -278,13 +278,16 @@ Public Class BazaRutiPlanDob
 			If Value Is Nothing Then
 				bStavki = Nothing
 			Else
-				' The input is copied rather than kept. Every element that differs from the
-				' stored one marks the object changed; an empty array changes nothing when the
-				' stored one is also empty.
+				' The input is copied rather than kept. A change of length, or every element
+				' that differs from the stored one, marks the object changed; an empty array
+				' changes nothing when the stored one is also empty.
 				Dim Gole As Integer = UBound(Value)
 				Dim Temp(Gole) As RutiPlanDob
 				Array.Copy(Value, Temp, Gole + 1)
-				If bStavki Is Nothing OrElse Temp.Length <> bStavki.Length Then ReDim bStavki(Gole)
+				If bStavki Is Nothing OrElse Temp.Length <> bStavki.Length Then
+					ReDim bStavki(Gole)
+					Call ObrabCepnat(True)
+				End If
 				For I As Integer = 0 To Gole
 					If Not Temp(I).Equals(bStavki(I)) Then
 						bStavki(I) = Temp(I)
