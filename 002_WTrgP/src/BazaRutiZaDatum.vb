@@ -127,7 +127,7 @@ Public Class BazaRutiZaDatum
 	''' removed in memory also disappear from the table.
 	''' </summary>
 	Protected Overrides Function DodatnoIzm(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
-		Call DodBrs(MojCmd)
+		If Not DodBrs(MojCmd) Then Return False
 		DodatnoIzm = DodatnoNov(MojCmd)
 	End Function
 
@@ -276,15 +276,19 @@ Public Class BazaRutiZaDatum
 		End Get
 		Set(ByVal Value As RutiPlan())
 			If Value Is Nothing Then
-				bStavki = Nothing
+				If bStavki IsNot Nothing AndAlso bStavki.Length > 0 Then Call ObrabCepnat(True)
+				ReDim bStavki(-1)
 			Else
 				' The input is copied into a new array. Each element that differs marks the
-				' object changed. A length change clears the array first, so every non-default
-				' element counts. Nothing is stored without marking a change.
+				' object changed. A length change clears the array first and marks the object
+				' changed. Nothing is stored without marking a change.
 				Dim Gole As Integer = UBound(Value)
 				Dim Temp(Gole) As RutiPlan
 				Array.Copy(Value, Temp, Gole + 1)
-				If bStavki Is Nothing OrElse Temp.Length <> bStavki.Length Then ReDim bStavki(Gole)
+				If bStavki Is Nothing OrElse Temp.Length <> bStavki.Length Then
+					ReDim bStavki(Gole)
+					Call ObrabCepnat(True)
+				End If
 				For I As Integer = 0 To Gole
 					If Not Temp(I).Equals(bStavki(I)) Then
 						bStavki(I) = Temp(I)
