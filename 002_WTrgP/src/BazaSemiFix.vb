@@ -222,10 +222,10 @@ Public Class BazaSemiFix
     End Function
 
     ''' <summary>
-    ''' The requested code is stored in pProizSema before the shared Podigni runs.
+    ''' The requested code is stored in bProizSema before the shared Podigni runs.
     ''' </summary>
     Public Overloads Function Podigni(ByRef wProizSema As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
-        pProizSema = wProizSema
+        bProizSema = wProizSema
         Return Podigni(False, OpcPostoi, NasaGreska)
     End Function
 
@@ -242,7 +242,7 @@ Public Class BazaSemiFix
 
             ' Assigning Nothing clears the list without marking the record as changed.
             If Value Is Nothing Then
-                bStavki = Nothing
+                ReDim bStavki(-1)
                 Exit Property
             End If
 
@@ -255,8 +255,10 @@ Public Class BazaSemiFix
 
             ' If the length changes, bStavki is recreated with default elements, so every
             ' non-default incoming item counts as a change below.
-            If bStavki Is Nothing OrElse bStavkiNovo.Length <> bStavki.Length Then _
+            If bStavki Is Nothing OrElse bStavkiNovo.Length <> bStavki.Length Then
                 ReDim bStavki(brStavki)
+                ObrabCepnat(True)
+            End If
             For i = 0 To brStavki
                 ' Structure Equals compares every field, and the record is marked as changed only
                 ' when at least one item differs.
