@@ -124,8 +124,8 @@ Public Class BazaSint
             bImeSint2 = Konv.ObjVoStr(sqlRead("ImeSint2")).Trim
             bSImeSint = Konv.ObjVoStr(sqlRead("SImeSint")).Trim
             bSImeSint2 = Konv.ObjVoStr(sqlRead("SImeSint2")).Trim
-            ' Kto_Klas is filled from the Kto_Sint column.
-            bKto_Klas = Konv.ObjVoStr(sqlRead("Kto_Sint")).Trim
+            ' Kto_Klas is the account class, the first character of the Kto_Sint column.
+            bKto_Klas = Strings.Left(Konv.ObjVoStr(sqlRead("Kto_Sint")).Trim, 1)
             bStr_Kto = Konv.ObjVoStr(sqlRead("Str_Kto")).Trim
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
