@@ -144,12 +144,15 @@ Public Class BazaSmeni
 
             sdr = .ExecuteReader
         End With
-        If sdr.Read Then
-            If sdr(0) IsNot System.DBNull.Value Then _
-                pIDDoc = Convert.ToString(Convert.ToInt32(sdr(0)) + 1)
-        End If
-        ' The reader is closed before returning so the connection can be reused.
-        sdr.Close()
+        Try
+            If sdr.Read Then
+                If sdr(0) IsNot System.DBNull.Value Then _
+                    pIDDoc = Convert.ToString(Convert.ToInt32(sdr(0)) + 1)
+            End If
+        Finally
+            ' The reader is closed before returning so the connection can be reused.
+            sdr.Close()
+        End Try
         If pIDDoc = "" Then pIDDoc = "1"
         Return pIDDoc
     End Function
