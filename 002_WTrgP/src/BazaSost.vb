@@ -372,6 +372,7 @@ Public Class BazaSostav
         End With
 
         Dim sqlRead As SqlClient.SqlDataReader = cmTek.ExecuteReader
+        Try
         Do Until sqlRead.Read = False
             wBroj += 1
             ' The array starts with slots 0..20 and grows by 100 when full. The 22nd row (wBroj =
@@ -395,9 +396,12 @@ Public Class BazaSostav
                 bVkCena += (.Kolicina * .Cena)
             End With
         Loop
+        Finally
+            sqlRead.Close()
+        End Try
         ' Trims the array to the rows actually read. With no rows wBroj stays -1, so the result is
         ' an empty array.
-        sqlRead.Close() : ReDim Preserve bStavki(wBroj)
+        ReDim Preserve bStavki(wBroj)
     End Sub
     
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlClient.SqlCommand, ByVal SebePodigni As Boolean)
