@@ -213,14 +213,14 @@ Public Class BazaKatPodSifra
             End With
             MojRead = MojCmd.ExecuteReader(CommandBehavior.Default)
 
+            DodeliStavkiOdReader(MojRead)
+
+            MojRead.Close()
+
             If CInt(MojCmd.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Dodaj ")
                 Exit Sub
             End If
-
-            DodeliStavkiOdReader(MojRead)
-
-            MojRead.Close()
 
         Catch myerror
             ZacuvajBazaDoklZagl = False
@@ -574,6 +574,7 @@ Public Class BazaKatPakuv
                 .Close()
             End With
         Catch myerror
+            MsgBox(myerror.Message)
             If ConOtvorena Then
                 Rdr.Close()
             End If
