@@ -118,6 +118,7 @@ Public Class BazaTarifi
             bProcOsn = Convert.ToDecimal(sqlRead.Item("ProcOsn"))
         Catch myException As Exception
             MsgBox(myException.Message + myException.Source + myException.GetBaseException.ToString)
+            Throw
         End Try
 
     End Sub
