@@ -206,8 +206,9 @@ Public Class BazaTenokSMCenArtNab
             End With
 
         Catch ex As Exception
-            ' On an error the array keeps its enlarged size with unfilled entries. The message
-            ' goes to a message box and wPoraka is not set.
+            ' On an error the array keeps its enlarged size with unfilled entries and the
+            ' function returns False. The message goes to a message box and wPoraka is not set.
+            PodigniCenGlava = False
             Try
                 sqlRead.Close()
             Catch
