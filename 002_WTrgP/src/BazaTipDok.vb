@@ -474,6 +474,7 @@ Public Class BazaTipDok
 
         Catch e As Exception
             MsgBox(e.Message + e.Source + e.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
@@ -530,6 +531,7 @@ Public Class BazaTipDok
                 sqlRead.Close()
             End If
             MsgBox(e.Message + e.Source + e.GetBaseException.ToString)
+            Return True
         End Try
     End Function
 
