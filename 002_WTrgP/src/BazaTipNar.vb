@@ -243,6 +243,7 @@ Public Class BazaTipNar
         End With
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
