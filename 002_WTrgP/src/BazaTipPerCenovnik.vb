@@ -316,9 +316,10 @@ Public Class BazaTipPerCenovnik
             ' The input is copied first, so the stored array is never the caller's array.
             Array.Copy(Value, Zabarsano, Max + 1)
             If Zabarsano.Length <> bSif_GrOrg.Length Then
-                ' ReDim without Preserve empties every element, so after a size change each entry
-                ' compares as changed and is copied in.
+                ' ReDim without Preserve empties every element, so a size change is marked as a
+                ' change here and the non-empty entries are copied in below.
                 ReDim bSif_GrOrg(Max)
+                ObrabCepnat(True)
             End If
             Dim i As Integer
 
