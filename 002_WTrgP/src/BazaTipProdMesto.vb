@@ -98,6 +98,7 @@ Public Class BazaTipProdMesto
             bImeTipProdM = CStr(sqlRead("ImeTipProdM")).Trim
         Catch ex As Exception
             MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
