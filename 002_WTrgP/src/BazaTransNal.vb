@@ -150,7 +150,8 @@ Public Class BazaTransNal
 
     ''' <summary>
     ''' Writes one item per procedure call on the same command. Nothing, or an empty array (UBound
-    ''' -1), writes nothing and returns True.
+    ''' -1), writes nothing and returns True. An item whose call returns non-zero stops the loop
+    ''' with False.
     ''' </summary>
     Private Function CistoDodatnoNov(ByVal MojCmd As SqlClient.SqlCommand) As Boolean
         Dim i As Integer
@@ -168,6 +169,7 @@ Public Class BazaTransNal
                 .Parameters.Add(New SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                 .ExecuteNonQuery()
+                If CInt(.Parameters("@Greska").Value) <> 0 Then Return False
             Next
         End With
 
@@ -302,11 +304,11 @@ Public Class BazaTransNal
 
             myReader = cmDod.ExecuteReader
 
-            If CInt(cmDod.Parameters("@Greska").Value) <> 0 Then MsgBox("Greska - Dodaj StavkiTransNal") : Exit Sub
-
             DodeliStavkiOdReader(myReader)
 
             myReader.Close()
+
+            If CInt(cmDod.Parameters("@Greska").Value) <> 0 Then MsgBox("Greska - Dodaj StavkiTransNal") : Exit Sub
 
         Catch excp As Exception
             Uspesno = False
@@ -362,6 +364,7 @@ Public Class BazaTransNal
     Public Overloads Function Podigni(ByVal Sifra_oe As String, ByVal Sifra_dok As String, ByVal Broj_dok As String, ByVal OpcPostoi As PodigniOpcii, ByRef NasaGreska As Greski) As Boolean
         Dim B As Boolean
 
+        pSifra_OE = Sifra_oe
         pBroj_Trans = Broj_dok
         B = Podigni(False, OpcPostoi, NasaGreska)
 
