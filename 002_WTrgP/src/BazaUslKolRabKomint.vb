@@ -261,9 +261,9 @@ Public Class BazaUslKolRabKomint
             Return bStavki
         End Get
         Set(ByVal Value() As StrUslKolRabKomint)
-            ' Nothing is stored as is and does not call ObrabCepnat.
+            ' Nothing is stored as an empty array and does not call ObrabCepnat.
             If Value Is Nothing Then
-                bStavki = Nothing
+                bStavki = New StrUslKolRabKomint() {}
                 Exit Property
             End If
             Dim i As Integer
@@ -277,6 +277,10 @@ Public Class BazaUslKolRabKomint
             ' A size change recreates the array with default rows. Every incoming row that differs
             ' from the default then counts as changed.
             If bStavki Is Nothing OrElse JSP.Length <> bStavki.Length Then
+                ' Removing existing rows counts as a change.
+                If Not bStavki Is Nothing AndAlso bStavki.Length > 0 Then
+                    ObrabCepnat(True)
+                End If
                 ReDim bStavki(j)
             End If
             For i = 0 To j
