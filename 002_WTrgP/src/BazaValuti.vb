@@ -124,7 +124,7 @@ Public Class BazaValuti
         Try
 
             ' Faktor is read last. A DBNull there makes Convert.ToInt32 throw after the text
-            ' fields are already loaded, and the exception ends in the message box.
+            ' fields are already loaded; the exception is shown in the message box and passed on.
             If DaliSifra Then bSifra_Valuti = Convert.ToString(sqlRead.Item("SImeVal")).Trim
             bImeValuti = Convert.ToString(sqlRead.Item("ImeVal")).Trim
             bBankKod = Convert.ToString(sqlRead.Item("BankKod")).Trim
@@ -133,6 +133,7 @@ Public Class BazaValuti
 
         Catch E As Exception
             MsgBox(E.Message & E.Source & E.GetBaseException.ToString)
+            Throw
         End Try
 	End Sub
 	
