@@ -251,6 +251,7 @@ Public Class BazaVelicSkala
 
         MyCmd = MojCmd
 
+        If bStavki Is Nothing Then Return True
         For i = 0 To UBound(bStavki)
             If bStavki(i).RbrVoSkala > 0 Then
 
