@@ -98,6 +98,20 @@ Public Class ModPocTests
         Assert.Contains(Zatvoranje, Log())
     End Sub
 
+    ''' <summary>
+    ''' With a receipt cut short still open, the printer refuses the reports; the operator stops at
+    ''' the retry prompt (K) and the result is a failure, so the day is not taken as closed.
+    ''' </summary>
+    <Theory>
+    <InlineData("KojaKomanda=""KontrIzv""", "PecatiBezNuliranje() = False")>
+    <InlineData("KojaKomanda=""Nuliranje""", "PecatiSoNuliranje() = False")>
+    <InlineData("KojaKomanda=""SkratenPoDatum"" Datum=""010524"" Datum2=""310524""", "FinIzvPrnSkraten(""010524"", ""310524"") = False")>
+    Public Sub OdbienIzvestajNeUspeva(ByVal Komanda As String, ByVal Ocekuvano As String)
+        Assert.Equal("Neuspeh", Izvrsi("KojaKomanda=""Smetka""", "K|", PREKINATA))
+        Assert.Equal("Neuspeh", Izvrsi(Komanda, "K|", ""))
+        Assert.Contains(Ocekuvano, Log())
+    End Sub
+
     <Fact>
     Public Sub DolgotPoPlakanjetoSePlakaVoGotovo()
         Dim Redovi As String = STAVKI.Replace("IznosPlak=""125.50""", "IznosPlak=""100.00""")
