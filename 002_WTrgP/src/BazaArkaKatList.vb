@@ -241,7 +241,6 @@ Public Class BazaArkaKatList
         Catch e As Exception
             MsgBox("DodBrs: " & e.Message)
         End Try
-        Return True
     End Function
 
 #Region " Pristap "
