@@ -63,7 +63,8 @@ Public Class IzvFiscPrn
         If wUspeh Then
             ' Prints the daily report and zeroes the device's daily totals. KontrolenIzvestaj
             ' prints the same report without zeroing.
-            FiscPrn.PecatiSoNuliranje(Rezultat, PovratenStatus)
+            While Not FiscPrn.PecatiSoNuliranje(Rezultat, PovratenStatus) AndAlso NorrelorPovtObid()
+            End While
         End If
         If wOtvorivPort Then
             FiscPrn.ZatvoriPort()
@@ -165,7 +166,8 @@ Public Class IzvFiscPrn
         OtvoriPort(FiscPrn, wOtvorivPort, wUspeh)
 
         If wUspeh Then
-            FiscPrn.FinIzvPrnSkraten(PocDat_s, KrDat_s, PovratenStatus, Rezultat)
+            While Not FiscPrn.FinIzvPrnSkraten(PocDat_s, KrDat_s, PovratenStatus, Rezultat) AndAlso NorrelorPovtObid()
+            End While
         End If
         If wOtvorivPort Then
             FiscPrn.ZatvoriPort()
@@ -185,7 +187,8 @@ Public Class IzvFiscPrn
         OtvoriPort(FiscPrn, wOtvorivPort, wUspeh)
 
         If wUspeh Then
-            FiscPrn.FinIzvPrnSkrSm(PocBlok, KrBlok, Ugaseni, Rezultat)
+            While Not FiscPrn.FinIzvPrnSkrSm(PocBlok, KrBlok, Ugaseni, Rezultat) AndAlso NorrelorPovtObid()
+            End While
         End If
         If wOtvorivPort Then
             FiscPrn.ZatvoriPort()
@@ -207,7 +210,8 @@ Public Class IzvFiscPrn
         OtvoriPort(FiscPrn, wOtvorivPort, wUspeh)
 
         If wUspeh Then
-            FiscPrn.FinIzvPrnDetalen(PocDat_s, KrDat_s, PovratenStatus, Rezultat)
+            While Not FiscPrn.FinIzvPrnDetalen(PocDat_s, KrDat_s, PovratenStatus, Rezultat) AndAlso NorrelorPovtObid()
+            End While
         End If
         If wOtvorivPort Then
             FiscPrn.ZatvoriPort()
@@ -227,7 +231,8 @@ Public Class IzvFiscPrn
         OtvoriPort(FiscPrn, wOtvorivPort, wUspeh)
 
         If wUspeh Then
-            FiscPrn.FinIzvPrnDetSm(PocBlok, KrBlok, Ugaseni, Rezultat)
+            While Not FiscPrn.FinIzvPrnDetSm(PocBlok, KrBlok, Ugaseni, Rezultat) AndAlso NorrelorPovtObid()
+            End While
         End If
         If wOtvorivPort Then
             FiscPrn.ZatvoriPort()
@@ -287,7 +292,8 @@ Public Class IzvFiscPrn
         OtvoriPort(FiscPrn, wOtvorivPort, wUspeh)
 
         If wUspeh Then
-            FiscPrn.PecatiBezNuliranje(PovratenStatus, Rezultat)
+            While Not FiscPrn.PecatiBezNuliranje(PovratenStatus, Rezultat) AndAlso NorrelorPovtObid()
+            End While
         End If
         If wOtvorivPort Then
             FiscPrn.ZatvoriPort()
@@ -1134,7 +1140,8 @@ Public Class IzvFiscPrn
         OtvoriPort(FiscPrn, wOtvorivPort, wUspeh)
 
         If wUspeh Then
-            FiscPrn.FinIzvPrnSkrSm(PocSm, KrSm, Ugaseni, Rezultat)
+            While Not FiscPrn.FinIzvPrnSkrSm(PocSm, KrSm, Ugaseni, Rezultat) AndAlso NorrelorPovtObid()
+            End While
         End If
         If wOtvorivPort Then
             FiscPrn.ZatvoriPort()
@@ -1157,7 +1164,8 @@ Public Class IzvFiscPrn
         OtvoriPort(FiscPrn, wOtvorivPort, wUspeh)
 
         If wUspeh Then
-            FiscPrn.FinIzvPrnDetSm(PocSm, KrSm, Ugaseni, Rezultat)
+            While Not FiscPrn.FinIzvPrnDetSm(PocSm, KrSm, Ugaseni, Rezultat) AndAlso NorrelorPovtObid()
+            End While
         End If
         If wOtvorivPort Then
             FiscPrn.ZatvoriPort()
