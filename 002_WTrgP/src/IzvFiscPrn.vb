@@ -780,11 +780,9 @@ Public Class IzvFiscPrn
                             Exit Do
                         Else
                             If ProveriHartija(PovratenStatus, wKajNemaHartija) = False Then
-                                DaliUspese = False
+                                ' The command went through, so retry goes on to the next one and stop ends here.
                                 KaziNemaHartija(wKajNemaHartija)
-                                If NorrelorPovtObid() = True Then
-                                    Continue Do
-                                End If
+                                DaliUspese = NorrelorPovtObid()
                                 Exit Do
                             End If
                         End If
@@ -831,13 +829,10 @@ Public Class IzvFiscPrn
                     End If
                 Else
                     If ProveriHartija(PovratenStatus, wKajNemaHartija) = False Then
-                        DaliUspese = False
+                        ' The command went through, so retry goes on to the next one and stop ends here.
                         KaziNemaHartija(wKajNemaHartija)
-                        If NorrelorPovtObid() = True Then
-                            Continue Do
-                        Else
-                            Exit Do
-                        End If
+                        DaliUspese = NorrelorPovtObid()
+                        Exit Do
                     End If
                 End If
             End If
@@ -913,13 +908,10 @@ Public Class IzvFiscPrn
                 End If
             Else
                 If ProveriHartija(PovratenStatus, wKajNemaHartija) = False Then
-                    Uspeh = False
+                    ' The command went through, so retry goes on to the next one and stop ends here.
                     KaziNemaHartija(wKajNemaHartija)
-                    If NorrelorPovtObid() = True Then
-                        Continue Do
-                    Else
-                        Exit Do
-                    End If
+                    Uspeh = NorrelorPovtObid()
+                    Exit Do
                 End If
             End If
         Loop
