@@ -722,6 +722,45 @@ Public Class MenadzmentTests
         Assert.Contains("EXEC SP_IzmeniDogCena @sifra_art='070002', @dogcena=91", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub KalkulacijaOdDokumentDavaProdaznaCena()
+        Dim Stavki As String = Nothing
+        ' a-devkalk, unit 2: a new calculation in EUR takes over (cmdPrevz) the stock receipt 2/20/1
+        ' (50 kg of flour 001001); the copied item carries the article's sale price, as a copy from
+        ' another calculation or an order does, not zero.
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim e = CType(WTrgP.MeniAktSite.MeniAkt("a-devkalk", "", "", "", Nothing, Nothing), WTrgP.MaskDevKalk)
+                Vnesi(e, Keys.Tab, "2", Nothing, Nothing, Nothing, Nothing, "uvoz", Nothing, Nothing, Nothing, "EUR")
+                CType(SqlStandIn.Kontrola(e, "cmdPrevz"), Button).PerformClick()
+                Application.DoEvents()
+                Dim l = CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd)
+                Stavki = l.Pole("sifart", 1).Trim() & " " & l.Pole("kolic", 1).Trim() & " " & l.Pole("prodcena", 1).Trim()
+                e.Close()
+            End Sub,
+            Sub(d)
+                If TypeOf d Is WTrgP.Izbor Then
+                    ' The document's unit, type and number.
+                    Dim Polinja As New List(Of Control)
+                    Dim Sobiraj As Action(Of Control) = Sub(c)
+                                                             If TypeOf c Is TextBox Then Polinja.Add(c)
+                                                             For Each v As Control In c.Controls : Sobiraj(v) : Next
+                                                         End Sub
+                    Sobiraj(d)
+                    Polinja(0).Text = "2"
+                    Polinja(1).Text = "20"
+                    Polinja(2).Text = "1"
+                    d.DialogResult = DialogResult.Yes
+                ElseIf TypeOf d Is WTrgP.MsgKraj Then
+                    CType(SqlStandIn.Kontrola(d, "KopceDA"), Button).PerformClick()
+                ElseIf TypeOf d IsNot WTrgP.MeniKvadr Then
+                    Poraki.Add(SqlStandIn.TekstNaPoraka(d))
+                End If
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("001001 50.0000 55.00", Stavki)
+    End Sub
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)
