@@ -297,6 +297,28 @@ Public Class RaznoTests
         Assert.Equal({"001001|Brasno T-400 1kg|55|2"}, Posle.Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray())
         Assert.Contains("EXEC SP_ZacuvajCenKartKor @Sifra_CeniKartKor='1', @Sifra_art='001001', @Cena=55, @Popust=2", Sql.Log())
     End Sub
+
+    <Fact>
+    Public Sub CeniZaKartickiSeMenuvaat()
+        ' a-cenkartkor: card price level 1 gets article 001001 at 40, saved; the level typed again
+        ' and its price changed to 45, saved: the old price is removed and the new one kept, with no
+        ' message.
+        Dim Posle As String() = Nothing
+        VoMaska("a-cenkartkor", Sub(m)
+                                    For Each Cena As String In {"40", "45"}
+                                        Vnesi(m, "txtSifCenKartKor", "1")
+                                        Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                                        Lista.BrisiLista()
+                                        Lista.DodajRedica({"001001", "", "", "", Cena, "0"})
+                                        Pritisni(m, "cmdPotv")
+                                    Next
+                                    Vnesi(m, "txtSifCenKartKor", "1")
+                                    Posle = Redovi(m, "lstStavki", "art", "cena")
+                                End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"001001|45"}, Posle.Select(Function(r) r.Replace(".0000", "").Replace(".00", "")).ToArray())
+        Assert.Contains("EXEC sp_BrisiCenKartKor @Sifra_CeniKartKor='1'", Sql.Log())
+    End Sub
     <Fact>
     Public Sub GrupataSoIstFinansiskiKodNeSeZacuvuva()
         ' Konfig finizvsys D (a-konfigizm), a-grorg: group G78B with the financial reports' code 78
