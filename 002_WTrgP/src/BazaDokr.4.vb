@@ -49,11 +49,6 @@ Partial Public Class BazaDokr
 
             reAkci = sqlComAkci.ExecuteReader(CommandBehavior.Default)
 
-            If CInt(sqlComAkci.Parameters("@Greska").Value) <> 0 Then
-                MsgBox("Greska - Podigni AkciiProd")
-                Exit Sub
-            End If
-
             With reAkci
                 Dim i As Int32 = -1
                 ' ReDim to -1 leaves an empty array rather than Nothing, and drops rows from any
@@ -74,6 +69,10 @@ Partial Public Class BazaDokr
                 End While
                 .Close()
             End With
+            If CInt(sqlComAkci.Parameters("@Greska").Value) <> 0 Then
+                MsgBox("Greska - Podigni AkciiProd")
+                Exit Sub
+            End If
             Uspesno = True
 
         Catch ex As Exception
@@ -115,11 +114,6 @@ Partial Public Class BazaDokr
 
             reBrStavr = sqlComBrStavr.ExecuteReader(CommandBehavior.Default)
 
-            If CInt(sqlComBrStavr.Parameters("@Greska").Value) <> 0 Then
-                MsgBox("Greska - Podigni BrStavr")
-                Exit Sub
-            End If
-
             With reBrStavr
                 Dim i As Int32 = -1
                 ReDim bBrStavr(-1)
@@ -134,6 +128,11 @@ Partial Public Class BazaDokr
                 End While
                 .Close()
             End With
+
+            If CInt(sqlComBrStavr.Parameters("@Greska").Value) <> 0 Then
+                MsgBox("Greska - Podigni BrStavr")
+                Exit Sub
+            End If
 
             Uspesno = True
 
@@ -174,14 +173,14 @@ Partial Public Class BazaDokr
 
             reAmb = sqlComAmb.ExecuteReader(CommandBehavior.Default)
 
+            DodeliStavkiOdAmbReader(reAmb)
+            ' The reader must be closed before another command can run on the same connection.
+            reAmb.Close()
+
             If CInt(sqlComAmb.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Podigni StaAmbal")
                 Exit Sub
             End If
-
-            DodeliStavkiOdAmbReader(reAmb)
-            ' The reader must be closed before another command can run on the same connection.
-            reAmb.Close()
 
             Uspesno = True
 
@@ -225,14 +224,14 @@ Partial Public Class BazaDokr
 
             reR = sqlComR.ExecuteReader(CommandBehavior.Default)
 
+            DodeliStavkiOdDokRasprReader(reR)
+
+            reR.Close()
+
             If CInt(sqlComR.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Podigni StaAmbal")
                 Exit Sub
             End If
-
-            DodeliStavkiOdDokRasprReader(reR)
-
-            reR.Close()
 
             Uspesno = True
 
