@@ -802,6 +802,38 @@ Public Class ProizvodstvoTests
         Assert.Equal("R94-1 R94-2", Vrednost("SELECT group_concat(e.KontrSer, ' ') FROM EvProizvod e JOIN Dokr d ON d.DokrID = e.DokrId WHERE d.Sifra_oe = 94 AND d.Sifra_dok = 60 AND d.Broj_dok = 9"))
     End Sub
 
+    <Fact>
+    Public Sub StornoNaPriemOdProizvodstvoGiPrenesuvaZapisiteOdProizvodstvoto()
+        ' With Konfig DaliStornoProizvodstvo D (a-konfigizm) and receipt type 60 reversed by type 602
+        ' (TipDok.Sifra_Dok_Storno, stored data no screen sets), a-storno: receipt 94/60/9 of work order
+        ' 94/94 (seed/99i-bazaak2.sql, the rolls R94-1 and R94-2) is reversed as a production document;
+        ' the reversal keeps the production records of the rolls.
+        Dim Poraka As String = ""
+        Konfig("DaliStornoProizvodstvo", "1", "D")
+        Vrednost("UPDATE TipDok SET Sifra_Dok_Storno = 602 WHERE Sifra_dok = 60")
+        Try
+            Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+                Sub()
+                    Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-storno", "", "", "", Nothing, Nothing)
+                    Vnesi(e, "txtSifOe", "94")
+                    Vnesi(e, "txtSifDok", "60")
+                    Vnesi(e, "txtBrDok", "9")
+                    CType(SqlStandIn.Kontrola(e, "txtNovDatum"), DateTimePicker).Value = New Date(2026, 12, 12)
+                    Dim Kopce As Button = CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button)
+                    Kopce.Focus()
+                    Application.DoEvents()
+                    Kopce.PerformClick()
+                    Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                    e.Close()
+                End Sub, Sub(k) CType(SqlStandIn.Kontrola(k, "KopceDA"), Button).PerformClick())
+        Finally
+            Vrednost("UPDATE TipDok SET Sifra_Dok_Storno = NULL WHERE Sifra_dok = 60")
+            Konfig("DaliStornoProizvodstvo", "1", "")
+        End Try
+        Assert.StartsWith("Vnesendok 94-602/", Poraka)
+        Assert.Equal("R94-1 R94-2", Vrednost("SELECT group_concat(e.KontrSer, ' ') FROM EvProizvod e JOIN Dokr d ON d.DokrID = e.DokrId WHERE d.Sifra_oe = 94 AND d.Sifra_dok = 602"))
+    End Sub
+
     ''' <summary>Sets a Konfig column as a-konfigizm does (field, its size, value, action D).</summary>
     Private Sub Konfig(ByVal Pole As String, ByVal Golemina As String, ByVal Vrednost As String)
         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
