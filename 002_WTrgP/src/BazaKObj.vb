@@ -297,9 +297,10 @@ Public Class BazaKObj
     End Function
 
     Private Function BrisiKObjSliki(ByVal MojCmd As System.Data.SqlClient.SqlCommand) As Boolean
-        ' Deletes only when the last load found a picture. bImaseSlika is always False after a
-        ' load made with DigniSlikaDali off, so in that case no delete is sent.
-        If bImaseSlika = False Then Return True
+        ' Deletes when the last load found a picture or a picture is held to write. bImaseSlika
+        ' is always False after a load made with DigniSlikaDali off, so with no picture in
+        ' memory no delete is sent.
+        If bImaseSlika = False AndAlso bSlika Is Nothing Then Return True
         With MojCmd
             .CommandType = CommandType.StoredProcedure
             .CommandText = "sp_BrisiKObjSliki"
