@@ -96,17 +96,12 @@ Public Class BazaGrArt
         Return True
     End Function
     Private Function BrisiArtStavki(ByVal MojCmd As SqlCommand) As Boolean
-        Dim i As Integer
-        If bStavkiArt Is Nothing Then Return True
+        ' The stored article rows are deleted by group code, whatever the in-memory list holds.
         With MojCmd
-            For i = 0 To UBound(bStavkiArt)
-                If Not bStavkiArt(i).Sifra_Art = "" Then
-                    .CommandText = "SP_BrisiSGrArt"
-                    .Parameters.Clear()
-                    .Parameters.Add(New SqlParameter("@Sif_GrArt", bSif_GrArt))
-                    .ExecuteNonQuery()
-                End If
-            Next
+            .CommandText = "SP_BrisiSGrArt"
+            .Parameters.Clear()
+            .Parameters.Add(New SqlParameter("@Sif_GrArt", bSif_GrArt))
+            .ExecuteNonQuery()
         End With
         Return True
     End Function
@@ -124,8 +119,11 @@ Public Class BazaGrArt
         ' connection without multiple active result sets allows only one open reader at a time.
         PodigniArtStavki(cnTek)
         sqlReadbark = cmdTek.ExecuteReader
-        SmestiOrgEd(sqlReadbark)
-        sqlReadbark.Close()
+        Try
+            SmestiOrgEd(sqlReadbark)
+        Finally
+            sqlReadbark.Close()
+        End Try
     End Sub
     Private Sub PodigniArtStavki(ByVal cnTek As SqlConnection)
         Dim i As Integer
@@ -239,11 +237,14 @@ Public Class BazaGrArt
     Private Sub SmestiOrgEd(ByVal sqlReadbark As SqlDataReader)
         Dim i As Integer
         i = -1
-        ' Holds at most 301 codes (indices 0 to 300). A further row raises
-        ' IndexOutOfRangeException.
+        ' Starts with 301 slots (indices 0 to 300) and grows as needed. The array is trimmed to
+        ' the actual count afterwards.
         ReDim b(300)
         While sqlReadbark.Read
             i += 1
+            If i > UBound(b) Then
+                ReDim Preserve b(i + 100)
+            End If
             b(i) = Convert.ToString(sqlReadbark("Sifra_Div"))
         End While
         ' With no rows, b keeps one blank entry, the same shape DrugoReset leaves. UBound(b) is
@@ -335,8 +336,9 @@ Public Class BazaGrArt
             Return bStavkiArt
         End Get
         Set(ByVal Value As ArtSta())
-            ' Nothing clears the list, and saving then skips the articles. Otherwise the elements
-            ' are copied into the object's own array. ObrabCepnat is not called here.
+            ' Nothing clears the list; saving then writes no articles, and an edit removes the
+            ' stored ones. Otherwise the elements are copied into the object's own array.
+            ' ObrabCepnat is not called here.
             If Value Is Nothing Then
                 bStavkiArt = Nothing
                 Return
