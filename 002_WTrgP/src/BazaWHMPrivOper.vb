@@ -186,7 +186,7 @@ Public Class BazaWHMPrivOper
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As SqlClient.SqlCommand, ByVal SebePodigni As Boolean)
         With MojCmd
             .CommandText = "sp_PodigniWHMPrivOper"
-            ParamKluc(MojCmd)
+            If SebePodigni Then ParamKluc(MojCmd) Else ParamKluc_OdParam(MojCmd)
         End With
     End Sub
 
