@@ -228,7 +228,8 @@ Public Class BazaRabNalPPFazi
 
     End Sub
     ''' <summary>
-    ''' Loads by the current key held in the b-fields.
+    ''' Loads by the current key held in the b-fields, or by the p-fields that the keyed Podigni
+    ''' set.
     ''' </summary>
     Protected Overrides Sub ParamPodigni(ByVal MojCmd As System.Data.SqlClient.SqlCommand, ByVal SebePodigni As Boolean)
 
@@ -236,7 +237,8 @@ Public Class BazaRabNalPPFazi
 
             .CommandText = "sp_PodigniRabNalPPFazi"
 
-            ParamKluc(MojCmd)
+            .Parameters.Clear()
+            If SebePodigni Then ParamKluc(MojCmd) Else ParamKluc_OdParam(MojCmd)
 
         End With
 
