@@ -95,6 +95,28 @@ Public Class ProektiTests
     End Sub
 
     <Fact>
+    Public Sub VtoriotTelefonNaObjektotSeZacuvuva()
+        ' a-kobjekt: client 000001's object 58 saved with a second telephone, typed again it shows that number.
+        Dim Tel2 As String = Nothing
+        Dim Klucot = Sub(m As Form)
+                         Vnesi(m, "txtSifKom", "000001")
+                         Vnesi(m, "txtSifObj", "58")
+                     End Sub
+        VoMaska("a-kobjekt", Sub(m)
+                                 Klucot(m)
+                                 Vnesi(m, "txtIme", "Magacin Sever")
+                                 Vnesi(m, "txtTel1", "02 111 222")
+                                 Vnesi(m, "txtTel2", "02 333 444")
+                                 Klikni(m, "cmdPotv")
+                                 Klucot(m)
+                                 Tel2 = SqlStandIn.Kontrola(m, "txtTel2").Text
+                             End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("02 333 444", Tel2)
+        Assert.Contains("@Tel1='02 111 222', @Tel2='02 333 444'", Sql.Log())
+    End Sub
+
+    <Fact>
     Public Sub SpremacSeZacuvuvaIPovtornoOtvora()
         ' a-spremac: preparer S56 without a name is refused; named and saved, typed again it shows the name.
         Dim Ime As String = Nothing
