@@ -205,13 +205,13 @@ Public Class BazaArtTros
 
             DR = MojCmd.ExecuteReader(CommandBehavior.Default)
 
+            DodeliStavkiOdReader(DR)
+            DR.Close()
+
             If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Dodaj ")
                 Exit Sub
             End If
-
-            DodeliStavkiOdReader(DR)
-            DR.Close()
         Catch ex As Exception
             Dim OK As Boolean
             OK = False
