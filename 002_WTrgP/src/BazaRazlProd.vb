@@ -274,15 +274,14 @@ Public Class BazaRazlProd
                 .Parameters("@Greska").Direction = ParameterDirection.Output
             End With
             MyReader = MojCmd.ExecuteReader(CommandBehavior.Default)
-            ' On a nonzero @Greska the existing lines are left as they were, and the reader is not
-            ' closed on this path.
+            ' @Greska arrives only once the reader is closed, so the lines are read first.
+            DodeliStavkiOdReader(MyReader)
+            MyReader.Close()
+
             If Convert.ToInt32(MojCmd.Parameters("@Greska").Value) <> 0 Then
                 MsgBox("Greska - Stavki")
                 Return
             End If
-
-            DodeliStavkiOdReader(MyReader)
-            MyReader.Close()
         Catch e As Exception
             Dim ret As Boolean = False
             MessageBox.Show(e.GetBaseException().ToString() + " " + e.Message)
