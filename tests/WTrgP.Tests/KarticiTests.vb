@@ -101,6 +101,38 @@ Public Class KarticiTests
         Assert.Contains("EXEC sp_ZacuvajKreditTransakc @Sifra_oe='1', @Broj_kredit=43, @Rbr_KreditTrans=2", Sql.Log())
     End Sub
 
+    Private Shared Function Procitaj(ByVal Upit As String) As Object
+        Dim cn As SqlClient.SqlConnection = CType(SqlStandIn.ModPrv.GetField("cn").GetValue(Nothing), SqlClient.SqlConnection)
+        Using k As New SqlClient.SqlCommand(Upit, cn)
+            Return k.ExecuteScalar()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub UplataKojaZatvoraDveRatiSeMenuvaIGiZadrzuvaDvataVrski()
+        ' Loan 1/45 of holder 00004202: instalments 1 and 2 of 500, both paid by payment 3 (two
+        ' links). The payment's due date is changed and saved: both links are written again.
+        Dim Posle As String = Nothing, Kazani As New List(Of String)
+        VoMaska(Of WTrgP.MsgKopce)("a-upl_pokredit", Kazani,
+            Sub(m)
+                Procitaj("INSERT INTO Kredit (Sifra_oe, Broj_kredit, Sifra_Kor, Datum_Kredit, DatumPoc_Kredit, Broj_rati, VkupenProcQualerex, Nacin_presm, VkupnaGlavnica, VkupnaKamata, PlatenoVednas, Kurs, OpisKredit, Status_kredit, ProcQualerex) " &
+                         "VALUES (1, 45, '00004202', '2026-11-01', '2026-12-01', 2, 0, 1, 1000, 0, 0, 1, 'Masina', 1, 0)")
+                Procitaj("INSERT INTO KreditTransakc (Sifra_oe, Broj_kredit, Rbr_KreditTrans, Dolzi, Pobaruva, Kurs, Datum_Dosp, Plateno_Dolzi, Plateno_Pobaruva) " &
+                         "VALUES (1, 45, 1, 500, 0, 1, '2026-12-01', 500, 0), (1, 45, 2, 500, 0, 1, '2027-01-01', 500, 0), (1, 45, 3, 0, 1000, 1, '2026-12-10', 0, 1000)")
+                Procitaj("INSERT INTO KreditVrskaZatv VALUES (1, 45, 3, 1, 45, 1, 500, '2026-12-10'), (1, 45, 3, 1, 45, 2, 500, '2026-12-10')")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtBrKredit", "45")
+                Vnesi(m, "txtRbrTrans", "3")
+                Datum(m, "txtDatDosp", New Date(2026, 12, 11))
+                Pritisni(m, "cmdPotv")
+                Posle = Procitaj("SELECT COUNT(*) FROM KreditVrskaZatv WHERE Broj_Kredit_1 = 45 AND Rbr_KreditTrans_1 = 3").ToString() & "|" &
+                        Procitaj("SELECT SUM(Plateno_Dolzi) FROM KreditTransakc WHERE Sifra_oe = 1 AND Broj_kredit = 45").ToString()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        Assert.Equal("2|1000", Posle.Replace(".00", ""))
+    End Sub
+
     <Fact>
     Public Sub PregledKartickaSpecifikacijaISkalaNaKrediti()
         Dim Pregled As String() = Nothing, Rati As String() = Nothing, Kart As String() = Nothing, Spec As String() = Nothing, Skala As String() = Nothing
