@@ -170,6 +170,29 @@ Public Class PostavkiTests
     End Sub
 
     <Fact>
+    Public Sub PosebnoPravoNaOperacijaBezPravoPoDefaultSeZacuvuva()
+        ' Role prodavaci gets only the separate right to add on an operation that Operacii does not
+        ' give (its first box is clear); the right is saved and comes back when the role is read.
+        Dim Operacija As String = "", Procitano As Boolean
+        Dim Redovi = Function(e As WTrgP.MaskPriv) CType(GetType(WTrgP.MaskPriv).GetField("_MoiPriv", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(e), WTrgP.BazaPriv).SitePrivil.Where(Function(r) r IsNot Nothing).SelectMany(Function(r) r.Skip(1))
+        Otvori(Of WTrgP.MaskPriv)("operator", {"lozinka"}, "a-privil",
+            Sub(e)
+                Vnesi(e, "txtGrupa", "prodavaci")
+                Dim Red As WTrgP.BazaPriv.Privilegija = Redovi(e).First(Function(p) Not p.NaEkranPrez(0).Checked AndAlso Not p.NaEkranPrez(1).Checked AndAlso Not p.NaEkranPrez(2).Checked AndAlso Not p.NaEkranPrez(3).Checked)
+                Operacija = Red.Operacija
+                Red.NaEkranPrez(3).Checked = True
+                Klikni(e, "cmdPotv")
+                ' The screen starts anew; the same role brings its stored rights back.
+                Vnesi(e, "txtGrupa", "prodavaci")
+                Procitano = Redovi(e).First(Function(p) p.Operacija = Operacija).NaEkranPrez(3).Checked
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Contains("EXEC sp_ZacuvajPrivilegija @Sifra_GrKor='prodavaci', @Operacija='" & Operacija & "', @Gener_moze='', @Vnes='D'", Sql.Log())
+        Assert.True(Procitano)
+    End Sub
+
+    <Fact>
     Public Sub KonfiguracijaNaCeniSeZacuvuvaIPovtornoSeCita()
         Dim Procitano As Boolean
         Otvori(Of WTrgP.MaskKonfCeni)("operator", {"lozinka"}, "a-konfceni",
