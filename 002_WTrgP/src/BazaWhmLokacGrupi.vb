@@ -154,7 +154,7 @@ Public Class BazaWhmLokacGrupi
 				.Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", bSifra_OE))
 				.Parameters.Add(New SqlClient.SqlParameter("@Sifra_Gr", bSifra_Gr))
 			Else
-				ParamKluc(MojCmd)
+				ParamKluc_OdParam(MojCmd)
 			End If
 
 		End With
