@@ -424,6 +424,32 @@ Public Class UnvOpcTests
     End Sub
 
     ''' <summary>
+    ''' a-servis_rn_priem in a car dealer's installation (Konfig autoauto D, servis_fra_org_rabnal D):
+    ''' service order 68/1, of type A with its contract dates set, opened again shows the discount of the first line of its parts
+    ''' requisition 68/50/1 (10 %).
+    ''' </summary>
+    <Fact>
+    Public Sub ServisniotNalogGoPokazuvaRabatotOdTrebovanjeto()
+        Dim Rabat As String = ""
+        Izvrsi("UPDATE Konfig SET autoauto = 'D', servis_fra_org_rabnal = 'D'")
+        Izvrsi("UPDATE RabNal SET Tip_RabNal = 'A', Datum_Dog = '2024-05-10 00:00:00', Datum_Rok = '2024-05-20 00:00:00' WHERE Sifra_oeRab = 68 AND Broj_RabN = 1")
+        Izvrsi("UPDATE Stavr SET Uces = 10 WHERE Sifra_OE = 68 AND Sifra_Dok = 50 AND Broj_Dok = 1")
+        Try
+            VoMaska(Of WTrgP.MaskRabNServis)("a-servis_rn_priem",
+                Sub(m)
+                    Vnesi(m, "txtSifOETros", "68")
+                    Vnesi(m, "txtBrRabNal", "1")
+                    Rabat = SqlStandIn.Kontrola(m, "txtProcRabat").Text
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Stavr SET Uces = 0 WHERE Sifra_OE = 68 AND Sifra_Dok = 50 AND Broj_Dok = 1")
+            Izvrsi("UPDATE RabNal SET Tip_RabNal = NULL, Datum_Dog = NULL, Datum_Rok = NULL WHERE Sifra_oeRab = 68 AND Broj_RabN = 1")
+            Izvrsi("UPDATE Konfig SET autoauto = NULL, servis_fra_org_rabnal = NULL")
+        End Try
+        Assert.Equal(10D, Decimal.Parse(Rabat, Globalization.CultureInfo.InvariantCulture))
+    End Sub
+
+    ''' <summary>
     ''' a-analvoz on the grid: the row of vehicle 910004, "the statement of conformity" and "print the
     ''' invoice" chosen: the statement proposes the vehicle's confirmation P-9104
     ''' (sp_daj_potvrda_art_ser) and keeps it for the vehicle (sp_set_potvrda_art_ser; without Konfig
