@@ -457,18 +457,19 @@ Public Class SrvKonfObj
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                 reader = .ExecuteReader
 
-                If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
-                    If reader.Read Then
-                        ImaZap = True
-                        wRet = Konv.ObjVoStr(reader(wImePole))
-                    Else
-                        ImaZap = False
-                    End If
+                If reader.Read Then
+                    ImaZap = True
+                    wRet = Konv.ObjVoStr(reader(wImePole))
                 Else
                     ImaZap = False
                 End If
                 ' The reader must be closed before the shared connection can run another command.
                 reader.Close()
+                ' The return value is set only after the reader is closed.
+                If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then
+                    ImaZap = False
+                    wRet = ""
+                End If
             End With
         Catch ex As Exception
             ' reader is still Nothing when ExecuteReader itself failed. The inner Try absorbs the
