@@ -460,31 +460,32 @@ Public Class MaskCenGrOrg
 
                     dr = Cmd.ExecuteReader()
 
+                    Dim i As Integer
+                    Do While dr.Read()
+                        lbr = lbr + 1
+
+                        ReDim Preserve GoImaVoCen(lbr)
+
+                        i = lbr
+                        GoImaVoCen(i).Sifra_TipC = Konv.ObjVoStr(dr("Sifra_TipC"))
+                        GoImaVoCen(i).TipCen = Konv.ObjVoStr(dr("TipCen"))
+                        GoImaVoCen(i).Sifra_Art = Konv.ObjVoStr(dr("Sifra_Art"))
+                        GoImaVoCen(i).Datum_Od = Konv.ObjVoDate(dr("Datum_Od"))
+                        GoImaVoCen(i).Datum_Do = Konv.ObjVoDate(dr("Datum_Do"))
+                        GoImaVoCen(i).Cena = Konv.ObjVoDec(dr("Cena"))
+                        If GoImaVoCen(i).TipCen = "" OrElse GoImaVoCen(i).TipCen = "1" Then
+                            br += 1
+                        End If
+                    Loop
+                    dr.Close()
+                    ' The output parameter is set only after the reader is closed.
                     iGreska = Convert.ToInt32(.Parameters("@Greska").Value)
                     If iGreska = 0 Then
                         retVal = True
                     Else
                         retVal = False
-                    End If
-                    If retVal Then
-                        Dim i As Integer
-                        Do While dr.Read()
-                            lbr = lbr + 1
-
-                            ReDim Preserve GoImaVoCen(lbr)
-
-                            i = lbr
-                            GoImaVoCen(i).Sifra_TipC = Konv.ObjVoStr(dr("Sifra_TipC"))
-                            GoImaVoCen(i).TipCen = Konv.ObjVoStr(dr("TipCen"))
-                            GoImaVoCen(i).Sifra_Art = Konv.ObjVoStr(dr("Sifra_Art"))
-                            GoImaVoCen(i).Datum_Od = Konv.ObjVoDate(dr("Datum_Od"))
-                            GoImaVoCen(i).Datum_Do = Konv.ObjVoDate(dr("Datum_Do"))
-                            GoImaVoCen(i).Cena = Konv.ObjVoDec(dr("Cena"))
-                            If GoImaVoCen(i).TipCen = "" OrElse GoImaVoCen(i).TipCen = "1" Then
-                                br += 1
-                            End If
-                        Loop
-                        dr.Close()
+                        GoImaVoCen = Nothing
+                        br = 0
                     End If
                 End With
 
