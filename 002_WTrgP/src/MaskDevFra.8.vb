@@ -640,6 +640,16 @@ Partial Public Class MaskDevFra
                     .Parameters("@Greska").Direction = 6 'ReturnValue
                 End With
                 rdObjekti = SelectObjekti.ExecuteReader(CommandBehavior.Default)
+                While rdObjekti.Read
+                    SifraObj = rdObjekti.Item("Sifra_Obj").ToString
+                    ImeObj = rdObjekti.Item("ImeObj").ToString
+                    lstObj.Dodaj(SifraObj, ImeObj)
+                    ' The entry "0" is listed but not counted, so a customer whose only entry
+                    ' is "0" gets the list hidden.
+                    If SifraObj <> "0" Then brObj += 1
+                End While
+                rdObjekti.Close()
+                ' The return value is set only after the reader is closed.
                 If Convert.ToInt32(SelectObjekti.Parameters("@Greska").Value) = 0 Then
                     wProcVrat = True
                 Else
@@ -647,16 +657,10 @@ Partial Public Class MaskDevFra
                 End If
 
                 If wProcVrat Then
-                    While rdObjekti.Read
-                        SifraObj = rdObjekti.Item("Sifra_Obj").ToString
-                        ImeObj = rdObjekti.Item("ImeObj").ToString
-                        lstObj.Dodaj(SifraObj, ImeObj)
-                        ' The entry "0" is listed but not counted, so a customer whose only entry
-                        ' is "0" gets the list hidden.
-                        If SifraObj <> "0" Then brObj += 1
-                    End While
-                    rdObjekti.Close()
                     lstObj.OdberiZapis(SifObj, False)
+                Else
+                    lstObj.BrisiCelaLista()
+                    brObj = 0
                 End If
 
             Catch exc As Exception
