@@ -381,22 +381,26 @@ Partial Public Class MaskDokr
                     .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                     rsK = .ExecuteReader(CommandBehavior.Default)
+                    Do While rsK.Read
+                        lSifraObj = rsK("Sifra_Obj").ToString
+                        lImeObj = rsK("ImeObj").ToString
+                        lstObj.Dodaj(lSifraObj, lImeObj)
+                        ' Site code "0" is listed but not counted, so the list is shown only
+                        ' when the customer has at least one other site.
+                        If lSifraObj <> "0" Then brOb = brOb + 1
+                    Loop
+                    rsK.Close()
+                    ' The return value is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         wUspesnoIzvrseno = True
                     Else
                         wUspesnoIzvrseno = False
                     End If
                     If wUspesnoIzvrseno Then
-                        Do While rsK.Read
-                            lSifraObj = rsK("Sifra_Obj").ToString
-                            lImeObj = rsK("ImeObj").ToString
-                            lstObj.Dodaj(lSifraObj, lImeObj)
-                            ' Site code "0" is listed but not counted, so the list is shown only
-                            ' when the customer has at least one other site.
-                            If lSifraObj <> "0" Then brOb = brOb + 1
-                        Loop
-                        rsK.Close()
                         lstObj.OdberiZapis(SifObj, False)
+                    Else
+                        lstObj.BrisiCelaLista()
+                        brOb = 0
                     End If
                 End With
             Catch ex As Exception
