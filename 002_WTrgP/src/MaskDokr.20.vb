@@ -580,11 +580,8 @@ Partial Public Class MaskDokr
                 .Parameters.Add(New SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                 dr = .ExecuteReader(CommandBehavior.Default)
-                If CType(.Parameters("@Greska").Value, Integer) = 0 Then
-                    ima = True
-                Else
-                    ima = False
-                End If
+                ' The return value is set only after the reader is closed, so it is checked there.
+                ima = True
                 wDokCenaPrestoj = 0
                 itI = -1
                 If ima Then
@@ -664,6 +661,10 @@ Partial Public Class MaskDokr
 
                     End While
                     dr.Close()
+                    If CType(.Parameters("@Greska").Value, Integer) <> 0 Then
+                        ima = False
+                        SiteStavki = Nothing
+                    End If
                 End If
             End With
         Catch ex As Exception
