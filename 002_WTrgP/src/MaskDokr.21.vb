@@ -42,11 +42,8 @@ Partial Public Class MaskDokr
                 .Parameters("@Greska").Direction = ParameterDirection.Output
 
                 dr = .ExecuteReader(CommandBehavior.Default)
-                If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
-                    wImaPodatoci = True
-                Else
-                    wImaPodatoci = False
-                End If
+                ' The output parameter is set only after the reader is closed, so it is checked there.
+                wImaPodatoci = True
 
                 ' A value of -1 means no line has been added yet. The first accepted row replaces
                 ' the whole array, and each later row grows it by one.
@@ -105,6 +102,10 @@ Partial Public Class MaskDokr
 
                     End While
                     dr.Close()
+                    If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then
+                        wImaPodatoci = False
+                        SiteStavki = Nothing
+                    End If
                 End If
             End With
 
@@ -372,13 +373,8 @@ Partial Public Class MaskDokr
                 .Parameters("@Greska").Direction = ParameterDirection.Output
 
                 dr = .ExecuteReader(CommandBehavior.Default)
-                ' A non-zero @Greska means no rows are read, and SiteStavki keeps whatever it held
-                ' before.
-                If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
-                    wImaPodatoci = True
-                Else
-                    wImaPodatoci = False
-                End If
+                ' The output parameter is set only after the reader is closed, so it is checked there.
+                wImaPodatoci = True
 
                 wBrStav = -1
                 CenovenUcesEnznost = 0
@@ -474,6 +470,13 @@ Partial Public Class MaskDokr
                     End While
 
                     dr.Close()
+                    ' A non-zero @Greska drops the rows read; SiteStavki goes back to Nothing, as
+                    ' the caller passes it.
+                    If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then
+                        wImaPodatoci = False
+                        TrebaDaSePresmeta = False
+                        SiteStavki = Nothing
+                    End If
 
                 End If
                 ' Documents priced in foreign currency get their exchange rate reset to zero, both
