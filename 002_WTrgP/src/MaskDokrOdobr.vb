@@ -1518,20 +1518,24 @@ Partial Public Class MaskDokrOdobr
                     .Parameters.Add(New SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                     DrRobnOtp = .ExecuteReader
+                    Do While DrRobnOtp.Read
+                        KodObjekt = DrRobnOtp.Item("Sifra_Obj").ToString
+                        ImeObj = DrRobnOtp.Item("ImeObj").ToString
+                        lstObj.Dodaj(KodObjekt, ImeObj)
+                        If KodObjekt <> "0" Then imaObjekti += 1
+                    Loop
+                    DrRobnOtp.Close()
+                    ' The return value is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         PopGreska = True
                     Else
                         PopGreska = False
                     End If
                     If PopGreska Then
-                        Do While DrRobnOtp.Read
-                            KodObjekt = DrRobnOtp.Item("Sifra_Obj").ToString
-                            ImeObj = DrRobnOtp.Item("ImeObj").ToString
-                            lstObj.Dodaj(KodObjekt, ImeObj)
-                            If KodObjekt <> "0" Then imaObjekti += 1
-                        Loop
-                        DrRobnOtp.Close()
                         lstObj.OdberiZapis(SifObj, False)
+                    Else
+                        lstObj.BrisiCelaLista()
+                        imaObjekti = 0
                     End If
                 End With
             Catch ex As Exception
@@ -1608,11 +1612,8 @@ Partial Public Class MaskDokrOdobr
                 .Parameters.Add(New SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                 DrRobnOtp = .ExecuteReader
-                If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
-                    Greska = True
-                Else
-                    Greska = False
-                End If
+                ' The return value is set only after the reader is closed, so it is checked there.
+                Greska = True
 
 
                 Dim PoslTransId As Int32 = 0
@@ -1693,6 +1694,11 @@ Partial Public Class MaskDokrOdobr
                     Loop
 
                     DrRobnOtp.Close()
+                    If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then
+                        Greska = False
+                        StaroStavki = MojDokr.StavkiOdobr
+                        resetirajZbirnoKolicCena()
+                    End If
                 End If
             End With
             ' In summed mode, nothing is written to the document. The totals only show in
