@@ -618,28 +618,29 @@ Public Class MaskKonsDok
                 NemaNikakov = False
                 ddr = .ExecuteReader(CommandBehavior.SingleRow)
 
+                While ddr.Read
+                    NemaNikakov = True
+
+                    vlRe = ddr("devcena")
+                    If IsDBNull(vlRe) Then vlRe = 0
+                    LokCena = Convert.ToDecimal(vlRe)
+
+                    vlRe = ddr("cena_pak")
+                    If IsDBNull(vlRe) Then vlRe = 0
+
+                End While
+                ddr.Close()
+
+                ' The return value is set only after the reader is closed.
                 If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
 
-                    While ddr.Read
-                        NemaNikakov = True
-
-                        vlRe = ddr("devcena")
-                        If IsDBNull(vlRe) Then vlRe = 0
-                        LokCena = Convert.ToDecimal(vlRe)
-
-                        vlRe = ddr("cena_pak")
-                        If IsDBNull(vlRe) Then vlRe = 0
-                        bTekCenaPak = Convert.ToDecimal(vlRe)
-
-                    End While
-
                     If NemaNikakov Then
+                        bTekCenaPak = Convert.ToDecimal(vlRe)
                         txtDevCena.Text = LokCena.ToString(bCenaFormat)
                         txtCenaPak.Text = bTekCenaPak.ToString(bCenaPakFormat)
                         lstStavki.Stavi("tekcena", LokCena.ToString(bCenaFormat))
                     End If
 
-                    ddr.Close()
                 End If
 
             End With
@@ -712,38 +713,38 @@ Public Class MaskKonsDok
 
                 NaStavka = Not DrugArtiklPaZatoaForsiraj AndAlso Konv.TxtVoDec(lstStavki.Pole("devcena")) <> 0
 
+                ' The row is read first: the return value is set only after the reader is closed.
+                If ddr.Read Then
+                    NemaNikakov = True
+                    vlRe = ddr("devcena")
+                    If IsDBNull(vlRe) Then vlRe = 0
+                    LokCena = Convert.ToDecimal(vlRe)
+
+                    vlRe = ddr("vlez")
+                    If IsDBNull(vlRe) Then vlRe = 0
+                    izRe = ddr("izlez")
+                    If IsDBNull(izRe) Then izRe = 0
+                    ' Stock on the document = entries minus issues, with missing values
+                    ' counted as 0.
+                    TekZal = Convert.ToDecimal(vlRe) - Convert.ToDecimal(izRe)
+
+                    vlRe = ddr("cena_pak")
+                    If IsDBNull(vlRe) Then vlRe = 0
+                End If
+                ddr.Close()
+
                 ' NaStavka is true when the article was not changed and the row already has a
                 ' nonzero price. The price boxes are then left alone, and only the hidden tekcena
                 ' and zaliha columns and the stock label are refreshed.
                 If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
 
-                    If ddr.Read Then
-                        NemaNikakov = True
-                        bTekCenaPak = Konv.ObjVoDec(ddr("cena_pak"))
+                    If NemaNikakov Then
+                        bTekCenaPak = Convert.ToDecimal(vlRe)
 
-                        With lstStavki
-                            vlRe = ddr("devcena")
-                            If IsDBNull(vlRe) Then vlRe = 0
-                            LokCena = Convert.ToDecimal(vlRe)
-
-                            vlRe = ddr("cena_pak")
-                            If IsDBNull(vlRe) Then vlRe = 0
-                            bTekCenaPak = Convert.ToDecimal(vlRe)
-
-                            If Not NaStavka Then
-                                txtDevCena.Text = LokCena.ToString(bCenaFormat)
-                                txtCenaPak.Text = bTekCenaPak.ToString(bCenaPakFormat)
-                            End If
-
-                            vlRe = ddr("vlez")
-                            If IsDBNull(vlRe) Then vlRe = 0
-                            izRe = ddr("izlez")
-                            If IsDBNull(izRe) Then izRe = 0
-                            ' Stock on the document = entries minus issues, with missing values
-                            ' counted as 0.
-                            TekZal = Convert.ToDecimal(vlRe) - Convert.ToDecimal(izRe)
-
-                        End With
+                        If Not NaStavka Then
+                            txtDevCena.Text = LokCena.ToString(bCenaFormat)
+                            txtCenaPak.Text = bTekCenaPak.ToString(bCenaPakFormat)
+                        End If
 
                     Else
                         ' With no row returned, prices and stock read as 0. The price boxes are
@@ -764,8 +765,6 @@ Public Class MaskKonsDok
                     lblTekSost.Text = TekZal.ToString(bKolicFormat)
 
                 End If
-
-                ddr.Close()
 
             End With
 
