@@ -291,26 +291,29 @@ Partial Public Class MaskNar
 
                     RR = .ExecuteReader(CommandBehavior.Default)
 
+                    Do While RR.Read()
+                        SifraObj = RR("Sifra_Obj").ToString
+                        VvedenaVrednost = RR("ImeObj").ToString
+                        lstObj.Dodaj(SifraObj, VvedenaVrednost)
+                        ' The "0" row is listed but not counted. Rows "0" and "12" give Ind =
+                        ' 1 and the list is shown; only "0" hides it.
+                        If SifraObj <> "0" Then
+                            Ind += 1
+                        End If
+                    Loop
+                    RR.Close()
+                    ' The return value is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         Ima = True
                     Else
                         Ima = False
                     End If
-
                     If Ima = True Then
-                        Do While RR.Read()
-                            SifraObj = RR("Sifra_Obj").ToString
-                            VvedenaVrednost = RR("ImeObj").ToString
-                            lstObj.Dodaj(SifraObj, VvedenaVrednost)
-                            ' The "0" row is listed but not counted. Rows "0" and "12" give Ind =
-                            ' 1 and the list is shown; only "0" hides it.
-                            If SifraObj <> "0" Then
-                                Ind += 1
-                            End If
-                        Loop
-                        RR.Close()
                         ' Reselects the location passed in as SifObj after the list is refilled.
                         lstObj.OdberiZapis(SifObj, False)
+                    Else
+                        lstObj.BrisiCelaLista()
+                        Ind = 0
                     End If
 
                 End With
