@@ -866,24 +866,28 @@ Public Class MaskNarBO
                     .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                     Citac = .ExecuteReader(CommandBehavior.Default)
+                    While Citac.Read
+                        SifraObj = Citac.Item("Sifra_Obj").ToString()
+                        ImeObj = Citac.Item("ImeObj").ToString()
+                        lstObj.Dodaj(SifraObj, ImeObj)
+                        ' Site "0" is offered in the list but not counted. The list is shown
+                        ' only when at least one other site exists.
+                        If SifraObj <> "0" Then
+                            BrObj = BrObj + 1
+                        End If
+                    End While
+                    Citac.Close()
+                    ' The return value is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = Greski.NemaGreska Then
                         UspesnoCitanje = True
                     Else
                         UspesnoCitanje = False
                     End If
                     If UspesnoCitanje Then
-                        While Citac.Read
-                            SifraObj = Citac.Item("Sifra_Obj").ToString()
-                            ImeObj = Citac.Item("ImeObj").ToString()
-                            lstObj.Dodaj(SifraObj, ImeObj)
-                            ' Site "0" is offered in the list but not counted. The list is shown
-                            ' only when at least one other site exists.
-                            If SifraObj <> "0" Then
-                                BrObj = BrObj + 1
-                            End If
-                        End While
-                        Citac.Close()
                         lstObj.OdberiZapis(SifObj, False)
+                    Else
+                        lstObj.BrisiCelaLista()
+                        BrObj = 0
                     End If
                 End With
             Catch e As Exception
