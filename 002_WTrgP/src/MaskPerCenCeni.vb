@@ -356,26 +356,26 @@ Public Class MaskPerCenCeni
                     .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                     drGoImaVoCen = .ExecuteReader()
-                    ' Clash rows are read only when the procedure returns 0.
+                    Do While drGoImaVoCen.Read
+                        iBrGoImaVoCen += 1
+                        ReDim Preserve acGoImaVoCen(iBrGoImaVoCen)
+                        With acGoImaVoCen(iBrGoImaVoCen)
+                            .Sifra_TipC = ObjVoStr(drGoImaVoCen("Sifra_TipC"))
+                            .Sifra_Oe = ObjVoStr(drGoImaVoCen("Sifra_Oe"))
+                            .Sifra_Art = ObjVoStr(drGoImaVoCen("Sifra_Art"))
+                            .Datum_Od = ObjVoDate(drGoImaVoCen("Datum_Od"))
+                            .Datum_Do = ObjVoDate(drGoImaVoCen("Datum_Do"))
+                            .Cena = ObjVoDec(drGoImaVoCen("Cena"))
+                        End With
+                    Loop
+                    drGoImaVoCen.Close()
+                    ' Clash rows count only when the procedure returns 0; the return value is set
+                    ' only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         bPostoi = True
                     Else
                         bPostoi = False
-                    End If
-                    If bPostoi Then
-                        Do While drGoImaVoCen.Read
-                            iBrGoImaVoCen += 1
-                            ReDim Preserve acGoImaVoCen(iBrGoImaVoCen)
-                            With acGoImaVoCen(iBrGoImaVoCen)
-                                .Sifra_TipC = ObjVoStr(drGoImaVoCen("Sifra_TipC"))
-                                .Sifra_Oe = ObjVoStr(drGoImaVoCen("Sifra_Oe"))
-                                .Sifra_Art = ObjVoStr(drGoImaVoCen("Sifra_Art"))
-                                .Datum_Od = ObjVoDate(drGoImaVoCen("Datum_Od"))
-                                .Datum_Do = ObjVoDate(drGoImaVoCen("Datum_Do"))
-                                .Cena = ObjVoDec(drGoImaVoCen("Cena"))
-                            End With
-                        Loop
-                        drGoImaVoCen.Close()
+                        acGoImaVoCen = Nothing
                     End If
                 End With
             Catch exc As Exception
