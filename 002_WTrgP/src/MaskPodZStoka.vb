@@ -283,28 +283,31 @@ Partial Public Class MaskPodZStoka
                     .Parameters.Add(New SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                     rkomint = .ExecuteReader(CommandBehavior.Default)
-                    ' A return value of 0 means the rows may be loaded. Any other value leaves the
-                    ' list empty, so it ends up hidden.
+                    Do While rkomint.Read
+                        SifKom = rkomint("Sifra_Obj").ToString
+                        ImeObj = rkomint("ImeObj").ToString
+                        lstObj.Dodaj(SifKom, ImeObj)
+                        ' Code "0" is still added to the list but does not count as a real
+                        ' site.
+                        If SifKom <> "0" Then
+                            broj += 1
+                        End If
+                    Loop
+                    rkomint.Close()
+                    ' A return value of 0 means the rows may be kept. Any other value leaves the
+                    ' list empty, so it ends up hidden. It is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         other = True
                     Else
                         other = False
                     End If
                     If other = True Then
-                        Do While rkomint.Read
-                            SifKom = rkomint("Sifra_Obj").ToString
-                            ImeObj = rkomint("ImeObj").ToString
-                            lstObj.Dodaj(SifKom, ImeObj)
-                            ' Code "0" is still added to the list but does not count as a real
-                            ' site.
-                            If SifKom <> "0" Then
-                                broj += 1
-                            End If
-                        Loop
-                        rkomint.Close()
                         ' The stored site is reselected after the list is rebuilt, because
                         ' clearing the list drops the selection.
                         lstObj.OdberiZapis(SifObj, False)
+                    Else
+                        lstObj.BrisiCelaLista()
+                        broj = 0
                     End If
                 End With
             Catch ex As Exception
