@@ -278,6 +278,20 @@ Partial Public Class MaskProdMest
                     SqlPar.Direction = ParameterDirection.ReturnValue
 
                     SqlReader = .ExecuteReader
+
+                    Do While SqlReader.Read()
+                        SifObjSQL = SqlReader("Sifra_Obj").ToString
+                        ImeObj = SqlReader("ImeObj").ToString
+
+                        lstObj.Dodaj(SifObjSQL, ImeObj)
+                        ' Rows coded "0" are still listed but not counted, so a customer whose
+                        ' only row is "0" ends up with the list hidden and no site.
+                        If SifObjSQL <> "0" Then BrObj = BrObj + 1
+                    Loop
+
+                    SqlReader.Close()
+
+                    ' The return value is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         IspravnoSql = True
                     Else
@@ -287,21 +301,12 @@ Partial Public Class MaskProdMest
 
                     If IspravnoSql = True Then
 
-                        Do While SqlReader.Read()
-                            SifObjSQL = SqlReader("Sifra_Obj").ToString
-                            ImeObj = SqlReader("ImeObj").ToString
-
-                            lstObj.Dodaj(SifObjSQL, ImeObj)
-                            ' Rows coded "0" are still listed but not counted, so a customer whose
-                            ' only row is "0" ends up with the list hidden and no site.
-                            If SifObjSQL <> "0" Then BrObj = BrObj + 1
-                        Loop
-
-                        SqlReader.Close()
-
                         ' Reselects the record's saved site after the list has been refilled.
                         lstObj.OdberiZapis(SifObj)
 
+                    Else
+                        lstObj.BrisiCelaLista()
+                        BrObj = 0
                     End If
 
                 End With
