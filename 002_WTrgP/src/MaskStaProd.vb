@@ -321,20 +321,24 @@ Public Class MaskStaProd
 
                     dr = .ExecuteReader
 
+                    While dr.Read
+                        Sifra_Obj = dr.Item("Sifra_Obj").ToString
+                        ImeObj = dr.Item("ImeObj").ToString
+                        Me.lstObj.Dodaj(Sifra_Obj, ImeObj)
+                        ' A row with code "0" is listed but not counted, so a customer whose
+                        ' only row is "0" gets the list hidden and Sifra_Obj cleared.
+                        If Sifra_Obj <> "0" Then BrojObj = BrojObj + 1
+                    End While
+                    dr.Close()
+
+                    ' The return value is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then OK = True Else OK = False
 
                     If OK Then
-                        While dr.Read
-                            Sifra_Obj = dr.Item("Sifra_Obj").ToString
-                            ImeObj = dr.Item("ImeObj").ToString
-                            Me.lstObj.Dodaj(Sifra_Obj, ImeObj)
-                            ' A row with code "0" is listed but not counted, so a customer whose
-                            ' only row is "0" gets the list hidden and Sifra_Obj cleared.
-                            If Sifra_Obj <> "0" Then BrojObj = BrojObj + 1
-                        End While
-                        dr.Close()
-
                         Me.lstObj.OdberiZapis(SifObj, False)
+                    Else
+                        Me.lstObj.BrisiCelaLista()
+                        BrojObj = 0
                     End If
 
                 End With
