@@ -472,6 +472,20 @@ Public Class ObrPromKnizDok
                     .Parameters.Add(New SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                     DrPomStp = .ExecuteReader(CommandBehavior.Default)
+                    While DrPomStp.Read
+
+                        PomObj = DrPomStp("Sifra_Obj").ToString
+                        ImeObj = DrPomStp("ImeObj").ToString
+
+                        lstObj.Dodaj(PomObj, ImeObj)
+
+                        ' An entry with code "0" is not counted as a real object. If only such
+                        ' entries come back, the list is hidden.
+                        If PomObj <> "0" Then BrojObj = BrojObj + 1
+
+                    End While
+                    DrPomStp.Close()
+                    ' The return value is set only after the reader is closed.
                     If System.Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         ROK200 = True
                     Else
@@ -479,20 +493,10 @@ Public Class ObrPromKnizDok
                     End If
 
                     If ROK200 Then
-                        While DrPomStp.Read
-
-                            PomObj = DrPomStp("Sifra_Obj").ToString
-                            ImeObj = DrPomStp("ImeObj").ToString
-
-                            lstObj.Dodaj(PomObj, ImeObj)
-
-                            ' An entry with code "0" is not counted as a real object. If only such
-                            ' entries come back, the list is hidden.
-                            If PomObj <> "0" Then BrojObj = BrojObj + 1
-
-                        End While
-                        DrPomStp.Close()
                         lstObj.OdberiZapis(SifObj)
+                    Else
+                        lstObj.BrisiCelaLista()
+                        BrojObj = 0
                     End If
                 End With
 
