@@ -349,6 +349,18 @@ Public Class ObrPromSifEdenKup
                     .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                     rdrObjekti = .ExecuteReader(CommandBehavior.Default)
+                    While rdrObjekti.Read()
+                        sifra = rdrObjekti("Sifra_Obj").ToString
+                        sname2 = rdrObjekti("ImeObj").ToString
+                        lstObjOd.Dodaj(sifra, sname2)
+                        ' Rows with site "0" are still added to the list but not counted, so a
+                        ' customer whose only row is "0" gets the list hidden.
+                        If sifra <> "0" Then
+                            BrObj = BrObj + 1
+                        End If
+                    End While
+                    rdrObjekti.Close()
+                    ' The return value is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         ok = True
                     Else
@@ -356,18 +368,10 @@ Public Class ObrPromSifEdenKup
                     End If
 
                     If ok = True Then
-                        While rdrObjekti.Read()
-                            sifra = rdrObjekti("Sifra_Obj").ToString
-                            sname2 = rdrObjekti("ImeObj").ToString
-                            lstObjOd.Dodaj(sifra, sname2)
-                            ' Rows with site "0" are still added to the list but not counted, so a
-                            ' customer whose only row is "0" gets the list hidden.
-                            If sifra <> "0" Then
-                                BrObj = BrObj + 1
-                            End If
-                        End While
-                        rdrObjekti.Close()
                         lstObjOd.OdberiZapis(SifObj, False)
+                    Else
+                        lstObjOd.BrisiCelaLista()
+                        BrObj = 0
                     End If
                 End With
 
@@ -424,6 +428,16 @@ Public Class ObrPromSifEdenKup
                     .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                     rdrObjekti = .ExecuteReader(CommandBehavior.Default)
+                    While rdrObjekti.Read()
+                        sifra = rdrObjekti("Sifra_Obj").ToString
+                        sname2 = rdrObjekti("ImeObj").ToString
+                        lstObjNova.Dodaj(sifra, sname2)
+                        If sifra <> "0" Then
+                            BrObj = BrObj + 1
+                        End If
+                    End While
+                    rdrObjekti.Close()
+                    ' The return value is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         ok = True
                     Else
@@ -431,16 +445,10 @@ Public Class ObrPromSifEdenKup
                     End If
 
                     If ok = True Then
-                        While rdrObjekti.Read()
-                            sifra = rdrObjekti("Sifra_Obj").ToString
-                            sname2 = rdrObjekti("ImeObj").ToString
-                            lstObjNova.Dodaj(sifra, sname2)
-                            If sifra <> "0" Then
-                                BrObj = BrObj + 1
-                            End If
-                        End While
-                        rdrObjekti.Close()
                         lstObjNova.OdberiZapis(SifObj, False)
+                    Else
+                        lstObjNova.BrisiCelaLista()
+                        BrObj = 0
                     End If
                 End With
 
