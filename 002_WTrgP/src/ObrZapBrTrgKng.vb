@@ -234,6 +234,19 @@ Public Class ObrZapBrTrgKng
                     .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
                     SqlReader = .ExecuteReader(CommandBehavior.Default)
+                    While SqlReader.Read
+                        SifObjLista = SqlReader.Item("Sifra_Obj").ToString
+                        ImeObj = SqlReader.Item("ImeObj").ToString
+
+                        lstObj.Dodaj(SifObjLista, ImeObj)
+                        ' An entry with code "0" is listed but not counted, so the list is
+                        ' shown only when at least one other object exists.
+                        If SifObjLista <> "0" Then
+                            BrEl += 1
+                        End If
+                    End While
+                    SqlReader.Close()
+                    ' The return value is set only after the reader is closed.
                     If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                         uspeh = True
                     Else
@@ -241,20 +254,11 @@ Public Class ObrZapBrTrgKng
                     End If
 
                     If uspeh Then
-                        While SqlReader.Read
-                            SifObjLista = SqlReader.Item("Sifra_Obj").ToString
-                            ImeObj = SqlReader.Item("ImeObj").ToString
-
-                            lstObj.Dodaj(SifObjLista, ImeObj)
-                            ' An entry with code "0" is listed but not counted, so the list is
-                            ' shown only when at least one other object exists.
-                            If SifObjLista <> "0" Then
-                                BrEl += 1
-                            End If
-                        End While
-                        SqlReader.Close()
                         ' Selects the object stored on the document.
                         lstObj.OdberiZapis(SifObj, False)
+                    Else
+                        lstObj.BrisiCelaLista()
+                        BrEl = 0
                     End If
                 End With
             Catch ex As Exception
