@@ -67,21 +67,24 @@ Partial Public Class OpstTugaComboBox
                 .Parameters("@Greska").Direction = ParameterDirection.Output
                 myReader = .ExecuteReader(CommandBehavior.Default)
 
-                'citaj ja vrednosta na ret_val
+                BeginUpdate()
+
+                'Mora da ima prazno
+                Dodaj(" ", "")
+
+                Do While myReader.Read()
+                    Sifra = Konv.ObjVoStr(myReader(0)).Trim
+                    Ime = Konv.ObjVoStr(myReader(1)).Trim
+                    Dodaj(Sifra, Ime)
+                Loop
+                myReader.Close()
+
+                'citaj ja vrednosta na ret_val (set only after the reader is closed)
                 If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then Uspeshnost = True Else Uspeshnost = False
-                If Uspeshnost = True Then
-                    BeginUpdate()
-
-                    'Mora da ima prazno
-                    Dodaj(" ", "")
-
-                    Do While myReader.Read()
-                        Sifra = Konv.ObjVoStr(myReader(0)).Trim
-                        Ime = Konv.ObjVoStr(myReader(1)).Trim
-                        Dodaj(Sifra, Ime)
-                    Loop
-                    myReader.Close()
-
+                If Uspeshnost = False Then
+                    BrisiCelaLista()
+                    EndUpdate()
+                Else
                     'Od Odberi se gubi selektiranata sifra pa zatoa go pravime ova.
                     Dim Greska As Boolean
                     OdberiZapis(SelSifra, Greska)
