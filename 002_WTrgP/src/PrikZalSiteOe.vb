@@ -293,32 +293,34 @@ Public Class PrikZalSiteOe
 
 				dr = .ExecuteReader(CommandBehavior.Default)
 
-				If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
-					Dim RedBroj As Integer
+				Dim RedBroj As Integer
 
-					While dr.Read
-						wOrg1 = Konv.ObjVoStr(dr("Sifra_Oe"))
-						wMin1 = Konv.ObjVoDec((dr("MinZal")))
-						wMax1 = Konv.ObjVoDec(dr("MaxZal"))
-						wOpt1 = Konv.ObjVoDec(dr("OptZal"))
-						RedBroj += 1
-						' Only the first four rows are shown, one per label; a fifth row ends the
-						' loop.
-						If RedBroj = 1 Then
-							DodajOpt(lblOpt1, wOrg1, wMin1, wMax1, wOpt1)
-						ElseIf RedBroj = 2 Then
-							DodajOpt(lblOpt2, wOrg1, wMin1, wMax1, wOpt1)
-						ElseIf RedBroj = 3 Then
-							DodajOpt(lblOpt3, wOrg1, wMin1, wMax1, wOpt1)
-						ElseIf RedBroj = 4 Then
-							DodajOpt(lblOpt4, wOrg1, wMin1, wMax1, wOpt1)
-						Else
-							Exit While
-						End If
-					End While
+				While dr.Read
+					wOrg1 = Konv.ObjVoStr(dr("Sifra_Oe"))
+					wMin1 = Konv.ObjVoDec((dr("MinZal")))
+					wMax1 = Konv.ObjVoDec(dr("MaxZal"))
+					wOpt1 = Konv.ObjVoDec(dr("OptZal"))
+					RedBroj += 1
+					' Only the first four rows are shown, one per label; a fifth row ends the
+					' loop.
+					If RedBroj = 1 Then
+						DodajOpt(lblOpt1, wOrg1, wMin1, wMax1, wOpt1)
+					ElseIf RedBroj = 2 Then
+						DodajOpt(lblOpt2, wOrg1, wMin1, wMax1, wOpt1)
+					ElseIf RedBroj = 3 Then
+						DodajOpt(lblOpt3, wOrg1, wMin1, wMax1, wOpt1)
+					ElseIf RedBroj = 4 Then
+						DodajOpt(lblOpt4, wOrg1, wMin1, wMax1, wOpt1)
+					Else
+						Exit While
+					End If
+				End While
 
-				End If
 				dr.Close()
+				' The return value is set only after the reader is closed.
+				If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then
+					lblOpt1.Text = "" : lblOpt2.Text = "" : lblOpt3.Text = "" : lblOpt4.Text = ""
+				End If
 
 			End With
 
