@@ -1036,20 +1036,19 @@ Public Class UnvNarForm
 				.Parameters.Add(New SqlClient.SqlParameter("@Greska", SqlDbType.Int))
 				.Parameters("@Greska").Direction = ParameterDirection.ReturnValue
 				reader = .ExecuteReader
+				Do While reader.Read
+					wLenSkenirami = wLenSkenirami + 1
+					ReDim Preserve StaNorSkr(wLenSkenirami)
+					wBrR = wLenSkenirami
+					StaNorSkr(wBrR).STSifra_Art = Konv.ObjVoStr(reader.Item("Sifra_Art"))
+				Loop
+				reader.Close()
+				' The return value is set only after the reader is closed.
 				If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
 					DaliNarStOK = True
 				Else
 					DaliNarStOK = False
-				End If
-
-				If DaliNarStOK = True Then
-					Do While reader.Read
-						wLenSkenirami = wLenSkenirami + 1
-						ReDim Preserve StaNorSkr(wLenSkenirami)
-						wBrR = wLenSkenirami
-						StaNorSkr(wBrR).STSifra_Art = Konv.ObjVoStr(reader.Item("Sifra_Art"))
-					Loop
-					reader.Close()
+					StaNorSkr = Nothing
 				End If
 			End With
 
