@@ -52,28 +52,28 @@ Public Class UnvKomBanki
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
 
                 rdrPodigni = .ExecuteReader(CommandBehavior.Default)
+
+                While rdrPodigni.Read
+                    KojSif = rdrPodigni.Item("RbrBan").ToString
+
+                    ImeBanka = rdrPodigni.Item("ImeBanka").ToString
+                    ImeKor = rdrPodigni.Item("ImeKor").ToString
+
+                    ' Display text joins ZiroSka, ImeBanka and ImeKor with single spaces. An
+                    ' empty ImeKor leaves a trailing space.
+                    KojNaziv = rdrPodigni.Item("ZiroSka").ToString & " " & ImeBanka & " " & ImeKor
+
+                    lstObj.Dodaj(KojSif, KojNaziv)
+
+                    If KojSif <> "0" Then KolkuObj += 1
+                End While
+                rdrPodigni.Close()
+                ' The return value is set only after the reader is closed.
                 If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                     Uspeshno = True
                 Else
                     Uspeshno = False
-                End If
-
-                If Uspeshno = True Then
-                    While rdrPodigni.Read
-                        KojSif = rdrPodigni.Item("RbrBan").ToString
-
-                        ImeBanka = rdrPodigni.Item("ImeBanka").ToString
-                        ImeKor = rdrPodigni.Item("ImeKor").ToString
-
-                        ' Display text joins ZiroSka, ImeBanka and ImeKor with single spaces. An
-                        ' empty ImeKor leaves a trailing space.
-                        KojNaziv = rdrPodigni.Item("ZiroSka").ToString & " " & ImeBanka & " " & ImeKor
-
-                        lstObj.Dodaj(KojSif, KojNaziv)
-
-                        If KojSif <> "0" Then KolkuObj += 1
-                    End While
-                    rdrPodigni.Close()
+                    lstObj.BrisiCelaLista()
                 End If
 
 
