@@ -68,23 +68,23 @@ Public Class UnvKomObj
                 .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
 
                 rdrPodigni = .ExecuteReader(CommandBehavior.Default)
+
+                While rdrPodigni.Read
+                    KojSif = rdrPodigni.Item("Sifra_Obj").ToString
+                    KojNaziv = rdrPodigni.Item("ImeObj").ToString
+
+                    lstObj.Dodaj(KojSif, KojNaziv)
+
+                    If KojSif <> "0" Then KolkuObj += 1
+
+                End While
+                rdrPodigni.Close()
+                ' The return value is set only after the reader is closed.
                 If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
                     Uspeshno = True
                 Else
                     Uspeshno = False
-                End If
-
-                If Uspeshno = True Then
-                    While rdrPodigni.Read
-                        KojSif = rdrPodigni.Item("Sifra_Obj").ToString
-                        KojNaziv = rdrPodigni.Item("ImeObj").ToString
-
-                        lstObj.Dodaj(KojSif, KojNaziv)
-
-                        If KojSif <> "0" Then KolkuObj += 1
-
-                    End While
-                    rdrPodigni.Close()
+                    lstObj.BrisiCelaLista()
                 End If
 
 
