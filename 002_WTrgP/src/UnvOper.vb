@@ -31,19 +31,19 @@ Public Shared Sub OperDokZemi ( ByVal lstOper as OpstSifComboBox, PocDatum As Da
       .Parameters.Add(new SqlParameter("@Greska", SqlDbType.Int))
       .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
       cn = .ExecuteReader(CommandBehavior.Default)
-      ' The list is filled only when the procedure's return value is 0.
+      While (cn.Read)
+        WOper = Konv.ObjVoStr(cn.Item("Sifra_Oper"))
+        I=I+1
+        lstOper.Dodaj(I, WOper.ToLower)
+      End While
+      cn.Close
+      ' The return value is set only after the reader is closed; the list keeps its rows only when it is 0.
       If (CType(.Parameters("@Greska").Value, Integer) = 0) Then
         Postoi = True
       Else
         Postoi = False
-      End If
-      If (Postoi) Then
-        While (cn.Read)
-          WOper = Konv.ObjVoStr(cn.Item("Sifra_Oper"))
-          I=I+1
-          lstOper.Dodaj(I, WOper.ToLower)
-        End While
-        cn.Close
+        lstOper.BrisiCelaLista()
+        lstOper.Dodaj(0,"")
       End If
     End With
   Catch ex As Exception
@@ -82,18 +82,19 @@ Public Shared Sub OperPlatZemi(ByVal lstOper as OpstSifComboBox, PocDatum As Dat
       .Parameters.Add(new SqlParameter("@Greska", SqlDbType.Int))
       .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
       cn = .ExecuteReader(CommandBehavior.Default)
+      While (cn.Read)
+        WOper = Konv.ObjVoStr(cn.Item("Plat_Oper"))
+        I = I + 1
+        lstOper.Dodaj(I, WOper.ToLower)
+      End While
+      cn.Close
+      ' The return value is set only after the reader is closed.
       If (CType(.Parameters("@Greska").Value, Integer) = 0) Then
         Postoi = True
       Else
         Postoi = False
-      End If
-      If (Postoi) Then
-        While (cn.Read)
-          WOper = Konv.ObjVoStr(cn.Item("Plat_Oper"))
-          I = I + 1
-          lstOper.Dodaj(I, WOper.ToLower)
-        End While
-        cn.Close
+        lstOper.BrisiCelaLista()
+        lstOper.Dodaj(0,"")
       End If
     End With
   Catch ex As Exception
@@ -129,18 +130,19 @@ Public Shared Sub OperRazlCeniZemi ( ByVal lstOper as OpstSifComboBox, PocDatum 
       .Parameters.Add(new SqlParameter("@Greska", SqlDbType.Int))
       .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
       cn = .ExecuteReader(CommandBehavior.Default)
+      While (cn.Read)
+        WOper = Konv.ObjVoStr(cn.Item("Sifra_Oper"))
+        I = I + 1
+        lstOper.Dodaj(I, WOper.ToLower)
+      End While
+      cn.Close
+      ' The return value is set only after the reader is closed.
       If (CType(.Parameters("@Greska").Value, Integer) = 0) Then
         Postoi = True
       Else
         Postoi = False
-      End If
-      If (Postoi) Then
-        While (cn.Read)
-          WOper = Konv.ObjVoStr(cn.Item("Sifra_Oper"))
-          I = I + 1
-          lstOper.Dodaj(I, WOper.ToLower)
-        End While
-        cn.Close
+        lstOper.BrisiCelaLista()
+        lstOper.Dodaj(0,"")
       End If
     End With
   Catch ex As Exception
