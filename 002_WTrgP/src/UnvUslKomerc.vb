@@ -70,34 +70,33 @@ End If
         .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
         dr = .ExecuteReader
 
-        Greska = Convert.ToInt32(.Parameters("@Greska").Value)
-
-        If Greska = 0 Then
-
-          ' Only the first row is used. Any further rows are ignored.
-          If dr.Read() = True Then 'partner koj treba da se slika postoi vo tabelata
-            Rezult = True
+        ' Only the first row is used. Any further rows are ignored.
+        If dr.Read() = True Then 'partner koj treba da se slika postoi vo tabelata
+          Rezult = True
 
 
-            With dr
-              ' "M" takes the MalCena column. Any other slot letter takes Cena.
-              If KojaUslCena = "M" Then
-                Cena = Konv.ObjVoDec(.Item("MalCena"))
-              Else
-                Cena = Konv.ObjVoDec(.Item("Cena"))
-              End If
-              Uces = (Konv.ObjVoDec(.Item("Uces")))
-            End With
-
-          Else
-            Rezult = False
-          End If
+          With dr
+            ' "M" takes the MalCena column. Any other slot letter takes Cena.
+            If KojaUslCena = "M" Then
+              Cena = Konv.ObjVoDec(.Item("MalCena"))
+            Else
+              Cena = Konv.ObjVoDec(.Item("Cena"))
+            End If
+            Uces = (Konv.ObjVoDec(.Item("Uces")))
+          End With
 
         Else
           Rezult = False
         End If
 
         dr.Close()
+        ' The return value is set only after the reader is closed.
+        Greska = Convert.ToInt32(.Parameters("@Greska").Value)
+        If Greska <> 0 Then
+          Rezult = False
+          Cena = 0
+          Uces = 0
+        End If
 
       End With
       Cmd = Nothing
@@ -178,34 +177,33 @@ End If
         .Parameters.Add(New SqlParameter("@Datum", Datum))
         .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
         .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
+        Dim Staro As StavkiUslKomerc = SiteUsl
         dr = .ExecuteReader
 
-        Greska = Convert.ToInt32(.Parameters("@Greska").Value)
+        If dr.Read() = True Then 'partner koj treba da se slika postoi vo tabelata
+          Rezult = True
 
-        If Greska = 0 Then
-
-            If dr.Read() = True Then 'partner koj treba da se slika postoi vo tabelata
-              Rezult = True
-
-              With dr
-                SiteUsl.Rok_Dosp = Konv.ObjVoInt(.Item("Rok_Dosp"))
-                SiteUsl.Uces = Konv.ObjVoDec(.Item("Uces"))
-                SiteUsl.DodUces = Konv.ObjVoDec(.Item("Dod_Uces"))
-                SiteUsl.MalCena = Konv.ObjVoDec(.Item("MalCena"))
-                SiteUsl.Cena = Konv.ObjVoDec(.Item("Cena"))
-                SiteUsl.DanCena = Konv.ObjVoStr(.Item("DanCena"))
-                SiteUsl.DanMalCena = Konv.ObjVoStr(.Item("DanMalCena"))
-              End With
-
-            Else
-              Rezult = False
-            End If
+          With dr
+            SiteUsl.Rok_Dosp = Konv.ObjVoInt(.Item("Rok_Dosp"))
+            SiteUsl.Uces = Konv.ObjVoDec(.Item("Uces"))
+            SiteUsl.DodUces = Konv.ObjVoDec(.Item("Dod_Uces"))
+            SiteUsl.MalCena = Konv.ObjVoDec(.Item("MalCena"))
+            SiteUsl.Cena = Konv.ObjVoDec(.Item("Cena"))
+            SiteUsl.DanCena = Konv.ObjVoStr(.Item("DanCena"))
+            SiteUsl.DanMalCena = Konv.ObjVoStr(.Item("DanMalCena"))
+          End With
 
         Else
           Rezult = False
         End If
 
         dr.Close()
+        ' The return value is set only after the reader is closed; on an error SiteUsl is put back.
+        Greska = Convert.ToInt32(.Parameters("@Greska").Value)
+        If Greska <> 0 Then
+          Rezult = False
+          SiteUsl = Staro
+        End If
 
       End With
       Cmd = Nothing
@@ -316,60 +314,60 @@ End If
         .Parameters.Add(New SqlParameter("@Datum", Datum))
         .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
         .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
+        Dim Staro() As StavkiUslKomerc = SiteUsl
         dr = .ExecuteReader
 
-        Greska = Convert.ToInt32(.Parameters("@Greska").Value)
+        KolPoz = 20
+        KojaPozOcisti = -1
 
-        If Greska = 0 Then
+        ' The array starts with 21 slots, indexes 0 to 20, and grows by 20 whenever it fills.
+        ' The 22nd entry, at index 21, raises the upper bound to 40.
+        ReDim SiteUsl(KolPoz)
 
-          KolPoz = 20
-          KojaPozOcisti = -1
+        While dr.Read() = True
+          Rezult = True
 
-          ' The array starts with 21 slots, indexes 0 to 20, and grows by 20 whenever it fills.
-          ' The 22nd entry, at index 21, raises the upper bound to 40.
-          ReDim SiteUsl(KolPoz)
+          With dr
+            Rok_Dosp = Konv.ObjVoInt(.Item("Rok_Dosp"))
+            Uces = (Konv.ObjVoDec(.Item("Uces")))
+          End With
 
-          While dr.Read() = True
-            Rezult = True
-
-            With dr
-              Rok_Dosp = Konv.ObjVoInt(.Item("Rok_Dosp"))
-              Uces = (Konv.ObjVoDec(.Item("Uces")))
-            End With
-
-            Dojdeni = False
-            If wRabatPoPodelArt = "D" Then    'pod rabat postoi rabat za podelArt
-              ' KojaPozOcisti is the last filled index, so this loop sees only stored entries and
-              ' does nothing while it is -1.
-              For Pozicija = 0 To KojaPozOcisti
-                If SiteUsl(Pozicija).Rok_Dosp = Rok_Dosp Then
-                  Dojdeni = True
-                  Exit For
-                End If
-              Next
-            End If
-
-            If Dojdeni = False Then
-              'dodadi u site
-              KojaPozOcisti = KojaPozOcisti + 1
-              If KojaPozOcisti > KolPoz Then
-                KolPoz = KolPoz + 20
-                ReDim Preserve SiteUsl(KolPoz)
+          Dojdeni = False
+          If wRabatPoPodelArt = "D" Then    'pod rabat postoi rabat za podelArt
+            ' KojaPozOcisti is the last filled index, so this loop sees only stored entries and
+            ' does nothing while it is -1.
+            For Pozicija = 0 To KojaPozOcisti
+              If SiteUsl(Pozicija).Rok_Dosp = Rok_Dosp Then
+                Dojdeni = True
+                Exit For
               End If
-              SiteUsl(KojaPozOcisti).Rok_Dosp = Rok_Dosp
-              SiteUsl(KojaPozOcisti).Uces = Uces
+            Next
+          End If
+
+          If Dojdeni = False Then
+            'dodadi u site
+            KojaPozOcisti = KojaPozOcisti + 1
+            If KojaPozOcisti > KolPoz Then
+              KolPoz = KolPoz + 20
+              ReDim Preserve SiteUsl(KolPoz)
             End If
+            SiteUsl(KojaPozOcisti).Rok_Dosp = Rok_Dosp
+            SiteUsl(KojaPozOcisti).Uces = Uces
+          End If
 
-          End While
+        End While
 
-          ' Trims the array to the filled entries. With no rows the upper bound becomes -1, which
-          ' leaves an empty array and a False result. When Greska is not 0, SiteUsl is left as the
-          ' caller passed it.
-          ReDim Preserve SiteUsl(KojaPozOcisti)
-
-        End If
+        ' Trims the array to the filled entries. With no rows the upper bound becomes -1, which
+        ' leaves an empty array and a False result.
+        ReDim Preserve SiteUsl(KojaPozOcisti)
 
         dr.Close()
+        ' The return value is set only after the reader is closed; on an error SiteUsl is put back.
+        Greska = Convert.ToInt32(.Parameters("@Greska").Value)
+        If Greska <> 0 Then
+          Rezult = False
+          SiteUsl = Staro
+        End If
 
       End With
       cmd = Nothing
@@ -432,32 +430,31 @@ End If
         .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
         dr = .ExecuteReader
 
-        Greska = Convert.ToInt32(.Parameters("@Greska").Value)
-
-        If Greska = 0 Then
-
-          If dr.Read() = True Then 'partner koj treba da se slika postoi vo tabelata
-            Rezult = True
+        If dr.Read() = True Then 'partner koj treba da se slika postoi vo tabelata
+          Rezult = True
 
 
-            With dr
-              If KojaUslCena = "M" Then
-                Cena = Konv.ObjVoDec(.Item("MalCena"))
-              Else
-                Cena = Konv.ObjVoDec(.Item("Cena"))
-              End If
-              Uces = (Konv.ObjVoDec(.Item("Uces")))
-            End With
-
-          Else
-            Rezult = False
-          End If
+          With dr
+            If KojaUslCena = "M" Then
+              Cena = Konv.ObjVoDec(.Item("MalCena"))
+            Else
+              Cena = Konv.ObjVoDec(.Item("Cena"))
+            End If
+            Uces = (Konv.ObjVoDec(.Item("Uces")))
+          End With
 
         Else
           Rezult = False
         End If
 
         dr.Close()
+        ' The return value is set only after the reader is closed.
+        Greska = Convert.ToInt32(.Parameters("@Greska").Value)
+        If Greska <> 0 Then
+          Rezult = False
+          Cena = 0
+          Uces = 0
+        End If
 
       End With
       Cmd = Nothing
