@@ -297,9 +297,10 @@ Public Class BazaKObj
     End Function
 
     Private Function BrisiKObjSliki(ByVal MojCmd As System.Data.SqlClient.SqlCommand) As Boolean
-        ' Deletes only when the last load found a picture. bImaseSlika is always False after a
-        ' load made with DigniSlikaDali off, so in that case no delete is sent.
-        If bImaseSlika = False Then Return True
+        ' Deletes when the last load found a picture or a picture is held to write. bImaseSlika
+        ' is always False after a load made with DigniSlikaDali off, so with no picture in
+        ' memory no delete is sent.
+        If bImaseSlika = False AndAlso bSlika Is Nothing Then Return True
         With MojCmd
             .CommandType = CommandType.StoredProcedure
             .CommandText = "sp_BrisiKObjSliki"
@@ -348,7 +349,7 @@ Public Class BazaKObj
 
             .Parameters.Add(New SqlClient.SqlParameter("@Telefon", bTelefon))
             .Parameters.Add(New SqlClient.SqlParameter("@Tel1", bTel1))
-            .Parameters.Add(New SqlClient.SqlParameter("@Tel2", ""))
+            .Parameters.Add(New SqlClient.SqlParameter("@Tel2", bTel2))
             .Parameters.Add(New SqlClient.SqlParameter("@TelMobil", bTelMob))
             .Parameters.Add(New SqlClient.SqlParameter("@Fax", bFax))
             .Parameters.Add(New SqlClient.SqlParameter("@Telex", ""))
@@ -375,7 +376,7 @@ Public Class BazaKObj
             ' then uses the procedure's declared default for an omitted parameter.
             If Not bSifKDrugo11 = "" Then .Parameters.Add(New SqlClient.SqlParameter("@KDrugo11", Konv.ObjVoInt(bSifKDrugo11)))
             If Not bSifKDrugo12 = "" Then .Parameters.Add(New SqlClient.SqlParameter("@KDrugo12", Konv.ObjVoInt(bSifKDrugo12)))
-            .Parameters.Add(New SqlClient.SqlParameter("@Sifra_nivo", DBNull.Value))
+            .Parameters.Add(New SqlClient.SqlParameter("@Sifra_nivo", IIf(bSifNivo = "", DBNull.Value, bSifNivo)))
             .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Tip", IIf(bSifTip = "", DBNull.Value, bSifTip)))
             .Parameters.Add(New SqlClient.SqlParameter("@Star_kup", IIf(bStar_kup = "", DBNull.Value, bStar_kup)))
 
