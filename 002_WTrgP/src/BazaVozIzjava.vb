@@ -137,8 +137,10 @@ Public Class BazaVozIzjava
 
         If bBroj_izjava = 0 Then
             MsgBox("Ne e vnesen br. na izjava")
+            porakasamo = "br. na izjava"
         ElseIf bSifra_Oe = "" Then
             MsgBox("Ne e vnesena org.ed.")
+            porakasamo = "org.ed."
         End If
 
         If porakasamo <> "" Then
