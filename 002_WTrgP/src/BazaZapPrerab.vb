@@ -172,9 +172,6 @@ Public Class BazaZapPrerab
         bGrupaDokRab = 0
         bKolicToplo = 0
         bLot = ""
-        bWHM_1LokProiz = ""
-        bSifra_Oe_Whm_Tros = 0
-        bSifra_Oe_Whm_Proiz = 0
         If Not MojDokrTros Is Nothing Then MojDokrTros.Odnovo()
         If Not MojDokrProiz Is Nothing Then MojDokrProiz.Odnovo()
         bStaRabNKarakt = Nothing
@@ -743,10 +740,10 @@ Public Class BazaZapPrerab
             bRabNalID_Zap = bRabNalID
             bOpis = CStr(sqlRead.Item("Opis"))
             bZabel = CStr(sqlRead.Item("Zabel"))
-            bSifraOeProiz = CStr(sqlRead.Item("sifra_oePrim"))
+            bSifraOeProiz = Konv.ObjVoStr(sqlRead.Item("sifra_oePrim"))
             bAltBrojRN = CStr(sqlRead.Item("Alt_BrojRN"))
             bDogovor = CStr(sqlRead.Item("Dogovor"))
-            bSifra_Kup = CStr(sqlRead.Item("sifra_kup"))
+            bSifra_Kup = Konv.ObjVoStr(sqlRead.Item("sifra_kup"))
             bDatum_Otv = Konv.ObjVoDate(sqlRead.Item("datum_otv"))
             bDatum_Zatv = Konv.ObjVoDate(sqlRead.Item("datum_zatv"))
             bDatum_Dog = Konv.ObjVoDate(sqlRead.Item("datum_dog"))
@@ -852,6 +849,7 @@ Public Class BazaZapPrerab
         Dim NasaGreska As Greski
         MojaOE = New BazaOrgEd
         If MojaOE.Podigni(bSifraOeProiz, PodigniOpcii.Postoecki, NasaGreska) Then
+            bOEDanCenaProiz = MojaOE.CeniSoDanok
             bOEAltKolicProiz = MojaOE.AltKolicDali
             bLotoviEvidProiz = MojaOE.LotoviEvid
             bVleciPlanskaCProiz = MojaOE.VleciPlanskaC
