@@ -120,7 +120,7 @@ Public Class BazaZastoi
                 End If
             End With
         Catch ex As Exception
-
+            Throw
         End Try
         Return Res
     End Function
