@@ -54,6 +54,7 @@ Public Class Biraj
                 If ProveriAktivnaKonekcija() = True Then
                     Return KonekcijaStatus.VekePovrzan
                 End If
+                Prekini()
             End If
 
             lRet = InternetDial(hWnd, ImeKonekcija, INTERNET_AUTODIAL_FORCE_UNATTENDED, Konekcijata, 0)
