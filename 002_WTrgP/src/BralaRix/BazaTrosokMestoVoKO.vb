@@ -138,7 +138,7 @@ Public Class BazaTrosokMesto : Inherits BazaOpstObj
         With MojCmd
             .CommandText = "sp_PodigniMatic"
             .Parameters.Clear()
-            .Parameters.Add(New SqlClient.SqlParameter("@Sifra", Konv.TxtVoInt16(pSifra_TrosM)))
+            .Parameters.Add(New SqlClient.SqlParameter("@Sifra", Konv.TxtVoInt(pSifra_TrosM)))
             .Parameters.Add(New SqlClient.SqlParameter("@Tabela", "TROSOKMESTO"))
         End With
     End Sub
