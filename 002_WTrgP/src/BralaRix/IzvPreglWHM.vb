@@ -97,8 +97,8 @@ Public Class IzvPreglWHM
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pPromenliva = New CrystalDecisions.Shared.ParameterDiscreteValue()
             pPromenliva.Value = sGrp
-            ' pvCollection is shared across setters and is not cleared here, so call order decides
-            ' what it already holds when ApplyCurrentValues runs.
+            ' pvCollection is shared across setters, so it is cleared here before the value is added.
+            pvCollection.Clear()
             pvCollection.Add(pPromenliva)
             oRpt.DataDefinition.ParameterFields("GrpBy").ApplyCurrentValues(pvCollection)
         End If
@@ -108,6 +108,7 @@ Public Class IzvPreglWHM
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pPromenliva = New CrystalDecisions.Shared.ParameterDiscreteValue()
             pPromenliva.Value = BrDok
+            pvCollection.Clear()
             pvCollection.Add(pPromenliva)
             oRpt.DataDefinition.ParameterFields("BrDok").ApplyCurrentValues(pvCollection)
         End If
@@ -121,6 +122,7 @@ Public Class IzvPreglWHM
             pKolIzl = New CrystalDecisions.Shared.ParameterDiscreteValue
             pPodr = New CrystalDecisions.Shared.ParameterDiscreteValue()
             pPodr.Value = sPodr
+            pvCollection.Clear()
             pvCollection.Add(pPodr)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
             ' The collection is cleared so that the Podr value is not applied again to PrethVlez.
@@ -130,8 +132,8 @@ Public Class IzvPreglWHM
             pvCollection.Add(pKolVl)
             oRpt.DataDefinition.ParameterFields("PrethVlez").ApplyCurrentValues(pvCollection)
 
-            ' No clear happens before this add, so the PrethIzlez values are applied together with
-            ' the PrethVlez value still in the collection.
+            ' The collection is cleared so that the PrethVlez value is not applied again to PrethIzlez.
+            pvCollection.Clear()
             pKolIzl.Value = KolIzl
             pvCollection.Add(pKolIzl)
             oRpt.DataDefinition.ParameterFields("PrethIzlez").ApplyCurrentValues(pvCollection)
@@ -142,6 +144,7 @@ Public Class IzvPreglWHM
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pPromenliva = New CrystalDecisions.Shared.ParameterDiscreteValue()
             pPromenliva.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(pPromenliva)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
         End If
@@ -151,6 +154,7 @@ Public Class IzvPreglWHM
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pPromenliva = New CrystalDecisions.Shared.ParameterDiscreteValue()
             pPromenliva.Value = Lokacija
+            pvCollection.Clear()
             pvCollection.Add(pPromenliva)
             oRpt.DataDefinition.ParameterFields("Lokacija").ApplyCurrentValues(pvCollection)
         End If
@@ -167,7 +171,7 @@ Public Class IzvPreglWHM
         Dim pPromenliva As CrystalDecisions.Shared.ParameterDiscreteValue
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pPromenliva = New CrystalDecisions.Shared.ParameterDiscreteValue()
-            ' Unlike the other setters, this one clears first, so only Prik is applied to
+            ' Like the other setters, this one clears first, so only Prik is applied to
             ' "Prikazi".
             pvCollection.Clear()
             pPromenliva.Value = Prik
@@ -180,6 +184,7 @@ Public Class IzvPreglWHM
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pPromenliva = New CrystalDecisions.Shared.ParameterDiscreteValue()
             pPromenliva.Value = OznObr
+            pvCollection.Clear()
             pvCollection.Add(pPromenliva)
             oRpt.DataDefinition.ParameterFields("OznObr").ApplyCurrentValues(pvCollection)
         End If
