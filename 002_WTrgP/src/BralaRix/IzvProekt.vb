@@ -51,11 +51,11 @@ Public Class IzvProekt
             sPomOpisi &= " za period " & DatOd.ToShortDateString & " - " & DatDo.ToShortDateString
         End If
         ' With no description lines, a single line holding the period text is created. Otherwise
-        ' the period is appended in parentheses to the first line.
+        ' a non-empty period is appended in parentheses to the first line.
         If aniz Is Nothing OrElse aniz.Length = 0 Then
             ReDim aniz(0)
             aniz(0) = sPomOpisi
-        Else
+        ElseIf sPomOpisi <> "" Then
             aniz(0) &= "  (" & sPomOpisi & ")"
         End If
         IzvPre.FlaOpisi = aniz
