@@ -66,7 +66,7 @@ Partial Public Class MaskNar
 				Windows.Forms.Application.DoEvents()
 				' One print per location per copy. Three locations and two copies give six prints.
 				' A blank location is sent as "X".
-				For iLok = 0 To UBound(Lokacii)
+				For iLok = 0 To nLok
 					For k = 1 To WBrPri
                         IzvMater.Naracka("P", wOE, txtSifra_nar.Text.Trim, MojNar.Broj_Nar.Trim, False, Lokacii(iLok), bStampajCena, DaNe.Ne, DaNe.Ne, TipObrazec.Nisto)
 					Next k
@@ -541,7 +541,9 @@ Partial Public Class MaskNar
 		FrmOrg = New NorrelorOrg("a-qwe", wOE)
 		FrmOrg.ShowDialog()
 		wOE = FrmOrg.txtSifOe.Text.Trim
-		If Not FrmOrg.Izbra OrElse wOE = "" Then Msg.Por("neizbra") : Exit Sub
+		Dim bIzbra As Boolean = FrmOrg.Izbra
+		FrmOrg.Dispose()
+		If Not bIzbra OrElse wOE = "" Then Msg.Por("neizbra") : Exit Sub
 		
 		nStav = -1
 		veke = 100
@@ -615,11 +617,15 @@ Partial Public Class MaskNar
         If Pr.Izbra = wIzbor Then
             wOe = Pr.txtOE.Text.Trim : wNar = Pr.txtNar.Text.Trim : wBrNar = Pr.txtBroj.Text.Trim
         Else
+            Pr.Dispose()
             Msg.Por("MoraOrgSifBrNar") : Exit Sub
         End If
+        Pr.Dispose()
         Dim wg As New Greski
         Dim wMoja As New BazaNaracki
-        wMoja.Podigni(wOe, wNar, wBrNar, PodigniOpcii.Postoecki, wg)
+        If Not wMoja.Podigni(wOe, wNar, wBrNar, PodigniOpcii.Postoecki, wg) Then
+            Msg.Por("dokpos", UnvFormat.OeDokBroj(wOe, wNar, wBrNar)) : Exit Sub
+        End If
 
         VekeStavki = wMoja.Stavki.Length
 
