@@ -661,8 +661,16 @@ Namespace Global.WTrgP
                            TekstPoraki.Text = TekstPoraki.Text & resTek.GetStrRob("vneseno") & " " & _
                            UnvFormat.OeDokBroj(.Sifra_oe, .Sifra_Nar, .Broj_Nar) & Chr(13) & Chr(10)
                         End If
+                     Else
+                        ErVraten = True
+                        Tra.Rollback()
+                        TekstPoraki.BackColor = Color.Red
+                        TekstPoraki.Text = TekstPoraki.Text & resTek.GetStrRob("nevneseno") & " " & _
+                        UnvFormat.OeDokBroj(.Sifra_oe, .Sifra_Nar, .Broj_Nar) & " : " & _
+                        aRez.Poraka & Chr(13) & Chr(10)
                      End If
                   Catch ex As Exception
+                     ErVraten = True
                      ' The rollback is wrapped because the transaction may already be finished
                      ' when the exception arrives; its own error is ignored so the message below
                      ' is still shown.
@@ -688,7 +696,7 @@ Namespace Global.WTrgP
                With MojDokr
                   If UBound(MojMagStavrPovrat) >= 0 Then
                      ReDim MojiStavri(UBound(.Stavki))
-                     ' For each invoice item, only the first scanned row with the same article is
+                     ' For each invoice item, the summed scanned rows with the same article are
                      ' subtracted. Invoiced 10 and scanned 4 leaves 6. Scanned 10 or more drops
                      ' the item. Items with no scanned row are kept unchanged.
                      For r = 0 To UBound(.Stavki)
@@ -697,7 +705,7 @@ Namespace Global.WTrgP
                         For i = 0 To UBound(MojMagStavrPovrat)
                            If xStavrID = MojMagStavrPovrat(i).Sifra_Art Then
                               MagKolic = .Stavki(r).STKolic
-                              NovaKol = MojMagStavrPovrat(i).Kolic
+                              NovaKol = NajdiKolicOdMagStavr(xStavrID)
                               If MagKolic - NovaKol > 0 Then
                                  .Stavki(r).STKolic = MagKolic - NovaKol
                                  Exit For
