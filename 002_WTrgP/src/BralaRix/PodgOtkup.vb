@@ -135,7 +135,7 @@ Public Class PodgOtkup
         Pom(2) = "a-kart_ambalaza"
         Pom(3) = "a-spec_sostamb"
 
-        IzborTel1 = Pom
+        IzborTel = Pom
 
         Return IzborTel
     End Function
