@@ -52,6 +52,7 @@ Namespace Global.WTrgP
                     e.Cancel = True
                 End If
             End If
+            MyBase.OnValidating(e)
         End Sub
 
         Public Overrides Function VoRed() As Boolean
@@ -224,6 +225,7 @@ Namespace Global.WTrgP
             Dim acTekSumaSub(w_ub) As Decimal
             IzvPreglOpst.NulSum(acTekSumaSub)
             Dim decTmp As Decimal
+            Dim bPrvaGrupa As Boolean = True
             w_kolku = Tabela.Rows.Count
             w_i = 0
 
@@ -233,7 +235,10 @@ Namespace Global.WTrgP
                 ' an earlier pass. They neither break a group nor add to its sums.
                 If Not Tabela.Rows(w_i)("xxxsum12").ToString.StartsWith("P") Then
                     If Not IstaEGrupata(sBeseGrupa, sImeGrupa, wDolz, Tabela.Rows(w_i)) Then
-                        DodajSubTotal(sImeGrupa, wDolz, Tabela, sBeseGrupa, acIdSumi, acTekSumaSub, w_i, w_kolku, True, IdPodgrupa)
+                        If Not bPrvaGrupa Then
+                            DodajSubTotal(sImeGrupa, wDolz, Tabela, sBeseGrupa, acIdSumi, acTekSumaSub, w_i, w_kolku, True, IdPodgrupa)
+                        End If
+                        bPrvaGrupa = False
                         IzvPreglOpst.NulSum(acTekSumaSub)
                         PamtiNovaGrupa(sBeseGrupa, sImeGrupa, wDolz, Tabela.Rows(w_i))
                     End If
@@ -432,6 +437,7 @@ Namespace Global.WTrgP
         Public Shared Function StaviVoTxt(ByVal dsTek As DataSet, ByVal ImeNaFile As String, ByVal SoNaslovi As DaNe, ByVal DecZnak As String) As Boolean
             Dim sw As StreamWriter
             Dim imaFile As Boolean = False
+            Dim bUspeh As Boolean = True
 
             Try
                 sw = File.CreateText(ImeNaFile)
@@ -493,6 +499,7 @@ Namespace Global.WTrgP
                 Next
             Catch
                 MsgBox("Greska pri zapisuvanje vo " + ImeNaFile)
+                bUspeh = False
             End Try
 
             If imaFile Then
@@ -502,8 +509,8 @@ Namespace Global.WTrgP
                 End Try
             End If
 
-            ' Write errors show only the message box; the caller still receives True.
-            Return True
+            ' Write errors show the message box and the caller receives False.
+            Return bUspeh
         End Function
 
         Public Shared Function StaviVoTxt(ByVal cmdOvde As SqlCommand, ByVal ImeNaFile As String) As Boolean
