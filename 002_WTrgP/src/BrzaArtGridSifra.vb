@@ -62,13 +62,14 @@ Public Class BrzaArtGridSifra
         opstoImeSif = OpstoIme
         tekGreska = errProv
         AlfaSifraPocnuva = False
+        bAkoCistNumDodajNuli = False
         bSamoNum = True
 
         If TekParam.AlfaKatart = "D" Then
             bSamoNum = False
         End If
 
-        If Kluc.PrebarPoSasijaMoze Then pDozvSasijaMotor = True
+        pDozvSasijaMotor = Kluc.PrebarPoSasijaMoze
 
         If TekParam.AlfaKatartPoc = "D" Then
             AlfaSifraPocnuva = True
@@ -206,6 +207,8 @@ Public Class BrzaArtGridSifra
         ' A read-only box still shows the dialog but discards the choice.
         If Me.ReadOnly = True Then iSifra = ""
         frmPomosnaTabelaIme.Close()
+        frmPomosnaTabelaIme.Dispose()
+        cmSlednaSifra.Dispose()
 
         If iSifra <> "" Then
             Me.Text = iSifra
@@ -257,7 +260,7 @@ Public Class BrzaArtGridSifra
             wBarKod.StartsWith("2") Then
             Me.Text = wBarKod.Substring(1, iDolz)
             Try
-                Kolicina = Konv.TxtVoDec(wBarKod.Substring(1 + iDolz, wBarKod.Length - 1 - 5)) / 1000
+                Kolicina = Konv.TxtVoDec(wBarKod.Substring(1 + iDolz, wBarKod.Length - 1 - iDolz)) / 1000
             Catch ex As Exception
             End Try
 
@@ -296,6 +299,8 @@ Public Class BrzaArtGridSifra
                 Me.MaxLength = 0
             End If
         End If
+
+        MyBase.OnTextChanged(e)
     End Sub
 
     ''' <summary>
