@@ -93,7 +93,7 @@ Public Class ObrPocNalGLK
         Dim RamDolzi, RamPobar, DevRamDolzi, DevRamPobar As Decimal
         Dim brgreski, brvnestav, redbr As Integer
         Dim MaxBrStav As Integer = 200
-        Dim Citac As SqlClient.SqlDataReader
+        Dim Citac As SqlClient.SqlDataReader = Nothing
         Dim Stav(MaxBrStav) As GStavki
         Dim ex As Exception, vnesen As SrvGlk.RezAzStavkaGlk
 
@@ -144,6 +144,7 @@ Public Class ObrPocNalGLK
                 Citac.Close()
             End With
         Catch ex
+            If Citac IsNot Nothing AndAlso Not Citac.IsClosed Then Citac.Close()
             TekstPoraki.Text = "Greska vo presmetka na poc.nal."
             TekstPoraki.BackColor = Color.Red
             Exit Sub
@@ -215,6 +216,7 @@ Public Class ObrPocNalGLK
         Dim prnal As SqlClient.SqlCommand
         Dim vnesen As Boolean
         Dim citac As SqlClient.SqlDataReader
+        Dim ZaGod As Short
 
         pbdoc = New BazaNalozi
         With pbdoc
@@ -230,7 +232,7 @@ Public Class ObrPocNalGLK
 
         ' This compares against the target year itself, not the previous year the balances come
         ' from.
-        If Datum_Nal.Year <> Convert.ToInt16(txtZaGod.Text) Then
+        If Not Short.TryParse(txtZaGod.Text, ZaGod) OrElse Datum_Nal.Year <> ZaGod Then
             TekstPoraki.Text = "NALOGOT " & txtSifNal.Text & "/" & txtBrNal.Text & " NE E ZA " & _
                                txtZaGod.Text
             Return False
@@ -339,7 +341,7 @@ Public Class ObrPlanRabPoOperVoReal
     Private Function CistoPrezemi() As Boolean
         Dim BrDokVka As Integer
         Dim Pr As New SqlClient.SqlCommand
-        Dim tranSql As SqlClient.SqlTransaction
+        Dim tranSql As SqlClient.SqlTransaction = Nothing
 
         BrDokVka = 0
         Try
@@ -371,7 +373,7 @@ Public Class ObrPlanRabPoOperVoReal
 
             CistoPrezemi = True
         Catch ex As Exception
-            tranSql.Rollback()
+            If tranSql IsNot Nothing AndAlso tranSql.Connection IsNot Nothing Then tranSql.Rollback()
             TekstPoraki.Text = resTek.GetStrRob("gresvnes") & vbNewLine & ObjVoStr(ex)
             CistoPrezemi = False
         End Try
