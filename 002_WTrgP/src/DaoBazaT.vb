@@ -108,16 +108,20 @@ Public Class BazaLokOrg
 
     ''' <summary>
     ''' When DaliSifra is False, the current key is kept and only the other columns are loaded. On
-    ''' an error the message box is shown and the error is swallowed. Fields read before the failure
-    ''' hold the new values and the rest keep the old ones.
+    ''' an error the error is passed on to the caller, whose Podigni shows it once and fails the
+    ''' load. The fields are only changed once every column has been read.
     ''' </summary>
     Protected Overrides Sub Smesti(ByVal sqlRead As SqlDataReader, ByVal DaliSifra As Boolean)
         Try
-            If DaliSifra Then bSifra_LokOrg = Konv.ObjVoInt(sqlRead("Sifra_LokOrg"))
-            bImeLokOrg = Konv.ObjVoStr(sqlRead("ImeLokOrg")).Trim
-            bGrpLokOrg = Konv.ObjVoStr(sqlRead("GrpLokOrg")).Trim
+            Dim wSifra As Integer = bSifra_LokOrg
+            If DaliSifra Then wSifra = Konv.ObjVoInt(sqlRead("Sifra_LokOrg"))
+            Dim wIme As String = Konv.ObjVoStr(sqlRead("ImeLokOrg")).Trim
+            Dim wGrp As String = Konv.ObjVoStr(sqlRead("GrpLokOrg")).Trim
+            bSifra_LokOrg = wSifra
+            bImeLokOrg = wIme
+            bGrpLokOrg = wGrp
         Catch ex As Exception
-            MsgBox(ex.Message & ex.Source & ex.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
