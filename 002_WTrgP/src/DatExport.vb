@@ -23,8 +23,13 @@ Public Class DatExport
     End Function
 
     Public Sub GotovoFile()
+        If bFP Is Nothing Then Return
         Try
             bFP.Flush()
+        Catch obj As Exception
+            MsgBox(obj.Message)
+        End Try
+        Try
             bStream.Close()
         Catch obj As Exception
         End Try
@@ -39,9 +44,9 @@ Public Class DatExport
         Dim oldstr As String
         xx = wRedica.Length
         oldstr = ""
-        For ii = 0 To xx - 1
-            bFP.Write(Convert.ToChar(wRedica.Substring(ii, 1)))
-        Next
+        If xx > 0 Then
+            bFP.Write(wRedica.ToCharArray())
+        End If
         bFP.Write(Convert.ToChar(13))
         bFP.Write(Convert.ToChar(10))
     End Function
