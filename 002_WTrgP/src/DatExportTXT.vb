@@ -42,14 +42,20 @@ Public Class DatExportTXT
     End Function
 
     ''' <summary>
-    ''' Call once after the last line. If no file was opened, the error is caught and nothing is
+    ''' Call once after the last line. If no file was opened, nothing is done and nothing is
     ''' reported.
     ''' </summary>
     Public Sub GotovoFile()
+        If bFP Is Nothing Then Return
         Try
             bFP.Flush()
             bStream.Close()
         Catch obj As System.Exception
+            MsgBox(obj.Message)
+            Try
+                bStream.Dispose()
+            Catch
+            End Try
         End Try
     End Sub
 
@@ -64,10 +70,16 @@ Public Class DatExportTXT
         xx = wRedica.Length
         oldstr = ""
         For ii = 0 To xx - 1
-            bFP.Write(Convert.ToChar(wRedica.Substring(ii, 1)))
+            If Char.IsHighSurrogate(wRedica, ii) AndAlso ii + 1 < xx Then
+                bFP.Write(wRedica.ToCharArray(ii, 2))
+                ii += 1
+            Else
+                bFP.Write(Convert.ToChar(wRedica.Substring(ii, 1)))
+            End If
         Next
         bFP.Write(Convert.ToChar(13))
         bFP.Write(Convert.ToChar(10))
+        Return True
     End Function
     ''' <summary>
     ''' DajIme("D:\Exp", "A", "B", "x.txt") gives "D:\Exp\A\B\x.txt". No folder is created.
