@@ -35,11 +35,17 @@ Public Class DatExportTXTSW
     Public Sub GotovoFile()
         Try
             ' Flush the writer's buffer before closing the underlying stream, or buffered text is
-            ' lost. Errors are ignored, so this is harmless when no file is open.
+            ' lost. Errors are shown only while a file is open, so this is harmless when no file is open.
             bFP.Flush()
             bStream.Close()
         Catch ex As Exception
-
+            If bStream IsNot Nothing AndAlso bStream.CanWrite Then
+                MsgBox(ex.Message)
+                Try
+                    bStream.Close()
+                Catch
+                End Try
+            End If
         End Try
     End Sub
     Public Function ZapisiRedica(ByVal wRedica As String) As Boolean
@@ -54,6 +60,7 @@ Public Class DatExportTXTSW
         ' Every row ends in CR LF whatever the platform newline.
         bFP.Write(ChrW(13))
         bFP.Write(ChrW(10))
+        Return True
     End Function
     Public Function DajIme(ByVal wImeFolder As String, ByVal wImePodFolder As String, ByVal wImePodPodFolder As String, ByVal wImeFile As String) As String
         ' No trailing separator is added: "D", "A", "B", "f.txt" give "D\A\B\f.txt".
