@@ -66,6 +66,7 @@ Public Class DataGridIfc
                         ' Every element is scanned, so the last TrendKluc in the file wins.
                         ' Without one, TrendKluc keeps the caller's value.
                         TrendKluc = readerXML.Value
+                        Importirano = True
                     End If
                 End If
                 ' This returns from the attribute to its element before the next Read.
@@ -163,6 +164,7 @@ Public Class DataGridIfc
 
 
         readerXML = New Xml.XmlTextReader(modPrv.PatekaKonfig & sImeProc & ".xml")
+        Try
         readerXML.XmlResolver = Nothing
         ' Each element is handled by the first attribute matched in the chain below, so an element
         ' carrying both RekapKluc and SubGr is only a recap entry. Columns are built as they are
@@ -637,7 +639,9 @@ Public Class DataGridIfc
 
         End While
 
-        readerXML.Close()
+        Finally
+            readerXML.Close()
+        End Try
 
         NajdiGridParam = Importirano
 
