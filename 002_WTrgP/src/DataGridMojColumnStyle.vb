@@ -249,6 +249,9 @@ Public Class DataGridMojColumnStyle
     Private Function PecSlika(ByVal g As System.Drawing.Graphics, ByVal Bounds As System.Drawing.Rectangle, ByVal ByteArrZaSlika() As Byte, ByVal BackBrush As System.Drawing.Brush, ByVal ForeBrush As System.Drawing.Brush, ByVal AlignToRight As Boolean, ByVal RowNum As Integer) As Boolean
         ' The image is stretched to the whole cell, so its aspect ratio is not kept. The picture
         ' is also kept in Slika.
+        If Slika IsNot Nothing Then
+            Slika.Dispose()
+        End If
         Slika = ByteArrayToImage(ByteArrZaSlika)
         Dim wLoc As System.Drawing.Point = Bounds.Location
         Dim wSize As New Size(Bounds.Width, Bounds.Height)
@@ -403,7 +406,6 @@ Public Class DataGridMojColumnStyle
         End If
 
         Dim OrigBounds As System.Drawing.Rectangle = Bounds
-        OldVal = MojText.Text
 
         If CellIsVisible Then
             If Me.KojTipPodatoci = "N" Then
@@ -447,6 +449,7 @@ Public Class DataGridMojColumnStyle
                 Me.MojText.Text = Me.MojText.Text.Substring(0, i)
             End If
         End If
+        OldVal = MojText.Text
 
         ' A key that started the edit is inserted at the selection, so it becomes the start of the
         ' new text.
@@ -499,9 +502,10 @@ Public Class DataGridMojColumnStyle
 
         Dim wText As String = GetText(Value)
         While i <> -1
-            i = wText.IndexOf("r\n", i + 1)
+            i = wText.IndexOf(vbCrLf, i + 1)
             LineCount += 1
         End While
+        Return LineCount * FontHeight + yMargin
     End Function
     Protected Overrides Function GetPreferredSize(ByVal g As Graphics, ByVal Value As Object) As Size
         Dim sz As System.Drawing.Size
@@ -639,10 +643,10 @@ Public Class DataGridMojColumnStyle
         DrawFormat.FormatFlags = DrawFormat.FormatFlags Or StringFormatFlags.NoWrap
         If RowNum = wCurRowIndex Then
             g.FillRectangle(BackBrushHigh, BackBounds)  'Brushes.Yellow
-            ' When the last visible column of the current row paints, the previous NaglasenRed
+            ' When the current row first paints, the previous NaglasenRed
             ' moves into DrugNaglasenRed. Both rows then stay exempt from the skip above, so the
             ' old row can repaint over its yellow.
-            If Me.KolonaVoGridot = ZadnaVidlivaCelJaSO Then
+            If GridCel.NaglasenRed <> RowNum Then
                 Dim DN As Integer = GridCel.NaglasenRed
                 GridCel.DrugNaglasenRed = DN
 
@@ -654,7 +658,9 @@ Public Class DataGridMojColumnStyle
             ' then to the normal background.
             If Me.bxProblem = "D" AndAlso GridCel.KakovProbl(RowNum).Length > 1 Then
                 If Not DajBackColor(GridCel.KakovProbl(RowNum)).Equals(Color.White) Then
-                    g.FillRectangle(New SolidBrush(DajBackColor(GridCel.KakovProbl(RowNum))), BackBounds)
+                    Using wProblBrush As New SolidBrush(DajBackColor(GridCel.KakovProbl(RowNum)))
+                        g.FillRectangle(wProblBrush, BackBounds)
+                    End Using
                     GoTo Nasoka
                 End If
             End If
