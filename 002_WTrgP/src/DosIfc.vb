@@ -6,14 +6,14 @@ Public Class DosIfc
         Dim vxCena As Decimal
         Dim vxPat As String
         Dim vxIzlezen As String
-        Dim vxXmlReader As Xml.XmlTextReader
+        Dim vxXmlReader As Xml.XmlTextReader = Nothing
         vxPat = PatekaIzv & "CenKata.xml"
         Try
             ' Remove the previous result first so a stale price is never read if the script writes
             ' nothing; a missing file is then reported below and 0 is returned.
             System.IO.File.Delete(vxPat)
         Catch ex As Exception
-
+            Return 0
         End Try
         vxIzlezen = ""
         vxCena = 0
@@ -44,6 +44,8 @@ Public Class DosIfc
             vxXmlReader.Close()
         Catch x As Exception
             MessageBox.Show(x.Message())
+        Finally
+            If vxXmlReader IsNot Nothing Then vxXmlReader.Close()
         End Try
         Return vxCena
     End Function
