@@ -103,16 +103,16 @@ Public Class CitajVaga
         OtvoriVaga2 = False
         StrPoc = StrPoc2
         StrDolz = StrDolz2
+        ' This state is cleared before the port opens.
+        Procitano = False
+        StarStr = ""
+        PrimenString = ""
+        BrojacVaga = 0
 
         mVaga.Port = Vaga2Com
         mVaga.BaudRate = Vaga2BaudRate
         OtvoriVaga2 = mVaga.OtvoriPort()
         Application.DoEvents()
-        ' This state is cleared after the port opens and DoEvents runs.
-        Procitano = False
-        StarStr = ""
-        PrimenString = ""
-        BrojacVaga = 0
 
         If OtvoriVaga2 Then
             bTimer2.Interval = 3000
@@ -125,7 +125,8 @@ Public Class CitajVaga
     Private Sub Vaga_ProcitanaVrednost(ByVal Vrednost As String) Handles mVaga.PrimenaVrednost
         PrimenString = Vrednost
         ' With StrPoc 5 and StrDolz 8 this takes characters 5 to 12. A frame shorter than 13
-        ' characters throws here.
+        ' characters is skipped.
+        If PrimenString.Length < StrPoc + StrDolz Then Exit Sub
         Dim WTezina As Decimal = Konv.ObjVoDec(PrimenString.Substring(StrPoc, StrDolz))
         ' A changed non-zero frame restarts the repeat count, while a repeat or zero weight
         ' increases it.
@@ -136,14 +137,17 @@ Public Class CitajVaga
             BrojacVaga = BrojacVaga + 1
         End If
 
-        Procitano = True
-        wProcitano = WTezina
+        If BrojacVaga >= KolkuStabilno Then
+            Procitano = True
+            wProcitano = WTezina
+        End If
         Application.DoEvents()
 
     End Sub
 
     Public Function ZemiTezinaOdVagaPort1() As Decimal
         Dim Sekoj As Boolean = True
+        wProcitano = 0
         Try
             ' Both scales share one mVaga, so the port is closed first in case the other scale
             ' left it open.
@@ -164,6 +168,7 @@ Public Class CitajVaga
                 mVaga.ZatvoriPort()
             Catch exc1 As Exception
             End Try
+            MessageBox.Show(exc.Message)
 
         End Try
 
@@ -171,6 +176,7 @@ Public Class CitajVaga
     End Function
     Public Function ZemiTezinaOdVagaPort2() As Decimal
         Dim Sekoj As Boolean = True
+        wProcitano = 0
         Try
             mVaga.ZatvoriPort()
             If OtvoriVaga2() Then
@@ -185,6 +191,7 @@ Public Class CitajVaga
                 mVaga.ZatvoriPort()
             Catch exc1 As Exception
             End Try
+            MessageBox.Show(exc.Message)
 
 
         End Try
@@ -250,7 +257,7 @@ Public Class BzPodelArtKomUsl
     End Sub
 
     ''' <summary>
-    ''' This returns the index of the last row read, which is -1 when there are no rows or on an
+    ''' This returns the index of the last row read, which is -1 when there are no rows and -2 on an
     ''' error. The array grows by one element per row.
     ''' </summary>
     Private Shared Function ZemiSiteSite(ByRef PodelArtKomUslSite() As PodelArtKomUslPolinja, ByVal KoePodr As PodrPodelArtKomUsl) As Integer
@@ -274,7 +281,8 @@ Public Class BzPodelArtKomUsl
 
             rRead.Close()
         Catch Ex As Exception
-            Vkupno = -1
+            PodelArtKomUslSite = Nothing
+            Vkupno = -2
             MessageBox.Show(Ex.Message)
         End Try
 
@@ -283,8 +291,8 @@ Public Class BzPodelArtKomUsl
     End Function
 
     Public Sub ProcitajKomercUsl()
-        ' The flag is set before loading, so a failed or empty load is not retried for this
-        ' instance.
+        ' The flag is set before loading, so an empty load is not retried for this
+        ' instance. A failed load clears the flag again.
         If EdnasProcitano Then Exit Sub
         EdnasProcitano = True
         Dim sTip As String = TekParam.ZemiStr("Komerc_Usl_Tip").Trim().ToUpper()
@@ -294,7 +302,7 @@ Public Class BzPodelArtKomUsl
         Dim PodelArtKomUslSite() As PodelArtKomUslPolinja = Nothing
         If sTip = "PODELART_KANAL" Then
             bKomercUslTip = TipPodelArtKomUsl.PodelbiArt_Kanal
-            ZemiSiteSite(PodelArtKomUslSite, PodrPodelArtKomUsl.PodelbiArtKomerc_SifraKanal)
+            If ZemiSiteSite(PodelArtKomUslSite, PodrPodelArtKomUsl.PodelbiArtKomerc_SifraKanal) = -2 Then EdnasProcitano = False
             bKolkuUslPrior = -1
             bKolkuUslDef = -1
             ' A bound of -1 creates an empty array, so the lookup loops over 0 To -1 run zero
@@ -550,7 +558,7 @@ Public Class CheckListBox
     ''' </summary>
     Protected Overrides Sub OnEnter(ByVal e As System.EventArgs)
         If Me.Items.Count <= 10 Then
-            Height = Me.Items.Count * 15
+            Height = Math.Max(Me.Items.Count, 1) * 15
         Else
             Height = 150
         End If
