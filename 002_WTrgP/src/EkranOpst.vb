@@ -571,7 +571,7 @@ Public Class EkranOpst
 
         If PrvoPole Then
             TekX = KonfOffPrvoMePoleX
-            TekY = KonfOffPrvoMePoleY
+            TekY = TekY + KonfOffPrvoMePoleY
             PrvoPole = False
         Else
             TekY = TekY + KonfOffSlednoPoleY + TekYOff
@@ -1226,7 +1226,7 @@ Public Class EkranOpst
 
     Public Sub ZavrsiNovBezGroup()
         TekY = TekY + KonfOffPosleY + TekYOff
-        PocY = PocY + TekY
+        PocY = TekY
         TekYOff = 0
     End Sub
 
