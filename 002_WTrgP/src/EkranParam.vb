@@ -7,7 +7,7 @@ Public Class EkranParam
     Public Shared TekRezolucija As Rezolucija = Rezolucija.r1024_768
 
     Public Shared Sub NajdiRezolucija()
-        Dim primaryScreen = System.Windows.Forms.Screen.AllScreens(0)
+        Dim primaryScreen = System.Windows.Forms.Screen.PrimaryScreen
         Dim resolution = primaryScreen.Bounds
 
         ' Any other resolution leaves TekRezolucija unchanged, which starts as 1024x768.
