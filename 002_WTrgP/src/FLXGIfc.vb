@@ -285,8 +285,8 @@ Public Class FLXGIfc
         NazivZaLbl = wFLXGElement.ImeMaska.Trim
         If NazivZaLbl = "" Then NazivZaLbl = wFLXGElement.Naslov.Trim
 
-        ' Without a positive Pole2Off the second control is never added to the panel.
-        If wFLXGElement.Pole2Off > 0 Then
+        ' Without a positive Pole2Off the second control is added only for a Range period.
+        If wFLXGElement.Pole2Off > 0 OrElse wFLXGElement.TipDatOpseg = DatVre.TipDatOpseg.Range Then
             OffsetP2 = wFLXGElement.Pole2Off
             If OffsetP2 = 0 Then OffsetP2 = 3
             With ctrlDodElem
@@ -676,7 +676,7 @@ Public Class FLXGIfc
         Next
 
 
-        wPodreduvanje = ""
+        If GrupiranjeCount3 > 0 Then wPodreduvanje = ""
         For i = 0 To GrupiranjeCount3 - 1
             ' An ordering column already chosen for grouping is left out. Unused slots are
             ' Nothing and never match. Example: grouping Firma, ordering Firma and Datum,
