@@ -35,7 +35,7 @@ Module FileStuff
             ' Example: for "C:\App\bin", "C:\App\bin\Data" is tried first, then "C:\App\Data", and
             ' otherwise "C:\App\bin" is returned.
             Dim pos As Integer = app_path.LastIndexOf("\")
-            If pos = 0 Then
+            If pos <= 0 Then
                 Return app_path
             Else
 
@@ -91,11 +91,13 @@ Module FileStuff
 
         dsH = oDS
 
-        ' Read errors are ignored, so the grid is bound to an empty DataSet.
+        ' A read error is shown, and the grid is bound to an empty DataSet that is never saved.
         Try
             dsH.ReadXml(KojXML)
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            oDS = Nothing
         End Try
 
 
@@ -114,14 +116,15 @@ Module FileStuff
     End Sub
 
     ''' <summary>
-    ''' PodigniXML must run first, since oDS is Nothing until then. Write errors are ignored.
+    ''' Nothing is written until PodigniXML has loaded a file. Write errors are passed on to the caller.
     ''' </summary>
     Public Sub PromeniXML(ByVal KojXML As String)
+        If oDS Is Nothing Then Return
         oDS.AcceptChanges()
         Try
             oDS.WriteXml(KojXML)
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -129,6 +132,7 @@ Module FileStuff
     Public Sub DodKolDSet(ByVal ImeKolona As String, ByVal grd As System.Windows.Forms.DataGrid)
 
         ' A table must already be loaded; the new column is added to the first table only.
+        If oDS Is Nothing Then Return
         oDS.Tables(0).Columns.Add(ImeKolona, GetType(String))
 
         If IsNothing(grd.DataSource) Then
