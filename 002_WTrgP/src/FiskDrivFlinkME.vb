@@ -103,7 +103,6 @@ Public Class FiskDrivFlinkME
 
 
         BrisiFileZaGreska()
-        If TekParam.BrisiInp = "D" Then BrisiINP_Files()
 
 
         Dim wDatVre As String = ""
@@ -111,11 +110,12 @@ Public Class FiskDrivFlinkME
         Dim bTrebaPotvrda As Boolean = False
         FiskMon(wDatVre, wImeKomandenFile)
 
+        Dim bBezGreska As Boolean = Not File.Exists(FiskDriv.PathTempKomandi + ImeFileZaGreska)
         ProveriPrikaziGreska()
 
         ProveriPrikaziLastRcpt(wImeKomandenFile, wVratiBrojFisc, wPozSmetka)
 
-        Return True
+        Return bBezGreska
     End Function
 
     Public Shared Function BrisiFileZaGreska() As Boolean
@@ -619,8 +619,8 @@ KRAJ:
             ' ProveriPrikaziLastRcpt match on.
             wOznaka = "ib_" + UnvFormat.OeDokBroj_Under(OrgEd.ToString, SifDok.ToString, BrDok.ToString) + "_" + DatVre.DatVreStringZaImeFile
             wImeKomandenFile = FiskDriv.PathTempKomandi + wOznaka + ".inp"
-            ZapisiCelFile(wImeKomandenFile, wFormPec)
-            bRet = True
+            If TekParam.BrisiInp = "D" Then BrisiINP_Files()
+            bRet = ZapisiCelFile(wImeKomandenFile, wFormPec)
         Catch ex As Exception
             MsgBox(ex.Message)
 
@@ -887,11 +887,11 @@ KRAJ:
         bRet = ZapisiDepozitVoFile(wFormStr, OrgEd, wImeFileKomanda)
         If bRet Then
             wVratiBrojFisc = 0
-            IzvrsiPecatenjeSmetka(wImeFileKomanda, wVratiBrojFisc, True)
+            bRet = IzvrsiPecatenjeSmetka(wImeFileKomanda, wVratiBrojFisc, True)
         End If
 
-        ' Always returns True, even when the file could not be written.
-        Return True
+        ' Returns False when the file could not be written or the printer reported an error.
+        Return bRet
 
     End Function
 
@@ -904,8 +904,8 @@ KRAJ:
 
             wOznaka = "ib_D_" + UnvFormat.Oe_Under(OrgEd.ToString) + "_" + DatVre.DatVreStringZaImeFile
             wImeKomandenFile = FiskDriv.PathTempKomandi + wOznaka + ".inp"
-            ZapisiCelFile(wImeKomandenFile, wFormPec)
-            bRet = True
+            If TekParam.BrisiInp = "D" Then BrisiINP_Files()
+            bRet = ZapisiCelFile(wImeKomandenFile, wFormPec)
         Catch ex As Exception
             MsgBox(ex.Message)
 
@@ -1023,7 +1023,7 @@ KRAJ:
         wImeKomandenFile = FiskDriv.PathTempKomandi + wImeFileKomanda
 
         Try
-            ZapisiCelFile(wImeKomandenFile, wFormStr)
+            If ZapisiCelFile(wImeKomandenFile, wFormStr) = False Then Return False
 
             wDatVre = ""
             bTrebaPotvrda = False
