@@ -73,10 +73,10 @@ Public Class FiskKS
             BrisiINP_Files()
         End If
 
-        IzvrsiKomanda(wImeIbKomandaInput)
+        If Not IzvrsiKomanda(wImeIbKomandaInput) Then Return False
 
-        ' After the Z report the PLU table is emptied and ArkaFisk is cleared. The result comes
-        ' from BrisiArkaFisk alone.
+        ' After a successful Z report the PLU table is emptied and ArkaFisk is cleared. The result
+        ' then comes from BrisiArkaFisk alone.
         Delete_all_PLU()
 
         Return ArkaFisk.BrisiArkaFisk()
@@ -142,11 +142,6 @@ Public Class FiskKS
     Private Shared Function IzvrsiPecatenjeSmetka(ByVal wImeKomandenFile As String) As Boolean
 
         BrisiFileZaGreska()
-
-        If TekParam.BrisiInp = "D" Then
-            'prvo da izbrisi inp files
-            BrisiINP_Files()
-        End If
 
         Dim wOk As Boolean
         Dim wProcCom As String
@@ -425,8 +420,8 @@ Public Class FiskKS
             Dim wImeInputFile As String = "ib_" & UnvFormat.OeDokBroj_Under(OrgEd.ToString, SifDok.ToString, BrDok.ToString) & "_" & DatVre.DatVreStringZaImeFile
             wImeKomandenFile = PathTempKomandiAdj() & wImeInputFile & ".inp"
 
-            ZapisiCelFile(wImeKomandenFile, wFormPec)
-            wMerajaNeUspeh = True
+            If TekParam.BrisiInp = "D" Then BrisiINP_Files()
+            wMerajaNeUspeh = ZapisiCelFile(wImeKomandenFile, wFormPec)
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -597,10 +592,10 @@ Public Class FiskKS
         wOk = ZapisiDepozitVoFile(wFormPec, OrgEd, wImeFileKomanden)
 
         If wOk Then
-            IzvrsiPecatenjeSmetka(wImeFileKomanden)
+            wOk = IzvrsiPecatenjeSmetka(wImeFileKomanden)
         End If
 
-        Return True
+        Return wOk
 
     End Function
 
@@ -612,8 +607,8 @@ Public Class FiskKS
             Dim wImeInputFile As String = "ib_D_" & UnvFormat.Oe_Under(OrgEd.ToString) & "_" & DatVre.DatVreStringZaImeFile
             wImeKomandenFile = PathTempKomandiAdj() & wImeInputFile & ".inp"
 
-            ZapisiCelFile(wImeKomandenFile, wFormPec)
-            wMerajaNeUspeh = True
+            If TekParam.BrisiInp = "D" Then BrisiINP_Files()
+            wMerajaNeUspeh = ZapisiCelFile(wImeKomandenFile, wFormPec)
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
