@@ -205,7 +205,12 @@ Public Class FiskKSMon
         If e.KeyCode = Keys.Escape Then
             e.Handled = True
             ' Esc closes only after the user confirms in the dialog.
-            If PotvrdiDekaSaka() Then Me.Close()
+            If PotvrdiDekaSaka() Then
+                bTimerPoc.Enabled = False
+                bTimer.Enabled = False
+                bTimer.Dispose()
+                Me.Close()
+            End If
         End If
     End Sub
     Private Sub bTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bTimer.Tick
@@ -278,7 +283,9 @@ Public Class FiskKSMon
         Dim Frm As IzborSlobPor
         Frm = New IzborSlobPor(hPoraka, True)
         Frm.ShowDialog()
-        Return Frm.OdbraNatamu
+        Dim hOdbra As Boolean = Frm.OdbraNatamu
+        Frm.Dispose()
+        Return hOdbra
     End Function
 
     Private Shared Function CistoImeFile(ByVal wSoPateka As String) As String
