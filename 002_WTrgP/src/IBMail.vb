@@ -97,6 +97,7 @@ Public Class IBMail
         bBcc = mailBCC.Trim
         bSubj = mailSubject.Trim
         bBody = mailBody.Trim
+        bAttach = ""
 
         Dim objMail As New MailMessage()
         With objMail
@@ -110,6 +111,12 @@ Public Class IBMail
             If IsNothing(arlAttachments) = False Then
                 For Each oItem As Object In arlAttachments
                     .Attachments.Add(oItem)
+                    ' Each name ends with ";" as PodgEMail builds FilesAttach: "C:\a.doc;C:\b.xls;".
+                    If TypeOf oItem Is MailAttachment Then
+                        bAttach &= CType(oItem, MailAttachment).Filename & ";"
+                    Else
+                        bAttach &= ObjVoStr(oItem) & ";"
+                    End If
                 Next
             End If
         End With
