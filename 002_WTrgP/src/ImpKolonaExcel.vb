@@ -8,9 +8,10 @@ Public Class ImpKolonaExcel
     ''' Shows the column import dialog modally and returns its article list once the dialog closes.
     ''' </summary>
     Public Shared Function DajListaArt() As String
-        Dim frmO As New ObrImpExcelKolona("a-imp-kolona-excel", "A")
-        frmO.ShowDialog()
-        Return frmO.ListaArtVrati
+        Using frmO As New ObrImpExcelKolona("a-imp-kolona-excel", "A")
+            frmO.ShowDialog()
+            Return frmO.ListaArtVrati
+        End Using
     End Function 'DajListaArt
 
 End Class
