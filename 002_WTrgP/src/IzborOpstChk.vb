@@ -105,7 +105,7 @@ Public Class IzborOpstChk
             Me.DialogResult = DialogResult.Yes
             e.Handled = True
 
-        ElseIf e.KeyChar >= "1" AndAlso e.KeyChar <= bKolkuOpcii.ToString Then
+        ElseIf e.KeyChar >= "1" AndAlso e.KeyChar <= "9" AndAlso Convert.ToInt32(e.KeyChar.ToString) <= bKolkuOpcii Then
             Dim KojIma As Integer = Convert.ToInt32(e.KeyChar.ToString) - 1
             Dim wCnt As Control
             For Each wCnt In Me.Controls
