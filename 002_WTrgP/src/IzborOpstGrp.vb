@@ -99,7 +99,7 @@ Public Class IzborOpstGrp
             Return
         End If
         ' Digit n checks the row at position n - 1, so "1" selects the first option.
-        If e.KeyChar >= "1" AndAlso e.KeyChar <= bKolkuOpcii.ToString() Then
+        If e.KeyChar >= "1" AndAlso e.KeyChar <= "9" AndAlso Convert.ToInt32(e.KeyChar.ToString()) <= bKolkuOpcii Then
 
             Dim Nagoda As Integer = Convert.ToInt32(e.KeyChar.ToString()) - 1
 
