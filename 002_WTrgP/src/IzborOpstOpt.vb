@@ -102,7 +102,7 @@ Public Class IzborOpstOpt
             Return
         End If
         ' Digit n checks the row at position n - 1, so "1" selects the first option.
-        If e.KeyChar >= "1" AndAlso e.KeyChar <= bKolkuOpcii.ToString() Then
+        If e.KeyChar >= "1" AndAlso e.KeyChar <= "9" AndAlso Convert.ToInt32(e.KeyChar.ToString()) <= bKolkuOpcii Then
             Dim NagodaN As Integer = Convert.ToInt32(e.KeyChar.ToString()) - 1
 
             Dim aa As System.Windows.Forms.Control
