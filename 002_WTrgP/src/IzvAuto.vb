@@ -26,6 +26,7 @@ Public Class IzvAuto
             wNajdenArtikl = Rep.NajdenArtikl
             wNajdenoIme = Rep.NajdenoIme
         End If
+        Rep.Dispose()
 
     End Sub
 
@@ -54,6 +55,7 @@ Public Class IzvAuto
             wNajdenArtikl = Rep.NajdenArtikl
             wNajdenoIme = Rep.NajdenoIme
         End If
+        Rep.Dispose()
 
     End Sub
 
@@ -73,6 +75,7 @@ Public Class IzvAuto
         Rep.PostTekRep(dsSpremen)
         Rep.Startuvaj()
         Rep.ShowDialog()
+        Rep.Dispose()
     End Sub
 
 End Class
