@@ -714,9 +714,9 @@ Pod5, KontraPod5, "", "", DaNe.Ne, _
                     If PodgCena = KojaCena.Krajna Then
                         PolinjaArt = PolinjaArt & " Vr_Krajna"
                     ElseIf PodgCena = KojaCena.Osnovna Then
-                        PolinjaArt = PolinjaArt & " Vr_SoRabat"
-                    ElseIf PodgCena = KojaCena.SoRabat Then
                         PolinjaArt = PolinjaArt & " Vr_Osnov"
+                    ElseIf PodgCena = KojaCena.SoRabat Then
+                        PolinjaArt = PolinjaArt & " Vr_SoRabat"
                     ElseIf PodgCena = KojaCena.DeviznaNPS Then
                         PolinjaArt = PolinjaArt & " Vr_NPS"
                     End If
