@@ -41,6 +41,9 @@ Public Class IzvBrz
                 myIzvPreglBrz.ShowDialog()
             End If
         Catch myEx As Exception
+            MessageBox.Show(myEx.Message)
+        Finally
+            myIzvPreglBrz.Dispose()
         End Try
 
 
@@ -84,6 +87,9 @@ Public Class IzvBrz
                 myIzvPreglBrz.ShowDialog()
             End If
         Catch myEx As Exception
+            MessageBox.Show(myEx.Message)
+        Finally
+            myIzvPreglBrz.Dispose()
         End Try
     End Sub
 
@@ -121,6 +127,9 @@ Public Class IzvBrz
                 myIzvPreglBrz.ShowDialog()
             End If
         Catch myEx As Exception
+            MessageBox.Show(myEx.Message)
+        Finally
+            myIzvPreglBrz.Dispose()
         End Try
 
     End Sub
@@ -153,6 +162,7 @@ Public Class IzvBrz
                 myIzvPreglBrz.ShowDialog()
             End If
         Catch myEx As Exception
+            MessageBox.Show(myEx.Message)
         End Try
 
     End Sub
@@ -182,6 +192,7 @@ Public Class IzvBrz
                 myIzvPreglBrz.ShowDialog()
             End If
         Catch myEx As Exception
+            MessageBox.Show(myEx.Message)
         End Try
 
     End Sub
