@@ -250,7 +250,7 @@ Partial Public Class IzvDM5
         End If
         If OrgKoloniDali Then
             If wExtXlsTabOpis <> "" Then wExtXlsTabOpis = wExtXlsTabOpis & "_"
-            wExtXlsTabOpis = "ctab"
+            wExtXlsTabOpis = wExtXlsTabOpis & "ctab"
         End If
         IzvestajSpravka.Startuvaj(wExtXlsTabOpis)
         If EkranPrinter = "E" Or EkranPrinter = "G" Then IzvestajSpravka.Show()
