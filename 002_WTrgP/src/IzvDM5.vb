@@ -211,9 +211,8 @@ Partial Public Class IzvDM5
             Dim Km As New BazaKomint
             Dim poraka As Greski
             If Km.Podigni(Kto, PodigniOpcii.Postoecki, poraka) Then
-                ' The supplier is appended without a line break, so it continues whatever line
-                ' OpisGrupa ended with.
-                OpisGrupa = OpisGrupa & resOpisi.GetStrRob("fa-dob") & Kto & " " & Km.ImeKup
+                ' The supplier is appended on its own line of OpisGrupa.
+                OpisGrupa = OpisGrupa & vbNewLine & resOpisi.GetStrRob("fa-dob") & Kto & " " & Km.ImeKup
             End If
         End If
         If Layout <> "" Then
