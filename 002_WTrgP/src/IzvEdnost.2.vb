@@ -49,7 +49,8 @@ Partial Public Class IzvEdnost
             strPodnaslov = "PUNKT: " & Sifra_OE & " " & vkBazaOrgEd.ImeOE & vbNewLine
         End If
         ' A single day prints one date; a range prints "od … do:" form.
-        If Datum_Dok_Od = Datum_Dok_Do Then
+        If SiteDatumi Then
+        ElseIf Datum_Dok_Od = Datum_Dok_Do Then
             strPodnaslov = strPodnaslov & "DATUM: " & Datum_Dok_Od.ToShortDateString & vbNewLine
         Else
             strPodnaslov = strPodnaslov & "DATUM: " & Datum_Dok_Od.ToShortDateString & _
