@@ -422,7 +422,7 @@ Partial Public Class IzvEdnost
         If AktivenS = "D" Then
             stbUslov2 = stbUslov2 & vbCrLf & "Samo aktivni artikli"
         ElseIf AktivenS = "N" Then
-            stbUslov = stbUslov & vbCrLf & "Samo neaktivni artikli"
+            stbUslov2 = stbUslov2 & vbCrLf & "Samo neaktivni artikli"
         End If
         If PrikPromet = False Then
             lOriPromet = "P"
