@@ -235,7 +235,7 @@ Partial Public Class IzvEdnost
     End With
 
     ' These texts are passed untrimmed, unlike in NaplEdnost.
-    FormaRaspIzv = New IzvPreglEdnost(SubReportName, Rep1, TekstNaFormaRaspIzv, TekstOpisi, TekstGlaveniVoRep)
+    FormaRaspIzv = New IzvPreglEdnost(SubReportName, Rep1, TekstNaFormaRaspIzv, TekstGlaveniVoRep, TekstOpisi)
     FormaRaspIzv.ImaFlaOpisi = True
 
     Dim BazaO As New IzvPreglOpisi
