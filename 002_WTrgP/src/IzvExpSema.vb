@@ -41,7 +41,7 @@ Public Class IzvExpSema
             If Konv.ObjVoStr(wRowMaster.Item("NslRep_Dali")).Trim = "N" Then
                 ExPar.SkrijNslRepDali = True
             Else
-                ExPar.SkrijNslRepDali = True
+                ExPar.SkrijNslRepDali = False
             End If
             ' "D" passes "D" on. Every other value, including an empty one, passes "V".
             If Konv.ObjVoStr(wRowMaster.Item("Skrij_UI_Rpt")).Trim = "D" Then
