@@ -116,7 +116,7 @@ Partial Public Class IzvFin
 
         If DatNalOd = "" And DatNalDo = "" Then
         Else
-            Parametri = "nalozi od " & Konv.DateTimeVoDat(DatNalOd) & modPrv.resOpisi.GetStrRob("p-do") & Konv.DateTimeVoDat(DatNalDo)
+            Parametri = Parametri & vbCrLf & "nalozi od " & Konv.DateTimeVoDat(DatNalOd) & modPrv.resOpisi.GetStrRob("p-do") & Konv.DateTimeVoDat(DatNalDo)
         End If
 
         ' A single salesperson takes precedence in the header; the salesperson group is only shown
