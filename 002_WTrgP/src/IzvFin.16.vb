@@ -230,9 +230,7 @@ Partial Public Class IzvFin
         ElseIf VrPodatoci = "I" Then
             NazSP = "sp_IzvZaNaplata"
             If ImaAneks1 = "1" Then
-                If NazRep = "" Then
-                    NazRep = "KNIGA NA IZLEZNI FAKTURI"
-                End If
+                NazRep = "KNIGA NA IZLEZNI FAKTURI"
             End If
 
             If Podred = Podreduvanje.PoKomintent Then
