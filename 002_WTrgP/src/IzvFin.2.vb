@@ -239,9 +239,9 @@ Partial Public Class IzvFin
             Else
                 Naslov = UCase(resOpisi.GetStrRob("rt-kartdob"))
             End If
-            ' This is assigned last, so for a card it overrides the two-database, closed-items and
+            ' This is assigned last, so for a card without closing it overrides the two-database and
             ' IfcKupPot choices of cBaza1. cBaza2 is not changed here.
-            If PoDivizii = DaNe.Da Then cBaza1 = "sp_KartIOS_Komint_Divizii"
+            If PoDivizii = DaNe.Da AndAlso KakoZatv = DaNe.Ne Then cBaza1 = "sp_KartIOS_Komint_Divizii"
         End If
 
         ' The order type name is appended to the title only if the lookup succeeds. The title is
