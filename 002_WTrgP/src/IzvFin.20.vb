@@ -211,8 +211,8 @@ Partial Public Class IzvFin
             End If
 
         End If
-        ' The order-date line is shown only for the two-base report.
-        If Not ImeParBaza.Trim = "" Then
+        ' The order-date line is shown only for the single-base report, which sends @Datum_Nal_Do.
+        If ImeParBaza.Trim = "" Then
 
             If Not DatNalDo = "" Then DatVoKojSo &= "datum na nalog do " & Konv.DateTimeVoDat(DatNalDo)
 
