@@ -59,7 +59,7 @@ Partial Public Class IzvFin
         If Kto <> "" Then
             Dim kt As BazaAnal = New BazaAnal()
             If kt.Podigni(Kto, PodigniOpcii.Postoecki, br) = True Then
-                TekstOE = TekstOE + Kto + " " + kt.ImeAnal
+                TekstOE = TekstOE + vbNewLine + Kto + " " + kt.ImeAnal
             End If
         End If
 
