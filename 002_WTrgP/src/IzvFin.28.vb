@@ -95,6 +95,7 @@ Partial Public Class IzvFin
             .Parameters.Add(New SqlClient.SqlParameter("@P_I", Kasa))
             Psp = .ExecuteReader
         End With
+        Try
         '===============================================FASTA
         If DraftFaktOdg = "C" AndAlso EkranPrinter = "P" Then  ' ako e C e vo fasta
             Dim Lice As String
@@ -280,6 +281,10 @@ Partial Public Class IzvFin
         Else
             pian.DraftDali = False
         End If
+        Catch
+            Psp.Close()
+            Throw
+        End Try
         ' The reader must be closed here, before PostTekRep reuses Kom on the same connection,
         ' because an ADO.NET 1.1 connection allows only one open data reader at a time.
         Psp.Close()
