@@ -113,7 +113,7 @@ Partial Public Class IzvFin
             KoiFri = "D"
             Dim BA As New BazaAnal
             If BA.Podigni(Konto, PodigniOpcii.Postoecki, GreshkaBK) Then
-                ParamOE = ParamOE + Konto + " " + BA.ImeAnal
+                ParamOE = ParamOE + Konto + " " + BA.ImeAnal + vbCrLf
             End If
         End If
         If Not Pat = "" Then
