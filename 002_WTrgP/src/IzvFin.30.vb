@@ -65,7 +65,7 @@ Partial Public Class IzvFin
             Else
                 If KoiOE <> "" Then
                     Dim grtr As New BazaGrOrg
-                    If grtr.Podigni(OrgEd, PodigniOpcii.Postoecki, Pom) Then
+                    If grtr.Podigni(KoiOE, PodigniOpcii.Postoecki, Pom) Then
                         ImePret = grtr.ImeGrOrg
                     End If
                 End If
@@ -260,7 +260,7 @@ Partial Public Class IzvFin
                 imePret = "Grupa na org. ed.: " & GOrgEd & " " & pp.ImeGrOrg & vbCrLf
             End If
         End If
-        If Not (DatOd = "") And Not (DatDo = "") Then
+        If Not (DatOd = "") And Not (DatDo = "") And sKojIzv = "PER" And PoKoloni = "S" Then
             imePret = imePret & "od " & Format(CDate(DatOd), "dd/MM/yyyy") & " do " & Format(CDate(DatDo), "dd/MM/yyyy")
         End If
         If Konto <> "" Then
@@ -281,8 +281,8 @@ Partial Public Class IzvFin
             Naziv_Sqlkomanda = "sp_OdFiTabelaOdDvaPer"
             imePret = imePret & "Period 1:" & Format(CDate(DatOd), "dd/MM/yyyy") & " do " & Format(CDate(DatDo), "dd/MM/yyyy")
             imePret = imePret & vbCrLf & "Period 2:" & Format(CDate(DatOd2), "dd/MM/yyyy") & " do " & Format(CDate(DatDo2), "dd/MM/yyyy")
-        Else
-            ' In every other case DatOd and DatDo go through CDate and must be valid dates.
+        ElseIf Not (DatOd = "") And Not (DatDo = "") Then
+            ' In every other case, when both are given, DatOd and DatDo go through CDate and must be valid dates.
             imePret = imePret & "od " & Format(CDate(DatOd), "dd/MM/yyyy") & " do " & Format(CDate(DatDo), "dd/MM/yyyy")
         End If
 
