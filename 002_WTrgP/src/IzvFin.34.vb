@@ -82,10 +82,10 @@ Partial Public Class IzvFin
                 StrBaza = StrBaza & vbCrLf & Nal & " " & PomKm.ImeKup
             End If
         End If
-        ' When a due-date range is given, it replaces the entry-date text rather than adding to
-        ' it. Only the bank line below is appended.
+        ' When a due-date range is given, it is added on a new line after the entry-date text.
+        ' The bank line below is appended after it.
         If DatValOd <> "" Then
-            GrFilter = "dospevaat od " & Konv.DateTimeVoDat(DatValOd) & " do " & Konv.DateTimeVoDat(DatValDo)
+            GrFilter = GrFilter & IIf(GrFilter = "", "", vbCrLf) & "dospevaat od " & Konv.DateTimeVoDat(DatValOd) & " do " & Konv.DateTimeVoDat(DatValDo)
         End If
         If Banka <> "" Then
             Dim PomKm As New BazaKomint
