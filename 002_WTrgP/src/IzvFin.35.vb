@@ -25,7 +25,7 @@ Partial Public Class IzvFin
 			.CommandType = CommandType.StoredProcedure
 			.Parameters.Clear()
 			.CommandText = ImeProc
-			.Parameters.Add(New SqlClient.SqlParameter("@Sifra_Kup", Komint))
+			.Parameters.Add(New SqlClient.SqlParameter("@Sifra_Kup", IIf(Komint = "", DBNull.Value, Komint)))
 			If DatumDo = "" Then
 				.Parameters.Add(New SqlClient.SqlParameter("@DatumDo", DBNull.Value))
 
