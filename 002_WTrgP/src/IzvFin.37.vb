@@ -59,11 +59,10 @@ Partial Public Class IzvFin
             moment = resOpisi.GetStrRob("p-dok_od") + Konv.DateTimeVoDat(DatDokOd) + resOpisi.GetStrRob("p-do") + Konv.DateTimeVoDat(DatDokDo)
         End If
 
-        ' This replaces moment instead of appending to it. When both date ranges are given, only
-        ' the order-date range shows in the caption, though the procedure still gets all four
-        ' dates.
+        ' This appends to moment. When both date ranges are given, both show in the caption,
+        ' and the procedure gets all four dates.
         If DatNalOd <> "" Or DatNalDo <> "" Then
-            moment = "nalozi od " + Konv.DateTimeVoDat(DatNalOd) + resOpisi.GetStrRob("p-do") + Konv.DateTimeVoDat(DatNalDo)
+            moment = moment + vbCrLf + "nalozi od " + Konv.DateTimeVoDat(DatNalOd) + resOpisi.GetStrRob("p-do") + Konv.DateTimeVoDat(DatNalDo)
         End If
 
         '1.Patnici
