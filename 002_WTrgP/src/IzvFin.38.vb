@@ -49,7 +49,7 @@ Partial Public Class IzvFin
             ImeNaIzvestaj = UCase(resOpisi.GetStrRob("anal_kniga_kup"))
             sSifra_Za = "1"
         ElseIf KupDob = KupuvacDobavuvac.Dobavuvac Then
-            ImeNaIzvestaj = UCase(resOpisi.GetStrRob("anal_kniga_kup"))
+            ImeNaIzvestaj = UCase(resOpisi.GetStrRob("anal_kniga_dob"))
             sSifra_Za = "2"
         Else
             ImeNaIzvestaj = UCase(resOpisi.GetStrRob("anal_kniga_kup"))
