@@ -115,7 +115,7 @@ Partial Public Class IzvFin
         'Tip kartica sto se prikazuva
         If KredKlub = "KR" Then
             stPom2 = stPom2 & vbNewLine & "KREDITNI KARTI^KI"
-        ElseIf KoiKart = "KL" Then
+        ElseIf KredKlub = "KL" Then
             PoOE = PoOE & vbNewLine & "KLUB KARTI^KI"
         Else
             PoOE = PoOE & vbNewLine & "KLUB I KREDITNI KARTI^KI"
@@ -349,7 +349,7 @@ Partial Public Class IzvFin
 
                     If OrgEd <> "" Then
                         Dim trgOrgEd As New BazaOrgEd
-                        If trgOrgEd.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then PoOE = "Org. ed.: " & OrgEd & " " & trgOrgEd.ImeOE
+                        If trgOrgEd.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then PoOE = PoOE & vbNewLine & "Org. ed.: " & OrgEd & " " & trgOrgEd.ImeOE
                     End If
                 Else
                     Exit Sub
