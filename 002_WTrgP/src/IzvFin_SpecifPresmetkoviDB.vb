@@ -136,10 +136,11 @@ Partial Public Class IzvFin
             End If
         End If
         If DatNalOd <> "" Or DatNalDo <> "" Then
+            If DodPrebProm <> "" Then DodPrebProm = DodPrebProm & vbCrLf
             If NovIfc.NajdiPoleReportIma("kkDatNalOd", NaslovReport) = True Then
-                DodPrebProm = NaslovReport.Tekst & Konv.DateTimeVoDat(DatNalOd)
+                DodPrebProm = DodPrebProm & NaslovReport.Tekst & Konv.DateTimeVoDat(DatNalOd)
             Else
-                DodPrebProm = "nalozi od " & Konv.DateTimeVoDat(DatNalOd)
+                DodPrebProm = DodPrebProm & "nalozi od " & Konv.DateTimeVoDat(DatNalOd)
             End If
             If NovIfc.NajdiPoleReportIma("kkDo", NaslovReport) = True Then
                 DodPrebProm = DodPrebProm & NaslovReport.Tekst & Konv.DateTimeVoDat(DatNalDo)
