@@ -27,8 +27,11 @@ Public Class IzvFiscDuna
             Nuliraj.PrinterDriver = Zemi.FiscPrnDriver
         End If
         Nuliraj.Active = True
-        Nuliraj.DailyReport()
-        Nuliraj.Active = False
+        Try
+            Nuliraj.DailyReport()
+        Finally
+            Nuliraj.Active = False
+        End Try
 
     End Sub
 
@@ -107,6 +110,7 @@ Public Class IzvFiscDuna
                     End If
                 End With
             Catch ex As Exception
+                MessageBox.Show(ex.Message)
                 Try
                     TekReader.Close()
                 Catch
