@@ -693,6 +693,8 @@ Public Class IzvFiscPrn
                     wPocetokSmetkaUspehen = PocetokFiscSmetka(FiscPrn, DaliPozitivna)
                     If wPocetokSmetkaUspehen Then
                         PecatiVoSmetka = True
+                    Else
+                        Exit While
                     End If
                 End If
 
@@ -733,11 +735,11 @@ Public Class IzvFiscPrn
             End If
         End If
 
-        If wPocetokSmetkaUspehen = True Then
+        If PecatiVoSmetka AndAlso wPocetokSmetkaUspehen = True Then
             wPocetokSmetkaUspehen = ZatvaranjeFiscSmetka(FiscPrn, DaliPozitivna)
         End If
 
-        Return wPocetokSmetkaUspehen
+        Return PecatiVoSmetka AndAlso wPocetokSmetkaUspehen
     End Function
 
     Private Shared Function PecatiPlakSmetkaSoNacin(ByVal wZnak As Integer, ByVal FiscPrn As FiscProj.Fisc, ByVal Por1 As String, ByVal Por2 As String, ByVal PlkStavki() As PlkStavkiStru) As Boolean
@@ -1194,6 +1196,7 @@ Public Class IzvFiscPrn
                         OznaciIspecatenNaKasa(SifNal, BrojDok, P_I, Kolku + 1, TipBlag)
                     End If
                 Catch ex As Exception
+                    MsgBox(ex.Message)
                 End Try
             End If
 
@@ -1517,6 +1520,7 @@ Public Class IzvFiscPrn
                     OznaciIspecatenAnFin(wAnId, KolkuPatiIspecaten + 1)
                 End If
             Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
         End If
 
