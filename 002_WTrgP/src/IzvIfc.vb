@@ -89,6 +89,7 @@ Public Class IzvIfc
 
         Dim reader As New XmlTextReader(PatekaKonfig + "IzvPar" & Zemi.JazikIzv & ".xml")
         reader.XmlResolver = Nothing
+        Try
 
         Dim wKade As Integer
 
@@ -128,7 +129,9 @@ Public Class IzvIfc
 
         End While
 
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
 
     End Sub
 
