@@ -23,6 +23,7 @@ Public Class IzvIfcKom
         Dim Tekst As String
 
         Dim reader As New XmlTextReader(PatekaKonfig + "IzvKom" & Zemi.JazikIzv & ".xml")
+        Try
         ' With no resolver, external references in the file, such as DTDs, are not fetched.
         reader.XmlResolver = Nothing
 
@@ -65,7 +66,9 @@ Public Class IzvIfcKom
 
         End While
 
-        reader.Close()
+        Finally
+            reader.Close()
+        End Try
         Return PoleReport.GoIma
     End Function
 
