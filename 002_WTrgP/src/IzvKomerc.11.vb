@@ -128,6 +128,7 @@ Partial Public Class IzvKomerc
         If OrgEdNar <> "" Then
             Dim BazaOE As New BazaOrgEd
             If BazaOE.Podigni(OrgEdNar, PodigniOpcii.Postoecki, greska) Then
+                If OpisSlg <> "" AndAlso Not OpisSlg.EndsWith(ControlChars.CrLf) Then OpisSlg += ControlChars.CrLf
                 OpisSlg += "Nara~ki od org.ed. " & OrgEdNar + " " + BazaOE.ImeOE
             End If
         End If
