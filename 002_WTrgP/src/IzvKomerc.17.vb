@@ -51,8 +51,11 @@ Partial Public Class IzvKomerc
         .Parameters.Add(New SqlClient.SqlParameter("@Brand_Od", Konv.TxtVoInt16(BrandOd)))
       End If
 
-      ' @Brand_Do is always NULL in this report. BrandDo only reaches the heading text.
-      .Parameters.Add(New SqlClient.SqlParameter("@Brand_Do", DBNull.Value))
+      If BrandDo = "" Then
+        .Parameters.Add(New SqlClient.SqlParameter("@Brand_Do", DBNull.Value))
+      Else
+        .Parameters.Add(New SqlClient.SqlParameter("@Brand_Do", Konv.TxtVoInt16(BrandDo)))
+      End If
 
       If DatOd = "" Then
         .Parameters.Add(New SqlClient.SqlParameter("@Datum_Od", DBNull.Value))
