@@ -70,7 +70,7 @@ Partial Public Class IzvKomerc
                 .Parameters.Add(New Data.SqlClient.SqlParameter("@Sifra_OE", Konv.TxtVoInt16(SifOrgEd)))
             End If
 
-            If KojaGOrgEd = "" Then
+            If KoiOE = "" Then
                 .Parameters.Add(New Data.SqlClient.SqlParameter("@KoiOE", DBNull.Value))
             Else
                 .Parameters.Add(New Data.SqlClient.SqlParameter("@KoiOE", KoiOE))
