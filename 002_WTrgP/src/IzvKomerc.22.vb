@@ -32,12 +32,15 @@ Partial Public Class IzvKomerc
         SnimiVo = "PRODA@BA PO KUPUVA^I" : TextKomint1 = "" : TextKomint2 = "" : TextNaslov = "" : TextInfo = ""
         OrientacijaIzv = "P" : SortirajPo = "S" : SortirajKomint = "D"
 
-        ' DatOd must hold a parseable date for every report kind, because Convert.ToDateTime
-        ' throws on an empty string here even though the parameter block sends an empty DatOd as
+        ' An empty DatOd leaves KomPrv and KomVtor empty, and the parameter block sends it as
         ' NULL. KomVtor is DatOd itself and KomPrv is the following day, both as dd/MM/yyyy; a
         ' DatOd on the last day of a month gives a KomPrv on the 1st of the next month.
-        KomPrv = Format(DateAdd(DateInterval.Day, 1, Convert.ToDateTime(DatOd)), "dd/MM/yyyy")
-        KomVtor = Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy")
+        If DatOd <> "" Then
+            KomPrv = Format(DateAdd(DateInterval.Day, 1, Convert.ToDateTime(DatOd)), "dd/MM/yyyy")
+            KomVtor = Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy")
+        Else
+            KomPrv = "" : KomVtor = ""
+        End If
         Dim MojaFirma As String
         MojaFirma = TekParam.KojaFirma.Trim
 
