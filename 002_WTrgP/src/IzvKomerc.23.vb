@@ -191,7 +191,7 @@ Partial Public Class IzvKomerc
         frmPPG = New IzvPreglKomerc(repName, SP, nazRep, s, Zbir)
         frmPPG.ImaFlaOpisi = True : frmIPO = New IzvPreglOpisi
         ' Arguments are positional and their order must match PopolniOpisi's parameter list.
-        IzvPreglOpisi.PopolniOpisi(SifOrgEd, KoiOE, "", DatOd, DatDo, "", "", "", "", "", "", Artdo, Artdo, Kup, _
+        IzvPreglOpisi.PopolniOpisi(SifOrgEd, KoiOE, "", DatOd, DatDo, "", "", "", "", "", "", ArtOd, Artdo, Kup, _
          DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, "", "", DaNe.Ne, Grupa, "", DaNe.Ne, Podgr, "", _
          DaNe.Ne, "", "", "", TipDokProd, "", "", "", "", DaNe.Ne, Brand, "", _
          DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", _
