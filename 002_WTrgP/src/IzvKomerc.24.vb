@@ -37,9 +37,8 @@ Partial Public Class IzvKomerc
         Dim lKolProcB As Double = 0
         Dim DeltaCen As Integer = 0
         ' Inclusive month count. DateDiff counts month boundaries, so 15 Jan to 3 Mar gives 2,
-        ' plus 1 makes 3. It stays 0 when there is no start date, and it needs DatDo whenever
-        ' DatOd is given.
-        If DatOd <> "" Then DeltaCen = Konv.ObjVoInt(DateDiff(DateInterval.Month, Convert.ToDateTime(DatOd), Convert.ToDateTime(DatDo))) + 1
+        ' plus 1 makes 3. It stays 0 when there is no start date or no end date.
+        If DatOd <> "" AndAlso DatDo <> "" Then DeltaCen = Konv.ObjVoInt(DateDiff(DateInterval.Month, Convert.ToDateTime(DatOd), Convert.ToDateTime(DatDo))) + 1
 
         If Podr = PodreduvanjeKomerc.PoIme Then
             Podr1 = "A"
