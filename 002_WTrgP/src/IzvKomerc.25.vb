@@ -431,9 +431,9 @@ Partial Public Class IzvKomerc
                     If TipDokPriem > 0 Then
                         ' CObj makes VB pick the SqlParameter(String, Object) constructor, so
                         ' the number is sent as a value and is not taken as a SqlDbType. The
-                        ' value sent is always 1 whenever the TipDokPriem setting is positive,
-                        ' whatever that setting holds.
-                        .Parameters.Add(New SqlParameter("@TipDokPriem", CObj(1)))
+                        ' value sent is the TipDokPriem setting whenever that setting is
+                        ' positive.
+                        .Parameters.Add(New SqlParameter("@TipDokPriem", CObj(TipDokPriem)))
                     End If
                     .Parameters.Add(New SqlParameter("@PredDenaZaZal", DenaZalNazad))
                     If KtoArt = "" Then
