@@ -597,8 +597,8 @@ Partial Public Class IzvKomerc
 
 
     pecat.PostTekRep(sqlkom)
-    ' The same two criteria texts are passed for both pairs of arguments.
-    pecat.Opis3456(StrKrit, StrKit2, StrKrit, StrKit2)
+    ' The two criteria texts are passed first, followed by the margin-basis header texts.
+    pecat.Opis3456(StrKrit, StrKit2, StrKitv3, StrKrt3)
     pecat.MProdProsM(MProdaj)
 
     pecat.Startuvaj()
