@@ -106,21 +106,21 @@ Partial Public Class IzvKomerc
         If KPod7 <> "" Then
             Dim KDrg7 As New BazaKDrugo7
             If KDrg7.Podigni(KPod7, PodigniOpcii.Postoecki, KVk) Then
-                DodOpisi &= (vbCrLf & KPod7 & "  " & KDrg7.Ime).Trim
+                DodOpisi &= vbCrLf & KPod7 & "  " & KDrg7.Ime
             End If
         End If
         If APod6 <> "" Then
             Dim ADrg6 As New BazaDrugoX
             ADrg6.KoeDrugo = "6"
             If ADrg6.Podigni(APod6, PodigniOpcii.Postoecki, KVk) Then
-                DodOpisi &= (vbCrLf & APod6 & " " & ADrg6.Ime).Trim
+                DodOpisi &= vbCrLf & APod6 & " " & ADrg6.Ime
             End If
         End If
         If APod7 <> "" Then
             Dim ADrg7 As New BazaDrugoX
             ADrg7.KoeDrugo = "7"
             If ADrg7.Podigni(APod7, PodigniOpcii.Postoecki, KVk) Then
-                DodOpisi &= (vbCrLf & APod7 & " " & ADrg7.Ime).Trim
+                DodOpisi &= vbCrLf & APod7 & " " & ADrg7.Ime
             End If
         End If
         If GrKup <> "" Then
