@@ -39,22 +39,22 @@ Partial Public Class IzvKomerc
         End If
         If KPod7 <> "" Then
             Dim kd7 As New BazaKDrugo7
-            If kd7.Podigni(KPod7, PodigniOpcii.Postoecki, GreskaEnt) Then StrOpis1 += (vbNewLine + KPod7 + "  " + kd7.Ime).Trim
+            If kd7.Podigni(KPod7, PodigniOpcii.Postoecki, GreskaEnt) Then StrOpis1 += vbNewLine + (KPod7 + "  " + kd7.Ime).Trim
         End If
         If APod6 <> "" Then
             Dim ts As New BazaDrugoX
             ' KoeDrugo is set before Podigni so that the lookup reads list 6 and not another one.
             ts.KoeDrugo = "6"
-            If ts.Podigni(APod6, PodigniOpcii.Postoecki, GreskaEnt) Then StrOpis1 += (vbNewLine + APod6 + " " + ts.Ime).Trim
+            If ts.Podigni(APod6, PodigniOpcii.Postoecki, GreskaEnt) Then StrOpis1 += vbNewLine + (APod6 + " " + ts.Ime).Trim
         End If
         If APod7 <> "" Then
             Dim ps As New BazaDrugoX
             ps.KoeDrugo = "7"
-            If ps.Podigni(APod7, PodigniOpcii.Postoecki, GreskaEnt) Then StrOpis1 += (vbNewLine + APod7 + " " + ps.Ime).Trim
+            If ps.Podigni(APod7, PodigniOpcii.Postoecki, GreskaEnt) Then StrOpis1 += vbNewLine + (APod7 + " " + ps.Ime).Trim
         End If
         If Divizija <> "" Then
             Dim vv1 As New BazaDivizii
-            If vv1.Podigni(Divizija, PodigniOpcii.Postoecki, GreskaEnt) Then StrOpis1 += (vbNewLine + "Divizija: " + Divizija + " " + vv1.Ime).Trim
+            If vv1.Podigni(Divizija, PodigniOpcii.Postoecki, GreskaEnt) Then StrOpis1 += vbNewLine + ("Divizija: " + Divizija + " " + vv1.Ime).Trim
         End If
         ' Any other GrpBy leaves VrtiSpored empty for the report heading, but GrpBy itself is
         ' still sent as @VratiSto.
