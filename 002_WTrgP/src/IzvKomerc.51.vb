@@ -79,9 +79,9 @@ Partial Public Class IzvKomerc
         If Not KPod7 = "" Then
             Dim KDrug7Baza As New BazaKDrugo7()
             If KDrug7Baza.Podigni(KPod7, PodigniOpcii.Postoecki, BNGreska) = True Then
-                ' Trim strips the leading line break when this is the first subtitle line, so a
-                ' lone KPod7 gives "KPod7  name" with no blank line above it.
-                Potnaslov1 &= (vbNewLine & KPod7 & "  " & KDrug7Baza.Ime).Trim
+                ' The later Trim of Potnaslov1 strips the leading line break when this is the first
+                ' subtitle line, so a lone KPod7 gives "KPod7  name" with no blank line above it.
+                Potnaslov1 &= vbNewLine & (KPod7 & "  " & KDrug7Baza.Ime).Trim
             End If
         End If
 
@@ -89,7 +89,7 @@ Partial Public Class IzvKomerc
             Dim ADrugo6Baza As New BazaDrugoX()
             ADrugo6Baza.KoeDrugo = "6"
             If ADrugo6Baza.Podigni(APod6, PodigniOpcii.Postoecki, BNGreska) = True Then
-                Potnaslov1 &= (vbNewLine & APod6 & " " & ADrugo6Baza.Ime).Trim
+                Potnaslov1 &= vbNewLine & (APod6 & " " & ADrugo6Baza.Ime).Trim
             End If
         End If
 
@@ -97,7 +97,7 @@ Partial Public Class IzvKomerc
             Dim ADrugo7Baza As New BazaDrugoX()
             ADrugo7Baza.KoeDrugo = "7"
             If ADrugo7Baza.Podigni(APod7, PodigniOpcii.Postoecki, BNGreska) = True Then
-                Potnaslov1 &= (vbNewLine & APod7 & " " & ADrugo7Baza.Ime).Trim
+                Potnaslov1 &= vbNewLine & (APod7 & " " & ADrugo7Baza.Ime).Trim
             End If
         End If
         
