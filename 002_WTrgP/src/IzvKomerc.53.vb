@@ -58,7 +58,7 @@ Partial Public Class IzvKomerc
             Dim Arti As New BazaKDrugo7
             If Arti.Podigni(KPod7, PodigniOpcii.Postoecki, Greska) Then
 
-                Complex = Complex & (vbCrLf & KPod7 & "  " & Arti.Ime).Trim
+                Complex = (Complex & vbCrLf & KPod7 & "  " & Arti.Ime).Trim
 
             End If
         End If
@@ -66,7 +66,7 @@ Partial Public Class IzvKomerc
             Dim Arti As New BazaDrugoX : Arti.KoeDrugo = "6"
             If Arti.Podigni(APod6, PodigniOpcii.Postoecki, Greska) Then
 
-                Complex = Complex & (vbCrLf & APod6 & " " & Arti.Ime).Trim
+                Complex = (Complex & vbCrLf & APod6 & " " & Arti.Ime).Trim
 
             End If
         End If
@@ -74,7 +74,7 @@ Partial Public Class IzvKomerc
             Dim Arti As New BazaDrugoX : Arti.KoeDrugo = "7"
             If Arti.Podigni(APod7, PodigniOpcii.Postoecki, Greska) Then
 
-                Complex = Complex & (vbCrLf & APod7 & " " & Arti.Ime).Trim
+                Complex = (Complex & vbCrLf & APod7 & " " & Arti.Ime).Trim
 
             End If
         End If
