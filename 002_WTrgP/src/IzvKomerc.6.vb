@@ -698,9 +698,9 @@ Partial Public Class IzvKomerc
                     If PodgCena = KojaCena.Krajna Then
                         fldN1 = fldN1 & " Vr_Krajna"
                     ElseIf PodgCena = KojaCena.Osnovna Then
-                        fldN1 = fldN1 & " Vr_SoRabat"
-                    ElseIf PodgCena = KojaCena.SoRabat Then
                         fldN1 = fldN1 & " Vr_Osnov"
+                    ElseIf PodgCena = KojaCena.SoRabat Then
+                        fldN1 = fldN1 & " Vr_SoRabat"
                     ElseIf PodgCena = KojaCena.DeviznaNPS Then
                         fldN1 = fldN1 & " Vr_NPS"
                     End If
