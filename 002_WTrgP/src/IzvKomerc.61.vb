@@ -125,7 +125,7 @@ Partial Public Class IzvKomerc
             ' DajKoment already ran with the single code, so the list reaches the report only
             ' through KomentIzv.
             Podgr = KoiPodg
-            KomentIzv = "Podgrupi: " & KoiPodg
+            KomentIzv = KomentIzv & vbCrLf & "Podgrupi: " & KoiPodg
         End If
 
         If KoiGrupi <> "" Then
