@@ -117,7 +117,7 @@ Partial Public Class IzvKomerc
             If Bpod7.Podigni(Pod7, PodigniOpcii.Postoecki, Greska) = True Then
                 ' Pod7 text is added to whatever Select9 holds. That is the Pod6 text when Pod6
                 ' was found, otherwise the value from sInfo(8).
-                Select9 &= (vbNewLine & Pod7 & "  " & Bpod7.Ime).Trim
+                Select9 &= vbNewLine & (Pod7 & "  " & Bpod7.Ime).Trim
             End If
         End If
         If Drugo6 <> "" Then
@@ -126,14 +126,14 @@ Partial Public Class IzvKomerc
             ' the lookup uses the right set.
             BDr6.KoeDrugo = "6"
             If BDr6.Podigni(Drugo6, PodigniOpcii.Postoecki, Greska) = True Then
-                PozMasterLine &= (vbNewLine & Drugo6 & " " & BDr6.Ime).Trim
+                PozMasterLine &= vbNewLine & (Drugo6 & " " & BDr6.Ime).Trim
             End If
         End If
         If Drugo7 <> "" Then
             Dim BDr7 As New BazaDrugoX
             BDr7.KoeDrugo = "7"
             If BDr7.Podigni(Drugo7, PodigniOpcii.Postoecki, Greska) = True Then
-                PozMasterLine &= (vbNewLine & Drugo7 & " " & BDr7.Ime).Trim
+                PozMasterLine &= vbNewLine & (Drugo7 & " " & BDr7.Ime).Trim
             End If
         End If
         '----------------------------------------------------
