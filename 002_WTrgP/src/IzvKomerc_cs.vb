@@ -52,9 +52,9 @@ Partial Public Class IzvKomerc
 
         If Not Konto = "" Then
             Dim oKP As New BazaKomint
-            ' The lookup is keyed by KupOd while the text shows Konto. infoOpis1 stays empty
+            ' The lookup is keyed by Konto, the same code the text shows. infoOpis1 stays empty
             ' unless Konto is set and Podigni returns True.
-            Dim Shema As Boolean = oKP.Podigni(KupOd, PodigniOpcii.Postoecki, Greska)
+            Dim Shema As Boolean = oKP.Podigni(Konto, PodigniOpcii.Postoecki, Greska)
             If Shema Then
                 infoOpis1 = "Dobavuva~: " & Konto & "  " & oKP.ImeKup
             End If
