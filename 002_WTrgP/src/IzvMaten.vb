@@ -109,11 +109,15 @@ Public Class PodgAktivnosti
                 .Size = New Size(35, 20)
                 .Location = New Point(4, 5)
             End With
+            With btnGrArt
+                .Size = New Size(35, 20)
+                .Location = New Point(4, 47)
+            End With
 
             With pnlGrArtKup
                 .Size = New Size(130, 90)
                 .Location = New Point(210, 440)
-                .Controls.AddRange(New Control() {btnGrKup})
+                .Controls.AddRange(New Control() {btnGrKup, btnGrArt})
                 .BackColor = Color.FromArgb(CType(CType(214, Byte), Integer), CType(CType(214, Byte), Integer), CType(CType(231, Byte), Integer))
             End With
             Me.Controls.AddRange(New Control() {pnlGrArtKup})
