@@ -442,16 +442,21 @@ Partial Public Class IzvMater
 
                ' A non-empty DatPec replaces the stored document date. It is parsed with the
                ' current culture.
-               If DatPec = "" Then
-                  DatumDok = Convert.ToDateTime(Citac("Datum_Dok"))
-               Else
-                  DatumDok = Convert.ToDateTime(DatPec)
-               End If
+               Try
+                  If DatPec = "" Then
+                     DatumDok = Convert.ToDateTime(Citac("Datum_Dok"))
+                  Else
+                     DatumDok = Convert.ToDateTime(DatPec)
+                  End If
 
-               ' The due date is the document date plus Rok days. For example, 10.03.2024 plus 30
-               ' days gives 09.04.2024. Rok must not be null, because Convert.ToInt16 cannot
-               ' convert DBNull.
-               DatDosp = Format(DateAdd(DateInterval.Day, Convert.ToInt16(Citac("Rok")), DatumDok), "dd.MM.yyyy")
+                  ' The due date is the document date plus Rok days. For example, 10.03.2024 plus 30
+                  ' days gives 09.04.2024. Rok must not be null, because Convert.ToInt16 cannot
+                  ' convert DBNull.
+                  DatDosp = Format(DateAdd(DateInterval.Day, Convert.ToInt16(Citac("Rok")), DatumDok), "dd.MM.yyyy")
+               Catch
+                  Citac.Close()
+                  Throw
+               End Try
 
                ' When "Samo_BrDok" is "D", only the bare number is printed. Otherwise, with
                ' SifOrgEd "2", SifraDok "15", BrDok "340" and no prefix or suffix, the text is "No
