@@ -410,6 +410,7 @@ Partial Public Class IzvMater
             ' therefore accept every one of these parameters being absent.
             If Sifra_Kup_Od <> "" Then .Parameters.Add(New SqlParameter("@Sifra_Kup_Od", Sifra_Kup_Od))
             If Sifra_Kup_Do <> "" Then .Parameters.Add(New SqlParameter("@Sifra_Kup_Do", Sifra_Kup_Do))
+            If Sifra_Nivo <> "" Then .Parameters.Add(New SqlParameter("@Sifra_Nivo", Sifra_Nivo))
             If Koi_Gradovi <> "" Then .Parameters.Add(New SqlParameter("@Koi_Gradovi", Koi_Gradovi))
             If Koi_Regioni <> "" Then .Parameters.Add(New SqlParameter("@Koi_Regioni", Koi_Regioni))
             If Sifra_Pat <> "" Then .Parameters.Add(New SqlParameter("@Sifra_Pat", Sifra_Pat))
@@ -498,7 +499,7 @@ Partial Public Class IzvMater
             txtLine2 = txtLine2 & " " & kop.ImeKup
         End If
 
-        If nar.Sifra_Obj <> "" AndAlso knmk.Podigni(dokr.Sifra_Obj, PodigniOpcii.Postoecki, gres) Then
+        If dokr.Sifra_Obj <> "" AndAlso knmk.Podigni(dokr.Sifra_Obj, PodigniOpcii.Postoecki, gres) Then
             txtLine2 = txtLine2 & vbCrLf & "Objekt: " & dokr.Sifra_Obj.Trim & " " & knmk.ImeObj
         End If
 
@@ -570,7 +571,7 @@ Partial Public Class IzvMater
                 txtLine1 = txtLine1 & "TO:  " & kop.ImeKup
             End If
 
-            If nar.Sifra_Obj <> "" AndAlso knmk.Podigni(dokr.Sifra_Obj, PodigniOpcii.Postoecki, gres) Then
+            If dokr.Sifra_Obj <> "" AndAlso knmk.Podigni(dokr.Sifra_Obj, PodigniOpcii.Postoecki, gres) Then
                 txtLine1 = txtLine1 & vbCrLf & " " & dokr.Sifra_Obj.Trim & " " & knmk.ImeObj
             End If
         End If
