@@ -181,13 +181,18 @@ Partial Public Class IzvMater
                 KlVal = Konv.ObjVoStr(DinSl("KojaVal"))
                 ' A print date in DatPec replaces the document date. The due date below is
                 ' computed from it as well.
-                If DatPec = "" Then
-                    DatDok = Convert.ToDateTime(DinSl("Datum_Dok"))
-                Else
-                    DatDok = Convert.ToDateTime(DatPec)
-                End If
-                ' The due date is the document date plus Rok_Dosp days: 01.03 plus 30 gives 31/03.
-                DatePom = Format(DateAdd(DateInterval.Day, Convert.ToInt16(DinSl("Rok_Dosp")), DatDok), "dd/MM/yyyy")
+                Try
+                    If DatPec = "" Then
+                        DatDok = Convert.ToDateTime(DinSl("Datum_Dok"))
+                    Else
+                        DatDok = Convert.ToDateTime(DatPec)
+                    End If
+                    ' The due date is the document date plus Rok_Dosp days: 01.03 plus 30 gives 31/03.
+                    DatePom = Format(DateAdd(DateInterval.Day, Convert.ToInt16(DinSl("Rok_Dosp")), DatDok), "dd/MM/yyyy")
+                Catch
+                    DinSl.Close()
+                    Throw
+                End Try
                 InfoDok = "[ifra na komintent: " & Convert.ToString(DinSl("Sifra_Kup")) & vbCrLf
                 ' The reader is closed before the currency lookup and the next commands run on cn.
                 ' A SqlConnection allows only one open reader at a time unless multiple active
