@@ -89,9 +89,9 @@ Partial Public Class IzvMater
             .Parameters.Add("@Datum_Odob", System.Data.SqlDbType.SmallDateTime)
             .Parameters("@Datum_Odob").Direction = ParameterDirection.Output
             .ExecuteNonQuery()
-            ' The customer code is read only when an approval date came back; with no date, Naslov
+            ' The customer code is read whenever it came back; with no code, Naslov
             ' stays empty and the approval number in the heading has no code after it.
-            If .Parameters("@Datum_Odob").Value Is System.DBNull.Value Then
+            If .Parameters("@Sifra_Kup").Value Is System.DBNull.Value Then
                 Naslov = ""
             Else
                 Naslov = Konv.ObjVoStr(.Parameters("@Sifra_Kup").Value)
