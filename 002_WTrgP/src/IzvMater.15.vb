@@ -173,8 +173,9 @@ Partial Public Class IzvMater
         Dim KrajnaVrednostBezDDV As Decimal
         Dim KrajnaVrednost As Decimal
         Dim SmaYOff As Int16
-        ' Stays 0 on every path that prints, so the Math.Round calls on the totals round to whole
-        ' units. .NET rounds midpoints to even, so 12.50 becomes 12 and 13.50 becomes 14.
+        ' Taken from the document type's total rounding setting: the number of decimals the
+        ' Math.Round calls on the totals keep. With 0, .NET rounds midpoints to even, so 12.50
+        ' becomes 12 and 13.50 becomes 14.
         Dim ZaokrPiknatiPovicokr As Integer = 0
         Dim Zemja As String
         Dim KursDok As Decimal
@@ -196,9 +197,9 @@ Partial Public Class IzvMater
 
         ' A document type that cannot be loaded ends the print before any output.
         If Not BazaTD.Podigni(SifTipDok, PodigniOpcii.Postoecki, Greska) Then
-            ZaokrPiknatiPovicokr = Konv.ObjVoInt(BazaTD.ZaokrSumaDok)
             Exit Sub
         End If
+        ZaokrPiknatiPovicokr = Konv.ObjVoInt(BazaTD.ZaokrSumaDok)
 
         ImaObrazec = "Condensed"
         If KLFont = "D" Then ImaObrazec = "Cond15"
@@ -727,6 +728,7 @@ Partial Public Class IzvMater
                 End If
 
                 If BazaTD.Obrazec = "S" Or KojObrazec = TipObrazec.Trebuvanje Or KojObrazec = TipObrazec.Priemnica Then
+                    BrRedovi = BrRedovi + 1
                     If KojObrazec = TipObrazec.Trebuvanje And BrRedovi > 50 Then
                         BrRedovi = 1
                         DraftPrint.PecatiRed(0, "-".PadLeft(102, "-"c))
@@ -963,22 +965,22 @@ Partial Public Class IzvMater
             ' Each label fills one column across two rows, with columns separated by ten spaces.
             If PodPotpis1.Trim <> "" Then
                 PozPrazno1 = InStr(PodPotpis1, " ")
-                PotpisRed1 = Left(PodPotpis1, Len(PodPotpis1) - PozPrazno1)
+                PotpisRed1 = PrvRedPotpis(PodPotpis1, PozPrazno1)
                 PotpisRed2 = Mid(PodPotpis1, PozPrazno1 + 1)
             End If
             If PodPotpis2.Trim <> "" Then
                 PozPrazno2 = InStr(PodPotpis2, " ")
-                PotpisRed1 = PotpisRed1 & "          " & Left(PodPotpis2, Len(PodPotpis2) - PozPrazno2)
+                PotpisRed1 = PotpisRed1 & "          " & PrvRedPotpis(PodPotpis2, PozPrazno2)
                 PotpisRed2 = PotpisRed2 & "          " & Mid(PodPotpis2, PozPrazno2 + 1)
             End If
             If PodPotpis3.Trim <> "" Then
                 PozPrazno3 = InStr(PodPotpis3, " ")
-                PotpisRed1 = PotpisRed1 & "          " & Left(PodPotpis3, Len(PodPotpis3) - PozPrazno3)
+                PotpisRed1 = PotpisRed1 & "          " & PrvRedPotpis(PodPotpis3, PozPrazno3)
                 PotpisRed2 = PotpisRed2 & "          " & Mid(PodPotpis3, PozPrazno3 + 1)
             End If
             If PodPotpis4.Trim <> "" Then
                 PozPrazno4 = InStr(PodPotpis4, " ")
-                PotpisRed1 = PotpisRed1 & "          " & Left(PodPotpis4, Len(PodPotpis4) - PozPrazno4)
+                PotpisRed1 = PotpisRed1 & "          " & PrvRedPotpis(PodPotpis4, PozPrazno4)
                 PotpisRed2 = PotpisRed2 & "          " & Mid(PodPotpis4, PozPrazno4 + 1)
             End If
             DraftPrint.PostaviFont("Normal")
@@ -1023,5 +1025,12 @@ Partial Public Class IzvMater
         ' call.
         Application.DoEvents()
     End Sub
+
+    Private Shared Function PrvRedPotpis(ByVal Potpis As String, ByVal PozPrazno As Integer) As String
+        If PozPrazno > 0 Then
+            Return Potpis.Substring(0, PozPrazno - 1)
+        End If
+        Return Potpis
+    End Function
 
 End Class
