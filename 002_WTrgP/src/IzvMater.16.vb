@@ -76,7 +76,7 @@ Partial Public Class IzvMater
 
             ' The prefix and suffix are used only for the Faktura form. They go into BrojTekst
             ' below unless Samo_BrDok is "D".
-            If KojObrazec = TipObrazec.Faktura Then PrefiksFA = TekParam.PrefixFri : SufiksFA = TekParam.SufixFri
+            If KojObrazec = TipObrazec.Faktura Then PrefiksFA = TekParam.PrefixFri : SufiksFA = TekParam.SufixFri : VidObrazec = "F"
 
             SifraZaDok = TipDok.Sifra_Za
             ' The document type limits the form: Sifra_Za "1" allows only Faktura, and "2" allows
@@ -106,6 +106,7 @@ Partial Public Class IzvMater
 
                 SegaDr0 = .ExecuteReader
 
+                Try
                 If SegaDr0.Read Then
 
                     ' Without a receiving unit, both values stay empty, and sp_StavkiPoDok then
@@ -218,6 +219,9 @@ Partial Public Class IzvMater
                     SegaDr0.Close()
                     Exit Sub
                 End If
+                Finally
+                    SegaDr0.Close()
+                End Try
 
                 ' The same command object is reused as the report's data source, so it must end up
                 ' holding EmbedSP and these parameters before PostTekRep.
