@@ -574,6 +574,9 @@ Partial Public Class IzvMater
                 End If
 
                 Stanje.Close()
+                If OznaciObrazec <> "" Then
+                    modPrv.resOpisi = ResNasi.ResOpisiDaj(Zemi.JazikIzv)
+                End If
                 Return
             End If
 
@@ -787,6 +790,9 @@ Partial Public Class IzvMater
         TekstIzvest.PostTekRep(Oper)
 
         If TekstIzvest.PraznaTabela = ff Then
+            If OznaciObrazec <> "" Then
+                modPrv.resOpisi = ResNasi.ResOpisiDaj(Zemi.JazikIzv)
+            End If
             Return
         End If
         If VidObrazec = TipObrazec.IspratnicaSoVrednost Then
