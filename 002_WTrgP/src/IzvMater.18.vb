@@ -20,6 +20,7 @@ ByVal TipNaracka As String, ByVal BrNaracka As String, ByVal PoOpseg As Boolean)
         Const NazivProc = "sp_StavkiPoNaracSlip"
         Const Orient = "P"
 
+        Naslov = "RECEIVING SLIP No "
         Pod = ""
         Dopolnitelno = ""
 
