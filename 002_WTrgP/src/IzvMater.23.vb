@@ -90,7 +90,7 @@ Partial Public Class IzvMater
         If KakovRep = KakovReport.PoKomintent Then
             Dim BazaK As New BazaKomint
 
-            If BazaK.Podigni(Komintent, PodigniOpcii.Postoecki, PorakaB) = True Then
+            If BazaK.Podigni(KomintentDo, PodigniOpcii.Postoecki, PorakaB) = True Then
                 DodNasl &= "do: " & KomintentDo & " " & BazaK.ImeKup.Trim
             End If
         Else
