@@ -208,7 +208,7 @@ Partial Public Class IzvMater
         '   Od Artikl, Do Artikl
         '-----------------------------------
         If ArtikalOd <> "" Or ArtikalDo <> "" Then
-            OpstiUsl = OpstiUsl & "Artikli od " & ArtikalOd & " " & ArtikalDo & vbNewLine
+            OpstiUsl = OpstiUsl & "Artikli od " & ArtikalOd & " do " & ArtikalDo & vbNewLine
         End If
         '-----------------------------------
         '   Komintent
