@@ -113,7 +113,7 @@ Partial Public Class IzvMater
             Podgr = New BazaPodgrupi
             rRes = Podgr.Podigni(Podgrupa, PodigniOpcii.Postoecki, PacMsg)
             If rRes Then
-                StrOrgEd = "Podgrupa: " & Podgrupa & " " & Podgr.ImePodGr
+                QuerySelKriterium = QuerySelKriterium & "Podgrupa: " & Podgrupa & " " & Podgr.ImePodGr & Chr(13) & Chr(10)
             End If
         End If
 
