@@ -62,7 +62,7 @@ Partial Public Class IzvMater
         End If
         If Cena2 = DaNe.Da Then
             sCena2 = "D"
-            ImeCena1 += "," & TekParam.CenaNaslov2.ToString.Trim
+            ImeCena1 = If(sCena1 = "D", ImeCena1 & ",", "") & TekParam.CenaNaslov2.ToString.Trim
         End If
 
         If Danok = DaNe.Ne Then
