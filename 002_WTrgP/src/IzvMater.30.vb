@@ -319,10 +319,10 @@ Partial Public Class IzvMater
             RepMtb.PostSubReport(cmdProm_Tar_Razl1, "sp_PrometTarRazl")
             RepMtb.FormirajTabela(NazSpoj1, NazSpoj2)
 
-            ' No CommandTimeout is set on cmdAnalTar, so it runs with the SqlCommand default of 30
-            ' seconds. The other commands use TekOpc.TimeOutGolem.
+            ' cmdAnalTar uses TekOpc.TimeOutGolem, like the other commands.
             With cmdAnalTar
                 .Connection = cn
+                .CommandTimeout = TekOpc.TimeOutGolem
                 .CommandType = CommandType.StoredProcedure
                 ' The detailed listing pairs with the per-date variant and the summary with the
                 ' summed one. The sub-report name posted below must stay equal to this
