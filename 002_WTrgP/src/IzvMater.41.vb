@@ -370,7 +370,7 @@ Public Shared Sub PromArt(ByVal EkranPrinter As String, ByVal SifOrgEd As String
             .Parameters.Add(New SqlParameter("@Datum_Dok_Do", DBNull.Value))
             .Parameters.Add(New SqlParameter("@Sifra_Kup", Komintent))
             .Parameters.Add(New SqlParameter("@KoiKta", IIf(gSaldoDobPred = "", DBNull.Value, gSaldoDobPred)))
-            .Parameters.Add(New SqlParameter("@Sifra_OE", IIf(SifOrgEd = "", DBNull.Value, Convert.ToInt16(SifOrgEd))))
+            .Parameters.Add(New SqlParameter("@Sifra_OE", If(SifOrgEd = "", DBNull.Value, CObj(Convert.ToInt16(SifOrgEd)))))
             .Parameters.Add(New SqlParameter("@KoiOE", IIf(GOrgEd = "", DBNull.Value, GOrgEd)))
 
             Kolic.PostSubReport(ProcCur2, "sp_SaldoDob_KtoPobar")
