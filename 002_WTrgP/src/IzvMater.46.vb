@@ -508,7 +508,7 @@ Partial Public Class IzvMater
         If SifGrOrg <> "" Then
             GrOE = New BazaGrOrg
             If GrOE.Podigni(SifGrOrg, PodigniOpcii.Postoecki, Greska) = True Then
-                Opis1 = SifGrOrg & " " & GrOE.ImeGrOrg & Chr(13) & Chr(10)
+                Opis1 = Opis1 & SifGrOrg & " " & GrOE.ImeGrOrg & Chr(13) & Chr(10)
             End If
         End If
 
