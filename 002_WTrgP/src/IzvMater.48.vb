@@ -351,7 +351,7 @@ Partial Public Class IzvMater
                 Obrazec = pTipDok.Obrazec : Naslov = pTipDok.NaslovDok
             End If
         Catch ex As Exception
-            pDokStav.Close()
+            If pDokStav IsNot Nothing Then pDokStav.Close()
         End Try
         '--------------------------------------------------------------------
 
