@@ -102,7 +102,7 @@ Partial Public Class IzvMater
             End With
 
         Catch ex As Exception
-            SifDok1.Close()
+            If SifDok1 IsNot Nothing Then SifDok1.Close()
         End Try
 
         ' With Zemjod = "D", the picture layout is used only when the call comes from the service;
