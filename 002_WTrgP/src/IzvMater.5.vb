@@ -82,9 +82,9 @@ Partial Public Class IzvMater
         End If
         If DatPoc <> "" Then Sub3 = resOpisi.GetStrRob("za-period-od") & Konv.DateTimeVoDat(DatPoc)
         If DatKraj <> "" Then Sub3 = Sub3 & resOpisi.GetStrRob("p-do") & Konv.DateTimeVoDat(DatKraj)
-        ' Unlike the guarded uses of DatPoc, this conversion needs a parseable date. An empty
-        ' string makes Convert.ToDateTime throw FormatException.
-        DatPocString = Konv.DateTimeVoDat(Format(Convert.todatetime(DatPoc), "dd/MM/yyyy"))
+        ' Like the other uses of DatPoc, this conversion is guarded. An empty start date leaves
+        ' DatPocString empty.
+        If DatPoc <> "" Then DatPocString = Konv.DateTimeVoDat(Format(Convert.todatetime(DatPoc), "dd/MM/yyyy")) Else DatPocString = ""
         ' These flags always end up as "D" or "N".
         If s902 = DaNe.Da Then Dali902 = "D" Else Dali902 = "N"
         If s903 = DaNe.Da Then Dali903 = "D" Else Dali903 = "N"
@@ -249,8 +249,8 @@ Partial Public Class IzvMater
         If KoiOE_Disk <> "" Then OrgEdin = OrgEdin + vbCrLf + "ORG.EDINICI - MAGACIN: " & KoiOE_Disk
         If DatPoc <> "" Then Sub3 = "za period od " & Konv.DateTimeVoDat(DatPoc)
         If DatKraj <> "" Then Sub3 = Sub3 & " do " & Konv.DateTimeVoDat(DatKraj)
-        ' Needs a parseable DatPoc here as well; an empty string throws.
-        DatPocString = Konv.DateTimeVoDat(Format(Convert.todatetime(DatPoc), "dd/MM/yyyy"))
+        ' Guarded here as well; an empty DatPoc leaves DatPocString empty.
+        If DatPoc <> "" Then DatPocString = Konv.DateTimeVoDat(Format(Convert.todatetime(DatPoc), "dd/MM/yyyy")) Else DatPocString = ""
         With cmdTrgKniga
             .Connection = cn
             .CommandTimeout = TekOpc.TimeOutGolem
