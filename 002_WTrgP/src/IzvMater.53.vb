@@ -25,7 +25,7 @@ Partial Public Class IzvMater
         Dim MestoPret As String
         Dim TipDok As BazaTipDok
         Dim OrgEd As BazaOrgEd
-        Dim Tabela() As StavkiDvaDok
+        Dim Tabela() As StavkiDvaDok = New StavkiDvaDok() {}
         Dim ImeDok As String = ""
         Dim pSifObj As String
         Dim pOpis As String
@@ -325,7 +325,7 @@ Partial Public Class IzvMater
 
             test.PecatiRed(0, _
             (pSifArt + " " + pImeArt).PadRight(45) + " " + _
-            pEdMera.PadRight(5) + _
+            pEdMera.PadRight(7) + _
             pKol1.PadLeft(15) + _
             pKol2.PadLeft(14) + _
             pCena.PadLeft(14))
