@@ -238,10 +238,10 @@ Partial Public Class IzvMater
                 .Parameters.Add(New SqlParameter("@Koi_OE", DBNull.Value))
             End If
 
-            ' Both dates must parse. Convert.ToDateTime throws FormatException on an empty string,
-            ' even though the period text above tolerates one empty date.
-            .Parameters.Add(New SqlParameter("@Datum_Od", Convert.ToDateTime(DatDokOd)))
-            .Parameters.Add(New SqlParameter("@Datum_Do", Convert.ToDateTime(DatDokDo)))
+            ' An empty date is sent as NULL, the same way as the unit code, matching the period
+            ' text above, which tolerates one empty date.
+            .Parameters.Add(New SqlParameter("@Datum_Od", If(DatDokOd <> "", CObj(Convert.ToDateTime(DatDokOd)), DBNull.Value)))
+            .Parameters.Add(New SqlParameter("@Datum_Do", If(DatDokDo <> "", CObj(Convert.ToDateTime(DatDokDo)), DBNull.Value)))
             ' Output parameter for the turnover. Scale 4 keeps four decimal places in the value
             ' that comes back.
             .Parameters.Add(New SqlParameter("@Daden_Promet", SqlDbType.Decimal))
