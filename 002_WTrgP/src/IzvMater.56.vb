@@ -202,14 +202,17 @@ Partial Public Class IzvMater
             End If
         End If
 
-        ' Both dates are parsed here whenever the start date is given. An empty end date then
-        ' throws FormatException, so the caller must supply both.
+        ' The start date is parsed here whenever it is given. The end date is parsed only when it
+        ' is not empty.
         If DatDokOd <> "" Then
             ' In "dd/MM/yyyy" the slash is the culture's date separator, so the caption follows
             ' the current culture.
             Podnaslov = Podnaslov & "od " _
-            & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do " _
-            & Convert.ToString(Format(Convert.ToDateTime(DatDokDo), "dd/MM/yyyy")) & Chr(13) & Chr(10)
+            & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do "
+            If DatDokDo <> "" Then
+                Podnaslov = Podnaslov & Convert.ToString(Format(Convert.ToDateTime(DatDokDo), "dd/MM/yyyy"))
+            End If
+            Podnaslov = Podnaslov & Chr(13) & Chr(10)
         End If
 
         If TipDok <> "" Then
@@ -346,8 +349,11 @@ Partial Public Class IzvMater
 
         If DatDokOd <> "" Then
             Podnaslov = Podnaslov & "od " _
-            & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do " _
-            & Convert.ToString(Format(Convert.ToDateTime(DatDokDo), "dd/MM/yyyy")) & Chr(13) & Chr(10)
+            & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do "
+            If DatDokDo <> "" Then
+                Podnaslov = Podnaslov & Convert.ToString(Format(Convert.ToDateTime(DatDokDo), "dd/MM/yyyy"))
+            End If
+            Podnaslov = Podnaslov & Chr(13) & Chr(10)
         End If
 
         If TipDokPvo <> "" Then
