@@ -163,7 +163,7 @@ Partial Public Class IzvMater
 
             ' Only the partner procedure gets the partner, side and type filters. Only the unit
             ' procedure gets the full-packaging and side-selection flags.
-            If PoKomint = DaNe.Da Then
+            If PoKomint = DaNe.Da Or Izvest = DaNe.Da Then
                 If Komint = "" Then
                     .Parameters.Add(New SqlParameter("@Sifra_Kup", DBNull.Value))
                 Else
@@ -192,7 +192,7 @@ Partial Public Class IzvMater
             Else
                 .Parameters.Add(New SqlParameter("@Koi_OE", KoiOE))
             End If
-            .Parameters.Add(New SqlParameter("@Amb_GAmb", "A"))
+            .Parameters.Add(New SqlParameter("@Amb_GAmb", KojaAmb))
             If SifAmb = "" Then
                 .Parameters.Add(New SqlParameter("@Sifra_Amb", DBNull.Value))
             Else
@@ -374,7 +374,7 @@ Partial Public Class IzvMater
             .CommandType = CommandType.StoredProcedure
             .CommandText = imetab
 
-            If PoKomint = DaNe.Da Then
+            If PoKomint = DaNe.Da Or Izvest = DaNe.Da Then
                 If Komint = "" Then
                     .Parameters.Add(New SqlParameter("@Sifra_Kup", DBNull.Value))
                 Else
@@ -402,7 +402,7 @@ Partial Public Class IzvMater
             Else
                 .Parameters.Add(New SqlParameter("@Koi_OE", KoiOE))
             End If
-            .Parameters.Add(New SqlParameter("@Amb_GAmb", "A"))
+            .Parameters.Add(New SqlParameter("@Amb_GAmb", KojaAmb))
             If SifAmb = "" Then
                 .Parameters.Add(New SqlParameter("@Sifra_Amb", DBNull.Value))
             Else
