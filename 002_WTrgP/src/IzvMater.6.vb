@@ -908,9 +908,12 @@ Partial Public Class IzvMater
                 End If
 
 
+                Dim JazikPromenet As Boolean = False
+                Try
                 ' The JKOS layouts pick their description language from the Fakt_SR setting.
                 ' This changes the shared resOpisi used for every text composed below.
                 If ImeIzv = "crFakturaJKOS" OrElse ImeIzv = "crFakturBezVredJKOS" Then
+                    JazikPromenet = True
 
                     If Zemi.ZemiKonfig("Fakt_SR") = "D" Then
                         resOpisi = ResNasi.ResOpisiDaj("HR")
@@ -2089,11 +2092,11 @@ PoIfot:
                 Izv.OutPutNa = EkranPrinter
                 Izv.Orientacija = Orientacija
                 If LokalTipDok.Trim <> "" AndAlso SifTipDok.Trim <> "" Then
-                    ' InStr is a plain binary substring test. Example: LokalTipDok "IB12PR7"
+                    ' A code matches only when no further digit follows it. Example: LokalTipDok "IB12PR7"
                     ' with SifTipDok "12" on a delivery note without values routes printing to
                     ' LokalPrn. CenaNaslov1 is reused here to carry the org unit code and
                     ' name.
-                    If (InStr(LokalTipDok, "IB" + SifTipDok, CompareMethod.Binary) > 0 AndAlso KojObrazec = TipObrazec.IspratnicaBezVrednost) OrElse (InStr(LokalTipDok, "PR" + SifTipDok, CompareMethod.Binary) > 0 AndAlso KojObrazec = TipObrazec.Priemnica) Then
+                    If (SodrziTipDok(LokalTipDok, "IB" + SifTipDok) AndAlso KojObrazec = TipObrazec.IspratnicaBezVrednost) OrElse (SodrziTipDok(LokalTipDok, "PR" + SifTipDok) AndAlso KojObrazec = TipObrazec.Priemnica) Then
                         IzvPreglOpst.sLokalPrn = LokalPrn
                         CenaNaslov1 = SifOrgEd + "  " + Trim(ImeOrgEd)
 
@@ -2503,15 +2506,31 @@ PoIfPoa:
                 ' The language resource switched for the JKOS layouts before the header was
                 ' read is restored here, after Startuvaj. All texts composed in between use
                 ' the switched language.
-                If ImeIzv = "crFakturaJKOS" OrElse ImeIzv = "crFakturBezVredJKOS" Then resOpisi = ResNasi.ResOpisiDaj(Zemi.JazikIzv)
+                If JazikPromenet Then
+                    resOpisi = ResNasi.ResOpisiDaj(Zemi.JazikIzv)
+                    JazikPromenet = False
+                End If
                 ' The form is shown only for output "E" or "G". Other outputs end after
                 ' Startuvaj.
                 If EkranPrinter = "E" Or EkranPrinter = "G" Then Izv.Show()
+                Finally
+                    If JazikPromenet Then resOpisi = ResNasi.ResOpisiDaj(Zemi.JazikIzv)
+                End Try
 
             End If
 
         End If
 
     End Sub
+
+    Private Shared Function SodrziTipDok(ByVal Lista As String, ByVal Kod As String) As Boolean
+        Dim poz As Integer = Lista.IndexOf(Kod, StringComparison.Ordinal)
+        While poz >= 0
+            Dim kraj As Integer = poz + Kod.Length
+            If kraj >= Lista.Length OrElse Not Char.IsDigit(Lista(kraj)) Then Return True
+            poz = Lista.IndexOf(Kod, poz + 1, StringComparison.Ordinal)
+        End While
+        Return False
+    End Function
 
 End Class
