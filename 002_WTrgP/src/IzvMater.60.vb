@@ -104,6 +104,7 @@ Partial Public Class IzvMater
         Dim PodatokZaStavki As Boolean = False
 
         ' Only the first header row is used; any further rows are ignored.
+        Try
         If RDZag.Read Then
             LImeRE = Convert.ToString(RDZag("Sifra_Za"))
             Marza = Konv.ObjVoDec(RDZag("Marza"))
@@ -194,7 +195,9 @@ Partial Public Class IzvMater
             End If
 
         End If
-        RDZag.Close()
+        Finally
+            RDZag.Close()
+        End Try
 
         ' No header row means nothing is printed and the item query never runs.
         If PodatokZaStavki = False Then Exit Sub
@@ -248,6 +251,7 @@ Partial Public Class IzvMater
         Dim Tar As Integer
         '******
 
+        Try
         Do While RDZag.Read
             IndST += 1
             ' Cud is grown together with TablZbirStav so the two stay parallel by index. With
@@ -276,7 +280,9 @@ Partial Public Class IzvMater
                 Cud(IndST) = Konv.ObjVoInt(RDZag("ImaKomerc"))
             End With
         Loop
-        RDZag.Close()
+        Finally
+            RDZag.Close()
+        End Try
 
         '************** Pecatenje ***********************
         Dim SmetkaPrnTek As String = Zemi.SmetkaPrn
@@ -579,6 +585,8 @@ Partial Public Class IzvMater
         prnKolicinaKraj = Format(ZbirKolic, "###,###,###0.00")
         prvaRPrethKraj = Format(SumaVkRazlikaPDV, "###,###,###0.00")
         prnNabBezPDVKraj = Format(SumaVkBezPDV, "###,###,###0.00")
+        prnProdIzn2Zbir = Format(ZbirProdSoDDV, "###,###,###0.00")
+        prnProdIzn3Zbir = Format(ZbirDDVProd, "###,###,###0.00")
 
         DraftTrust.PecatiRed(0, Space(4) & "VKUPNO:".PadRight(41) _
                              & prnKolicinaKraj.PadLeft(15) & prnNabBezPDVKraj.PadLeft(22) _
