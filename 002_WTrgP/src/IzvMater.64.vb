@@ -60,6 +60,7 @@ Partial Public Class IzvMater
             MsgBox(e.Message)
             Return False
         End Try
+        Return True
     End Function
 
     Public Shared Sub PLT2(ByVal EkranPrinter As String, ByVal SifOrgEd As String, ByVal SifTipDok As String, ByVal BrDok As String, _
