@@ -134,6 +134,7 @@ Partial Public Class IzvMater
 
             End If
             CPL = bdOe.Sifra_Za
+            Soznaka = ImaDodatnaOdDok.Trim
 
 
             If ImaDodatnaOdDok.Trim <> "" Then
