@@ -422,9 +422,11 @@ Partial Public Class IzvMater
             End If
         End If
 
-        ' The date line depends only on DatOd, but it formats DatDo too.
+        ' The date line depends only on DatOd. DatDo is added to it when set.
         If DatOd <> "" Then
-            ImeParam = ImeParam + vbNewLine + "dokument od " + Format((Convert.ToDateTime(DatOd)), "dd/MM/yyyy") + " do " + Format((Convert.ToDateTime(DatDo)), "dd/MM/yyyy") + vbNewLine
+            ImeParam = ImeParam + vbNewLine + "dokument od " + Format((Convert.ToDateTime(DatOd)), "dd/MM/yyyy")
+            If DatDo <> "" Then ImeParam += " do " + Format((Convert.ToDateTime(DatDo)), "dd/MM/yyyy")
+            ImeParam += vbNewLine
         End If
 
         ' In the header a single unit takes precedence over the unit group, yet both are still
