@@ -88,11 +88,11 @@ Partial Public Class IzvMater
 
 
         If DatOd <> "" Then
-            ' Only DatOd is checked here, but DatDo is converted too. A start date therefore needs
-            ' a parseable end date, or Convert.ToDateTime throws before any query runs.
+            ' Only DatOd is checked here. An empty DatDo leaves the end of the period blank in
+            ' the header.
             ImeFil = ImeFil + vbCrLf + "dokument od " + _
             Convert.ToString(Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy")) + " do " + _
-            Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy")) + vbCrLf
+            If(DatDo = "", "", Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy"))) + vbCrLf
         End If
 
         If KoiOeDist <> "" Then
@@ -182,7 +182,7 @@ Partial Public Class IzvMater
 
         If DatOd <> "" Then KoiDist = "dokument od " + _
         Convert.ToString(Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy")) + " do " + _
-        Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy"))
+        If(DatDo = "", "", Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy")))
 
         ' A single unit takes precedence over the unit group in the header, but both values are
         ' still sent to the procedure.
@@ -244,7 +244,7 @@ Partial Public Class IzvMater
 
         If DatOd <> "" Then VoPer = resOpisi.GetStrRob("p-dok_od") + _
         Convert.ToString(Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy")) + resOpisi.GetStrRob("p-do") + _
-        Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy"))
+        If(DatDo = "", "", Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy")))
 
 
         If OrgEd <> "" Then
@@ -315,7 +315,7 @@ Partial Public Class IzvMater
         If SoGolBoi = DaNe.Ne Then SoGolCB = "N"
         If DatOd <> "" Then DopKr = DopKr + "dokument od " + _
         Convert.ToString(Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy")) + " do " + _
-        Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy"))
+        If(DatDo = "", "", Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy")))
 
         If OrgEd <> "" Then
             Dim A As New BazaOrgEd
