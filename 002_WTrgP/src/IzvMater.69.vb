@@ -103,14 +103,14 @@ Partial Public Class IzvMater
         If ArtDo <> "" Then
             Dim art As New BazaArtikl
             If art.Podigni(ArtDo, PodigniOpcii.Postoecki, bGreska) Then
-                strSelFormula = " do " & ArtDo & " " & art.ImeArt
+                strSelFormula &= " do " & ArtDo & " " & art.ImeArt
             End If
         End If
 
         If DatNarOd <> "" Then
-            ' Whenever DatNarOd is filled, DatNarDo must hold a valid date too, because both are
-            ' formatted into the heading and an empty string fails Convert.ToDateTime.
-            strSelFormula &= vbNewLine & "od " & Convert.ToString(Format(Convert.ToDateTime(DatNarOd), "dd/MM/yyyy")) & " do " & Convert.ToString(Format(Convert.ToDateTime(DatNarDo), "dd/MM/yyyy")) & vbNewLine
+            ' Whenever DatNarOd is filled it is formatted into the heading; DatNarDo is added
+            ' only when it is filled too.
+            strSelFormula &= vbNewLine & "od " & Convert.ToString(Format(Convert.ToDateTime(DatNarOd), "dd/MM/yyyy")) & If(DatNarDo <> "", " do " & Convert.ToString(Format(Convert.ToDateTime(DatNarDo), "dd/MM/yyyy")), "") & vbNewLine
         End If
 
         If Komint <> "" Then
@@ -265,8 +265,8 @@ Partial Public Class IzvMater
         End If
 
         If DatNarOd <> "" Then
-            ' As in the tracking report, a start date needs a valid end date for the heading.
-            strFormula &= vbNewLine & "od " & Convert.ToString(Format(Convert.ToDateTime(DatNarOd), "dd/MM/yyyy")) & " do " & Convert.ToString(Format(Convert.ToDateTime(DatNarDo), "dd/MM/yyyy")) & vbNewLine
+            ' As in the tracking report, the end date is added to the heading only when filled.
+            strFormula &= vbNewLine & "od " & Convert.ToString(Format(Convert.ToDateTime(DatNarOd), "dd/MM/yyyy")) & If(DatNarDo <> "", " do " & Convert.ToString(Format(Convert.ToDateTime(DatNarDo), "dd/MM/yyyy")), "") & vbNewLine
         End If
 
         If TipNar <> "" Then
