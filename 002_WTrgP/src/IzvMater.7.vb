@@ -188,6 +188,7 @@ Partial Public Class IzvMater
             .Parameters.Add(New SqlParameter("@Broj_Dok", Convert.ToInt32(BrDok)))
             rdrStavPoDo = .ExecuteReader()
         End With
+        Try
         DatumRok = DateTime.Today
         ImaDok = False
         ' Only the first header row is used.
@@ -249,7 +250,9 @@ Partial Public Class IzvMater
         ' The reader must be closed before the next command runs on the same connection,
         ' because SqlClient allows only one open reader per connection unless multiple active
         ' result sets are enabled.
-        rdrStavPoDo.Close()
+        Finally
+            rdrStavPoDo.Close()
+        End Try
 
         ' Place of delivery falls back to the recipient's place, then to the customer's. It
         ' always gets a leading space because it is appended after the date on the date line.
@@ -326,6 +329,7 @@ Partial Public Class IzvMater
         ' A value of -1 means no item rows. The print loop then runs zero times and the totals
         ' print as zero.
         PosledenIndeks = -1
+        Try
         While rdrStavPoDo.Read()
             PosledenIndeks = PosledenIndeks + 1
             ' The array grows by one element per row read.
@@ -357,7 +361,9 @@ Partial Public Class IzvMater
             End With
         End While
         ' Closed before printing starts so the connection is free again.
-        rdrStavPoDo.Close()
+        Finally
+            rdrStavPoDo.Close()
+        End Try
 
         ' The printer and its character size must be set before any font or position call.
         PrnDirNFra.PostaviPrinter(Stamp, VisFont, SirFont)
