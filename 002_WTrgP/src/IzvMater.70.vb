@@ -98,9 +98,9 @@ Partial Public Class IzvMater
             Exit Sub
         End If
         '-----------------------------------------------------
-        SifraZa = obr.Sifra_Za
         If obr.Podigni(SifraDok, PodigniOpcii.Postoecki, Greska) Then
             LabelaObrazec = obr.ImeDok
+            SifraZa = obr.Sifra_Za
         End If
         '----------------------------------------------
         Select Case SifraZa
