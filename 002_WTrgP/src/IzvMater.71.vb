@@ -278,6 +278,7 @@ Partial Public Class IzvMater
             ' The connection cn is shared, so this reader must be closed before any other command
             ' runs on it. Both branches below close it.
             myReader = .ExecuteReader()
+            Try
             If myReader.Read Then
                 ImeFir_Kup = UCase(Convert.ToString(myReader("VlIzl")))
                 KojaSmetka = ObjVoStr(myReader("KojaSmetka"))
@@ -326,10 +327,10 @@ Partial Public Class IzvMater
                 datum = Convert.ToDateTime(myReader("Datum_Dok"))
                 ' The due date is the document date plus Rok days. For example, a document dated
                 ' 28/01/yyyy with Rok 5 is due 02/02/yyyy.
-                viznuvanje = Format(DateAdd(DateInterval.Day, Convert.ToInt16(myReader("Rok")), datum), "dd/MM/yyyy")
                 GoreD = "Datum na dokument: " & ObjVoDate(datum)
                 ' The due-date line is added only when Rok is non-empty.
                 If Rok <> "" Then
+                    viznuvanje = Format(DateAdd(DateInterval.Day, Convert.ToInt16(myReader("Rok")), datum), "dd/MM/yyyy")
                     GoreD = GoreD & vbCrLf & "Dospeva na: " & viznuvanje
                 End If
                 Komercijalist = ObjVoStr(myReader("Sifra_Pat")).Trim
@@ -342,6 +343,9 @@ Partial Public Class IzvMater
                 myReader.Close()
                 Exit Sub
             End If
+            Finally
+                myReader.Close()
+            End Try
 
             ' The same command object is reused for the line items with a new procedure and
             ' parameter set. It is not run here; PostTekRep receives it below.
