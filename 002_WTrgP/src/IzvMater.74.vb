@@ -29,7 +29,8 @@ Partial Public Class IzvMater
             If mBazaGE.Podigni(GrOrgEd, PodigniOpcii.Postoecki, lGreska) Then repPodNaslovPol = GrOrgEd & " " & mBazaGE.ImeGrOrg
         End If
 
-        If DatOd <> "" Then repPodNaslovRed = "od " & Convert.ToString(Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy")) & " do " & Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy"))
+        If DatOd <> "" Then repPodNaslovRed = "od " & Convert.ToString(Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy"))
+        If DatOd <> "" And DatDo <> "" Then repPodNaslovRed = repPodNaslovRed & " do " & Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy"))
 
 
         If ArtOd <> "" Then
@@ -207,8 +208,8 @@ Partial Public Class IzvMater
             If mBaza.Podigni(OrgEd, PodigniOpcii.Postoecki, lGreska) Then repPodNaslovPol = OrgEd & " " & mBaza.ImeOE
         End If
 
-        ' The subtitle begins with " do "; the Trim at 236 removes the leading space.
-        repPodNaslovRed = " do " & Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy"))
+        ' When DatDo is set, the subtitle begins with " do "; the Trim at 236 removes the leading space.
+        If DatDo <> "" Then repPodNaslovRed = " do " & Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy"))
 
         If ArtOd <> "" Then
             Dim mBaza As New BazaArtikl
