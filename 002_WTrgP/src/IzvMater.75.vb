@@ -60,7 +60,7 @@ Partial Public Class IzvMater
         ImeFirmaNasl = DefTD.NaslovDok.Trim
         '----------------------------------------------------------------------
 
-        If PrikDDV = DaNe.Ne Then wPrikDDV = "N"
+        If PrikDDV <> DaNe.Da Then wPrikDDV = "N"
 
         '-----Prethodno i Izvestaj ------------------------------------------
         With CmdMem
@@ -185,7 +185,7 @@ Partial Public Class IzvMater
 
         Frm.FormatFaktLogo(FontNaslov, FontPodNaslov, FontZaglavie, FontStavki, FontVkupno, FontTekst, FontPotpis, FontFuter, _
             KoordLogo, KoordNaslov, KoordPodNaslov, PrikLogo, KoordKomint, KoordDatum, KoordBroj, KoordStavki, _
-            "N", BrojRedovi, BrojKoloni, KoordPotpis)
+            wPrikDDV, BrojRedovi, BrojKoloni, KoordPotpis)
 
         Frm.Startuvaj()
 
