@@ -414,9 +414,10 @@ Partial Public Class IzvMater
 
         End With
 
-        ' Header, fonts, coordinates and LogoID are loaded only for invoices. For other forms they
-        ' keep their defaults, so LogoID stays 0.
-        If TipKonto = "F" Then
+        ' Header, fonts, coordinates and LogoID are loaded only for invoices and dispatch notes. For
+        ' other forms they keep their defaults, so LogoID stays 0.
+        If TipKonto = "F" Or KojObrazec = TipObrazec.IspratnicaBezVrednost Or
+            KojObrazec = TipObrazec.IspratnicaSoVrednost Then
             TipDok = "KL"
 
             NajdiPodZaDok(TipDok, _
