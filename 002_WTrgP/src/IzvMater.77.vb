@@ -365,12 +365,17 @@ Partial Public Class IzvMater
                         BrIspr = modPrv.resOpisi.GetStrRob("fa-po") + Convert.ToString(dd("Ispratnica")).Trim
                     End If
 
-                    Datum = Convert.ToDateTime(dd("Datum_Dok"))
+                    Try
+                        Datum = Convert.ToDateTime(dd("Datum_Dok"))
 
-                    ' The due date is the document date plus Rok days. For example, Rok 15 on the
-                    ' 20th of a 31-day month gives the 4th of the next month. Rok must be present
-                    ' and fit in Int16, or the conversion throws.
-                    DatumSoEnd = Format(DateAdd(DateInterval.Day, Convert.ToInt16(dd("Rok")), Datum), "dd/MM/yyyy")
+                        ' The due date is the document date plus Rok days. For example, Rok 15 on the
+                        ' 20th of a 31-day month gives the 4th of the next month. Rok must be present
+                        ' and fit in Int16, or the conversion throws.
+                        DatumSoEnd = Format(DateAdd(DateInterval.Day, Convert.ToInt16(dd("Rok")), Datum), "dd/MM/yyyy")
+                    Catch
+                        dd.Close()
+                        Throw
+                    End Try
 
                     BrojPor = Konv.ObjVoInt(dd("Rok"))
                     SifPaten = Konv.ObjVoStr(dd("Sifra_Pat")).Trim()
