@@ -174,11 +174,12 @@ Partial Public Class IzvMater
             DatumDokTmp = System.Convert.ToDateTime(DatVoBroj("Datum_Dok"))
 
             DrProdMesto = Konv.ObjVoStr(DatVoBroj("MestoIsporaka")).Trim
-            ' When Sifra_Za is "3", only FaktTekst2 is set, and the customer and delivery-site
-            ' fields stay unassigned.
+            ' When Sifra_Za is "3", FaktTekst2 is set, Sifra_Kup and PriDatRokIs are blank, and the
+            ' other customer and delivery-site fields stay unassigned.
             If VrskiPriB = "3" Then
                 FaktTekst2 = System.Convert.ToString(DatVoBroj("Sifra_Prim"))
                 Sifra_Kup = ""
+                PriDatRokIs = ""
             Else
                 sifkup = System.Convert.ToString(DatVoBroj("Sifra_Kup"))
                 FaktTekst1 = System.Convert.ToString(DatVoBroj("ImeKup")).Trim
@@ -397,7 +398,8 @@ Partial Public Class IzvMater
         Dim PrevkupenPopustPaketi, PrevsamNeto As Decimal
         Dim PrevkupenDanokKolicinaMagVrednostEdinica, PrevkupenDanokKolicinaMagVrednostEdinica2 As Decimal
         Dim PrevkupenDanokKolicinaMagVrednostEpromil, PrevkupenDanokKolicinaMagVrednostEpromil2 As Decimal
-        Dim ZbirPrv, ZbZaIspVkol As String
+        Dim ZbirPrv As String = Format(0D, "#,###,###0.00")
+        Dim ZbZaIspVkol As String = Format(0D, "#,###,###0.00")
         Dim BrojacStazaJas As Integer
 
         Dim kol0 As Integer = -1
@@ -585,7 +587,7 @@ Partial Public Class IzvMater
         KojiPrinter.PostaviY(SoZborY)
         ' The words are built from the grand total rounded to 2 decimals, matching the figure
         ' printed above.
-        KojiPrinter.PecatiRed(SoZborX, "SO ZBOROVI: " & UnvFunkcii.IznosSoBukvi(Math.Round(PrevkupenDanokKolicinaNeznaizaiBruto, 2)))
+        KojiPrinter.PecatiRed(SoZborX, "SO ZBOROVI: " & UnvFunkcii.IznosSoBukvi(Math.Round(PrevkupenDanokKolicinaNeznaizaiBruto, 2, System.MidpointRounding.AwayFromZero)))
         KojiPrinter.ZavrsiPrinter(0, "")
 
         ' Lets the form process messages queued while printing.
