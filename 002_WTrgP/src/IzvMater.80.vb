@@ -270,8 +270,8 @@ Partial Public Class IzvMater
                 ElseIf Convert.ToString(reader("VlIzl")).Trim = "I" Then
                     DatVazn = DatVazn & resOpisi.GetStrRob("p-vazn_do") & Convert.ToString(Format(DatVazno, "dd/MM/yyyy")).Trim & vbCrLf
                 End If
-                VrstaRasp = Konv.ObjVoStr(smSqlPar.Parameters("@Usluzna").Value)
                 reader.Close()
+                VrstaRasp = Konv.ObjVoStr(smSqlPar.Parameters("@Usluzna").Value)
 
                 DatVazn = DatVazn & resOpisi.GetStrRob("fa-dat") & Format(DatumNar, "dd/MM/yyyy").Trim
 
