@@ -295,6 +295,7 @@ Partial Public Class IzvMater
 
             DataRdrNar = cmdNar.ExecuteReader
 
+            Try
             If DataRdrNar.Read Then
 
                 Uvoz = ObjVoStr(DataRdrNar("Sifra_Kup"))
@@ -554,6 +555,9 @@ Partial Public Class IzvMater
                 DataRdrNar.Close()
                 Return
             End If
+            Finally
+                DataRdrNar.Close()
+            End Try
 
             ' cmdNar is reused for the item query and keeps the connection and long timeout of the
             ' header query. Only the text and parameters are rebuilt, and the command is then
