@@ -165,6 +165,7 @@ Partial Public Class IzvMater
                 ' Only one reader may be open on a connection at a time. The reader is closed
                 ' before every later command runs and before each early exit in this block.
                 TabPod = .ExecuteReader
+                Try
                 If TabPod.Read() Then
                     OznakaKupac = ObjVoStr(TabPod("Sifra_Kup")) : OEPrimac = ObjVoStr(TabPod("Sifra_Prev"))
                     VlIzl = ObjVoStr(TabPod("VlIzl")) : OtpremiZaMesto = ObjVoStr(TabPod("MestoIsporaka"))
@@ -286,6 +287,9 @@ Partial Public Class IzvMater
                     If Not PoOpseg Then Msg.Por("NemaDok")
                     TabPod.Close() : Exit Sub
                 End If
+                Finally
+                    TabPod.Close()
+                End Try
 
                 If TekParam.MatDokSoSerBr = "D" AndAlso SpecFormaPec = "V" Then CmdStavZaDokPO = "sp_StavkiPoDok_Ser"
                 ' The header command object is reused: its parameters are cleared and it
