@@ -125,6 +125,7 @@ Partial Public Class IzvMater
     ReDim Fakturi(-1)
 
     With Rs
+      Try
       While .Read
         I = I + 1
         ' The array grows by one per row and keeps the earlier entries.
@@ -133,7 +134,9 @@ Partial Public Class IzvMater
         Fakturi(I).Sifra_OE = ObjVoInt(.Item("Sifra_Oe"))
         Fakturi(I).Broj_dok = ObjVoInt(.Item("Broj_Dok"))
       End While
-      .Close()
+      Finally
+        .Close()
+      End Try
     End With
 
   End Sub
