@@ -218,10 +218,10 @@ Partial Public Class IzvMater
         ' Trim strips the line break that leads each description block when no earlier part was
         ' added. For example, if only KtoAnal is found, tOpis0 is vbCrLf + code + name, and the
         ' header shows just "code name".
-        MaticenIzvestaj = New IzvPreglMater(IzvestajEtiketaBr, IzvestajNaziv, NaslovIzvestaj, tOpis0.Trim, tOpis1.Trim)
+        MaticenIzvestaj = New IzvPreglMater(IzvestajEtiketaBr, IzvestajNaziv, NaslovIzvestaj, tOpis0.Trim, (tOpis1 + tOpis + vbCrLf + tOpis6.Trim).Trim)
         MaticenIzvestaj.ImaFlaOpisi = True
         Dim PopolniOpis As IzvPreglOpisi = New IzvPreglOpisi()
-        IzvPreglOpisi.PopolniOpisi(OrgEd, KoiOE, "", DatDokOd, DatDokDo, BrDokOd, BrDokDo, DatNalOd, DatNalDo, BrNalDo, BrNalDo, "", "", "", DaNe.Ne, Komint, DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", TipDok, "", "", "", TipNal, "", "", DaNe.Ne, "", KDrugo1, DaNe.Ne, "", KDrugo2, DaNe.Ne, "", KDrugo3, DaNe.Ne, "", KDrugo4, DaNe.Ne, "", KDrugo5, DaNe.Ne, "", "", DaNe.Ne, "", Pat, DaNe.Ne, "", "", DaNe.Ne, Nivo, KFNivo, "", DaNe.Ne, KoiGradovi, SifReg, DaNe.Ne, "", Drugo1, DaNe.Ne, "", Drugo2, DaNe.Ne, "", Drugo3, DaNe.Ne, "", Drugo4, DaNe.Ne, "", Drugo5, DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", "", "", "", PoKojDatum, "", "", "", "", wKomerc, "", "", DaNe.Ne, "", Matrica, "", "")
+        IzvPreglOpisi.PopolniOpisi(OrgEd, KoiOE, "", DatDokOd, DatDokDo, BrDokOd, BrDokDo, DatNalOd, DatNalDo, BrNalOd, BrNalDo, "", "", "", DaNe.Ne, Komint, DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", TipDok, "", "", "", TipNal, "", "", DaNe.Ne, "", KDrugo1, DaNe.Ne, "", KDrugo2, DaNe.Ne, "", KDrugo3, DaNe.Ne, "", KDrugo4, DaNe.Ne, "", KDrugo5, DaNe.Ne, "", "", DaNe.Ne, "", Pat, DaNe.Ne, "", "", DaNe.Ne, Nivo, KFNivo, "", DaNe.Ne, KoiGradovi, SifReg, DaNe.Ne, "", Drugo1, DaNe.Ne, "", Drugo2, DaNe.Ne, "", Drugo3, DaNe.Ne, "", Drugo4, DaNe.Ne, "", Drugo5, DaNe.Ne, "", "", DaNe.Ne, "", "", DaNe.Ne, "", "", "", "", "", PoKojDatum, "", "", "", "", wKomerc, "", "", DaNe.Ne, "", Matrica, "", "")
         MaticenIzvestaj.FlaOpisi = Matrica
         MaticenIzvestaj.gSifraOe = OrgEd
         MaticenIzvestaj.gGrupaOe = KoiOE
