@@ -87,8 +87,8 @@ Partial Public Class IzvMater
         Dim BrojVStav As Integer
         Dim xStrana, yStrana As Single
         Dim PomUce As String
-        Dim IznosNeto As String
-        Dim IznosRabat As String
+        Dim IznosNeto As String = ""
+        Dim IznosRabat As String = ""
         Dim xTarifi, yTarifi As Single
         Dim SiteVmet As SqlDataReader
         Dim s1, s2, s3, s4, s5, s6 As String
