@@ -122,7 +122,7 @@ Partial Public Class IzvMater
             End With
             Rec.Close()
         Catch ex As Exception
-            Rec.Close()
+            If Rec IsNot Nothing Then Rec.Close()
             MessageBox.Show(ex.Message)
             Exit Sub
         End Try
