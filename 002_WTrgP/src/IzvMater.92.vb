@@ -246,11 +246,10 @@ Partial Public Class IzvMater
                 ' is always appended after it, so ProektVaziDo always ends with the date.
                 If Convert.ToString(DataRdr.Item("VlIzl")).Trim = "I" Then ProektVaziDo = ProektVaziDo & modPrv.resOpisi.GetStrRob("p-vazn_do") & Convert.ToString(Format(VaziDo, "dd/MM/yyyy")).Trim & vbCrLf
 
-                Usluzna = Konv.ObjVoStr(Trs.Parameters.Item("@Usluzna").Value)
-
                 ' The reader is closed on both branches before Trs is given new text. The
                 ' connection cn cannot run another command while a reader on it is still open.
                 DataRdr.Close()
+                Usluzna = Konv.ObjVoStr(Trs.Parameters.Item("@Usluzna").Value)
                 ProektVaziDo = ProektVaziDo & modPrv.resOpisi.GetStrRob("fa-dat") & Format(Moment, "dd/MM/yyyy").Trim
                 If SifNivo.Trim <> "" Then
                     ZabelNar = ZabelNar & SifNivo & vbCrLf
