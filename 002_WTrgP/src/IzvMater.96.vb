@@ -438,7 +438,7 @@ Partial Public Class IzvMater
         End If
 
         If Sif_KlientOd <> "" Then
-            If Sif_KlientOd <> "" Then
+            If Sif_KlientDo <> "" Then
                 ' If the two client codes are equal, a single client is shown instead of a
                 ' range.
                 If Sif_KlientOd = Sif_KlientDo Then
@@ -447,7 +447,7 @@ Partial Public Class IzvMater
                     Onja1 += vbCrLf & "Za klient od: " & Sif_KlientOd & " - " & Sif_KlientDo
                 End If
             Else
-                Onja1 += vbCrLf & "Za artikli od: " & Sif_KlientOd
+                Onja1 += vbCrLf & "Za klient od: " & Sif_KlientOd
             End If
         End If
 
