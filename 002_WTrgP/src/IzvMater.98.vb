@@ -226,6 +226,7 @@ Partial Public Class IzvMater
 
                 dr = .ExecuteReader()
 
+                Try
                 If dr.Read() Then
                     SifraKup = ObjVoStr(dr("Sifra_Kup"))
                     SifraPrev = ObjVoStr(dr("Sifra_Prev"))
@@ -409,6 +410,9 @@ Partial Public Class IzvMater
                     dr.Close()
                     Exit Sub
                 End If
+                Finally
+                    If Not dr.IsClosed Then dr.Close()
+                End Try
 
                 ' Whm takes precedence over RokKontr. TipSledlivost always ends up non-empty.
                 If TekParam.Whm = "D" Then
