@@ -74,7 +74,7 @@ Partial Public Class IzvMater
         Dim Zaglavie As String
         Dim DokCena As String
         Dim Iznos As String
-        Dim Vkupno As String
+        Dim Vkupno As String = ""
         Dim SmetkaPrn As String
         Dim SifraArt As String
         Dim rst As SqlClient.SqlDataReader
@@ -164,6 +164,7 @@ Partial Public Class IzvMater
             rst = .ExecuteReader
         End With
 
+        Try
         DataVaziDo = Date.Today
         ImaDok = False
 
@@ -218,9 +219,11 @@ Partial Public Class IzvMater
             KojaSmetka = Konv.ObjVoStr(rst("KojaSmetka"))
             TekstPosle = Konv.ObjVoStr(rst("TekstPosle"))
         End If
+        Finally
         ' The reader must be closed before the next command runs on modPrv.cn. SqlClient rejects a
         ' second open reader on one connection unless MARS is enabled.
         rst.Close()
+        End Try
 
         If Not ImaDok Then Exit Sub
 
@@ -296,7 +299,7 @@ Partial Public Class IzvMater
             .Parameters.Add(New SqlClient.SqlParameter("@Broj_Dok", Convert.ToInt32(BrDok)))
             .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Prim", DBNull.Value))
             .Parameters.Add(New SqlClient.SqlParameter("@Imadodatna", DBNull.Value))
-            If TekParam.FraPodr = "A" OrElse TekParam.FraPodr = "K" Then
+            If TekParam.FraPodr = "A" Then
                 .Parameters.Add(New SqlClient.SqlParameter("@Podr", TekParam.FraPodr))
             End If
             rst = .ExecuteReader
@@ -519,22 +522,22 @@ Partial Public Class IzvMater
         ' line takes the text after the first space.
         If Potpis1.Trim <> "" Then
             Poz1 = InStr(Potpis1, " ", CompareMethod.Binary)
-            PotpisGore = Left(Potpis1, Len(Potpis1) - Poz1)
+            PotpisGore = Left(Potpis1, If(Poz1 > 0, Poz1 - 1, Len(Potpis1)))
             PotpisDolu = Mid(Potpis1, Poz1 + 1)
         End If
         If Potpis2.Trim <> "" Then
             Poz2 = InStr(Potpis2, " ", CompareMethod.Binary)
-            PotpisGore = PotpisGore & "          " & Left(Potpis2, Len(Potpis2) - Poz2)
+            PotpisGore = PotpisGore & "          " & Left(Potpis2, If(Poz2 > 0, Poz2 - 1, Len(Potpis2)))
             PotpisDolu = PotpisDolu & "          " & Mid(Potpis2, Poz2 + 1)
         End If
         If Potpis3.Trim <> "" Then
             Poz3 = InStr(Potpis3, " ", CompareMethod.Binary)
-            PotpisGore = PotpisGore & "          " & Left(Potpis3, Len(Potpis3) - Poz3)
+            PotpisGore = PotpisGore & "          " & Left(Potpis3, If(Poz3 > 0, Poz3 - 1, Len(Potpis3)))
             PotpisDolu = PotpisDolu & "          " & Mid(Potpis3, Poz3 + 1)
         End If
         If Potpis4.Trim <> "" Then
             Poz4 = InStr(Potpis4, " ", CompareMethod.Binary)
-            PotpisGore = PotpisGore & "          " & Left(Potpis4, Len(Potpis4) - Poz4)
+            PotpisGore = PotpisGore & "          " & Left(Potpis4, If(Poz4 > 0, Poz4 - 1, Len(Potpis4)))
             PotpisDolu = PotpisDolu & "          " & Mid(Potpis4, Poz4 + 1)
         End If
 
