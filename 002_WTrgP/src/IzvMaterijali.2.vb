@@ -105,6 +105,7 @@ Partial Public Class IzvMater
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Dok", Convert.ToInt16(SifTipDok)))
                 .Parameters.Add(New SqlClient.SqlParameter("@Broj_Dok", Convert.ToInt32(BrDok)))
                 dr = .ExecuteReader
+                Try
                 With dr
                     If .Read = True Then
                         ' A null Sifra_prim clears both values, and the item query later
@@ -236,6 +237,9 @@ Partial Public Class IzvMater
                         Exit Sub
                     End If
                 End With
+                Finally
+                    dr.Close()
+                End Try
 
                 ' Connection, timeout and command type carry over from the header query.
                 ' Parameters must be cleared because Add appends, and the names must match
