@@ -61,7 +61,7 @@ Partial Public Class IzvMater
         If Podg <> "" Then
             BazPodgrupa = New BazaPodgrupi
             If BazPodgrupa.Podigni(Podg, PodigniOpcii.Postoecki, Greska) = True Then
-                Kriteriumi = Kriteriumi & "Podgrupa: " & Podg & " " & BazPodgrupa.ImePodGr
+                Kriteriumi = Kriteriumi & "Podgrupa: " & Podg & " " & BazPodgrupa.ImePodGr & vbNewLine
             End If
         End If
         ' A retail price takes the second price title and its tax flag and sets BrGroup to "M".
