@@ -66,6 +66,7 @@ Public Class BazaWhmLokacGrupi
 			.CommandText = "sp_BrisiWhmLokacGrupi"
 			.Parameters.Clear()
 			.Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", bSifra_OE))
+			.Parameters.Add(New SqlClient.SqlParameter("@Sifra_Gr", bSifra_Gr))
 		End With
 	End Sub
 
