@@ -1567,7 +1567,7 @@ Public Class MaskNarBO
                 Application.DoEvents()
                 ' Each location is printed KolkuNar times. For example, 3 locations with 2 copies
                 ' give 6 print runs.
-                For LoopF = 0 To UBound(MaLok)
+                For LoopF = 0 To IOF
                     For ie = 1 To KolkuNar
                         IzvMater.Naracka("P", SifOE, txtSifra_nar.Text.Trim, MojNar.Broj_Nar.Trim, False, MaLok(LoopF), All, DaNe.Ne, DaNe.Ne, TipObrazec.Naracka)
                     Next
