@@ -346,7 +346,7 @@ Public Class ObrZbirnaNaracka
         Dim cmd As New SqlClient.SqlCommand
         Dim i As Integer
         Dim j As Integer
-        Dim bLok() As String
+        Dim bLok(-1) As String
 
         Dim dr As SqlDataReader
 
