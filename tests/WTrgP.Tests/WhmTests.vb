@@ -116,6 +116,39 @@ Public Class WhmTests
     End Sub
 
     <Fact>
+    Public Sub BrisenjeNaGrupaGiOstavaDrugiteGrupiNaEdinicata()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of Form)(Poraki, Sub()
+                                         Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-whmlokacgrupi", "", "", "", Nothing, Nothing)
+                                         ' Groups 945 and 990 of unit 1 get a location each; deleting 945 leaves 990 as it was.
+                                         For Each Gr As String In {"945", "990"}
+                                             Vnesi(m, "txtOrgEd", "1")
+                                             Vnesi(m, "txtGr", Gr)
+                                             VnesiRed(m, "lstSostav", 1, {"lokcid", "prioritet"}, {"txtLokacID", "txtPrioritet"}, {"A-02", "1"})
+                                             CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd).DodajRedica()
+                                             CType(SqlStandIn.Kontrola(m, "lstSostav"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "lokcid")
+                                             Klikni(m, "cmdPotv")
+                                         Next
+                                         Vnesi(m, "txtOrgEd", "1")
+                                         Vnesi(m, "txtGr", "945")
+                                         Klikni(m, "cmdBrisi")
+                                         Vnesi(m, "txtOrgEd", "1")
+                                         Vnesi(m, "txtGr", "990")
+                                         Posle = Redovi(m, "lstSostav", "lokcid", "prioritet")
+                                         m.Close()
+                                     End Sub, Sub(f)
+                                                  ' The program asks before it deletes: answered yes.
+                                                  If TypeOf f Is WTrgP.MsgKraj Then CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick() : Return
+                                                  If TypeOf f Is WTrgP.MeniKvadr Then Return
+                                                  Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                                  f.Close()
+                                              End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_BrisiWhmLokacGrupi @Sifra_Oe='1', @Sifra_Gr='945'", Sql.Log())
+        Assert.Equal({"A-02|1"}, Posle)
+    End Sub
+
+    <Fact>
     Public Sub PravataNaOperatorVoMagacinSeZacuvuvaat()
         Dim Pred As String() = Nothing, Posle As String() = Nothing
         Sql.VoEkran(Of WTrgP.MaskWHMPrivOper)(Poraki, SqlStandIn.Meni("a-whm_priv_oper"),
