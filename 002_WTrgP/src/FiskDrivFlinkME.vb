@@ -27,9 +27,9 @@ Public Class FiskDrivFlinkME
         ' clear them only for "D".
         If TekParam.BrisiInp = "D" OrElse TekParam.BrisiInp = "Z" Then BrisiINP_Files()
 
-        IzvrsiKomanda(wImeFileKomanda)
-        ' The PLU table and ArkaFisk data are cleared only after the Z report command has run. The
-        ' result comes from BrisiArkaFisk alone.
+        If Not IzvrsiKomanda(wImeFileKomanda) Then Return False
+        ' The PLU table and ArkaFisk data are cleared only after the Z report command has run
+        ' without an error. The result then comes from BrisiArkaFisk alone.
         Delete_all_PLU()
 
         Return ArkaFisk.BrisiArkaFisk()
@@ -80,9 +80,10 @@ Public Class FiskDrivFlinkME
         Dim bTrebaPotvrda As Boolean = False
         FiskMon(wDatVre, wImeKomandenFile)
 
+        Dim bBezGreska As Boolean = Not File.Exists(FiskDriv.PathTempKomandi + ImeFileZaGreska)
         ProveriPrikaziGreska()
 
-        Return True
+        Return bBezGreska
     End Function
 
     Public Shared Function PotvorenObidPoslednaFiskalnaSmetka(ByVal wBrKasa As Integer) As Boolean
