@@ -212,6 +212,9 @@ Partial Public Class FiskDrivMon
             ' The form closes only if the confirmation dialog answers yes. Otherwise monitoring
             ' continues.
             If PotvrdiDekaSaka() Then
+                bTimerPoc.Enabled = False
+                bTimer.Enabled = False
+                bTimer.Dispose()
                 Me.Close()
             End If
         End If
@@ -294,7 +297,9 @@ Partial Public Class FiskDrivMon
         Dim fForm As New IzborSlobPor(wPorTekst, True)
         fForm.ShowDialog()
 
-        Return fForm.OdbraNatamu
+        Dim bOdbra As Boolean = fForm.OdbraNatamu
+        fForm.Dispose()
+        Return bOdbra
 
     End Function
 
