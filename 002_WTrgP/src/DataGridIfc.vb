@@ -57,6 +57,7 @@ Public Class DataGridIfc
         Dim readerXML As Xml.XmlTextReader
 
         readerXML = New Xml.XmlTextReader(modPrv.PatekaIzv & sImeProc & ".xml")
+        Try
         ' No external DTD or entity is resolved while reading.
         readerXML.XmlResolver = Nothing
         While readerXML.Read
@@ -74,7 +75,9 @@ Public Class DataGridIfc
             End If
         End While
 
-        readerXML.Close()
+        Finally
+            readerXML.Close()
+        End Try
 
         NajdiGridTrend = Importirano
 
