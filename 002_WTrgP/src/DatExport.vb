@@ -49,6 +49,7 @@ Public Class DatExport
         End If
         bFP.Write(Convert.ToChar(13))
         bFP.Write(Convert.ToChar(10))
+        Return True
     End Function
     Function DajIme(ByVal wImeFolder As String, ByVal wImePodFolder As String, ByVal wImePodPodFolder As String, ByVal wImeFile As String) As String
         DajIme = wImeFolder + "\" + wImePodFolder + "\" + wImePodPodFolder + "\" + wImeFile
