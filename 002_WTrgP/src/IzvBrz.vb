@@ -163,6 +163,8 @@ Public Class IzvBrz
             End If
         Catch myEx As Exception
             MessageBox.Show(myEx.Message)
+        Finally
+            myIzvPreglBrz.Dispose()
         End Try
 
     End Sub
@@ -193,6 +195,8 @@ Public Class IzvBrz
             End If
         Catch myEx As Exception
             MessageBox.Show(myEx.Message)
+        Finally
+            myIzvPreglBrz.Dispose()
         End Try
 
     End Sub
