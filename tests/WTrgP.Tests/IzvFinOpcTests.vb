@@ -768,4 +768,22 @@ Public Class IzvFinOpcTests
         Assert.Empty(Poraki)
         Assert.Contains(Priznanici, Function(r) r.Contains("|86|P|1||1|") AndAlso r.Contains("|1200|008601|615.00|0.00|"))
     End Sub
+
+    <Fact>
+    Public Sub PriznanicaZaKasovProgramPaNaEkran()
+        ' a-kasa_primi with Konfig draft_kasaprimi C: printing receipt 1 of cash book 86 hands it to the
+        ' cash program c:\kas2\kaspi, missing here (one message); the same receipt then still shows on the screen.
+        Dim Priznanici As List(Of String)
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim b = Otvori(Of WTrgP.PodgBlagajna)(g, "a-kasa_primi")
+                                   Vnesi(b, "txtTipNal", "86") : Vnesi(b, "txtBrNal", "1") : Vnesi(b, "txtBrNalDo", "1")
+                                   Izberi(b, "btnPrint") : Kopce(b, "cmdPrikazi")
+                                   Izberi(b, "btnEkran") : Kopce(b, "cmdPrikazi") : Priznanici = Izvestaj()
+                               End Sub)
+                 End Sub, "draft_kasaprimi", "C")
+
+        Assert.StartsWith("System.IO.FileNotFoundException", Assert.Single(Poraki))
+        Assert.Contains(Priznanici, Function(r) r.Contains("|86|P|1||1|"))
+    End Sub
 End Class
