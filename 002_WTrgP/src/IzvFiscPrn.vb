@@ -488,7 +488,7 @@ Public Class IzvFiscPrn
                         .CommandType = CommandType.StoredProcedure
                         .CommandText = "sp_StavkiPoDok"
                         .Parameters.Clear()
-                        ' Non-numeric keys make Convert throw here. The Catch below swallows this,
+                        ' Non-numeric keys make Convert throw here. The Catch below shows the error,
                         ' and nothing is printed or marked.
                         .Parameters.Add(New SqlClient.SqlParameter("@Sifra_OE", Convert.ToInt16(SifOrgEd)))
                         .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Dok", Convert.ToInt16(SifTipDok)))
@@ -514,6 +514,7 @@ Public Class IzvFiscPrn
                     End With
 
                 Catch ex As Exception
+                    MsgBox(ex.Message)
                     Try
                         If LokalenFiskalen Then
                             MatRdr.Close()
