@@ -204,9 +204,8 @@ Partial Public Class IzvKomerc
       Else
         .Parameters.Add(New SqlClient.SqlParameter("@Sifra_OE", Konv.TxtVoInt16(SifOrgEd)))
       End If
-      ' KoiOrgEd is sent only when KojaGOrgEd is non-empty. An empty KojaGOrgEd sends NULL even if
-      ' KoiOrgEd has a value.
-      If KojaGOrgEd = "" Then
+      ' An empty KoiOrgEd sends NULL.
+      If KoiOrgEd = "" Then
         .Parameters.Add(New SqlClient.SqlParameter("@KoiOE", DBNull.Value))
       Else
         .Parameters.Add(New SqlClient.SqlParameter("@KoiOE", KoiOrgEd))
