@@ -198,7 +198,7 @@ Partial Public Class IzvKomerc
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_OE", Konv.ObjVoInt(SifOrgEd)))
             End If
 
-            If KojaGOrgEd = "" Then
+            If KoiOE = "" Then
                 .Parameters.Add(New SqlClient.SqlParameter("@KoiOE", System.DBNull.Value))
             Else
                 .Parameters.Add(New SqlClient.SqlParameter("@KoiOE", KoiOE))
