@@ -213,8 +213,7 @@ Public Class PodgIzvNaplata
             With pnlGrArtKup
                 .Size = New Size(130, 90)
                 .Location = New Point(210, 440)
-                ' Only btnGrKup is put on the panel here.
-                .Controls.AddRange(New Control() {btnGrKup})
+                .Controls.AddRange(New Control() {btnGrKup, btnGrArt})
                 .BackColor = System.Drawing.Color.FromArgb(214, 214, 231)
             End With
 
