@@ -102,14 +102,16 @@ Partial Public Class PodgProdNapl
                 .Size = New Size(35, 20)
                 .Location = New Point(4, 5)
             End With
+            With btnGrArt
+                .Size = New Size(35, 20)
+                .Location = New Point(4, 47)
+            End With
 
             With pnlGrArtKup
                 .Size = New Size(130, 90)
                 .Location = New Point(210, 440)
-                ' Only btnGrKup is placed on the panel. btnGrArt is sized and captioned in
-                ' DrugoLoad but never added here.
                 .Controls.AddRange(New Control() _
-                {btnGrKup})
+                {btnGrKup, btnGrArt})
                 .BackColor = Color.FromArgb(214, 214, 231)
             End With
 
