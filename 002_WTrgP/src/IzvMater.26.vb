@@ -126,7 +126,7 @@ Partial Public Class IzvMater
         End If
 
         If (ArtikalOd <> "") Or (ArtikalDo <> "") Then
-            StrOrgEd = StrOrgEd & "Artikli od " & ArtikalOd & " " & ArtikalDo & Chr(13) & Chr(10)
+            StrOrgEd = StrOrgEd & "Artikli od " & ArtikalOd & " do " & ArtikalDo & Chr(13) & Chr(10)
         End If
         If Komintent <> "" Then
             Kup = New BazaKomint
