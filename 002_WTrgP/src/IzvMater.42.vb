@@ -227,7 +227,7 @@ Partial Public Class IzvMater
         End If
 
         If ArtikalOd <> "" Or ArtikalDo <> "" Then
-            NazivNaIzvestajPar = NazivNaIzvestajPar & "Artikli od " & ArtikalOd & " " & ArtikalDo
+            NazivNaIzvestajPar = NazivNaIzvestajPar & "Artikli od " & ArtikalOd & " do " & ArtikalDo
         End If
 
         If Komintent <> "" Then
