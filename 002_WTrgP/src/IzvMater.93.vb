@@ -196,7 +196,7 @@ Partial Public Class IzvMater
             Podnaslov = Podnaslov & SifOrgEd & " " & oe.ImeOE & vbNewLine
         End If
         If (ArtikalOd <> "") Or (ArtikalDo <> "") Then
-            Podnaslov = Podnaslov & "Artikli od " & ArtikalOd & " " & ArtikalDo & vbNewLine
+            Podnaslov = Podnaslov & "Artikli od " & ArtikalOd & " do " & ArtikalDo & vbNewLine
         End If
         If Komintent <> "" Then
             Dim Kup As New BazaKomint
