@@ -114,7 +114,7 @@ Partial Public Class IzvMater
             End If
         End If
         If Not (ArtikalOd = "" And ArtikalDo = "") Then
-            OpisGOrged = OpisGOrged & "Artikli od " & ArtikalOd & " " _
+            OpisGOrged = OpisGOrged & "Artikli od " & ArtikalOd & " do " _
                          & ArtikalDo & vbCrLf
         End If
 
