@@ -1193,10 +1193,10 @@ Public Class IzvCD
         If Podgrupa <> "" Then sOpis2 = sOpis2 & "Podgrupa: " & Podgrupa & " " & BazaPodgrupi.ImeDaj(Podgrupa) & vbCrLf
 
         If SifOrgEd <> "" Then sOpis3 = SifOrgEd & " " & BazaOrgEd.ImeDaj(SifOrgEd) & vbCrLf
-        ' For example, ArtikalOd "100" with an empty ArtikalDo gives "Artikli od 100 " and a line
+        ' For example, ArtikalOd "100" with an empty ArtikalDo gives "Artikli od 100 do " and a line
         ' break.
         If ArtikalOd <> "" OrElse ArtikalDo <> "" Then
-            sOpis3 = sOpis3 & "Artikli od " & ArtikalOd & " " & ArtikalDo & vbCrLf
+            sOpis3 = sOpis3 & "Artikli od " & ArtikalOd & " do " & ArtikalDo & vbCrLf
         End If
         If Dobav <> "" Then sOpis3 = sOpis3 & "Dobav: " & Dobav & " " & BazaKomint.ImeDaj(Dobav) & vbCrLf
         If Lokacija <> "" Then sOpis3 = sOpis3 & "Lokacija: " & Lokacija
