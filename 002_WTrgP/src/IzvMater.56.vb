@@ -49,12 +49,11 @@ Partial Public Class IzvMater
             End If
         End If
 
-        ' When both a unit and a unit group are given, this line replaces the unit line rather
-        ' than adding to it, so only the group shows in the subtitle.
+        ' When both a unit and a unit group are given, this line follows the unit line.
         If GrOrgEd <> "" Then
             Dim clsBazaGrOrg As New BazaGrOrg
             If clsBazaGrOrg.Podigni(GrOrgEd, PodigniOpcii.Postoecki, Greska) Then
-                Podnaslov = GrOrgEd & " " & clsBazaGrOrg.ImeGrOrg & Chr(13) & Chr(10)
+                Podnaslov = Podnaslov & GrOrgEd & " " & clsBazaGrOrg.ImeGrOrg & Chr(13) & Chr(10)
             End If
         End If
 
