@@ -210,6 +210,30 @@ Public Class IzvMater3OpcTests
         Assert.Equal({"2200 100 300 200"}, Redovi)
     End Sub
     ''' <summary>
+    ''' The same with unit group G97 and no unit (Konfig SaldoDobVoPromArt D): the partner's balance goes
+    ''' out with @Sifra_OE NULL instead of the empty unit code stopping the report.
+    ''' </summary>
+    <Fact>
+    Public Sub PrometArtiklSoSaldoZaGrupaOrgEd()
+        Konfig("SaldoDobVoPromArt", "D", "KontaDobVoPromArt", "2200")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgOpst)(Poraki, SqlStandIn.Meni("a-promart"),
+                Sub(p)
+                    Vnesi(p, "txtGOrgEd", "G97")
+                    Vnesi(p, "txtKom", "009701")
+                    Datumi(p)
+                    Stikliraj(p, "chVred", True)
+                    Prikazi(p, False)
+                    VoPregled("Kto")
+                End Sub)
+        Finally
+            Konfig("SaldoDobVoPromArt", Nothing, "KontaDobVoPromArt", Nothing)
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Contains("@KoiKta='2200', @Sifra_OE=NULL, @KoiOE='G97'", Sql.Log())
+    End Sub
+    ''' <summary>
     ''' a-promtar for the output ledger ("I") in unit 97 with "Podelba 1" ticked: under the turnover by tax
     ''' rate, invoice 9705's 200 at 18 % in first division 97.
     ''' </summary>
