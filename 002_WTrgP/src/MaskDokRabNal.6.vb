@@ -260,7 +260,7 @@ Partial Public Class MaskDokRabNal
 			End If
 			
 		Catch ExSerial As Exception
-			Lot4.Close()
+			If Lot4 IsNot Nothing Then Lot4.Close()
 			MessageBox.Show(ExSerial.GetBaseException().ToString() & " " & ExSerial.Message)
 			Exit Sub
 		End Try
