@@ -234,7 +234,7 @@ Partial Public Class MaskDokRabNal
             End With
 
         Catch ex As Exception
-            Rs.Close()
+            If Rs IsNot Nothing Then Rs.Close()
             MessageBox.Show(ex.GetBaseException.ToString & " " & ex.Message)
             Exit Sub
         End Try
