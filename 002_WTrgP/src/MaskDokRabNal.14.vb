@@ -41,7 +41,7 @@ Partial Public Class MaskDokRabNal
                 End With
 
             Catch ex As Exception
-                dr.Close()
+                If dr IsNot Nothing Then dr.Close()
                 MessageBox.Show(ex.GetBaseException.ToString() & " " & ex.Message)
                 Return
             End Try
