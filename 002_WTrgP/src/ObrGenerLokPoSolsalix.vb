@@ -261,7 +261,7 @@ Partial Public Class ObrGenerLokPoSolsalix
             SqlDr.Close()
 
         Catch ex As Exception
-            SqlDr.Close()
+            If SqlDr IsNot Nothing Then SqlDr.Close()
             PostSite = False
             TekstPoraki.Text &= ex.Message
         End Try
