@@ -340,11 +340,10 @@ ByVal Brand As String, ByVal Grupa As String, ByVal Podg As String, ByVal Lok As
                 End If
                 .Parameters.Add(New SqlParameter("@GotvPoPresm", sGotPoPresm))
             End If
-            ' Both dates are converted unconditionally, so in this method they must be valid date
-            ' text. Convert.ToDateTime throws FormatException on an empty string, even though the
-            ' description and sub-report code accept empty dates.
-            .Parameters.Add(New SqlParameter("@Datum_Od", Convert.ToDateTime(DatDokOd)))
-            .Parameters.Add(New SqlParameter("@Datum_Do", Convert.ToDateTime(DatDokDo)))
+            ' An empty date is sent as NULL, as the description and sub-report code accept empty
+            ' dates.
+            .Parameters.Add(New SqlParameter("@Datum_Od", If(DatDokOd <> "", CObj(Convert.ToDateTime(DatDokOd)), DBNull.Value)))
+            .Parameters.Add(New SqlParameter("@Datum_Do", If(DatDokDo <> "", CObj(Convert.ToDateTime(DatDokDo)), DBNull.Value)))
             ' Only the per-unit mode executes the procedure here to obtain @Daden_Promet. The
             ' summary passes 0 to Izv.IzvDistr.
             If Zbirno = DaNe.Ne Then
