@@ -352,6 +352,7 @@ Partial Public Class IzvMater
         End If
 
         Izlez = baztd.Sifra_Za
+        PrPriemProdKal = ImaDodatnaOdDok.Trim
 
         If ImaDodatnaOdDok.Trim <> "" Then
             GrDodatna = ImaDodatnaOdDok
