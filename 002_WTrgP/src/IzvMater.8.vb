@@ -133,6 +133,7 @@ Partial Public Class IzvMater
         TabD = Nothing
         Dim DatDoKoga As Date = Date.Today
         Dim Pronajdeno As Boolean = False
+        Try
         If DatVoBroj.Read Then
             VrskiSigB = System.Convert.ToString(DatVoBroj("Sifra_Za"))
             If VrskiSigB <> "3" Then
@@ -195,7 +196,9 @@ Partial Public Class IzvMater
             KojaSmetka = Konv.ObjVoStr(DatVoBroj("KojaSmetka"))
             TekstPosle = Konv.ObjVoStr(DatVoBroj("TekstPosle"))
         End If
+        Finally
         DatVoBroj.Close()
+        End Try
 
         ' This is the place printed after the document date. It is the document's delivery place,
         ' else the delivery site's city, else the customer's city. The leading space separates it
