@@ -72,7 +72,7 @@ ByVal Brand As String, ByVal Grupa As String, ByVal Podg As String, ByVal Lok As
             End If
         End If
         If ArtOd <> "" Or ArtDo <> "" Then
-            OpisArtikli = OpisArtikli & "Artikli od " & ArtOd & " " & ArtDo & vbCrLf
+            OpisArtikli = OpisArtikli & "Artikli od " & ArtOd & " do " & ArtDo & vbCrLf
         End If
         If Grupa <> "" Then
             Dim tGru As New BazaGrupi
