@@ -42,7 +42,7 @@ Partial Public Class IzvMater
         End If
         ' Either end alone adds the range line. An empty end still shows as a blank.
         If ArtOd <> "" Or ArtDo <> "" Then
-            Kriteriumi = Kriteriumi & "Artikli od " & ArtOd & " " & ArtDo & vbNewLine
+            Kriteriumi = Kriteriumi & "Artikli od " & ArtOd & " do " & ArtDo & vbNewLine
         End If
         ' A failed lookup only drops the descriptive line from the criteria text. The filter code
         ' itself is still sent to the procedure unchanged.
