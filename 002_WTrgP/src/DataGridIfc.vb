@@ -57,6 +57,7 @@ Public Class DataGridIfc
         Dim readerXML As Xml.XmlTextReader
 
         readerXML = New Xml.XmlTextReader(modPrv.PatekaIzv & sImeProc & ".xml")
+        Try
         ' No external DTD or entity is resolved while reading.
         readerXML.XmlResolver = Nothing
         While readerXML.Read
@@ -66,6 +67,7 @@ Public Class DataGridIfc
                         ' Every element is scanned, so the last TrendKluc in the file wins.
                         ' Without one, TrendKluc keeps the caller's value.
                         TrendKluc = readerXML.Value
+                        Importirano = True
                     End If
                 End If
                 ' This returns from the attribute to its element before the next Read.
@@ -73,7 +75,9 @@ Public Class DataGridIfc
             End If
         End While
 
-        readerXML.Close()
+        Finally
+            readerXML.Close()
+        End Try
 
         NajdiGridTrend = Importirano
 
@@ -163,6 +167,7 @@ Public Class DataGridIfc
 
 
         readerXML = New Xml.XmlTextReader(modPrv.PatekaKonfig & sImeProc & ".xml")
+        Try
         readerXML.XmlResolver = Nothing
         ' Each element is handled by the first attribute matched in the chain below, so an element
         ' carrying both RekapKluc and SubGr is only a recap entry. Columns are built as they are
@@ -637,7 +642,9 @@ Public Class DataGridIfc
 
         End While
 
-        readerXML.Close()
+        Finally
+            readerXML.Close()
+        End Try
 
         NajdiGridParam = Importirano
 

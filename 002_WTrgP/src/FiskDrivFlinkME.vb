@@ -27,9 +27,9 @@ Public Class FiskDrivFlinkME
         ' clear them only for "D".
         If TekParam.BrisiInp = "D" OrElse TekParam.BrisiInp = "Z" Then BrisiINP_Files()
 
-        IzvrsiKomanda(wImeFileKomanda)
-        ' The PLU table and ArkaFisk data are cleared only after the Z report command has run. The
-        ' result comes from BrisiArkaFisk alone.
+        If Not IzvrsiKomanda(wImeFileKomanda) Then Return False
+        ' The PLU table and ArkaFisk data are cleared only after the Z report command has run
+        ' without an error. The result then comes from BrisiArkaFisk alone.
         Delete_all_PLU()
 
         Return ArkaFisk.BrisiArkaFisk()
@@ -80,9 +80,10 @@ Public Class FiskDrivFlinkME
         Dim bTrebaPotvrda As Boolean = False
         FiskMon(wDatVre, wImeKomandenFile)
 
+        Dim bBezGreska As Boolean = Not File.Exists(FiskDriv.PathTempKomandi + ImeFileZaGreska)
         ProveriPrikaziGreska()
 
-        Return True
+        Return bBezGreska
     End Function
 
     Public Shared Function PotvorenObidPoslednaFiskalnaSmetka(ByVal wBrKasa As Integer) As Boolean
@@ -103,7 +104,6 @@ Public Class FiskDrivFlinkME
 
 
         BrisiFileZaGreska()
-        If TekParam.BrisiInp = "D" Then BrisiINP_Files()
 
 
         Dim wDatVre As String = ""
@@ -111,11 +111,12 @@ Public Class FiskDrivFlinkME
         Dim bTrebaPotvrda As Boolean = False
         FiskMon(wDatVre, wImeKomandenFile)
 
+        Dim bBezGreska As Boolean = Not File.Exists(FiskDriv.PathTempKomandi + ImeFileZaGreska)
         ProveriPrikaziGreska()
 
         ProveriPrikaziLastRcpt(wImeKomandenFile, wVratiBrojFisc, wPozSmetka)
 
-        Return True
+        Return bBezGreska
     End Function
 
     Public Shared Function BrisiFileZaGreska() As Boolean
@@ -619,8 +620,8 @@ KRAJ:
             ' ProveriPrikaziLastRcpt match on.
             wOznaka = "ib_" + UnvFormat.OeDokBroj_Under(OrgEd.ToString, SifDok.ToString, BrDok.ToString) + "_" + DatVre.DatVreStringZaImeFile
             wImeKomandenFile = FiskDriv.PathTempKomandi + wOznaka + ".inp"
-            ZapisiCelFile(wImeKomandenFile, wFormPec)
-            bRet = True
+            If TekParam.BrisiInp = "D" Then BrisiINP_Files()
+            bRet = ZapisiCelFile(wImeKomandenFile, wFormPec)
         Catch ex As Exception
             MsgBox(ex.Message)
 
@@ -887,11 +888,11 @@ KRAJ:
         bRet = ZapisiDepozitVoFile(wFormStr, OrgEd, wImeFileKomanda)
         If bRet Then
             wVratiBrojFisc = 0
-            IzvrsiPecatenjeSmetka(wImeFileKomanda, wVratiBrojFisc, True)
+            bRet = IzvrsiPecatenjeSmetka(wImeFileKomanda, wVratiBrojFisc, True)
         End If
 
-        ' Always returns True, even when the file could not be written.
-        Return True
+        ' Returns False when the file could not be written or the printer reported an error.
+        Return bRet
 
     End Function
 
@@ -904,8 +905,8 @@ KRAJ:
 
             wOznaka = "ib_D_" + UnvFormat.Oe_Under(OrgEd.ToString) + "_" + DatVre.DatVreStringZaImeFile
             wImeKomandenFile = FiskDriv.PathTempKomandi + wOznaka + ".inp"
-            ZapisiCelFile(wImeKomandenFile, wFormPec)
-            bRet = True
+            If TekParam.BrisiInp = "D" Then BrisiINP_Files()
+            bRet = ZapisiCelFile(wImeKomandenFile, wFormPec)
         Catch ex As Exception
             MsgBox(ex.Message)
 
@@ -1023,7 +1024,7 @@ KRAJ:
         wImeKomandenFile = FiskDriv.PathTempKomandi + wImeFileKomanda
 
         Try
-            ZapisiCelFile(wImeKomandenFile, wFormStr)
+            If ZapisiCelFile(wImeKomandenFile, wFormStr) = False Then Return False
 
             wDatVre = ""
             bTrebaPotvrda = False

@@ -488,7 +488,7 @@ Public Class IzvFiscPrn
                         .CommandType = CommandType.StoredProcedure
                         .CommandText = "sp_StavkiPoDok"
                         .Parameters.Clear()
-                        ' Non-numeric keys make Convert throw here. The Catch below swallows this,
+                        ' Non-numeric keys make Convert throw here. The Catch below shows the error,
                         ' and nothing is printed or marked.
                         .Parameters.Add(New SqlClient.SqlParameter("@Sifra_OE", Convert.ToInt16(SifOrgEd)))
                         .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Dok", Convert.ToInt16(SifTipDok)))
@@ -514,6 +514,7 @@ Public Class IzvFiscPrn
                     End With
 
                 Catch ex As Exception
+                    MsgBox(ex.Message)
                     Try
                         If LokalenFiskalen Then
                             MatRdr.Close()
@@ -693,6 +694,8 @@ Public Class IzvFiscPrn
                     wPocetokSmetkaUspehen = PocetokFiscSmetka(FiscPrn, DaliPozitivna)
                     If wPocetokSmetkaUspehen Then
                         PecatiVoSmetka = True
+                    Else
+                        Exit While
                     End If
                 End If
 
@@ -733,11 +736,11 @@ Public Class IzvFiscPrn
             End If
         End If
 
-        If wPocetokSmetkaUspehen = True Then
+        If PecatiVoSmetka AndAlso wPocetokSmetkaUspehen = True Then
             wPocetokSmetkaUspehen = ZatvaranjeFiscSmetka(FiscPrn, DaliPozitivna)
         End If
 
-        Return wPocetokSmetkaUspehen
+        Return PecatiVoSmetka AndAlso wPocetokSmetkaUspehen
     End Function
 
     Private Shared Function PecatiPlakSmetkaSoNacin(ByVal wZnak As Integer, ByVal FiscPrn As FiscProj.Fisc, ByVal Por1 As String, ByVal Por2 As String, ByVal PlkStavki() As PlkStavkiStru) As Boolean
@@ -1194,6 +1197,7 @@ Public Class IzvFiscPrn
                         OznaciIspecatenNaKasa(SifNal, BrojDok, P_I, Kolku + 1, TipBlag)
                     End If
                 Catch ex As Exception
+                    MsgBox(ex.Message)
                 End Try
             End If
 
@@ -1517,6 +1521,7 @@ Public Class IzvFiscPrn
                     OznaciIspecatenAnFin(wAnId, KolkuPatiIspecaten + 1)
                 End If
             Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
         End If
 

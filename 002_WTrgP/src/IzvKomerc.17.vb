@@ -51,8 +51,11 @@ Partial Public Class IzvKomerc
         .Parameters.Add(New SqlClient.SqlParameter("@Brand_Od", Konv.TxtVoInt16(BrandOd)))
       End If
 
-      ' @Brand_Do is always NULL in this report. BrandDo only reaches the heading text.
-      .Parameters.Add(New SqlClient.SqlParameter("@Brand_Do", DBNull.Value))
+      If BrandDo = "" Then
+        .Parameters.Add(New SqlClient.SqlParameter("@Brand_Do", DBNull.Value))
+      Else
+        .Parameters.Add(New SqlClient.SqlParameter("@Brand_Do", Konv.TxtVoInt16(BrandDo)))
+      End If
 
       If DatOd = "" Then
         .Parameters.Add(New SqlClient.SqlParameter("@Datum_Od", DBNull.Value))
@@ -201,9 +204,8 @@ Partial Public Class IzvKomerc
       Else
         .Parameters.Add(New SqlClient.SqlParameter("@Sifra_OE", Konv.TxtVoInt16(SifOrgEd)))
       End If
-      ' KoiOrgEd is sent only when KojaGOrgEd is non-empty. An empty KojaGOrgEd sends NULL even if
-      ' KoiOrgEd has a value.
-      If KojaGOrgEd = "" Then
+      ' An empty KoiOrgEd sends NULL.
+      If KoiOrgEd = "" Then
         .Parameters.Add(New SqlClient.SqlParameter("@KoiOE", DBNull.Value))
       Else
         .Parameters.Add(New SqlClient.SqlParameter("@KoiOE", KoiOrgEd))

@@ -113,7 +113,7 @@ Partial Public Class IzvMater
             Podgr = New BazaPodgrupi
             rRes = Podgr.Podigni(Podgrupa, PodigniOpcii.Postoecki, PacMsg)
             If rRes Then
-                StrOrgEd = "Podgrupa: " & Podgrupa & " " & Podgr.ImePodGr
+                QuerySelKriterium = QuerySelKriterium & "Podgrupa: " & Podgrupa & " " & Podgr.ImePodGr & Chr(13) & Chr(10)
             End If
         End If
 
@@ -126,7 +126,7 @@ Partial Public Class IzvMater
         End If
 
         If (ArtikalOd <> "") Or (ArtikalDo <> "") Then
-            StrOrgEd = StrOrgEd & "Artikli od " & ArtikalOd & " " & ArtikalDo & Chr(13) & Chr(10)
+            StrOrgEd = StrOrgEd & "Artikli od " & ArtikalOd & " do " & ArtikalDo & Chr(13) & Chr(10)
         End If
         If Komintent <> "" Then
             Kup = New BazaKomint

@@ -49,12 +49,11 @@ Partial Public Class IzvMater
             End If
         End If
 
-        ' When both a unit and a unit group are given, this line replaces the unit line rather
-        ' than adding to it, so only the group shows in the subtitle.
+        ' When both a unit and a unit group are given, this line follows the unit line.
         If GrOrgEd <> "" Then
             Dim clsBazaGrOrg As New BazaGrOrg
             If clsBazaGrOrg.Podigni(GrOrgEd, PodigniOpcii.Postoecki, Greska) Then
-                Podnaslov = GrOrgEd & " " & clsBazaGrOrg.ImeGrOrg & Chr(13) & Chr(10)
+                Podnaslov = Podnaslov & GrOrgEd & " " & clsBazaGrOrg.ImeGrOrg & Chr(13) & Chr(10)
             End If
         End If
 
@@ -202,14 +201,17 @@ Partial Public Class IzvMater
             End If
         End If
 
-        ' Both dates are parsed here whenever the start date is given. An empty end date then
-        ' throws FormatException, so the caller must supply both.
+        ' The start date is parsed here whenever it is given. The end date is parsed only when it
+        ' is not empty.
         If DatDokOd <> "" Then
             ' In "dd/MM/yyyy" the slash is the culture's date separator, so the caption follows
             ' the current culture.
             Podnaslov = Podnaslov & "od " _
-            & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do " _
-            & Convert.ToString(Format(Convert.ToDateTime(DatDokDo), "dd/MM/yyyy")) & Chr(13) & Chr(10)
+            & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do "
+            If DatDokDo <> "" Then
+                Podnaslov = Podnaslov & Convert.ToString(Format(Convert.ToDateTime(DatDokDo), "dd/MM/yyyy"))
+            End If
+            Podnaslov = Podnaslov & Chr(13) & Chr(10)
         End If
 
         If TipDok <> "" Then
@@ -346,8 +348,11 @@ Partial Public Class IzvMater
 
         If DatDokOd <> "" Then
             Podnaslov = Podnaslov & "od " _
-            & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do " _
-            & Convert.ToString(Format(Convert.ToDateTime(DatDokDo), "dd/MM/yyyy")) & Chr(13) & Chr(10)
+            & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do "
+            If DatDokDo <> "" Then
+                Podnaslov = Podnaslov & Convert.ToString(Format(Convert.ToDateTime(DatDokDo), "dd/MM/yyyy"))
+            End If
+            Podnaslov = Podnaslov & Chr(13) & Chr(10)
         End If
 
         If TipDokPvo <> "" Then

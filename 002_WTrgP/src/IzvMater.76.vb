@@ -352,6 +352,7 @@ Partial Public Class IzvMater
         End If
 
         Izlez = baztd.Sifra_Za
+        PrPriemProdKal = ImaDodatnaOdDok.Trim
 
         If ImaDodatnaOdDok.Trim <> "" Then
             GrDodatna = ImaDodatnaOdDok
@@ -414,9 +415,10 @@ Partial Public Class IzvMater
 
         End With
 
-        ' Header, fonts, coordinates and LogoID are loaded only for invoices. For other forms they
-        ' keep their defaults, so LogoID stays 0.
-        If TipKonto = "F" Then
+        ' Header, fonts, coordinates and LogoID are loaded only for invoices and dispatch notes. For
+        ' other forms they keep their defaults, so LogoID stays 0.
+        If TipKonto = "F" Or KojObrazec = TipObrazec.IspratnicaBezVrednost Or
+            KojObrazec = TipObrazec.IspratnicaSoVrednost Then
             TipDok = "KL"
 
             NajdiPodZaDok(TipDok, _
