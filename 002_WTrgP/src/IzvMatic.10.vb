@@ -144,7 +144,8 @@ Partial Public Class IzvMatic
 			Koment(0) = "Gr.org.ed.: " + KojaGOrgEd.Trim()
 		End If
 		If DatOd <> "" Or DatDo <> "" Then
-			Koment(1) = Konv.DateTimeVoDat(DatOd)
+			If DatOd <> "" Then Koment(1) = Konv.DateTimeVoDat(DatOd)
+			If DatDo <> "" Then Koment(1) = Koment(1) & " do " & Konv.DateTimeVoDat(DatDo)
 		End If
 		If ArtOd <> "" Then Koment(2) = "artikl od " & ArtOd
 		If ArtDo <> "" Then Koment(2) = Koment(2) & " do " & ArtDo
