@@ -200,9 +200,9 @@ Partial Public Class IzvMatic
             wSub = wSub + "Do: " + Konv.ObjVoStr(DatumDo)
         End If
 
-        ' This runs after the DatumDo text and discards it. With DatumOd empty and DatumDo set,
-        ' the subtitle is only "Za site datumi ", yet @DatumDo is still sent.
-        If DatumOd = "" Then
+        ' This runs after the DatumDo text. Only when both dates are empty does the subtitle
+        ' become "Za site datumi ".
+        If DatumOd = "" And DatumDo = "" Then
             wSub = "Za site datumi "
         End If
 
