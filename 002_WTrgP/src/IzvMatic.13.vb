@@ -272,11 +272,13 @@ Partial Public Class IzvMatic
         Dim wCena As String, wIme As String, wEAN As String
         Dim sepw As String
         Dim FileList As String
+        Dim wFileOtvoren As Boolean = False
         wFileImp = New DatExportTXTSW
         Try
             ' The folder, name and extension here must match the path copied from below; changing
             ' one without the other copies a stale or missing file.
             wFileImp.PocniFile("c:\Vaga\", "vaga", "txu")
+            wFileOtvoren = True
             ' If this throws, reader stays Nothing, which the outer Catch checks before closing.
             reader = komanda.ExecuteReader
             wRedica = String.Empty
@@ -297,6 +299,7 @@ Partial Public Class IzvMatic
             Loop
             ' Called before the copy below, which reads this same file.
             wFileImp.GotovoFile()
+            wFileOtvoren = False
             ' Closing the reader frees the connection for other commands, since only one open
             ' reader per connection is allowed unless multiple active result sets are enabled.
             reader.Close()
@@ -323,6 +326,7 @@ Partial Public Class IzvMatic
             End If
         Catch ex As Exception
             If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
+            If wFileOtvoren Then wFileImp.GotovoFile()
             MsgBox(ex.ToString)
         End Try
 
