@@ -212,10 +212,11 @@ Partial Public Class IzvMatic
             RepUslov = RepUslov & vbNewLine & "za~leneti od " & Konv.DateTimeVoDat(DatZacOd) & " do " & Konv.DateTimeVoDat(DatZacDo)
         End If
 
-        ' The birthday day and month text is added whenever KorSoProm is Da or Ne, even if the
-        ' four bounds are empty.
-        If KorSoProm <> DaNe.Nisto Then 'Den i mesec raganje
+        ' The birthday day and month text is added only for the bounds that were given.
+        If DenOD <> "" OrElse DenDo <> "" Then 'Den i mesec raganje
             RepUslov = RepUslov & vbNewLine & "(den) rodeni od " & DenOD & " do " & DenDo
+        End If
+        If MesOd <> "" OrElse MesDo <> "" Then
             RepUslov = RepUslov & vbNewLine & "(mesec) rodeni od " & MesOd & " do " & MesDo
         End If
 
