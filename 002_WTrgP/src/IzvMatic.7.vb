@@ -80,7 +80,7 @@ Partial Public Class IzvMatic
                 If Kor.Podigni(OrgEd, KorDo, PodigniOpcii.Postoecki, GreskaR) Then frmParams &= " do " & KorDo & " " & Kor.ImeKor
                 If OrgEd <> "" Then
                     Dim OE As New BazaOrgEd
-                    If OE.Podigni(OrgEd, PodigniOpcii.Postoecki, GreskaR) Then frmParams &= " do " & OrgEd & " " & OE.ImeOE
+                    If KorOd = "" AndAlso OE.Podigni(OrgEd, PodigniOpcii.Postoecki, GreskaR) Then frmParams &= vbCrLf & "Org. ed.: " & OrgEd & " " & OE.ImeOE
                 End If
             End If
         End If
