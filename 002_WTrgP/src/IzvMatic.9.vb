@@ -172,7 +172,7 @@ Partial Public Class IzvMatic
             End If
         End If
         If DatOd <> "" OrElse DatDo <> "" Then
-            sNaslov2_1 &= "tek.aktivnosti od " & Konv.TxtVoDate(DatOd) & " do " & Konv.TxtVoDate(DatDo)
+            sNaslov2_1 &= "tek.aktivnosti od " & Konv.TxtVoDate(DatOd) & " do " & Konv.TxtVoDate(DatDo) & vbCrLf
         End If
         If DatSAktOd <> "" OrElse DatSAktDo <> "" Then
             sNaslov2_1 &= "sled.aktivnosti od " & Konv.TxtVoDate(DatSAktOd) & " do " & Konv.TxtVoDate(DatSAktDo)
