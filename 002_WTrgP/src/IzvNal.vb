@@ -1538,8 +1538,8 @@ Public Class IzvNal
                 End If
                 cSifraDok = Konv.ObjVoStr(.Item("Sifra_dok"))
                 BrDok = Konv.ObjVoStr(.Item("Broj_dok"))
-                If .Item("Sifra_dok") Is DBNull.Value Then
-                    If Konv.ObjVoInt(cSifraDok) < 801 And Konv.ObjVoInt(cSifraDok) > 808 Then
+                If .Item("Sifra_dok") IsNot DBNull.Value Then
+                    If Konv.ObjVoInt(cSifraDok) < 801 Or Konv.ObjVoInt(cSifraDok) > 808 Then
                         crDok = Konv.ObjVoStr(.Item("Sifra_OE")) & "-" & cSifraDok & "/" & BrDok & "  "
                     Else
                         crDok = BrDok
@@ -1551,7 +1551,7 @@ Public Class IzvNal
                 If .Item("Brojdok") Is DBNull.Value Or Konv.ObjVoStr(.Item("Brojdok")).Trim = "" Then
                     crDok = crDok & Konv.ObjVoStr(.Item("Opis"))
                 Else
-                    If Konv.ObjVoInt(cSifraDok) < 801 And Konv.ObjVoInt(cSifraDok) > 808 Then crDok = crDok & Konv.ObjVoStr(.Item("Brojdok")).Trim
+                    If Konv.ObjVoInt(cSifraDok) < 801 Or Konv.ObjVoInt(cSifraDok) > 808 Then crDok = crDok & Konv.ObjVoStr(.Item("Brojdok")).Trim
 
                 End If
                 dtDolzi = Konv.ObjVoDec(.Item("FDolzi"))
@@ -1807,12 +1807,6 @@ Public Class IzvNal
             Dim BazaKup As New BazaKomint
             If BazaKup.Podigni(Komint, PodigniOpcii.Postoecki, Greska) Then
                 If SoSubAnal = DaNe.Da Then NaslN = NaslN & Komint & " " & BazaKup.ImeKup & vbCrLf
-            End If
-        End If
-        If SifOrgEd <> "" Then
-            Dim BazaGOe As New BazaOrgEd
-            If BazaGOe.Podigni(SifOrgEd, PodigniOpcii.Postoecki, Greska) Then
-                NaslN = NaslN & SifOrgEd & " " & BazaGOe.ImeOE
             End If
         End If
         If Sif4Tros <> "" Then
@@ -2131,8 +2125,8 @@ Public Class IzvNal
             Else
                 .Parameters.Add(New SqlClient.SqlParameter("@Grupa", Grupa))
             End If
-            .Parameters.Add(New SqlClient.SqlParameter("@Datum_Od", IIf(DatNal_Od = "", System.DBNull.Value, Convert.ToDateTime(DatNal_Od))))
-            .Parameters.Add(New SqlClient.SqlParameter("@Datum_Do", IIf(DatNal_Do = "", System.DBNull.Value, Convert.ToDateTime(DatNal_Do))))
+            .Parameters.Add(New SqlClient.SqlParameter("@Datum_Od", If(DatNal_Od = "", System.DBNull.Value, CObj(Convert.ToDateTime(DatNal_Od)))))
+            .Parameters.Add(New SqlClient.SqlParameter("@Datum_Do", If(DatNal_Do = "", System.DBNull.Value, CObj(Convert.ToDateTime(DatNal_Do)))))
 
 
             If Divizija <> "" Then
@@ -2250,8 +2244,8 @@ Public Class IzvNal
             ' The account-state procedure takes only the date range, under different parameter
             ' names. Type, closed and unposted filters apply only to the order list.
             If SostNaKta = DaNe.Ne Then
-                .Parameters.Add(New SqlClient.SqlParameter("@Datum_Od", IIf(DatNal_Od = "", System.DBNull.Value, Convert.ToDateTime(DatNal_Od))))
-                .Parameters.Add(New SqlClient.SqlParameter("@Datum_Do", IIf(DatNal_Do = "", System.DBNull.Value, Convert.ToDateTime(DatNal_Do))))
+                .Parameters.Add(New SqlClient.SqlParameter("@Datum_Od", If(DatNal_Od = "", System.DBNull.Value, CObj(Convert.ToDateTime(DatNal_Od)))))
+                .Parameters.Add(New SqlClient.SqlParameter("@Datum_Do", If(DatNal_Do = "", System.DBNull.Value, CObj(Convert.ToDateTime(DatNal_Do)))))
 
                 ' A type that converts to 0 is sent as DBNull, the same as no type.
                 If Konv.TxtVoInt(TipNal) = 0 Then
@@ -2268,8 +2262,8 @@ Public Class IzvNal
                     .Parameters.Add(New SqlClient.SqlParameter("@Zatvoreni", DaliZatvoreni))
                 End If
             Else
-                .Parameters.Add(New SqlClient.SqlParameter("@Datum_Nal_Od", IIf(DatNal_Od = "", System.DBNull.Value, Convert.ToDateTime(DatNal_Od))))
-                .Parameters.Add(New SqlClient.SqlParameter("@Datum_Nal_Do", IIf(DatNal_Do = "", System.DBNull.Value, Convert.ToDateTime(DatNal_Do))))
+                .Parameters.Add(New SqlClient.SqlParameter("@Datum_Nal_Od", If(DatNal_Od = "", System.DBNull.Value, CObj(Convert.ToDateTime(DatNal_Od)))))
+                .Parameters.Add(New SqlClient.SqlParameter("@Datum_Nal_Do", If(DatNal_Do = "", System.DBNull.Value, CObj(Convert.ToDateTime(DatNal_Do)))))
             End If
 
 
@@ -2521,8 +2515,8 @@ Public Class IzvNal
             .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", IIf(SifOrgEd = "", System.DBNull.Value, Konv.ObjVoInt(SifOrgEd))))
             .Parameters.Add(New SqlClient.SqlParameter("@Broj_TransOd", IIf(BrNalOd = "", System.DBNull.Value, Konv.ObjVoInt(BrNalOd))))
             .Parameters.Add(New SqlClient.SqlParameter("@Broj_TransDo", IIf(BrNalDo = "", System.DBNull.Value, Konv.ObjVoInt(BrNalDo))))
-            .Parameters.Add(New SqlClient.SqlParameter("@Datum_TransNalOd", IIf(DatNalOd = "", System.DBNull.Value, Convert.ToDateTime(DatNalOd))))
-            .Parameters.Add(New SqlClient.SqlParameter("@Datum_TransNalDo", IIf(DatNalDo = "", System.DBNull.Value, Convert.ToDateTime(DatNalDo))))
+            .Parameters.Add(New SqlClient.SqlParameter("@Datum_TransNalOd", If(DatNalOd = "", System.DBNull.Value, CObj(Convert.ToDateTime(DatNalOd)))))
+            .Parameters.Add(New SqlClient.SqlParameter("@Datum_TransNalDo", If(DatNalDo = "", System.DBNull.Value, CObj(Convert.ToDateTime(DatNalDo)))))
             .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Vid_Voz", IIf(VidVoz = "", System.DBNull.Value, VidVoz)))
             .Parameters.Add(New SqlClient.SqlParameter("@Sif_Grad_Glaven", IIf(Skopje = "", System.DBNull.Value, Konv.ObjVoInt(Skopje))))
             .Parameters.Add(New SqlClient.SqlParameter("@Kurs", Kurs))
@@ -2735,9 +2729,9 @@ Public Class IzvNal
         End If
 
         If KtoSint <> "" Then
-            Dim BazaAnal2 As New BazaAnal
+            Dim BazaAnal2 As New BazaSint
             If BazaAnal2.Podigni(KtoSint, PodigniOpcii.Postoecki, Greska) Then
-                NaslN = NaslN & vbCrLf & KtoSint & " " & BazaAnal2.ImeAnal
+                NaslN = NaslN & vbCrLf & KtoSint & " " & BazaAnal2.ImeSint
             End If
         End If
 
