@@ -419,7 +419,7 @@ Public Class IzvOtkup
     wOrientacija = TekParam.ZemiStr("OtkBel_Orient").Trim
     wFormat = TekParam.ZemiStr("OtkBel_Format").Trim
 
-    If Art Is "" Then
+    If Art = "" Then
       MsgBox("Vnesete ARTIKAL!")
       Exit Sub
     End If
