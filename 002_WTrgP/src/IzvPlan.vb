@@ -168,7 +168,7 @@ Public Class IzvPlan
             If Brand = "" Then .Parameters.Add(New SqlParameter("@Sifra_Brand", DBNull.Value)) Else .Parameters.Add(New SqlParameter("@Sifra_Brand", Brand))
             If Komint = "" Then .Parameters.Add(New SqlParameter("@Komint", DBNull.Value)) Else .Parameters.Add(New SqlParameter("@Komint", Komint))
             If Nedelen = DaNe.Ne Then .Parameters.Add(New SqlParameter("@RazbijSostav", m))
-            If PoTop10 = DaNe.Da Then .Parameters.Add(New SqlParameter("@RazbijSostav", m))
+            If PoTop10 = DaNe.Da And Nedelen = DaNe.Da Then .Parameters.Add(New SqlParameter("@RazbijSostav", m))
             ' @TipKup belongs only to the channel procedure. An empty TipKup is passed as NULL.
             If PoTipKup = DaNe.Da Then If TipKup = "" Then .Parameters.Add(New SqlParameter("@TipKup", DBNull.Value)) Else .Parameters.Add(New SqlParameter("@TipKup", TipKup))
             If ImePlan = "" Then .Parameters.Add(New SqlParameter("@ImePlan", DBNull.Value)) Else .Parameters.Add(New SqlParameter("@ImePlan", ImePlan))
@@ -482,10 +482,10 @@ Public Class IzvPlan
         If Podred = PodreduvanjeKomerc.PoIme Then Podred1 = "A"
         If KoiOE <> "" Then Crep1 = "Org.ed.; " + KoiOE + vbCrLf
         If Not (ArtOd = "") Then Crep1 = Crep1 + "artikl od " + ArtOd + " do" + Artdo + vbCrLf
-        ' When DatOd is given, DatDo must also parse, or Convert.ToDateTime throws. In
+        ' When DatOd is given, a non-empty DatDo must also parse, or Convert.ToDateTime throws. In
         ' "dd/MM/yyyy" the slash is the current culture's date separator, so the header's look
         ' follows the machine settings.
-        If Not (DatOd = "") Then Crep1 = Crep1 & "od " & Convert.ToString(Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy")) & " do " & Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy")) & vbCrLf
+        If Not (DatOd = "") Then Crep1 = Crep1 & "od " & Convert.ToString(Format(Convert.ToDateTime(DatOd), "dd/MM/yyyy")) & " do " & If(DatDo = "", "", Convert.ToString(Format(Convert.ToDateTime(DatDo), "dd/MM/yyyy"))) & vbCrLf
         If TipDokProd <> "" Then Crep1 = Crep1 + "Tip dok. prod.: " + TipDokProd
         If Grupa <> "" Then Gr1 = New BazaGrupi : If Gr1.Podigni(Grupa, PodigniOpcii.Postoecki, G) Then OE = Grupa + " " + Gr1.ImeGrupa + vbCrLf
         If Podgr <> "" Then Pod = New BazaPodgrupi : If Pod.Podigni(Podgr, PodigniOpcii.Postoecki, G) Then OE = OE + Podgr + " " + Pod.ImePodGr + vbCrLf
@@ -541,7 +541,7 @@ Public Class IzvPlan
         If ImePlan = "" Then Msg.Por("VnImePlan") : Exit Sub
         If OrgEd = "" Then Msg.Por("VnOrgEd") : Exit Sub
         ' A zero year stops the report, the same as a missing plan name or org unit.
-        If ObjVoStr(God) = "0" Then Msg.Por("VnOrgEd") : Exit Sub
+        If ObjVoStr(God) = "0" Then Msg.Por("VnGodina") : Exit Sub
 
         Oe0 = New BazaOrgEd
         If Oe0.Podigni(OrgEd, PodigniOpcii.Postoecki, G) Then OE = OrgEd + " " + Oe0.ImeOE

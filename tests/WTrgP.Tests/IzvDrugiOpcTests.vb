@@ -262,6 +262,24 @@ Public Class IzvDrugiOpcTests
     End Sub
 
     <Fact>
+    Public Sub Top10JaDobivaRazbivkataEdnas()
+        ' a-plan_real_period, "Nedelen" with "Top 10": sp_ProdTop10 gets @RazbijSostav once, since
+        ' SQL Server refuses a call that names a parameter twice.
+        VoMreza(Of WTrgP.PodgPlanRealiz)("a-plan_real_period",
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "MojTabCel"), TabControl).SelectedIndex = 1
+                CType(SqlStandIn.Kontrola(p, "txtNedOd"), DateTimePicker).Value = New Date(2027, 3, 1)
+                CType(SqlStandIn.Kontrola(p, "txtNedDo"), DateTimePicker).Value = New Date(2027, 3, 7)
+                Vnesi(p, "txtPOrgEd2", "89")
+                Vnesi(p, "txtImePlan2", "PLAN89")
+                Vnesi(p, "txtOrgEd", "89")
+                Stikliraj(p, "chTop10")
+            End Sub, "Sifra_Kup")
+        Dim Povik As String = Sql.Log().Split(ChrW(10)).Last(Function(r) r.Contains("EXEC sp_ProdTop10"))
+        Assert.Equal(2, Povik.Split({"@RazbijSostav="}, StringSplitOptions.None).Length)
+    End Sub
+
+    <Fact>
     Public Sub SpecijalnaPopisnaListaZaPeriod()
         ' a-blan_pop_lista in a site with the special list (Konfig Spec_Pop_Lista), unit 89 for
         ' 2 .. 31.3.2027 (sp_spec_pop_lista): 40 kg of rice before, 16 kg out, 24 left at 80 + 5 % VAT.
