@@ -159,7 +159,8 @@ Public Class IzvPreglCD
             End If
 
         Catch exc As Exception
-
+            MsgBox(exc.Message)
+            Exit Sub
         End Try
 
         If Not ImaUslov Then
@@ -228,6 +229,7 @@ Public Class IzvPreglCD
 
         DatKomNar = ppz.txtDatNar.Value
         NameRab = ppz.txtOpis.Text
+        ppz.Dispose()
 
         bvz = New BazaNaracki
         ' nizav starts with 1001 slots (0 to 1000) and grows by 1000 whenever VkSt passes the
