@@ -188,7 +188,8 @@ Public Class IzvPreglDM5
 
             End If
         Catch exc As Exception
-
+            MsgBox(exc.Message)
+            ImaUslov = True
         End Try
 
         If Not ImaUslov Then
@@ -211,6 +212,7 @@ Public Class IzvPreglDM5
             pvCollection.Add(OpisDiskValue1)
             oRpt.DataDefinition.ParameterFields("Opis1").ApplyCurrentValues(pvCollection)
 
+            pvCollection.Clear()
             OpisDiskValue2.Value = Opis2
             pvCollection.Add(OpisDiskValue2)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
