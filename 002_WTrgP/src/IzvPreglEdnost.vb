@@ -288,9 +288,11 @@ Public Class IzvPreglEdnost
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv As New CrystalDecisions.Shared.ParameterDiscreteValue
             Dim pv1 As New CrystalDecisions.Shared.ParameterDiscreteValue
+            pvCollection.Clear()
             pv.Value = Opis1
             pvCollection.Add(pv)
             oRpt.DataDefinition.ParameterFields("Opis1").ApplyCurrentValues(pvCollection)
+            pvCollection.Clear()
             pv1.Value = Opis2
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
