@@ -582,6 +582,7 @@ Public Class IzvPreglFin
                 Dim FlaTxt(iBrTxt) As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinition
                 Dim FlaDB(iBrDB) As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinition, FlaSum(5) As CrystalDecisions.CrystalReports.Engine.FormulaFieldDefinition
                 Dim kolkupDb As Integer = 0
+                Dim kolSum As Integer = 0
 
                 For ib = 0 To UBound(FlaTxt) - 1
                     FlaTxt(ib) = Flain(ib)
@@ -610,10 +611,12 @@ Public Class IzvPreglFin
                         ' and the four amount columns get a total formula.
                         If Mid(KoiKoloni(ib), 1, 30).Trim = "Saldo" Then
                             FlaDB(kolkupDb).Text = "{" & sImeProc & ".VkVk_Dolzi}-{" & sImeProc & ".VkVk_Pobar}"
-                            FlaSum(kolkupDb).Text = "Sum({" & sImeProc & ".VkVk_Dolzi})-Sum({" & sImeProc & ".VkVk_Pobar})"
+                            FlaSum(kolSum).Text = "Sum({" & sImeProc & ".VkVk_Dolzi})-Sum({" & sImeProc & ".VkVk_Pobar})"
+                            kolSum += 1
                         ElseIf Mid(KoiKoloni(ib), 1, 30).Trim = "VkVk_Dolzi" Or Mid(KoiKoloni(ib), 1, 30).Trim = "VkVk_Pobar" Or Mid(KoiKoloni(ib), 1, 30).Trim = "Vk_Pobar" Or Mid(KoiKoloni(ib), 1, 30).Trim = "Vk_Dolzi" Then
                             FlaDB(kolkupDb).Text = "{" & sImeProc & "." & Mid(KoiKoloni(ib), 1, 30).Trim & "}"
-                            FlaSum(kolkupDb).Text = "Sum({" & sImeProc & "." & Mid(KoiKoloni(ib), 1, 30).Trim & "})"
+                            FlaSum(kolSum).Text = "Sum({" & sImeProc & "." & Mid(KoiKoloni(ib), 1, 30).Trim & "})"
+                            kolSum += 1
                         Else
                             FlaDB(kolkupDb).Text = "{" & sImeProc & "." & Mid(KoiKoloni(ib), 1, 30).Trim & "}"
                         End If
@@ -940,7 +943,7 @@ Public Class IzvPreglFin
                 ogr = oRpt.DataDefinition.SortFields(0)
                 ogr.EnableDiscardOtherGroups = False 'za da gi prikaze site, a ne samo TopN
                 ogr.NotInTopBottomNName = "Resto"
-                ogr.NumberOfTopOrBottomNGroups = 3
+                ogr.NumberOfTopOrBottomNGroups = TopN
             End If
         End If
     End Sub
@@ -957,7 +960,7 @@ Public Class IzvPreglFin
             Dim PrethDenPromet As Decimal = 0
 
             If PrikPrethPromet = "D" Then
-                VratiOdTabela("sp_Komint_PrethPromet_Dev")
+                PrethDenPromet = VratiOdTabela("sp_Komint_PrethPromet_Dev")
             End If
 
             vid1.Value = PrikPrethPromet
@@ -1884,8 +1887,11 @@ Public Class IzvPreglFin
                                 sifBanPrim = "1"
                             End If
                             ImePrim = .ImeKup
+                        Else
+                            JaZapisaVirman = False
                         End If
                     End With
+                    If Not JaZapisaVirman Then Continue For
 
                     ' Method precedence: if both accounts start with "200" the method is "3". If
                     ' both start with "210" it is "0" up to the limit and stays the dialog value
