@@ -69,6 +69,7 @@ Public Class IzvPreglKomerc
 		ProzSt = New PrikZalSiteOe(MojaSifra_Art, MojIme_Art)
 		' The stock window is modal, so the report waits until it closes.
 		ProzSt.ShowDialog()
+		ProzSt.Dispose()
 	End Sub
 
 	Protected Overloads Overrides Sub CistoSprovediPotvrda()
@@ -280,9 +281,11 @@ Public Class IzvPreglKomerc
 			pvCollection.Add(Vrednost)
 			oRpt.DataDefinition.ParameterFields("Vrednost").ApplyCurrentValues(pvCollection)
 
+			pvCollection.Clear()
 			pvCollection.Add(Kols)
 			oRpt.DataDefinition.ParameterFields("Kolicina").ApplyCurrentValues(pvCollection)
 
+			pvCollection.Clear()
 			pvCollection.Add(ProcZast2)
 			oRpt.DataDefinition.ParameterFields("ProcZast").ApplyCurrentValues(pvCollection)
 
@@ -1587,6 +1590,7 @@ Public Class IzvPreglKomerc
 			pvCollection.Add(prmValue4)
 			oRpt.DataDefinition.ParameterFields("PRazl").ApplyCurrentValues(pvCollection)
 
+			pvCollection.Clear()
 			prmValue6.Value = Opis3
 			pvCollection.Add(prmValue6)
 			oRpt.DataDefinition.ParameterFields("Opis3").ApplyCurrentValues(pvCollection)
@@ -1676,6 +1680,7 @@ Public Class IzvPreglKomerc
 			pvCollection.Add(prmValue2)
 			oRpt.DataDefinition.ParameterFields("RabDenPer").ApplyCurrentValues(pvCollection)
 
+			pvCollection.Clear()
 			prmValue3.Value = PrikKolic
 			pvCollection.Add(prmValue3)
 			oRpt.DataDefinition.ParameterFields("PrikKolic").ApplyCurrentValues(pvCollection)
@@ -2080,7 +2085,7 @@ Public Class IzvPreglKomerc
 				.Stavki = GenPosOd2
 				.NajdiSmestiZbirovi(.DanDokCena, .DanMagCena, "")
 				If .Zacuvaj(Greski) Then
-					PosebenRed = PosebenRed & "Vnesen dokument " & gSifraOe2 & "-" & .Sifra_Nar & "/" & .Broj_Nar & vbCr
+					PosebenRed = PosebenRed & "Vnesen dokument " & .Sifra_oe & "-" & .Sifra_Nar & "/" & .Broj_Nar & vbCr
 				End If
 			End With
 		End If
@@ -2256,6 +2261,7 @@ Public Class IzvPreglKomerc
 			Dim oDatDo As String = norrelorDat.txtDatumDo.Value.ToString()
 			IzvKomerc.ABC("G", Me.gSifraOe, DaNe.Ne, oDatOd, oDatDo, "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, "", DaNe.Ne, DaNe.Da, DaNe.Da, DaNe.Da, "nulaprod", "", DaNe.Ne, KojaCena.Kataloska, 100000, "", 0, "", lSifraDob, DaNe.Ne, DaNe.Ne, "", "", DaNe.Ne, "", "", "", "", "", "", "", "", DaNe.Ne, "", "", "", "", "", "", "", "", "T", "", "", GrupirajPo.PoNisto, "LISTA NA ARTIKLI ZA VRA]AWE", DaNe.Ne, "", 20D, 0D, "", "")
 		End If
+		norrelorDat.Dispose()
 	End Sub
 
 	Public Sub Grupiranje(ByVal Grupiranje As String)
