@@ -29,6 +29,8 @@ Partial Public Class IzvPreglMater
             Dim pValPrethVlez As New ParameterDiscreteValue
             Dim pvalPrethSost As New ParameterDiscreteValue
 
+            pvCollection.Clear()
+
             pval0.Value = PrikCarObvr
             pvCollection.Add(pval0)
             oRpt.DataDefinition.ParameterFields("PrikCarObvr").ApplyCurrentValues(pvCollection)
@@ -324,8 +326,8 @@ Partial Public Class IzvPreglMater
                 iPol = ObjVoInt(Math.Round(iLen / 2))
                 Tekst2aa = Mid(Tekst2, 1, iPol)
                 ' The second piece starts at the character right after the first, so together the
-                ' two pieces cover the first iLen characters.
-                Tekst2a = Mid(Tekst2, iPol + 1, iLen - iPol)
+                ' two pieces cover the whole text.
+                Tekst2a = Mid(Tekst2, iPol + 1)
             Else
                 Tekst2aa = Tekst2
                 Tekst2a = ""
@@ -335,11 +337,13 @@ Partial Public Class IzvPreglMater
             If iLen2 > 250 Then
                 iDolz = ObjVoInt(Math.Round(iLen2 / 2))
                 Tekst3aa = Mid(Tekst3, 1, iDolz)
-                Tekst3a = Mid(Tekst3, iDolz + 1, iLen2 - iDolz)
+                Tekst3a = Mid(Tekst3, iDolz + 1)
             Else
                 Tekst3aa = Tekst3
                 Tekst3a = ""
             End If
+
+            pvCollection.Clear()
 
             pval.Value = ImePret
             pvCollection.Add(pval)
@@ -523,6 +527,7 @@ Partial Public Class IzvPreglMater
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
 
             Dim pval1 As New ParameterDiscreteValue 'Parametri
+            pvCollection.Clear()
             pval1.Value = OznObr
             pvCollection.Add(pval1)
             oRpt.DataDefinition.ParameterFields("OznObr").ApplyCurrentValues(pvCollection)
