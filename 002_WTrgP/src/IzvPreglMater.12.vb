@@ -328,7 +328,7 @@ Partial Public Class IzvPreglMater
         ElseIf sImeSP = "sp_trebovanjeminmaxopt" AndAlso TekParam.ZemiStr("nar_form_avt_minmaxopt") = "D" Then
             UnvNarForm.FormNar(gSifraOe, gTabelata)
             Close()
-        ElseIf TekParam.DaliPelveLin = "D" Then
+        ElseIf TekParam.DaliPelveLin = "D" AndAlso sImeSP <> "sp_zemifaktzaprijava" AndAlso sImeSP <> "sp_pregled_narac_art_prepis" Then
             UnvNarForm.FormNar(gSifraOe, gTabelata)
             Close()
         ElseIf sImeSP = "sp_zemifaktzaprijava" Then
