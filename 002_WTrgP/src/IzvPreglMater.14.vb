@@ -275,7 +275,7 @@ Partial Public Class IzvPreglMater
         Next
 
         '--- Pravenje na slogovi
-        If Not Konf Is Nothing Then
+        If J >= 0 Then
             ' Rows are appended after the existing ones, so the table then holds the original rows
             ' plus two per customer.
             I1 = UBound(Konf)
