@@ -182,7 +182,7 @@ Partial Public Class IzvPreglMater
             oFormulaField.Text = UnvFunkcii.KreirajRTF(TekstPred)
 
 
-            pvTekst2.Value = Tekst2
+            pvTekst2.Value = Tekst2_1
             pvCollection.Add(pvTekst2)
             oRpt.DataDefinition.ParameterFields("Tekst2").ApplyCurrentValues(pvCollection)
             ' Holds the second half of Tekst2 only when Tekst2 is over 250 characters after
@@ -191,7 +191,7 @@ Partial Public Class IzvPreglMater
             pvTekst2a.Value = Tekst2_2
             pvCollection.Add(pvTekst2a)
             oRpt.DataDefinition.ParameterFields("Tekst2a").ApplyCurrentValues(pvCollection)
-            pvTekst3.Value = Tekst3
+            pvTekst3.Value = Tekst3_1
             pvCollection.Add(pvTekst3)
             oRpt.DataDefinition.ParameterFields("Tekst3").ApplyCurrentValues(pvCollection)
             ' Holds the second half of Tekst3 only when Tekst3 is over 250 characters after
@@ -380,8 +380,8 @@ Partial Public Class IzvPreglMater
 
     ''' <summary>
     ''' Fills the proforma invoice report. It takes the same arguments as DevFakt except Parity and
-    ''' AltKolic, which this report does not receive. Unlike DevFakt, Tekst2 and Tekst3 receive only
-    ''' their first halves here, and the sort order is applied whatever CijaDevFakt holds.
+    ''' AltKolic, which this report does not receive. As in DevFakt, Tekst2 and Tekst3 receive only
+    ''' their first halves; unlike DevFakt, the sort order is applied whatever CijaDevFakt holds.
     ''' </summary>
     Public Sub DevProFakt(ByVal BrojDok As String, ByVal sTar As String, ByVal Podred As String, ByVal ImeVal As String, _
                           ByVal ImePret As String, _
