@@ -255,7 +255,7 @@ Partial Public Class IzvPreglMater
             If LargeStr1 > 250 Then
                 LargeStr3 = Konv.ObjVoInt(Math.Round(LargeStr1 / 2))
                 Tekst2a = Mid(Tekst2, 1, LargeStr3)
-                Tekst2b = Mid(Tekst2, LargeStr3 + 1, LargeStr1 - LargeStr3)
+                Tekst2b = Mid(Tekst2, LargeStr3 + 1)
             Else
                 Tekst2a = Tekst2
                 Tekst2b = ""
@@ -263,7 +263,7 @@ Partial Public Class IzvPreglMater
             If LargeStr2 > 250 Then
                 LargeStr4 = Konv.ObjVoInt(Math.Round(LargeStr2 / 2))
                 Tekst3a = Mid(Tekst3, 1, LargeStr4)
-                Tekst3b = Mid(Tekst3, LargeStr4 + 1, LargeStr2 - LargeStr4)
+                Tekst3b = Mid(Tekst3, LargeStr4 + 1)
             Else
                 Tekst3a = Tekst3
                 Tekst3b = ""
