@@ -334,13 +334,13 @@ Partial Public Class IzvPreglMater
 
                 End If
 
-                ' The rate is appended as a trailing " * " factor, using Kurs as text from
-                ' Konv.ObjVoStr, on both formulas. With Kurs 2, the formula
-                ' "{sp_lanvenex_zaliha_oe.Gotcena}" becomes "{sp_lanvenex_zaliha_oe.Gotcena} * 2".
+                ' Each formula is put in parentheses and the rate is appended as a trailing " * "
+                ' factor, using Kurs as text from Konv.ObjVoStr. With Kurs 2, the formula
+                ' "{sp_lanvenex_zaliha_oe.Gotcena}" becomes "({sp_lanvenex_zaliha_oe.Gotcena}) * 2".
                 Dim sValuta As String = " * " & Konv.ObjVoStr(Kurs)
 
-                odF01(iBr).Text = sGotCena & sValuta
-                odF02(iBr).Text = sProdCena & sValuta
+                odF01(iBr).Text = "(" & sGotCena & ")" & sValuta
+                odF02(iBr).Text = "(" & sProdCena & ")" & sValuta
 
                 ' The heading formula is only overwritten when ImePole matched one of the known
                 ' fields. For any other name, the heading slot keeps its text from the report.
@@ -364,8 +364,9 @@ Partial Public Class IzvPreglMater
             Else
                 pvcPrikPodg.Value = "N"
             End If
-            ' pvCollection comes from the base class and is not cleared in this method. Each
-            ' ApplyCurrentValues call receives the collection as it stands at that moment.
+            ' pvCollection comes from the base class and is cleared before each value is added,
+            ' so each ApplyCurrentValues call receives only its own value.
+            pvCollection.Clear()
             pvCollection.Add(pvcPrikPodg)
 
             oRpt.DataDefinition.ParameterFields("PrikPodg").ApplyCurrentValues(pvCollection)
@@ -373,14 +374,17 @@ Partial Public Class IzvPreglMater
             ' sGrpBy, sPrikZaliha and Podr are passed through to the report unchanged, so their
             ' accepted values are defined by the report's parameter fields.
             pvcGrupBy.Value = sGrpBy
+            pvCollection.Clear()
             pvCollection.Add(pvcGrupBy)
             oRpt.DataDefinition.ParameterFields("GrpBy").ApplyCurrentValues(pvCollection)
 
             pvcPrikZal.Value = sPrikZaliha
+            pvCollection.Clear()
             pvCollection.Add(pvcPrikZal)
             oRpt.DataDefinition.ParameterFields("PrikZaliha").ApplyCurrentValues(pvCollection)
 
             pvcPod.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pvcPod)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
 
@@ -410,18 +414,22 @@ Partial Public Class IzvPreglMater
             Dim pvcSoRazlCeni As New CrystalDecisions.Shared.ParameterDiscreteValue
 
             pvcSoProdCeni.Value = SoProdCeni
+            pvCollection.Clear()
             pvCollection.Add(pvcSoProdCeni)
             oRpt.DataDefinition.ParameterFields("SoProdCeni").ApplyCurrentValues(pvCollection)
 
             pvcSoFiksniCeni.Value = SoFiksniCeni
+            pvCollection.Clear()
             pvCollection.Add(pvcSoFiksniCeni)
             oRpt.DataDefinition.ParameterFields("SoFiksniCeni").ApplyCurrentValues(pvCollection)
 
             pvcSoPoslNabCeni.Value = SoPoslNabCeni
+            pvCollection.Clear()
             pvCollection.Add(pvcSoPoslNabCeni)
             oRpt.DataDefinition.ParameterFields("SoPoslNabCeni").ApplyCurrentValues(pvCollection)
 
             pvcSoRazlCeni.Value = SoRazlCeni
+            pvCollection.Clear()
             pvCollection.Add(pvcSoRazlCeni)
             oRpt.DataDefinition.ParameterFields("SoRazlCeni").ApplyCurrentValues(pvCollection)
 
@@ -457,6 +465,7 @@ Partial Public Class IzvPreglMater
                 oRpt.DataDefinition.ParameterFields("PrethPromet").ApplyCurrentValues(pvCollection)
 
                 pvcDistUpl.Value = DistUplVoKas
+                pvCollection.Clear()
                 pvCollection.Add(pvcDistUpl)
                 oRpt.DataDefinition.ParameterFields("DistUpl").ApplyCurrentValues(pvCollection)
 
