@@ -164,7 +164,7 @@ Partial Public Class IzvPreglMater
                 If KojIzv = "Kartica" Then
                     VrSostFormula = "{@VrSost} = 0"
                 Else
-                    VrSostFormula = "{@Vrednost}= 0 or {@Kolicina} = 0"
+                    VrSostFormula = "{@Vrednost}= 0 and {@Kolicina} = 0"
                 End If
             End If
             oRpt.DataDefinition.RecordSelectionFormula = VrSostFormula
