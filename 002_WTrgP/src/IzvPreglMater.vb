@@ -80,8 +80,8 @@ Partial Public Class IzvPreglMater
         Dim TekBarCod As String
         Dim IzborDrv As Boolean
         ' Because this prefix test comes before the branches below, every procedure whose name
-        ' starts with sp_stavr_prom_art is handled here, including those ending in _n and _nab.
-        If ImeNaStoredPr = "sp_lanvenex_zaliha_oe".ToLower Or ImeNaStoredPr = "sp_zaliha_datum".ToLower Or ImeNaStoredPr.StartsWith("sp_stavr_prom_art") Then
+        ' starts with sp_stavr_prom_art is handled here, except sp_stavr_prom_art_n and _n_nab.
+        If ImeNaStoredPr = "sp_lanvenex_zaliha_oe".ToLower Or ImeNaStoredPr = "sp_zaliha_datum".ToLower Or (ImeNaStoredPr.StartsWith("sp_stavr_prom_art") AndAlso ImeNaStoredPr <> "sp_stavr_prom_art_n" AndAlso ImeNaStoredPr <> "sp_stavr_prom_art_n_nab") Then
             Dim TekSif As String = gTabelata.Rows(TekRedNulaBaziran).Item("sifra_art").ToString
             If KnigKartArt = "D" Then
                 If gSifraOe <> "" Then
@@ -413,50 +413,62 @@ KrajProc:
             Dim ParamFieldPrikAltKolic As New CrystalDecisions.Shared.ParameterDiscreteValue
 
             ParamFieldKolVl.Value = KolVl
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldKolVl)
             oRpt.DataDefinition.ParameterFields("Vlez").ApplyCurrentValues(pvCollection)
 
             ParamFieldKolIzl.Value = KolIzl
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldKolIzl)
             oRpt.DataDefinition.ParameterFields("Izlez").ApplyCurrentValues(pvCollection)
 
             ParamFieldVrVl.Value = VrVl
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldVrVl)
             oRpt.DataDefinition.ParameterFields("Vr_Vlez").ApplyCurrentValues(pvCollection)
 
             ParamFieldVrIzl.Value = VrIZl
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldVrIzl)
             oRpt.DataDefinition.ParameterFields("Vr_Izlez").ApplyCurrentValues(pvCollection)
 
             ParamFieldRazlNeto.Value = RazlNeto
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldRazlNeto)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
             ParamFieldRazlDan.Value = RazlDan
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldRazlDan)
             oRpt.DataDefinition.ParameterFields("TAR2").ApplyCurrentValues(pvCollection)
 
             ParamFieldsSoDDV.Value = sSoDDV
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldsSoDDV)
             oRpt.DataDefinition.ParameterFields("VI").ApplyCurrentValues(pvCollection)
 
             ParamFieldSoRazlCeni.Value = sSoRazlCeni
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldSoRazlCeni)
             oRpt.DataDefinition.ParameterFields("DaliSub").ApplyCurrentValues(pvCollection)
 
             ParamFieldPrCena.Value = PrCena
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldPrCena)
             oRpt.DataDefinition.ParameterFields("ProdCena").ApplyCurrentValues(pvCollection)
 
             ParamFieldPrikMagCeni.Value = PrikMagCeni
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldPrikMagCeni)
             oRpt.DataDefinition.ParameterFields("PoMagCeni").ApplyCurrentValues(pvCollection)
 
             ParamFieldImaKomint.Value = ImaKomint
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldImaKomint)
             oRpt.DataDefinition.ParameterFields("ImaKomint").ApplyCurrentValues(pvCollection)
 
             ParamFieldPrikAltKolic.Value = PrikAltKolic
+            pvCollection.Clear()
             pvCollection.Add(ParamFieldPrikAltKolic)
             oRpt.DataDefinition.ParameterFields("PrikAltKolic").ApplyCurrentValues(pvCollection)
 
