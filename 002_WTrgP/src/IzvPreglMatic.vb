@@ -64,6 +64,7 @@ Partial Public Class IzvPreglMatic
             'promeni sql upit za ovoj parametar
             Dim pv1 As New ParameterDiscreteValue
             pv1.Value = PocSo
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PocSo").ApplyCurrentValues(pvCollection)
 
@@ -156,6 +157,7 @@ Partial Public Class IzvPreglMatic
                 GroupByFormula.Text = "{@Kup}"
             End If
             pv1.Value = sPrikCena
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PrikCena").ApplyCurrentValues(pvCollection)
         End If
@@ -165,6 +167,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv6 As New ParameterDiscreteValue()
             pv6.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
         End If
@@ -176,12 +179,15 @@ Partial Public Class IzvPreglMatic
             Dim pv2 As New ParameterDiscreteValue()
             Dim pv6 As New ParameterDiscreteValue()
             pv1.Value = sPoNabC
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PoNabCeni").ApplyCurrentValues(pvCollection)
             pv6.Value = sPrikCeni
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("PrikCeni").ApplyCurrentValues(pvCollection)
             pv2.Value = ImaSema
+            pvCollection.Clear()
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("ImaSema").ApplyCurrentValues(pvCollection)
         End If
@@ -191,6 +197,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv1 As New ParameterDiscreteValue()
             pv1.Value = PrikMarza
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PrikMarza").ApplyCurrentValues(pvCollection)
         End If
@@ -201,6 +208,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv1g As New ParameterDiscreteValue()
             pv1g.Value = sPrikAdr
+            pvCollection.Clear()
             pvCollection.Add(pv1g)
             oRpt.DataDefinition.ParameterFields("PrikAdr").ApplyCurrentValues(pvCollection)
 
@@ -234,21 +242,27 @@ Partial Public Class IzvPreglMatic
 
 
             pv3.Value = Opis3
+            pvCollection.Clear()
             pvCollection.Add(pv3)
             oRpt.DataDefinition.ParameterFields("Opis3").ApplyCurrentValues(pvCollection)
             pv4.Value = Opis4
+            pvCollection.Clear()
             pvCollection.Add(pv4)
             oRpt.DataDefinition.ParameterFields("Opis4").ApplyCurrentValues(pvCollection)
             pv8.Value = sPrikBarKod
+            pvCollection.Clear()
             pvCollection.Add(pv8)
             oRpt.DataDefinition.ParameterFields("PrikBarKod").ApplyCurrentValues(pvCollection)
             pv9.Value = sPrikSiteBarKod
+            pvCollection.Clear()
             pvCollection.Add(pv9)
             oRpt.DataDefinition.ParameterFields("PrikSiteBarKod").ApplyCurrentValues(pvCollection)
             pv6.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
             pv5.Value = PocSo
+            pvCollection.Clear()
             pvCollection.Add(pv5)
             oRpt.DataDefinition.ParameterFields("PocSo").ApplyCurrentValues(pvCollection)
 
@@ -281,9 +295,11 @@ Partial Public Class IzvPreglMatic
             Dim pv10 As New ParameterDiscreteValue()
             Dim pv11 As New ParameterDiscreteValue()
             pv10.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv10)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
             pv11.Value = KoiKor
+            pvCollection.Clear()
             pvCollection.Add(pv11)
             oRpt.DataDefinition.ParameterFields("KoiKor").ApplyCurrentValues(pvCollection)
         End If
@@ -293,11 +309,13 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pvx11 As New ParameterDiscreteValue()
             pvx11.Value = PrikOpis
+            pvCollection.Clear()
             pvCollection.Add(pvx11)
             oRpt.DataDefinition.ParameterFields("PrikOpis").ApplyCurrentValues(pvCollection)
 
             Dim pv4 As New ParameterDiscreteValue
             pv4.Value = PrikZaedno2Bazi
+            pvCollection.Clear()
             pvCollection.Add(pv4)
             oRpt.DataDefinition.ParameterFields("Grupiran").ApplyCurrentValues(pvCollection)
 
@@ -314,6 +332,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv2_4_4_1 As New ParameterDiscreteValue()
             pv2_4_4_1.Value = PrikSur
+            pvCollection.Clear()
             pvCollection.Add(pv2_4_4_1)
             oRpt.DataDefinition.ParameterFields("PrikSur").ApplyCurrentValues(pvCollection)
         End If
@@ -324,6 +343,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv6 As New ParameterDiscreteValue()
             pv6.Value = PrikCena
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("PrikCena").ApplyCurrentValues(pvCollection)
         End If
@@ -334,10 +354,12 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv100 As New ParameterDiscreteValue()
             pv100.Value = NePrikazi
+            pvCollection.Clear()
             pvCollection.Add(pv100)
             oRpt.DataDefinition.ParameterFields("NePrikazi").ApplyCurrentValues(pvCollection)
             Dim pv6 As New ParameterDiscreteValue()
             pv6.Value = KomBanSifr
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("KBanki").ApplyCurrentValues(pvCollection)
             Dim FormFields As FormulaFieldDefinitions = oRpt.DataDefinition.FormulaFields
@@ -382,6 +404,7 @@ Partial Public Class IzvPreglMatic
 
             Dim pv100 As New ParameterDiscreteValue
             pv100.Value = NePrikazi
+            pvCollection.Clear()
             pvCollection.Add(pv100)
             oRpt.DataDefinition.ParameterFields("NePrikazi").ApplyCurrentValues(pvCollection)
 
@@ -412,6 +435,7 @@ Partial Public Class IzvPreglMatic
             Dim pv100 As New ParameterDiscreteValue()
 
             pv100.Value = NePrikazi
+            pvCollection.Clear()
             pvCollection.Add(pv100)
             oRpt.DataDefinition.ParameterFields("NePrikazi").ApplyCurrentValues(pvCollection)
 
@@ -457,6 +481,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv6 As New ParameterDiscreteValue()
             pv6.Value = PrikStrIme
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("PrikStrIme").ApplyCurrentValues(pvCollection)
         End If
@@ -466,6 +491,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv2 As New ParameterDiscreteValue()
             pv2.Value = PoSto
+            pvCollection.Clear()
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("PoSto").ApplyCurrentValues(pvCollection)
         End If
@@ -830,10 +856,12 @@ Partial Public Class IzvPreglMatic
 
             ' Descriptions are trimmed before being passed as report parameters.
             pv10.Value = Opis1.Trim
+            pvCollection.Clear()
             pvCollection.Add(pv10)
             oRpt.DataDefinition.ParameterFields("Opis1").ApplyCurrentValues(pvCollection)
 
             pv11.Value = Opis2.Trim
+            pvCollection.Clear()
             pvCollection.Add(pv11)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
         End If
