@@ -76,6 +76,7 @@ Partial Public Class IzvPreglNal
         ' this setter leaves oRpt unchanged, and every setter below uses the same check.
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvKFN.Value = VlIzl
+            pvCollection.Clear()
             pvCollection.Add(pvKFN)
             oRpt.DataDefinition.ParameterFields("VI").ApplyCurrentValues(pvCollection)
         End If
@@ -90,26 +91,32 @@ Partial Public Class IzvPreglNal
         Dim pvMN5 As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvMN.Value = SoNabVred
+            pvCollection.Clear()
             pvCollection.Add(pvMN)
             oRpt.DataDefinition.ParameterFields("SoNabVred").ApplyCurrentValues(pvCollection)
 
             pvMN1.Value = SoRabat
+            pvCollection.Clear()
             pvCollection.Add(pvMN1)
             oRpt.DataDefinition.ParameterFields("SoRabat").ApplyCurrentValues(pvCollection)
 
             pvMN2.Value = sStavki
+            pvCollection.Clear()
             pvCollection.Add(pvMN2)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
             pvMN3.Value = PrikNamal
+            pvCollection.Clear()
             pvCollection.Add(pvMN3)
             oRpt.DataDefinition.ParameterFields("PrikNamal").ApplyCurrentValues(pvCollection)
 
             pvMN4.Value = CeniSoDanok
+            pvCollection.Clear()
             pvCollection.Add(pvMN4)
             oRpt.DataDefinition.ParameterFields("CeniSoDanok").ApplyCurrentValues(pvCollection)
 
             pvMN5.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pvMN5)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
         End If
@@ -118,6 +125,7 @@ Partial Public Class IzvPreglNal
         Dim pvKTS As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvKTS.Value = PrikStavki
+            pvCollection.Clear()
             pvCollection.Add(pvKTS)
             oRpt.DataDefinition.ParameterFields("PrikStavki").ApplyCurrentValues(pvCollection)
         End If
@@ -130,18 +138,22 @@ Partial Public Class IzvPreglNal
         Dim pvSMN3 As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvSMN.Value = SoNabVred
+            pvCollection.Clear()
             pvCollection.Add(pvSMN)
             oRpt.DataDefinition.ParameterFields("SoNabVred").ApplyCurrentValues(pvCollection)
 
             pvSMN1.Value = SoRabat
+            pvCollection.Clear()
             pvCollection.Add(pvSMN1)
             oRpt.DataDefinition.ParameterFields("SoRabat").ApplyCurrentValues(pvCollection)
 
             pvSMN2.Value = PrikStavki
+            pvCollection.Clear()
             pvCollection.Add(pvSMN2)
             oRpt.DataDefinition.ParameterFields("PrikStavki").ApplyCurrentValues(pvCollection)
 
             pvSMN3.Value = sPoOrgEd
+            pvCollection.Clear()
             pvCollection.Add(pvSMN3)
             oRpt.DataDefinition.ParameterFields("PoOrgEd").ApplyCurrentValues(pvCollection)
         End If
@@ -152,14 +164,17 @@ Partial Public Class IzvPreglNal
         Dim pvKF2 As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvKF.Value = VlIzl
+            pvCollection.Clear()
             pvCollection.Add(pvKF)
             oRpt.DataDefinition.ParameterFields("VI").ApplyCurrentValues(pvCollection)
 
             pvKF1.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(pvKF1)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
             pvKF2.Value = GrpBy
+            pvCollection.Clear()
             pvCollection.Add(pvKF2)
             oRpt.DataDefinition.ParameterFields("GrpBy").ApplyCurrentValues(pvCollection)
         End If
@@ -172,14 +187,17 @@ Partial Public Class IzvPreglNal
         Dim pvAKK3 As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvAKK.Value = Analiticka
+            pvCollection.Clear()
             pvCollection.Add(pvAKK)
             oRpt.DataDefinition.ParameterFields("Analiticka").ApplyCurrentValues(pvCollection)
 
             pvAKK1.Value = GrpBy
+            pvCollection.Clear()
             pvCollection.Add(pvAKK1)
             oRpt.DataDefinition.ParameterFields("GrpBy").ApplyCurrentValues(pvCollection)
 
             pvAKK2.Value = Stavki
+            pvCollection.Clear()
             pvCollection.Add(pvAKK2)
             ' Stavki is applied to the report parameter named PrikStavki, not Stavki.
             oRpt.DataDefinition.ParameterFields("PrikStavki").ApplyCurrentValues(pvCollection)
@@ -198,6 +216,7 @@ Partial Public Class IzvPreglNal
             ' above.
             If SubAnalitika = DaNe.Da Then
                 pvAKK3.Value = sPodr
+                pvCollection.Clear()
                 pvCollection.Add(pvAKK3)
                 oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
             End If
@@ -211,18 +230,22 @@ Partial Public Class IzvPreglNal
         Dim pvBB3 As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvBB.Value = SamoSint
+            pvCollection.Clear()
             pvCollection.Add(pvBB)
             oRpt.DataDefinition.ParameterFields("SamoSint").ApplyCurrentValues(pvCollection)
 
             pvBB1.Value = ZaklList
+            pvCollection.Clear()
             pvCollection.Add(pvBB1)
             oRpt.DataDefinition.ParameterFields("ZaklList").ApplyCurrentValues(pvCollection)
 
             pvBB2.Value = sPoOrgEd
+            pvCollection.Clear()
             pvCollection.Add(pvBB2)
             oRpt.DataDefinition.ParameterFields("PoOrgEd").ApplyCurrentValues(pvCollection)
 
             pvBB3.Value = sPoGrupi
+            pvCollection.Clear()
             pvCollection.Add(pvBB3)
             oRpt.DataDefinition.ParameterFields("PoGrupi").ApplyCurrentValues(pvCollection)
         End If
@@ -231,6 +254,7 @@ Partial Public Class IzvPreglNal
         Dim pvFN As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvFN.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(pvFN)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
         End If
@@ -247,18 +271,22 @@ Partial Public Class IzvPreglNal
             sDatNal = DatNal
 
             pvPN.Value = sPoOrgEd
+            pvCollection.Clear()
             pvCollection.Add(pvPN)
             oRpt.DataDefinition.ParameterFields("PoOrgEd").ApplyCurrentValues(pvCollection)
 
             pvPN1.Value = sStrana
+            pvCollection.Clear()
             pvCollection.Add(pvPN1)
             oRpt.DataDefinition.ParameterFields("Strana").ApplyCurrentValues(pvCollection)
 
             pvPN2.Value = TDolu1
+            pvCollection.Clear()
             pvCollection.Add(pvPN2)
             oRpt.DataDefinition.ParameterFields("TDolu1").ApplyCurrentValues(pvCollection)
 
             pvPN3.Value = TDolu2
+            pvCollection.Clear()
             pvCollection.Add(pvPN3)
             oRpt.DataDefinition.ParameterFields("TDolu2").ApplyCurrentValues(pvCollection)
         End If
@@ -269,14 +297,17 @@ Partial Public Class IzvPreglNal
         Dim pvPNal2 As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvPNal.Value = sSamoNesl
+            pvCollection.Clear()
             pvCollection.Add(pvPNal)
             oRpt.DataDefinition.ParameterFields("SamoNesl").ApplyCurrentValues(pvCollection)
 
             pvPNal1.Value = sStavki
+            pvCollection.Clear()
             pvCollection.Add(pvPNal1)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
 
             pvPNal2.Value = sGrpBy
+            pvCollection.Clear()
             pvCollection.Add(pvPNal2)
             ' This parameter is named GroupBy, unlike GrpBy in KngFakt and AnalKartKonto. Each
             ' name must match the one defined in the report.
@@ -294,6 +325,7 @@ Partial Public Class IzvPreglNal
         Dim pvSFN As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvSFN.Value = SoStavki
+            pvCollection.Clear()
             pvCollection.Add(pvSFN)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
         End If
@@ -302,6 +334,7 @@ Partial Public Class IzvPreglNal
         Dim pvGrp As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvGrp.Value = sGrp
+            pvCollection.Clear()
             pvCollection.Add(pvGrp)
             oRpt.DataDefinition.ParameterFields("Grupiraj").ApplyCurrentValues(pvCollection)
         End If
@@ -314,18 +347,22 @@ Partial Public Class IzvPreglNal
         Dim pvPT3 As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvPT.Value = sSamoEden
+            pvCollection.Clear()
             pvCollection.Add(pvPT)
             oRpt.DataDefinition.ParameterFields("SamoEden").ApplyCurrentValues(pvCollection)
 
             pvPT1.Value = sSamoPresm
+            pvCollection.Clear()
             pvCollection.Add(pvPT1)
             oRpt.DataDefinition.ParameterFields("SamoPresm").ApplyCurrentValues(pvCollection)
 
             pvPT2.Value = sPrikPresm
+            pvCollection.Clear()
             pvCollection.Add(pvPT2)
             oRpt.DataDefinition.ParameterFields("PrikPresm").ApplyCurrentValues(pvCollection)
 
             pvPT3.Value = sPrikPrev
+            pvCollection.Clear()
             pvCollection.Add(pvPT3)
             oRpt.DataDefinition.ParameterFields("PrikPrev").ApplyCurrentValues(pvCollection)
         End If
@@ -334,6 +371,7 @@ Partial Public Class IzvPreglNal
         Dim pvEDB As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvEDB.Value = EDB
+            pvCollection.Clear()
             pvCollection.Add(pvEDB)
             oRpt.DataDefinition.ParameterFields("EDB").ApplyCurrentValues(pvCollection)
         End If
@@ -342,6 +380,7 @@ Partial Public Class IzvPreglNal
         Dim pvBD As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pvBD.Value = BrDejnost
+            pvCollection.Clear()
             pvCollection.Add(pvBD)
             oRpt.DataDefinition.ParameterFields("BrDejnost").ApplyCurrentValues(pvCollection)
         End If
@@ -350,8 +389,8 @@ Partial Public Class IzvPreglNal
         Dim pvPrikazi As New CrystalDecisions.Shared.ParameterDiscreteValue()
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             ' Empties the collection shared by the setters before adding, so the Prikazi parameter
-            ' receives only this one value. The other setters in this class add to the collection
-            ' without clearing it.
+            ' receives only this one value. The other setters in this class clear the collection
+            ' the same way before each value.
             pvCollection.Clear()
             pvPrikazi.Value = Prik
             pvCollection.Add(pvPrikazi)
