@@ -159,7 +159,7 @@ Public Class IzvPreglOpisi
                 ' filter's own label with the "p-bez" text. The code and name are shown the same
                 ' way in both cases.
                 If (KF_KupOd = DaNe.Ne) Then
-                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-komint_od") & KupOd & "  " & KomintOdInst.ImeKup & "'"
+                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-komint_od") & KupOd & "  " & Replace(KomintOdInst.ImeKup, "'", "''") & "'"
                 Else
                     opisi1(iNi) += "'" & resOpisi.GetStrRob("p-bez") & KupOd & "  " & KomintOdInst.ImeKup & "'"
                 End If
@@ -824,7 +824,9 @@ Public Class IzvPreglOpisi
             .Close()
         End With
         ' Mid is 1-based, so a length of Len - 2 drops the ", " left after the last name.
-        SoTeksto = Mid(SoTeksto, 1, Len(SoTeksto) - 2)
+        If SoTeksto.EndsWith(", ") Then
+            SoTeksto = Mid(SoTeksto, 1, Len(SoTeksto) - 2)
+        End If
         Iminja += "'" & SoTeksto & "'"
         Return Iminja
     End Function
@@ -949,6 +951,14 @@ Public Class IzvPreglOpisi
             Gi += 1
         End If
 
+        If Brand <> "" OrElse KoiBrandovi <> "" Then
+            Gi += 1
+        End If
+
+        If Obj <> "" AndAlso KupOd <> "" Then
+            Gi += 1
+        End If
+
         If KDrugo1 <> "" OrElse KoiKDrugo1 <> "" Then
             Gi += 1
         End If
@@ -1041,12 +1051,12 @@ Public Class IzvPreglOpisi
             Gi += 1
         End If
 
-        ' Any non-empty KojaCena or SoDanok counts here, whatever its value.
-        If KojaCena <> "" Then
+        ' KojaCena and SoDanok count only for the values that write an item.
+        If KojaCena = "1" OrElse KojaCena = "2" OrElse KojaCena = "3" OrElse KojaCena = "4" Then
             Gi += 1
         End If
 
-        If SoDanok <> "" Then
+        If SoDanok = "D" OrElse SoDanok = "N" Then
             Gi += 1
         End If
 
