@@ -505,7 +505,7 @@ Partial Public Class IzvPreglOpst
     Public Shared Function IscistiCharExcelStoNeGiSaka(ByVal NslRepLW As String) As String
         ' This replaces characters Excel does not accept in sheet names. The brackets become the
         ' letters S and K.
-        Return NslRepLW.Replace("\", "-").Replace("/", "-").Replace("?", " ").Replace("*", " ").Replace("[", "S").Replace("]", "K")
+        Return NslRepLW.Replace("\", "-").Replace("/", "-").Replace("?", " ").Replace("*", " ").Replace("[", "S").Replace("]", "K").Replace(":", " ")
     End Function
 
     Private Shared Function DajPaperID(ByVal ImePrn As String, ByVal ImePaperKind As String) As Integer
@@ -705,7 +705,7 @@ Partial Public Class IzvPreglOpst
         KlucVoString = ""
         For iTekVo = 0 To KolkuPripadniMerge - 1
             If KlucVoString <> "" Then KlucVoString = KlucVoString & ","
-            KlucVoString = KlucVoString & acPripadniMerge(iTekVo)
+            KlucVoString = KlucVoString & OdTabela.Columns(aTrendKlucInt(iTekVo)).ColumnName
         Next
 
         ' Both row sets are sorted by the same keys so DodajMerge can walk them together in a
@@ -745,6 +745,7 @@ Partial Public Class IzvPreglOpst
                            ByVal wacTrendOpstiPolinja() As String, ByVal wTrendOpstiPolinjaKolku As Integer)
         Dim i As Integer
         Dim TekStatus, VoVred, OdVred As String
+        Dim iRazlika As Integer
 
         'proveri
         If (iTekVo >= wKolkuVoRows) Then
@@ -760,14 +761,14 @@ Partial Public Class IzvPreglOpst
         End If
         TekStatus = "="
         For i = 0 To wTrendKlucKolku - 1
-            ' Keys are read by column position in both tables and compared as text, so the key
-            ' columns must sit at the same positions in the current and trend tables.
-            VoVred = Konv.ObjVoStr(VoRows(iTekVo).Item(wacTrendKlucInt(i)))
-            OdVred = Konv.ObjVoStr(OdRows(iTekOd).Item(wacTrendKlucInt(i)))
-            If VoVred > OdVred Then
+            ' Keys are read by column position in both tables and compared by typed value, or as
+            ' text for strings, so the key columns must sit at the same positions in the current
+            ' and trend tables.
+            iRazlika = SporediKluc(VoRows(iTekVo).Item(wacTrendKlucInt(i)), OdRows(iTekOd).Item(wacTrendKlucInt(i)))
+            If iRazlika > 0 Then
                 TekStatus = ">"
                 Exit For
-            ElseIf VoVred < OdVred Then
+            ElseIf iRazlika < 0 Then
                 TekStatus = "<"
                 Exit For
             End If
@@ -791,4 +792,15 @@ Partial Public Class IzvPreglOpst
         End If
 
     End Sub
+    Private Shared Function SporediKluc(ByVal VoObj As Object, ByVal OdObj As Object) As Integer
+        If (VoObj IsNot Nothing) AndAlso (OdObj IsNot Nothing) AndAlso (Not TypeOf VoObj Is String) _
+           AndAlso (Not IsDBNull(VoObj)) AndAlso (VoObj.GetType Is OdObj.GetType) AndAlso (TypeOf VoObj Is IComparable) Then
+            Return CType(VoObj, IComparable).CompareTo(OdObj)
+        End If
+        Dim VoVred As String = Konv.ObjVoStr(VoObj)
+        Dim OdVred As String = Konv.ObjVoStr(OdObj)
+        If VoVred > OdVred Then Return 1
+        If VoVred < OdVred Then Return -1
+        Return 0
+    End Function
 End Class

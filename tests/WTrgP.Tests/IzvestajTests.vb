@@ -58,4 +58,14 @@ Public Class IzvestajTests
             Assert.Equal({"10 3101", "10 4", "10 3"}, List.Rows(2, 4).Select(Function(r) r.Cell(2).GetString() & " " & r.Cell(3).GetString()).ToArray())
         End Using
     End Sub
+
+    <Fact>
+    Public Sub NaslovSoDveTockiDavaImeNaListVoExcel()
+        ' A grid report's title names the sheet of its Excel export (ExcelGenerator); Excel allows
+        ' no colon in a sheet name, so a title such as "Promet: 2027" made the export fail.
+        Using Kniga As New XLWorkbook()
+            Dim List As IXLWorksheet = Kniga.Worksheets.Add(WTrgP.IzvPreglOpst.IscistiCharExcelStoNeGiSaka("Promet: 2027"))
+            Assert.Equal("Promet  2027", List.Name)
+        End Using
+    End Sub
 End Class
