@@ -142,6 +142,9 @@ Partial Public Class IzvPreglOpst
         Dim dRazl As Decimal
         Dim dProcRazl As Decimal
 
+        If wPretposledna = "" Then
+            Exit Sub
+        End If
         dPretPosldn = Konv.ObjVoDec(wSpecRow(wPretposledna))
         dPosledna = Konv.ObjVoDec(wSpecRow(wPosledna))
 
@@ -248,6 +251,9 @@ Partial Public Class IzvPreglOpst
                     cNeso = wRow("Neso").ToString.Trim
                     If cNeso <> "" Then
                         cDok = wRow("Dokument").ToString.Trim
+                        If cDok.IndexOf("-") < 0 OrElse cDok.IndexOf("/") < cDok.IndexOf("-") Then
+                            Continue For
+                        End If
                         ' Dokument is read as type-number/year. "PR-123/24" gives type "PR",
                         ' number "123" and year "24". Only rows with a non-empty Neso are printed.
                         cTipDok = cDok.Substring(0, cDok.IndexOf("-"))
