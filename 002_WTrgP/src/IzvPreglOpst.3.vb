@@ -137,8 +137,9 @@ Partial Public Class IzvPreglOpst : Inherits System.Windows.Forms.Form
                     If .ShowDialog = DialogResult.OK Then
                         sKadeExcel = .FileName
                     Else
-                        ' Cancelling the dialog ends Startuvaj here, before sPaperFormat is
-                        ' cleared below.
+                        ' Cancelling the dialog ends Startuvaj here, after sPaperFormat is
+                        ' cleared.
+                        sPaperFormat = ""
                         Return
                     End If
                 End With
@@ -162,7 +163,7 @@ Partial Public Class IzvPreglOpst : Inherits System.Windows.Forms.Form
             End If
         End If
         ' Clears the Shared paper format so the next report does not inherit it. The early Return
-        ' on a cancelled Excel dialog skips this line.
+        ' on a cancelled Excel dialog clears it before leaving.
         sPaperFormat = ""
     End Sub
     Private Sub CistoStartuvaj(ByVal acSpremniVrednosti As Object(), ByVal SufiksXml As String, _
@@ -384,6 +385,7 @@ Partial Public Class IzvPreglOpst : Inherits System.Windows.Forms.Form
             Else
                 pdvImePret.Value = Zemi.ImePret
             End If
+            pvCollection.Clear()
             pvCollection.Add(pdvImePret)
             oRpt.DataDefinition.ParameterFields("IMEPRET").ApplyCurrentValues(pvCollection)
             If sAdresaOE <> "" Then
@@ -393,6 +395,7 @@ Partial Public Class IzvPreglOpst : Inherits System.Windows.Forms.Form
             Else
                 pdvAdresa.Value = Zemi.AdresaPret
             End If
+            pvCollection.Clear()
             pvCollection.Add(pdvAdresa)
             oRpt.DataDefinition.ParameterFields("ADRESA").ApplyCurrentValues(pvCollection)
             sJazik = Zemi.JazikIzv
@@ -410,6 +413,7 @@ Partial Public Class IzvPreglOpst : Inherits System.Windows.Forms.Form
             Else
                 pdvSMesto.Value = Zemi.MestoPret & sJazik
             End If
+            pvCollection.Clear()
             pvCollection.Add(pdvSMesto)
             oRpt.DataDefinition.ParameterFields("SMESTO").ApplyCurrentValues(pvCollection)
             ' The shading colour is only read from Zemi for screen output or when RepShading is
