@@ -457,6 +457,24 @@ Partial Public Class IzvPreglOpst
                         mySubreportObject = CType(MyObject, _
                                 CrystalDecisions.CrystalReports.Engine.SubreportObject)
                         mySubReportDoc = mySubreportObject.OpenSubreport(mySubreportObject.SubreportName)
+                        ' Value fields inside the subreport are hidden by the same name rules.
+                        For Each subSection As CrystalDecisions.CrystalReports.Engine.Section In mySubReportDoc.ReportDefinition.Sections
+                            For Each subObject As CrystalDecisions.CrystalReports.Engine.ReportObject In subSection.ReportObjects
+                                If subObject.Kind = CrystalDecisions.Shared.ReportObjectKind.FieldObject Then
+                                    myFieldObject = CType(subObject, _
+                                            CrystalDecisions.CrystalReports.Engine.FieldObject)
+                                    If myFieldObject.DataSource.FormulaName.ToLower Like "*vred*" Or
+                                        myFieldObject.DataSource.FormulaName.ToLower Like "*cen*" OrElse
+                                        myFieldObject.DataSource.FormulaName.ToLower Like "*razl*" OrElse
+                                        myFieldObject.DataSource.FormulaName.ToLower Like "*vr_*" OrElse
+                                        myFieldObject.DataSource.FormulaName.ToLower Like "*vrnab*" OrElse
+                                        myFieldObject.DataSource.FormulaName.ToLower Like "*vrprod*" OrElse
+                                        myFieldObject.DataSource.FormulaName.ToLower Like "*vk_*" Then
+                                        myFieldObject.ObjectFormat.EnableSuppress = True
+                                    End If
+                                End If
+                            Next
+                        Next
                 End Select
             Next MyObject
         Next
