@@ -426,7 +426,7 @@ Partial Public Class IzvPreglOpst
           ElseIf bDataGridIfc.KoloniZaLW(iZ).TipNaKolona = "D" Then
             tipKolona = GetType(DateTime)
           ElseIf bDataGridIfc.KoloniZaLW(iZ).TipNaKolona = "DT" Then
-            tipKolona = GetType(DateAndTime)
+            tipKolona = GetType(DateTime)
           Else
             tipKolona = GetType(String)
           End If
