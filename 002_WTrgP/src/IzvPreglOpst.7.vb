@@ -59,7 +59,7 @@ Partial Public Class IzvPreglOpst
                         ElseIf poslExl = "D" Then
                             TipAsfvo = GetType(DateTime)
                         ElseIf poslExl = "DT" Then
-                            TipAsfvo = GetType(Microsoft.VisualBasic.DateAndTime)
+                            TipAsfvo = GetType(DateTime)
                         ElseIf poslExl = "P" Then
                             TipAsfvo = GetType(Byte())
                         Else
