@@ -184,7 +184,7 @@ Partial Public Class IzvPreglOpst
 
             ' A whole-grid point size takes precedence over the grid font setting.
             If bSlikiParam.FontGridCelTocki > 0 Then
-                dgIzv.Font = New Font(TekProm.fontTek, bSlikiParam.FontGridCelTocki)
+                dgIzvSega.Font = New Font(TekProm.fontTek, bSlikiParam.FontGridCelTocki)
             Else
                 dgIzvSega.FontPostavi(bFontGrid)
             End If
@@ -559,6 +559,7 @@ Partial Public Class IzvPreglOpst
 
         Dim grGraf As Graphics = System.Drawing.Graphics.FromHwnd(TekForma.Handle)
         Dim stLowercase As SizeF = grGraf.MeasureString(abc, TekForma.Font)
+        grGraf.Dispose()
 
         ' Average width over the 26 capital letters. A measured width of 182 px gives 7.
         NajdiProsSirChar = CInt(stLowercase.Width / abc.Length)
