@@ -371,12 +371,16 @@ Partial Public Class IzvPreglOpst
                         If SubSubKolona > 0 Then
                             For iSubSub = 0 To SubSubKolona - 1
                                 SubSubTekSuma(iSubSub)(KoloniIndex) += rSumaBezTreciPlusRed
-                                SubSubSubKolku(iSubSub) += 1
                             Next
 
                         End If
                     End If
                 Next
+                If SubSubKolona > 0 Then
+                    For iSubSub = 0 To SubSubKolona - 1
+                        SubSubSubKolku(iSubSub) += 1
+                    Next
+                End If
                 For KoloniIndex = 0 To BrBrojaci
                     ' "G" counters get the 1-based position within the current group.
                     If acBrojaciSubtot(KoloniIndex) = "G" Then
@@ -564,6 +568,7 @@ Partial Public Class IzvPreglOpst
         wPoslNivoDodadeno = -1
         Dim iSubSub As Integer
         Dim SubSubGrBroj, SubPom As Integer
+        Dim PrethKolku As Integer = 0
 
         SubPom = 0
         For iSubSub = 0 To SubSubKolku - 1
@@ -579,11 +584,11 @@ Partial Public Class IzvPreglOpst
                 ' With wSpoiSubIsti = "D", a subtotal that would only repeat another is skipped.
                 ' For the first closed level, that is when its count equals the enclosing detail
                 ' group. For deeper closed levels, it is when the count equals the previous level.
-                ' SubPom > 1 guarantees iSubSub - 1 is not below zero.
+                ' PrethKolku keeps the previous level's count from before its reset below.
                 If wSpoiSubIsti <> "D" OrElse SubPom <> 1 OrElse _
                 acKolkuVoGrupata(iSubSub) <> wKolkuVoGrupataDetalna Then
                     If wSpoiSubIsti <> "D" OrElse SubPom <= 1 OrElse _
-                    acKolkuVoGrupata(iSubSub) <> acKolkuVoGrupata(iSubSub - 1) Then
+                    acKolkuVoGrupata(iSubSub) <> PrethKolku Then
                         DodajSubTotal(SubSubGrBroj - 1, Tabela, acBeseGroup, acGrupi, _
                         NasRasporedKoloni, IdSumi, SubSubTekSuma(iSubSub), _
                         iwRedTabela, wKolku, False, acKolkuVoGrupata(iSubSub), _
@@ -594,6 +599,7 @@ Partial Public Class IzvPreglOpst
                 ' Arrays are reference types even when passed ByVal, so resetting the count and
                 ' sums here also clears them in the caller. The reset happens whether or not a
                 ' subtotal row was added.
+                PrethKolku = acKolkuVoGrupata(iSubSub)
                 acKolkuVoGrupata(iSubSub) = 0
                 SubSubNulSum(SubSubTekSuma, iSubSub)
             End If
@@ -623,6 +629,7 @@ Partial Public Class IzvPreglOpst
 
         Dim iSubSub As Integer
         Dim SubSubGrBroj, SubPom As Integer
+        Dim PrethKolku As Integer = 0
 
         SubPom = 0
         For iSubSub = 0 To SubSubKolku - 1
@@ -632,13 +639,14 @@ Partial Public Class IzvPreglOpst
             If wSpoiSubIsti <> "D" OrElse SubPom <> 1 OrElse _
             acKolkuVoGrupata(iSubSub) <> wKolkuVoGrupataDetalna Then
                 If wSpoiSubIsti <> "D" OrElse SubPom <= 1 OrElse _
-                    acKolkuVoGrupata(iSubSub) <> acKolkuVoGrupata(iSubSub - 1) Then
+                    acKolkuVoGrupata(iSubSub) <> PrethKolku Then
                     DodajSubTotal(SubSubGrBroj - 1, Tabela, acBeseGroup, acGrupi, _
                     NasRasporedKoloni, IdSumi, SubSubTekSuma(iSubSub), _
                     iwRedTabela, wKolku, False, acKolkuVoGrupata(iSubSub), _
                     DetalniRediciGrupa, acPocIndexGrupa(iSubSub), wSumaPredPodatoci)
                 End If
             End If
+            PrethKolku = acKolkuVoGrupata(iSubSub)
             acKolkuVoGrupata(iSubSub) = 0
             SubSubNulSum(SubSubTekSuma, iSubSub)
         Next
