@@ -252,9 +252,13 @@ Public Class IzvPreglOpstBrz
                 Msg.Kazi("probaj-preview")
             End If
         Catch ex As ArithmeticException
-            If Not Me.GridSredi(Me.dsTek, Me.dgIzv, Me.sImeStProc, acSpremniVrednosti, SufiksXml, FiltTab, True, Nothing) Then
-                Msg.Kazi("probaj-preview")
-            End If
+            Try
+                If Not Me.GridSredi(Me.dsTek, Me.dgIzv, Me.sImeStProc, acSpremniVrednosti, SufiksXml, FiltTab, True, Nothing) Then
+                    Msg.Kazi("probaj-preview")
+                End If
+            Catch ex2 As Exception
+                MsgBox(ex2.Message)
+            End Try
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -930,7 +934,9 @@ Public Class IzvPreglOpstBrz
     Protected Function NajdiProsSirChar(ByVal TekForma As System.Windows.Forms.Form) As Integer
         ' Gives the average character width of the form's font: the measured width of the alphabet
         ' divided by 26. Example: 208 px gives 8.
-        Return Convert.ToInt32((Drawing.Graphics.FromHwnd(TekForma.Handle).MeasureString("ABCDEFGHIJKLMNOPQRSTUVWXYZ", TekForma.Font).Width / 26))
+        Using gMeri As Drawing.Graphics = Drawing.Graphics.FromHwnd(TekForma.Handle)
+            Return Convert.ToInt32((gMeri.MeasureString("ABCDEFGHIJKLMNOPQRSTUVWXYZ", TekForma.Font).Width / 26))
+        End Using
     End Function
 
     ''' <summary>
@@ -1481,7 +1487,9 @@ Public Class IzvPreglOpstBrz
                 If IstaEGrupata(iBrojNew, acBeseGrupi, wGrupiAray, Tabela.Rows(iBroj)) = False Then
 
                     ' 18.01.2006
-                    If wKolkuRediciVoGrupata > 1 OrElse Skrati1Grp = "N" OrElse DetalniRediciGrupa = "N" Then
+                    If wKolkuRediciVoGrupata = 0 Then
+                        ' No group has ended yet, so nothing is inserted.
+                    ElseIf wKolkuRediciVoGrupata > 1 OrElse Skrati1Grp = "N" OrElse DetalniRediciGrupa = "N" Then
                         ' This branch is reached only when the closing group has more than one
                         ' row, Skrati1Grp is "N", or detail rows are hidden. Otherwise a
                         ' single-row group gets just a blank row, and only when
