@@ -464,9 +464,9 @@ Public Class IzvPreglOpstPick
             MNG.ColumnHeaderHeight = HeadVisina
         End If
 
-        ' A sorted copy takes priority, then a subtotal-only table, then the cross-tab, else the
+        ' A subtotal-only table takes priority, then a sorted copy, then the cross-tab, else the
         ' procedure's own table.
-        If PodrediPo = "" Then
+        If PodrediPo = "" OrElse (GrupiranjePo <> "" AndAlso DetalniRediciGrupa = "N") Then
             If GrupiranjePo <> "" AndAlso DetalniRediciGrupa = "N" Then
                 MNG.DataMember = "Grupirana"
                 MNG.InicirajKolkuRediciStabilno(dsSega.Tables(MNG.DataMember).Rows.Count, dsSega.Tables(MNG.DataMember))
@@ -604,6 +604,7 @@ Public Class IzvPreglOpstPick
         ' This gives the average capital-letter width, e.g. 260 px for 26 letters gives 10. The
         ' Single is rounded to Integer on return.
         Prosek = wG.MeasureString("ABCDEFGHIJKLMNOPQRSTUVWXYZ", TekForma.Font).Width / 26
+        wG.Dispose()
         Return Prosek
 
     End Function
@@ -772,7 +773,11 @@ Public Class IzvPreglOpstPick
         If UBound(AcOstPod) <> UBound(CrTabOstPodTipAcUnsnt) Then
             Return False
         End If
-        UBOstPod = UBound(AcOstPod)
+        If CrTabOstPod.Trim = "" Then
+            UBOstPod = -1
+        Else
+            UBOstPod = UBound(AcOstPod)
+        End If
 
         For i = 0 To UBOstPod
             CrTabela.Columns.Add(AcOstPod(i), DataGridIfc.GridVratiTip(CrTabOstPodTipAcUnsnt(i)))
@@ -1152,6 +1157,9 @@ Public Class IzvPreglOpstPick
             UbAcGrupi = UBound(ACIdTutaGrupi)
             ReDim AcUnsi(UbAcGrupi)
             InicGrupa(UbAcGrupi, AcUnsi)
+            If KolkuRedici > 0 Then
+                PamtiNovaGrupa(UbAcGrupi, AcUnsi, ACIdTutaGrupi, Tabela.Rows(0))
+            End If
 
             idx = 0
             ' A group change is seen only between neighbouring rows, so rows must already be
