@@ -33,8 +33,10 @@ Public Class IzvPreglPlan
 
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
+            pvCollection.Clear()
             pv2.Value = BrPeriodi
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("BrPeriodi").ApplyCurrentValues(pvCollection)
@@ -52,13 +54,16 @@ Public Class IzvPreglPlan
 
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Vreme1
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Vreme").ApplyCurrentValues(pvCollection)
 
+            pvCollection.Clear()
             pv2.Value = Vreme2
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("Vreme2").ApplyCurrentValues(pvCollection)
 
+            pvCollection.Clear()
             pv3.Value = Podr
             pvCollection.Add(pv3)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
