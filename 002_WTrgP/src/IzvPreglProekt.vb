@@ -22,9 +22,9 @@ Public Class IzvPreglProekt
     Public dDatDokOd As DateTime
     Public dDatDokDo As DateTime
     ''' <summary>
-    ''' Acts only for sp_proekt_pregl_art and sp_proekt_pregl_dok. Any other procedure, or any
-    ''' exception, which is caught silently, leaves fPostoi False and ends in the "Nema nareden
-    ''' izvestaj" message.
+    ''' Acts only for sp_proekt_pregl_art and sp_proekt_pregl_dok. Any other procedure leaves
+    ''' fPostoi False and ends in the "Nema nareden izvestaj" message. An exception shows its own
+    ''' message instead.
     ''' </summary>
     Protected Overrides Sub SprovediOdNestoStoIzbra(ByVal TekRedNulaBaziran As Integer, ByVal ImeNaPoleto As String)
         Dim fPostoi As Boolean
@@ -162,7 +162,8 @@ Public Class IzvPreglProekt
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
+            Exit Sub
         End Try
 
         If Not fPostoi Then MsgBox("Nema nareden izvestaj")
