@@ -87,7 +87,7 @@ Public Class IzvPreglSMR
                 DaliImaAkcija = True
                 StrSifArt = gTabelata.Rows(TekRedNulaBaziran).Item("Sifra_Art").ToString
                 StrSDatDok = ""
-                StrDDatDok = ""
+                StrDDatDok = sDatum.ToShortDateString
                 IzvMater.KarticaArt("G", gSifraOe, StrSifArt, "", StrSDatDok, StrDDatDok, _
                                     RastiOpagja.Rastecki, gGrupaOe, DaNe.Ne, "", DaNe.Ne)
                 GoTo 1
@@ -178,7 +178,7 @@ Public Class IzvPreglSMR
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
 
