@@ -1273,6 +1273,7 @@ Public Class IzvProizvodstvo
             .Parameters.Add("@PrethVlKgr", SqlDbType.Decimal)
             .Parameters("@PrethVlKgr").Value = DBNull.Value
             .Parameters("@PrethVlKgr").Scale = 4
+            .Parameters("@PrethVlKgr").Direction = ParameterDirection.Output
 
             .Parameters.Add("@PrethIzlBr", SqlDbType.Decimal)
             .Parameters("@PrethIzlBr").Value = DBNull.Value

@@ -3,8 +3,7 @@
 -- in the units of group @Koi_OE (SGrOrg) in the period, of document type @Sifra_Dok and supplier
 -- @Dobavuvac (NULL: any), in and out, with the running balance from the opening one; the output
 -- parameters give the pieces and weight taken in and given out before the period. The price and
--- value are with the item's tax when @SoDDV is 'D'. @PrethVlKgr is added without an output
--- direction, so it goes in as NULL and nothing comes back in it.
+-- value are with the item's tax when @SoDDV is 'D'.
 SELECT x.*,
     o.VlBr - o.IzlBr + SUM(x.VlBr - x.IzlBr) OVER (ORDER BY x.Datum_Dok, x.DokID) AS SaldoBr,
     o.VlKgr - o.IzlKgr + SUM(x.VlKgr - x.IzlKgr) OVER (ORDER BY x.Datum_Dok, x.DokID) AS SaldoKgr
@@ -27,7 +26,7 @@ FROM (SELECT s.DokID, d.Sifra_oe, d.Sifra_dok, d.Broj_dok, date(d.Datum_dok) AS 
        AND @Datum_Od IS NOT NULL AND date(d.Datum_dok) < date(@Datum_Od)) o
 ORDER BY x.Datum_Dok, x.DokID;
 SELECT COALESCE(SUM(CASE d.VlIzl WHEN 'V' THEN s.Alt_Kolic END), 0) AS PrethVlBr, COALESCE(SUM(CASE d.VlIzl WHEN 'I' THEN s.Alt_Kolic END), 0) AS PrethIzlBr,
-    COALESCE(SUM(CASE d.VlIzl WHEN 'I' THEN s.Kolic END), 0) AS PrethIzlKgr
+    COALESCE(SUM(CASE d.VlIzl WHEN 'V' THEN s.Kolic END), 0) AS PrethVlKgr, COALESCE(SUM(CASE d.VlIzl WHEN 'I' THEN s.Kolic END), 0) AS PrethIzlKgr
 FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID
 WHERE s.Sifra_Art = @Sifra_Art AND (d.Sifra_oe = @Sifra_Oe OR (@Sifra_Oe IS NULL AND (@Koi_OE IS NULL
     OR d.Sifra_oe IN (SELECT g.Sifra_OE FROM SGrOrg g WHERE g.Sif_GrOrg = @Koi_OE))))
