@@ -1144,6 +1144,9 @@ Public Class IzvSMR
 
         End With
 
+        If Val <> "" Then strUslov = strUslov & vbCrLf & Val
+        If strUslovDrugo(0) <> "" Then strUslov = strUslov & vbCrLf & strUslovDrugo(0)
+        If strUslovDrugo(1) <> "" Then strUslov = strUslov & vbCrLf & strUslovDrugo(1)
         Rpt = New IzvPreglSMR(ImeReportCrExe, strUpit, NazivNaReport, SodrzinaNaKriterium, strUslov, Nothing, Nothing)
         Rpt.AdminOpcii = wAdminOpcii
 
