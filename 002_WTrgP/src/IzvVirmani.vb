@@ -218,6 +218,8 @@ Public Class IzvVirmani
                   sBankaNal = ""
                End If
             Else
+               sSmetkaNal = ""
+               sBankaNal = ""
                If KojaBanka <> "" Then
                   Dim tekskb As New BazaKBanki
                   ' The BazaKBanki row holds a bank code, which the lookup below replaces with the
@@ -245,6 +247,12 @@ Public Class IzvVirmani
             ' The tax number is set only when the client lookup succeeds. It takes precedence over
             ' BrLK for @Broj_Db_Lk.
             sDBRNal = BezCrti(TekstKomit.Danocen)
+         Else
+            sNalogodavac = ""
+            sMestoNal = ""
+            sSmetkaNal = ""
+            sBankaNal = ""
+            sDBRNal = ""
          End If
 
          ' PP40 skips the recipient lookup. The raw Primac code goes into sPrimac, and the
@@ -304,6 +312,12 @@ Public Class IzvVirmani
                   End If
 
                End If
+            Else
+               sPrimac = ""
+               sMestoPrim = ""
+               sDBRPrim = ""
+               sSmetkaPrim = ""
+               sBankaPrim = ""
             End If
          Else
             sPrimac = Primac
@@ -477,6 +491,7 @@ Public Class IzvVirmani
          End With
       Catch ex As Exception
          MessageBox.Show(ex.Message)
+         Exit Sub
       End Try
 
       ' Prints only when neither SamoSave nor SamoBrisi is Da.
@@ -2223,6 +2238,15 @@ Public Class IzvVirmani
          End If
 
       End If
+
+      fPomosniGore.Dispose()
+      fPomosniDolu.Dispose()
+      fZglavje.Dispose()
+      fArtikl.Dispose()
+      fPomosniGoreK.Dispose()
+      fPomosniDoluK.Dispose()
+      fZglavjeK.Dispose()
+      fArtiklK.Dispose()
 
       e.HasMorePages = False
 
