@@ -322,6 +322,8 @@ Public Class IzvVirmaniTX
                     End If
                 Else
                     'ako vo tabelata e definirana druga banka na komitentot
+                    sSmetkaNal = ""
+                    sBankaNal = ""
                     If KojaBanka <> "" Then
                         cKBan = New BazaKBanki
                         If cKBan.Podigni(Nalogodavac, KojaBanka, PodigniOpcii.Postoecki, greska) Then
@@ -386,6 +388,9 @@ Public Class IzvVirmaniTX
                 End If
             Else
                 sPrimac = Primac
+                sMestoPrim = ""
+                sSmetkaPrim = ""
+                sBankaPrim = ""
             End If
         Else
             Msg.Por("VnNalogPrim")
@@ -559,7 +564,7 @@ Public Class IzvVirmaniTX
         sSifra = Sifra
         sNacin = Nacin
         sDatUpl = DatUpl
-        sDatVal = DatVal
+        sDatVal = ""
         sMstUpl = Mesto
         Stampac = Pecatar
         DecSep = ZemiVirman.ZemiPret("DecSep")
@@ -1027,7 +1032,7 @@ Public Class IzvVirmaniTX
     End Sub
     ''' <summary>
     ''' Draws one field in one of three ways. A non-zero iRast draws each character spaced
-    ''' apart. At zero spacing, text starting with a space or "*" goes right-aligned into the
+    ''' apart. At zero spacing, amount text starting with a space or "*" goes right-aligned into the
     ''' amount box, and other text is drawn at x, y or wrapped in the Cel box. An error is shown
     ''' in a message box and the remaining fields still print.
     ''' </summary>
@@ -1059,9 +1064,9 @@ Public Class IzvVirmaniTX
                 ' Drawing happens only while the printer settings are valid; otherwise the
                 ' PecNotOK message is shown instead.
                 If pd.PrinterSettings.IsValid Then
-                    ' At zero spacing, text that starts with a space or "*" lands flush right
-                    ' in the amount box at iIznosX/iIznosY, whatever x and y were passed.
-                    If Left(sText, 1) = " " Or Left(sText, 1) = "*" Then
+                    ' At zero spacing, amount text that starts with a space or "*" lands flush
+                    ' right in the amount box at iIznosX/iIznosY.
+                    If x = iIznosX + MargHor And y = iIznosY + MargVert And (Left(sText, 1) = " " Or Left(sText, 1) = "*") Then
                         e.Graphics.DrawString(sText, fKojFont, Brushes.Black, rect2, drawFormatSredina)
                     Else
                         If rect = DaNe.Ne Then
@@ -1275,6 +1280,7 @@ Public Class IzvVirmaniTX
         If Not NapraviZapis Then Exit Sub
         Dim SKomint As String = ""
         PSifKom = New BazaKomint
+        Danocen_Nal = ""
         Dim greska As Greski
 
         ' SifKup starts as the client code and is replaced by a printable block: the name,
@@ -1311,6 +1317,7 @@ Public Class IzvVirmaniTX
         End If
         Dim SBanka As String = ""
         PSifBanka = New BazaKomint
+        Danocen_Prim = ""
         ' The bank is read from the client table (BazaKomint), so its name, address, tax
         ' number and MatBr are built the same way as for the client.
         If PSifBanka.Podigni(SifBanka, PodigniOpcii.Postoecki, greska) Then
@@ -1721,11 +1728,12 @@ Public Class IzvVirmaniTX
             e.Graphics.DrawString(FOB, fLat, Brushes.Black, MargX + FOBX, MargY + FOBY)
             e.Graphics.DrawString(CF, fLat, Brushes.Black, MargX + CFX, MargY + CFY)
             e.Graphics.DrawString(CIF, fLat, Brushes.Black, MargX + CIFX, MargY + CIFY)
-            ' "N" or "2" marks the first box, and "K" marks the box NalKorHOff to the right.
+            ' "N" or "2" marks the first box, and "K" or "2" marks the box NalKorHOff to the right.
             ' Any other value marks neither.
             If NalKor = "N" Or NalKor = "2" Then
                 e.Graphics.DrawString("X", fLat, Brushes.Black, MargX + NalKorX, MargY + NalKorY)
-            ElseIf NalKor = "K" Or NalKor = "2" Then
+            End If
+            If NalKor = "K" Or NalKor = "2" Then
                 e.Graphics.DrawString("X", fLat, Brushes.Black, MargX + NalKorX + NalKorHOff, MargY + NalKorY)
             End If
             If DrugoProvOpis <> "" Then
@@ -1751,6 +1759,10 @@ Public Class IzvVirmaniTX
                 End If
             End If
         End If
+        For Each f As Font In New Font() {fLat, fLat1, fLatb, fLatsit, fKir, fKir1, fKirb, fKirsit, fLat12, fKir12}
+            f.Dispose()
+        Next
+        sit.Dispose()
         e.HasMorePages = False
     End Sub
     ''' <summary>
@@ -1915,6 +1927,10 @@ Public Class IzvVirmaniTX
             e.Graphics.DrawString(MestoDatum1450, fLat, Brushes.Black, MargX + MestoDatum1450X, MargY + MestoDatum1450Y)
         End If
 
+        For Each f As Font In New Font() {fLat, fLat1, fLatb, fLatsit, fKir, fKir1, fKirb, fKirsit, fLat12, fKir12}
+            f.Dispose()
+        Next
+        sit.Dispose()
         e.HasMorePages = False
     End Sub
 #End Region
