@@ -120,7 +120,7 @@ Imports System.IO
             For Each keks In kolekcija
                 Dim ss As String = keks.ToString()
                 Dim vr As String = Konv.ObjVoStr(htParam(keks))
-                drParam(keks.ToString()) = htParam(keks)
+                drParam(keks.ToString()) = vr
             Next
             dt.Rows.Add(drParam)
             dt.AcceptChanges()
@@ -193,11 +193,11 @@ Imports System.IO
 
 
         Dim retVal As Boolean = False
+        Dim fs As FileStream = Nothing
 
         Try
             ' Open the file containing the data that you want to deserialize.
 
-            Dim fs As FileStream
             Dim sPath As String
 
             Dim htEnumerator As IDictionaryEnumerator
@@ -241,6 +241,8 @@ Imports System.IO
             MsgBox("Greska: " & ex.Message, MsgBoxStyle.Critical, "CitajBIN")
             retVal = False
 
+        Finally
+            If fs IsNot Nothing Then fs.Close()
         End Try
 
         Return retVal
@@ -252,11 +254,13 @@ Imports System.IO
 
         Dim retVal As Boolean = False
 
+        Dim fs As FileStream = Nothing
+
         Try
 
             ' Store the object in the stream
             '  with the BinaryFormatter.
-            Dim fs As FileStream = New FileStream(sPateka, FileMode.Create)
+            fs = New FileStream(sPateka, FileMode.Create)
             Dim formatter As System.Runtime.Serialization.Formatters.Binary.BinaryFormatter = New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
             ' This writes the Konf argument, not this instance. Only null-argument and
@@ -273,6 +277,8 @@ Imports System.IO
         Catch ex As System.Runtime.Serialization.SerializationException
             MsgBox(ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "SnimiBIN - SerEx")
 
+        Finally
+            If fs IsNot Nothing Then fs.Close()
         End Try
 
         Return retVal
