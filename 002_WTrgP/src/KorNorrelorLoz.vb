@@ -220,36 +220,41 @@ Public Class KorNorrelorLoz
 
 #Region "Funkcii za poinakvi tipovi na avtorizacija"
     Public Shared Function Avtoriziraj() As Boolean
-        Dim wForm As New KorNorrelorLoz
-        wForm.ShowDialog()
-        Return wForm.KorValidiran
+        Using wForm As New KorNorrelorLoz
+            wForm.ShowDialog()
+            Return wForm.KorValidiran
+        End Using
     End Function
     Public Shared Function Avtoriziraj_Alt() As Boolean
-        Dim wForm As New KorNorrelorLoz
-        wForm.PodTipLoz = PodTipoviLoz.DeviznaKalk
-        wForm.ShowDialog()
-        Return wForm.KorValidiran
+        Using wForm As New KorNorrelorLoz
+            wForm.PodTipLoz = PodTipoviLoz.DeviznaKalk
+            wForm.ShowDialog()
+            Return wForm.KorValidiran
+        End Using
     End Function
 
     Public Shared Function AvtorizirajBrisenjeNaBaza() As Boolean
-        Dim wForm As New KorNorrelorLoz
-        wForm.PodTipLoz = PodTipoviLoz.BrisenjeBaza
-        wForm.ShowDialog()
-        Return wForm.KorValidiran
+        Using wForm As New KorNorrelorLoz
+            wForm.PodTipLoz = PodTipoviLoz.BrisenjeBaza
+            wForm.ShowDialog()
+            Return wForm.KorValidiran
+        End Using
     End Function
 
     Public Shared Function AvtorizirajIzlezOdPoleGrid() As Boolean
-        Dim wForm As New KorNorrelorLoz
-        wForm.PodTipLoz = PodTipoviLoz.IzlezPoleGrid
-        wForm.ShowDialog()
-        Return wForm.KorValidiran
+        Using wForm As New KorNorrelorLoz
+            wForm.PodTipLoz = PodTipoviLoz.IzlezPoleGrid
+            wForm.ShowDialog()
+            Return wForm.KorValidiran
+        End Using
     End Function
 
     Public Shared Function AvtorizirajIzlezOdRedicaGrid() As Boolean
-        Dim wForm As New KorNorrelorLoz
-        wForm.PodTipLoz = PodTipoviLoz.IzlezRedicaGrid
-        wForm.ShowDialog()
-        Return wForm.KorValidiran
+        Using wForm As New KorNorrelorLoz
+            wForm.PodTipLoz = PodTipoviLoz.IzlezRedicaGrid
+            wForm.ShowDialog()
+            Return wForm.KorValidiran
+        End Using
     End Function
 
     Public Property PodTipLoz() As PodTipoviLoz
