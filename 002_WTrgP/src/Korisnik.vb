@@ -50,10 +50,11 @@ Public Class Korisnik
     ''' validated.
     ''' </summary>
     Public Function PrijaviSe() As Boolean
-        Dim Naj As KorNajavi = New KorNajavi
-        Naj.ShowDialog()
-        bImaEksternaKonekcija = Naj.EksternaKonekcija
-        Return Naj.KorValidiran
+        Using Naj As KorNajavi = New KorNajavi
+            Naj.ShowDialog()
+            bImaEksternaKonekcija = Naj.EksternaKonekcija
+            Return Naj.KorValidiran
+        End Using
     End Function
 
     ''' <summary>
