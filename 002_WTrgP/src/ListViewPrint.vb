@@ -45,6 +45,7 @@ Public Class ListViewPrint
     Private mReportOpis As String
     Private mReportOpisD As String
     Private mOpisFont As Object = New Font(TekProm.fontTek, 8)
+    Private mEnOpisFont As Font
     Private mRepeatOpis As Boolean = True
     Private iiEnter As Integer = 0
     ''' <summary>
@@ -624,9 +625,9 @@ Public Class ListViewPrint
 
         ' Print the report header line
         CurPt = relfob
-        ' The header line is drawn only when a title is set. Its height was reserved whenever
-        ' sImePret is non-blank.
-        If mReportTitle <> "" Then
+        ' The header line is drawn whenever sImePret is non-blank, matching the height reserved
+        ' for it.
+        If Trim$(sImePret) <> "" And (mRowFrom = 0 Or mRepeatTitle) Then
             e.Graphics.DrawString(sImePret, CType(mOpisFont, Font), Brushes.Black, CSng(CurPt), CSng(RellMargin))
             RellMargin = RellMargin + ((mOpisFont.height) * yScale * 1.2)
         End If
@@ -643,7 +644,11 @@ Public Class ListViewPrint
 
             ' This replaces mOpisFont for this page and every later page and run, not just the
             ' page label.
-            If JazikZaPec = "EN" Then StrBr = modPrv.resTek.GetStrRob("p-strEN") & ": " : mOpisFont = New Font("Tahoma", 8)
+            If JazikZaPec = "EN" Then
+                StrBr = modPrv.resTek.GetStrRob("p-strEN") & ": "
+                If mEnOpisFont Is Nothing Then mEnOpisFont = New Font("Tahoma", 8)
+                mOpisFont = mEnOpisFont
+            End If
 
             If mPagesWide > 1 Then
                 If mStart = 0 Then
@@ -677,8 +682,10 @@ Public Class ListViewPrint
             ' wider than the page starts at the left margin.
             PrintPoint = CLng(PageWidth - TitleSize) \ 2
             If PrintPoint < 0 Then PrintPoint = 0
-            e.Graphics.DrawString(mReportTitle, CType(mTitleFont, Font), Brushes.Black, CSng(relfob + PrintPoint), CSng(RellMargin))
-            RellMargin = RellMargin + ((mTitleFont.height) * yScale * 1.5)
+            If mRowFrom = 0 Or mRepeatTitle Then
+                e.Graphics.DrawString(mReportTitle, CType(mTitleFont, Font), Brushes.Black, CSng(relfob + PrintPoint), CSng(RellMargin))
+                RellMargin = RellMargin + ((mTitleFont.height) * yScale * 1.5)
+            End If
         End If
 
         If mReportOpis <> "" OrElse mReportOpisD <> "" Then
