@@ -80,15 +80,21 @@ Public Class MeniMdiOpcija
             Dim SeperPen As New Pen(BojaTekstOBJ, 1)
             e.Graphics.FillRectangle(BrushPozadina, X, Y, W, H)
             e.Graphics.DrawLine(SeperPen, X + 3, Y + H \ 2, X + W - 6, Y + H \ 2)
+            SeperPen.Dispose()
         ElseIf Oznacena Then
             Dim BorderPen As New Pen(BojaTekstOBJ, 1)
             e.Graphics.FillRectangle(BrushAktivnaPozadina, X, Y, W, H)
             ' these are bounds, so the drawn pixel is at offset + width - 1.
             e.Graphics.DrawRectangle(BorderPen, X, Y, W, H - 1)
-            e.Graphics.DrawString(Text, Fontot, New SolidBrush(BojaTekstOBJ), X, Y + 2)
+            BorderPen.Dispose()
+            Using TekstBrush As New SolidBrush(BojaTekstOBJ)
+                e.Graphics.DrawString(Text, Fontot, TekstBrush, X, Y + 2)
+            End Using
         Else
             e.Graphics.FillRectangle(BrushPozadina, X, Y, W, H)
-            e.Graphics.DrawString(Text, Fontot, New SolidBrush(BojaTekstOBJ), X, Y + 2)
+            Using TekstBrush As New SolidBrush(BojaTekstOBJ)
+                e.Graphics.DrawString(Text, Fontot, TekstBrush, X, Y + 2)
+            End Using
         End If
 
         ' The image is drawn after the background and text so it stays on top. When the item is
