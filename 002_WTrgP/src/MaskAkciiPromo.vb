@@ -559,7 +559,6 @@ slednainvalidnaakcija:
         ' се извршува при излез од колона само во редицата
         Dim iRed As Integer = Me.lstStavki.TekovnaRedica
         Dim i As Integer, sPomOsn As String, sPomPak As String
-        Dim j As Integer, bPosleden As Boolean
         Dim sOsn As String, sPak As String
         Dim iMaxRed As Integer = Me.lstStavki.BrojNaRedici
         Dim sRbr As String = resTek.GetStrRob("m-rbr") & ": "
@@ -586,14 +585,7 @@ slednainvalidnaakcija:
                     Exit For
                 End If
 
-                bPosleden = True
-                For j = i + 1 To iMaxRed
-                    If Me.lstStavki.Pole("osn", i) <> "" Then
-                        bPosleden = False
-                    End If
-                Next
-
-                If i <> iRed AndAlso Not bPosleden AndAlso sOsn = sPomOsn AndAlso sPak = sPomPak Then
+                If i <> iRed AndAlso sOsn = sPomOsn AndAlso sPak = sPomPak Then
                     Msg.Por("ImaKombArtSet", sRbr & i.ToString)
                     bPostoi = False
                     Exit For
@@ -676,6 +668,7 @@ slednainvalidnaakcija:
                 ' the other promotion's data is loaded.
                 MojAkc.PostaviSostojbaKogaVekeMoras(SostDataObj.DefiniranNov)
             End If
+            frm.Dispose()
         End If
 
     End Sub
