@@ -40,6 +40,7 @@ Public Class MaskAmbal
         Me.DodPole("m-VoGAmb", 4, lblVoGAmb, txtVoGAmb)
 
         NadoluTek(1)
+        Me.DodPole(EkranOpst.PrefixNeKod & "Plastika", 2, lblPlastika, txtPlastika, lblDodPlastika, "m-dod-neda")
         Me.DodPole("plast-tezina", 4, lblPlastTez, txtPlastTez)
 
         ZavrsiGroup(624)
