@@ -202,10 +202,10 @@ Partial Public Class MaskArt
     ' MojArtikl.
     If Not TekParam.AvtoDelPL AndAlso [iN] > 1 Then
       For i = 1 To [iN]
-        barki = lstBarKod.Pole("barkod", i).Trim
+        barki = UCase(Convert.ToString(lstBarKod.Pole("barkod", i))).Trim
         If barki <> "" Then
           For iDoN = i + 1 To [iN]
-            If barki = Convert.ToString(lstBarKod.Pole("barkod", iDoN)) Then
+            If barki = UCase(Convert.ToString(lstBarKod.Pole("barkod", iDoN))).Trim Then
               Me.ActiveControl = lstBarKod
               sPoraka = resTek.GetStrRob("ististavki")
               GreskaProv.SetError(lstBarKod, sPoraka)
