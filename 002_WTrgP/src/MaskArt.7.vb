@@ -218,8 +218,8 @@ Partial Public Class MaskArt
                     End If
                 ElseIf .SostObj = SostDataObj.DefiniranOdBaza Then
                     If txtTekPGr.Text.Trim <> "" AndAlso Not txtSifra.Text.StartsWith(txtTekPGr.Text.Trim) Then
-                        ' Substring(0, 6) needs txtSifra.Text to hold at least six characters.
-                        txtTekPGr.Text = txtSifra.Text.Substring(0, 6).Trim
+                        ' Codes shorter than six characters give the whole code as the subgroup.
+                        txtTekPGr.Text = txtSifra.Text.Substring(0, System.Math.Min(6, txtSifra.Text.Length)).Trim
                         lblImeTekPGr.Text = BazaPodgrupi.ImeDaj(txtTekPGr.Text)
                     End If
                 End If
