@@ -184,7 +184,7 @@ Partial Public Class MaskArt
             ' Formatting with bFormatTez and then parsing that text back means the stored gross
             ' weight has the same rounding as the value on screen.
             txtBruto.Text = kolicina.ToString(bFormatTez)
-            MojArtikl.BrutoTezina = Konv.TxtVoDec(txtBruto.Text)
+            MojArtikl.BrutoTezina = BazaArtikl.PresmTezinaZaVoBaza(Konv.TxtVoDec(txtBruto.Text))
         End If
     End Sub
 
