@@ -207,9 +207,9 @@ Public Class MaskArtTros
 
             ' If no row qualifies, Cnt is still -1 and this leaves an empty array.
             ReDim Preserve Stavki(Cnt)
-
-            MojArtTros.StavkiArtTros = Stavki
         End If
+
+        MojArtTros.StavkiArtTros = Stavki
         Return True
     End Function
 
