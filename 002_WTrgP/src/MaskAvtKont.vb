@@ -237,6 +237,7 @@ Partial Public Class MaskAvtKont
         lstAvtKont.PocniCrtanje ()
         lstAvtKont.BrisiLista ()
         Dim i As Integer
+        txtSifNal.Text = ""
         For i = 0 To MaxStav
             If i = 0 Then
                 ' Only one order type exists per rule set, so it is read from the first row.
