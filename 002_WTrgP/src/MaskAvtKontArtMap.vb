@@ -69,6 +69,9 @@ Public Class MaskAvtKontArtMap
         AddHandler Me.txtKontAvtKont.Enter, AddressOf Pole_Enter1
         AddHandler Me.txtKontKniz.Enter, AddressOf Pole_Enter1
         AddHandler Me.txtKontArt.Enter, AddressOf Pole_Enter1
+        AddHandler Me.txtKontAvtKont.Leave, AddressOf Pole_Enter
+        AddHandler Me.txtKontKniz.Leave, AddressOf Pole_Enter
+        AddHandler Me.txtKontArt.Leave, AddressOf Pole_Enter
 	End Sub
 
 	Private Sub Pole_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
