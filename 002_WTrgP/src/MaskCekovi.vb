@@ -301,9 +301,9 @@ Public Class MaskCekovi
         End If
 
         If txtDatum_Dosp.DatumBox.Value = Konv.DefDatum Then
-            If KojaRedica <= 1 Then
+            If KojaRedica < 1 Then
                 txtDatum_Dosp.DatumBox.Value = txtDatum_Vnes.Value
-            ElseIf KojaRedica > 1 Then
+            ElseIf KojaRedica >= 1 Then
                 txtDatum_Dosp.DatumBox.Value = lstStavki.PoleDatum("datum_dosp", KojaRedica)
             End If
         End If
