@@ -18,8 +18,8 @@ Partial Class MaskCenGrOrg
     Private WithEvents txtGrpMarza As New TugaSifra("GrpMarza", 3, lblImeGrpMarza, Nothing)
     Private WithEvents cmdPredl As New System.Windows.Forms.Button
     Private WithEvents cmdPredlPoPrethProc As New System.Windows.Forms.Button
-    Private txtSifGrOrg As New TugaSifra("GrOrg", 6, txtImeGrOrg, Nothing)
     Private txtImeGrOrg As New OpstTextBox
+    Private txtSifGrOrg As New TugaSifra("GrOrg", 6, txtImeGrOrg, Nothing)
     Private WithEvents txtCena As New NumTextBox(HorizontalAlignment.Right, "0+")
     Private WithEvents txtCenaR As New NumTextBox(HorizontalAlignment.Right, "0+")
     Private WithEvents txtDozv As New StrTextBox(1, "ND", True, GreskaProv)
