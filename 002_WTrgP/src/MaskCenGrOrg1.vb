@@ -273,6 +273,7 @@ Public Class MaskCenGrOrg1
 	Private Function txtSifArt_Izlez() As Boolean
 		Dim LoSifArt As String = txtSifArt.Text.Trim
 		If Not MaskSostav.ProvVidArtCenovnik(LoSifArt, RestoranPaziVidArt) Then
+			Return False
 		End If
 		Dim LoRedDupla As Integer
 		' The current row is excluded from the duplicate search, so an article is not matched
