@@ -120,11 +120,13 @@ Partial Public Class MaskCenImp
     End Sub
 
     ''' <summary>
-    ''' bGridAktiven tracks whether focus is in the header (lstVernost) or in the grid editors. F6
+    ''' bGridAktiven tracks whether focus is in the header combo boxes or in the grid editors. F6
     ''' and MozePreviewNavig depend on it.
     ''' </summary>
     Private Sub DodajHandleri()
 
+        AddHandler lstGOrgEd.Enter, AddressOf Pole_Enter
+        AddHandler lstVidDog.Enter, AddressOf Pole_Enter
         AddHandler lstVernost.Enter, AddressOf Pole_Enter
 
         AddHandler txtArt.Enter, AddressOf Pole_Enter1
