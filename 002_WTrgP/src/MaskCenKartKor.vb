@@ -164,9 +164,8 @@ Public Class MaskCenKartKor : Inherits MaskOpst
             With MojCenKartKor.StavkiCen(iRed)
                 refArt = New BazaArtikl
                 refArt.Podigni(.SifArt, PodigniOpcii.Postoecki, greshki)
-                ' The margin is worked out from the price rounded to whole units, while the price
-                ' column shows the stored price as it is.
-                wMarza = Presm_1_Marza(refArt.Nabavna, UnvZaokr.Zaokr(.Cena, 0))
+                ' The margin is worked out from the stored price, as the price column shows it.
+                wMarza = Presm_1_Marza(refArt.Nabavna, .Cena)
                 vStavka = New String() {.SifArt, .ImeArt, Konv.ObjVoStr(UnvZaokr.Zaokr(refArt.Nabavna, 4)), Konv.ObjVoStr(wMarza), System.Convert.ToString(.Cena), _
                 System.Convert.ToString(.Popust)}
 
