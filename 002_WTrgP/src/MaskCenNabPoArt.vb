@@ -193,7 +193,7 @@ Public Class MaskCenNabPoArt
             txtGodina.Focus() : Return False
         End If
         Dim WMes As Integer = Konv.TxtVoInt(txtMesec.Text)
-        If WMes <= 0 Then
+        If WMes <= 0 OrElse WMes > 12 Then
             MessageBox.Show("Proveri go mesecot")
             txtMesec.Focus() : Return False
         End If
@@ -358,6 +358,7 @@ Public Class MaskCenNabPoArt
             NapolniOdDrugMesec(WGod, WMes, wPodg)
             txtSifra_Art.Focus()
         End If
+        RacniciFormcka.Dispose()
     End Sub
     Private Sub NapolniOdDrugMesec(ByVal wGodina As Integer, ByVal wMesec As Integer, ByVal wPodg As String)
         Dim sdrCeni As SqlClient.SqlDataReader = Nothing
