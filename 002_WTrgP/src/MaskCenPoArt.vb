@@ -308,7 +308,7 @@ Public Class MaskCenPoArt
 
         With lstStavki
             For Red = 1 To .BrojNaRedici
-                TekArt = .Pole("art", Red)
+                TekArt = .Pole("art", Red).ToString.Trim
                 If TekArt = wSifArt AndAlso Red <> NaKojaRedica Then
                     KadeDupla = Red
                     Return True
