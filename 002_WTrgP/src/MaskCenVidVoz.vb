@@ -82,7 +82,7 @@ Public Class MaskCenVidVoz
         Dim i As Integer
         Dim iMax As Integer
         Dim iMaxSkala As Integer = UBound(SkalaCenovnik)
-        Dim sKMVdCen As String
+        Dim sKMVdCen As String = ">"
         With lstStavki
             .PocniCrtanje()
             .BrisiLista()

@@ -629,6 +629,34 @@ Public Class UsloviTests
     End Sub
 
     <Fact>
+    Public Sub NadomestokSoEdnaOtvorenaSkalaOstanuvaPoDveZacuvuvanja()
+        ' The lorry's list cut to the one open tier (">", stored as 999999) at 5000, saved, reopened,
+        ' saved unchanged and reopened again: the tier is still there; then its two tiers go back.
+        Dim Posle1 As String() = Nothing, Posle2 As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskCenVidVoz)(Poraki, SqlStandIn.Meni("a-cen_vidvozila"),
+            Sub(m)
+                Dim Lista = Function() CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                Vnesi(m, "txtSifra_Vid_Voz", "KAM")
+                Lista().BrisiLista()
+                Lista().DodajRedica({">", "5000"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra_Vid_Voz", "KAM")
+                Posle1 = Redovi(m, "lstStavki", "km", "cena")
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                Vnesi(m, "txtSifra_Vid_Voz", "KAM")
+                Posle2 = Redovi(m, "lstStavki", "km", "cena")
+                Lista().BrisiLista()
+                Lista().DodajRedica({"100", "1500"})
+                Lista().DodajRedica({"300", "4000"})
+                CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                m.Dispose()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({">|5000"}, Posle1.Select(Function(r) Cisto(r)).ToArray())
+        Assert.Equal({">|5000"}, Posle2.Select(Function(r) Cisto(r)).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub PecatenjeNaDokumentZaProdaznoMesto()
         Dim Redovi As String() = Pregled(Of WTrgP.PodgPregProdMest)(SqlStandIn.Meni("a-pecdok_prodmest"), {"txtBrDok"}, {"1"}, "Broj_Dok", "Sifra_Mest", "VlIzlPros", "Sifra_Kup", "OpisOdStaPrMest")
         Assert.Empty(Poraki)
