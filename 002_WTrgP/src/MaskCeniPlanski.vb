@@ -380,9 +380,9 @@ Public Class MaskCeniPlanski
 
     Private Sub txtOdiNaRed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOdiNaRed.Validated
         Dim iOdiNaRed As Integer = Konv.TxtVoInt(txtOdiNaRed.Text)
-        ' Only rows 1 to BrojNaRedici - 1 are accepted. With 10 rows, 1 to 9 work and anything
+        ' Only rows 1 to BrojNaRedici are accepted. With 10 rows, 1 to 10 work and anything
         ' else is ignored.
-        If iOdiNaRed > 0 AndAlso iOdiNaRed < lstCenGrOrg.BrojNaRedici Then
+        If iOdiNaRed > 0 AndAlso iOdiNaRed <= lstCenGrOrg.BrojNaRedici Then
             lstCenGrOrg.OdiNaRedicaKolona(iOdiNaRed, "art")
         End If
         ' The box is always cleared and focus returned to the item code, even when the number was
