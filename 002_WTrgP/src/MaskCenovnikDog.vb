@@ -345,7 +345,7 @@ Public Class MaskCenovnikDog
             End If
         End If
 
-        If MojCenovnikDog.TipKup <> "999000" Then
+        If MojCenovnikDog.Sifra_Kup <> "999000" Then
             txtKom.Text = MojCenovnikDog.Sifra_Kup
             lblImeKom.Text = UnvKomObj.KomDajIme(txtKom.Text)
         End If
@@ -471,6 +471,7 @@ Public Class MaskCenovnikDog
                         .KatBr = lstStavki.Pole("katbr", i + 1).Trim
                         .Cena = TxtVoDec(lstStavki.Pole("cena", i + 1))
                         .Kolic_Dog = TxtVoDec(lstStavki.Pole("kolic", i + 1))
+                        .ProcOsn = TxtVoDec(lstStavki.Pole("procosn", i + 1))
                         ' In KatalBrSys mode these columns are hidden, so fixed defaults are
                         ' stored instead of grid text.
                         If TekParam.KatalBrSys = "D" Then
@@ -578,7 +579,7 @@ Public Class MaskCenovnikDog
     Private Sub txtIznosDog_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtIznosDog.Validated
         MojCenovnikDog.IznosDog = ObjVoDec(txtIznosDog.Text)
         If MojCenovnikDog.IznosDog = 0 Then
-            lblImePat.Text = ""
+            txtIznosDog.Text = ""
         End If
     End Sub
 
