@@ -212,6 +212,8 @@ Public Class MaskCenovnikOtkup
             ' exactly one entry per grid row.
             ReDim Preserve Stavki(j)
             MojCenovnikOtkup.StavkiCeni = Stavki
+        Else
+            MojCenovnikOtkup.StavkiCeni = Nothing
         End If
 
         Return True
