@@ -519,9 +519,9 @@ Partial Public Class MaskDGen
             .Pocni()
         End With
 
-        ' ReDim 17 gives 18 slots, one for the grid and one per column editor. A new column editor
+        ' ReDim 19 gives 20 slots, one for the grid and one per column editor. A new column editor
         ' must also get a slot here, or it is never added to the panel.
-        ReDim kontrseries(17)
+        ReDim kontrseries(19)
         kontrseries(0) = lstStavki
         kontrseries(1) = txtSifArt
         kontrseries(2) = txtPloviKontrSer
@@ -540,6 +540,8 @@ Partial Public Class MaskDGen
         kontrseries(15) = txtPloviOpisEdmera
         kontrseries(16) = txtUces
         kontrseries(17) = txtPloviKontrSer1
+        kontrseries(18) = txtPloviTekSost
+        kontrseries(19) = txtPloviTekCena
         VoPanel.Controls.AddRange(kontrseries)
 
         ' The extra-item group is drawn after the editors are in the panel.
