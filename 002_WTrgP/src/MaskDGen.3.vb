@@ -196,7 +196,7 @@ Partial Public Class MaskDGen
 
             ' Lookup of the article's tariff; when it runs, the database values replace whatever
             ' tariff is already on the line.
-            If DrugArtiklPaZatoaForsiraj OrElse PTar_Posn = "" Then
+            If DrugArtiklPaZatoaForsiraj OrElse PTar_PosnCount = "" Then
                 Dim cmd As SqlCommand = New SqlCommand
                 With cmd
                     .CommandType = CommandType.StoredProcedure
