@@ -279,6 +279,7 @@ Partial Public Class MaskDGen
         If SiteOk AndAlso DGen.DaliDvaDok Then
             SiteOk = ProveriStavki(lstStavki, "P", MojIspr.TipdImaDanokProiz)
         End If
+        If Not SiteOk Then Return False
         ' Starts empty. The check fills it with the source rows that the save then uses.
         Dim MatIzvorStav(-1) As KatSerKlasStru
         If Not SrvKatSerKlas.ProveriPoSeriskiBroevi(MojIspr.MojDokrTros, MatIzvorStav, MojIspr.Sifra_OeTros) Then Return False
@@ -492,6 +493,7 @@ Partial Public Class MaskDGen
                     End If
                 End If
             End With
+            FormNorrelor.Dispose()
         Loop
     End Sub
 
