@@ -507,7 +507,7 @@ Public Class MaskDeklArt
             End If
 
             Try
-                Dim fsNewFile As New FileStream(strFile, FileMode.Open)
+                Using fsNewFile As New FileStream(strFile, FileMode.Open, FileAccess.Read)
                 Dim fiInfo As FileInfo
                 fiInfo = New FileInfo(strFile)
 
@@ -527,6 +527,7 @@ Public Class MaskDeklArt
                 ' Slika is set only after the bytes decode as an image. A failed decode leaves the
                 ' stored picture unchanged.
                 MojDeklArt.Slika = bytImg
+                End Using
 
             Catch exe As IOException
                 MsgBox("IOException" & vbCrLf & exe.Message, MsgBoxStyle.Exclamation)
