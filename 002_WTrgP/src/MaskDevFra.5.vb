@@ -46,7 +46,7 @@ Partial Public Class MaskDevFra
             Try
                 ' After an error the message is shown, and the extra fields below are still
                 ' filled.
-                dr.Close()
+                If dr IsNot Nothing Then dr.Close()
                 MessageBox.Show(exp.Message)
             Catch
             End Try
@@ -161,7 +161,7 @@ Partial Public Class MaskDevFra
                 If IsDBNull(dcn) Then dcn = 0
                 Dim ddc As Decimal = System.Convert.ToDecimal(dcn)
 
-                Dim wOsn As Decimal = System.Convert.ToDecimal(cm.Parameters("@procosn").Value)
+                Dim wOsn As Decimal = Konv.ObjVoDec(cm.Parameters("@procosn").Value)
                 ' With @dancena "D", the @procosn percentage is taken back out of @cena. For
                 ' example, 118 at 18 gives 100.
                 If wDCena = "D" Then ddc /= (1 + (wOsn / 100))
