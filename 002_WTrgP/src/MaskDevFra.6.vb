@@ -37,11 +37,11 @@ Partial Public Class MaskDevFra
             ' With "D" a negative stock shortfall can be overridden after a prompt. With "Z" it
             ' always blocks.
             If Me.MojDevFra.BazaDokrVrzana.PreduprNeg = "D" OrElse Me.MojDevFra.BazaDokrVrzana.PreduprNeg = "Z" Then
-                bRez = ProvMinusJako.ProvMinusDokr(Me.MojDevFra.BazaDokrVrzana, Me.MojDevFra.SostObj = SostDataObj.DefiniranNov, False, True)
-                If bRez = False AndAlso Me.MojDevFra.BazaDokrVrzana.PreduprNeg = "D" AndAlso Msg.Norrelor("prodolzi", DaNe.Ne, True) Then
-                    bRez = True
+                Dim bMinus As Boolean = ProvMinusJako.ProvMinusDokr(Me.MojDevFra.BazaDokrVrzana, Me.MojDevFra.SostObj = SostDataObj.DefiniranNov, False, True)
+                If bMinus = False AndAlso Me.MojDevFra.BazaDokrVrzana.PreduprNeg = "D" AndAlso Msg.Norrelor("prodolzi", DaNe.Ne, True) Then
+                    bMinus = True
                 End If
-                If bRez = False Then
+                If bMinus = False Then
                     Return False
                 End If
             End If
@@ -349,9 +349,9 @@ Partial Public Class MaskDevFra
         Try
             Dim decMagCena As Decimal
             For i = 0 To acStavki.Length - 1
-                ' Both values are reset for each item so one article's result cannot carry over to
+                ' These values are reset for each item so one article's result cannot carry over to
                 ' the next.
-                decMagCena = 0 : sDaliPoCen = "N"
+                decMagCena = 0 : sDaliPoCen = "N" : decProcOsn = 0
                 If UnvMater.NajdiPlanskaCena(Me.txtSifOE.Text, acStavki(i).StSifra_Art, Me.txtDatDok.Value, decMagCena, sDaliPoCen) = True Then
                     If sDaliPoCen = "D" Then
                         With objCmd
@@ -386,7 +386,7 @@ Partial Public Class MaskDevFra
     End Function
     Private Sub txtBrNal_Validated(ByVal sender As Object, ByVal e As System.EventArgs) _
             Handles txtBrNal.Validated
-        Me.MojDevFra.Broj_nal = Convert.ToInt32(txtBrNal.Text)
+        Me.MojDevFra.Broj_nal = TxtVoInt(txtBrNal.Text)
         ' A zero order number is kept and flagged so the user is told to open an order.
         If Me.MojDevFra.Broj_nal = 0 Then
             Me.txtBrNal.Text = "0"
@@ -568,8 +568,9 @@ Partial Public Class MaskDevFra
 
             Me.ActiveControl = txtDatDok
         Catch err As Exception
-            ' Any failure is dropped after closing the reader. The inner Try absorbs the error
+            ' Any failure is shown to the user and the reader is closed. The inner Try absorbs the error
             ' when the reader was never opened.
+            MessageBox.Show(err.Message)
             Try
                 myReader.Close()
             Catch errI As Exception
