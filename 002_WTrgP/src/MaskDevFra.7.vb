@@ -81,7 +81,7 @@ Partial Public Class MaskDevFra
             Stavkite(I).StPTar = sif_tar
 
             Stavkite(I).STImeMat = ""
-            Stavkite(I).StEdMera = ""
+            Stavkite(I).StEdMera = EdMera
             Stavkite(I).StDobav = ""
             Stavkite(I).StImeDobav = ""
             Stavkite(I).STSifBoja = ""
