@@ -96,6 +96,7 @@ Partial Public Class MaskDevKalk
         Dim KomPod As SqlClient.SqlCommand
         Dim RedPod As SqlClient.SqlDataReader = Nothing
 
+        lblDPOsn.Text = ""
         Try
             KomPod = New SqlClient.SqlCommand
             With KomPod
@@ -108,8 +109,8 @@ Partial Public Class MaskDevKalk
             End With
 
             With RedPod
-                ' With several rows the last percentage wins. With none, the label keeps its
-                ' earlier value, which is still written to the row below.
+                ' With several rows the last percentage wins. With none, the label stays empty,
+                ' and that empty value is written to the row below.
                 While .Read
                     lblDPOsn.Text = Convert.ToString(.Item("procosn"))
                 End While
