@@ -48,6 +48,7 @@ Partial Public Class MaskDevKalk
 
         Dim VratenaSifra As String = FrmVr.Sifra
         FrmVr.Close()
+        FrmVr.Dispose()
 
         ' An empty code means the picker was closed without a choice.
         If VratenaSifra <> "" Then
@@ -87,6 +88,7 @@ Partial Public Class MaskDevKalk
                 Catch ex2 As Exception
                 End Try
                 MessageBox.Show(ex.Message)
+                Exit Sub
             End Try
 
             CistoPrevOdProfra(nar_oe, nar_tip, nar_broj)
@@ -131,6 +133,7 @@ Partial Public Class MaskDevKalk
         bPrevzNar = NekojNar
 
         Dim NovDok As Boolean = True
+        Dim BeseStavki As Integer = 0
 
         ' An article in the first grid row means the document already has items. Yes appends after
         ' ProveriStavki; No replaces the items with a fresh copy.
@@ -144,10 +147,11 @@ Partial Public Class MaskDevKalk
         If NovDok Then
             MojDevKalk.KopirajOdDrugaNar(NekojNar, True, chkMagSoDanok.Checked, DevKalkPoslNab)
         Else
+            If Not MojDevKalk.MatDevStavki Is Nothing Then BeseStavki = MojDevKalk.MatDevStavki.Length()
             MojDevKalk.DodajOdDrugaNar(NekojNar, True, chkMagSoDanok.Checked, DevKalkPoslNab)
         End If
 
-        SkalDevCeni()
+        SkalDevCeni(BeseStavki)
 
         If TekParam.DM5 = "D" Then
             PostaviDogCeniDM5()
@@ -396,9 +400,9 @@ Partial Public Class MaskDevKalk
         TrosEden = (VkSite * ProcDDV_vid) / 100
 
         ' Shortfall is the tax already booked (Dug + Promet) minus the expected tax, grossed up by
-        ' dividing by 0.18 and rounded to 2 places. Example: Dug + Promet 12000 and TrosEden 11430
-        ' give (12000 - 11430) / 0.18 = 3166.67.
-        TrosVkupno = CDec(Math.Round(CDbl((Dug + Promet) - TrosEden) / 0.18, 2))
+        ' dividing by the VAT rate (ProcDDV_vid / 100) and rounded to 2 places. Example at 18%:
+        ' Dug + Promet 12000 and TrosEden 11430 give (12000 - 11430) / 0.18 = 3166.67.
+        If ProcDDV_vid > 0 Then TrosVkupno = CDec(Math.Round(CDbl((Dug + Promet) - TrosEden) / (CDbl(ProcDDV_vid) / 100), 2))
 
         If ProcDDV_vid <= 0 Then
             Msg.Por("neprocddv")
@@ -711,14 +715,15 @@ Partial Public Class MaskDevKalk
     ''' <summary>
     ''' Runs only when dev_nar_kurs_kalk is "D" and Kurs is positive, so there is never a division
     ''' by zero. Each item's foreign price is divided by the rate and kept to 4 places, e.g. 615 /
-    ''' 61.5 = 10.0000. Every call divides all items again, so two calls scale twice.
+    ''' 61.5 = 10.0000. Every call divides the items from index Od on again, so two calls scale
+    ''' them twice.
     ''' </summary>
-    Private Sub SkalDevCeni()
+    Private Sub SkalDevCeni(Optional ByVal Od As Integer = 0)
 
         If TekParam.ZemiStr("dev_nar_kurs_kalk") <> "D" OrElse MojDevKalk.Kurs <= 0 Then Exit Sub
 
         Dim ii As Integer
-        For ii = 0 To MojDevKalk.MatDevStavki.Length() - 1
+        For ii = Od To MojDevKalk.MatDevStavki.Length() - 1
             MojDevKalk.MatDevStavki(ii).StDevCena = Math.Round(MojDevKalk.MatDevStavki(ii).StDevCena / MojDevKalk.Kurs, 4)
         Next
 
