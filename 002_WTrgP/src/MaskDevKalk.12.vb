@@ -14,6 +14,10 @@ Partial Public Class MaskDevKalk
             Dim CarProc As Decimal
             Kol = MojDevKalk.MatDevStavki.Length
             For i = 0 To Kol - 1
+                Dev = MojDevKalk.MatDevStavki(i).StDevCena
+                Proii = MojDevKalk.MatDevStavki(i).StProdCena
+                Ucest = MojDevKalk.MatDevStavki(i).StUces
+                CarProc = MojDevKalk.MatDevStavki(i).StCarProc
                 NajdiDevCenaUcesProdCena(MojDevKalk.MatDevStavki(i).StSifra_Art, Dev, _
                                                 Proii, Ucest, CarProc)
                 MojDevKalk.MatDevStavki(i).StDevCena = Dev
