@@ -212,6 +212,10 @@ Partial Public Class MaskDevKalk
         Dim sSifArt As String
         Dim bArt As BazaArtikl
         Dim vGreska As Greski
+        Dim vFixKolku As Integer
+
+        vFixKolku = TekParam.CeniFixKolku
+        If vFixKolku < 1 OrElse vFixKolku > 3 Then vFixKolku = 0
 
         With lstStavki
             For kkk = 1 To .BrojNaRedici
@@ -223,10 +227,10 @@ Partial Public Class MaskDevKalk
                     ' The two extra choices are tested before 1 to 3. With CeniFixKolku = 0,
                     ' "Spec." is choice 1 and the invoice price is choice 2, and they must not
                     ' fall into the Dogcena branch.
-                    If wTekCena = TekParam.CeniFixKolku + 1 Then
+                    If wTekCena = vFixKolku + 1 Then
                         xDevCena = bArt.Specena
                         xSoDanok = TekParam.CenaSpeSoDanok
-                    ElseIf wTekCena = TekParam.CeniFixKolku + 2 Then
+                    ElseIf wTekCena = vFixKolku + 2 Then
                         xDevCena = bArt.Fakturna
                         xSoDanok = "N"
                     ElseIf wTekCena = 1 Then
@@ -352,7 +356,7 @@ Partial Public Class MaskDevKalk
                     ' vMinProcRazl ends up holding the largest margin and vMaxProcRazl the
                     ' smallest. IzvestiMinMax receives them crossed, so they print under the right
                     ' labels; keep both call sites in that order.
-                    If vTekProcRazl > vMinProcRazl Then
+                    If vTekProcRazl > vMinProcRazl OrElse vMinProcRazl = 0 Then
                         vMinProcRazl = vTekProcRazl
                     End If
                     If vTekProcRazl < vMaxProcRazl OrElse vMaxProcRazl = 0 Then
@@ -448,7 +452,7 @@ Partial Public Class MaskDevKalk
                     vNemaProdazna += 1
                 Else
                     vTekProcRazl = ((vZaKalkul / (1 + vTekProcOsn / 100)) / vNabCena - 1) * 100
-                    If vTekProcRazl > vMinProcRazl Then
+                    If vTekProcRazl > vMinProcRazl OrElse vMinProcRazl = 0 Then
                         vMinProcRazl = vTekProcRazl
                     End If
                     If vTekProcRazl < vMaxProcRazl OrElse vMaxProcRazl = 0 Then
