@@ -52,10 +52,12 @@ Partial Public Class MaskDevKalk
         MojDevKalk = LokObj
 
         ' By the time this runs, the field initialisers have already read PakuvMaska and computed
-        ' the grid widths from it. A "K" value therefore added no packaging width there, and this
-        ' remapping does not recompute it.
+        ' the grid widths from it. A "K" value therefore added no packaging width there, so this
+        ' remapping adds it to both widths.
         If PakuvMaska = "K" Then
             PakuvMaska = "D"
+            KonfSirGridSirok += KonfSirPakuv
+            KonfSirGridSkraten += KonfSirPakuv
             ' A "K" setting is shown as "D", and PakuvOpc keeps the "K" so the option is not lost.
             ' In every other case PakuvOpc stays empty.
             PakuvOpc = "K"
