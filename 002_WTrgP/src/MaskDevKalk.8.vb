@@ -153,7 +153,8 @@ Partial Public Class MaskDevKalk
                     Exit For
                 End If
             Next
-        ElseIf wProbajRasprPoKolicina = "D" Then
+        End If
+        If wProbajRasprPoKolicina = "D" Then
             For wMatBr = 0 To UBound(MatDevStav)
                 wKolic = wKolic + MatDevStav(wMatBr).StKolic
             Next
