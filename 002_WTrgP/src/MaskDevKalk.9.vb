@@ -113,7 +113,7 @@ Partial Public Class MaskDevKalk
                     ' price, tariff and the other fields come from the first row of that article.
                     MatStavki(NovaStavka).StKolic += KolicStavka
                     MatStavki(NovaStavka).STAlt_Kolic += TxtVoDec(lstStavki.Pole("altkolic", brstavki + 1))
-                    If PrelevEdm = "D" And MatStavki(NaoFatanaStavka).StKolic <> 0 Then
+                    If PrelevEdm = "D" And MatStavki(NovaStavka).StKolic <> 0 Then
                         ' With PrelevEdm "D" the levy is entered per unit and is multiplied by the
                         ' row quantity, e.g. levy 2.5 on quantity 4 adds 10.
                         MatStavki(NovaStavka).StPrelev += (PrelevStavka * KolicStavka)
@@ -375,13 +375,12 @@ Partial Public Class MaskDevKalk
             Stavkite(kij).StDanProdCena = DDS
             Stavkite(kij).StDrugiTros = 0
 
-            ' Converts the sale price between forms with and without tax at the tariff rate, e.g.
-            ' 118 at 18 becomes 100 and 100 at 18 becomes 118. The result is then rounded to 2
-            ' decimals.
+            ' A looked-up sale price that includes tax is brought to the price without tax at the
+            ' tariff rate, e.g. 118 at 18 becomes 100. The result is then rounded to 2 decimals.
             If DDS = "D" AndAlso DanNab = "N" Then
                 kitnoTrosDanProd = kitnoTrosDanProd / (1 + (PTarOsn / 100))
-            ElseIf DDS <> "N" AndAlso DanNab = "D" Then
-                kitnoTrosDanProd = kitnoTrosDanProd * (1 + (PTarOsn / 100))
+            ElseIf DDS = "N" AndAlso DanNab = "D" Then
+                kitnoTrosDanProd = kitnoTrosDanProd / (1 + (PTarOsn / 100))
             End If
             kitnoTrosDanProd = Math.Round(kitnoTrosDanProd, 2)
             Stavkite(kij).StProdCena = kitnoTrosDanProd
