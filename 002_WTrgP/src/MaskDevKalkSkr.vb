@@ -521,8 +521,8 @@ Public Class MaskDevKalkSkr
             End If
         Catch myExcept As Exception
             Try
-                rdAcc.Close()
                 MessageBox.Show(myExcept.Message)
+                rdAcc.Close()
             Catch
             End Try
         End Try
@@ -1254,7 +1254,7 @@ Public Class MaskDevKalkSkr
     End Sub
 
     Private Sub txtKurs_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKurs.Validated
-        MojDevKalk.Kurs = Convert.ToDecimal(txtKurs.Text)
+        MojDevKalk.Kurs = Konv.TxtVoDec(txtKurs.Text)
     End Sub
 
     Private Sub txtBrKalk_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrKalk.Enter
@@ -1422,7 +1422,7 @@ Public Class MaskDevKalkSkr
         Pom = lstStavki.Pole("uces", KojRed)
         If Pom.Trim = "" Then TekUces = 0 Else TekUces = Convert.ToDecimal(Pom)
 
-        Pom = lstStavki.Pole("procosn", KojRed)
+        Pom = lstStavki.Pole("posn", KojRed)
         If Pom.Trim = "" Then DtekDDV = 0 Else DtekDDV = Convert.ToDecimal(Pom)
 
         DtekStapka = 1
@@ -1485,9 +1485,9 @@ Public Class MaskDevKalkSkr
         Dim CeniStr() As String = Split(PecCeni, RazdelnikChar)
         For i = 0 To UBound(CeniStr)
             If CeniStr(i) = "M" Then ' malopro
-                DogCena = KojaCena.MalCena
+                MaloproCena = KojaCena.MalCena
             ElseIf CeniStr(i) = "D" Then ' dogovorna
-                MaloproCena = KojaCena.DogCena
+                DogCena = KojaCena.DogCena
             End If
         Next
 
@@ -1499,7 +1499,7 @@ Public Class MaskDevKalkSkr
         ' Prints from the org unit on screen and the document type and calc number on MojDevKalk,
         ' so those must be set on the object.
         IzvMater.FakturaKalkulacija("P", txtSifOE.Text, MojDevKalk.Sifra_dok, MojDevKalk.Broj_kalk, "", _
-                                    TipObrazec.Priemnica, False, DaNe.Ne, 1, KojaCena.Osnovna, KojaCena.Osnovna, "X", _
+                                    TipObrazec.Priemnica, False, DaNe.Ne, 1, DogCena, MaloproCena, "X", _
                                     DaNe.Ne, DaNe.Da, DaNe.Ne)
     End Sub
 
@@ -1949,15 +1949,15 @@ Public Class MaskDevKalkSkr
         PosSud = 18 : PosDdvProc = 5
         BazaDDVStapki.VazeckiStapkiZaDatum(MojDevKalk.Datum_dok, PosSud, PosDdvProc)
 
-        LimitTrebalo = TrebaloDoDDV + TrebaloTotal
-        PlanSud = LimitTrebalo * PosSud / 100
-
-        DdvProcent = Math.Round(((TrebaloDano1 + TrebaloDano2) - PlanSud) / 0.18, 2)
-
         If PosSud <= 0 Then
             MsgBox("Ne mozam da go najdam procentot na DDV")
             Exit Sub
         End If
+
+        LimitTrebalo = TrebaloDoDDV + TrebaloTotal
+        PlanSud = LimitTrebalo * PosSud / 100
+
+        DdvProcent = Math.Round(((TrebaloDano1 + TrebaloDano2) - PlanSud) / (PosSud / 100), 2)
 
         MsgBox("Dodatnite trosoci treba da bidat " & DdvProcent)
 
