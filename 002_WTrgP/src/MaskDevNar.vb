@@ -722,8 +722,8 @@ Partial Public Class MaskDevNar
         AddHandler txtOzn.KeyDown, AddressOf Pole_KeyDown
         AddHandler txtVoIzjava.KeyDown, AddressOf Pole_KeyDown
         AddHandler txtEdmSto.KeyDown, AddressOf Pole_KeyDown
-        AddHandler txtSifBoja.Enter, AddressOf Pole_Enter
-        AddHandler txtSifVel.Enter, AddressOf Pole_Enter
+        AddHandler txtSifBoja.Enter, AddressOf Pole_Enter1
+        AddHandler txtSifVel.Enter, AddressOf Pole_Enter1
     End Sub
 
     Private Sub Pole_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -780,7 +780,7 @@ Partial Public Class MaskDevNar
                 Msg.Por("nema-devOzn")
                 Return False
             End If
-            lstStavki.Stavi("ozndekl", OdRed + 1, txtOzn.Text)
+            lstStavki.Stavi("ozndekl", OdRed, txtOzn.Text)
         End If
         Return True
     End Function
@@ -822,8 +822,8 @@ Partial Public Class MaskDevNar
             End If
         Catch myex As Exception
             Try
-                DataRdr.Close()
                 MessageBox.Show(myex.Message)
+                DataRdr.Close()
             Catch
             End Try
         End Try
@@ -1481,7 +1481,7 @@ Partial Public Class MaskDevNar
         End If
     End Sub
     Private Sub txtKurs_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKurs.Validated
-        MojaDevNar.Kurs = System.Convert.ToDecimal(txtKurs.Text)
+        MojaDevNar.Kurs = Konv.TxtVoDec(txtKurs.Text)
     End Sub
     Private Sub txtRok_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRok.Validated
         PresmDospevanje(True)
@@ -2203,7 +2203,7 @@ DaliTend:
             ActiveControl = txtSifKup
             ' The rate is set after DodeliOdObj, which would otherwise overwrite it with the
             ' object's rate.
-            txtKurs.Text = Konv.ObjVoStr(BazaDevNar.Kurs)
+            If TipPrevz = "U" Then txtKurs.Text = Konv.ObjVoStr(BazaDevNar.Kurs)
         End With
     End Sub
     Private Sub StaviTendCeni()
