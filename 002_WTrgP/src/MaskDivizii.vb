@@ -99,6 +99,10 @@ Public Class MaskDivizii
            txtImeGrDiv.Font = ff
 	End Sub
 
+	Private Sub MaskDivizii_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+		ff.Dispose()
+	End Sub
+
 #Region " Brojki "
 	'*******************  OSNOVNI  *****************************
 	Private GreskaProv As New ErrorProvider
