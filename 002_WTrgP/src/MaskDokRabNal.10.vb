@@ -107,6 +107,7 @@ Partial Public Class MaskDokRabNal
     Private Sub ObrDSifTar(ByVal wtxtDSifTar As TextBox, ByVal wlblDPOsn As Label, ByVal lstOpst As NasLstEd, ByVal wtxtSifTar As TextBox, ByVal wtxtPOsn As TextBox)
         Dim cmd As SqlCommand
         Dim dr As SqlDataReader
+        wlblDPOsn.Text = ""
         Try
             cmd = New SqlCommand()
             With cmd
@@ -119,8 +120,8 @@ Partial Public Class MaskDokRabNal
                 dr = .ExecuteReader()
 
             End With
-            ' If several rows come back, the last one wins. If none do, the label keeps its
-            ' previous text, and that stale value is still copied into the row below.
+            ' If several rows come back, the last one wins. If none do, the label stays empty,
+            ' and that empty value is copied into the row below.
             While dr.Read()
                 wlblDPOsn.Text = Convert.ToString(dr("procosn"))
             End While
@@ -358,6 +359,7 @@ Partial Public Class MaskDokRabNal
         Dim KolkuDoknicaKalk As Integer = 1
         Dim ImaIzbor As Boolean = True
         Dim VredVlez As String = "D"
+        Dim SmenaPecatena As Boolean = False
 
         ' Type "P" asks only for the copy count and prints the Priemnica form. Other types also
         ' ask whether to show values, and "N" selects the quantity-only TrebuvanjeKolic form.
@@ -383,6 +385,7 @@ Partial Public Class MaskDokRabNal
                     If RN_SmenskiIzv = "D" Then
                         If txtSifSmena.Text.Trim <> "" Then
                             IzvMater.SmenskiIzv("E", txtSifOETros.Text, MojDokRabNal.BrojRabN, "", txtDatDok.Value, txtSifSmena.Text)
+                            SmenaPecatena = True
                         End If
                     End If
                 End If
@@ -392,7 +395,7 @@ Partial Public Class MaskDokRabNal
                     IzvMater.FakturaKalkulacija("E", txtSifOETros.Text, txtSifDok.Text, MojDokRabNal.Broj_dok, "", TipObr, False, DaNe.Ne, KolkuDoknicaKalk, KojaCena.Osnovna, KojaCena.Osnovna, "N", DaNe.Ne, DaNe.Da, DaNe.Ne)
                 End If
             Catch aex1 As ArithmeticException
-                If bTrosIliProiz = "T" Then
+                If bTrosIliProiz = "T" AndAlso Not SmenaPecatena Then
                     If RN_SmenskiIzv = "D" Then
                         If txtSifSmena.Text.Trim <> "" Then
                             IzvMater.SmenskiIzv("E", txtSifOETros.Text, MojDokRabNal.BrojRabN, "", txtDatDok.Value, txtSifSmena.Text)
@@ -509,12 +512,14 @@ Partial Public Class MaskDokRabNal
                                             If BBK2.ZaKolic = KomercVoPak AndAlso StvKomerc > 0 Then
                                                 BBK2.ZaKolic = StvKomerc
                                             End If
+                                            Dim wZaKolic As Decimal = 1
                                             If IsNothing(BBK2) = False AndAlso BBK2.ZaKolic > 0 Then
                                                 ' Full packages and remainder. For example, qty 250,
                                                 ' BBK2 100 and BBK3 10 give xb79 = 2 and
-                                                ' KomercVoEtik = 100/10 = 10. 2*10 ≠ 250, so
+                                                ' KomercVoEtik = 100/10 = 10. 2*100 ≠ 250, so
                                                 ' olk1voedPak = 250 - 2*100 = 50.
                                                 xb79 = Math.Floor(MojDokRabNal.Stavki(i).STKolic / BBK2.ZaKolic)
+                                                wZaKolic = BBK2.ZaKolic
                                                 If BBK3.ZaKolic > 0 Then
                                                     KomercVoEtik = BBK2.ZaKolic / BBK3.ZaKolic
                                                 Else
@@ -522,16 +527,17 @@ Partial Public Class MaskDokRabNal
                                                 End If
                                             Else
                                                 If BBK3.ZaKolic > 0 Then
-                                                    xb79 = MojDokRabNal.Stavki(i).STKolic / BBK3.ZaKolic
+                                                    xb79 = Math.Floor(MojDokRabNal.Stavki(i).STKolic / BBK3.ZaKolic)
+                                                    wZaKolic = BBK3.ZaKolic
                                                 Else
                                                     xb79 = ObjVoInt(MojDokRabNal.Stavki(i).STKolic)
                                                 End If
                                             End If
                                             Dim olk1voedPak As Integer
-                                            If (xb79 * BBK3.ZaKolic) = MojDokRabNal.Stavki(i).STKolic Then
+                                            If (xb79 * wZaKolic) = MojDokRabNal.Stavki(i).STKolic Then
                                                 olk1voedPak = 0
                                             Else
-                                                olk1voedPak = MojDokRabNal.Stavki(i).STKolic - (xb79 * BBK2.ZaKolic)
+                                                olk1voedPak = MojDokRabNal.Stavki(i).STKolic - (xb79 * wZaKolic)
                                             End If
                                             ' With PecZbirnaEtikImaKomerc "D" and KomercVoPak
                                             ' above 0, the package count, units per label and
@@ -569,6 +575,7 @@ Partial Public Class MaskDokRabNal
                                                 If KomercVoPak > 0 Then
                                                     If TekParam.ZemiStr("PecZbirnaEtikImaKomerc") = "D" Then
                                                         ImaPecPak = True
+                                                        xbarkzaPak = BBK3
                                                     Else
                                                         ImaPecPak = BazaZaBarKod.DajBarKodZaKolic(KomercVoPak, xbarkzaPak)
                                                     End If
