@@ -271,7 +271,9 @@ Partial Public Class MaskDokRabNal
 
         If TekParam.ZabrMinusFors = "D" Then
 
-            If ProvNegZal(wSifArt, False) = False Then
+            ' Only "Z" blocks leaving the field; with "D" the shortfall is confirmed on saving.
+            If ProvNegZal(wSifArt, False) = False AndAlso MojDokRabNal.PreduprNeg = "Z" Then
+                Return False
             End If
 
         Else
@@ -435,6 +437,7 @@ Partial Public Class MaskDokRabNal
 
                 Arr = RabNOELotNeVlezi.Split(",")
                 If Array.IndexOf(Arr, txtSifOETros.Text) >= 0 Then
+                    Return True
                 End If
             End If
         End If
