@@ -155,7 +155,7 @@ Partial Public Class MaskDokRabNal
                 frmOdVagaZV.Lot = bLotOdRabNal
                 frmOdVagaZV.SetLotReadOnly(True)
                 frmOdVagaZV.SetFixLot(bLotOdRabNal)
-            Else
+            ElseIf wPredlLotBrRN <> "D" Then
                 frmOdVagaZV.SetLotReadOnly(False)
             End If
             If bTrosIliProiz = "P" And TekParam.KojaFirma = "LANRAVAN" Then
@@ -236,7 +236,7 @@ Partial Public Class MaskDokRabNal
             Else
                 txtPloviKontrSer.Text = frmOdVaga.Lot
             End If
-            frmOdVaga.Lot = txtLot.Text.Trim()
+            If bTrosIliProiz = "T" Then frmOdVaga.Lot = txtLot.Text.Trim()
 
             ' The label is printed before the cursor moves on, because PecatiOdmaEtiketa reads the
             ' item, weight and lot from the edit fields of the row just filled.
@@ -387,6 +387,7 @@ Partial Public Class MaskDokRabNal
             End Try
         End If
         frmOdVagaLANRAVAN.Pak = "1"
+        frmOdVagaLANRAVAN.Tezina = ""
     End Sub
 
     Private Sub frmOdVagaCALNOREL_Stabilizirano() Handles frmOdVagaCALNOREL.Stabilizirano
@@ -416,6 +417,7 @@ Partial Public Class MaskDokRabNal
             End Try
         End If
         frmOdVagaCALNOREL.Pak = "1"
+        frmOdVagaCALNOREL.Tezina = ""
     End Sub
 
     Private Sub PecatiOdmaEtiketa()
