@@ -380,6 +380,8 @@ Partial Public Class MaskDokRabNal : Inherits WTrgP.MaskOpst
                 End With
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Return False
         End Try
         Return True
     End Function
@@ -589,6 +591,8 @@ po1:
                 End With
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Return False
         End Try
         Return True
     End Function
@@ -621,6 +625,7 @@ po1:
             If Not myDataReader Is Nothing AndAlso Not myDataReader.IsClosed Then
                 myDataReader.Close()
             End If
+            Return False
         End Try
         Return True
     End Function
