@@ -230,7 +230,7 @@ Partial Public Class MaskDokRabNal
                     End If
                 End If
             End If
-            .DodajKolona("lokac", resMat.GetStrRob("mt-lokacija"), txtPloviLokac, wSirRokRed, True, AddressOf txtLokac_Izlez)
+            .DodajKolona("lokac", resMat.GetStrRob("mt-lokacija"), txtPloviLokac, wSirRokRed, bZabRedukcija, AddressOf txtLokac_Izlez)
 
             'Trosenje - STATUS
             wSirRokRed = 0
