@@ -149,10 +149,6 @@ Partial Public Class MaskDokRabNal
                 ReDim Preserve Stavki(PrevzemenaSifraKol)
                 ReDim Preserve IzbmagStavr(wPostoiVrskoSm)
 
-                MojDokRabNal.MagStavr = IzbmagStavr
-                ' The flag is set only when at least one warehouse line was built.
-                If wPostoiVrskoSm > -1 Then MojDokRabNal.AzMagStavr = "D"
-
             End If
 
         Else
@@ -460,12 +456,16 @@ Partial Public Class MaskDokRabNal
             ' The same code is stamped on the article list, the warehouse lines and the document
             ' lines.
             If WSSCC <> "" Then
-                For i = 0 To UBound(CekArtArr)
-                    CekArtArr(i).SSCC_Oznaka = WSSCC
-                Next
-                For i = 0 To UBound(DokrMagStavr)
-                    DokrMagStavr(i).SSCC = WSSCC
-                Next
+                If CekArtArr IsNot Nothing Then
+                    For i = 0 To UBound(CekArtArr)
+                        CekArtArr(i).SSCC_Oznaka = WSSCC
+                    Next
+                End If
+                If DokrMagStavr IsNot Nothing Then
+                    For i = 0 To UBound(DokrMagStavr)
+                        DokrMagStavr(i).SSCC = WSSCC
+                    Next
+                End If
                 For i = 0 To UBound(Stavki)
                     Stavki(i).STSSCC = WSSCC
                 Next
@@ -483,6 +483,11 @@ Partial Public Class MaskDokRabNal
         End If
 
         MojDokRabNal.Stavki = Stavki
+        If TekParam.DaliPelveLin = "D" AndAlso BrStav > 0 Then
+            MojDokRabNal.MagStavr = IzbmagStavr
+            ' The flag is set only when at least one warehouse line was built.
+            If wPostoiVrskoSm > -1 Then MojDokRabNal.AzMagStavr = "D"
+        End If
         ' Warehouse lines are handed to the document only in the newer warehouse mode with lot
         ' tracking not set to "X".
         If TekParam.WHMNov10 = True AndAlso MojDokRabNal.LotoviEvid <> "X" Then
