@@ -274,12 +274,13 @@ Partial Public Class MaskDokr : Inherits WTrgP.MaskOpst
             ActiveControl = txtDatum_dok
 
         Catch ex As Exception
-            ' Any failure during loading is swallowed. If ExecuteReader itself threw, READER is
+            ' Any failure during loading is shown to the user. If ExecuteReader itself threw, READER is
             ' Nothing and the inner Try absorbs the failed Close.
             Try
                 READER.Close()
             Catch ex2 As Exception
             End Try
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
     End Sub ' ZemiOdMagStavr
 
