@@ -211,11 +211,10 @@ Partial Public Class MaskDokr
         If modPrv.TekKorisnik.ProvPrivKoncept(Korisnik.PrivKoncept.NabavniCeni) = "N" Then
             MatStavki.btnCena0.Enabled = False
             MatStavki.btnKatNabCena.Enabled = False
-        Else
-            If NabCenaSifrovnik <> "N" Then
-                ReDim Preserve Niza(UBound(Niza) + 1)
-                Niza(UBound(Niza)) = MaskDokrStavki.FixImeNabcKata
-            End If
+        End If
+        If NabCenaSifrovnik <> "N" Then
+            ReDim Preserve Niza(UBound(Niza) + 1)
+            Niza(UBound(Niza)) = MaskDokrStavki.FixImeNabcKata
         End If
 
         If NabCenaSifrovnik <> "N" AndAlso TekParam.FakturnaSifrovnik = "D" Then
@@ -224,14 +223,14 @@ Partial Public Class MaskDokr
         End If
 
         Dim Povtoril As Boolean = True
-        ' Povtoril is set only when option CeniFixKolku+1 is chosen without the NabavniCeni
+        ' Povtoril is set only when option CeniFixKolku+1 or +3 is chosen without the NabavniCeni
         ' privilege. The GoTo then skips applying that choice and the dialog is shown again. If
         ' the dialog returns False, the loop ends and nothing changes.
         Do While Povtoril
             Povtoril = False
 
             If Izbor.OpciiGrp("koi-fix-ceni", Niza, TekOpcija) Then
-                If TekOpcija = TekParam.CeniFixKolku + 1 AndAlso modPrv.TekKorisnik.ProvPrivKoncept(Korisnik.PrivKoncept.NabavniCeni) = "N" Then
+                If (TekOpcija = TekParam.CeniFixKolku + 1 OrElse TekOpcija = TekParam.CeniFixKolku + 3) AndAlso modPrv.TekKorisnik.ProvPrivKoncept(Korisnik.PrivKoncept.NabavniCeni) = "N" Then
                     Povtoril = True
                     Korisnik.NemaPriv()
                     GoTo PovtoriKolbas
@@ -424,9 +423,8 @@ PovtoriKolbas:
         If txtProcMarza.Text.Trim = "" Then
             txtProcMarza.Text = ""
         Else
-            ' A zero margin is stored as blank. Convert.ToDecimal throws on text that is not
-            ' numeric.
-            If Convert.ToDecimal(txtProcMarza.Text) = 0 Then txtProcMarza.Text = ""
+            ' A zero margin is stored as blank. Text that is not numeric converts to zero.
+            If Konv.TxtVoDec(txtProcMarza.Text) = 0 Then txtProcMarza.Text = ""
         End If
 
         MojDokr.ProcMarza = Konv.TxtVoDec(txtProcMarza.Text)
