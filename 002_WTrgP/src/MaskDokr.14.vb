@@ -127,6 +127,8 @@ Try
 
   If Not (wMojDokr.Stavki Is Nothing) Then
     For I = 0 To UBound(wMojDokr.Stavki)
+      If wMojDokr.Stavki(I).STSifra_Art.Trim = "" Then Continue For
+      If wMojDokr.Stavki(I).STSMatUsl = "U" Then Continue For
       bNajden = False
       For J = 0 To UBound(acSitStvTab)
         If acSitStvTab(J).STSifra_Art.Trim = wMojDokr.Stavki(I).STSifra_Art.Trim Then
@@ -313,6 +315,7 @@ End If
 WPO = New NorrelorOpcAmb("a-qwe", WOI)
 WPO.ShowDialog()
 SepakPecatiDivo = False
+Try
 With WPO
 
   ' Cancelling the dialog stops confirmation.
@@ -341,6 +344,9 @@ With WPO
   End Select
 
 End With
+Finally
+  WPO.Dispose()
+End Try
 
 Return True
 End Function
