@@ -382,7 +382,7 @@ Partial Public Class MaskDokr
                     Dim PecKomin As Boolean
                     ' Each code in F3DaliPecKomint must be followed by a comma, including the last
                     ' one. "10,20," matches document type 20, but "10,20" does not.
-                    If TekParam.F3DaliPecKomint <> "" AndAlso InStr(TekParam.F3DaliPecKomint, txtSifra_dok.Text & ",") > 0 Then
+                    If TekParam.F3DaliPecKomint <> "" AndAlso InStr("," & TekParam.F3DaliPecKomint, "," & txtSifra_dok.Text & ",") > 0 Then
                         PecKomin = True
                         Dim OdgPecKomint As String = "D"
                         PecKomin = Izbor.Opcii("prazen", "dali-pec-komint", OdgPecKomint, 2)
