@@ -121,6 +121,7 @@ Partial Public Class MaskDokr
             vcBrojNar = Picky.OdbrBrojNar
             If vcBrojNar <> "" Then vbOdbrNar = True
             Picky.Close()
+            Picky.Dispose()
         ElseIf TekParam.ZemiStr("scanpal_dir") = "D" Then
             Me.PrevzVoZivoOdScanpal()
             Exit Sub
