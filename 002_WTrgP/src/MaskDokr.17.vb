@@ -43,7 +43,7 @@ Partial Public Class MaskDokr
                 SifOrgEd = txtSifra_oe.Text
             End If
 
-            Dim P As New NorrelorNarLok("qwe", SifNar, SifOrgEd)
+            Using P As New NorrelorNarLok("qwe", SifNar, SifOrgEd)
             Dim BrojPoslDok As Integer
             With P
                 BrojPoslDok = UnvMater.NajdiPoslNar(SifOrgEd, SifNar)
@@ -64,6 +64,7 @@ Partial Public Class MaskDokr
                 DaBarakZN = True
                 Znaci = MojDokr.Stavki : NemaZnaci = MojDokr.NemaStavki
             End With
+            End Using
         Else
 
             If Not Izbor.Opcii("prevz-dok", "OrgEd", SifOrgEd, "OrgEd", 3, "tipdok", _
