@@ -493,7 +493,7 @@ Partial Public Class MaskDokr
 		Dim ParArt As Integer
 		Dim BazaDivizAr As BazaDivizii
 		
-		If DaliDivizii = "D" AndAlso TekParam.PovekeSmetki = "D" AndAlso Not MojDokr.Stavki Is Nothing Then
+		If DaliDivizii = "D" AndAlso TekParam.PovekeSmetki = "D" AndAlso Not MojDokr.Stavki Is Nothing AndAlso MojDokr.Stavki.Length > 0 Then
 			' Only the first item's division decides the account for the whole document.
 			ParArt = UnvMater.DivizArt(MojDokr.Stavki(0).STSifra_Art)
 			If ParArt > 0 Then
