@@ -248,6 +248,8 @@ Partial Public Class MaskDokr
                 Catch ex2 As Exception
                 End Try
                 Exit Sub
+            Finally
+                If cnDrBaza IsNot Nothing Then cnDrBaza.Close()
             End Try
         Else
             Dim MojTipD As New BazaTipDok
