@@ -395,7 +395,7 @@ Partial Public Class MaskDokr
             MojKomp.ShowDialog()
             Dim wPrestojuvanje As Decimal
             wSifraArt = MojKomp.txtSifraArt.Text
-            wPrestojuvanje = Konv.TxtVoInt(MojKomp.txtIznosDo.Text)
+            wPrestojuvanje = Konv.TxtVoDec(MojKomp.txtIznosDo.Text)
             ' The amount must be positive. A cancelled dialog or a blank amount stops here.
             If Not MojKomp.Izbra OrElse wPrestojuvanje <= 0 Then
                 Msg.Por("neizbra")
