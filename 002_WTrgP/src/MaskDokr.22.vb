@@ -676,7 +676,7 @@ Partial Public Class MaskDokr
                 .Sifra_Oe = ba_nar.Sifra_oe
                 .Sifra_Nar = ba_nar.Sifra_Nar
                 .Broj_Nar = ba_nar.Broj_Nar
-                .GrNar = MojDokr.OdZatvNarStav
+                .GrNar = MojDokr.ZatvNarStavki.GrNar
                 .DatumNar = MojDokr.Datum_dok
                 .MojNarSamoKluc = ba_nar
             End With
