@@ -85,6 +85,7 @@ Partial Public Class MaskDokr
         End If
         SifKoi = MNar.Sifra
         MNar.Close()
+        MNar.Dispose()
 
         ' An empty code means the picker was closed without a choice, so nothing is pulled in.
         If SifKoi <> "" Then
@@ -103,6 +104,9 @@ Partial Public Class MaskDokr
                     bSifOE = Konv.ObjVoStr(rsP("Sifra_OE"))
                     BrNar = Konv.ObjVoStr(rsP("Sifra_Nar"))
                     SifNar = Konv.ObjVoStr(rsP("Broj_Nar"))
+                Else
+                    rsP.Close()
+                    Exit Sub
                 End If
                 rsP.Close()
             Catch exO As Exception
@@ -111,6 +115,7 @@ Partial Public Class MaskDokr
                 Catch exI As Exception
                 End Try
                 MessageBox.Show(exO.Message)
+                Exit Sub
             End Try
             CistoPrevOdProfra(bSifOE, BrNar, SifNar, False, "", Nothing, Nothing)
         End If
