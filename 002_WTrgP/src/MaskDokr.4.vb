@@ -113,7 +113,7 @@ Partial Public Class MaskDokr
                 ' Items are split on commas without trimming, e.g. "10,20" gives {"10","20"} but
                 ' "10, 20" gives {"10"," 20"}. An empty setting still gives one empty item.
                 acRabatNePodgr = RabatNePodgr.Split(",")
-                RabatOgrPodgrIma = Convert.ToBoolean(IIf(acRabatNePodgr Is Nothing OrElse UBound(acRabatNePodgr) < 0, False, True))
+                RabatOgrPodgrIma = Convert.ToBoolean(IIf(acRabatNePodgr Is Nothing OrElse UBound(acRabatNePodgr) < 0 OrElse (UBound(acRabatNePodgr) = 0 AndAlso acRabatNePodgr(0) = ""), False, True))
 
 
                 ' IIf evaluates both branches, so the rabatkom_iskltip column is read from the
@@ -514,6 +514,7 @@ Partial Public Class MaskDokr
 
         End Try
 
+        Return True
 
     End Function
 
