@@ -11,8 +11,8 @@ Partial Public Class MaskDokr
         If bTipMaska = TipoviMaskaDokr.IzlFriFix OrElse bTipMaska = TipoviMaskaDokr.FixDrgFri Then
             Dim txPrevzDozv As String = TekParam.ZemiStr("tipd_prevz_dozv")
             ' Splits on single spaces, so doubled spaces yield empty entries.
-            acTipdPrevzDozv = txPrevzDozv.Split(" "c)
-            If acTipdPrevzDozv Is Nothing OrElse UBound(acTipdPrevzDozv) < 0 Then
+            acTipdPrevzDozv = If(txPrevzDozv, "").Split(" "c)
+            If String.IsNullOrEmpty(txPrevzDozv) OrElse acTipdPrevzDozv Is Nothing OrElse UBound(acTipdPrevzDozv) < 0 Then
                 TipdPrevzDozvIma = False
             Else
                 TipdPrevzDozvIma = True
