@@ -615,7 +615,7 @@ Partial Public Class MaskDokrOdobr
                     End If
                     ' A suggested price is looked up only when the article code changed and the
                     ' option is set, so leaving an unchanged row keeps its typed price.
-                    If DrugArtiklPaZatoaForsiraj AndAlso OdobrDefProdC = "D" Then
+                    If DrugArtiklPaZatoaForsiraj AndAlso OdobrDefProdC = "D" AndAlso chPredlProdC.Checked Then
                         OdrSmestiCena()
                     End If
 
@@ -1603,7 +1603,7 @@ Partial Public Class MaskDokrOdobr
                 .Parameters.Add(New SqlClient.SqlParameter("@Datum_Do", txtDo.Value))
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Podg", IIf(txtPodg.Text = "", DBNull.Value, txtPodg.Text)))
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Gr", IIf(txtGr.Text = "", DBNull.Value, txtGr.Text)))
-                .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Brand", IIf(txtDivizija.Text = "", DBNull.Value, Konv.ObjVoInt(txtDivizija.Text))))
+                .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Brand", IIf(txtBrend.Text = "", DBNull.Value, Konv.ObjVoInt(txtBrend.Text))))
                 .Parameters.Add(New SqlClient.SqlParameter("@RazbijSostav", "N"))
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Art_Od", IIf((Not txtSifArtOd.Text.Trim = ""), txtSifArtOd.Text, DBNull.Value)))
                 ' If only the start article is given, the end article equals the start, so the
@@ -1866,6 +1866,7 @@ Partial Public Class MaskDokrOdobr
                 .EdMera = stavki(i).STEdMera
                 .Kolic = stavki(i).STKolic
                 .POsn = stavki(i).STPOsn
+                .POsnOdArt = stavki(i).STPOsn
                 ' The price is the document price less its discount, for example 100 less 10% =
                 ' 90. It is converted and rounded only when the source price and this screen's
                 ' entry mode differ in tax. Example: 90 without tax becomes 106.20 at 18%.
