@@ -40,6 +40,7 @@ Partial Public Class MaskDokrStavki
                     ' A quantity is proposed only when none was typed. An existing quantity is
                     ' kept.
                     txtKolic.Text = rtnZelez.Predlozi_Parcinja(txtSifraArt.Text, wNovaAltKolic, bTekZelPellelor).ToString
+                    wNovaKolic = Konv.TxtVoDec(txtKolic.Text)
                 End If
                 If bVoForma.MojDokr.VlIzl = "I" AndAlso Konv.TxtVoDec(txtCenaKgr.Text) > 0 Then
                     KgrPresmSporedCenaParce_i_CenaKg(wCena, wCenaKgr, wNovaKolic, Konv.TxtVoDec(MojList.Pole("procosn")), bVoForma.chkSoDanok.Checked)
