@@ -361,6 +361,7 @@ Partial Public Class MaskDokrStavki
         ImeArt = txtImeArt.Text.Trim
         ZaliForma = New PrikZalSiteOe(SifraArt, ImeArt)
         ZaliForma.ShowDialog()
+        ZaliForma.Dispose()
     End Sub
 
 #Region " NA NIVO NA LIST ASPEKT "
