@@ -269,6 +269,7 @@ Partial Public Class MaskDokrStavki
             Dim obj As PrikNeispor
             obj = New PrikNeispor(bVoForma.MojDokr.NemaStavki)
             obj.ShowDialog()
+            obj.Dispose()
 
             Return
         End If
@@ -381,6 +382,8 @@ Partial Public Class MaskDokrStavki
 
         End If
 
+        obj.Dispose()
+
         Return vratenoOK
 
     End Function
@@ -435,6 +438,7 @@ Partial Public Class MaskDokrStavki
             vratenoOK = False
 
         End If
+        obj.Dispose()
         Return vratenoOK
     End Function
 
