@@ -290,9 +290,11 @@ PostaviSifaraArt:
 				MojList.PoleSetReadOnly("uceskol", True)
 				MojList.PoleSetSirina("imeart", 320)
 				MojList.PoleSetSirina("rstatus", 35)
-				' This runs after PrikSkrijMagCena and PrikSkrijDokCena, so the pcena width set
-				' here is the one that stays.
+				' The hiding rules run again after this reset, so rights and settings still decide
+				' the pcena width.
 				MojList.PoleSetSirina("pcena", KonfSirinaPCena)
+				PrikSkrijMagCena()
+				PrikSkrijDokCena()
 			End If
 		End If
 		If TekParam.TrosFaktKolic = "D" Then
