@@ -148,7 +148,8 @@ Partial Public Class MaskDokrStavki
         Dim AktivenSet As Boolean
         Dim wKolic As Integer
         Dim wSetovi() As AkciiPromoStavki
-        For i = 1 To MojList.BrojNaRedici
+        i = 1
+        Do While i <= MojList.BrojNaRedici
             wTekSifArt = MojList.Pole("sifra_art", i).Trim
             If wTekSifArt <> "" AndAlso SetEArtiklot(wTekSifArt, MojDokr.Datum_dok, AktivenSet) Then
                 If AktivenSet = False Then
@@ -181,7 +182,8 @@ Partial Public Class MaskDokrStavki
                 Next
                 MojList.OsveziOdLista()
             End If
-        Next
+            i += 1
+        Loop
         Return True
     End Function
 
