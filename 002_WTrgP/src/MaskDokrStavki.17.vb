@@ -243,9 +243,8 @@ Partial Public Class MaskDokrStavki
                             wStavki(PoslPoz).STNarSifra_Nar = WSifNar
                         End If
                     End If
-                    ' This flag is overwritten on every row, so after the loop it reflects only
-                    ' the last saved row.
-                    If wStavki(PoslPoz).STSMatUsl = "U" Then
+                    ' Once set by a service row, this flag stays set for the rest of the loop.
+                    If wImaKoloni OrElse wStavki(PoslPoz).STSMatUsl = "U" Then
                         wImaKoloni = True
                     Else
                         wImaKoloni = False
@@ -272,11 +271,10 @@ Partial Public Class MaskDokrStavki
                     wStavkiMio(pp).Lokacija = wStavki(aa).STRBr.ToString
                 End If
                 'sega stav.pak na istiot ovoj artikal
-                If TekParam.TrosFaktKolic = "D" Then
+                If TekParam.TrosFaktKolic = "D" AndAlso wSifraKatMagStavrno < 0 AndAlso bVoForma.TrosPakuv <> "D" Then
                     wVkkol = Konv.TxtVoDec(MojList.Pole("tros", i + 1))
                     If wVkkol <> 0 Then
-                        ' The "tros" column is summed as text across all variants of the article,
-                        ' on top of whatever value the row started with.
+                        ' The "tros" column is summed as text across all variants of the article.
                         wStavki(aa).STTros = (Konv.TxtVoDec(wStavki(aa).STTros) + wVkkol).ToString
                     End If
                 End If
@@ -439,7 +437,7 @@ Partial Public Class MaskDokrStavki
                             wStavki(po).STNarSifra_Nar = WSifNar
                         End If
                     End If
-                    If wStavki(po).STSMatUsl = "U" Then
+                    If wImaKoloni OrElse wStavki(po).STSMatUsl = "U" Then
                         wImaKoloni = True
                     Else
                         wImaKoloni = False

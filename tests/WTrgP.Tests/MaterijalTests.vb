@@ -1355,4 +1355,19 @@ Public Class MaterijalTests
         Assert.Contains("EXEC SP_DajIzn_MarzaZaCena @Cena=80", Sql.Log())
         Assert.Equal("807001 10 80 95", Procitaj("SELECT s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.DokCena AS INT) || ' ' || CAST(s.MagCena AS INT) FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 20 AND s.Sifra_Art = '807001'"))
     End Sub
+
+    <Fact>
+    Public Sub PriemnicaSoUslugaPredArtiklotGoRaznesuvaTrosokotNaArtiklot()
+        ' Konfig tros_vo_nabcena D (read at the login): a-matdok, a new receipt (20) of unit 1 from
+        ' supplier 000001, 1 of the service 008001 at 100 and then 2 of 001002 at 50: the service's
+        ' 100 goes into the article's purchase price (doubled), though the service is not the last row.
+        Dim Broj As String
+        Izvrsi("UPDATE Konfig SET tros_vo_nabcena = 'D'")
+        Try
+            Broj = NovDokument("20", "000001", "8001", "1", "100", "1002", "2", "50")
+        Finally
+            Izvrsi("UPDATE Konfig SET tros_vo_nabcena = NULL")
+        End Try
+        Assert.Equal("008001 0|001002 2", Procitaj("SELECT group_concat(s.Sifra_Art || ' ' || CAST(ROUND(s.NabCena / s.DokCena) AS INT), '|') FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 1 AND d.Sifra_dok = 20 AND d.Broj_dok = " & Broj))
+    End Sub
 End Class
