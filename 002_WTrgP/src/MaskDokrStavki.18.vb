@@ -342,6 +342,8 @@ Partial Public Class MaskDokrStavki
             .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
             .ExecuteNonQuery()
             If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
+            Else
+                MsgBox(stpProc & " " & wSifArt.Trim & ": " & Convert.ToInt32(.Parameters("@Greska").Value).ToString())
             End If
         End With
     End Sub
