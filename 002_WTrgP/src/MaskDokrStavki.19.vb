@@ -293,7 +293,8 @@ Partial Public Class MaskDokrStavki
                 ElseIf TekParam.Cena1SoDanok = "N" And bVoForma.chkMagSoDanok.Checked Then
                     wProcOsn = CType(selCmd.Parameters("@procosn").Value, Decimal)
                     Cena = Cena * (1 + wProcOsn / 100)
-                ElseIf TekParam.KonvZelezo = "D" Then
+                End If
+                If TekParam.KonvZelezo = "D" Then
                     If bTekZelPellelor.CenaGol <> 0 Then
                         If OdTekRedicaVoGrid = True Then
 
