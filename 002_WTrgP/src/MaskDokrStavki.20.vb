@@ -104,7 +104,8 @@ Partial Public Class MaskDokrStavki
             ' izvrsi
 
             .ExecuteNonQuery()
-            If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
+            If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then
+                Exit Sub
             End If
         End With
 
