@@ -214,11 +214,11 @@ Partial Public Class MaskDokrStavki
         For vi = 0 To UBound(wNovSt)
             RedBroj = vi
             If wNovSt(RedBroj).STKolic = 0 Then
-                ' The accumulated value is rounded to whole units here. Zero total quantity, for
+                ' The accumulated value is rounded to two decimals here. Zero total quantity, for
                 ' example +2 and -2 of one article, is let through only when that rounded value is
-                ' below 0.01. Any other zero-quantity line stops the merge, so the division below
-                ' never divides by zero.
-                If Math.Round(wNovSt(RedBroj).STDokCena) < 0.01 Then
+                ' below 0.01 in absolute value. Any other zero-quantity line stops the merge, so the
+                ' division below never divides by zero.
+                If Math.Abs(Math.Round(wNovSt(RedBroj).STDokCena, 2)) < 0.01 Then
                     Continue For
                 Else ' 02.08.2019 nulta kolicina ima samo ako ima cena 0.00, vo drugo slucaj e poraka
                     Msg.Por("artsif", wNovSt(RedBroj).STSifra_Art)
