@@ -125,6 +125,7 @@ Partial Public Class MaskDokrStavki
                 rsPredlogTreb.Close()
             Catch
             End Try
+            ReDim Stavki(-1)
             MsgBox(vErrGlav.Message)
         End Try
     End Sub
