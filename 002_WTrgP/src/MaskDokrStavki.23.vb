@@ -107,6 +107,7 @@ Partial Public Class MaskDokrStavki
         If wCenaPole AndAlso NovaCena > 0 Then txtCena.Text = NovaCena.ToString(bCenaFormat)
       End If
     End With
+    frm.Dispose()
 
   End Sub
 
@@ -122,7 +123,6 @@ Partial Public Class MaskDokrStavki
         wPodgr = UnvMater.NajdiPodgrZaArt(wSifArt, NemaArt)
         If NemaArt = True Then
           If VoSpecijalnite(wPodgr, acPodgr) = True Then Return True
-          Return False
         End If
       Next
     End With
