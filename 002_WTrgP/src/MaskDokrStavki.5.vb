@@ -69,6 +69,7 @@ Partial Public Class MaskDokrStavki
             .Parameters("@smatusl").Direction = ParameterDirection.Output
             .Parameters.Add(New SqlClient.SqlParameter("@procosn", SqlDbType.Decimal))
             .Parameters("@procosn").Direction = ParameterDirection.Output
+            .Parameters("@procosn").Scale = 4
             .Parameters.Add(New SqlClient.SqlParameter("@vlez", SqlDbType.Decimal))
             .Parameters("@vlez").Direction = ParameterDirection.Output
             .Parameters("@vlez").Scale = 4
