@@ -388,14 +388,14 @@ Partial Public Class MaskDokrStavki
                     End If
 
                     ' A weight-subgroup type is kept only when a weight price was found and the
-                    ' type is "D" or "S". Otherwise it is cleared so the later PCena overrides do
-                    ' not fire. "D" and "S" replace the document price here, and "S" also replaces
+                    ' type is "D", "S" or "M". Otherwise it is cleared so the later PCena overrides do
+                    ' not fire. "D" and "S" replace the document price here, and "S" and "M" replace
                     ' PCena further down.
                     If bVoForma.CeniPoPodgrupiIma(TipCenaPodgr) Then
                         If UnvMater.NajdiCenaSporedTezPodgr(wSifArt, CenaTezPodgr) Then
                             If TipCenaPodgr = "D" OrElse TipCenaPodgr = "S" Then
                                 Cena = CenaTezPodgr
-                            Else
+                            ElseIf TipCenaPodgr <> "M" Then
                                 TipCenaPodgr = ""
                             End If
                         Else
@@ -605,6 +605,7 @@ Partial Public Class MaskDokrStavki
                                 If bVoForma.MojDokr.Sifra_oe = "100" OrElse bVoForma.MojDokr.Sifra_oe = "101" Then
                                     VidiTekCenaProdDM(wSifArt, CenaDM)
                                     PCena = CenaDM
+                                    txtPCena.Text = PCena.ToString(bCenaFormat)
                                 Else
                                     PCena = Cena
                                     txtPCena.Text = PCena.ToString(bCenaFormat)
