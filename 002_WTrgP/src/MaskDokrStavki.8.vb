@@ -287,6 +287,7 @@ Partial Public Class MaskDokrStavki
       For i = 0 To UBound(.Stavki)
         With .Stavki(i)
           Sifra = .STSifra_Art
+          Uces = 0
           If OBaza.Podigni(Sifra, PodigniOpcii.Postoecki, Greska) Then Uces = OBaza.Uces
           .STUces = Uces
         End With
