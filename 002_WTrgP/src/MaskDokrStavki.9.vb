@@ -72,6 +72,7 @@ Partial Public Class MaskDokrStavki
 
         Dim wOdBarKod As Boolean
         Dim wKolicVoPak As Decimal
+        Dim wMerenaKolic As Boolean
 
         ' An empty code skips the permission checks, but the fields below are still loaded.
         If txtSifraArt.Text.Trim <> "" Then
@@ -93,6 +94,7 @@ Partial Public Class MaskDokrStavki
         FcePresm()
 
         DajBojaGol_Od_BarKod()
+        wMerenaKolic = TekParam.BarVagaKonfig.BarKonfigAktiven = True AndAlso TekParam.BarVagaKonfig.BarMatDokAktiven = True AndAlso txtSifraArt.MerenaKolic <> 0
         DajKolic_Od_BarKod()
 
         If TekParam.DvaIstiArtJavi = "D" OrElse TekParam.DvaIstiArtJavi = "2" Then
@@ -159,10 +161,10 @@ Partial Public Class MaskDokrStavki
         If bVoForma.BarKodNovRed = "D" AndAlso txtSifraArt.OdBarKodDali = True Then
             wOdBarKod = BarKod.KolicVoBarPak(txtSifraArt.Text.Trim, txtSifraArt.OdBarKodPamti, wKolicVoPak)
             ' Any barcode other than a package of more than one sets the quantity to 1,
-            ' overwriting a weighed quantity set above.
+            ' unless a weighed quantity was set above.
             If wOdBarKod AndAlso wKolicVoPak > 1 Then
                 txtKolic.Text = wKolicVoPak.ToString(bKolicFormat)
-            Else
+            ElseIf wMerenaKolic = False Then
                 txtKolic.Text = "1"
             End If
         End If
@@ -676,7 +678,7 @@ Partial Public Class MaskDokrStavki
             wPomodDDV = wPomodDDV * ((1 - wRabat / 100) * (1 - bVoForma.MojDokr.Kasa / 100))
         End If
 
-        If wCena > 0 Then
+        If wCena > 0 AndAlso wPomodDDV <> 0 Then
             ' Not rounded, only formatted. A sale price of 120 on a cost of 100 with factor 1
             ' gives 20.
             wMarzaStrVr = (wPCena * 100) / (wCena * wPomodDDV) - 100
