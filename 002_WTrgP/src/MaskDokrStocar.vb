@@ -720,11 +720,15 @@ Public Class MaskDokrStocar : Inherits WTrgP.MaskOpst
 
         Catch ex As Exception
             Try
-                ' On failure the exception is swallowed. Closing the reader is attempted, and it
-                ' may still be Nothing.
+                ' On failure the grid is finished and the message is shown. Closing the reader is
+                ' attempted, and it may still be Nothing.
                 Dr.Close()
             Catch ex2 As Exception
             End Try
+            Me.lst.DodajRedica()
+            Me.lst.ZavrsiCrtanjeBezFokus()
+            Me.lst.PocniBezFokus()
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
@@ -750,6 +754,7 @@ Public Class MaskDokrStocar : Inherits WTrgP.MaskOpst
                 Me.txtBrMarkica.Text = BrMarkici
             End If
             forma.Close()
+            forma.Dispose()
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
