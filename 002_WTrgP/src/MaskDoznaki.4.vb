@@ -230,7 +230,7 @@ Partial Public Class MaskDoznaki
         If chKir.Checked = True Then
             bKir = DaNe.Da
         End If
-        Dim bSlob As Boolean = True
+        Dim bSlob As Boolean = False
         If DoznSlob = "D" Then
             bSlob = True
         End If
@@ -724,6 +724,7 @@ Partial Public Class MaskDoznaki
         Try
             oDS.WriteXml(PatekaVirmani & KojXML)
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
         oDS.Dispose()
         oDS = Nothing
