@@ -130,7 +130,8 @@ Partial Public Class MaskDoznakiTX
         grbox6.Left = grbox4.Left
         '------------------------------------------------
         NovGroup(grbox7, MojTabPrv, "otv-akr")
-        DodPole("prazen", 10, lblChAkr, chNeOtp)
+        DodPole("prazen", 10, lblChAkr, chOtp)
+        DodPoleDesnoTxt(1, 10, lblChAkr, chNeOtp)
         DodPole("prazen", 10, lblChAkr, chPren)
         DodPoleDesnoTxt(1, 10, lblChAkr, chNePren)
         DodPole("prazen", 10, lblChAkr, chKonf)
@@ -138,6 +139,7 @@ Partial Public Class MaskDoznakiTX
         ZavrsiGroup(410)
         ' Captions for these checkboxes come from the string resources. The first DodPole argument
         ' for their rows is "prazen".
+        chOtp.Text = resTek.GetStrRob("p-otp")
         chNeOtp.Text = resTek.GetStrRob("p-neotp")
         chPren.Text = resTek.GetStrRob("p-pren")
         chNePren.Text = resTek.GetStrRob("p-nepren")
