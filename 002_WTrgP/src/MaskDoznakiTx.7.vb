@@ -4,6 +4,8 @@ Partial Public Class MaskDoznakiTX
 #End Region
 
 #Region " XML "
+    Private mXMLNeProcitan As Boolean = False
+
     ''' <summary>
     ''' Replaces the set with a fresh one read from the named file and binds it to the given grid.
     ''' </summary>
@@ -18,9 +20,12 @@ Partial Public Class MaskDoznakiTX
 
         Try
             ' No separator is inserted, so PatekaVirmani has to carry its own trailing one. A
-            ' missing or malformed file is ignored, and the grid then shows an empty set.
+            ' missing file is ignored, a malformed one is reported, and the grid then shows an empty set.
             oDS.ReadXml(PatekaVirmani & KojXML)
-        Catch
+            mXMLNeProcitan = False
+        Catch ex As Exception
+            mXMLNeProcitan = System.IO.File.Exists(PatekaVirmani & KojXML)
+            If mXMLNeProcitan Then MessageBox.Show(ex.Message)
         End Try
 
         If IsNothing(grd.DataSource) Then
@@ -39,14 +44,20 @@ Partial Public Class MaskDoznakiTX
     Private Sub PromeniXML(ByVal KojXML As String)
         ' The rows are marked unchanged before the file is written. If the write then fails, the
         ' pending state is already lost.
+        If mXMLNeProcitan Then
+            MessageBox.Show("Datotekata " & KojXML & " ne moze da se procita i ne e prepisana.")
+            Exit Sub
+        End If
         oDS.AcceptChanges()
         Try
-            ' A failed write is swallowed, so the user gets no sign that the edits were not saved.
+            ' A failed write is reported, and the set is kept so the edits stay in the grid.
             oDS.WriteXml(PatekaVirmani & KojXML)
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
 
-        ' The set is released here and oDS is left Nothing. This method therefore needs a prior
+        ' After a successful write the set is released and oDS is left Nothing. This method therefore needs a prior
         ' PodigniXML call, and the grid must be rebound afterwards.
         oDS.Dispose()
         oDS = Nothing
@@ -62,9 +73,9 @@ Partial Public Class MaskDoznakiTX
 
     Private Sub cmdXML_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdXML.Click
         ' The save must run before the reload. PromeniXML disposes the set that the grid is still
-        ' bound to, and PodigniXML supplies the new one.
+        ' bound to, and PodigniXML supplies the new one. If the save did not succeed, the set is kept.
         PromeniXML("Doznaki.xml")
-        PodigniXML("Doznaki.xml", grd_Data)
+        If IsNothing(oDS) Then PodigniXML("Doznaki.xml", grd_Data)
     End Sub
 
     Private Sub chTrosNaBankiN_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chTrosNaBankiN.CheckedChanged
