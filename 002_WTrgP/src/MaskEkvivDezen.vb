@@ -148,7 +148,7 @@ Partial Public Class MaskEkvivDezen
             PomStr2 = lstStavki.Pole("dezen", i).ToString.Trim
             If PomStr1 <> "" Then
                 For j = i + 1 To BrStav
-                    If PomStr1 = lstStavki.Pole("sifartosn", j).ToString.Trim AndAlso PomStr2 = lstStavki.Pole("dezen", j) Then
+                    If PomStr1 = lstStavki.Pole("sifartosn", j).ToString.Trim AndAlso PomStr2 = lstStavki.Pole("dezen", j).ToString.Trim Then
                         MsgBox("Ima dva isti artikli + dezen " & PomStr1 & " " & PomStr2)
                         Return False
                     End If
