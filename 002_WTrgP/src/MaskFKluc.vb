@@ -240,7 +240,7 @@ Public Class MaskFKluc
                 ubStav = UBound(.Stavki)
             End If
             ReDim oFk(ubStav)
-            Array.Copy(.Stavki, oFk, ubStav + 1)
+            If .Stavki IsNot Nothing Then Array.Copy(.Stavki, oFk, ubStav + 1)
         End With
         lstStavki.PocniCrtanje()
         lstStavki.BrisiLista()
@@ -248,6 +248,7 @@ Public Class MaskFKluc
         TipPodatok = ""
 
         For n = 0 To ubStav
+            txtImePodatok.Text = ""
             If oFk(n).Tip_Podatok = "ORGED" Then
                 TipPodatok = oFk(n).Tip_Podatok
                 oOrgEd = New BazaOrgEd
