@@ -180,7 +180,7 @@ Partial Public Class MaskFiRaspr
         intUbound = lstFiRsp.BrojNaRedici
         For intPod = 1 To intUbound
             strPom = lstFiRsp.Pole("div", intPod).Trim
-            decZbr = decZbr + Konv.TxtVoDec(lstFiRsp.Pole("proc", intPod))
+            If strPom <> "" Then decZbr = decZbr + Konv.TxtVoDec(lstFiRsp.Pole("proc", intPod))
 
             ' Blank divisions are skipped in the duplicate check, so several empty rows never
             ' count as a repeat. Each filled row is compared only with the rows below it.
@@ -194,8 +194,8 @@ Partial Public Class MaskFiRaspr
             End If
         Next
 
-        ' The total counts the percentage of every row, including rows whose division is blank, so
-        ' it must come to exactly 100 before anything is stored.
+        ' The total counts the percentage of every row whose division is filled, the rows that are
+        ' stored, so it must come to exactly 100 before anything is stored.
         If decZbr <> 100 Then
             Msg.Por("zbirproc")
             Return False
@@ -276,9 +276,9 @@ Partial Public Class MaskFiRaspr
     Private Sub txtOdiNaRed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOdiNaRed.Validated
         Dim intPom As Integer = Konv.TxtVoInt(txtOdiNaRed.Text)
 
-        ' The strict comparison means the last row can never be chosen here. The box is cleared
+        ' Any row from the first to the last can be chosen here. The box is cleared
         ' afterwards so the next jump starts empty.
-        If intPom > 0 AndAlso intPom < lstFiRsp.BrojNaRedici Then
+        If intPom > 0 AndAlso intPom <= lstFiRsp.BrojNaRedici Then
             lstFiRsp.OdiNaRedicaKolona(intPom, "div")
         End If
         txtOdiNaRed.Text = ""
