@@ -778,14 +778,14 @@ Public Class MaskFiTab
         If Not TekFiKonta Is Nothing Then
             MaxRbr = UBound(TekFiKonta)
             For I = 0 To MaxRbr
-                If TekFiKonta(I).RbrFi >= NovRbr Then TekFiKonta(I).RbrFi += 1
+                If NovRbr > 0 And TekFiKonta(I).RbrFi >= NovRbr Then TekFiKonta(I).RbrFi += 1
             Next
         End If
         If Not TekFiZbir Is Nothing Then
             MaxRbr = UBound(TekFiZbir)
             For I = 0 To MaxRbr
-                If TekFiZbir(I).RbrFi >= NovRbr Then TekFiZbir(I).RbrFi += 1
-                If TekFiZbir(I).OdRbrFi >= NovRbr Then TekFiZbir(I).OdRbrFi += 1
+                If NovRbr > 0 And TekFiZbir(I).RbrFi >= NovRbr Then TekFiZbir(I).RbrFi += 1
+                If NovRbr > 0 And TekFiZbir(I).OdRbrFi >= NovRbr Then TekFiZbir(I).OdRbrFi += 1
             Next
         End If
 
@@ -795,9 +795,10 @@ Public Class MaskFiTab
 
 
     ''' <summary>
-    ''' Deletes the current row and closes the gap in the numbering. The deleted number is taken as
-    ''' the number of the row that moves into its slot, minus one, so it relies on consecutive
+    ''' Deletes the current row and closes the gap in the numbering. The deleted number is read
+    ''' from the row before it goes, and later numbers move down by one, so it relies on consecutive
     ''' numbers. Example: deleting row 4 leaves row 5 in its slot, so NovRbr = 4 and 5 becomes 4.
+    ''' An unnumbered row, such as the trailing blank one, has no entries, so none are dropped or moved.
     ''' </summary>
     Private Sub cmdBrisiiRed_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdBrisiRed.Click
         Dim TrebaObrabotka As Boolean
@@ -805,6 +806,8 @@ Public Class MaskFiTab
         Dim I, K As Integer
 
         KlRbrFi = lstStavki.TekovnaRedica
+        NovRbr = Konv.TxtVoInt(lstStavki.Pole("rbr", KlRbrFi))
+        If NovRbr < 1 Then NovRbr = Integer.MaxValue
 
         lstStavki.BrisiTekRedica()
         lstStavki.OsveziOdLista()
@@ -818,12 +821,13 @@ Public Class MaskFiTab
             MyRbr = Konv.TxtVoInt(lstStavki.Pole("rbr", I))
 
             If TrebaObrabotka Then
-                NovRbr = MyRbr - 1
                 TrebaObrabotka = False
-                txtRbrS.Text = (MyRbr - 1).ToString
+                txtRbrS.Text = If(MyRbr > 0, MyRbr - 1, MyRbr).ToString
             End If
-            MyRbr -= 1
-            lstStavki.Stavi("rbr", I, MyRbr.ToString)
+            If MyRbr > 0 Then
+                MyRbr -= 1
+                lstStavki.Stavi("rbr", I, MyRbr.ToString)
+            End If
         Next I
 
         ' Account entries of the deleted row are dropped and later ones move down by one. A copy
@@ -860,6 +864,7 @@ Public Class MaskFiTab
                 If TekSrchZbirFi(I).RbrFi < NovRbr Then
                     NasRbrFi = NasRbrFi + 1
                     TekFiZbir(NasRbrFi) = TekSrchZbirFi(I)
+                    If TekFiZbir(NasRbrFi).OdRbrFi > NovRbr Then TekFiZbir(NasRbrFi).OdRbrFi -= 1
                 ElseIf TekSrchZbirFi(I).RbrFi > NovRbr Then
                     NasRbrFi = NasRbrFi + 1
                     TekFiZbir(NasRbrFi) = TekSrchZbirFi(I)

@@ -613,6 +613,41 @@ Public Class ServisTests
     End Sub
 
     <Fact>
+    Public Sub FinansiskaTabelaBrisenjeNaPoslednotoRedGoBriseSamoNegovotoKonto()
+        Dim Stavki As String() = Nothing, Konta As String() = Nothing
+        ' a-fitab: table 2 with rows 1 (account 7600) and 2 (account 1200), saved and reopened;
+        ' row 2, the last numbered one, deleted and the table saved again: 7600 stays with row 1.
+        Sql.VoEkran(Of WTrgP.MaskFiTab)(Poraki, SqlStandIn.Meni("a-fitab"),
+            Sub(m)
+                Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                Vnesi(m, "txtFiId", "2")
+                Vnesi(m, "txtIme", "Prihodi i pobaruvanja")
+                For Each r In {({"1", "Prihodi", "7600"}), ({"2", "Pobaruvanja", "1200"})}
+                    VnesiRed(m, "lstStavki", CInt(r(0)), {"opis", "odkade", "znak"}, {"txtOpis", "txtOdKade", "txtZnak"}, {r(1), "K", "+"})
+                    ' Down to the next row and back, as a user moves: the row takes its number.
+                    l.OdiNaRedicaKolona(CInt(r(0)) + 1, "opis")
+                    l.OdiNaRedicaKolona(CInt(r(0)), "odkade")
+                    VnesiRed(m, "lstKonta", 1, {"kto", "dp", "znak"}, {"txtKto", "txtDP", "txtZnakK"}, {r(2), "SP", "+"})
+                    CType(SqlStandIn.Kontrola(m, "lstKonta"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "kto")
+                Next
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtFiId", "2")
+                l.OdiNaRedicaKolona(2, "opis")
+                Pritisni(m, "cmdBrisiRed")
+                Pritisni(m, "cmdPotv")
+                Vnesi(m, "txtFiId", "2")
+                Stavki = Redovi(m, "lstStavki", "rbr", "opis")
+                l.OdiNaRedicaKolona(1, "odkade")
+                Konta = Redovi(m, "lstKonta", "kto")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"1|Prihodi"}, Stavki)
+        Assert.Equal({"7600"}, Konta)
+        Assert.Contains("EXEC sp_ZacuvajFiKonta @FiId=2, @RbrFi=2, @Kto_Anal='1200'", Sql.Log())
+        Assert.DoesNotContain("@FiId=2, @RbrFi=1, @Kto_Anal='1200'", Sql.Log())
+    End Sub
+
+    <Fact>
     Public Sub KlasaISintetickoKontoDodajNajdiIzmeni()
         ' a-sm-drgpom: a class of the chart of accounts and a synthetic account in it.
         Assert.Equal("Prihodi|PRIH", DodajNajdiIzmeni(Of WTrgP.MaskKlas)("a-klas", "7", {"txtIme", "txtSIme"}, {"Prihod", "PR"}, {"Prihodi", "PRIH"}))
