@@ -539,9 +539,9 @@ Public Class MaskFinDok
 
                 Dim sXlp As Int32 = i
                 ' Remembers the first item whose document number equals the external number typed
-                ' on the form. The grid row number is i + 1.
+                ' on the form. Its grid row is the next one to be added, as skipped items have none.
                 If indZatvDok = 0 AndAlso txtExtBrDok.Text.Trim() = MojStavkiZatv(sXlp).Broj_Dok Then
-                    indZatvDok = i + 1
+                    indZatvDok = lstStavki.BrojNaRedici + 1
                 End If
 
                 sBrojDok = MojStavkiZatv(sXlp).EkstBrDok & "   (" & _
@@ -712,12 +712,12 @@ Public Class MaskFinDok
             ' between the amount and the sum of bases, taxes and untaxed part is accepted without
             ' asking.
             If Math.Abs(decIznos - (decOsnovica1 + decDDV1 + decOsnovica2 + decDDV2 + decDDZ)) > 10 Then
-                ' Answering No stops the save and puts focus on the amount; Yes goes on to the
+                ' Answering Yes stops the save and puts focus on the amount; No goes on to the
                 ' open-item check.
                 If MessageBox.Show("VKUPNIOT IZNOS NE E EDNAKOV NA ZBIROT OD" & Chr(13) & _
                     "OSNOVICITE, DANOCITE I NEODANOCENIOT DEL" & Chr(13) & _
                     "       DALI SAKATE DA KOREGIRATE        ", "PAZI", _
-                    System.Windows.Forms.MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.No Then
+                    System.Windows.Forms.MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
                     Me.ActiveControl = txtIznos
                     Return False
                 End If
@@ -733,10 +733,13 @@ Public Class MaskFinDok
     ''' </summary>
     Private Function ProveriStavki() As Boolean
 
-        Dim iVk As Integer
+        Dim iVk As Integer, iRedGrid As Integer = 0
         If MojStavkiZatv Is Nothing Then Return True
         For iVk = 0 To UBound(MojStavkiZatv)
-            MojStavkiZatv(iVk).IznZaZatv = Konv.TxtVoDec(lstStavki.Pole("iznzazatv", iVk + 1))
+            If MojStavkiZatv(iVk).Sifra_OE <> "" Then
+                iRedGrid += 1
+                MojStavkiZatv(iVk).IznZaZatv = Konv.TxtVoDec(lstStavki.Pole("iznzazatv", iRedGrid))
+            End If
         Next
 
         Call PresmZbirSt()
@@ -1224,6 +1227,8 @@ Public Class MaskFinDok
                 Me.ActiveControl = txtSifPat
             ElseIf TekCtrl = "div" Then
                 Me.ActiveControl = txtSifraDiv
+            ElseIf TekCtrl = "opis" Then
+                Me.ActiveControl = txtOpis
             End If
         ElseIf e.KeyCode = Keys.F9 Then
             If txtBrNal.Text <> "" And lblTipNal.Text <> "" Then
