@@ -321,7 +321,7 @@ Public Class MaskFinOdobr
         Dim decVkupno As Decimal = 0
         ' Grid rows are numbered from 1. The empty row from DodajRedica is counted too.
         For i = 1 To brojstavki
-            decNegIzn = TxtVoDec(lstStavki.Pole("iznzazatv", i))
+            decNegIzn = TxtVoDec(lstStavki.Pole("nezatv", i))
             ' A row whose sign is opposite to the document amount is counted with its sign turned,
             ' so every row reduces what is left. Example: document -500 with rows 200 and -100
             ' gives a total of -300 and a remainder of -200. When the document amount is 0, no row
