@@ -456,7 +456,7 @@ Public Class MaskFinRazl
     Private Sub Pole_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ' Escape in a line field returns to the code cell and moves focus to the date.
         If e.KeyValue = CType(Keys.Escape, Integer) Then
-            lstStavki.VratiSeVoKelija("sifra_art")
+            lstStavki.VratiSeVoKelija("sifart")
             Me.ActiveControl = txtDatum_Dok
         End If
     End Sub
@@ -599,6 +599,7 @@ Public Class MaskFinRazl
             Dim wImeArt As String = txtImeArt.Text.Trim
             Dim wZalSiteOE As New PrikZalSiteOe(wSifArt, wImeArt)
             wZalSiteOE.ShowDialog()
+            wZalSiteOE.Dispose()
         End If
     End Sub
 
