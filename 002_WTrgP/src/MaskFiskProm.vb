@@ -126,6 +126,7 @@ Public Class MaskFiskProm
             txtDr_Izlezi.Text = Konv.ObjVoStr(.Dr_Izlezi)
             txtDanok1.Text = Konv.ObjVoStr(.Danok1)
             txtDanok2.Text = Konv.ObjVoStr(.Danok2)
+            chkVnTrgKn.Checked = (.VnVoTrgKn = "D")
             ' The rates must be set before the two labels are computed from them.
             NajdiDanStapki()
             PresmDan(lblPresmDanok1, MojFiskProm.Tar1, bProcDDV1)
@@ -139,14 +140,16 @@ Public Class MaskFiskProm
     End Sub
     Private Sub txtDatum_Dok_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDatum_Dok.Validated
         MojFiskProm.Datum = txtDatum_Dok.Value
+        NajdiDanStapki()
+        PresmDan(lblPresmDanok1, MojFiskProm.Tar1, bProcDDV1)
+        PresmDan(lblPresmDanok2, MojFiskProm.Tar2, bProcDDV2)
     End Sub
     Private Sub txtBrKasa_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrKasa.Validated
         MojFiskProm.BrKasa = Konv.ObjVoInt(txtBrKasa.Text)
     End Sub
     Private Sub txtTar1_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtTar1.Validated
         MojFiskProm.Tar1 = Konv.ObjVoDec(txtTar1.Text)
-        ' The label is recomputed with the rates held since the last fill, not with rates for a
-        ' newly typed date.
+        ' The label is recomputed with the rates valid for the current document date.
         PresmDan(lblPresmDanok1, MojFiskProm.Tar1, bProcDDV1)
     End Sub
     Private Sub txtTar2_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtTar2.Validated
@@ -212,8 +215,8 @@ Public Class MaskFiskProm
     End Sub
     ''' <summary>
     ''' Seeds rates 1 and 2 with 18 and 5, then asks BazaDDVStapki for the rates valid on the
-    ''' document date. The rates are read only here, when the object fills the screen, so they must
-    ''' be loaded before PresmDan or DrugoProveriAkc use them.
+    ''' document date. The rates are read here, when the object fills the screen or the date changes,
+    ''' so they must be loaded before PresmDan or DrugoProveriAkc use them.
     ''' </summary>
     Private Sub NajdiDanStapki()
         bProcDDV1 = 18
