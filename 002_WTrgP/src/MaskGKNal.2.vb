@@ -453,10 +453,21 @@ Partial Public Class MaskGKNal
     Private Function OdiVoNovRedZatv(ByVal OdRed As Integer) As Boolean
         Call PresmZbirZatv()
 
-        ' Writes the edited amount back to bPoNovoZatv by position, grid row OdRed to index OdRed
-        ' - 1. The bound check keeps the trailing blank row from indexing past the array.
-        If (bPoNovoZatv Is Nothing) = False AndAlso UBound(bPoNovoZatv) >= OdRed - 1 Then
-            bPoNovoZatv(OdRed - 1).IznZaZatv = Konv.TxtVoDec(IznZaZatv.Text)
+        ' Writes the edited amount back to bPoNovoZatv, matching grid row OdRed to the item shown
+        ' in that row with the same rule NapolniZatvGridPoNovo uses. The trailing blank row
+        ' matches no item.
+        If (bPoNovoZatv Is Nothing) = False Then
+            Dim StBaras As Integer = Konv.TxtVoInt(txtAnID.Text)
+            Dim k As Integer, Red As Integer = 0
+            For k = 0 To UBound(bPoNovoZatv)
+                If bPoNovoZatv(k).Sifra_OE <> "" AndAlso bPoNovoZatv(k).AnID <> StBaras Then
+                    Red = Red + 1
+                    If Red = OdRed Then
+                        bPoNovoZatv(k).IznZaZatv = Konv.TxtVoDec(IznZaZatv.Text)
+                        Exit For
+                    End If
+                End If
+            Next
         End If
         Return True
     End Function
