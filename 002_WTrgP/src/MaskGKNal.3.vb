@@ -46,7 +46,7 @@ Partial Public Class MaskGKNal
         If MojGKNal.Datum_Nal <> bBeseDatum Then
             If TekParam.DelovGod <> 0 Then
                 If MojGKNal.Datum_Nal.Year <> TekParam.DelovGod Then
-                    Msg.Por("nemendat") : MojGKNal.Datum_Nal = bBeseDatum : Exit Sub
+                    Msg.Por("nemendat") : MojGKNal.Datum_Nal = bBeseDatum : txtDatum.Value = bBeseDatum : Exit Sub
                 End If
             End If
             ' Once the order exists, the new date is also written through SrvGlk for that type and
@@ -356,6 +356,7 @@ Partial Public Class MaskGKNal
                     If wStVrDiv <> txtDivB.Text.Trim Then MarkImaPromena()
                 End If
             End With
+            wNorrelorDivizGrid.Dispose()
         Else
             Dim wNorrelorDiviz As NorrelorDiviz
             wNorrelorDiviz = New NorrelorDiviz("a-qwe", bacSiteDiv, wVrednIznos)
@@ -366,6 +367,7 @@ Partial Public Class MaskGKNal
                     If wStVrDiv <> txtDivB.Text.Trim Then MarkImaPromena()
                 End If
             End With
+            wNorrelorDiviz.Dispose()
         End If
         Return True
 
@@ -388,6 +390,7 @@ Partial Public Class MaskGKNal
                 If wStVrdKluc <> txtFinKluc.Text.Trim Then MarkImaPromena()
             End If
         End With
+        wNorrelorGstFinKluc.Dispose()
         Return True
 
     End Function
