@@ -430,8 +430,8 @@ Partial Public Class MaskGKNal
             uBDiv = sDiv.Length
             uBDivSt = wacSiteDiv.Length
             ' Any exception ends parsing silently, and segments read before it stay in both
-            ' arrays. A segment with "/" but no ";" or "=" after it throws from Substring and
-            ' stops here.
+            ' arrays. A segment with "/" but no ";" or "=" after it keeps its amount, and its
+            ' cost codes are left empty.
             Try
                 For i = 0 To uBDiv - 1
                     wSer2 = sDiv(i)
@@ -444,9 +444,15 @@ Partial Public Class MaskGKNal
                         SifDiv = wSer2.Substring(0, zaK)
                         If zaK2 > 0 Then
                             Vred = Konv.TxtVoDec(wSer2.Substring(zaK + 1, zaK2 - zaK - 1))
-                            SifTM = wSer2.Substring(zaK2 + 1, zaTV - zaK2 - 1)
-                            SifTV = wSer2.Substring(zaTV + 1, zaD - zaTV - 1)
-                            SifD = wSer2.Substring(zaD + 1)
+                            If zaTV > zaK2 AndAlso zaD > zaTV Then
+                                SifTM = wSer2.Substring(zaK2 + 1, zaTV - zaK2 - 1)
+                                SifTV = wSer2.Substring(zaTV + 1, zaD - zaTV - 1)
+                                SifD = wSer2.Substring(zaD + 1)
+                            Else
+                                SifTM = ""
+                                SifTV = ""
+                                SifD = ""
+                            End If
                         Else
                             Vred = Konv.TxtVoDec(wSer2.Substring(zaK + 1))
                             SifTM = ""
