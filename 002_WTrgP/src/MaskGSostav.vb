@@ -300,7 +300,7 @@ Public Class MaskGSostav
         Sifra = txtSifSur.Text.Trim
 
         If MaskSostav.ProvVidArtSurov(Sifra, RestoranPaziVidArt) = False Then
-            Return True
+            Return False
         End If
         Return True
     End Function
