@@ -147,10 +147,10 @@ Partial Public Class MaskGrAnalPlan
         txtSifra.Text = NNNN.Sif_GrAnalPlan
         txtIme.Text = NNNN.ImeGrAnalPlan
 
-        ' Each subtotal box is filled only when the stored value is non-empty. An empty stored
-        ' value leaves the box's current text in place.
-        If NNNN.Subtotal1 <> "" Then txtSubtotal1.Text = NNNN.Subtotal1
-        If NNNN.Subtotal2 <> "" Then txtSubtotal2.Text = NNNN.Subtotal2
+        ' Each subtotal box is always filled from the stored value. An empty stored value
+        ' clears the box.
+        txtSubtotal1.Text = NNNN.Subtotal1
+        txtSubtotal2.Text = NNNN.Subtotal2
 
         NNNN = Nothing
 
