@@ -154,7 +154,7 @@ Partial Public Class IzvPreglMater
             If LTekst2 > 250 Then
                 Pol1 = Konv.ObjVoInt(Math.Round(LTekst2 / 2))
                 Tekst2_1 = Mid(Tekst2, 1, Pol1)
-                Tekst2_2 = Mid(Tekst2, Pol1 + 1, LTekst2 - Pol1)
+                Tekst2_2 = Mid(Tekst2, Pol1 + 1)
             Else
                 Tekst2_1 = Tekst2
                 Tekst2_2 = ""
@@ -163,7 +163,7 @@ Partial Public Class IzvPreglMater
             If LTekst3 > 250 Then
                 Pol2 = Konv.ObjVoInt(Math.Round(LTekst3 / 2))
                 Tekst3_1 = Mid(Tekst3, 1, Pol2)
-                Tekst3_2 = Mid(Tekst3, Pol2 + 1, LTekst3 - Pol2)
+                Tekst3_2 = Mid(Tekst3, Pol2 + 1)
             Else
                 Tekst3_1 = Tekst3
                 Tekst3_2 = ""
@@ -502,7 +502,7 @@ Partial Public Class IzvPreglMater
             If LTekst2 > 250 Then
                 Pol1 = Konv.ObjVoInt(Math.Round(LTekst2 / 2))
                 Tekst2_1 = Mid(Tekst2, 1, Pol1)
-                Tekst2_2 = Mid(Tekst2, Pol1 + 1, LTekst2 - Pol1)
+                Tekst2_2 = Mid(Tekst2, Pol1 + 1)
             Else
                 Tekst2_1 = Tekst2
                 Tekst2_2 = ""
@@ -510,7 +510,7 @@ Partial Public Class IzvPreglMater
             If LTekst3 > 250 Then
                 Pol2 = Konv.ObjVoInt(Math.Round(LTekst3 / 2))
                 Tekst3_1 = Mid(Tekst3, 1, Pol2)
-                Tekst3_2 = Mid(Tekst3, Pol2 + 1, LTekst3 - Pol2)
+                Tekst3_2 = Mid(Tekst3, Pol2 + 1)
             Else
                 Tekst3_1 = Tekst3
                 Tekst3_2 = ""
