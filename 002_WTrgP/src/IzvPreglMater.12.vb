@@ -109,7 +109,7 @@ Partial Public Class IzvPreglMater
             If dL2 > 250 Then
                 L2vo = Konv.ObjVoInt(Math.Round(dL2 / 2))
                 Tekst1 = Mid(Tekst2, 1, L2vo)
-                Tekst1s = Mid(Tekst2, L2vo + 1, dL2 - L2vo)
+                Tekst1s = Mid(Tekst2, L2vo + 1)
             Else
                 Tekst1 = Tekst2
                 Tekst1s = ""
@@ -119,7 +119,7 @@ Partial Public Class IzvPreglMater
             If dL3 > 250 Then
                 L3vo = Konv.ObjVoInt(Math.Round(dL3 / 2))
                 Tekst1k = Mid(Tekst3, 1, L3vo)
-                TekstSk = Mid(Tekst3, L3vo + 1, dL3 - L3vo)
+                TekstSk = Mid(Tekst3, L3vo + 1)
             Else
                 Tekst1k = Tekst3
                 TekstSk = ""
