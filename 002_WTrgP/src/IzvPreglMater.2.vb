@@ -191,7 +191,7 @@ Partial Public Class IzvPreglMater
             If sLen > 250 Then
                 vPol = Konv.ObjVoInt(Math.Round(sLen / 2))
                 Tekst2a = Mid(Tekst2, 1, vPol)
-                Tekst2b = Mid(Tekst2, vPol + 1, sLen - vPol)
+                Tekst2b = Mid(Tekst2, vPol + 1)
             Else
                 ' At 250 characters or fewer the whole text goes into the first parameter, and the
                 ' second parameter is still set, to an empty string.
@@ -201,7 +201,7 @@ Partial Public Class IzvPreglMater
             If sLen2 > 250 Then
                 vPol3 = Konv.ObjVoInt(Math.Round(sLen2 / 2))
                 Tekst3a = Mid(Tekst3, 1, vPol3)
-                Tekst3b = Mid(Tekst3, vPol3 + 1, sLen2 - vPol3)
+                Tekst3b = Mid(Tekst3, vPol3 + 1)
             Else
                 Tekst3a = Tekst3
                 Tekst3b = ""
