@@ -351,7 +351,7 @@ Partial Public Class IzvPreglMater
                 ' stay within 250.
                 koncen2 = Konv.ObjVoInt(Math.Round(ima2 / 2))
                 cetiri = Mid(Tekst2, 1, koncen2)
-                pet = Mid(Tekst2, koncen2 + 1, ima2 - koncen2)
+                pet = Mid(Tekst2, koncen2 + 1)
             Else
                 cetiri = Tekst2
                 pet = ""
@@ -359,7 +359,7 @@ Partial Public Class IzvPreglMater
             If ima3 > 250 Then
                 koncen3 = Konv.ObjVoInt(Math.Round(ima3 / 2))
                 sest = Mid(Tekst3, 1, koncen3)
-                sedum = Mid(Tekst3, koncen3 + 1, ima3 - koncen3)
+                sedum = Mid(Tekst3, koncen3 + 1)
             Else
                 sest = Tekst3
                 sedum = ""
