@@ -177,8 +177,8 @@ Partial Public Class IzvMatic
                     RepInfo = RepInfo & " do " & KorDo & " " & KK.ImeKor
                 If OrgEd <> "" Then
                     Op = New BazaOrgEd
-                    If Op.Podigni(OrgEd, PodigniOpcii.Postoecki, g) Then _
-                        RepInfo = RepInfo & " do " & OrgEd & " " & Op.ImeOE
+                    If KorOd = "" AndAlso Op.Podigni(OrgEd, PodigniOpcii.Postoecki, g) Then _
+                        RepInfo = RepInfo & vbNewLine & "Org. ed.: " & OrgEd & " " & Op.ImeOE
                 End If
             End If
         End If
