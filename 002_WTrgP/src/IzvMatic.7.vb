@@ -100,11 +100,9 @@ Partial Public Class IzvMatic
             If tkk.Podigni(TipKartKor, PodigniOpcii.Postoecki, GreskaR) Then NazivRepSub &= vbCrLf & TipKartKor & " " & tkk.Ime
         End If
         If DatZacOd <> "" OrElse DatZacDo <> "" Then NazivRepSub &= vbCrLf & "za~leneti od " & Konv.DateTimeVoDat(DatZacOd) & " do " & Konv.DateTimeVoDat(DatZacDo)
-        ' The birthday lines are added for Da and Ne even when the day or month bounds are empty.
-        If KorSoProm <> DaNe.Nisto Then
-            NazivRepSub &= vbCrLf & "(den) rodeni od " & DenOd & " do " & DenDo
-            NazivRepSub &= vbCrLf & "(mesec) rodeni od " & MesOd & " do " & MesDo
-        End If
+        ' The birthday day and month lines are added only for the bounds that were given.
+        If DenOd <> "" OrElse DenDo <> "" Then NazivRepSub &= vbCrLf & "(den) rodeni od " & DenOd & " do " & DenDo
+        If MesOd <> "" OrElse MesDo <> "" Then NazivRepSub &= vbCrLf & "(mesec) rodeni od " & MesOd & " do " & MesDo
         If Tuzen = "D" Then
             NazivRepSub &= vbCrLf & "TU@ENI"
         ElseIf Tuzen = "N" Then
