@@ -104,8 +104,8 @@ Partial Public Class IzvMatic
                 End If
                 If OrgEd <> "" Then
                     Dim OE As New BazaOrgEd
-                    If OE.Podigni(OrgEd, PodigniOpcii.Postoecki, gr) Then
-                        PredefUslovi = PredefUslovi + " do " & OrgEd & " " & OE.ImeOE
+                    If KorOd = "" AndAlso OE.Podigni(OrgEd, PodigniOpcii.Postoecki, gr) Then
+                        PredefUslovi = PredefUslovi + vbNewLine + "Org. ed.: " & OrgEd & " " & OE.ImeOE
                     End If
                 End If
             End If
@@ -135,10 +135,11 @@ Partial Public Class IzvMatic
             Uslovi = Uslovi + vbNewLine + "za~leneti od " & Konv.DateTimeVoDat(DatZacOd) & " do " & Konv.DateTimeVoDat(DatZacDo)
         End If
 
-        ' The birthday lines depend only on a turnover choice having been made, and are written
-        ' even when the day and month fields are empty.
-        If KorSoProm <> DaNe.Nisto Then
+        ' The birthday day and month lines are written only for the bounds that were given.
+        If DenOd <> "" OrElse DenDo <> "" Then
             Uslovi = Uslovi + vbNewLine + "(den) rodeni od " & DenOd & " do " & DenDo
+        End If
+        If MesOd <> "" OrElse MesDo <> "" Then
             Uslovi = Uslovi + vbNewLine + "(mesec) rodeni od " & MesOd & " do " & MesDo
         End If
 
