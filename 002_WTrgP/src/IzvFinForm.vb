@@ -158,8 +158,8 @@ Partial Public Class IzvFin
                 End If
                 If OrgEd <> "" Then
                     Dim OEDo As New BazaOrgEd
-                    If OEDo.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then
-                        stPom2 = stPom2 & " do " & OrgEd & " " & OEDo.ImeOE
+                    If KorOd = "" AndAlso OEDo.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then
+                        stPom2 = stPom2 & vbNewLine & "Org. ed.: " & OrgEd & " " & OEDo.ImeOE
                     End If
                 End If
             End If
