@@ -39,11 +39,11 @@ Public Class IzvPreglEdnost
         Dim vo As New KojVirman
 
         ' The message at the end appears only while this is False. A branch that sets it and then
-        ' exits, or throws afterwards, stays silent.
+        ' exits stays silent.
         Dim bSprovedeno As Boolean = False
 
-        ' Every exception is swallowed here. A missing column or failed open then ends in the
-        ' "Nema nareden izvestaj" message, unless bSprovedeno was already set.
+        ' An exception, such as a missing column or a failed open, is shown to the user and ends
+        ' the pick without the "Nema nareden izvestaj" message.
         Try
 
             If go = "sp_izvzanaplata_ednost" Then
@@ -177,7 +177,8 @@ Public Class IzvPreglEdnost
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
+            Exit Sub
         End Try
 
         If bSprovedeno = False Then
