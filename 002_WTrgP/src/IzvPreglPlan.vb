@@ -19,6 +19,7 @@ Public Class IzvPreglPlan
         ' report parameters as they were.
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
         End If
@@ -83,9 +84,11 @@ Public Class IzvPreglPlan
 
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
             pv2.Value = KojIzv
+            pvCollection.Clear()
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("KojIzv").ApplyCurrentValues(pvCollection)
         End If
@@ -109,6 +112,7 @@ Public Class IzvPreglPlan
 
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Prik
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Prik").ApplyCurrentValues(pvCollection)
         End If
