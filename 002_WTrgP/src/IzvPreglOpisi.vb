@@ -140,12 +140,12 @@ Public Class IzvPreglOpisi
 
             Dim ArtOdInst As New BazaArtikl
             If ArtOdInst.Podigni(ArtOd, PodigniOpcii.Postoecki, greska) Then
-                opisi1(iNi) += "'" & resOpisi.GetStrRob("p-art_od") & ArtOd & "  " & ArtOdInst.ImeArt & "'"
+                opisi1(iNi) += "'" & resOpisi.GetStrRob("p-art_od") & ArtOd & "  " & Replace(ArtOdInst.ImeArt, "'", "''") & "'"
             End If
 
             Dim ArtDoInst As New BazaArtikl
             If ArtDoInst.Podigni(ArtDo, PodigniOpcii.Postoecki, greska) Then
-                opisi1(iNi) += "'" & resOpisi.GetStrRob("p-do") & ArtDo & "  " & ArtDoInst.ImeArt & "'"
+                opisi1(iNi) += "'" & resOpisi.GetStrRob("p-do") & ArtDo & "  " & Replace(ArtDoInst.ImeArt, "'", "''") & "'"
             End If
 
         End If
@@ -161,16 +161,16 @@ Public Class IzvPreglOpisi
                 If (KF_KupOd = DaNe.Ne) Then
                     opisi1(iNi) += "'" & resOpisi.GetStrRob("p-komint_od") & KupOd & "  " & Replace(KomintOdInst.ImeKup, "'", "''") & "'"
                 Else
-                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-bez") & KupOd & "  " & KomintOdInst.ImeKup & "'"
+                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-bez") & KupOd & "  " & Replace(KomintOdInst.ImeKup, "'", "''") & "'"
                 End If
             End If
 
             Dim KomintDoInst As New BazaKomint
             If KomintDoInst.Podigni(KupDo, PodigniOpcii.Postoecki, greska) Then
                 If (KF_KupDo = DaNe.Ne) Then
-                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-do") & KupDo & "  " & KomintDoInst.ImeKup & "'"
+                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-do") & KupDo & "  " & Replace(KomintDoInst.ImeKup, "'", "''") & "'"
                 Else
-                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-bez") & KupDo & "  " & KomintDoInst.ImeKup & "'"
+                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-bez") & KupDo & "  " & Replace(KomintDoInst.ImeKup, "'", "''") & "'"
                 End If
             End If
 
@@ -182,9 +182,9 @@ Public Class IzvPreglOpisi
             Dim KupInst As New BazaKomint
             If KupInst.Podigni(Komint, PodigniOpcii.Postoecki, greska) Then
                 If (KF_Komint = DaNe.Ne) Then
-                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-komint") & Komint & "  " & KupInst.ImeKup & "'"
+                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-komint") & Komint & "  " & Replace(KupInst.ImeKup, "'", "''") & "'"
                 Else
-                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-bez") & Komint & "  " & KupInst.ImeKup & "'"
+                    opisi1(iNi) += "'" & resOpisi.GetStrRob("p-bez") & Komint & "  " & Replace(KupInst.ImeKup, "'", "''") & "'"
                 End If
             End If
         End If
@@ -597,7 +597,7 @@ Public Class IzvPreglOpisi
 
             Dim PosrednikInst As New BazaKomint
             If PosrednikInst.Podigni(Posrednik, PodigniOpcii.Postoecki, greska) Then
-                opisi1(iNi) += "'" & resOpisi.GetStrRob("p-posred") & Posrednik & "  " & PosrednikInst.ImeKup & "'"
+                opisi1(iNi) += "'" & resOpisi.GetStrRob("p-posred") & Posrednik & "  " & Replace(PosrednikInst.ImeKup, "'", "''") & "'"
             End If
         End If
 
