@@ -397,7 +397,7 @@ Public Class IzvPreglOpstBrz
                         ElseIf .KoloniZaLW(iBrojKoloni).TipNaKolona = "D" Then
                             type = GetType(System.DateTime)
                         ElseIf .KoloniZaLW(iBrojKoloni).TipNaKolona = "DT" Then
-                            type = GetType(DateAndTime)
+                            type = GetType(System.DateTime)
                         Else : type = GetType(System.String)
                         End If
                         Dim dcColTlp As DataColumn = tabNovaZaPrinter.Columns.Add(dcTekKoloni.ColumnName, type)
@@ -578,7 +578,7 @@ Public Class IzvPreglOpstBrz
                         ElseIf .KoloniZaLW(i).TipNaKolona = "D" Then
                             type = GetType(System.DateTime)
                         ElseIf .KoloniZaLW(i).TipNaKolona = "DT" Then
-                            type = GetType(DateAndTime)
+                            type = GetType(System.DateTime)
                         Else : type = GetType(System.String)
                         End If
                         ' 20.01.2005
