@@ -787,10 +787,9 @@ Public Class IzvPreglOpstBrz
                 .ColumnHeaderHeight = wVisinaHeader
             End If
 
-            ' A non-empty PodrediPo takes precedence: the grid then shows "Podredena" even when
-            ' grouping hid detail rows. Without it, grouped summaries take priority over the
-            ' cross-tab.
-            If wPodrediPo = "" Then
+            ' Grouped summaries with detail rows hidden take precedence, then a non-empty
+            ' PodrediPo ("Podredena"), then the cross-tab.
+            If wPodrediPo = "" OrElse (wGrupiranjePo <> "" AndAlso wDetRedGr = "N") Then
                 If wGrupiranjePo <> "" AndAlso wDetRedGr = "N" Then
                     .DataMember = "Grupirana"
                     .InicirajKolkuRediciStabilno(dsSega.Tables(.DataMember).Rows.Count, dsSega.Tables(.DataMember))
