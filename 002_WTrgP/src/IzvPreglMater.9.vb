@@ -53,18 +53,23 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pValImeCena1)
             oRpt.DataDefinition.ParameterFields("ImeCena1").ApplyCurrentValues(pvCollection)
             pValImeCena2.Value = sImeCena2
+            pvCollection.Clear()
             pvCollection.Add(pValImeCena2)
             oRpt.DataDefinition.ParameterFields("ImeCena2").ApplyCurrentValues(pvCollection)
             pValDanokCena1.Value = DalieSoDanok1
+            pvCollection.Clear()
             pvCollection.Add(pValDanokCena1)
             oRpt.DataDefinition.ParameterFields("DanokCena1").ApplyCurrentValues(pvCollection)
             pValDanokCena2.Value = DalieSoDanok2
+            pvCollection.Clear()
             pvCollection.Add(pValDanokCena2)
             oRpt.DataDefinition.ParameterFields("DanokCena2").ApplyCurrentValues(pvCollection)
             pValPrikVkDDV.Value = PrikVkDDV
+            pvCollection.Clear()
             pvCollection.Add(pValPrikVkDDV)
             oRpt.DataDefinition.ParameterFields("PrikVkDDV").ApplyCurrentValues(pvCollection)
             pValMagCDDV.Value = MagCDDV
+            pvCollection.Clear()
             pvCollection.Add(pValMagCDDV)
             oRpt.DataDefinition.ParameterFields("MagCDDV").ApplyCurrentValues(pvCollection)
             ' Cleared so OsnProc1 and OsnProc2 are applied without the text values collected
@@ -74,6 +79,7 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pvOsnProc1)
             oRpt.DataDefinition.ParameterFields("OsnProc1").ApplyCurrentValues(pvCollection)
             pvOsnProc2.Value = OsnovicaProc2
+            pvCollection.Clear()
             pvCollection.Add(pvOsnProc2)
             oRpt.DataDefinition.ParameterFields("OsnProc2").ApplyCurrentValues(pvCollection)
         End If
@@ -122,6 +128,7 @@ Partial Public Class IzvPreglMater
                 pvGroupBy.Value = "E"
 
             End If
+            pvCollection.Clear()
             pvCollection.Add(pvGroupBy)
             oRpt.DataDefinition.ParameterFields("GroupBy").ApplyCurrentValues(pvCollection)
             ' DaNe.Da becomes "D" and anything else "N", so the report only needs to test for
@@ -131,23 +138,28 @@ Partial Public Class IzvPreglMater
             Else
                 pStavki.Value = "N"
             End If
+            pvCollection.Clear()
             pvCollection.Add(pStavki)
 
             oRpt.DataDefinition.ParameterFields("PrikStavki").ApplyCurrentValues(pvCollection)
             pOpis1.Value = Opis1
+            pvCollection.Clear()
             pvCollection.Add(pOpis1)
             oRpt.DataDefinition.ParameterFields("Opis1").ApplyCurrentValues(pvCollection)
             pOpis2.Value = Opis2
+            pvCollection.Clear()
             pvCollection.Add(pOpis2)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
             ' VlIzl is applied only for "Pecati" and PrikBTezina only for "Kartica". Any other
             ' KojIzv leaves both parameters as the report has them.
             If KojIzv = "Pecati" Then
                 pVlIzl.Value = VlezIzlez
+                pvCollection.Clear()
                 pvCollection.Add(pVlIzl)
                 oRpt.DataDefinition.ParameterFields("VlIzl").ApplyCurrentValues(pvCollection)
             ElseIf KojIzv = "Kartica" Then
                 pBTezina.Value = sBTezina
+                pvCollection.Clear()
                 pvCollection.Add(pBTezina)
                 oRpt.DataDefinition.ParameterFields("PrikBTezina").ApplyCurrentValues(pvCollection)
             End If
@@ -188,13 +200,16 @@ Partial Public Class IzvPreglMater
             Else
                 pStavki.Value = "N"
             End If
+            pvCollection.Clear()
             pvCollection.Add(pStavki)
 
             oRpt.DataDefinition.ParameterFields("PrikStavki").ApplyCurrentValues(pvCollection)
             pOpis1.Value = Opis1
+            pvCollection.Clear()
             pvCollection.Add(pOpis1)
             oRpt.DataDefinition.ParameterFields("Opis1").ApplyCurrentValues(pvCollection)
             pOpis2.Value = Opis2
+            pvCollection.Clear()
             pvCollection.Add(pOpis2)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
         End If
@@ -222,18 +237,23 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pPrethSost)
             oRpt.DataDefinition.ParameterFields("PrethSost").ApplyCurrentValues(pvCollection)
             pGarancija.Value = Garancija
+            pvCollection.Clear()
             pvCollection.Add(pGarancija)
             oRpt.DataDefinition.ParameterFields("Garancija").ApplyCurrentValues(pvCollection)
             pProcR.Value = ProcR
+            pvCollection.Clear()
             pvCollection.Add(pProcR)
             oRpt.DataDefinition.ParameterFields("ProcR").ApplyCurrentValues(pvCollection)
             pPocVlez.Value = PocVlez
+            pvCollection.Clear()
             pvCollection.Add(pPocVlez)
             oRpt.DataDefinition.ParameterFields("PocVlez").ApplyCurrentValues(pvCollection)
             pPocIzlez.Value = PocIzlez
+            pvCollection.Clear()
             pvCollection.Add(pPocIzlez)
             oRpt.DataDefinition.ParameterFields("PocIzlez").ApplyCurrentValues(pvCollection)
             pMagacioner.Value = Magacioner
+            pvCollection.Clear()
             pvCollection.Add(pMagacioner)
             oRpt.DataDefinition.ParameterFields("Magacioner").ApplyCurrentValues(pvCollection)
         End If
@@ -273,12 +293,15 @@ Partial Public Class IzvPreglMater
             pPrazenKomint = New ParameterDiscreteValue
             pPodr = New ParameterDiscreteValue
             pKojIzv.Value = KojIzv
+            pvCollection.Clear()
             pvCollection.Add(pKojIzv)
             oRpt.DataDefinition.ParameterFields("KojIzv").ApplyCurrentValues(pvCollection)
             pPrazenKomint.Value = PrazenKomint
+            pvCollection.Clear()
             pvCollection.Add(pPrazenKomint)
             oRpt.DataDefinition.ParameterFields("PrazenKomint").ApplyCurrentValues(pvCollection)
             pPodr.Value = sPodr
+            pvCollection.Clear()
             pvCollection.Add(pPodr)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
             ' Cleared so Kurs, a Decimal, is applied without the text values added above.
@@ -297,6 +320,7 @@ Partial Public Class IzvPreglMater
             pmImaKomint = New ParameterDiscreteValue
             pmImaKomint.Value = ImaKomint
 
+            pvCollection.Clear()
             pvCollection.Add(pmImaKomint)
             oRpt.DataDefinition.ParameterFields("ImaKomint").ApplyCurrentValues(pvCollection)
         End If
@@ -311,9 +335,11 @@ Partial Public Class IzvPreglMater
             pPoArt = New ParameterDiscreteValue
             pStavki = New ParameterDiscreteValue
             pPoArt.Value = sPoArt
+            pvCollection.Clear()
             pvCollection.Add(pPoArt)
             oRpt.DataDefinition.ParameterFields("PoArtikal").ApplyCurrentValues(pvCollection)
             pStavki.Value = sStavki
+            pvCollection.Clear()
             pvCollection.Add(pStavki)
             oRpt.DataDefinition.ParameterFields("Stavki").ApplyCurrentValues(pvCollection)
         End If
@@ -328,9 +354,11 @@ Partial Public Class IzvPreglMater
             pOpis2 = New ParameterDiscreteValue
             pOpis3 = New ParameterDiscreteValue
             pOpis2.Value = Opis2
+            pvCollection.Clear()
             pvCollection.Add(pOpis2)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
             pOpis3.Value = Opis3
+            pvCollection.Clear()
             pvCollection.Add(pOpis3)
             oRpt.DataDefinition.ParameterFields("Opis3").ApplyCurrentValues(pvCollection)
         ElseIf sOutput = "G" Then
@@ -362,6 +390,7 @@ Partial Public Class IzvPreglMater
             VrIzlez = New ParameterDiscreteValue
             pvImaOrgEd = New ParameterDiscreteValue
             pvImaOrgEd.Value = ImaOrgEd
+            pvCollection.Clear()
             pvCollection.Add(pvImaOrgEd)
             oRpt.DataDefinition.ParameterFields("ImaOrgEd").ApplyCurrentValues(pvCollection)
             ' Cleared after ImaOrgEd so its text value is not passed along with the quantities and
@@ -372,12 +401,15 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pKolVl)
             oRpt.DataDefinition.ParameterFields("Vlez").ApplyCurrentValues(pvCollection)
             pKolIzl.Value = KolIzl
+            pvCollection.Clear()
             pvCollection.Add(pKolIzl)
             oRpt.DataDefinition.ParameterFields("Izlez").ApplyCurrentValues(pvCollection)
             VrVlez.Value = VrVl
+            pvCollection.Clear()
             pvCollection.Add(VrVlez)
             oRpt.DataDefinition.ParameterFields("Vr_Vlez").ApplyCurrentValues(pvCollection)
             VrIzlez.Value = VrIZl
+            pvCollection.Clear()
             pvCollection.Add(VrIzlez)
             oRpt.DataDefinition.ParameterFields("Vr_Izlez").ApplyCurrentValues(pvCollection)
             ' The report's first sort field is replaced with Datum_Dok from its first table, so
@@ -415,12 +447,15 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pKolVl)
             oRpt.DataDefinition.ParameterFields("Vlez").ApplyCurrentValues(pvCollection)
             pKolIzl.Value = KolIzl
+            pvCollection.Clear()
             pvCollection.Add(pKolIzl)
             oRpt.DataDefinition.ParameterFields("Izlez").ApplyCurrentValues(pvCollection)
             VrVlez.Value = VrVl
+            pvCollection.Clear()
             pvCollection.Add(VrVlez)
             oRpt.DataDefinition.ParameterFields("Vr_Vlez").ApplyCurrentValues(pvCollection)
             VrIzlez.Value = VrIZl
+            pvCollection.Clear()
             pvCollection.Add(VrIzlez)
             oRpt.DataDefinition.ParameterFields("Vr_Izlez").ApplyCurrentValues(pvCollection)
             ' Same date sort as in KartAmb. It needs an existing first sort field, and only RO "O"
@@ -496,30 +531,38 @@ Partial Public Class IzvPreglMater
             pLanvenexCena = New ParameterDiscreteValue
 
             pDDVBroj.Value = DDVBroj
+            pvCollection.Clear()
             pvCollection.Add(pDDVBroj)
             oRpt.DataDefinition.ParameterFields("DDVBroj").ApplyCurrentValues(pvCollection)
             ' Parameter names here differ from the arguments: TAR1 takes RazlNeto, TAR2 takes
             ' RazlDan, VI takes sSoDDV, DaliSub takes sSoRazlCeni, ProdCena takes PrCena and
             ' PoMagCeni takes PrikMagCeni. Keep this mapping in step if either side is renamed.
             pTAR1.Value = RazlNeto
+            pvCollection.Clear()
             pvCollection.Add(pTAR1)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
             pTAR2.Value = RazlDan
+            pvCollection.Clear()
             pvCollection.Add(pTAR2)
             oRpt.DataDefinition.ParameterFields("TAR2").ApplyCurrentValues(pvCollection)
             pVI.Value = sSoDDV
+            pvCollection.Clear()
             pvCollection.Add(pVI)
             oRpt.DataDefinition.ParameterFields("VI").ApplyCurrentValues(pvCollection)
             pDaliSub.Value = sSoRazlCeni
+            pvCollection.Clear()
             pvCollection.Add(pDaliSub)
             oRpt.DataDefinition.ParameterFields("DaliSub").ApplyCurrentValues(pvCollection)
             pProdCena.Value = PrCena
+            pvCollection.Clear()
             pvCollection.Add(pProdCena)
             oRpt.DataDefinition.ParameterFields("ProdCena").ApplyCurrentValues(pvCollection)
             pPoMagCeni.Value = PrikMagCeni
+            pvCollection.Clear()
             pvCollection.Add(pPoMagCeni)
             oRpt.DataDefinition.ParameterFields("PoMagCeni").ApplyCurrentValues(pvCollection)
             pImaKomint.Value = ImaKomint
+            pvCollection.Clear()
             pvCollection.Add(pImaKomint)
             oRpt.DataDefinition.ParameterFields("ImaKomint").ApplyCurrentValues(pvCollection)
             ' Clearing here keeps the text values added above out of the collection passed to the
@@ -530,24 +573,30 @@ Partial Public Class IzvPreglMater
             pvCollection.Add(pKolVl)
             oRpt.DataDefinition.ParameterFields("Vlez").ApplyCurrentValues(pvCollection)
             pKolIzl.Value = KolIzl
+            pvCollection.Clear()
             pvCollection.Add(pKolIzl)
             oRpt.DataDefinition.ParameterFields("Izlez").ApplyCurrentValues(pvCollection)
             VrVlez.Value = VrVl
+            pvCollection.Clear()
             pvCollection.Add(VrVlez)
             oRpt.DataDefinition.ParameterFields("Vr_Vlez").ApplyCurrentValues(pvCollection)
             VrIzlez.Value = VrIZl
+            pvCollection.Clear()
             pvCollection.Add(VrIzlez)
             oRpt.DataDefinition.ParameterFields("Vr_Izlez").ApplyCurrentValues(pvCollection)
             pRazlVlez.Value = RazlVlez
+            pvCollection.Clear()
             pvCollection.Add(pRazlVlez)
             oRpt.DataDefinition.ParameterFields("RazlVlez").ApplyCurrentValues(pvCollection)
 
             pRazlIzlez.Value = RazlIzlez '05072014
+            pvCollection.Clear()
             pvCollection.Add(pRazlIzlez)  '05072014
             oRpt.DataDefinition.ParameterFields("RazlIzlez").ApplyCurrentValues(pvCollection)  '05072014
 
 
             pLanvenexCena.Value = LanvenexCena
+            pvCollection.Clear()
             pvCollection.Add(pLanvenexCena)
             oRpt.DataDefinition.ParameterFields("LanvenexCena").ApplyCurrentValues(pvCollection)
 
