@@ -10,8 +10,7 @@ Partial Public Class IzvPreglMater
     ''' <summary>
     ''' Fills the calculation report's parameters, free-text formula and sort order. Nothing is set
     ''' unless sOutput is "E", "P" or "XLS". Each ApplyCurrentValues passes every value added to
-    ''' pvCollection since its last Clear, so the order of the Add and Clear calls decides what each
-    ''' parameter receives.
+    ''' pvCollection since its last Clear, so the collection is cleared before each value.
     ''' </summary>
     Overloads Sub Kalk(ByVal BrojDok As String, ByVal sMarza As String, ByVal dToc200 As Decimal, _
                        ByVal sTar As String, ByVal Podred As String, ByVal Kasa As Decimal, _
@@ -49,43 +48,50 @@ Partial Public Class IzvPreglMater
 
             With pvCollection
                 crImeCena1.Value = sImeCena1
-                ' The collection is emptied once here, so the string values below build up from
-                ' this point on.
+                ' The collection is emptied before each value, so each parameter gets only its own.
                 .Clear()
                 .Add(crImeCena1)
                 oRpt.DataDefinition.ParameterFields("ImeCena1").ApplyCurrentValues(pvCollection)
 
                 crImeCena2.Value = sImeCena2
+                .Clear()
                 .Add(crImeCena2)
                 oRpt.DataDefinition.ParameterFields("ImeCena2").ApplyCurrentValues(pvCollection)
 
                 crDaliSoDanok1.Value = sDalieSoDanok1
+                .Clear()
                 .Add(crDaliSoDanok1)
                 oRpt.DataDefinition.ParameterFields("DanokCena1").ApplyCurrentValues(pvCollection)
 
                 crDaliSoDanok2.Value = sDalieSoDanok2
+                .Clear()
                 .Add(crDaliSoDanok2)
                 oRpt.DataDefinition.ParameterFields("DanokCena2").ApplyCurrentValues(pvCollection)
 
                 ' The report parameter names do not follow the argument names: BrojDok fills OrgEd
                 ' and sMarza fills BrNal.
                 crParam.Value = BrojDok
+                .Clear()
                 .Add(crParam)
                 oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
                 crPara.Value = sMarza
+                .Clear()
                 .Add(crPara)
                 oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
                 crTar.Value = sTar
+                .Clear()
                 .Add(crTar)
                 oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
                 crDaliIsp.Value = DaliIspr
+                .Clear()
                 .Add(crDaliIsp)
                 oRpt.DataDefinition.ParameterFields("DaliIspr").ApplyCurrentValues(pvCollection)
 
                 crDPren.Value = OrgEdPoNabavni
+                .Clear()
                 .Add(crDPren)
                 oRpt.DataDefinition.ParameterFields("OrgEdPoNabavni").ApplyCurrentValues(pvCollection)
 
@@ -94,21 +100,25 @@ Partial Public Class IzvPreglMater
                 Select Case KojObrazec
                     Case TipObrazec.Priemnica, TipObrazec.Trebuvanje, TipObrazec.TrebuvanjeKolic
                         crPrikPodg.Value = PrikPodg
+                        .Clear()
                         .Add(crPrikPodg)
                         oRpt.DataDefinition.ParameterFields("PrikPodg").ApplyCurrentValues(pvCollection)
 
                         Dim crTrSoDanok As New ParameterDiscreteValue
                         crTrSoDanok.Value = TrebCenaSoDanok
+                        .Clear()
                         .Add(crTrSoDanok)
                         oRpt.DataDefinition.ParameterFields("TrebCenaSoDanok").ApplyCurrentValues(pvCollection)
 
                     Case TipObrazec.PLT
                         crDDVBroj.Value = DDVBroj
+                        .Clear()
                         .Add(crDDVBroj)
                         oRpt.DataDefinition.ParameterFields("DDVBroj").ApplyCurrentValues(pvCollection)
 
                     Case TipObrazec.Kalkulacija, TipObrazec.PList
                         crPakuv.Value = PrikPakuvKalk
+                        .Clear()
                         .Add(crPakuv)
                         oRpt.DataDefinition.ParameterFields("PrikPakuv").ApplyCurrentValues(pvCollection)
                 End Select
@@ -123,6 +133,7 @@ Partial Public Class IzvPreglMater
                 crFormula.Text = UnvFunkcii.KreirajRTF(SlobTekst)
 
                 crTermTrs.Value = DaliPrenosnica
+                .Clear()
                 .Add(crTermTrs)
                 oRpt.DataDefinition.ParameterFields("DaliPrenosnica").ApplyCurrentValues(pvCollection)
 
@@ -135,11 +146,13 @@ Partial Public Class IzvPreglMater
 
                 Dim crKasaP As New ParameterDiscreteValue
                 crKasaP.Value = KasaPoDDV
+                .Clear()
                 .Add(crKasaP)
                 oRpt.DataDefinition.ParameterFields("KasaPoDDV").ApplyCurrentValues(pvCollection)
 
                 crPara = New ParameterDiscreteValue
                 crPara.Value = dToc200
+                .Clear()
                 .Add(crPara)
                 oRpt.DataDefinition.ParameterFields("Toc200").ApplyCurrentValues(pvCollection)
 
@@ -161,9 +174,7 @@ Partial Public Class IzvPreglMater
 #Region "Naracka"
     ''' <summary>
     ''' Fills the order form: parameters, two free-text formulas and the sort order, again only for
-    ''' outputs "E", "P" and "XLS". pvCollection is not emptied at the start, so anything left in it
-    ''' goes along with the first values. The string parameters share one growing collection until
-    ''' the Clear after DaliIspr.
+    ''' outputs "E", "P" and "XLS". pvCollection is emptied before each value.
     ''' </summary>
     Overloads Sub Naracka(ByVal BrojDok As String, ByVal sMarza As String, ByVal dToc200 As Decimal, _
                           ByVal sTar As String, ByVal Podred As String, _
@@ -181,42 +192,50 @@ Partial Public Class IzvPreglMater
             Dim crPara As New ParameterDiscreteValue
             Dim crPocToc200 As New ParameterDiscreteValue
             crParam.Value = BrojDok
+            pvCollection.Clear()
             pvCollection.Add(crParam)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
             'BrNal
             crPara.Value = sMarza
+            pvCollection.Clear()
             pvCollection.Add(crPara)
             oRpt.DataDefinition.ParameterFields("BrNal").ApplyCurrentValues(pvCollection)
 
             'TAR1
             Dim crTar As New ParameterDiscreteValue
             crTar.Value = sTar
+            pvCollection.Clear()
             pvCollection.Add(crTar)
             oRpt.DataDefinition.ParameterFields("TAR1").ApplyCurrentValues(pvCollection)
 
             Dim crPatnik As New ParameterDiscreteValue
             crPatnik.Value = Patnik
+            pvCollection.Clear()
             pvCollection.Add(crPatnik)
             oRpt.DataDefinition.ParameterFields("Patnik").ApplyCurrentValues(pvCollection)
 
             Dim crOpis3 As New ParameterDiscreteValue
             crOpis3.Value = Opis3
+            pvCollection.Clear()
             pvCollection.Add(crOpis3)
             oRpt.DataDefinition.ParameterFields("Opis3").ApplyCurrentValues(pvCollection)
 
             Dim crOpis4 As New ParameterDiscreteValue
             crOpis4.Value = Opis4
+            pvCollection.Clear()
             pvCollection.Add(crOpis4)
             oRpt.DataDefinition.ParameterFields("Opis4").ApplyCurrentValues(pvCollection)
 
             Dim crPrikPodg As New ParameterDiscreteValue
             crPrikPodg.Value = PrikPodg
+            pvCollection.Clear()
             pvCollection.Add(crPrikPodg)
             oRpt.DataDefinition.ParameterFields("PrikPodg").ApplyCurrentValues(pvCollection)
 
             Dim crPrikBarKod As New ParameterDiscreteValue
             crPrikBarKod.Value = PrikBarKod
+            pvCollection.Clear()
             pvCollection.Add(crPrikBarKod)
             oRpt.DataDefinition.ParameterFields("PrikBarKod").ApplyCurrentValues(pvCollection)
 
@@ -287,10 +306,12 @@ Partial Public Class IzvPreglMater
             End If
 
             crImePret.Value = ImePret
+            pvCollection.Clear()
             pvCollection.Add(crImePret)
             oRpt.DataDefinition.ParameterFields("ImePret").ApplyCurrentValues(pvCollection)
 
             crAdresa.Value = Adresa
+            pvCollection.Clear()
             pvCollection.Add(crAdresa)
             oRpt.DataDefinition.ParameterFields("Adresa").ApplyCurrentValues(pvCollection)
 
@@ -304,68 +325,84 @@ Partial Public Class IzvPreglMater
                 sM = "(*" & sM & "*)"
             End If
             crMesto.Value = Mesto & sM
+            pvCollection.Clear()
             pvCollection.Add(crMesto)
             oRpt.DataDefinition.ParameterFields("SMesto").ApplyCurrentValues(pvCollection)
 
             crSmetka.Value = Smetka
+            pvCollection.Clear()
             pvCollection.Add(crSmetka)
             oRpt.DataDefinition.ParameterFields("Smetka").ApplyCurrentValues(pvCollection)
 
             crBanka.Value = Banka
+            pvCollection.Clear()
             pvCollection.Add(crBanka)
             oRpt.DataDefinition.ParameterFields("Banka").ApplyCurrentValues(pvCollection)
 
             crDDVBroj.Value = DDVBroj
+            pvCollection.Clear()
             pvCollection.Add(crDDVBroj)
             oRpt.DataDefinition.ParameterFields("DDVBroj").ApplyCurrentValues(pvCollection)
 
             crTelefon.Value = Telefon
+            pvCollection.Clear()
             pvCollection.Add(crTelefon)
             oRpt.DataDefinition.ParameterFields("Telefon").ApplyCurrentValues(pvCollection)
 
             crEMail.Value = EMail
+            pvCollection.Clear()
             pvCollection.Add(crEMail)
             oRpt.DataDefinition.ParameterFields("EMail").ApplyCurrentValues(pvCollection)
 
             crTekst2.Value = Tekst2a
+            pvCollection.Clear()
             pvCollection.Add(crTekst2)
             oRpt.DataDefinition.ParameterFields("Tekst2").ApplyCurrentValues(pvCollection)
 
             crTekst2a.Value = Tekst2b
+            pvCollection.Clear()
             pvCollection.Add(crTekst2a)
             oRpt.DataDefinition.ParameterFields("Tekst2a").ApplyCurrentValues(pvCollection)
 
             crTekst3.Value = Tekst3a
+            pvCollection.Clear()
             pvCollection.Add(crTekst3)
             oRpt.DataDefinition.ParameterFields("Tekst3").ApplyCurrentValues(pvCollection)
 
             crTekst3a.Value = Tekst3b
+            pvCollection.Clear()
             pvCollection.Add(crTekst3a)
             oRpt.DataDefinition.ParameterFields("Tekst3a").ApplyCurrentValues(pvCollection)
 
             crTekst4.Value = Tekst4
+            pvCollection.Clear()
             pvCollection.Add(crTekst4)
             oRpt.DataDefinition.ParameterFields("Tekst4").ApplyCurrentValues(pvCollection)
 
             crTekst5.Value = Tekst5
+            pvCollection.Clear()
             pvCollection.Add(crTekst5)
             oRpt.DataDefinition.ParameterFields("Tekst5").ApplyCurrentValues(pvCollection)
 
             crTekst6.Value = Tekst6
+            pvCollection.Clear()
             pvCollection.Add(crTekst6)
             oRpt.DataDefinition.ParameterFields("Tekst6").ApplyCurrentValues(pvCollection)
 
             crTekst7.Value = Tekst7
+            pvCollection.Clear()
             pvCollection.Add(crTekst7)
             oRpt.DataDefinition.ParameterFields("Tekst7").ApplyCurrentValues(pvCollection)
 
             ' This value fills IznosSoBukvi; despite the variable name, it has no link to the
             ' KasaPoDDV parameter below.
             crKasaPoDDV.Value = sIznosSoBukvi
+            pvCollection.Clear()
             pvCollection.Add(crKasaPoDDV)
             oRpt.DataDefinition.ParameterFields("IznosSoBukvi").ApplyCurrentValues(pvCollection)
 
             crRazdrobi.Value = Razdrobi
+            pvCollection.Clear()
             pvCollection.Add(crRazdrobi)
             oRpt.DataDefinition.ParameterFields("Razdrobi").ApplyCurrentValues(pvCollection)
 
@@ -375,6 +412,7 @@ Partial Public Class IzvPreglMater
             If DaliIspr = Nothing Then DaliIspr = ""
             Dim crDaliIsp As New ParameterDiscreteValue
             crDaliIsp.Value = DaliIspr
+            pvCollection.Clear()
             pvCollection.Add(crDaliIsp)
             oRpt.DataDefinition.ParameterFields("DaliIspr").ApplyCurrentValues(pvCollection)
             ' Emptied so the decimal parameters Kasa, KasaPoDDV and Toc200 receive none of the
@@ -388,10 +426,12 @@ Partial Public Class IzvPreglMater
 
             Dim crKasaP As New ParameterDiscreteValue
             crKasaP.Value = KasaPoDDV
+            pvCollection.Clear()
             pvCollection.Add(crKasaP)
             oRpt.DataDefinition.ParameterFields("KasaPoDDV").ApplyCurrentValues(pvCollection)
 
             crPocToc200.Value = dToc200
+            pvCollection.Clear()
             pvCollection.Add(crPocToc200)
             oRpt.DataDefinition.ParameterFields("Toc200").ApplyCurrentValues(pvCollection)
 
@@ -433,8 +473,8 @@ Partial Public Class IzvPreglMater
 
     ''' <summary>
     ''' Fills the packing-list order report. Here SlobTekst is a plain parameter, not RTF formula
-    ''' text, and BrNar fills OrgEd. pvCollection is not emptied first, so earlier values travel
-    ''' with SlobTekst and BrNar.
+    ''' text, and BrNar fills OrgEd. pvCollection is emptied before each value, so no earlier
+    ''' values travel with SlobTekst and BrNar.
     ''' </summary>
     Overloads Sub NarPList(ByVal BrNar As String, ByVal SlobTekst As String, _
                            ByVal Kasa As Decimal, ByVal KasaPoDDv As Decimal)
@@ -445,10 +485,12 @@ Partial Public Class IzvPreglMater
             Dim crKasaPoDDV As New ParameterDiscreteValue
 
             crSlobTekst.Value = SlobTekst
+            pvCollection.Clear()
             pvCollection.Add(crSlobTekst)
             oRpt.DataDefinition.ParameterFields("SlobTekst").ApplyCurrentValues(pvCollection)
 
             crBrNar.Value = BrNar
+            pvCollection.Clear()
             pvCollection.Add(crBrNar)
             oRpt.DataDefinition.ParameterFields("OrgEd").ApplyCurrentValues(pvCollection)
 
@@ -460,6 +502,7 @@ Partial Public Class IzvPreglMater
             oRpt.DataDefinition.ParameterFields("Kasa").ApplyCurrentValues(pvCollection)
 
             crKasaPoDDV.Value = KasaPoDDv
+            pvCollection.Clear()
             pvCollection.Add(crKasaPoDDV)
             oRpt.DataDefinition.ParameterFields("KasaPoDDV").ApplyCurrentValues(pvCollection)
 
@@ -569,7 +612,7 @@ Partial Public Class IzvPreglMater
 
     ''' <summary>
     ''' Fills the tariff change report's three parameters for outputs "E", "P" and "XLS".
-    ''' pvCollection is not emptied first, so values from earlier calls go along.
+    ''' pvCollection is emptied before each value, so no values from earlier calls go along.
     ''' </summary>
     Overloads Sub PromTar(ByVal Danok As String, ByVal Razliki As String, ByVal PrikPod1 As String)
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
@@ -579,14 +622,17 @@ Partial Public Class IzvPreglMater
             Dim crPrikPod1 As New ParameterDiscreteValue
 
             crSoDanok.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(crSoDanok)
             oRpt.DataDefinition.ParameterFields("SoDanok").ApplyCurrentValues(pvCollection)
 
             crSoRazliki.Value = Razliki
+            pvCollection.Clear()
             pvCollection.Add(crSoRazliki)
             oRpt.DataDefinition.ParameterFields("SoRazliki").ApplyCurrentValues(pvCollection)
 
             crPrikPod1.Value = PrikPod1
+            pvCollection.Clear()
             pvCollection.Add(crPrikPod1)
             oRpt.DataDefinition.ParameterFields("PrikPod1").ApplyCurrentValues(pvCollection)
 
@@ -607,19 +653,23 @@ Partial Public Class IzvPreglMater
             Dim crGrupA As New ParameterDiscreteValue
 
             crSoDanok.Value = Danok
+            pvCollection.Clear()
             pvCollection.Add(crSoDanok)
             oRpt.DataDefinition.ParameterFields("PrikSoDanok").ApplyCurrentValues(pvCollection)
 
             crKojaCena.Value = sKojaCena
+            pvCollection.Clear()
             pvCollection.Add(crKojaCena)
             oRpt.DataDefinition.ParameterFields("KojaCena").ApplyCurrentValues(pvCollection)
 
             crDanok.Value = DalieSoDanok
+            pvCollection.Clear()
             pvCollection.Add(crDanok)
             oRpt.DataDefinition.ParameterFields("DalieSoDanok").ApplyCurrentValues(pvCollection)
 
             crGrupA.Value = sGrpBy
 
+            pvCollection.Clear()
             pvCollection.Add(crGrupA)
             oRpt.DataDefinition.ParameterFields("GroupBy").ApplyCurrentValues(pvCollection)
 
