@@ -52,6 +52,8 @@ Public Class SrvPomBrojDok
                 .Parameters.Add(New SqlParameter("@Sifra_Dok", wSifDok))
                 .Parameters.Add(New SqlParameter("@Broj_Dok", wBrojDok))
                 .ExecuteNonQuery()
+
+                Ok = True
             End With
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -150,6 +152,10 @@ Public Class SrvMonitResUse
 
                 .ExecuteNonQuery()
                 wzz = .Parameters("@StatZafaten").Value.ToString
+                wKojKorisnikDrzi = Konv.ObjVoStr(.Parameters("@KorisnikDrzi").Value)
+                If Not IsDBNull(.Parameters("@OdKoga").Value) Then
+                    OdKoga = CDate(.Parameters("@OdKoga").Value)
+                End If
                 ' Only the status "D" means the resource is held. Any other value, including NULL,
                 ' is treated as free.
                 If wzz = "D" Then
