@@ -345,6 +345,12 @@ Public Class IzvVirmaniTX
                     End If
                 End If
                 sDBRNal = BezCrti(cKom.Danocen)
+            Else
+                sNalogodavac = ""
+                sMestoNal = ""
+                sSmetkaNal = ""
+                sBankaNal = ""
+                sDBRNal = ""
             End If
             ' On PP40, Primac is kept as given rather than looked up, though it must still be
             ' non-empty. The PP40 layout prints ImePrim and BrLK instead.
@@ -367,6 +373,8 @@ Public Class IzvVirmaniTX
                         End If
                     Else
                         'ako vo tabelata e definirana druga banka na komitentot
+                        sSmetkaPrim = ""
+                        sBankaPrim = ""
                         If PKojaBanka <> "" Then
                             cKBan = New BazaKBanki
                             If cKBan.Podigni(Primac, PKojaBanka, PodigniOpcii.Postoecki, greska) Then
@@ -385,6 +393,12 @@ Public Class IzvVirmaniTX
                             End If
                         End If
                     End If
+                Else
+                    sPrimac = ""
+                    sMestoPrim = ""
+                    sDBRPrim = ""
+                    sSmetkaPrim = ""
+                    sBankaPrim = ""
                 End If
             Else
                 sPrimac = Primac
@@ -535,9 +549,9 @@ Public Class IzvVirmaniTX
                 .ExecuteNonQuery()
             End With
         Catch ex As Exception
-            ' A failed save is only reported in a message box. The print step below still
-            ' runs.
+            ' A failed save is reported in a message box and nothing is printed.
             MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
         ' SamoSave skips printing and SamoBrisi deletes without printing. The order prints
         ' only when both are Ne.
