@@ -202,6 +202,7 @@ Public Class MaskCenGrOrg
             OznGrOrg.ShowDialog()
 
             Dim SebOznGrOrg As String = OznGrOrg.txtOzn.Text.Trim
+            OznGrOrg.Dispose()
             ' A blank entry in the dialog leaves the current label and value unchanged.
             If SebOznGrOrg <> "" Then
                 MojCenGrOrg.OznGrOrg = SebOznGrOrg
