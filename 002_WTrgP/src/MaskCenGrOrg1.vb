@@ -381,9 +381,9 @@ Public Class MaskCenGrOrg1
 
 	Private Sub txtOdiNaRed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOdiNaRed.Validated
 		Dim LoRed As Integer = Konv.TxtVoInt(txtOdiNaRed.Text)
-		' Only rows 1 to BrojNaRedici - 1 are accepted; other numbers are ignored. The field
+		' Only rows 1 to BrojNaRedici are accepted; other numbers are ignored. The field
 		' is then cleared.
-		If LoRed > 0 AndAlso LoRed < lstCenGrOrg.BrojNaRedici Then lstCenGrOrg.OdiNaRedicaKolona(LoRed, "art")
+		If LoRed > 0 AndAlso LoRed <= lstCenGrOrg.BrojNaRedici Then lstCenGrOrg.OdiNaRedicaKolona(LoRed, "art")
 		txtOdiNaRed.Text = ""
 		Me.ActiveControl = txtSifArt
 	End Sub
