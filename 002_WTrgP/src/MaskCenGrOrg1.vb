@@ -293,7 +293,7 @@ Public Class MaskCenGrOrg1
 		Dim LoSifArt As String
 		With lstCenGrOrg
 			For L0 As Integer = 1 To lstCenGrOrg.BrojNaRedici
-				LoSifArt = .Pole("art", L0)
+				LoSifArt = .Pole("art", L0).Trim
 				If LoSifArt = wSifArt AndAlso L0 <> NaKojaRedica Then
 					KadeDupla = L0
 					Return True
