@@ -292,7 +292,7 @@ Public Class MaskCeniPlanski
         With lstCenGrOrg
             Dim sNasok As String
             For iRed = 1 To lstCenGrOrg.BrojNaRedici
-                sNasok = .Pole("art", iRed)
+                sNasok = .Pole("art", iRed).Trim
                 If sNasok = wSifArt Then
                     If iRed <> NaKojaRedica Then
                         KadeDupla = iRed
