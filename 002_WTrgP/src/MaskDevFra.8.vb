@@ -532,6 +532,7 @@ Partial Public Class MaskDevFra
                 ' to get the number.
                 Dim out As String = frm.Sifra
                 frm.Close()
+                frm.Dispose()
                 If out <> "" Then
                     Dim DokID As Integer = TxtVoInt(out)
                     Dim rd As SqlClient.SqlDataReader
