@@ -105,12 +105,12 @@ Partial Public Class MaskDokRabNal
                 End With
 
             Catch ex As Exception
-                dr.Close()
+                If dr IsNot Nothing Then dr.Close()
                 MessageBox.Show(ex.GetBaseException.ToString() & " " & ex.Message)
                 Return
             End Try
         Else
-            dr.Close()
+            If dr IsNot Nothing Then dr.Close()
             Return
 
         End If
@@ -492,6 +492,7 @@ Partial Public Class MaskDokRabNal
             RabnalId = fRabNal.OdbranRabNalId.Trim
 
             fRabNal.Close()
+            fRabNal.Dispose()
 
             ' An empty number means the selection was cancelled.
             If BrDok = "" Then
