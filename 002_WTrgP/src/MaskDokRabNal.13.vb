@@ -284,7 +284,7 @@ RabNalidnajden:
                     Rs.Close()
                 End With
             Catch ex As Exception
-                Rs.Close()
+                If Rs IsNot Nothing Then Rs.Close()
                 MessageBox.Show(ex.GetBaseException.ToString & " " & ex.Message)
                 Exit Sub
             End Try
