@@ -532,6 +532,7 @@ Partial Public Class MaskDokRabNal
             RabnalId = fRabNal.OdbranRabNalId.Trim
 
             fRabNal.Close()
+            fRabNal.Dispose()
             ' Cancelling with no fixed order yet closes the form; if one is already fixed, it is
             ' kept.
             If sifOEDok = "" Then
