@@ -104,10 +104,12 @@ Public Class MaskDevKalkSkr
         bMozeDaSeRaboti = DefMasgDGen(bDGen, AktMoznost)
 
         ' Field initializers such as KonfSirGridSirok have already run with the value as read, so
-        ' a "K" setting adds no packaging width to those grid sizes, even though the column is
-        ' then shown as for "D".
+        ' a "K" setting added no packaging width to those grid sizes; it is added here, as the
+        ' column is then shown as for "D".
         If PakuvMaska = "K" Then 'na ova maska za sudno ne e vaka tuku -D-
             PakuvMaska = "D"
+            KonfSirGridSirok += KonfSirPakuv
+            KonfSirGridSkraten += KonfSirPakuv
             ' PakuvOpc "K" keeps the packaging column but stops SpecDodPolinja from using the
             ' article weight as the package factor.
             PakuvOpc = "K"
