@@ -375,7 +375,7 @@ Partial Public Class MaskDokRabNal
             Else
                 txtPloviKontrSer.Text = frmOdVagaLANRAVAN.Lot
             End If
-            frmOdVagaLANRAVAN.Lot = txtLot.Text.Trim()
+            If bTrosIliProiz = "T" Then frmOdVagaLANRAVAN.Lot = txtLot.Text.Trim()
 
             If chAvtPecEtik.Checked Then PecatiOdmaEtiketa()
 
@@ -406,7 +406,7 @@ Partial Public Class MaskDokRabNal
                 txtPloviKontrSer.Text = frmOdVagaCALNOREL.Lot
             End If
             If TekParam.WHMNov10 Then txtPloviRokRed.Text = frmOdVagaCALNOREL.Rok
-            frmOdVagaCALNOREL.Lot = txtLot.Text.Trim()
+            If bTrosIliProiz = "T" Then frmOdVagaCALNOREL.Lot = txtLot.Text.Trim()
             If chAvtPecEtik.Checked Then PecatiOdmaEtiketa()
 
             lstStavki2.OdiVoNarednaRedica()
