@@ -366,7 +366,7 @@ Partial Public Class MaskDokRabNal
 			End If
 		Catch ExPreglKatArt As Exception
 			Try
-				DodCit.Close()
+				If Not DodCit Is Nothing Then DodCit.Close()
 				MessageBox.Show(ExPreglKatArt.Message)
 			Catch
 			End Try
