@@ -338,7 +338,7 @@ Partial Public Class MaskDokr
             ' listed cannot be used with a listed document type.
             If SifNivoZabrFK <> "" Then
                 Dim vSpisokN() As String = SifNivoZabrFK.Split(","c)
-                Dim vSpisokD() As String
+                Dim vSpisokD() As String = New String() {}
                 If SifNivoZabrTipDok <> "" Then vSpisokD = SifNivoZabrTipDok.Split(","c)
                 Dim vImaN As Boolean
                 Dim vImaT As Boolean

@@ -1002,6 +1002,29 @@ Public Class MaterijalTests
         Assert.Equal("0", Procitaj("SELECT COUNT(*) FROM KasStav WHERE Sifra_Nal = 94 AND Opis = 'Naplata 94/10/4'"))
     End Sub
 
+    <Fact>
+    Public Sub KupuvacSoNivoBezZabranetiTipoviSePrifaka()
+        ' a-matdok, new invoice of unit 1 to client 003901 (level 34, seed/99zz-param20.sql): with
+        ' Konfig SifNivoZabrFK 34 and no SifNivoZabrTipDok, the level forbids no document type, so
+        ' the client is taken without a message.
+        Dim Kupuvac As String = Nothing, Poraki2 As String() = Nothing
+        Konfig("SifNivoZabrFK", "10", "34")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "1", "10", Nothing)
+                    Dim Pred As Integer = Poraki.Count
+                    Vnesi(e, Keys.Tab, "003901")
+                    Kupuvac = SqlStandIn.Kontrola(e, "txtSifra_kup").Text
+                    Poraki2 = Poraki.Skip(Pred).ToArray()
+                End Sub)
+        Finally
+            Konfig("SifNivoZabrFK", "10", "")
+        End Try
+        Assert.Equal("003901", Kupuvac)
+        Assert.Empty(Poraki2)
+    End Sub
+
     ' Fills a choice dialog's (Izbor) fields from the top with the values.
     Private Shared Function VoIzbor(ByVal ParamArray Vrednosti() As String) As Action(Of Form)
         Return Sub(f)
