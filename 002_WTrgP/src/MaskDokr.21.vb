@@ -530,10 +530,10 @@ Partial Public Class MaskDokr
                                 End If
 
                                 If TempDokr.Sifra_Za = "3" Then
-                                    .STUces = 0.0
                                     If Me.OstvarProdVoMagCena = "D" OrElse OstvarProdVoMagCenaFors = "D" Then
                                         .STMagCena = .STDokCena * (1 - (.STUces / 100))
                                     End If
+                                    .STUces = 0.0
                                 ElseIf TempDokr.Sifra_Za = "2" Then
                                     .STDokCena = .STDokCena * (1 - (.STUces / 100))
                                     If ZemiKatCenaOeDok Then
