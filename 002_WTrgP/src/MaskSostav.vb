@@ -343,6 +343,7 @@ Public Class MaskSostav
 
 
 		If ProvVidArtSurov(txtSifSur.Text.Trim, RestoranPaziVidArt) = False Then
+			Return False
 		End If
 
 		Return True
