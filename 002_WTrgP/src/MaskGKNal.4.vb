@@ -301,9 +301,9 @@ Partial Public Class MaskGKNal
     Private Sub txtOdiNaRed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOdiNaRed.Validated
         Dim Rabs As Integer = Konv.TxtVoInt(txtOdiNaRed.Text)
 
-        ' Only 1 to BrojNaRedici - 1 is accepted and anything else is ignored. The box is cleared
+        ' Only 1 to BrojNaRedici is accepted and anything else is ignored. The box is cleared
         ' either way.
-        If Rabs > 0 AndAlso Rabs < lstStavki.BrojNaRedici Then
+        If Rabs > 0 AndAlso Rabs <= lstStavki.BrojNaRedici Then
             lstStavki.OdiNaRedicaKolona(Rabs, "kto")
         End If
 
