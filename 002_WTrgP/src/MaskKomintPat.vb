@@ -270,9 +270,9 @@ Public Class MaskKomintPat
     End Sub
     Private Sub txtOdiNaRed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOdiNaRed.Validated
         Dim i As Integer = TxtVoInt(txtOdiNaRed.Text)
-        ' Only rows 1 to BrojNaRedici - 1 are accepted. With 5 rows, 1 to 4 jump, and any other
+        ' Only rows 1 to BrojNaRedici are accepted. With 5 rows, 1 to 5 jump, and any other
         ' value only clears the box.
-        If i > 0 AndAlso i < lstKupObj.BrojNaRedici Then
+        If i > 0 AndAlso i <= lstKupObj.BrojNaRedici Then
             lstKupObj.OdiNaRedicaKolona(i, "art")
         End If
         ' The box is cleared whether or not a jump happened, and focus returns to the customer
