@@ -22,8 +22,8 @@ Partial Public Class IzvPreglMatic
         sImeStProc = Me.sImeStProc.ToLower.Trim
         sImepole = ImeNaPoleto.ToLower.Trim
         Dim PronajdenNeshto As Boolean = False
-        ' Any failure, such as a column this report lacks or a row index out of range, is
-        ' swallowed and leaves the flag false, so the user sees the "nothing to open" message.
+        ' Any failure, such as a column this report lacks or a row index out of range, is shown
+        ' to the user and ends the pick without the "nothing to open" message.
         Try
             If sImeStProc = "sp_pregledkorisnici" Then
                 Dim ime As String = Konv.ObjVoStr(gTabelata.Rows(TekRedNulaBaziran).Item("Sifra_Kor"))
@@ -50,6 +50,8 @@ Partial Public Class IzvPreglMatic
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message)
+            Exit Sub
         End Try
         
         If PronajdenNeshto = False Then
