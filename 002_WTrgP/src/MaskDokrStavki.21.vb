@@ -509,6 +509,7 @@ Partial Public Class MaskDokrStavki
                     End If
                 End If
             End With
+            NorrelorKodOdDoa.Dispose()
         Loop
     End Sub
     Private Function VrziDogC() As Boolean
@@ -659,6 +660,7 @@ Partial Public Class MaskDokrStavki
             wDat.txtDatumOd.Value = wTrajn
             wDat.ShowDialog()
             wNov = wDat.txtDatumOd.Value
+            wDat.Dispose()
             ' The article is saved only when the picked date differs, so closing the dialog
             ' unchanged writes nothing.
             If wNov <> wTrajn Then
