@@ -603,8 +603,8 @@ Partial Public Class MaskDokrStavki
             wPCena = System.Convert.ToDecimal(txtPCena.Text)
         End If
 
-        ' A 100% discount would make the divisor zero, so the difference is left blank.
-        If wRabat = 100 Then
+        ' A 100% discount or cash discount makes the divisor zero, so the difference is left blank.
+        If wRabat = 100 OrElse wKasa = 100 Then
             lblRazlCena.Text = ""
         ElseIf wCena > 0 Then
             If bVoForma.chkPlatenDDV.CheckState = System.Windows.Forms.CheckState.Unchecked Then
@@ -640,7 +640,7 @@ Partial Public Class MaskDokrStavki
 
         ' Same formula as PresmRazlCena, but it returns "0" where that method leaves the label
         ' blank.
-        If wRabat = 100 Then
+        If wRabat = 100 OrElse wKasa = 100 Then
             wrazlStrVr = 0
         ElseIf wCena > 0 Then
             If bVoForma.chkPlatenDDV.CheckState = System.Windows.Forms.CheckState.Unchecked Then
