@@ -2374,6 +2374,8 @@ Public Class MaskNarStavMul
 
             If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
 
+            Else
+                MsgBox(cmdText & " " & wSifArt.Trim & ": " & Convert.ToInt32(.Parameters("@Greska").Value).ToString())
             End If
 
         End With
