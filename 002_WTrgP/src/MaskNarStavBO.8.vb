@@ -114,6 +114,7 @@ Sled:
             .ExecuteNonQuery()
             Dim Greska As Integer = Convert.ToInt32(.Parameters.Item("@Greska").Value)
             If Greska <> 0 Then
+                MsgBox(cmet & " " & wSifArt.Trim & ": " & Greska.ToString())
             End If
         End With
     End Sub
