@@ -695,10 +695,14 @@ Partial Public Class MaskDoznaki
             oDS = New DataSet()
         End If
 
-        ' A missing or unreadable file is ignored. The grid is then bound to an empty DataSet.
+        ' A missing file is ignored, an unreadable one is reported. The grid is then bound to an
+        ' empty DataSet.
         Try
             oDS.ReadXml(PatekaVirmani & KojXML)
-        Catch
+            mXMLNeProcitan = False
+        Catch ex As Exception
+            mXMLNeProcitan = System.IO.File.Exists(PatekaVirmani & KojXML)
+            If mXMLNeProcitan Then MsgBox(ex.Message)
         End Try
 
         ' The grid is unbound first so it lets go of the old, disposed DataSet before the new one
@@ -717,9 +721,15 @@ Partial Public Class MaskDoznaki
 
     End Sub
 
+    Private mXMLNeProcitan As Boolean = False
+
     Private Sub PromeniXML(ByVal KojXML As String)
-        ' After this call the DataSet is disposed and set to Nothing. It must be reloaded through
+        ' After a save the DataSet is disposed and set to Nothing. It must be reloaded through
         ' PodigniXML before another save, or the next AcceptChanges has no DataSet to work on.
+        If mXMLNeProcitan Then
+            MsgBox("Datotekata " & KojXML & " ne moze da se procita i ne e prepisana.")
+            Exit Sub
+        End If
         oDS.AcceptChanges()
         Try
             oDS.WriteXml(PatekaVirmani & KojXML)

@@ -250,6 +250,30 @@ Public Class SifrarniciTests
     End Sub
 
     <Fact>
+    Public Sub NeprocitlivDoznakiXmlSeNePrepisuvaSoPraznaTabela()
+        ' a-1450, the coordinates tab: a Doznaki.xml that cannot be read is reported, and saving
+        ' the empty grid leaves the file as it was.
+        Dim Papka As String = IO.Path.Combine(IO.Path.GetTempPath(), "doznaki-" & Guid.NewGuid().ToString("N"))
+        Dim Fajl As String = IO.Path.Combine(Papka, "Doznaki.xml")
+        IO.Directory.CreateDirectory(Papka)
+        IO.File.WriteAllText(Fajl, "<NewDataSet><Doznaka>")
+        SqlStandIn.Postavi("PatekaVirmani", Papka & "/")
+        Try
+            VoMaska("a-1450", Sub(m)
+                                  Dim Tabovi As TabControl = CType(SqlStandIn.Kontrola(m, "MojTabCel"), TabControl)
+                                  Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(m, "MojTabKoord"), TabPage)
+                                  Application.DoEvents()
+                                  Pritisni(m, "cmdXML")
+                              End Sub)
+            Assert.Equal("<NewDataSet><Doznaka>", IO.File.ReadAllText(Fajl))
+            Assert.NotEmpty(Poraki)
+        Finally
+            SqlStandIn.Postavi("PatekaVirmani", AppDomain.CurrentDomain.BaseDirectory)
+            IO.Directory.Delete(Papka, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AnalitikaNaDoznakiOdZacuvaniteZaNalogodavac()
         ' a-anal_1450 previewed: the stored orders of ordering client 000001, all entry and due dates.
         Dim Redici As String() = Nothing
