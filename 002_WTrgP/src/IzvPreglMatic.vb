@@ -22,8 +22,8 @@ Partial Public Class IzvPreglMatic
         sImeStProc = Me.sImeStProc.ToLower.Trim
         sImepole = ImeNaPoleto.ToLower.Trim
         Dim PronajdenNeshto As Boolean = False
-        ' Any failure, such as a column this report lacks or a row index out of range, is
-        ' swallowed and leaves the flag false, so the user sees the "nothing to open" message.
+        ' Any failure, such as a column this report lacks or a row index out of range, is shown
+        ' to the user and ends the pick without the "nothing to open" message.
         Try
             If sImeStProc = "sp_pregledkorisnici" Then
                 Dim ime As String = Konv.ObjVoStr(gTabelata.Rows(TekRedNulaBaziran).Item("Sifra_Kor"))
@@ -50,6 +50,8 @@ Partial Public Class IzvPreglMatic
                 End If
             End If
         Catch ex As Exception
+            MsgBox(ex.Message)
+            Exit Sub
         End Try
         
         If PronajdenNeshto = False Then
@@ -64,6 +66,7 @@ Partial Public Class IzvPreglMatic
             'promeni sql upit za ovoj parametar
             Dim pv1 As New ParameterDiscreteValue
             pv1.Value = PocSo
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PocSo").ApplyCurrentValues(pvCollection)
 
@@ -156,6 +159,7 @@ Partial Public Class IzvPreglMatic
                 GroupByFormula.Text = "{@Kup}"
             End If
             pv1.Value = sPrikCena
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PrikCena").ApplyCurrentValues(pvCollection)
         End If
@@ -165,6 +169,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv6 As New ParameterDiscreteValue()
             pv6.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
         End If
@@ -176,12 +181,15 @@ Partial Public Class IzvPreglMatic
             Dim pv2 As New ParameterDiscreteValue()
             Dim pv6 As New ParameterDiscreteValue()
             pv1.Value = sPoNabC
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PoNabCeni").ApplyCurrentValues(pvCollection)
             pv6.Value = sPrikCeni
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("PrikCeni").ApplyCurrentValues(pvCollection)
             pv2.Value = ImaSema
+            pvCollection.Clear()
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("ImaSema").ApplyCurrentValues(pvCollection)
         End If
@@ -191,6 +199,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv1 As New ParameterDiscreteValue()
             pv1.Value = PrikMarza
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("PrikMarza").ApplyCurrentValues(pvCollection)
         End If
@@ -201,6 +210,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv1g As New ParameterDiscreteValue()
             pv1g.Value = sPrikAdr
+            pvCollection.Clear()
             pvCollection.Add(pv1g)
             oRpt.DataDefinition.ParameterFields("PrikAdr").ApplyCurrentValues(pvCollection)
 
@@ -234,21 +244,27 @@ Partial Public Class IzvPreglMatic
 
 
             pv3.Value = Opis3
+            pvCollection.Clear()
             pvCollection.Add(pv3)
             oRpt.DataDefinition.ParameterFields("Opis3").ApplyCurrentValues(pvCollection)
             pv4.Value = Opis4
+            pvCollection.Clear()
             pvCollection.Add(pv4)
             oRpt.DataDefinition.ParameterFields("Opis4").ApplyCurrentValues(pvCollection)
             pv8.Value = sPrikBarKod
+            pvCollection.Clear()
             pvCollection.Add(pv8)
             oRpt.DataDefinition.ParameterFields("PrikBarKod").ApplyCurrentValues(pvCollection)
             pv9.Value = sPrikSiteBarKod
+            pvCollection.Clear()
             pvCollection.Add(pv9)
             oRpt.DataDefinition.ParameterFields("PrikSiteBarKod").ApplyCurrentValues(pvCollection)
             pv6.Value = Podred
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
             pv5.Value = PocSo
+            pvCollection.Clear()
             pvCollection.Add(pv5)
             oRpt.DataDefinition.ParameterFields("PocSo").ApplyCurrentValues(pvCollection)
 
@@ -281,9 +297,11 @@ Partial Public Class IzvPreglMatic
             Dim pv10 As New ParameterDiscreteValue()
             Dim pv11 As New ParameterDiscreteValue()
             pv10.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv10)
             oRpt.DataDefinition.ParameterFields("Podred").ApplyCurrentValues(pvCollection)
             pv11.Value = KoiKor
+            pvCollection.Clear()
             pvCollection.Add(pv11)
             oRpt.DataDefinition.ParameterFields("KoiKor").ApplyCurrentValues(pvCollection)
         End If
@@ -293,11 +311,13 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pvx11 As New ParameterDiscreteValue()
             pvx11.Value = PrikOpis
+            pvCollection.Clear()
             pvCollection.Add(pvx11)
             oRpt.DataDefinition.ParameterFields("PrikOpis").ApplyCurrentValues(pvCollection)
 
             Dim pv4 As New ParameterDiscreteValue
             pv4.Value = PrikZaedno2Bazi
+            pvCollection.Clear()
             pvCollection.Add(pv4)
             oRpt.DataDefinition.ParameterFields("Grupiran").ApplyCurrentValues(pvCollection)
 
@@ -314,6 +334,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv2_4_4_1 As New ParameterDiscreteValue()
             pv2_4_4_1.Value = PrikSur
+            pvCollection.Clear()
             pvCollection.Add(pv2_4_4_1)
             oRpt.DataDefinition.ParameterFields("PrikSur").ApplyCurrentValues(pvCollection)
         End If
@@ -324,6 +345,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv6 As New ParameterDiscreteValue()
             pv6.Value = PrikCena
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("PrikCena").ApplyCurrentValues(pvCollection)
         End If
@@ -334,10 +356,12 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv100 As New ParameterDiscreteValue()
             pv100.Value = NePrikazi
+            pvCollection.Clear()
             pvCollection.Add(pv100)
             oRpt.DataDefinition.ParameterFields("NePrikazi").ApplyCurrentValues(pvCollection)
             Dim pv6 As New ParameterDiscreteValue()
             pv6.Value = KomBanSifr
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("KBanki").ApplyCurrentValues(pvCollection)
             Dim FormFields As FormulaFieldDefinitions = oRpt.DataDefinition.FormulaFields
@@ -382,6 +406,7 @@ Partial Public Class IzvPreglMatic
 
             Dim pv100 As New ParameterDiscreteValue
             pv100.Value = NePrikazi
+            pvCollection.Clear()
             pvCollection.Add(pv100)
             oRpt.DataDefinition.ParameterFields("NePrikazi").ApplyCurrentValues(pvCollection)
 
@@ -412,6 +437,7 @@ Partial Public Class IzvPreglMatic
             Dim pv100 As New ParameterDiscreteValue()
 
             pv100.Value = NePrikazi
+            pvCollection.Clear()
             pvCollection.Add(pv100)
             oRpt.DataDefinition.ParameterFields("NePrikazi").ApplyCurrentValues(pvCollection)
 
@@ -457,6 +483,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv6 As New ParameterDiscreteValue()
             pv6.Value = PrikStrIme
+            pvCollection.Clear()
             pvCollection.Add(pv6)
             oRpt.DataDefinition.ParameterFields("PrikStrIme").ApplyCurrentValues(pvCollection)
         End If
@@ -466,6 +493,7 @@ Partial Public Class IzvPreglMatic
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             Dim pv2 As New ParameterDiscreteValue()
             pv2.Value = PoSto
+            pvCollection.Clear()
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("PoSto").ApplyCurrentValues(pvCollection)
         End If
@@ -830,10 +858,12 @@ Partial Public Class IzvPreglMatic
 
             ' Descriptions are trimmed before being passed as report parameters.
             pv10.Value = Opis1.Trim
+            pvCollection.Clear()
             pvCollection.Add(pv10)
             oRpt.DataDefinition.ParameterFields("Opis1").ApplyCurrentValues(pvCollection)
 
             pv11.Value = Opis2.Trim
+            pvCollection.Clear()
             pvCollection.Add(pv11)
             oRpt.DataDefinition.ParameterFields("Opis2").ApplyCurrentValues(pvCollection)
         End If

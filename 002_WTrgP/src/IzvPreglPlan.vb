@@ -19,6 +19,7 @@ Public Class IzvPreglPlan
         ' report parameters as they were.
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
         End If
@@ -33,8 +34,10 @@ Public Class IzvPreglPlan
 
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
+            pvCollection.Clear()
             pv2.Value = BrPeriodi
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("BrPeriodi").ApplyCurrentValues(pvCollection)
@@ -52,13 +55,16 @@ Public Class IzvPreglPlan
 
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Vreme1
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Vreme").ApplyCurrentValues(pvCollection)
 
+            pvCollection.Clear()
             pv2.Value = Vreme2
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("Vreme2").ApplyCurrentValues(pvCollection)
 
+            pvCollection.Clear()
             pv3.Value = Podr
             pvCollection.Add(pv3)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
@@ -78,9 +84,11 @@ Public Class IzvPreglPlan
 
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Podr
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Podr").ApplyCurrentValues(pvCollection)
             pv2.Value = KojIzv
+            pvCollection.Clear()
             pvCollection.Add(pv2)
             oRpt.DataDefinition.ParameterFields("KojIzv").ApplyCurrentValues(pvCollection)
         End If
@@ -104,6 +112,7 @@ Public Class IzvPreglPlan
 
         If sOutput = "E" Or sOutput = "P" Or sOutput = "XLS" Then
             pv1.Value = Prik
+            pvCollection.Clear()
             pvCollection.Add(pv1)
             oRpt.DataDefinition.ParameterFields("Prik").ApplyCurrentValues(pvCollection)
         End If

@@ -273,6 +273,7 @@ Public Class MaskCenGrOrg1
 	Private Function txtSifArt_Izlez() As Boolean
 		Dim LoSifArt As String = txtSifArt.Text.Trim
 		If Not MaskSostav.ProvVidArtCenovnik(LoSifArt, RestoranPaziVidArt) Then
+			Return False
 		End If
 		Dim LoRedDupla As Integer
 		' The current row is excluded from the duplicate search, so an article is not matched
@@ -292,7 +293,7 @@ Public Class MaskCenGrOrg1
 		Dim LoSifArt As String
 		With lstCenGrOrg
 			For L0 As Integer = 1 To lstCenGrOrg.BrojNaRedici
-				LoSifArt = .Pole("art", L0)
+				LoSifArt = .Pole("art", L0).Trim
 				If LoSifArt = wSifArt AndAlso L0 <> NaKojaRedica Then
 					KadeDupla = L0
 					Return True
@@ -380,9 +381,9 @@ Public Class MaskCenGrOrg1
 
 	Private Sub txtOdiNaRed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOdiNaRed.Validated
 		Dim LoRed As Integer = Konv.TxtVoInt(txtOdiNaRed.Text)
-		' Only rows 1 to BrojNaRedici - 1 are accepted; other numbers are ignored. The field
+		' Only rows 1 to BrojNaRedici are accepted; other numbers are ignored. The field
 		' is then cleared.
-		If LoRed > 0 AndAlso LoRed < lstCenGrOrg.BrojNaRedici Then lstCenGrOrg.OdiNaRedicaKolona(LoRed, "art")
+		If LoRed > 0 AndAlso LoRed <= lstCenGrOrg.BrojNaRedici Then lstCenGrOrg.OdiNaRedicaKolona(LoRed, "art")
 		txtOdiNaRed.Text = ""
 		Me.ActiveControl = txtSifArt
 	End Sub

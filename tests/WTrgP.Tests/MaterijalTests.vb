@@ -1002,6 +1002,29 @@ Public Class MaterijalTests
         Assert.Equal("0", Procitaj("SELECT COUNT(*) FROM KasStav WHERE Sifra_Nal = 94 AND Opis = 'Naplata 94/10/4'"))
     End Sub
 
+    <Fact>
+    Public Sub KupuvacSoNivoBezZabranetiTipoviSePrifaka()
+        ' a-matdok, new invoice of unit 1 to client 003901 (level 34, seed/99zz-param20.sql): with
+        ' Konfig SifNivoZabrFK 34 and no SifNivoZabrTipDok, the level forbids no document type, so
+        ' the client is taken without a message.
+        Dim Kupuvac As String = Nothing, Poraki2 As String() = Nothing
+        Konfig("SifNivoZabrFK", "10", "34")
+        Try
+            VoMaska(Of WTrgP.MaskDokr)("a-matdok",
+                Sub(e)
+                    OtvoriDokument(e, "1", "10", Nothing)
+                    Dim Pred As Integer = Poraki.Count
+                    Vnesi(e, Keys.Tab, "003901")
+                    Kupuvac = SqlStandIn.Kontrola(e, "txtSifra_kup").Text
+                    Poraki2 = Poraki.Skip(Pred).ToArray()
+                End Sub)
+        Finally
+            Konfig("SifNivoZabrFK", "10", "")
+        End Try
+        Assert.Equal("003901", Kupuvac)
+        Assert.Empty(Poraki2)
+    End Sub
+
     ' Fills a choice dialog's (Izbor) fields from the top with the values.
     Private Shared Function VoIzbor(ByVal ParamArray Vrednosti() As String) As Action(Of Form)
         Return Sub(f)
@@ -1354,5 +1377,20 @@ Public Class MaterijalTests
         End Try
         Assert.Contains("EXEC SP_DajIzn_MarzaZaCena @Cena=80", Sql.Log())
         Assert.Equal("807001 10 80 95", Procitaj("SELECT s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.DokCena AS INT) || ' ' || CAST(s.MagCena AS INT) FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 7 AND d.Sifra_dok = 20 AND s.Sifra_Art = '807001'"))
+    End Sub
+
+    <Fact>
+    Public Sub PriemnicaSoUslugaPredArtiklotGoRaznesuvaTrosokotNaArtiklot()
+        ' Konfig tros_vo_nabcena D (read at the login): a-matdok, a new receipt (20) of unit 1 from
+        ' supplier 000001, 1 of the service 008001 at 100 and then 2 of 001002 at 50: the service's
+        ' 100 goes into the article's purchase price (doubled), though the service is not the last row.
+        Dim Broj As String
+        Izvrsi("UPDATE Konfig SET tros_vo_nabcena = 'D'")
+        Try
+            Broj = NovDokument("20", "000001", "8001", "1", "100", "1002", "2", "50")
+        Finally
+            Izvrsi("UPDATE Konfig SET tros_vo_nabcena = NULL")
+        End Try
+        Assert.Equal("008001 0|001002 2", Procitaj("SELECT group_concat(s.Sifra_Art || ' ' || CAST(ROUND(s.NabCena / s.DokCena) AS INT), '|') FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 1 AND d.Sifra_dok = 20 AND d.Broj_dok = " & Broj))
     End Sub
 End Class
