@@ -147,7 +147,7 @@ Public Class MaskGrArt
             ' items. With no filled rows it ends at -1, giving an empty array.
             ReDim edServis(br)
             For i = 0 To br - 1
-                If lstArt.Pole("art", i + 1).Trim() <> "" Then
+                If lstArt.Pole("sif", i + 1).Trim() <> "" Then
                     garange += 1
                     edServis(garange).Sifra_Art = lstArt.Pole("sif", i + 1).Trim()
                     edServis(garange).ImeArt = lstArt.Pole("imeart", i + 1).Trim()
@@ -227,7 +227,7 @@ Public Class MaskGrArt
         If br > 0 Then
             ReDim edServis(br)
             For da = 0 To br - 1
-                If lstArt.Pole("art", da + 1).Trim() <> "" Then
+                If lstArt.Pole("sif", da + 1).Trim() <> "" Then
                     SifraTP = Konv.ObjVoStr(lstArt.Pole("sif", da + 1).Trim())
                     For i = da + 1 To br - 1
                         SifraTK = Konv.ObjVoStr(lstArt.Pole("sif", i + 1).Trim())
