@@ -195,7 +195,7 @@ Public Class MaskGrKup
         If BNR > 0 Then
             ReDim sts(BNR)
             For a = 0 To BNR - 1
-                If lstKomint.Pole("art", a + 1).Trim <> "" Then
+                If lstKomint.Pole("sif", a + 1).Trim <> "" Then
                     '*****prebaci gi stavkite
                     UB = UB + 1
                     sts(UB).Sifra_Kup = lstKomint.Pole("sif", a + 1).Trim
@@ -281,7 +281,7 @@ Public Class MaskGrKup
         If BNR > 0 Then
             ReDim sts(BNR)
             For a = 0 To BNR - 1
-                If lstKomint.Pole("art", a + 1).Trim <> "" Then
+                If lstKomint.Pole("sif", a + 1).Trim <> "" Then
                     s = Konv.ObjVoStr((lstKomint.Pole("sif", a + 1).Trim))
 
                     For i = a + 1 To BNR - 1
