@@ -242,9 +242,11 @@ Public Class MaskGrpMarza
     Private Sub txtIme_GrM_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtIme_GrM.Validated
 
         MojGrpMarza.Ime_GrpMarza = txtIme_GrM.Text
-        ' Validated fires on any leave, so after the name is validated focus jumps to the margin
-        ' editor wherever the user clicked.
-        Me.ActiveControl = txtMarza
+        ' Validated fires on any leave; focus jumps to the margin editor only when the name is
+        ' left by keyboard, so a control the user clicks keeps the focus.
+        If System.Windows.Forms.Control.MouseButtons = System.Windows.Forms.MouseButtons.None Then
+            Me.ActiveControl = txtMarza
+        End If
     End Sub
 
 #Region "Meni"
