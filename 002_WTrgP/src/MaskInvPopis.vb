@@ -139,9 +139,9 @@ Partial Public Class MaskInvPopis
 			j = -1
 			For i = 0 To brojRedici - 1
 
-				' Only rows with both a sales point code and a customer code are taken; a row with
-				' either blank is skipped without a message.
-				If (lstLPopis.Pole("SifMesto", i + 1).Trim <> "" And lstLPopis.Pole("SifKup", i + 1).Trim <> "") Then
+				' Rows with both the sales point code and the customer code blank are skipped; a row
+				' with only one of them is refused with a message.
+				If (lstLPopis.Pole("SifMesto", i + 1).Trim <> "" Or lstLPopis.Pole("SifKup", i + 1).Trim <> "") Then
 					Dim sSifKup As String = lstLPopis.Pole("sifKup", i + 1).Trim
 					Dim sSifMesto As String = lstLPopis.Pole("sifMesto", i + 1).Trim
 
@@ -265,6 +265,7 @@ Partial Public Class MaskInvPopis
 			Dim s, sSif As String
 			sSif = pom.Odbrano
 			s = pom.Ime
+			pom.Dispose()
 			If sSif <> "" Then
 				Dim ind As Integer
 				ind = sSif.IndexOf(" ")
