@@ -473,7 +473,7 @@ Public Class MaskIzmLogo
     End Sub
     ''' <summary>
     ''' The order of these items fixes their indices, and other methods test those indices directly:
-    ''' DodeliOdObj checks 0 to 33, txtSifDok_Validated and txtTipNar_Validated test 1, 13 and 29
+    ''' DodeliOdObj checks 0 to 34, txtSifDok_Validated and txtTipNar_Validated test 1, 13 and 29
     ''' (NA, DN, PP), lstTipObr_Validated tests 0, 1, 3, 4 and 31, txtKasa_Validated tests 0, and
     ''' lstPodr_Validated tests 3. Inserting or reordering an item here means updating all of those.
     ''' The second argument is the code that ends up in TipObr.
@@ -634,13 +634,13 @@ Public Class MaskIzmLogo
                 lstTipObr.SetItemCheckState(22, CheckState.Checked)
             ElseIf sPom = "DR" Then
                 lstTipObr.SetItemCheckState(23, CheckState.Checked)
-            ElseIf sPom = "KAL" Then
+            ElseIf sPom = "KA" Then
                 lstTipObr.SetItemCheckState(24, CheckState.Checked)
-            ElseIf sPom = "PLT" Then
+            ElseIf sPom = "PT" Then
                 lstTipObr.SetItemCheckState(25, CheckState.Checked)
-            ElseIf sPom = "PRL" Then
+            ElseIf sPom = "LI" Then
                 lstTipObr.SetItemCheckState(26, CheckState.Checked)
-            ElseIf sPom = "TRE" Then
+            ElseIf sPom = "TR" Then
                 lstTipObr.SetItemCheckState(27, CheckState.Checked)
             ElseIf sPom = "TN" Then
                 lstTipObr.SetItemCheckState(28, CheckState.Checked)
@@ -655,13 +655,17 @@ Public Class MaskIzmLogo
                 lstTipObr.SetItemCheckState(32, CheckState.Checked)
             ElseIf sPom = "LK" Then
                 lstTipObr.SetItemCheckState(33, CheckState.Checked)
+            ElseIf sPom = "MA" Then
+                lstTipObr.SetItemCheckState(34, CheckState.Checked)
             End If
 
             ' The stored logo bytes are decoded through a MemoryStream into the preview box.
             If Not IsNothing(.Picture) Then
                 Dim ms As New System.IO.MemoryStream(.Picture)
                 With picboxSave
-                    .Image = System.Drawing.Image.FromStream(ms)
+                    Using img As System.Drawing.Image = System.Drawing.Image.FromStream(ms)
+                        .Image = New System.Drawing.Bitmap(img)
+                    End Using
                     .SizeMode = PictureBoxSizeMode.CenterImage
                     .BorderStyle = BorderStyle.Fixed3D
                 End With
@@ -673,10 +677,13 @@ Public Class MaskIzmLogo
             ' write the same three codes back.
             If .PrikPakuv = "N" Then
                 Me.chPrikPakuv.CheckState = CheckState.Unchecked
+                Me.chPrikDob.CheckState = CheckState.Unchecked
             ElseIf .PrikPakuv = "K" Then
                 Me.chPrikDob.CheckState = CheckState.Checked
+                Me.chPrikPakuv.CheckState = CheckState.Unchecked
             Else
                 Me.chPrikPakuv.CheckState = CheckState.Checked
+                Me.chPrikDob.CheckState = CheckState.Unchecked
             End If
 
             'chPrikKomint
@@ -882,8 +889,14 @@ Public Class MaskIzmLogo
         End With
 
         If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
+            Dim fmt As System.Drawing.Imaging.ImageFormat
             With picboxSave
-                .Image = System.Drawing.Image.FromFile(OpenFileDialog1.FileName)
+                Dim stara As System.Drawing.Image = .Image
+                Using img As System.Drawing.Image = System.Drawing.Image.FromFile(OpenFileDialog1.FileName)
+                    fmt = img.RawFormat
+                    .Image = New System.Drawing.Bitmap(img)
+                End Using
+                If stara IsNot Nothing Then stara.Dispose()
                 .SizeMode = PictureBoxSizeMode.CenterImage
                 .BorderStyle = BorderStyle.Fixed3D
             End With
@@ -892,8 +905,8 @@ Public Class MaskIzmLogo
             s = Split(lblFilePath.Text, "\")
             Array.Reverse(s)
             Dim ms As New System.IO.MemoryStream
-            picboxSave.Image.Save(ms, picboxSave.Image.RawFormat)
-            Dim a() As Byte = ms.GetBuffer
+            picboxSave.Image.Save(ms, fmt)
+            Dim a() As Byte = ms.ToArray
             Me.MoiIzmLogo.Picture = a
             ms.Close()
 
@@ -1128,11 +1141,11 @@ Public Class MaskIzmLogo
         End If
     End Sub
     ''' <summary>
-    ''' For VIOLA the value "D" is stored as "R" when the list's TopIndex is 3. Every other case
+    ''' For VIOLA the value "D" is stored as "R" when list item 3 is checked. Every other case
     ''' stores the typed text unchanged.
     ''' </summary>
     Private Sub txtPrikAltSif_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPrikAltSif.Validated
-        If KojaFirma = "VIOLA" AndAlso lstTipObr.TopIndex = 3 AndAlso txtPrikAltSif.Text = "D" Then
+        If KojaFirma = "VIOLA" AndAlso lstTipObr.GetItemChecked(3) = True AndAlso txtPrikAltSif.Text = "D" Then
             MoiIzmLogo.PrikAltSif = "R"
         Else
             MoiIzmLogo.PrikAltSif = txtPrikAltSif.Text
@@ -1171,9 +1184,9 @@ Public Class MaskIzmLogo
     
     ''' <summary>
     ''' One handler serves both boxes. When the tez_transp parameter is "D", the value is always "P"
-    ''' whatever is ticked. With neither box checked no branch runs, so PrikTezina keeps whatever
-    ''' was last written. That includes values written while DodeliOdObj sets the two boxes one
-    ''' after the other.
+    ''' whatever is ticked. With neither box checked PrikTezina is stored as "N". Each change writes
+    ''' the code for the current state of both boxes, including while DodeliOdObj sets the two boxes
+    ''' one after the other.
     ''' </summary>
     Private Sub chPrikBTezina_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chPrikBTezina.CheckedChanged, chPrikNTezina.CheckedChanged
         If bTezTransp = "D" Then
@@ -1184,6 +1197,8 @@ Public Class MaskIzmLogo
             MoiIzmLogo.PrikTezina = "B" 'bruto
         ElseIf chPrikBTezina.Checked = False AndAlso chPrikNTezina.Checked = True Then
             MoiIzmLogo.PrikTezina = "T" 'neto
+        Else
+            MoiIzmLogo.PrikTezina = "N"
         End If
     End Sub
 
