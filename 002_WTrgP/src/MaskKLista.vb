@@ -278,9 +278,11 @@ Partial Public Class MaskKLista
     End Function
 
     Private Sub txtBrDok_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtBrDok.Enter
-        ' Every time this field gets focus, its text is replaced with the next number from
-        ' BazaKLista.
-        txtBrDok.Text = BazaKLista.SledenBroj().ToString
+        ' When this field gets focus without a document number, its text is replaced with the
+        ' next number from BazaKLista.
+        If Konv.TxtVoInt(txtBrDok.Text) = 0 Then
+            txtBrDok.Text = BazaKLista.SledenBroj().ToString
+        End If
     End Sub
 
     Private Sub txtBrDok_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtBrDok.Validated
@@ -348,7 +350,11 @@ Partial Public Class MaskKLista
                 Try
                     IzvMater.PecKLista("P", Konv.ObjVoInt(txtBrDok.Text), Konv.ObjVoDec(txtZgol.Text), "")
                 Catch exArAr As ArithmeticException
-                    IzvMater.PecKLista("P", Konv.ObjVoInt(txtBrDok.Text), Konv.ObjVoDec(txtZgol.Text), "")
+                    Try
+                        IzvMater.PecKLista("P", Konv.ObjVoInt(txtBrDok.Text), Konv.ObjVoDec(txtZgol.Text), "")
+                    Catch ex2 As Exception
+                        MsgBox(ex2.Message, 64, "Greska pri pecatenje-vlez")
+                    End Try
                 Catch ex As Exception
                     MsgBox(ex.Message, 64, "Greska pri pecatenje-vlez")
                 End Try
