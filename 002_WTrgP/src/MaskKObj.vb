@@ -707,6 +707,7 @@ Public Class MaskKObj
             Dim MatOdbMask As New frmMatic("KOBJEKTI", txtSifKom.Text, "S")
             MatOdbMask.ShowDialog()
             Dim Odbrano As String = MatOdbMask.Odbrano
+            MatOdbMask.Dispose()
             If Odbrano <> "" Then
                 ' Only the part after the first space is kept, so "A 12" becomes "12". A result
                 ' without a space, or one starting with a space, is used whole after trimming.
@@ -776,15 +777,15 @@ Public Class MaskKObj
             Try
                 Dim Sl() As Byte
                 Dim sr As System.IO.FileStream = Nothing
-                sr = New System.IO.FileStream(FileNameDijalog, IO.FileMode.Open)
+                sr = New System.IO.FileStream(FileNameDijalog, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim fi As New IO.FileInfo(FileNameDijalog)
                 Dim LenBr As Long = fi.Length, IntLen As Integer = Convert.ToInt32(LenBr)
                 ReDim Sl(0 To IntLen - 1)
                 sr.Read(Sl, 0, IntLen)
+                sr.Close()
                 ' The MemoryStream is not disposed because GDI+ needs the source stream for as
                 ' long as the Image is in use.
                 pboxSlika.Image = Image.FromStream(New MemoryStream(Sl))
-                sr.Close()
                 MojKObj.Slika = Sl
             Catch IOex As IO.IOException
                 MsgBox("IOException" + vbCrLf + IOex.Message, MsgBoxStyle.Exclamation)
