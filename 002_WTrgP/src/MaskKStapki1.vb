@@ -141,10 +141,18 @@ Public Class MaskKStapki1
             ReDim Stavki(iBroj)
             Dim iBrojac As Integer = -1
             Dim j As Integer
+            Dim k As Integer
             For i = 1 To iBroj
                 ' Rows missing either the date or the rate are dropped without any error.
                 If lstSostav.Pole("datum-od", i).Trim <> "" _
                    AndAlso lstSostav.Pole("stapka", i).Trim <> "" Then
+                    For k = 1 To i - 1
+                        If lstSostav.Pole("stapka", k).Trim <> "" _
+                           AndAlso lstSostav.Pole("datum-od", k) = lstSostav.Pole("datum-od", i) Then
+                            GreskaProv.SetError(txtDatum_Od.DatumBox, resTek.GetStrRob("postoi"))
+                            Return False
+                        End If
+                    Next
                     iBrojac += 1
                     j = iBrojac
                     Stavki(j).Datum_Od = ObjVoDate(lstSostav.Pole("datum-od", i))
@@ -155,8 +163,7 @@ Public Class MaskKStapki1
             ReDim Preserve Stavki(iBrojac)
             MojKStapki1.Stavki = Stavki
         End If
-        ' This always passes, because duplicate dates are already refused row by row in
-        ' Izlez_Stapka.
+        ' Duplicate dates among the kept rows were refused in the loop above.
         Return True
 
     End Function
