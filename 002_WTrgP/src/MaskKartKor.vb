@@ -131,6 +131,9 @@ Partial Public Class MaskKartKor
     Protected Sub MojKartKor_DodeliOdObj() Handles MojKartKor.DodeliOdObj
         With MojKartKor
             txtSifKor.Text = .Sifra_Kor
+            If KorSoOE = "D" Then
+                txtSifOe.Text = .Sifra_OE
+            End If
             txtImeKor.Text = .ImeKor
             txtImeKor2.Text = .ImeKor2
             txtImeKor3.Text = .ImeKor3
