@@ -11,6 +11,7 @@ Public Class MaskKartKorJalvarex
     Private lblEmail As New Label
     Private lblBrStat As New Label
     Private lblZabelKart As New Label
+    Private GreskaProv As New ErrorProvider
     Private WithEvents txtPrvoImeKor As New StrTextBox(40, "", True, GreskaProv)
     Private WithEvents txtSrednoIme As New StrTextBox(20, "", True, GreskaProv)
     Private WithEvents txtPrezime As New StrTextBox(40, "", True, GreskaProv)
@@ -24,7 +25,6 @@ Public Class MaskKartKorJalvarex
     Private WithEvents txtGlavaTel2 As New OpstTextBox
     Private WithEvents txtGlavaTelMobil As New OpstTextBox
     Private WithEvents lstBrStatus As New OpstSifComboBox(False, OpstSifrovnik.KakovSifrovnikString.SamoIme)
-    Private GreskaProv As New ErrorProvider
     Private bGridAktiven As Boolean = False
     Private bGridAktiven2 As Boolean = False
     Private WithEvents lstDetaliMilenici As NasLstEd
@@ -555,6 +555,7 @@ Public Class MaskKartKorJalvarex
         lstDetaliMilenici.DodajRedica()
         lstDetaliMilenici.ZavrsiCrtanjeBezFokus()
         lstDetaliMilenici.PocniBezFokus()
+        Me.lstNacin_Kontakt.Decekiraj()
         If acKontakti Is Nothing Then
         Else
             Me.lstNacin_Kontakt.CekirajOdLista(acKontakti)
