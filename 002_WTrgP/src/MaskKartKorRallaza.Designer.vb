@@ -25,6 +25,7 @@ Partial Class MaskKartKorRallaza
     Private lblPrestoj As New Label
     Private lblZiveeteVo As New Label
     Private lblObnova As New Label
+    Private GreskaProv As New ErrorProvider
     Private WithEvents txtPrvoImeKor As New StrTextBox(40, "", True, GreskaProv)
     Private WithEvents txtSrednoIme As New StrTextBox(20, "", True, GreskaProv)
     Private WithEvents txtPrezime As New StrTextBox(40, "", True, GreskaProv)
@@ -43,8 +44,6 @@ Partial Class MaskKartKorRallaza
     Private WithEvents txtGlavaTel2 As New OpstTextBox
     Private WithEvents txtGlavaTelMobil As New OpstTextBox
     Private WithEvents lstBrStatus As New OpstSifComboBox(False, OpstSifrovnik.KakovSifrovnikString.SamoIme)
-
-    Private GreskaProv As New ErrorProvider
 
     Private txtImeDete As New OpstTextBox
     Private RegBrDete As New OpstTextBox
