@@ -274,13 +274,13 @@ Public Class MaskKartKorRallaza
             If txtSifra_TipKartKor.Enabled Then Me.ActiveControl = txtSifra_TipKartKor
             Return False
 ' Reached only when the type code is non-empty and loads as an existing type. The next check
-' compares just the first character of the card code text with the type code text, so both need at
-' least one character here.
+' compares just the first character of the card code text with the type code text; an empty text
+' gives an empty first character.
 OK_Continue:
             ' 1. Dali tipot e soodveten 
             '2. Dali ima prefix pocetniot karakter 
 
-            If txtSifKor.Text.Substring(0, 1) <> txtSifra_TipKartKor.Text.Substring(0, 1) Then
+            If Microsoft.VisualBasic.Strings.Left(txtSifKor.Text, 1) <> Microsoft.VisualBasic.Strings.Left(txtSifra_TipKartKor.Text, 1) Then
                 Msg.Kazi("nesoodv-tipkor")
                 If txtSifra_TipKartKor.Enabled Then Me.ActiveControl = txtSifra_TipKartKor
                 Return False
