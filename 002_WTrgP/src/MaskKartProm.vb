@@ -288,7 +288,7 @@ Public Class MaskKartProm
         Dim wLink As String = txtBrojSka.Text.Trim
         ' With an empty number there is nothing to match, so no lookup is made.
         If wLink = "" Then Exit Sub
-        Dim frmPickKP As New PickListKartProm
+        Using frmPickKP As New PickListKartProm
 
         frmPickKP.SrediGrid(200, 100, 800, 400, bDefOrgKartProm, bDefOrgKartProm, bUplSifraNac, "U", txtBrojSka.Text)
         If frmPickKP.BrojNaRediciVoGrid = 0 Then Exit Sub
@@ -308,6 +308,8 @@ Public Class MaskKartProm
         With MojKartProm
             .Datum_Ska = wDatum
             .Sifra_Kor = wSifraKor
+            txtDatumSka.Value = wDatum
+            txtSifraKor.Text = wSifraKor
             lblImeKor.Text = wImeKor
             ' Only a record loaded from the database gets this call, and focus then moves on to
             ' the client.
@@ -316,6 +318,7 @@ Public Class MaskKartProm
                 Me.ActiveControl = txtKomint
             End If
         End With
+        End Using
 
         Exit Sub
 
