@@ -828,8 +828,9 @@ Public Class MaskKasStav
             Dim AnalKarti As New BazaAnal
             If AnalKarti.Podigni(txtKto.Text, PodigniOpcii.Postoecki, Nothing) Then
                 If TekDaliDev = "D" AndAlso AnalKarti.DaliDev <> "D" Then
+                    ' A currency entry may go to a denar account: the message only warns, and the
+                    ' checks below still run.
                     Por("VnDevKto")
-                    Return (True)
                 ElseIf TekDaliDev <> "D" AndAlso AnalKarti.DaliDev = "D" Then
                     Por("VnDenKto")
                     Return (False)
@@ -1602,6 +1603,7 @@ Public Class MaskKasStav
             End If
             Dim sSif As String = frmMt.Sifra
             frmMt.Close()
+            frmMt.Dispose()
             If sSif <> "" Then
                 txtKasaGrupa.Text = sSif
             End If
