@@ -237,6 +237,7 @@ Public Class MaskKasStav1
             ' k+1 entries at the ReDim Preserve below.
             ReDim Stavki(BrRedici)
             Dim k As Integer = -1
+            bBroj_Dok = MojKasStav.NajdiPoslBroj_Dok(cn)
 
             For BrRed = 0 To BrRedici - 1
                 ' Rows with both amounts zero are dropped silently, not reported. They get no
