@@ -345,6 +345,8 @@ Partial Public Class MaskKatAsortListi
             Msg.Por("BrDoPomal")
             Exit Sub
         End If
+        ' A target row inside the moved block, or an empty or zero target, leaves the grid as it is.
+        If BrdoN <= 0 OrElse (BrdoN >= BrodP AndAlso BrdoN <= BrdoP) Then Exit Sub
 
         ' IzbStav is one less than the number of rows moved: 5–7 gives 2, so ArrCuv holds three
         ' rows.
