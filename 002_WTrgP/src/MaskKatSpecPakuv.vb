@@ -268,6 +268,7 @@ Public Class MaskKatSpecPakuv
             ' The copied items then stay a new specification for the current product.
             MojKatSpecPak.PostaviSostojbaKogaVekeMoras(SostDataObj.DefiniranNov)
         End If
+        Pra.Dispose()
     End Sub
 #End Region
     Protected Overrides Function DefMeniLevo() As String()
