@@ -122,9 +122,11 @@ Public Class MaskKnigaTrg
     End Function
 
     Private Sub txtInterenBr_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtInterenBr.Enter
-        ' Every time focus enters the field, it is refilled with the next number, replacing what
-        ' was typed before.
-        txtInterenBr.Text = Convert.ToString(MojaKnigaTrg.SledenBroj(cn))
+        ' When focus enters the field, it is filled with the next number, unless a record loaded
+        ' from the database is shown: its number is kept.
+        If MojaKnigaTrg.SostObj <> SostDataObj.DefiniranOdBaza Then
+            txtInterenBr.Text = Convert.ToString(MojaKnigaTrg.SledenBroj(cn))
+        End If
     End Sub
 
     Private Sub txtInterenBr_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtInterenBr.Validated
@@ -132,11 +134,14 @@ Public Class MaskKnigaTrg
     End Sub
 
     Private Sub txtDatDok_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDatDok.Validated
+        Dim bPromena As Boolean = Not Object.Equals(MojaKnigaTrg.Datum_Dok, txtDatDok.Value)
         MojaKnigaTrg.Datum_Dok = txtDatDok.Value
         ' Changing the document date also overwrites the posting date, both on screen and in the
         ' object. A posting date that differs must be entered after the document date.
-        Me.txtDatKnz.Value = txtDatDok.Value
-        MojaKnigaTrg.Datum_Knz = txtDatDok.Value
+        If bPromena Then
+            Me.txtDatKnz.Value = txtDatDok.Value
+            MojaKnigaTrg.Datum_Knz = txtDatDok.Value
+        End If
     End Sub
 
     Private Sub txtDatKnz_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDatKnz.Validated
