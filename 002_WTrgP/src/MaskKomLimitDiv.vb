@@ -211,7 +211,8 @@ Public Class MaskKomLimitDiv
         Dim Ok As Boolean
 
         ' The sum check runs only when a customer limit above zero was loaded. The sum comes from
-        ' the label, which is refreshed on row change and after loading.
+        ' the label, which is refreshed here before the check.
+        PrikSumi(False)
         If bLimitKom > 0 Then
             Dim bZbir As Decimal = Konv.TxtVoDec(lblZbirLimiti.Text)
             If bZbir > bLimitKom Then
@@ -292,6 +293,8 @@ Public Class MaskKomLimitDiv
             End With
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+        Finally
+            komnd.Dispose()
         End Try
     End Sub
 
@@ -316,6 +319,7 @@ Public Class MaskKomLimitDiv
 
     Private Sub txtSifra_Kup_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles txtSifra_Kup.Validated
 
+        bLimitKom = 0
         If Konv.TxtVoDec(txtLimitKup.Text) < 1 Then
             Dim Kup As New BazaKomint()
             Dim Gr As Greski
