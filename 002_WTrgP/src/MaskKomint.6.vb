@@ -8,7 +8,7 @@ Partial Public Class MaskKomint
 
     Protected Overrides Sub NacrtajEkran()
 
-        Dim sMoze As String
+        Dim sMoze As String = "mp-moze-ispor"
         Dim bLimit As Boolean
         Dim sLimit As String
 
@@ -432,7 +432,7 @@ Partial Public Class MaskKomint
         Me.DodPoleDesnoOpis("m-kto", 7, Me.lblKtoAnal, Me.txtKtoAnal, Me.lblImeKtoAnal, 20)
         ' This is the counterpart of the PodelbiPrvEkran < 3 placement on the first tab. It places
         ' the level and delivery fields when three groupings already occupy the first tab.
-        If PodelbiPrvEkran >= 3 Then
+        If PodelbiPrvEkran >= 3 AndAlso (TekParam.KojaFirma <> "SOLROZO" OrElse TekParam.DM5 = "D") Then
             Me.DodPole("mp-nivo", 10, lblNivo, Me.lstNivo)
             Me.DodPoleDesno(sMoze, 2, Me.lblMozeIsporaka, Me.txtMozeIsporaka)
         End If
