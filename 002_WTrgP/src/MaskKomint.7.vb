@@ -262,10 +262,10 @@ Partial Public Class MaskKomint
                 If .SostObj = SostDataObj.DefiniranNov Then
                     If txtSifra.Text.Trim.Length >= 2 Then .Sifra_Reg = txtSifra.Text.Trim.Substring(0, 2)
                 ElseIf .SostObj = SostDataObj.DefiniranOdBaza Then
-                    ' The current-region box is refilled from the code when it is empty or the
-                    ' code does not start with it.
-                    If txtTekReg.Text.Trim = "" _
-                                OrElse ((txtTekReg.Text.Trim <> "") AndAlso (Not txtSifra.Text.StartsWith(txtTekReg.Text.Trim))) Then
+                    ' When the code has at least two characters, the current-region box is refilled
+                    ' from the code when it is empty or the code does not start with it.
+                    If txtSifra.Text.Length >= 2 AndAlso (txtTekReg.Text.Trim = "" _
+                                OrElse ((txtTekReg.Text.Trim <> "") AndAlso (Not txtSifra.Text.StartsWith(txtTekReg.Text.Trim)))) Then
 
                         txtTekReg.Text = txtSifra.Text.Substring(0, 2).Trim
                         lblImeTekReg.Text = BazaGRegion.ImeDaj(txtTekReg.Text)
