@@ -318,7 +318,7 @@ Partial Public Class MaskKomint
     End Sub
 
     Private Sub txtUces_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtUces.Validated
-        MoiKomintenti.UcesKom = Convert.ToDecimal(txtUces.Text)
+        MoiKomintenti.UcesKom = Konv.TxtVoDec(txtUces.Text)
     End Sub
 
     Private Sub txtRok_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRok.Validated
@@ -326,11 +326,11 @@ Partial Public Class MaskKomint
     End Sub
 
     Private Sub txtKasa_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKasa.Validated
-        MoiKomintenti.Kasa = Convert.ToDecimal(txtKasa.Text)
+        MoiKomintenti.Kasa = Konv.TxtVoDec(txtKasa.Text)
     End Sub
 
     Private Sub txtLimitDolzi_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLimitDolzi.Validated
-        MoiKomintenti.LimitDolzi = Convert.ToDecimal(txtLimitDolzi.Text)
+        MoiKomintenti.LimitDolzi = Konv.TxtVoDec(txtLimitDolzi.Text)
     End Sub
 
     Private Sub txtKojaCena_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKojaCena.Validated
@@ -660,11 +660,11 @@ Partial Public Class MaskKomint
                     ' error shown by the handler below.
                     ReDim bytes(len - 1)
                     inSt.Read(bytes, 0, len)
+                    inSt.Close()
                     ' The image is decoded from an in-memory copy rather than from the file
                     ' stream. Image.FromStream keeps reading its stream for the life of the image,
                     ' so the MemoryStream is left open while the file stream can be closed.
                     pboxSlika.Image = Image.FromStream(New System.IO.MemoryStream(bytes))
-                    inSt.Close()
                     ' The record gets the bytes only after they decode as an image. A file that
                     ' fails to load leaves both the box and MoiKomintenti.Slika unchanged.
                     MoiKomintenti.Slika = bytes
