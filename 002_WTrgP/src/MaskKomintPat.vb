@@ -242,7 +242,7 @@ Public Class MaskKomintPat
         End With
     End Sub
     Private Sub cmdPocNalog_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPocNalog.Click
-        lstKupObj.OdiNaRedicaKolona(1, "art")
+        lstKupObj.OdiNaRedicaKolona(1, "komint")
     End Sub
     Private Sub cmdKrNalog_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdKrNalog.Click
         OdiNaPrvaPraznaStavka()
@@ -253,7 +253,7 @@ Public Class MaskKomintPat
         nOdNaPrazna = -1
 
         For i = 1 To nUBndRed
-            If lstKupObj.Pole("art", i).Trim <> "" Then
+            If lstKupObj.Pole("komint", i).Trim <> "" Then
                 nOdNaPrazna = i
             End If
         Next
@@ -265,7 +265,7 @@ Public Class MaskKomintPat
             If nOdNaPrazna = lstKupObj.BrojNaRedici Then
                 lstKupObj.DodajRedica()
             End If
-            lstKupObj.OdiNaRedicaKolona(nOdNaPrazna + 1, "art")
+            lstKupObj.OdiNaRedicaKolona(nOdNaPrazna + 1, "komint")
         End If
     End Sub
     Private Sub txtOdiNaRed_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOdiNaRed.Validated
@@ -273,7 +273,7 @@ Public Class MaskKomintPat
         ' Only rows 1 to BrojNaRedici are accepted. With 5 rows, 1 to 5 jump, and any other
         ' value only clears the box.
         If i > 0 AndAlso i <= lstKupObj.BrojNaRedici Then
-            lstKupObj.OdiNaRedicaKolona(i, "art")
+            lstKupObj.OdiNaRedicaKolona(i, "komint")
         End If
         ' The box is cleared whether or not a jump happened, and focus returns to the customer
         ' code.
@@ -285,6 +285,7 @@ Public Class MaskKomintPat
             Dim oMatic As New frmMatic("KOBJEKTI", txtSifKup.Text, "S")
             oMatic.ShowDialog()
             Dim sRez As String = oMatic.Odbrano
+            oMatic.Dispose()
             If sRez <> "" Then
                 ' Keeps the text after the first space, so "A 15" becomes "15". If there is no
                 ' space, or it is the first character, the whole string is kept.
