@@ -138,6 +138,7 @@ Partial Public Class MaskKomp
             txtKtoDob.Text = .KtoDob
             txtDatum_Komp.Value = .Datum_Komp
             txtDatumDo.Value = .DatumDo
+            txtOpis.Text = .Opis
 
             txtKtoKup.Text = .KtoKup
             lblImeKup.Text = ""
