@@ -145,13 +145,12 @@ Public Class MaskKompStavki
         Dim UkPobaruva As Decimal = 0
         Dim UkIznos As Decimal
 
-        ' Rows whose two amounts both read as zero are skipped, so the blank entry row never
-        ' reaches CDec.
+        ' Rows whose two amounts both read as zero are skipped.
         For iRed = 1 To MojList.BrojNaRedici
             If Konv.TxtVoDec(MojList.Pole("dolzi", iRed)) <> 0 OrElse _
                 Konv.TxtVoDec(MojList.Pole("pobaruva", iRed)) <> 0 Then
-                UkDolzi += CDec(MojList.Pole("dolzi", iRed))
-                UkPobaruva += CDec(MojList.Pole("pobaruva", iRed))
+                UkDolzi += Konv.TxtVoDec(MojList.Pole("dolzi", iRed))
+                UkPobaruva += Konv.TxtVoDec(MojList.Pole("pobaruva", iRed))
             End If
         Next
         lblDolzi.Text = UkDolzi.toString(bIznosFormat)
@@ -259,6 +258,7 @@ Public Class MaskKompStavki
         MojList.PocniCrtanje()
         MojList.BrisiLista()
 
+        If MojKomp.Stavki IsNot Nothing Then
         For iStavka = 0 To MojKomp.Stavki.GetUpperBound(0)
             With MojKomp.Stavki(iStavka)
                 ' Key parts that are all "0" or all empty mean there is no linked document, so the
@@ -280,6 +280,7 @@ Public Class MaskKompStavki
             End With
             MojList.DodajRedica(VoGrid)
         Next
+        End If
 
         MojList.DodajRedica()
         MojList.ZavrsiCrtanjeBezFokus()
