@@ -140,12 +140,12 @@ Public Class MaskKonfAzurTros
         Dim sRed, sRedInt As String
         Dim sKA, sKAInt As String
         For i As Integer = 1 To iBr
-            sKA = lstSostav.Pole("KontAvtKont", i).Trim
-            sRed = lstSostav.Pole("KontArt", i).Trim
+            sKA = lstSostav.Pole("Sifra_TrosM", i).Trim
+            sRed = lstSostav.Pole("Sifra_Pat", i).Trim & vbTab & lstSostav.Pole("Sifra_Oe", i).Trim & vbTab & lstSostav.Pole("Sifra_Dok", i).Trim
             If sKA <> "" Then
                 For j As Integer = i + 1 To iBr
-                    sKAInt = lstSostav.Pole("KontAvtKont", j).Trim
-                    sRedInt = lstSostav.Pole("KontArt", j).Trim
+                    sKAInt = lstSostav.Pole("Sifra_TrosM", j).Trim
+                    sRedInt = lstSostav.Pole("Sifra_Pat", j).Trim & vbTab & lstSostav.Pole("Sifra_Oe", j).Trim & vbTab & lstSostav.Pole("Sifra_Dok", j).Trim
                     If sKA = sKAInt AndAlso sRed = sRedInt Then Msg.Por("IstiRedovi", "r. " & i.ToString & ", " & j.ToString) : Return False
                 Next
             End If
