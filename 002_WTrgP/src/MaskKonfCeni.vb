@@ -253,11 +253,12 @@ Public Class MaskKonfCeni
     End Sub
 
     ''' <summary>
-    ''' A change in one second-column box sets every other one to unchecked, whatever the sender's
-    ''' new state is. AdjCheck skips the sender itself.
+    ''' When one second-column box becomes checked, every other one is set to unchecked. A box
+    ''' that becomes unchecked changes nothing else. AdjCheck skips the sender itself.
     ''' </summary>
     Private Sub chkNekoj_CheckStateChangedM(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim chkAktivno As OpstCheckBox = DirectCast(sender, OpstCheckBox)
+        If Not chkAktivno.Checked Then Return
         AdjCheck(chkAktivno, chkNabCenaM)
         AdjCheck(chkAktivno, chkDogCenaM)
         AdjCheck(chkAktivno, chkMalCenaM)
