@@ -547,8 +547,8 @@ Public Class MaskKonsDok
 
         Catch aex As System.Exception
             Try
-                ddr.Close()
                 MessageBox.Show(aex.Message)
+                ddr.Close()
             Catch
             End Try
         End Try
@@ -995,7 +995,7 @@ Public Class MaskKonsDok
                     .StDevCena = Konv.TxtVoDec(lstStavki.Pole("devcena", i + 1))
                     .StCenaIznos = "N" 'so dodek ne e vo upotreba
                     .StPTar = lstStavki.Pole("ptar", i + 1)
-                    .StPOsn = 0
+                    .StPOsn = Konv.TxtVoDec(lstStavki.Pole("posn", i + 1))
                     .StUces = Konv.TxtVoDec(lstStavki.Pole("uces", i + 1))
 
                     .StDenCena = 0
@@ -1163,7 +1163,7 @@ Public Class MaskKonsDok
     Private Sub Pole_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ' Esc collapses the grid and moves focus to the partner field.
         If e.KeyValue = 27 Then 'Esc
-            lstStavki.VratiSeVoKelija("sifra_art")
+            lstStavki.VratiSeVoKelija("sifart")
             ProbajNazadStavki()
             Me.ActiveControl = txtSifKup
         End If
@@ -1203,7 +1203,7 @@ Public Class MaskKonsDok
         MojKonsDok.KojaVal = txtSifVal.Text.Trim
     End Sub
     Private Sub txtKurs_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKurs.Validated
-        MojKonsDok.Kurs = Convert.ToDecimal(txtKurs.Text)
+        MojKonsDok.Kurs = Konv.TxtVoDec(txtKurs.Text)
 
     End Sub
     Private Sub txtRok_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRok.Validated
