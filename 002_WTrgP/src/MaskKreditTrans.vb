@@ -100,12 +100,12 @@ Public Class MaskKreditTrans
             txtKurs.Text = Konv.ObjVoStr(.Kurs)
 
             ' A new object always gets the default rate, replacing the value written just above.
-            ' Format "0.##" rounds to at most two decimals: 61.537 shows as "61.54" and 1 shows as
-            ' "1", while .Kurs keeps 61.537 until txtKurs is validated.
+            ' The format keeps every significant decimal and drops trailing zeros: 61.537 shows as
+            ' "61.537" and 1 shows as "1", so validating txtKurs stores the same rate.
             If .SostObj = SostDataObj.DefiniranNov Then
                 .Kurs = Me.KreditDefKurs
                 d1 = .Kurs
-                txtKurs.Text = d1.ToString("0.##")
+                txtKurs.Text = d1.ToString("0.############################")
             End If
             txtDatDosp.Value = .Datum_Dosp
         End With
