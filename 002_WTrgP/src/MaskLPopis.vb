@@ -247,6 +247,8 @@ Public Class MaskLPopis
                 BazaDokr.DajKontrSer(Stavki(i).KontrSer, DatKonstr, KontrSerVal)
                 If BazaA.Podigni(Stavki(i).Sifra_Art, PodigniOpcii.Postoecki, OvdeGreska) Then
                     bTekFaktor = Konv.ObjVoDec(BazaA.Imakomerc)
+                Else
+                    bTekFaktor = 0
                 End If
                 ' The package column shows quantity divided by the article's factor. For example,
                 ' quantity 24 with factor 6 gives 4. A factor of 0 or less shows 0.
@@ -348,9 +350,9 @@ Public Class MaskLPopis
                 If lstLPopis.Pole("art", i + 1).Trim <> "" Then
                     wKontrSer = ""
                     ' A control serial is built only when the unit uses expiry or control numbers.
-                    ' In that case the rok cell must hold a date, or CDate raises.
+                    ' In that case an empty rok cell gives DefDatum, as on load.
                     If RokKontrOE = "D" Then _
-                        BazaDokr.NapraviKontrSer(wKontrSer, CDate(lstLPopis.Pole("rok", i + 1)), lstLPopis.Pole("kontr", i + 1).Trim, lstLPopis.Pole("kontrdali", i + 1))
+                        BazaDokr.NapraviKontrSer(wKontrSer, Konv.TxtVoDate(lstLPopis.Pole("rok", i + 1)), lstLPopis.Pole("kontr", i + 1).Trim, lstLPopis.Pole("kontrdali", i + 1))
 
                     BrStv += 1
                     Stavki(BrStv).Sifra_Art = lstLPopis.Pole("art", i + 1).Trim
@@ -599,7 +601,7 @@ Public Class MaskLPopis
         Dim Rezultat As Boolean
         Dim bNovSP As String
         Dim CmdTmp As New SqlCommand
-        Dim DrTmp As SqlDataReader
+        Dim DrTmp As SqlDataReader = Nothing
         Dim row() As String
 
         Dim StavTmp() As Stavr
@@ -668,6 +670,14 @@ Public Class MaskLPopis
 
             Rezultat = True
         Catch Ex As Exception
+            ' Once the reader is open the grid has been cleared, so it is closed off with one
+            ' empty row and drawn again.
+            If DrTmp IsNot Nothing Then
+                If Not DrTmp.IsClosed Then DrTmp.Close()
+                lstLPopis.DodajRedica()
+                lstLPopis.ZavrsiCrtanjeBezFokus()
+                lstLPopis.PocniBezFokus()
+            End If
             MsgBox("MaskLPopis.NapolniArtikliOdDokrID(DokrID=" & DokrID & ")" & vbCrLf & Ex.Message)
             Return False
         End Try
