@@ -169,8 +169,8 @@ Public Class MaskLPopisAmb
 
         GreskaProv.SetError(lstLPopis, "")
         oForm.staPrv.Panels.Item(0).Text = ""
-        ' The check runs only when there is more than one row.
-        If j > 1 Then
+        ' The check runs only when there is at least one row.
+        If j > 0 Then
 
             For i = 1 To j
                 Dim sifar As String = lstLPopis.Pole("art", i).Trim
@@ -301,9 +301,8 @@ Public Class MaskLPopisAmb
         Dim ww As String
         With lstLPopis
             For k = 1 To .BrojNaRedici
-                ' The cell is compared untrimmed against the trimmed code, so a cell with
-                ' extra spaces does not match.
-                ww = .Pole("art", k)
+                ' The cell is trimmed before it is compared against the trimmed code.
+                ww = .Pole("art", k).Trim
                 If ww = wSifArt Then
                     If k <> NaKojaRedica Then
                         KadeDupla = k
