@@ -77,19 +77,24 @@ Partial Public Class MaskLstPartic
         'Dodavanje dopolnitelni handleri za forsiranje pregled 
         'txtIznos_Od
         AddHandler txtIznos_Od.Enter, AddressOf Me.Pole_Enter1
+        AddHandler txtIznos_Od.Leave, AddressOf Me.Pole_Enter
 
         'txtIznos_Do
         AddHandler txtIznos_Do.Enter, AddressOf Me.Pole_Enter1
+        AddHandler txtIznos_Do.Leave, AddressOf Me.Pole_Enter
 
         'txtIzn_Partic
         AddHandler txtIzn_Partic.Enter, AddressOf Me.Pole_Enter1
+        AddHandler txtIzn_Partic.Leave, AddressOf Me.Pole_Enter
 
 
         'txtIzn_Marza
         AddHandler txtIzn_Marza.Enter, AddressOf Me.Pole_Enter1
+        AddHandler txtIzn_Marza.Leave, AddressOf Me.Pole_Enter
 
         'txtPreth_Marza
         AddHandler txtPreth_Marza.Enter, AddressOf Me.Pole_Enter1
+        AddHandler txtPreth_Marza.Leave, AddressOf Me.Pole_Enter
 
     End Sub
 
