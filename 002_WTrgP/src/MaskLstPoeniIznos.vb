@@ -72,15 +72,19 @@ Partial Public Class MaskLstPoeniIznos
         'Dodavanje dopolnitelni handleri za forsiranje pregled 
         'txtPoeni_Od
         AddHandler txtPoeni_Od.Enter, AddressOf Me.Pole_Enter1
+        AddHandler txtPoeni_Od.Leave, AddressOf Me.Pole_Enter
 
         'txtPoeni_Do
         AddHandler txtPoeni_Do.Enter, AddressOf Me.Pole_Enter1
+        AddHandler txtPoeni_Do.Leave, AddressOf Me.Pole_Enter
 
         'txtIznos_Vouch
         AddHandler txtIznos_Vouch.Enter, AddressOf Me.Pole_Enter1
+        AddHandler txtIznos_Vouch.Leave, AddressOf Me.Pole_Enter
 
         'txtDogFlag
         AddHandler txtDogFlag.Enter, AddressOf Me.Pole_Enter1
+        AddHandler txtDogFlag.Leave, AddressOf Me.Pole_Enter
 
     End Sub
 
