@@ -170,9 +170,8 @@ Partial Public Class MaskMagStavr : Inherits MaskOpst
                 End If
 
                 If TekParam.PosebniMaski = PosebniMaskiMozni.GS1Plus Then
-                    pPodatoci(i).SpecOzn = ""
                     If pPodatoci(i).SpecOzn <> "" Then
-                        If pPodatoci(ImaPodNaDok).SpecOzn.StartsWith("M") Then
+                        If pPodatoci(i).SpecOzn.StartsWith("M") Then
                             'iff ima SSC, NE ZEMI SVA SPECNA OZNACNA
                             If pPodatoci(i).SpecOzn.Length = 23 Then
                                 pPodatoci(i).SpecOzn = ""
