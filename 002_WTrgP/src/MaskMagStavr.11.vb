@@ -583,6 +583,9 @@ Partial Public Class MaskMagStavr : Inherits MaskOpst
             .Sifra_dok = MojDokr.Sifra_dok
             .Broj_dok = MojDokr.Broj_dok
 
+            Dim lokPod As Greski
+            .Podigni(.Sifra_oe, .Sifra_dok, .Broj_dok, "", "", PodigniOpcii.Postoecki, lokPod)
+
             ' The header must be loaded from the database and carry the same DokrID as the
             ' document on screen. Otherwise nothing is posted.
             If .SostObj <> SostDataObj.DefiniranOdBaza OrElse .DokrID <> MojDokr.DokrID Then
