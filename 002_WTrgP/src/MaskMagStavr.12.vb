@@ -312,7 +312,7 @@ Partial Public Class MaskMagStavr
          Dim trMov As SqlTransaction
          ' Linking the document to the order and closing the order share one transaction. If
          ' either step returns False or throws, both are rolled back, so the link never stays
-         ' without the closed order. A thrown error is rolled back without a message.
+         ' without the closed order. A thrown error is rolled back and its message is shown.
          trMov = cn.BeginTransaction
          Try
             If UnvNarForm.DodajNarRealDok(MojDokr.DokrID, oBazaNar.NarID, cstext, trMov, cn) Then
@@ -324,8 +324,9 @@ Partial Public Class MaskMagStavr
             Else
                trMov.Rollback()
             End If
-         Catch
+         Catch ex As Exception
             trMov.Rollback()
+            MessageBox.Show(ex.Message)
          End Try
       End If
     End Sub
@@ -343,13 +344,13 @@ Partial Public Class MaskMagStavr
       Dim oLokacija As String = ""
       Dim prethArt, stLok, stArt As String
       With lstStavki
-         ' Every row with an article must resolve to the same location. If row 1 is blank,
-         ' oLokacija stays empty and the first article with a location is reported as different.
+         ' Every row with an article must resolve to the same location. The first row that has
+         ' an article sets the reference location.
          For i = 1 To .BrojNaRedici
             stArt = .Pole("sifart", i).Trim
             If stArt <> "" Then
                stLok = UnvMater.NajdiLokacZaArt(stArt, True)
-               If i = 1 Then oLokacija = stLok
+               If prethArt Is Nothing Then oLokacija = stLok
                If stLok <> oLokacija Then
                   Msg.Por("ArtRazlLok", prethArt & ", " & stArt)
                   Return False
@@ -392,7 +393,7 @@ Partial Public Class MaskMagStavr
       Dim wKolicPreth, wKolicSost As Decimal
       Dim wSifOe, wSifDok As Integer
       Dim wKolic As Decimal
-      ' Any exception during the pallet check is swallowed and the field is accepted.
+      ' Any exception during the pallet check is shown and the field is refused.
       Try
          If Not UnvFunkcii.ProveriSSCCKod(txtSSCC.Text) Then
             Msg.Por("nepravilen-sscc")
@@ -444,6 +445,8 @@ Partial Public Class MaskMagStavr
             End With
          End If
       Catch ex As Exception
+         MessageBox.Show(ex.Message)
+         Return False
       End Try
       Return True
     End Function
