@@ -583,6 +583,7 @@ MatStavki(iBr).NarID.ToString
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Return False
         End Try
 
         Return True
