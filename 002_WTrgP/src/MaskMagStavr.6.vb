@@ -449,7 +449,8 @@ Partial Public Class MaskMagStavr
                 sSEdmera = ""
                 sImeArt = ""
 
-                ' When ImaOdStavr returns True, its values are used and no catalog lookup is made.
+                ' When ImaOdStavr returns True, its values are used and the catalog is read only for
+                ' the name and unit.
                 If ImaOdStavr(Stavkite(ii).STSifra_Art, dNabCena, sNab_Komerc_Popust_Proc, dOsnovica, sSifKomerc_Popust, sDdv_Kolk_Danok, wProcPopust, sTros, sDobav, sSerBroj) = False Then
 
                     Dim zDoNabCena As Boolean = False
@@ -472,8 +473,9 @@ Partial Public Class MaskMagStavr
                         0, dNajdenaCena, sDdv_Kolk_Danok, _
                         wProcPopust, sImeArt, sSEdmera) = False Then
                             ' Returning here ends the loop at the first article that is not found,
-                            ' so later lines stay unfilled while the caller still gets True.
-                            Return True
+                            ' so the caller gets False and does not accept the lines.
+                            MsgBox("Ne mozam da najdam ceni za artiklot " & Stavkite(ii).STSifra_Art)
+                            Return False
                         End If
 
                         sNab_Komerc_Popust_Proc = "N"
@@ -485,7 +487,8 @@ Partial Public Class MaskMagStavr
                         If UnvMater.NajdiCeniITar(MojDokr.Sifra_oe, Stavkite(ii).STSifra_Art, _
                         dNajdenaCena, sDdv_Kolk_Danok, wProcPopust, sImeArt, _
                         sSEdmera, sNab_Komerc_Popust_Proc, 0, "", dAltKolic) = False Then
-                            Return True
+                            MsgBox("Ne mozam da najdam ceni za artiklot " & Stavkite(ii).STSifra_Art)
+                            Return False
                         End If
 
                         sSifKomerc_Popust = sNab_Komerc_Popust_Proc
@@ -493,6 +496,15 @@ Partial Public Class MaskMagStavr
                         dNabCena = dNajdenaCena
                         dOsnovica = dNajdenaCena
                     End If
+                Else
+                    Dim dTmpCena As Decimal = 0
+                    Dim sTmpTar As String = ""
+                    Dim dTmpProc As Decimal = 0
+                    Dim sTmpNab As String = ""
+                    Dim dTmpAlt As Decimal = 0
+                    UnvMater.NajdiCeniITar(MojDokr.Sifra_oe, Stavkite(ii).STSifra_Art, _
+                    dTmpCena, sTmpTar, dTmpProc, sImeArt, _
+                    sSEdmera, sTmpNab, 0, "", dTmpAlt)
                 End If
                 Stavkite(ii).STVlIzl = MojDokr.VlIzl
                 Stavkite(ii).STSEdmera = sSEdmera
