@@ -18,7 +18,7 @@ Partial Public Class MaskMagStavr
     ''' returns False when the document has no ID yet, when no row is found, or on any database
     ''' error. The ByRef values are only changed when a row is read.
     ''' </summary>
-    Private Function ImaOdStavr(ByVal wSifArt As String, ByRef wDokCena As Decimal, ByRef wDanDokCena As String, ByRef wMagCena As Decimal, ByVal wDanMagCena As String, ByRef wTar As String, ByRef wPOsn As Decimal, ByRef wTros As String, ByRef wDobav As String, ByRef wKontrSer As String) As Boolean
+    Private Function ImaOdStavr(ByVal wSifArt As String, ByRef wDokCena As Decimal, ByRef wDanDokCena As String, ByRef wMagCena As Decimal, ByRef wDanMagCena As String, ByRef wTar As String, ByRef wPOsn As Decimal, ByRef wTros As String, ByRef wDobav As String, ByRef wKontrSer As String) As Boolean
 
         If MojDokr.DokrID < 1 Then
             Return False
