@@ -305,9 +305,9 @@ Partial Public Class MaskMagStavr
                     RedDekl = New String() {Replace(StRed1, "*", ""), StRed2, StZa} : lstDekl.DodajRedica(RedDekl)
                 End If
             Next
-            lstDekl.DodajRedica()
-            lstDekl.ZavrsiCrtanjeBezFokus() : lstDekl.PocniBezFokus()
         End If
+        lstDekl.DodajRedica()
+        lstDekl.ZavrsiCrtanjeBezFokus() : lstDekl.PocniBezFokus()
 	End Sub
 	
 	Private Sub BrisiDeklLista()
@@ -428,6 +428,7 @@ Partial Public Class MaskMagStavr
                     Try
                         IzvMater.KontrListPriem("P", txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, TipObrazec.Faktura, False, 1, StGSikt, DaNe.Da)
                     Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Information, "Greska pri pecatenje")
                     End Try
                 End If
             Else
@@ -444,7 +445,9 @@ Partial Public Class MaskMagStavr
                         DaliEtik = DaNe.Ne : Kolicka = Convert.ToInt16(StEtik)
                     End If
                     If MojDokr.Sifra_Za = "3" Then StGSikt = "D"
+                    Dim KontrPec As Boolean = False : Dim EtikPec As Integer = 0
                     Try : IzvMater.KontrListPriem("P", txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, TipObrazec.Faktura, False, KolkuDok, StGSikt, DaNe.Ne)
+                        KontrPec = True
                         If DaliSSCC = "D" Then
                             IzvMater.KontrListPriem("P", txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, TipObrazec.Faktura, False, Kolicka, StGSikt, DaNe.Da)
                         Else
@@ -453,20 +456,25 @@ Partial Public Class MaskMagStavr
                                     Dim PEt As New WTrgP.PecEtik2(Me, txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, DaliEtik, "EAN128")
                                 Else : Dim PetOb As New WTrgP.PecEtik(Me, txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, DaliEtik, DaNe.Da, DaNe.Ne, "", DaNe.Ne, "", "")
                                 End If
+                                EtikPec = i2Eti
                             Next
                         End If
                     Catch ex As ArithmeticException
-                        IzvMater.KontrListPriem("P", txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, TipObrazec.Faktura, False, KolkuDok, StGSikt, DaNe.Ne)
-                        If DaliSSCC = "D" Then
-                            IzvMater.KontrListPriem("P", txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, TipObrazec.Faktura, False, Kolicka, StGSikt, DaNe.Da)
-                        Else
-                            For i2Eti As Integer = 1 To Kolicka
-                                If TekParam.PosebniMaski = PosebniMaskiMozni.GS1_128 Then
-                                    Dim PEt As New WTrgP.PecEtik2(Me, txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, DaliEtik, "EAN128")
-                                Else : Dim PetOb As New WTrgP.PecEtik(Me, txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, DaliEtik, DaNe.Da, DaNe.Ne, "", DaNe.Ne, "", "")
-                                End If
-                            Next
-                        End If
+                        Try
+                            If Not KontrPec Then IzvMater.KontrListPriem("P", txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, TipObrazec.Faktura, False, KolkuDok, StGSikt, DaNe.Ne)
+                            If DaliSSCC = "D" Then
+                                IzvMater.KontrListPriem("P", txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, TipObrazec.Faktura, False, Kolicka, StGSikt, DaNe.Da)
+                            Else
+                                For i2Eti As Integer = EtikPec + 1 To Kolicka
+                                    If TekParam.PosebniMaski = PosebniMaskiMozni.GS1_128 Then
+                                        Dim PEt As New WTrgP.PecEtik2(Me, txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, DaliEtik, "EAN128")
+                                    Else : Dim PetOb As New WTrgP.PecEtik(Me, txtSifOETros.Text, txtSifDok.Text, MojDokr.Broj_dok, DaliEtik, DaNe.Da, DaNe.Ne, "", DaNe.Ne, "", "")
+                                    End If
+                                Next
+                            End If
+                        Catch ex2 As Exception
+                            MsgBox(ex2.Message, MsgBoxStyle.Information, "Greska pri pecatenje")
+                        End Try
                     Catch improt As Exception
                         MsgBox(improt.Message, MsgBoxStyle.Information, "Greska pri pecatenje")
                     End Try
