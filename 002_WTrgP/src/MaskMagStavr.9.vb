@@ -228,7 +228,7 @@ GotovoToggle:
             End With
 
 
-            Dim iskSelLot As New frmSelektWHMLot(cmWork1, txtLot.Text, txtKatStatus.Text, txtLokac.Text, MojDokr.SostObj, cTekontKol, "D", MojDokr.VlIzl, MojDokr.Znak)
+            Using iskSelLot As New frmSelektWHMLot(cmWork1, txtLot.Text, txtKatStatus.Text, txtLokac.Text, MojDokr.SostObj, cTekontKol, "D", MojDokr.VlIzl, MojDokr.Znak)
             iskSelLot.ShowDialog()
             Dim wWybranBroj As String = iskSelLot.OdbranLotBr
             ' On negative stock, nothing from the dialog is copied into the fields and False is
@@ -246,6 +246,7 @@ GotovoToggle:
             bWHMMinLot = True
 AfterIskLot:
             iskSelLot.Close()
+            End Using
 
         Catch ex As System.Exception
             MessageBox.Show(ex.Message)
@@ -577,16 +578,15 @@ GotovaLotProc:
                 sAlt = aStavci(i).STAlt_Kolic.ToString
                 If sAlt = "0" Then sAlt = ""
                 If TekParam.PosebniMaski = PosebniMaskiMozni.GS1Plus Then
-                    aStavci(iRedici).STImeArt2 = ""
-                    If aStavci(iRedici).STImeArt2 <> "" AndAlso aStavci(iRedici).STImeArt2.StartsWith("M") AndAlso aStavci(iRedici).STImeArt2.Length = 23 Then
-                        aStavci(iRedici).STImeArt2 = ""
+                    If aStavci(i).STImeArt2 <> "" AndAlso aStavci(i).STImeArt2.StartsWith("M") AndAlso aStavci(i).STImeArt2.Length = 23 Then
+                        aStavci(i).STImeArt2 = ""
                     End If
                 Else
-                    aStavci(iRedici).STImeArt2 = ""
+                    aStavci(i).STImeArt2 = ""
                 End If
 
                 ' The order of values must match the grid's column order.
-                aNovRedica = New String() {aStavci(i).STSifra_Art, aStavci(i).STImeArt, aStavci(i).STEdMera, aStavci(i).STTros, aStavci(i).STKolic.ToString, aStavci(i).STKontrSer, aStavci(i).STTezina.ToString, aStavci(i).STRok, aStavci(i).STLokacija, aStavci(i).STSifra_KatStatus, "", "", sAlt, aStavci(iRedici).STImeArt2, "", "0", "", "", ""}
+                aNovRedica = New String() {aStavci(i).STSifra_Art, aStavci(i).STImeArt, aStavci(i).STEdMera, aStavci(i).STTros, aStavci(i).STKolic.ToString, aStavci(i).STKontrSer, aStavci(i).STTezina.ToString, aStavci(i).STRok, aStavci(i).STLokacija, aStavci(i).STSifra_KatStatus, "", "", sAlt, aStavci(i).STImeArt2, "", "0", "", "", ""}
                 lstStavki.DodajRedica(aNovRedica)
             Next
             ' A blank row is added at the end so the user can keep entering items.
