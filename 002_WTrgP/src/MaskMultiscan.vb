@@ -324,6 +324,14 @@ Partial Public Class MaskMultiscan
                 chAvtZapisi.Checked = True
             End If
         ElseIf (e.KeyCode = Keys.F8) Then 'F8 zapisi vo baza
+            If txtArt.Text = "" Or lblImeArt.Text = "" Then
+                Msg.Por("VnArtikl")
+                Exit Sub
+            End If
+            ' F8 saves only when a finished scan is waiting for confirmation, as the confirm button does.
+            If Not btnZapisi.Enabled Then
+                Exit Sub
+            End If
             VnesiVoBaza(txtArt.Text)
             ' The save is always followed by a reset, so each save needs the article to be entered
             ' again.
