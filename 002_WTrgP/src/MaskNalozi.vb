@@ -80,8 +80,8 @@ Public Class MaskNalozi
     End Sub
 
     Private Sub txtBrNal_Validated(ByVal Sender As System.Object, ByVal e As System.EventArgs) Handles txtBrNal.Validated
-        ' Convert.ToInt32 throws on empty or non-numeric text, unlike TxtVoInt used on Enter.
-        MoiNalozi.Broj_Nal = Convert.ToInt32(txtBrNal.Text)
+        ' TxtVoInt is used here as on Enter, so empty or non-numeric text does not throw.
+        MoiNalozi.Broj_Nal = TxtVoInt(txtBrNal.Text)
         txtDatum.Enabled = True
 
     End Sub
