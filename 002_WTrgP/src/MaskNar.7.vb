@@ -284,7 +284,7 @@ Partial Public Class MaskNar
         If Izbor.OpciiGrp("koi-fix-ceni", OpcGrupa, PovratenKod) Then
             ' Restores the missing CenaNaslov0 slot for "K". With CeniFixKolku = 2, picking
             ' Fakturna returns 3 and becomes 4 (= 2+2).
-            If TekParam.ForsBTekC = "D" AndAlso PodTipNar = "K" AndAlso TekParam.CeniFixKolku > 0 AndAlso _
+            If PodTipNar = "K" AndAlso TekParam.CeniFixKolku > 0 AndAlso _
                     PovratenKod > TekParam.CeniFixKolku Then
                 PovratenKod += 1
             End If
