@@ -272,22 +272,25 @@ Public Class MaskNarMul
                     .Parameters.Add(New System.Data.SqlClient.SqlParameter("@Greska", SqlDbType.Int))
                     .Parameters.Item("@Greska").Direction = ParameterDirection.ReturnValue
                     dr = .ExecuteReader(CommandBehavior.Default)
-                    ' Rows are added only when the procedure's return code is zero; otherwise the
-                    ' list stays empty and is hidden below.
+                    ' Rows are kept only when the procedure's return code is zero; otherwise the
+                    ' list is cleared and hidden below.
+                    While dr.Read
+                        SifraObj = dr.Item("Sifra_Obj").ToString
+
+                        ImeObj = dr.Item("ImeObj").ToString
+                        lstObj.Dodaj(SifraObj, ImeObj)
+                        ' A row with site code "0" is listed but not counted, so a partner
+                        ' whose only row is "0" gets no visible site list.
+                        If SifraObj <> "0" Then BrojObjekti += 1
+                    End While
+                    dr.Close()
                     ima = Convert.ToInt32(.Parameters.Item("@Greska").Value) = 0
 
                     If ima Then
-                        While dr.Read
-                            SifraObj = dr.Item("Sifra_Obj").ToString
-
-                            ImeObj = dr.Item("ImeObj").ToString
-                            lstObj.Dodaj(SifraObj, ImeObj)
-                            ' A row with site code "0" is listed but not counted, so a partner
-                            ' whose only row is "0" gets no visible site list.
-                            If SifraObj <> "0" Then BrojObjekti += 1
-                        End While
-                        dr.Close()
                         lstObj.OdberiZapis(SifObj, False)
+                    Else
+                        lstObj.BrisiCelaLista()
+                        BrojObjekti = 0
                     End If
                 End With
             Catch ex As Exception
@@ -514,15 +517,16 @@ Public Class MaskNarMul
     Private Sub PresmDospevanje(ByVal PresmDatum As Boolean)
         If PresmDatum = True Then
             ' True derives the due date from the document date and the term; False derives the
-            ' term from the two dates, e.g. the 1st to the 31st gives 30. txtRok must hold a
-            ' number when True is passed.
-            txtDatum_dosp.Value = CType(DateAdd(DateInterval.Day, Convert.ToDouble(txtRok.Text), CType(txtDatum_dok.Value, Date)), Date)
+            ' term from the two dates, e.g. the 1st to the 31st gives 30. txtRok is read with
+            ' Konv.TxtVoInt when True is passed.
+            txtDatum_dosp.Value = CType(DateAdd(DateInterval.Day, Konv.TxtVoInt(txtRok.Text), CType(txtDatum_dok.Value, Date)), Date)
         Else
             txtRok.Text = Convert.ToString(DateDiff(DateInterval.Day, CType(txtDatum_dok.Value, Date), CType(txtDatum_dosp.Value, Date)))
         End If
     End Sub
 
     Private Sub txtSifra_kup_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSifra_kup.Enter
+        bBeseSifraKup = MojNar.Sifra_Kup
         lblSifra_Obj.Visible = True
         lstObj.Visible = True
     End Sub
@@ -569,7 +573,7 @@ Public Class MaskNarMul
         MojNar.Spedicija = Konv.TxtVoDec(txtSpedicija.Text)
     End Sub
     Private Sub txtKurs_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKurs.Validated
-        MojNar.Kurs = Convert.ToDecimal(txtKurs.Text)
+        MojNar.Kurs = Konv.TxtVoDec(txtKurs.Text)
     End Sub
     Private Sub cmdPrevz_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdPrevz.Click
         Dim Pod As String = ""
