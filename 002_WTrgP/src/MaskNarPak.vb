@@ -418,7 +418,7 @@ Public Class MaskNarPak
                 lstPak.DodajRedica(Pole)
                 ' Remembers the last row holding an article, so trailing blank rows are not
                 ' counted.
-                If .Sifra_Art.Trim <> "" Then wPosleden = i
+                If .Sifra_Art.Trim <> "" Then wPosleden = i + 1
             End With
         Next
         lstPak.DodajRedica()
@@ -473,8 +473,10 @@ Public Class MaskNarPak
             End If
             .BeseToc200 = .Toc200
             If .Kto.Trim = "" Then .Kto = BazaTipDok.PrvoKonto(.Sifra_dok)
-            .Sifra_Kup = lbltxtKup.Text
-            .Sifra_Obj = lbltxtObj.Text
+            If Not (.Sifra_Za = "3" AndAlso lbltxtKup.Text = "" AndAlso .Kom_i_Prim_Tipd = "D") Then
+                .Sifra_Kup = lbltxtKup.Text
+                .Sifra_Obj = lbltxtObj.Text
+            End If
             ' The saved document is always dated today, whatever was typed into the date field.
             .Datum_dok = DateTime.Today
             .Rok = Konv.TxtVoInt(lbltxtRokDosp.Text)
@@ -887,6 +889,7 @@ Public Class MaskNarPak
 
         Catch ex As Exception
             ' Any error reports failure and leaves the caller's quantity unchanged.
+            MessageBox.Show(ex.Message)
             Uspesno = False
         End Try
 
@@ -1019,9 +1022,9 @@ Public Class MaskNarPak
         '*******************************************************
         Dim SlCom As New SqlCommand
         Dim Citac As SqlDataReader
-        Dim SifNar As String
-        Dim BrNar As String
-        Dim wOeNar As String
+        Dim SifNar As String = ""
+        Dim BrNar As String = ""
+        Dim wOeNar As String = ""
 
         Try
             With SlCom
