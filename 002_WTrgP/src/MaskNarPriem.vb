@@ -1202,7 +1202,7 @@ Public Class MaskNarPriem
 
         If RezVred <> "" Then
             Dim NarID As Integer
-            Dim OrgCom, SifraNar, brojnar As String
+            Dim OrgCom As String = "", SifraNar As String = "", brojnar As String = ""
 
             NarID = Konv.TxtVoInt(RezVred)
             Dim rs As SqlDataReader
@@ -1231,6 +1231,7 @@ Public Class MaskNarPriem
                     MessageBox.Show(Ex.Message)
                 End Try
             End With
+            If brojnar = "" Then ParkirajAkt() : Exit Sub
             CistoPrevOdProfra(OrgCom, SifraNar, brojnar)
 
             ParkirajAkt()
