@@ -84,6 +84,7 @@ Partial Public Class MaskNarStavBO
             .Parameters("@smatusl").Direction = ParameterDirection.Output
             .Parameters.Add(New SqlParameter("@procosn", SqlDbType.Decimal))
             .Parameters("@procosn").Direction = ParameterDirection.Output
+            .Parameters("@procosn").Scale = 4
             .Parameters.Add(New SqlParameter("@vlez", SqlDbType.Decimal))
             .Parameters("@vlez").Direction = ParameterDirection.Output
             .Parameters("@vlez").Scale = 4
