@@ -203,6 +203,7 @@ Partial Public Class MaskNarStavBO
 
         Dim ZalOe As New PrikZalSiteOe(SifraA, NazivA)
         ZalOe.ShowDialog()
+        ZalOe.Dispose()
     End Sub
 
 #End Region
@@ -290,7 +291,12 @@ Partial Public Class MaskNarStavBO
             End If
             e.Handled = True
         ElseIf e.KeyCode = Keys.F11 Then
-            If Me.bAktiven Then
+            Dim VoAktiven As Control = Me.bVoForma.ActiveControl
+            If VoAktiven Is Me.txtFceCena1 OrElse VoAktiven Is Me.txtFceCena2 OrElse VoAktiven Is Me.txtFceCena3 OrElse _
+                VoAktiven Is Me.txtFceMarza1 OrElse VoAktiven Is Me.txtFceMarza2 OrElse VoAktiven Is Me.txtFceMarza3 OrElse _
+                VoAktiven Is Me.txtFceMarzaFak OrElse VoAktiven Is Me.txtFceCenaFak Then
+                Me.VratiSeVoRedovnoPole()
+            ElseIf Me.bAktiven Then
                 If Me.bVoForma.ActiveControl Is Me.txtCena OrElse Me.bVoForma.ActiveControl Is Me.txtKolic OrElse Me.bVoForma.ActiveControl Is Me.txtPCena Then
                     If Me.txtSifraArt.Text.Trim <> "" Then
                         ' The field is remembered so focus can return to it when leaving the price
@@ -302,13 +308,6 @@ Partial Public Class MaskNarStavBO
                     End If
                 Else
                     Beep()
-                End If
-            Else
-                Dim VoAktiven As Control = Me.bVoForma.ActiveControl
-                If VoAktiven Is Me.txtFceCena1 OrElse VoAktiven Is Me.txtFceCena2 OrElse VoAktiven Is Me.txtFceCena3 OrElse _
-                    VoAktiven Is Me.txtFceMarza1 OrElse VoAktiven Is Me.txtFceMarza2 OrElse VoAktiven Is Me.txtFceMarza3 OrElse _
-                    VoAktiven Is Me.txtFceMarzaFak OrElse VoAktiven Is Me.txtFceCenaFak Then
-                    Me.VratiSeVoRedovnoPole()
                 End If
             End If
             e.Handled = True
