@@ -244,6 +244,7 @@ Sled:
             ' Free stock is current stock minus what is already reserved. Example: stock 10,
             ' reserved 4, ordered 8 gives free 6, back-order 2 and reserve 6.
             Raz = Kol - Rez
+            If Raz < 0 Then Raz = 0
             Dim KolNar As Decimal = Konv.TxtVoDec(txtKolic.Text)
             If Raz < KolNar Then
                 txtKolicBO.Text = (KolNar - Raz).ToString
