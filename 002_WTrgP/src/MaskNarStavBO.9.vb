@@ -548,7 +548,7 @@ Partial Public Class MaskNarStavBO
     Private Sub ResiKontrSer(ByVal wArt As String)
         Dim StOd, StDo, StOdDo As String
         Dim DaliPov As Boolean = True
-        Dim TekForma As NorrelorKodOdDo
+        Dim TekForma As NorrelorKodOdDo = Nothing
         Dim TekBroj As Decimal
 
         While DaliPov = True
@@ -565,6 +565,7 @@ Partial Public Class MaskNarStavBO
             End If
 
 
+            If TekForma IsNot Nothing Then TekForma.Dispose()
             TekForma = New NorrelorKodOdDo("qwe")
             DaliPov = False
             With TekForma
@@ -605,6 +606,7 @@ Partial Public Class MaskNarStavBO
 
             End With
         End While
+        If TekForma IsNot Nothing Then TekForma.Dispose()
     End Sub
 
     '  Zona za star kod za oformuvanje stavki, preku plovecki panel
