@@ -103,6 +103,7 @@ Partial Public Class MaskNarStavki
                                 wVkKolDec = wKolDec + TekKol
                                 wVkKolStr = wVkKolDec.ToString()
                                 MojList.Stavi("kolic", L, wVkKolStr)
+                                If bVoForma.MojNar.DaliBO = "D" Then MojList.Stavi("nakn", L, (Konv.ObjVoDec(MojList.Pole("nakn", L)) + .STKolic_BO).ToString())
                                 wNema = False
                                 Exit For
                             End If
