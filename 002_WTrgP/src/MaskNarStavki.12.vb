@@ -189,10 +189,10 @@ Partial Public Class MaskNarStavki
             ' Lets the wait label paint before the blocking load.
             Application.DoEvents()
             If UnvDM.AsortDob4(wSifKup, wSifraOe, wSifraNar, acNedelnaProd) Then
-                If acNedelnaProd Is Nothing Then Return True
-
-                'zapolni hashtabela
-                CistoNapolniNedelnaPRod(acNedelnaProd)
+                If acNedelnaProd IsNot Nothing Then
+                    'zapolni hashtabela
+                    CistoNapolniNedelnaPRod(acNedelnaProd)
+                End If
             End If
 
             .SendToBack()
