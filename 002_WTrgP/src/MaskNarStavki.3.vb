@@ -628,6 +628,8 @@ Partial Public Class MaskNarStavki
         If TekParam.CeniFixKolku > 0 Then
             bVoForma.Controls.Add(pnlFce)
             VoPanel.Controls.Add(pnlKoiCeni)
+            ' A box taller than 90 reaches up over the grid, so it is drawn above it.
+            pnlKoiCeni.BringToFront()
         End If
 
 

@@ -218,10 +218,12 @@ Partial Public Class MaskNarStavki
             pnlKoiCeni.Controls.AddRange(New System.Windows.Forms.Control() {lblFakturna, btnFakturna})
             tp += heightRed
         End If
-        pnlKoiCeni.Location = New Point(620, 233)
-        ' The size is fixed and does not follow tp, so it stays 230 x 90 however many rows were
-        ' added.
-        pnlKoiCeni.Size = New System.Drawing.Size(230, 90)
+        ' The width is fixed at 230. The height is at least 90 and grows with tp when the
+        ' right-hand column needs more room; the top then moves up by as much, so that the box
+        ' still ends where a 90-high one does, inside the items panel, which clips below that.
+        Dim VisKoiCeni As Int32 = Math.Max(90, tp + topMargine)
+        pnlKoiCeni.Location = New Point(620, 233 + 90 - VisKoiCeni)
+        pnlKoiCeni.Size = New System.Drawing.Size(230, VisKoiCeni)
 
     End Sub
     Private Sub MojList_Prifateno(ByVal Redica As Integer) Handles MojList.Prifateno
