@@ -67,6 +67,7 @@ Partial Public Class MaskNarStavki
         ImeArt = txtImeArt.Text.Trim
         PrZalSiteOe = New PrikZalSiteOe(SifraArt, ImeArt)
         PrZalSiteOe.ShowDialog()
+        PrZalSiteOe.Dispose()
     End Sub
 
 #End Region
