@@ -66,6 +66,7 @@ Partial Public Class MaskNarStavki
             .ExecuteNonQuery()
             Dim wGreskaExec As Integer = ToInt32(.Parameters("@Greska").Value)
             If wGreskaExec <> 0 Then
+                MsgBox("Cenite za artiklot " & wSifArtCen & " ne se zapisani (greska " & wGreskaExec.ToString & ")")
                 Exit Sub
             End If
         End With
