@@ -31,6 +31,7 @@ Partial Public Class MaskNar
 				End If
 				vRez = f.Sifra
 				f.Close()
+				f.Dispose()
 				
 				Dim VBAZ As SqlClient.SqlDataReader
 				' An empty choice, such as a cancelled dialog, leaves the order number untouched.
@@ -63,7 +64,7 @@ Partial Public Class MaskNar
 					End Try
 					' Only the number is written back; the org unit and order code read from the
 					' row are not applied.
-					txtBroj_nar.Text = vBrNar
+					If vBrNar IsNot Nothing Then txtBroj_nar.Text = vBrNar
 				End If
 			End If
 		End If
