@@ -48,6 +48,8 @@ Partial Public Class MaskNormPresmTros
 		txtUslovi.DelOdKluc = True
 		txtPodOperac.DelOdKluc = True
 		txtSifra_MasVidPrikl.DelOdKluc = True
+		fontNumLok.Dispose()
+		fontLok.Dispose()
 	End Sub
 	Protected Overrides Sub DrugoLoad()
 		Me.ActiveControl = txtSif_Oper
@@ -128,8 +130,8 @@ Partial Public Class MaskNormPresmTros
 	End Sub
 
 	Private Sub txtPodOperac_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtPodOperac.Validated
-		' An empty box does nothing, so any earlier Sif_PodOper stays on the object and its error
-		' mark is not cleared.
+		' An empty box clears any earlier Sif_PodOper from the object, along with its error mark
+		' and shown name.
 		If txtPodOperac.Text.Trim <> "" Then
 			Dim ObjPodO As New BazaPodOperac
 			' The lookup is keyed by the operation code and the sub-operation code together, so
@@ -147,6 +149,10 @@ Partial Public Class MaskNormPresmTros
 				txtPodOperac.SelectAll()
 				Me.ActiveControl = txtPodOperac
 			End If
+		Else
+			MojNormPresmTros.Sif_PodOper = ""
+			lblImePodOperac.Text = ""
+			GreskaProv.SetError(txtPodOperac, "")
 		End If
 	End Sub
 
