@@ -79,6 +79,7 @@ Public Class MaskOptZalOe
 
     Private Sub DodajHandleri()
         AddHandler txtSifArt.Enter, AddressOf Pole_Enter
+        AddHandler txtSifGrOrg.Enter, AddressOf Pole_Enter
         AddHandler txtSifOE.Enter, AddressOf Pole_Enter1
         AddHandler txtDozvoleno.Enter, AddressOf Pole_Enter1
         AddHandler txtMinZal.Enter, AddressOf Pole_Enter1
@@ -315,6 +316,7 @@ Public Class MaskOptZalOe
                 ReDim SiteOrgOdGrupa(UBound(LokBaza.OrgEdinici))
 
                 SiteOrgOdGrupa = LokBaza.OrgEdinici
+                ProveriStavki()
                 MojOptZalOE_DodeliOdObj()
             End If
             ' Tab skips the group field once any code has been entered.
