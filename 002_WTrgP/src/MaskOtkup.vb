@@ -125,6 +125,7 @@ Public Class MaskOtkup
         bTimer.Enabled = False
         Try
             txtSifOe.Text = bOdnadvorSifOe
+            txtSifDok.Text = bOdnadvorSifDok
             txtBrDok.Text = bOdnadvorBrDok
             ' Two Enter keystrokes go to the active window so the keyed fields are accepted and
             ' the caller's document is loaded.
@@ -349,7 +350,7 @@ Public Class MaskOtkup
         If MojDokrOtkup.Sifra_Kup = "" Then _
         MsgBox("Ne e vnesen " + lblSifKup.Text) : Return False
 
-        If Not LokKom.Podigni(MojDokrOtkup.Sifra_Kup, PodigniOpcii.Postoecki, WGRESKI) Then MsgBox("Nepoznat " + lblSifKup.Text)
+        If Not LokKom.Podigni(MojDokrOtkup.Sifra_Kup, PodigniOpcii.Postoecki, WGRESKI) Then MsgBox("Nepoznat " + lblSifKup.Text) : Return False
         wTipLice = LokKom.Priv_Lice.Trim
 
         If Not ProveriStavki(wTipLice, wNasocnoDDV, wVremenskaStapka, bKomentCena, wSumPers) Then Return False
