@@ -446,6 +446,7 @@ Public Class MaskPelveLinSostav
                     txtImeSurBoja.Text = imesurboja
                 End If
             End If
+            greengrass.Dispose()
         End If
     End Sub
 
