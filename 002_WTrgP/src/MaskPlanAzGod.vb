@@ -184,7 +184,7 @@ Public Class MaskPlanAzGod
                 pnlIzv.DodajPrazenRed()
             End If
         Catch ex As Exception
-            MsgBox(ex)
+            MsgBox(ex.Message)
         End Try
     End Sub
     Private Sub IzlezOdPole(ByVal DataRedica As DataRow, ByVal ImePole As String, ByVal VrednostNaPoleto As String)
