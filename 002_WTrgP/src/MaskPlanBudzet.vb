@@ -58,10 +58,9 @@ Partial Public Class MaskPlanBudzet
     End Sub
 
     ''' <summary>
-    ''' Shared: each constructor overwrites it, so it holds the code type of the most recently
-    ''' constructed form.
+    ''' Per form: set by the constructor, so it holds the code type of this form.
     ''' </summary>
-    Private Shared bKojSifr As String
+    Private bKojSifr As String
 
     Private Sub OtvoriLista()
         ' The same name is used for the DataTable and the grid, so both refer to one code type.
