@@ -170,15 +170,16 @@ Partial Public Class MaskPlanPat
     Protected Overrides Function DrugoProveriAkc() As Boolean
         Dim bVoRedVlez As Boolean
         Dim iGodina As Integer = TxtVoInt(txtGodina.Text)
-        ' Zero or a non-positive year stops the save and returns focus to the year.
-        If iGodina <= 0 Then
+        ' A year that is not positive or is past next year stops the save and returns focus to the
+        ' year.
+        If iGodina <= 0 OrElse iGodina > Date.Today.Year + 1 Then
             MessageBox.Show("Proveri ja godinata")
             txtGodina.Focus()
             Return False
         End If
 
         Dim iMesec As Integer = TxtVoInt(txtMesec.Text)
-        If iMesec <= 0 Then
+        If iMesec <= 0 OrElse iMesec > 12 Then
             MessageBox.Show("Proveri go mesecot")
             txtMesec.Focus()
             Return False
