@@ -173,7 +173,7 @@ Partial Public Class MaskPlanPer
             Dim sArtOd As String = lstPlanPer.Pole("art", i).Trim
             If sArtOd <> "" Then
                 For j = i + 1 To PBrZap
-                    If lstPlanPer.Pole("art", j) = sArtOd Then
+                    If lstPlanPer.Pole("art", j).Trim = sArtOd Then
                         Msg.Por("IstiArt", " (" + sArtOd + ")")
                         Return False
                     End If
@@ -306,9 +306,9 @@ Partial Public Class MaskPlanPer
                             ' entry, the site field is hidden and Sifra_Obj is cleared.
                             If SifObjTek <> "0" Then d += 1
                         Loop
-                        myReader.Close()
                         lstObj.OdberiZapis(SifObj, False)
                     End If
+                    myReader.Close()
                 End With
             Catch SqlEx
                 OKkom = False
