@@ -617,14 +617,18 @@ Public Class MaskPlanPro
 
         ' Escape leaves the grid and goes to the plan date.
         If e.KeyValue = Keys.Escape Then
-            lstStavki.VratiSeVoKelija("sifra_art")
+            If bGridAktiven2 Then
+                Pole_KeyDown2(sender, e)
+                Exit Sub
+            End If
+            lstStavki.VratiSeVoKelija("sifart")
             Me.ActiveControl = txtDatPlan
         End If
     End Sub
 
     Private Sub Pole_KeyDown2(ByVal sender As Object, ByVal e As KeyEventArgs)
         If e.KeyValue = Keys.Escape Then
-            lstStavki2.VratiSeVoKelija("sifra_art")
+            lstStavki2.VratiSeVoKelija("sifart")
             Me.ActiveControl = txtDatPlan
         End If
     End Sub
@@ -1028,6 +1032,9 @@ Public Class MaskPlanPro
 
                 With lstStavki2
 
+                    If SumPlan = 0 AndAlso DrC.HasRows Then
+                        Throw New DivideByZeroException()
+                    End If
                     .PocniCrtanje()
                     ' Rebuilding discards every row already in the lower grid, including
                     ' hand-entered ones.
@@ -1040,7 +1047,8 @@ Public Class MaskPlanPro
                         Kolic = Konv.ObjVoDec(DrC.Item("Kolic"))
                         ' Inverse of KalkRed: the raw-material quantity as a percentage of the
                         ' summed plan, to five decimals. Example: 30 out of a plan of 1200 gives
-                        ' 2.5. A plan total of 0 throws here, and the outer Catch reports it.
+                        ' 2.5. A plan total of 0 is rejected before the grid is cleared, and the
+                        ' outer Catch reports it.
                         udelkg = Math.Round((Kolic * 100) / SumPlan, 5)
 
                         If Not sifra_art = "" Then
