@@ -264,7 +264,8 @@ Public Class MaskPlanProdProiz
         lstTipKomint.Font = New Font(fontTekNum, 10)
         ' The bracketed prefix is the code stored in VidPodelKup. A new grouping needs a matching
         ' entry here, in both chains of MojPlanGener_DodeliOdObj, in lstTipKomint_Validated and in
-        ' DajVidPodelKup. It also needs a box placed and hidden below.
+        ' DajVidPodelKup. It also needs a box placed and hidden below, and hidden for an empty
+        ' code in MojPlanGener_DodeliOdObj.
         lstTipKomint.Items.Add("(K) " & resTek.GetStrRob("m-kupuvac"))
         lstTipKomint.Items.Add("(R) " & resTek.GetStrRob("m-region"))
         lstTipKomint.Items.Add("(G) " & resTek.GetStrRob("p-sif_grad"))
@@ -505,8 +506,8 @@ Public Class MaskPlanProdProiz
         txtGrOrgEd.Text = ObjVoStr(MojPlanProdProiz.Sif_GrOrg)
 
         ' Each code must select an item text that equals exactly what DrugoLoad adds, with the
-        ' same prefix and the same resource key. A code with no branch here leaves the selection
-        ' unchanged.
+        ' same prefix and the same resource key. An empty code clears the selection and hides every
+        ' grouping box; any other code with no branch here leaves the selection unchanged.
         If PomStr = "K" Then
             lstTipKomint.SelectedItem = "(K) " & resTek.GetStrRob("m-kupuvac")
         ElseIf PomStr = "R" Then
@@ -533,6 +534,15 @@ Public Class MaskPlanProdProiz
             lstTipKomint.SelectedItem = "(KP) " & resTek.GetStrRob("m-kanalprod")
         ElseIf PomStr = "V" Then
             lstTipKomint.SelectedItem = "(V) " & resTek.GetStrRob("m-vidprodobj")
+        ElseIf PomStr = "" Then
+            lstTipKomint.SelectedIndex = -1
+            For Each c As Control In New Control() {lblTipKup, txtTipKup, lblImeTipKup, lblRegion, txtRegion, lblImeRegion, _
+                    lblGrad, txtGrad, lblImeGrad, lblKDrugo1, txtKDrugo1, lblImeKDrugo1, lblKDrugo2, txtKDrugo2, lblImeKDrugo2, _
+                    lblKDrugo3, txtKDrugo3, lblImeKDrugo3, lblKDrugo4, txtKDrugo4, lblImeKDrugo4, lblKDrugo5, txtKDrugo5, lblImeKDrugo5, _
+                    lblKDrugo6, txtKDrugo6, lblImeKDrugo6, lblKDrugo7, txtKDrugo7, lblImeKDrugo7, lblGTipKup, txtGTipKup, lblImeGTipKup, _
+                    lblVPJ, txtVPJ, lblImeVPJ, lblTipKomint, txtTipKomint, lblImeTipKomint}
+                c.Visible = False
+            Next
 
         End If
         ' Shows the box for the grouping just selected before its code is filled in.
@@ -758,6 +768,7 @@ Public Class MaskPlanProdProiz
             ' Leaves the cursor on the article code editor after the copy.
             txtSifra_Art.Focus()
         End If
+        fNorrelorPlanStav.Dispose()
     End Sub
 
     Private Sub NapolniOdDrugPlan(ByVal wGodina As Integer, ByVal wMesec As Integer, ByVal wPlan As String)
