@@ -145,8 +145,8 @@ Partial Public Class MaskPlanTrosM
     End Sub
 
     Private Sub txtKolicKapac_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKolicKapac.Validated
-        ' An over-capacity value is never stored: the object keeps its previous KolicKapac and the
-        ' field is reset to the cost centre's capacity.
+        ' An over-capacity value is never stored: the field is reset to the cost centre's capacity
+        ' and the object takes that capacity as its KolicKapac.
         If Not NadminatKapacitet() Then
             MojPlanTrosM.KolicKapac = Konv.ObjVoDec(txtKolicKapac.Text.Trim)
         Else
@@ -154,6 +154,7 @@ Partial Public Class MaskPlanTrosM
             MojTrosokMesto.Podigni(txtSifra_TrosM.Text.Trim, PodigniOpcii.PoSifra)
 
             txtKolicKapac.Text = Konv.ObjVoStr(MojTrosokMesto.Kapacitet)
+            MojPlanTrosM.KolicKapac = Konv.ObjVoDec(txtKolicKapac.Text.Trim)
         End If
     End Sub
 
