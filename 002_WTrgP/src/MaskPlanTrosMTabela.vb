@@ -386,7 +386,7 @@ Partial Public Class MaskPlanTrosMTabela
         ' Suggestions are only loaded while the object is in the DefiniranNov state, so the items
         ' of an existing plan are not replaced.
         If MojPlanTrosM.SostObj = SostDataObj.DefiniranNov Then
-            PrevzemiZaTrosokMestoOdOrgEd(txtOrgEd.Text.Trim, txtNavodnuvanje.Text.Trim, txtVid.Text.Trim)
+            PrevzemiZaTrosokMestoOdOrgEd(txtOrgEd.Text.Trim, txtVid.Text.Trim, txtNavodnuvanje.Text.Trim)
         End If
     End Sub
 
