@@ -70,6 +70,7 @@ Partial Public Class MaskPodOperac
             Dim frmMat As New frmMatic("PodOperac", txtOperac.Text, "S")
             frmMat.ShowDialog()
             Probna = frmMat.Odbrano
+            frmMat.Dispose()
             If Probna <> "" Then
                 ' Only the text before the first space is kept, e.g. "12 Sales" gives "12". A
                 ' string starting with a space is kept whole and then trimmed.
