@@ -27,6 +27,7 @@ Partial Class MaskPotvNarac
     Dim WithEvents txtRok As New NumTextBox
     Dim lblSifra_kup As New Label
     Dim lblImeKup As New Label
+    Dim GreskaProv As New ErrorProvider
     Dim WithEvents txtSifra_kup As New TugaSifra("Komint", 6, lblImeKup, GreskaProv)
     Dim lblDatum_dok As New Label
     Dim WithEvents txtDatum_dok As New DatumTextBox
@@ -61,7 +62,6 @@ Partial Class MaskPotvNarac
     Dim lblPaleti As New Label
     Dim WithEvents txtPaleti As New NumTextBox
 
-    Dim GreskaProv As New ErrorProvider
     Dim grboxOsn As New GroupBox
     Dim WithEvents lblOsvezi As New LinkLabel
     Dim WithEvents lblOeNar As New Label
