@@ -708,10 +708,10 @@ Kraj:
 
     Private Sub PresmDat_Plak()
         If MojNar.Dat_Utov_Dali Then
-            ' The payment date is the loading date plus txtRok days, read from the screen text, so
-            ' txtRok must hold a number here. For example, loading on the 10th with Rok 30 gives a
+            ' The payment date is the loading date plus the Rok days already parsed into MojNar.
+            ' For example, loading on the 10th with Rok 30 gives a
             ' payment date 30 days later.
-            txtDat_Plak.Value = DateAdd(DateInterval.Day, Convert.ToDouble(txtRok.Text), txtDat_Utov.Value)
+            txtDat_Plak.Value = DateAdd(DateInterval.Day, MojNar.Rok, txtDat_Utov.Value)
         Else
             ' Without a loading date there is nothing to count the term from, so the payment date
             ' gets TxtVoDate of an empty string.
