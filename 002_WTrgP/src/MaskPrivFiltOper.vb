@@ -164,7 +164,7 @@ Public Class MaskPrivFiltOper
                     Stavki(K).PrivilSodrz = lstPrivFiltOper.Pole("privilsodrz", i + 1)
                 End If
             Next
-            ReDim Preserve Me.Stavki(brr)
+            ReDim Preserve Me.Stavki(K)
             MojPrivFiltOper.Stavki = Me.Stavki
         End If
         ' Always True, so this check never stops the save.
