@@ -260,8 +260,9 @@ Public Class MaskProd
                 GrupaOper = .Sifra_GrOper
             End If
 
-            ' Operators in the group named by GrOper_VlezCena_Prod cannot edit the price column.
-            ' An empty setting lets everyone edit it.
+            ' Only operators in the group named by GrOper_VlezCena_Prod can edit the price column:
+            ' DozvoliVnesCena goes to the column as its skip flag, so an empty setting keeps the
+            ' price read-only for everyone.
             If bGrOper_VleziCena_Prod.Trim <> "" Then
                 If bGrOper_VleziCena_Prod = GrupaOper Then
                     DozvoliVnesCena = False
@@ -558,8 +559,10 @@ Public Class MaskProd
             ' In this branch name, unit and stock are left unset. The tax percent shown stays at
             ' the default 18.
             UnvUslKomerc.NajdiUslCena(True, 2, wSifArt, "", wCena, Date.Today, UslCeniFixMap, DodCena)
-            txtCena.Text = wCena.ToString(bCenaFormat)
-            PrikVredn()
+            If DrugArtiklPaZatoaForsiraj OrElse TxtVoDec(lstStavki.Pole("cena")) = 0 Then
+                txtCena.Text = wCena.ToString(bCenaFormat)
+                PrikVredn()
+            End If
         Else
 
             If UnvMater.NajdiCeniITar(MojaOrgEd, wSifArt, wCena, wSifTar, wProcOsn, wImeArt, wEdMera, wTipkoef, wSost, wSifArtObj, wKoef) Then
@@ -791,7 +794,14 @@ Public Class MaskProd
         ' The limit check runs only when the first payment line's method code is "7". It uses the
         ' document code chosen for this sale.
         If sifnacuze = "7" Then
-            If Not ProveriLimitZaKomint(SifDok2) Then Return False
+            Dim PrethKup As String = MojPromet.Sifra_Kup
+            MojPromet.Sifra_Kup = SifKup
+            Dim LimitOk As Boolean = ProveriLimitZaKomint(SifDok2)
+            MojPromet.Sifra_Kup = PrethKup
+            If Not LimitOk Then
+                bDozvoliDodeliOdObj = True
+                Return False
+            End If
         End If
 
         ' These order references are read before .Odnovo() and written back after it, so a sale
@@ -1164,6 +1174,7 @@ Public Class MaskProd
         otvoriPlakanje.ShowDialog()
         Nac = otvoriPlakanje.SiteNacIznos
         wSifKup = otvoriPlakanje.Sifra_Kup
+        otvoriPlakanje.Dispose()
         If Nac Is Nothing OrElse Nac.Length <= 0 Then ' ne kreira plakanje-plakanje ce go prasa kasaxxxx
             txtSifArt.Focus()
             acPlkProm = Nothing
@@ -1779,7 +1790,7 @@ Public Class MaskProd
                     ' Value order follows the grid columns. "1" in ronly marks the row as taken
                     ' from the order. Serial number stays empty and the order link goes to narv.
                     dodStavr = New String() {.STSifra_Art, .STImeArt, .STSEdmera, "", "", "", "", .STKolic.ToString(bKolicFormat), .STDokCena.ToString(bCenaFormat), _
-                    .STUces.ToString, .STPOsn.ToString, "1", Math.Round(.STDokCena * (1 - .STUces / 100), 0).ToString, _
+                    .STUces.ToString, .STPOsn.ToString, "1", Math.Round(.STKolic * .STDokCena * (1 - .STUces / 100), MojPromet.ZaokrStavkaDok).ToString, _
                     .STPTar.ToString, "", Konv.ObjVoStr(.STNarVrska)}
 
                     lstStavki.DodajRedica(dodStavr)
