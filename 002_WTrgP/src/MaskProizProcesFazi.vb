@@ -202,7 +202,7 @@ Partial Class MaskProizProcesFazi
         With MojProizProcesFazi
 
             ' UBound of an empty array is -1. The copy and the loop then do nothing, and the
-            ' receiving and requisition fields keep their text.
+            ' receiving and requisition fields are cleared.
             Dim BrStavki As Integer = UBound(.Stavki)
 
 
@@ -212,6 +212,9 @@ Partial Class MaskProizProcesFazi
             If BrStavki >= 0 Then
                 txtSifra_PFaza_Priem.Text = Konv.ObjVoStr(Stavki(0).Sifra_PFaza_Priem)
                 txtSifra_PFaza_Treb.Text = Konv.ObjVoStr(Stavki(0).Sifra_PFaza_Treb)
+            Else
+                txtSifra_PFaza_Priem.Text = ""
+                txtSifra_PFaza_Treb.Text = ""
             End If
             lstProizProcesFazi.PocniCrtanje()
             lstProizProcesFazi.BrisiLista()
