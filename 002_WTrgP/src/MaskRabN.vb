@@ -1792,6 +1792,7 @@ Sled_Red_PelveLin:
 
 
                 MessageBox.Show(ex.Message)
+                Exit Sub
             End Try
             CistoPrevzOdNar(SifOE_Nar, Sif_Nar, Broj_Nar)
         End If
