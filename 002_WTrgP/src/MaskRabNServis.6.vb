@@ -483,7 +483,7 @@ Partial Public Class MaskRabNServis
                     End If
                 Else
                     StrTipDokZapFak = TekParam.ZemiInt("proiz_tipd_trosok").ToString
-                    If Not NovaZap.Podigni(DefProizOrgTrosok.ToString, StrTipDokZapFak, MojRabNal.BrojRabN, "", "", PodigniOpcii.Postoecki, BKolZap) Then StrTipDokZapFak = TekParam.ZemiInt("proiz_tipd_trosok").ToString
+                    If Not NovaZap.Podigni(DefProizOrgTrosok.ToString, StrTipDokZapFak, MojRabNal.BrojRabN, "", "", PodigniOpcii.Postoecki, BKolZap) Then StrTipDokZapFak = TekParam.ZemiInt("proiz_tipd_zapisn").ToString
                     If Izbor.Opcii("pec-dokumenti", "kolku-fakturi", Kolku) Then
                         IzvMater.FakturaKalkulacija("P", DefProizOrgTrosok.ToString, StrTipDokZapFak, MojRabNal.BrojRabN, "", TipObrazec.Faktura, False, DaNe.Ne, Kolku, KojaCena.Osnovna, KojaCena.Osnovna, "X", DaNe.Ne, DaNe.Da, DaNe.Ne)
                     End If
@@ -516,6 +516,8 @@ Partial Public Class MaskRabNServis
                 ElseIf TipDokTros.DaliFisc = "D" Then
                     DokTipFisc = txtSifDokTros.Text
                     OrgTrosFisc = DefProizOrgTrosok.ToString
+                Else
+                    DokTipFisc = ""
                 End If
             ElseIf StrStoServis = "T" Then
                 DokTipFisc = TekParam.ZemiInt("proiz_tipd_trosok").ToString
