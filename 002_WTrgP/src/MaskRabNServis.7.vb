@@ -120,7 +120,7 @@ Partial Public Class MaskRabNServis
                         .STMagCena = 0
                         .STKod_Danok = "D"
                         .STTros = ""
-                        .STKontrSer = "'"
+                        .STKontrSer = ""
                         If TekParam.AutoAuto Then
                             .STUces = Konv.TxtVoDec(lstStavki.Pole("rabtros", i + 1))
                         Else
