@@ -660,8 +660,9 @@ Partial Public Class MaskRabNalFazi
 
         ImeArt = txtImeArt.Text.Trim
 
-        Dim ZalSiteOe As New PrikZalSiteOe(SifArt, ImeArt)
-        ZalSiteOe.ShowDialog()
+        Using ZalSiteOe As New PrikZalSiteOe(SifArt, ImeArt)
+            ZalSiteOe.ShowDialog()
+        End Using
 
 
     End Sub
