@@ -249,10 +249,26 @@ Public Class MaskRabNalPPFazi
     ''' </summary>
     Dim OELotNeVlezi As String = TekParam.ZemiStr("RabNOELotNeVlezi")
 
+    ''' <summary>
+    ''' True when the given unit code appears in RabNOELotNeVlezi as a whole code, not as part
+    ''' of a longer one. An empty code never matches.
+    ''' </summary>
+    Private Function OEVoLista(ByVal SifOE As String) As Boolean
+        Dim Sif As String = SifOE.Trim
+        If OELotNeVlezi = String.Empty OrElse Sif = String.Empty Then Return False
+        Dim Poz As Integer = OELotNeVlezi.IndexOf(Sif)
+        While Poz > -1
+            Dim Kraj As Integer = Poz + Sif.Length
+            If (Poz = 0 OrElse Not Char.IsLetterOrDigit(OELotNeVlezi(Poz - 1))) AndAlso (Kraj = OELotNeVlezi.Length OrElse Not Char.IsLetterOrDigit(OELotNeVlezi(Kraj))) Then Return True
+            Poz = OELotNeVlezi.IndexOf(Sif, Poz + 1)
+        End While
+        Return False
+    End Function
+
     Private Sub txtSifOETros_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSifOETros.Validated
 
         MojRabNalPPFazi.Sifra_Oe = Konv.ObjVoInt(txtSifOETros.Text)
-        If OELotNeVlezi <> String.Empty AndAlso OELotNeVlezi.IndexOf(txtSifOETros.Text) > -1 Then
+        If OEVoLista(txtSifOETros.Text) Then
             txtLotBr.ReadOnly = True
         Else
             txtLotBr.ReadOnly = False
@@ -287,7 +303,7 @@ Public Class MaskRabNalPPFazi
             ' For the listed units, the lot comes from the work order and is written to both
             ' the object and the read-only field.
             If OELotNeVlezi <> String.Empty Then
-                If OELotNeVlezi.IndexOf(txtSifOETros.Text) > -1 Then
+                If OEVoLista(txtSifOETros.Text) Then
                     MojRabNalPPFazi.bLotBr = BazRN.Lot
                     txtLotBr.Text = BazRN.Lot
                     MojRabNalPPFazi.DaliResetRabNal = False
@@ -390,7 +406,7 @@ Public Class MaskRabNalPPFazi
             txtLotBr.Enabled = True
             ' Enabling the lot field re-applies the per-unit read-only rule, so the rule holds
             ' whichever of the two handlers ran last.
-            If OELotNeVlezi <> String.Empty AndAlso OELotNeVlezi.IndexOf(txtSifOETros.Text) > -1 Then
+            If OEVoLista(txtSifOETros.Text) Then
                 txtLotBr.ReadOnly = True
             Else
                 txtLotBr.ReadOnly = False
