@@ -105,9 +105,8 @@ Public Class MaskRabotnik
             txtemail_adr.Text = .email_Adr
             If TekParam.Zemjod = "D" Then
                 txtOrgEd.Text = .Sifra_Oe
-                ' The name is only refreshed for a non-empty code; with an empty code the label
-                ' keeps whatever text it had.
-                If .Sifra_Oe <> "" Then lblImeOrgEd.Text = BazaOrgEd.ImeDaj(.Sifra_Oe)
+                ' The name is only looked up for a non-empty code; an empty code clears the label.
+                If .Sifra_Oe <> "" Then lblImeOrgEd.Text = BazaOrgEd.ImeDaj(.Sifra_Oe) Else lblImeOrgEd.Text = ""
             End If
         End With
     End Sub
