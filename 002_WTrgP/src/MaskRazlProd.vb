@@ -414,7 +414,7 @@ Public Class MaskRazlProd
 
             ' The tariff is overwritten only when the article code changed or the row has no
             ' tariff yet. A tariff the user changed on an unchanged article is kept.
-            If DrugArtiklPaZatoaForsiraj OrElse txtDSifTar.Text.Trim = "" Then
+            If DrugArtiklPaZatoaForsiraj OrElse lstStavki.Pole("ptar").Trim = "" Then
                 txtSifTar.Text = StrTar : txtPOsn.Text = DecPOsn.ToString
                 lstStavki.Stavi("ptar", Me.txtSifTar.Text)
                 lstStavki.Stavi("posn", Me.txtPOsn.Text)
@@ -621,7 +621,7 @@ Public Class MaskRazlProd
         ' 27 is the Escape key. It returns the grid to the article-code cell and moves focus to
         ' the date field.
         If e.KeyValue = 27 Then
-            lstStavki.VratiSeVoKelija("sifra_art")
+            lstStavki.VratiSeVoKelija("sifart")
             Me.ActiveControl = txtDatum_Dok
         End If
     End Sub
@@ -767,6 +767,7 @@ Public Class MaskRazlProd
         WImeArt = txtImeArt.Text.Trim
         Forma = New PrikZalSiteOe(WSifArt, WImeArt)
         Forma.ShowDialog()
+        Forma.Dispose()
     End Sub
 
     Private Sub ToggleDefKontrola(ByVal DaliToggle As Boolean)
