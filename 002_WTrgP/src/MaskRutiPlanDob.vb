@@ -148,16 +148,16 @@ Public Class MaskRutiPlanDob
     End Sub
 
     Private Function txtCas_Od_Izlez() As Boolean
-        ' An hour outside 1 to 24 is cleared rather than rejected. The function always returns
+        ' An hour outside 1 to 23 is cleared rather than rejected. The function always returns
         ' True, so leaving the cell is never prevented.
-        If Konv.ObjVoInt(txtCas_Od.Text) > 24 OrElse Konv.ObjVoInt(txtCas_Od.Text) < 1 Then
+        If Konv.ObjVoInt(txtCas_Od.Text) > 23 OrElse Konv.ObjVoInt(txtCas_Od.Text) < 1 Then
             txtCas_Od.Text = ""
         End If
         Return True
     End Function
 
     Private Function txtCas_Do_Izlez() As Boolean
-        If Konv.ObjVoInt(txtCas_Do.Text) > 24 OrElse Konv.ObjVoInt(txtCas_Do.Text) < 1 Then
+        If Konv.ObjVoInt(txtCas_Do.Text) > 23 OrElse Konv.ObjVoInt(txtCas_Do.Text) < 1 Then
             txtCas_Do.Text = ""
         End If
         Return True
