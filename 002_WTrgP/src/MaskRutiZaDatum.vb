@@ -206,9 +206,9 @@ Public Class MaskRutiZaDatum
             ' If every row has a blank customer code, iBr is still -1 and this leaves an empty
             ' array.
             ReDim Preserve Stavki(iBr)
-
-            MojRutiZaDatum.Stavki = Stavki
         End If
+
+        MojRutiZaDatum.Stavki = Stavki
 
         Return True
     End Function
@@ -246,6 +246,7 @@ Public Class MaskRutiZaDatum
 
             Dim SifObj As String = MaticOdb.Odbrano
             Dim ImeObj As String = MaticOdb.Ime
+            MaticOdb.Dispose()
 
             If SifObj <> "" Then
                 ' Only the text after the first space is kept as the code. Example: "12 5" gives
