@@ -37,6 +37,7 @@ Public Class MaskSmeni
 
         DodPoleOpis(AltIm.NajdiOpcImeMaska("m-sifSmena"), 2, lblSifra_Smeni, txtSifra_Smeni, lblIme_Smeni, 30)
         DodPole("m-ime", 30, lblIme_Smeni, txtIme_Smeni)
+        DodPole("m-aktiven", 2, lblAktivna, txtAktivna)
         ZavrsiGroup(24 * 26)
 
     End Sub
