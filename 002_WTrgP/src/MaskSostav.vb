@@ -420,6 +420,7 @@ Public Class MaskSostav
             ' After the other product's rows are loaded, the object is put back in DefiniranNov.
             MojSostav.PostaviSostojbaKogaVekeMoras(SostDataObj.DefiniranNov)
         End If
+        Kopija.Dispose()
 
     End Sub
 
