@@ -604,12 +604,14 @@ Public Class MaskTabFinDok
     End Sub
 
     Private Sub txtBrNal_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrNal.Validated
-        MojFinDok.Broj_Nal = CType(txtBrNal.Text, Integer)
+        MojFinDok.Broj_Nal = Konv.TxtVoInt(txtBrNal.Text)
         ' A zero journal number is only flagged through the error provider; the value stays.
         If MojFinDok.Broj_Nal = 0 Then
             txtBrNal.Text = "0"
 
             GreskaProv.SetError(txtBrNal, resTek.GetStrRob("otvorinal"))
+        Else
+            GreskaProv.SetError(txtBrNal, "")
         End If
     End Sub
 
@@ -631,10 +633,10 @@ Public Class MaskTabFinDok
         ' type's plus/minus flag. Example: -250 with iZnak 1 becomes 250, and with iZnak -1 it
         ' becomes -250.
         If Sifra_DokDK = "132" Then
-            txtIznos.Text = CType(Math.Abs(CType(txtIznos.Text, Decimal)) * iZnak, String)
+            txtIznos.Text = CType(Math.Abs(Konv.TxtVoDec(txtIznos.Text)) * iZnak, String)
         End If
         If VidDok = "D" Then PresmOsnovici()
-        MojFinDok.Iznos = CType(txtIznos.Text, Decimal)
+        MojFinDok.Iznos = Konv.TxtVoDec(txtIznos.Text)
         ' Document types whose flag is "2" move focus straight to the account after the amount.
         If MojFinDok.bTDTipDok = "2" Then
             bVoForma.ActiveControl = txtKto
@@ -747,7 +749,7 @@ Public Class MaskTabFinDok
     End Sub
 
     Private Sub txtKurs_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKurs.Validated
-        MojFinDok.Kurs = CType(txtKurs.Text, Decimal)
+        MojFinDok.Kurs = Konv.TxtVoDec(txtKurs.Text)
     End Sub
     ''' <summary>
     ''' When leaving a customs tab, the grid lines are copied into the object.
