@@ -133,6 +133,7 @@ Public Class MaskTipNal
             txtMoraSubAn.Text = .MoraSubAn
             txtNorrelorDanok.Text = .NorrelorDanok
             txtNorrelorDanokDev.Text = .NorrelorDanokDev
+            txtPredlDatNaDok.Text = .PredlDatNaDok
             txtVoDDVKnig.Text = .VoDDV_Knig
             ' This uses the same country test as NacrtajEkran, so only the box that is on screen
             ' gets loaded.
