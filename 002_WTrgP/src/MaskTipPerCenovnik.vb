@@ -173,6 +173,7 @@ Partial Public Class MaskTipPerCenovnik
             lstStavki.DodajRedica()
             lstStavki.ZavrsiCrtanjeBezFokus()
             lstStavki.PocniBezFokus()
+            GrOrgVisible(txtTipCen.Text = "2" AndAlso bVnesiCenNaDatVoCenGrOrg = "D")
         End With
     End Sub
 
