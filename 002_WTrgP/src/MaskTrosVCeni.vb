@@ -98,9 +98,13 @@ Public Class MaskTrosVCeni
 
 
     ''' <summary>
-    ''' Only the price is refreshed from the object. The code and date fields are left as they are.
+    ''' The code, date and price fields are refreshed from the object.
     ''' </summary>
     Private Sub MojTrosVCeni_DodeliOdObj() Handles MojTrosVCeni.DodeliOdObj
+        txtSifra_TrosV.Text = Konv.ObjVoStr(MojTrosVCeni.Sifra_TrosV)
+        ' After Odnovo the date is Date.MinValue, which the picker cannot show; the field then
+        ' keeps its text.
+        If MojTrosVCeni.Vazi_Od <> CDate(Nothing) Then txtVazi_Od.Value = MojTrosVCeni.Vazi_Od
         txtCena.Text = Konv.ObjVoStr(MojTrosVCeni.Cena)
     End Sub
 
