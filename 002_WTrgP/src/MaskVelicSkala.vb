@@ -219,7 +219,7 @@ Public Class MaskVelicSkala
 
         With Me.lstStavki
             For i = 1 To .BrojNaRedici
-                wSif = .Pole("sifra", i)
+                wSif = .Pole("sifra", i).ToString.Trim
                 If wSif = wSifra Then
                     If i <> NaKojaRedica Then
                         KadeDupla = i
