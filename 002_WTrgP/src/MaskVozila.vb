@@ -239,7 +239,8 @@ Public Class MaskVozila
         ' These tab heights must stay in step with TocnaVisina: 480 goes with 610 and 520 with
         ' 640.
         If TekParam.VozilaSkratiDetali = "D" OrElse _
-                TekParam.VozilaSkratiDetali = "Z" Then
+                TekParam.VozilaSkratiDetali = "Z" OrElse _
+                TekParam.DrzavaE = RegSet.Drzavi.Kosovo Then
             NovTabCelAnchorGore(MojTabCel, 480)
         Else
             NovTabCelAnchorGore(MojTabCel, 520)
@@ -1106,6 +1107,7 @@ Public Class MaskVozila
             LokForma.ShowDialog()
             Dim LokArtikl As String
             LokArtikl = LokForma.txtArt.Text.Trim
+            LokForma.Dispose()
             If LokArtikl = "" Then
                 Return
             End If
