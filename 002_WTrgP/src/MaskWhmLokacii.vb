@@ -276,8 +276,8 @@ Public Class MaskWhmLokacii
 
     Private Function txtLokacID_Izlez() As Boolean
 
-        ' Leaving the code column overwrites the remembered code with the current text.
-        bBeseLokacID = txtLokacID.Text
+        ' Leaving the code column records the current text only when no code was remembered for the row.
+        If bBeseLokacID = "" Then bBeseLokacID = txtLokacID.Text
 
         Return True
     End Function
@@ -300,6 +300,7 @@ Public Class MaskWhmLokacii
         ' the D is used up, so the editor opens once per D.
         txtLokacBarkod.Text = MojaMaska.BarKod
         txtSolsalixId.Text = MojaMaska.SolsalixId
+        MojaMaska.Dispose()
         txtEdit.Text = ""
 
     End Sub
@@ -319,6 +320,7 @@ Public Class MaskWhmLokacii
             Dim fr As New frmMatic("WHMLOKACIJA", txtOrgEd.Text, "S")
             fr.ShowDialog()
             strSif = fr.Sifra
+            fr.Dispose()
             If strSif <> "" Then
                 txtLokacID.Text = strSif.Trim
                 ' Simulate Enter so the chosen code is accepted as though it were typed.
@@ -333,6 +335,7 @@ Public Class MaskWhmLokacii
             Dim fr As New frmMatic("WHMSEKCIJA", txtOrgEd.Text, "S")
             fr.ShowDialog()
             strSif = fr.Sifra
+            fr.Dispose()
             If strSif <> "" Then
                 txtSolsalixId.Text = strSif.Trim
                 System.Windows.Forms.SendKeys.Send(Chr(13))
