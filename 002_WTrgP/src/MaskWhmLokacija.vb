@@ -232,6 +232,7 @@ Public Class MaskWhmLokacija
       Dim frm As New frmMatic("WHMLOKACIJA", txtOrgEd.Text, "S")
       frm.ShowDialog()
       Dim sEnt As String = frm.Sifra
+      frm.Dispose()
       ' Only a non-empty code replaces the field. Enter is then sent so the form handles the
       ' chosen code as if it had been typed.
       If sEnt <> "" Then
@@ -246,6 +247,7 @@ Public Class MaskWhmLokacija
       Dim frm As New frmMatic("WHMSEKCIJA", txtOrgEd.Text, "S")
       frm.ShowDialog()
       Dim sEnt As String = frm.Sifra
+      frm.Dispose()
       If sEnt <> "" Then
         txtSolsalixID.Text = sEnt.Trim
         System.Windows.Forms.SendKeys.Send("" & vbCr)
