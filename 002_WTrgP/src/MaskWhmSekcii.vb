@@ -91,7 +91,7 @@ Public Class MaskWhmSekcii
     Private Function OdiVoNovRed(ByVal OdRed As Integer) As Boolean
         ' Leaving a row that has a section ID but no name is refused with a message while an
         ' organisational unit is set, so the cursor stays in that row.
-        If txtSolsalixIme.Text = "" And txtSolsalixID.Text.Trim <> "" And txtOrgEd.Text <> "" Then
+        If txtSolsalixIme.Text.Trim = "" And txtSolsalixID.Text.Trim <> "" And txtOrgEd.Text <> "" Then
             Msg.Por("VnIme")
             Return False
         End If
@@ -199,7 +199,7 @@ Public Class MaskWhmSekcii
     Private Function txtSolsalixID_Izlez() As Boolean
         If txtSolsalixID.Text.Trim <> bBeseSolsalixID Then
         End If
-        bBeseSolsalixID = txtSolsalixID.Text
+        If bBeseSolsalixID Is Nothing OrElse bBeseSolsalixID.Trim = "" Then bBeseSolsalixID = txtSolsalixID.Text
         Return True
     End Function
 
@@ -216,6 +216,7 @@ Public Class MaskWhmSekcii
         ' Copy back the barcode set in the detail editor; it is written with the row when the
         ' cursor leaves it. The D is used up, so the editor opens once per D.
         txtSolsalixBarkod.Text = OF1.BarKod
+        OF1.Dispose()
         txtEdit.Text = ""
     End Sub
 
@@ -228,6 +229,7 @@ Public Class MaskWhmSekcii
             Dim oMatic As New frmMatic("WHMSEKCIJA", txtOrgEd.Text, "S")
             oMatic.ShowDialog()
             Dim sif As String = oMatic.Sifra
+            oMatic.Dispose()
             If sif <> "" Then
                 txtSolsalixID.Text = sif.Trim
                 ' Send Enter so the picked ID is accepted as if typed and the cursor moves on.
