@@ -202,6 +202,7 @@ Public Class MaskWhmSekcija
             Dim frmMatic As New frmMatic("WHMSEKCIJA", txtOrgEd.Text, "S")
             frmMatic.ShowDialog()
             Dim sIdMatic As String = frmMatic.Sifra
+            frmMatic.Dispose()
             If sIdMatic <> "" Then
                 txtSolsalixID.Text = sIdMatic.Trim
                 SendKeys.Send(vbCr)
