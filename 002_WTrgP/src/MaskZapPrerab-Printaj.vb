@@ -37,7 +37,7 @@ Partial Public Class MaskZapPrerab
                 If chkSoDanokProiz.Checked = False Then
                     ' The product price is made taxed so it compares with the taxed component
                     ' total used for the split. Example: 100 at 18% gives 118.
-                    wCenaNabProiz = Math.Round(wCenaNabProiz * (1 + (Konv.TxtVoDec(.Pole("posn")) / 100)), 6)
+                    wCenaNabProiz = Math.Round(wCenaNabProiz * (1 + (Konv.TxtVoDec(.Pole("posn", i)) / 100)), 6)
                 End If
 
                 If Not wSifArt = "" Then
@@ -219,6 +219,7 @@ Partial Public Class MaskZapPrerab
                 End If
 
                 naso = UnvMater.NajdiCeniITar(wSifOE, rSostav(i).Sifra_Sur, wCenaBezDDV, wSifTar, wPosn, wImeArt, wEdMera, wNGrpTar)
+                rSostav(i).Kolic = rSostav(i).Kolic * wKolicProizvod
 
                 If naso Then
 
@@ -235,7 +236,6 @@ Partial Public Class MaskZapPrerab
                     rSostav(i).POsn = wPosn
                     rSostav(i).MagCena = wCenaMag
                     rSostav(i).DokCena = Decimal.Zero
-                    rSostav(i).Kolic = rSostav(i).Kolic * wKolicProizvod
                     rSostav(i).ImeArt = wImeArt
                     rSostav(i).EdMera = wEdMera
 
@@ -259,14 +259,14 @@ Partial Public Class MaskZapPrerab
                 For i = 0 To wPoslJdS
                     If chkMagSoDanokProiz.Checked = True Then
                         ' Spreads the product's total value over the components in proportion to
-                        ' each component's taxed value, then divides back to a unit price.
+                        ' each component's taxed value, expressed as a unit price.
                         ' Example: components worth 60 and 40 and a product total of 50 get 30 and
                         ' 20.
-                        rSostav(i).DokCena = Math.Round((((((rSostav(i).MagCena * rSostav(i).Kolic) * wVkupnaNabC) / rVkupnaVred) / rSostav(i).Kolic)), 2)
+                        rSostav(i).DokCena = Math.Round(((rSostav(i).MagCena * wVkupnaNabC) / rVkupnaVred), 2)
                     Else
                         ' Without taxed warehouse prices the share is worked out on net prices and
                         ' tax is added here, so both branches first give a taxed price.
-                        rSostav(i).DokCena = Math.Round(((((((rSostav(i).MagCena * rSostav(i).Kolic) * wVkupnaNabC) / rVkupnaVred) / rSostav(i).Kolic)) * (1 + (rSostav(i).POsn / 100))), 2)
+                        rSostav(i).DokCena = Math.Round((((rSostav(i).MagCena * wVkupnaNabC) / rVkupnaVred) * (1 + (rSostav(i).POsn / 100))), 2)
                     End If
 
 
