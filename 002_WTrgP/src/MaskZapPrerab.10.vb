@@ -54,8 +54,9 @@ Partial Public Class MaskZapPrerab
                 If wSifArt <> "" Then
                     ' wSifSurov and wKolicSurov are shared across all rows, so a raw material used
                     ' by several products ends up as one summed line in the second grid.
+                    Dim wKolicPred As Decimal = wKolicInp
                     Presm_1_PoSostav(wSifSurov, wKolicSurov, wSifArt, wKolicInp, wCenaNab, wKontrSer, wTokenKontr)
-                    If TekParam.PosebniMaski = PosebniMaskiMozni.Selviria Then
+                    If TekParam.PosebniMaski = PosebniMaskiMozni.Selviria AndAlso wKolicInp <> wKolicPred Then
                         ' Under Selviria, Presm_1_PoSostav may replace the quantity with one
                         ' computed from the product formula, so the new value is written back to
                         ' the row.
@@ -207,6 +208,7 @@ SLEDNA:
             .Parameters.Add(New SqlParameter("@Sifra_Art", wSifArt))
         End With
         rdr = cmd.ExecuteReader
+        Try
 
         While rdr.Read()
 
@@ -231,14 +233,16 @@ SLEDNA:
             acVodeckiArt(n1) = wVodeckiArt
         End While
 
+        Finally
         ' An open SqlDataReader blocks other commands on the same connection unless MARS is on, so
         ' the reader is closed before any price lookups run.
         rdr.Close()
+        End Try
 
-        ' With no recipe rows the call leaves wCenaNab as it was, so the caller keeps the price
-        ' from the previous grid row and may write it into this row.
+        ' With no recipe rows the call returns a unit cost of 0.
         If n1 < 0 Then
             Msg.Kazi("nema-sostav", " " & wSifArt)
+            wCenaNab = 0
             Exit Sub
         End If
 
