@@ -22,6 +22,7 @@ Partial Public Class MaskZapPrerab
 
         Dim koiArtSeProizv As String = ""
         'koi artikli treba da se proizvedat
+        Dim bImaDrEdm As Boolean = False
 
         Const ProizvKolon As Integer = 1
 
@@ -46,7 +47,13 @@ Partial Public Class MaskZapPrerab
                             End If
                         Else
                             If EdMeraProiz.StartsWith("kg") Then
+                                If bImaDrEdm Then
+                                    MessageBox.Show("NE MOZE NA IST DOK. ARTIKLI SO kg I DR.ED.MERA")
+                                    Return
+                                End If
                                 bVoKg = True
+                            Else
+                                bImaDrEdm = True
                             End If
                         End If
                     End If
