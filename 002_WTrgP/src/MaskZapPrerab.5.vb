@@ -263,10 +263,10 @@ Partial Public Class MaskZapPrerab
                 End With
             End If
         Catch ex
-            ' The inner Try also swallows a failed close, for example when the reader was
-            ' never opened.
+            ' The inner Try also swallows a failed close; a reader that was never opened is
+            ' not closed.
             Try
-                CitacRead.Close()
+                If CitacRead IsNot Nothing Then CitacRead.Close()
                 MessageBox.Show(ex.Message)
             Catch
             End Try
