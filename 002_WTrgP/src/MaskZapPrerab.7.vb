@@ -333,12 +333,12 @@ Partial Public Class MaskZapPrerab
             MojRabNal.MatProizStavki(i).STDokCena = EdinPomNabCenaProiz
             If ProizSoBezDDVPazi = "D" Then
                 If chkDaliEMag Then
-                    MojRabNal.MatProizStavki(i).STMagCena = MojRabNal.MatProizStavki(i).STDokCena * CDec(1.05)
+                    MojRabNal.MatProizStavki(i).STMagCena = MojRabNal.MatProizStavki(i).STDokCena * (1 + MojRabNal.MatProizStavki(i).STPOsn / 100)
                 Else
                     MojRabNal.MatProizStavki(i).STMagCena = MojRabNal.MatProizStavki(i).STDokCena
                 End If
             Else
-                MojRabNal.MatProizStavki(i).STMagCena = MojRabNal.MatProizStavki(i).STDokCena * CDec(1.05)
+                MojRabNal.MatProizStavki(i).STMagCena = MojRabNal.MatProizStavki(i).STDokCena * (1 + MojRabNal.MatProizStavki(i).STPOsn / 100)
             End If
         Next
 
