@@ -219,6 +219,9 @@ Partial Public Class MaskZapPrerab
     End Sub
 
     Private Sub txtSifOEProiz_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSifOEProiz.Validated
+        If Zemi.OgraniciSamoNaOrgedVns <> "" AndAlso txtSifOEProiz.Text.Trim <> Zemi.OgraniciSamoNaOrgedVns Then
+            txtSifOEProiz.Text = Zemi.OgraniciSamoNaOrgedVns
+        End If
         With MojRabNal
             .Sifra_OeProiz = txtSifOEProiz.Text
             ' Only a new document takes its tax-inclusion flags from the producing unit. A loaded
@@ -283,9 +286,6 @@ Partial Public Class MaskZapPrerab
                 Ponisti_Akc(True) 'vo slucaj da ima akcelerator
             End If
         End With
-        If Zemi.OgraniciSamoNaOrgedVns <> "" AndAlso txtSifOEProiz.Text.Trim <> Zemi.OgraniciSamoNaOrgedVns Then
-            txtSifOEProiz.Text = Zemi.OgraniciSamoNaOrgedVns
-        End If
         If MojRabNal.LotoviEvidProiz <> "X" AndAlso TekParam.WHMNov10 AndAlso TekParam.PocDatWHM10 > Konv.DefDatum Then
             SrediKoloniZaWHM(lstStavki, True, "P")
         ElseIf LotVoZPrerab <> "D" AndAlso Zemi.OrgTrosSoLot = "" Then
@@ -348,7 +348,7 @@ Partial Public Class MaskZapPrerab
             Catch
 
             End Try
-
+            Return
         End Try
         With lstOpst
             .Stavi("ptar", wtxtDSifTar.Text)
