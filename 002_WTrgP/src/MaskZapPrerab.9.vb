@@ -503,7 +503,7 @@ Partial Public Class MaskZapPrerab
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Art", txtSifArt2.Text))
             End With
 
-            Dim SelektFrm As New frmSelektWHMLot(selCmd, txtPloviKontrSer2.Text, txtPloviKatSts.Text, "", MojRabNal.SostObj, wKolic, "D", "I", 1)
+            Dim SelektFrm As New frmSelektWHMLot(selCmd, txtPloviKontrSer2.Text, txtPloviKatSts2.Text, "", MojRabNal.SostObj, wKolic, "D", "I", 1)
             SelektFrm.ShowDialog()
             Dim SelektLot As String = SelektFrm.OdbranLotBr
 
