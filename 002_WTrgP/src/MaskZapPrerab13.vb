@@ -165,7 +165,7 @@ Partial Public Class MaskZapPrerab
                 For Stav = 0 To MaxSt
                     wCenaBezDDV = acStavki(Stav).STDokCena
 
-                    If chkMagSoDanokProiz.Checked = False Then
+                    If chkMagSoDanokProiz.Checked = False AndAlso acStavki(Stav).STDanDokCena = "D" Then
                         wCenaBezDDV = acStavki(Stav).STDokCena / (1 + acStavki(Stav).STPOsn / 100)
                     End If
 
