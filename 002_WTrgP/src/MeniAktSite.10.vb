@@ -33,7 +33,6 @@ Partial Public Class MeniAktSite
         ' Same constructor as Kredit, with the five extra arguments appended. The third argument
         ' stays False, as in Kredit.
         Dim Maska As New MaskKredit(Baza, AktMoznost, False, wPodTip, wOe, wBroj, NekojForm, NekojObj)
-        Maska.MdiParent = modPrv.oForm
         ' Set before showing, so the value is already in place when the form's Load event runs.
         Maska.Ednokraten = True
         ' Only the exact value "X" opens the mask as a modal dialog. Any other value opens it
@@ -41,8 +40,11 @@ Partial Public Class MeniAktSite
         If wPodTip = "X" Then
             ' ShowDialog blocks until the mask is closed. The PoslForm assignment below therefore
             ' runs only after the dialog has gone. On the Show path it runs immediately.
+            ' A form with an MdiParent cannot be shown with ShowDialog, so the modal mask gets
+            ' none.
             Maska.ShowDialog()
         Else
+            Maska.MdiParent = modPrv.oForm
             Maska.Show()
         End If
         PoslForm = Maska
