@@ -565,8 +565,10 @@ Partial Public Class MeniAktSite
     Private Shared Sub VnesMultiscan(ByVal AktMoznost As String)
         Dim FMaskMultiScan As New MaskMultiscan(AktMoznost)
         ' ShowDialog blocks until the window is closed. As a result, PoslForm is assigned only
-        ' afterwards and then refers to a window that is no longer on screen.
+        ' afterwards and then refers to a window that is no longer on screen and has been
+        ' disposed.
         FMaskMultiScan.ShowDialog()
+        FMaskMultiScan.Dispose()
         PoslForm = FMaskMultiScan
     End Sub
     Private Shared Sub PreglPrevzNeprevzDok(ByVal AktMoznost As String)
