@@ -29,8 +29,9 @@ Partial Public Class MeniAktSite
     Private Shared Sub TekOpc()
         ' Modal. The call returns only after the dialog closes, the dialog has no MDI parent, and
         ' it is not recorded in PoslForm.
-        Dim frm As New PromTekOpcii
-        frm.ShowDialog()
+        Using frm As New PromTekOpcii
+            frm.ShowDialog()
+        End Using
     End Sub
 
     Private Shared Sub ZapisPrerab(ByVal AktMoznost As String, ByVal Pomosen As String)
