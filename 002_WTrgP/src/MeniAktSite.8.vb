@@ -538,6 +538,7 @@ Partial Public Class MeniAktSite
                     End If
                 End If
             End If
+            oKorNajavi.Dispose()
         Else
             Dim oBO As New BazaOperatori
             Dim oGreski As Greski = Nothing
