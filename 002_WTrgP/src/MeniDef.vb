@@ -2262,7 +2262,7 @@ Public Class MeniDef
 
             ' The sales-team collections are searched only when Zemi.MeniProdDali is "D".
             If Zemi.MeniProdDali = "D" Then
-                If Dodaj_1_Moznost(MeniKvadrSamoProd, wPodMeni, wMoznost, wLinijaPred, wPredMoznost) Then Exit Sub
+                If Dodaj_1_Moznost(MeniKvadrSamoProd, wPodMeni, wMoznost, "N", wPredMoznost) Then Exit Sub
                 If Dodaj_1_Moznost(MeniMdiSamoProd, wPodMeni, wMoznost, wLinijaPred, wPredMoznost) Then Exit Sub
             End If
         ElseIf wAktDaNe = "N" Then
@@ -2370,6 +2370,7 @@ Public Class MeniDef
                 If indexPocetok < 0 Then
                     Return True
                 End If
+                ArSubMeni = CType(ArSubMeni.Clone(), String())
                 ShiftOstatok(ArSubMeni, indexPocetok)
                 ReDim Preserve ArSubMeni(UBound(ArSubMeni) - 1)
                 MeniSite(i) = ArSubMeni
