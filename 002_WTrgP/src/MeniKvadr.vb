@@ -626,6 +626,7 @@ Public Class MeniKvadr
             e.Handled = True
             Dim FormaZem As New PrevzOperacii
             FormaZem.ShowDialog()
+            FormaZem.Dispose()
         ElseIf Tipka = Keys.F12 And e.Control Then
             e.Handled = True
         ElseIf Tipka = Keys.End Then
@@ -872,9 +873,11 @@ Public Class MeniKvadr
                         End If
                     Case Keys.Escape
                         ' Escape closes the submenus and goes to the first option of the parent
-                        ' panel: 7 and 8 return to panel 4, 5 and 6 to panel 1.
+                        ' panel: 7 and 8 return to panel 4, 9 to panel 2, 5 and 6 to panel 1.
                         If PrvBroj = 7 Or PrvBroj = 8 Then
                             PrvBroj = 4
+                        ElseIf PrvBroj = 9 Then
+                            PrvBroj = 2
                         ElseIf PrvBroj = 5 Or PrvBroj = 6 Then
                             PrvBroj = 1
                         End If
@@ -941,6 +944,7 @@ Public Class MeniKvadr
             .NE = KrajNE
         End With
         Izlez = KrajProzor.ShowDialog
+        KrajProzor.Dispose()
 
         ' Kraj is raised only on Yes. This form does not close itself here.
         If Izlez = Windows.Forms.DialogResult.Yes Then
