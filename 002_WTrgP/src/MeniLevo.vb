@@ -141,8 +141,9 @@ Public Class MeniLevo
     End Sub
     Private Shared Sub MeniLevoBrisi()
         Dim bttnEx, bttnPrint As System.Windows.Forms.Button
+        Dim ikona As System.Drawing.Image
 
-        oForm.pnlLevoPrv.Controls.Clear()
+        OslobodiKontroli()
 
         bttnEx = New System.Windows.Forms.Button
         oForm.pnlLevoPrv.Controls.Add(bttnEx)
@@ -162,11 +163,50 @@ Public Class MeniLevo
         bttnPrint.FlatStyle = FlatStyle.Popup
         bttnPrint.TextAlign = ContentAlignment.TopRight
         ' FromFile throws if the icon file is missing.
-        bttnPrint.Image = System.Drawing.Image.FromFile(PatekaExe & "print.ico")
+        ikona = System.Drawing.Image.FromFile(PatekaExe & "print.ico")
+        bttnPrint.Image = New System.Drawing.Bitmap(ikona)
+        ikona.Dispose()
         bttnPrint.Anchor = AnchorStyles.Left Or AnchorStyles.Top
         bttnPrint.BackColor = SystemColors.Info
         bttnPrint.ImageAlign = ContentAlignment.MiddleCenter
         AddHandler bttnPrint.Click, AddressOf Print_Click
+    End Sub
+
+    Private Shared Sub OslobodiKontroli()
+        Dim kontroli(oForm.pnlLevoPrv.Controls.Count - 1) As System.Windows.Forms.Control
+        Dim fontovi As New System.Collections.ArrayList
+        Dim ctl As System.Windows.Forms.Control
+
+        oForm.pnlLevoPrv.Controls.CopyTo(kontroli, 0)
+        For Each ctl In kontroli
+            If Not ctl Is oForm.grboxPrinteri AndAlso Not ctl.Font Is oForm.pnlLevoPrv.Font AndAlso Not fontovi.Contains(ctl.Font) Then fontovi.Add(ctl.Font)
+        Next
+        oForm.pnlLevoPrv.Controls.Clear()
+        ' An option or the close button clears the panel from inside its own Click, and the
+        ' control still works on itself after the handler returns, so the old controls are
+        ' disposed only once the current event is over.
+        If oForm.IsHandleCreated Then
+            oForm.BeginInvoke(New Action(Of System.Windows.Forms.Control(), System.Collections.ArrayList)(AddressOf OslobodiPodocna), kontroli, fontovi)
+        Else
+            OslobodiPodocna(kontroli, fontovi)
+        End If
+    End Sub
+
+    Private Shared Sub OslobodiPodocna(ByVal kontroli() As System.Windows.Forms.Control, ByVal fontovi As System.Collections.ArrayList)
+        Dim ctl As System.Windows.Forms.Control
+        Dim fnt As System.Drawing.Font
+
+        For Each ctl In kontroli
+            If Not ctl Is oForm.grboxPrinteri Then
+                If TypeOf ctl Is System.Windows.Forms.ButtonBase AndAlso Not CType(ctl, System.Windows.Forms.ButtonBase).Image Is Nothing Then
+                    CType(ctl, System.Windows.Forms.ButtonBase).Image.Dispose()
+                End If
+                ctl.Dispose()
+            End If
+        Next
+        For Each fnt In fontovi
+            fnt.Dispose()
+        Next
     End Sub
 
     Private Shared Sub Gore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -199,7 +239,7 @@ Public Class MeniLevo
 
     Public Shared Sub DeaktLevo()
         ' Reactivating does not rebuild the menu; it returns on the next MeniLevoPrik call.
-        oForm.pnlLevoPrv.Controls.Clear()
+        OslobodiKontroli()
         LevoAktivno = False
         modPrv.oForm.LevPanelGolemina(False)
     End Sub
