@@ -129,6 +129,7 @@ Public Class MeniParam
             Catch exsql1 As Exception
 
             End Try
+            MsgBox(exSQL.Message)
         End Try
     End Sub
 
@@ -307,6 +308,11 @@ Public Class MeniParam
             End With
 
         Catch ex As Exception
+            Try
+                drFill.Close()
+            Catch ex1 As Exception
+
+            End Try
         End Try
     End Sub
 
@@ -364,6 +370,11 @@ Public Class MeniParam
             End With
 
         Catch ex As Exception
+            Try
+                drFill.Close()
+            Catch ex1 As Exception
+
+            End Try
         End Try
     End Sub
 End Class
