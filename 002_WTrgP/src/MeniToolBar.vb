@@ -81,7 +81,9 @@ Public Class MeniToolBar
                     wIndexSlika += 1
                     MeniToolOpc.ToolTipText = wMeniPodIme
                     MeniToolOpc.ImageIndex = wIndexSlika
-                    ListaIkoni.Images.Add(New Icon(PrefIc + wMeniSliki(i) + ".ico"))
+                    Using wIkona As New Icon(PrefIc + wMeniSliki(i) + ".ico")
+                        ListaIkoni.Images.Add(wIkona)
+                    End Using
                 End If
                 tlbPrv.Buttons.Add(MeniToolOpc)
             End If
