@@ -51,6 +51,7 @@ Public Class Msg
             End If
         End With
         Dim rez As DialogResult = msgForm.ShowDialog()
+        msgForm.Dispose()
         ResDialogNorrelor = Nothing
         If rez = DialogResult.Yes Then
             Return True
@@ -121,6 +122,7 @@ Public Class Msg
             End If
         End With
         Dim rez As DialogResult = msgForm.ShowDialog()
+        msgForm.Dispose()
         ResDialogNorrelor = Nothing
 
         If rez = DialogResult.Yes Then
@@ -152,7 +154,9 @@ Public Class Msg
 
         frmMnb.ShowDialog()
         ' The result is MsgDveOpc.Izbrano, not a yes/no answer.
-        Return frmMnb.Izbrano
+        Dim Izbor As Integer = frmMnb.Izbrano
+        frmMnb.Dispose()
+        Return Izbor
     End Function
 
 
@@ -194,6 +198,7 @@ Public Class Msg
             .DA = PorakaDA
         End With
         Dim rez As DialogResult = msgForm.ShowDialog()
+        msgForm.Dispose()
         ResDialogPor = Nothing
         If rez = DialogResult.Yes Then
             Return True
@@ -239,6 +244,7 @@ Public Class Msg
             .DA = PorakaDA
         End With
         Dim rez As DialogResult = msgForm.ShowDialog()
+        msgForm.Dispose()
         ResursDialog = Nothing
         If rez = DialogResult.Yes Then
             Return True
@@ -297,6 +303,7 @@ Public Class Msg
             .DA = PorakaDA
         End With
         Dim rez As DialogResult = msgForm.ShowDialog()
+        msgForm.Dispose()
         ResursDialog = Nothing
         If rez = DialogResult.Yes Then
             Return True
