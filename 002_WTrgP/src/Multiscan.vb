@@ -40,7 +40,9 @@ Public Class MultiscanUtil
     End Sub
 
     Public Sub Pocni()
-        skener.OtvoriPort()
+        If Not skener.OtvoriPort() Then
+            Exit Sub
+        End If
         RaiseEvent Status_Pocni()
         SeSkenira = True
     End Sub
@@ -91,6 +93,7 @@ Public Class MultiscanUtil
             If Vrednost = "" Then
                 skener.ZatvoriPort()
                 RaiseEvent Status_Zavrsi()
+                SeSkenira = False
             Else
                 ParsirajPodatok(Vrednost)
 
@@ -104,6 +107,7 @@ Public Class MultiscanUtil
         Catch ex As Exception
             skener.ZatvoriPort()
             RaiseEvent Status_Zavrsi()
+            SeSkenira = False
         End Try
     End Sub
 
@@ -216,7 +220,7 @@ Public Class Multiscan
             RaiseEvent PrikazPoraka("exception: cisti buffer")
         End Try
         ' Polling resumes only if data arrived after the last terminator.
-        timVaga.Enabled = tmrDaliStart
+        timVaga.Enabled = tmrDaliStart AndAlso mojCom.IsOpen
         RaiseEvent PrikazPoraka("PocniCitanjeCom: Timer start")
     End Sub
 
