@@ -126,13 +126,25 @@ Public Class NasEditGrid
             gTabelata = dsTek.Tables.Item(sImeStProc)
             FiltTab.Invoke(gTabelata)
         End If
+        Dim wTabPredPresmetki As DataTable = dsTek.Tables.Item(sImeStProc).Copy()
         Try
             If Not GridSredi(dsTek, dgIzv, sImeStProc, acSpremniVrednosti, SufiksXml, FiltTab) Then
                 MsgBox("Try with Print-Preview")
             End If
         Catch vAE As ArithmeticException
-            ' On an ArithmeticException the whole layout is tried once more, without rerunning the
-            ' filter. A second ArithmeticException is not caught.
+            ' On an ArithmeticException the table is put back as it was before the first attempt and
+            ' the whole layout is tried once more, without rerunning the filter. A second
+            ' ArithmeticException is not caught.
+            Dim wTabVrati As DataTable = dsTek.Tables.Item(sImeStProc)
+            Dim wKolVrati As DataColumn
+            For Each wKolVrati In wTabVrati.Columns
+                wKolVrati.Expression = wTabPredPresmetki.Columns.Item(wKolVrati.ColumnName).Expression
+            Next
+            wTabVrati.Rows.Clear()
+            Dim wRedVrati As DataRow
+            For Each wRedVrati In wTabPredPresmetki.Rows
+                wTabVrati.ImportRow(wRedVrati)
+            Next
             If Not GridSredi(dsTek, dgIzv, sImeStProc, acSpremniVrednosti, SufiksXml, FiltTab) Then
                 MsgBox("Try with Print-Preview")
             End If
@@ -274,7 +286,7 @@ Public Class NasEditGrid
         ' "C" requests a cross-tab. If the cross-tab cannot be built, the report falls back to "S"
         ' with the original table and style.
         If sStampajKolonenNaslov = "C" Then
-            CrTabela = New DataTable()
+            CrTabela = New DataTable(sImeProc)
             CrRasporedKoloni = New DataGridTableStyle()
             If Not CrTabRazvij(dgIzvSega, gTabelata, CrTabela, TekStil, CrRasporedKoloni, _
                                sImeKodGrupa, sPodrediPo, _
@@ -283,6 +295,8 @@ Public Class NasEditGrid
                                sPoleZaSubReport, sVidVrzPodrediBrGrupa) Then
                 sStampajKolonenNaslov = "S"
             Else
+                CrTabela.Columns.Add("xxxsum12", GetType(String))
+                CrRasporedKoloni.MappingName = sImeProc
                 gTabelata = CrTabela
                 TekStil = CrRasporedKoloni
             End If
@@ -292,12 +306,17 @@ Public Class NasEditGrid
                         sGrupiZaSumi, sPrazenRedPoGrupa, _
                         acSpremniVrednosti, sPodrediPoRed)
 
-        ' Runs after IzvrsiPresmetki, so the row count of Tables(0) is read after the calculation
+        ' Runs after IzvrsiPresmetki, so the row count is read after the calculation
         ' rows have been inserted.
         With dgIzvSega
-            .InicirajKolkuRediciStabilno(dsSega.Tables.Item(0).Rows.Count, dsSega.Tables.Item(0))
-            .DataSource = dsSega
-            .DataMember = sImeProc
+            If sStampajKolonenNaslov = "C" Then
+                .InicirajKolkuRediciStabilno(gTabelata.Rows.Count, gTabelata)
+                .SetDataBinding(gTabelata, "")
+            Else
+                .InicirajKolkuRediciStabilno(dsSega.Tables.Item(0).Rows.Count, dsSega.Tables.Item(0))
+                .DataSource = dsSega
+                .DataMember = sImeProc
+            End If
             ' The style is matched to the table through MappingName, which was set to sImeProc
             ' above.
             .TableStyles.Add(TekStil)
@@ -417,6 +436,7 @@ Public Class NasEditGrid
     Protected Function NajdiProsSirChar(ByVal TekForma As Form) As Int32
         Dim g As Graphics = Graphics.FromHwnd(TekForma.Handle)
         Dim pSizeObic As SizeF = g.MeasureString("ABCDEFGHIJKLMNOPQRSTUVWXYZ", TekForma.Font)
+        g.Dispose()
 
         Return (pSizeObic.Width / 26)
     End Function
@@ -540,6 +560,8 @@ Public Class NasEditGrid
 
         CrOstanatiPodatoci = CrTabOstPod.Trim.Split(" ")
         CrOstPodTipovi = CrTabOstPodTipovi.Trim.Split(" ")
+        If CrTabOstPod.Trim = "" Then ReDim CrOstanatiPodatoci(-1)
+        If CrTabOstPodTipovi.Trim = "" Then ReDim CrOstPodTipovi(-1)
         If UBound(CrOstanatiPodatoci) <> UBound(CrOstPodTipovi) Then Return False
 
         Dim CrOstPodUB As Int32 = UBound(CrOstanatiPodatoci)
@@ -596,32 +618,35 @@ Public Class NasEditGrid
         For Each RazvijKolKol In NasRasporedKoloni.GridColumnStyles
             gJ = System.Array.IndexOf(CrPodatoci, RazvijKolKol.ImeId)
             If (gJ >= 0) Then
-                TekNaslovSuf = ""
                 For i = 0 To CrTabKlucKolUB
-                    TekNaslovSuf = TekNaslovSuf & "_" & CrTabKlucKolVr(i)(gJ)
-                Next
+                    TekNaslovSuf = ""
+                    For j = 0 To kUBKlucKoloni
+                        TekNaslovSuf = TekNaslovSuf & "_" & CrTabKlucKolVr(i)(j)
+                    Next
 
-                TekKlucKolKol = RazvijKolKol.ImeId & TekNaslovSuf
-                Dim RedKol1 As New DataGridMojColumnStyle(False, dgIzvSega, dgIzvSega.DviziDesnoNaEnter, "", "", "")
-                dgIndexNovaKolona = dgIndexNovaKolona + 1
-                With RedKol1
-                    .MappingName = TekKlucKolKol
-                    .HeaderText = TekNaslovSuf
-                    .Width = RazvijKolKol.Width
-                    .Alignment = RazvijKolKol.Alignment
-                    .NullText = ""
-                    .ImeId = TekKlucKolKol
-                    .KojTipPodatoci = RazvijKolKol.KojTipPodatoci
-                    .KojTipNumeric = "B"
-                    .DaliSuma = RazvijKolKol.DaliSuma
-                    .Kod = RazvijKolKol.Kod
-                    .FormulaTek = RazvijKolKol.FormulaTek
-                    .FormulaNaPocSost = RazvijKolKol.FormulaNaPocSost
-                    .RTotal = RazvijKolKol.RTotal
-                    .OrigPoleZaRTotal = RazvijKolKol.OrigPoleZaRTotal
-                    .KolonaVoGridot = dgIndexNovaKolona
-                    .PocVr = RazvijKolKol.PocVr
-                End With
+                    TekKlucKolKol = RazvijKolKol.ImeId & TekNaslovSuf
+                    Dim RedKol1 As New DataGridMojColumnStyle(False, dgIzvSega, dgIzvSega.DviziDesnoNaEnter, "", "", "")
+                    dgIndexNovaKolona = dgIndexNovaKolona + 1
+                    With RedKol1
+                        .MappingName = TekKlucKolKol
+                        .HeaderText = TekNaslovSuf
+                        .Width = RazvijKolKol.Width
+                        .Alignment = RazvijKolKol.Alignment
+                        .NullText = ""
+                        .ImeId = TekKlucKolKol
+                        .KojTipPodatoci = RazvijKolKol.KojTipPodatoci
+                        .KojTipNumeric = "B"
+                        .DaliSuma = RazvijKolKol.DaliSuma
+                        .Kod = RazvijKolKol.Kod
+                        .FormulaTek = RazvijKolKol.FormulaTek
+                        .FormulaNaPocSost = RazvijKolKol.FormulaNaPocSost
+                        .RTotal = RazvijKolKol.RTotal
+                        .OrigPoleZaRTotal = RazvijKolKol.OrigPoleZaRTotal
+                        .KolonaVoGridot = dgIndexNovaKolona
+                        .PocVr = RazvijKolKol.PocVr
+                    End With
+                    CrRasporedKoloni.GridColumnStyles.Add(RedKol1)
+                Next
 
             Else
                 ' Columns that are not data columns carry over to the new style and are renumbered
@@ -854,8 +879,7 @@ Public Class NasEditGrid
                             NovNulRed.Item(ImeKolona) = IdMorM(i)
                         Else
                             Dim ExpNesto As String = Tabela.Columns.Item(ImeKolona).Expression
-                            Dim nFormatPR As String = NumTextBox.NajdiFormat(3, 3)
-                            Dim nPRstr As String = IdMorM(i).ToString(nFormatPR)
+                            Dim nPRstr As String = IdMorM(i).ToString(System.Globalization.CultureInfo.InvariantCulture)
 
                             ' Expression columns are read-only in ADO.NET, so a formula column's
                             ' total cannot be assigned. Instead the number is written as a literal
