@@ -1570,8 +1570,8 @@ Public Class NasLstEd : Inherits ListView
 
         ' The callback is invoked once before and once after the leave processing, with
         ' DaliPredLeave True and then False.
-        If Not RutinaPredLeave Is Nothing Then
-            RutinaPredLeave.Invoke(TekRed + 1, AcTxtPlovi(TekKol - 1), True)
+        If Not RutinaPredLeave Is Nothing AndAlso TekKol >= 0 Then
+            RutinaPredLeave.Invoke(TekRed + 1, AcTxtPlovi(TekKol), True)
         End If
         '--- Za promena na redica na listata so klik
         If Not IzlezPodMojaKontrola Then
@@ -1589,8 +1589,8 @@ Public Class NasLstEd : Inherits ListView
             End If
         End If
 
-        If Not RutinaPredLeave Is Nothing Then
-            RutinaPredLeave.Invoke(TekRed + 1, AcTxtPlovi(TekKol - 1), False)
+        If Not RutinaPredLeave Is Nothing AndAlso TekKol >= 0 Then
+            RutinaPredLeave.Invoke(TekRed + 1, AcTxtPlovi(TekKol), False)
         End If
 
     End Sub
