@@ -166,6 +166,8 @@ Public Class NasPanelPopUpDijagram
             Dijagram = shDijagram.VidDijagram.VertBarChart
         ElseIf optHorBar.Checked = True Then
             Dijagram = shDijagram.VidDijagram.HorBarChart
+        ElseIf optPie.Checked = True Then
+            Dijagram = shDijagram.VidDijagram.PieChart
         End If
         bPrikOst = chPrikOst.Checked
         ' A value that is not above zero falls back to the default of 10 items.
