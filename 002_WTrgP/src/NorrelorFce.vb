@@ -166,6 +166,13 @@ Public Class NorrelorFce
             txtFceCenaFak.Font = KojFontNaslovi
             txtFceCenaFak.Size = New System.Drawing.Size(dVrednW, dNasl)
             txtFceCenaFak.PostaviFormat(2, 2, 100000000)
+            txtFceMarzaFak.Location = New System.Drawing.Point(dMarzaPoz, dPom)
+            txtFceMarzaFak.Font = KojFontNaslovi
+            txtFceMarzaFak.Size = New System.Drawing.Size(dMarzaW, dNasl)
+            txtFceMarzaFak.PostaviFormat(2, 2, 100000000)
+            pnlFce.Controls.AddRange(New System.Windows.Forms.Control() {lblFceCenaFak, txtFceCenaFak, txtFceMarzaFak})
+
+            dPom += dKoraka
         End If
 
         'Prodajna cena 1  
@@ -237,6 +244,7 @@ Public Class NorrelorFce
         btnShowArt.Size = New System.Drawing.Size(60, 30)
         btnShowArt.Text = "Artikl"
         btnShowArt.TabStop = False
+        pnlFce.Controls.Add(btnShowArt)
 
         dPom += dKoraka
 
