@@ -207,6 +207,7 @@ Public Class NorrelorGst
         Me.plblImeKup.Visible = ima
         Me.ptxtSifKup.Visible = ima
         Me.plblSifPat.Visible = ima
+        Me.ptxtSifPat.Visible = ima
         Me.plblImePat.Visible = ima
 
         ' Tax fields appear only with customer fields. They need either a local-currency posting
@@ -225,6 +226,7 @@ Public Class NorrelorGst
         Me.ptxtRazlika.Visible = ima
 
         Me.plblDanokNeOdb.Visible = ima
+        Me.ptxtDanokNeOdb.Visible = ima
 
     End Sub
 
@@ -277,6 +279,8 @@ Public Class NorrelorGst
             OsnDan = Dolzi + Pobar
         ElseIf bProcDDV2 = 0 Then
             OsnDan = Danok1 / (bProcDDV1 / 100)
+        ElseIf bProcDDV1 = 0 Then
+            OsnDan = Danok2 / (bProcDDV2 / 100)
         Else
             OsnDan = Danok1 / (bProcDDV1 / 100) + Danok2 / (bProcDDV2 / 100)
         End If
@@ -314,7 +318,7 @@ Public Class NorrelorGst
 
             ' Runs only when the amount changed since the field was entered and is non-zero. A new
             ' debit zeroes the credit in both currencies, so a posting stays one-sided.
-            If bBeseDolzi <> Iznos AndAlso Iznos <> 0 Then
+            If If(OdDev, bBeseDolziDev, bBeseDolzi) <> Iznos AndAlso Iznos <> 0 Then
                 ptxtPobar.Text = (0).ToString(bIznosFormat)
                 ptxtPobarDev.Text = (0).ToString(Me.bIznosFormat)
                 Dim dev As Decimal = Konv.TxtVoDec(ptxtDolziDev.Text)
@@ -348,7 +352,7 @@ Public Class NorrelorGst
                 Iznos = Konv.TxtVoDec(ptxtPobar.Text)
             End If
 
-            If bBesePobar <> Iznos AndAlso Iznos <> 0 Then
+            If If(OdDev, bBesePobarDev, bBesePobar) <> Iznos AndAlso Iznos <> 0 Then
                 ptxtDolzi.Text = (0).ToString(bIznosFormat)
                 ptxtDolziDev.Text = (0).ToString(Me.bIznosFormat)
                 Dim dev As Decimal = Konv.TxtVoDec(ptxtPobarDev.Text)
