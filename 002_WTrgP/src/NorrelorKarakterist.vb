@@ -248,17 +248,20 @@ Partial Public Class NorrelorKarakterist
                 Dim acStavka() As String
                 Dim Izvestaj As SqlClient.SqlDataReader = .ExecuteReader
 
-                Do While Izvestaj.Read
-                    wSifKarakt = ObjVoStr(Izvestaj("Sifra_Karakt"))
-                    wImeKarakt = ObjVoStr(Izvestaj("ImeKarakt"))
-                    wSkrOzn = ObjVoStr(Izvestaj("SkrOzn"))
-                    dDefVrednost = ObjVoDec(Izvestaj("DefVredn"))
-                    ' The default value is written with the current culture's decimal format.
-                    acStavka = New String() {wSifKarakt, wImeKarakt, wSkrOzn, dDefVrednost.ToString}
+                Try
+                    Do While Izvestaj.Read
+                        wSifKarakt = ObjVoStr(Izvestaj("Sifra_Karakt"))
+                        wImeKarakt = ObjVoStr(Izvestaj("ImeKarakt"))
+                        wSkrOzn = ObjVoStr(Izvestaj("SkrOzn"))
+                        dDefVrednost = ObjVoDec(Izvestaj("DefVredn"))
+                        ' The default value is written with the current culture's decimal format.
+                        acStavka = New String() {wSifKarakt, wImeKarakt, wSkrOzn, dDefVrednost.ToString}
 
-                    lstStavki.DodajRedica(acStavka)
-                Loop
-                Izvestaj.Close()
+                        lstStavki.DodajRedica(acStavka)
+                    Loop
+                Finally
+                    Izvestaj.Close()
+                End Try
             End With
 
             ' An empty row is added after the stored characteristics. NapolniStavki skips it
