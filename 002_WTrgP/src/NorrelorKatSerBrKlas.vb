@@ -319,6 +319,7 @@ Public Class NorrelorKatSerBrKlas
                 j = wPoz
 
                 bacStaSer(j).Sifra_Art = wSifArt
+                bacStaSer(j).ImeArt = lstStavki.Pole("imeart", i + 1).Trim
                 bacStaSer(j).KontrSer = wKontrSer
                 bacStaSer(j).KontrSerExt = lstStavki.Pole("kontrserext", i + 1).Trim
                 ' treba da virve i altkontrser
@@ -859,6 +860,7 @@ Public Class NorrelorKatSerBrKlas
             Else
                 Dim wEx As BazaKatSerKlas.KatSerKlasStru
                 If BazaKatSerKlas.PodigniSporedKontrSer(wBrSasia, wBrRow, wEx) = True Then
+                    txtKontrSer.Text = wEx.KontrSer
                     txtKontrSerExt.Text = wEx.KontrSerExt
                     txtAltKontrSer.Text = wEx.AltKontrSer
                     txtGodProiz.Text = wEx.GodProiz.ToString
