@@ -94,9 +94,9 @@ Public Class NorrelorKodOdDo
                         ' added to it. The leading part is kept as it is. Example: start "AB00123"
                         ' with quantity 10 gives "AB" followed by 132, passed through SrediSifra
                         ' with width 5.
-                        SirCast = txtOd.Text.Substring(tSir - 5)
+                        SirCast = txtOd.Text.Trim.Substring(tSir - 5)
                         If tSir > 5 Then
-                            GolCast = txtOd.Text.Substring(0, tSir - 5)
+                            GolCast = txtOd.Text.Trim.Substring(0, tSir - 5)
                         End If
                         txtDo.Text = GolCast & SrediSifra((TxtVoInt(SirCast) + TekKolic - 1).ToString, 5)
                     End If
