@@ -133,7 +133,7 @@ Public Class NorrelorKontrBroj
     Private Sub PrikSostojbi()
         Dim SqlKom As New SqlCommand
         Dim PrikSost As Boolean = False
-        Dim frmSel As frmSelekt
+        Dim frmSel As frmSelekt = Nothing
         Dim RezKontr As String
         Try
             With SqlKom
@@ -176,6 +176,8 @@ Public Class NorrelorKontrBroj
         Catch ex As Exception
             ' On error bRezultatKontr and bRezultatRok keep their previous values.
             MessageBox.Show(ex.Message)
+        Finally
+            If frmSel IsNot Nothing Then frmSel.Dispose()
         End Try
     End Sub
 
