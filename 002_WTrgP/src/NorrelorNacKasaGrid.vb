@@ -356,6 +356,7 @@ Public Class NorrelorNacKasaGrid
             FNorrelorKojKomint.ShowDialog()
 
             Dim StrKlip As String = FNorrelorKojKomint.txtKomint.Text.Trim
+            FNorrelorKojKomint.Dispose()
             If StrKlip <> "" Then
                 bSifKup = StrKlip
             End If
@@ -517,6 +518,9 @@ Public Class NorrelorNacKasaGrid
         pnlOdluka.Visible = True
         ' Each call creates a new timer, and WithEvents binds Tick to the latest one. The tick
         ' disables the timer, so focus moves to the confirm button once, about 100 ms later.
+        If bTimer IsNot Nothing Then
+            bTimer.Dispose()
+        End If
         bTimer = New System.Windows.Forms.Timer
         bTimer.Interval = 100
 
