@@ -322,7 +322,7 @@ Public Class NorrelorOdVaga
                 .Parameters.Add(New SqlParameter("@Sifra_Art", txtSifArt.Text))
             End With
 
-            Dim SelektLotDial As New frmSelektLot(zaLotCom, txtLot.Text, SostDataObj.DefiniranNov, TezZaPriem, "D", "I", 1)
+            Using SelektLotDial As New frmSelektLot(zaLotCom, txtLot.Text, SostDataObj.DefiniranNov, TezZaPriem, "D", "I", 1)
 
             SelektLotDial.ShowDialog()
             Dim tLotBr1 As String = SelektLotDial.OdbranLotBr
@@ -330,6 +330,7 @@ Public Class NorrelorOdVaga
                 txtLot.Text = tLotBr1
             End If
             SelektLotDial.Close()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -454,10 +455,10 @@ Public Class NorrelorOdVaga
                 ' Weight per package, rounded to three decimals. For example, 12.5 over 2
                 ' packages gives 6.25, padded to "0006.25".
                 Dim TezMalBroj As Decimal = Math.Round(wKolic / wPaketi, 3)
-                GolemPom = TezMalBroj.ToString
+                GolemPom = TezMalBroj.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Else
                 Dim TezMalBroj As Decimal = Math.Round(wKolic, 3)
-                GolemPom = TezMalBroj.ToString
+                GolemPom = TezMalBroj.ToString(System.Globalization.CultureInfo.InvariantCulture)
             End If
             ' Longer text is cut at seven characters, not rounded. Text with no '.' gets one
             ' appended before zero-padding, so 5 becomes "000005.".
@@ -551,7 +552,7 @@ Public Class NorrelorOdVaga
                 .Parameters.Add(New SqlParameter("@Sifra_OE", wSifraOE))
                 .Parameters.Add(New SqlParameter("@Sifra_Art", txtSifArt.Text))
             End With
-            Dim SelektLotDial As New frmSelektWHMLot(zaLotCom, txtLot.Text, "", "", SostDataObj.DefiniranNov, TezZaPriem, "D", "I", 1)
+            Using SelektLotDial As New frmSelektWHMLot(zaLotCom, txtLot.Text, "", "", SostDataObj.DefiniranNov, TezZaPriem, "D", "I", 1)
 
             SelektLotDial.ShowDialog()
             Dim tLotBr1 As String = SelektLotDial.OdbranLotBr
@@ -561,6 +562,7 @@ Public Class NorrelorOdVaga
             txtRok.Text = SelektLotDial.OdbranRok
             PrikWHMSostojbiPoLotovi = Not SelektLotDial.NegativnaZaliha
             SelektLotDial.Close()
+            End Using
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
