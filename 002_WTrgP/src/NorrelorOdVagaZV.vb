@@ -440,18 +440,20 @@ Partial Public Class NorrelorOdVagaZV
         Application.DoEvents()
 
         ' A change above 0.15 (after tare and shrinkage) with a positive weight counts as a new
-        ' load and restarts the count. Smaller changes, and zero or negative weights, count toward
-        ' stability.
+        ' load and restarts the count. Smaller changes and zero weights count toward stability;
+        ' a negative weight restarts the count.
         If Math.Abs(wPrethodnaTezina - nTezina) > 0.15 AndAlso nTezina > 0 Then
             StarStr = PrimenString
 
             wPrethodnaTezina = nTezina
             BrojacVaga = 0
-        Else
+        ElseIf nTezina >= 0 Then
             BrojacVaga = BrojacVaga + 1
+        Else
+            BrojacVaga = 0
         End If
-        ' With KolkuStabilno = 1, every reading is taken as stable and confirmed at once.
-        If KolkuStabilno = 1 Then
+        ' With KolkuStabilno = 1, every non-negative reading is taken as stable and confirmed at once.
+        If KolkuStabilno = 1 AndAlso nTezina >= 0 Then
             StarStr = PrimenString
 
             wPrethodnaTezina = nTezina
@@ -1034,7 +1036,7 @@ Partial Public Class NorrelorOdVagaZV
         txtSifArt.Text = ""
         txtLot.Text = ""
         txtRok.Text = ""
-        txtKolicKG.Text = ""
+        If sKojaTara <> "K" Then txtKolicKG.Text = ""
         bLotFIKS = ""
         txtLokacija.Text = ""
         txtStatus.Text = ""
