@@ -348,6 +348,13 @@ Public Class NorrelorOpst
         StesniRasiriForma()
     End Sub
 
+    Private Sub NorrelorOpst_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
+        'Oslobodi gi slikite na kopcinjata
+        For Each cmd As System.Windows.Forms.Button In New System.Windows.Forms.Button() {cmdPrikazi, cmdDodatni, cmdKraj}
+            If cmd IsNot Nothing AndAlso cmd.Image IsNot Nothing Then cmd.Image.Dispose()
+        Next
+    End Sub
+
     ''' <summary>
     ''' Works on KeyUp with KeyPreview on, so the form sees keys before the focused control handles
     ''' them.
