@@ -369,6 +369,9 @@ Public Class NorrelorSMDokArt
            AddHandler Me.txtnCena.Enter, AddressOf Pole_Enter1
            AddHandler Me.txtnUces.Enter, AddressOf Pole_Enter1
            AddHandler Me.txtnKolic.Enter, AddressOf Pole_Enter1
+           AddHandler Me.txtnCena.Leave, AddressOf Pole_Enter
+           AddHandler Me.txtnUces.Leave, AddressOf Pole_Enter
+           AddHandler Me.txtnKolic.Leave, AddressOf Pole_Enter
        End Sub
 
        Protected Overrides Function MozePreviewNavig() As Boolean
@@ -992,7 +995,7 @@ Public Class NorrelorSMDokArt
                        If Msg.Norrelor("smeneta-cena", wDanNe) Then
                        Else
                            If Msg.Norrelor("vrati-cena") Then
-                               Me.txtCena.Text = bBeseCena.ToString(bCenaFormat)
+                               Me.txtnCena.Text = bBeseCena.ToString(bCenaFormat)
                            End If
                            Return False
                        End If
@@ -1256,7 +1259,7 @@ Public Class NorrelorSMDokArt
                        Me.lstStavki.InsertRedica(wStavkaOd)
                        Me.lstStavki.OsveziOdLista()
                    End If
-                   Me.lstStavki.OdiNaRedicaKolona(wStavkaOd + 1, "cenasoddv")
+                   Me.lstStavki.OdiNaRedicaKolona(wStavkaOd, "cenasoddv")
                Else
                    Msg.Por("nerbr")
                End If
