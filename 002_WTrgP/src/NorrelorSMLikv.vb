@@ -182,7 +182,7 @@ Partial Public Class NorrelorSMLikv
     Private Function ProveriDob() As Boolean
         ProveriDob = True
 
-        Dim txkt As String = txtKomint.Text
+        Dim txkt As String = txtKto.Text.Trim
         Dim i As Integer
         Dim Razlicen As Boolean = False
         Dim ArtKto As String
