@@ -187,6 +187,7 @@ Public Class NorrelorSmCenGrOrg
 
         If brojStavki > 0 Then
             Dim brStavkaDod As Integer = -1
+            ReDim Preserve Stavki(brojStavki - 1)
 
             For i As Integer = 0 To brojStavki - 1
                 ' Grid rows are 1-based and Stavki is 0-based. Rows without a unit code are
@@ -202,8 +203,8 @@ Public Class NorrelorSmCenGrOrg
                     Stavki(brStavkaDod).Sif_GrOrg = lstCenGrOrg.Pole("grorg", i + 1).Trim
                     Stavki(brStavkaDod).Ime_GrOrg = lstCenGrOrg.Pole("imegr", i + 1).Trim
                     Stavki(brStavkaDod).CenaProdOrg = Konv.TxtVoDec(lstCenGrOrg.Pole("cena", i + 1))
-                    Stavki(i).OpisCenArtProdOrg = ""
-                    Stavki(i).AktivenOrg = ""
+                    Stavki(brStavkaDod).OpisCenArtProdOrg = ""
+                    Stavki(brStavkaDod).AktivenOrg = dozv
                 End If
             Next
 
