@@ -39,6 +39,7 @@ Public Class NorrelorZaNar
         NadoluTekMe(0.01)
 
         txtDatNar.Value = bDatum
+        txtOpis.Text = bOpis
         ' Only the caption key changes when DatNarDatIspor is "D". The same date control is used
         ' either way.
         Dim NazProm As String = "p-dat_naracka"
