@@ -155,10 +155,12 @@ Public Class ObrAvtZapisnik
 
             DanCeniOE = ""
             rBazaOrgEd = New BazaOrgEd
-            ' DanCeniOE stays empty if the unit cannot be loaded, and every price is then
-            ' converted against that value.
+            ' If the unit cannot be loaded nothing is recorded and a message is written.
             If rBazaOrgEd.Podigni(txtOrgEd.Text, PodigniOpcii.Postoecki, Gr) Then
                 DanCeniOE = rBazaOrgEd.CeniSoDanok
+            Else
+                TekstPoraki.Text = "Ne e vnesen zapisnik za " & txtOrgEd.Text.Trim & vbCrLf
+                Exit Sub
             End If
 
             ' The "R" pass is saved before the "P" pass. If the "P" pass fails, the "R" record
@@ -416,6 +418,7 @@ Public Class ObrAvtZapisnik
 
         rDrFP = cmd3.ExecuteReader
 
+        Try
         While rDrFP.Read
             wKoef = Konv.ObjVoDec(rDrFP.Item("Za_Kolku"))
             ' A non-positive Za_Kolku is treated as 1, so the division below never divides by zero
@@ -444,7 +447,9 @@ Public Class ObrAvtZapisnik
             acFormula(XX) = wFormula
             VodArt(XX) = VodeckiA
         End While
-        rDrFP.Close()
+        Finally
+            rDrFP.Close()
+        End Try
 
         If XX < 0 Then
             Msg.Kazi("nema-sostav", " " + wSifArt)
