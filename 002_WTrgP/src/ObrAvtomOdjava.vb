@@ -168,10 +168,11 @@ Public Class ObrAvtomOdjava
       wTekBroj = 0
       Do While wTekRed <= wRedica - 1
 
-        StaviOdjava(WTabela, wTekRed, wRedica)
-        ' This counts groups processed, not successful saves. StaviOdjava returns True even when
-        ' SrediStavki or Zacuvaj fails.
-        wTekBroj += 1
+        ' This counts successful saves only. StaviOdjava returns False when SrediStavki or
+        ' Zacuvaj fails.
+        If StaviOdjava(WTabela, wTekRed, wRedica) Then
+          wTekBroj += 1
+        End If
 
       Loop
 
@@ -287,7 +288,7 @@ Public Class ObrAvtomOdjava
       End If
 
     End With
-    Return True
+    Return wDaGiZacuvalZapisot
 
   End Function
 
