@@ -102,7 +102,8 @@ Public Class ObrBackupBaza
             With Cmd
                 .Connection = cn
                 .CommandType = CommandType.Text
-                ' No CommandTimeout is set here, so the SqlCommand default of 30 seconds applies.
+                ' The same long CommandTimeout as the new way.
+                .CommandTimeout = TekOpc.TimeOutGolem()
                 ' STATS = 10 has the server report progress every ten percent.
                 .CommandText = "BACKUP DATABASE @ImeBaza TO  DISK = @PatekaFile WITH  INIT, NOUNLOAD, Name = @ImeBackup, NOSKIP, STATS = 10, NOFORMAT"
                 .Parameters.Add(New SqlParameter("@ImeBaza", modPrv.ImeNaBazata))
