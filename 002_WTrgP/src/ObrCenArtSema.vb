@@ -3,6 +3,7 @@ Public Class ObrCenArtSema
 
     Dim Stavki() As MMOZal
     Dim bGridAktiven As Boolean = False
+    Dim bGreskaZacuvuvanje As Boolean = False
     Dim GreskaProv As New System.Windows.Forms.ErrorProvider()
 
     Private grboxOsn As New GroupBox
@@ -289,7 +290,8 @@ Public Class ObrCenArtSema
         cmdObrabotka.Enabled = False
         CistaObrab()
         cmdObrabotka.Enabled = True
-        ' After saving, the grid and filters are cleared but the group code is kept, so another
+        If bGreskaZacuvuvanje Then Exit Sub
+        ' After a successful save, the grid and filters are cleared but the group code is kept, so another
         ' selection for the same group can follow at once.
         BlanPolinja()
         Me.ActiveControl = txtSifGrOrg
@@ -299,6 +301,7 @@ Public Class ObrCenArtSema
         Dim BrojR, Rd As Integer, SifraArtTr As String, NovaProdCena As Decimal
         Dim sqlTr As SqlClient.SqlTransaction
         Dim sqlKom As New SqlClient.SqlCommand
+        bGreskaZacuvuvanje = False
         BrojR = lstCenGrOrg.BrojNaRedici
         For Rd = 1 To BrojR
             With lstCenGrOrg
@@ -332,6 +335,7 @@ Public Class ObrCenArtSema
                     Catch ex_r As Exception
 
                     End Try
+                    bGreskaZacuvuvanje = True
                     MsgBox(Ex.Message)
                     Exit For
                 End Try
@@ -398,8 +402,8 @@ Public Class ObrCenArtSema
 
             NovaNabCena = Konv.TxtVoDec(txtNabR.Text)
             If NovaNabCena = bBeseNabR Then Return True
-            BaseNabCena = System.Math.Round(Konv.TxtVoDec(txtNabSt.Text))
-            GolemaNabCena = System.Math.Round(Konv.TxtVoDec(txtNabR.Text))
+            BaseNabCena = Konv.TxtVoDec(txtNabSt.Text)
+            GolemaNabCena = Konv.TxtVoDec(txtNabR.Text)
             Call PresmZgolNabC(BaseNabCena, GolemaNabCena, ZgolprocNovo)
 
             txtZgolProc.Text = ZgolprocNovo.ToString("0.00")
