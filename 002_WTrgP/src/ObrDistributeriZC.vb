@@ -142,15 +142,19 @@ Partial Public Class ObrDistributeriZC
             Me.TekstPoraki.Text = ""
             ' Runs once before the loop, so every distributor's document gets the same voucher
             ' code, number, date and account. If the lookup throws, a message is shown and the
-            ' loop still runs with these variables unchanged.
-            Me.NajdiPodZaVnes(SifNal, BrNal, DatNal, Kto)
+            ' run stops without posting.
+            Try
+                Me.NajdiPodZaVnes(SifNal, BrNal, DatNal, Kto)
+            Catch exep As Exception
+                Return
+            End Try
             DatDok = txtDatum.Value
             For Ja = 1 To lstStavki.BrojNaRedici
                 Sifra_OrgEd = lstStavki.Pole("sifradist", Ja).Trim()
                 If Sifra_OrgEd <> "" Then
                     Try
                         ' The next number is read before the transaction opens and before the date
-                        ' check. A failed or non-zero lookup yields "1".
+                        ' check. A non-zero lookup yields "1"; a failed one skips the row.
                         BrDok = Konv.ObjVoInt(Me.NajdiSledBrDok(Sifra_OrgEd, TipDokFakt))
                         MaticeBaza.Podigni(Sifra_OrgEd, PodigniOpcii.Site, New Greski)
                         PatnikSifra = MaticeBaza.Sifra_Kup
@@ -166,17 +170,16 @@ Partial Public Class ObrDistributeriZC
                             MojaTrans = cn.BeginTransaction
                             ' Only issued and returned are posted. Invoiced and cash-sold are
                             ' shown but never summed. Example: issued 1200.00 and returned 150.00
-                            ' post 1350.00.
-                            DevBeseCena = Konv.ObjVoDec(lstStavki.Pole("zadolzenie", Ja)) + Konv.ObjVoDec(lstStavki.Pole("vratenomag", Ja))
+                            ' post 1050.00.
+                            DevBeseCena = Konv.ObjVoDec(lstStavki.Pole("zadolzenie", Ja)) - Konv.ObjVoDec(lstStavki.Pole("vratenomag", Ja))
                             If Me.ZacuvajFindok(Sifra_OrgEd, DevBeseCena, MojaTrans, BrDok, _
                                 PatnikSifra, SifNal, BrNal, DatNal, Kto, DatDok, AnId) Then
                                 MojaTrans.Commit()
+                                ' Counts only committed posts.
+                                brojRedVoSql = brojRedVoSql + 1
                             Else
                                 MojaTrans.Rollback()
                             End If
-                            ' Counts every attempted post, whether it was committed or rolled
-                            ' back.
-                            brojRedVoSql = brojRedVoSql + 1
                         Else
                             brojRedNevnesen = brojRedNevnesen + 1
                         End If
@@ -196,8 +199,8 @@ Partial Public Class ObrDistributeriZC
             Next Ja
         End If
         If brojRedVoSql > 0 Then
-            ' Replaces the message area text; the count of rows not entered is appended after it.
-            Me.TekstPoraki.Text = "Vneseni " & brojRedVoSql.ToString() & " dokumenti" & Environment.NewLine
+            ' Appended to the message area text; the count of rows not entered is appended after it.
+            Me.TekstPoraki.Text = TekstPoraki.Text & "Vneseni " & brojRedVoSql.ToString() & " dokumenti" & Environment.NewLine
         End If
         If brojRedNevnesen > 0 Then
             Me.TekstPoraki.BackColor = Color.Red
@@ -234,6 +237,7 @@ Partial Public Class ObrDistributeriZC
             End With
         Catch exep As Exception
             MessageBox.Show(exep.Message)
+            Throw
         End Try
     End Sub
 
@@ -243,7 +247,7 @@ Partial Public Class ObrDistributeriZC
 
     ''' <summary>
     ''' Returns the highest stored number plus one as text. A non-zero return value from the
-    ''' procedure, or any exception, gives "1".
+    ''' procedure gives "1"; an exception is passed on to the caller.
     ''' </summary>
     Private Function NajdiSledBrDok(ByVal Sifra_oe As String, ByVal Sifra_Dok As String) As String
         Dim cmd As New SqlClient.SqlCommand
@@ -272,6 +276,7 @@ Partial Public Class ObrDistributeriZC
             End With
         Catch excepVo As Exception
             NajdiSledBrDok = "1"
+            Throw
         End Try
     End Function
 
