@@ -204,6 +204,7 @@ Public Class ObrDokOdScanpal
             Dim vreme As Date
             Dim TekVreme As Date
             Dim VrTabela As String
+            Dim PrevzOk As Boolean
             Try
                 vreme = Now
                 KolkuTabeli = KolkuTabeli + 1
@@ -211,10 +212,15 @@ Public Class ObrDokOdScanpal
                     ' UspesnoZavrseno follows DajDokumentXP's result. On the dBASE path it stays
                     ' True once the connection has opened, whatever DajDokument returns.
                     Uspeh = DajDokumentXP(SoDosString).Uspeh
+                    PrevzOk = Uspeh
                 Else
-                    DajDokument(DbfCn)
+                    PrevzOk = DajDokument(DbfCn).Uspeh
                 End If
-                TekstPoraki.Text += vbCrLf & resTek.GetStrRob("uspesno")
+                If PrevzOk Then
+                    TekstPoraki.Text += vbCrLf & resTek.GetStrRob("uspesno")
+                Else
+                    TekstPoraki.Text += vbCrLf & resTek.GetStrRob("neuspesno")
+                End If
 
             Catch ex As Exception
                 TekstPoraki.Text += vbCrLf & resTek.GetStrRob("neuspesno") _
@@ -224,6 +230,9 @@ Public Class ObrDokOdScanpal
             End Try
         End If
 
+        If DbfCn IsNot Nothing AndAlso DbfCn.State <> ADODB.ObjectStateEnum.adStateClosed Then
+            DbfCn.Close()
+        End If
         DbfCn = Nothing
 
         UspesnoZavrseno = Uspeh
@@ -436,6 +445,9 @@ Public Class ObrDokOdScanpal
             System.Windows.Forms.MessageBox.Show(ex.Message)
             Rezult.Uspeh = False
         Finally
+            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then
+                rs.Close()
+            End If
             rs = Nothing
             cmd = Nothing
         End Try
@@ -549,6 +561,7 @@ Public Class ObrDokOdScanpal
                     ' chars of quantity, one skipped char, then the document number. Example with
                     ' ArtSir = 6: chars 6-14 are the quantity and chars from 16 on are the number.
                     ' A record no longer than ArtSir + 10 gets quantity 0.
+                    BrDokOpc = 0
                     If ScanDokBr = "D" Then
                         If TekAlfa.Length <= TekParam.ArtSir + 10 Then
                             QuantityDbf = 0
@@ -775,6 +788,9 @@ Public Class ObrDokOdScanpal
             End Try
         End If
 
+        If DbfCn IsNot Nothing AndAlso DbfCn.State <> ADODB.ObjectStateEnum.adStateClosed Then
+            DbfCn.Close()
+        End If
         DbfCn = Nothing
 
         Return Uspeh
@@ -891,10 +907,8 @@ Public Class ObrDokOdScanpal
 
                 Uspeh = True
 
-                ' Trims only when at least one item was accepted.
-                If i >= 0 Then
-                    ReDim Preserve Stavki(i)
-                End If
+                ' Trims to the accepted items. With none accepted this leaves an empty array.
+                ReDim Preserve Stavki(i)
             Else
                 MsgBox("Ne uspeav da ja otvoram tabelata " & Rezult.IzvTabela)
             End If
@@ -903,6 +917,9 @@ Public Class ObrDokOdScanpal
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message)
         Finally
+            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then
+                rs.Close()
+            End If
             rs = Nothing
             cmd = Nothing
         End Try

@@ -45,6 +45,11 @@ Namespace ADODB
         adParamInput = 1
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
     Public Class Connection
 
         Public Property ConnectionString As String = ""
@@ -62,6 +67,16 @@ Namespace ADODB
             If Not Directory.Exists(Folder) Then Folder = Folder.Replace("\"c, "/"c)
             If Not Directory.Exists(Folder) Then Throw New DirectoryNotFoundException("[ODBC dBASE Driver] '" & Folder & "' is not a valid path.")
             Papka = Folder
+        End Sub
+
+        Public ReadOnly Property State As ObjectStateEnum
+            Get
+                Return If(Papka Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
+            End Get
+        End Property
+
+        Public Sub Close()
+            Papka = Nothing
         End Sub
 
     End Class
@@ -127,6 +142,13 @@ Namespace ADODB
             Dim Upit As New Prasanje(Sql, Param)
             Upit.Izvrsi(Vrska.Papka, Iminja, Redovi)
             Pozicija = 0
+            State = ObjectStateEnum.adStateOpen
+        End Sub
+
+        Public Property State As ObjectStateEnum = ObjectStateEnum.adStateClosed
+
+        Public Sub Close()
+            State = ObjectStateEnum.adStateClosed
         End Sub
 
         Public ReadOnly Property RecordCount As Integer
