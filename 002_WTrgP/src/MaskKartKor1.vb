@@ -123,6 +123,7 @@ Public Class MaskKartKor1
     Private Sub MojKartKor_DodeliOdObj() Handles MojKartKor.DodeliOdObj
         With MojKartKor
             txtSifKor.Text = .Sifra_Kor
+            If KorSoOE = "D" AndAlso .Sifra_OE <> "" Then txtSifOe.Text = .Sifra_OE
             txtImeKor.Text = .ImeKor
             txtImeKor2.Text = .ImeKor2
             txtImeKor3.Text = .ImeKor3
