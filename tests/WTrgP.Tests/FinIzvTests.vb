@@ -260,6 +260,21 @@ Public Class FinIzvTests
     End Sub
 
     <Fact>
+    Public Sub TrgovskaKnigaGoCuvaDatumotNaKnizenje()
+        ' Entry 4602 of 10.12.2026 is posted on 12.12.2026; reopened, left through its unchanged
+        ' document date and saved again, it keeps its posting date.
+        VoProgram(Sub(g)
+                      Dim m As WTrgP.MaskKnigaTrg = Otvori(Of WTrgP.MaskKnigaTrg)(g, "a-knigatrg")
+                      Vnesi(m, "txtInterenBr", "4602")
+                      Datum(m, "txtDatDok", New Date(2026, 12, 10)) : Datum(m, "txtDatKnz", New Date(2026, 12, 12))
+                      Vnesi(m, "txtOpis", "Popis 46 b") : Kopce(m, "cmdPotv")
+                      Vnesi(m, "txtInterenBr", "4602")
+                      Vnesi(m, "txtDatDok", Nothing)
+                      Vnesi(m, "txtOpis", "Popis 46 v") : Kopce(m, "cmdPotv")
+                  End Sub, "Dali moze")
+        Assert.Contains("EXEC SP_IzmeniKnigaTrg @InterenBr=4602, @Datum_Dok='2026-12-10 00:00:00.000', @Datum_knz='2026-12-12 00:00:00.000'", Sql.Log())
+    End Sub
+    <Fact>
     Public Sub KarticaNaOrganizacionaEdinica()
         Dim Redovi As List(Of String) = Izvestaj(Of WTrgP.PodgKartOrgEd)("a-kart_orged",
             Sub(p)
