@@ -329,12 +329,14 @@ Partial Public Class MaskInvPopis
 		If txtPopis.Text = "" Then txtPopis.Text = "1"
 	End Sub
 	''' <summary>
-	''' Every entry into this field replaces its text with the next free number for the current
-	''' unit. The unit comes from the record, which txtSifOE_Validated updates, so the unit must be
-	''' validated first.
+	''' Entry into this field replaces its text with the next free number for the current unit,
+	''' unless a record loaded from the database is shown: it keeps its number. The unit comes from
+	''' the record, which txtSifOE_Validated updates, so the unit must be validated first.
 	''' </summary>
 	Private Sub txtBrInvP_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrInvP.Enter
-		txtBrInvP.Text = Konv.IntVoStr(BazaInvPopis.SledenBroj(MojInvPopis.Sifra_OE, modPrv.cn, False))
+		If MojInvPopis.SostObj <> SostDataObj.DefiniranOdBaza Then
+			txtBrInvP.Text = Konv.IntVoStr(BazaInvPopis.SledenBroj(MojInvPopis.Sifra_OE, modPrv.cn, False))
+		End If
 	End Sub
 
 	Protected Overrides Sub PecatiTekObjekt()
