@@ -691,7 +691,7 @@ Public Class MaskKredit
                 .Nacin_presm = KreditDefNacin
                 txtNacin_presm.Text = .Nacin_presm.ToString
                 .Kurs = KreditDefKurs
-                txtKurs.Text = .Kurs.ToString("0.##")
+                txtKurs.Text = .Kurs.ToString("0.############################")
 
                 If bImaOdnadvorDetali Then
                     Dim wSifOrg As String
