@@ -321,9 +321,9 @@ Public Class MaskLPopis
         '
         GreskaProv.SetError(lstLPopis, "")
         oForm.staPrv.Panels(0).Text = ""
-        ' The missing-article check runs only when the grid has more than one row. Grid rows are
+        ' The missing-article check runs only when the grid has at least one row. Grid rows are
         ' numbered from 1.
-        If iBrs > 1 Then
+        If iBrs > 0 Then
             For i = 1 To iBrs
                 wArt = lstLPopis.Pole("art", i).Trim
 
@@ -736,7 +736,7 @@ Public Class MaskLPopis
 
         With lstLPopis
             For i = 1 To .BrojNaRedici
-                wTmpArt = .Pole("art", i)
+                wTmpArt = .Pole("art", i).Trim
                 If wTmpArt = wSifArt Then
                     If i <> NaKojaRedica Then
                         KadeDupla = i
