@@ -134,6 +134,39 @@ Public Class KarticiTests
     End Sub
 
     <Fact>
+    Public Sub NovaUplataGoZacuvuvaPredlozeniotKursSoSiteDecimali()
+        ' Konfig kredit_def_kurs 61.537: a new payment on loan 1/46 proposes that rate, and tabbing
+        ' through the field keeps it whole (not 61.54) for the save.
+        Dim Kurs As String = Nothing, Kazani As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+            Sub()
+                Procitaj("UPDATE Konfig SET kredit_def_kurs = 61.537")
+                Try
+                    Procitaj("INSERT INTO Kredit (Sifra_oe, Broj_kredit, Sifra_Kor, Datum_Kredit, DatumPoc_Kredit, Broj_rati, VkupenProcQualerex, Nacin_presm, VkupnaGlavnica, VkupnaKamata, PlatenoVednas, Kurs, OpisKredit, Status_kredit, ProcQualerex) " &
+                             "VALUES (1, 46, '00004202', '2026-11-01', '2026-12-01', 1, 0, 1, 600, 0, 0, 1, 'Frizider', 1, 0)")
+                    Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-upl_pokredit", "", "", "", Nothing, Nothing)
+                    Vnesi(m, "txtOrgEd", "1")
+                    Vnesi(m, "txtBrKredit", "46")
+                    Vnesi(m, "txtRbrTrans", SqlStandIn.Kontrola(m, "txtRbrTrans").Text)
+                    Vnesi(m, "txtPobaruva", "600")
+                    Vnesi(m, "txtKurs", SqlStandIn.Kontrola(m, "txtKurs").Text)
+                    Datum(m, "txtDatDosp", New Date(2027, 1, 5))
+                    Pritisni(m, "cmdPotv")
+                    Kurs = Procitaj("SELECT Kurs FROM KreditTransakc WHERE Sifra_oe = 1 AND Broj_kredit = 46").ToString()
+                    m.Close()
+                Finally
+                    Procitaj("UPDATE Konfig SET kredit_def_kurs = NULL")
+                End Try
+            End Sub, Sub(p)
+                         Dim o As Object = p
+                         Kazani.Add(If(TypeOf p Is WTrgP.MsgKopce, o.Poraka & " " & o.Poraka2, CStr(o.Poraka)).Trim())
+                     End Sub)
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        Assert.Equal("61.537", Kurs.TrimEnd("0"c))
+    End Sub
+
+    <Fact>
     Public Sub PregledKartickaSpecifikacijaISkalaNaKrediti()
         Dim Pregled As String() = Nothing, Rati As String() = Nothing, Kart As String() = Nothing, Spec As String() = Nothing, Skala As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgKredit)(Poraki, SqlStandIn.Meni("a-pregledkredit"),
