@@ -110,4 +110,21 @@ Public Class ProcSifrTests
         ' Each save asks for the amount (the grid's sum, and on a change the stored one), the delete asks first.
         Assert.Equal({"Nas iznos 25.00 Fra iznos 25.00", "Nas iznos 30.00 Fra iznos 25.0000", "Dali moze bris"}, Poraki.Take(3).Select(Function(p) p.Trim()).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub StavkataSeZacuvuvaSoStapkataOdTarifata()
+        ' A new receipt 82/820/3 of 10 kg of flour (001001, tariff 002 at 5 %): the line is saved
+        ' with the rate its grid row holds, 5, not 0.
+        VoMaska(Of WTrgP.MaskKonsDok)("a-konsdok",
+            Sub(m)
+                Vnesi(m, "txtSifOE", "82") : Vnesi(m, "txtSifDok", "820") : Vnesi(m, "txtBrDok", "3")
+                Vnesi(m, "txtSifKup", "820001") : Vnesi(m, "txtSifVal", "978") : Vnesi(m, "txtKurs", "61.5") : Vnesi(m, "txtECD", "ECD-824")
+                Dim Lista = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                Lista.OdiNaRedicaKolona(1, "sifart") : Vnesi(m, "txtSifArt", "001001")
+                Lista.OdiNaRedicaKolona(1, "kolic") : Vnesi(m, "txtKolic", "10")
+                Lista.OdiNaRedicaKolona(2, "sifart")
+                Pritisni(m, "cmdPotv")
+            End Sub)
+        Assert.Matches("EXEC sp_ZacuvajDevStavKons [^\n]*@Broj_Kons='?3'?[^\n]*@Sifra_Art='001001'[^\n]*@PTar='002', @POsn=5[,.]", Sql.Log())
+    End Sub
 End Class
