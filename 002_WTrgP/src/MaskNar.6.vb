@@ -236,7 +236,7 @@ Partial Public Class MaskNar
                 ' exits before the location list is refilled, so lstObj stays empty.
                 If SifNivoZabrFK <> "" Then
                     Dim Niza1() As String
-                    Dim Niza2() As String
+                    Dim Niza2() As String = New String() {}
                     Dim Zabr As Boolean = False
                     Dim Zabr1 As Boolean = False
                     Niza1 = SifNivoZabrFK.Split(","c)
@@ -396,7 +396,8 @@ Partial Public Class MaskNar
         ' entry.
         If Zemi.DozvoleniNarDok.Trim <> "" AndAlso Array.IndexOf(DozvNarDok, SredenaSifra) < 0 Then
             Msg.Por("nedozvnar")
-            txtSifra_nar.Text = DozvNarDok(0)
+            SredenaSifra = DozvNarDok(0)
+            txtSifra_nar.Text = SredenaSifra
         End If
 
         'PROVERKA ZA PPO odnosno POPRATNA
@@ -469,7 +470,9 @@ Partial Public Class MaskNar
     End Sub
 
     Private Sub txtToc200_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtToc200.Validated
-        MojNar.Toc200 = Convert.ToDecimal(txtToc200.Text)
+        Dim vrToc As Decimal
+        Decimal.TryParse(txtToc200.Text, vrToc)
+        MojNar.Toc200 = vrToc
     End Sub
 
     Private Sub SlobTekst_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles SlobTekst.Validated
