@@ -209,10 +209,14 @@ Public Class MaskNarBO
                 bForsKomerc = TekParam.ZemiStrOdReader("nar_fors_komerc", Citac)
                 bForsDat = TekParam.ZemiStrOdReader("nar_fors_dat", Citac)
                 bNarSamoDat = TekParam.ZemiStrOdReader("nar_samo_dat", Citac)
-                ' Integer settings become text, so an unset value of 0 becomes "0", not "".
+                ' Integer settings become text, so an unset value of 0 becomes "0", not "";
+                ' for the second default type "0" is turned into "", since it means none.
                 bDefOe = TekParam.ZemiIntOdReader("nar_brz_oe", Citac).ToString
                 bDefNar = TekParam.ZemiIntOdReader("nar_brz_dok", Citac).ToString
                 bDefNar2 = TekParam.ZemiIntOdReader("nar_brz_dok2", Citac).ToString
+                If bDefNar2 = "0" Then
+                    bDefNar2 = ""
+                End If
                 KontrPovNarKup = TekParam.ZemiStrOdReader("kontr_pov_nar_kup", Citac)
                 RabatNeLokac = TekParam.ZemiStrOdReader("rabat_ne_lokac", Citac)
                 acRabatNeLokac = RabatNeLokac.Split(",")
@@ -431,7 +435,7 @@ Public Class MaskNarBO
         End If
         '**************************  PredlOdZalZero  *********************************
         With cmdPredlOdZal0
-            .Location = New Point(650, 300)
+            .Location = New Point(650, 350)
             .Size = New Size(120, 35)
             .Text = resTek.GetStrRob("p-zal0")
             .TabStop = False
@@ -1617,7 +1621,7 @@ Public Class MaskNarBO
 
     Private Sub PresmDospevanje(ByVal PresmDatum As Boolean) 'True - presmetka datum dospevanje, False - presmetka rok
         If PresmDatum Then
-            txtDatum_dosp.Value = DateAdd(DateInterval.Day, CType(txtRok.Text, Double), txtDatum_dok.Value)
+            txtDatum_dosp.Value = DateAdd(DateInterval.Day, CType(TxtVoInt(txtRok.Text), Double), txtDatum_dok.Value)
         Else
             txtRok.Text = CType(DateDiff(DateInterval.Day, txtDatum_dok.Value, txtDatum_dosp.Value), String)
         End If
