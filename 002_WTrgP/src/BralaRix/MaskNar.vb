@@ -210,7 +210,7 @@ Partial Public Class MaskNar
             ' When true, the due date is the document date plus the term: a term of 30 gives
             ' thirty days after the document date. When false, the term is recomputed from the two
             ' dates.
-            txtDatum_dosp.Value = DateAdd(DateInterval.Day, Convert.ToDouble(txtRok.Text), txtDatum_dok.Value)
+            txtDatum_dosp.Value = DateAdd(DateInterval.Day, Konv.TxtVoInt(txtRok.Text), txtDatum_dok.Value)
 		Else
             txtRok.Text = Convert.ToString(DateDiff(DateInterval.Day, txtDatum_dok.Value, txtDatum_dosp.Value))
 		End If
