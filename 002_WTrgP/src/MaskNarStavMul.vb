@@ -2516,6 +2516,9 @@ Public Class MaskNarStavMul
 
             If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
 
+            Else
+                Beep()
+                MsgBox("Fiksnite ceni ne se zapisani")
             End If
         End With
 
