@@ -813,6 +813,7 @@ Public Class MaskNarStavMul
 
             .Parameters.Add(New SqlParameter("@procosn", SqlDbType.Decimal))
             .Parameters("@procosn").Direction = ParameterDirection.Output
+            .Parameters("@procosn").Scale = 4
 
             .Parameters.Add(New SqlParameter("@vlez", SqlDbType.Decimal))
             .Parameters("@vlez").Direction = ParameterDirection.Output
