@@ -1683,6 +1683,7 @@ Public Class MaskNarStavMul
 
         Dim mpo As New PrikZalSiteOe(wSifArt, wImeArt)
         mpo.ShowDialog()
+        mpo.Dispose()
 
     End Sub
 
