@@ -416,6 +416,7 @@ NaProvIzvoz:
 					End If
 				End If
 			End With
+			wOdDo.Dispose()
 		Loop 
 	End Sub
 	
