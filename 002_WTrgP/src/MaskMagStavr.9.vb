@@ -270,7 +270,7 @@ AfterIskLot:
             End With
 
 
-            Dim iskSelLot As New frmSelektLot(cmWork1, txtLot.Text, MojDokr.SostObj, cTekontKol, "D", MojDokr.VlIzl, MojDokr.Znak)
+            Using iskSelLot As New frmSelektLot(cmWork1, txtLot.Text, MojDokr.SostObj, cTekontKol, "D", MojDokr.VlIzl, MojDokr.Znak)
             iskSelLot.ShowDialog()
             Dim wWybranBroj As String = iskSelLot.OdbranLotBr
             ' An empty selection keeps the lot that was already typed.
@@ -278,6 +278,7 @@ AfterIskLot:
                 txtLot.Text = wWybranBroj
             End If
             iskSelLot.Close()
+            End Using
 
         Catch ex As System.Exception
             MessageBox.Show(ex.Message)
