@@ -1266,6 +1266,9 @@ Public Class MaskNarBO
                 Cenovnici(UBound(Cenovnici)) = ImeCenaFakturna
             End If
             If OpciiGrp("koi-fix-ceni", Cenovnici, KojaF) Then
+                ' For "K" the list has no CenaNaslov0 entry, so the entries after the fixed lists
+                ' come back one lower than their codes.
+                If PodTipNar = "K" AndAlso TekParam.CeniFixKolku > 0 AndAlso KojaF > TekParam.CeniFixKolku Then KojaF += 1
                 If KojaF = TekParam.CeniFixKolku + 1 Then
                     MatStavki.btnCena0.Checked = True
                 ElseIf KojaF = 1 Then
