@@ -658,8 +658,10 @@ Public Class MaskNarPriem
             End If
             .BeseToc200 = .Toc200
             If .Kto.Trim = "" Then .Kto = BazaTipDok.PrvoKonto(.Sifra_dok)
-            .Sifra_Kup = lbltxtKup.Text
-            .Sifra_Obj = lbltxtObj.Text
+            If Not (.Sifra_Za = "3" AndAlso lbltxtKup.Text = "" AndAlso .Kom_i_Prim_Tipd = "D") Then
+                .Sifra_Kup = lbltxtKup.Text
+                .Sifra_Obj = lbltxtObj.Text
+            End If
             ' The document date is always set to today on save, whatever the date field held.
             .Datum_dok = Date.Today
             .Rok = Konv.TxtVoInt(lbltxtRokDosp.Text)
