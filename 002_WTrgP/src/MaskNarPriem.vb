@@ -1090,6 +1090,7 @@ Public Class MaskNarPriem
                 rez = True
             End With
         Catch Ex As Exception
+            MessageBox.Show(Ex.Message)
             rez = False
         End Try
 
