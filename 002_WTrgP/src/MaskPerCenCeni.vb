@@ -853,6 +853,17 @@ Public Class MaskPerCenCeni
             GC.WaitForPendingFinalizers()
         Catch exc As Exception
             MessageBox.Show(exc.Message)
+            ReDim acImp(-1)
+            Try
+                If Not oBook Is Nothing Then oBook.Close(False)
+            Catch
+            End Try
+            If Not oBook Is Nothing Then NAR(oBook)
+            Try
+                oExcel.Quit()
+            Catch
+            End Try
+            NAR(oExcel)
         Finally
             System.Threading.Thread.CurrentThread.CurrentCulture = net
         End Try
