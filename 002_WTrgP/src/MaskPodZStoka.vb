@@ -400,12 +400,13 @@ Partial Public Class MaskPodZStoka
                     .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Art", SifArt))
                     .Parameters.Add(New SqlClient.SqlParameter("@SamoDozvIsporaka", "D"))
                 End With
-                Dim vLotovi As New frmSelektWHMLot(CmdKom, txtSifra.Text, "1", "", SostDataObj.DefiniranNov, srFakt, "D", "I", 1)
-                vLotovi.ShowDialog()
-                Dim LotodbBr As String = vLotovi.OdbranLotBr
-                ' The picked lot number replaces the current key text.
-                txtSifra.Text = LotodbBr
-                vLotovi.Close()
+                Using vLotovi As New frmSelektWHMLot(CmdKom, txtSifra.Text, "1", "", SostDataObj.DefiniranNov, srFakt, "D", "I", 1)
+                    vLotovi.ShowDialog()
+                    Dim LotodbBr As String = vLotovi.OdbranLotBr
+                    ' The picked lot number replaces the current key text.
+                    txtSifra.Text = LotodbBr
+                    vLotovi.Close()
+                End Using
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
             End Try
