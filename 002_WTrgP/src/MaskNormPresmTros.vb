@@ -173,6 +173,7 @@ Partial Public Class MaskNormPresmTros
 			Dim ObjTip As frmMatic = New frmMatic("PodOperac", txtSif_Oper.Text.Trim, "S")
 			ObjTip.ShowDialog()
 			Dim sOdbrano As String = ObjTip.Odbrano
+			ObjTip.Dispose()
 			If sOdbrano <> "" Then
 				' Only the text before the first space is kept, so "12 Cutting" becomes "12". A
 				' space at index 0 keeps the whole string.
