@@ -150,6 +150,26 @@ Public Class TroskoviTests
         Assert.Equal("Parcela 38|Psenica|90|450|Psenica 2027", Posle)
         Assert.Contains("EXEC sp_ZacuvajPlanTrosM @Godina=2027, @Sifra_TrosM=38, @Sifra_Div=38, @RbrZetva=1, @KolicKapac=90, @KolicPrinos=450, @Zabeleska='Psenica 2027'", Sql.Log())
     End Sub
+    <Fact>
+    Public Sub PlanNaParcelaNadKapacitetSeZacuvuvaSoKapacitetot()
+        Dim Prikazano As String = Nothing
+        Dim Poraka = SoPoraki("a-pog-plan-tros",
+            Sub(m)
+                Vnesi(m, "txtGodina", "2030")
+                Vnesi(m, "txtSifra_TrosM", "38")
+                Vnesi(m, "txtSifra_Div", "38")
+                Vnesi(m, "txtRbrZetva", "1")
+                ' Parcel 38 has 100 ha: 120 is refused and the field shows the capacity, which is saved.
+                Vnesi(m, "txtKolicKapac", "120")
+                Prikazano = SqlStandIn.Kontrola(m, "txtKolicKapac").Text.Replace(".0000", "")
+                Vnesi(m, "txtKolicPrinos", "500")
+                Klikni(m, "cmdPotv")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({Por("nadm-kapac")}, Poraka)
+        Assert.Equal("100", Prikazano)
+        Assert.Contains("EXEC sp_ZacuvajPlanTrosM @Godina=2030, @Sifra_TrosM=38, @Sifra_Div=38, @RbrZetva=1, @KolicKapac=100.0000, @KolicPrinos=500,", Sql.Log())
+    End Sub
 
     <Fact>
     Public Sub PlanPoTroskovniMestaVoTabela()
