@@ -837,6 +837,7 @@ Public Class MaskPlanPro
         Dim PrikSite As PrikZalSiteOe
         PrikSite = New PrikZalSiteOe(wSifArt, wImeArt)
         PrikSite.ShowDialog()
+        PrikSite.Dispose()
     End Sub
 
     Private Sub ToggleDefKontrola(ByVal DaliToggle As Boolean)
