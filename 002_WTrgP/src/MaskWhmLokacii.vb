@@ -131,7 +131,7 @@ Public Class MaskWhmLokacii
     ''' </summary>
     Private Function OdiVoNovRed(ByVal OdRed As Integer) As Boolean
         'Handler-rutina za prebacuvanje vo nov red od L
-        If txtLokacIme.Text = "" AndAlso txtLokacID.Text.Trim() <> "" AndAlso txtSolsalixId.Text.Trim() <> "" AndAlso txtLokacBarkod.Text.Trim() <> "" AndAlso txtOrgEd.Text <> "" Then
+        If txtLokacIme.Text.Trim() = "" AndAlso txtLokacID.Text.Trim() <> "" AndAlso txtSolsalixId.Text.Trim() <> "" AndAlso txtLokacBarkod.Text.Trim() <> "" AndAlso txtOrgEd.Text <> "" Then
             Msg.Por("VnIme")
             Return False
         End If
