@@ -59,6 +59,26 @@ Public Class MagacinTests
     End Sub
 
     <Fact>
+    Public Sub SekcijaSoSmenetIDNeOstanuvaPodStariotID()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskWhmSekcii)(Poraki, SqlStandIn.Meni("a-sekkonf"),
+            Sub(m)
+                VnesiOrgEd(m, "41")
+                ' In the empty row after unit 41's shelf M, section E is stored, then its ID is
+                ' changed to F in the same row.
+                Dim Red As Integer = Redovi(m, "id").Length + 1
+                VnesiRed(m, Red, {"id", "ime", "barkod"}, {"txtSolsalixID", "txtSolsalixIme", "txtSolsalixBarkod"}, {"E", "Regal E", "2000000000053"})
+                VnesiRed(m, Red, {"id", "ime"}, {"txtSolsalixID", "txtSolsalixIme"}, {"F", "Regal E"})
+                VnesiOrgEd(m, "41")
+                Posle = Redovi(m, "id", "ime")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("F|Regal E", Posle)
+        Assert.DoesNotContain("E|Regal E", Posle)
+        Assert.Contains("EXEC sp_BrisiWhmSekcija @Sifra_Oe='41', @Solsalix_ID='E'", Sql.Log())
+    End Sub
+
+    <Fact>
     Public Sub LokacijaBezBarkodNeSeZacuvuvaSoBarkodSeZacuvuva()
         Dim Posle As String() = Nothing, Poraka As New List(Of String)
         ' The program's own messages (MsgOpst) are read as they come up, the screen is run inside.
