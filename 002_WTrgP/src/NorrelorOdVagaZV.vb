@@ -927,9 +927,8 @@ Partial Public Class NorrelorOdVagaZV
                 End If
             End With
 
-            Dim frmSel As frmSelektWHMLot
             Dim stPom As String
-            frmSel = New frmSelektWHMLot(cmdMasterMg, txtLot.Text, "", "", SostDataObj.DefiniranNov, decTezina, "D", wVlIzl, wZnak)
+            Using frmSel As New frmSelektWHMLot(cmdMasterMg, txtLot.Text, "", "", SostDataObj.DefiniranNov, decTezina, "D", wVlIzl, wZnak)
 
             frmSel.ShowDialog()
             stPom = frmSel.OdbranLotBr
@@ -949,6 +948,7 @@ Partial Public Class NorrelorOdVagaZV
                 bFlSelekcijaIzvrsena = True
             End If
             frmSel.Close()
+            End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message)
             bFlSelekcijaIzvrsena = False
@@ -978,9 +978,8 @@ Partial Public Class NorrelorOdVagaZV
                 .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Art", txtSifArt.Text))
             End With
 
-            Dim frmSel As frmSelektLot
             Dim stPom As String
-            frmSel = New frmSelektLot(cmdMasterMg, txtLot.Text, SostDataObj.DefiniranNov, decTezina, "D", wVlIzl, wZnak)
+            Using frmSel As New frmSelektLot(cmdMasterMg, txtLot.Text, SostDataObj.DefiniranNov, decTezina, "D", wVlIzl, wZnak)
 
             frmSel.ShowDialog()
             stPom = frmSel.OdbranLotBr
@@ -989,6 +988,7 @@ Partial Public Class NorrelorOdVagaZV
                 txtLot.Text = stPom
             End If
             frmSel.Close()
+            End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
