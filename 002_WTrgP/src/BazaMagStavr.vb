@@ -581,10 +581,10 @@ Public Class BazaMagStavr
                 If wPaketi <> 0 Then
                     presmetaneKolic = Math.Round(wKolic / wPaketi, 3)
 
-                    UdelKolic = presmetaneKolic.ToString
+                    UdelKolic = presmetaneKolic.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 Else
                     presmetaneKolic = Math.Round(wKolic, 3)
-                    UdelKolic = presmetaneKolic.ToString
+                    UdelKolic = presmetaneKolic.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If UdelKolic.Length > 7 Then UdelKolic = UdelKolic.Remove(7, UdelKolic.Length - 7)
                 If UdelKolic.IndexOf("."c) < 0 Then UdelKolic = UdelKolic & "."
@@ -618,10 +618,10 @@ Public Class BazaMagStavr
                     If wPaketi <> 0 Then
                         presmetaneKolic = Math.Round(wKolic / wPaketi, 3)
 
-                        UdelKolic = presmetaneKolic.ToString
+                        UdelKolic = presmetaneKolic.ToString(System.Globalization.CultureInfo.InvariantCulture)
                     Else
                         presmetaneKolic = Math.Round(wKolic, 3)
-                        UdelKolic = presmetaneKolic.ToString
+                        UdelKolic = presmetaneKolic.ToString(System.Globalization.CultureInfo.InvariantCulture)
                     End If
                     If UdelKolic.Length > 7 Then UdelKolic = UdelKolic.Remove(7, UdelKolic.Length - 7)
                     If UdelKolic.IndexOf("."c) < 0 Then UdelKolic = UdelKolic & "."
