@@ -266,8 +266,8 @@ Partial Public Class ObrSMCenArtProdGen
             If fRabByte = bBeseNabRX Then
             Else
                 Dim NovZgolNabC As Decimal
-                Dim TekNabC As Decimal = Math.Round(Konv.TxtVoDec(txtNabStX.Text))
-                Dim NovaNabC As Decimal = Math.Round(Konv.TxtVoDec(txtNabRX.Text))
+                Dim TekNabC As Decimal = Konv.TxtVoDec(txtNabStX.Text)
+                Dim NovaNabC As Decimal = Konv.TxtVoDec(txtNabRX.Text)
                 PresmZgolNabCX(TekNabC, NovaNabC, NovZgolNabC)
                 txtZgolProcX.Text = NovZgolNabC.ToString("0.00")
 
