@@ -178,11 +178,8 @@ Partial Public Class ObrSMCenArtProdTab
             oNovaNabC = Konv.TxtVoDec(txtNabRX.Text)
             If oNovaNabC = bBeseNabRX Then
             Else
-                ' Both prices are rounded to whole numbers before the percentage is derived.
-                ' Math.Round on Decimal rounds halves to even. Example: 99.6 and 105.4 become 100
-                ' and 105, giving 5.00. The typed new price itself is left as entered.
-                oTekNabC = Math.Round(Konv.TxtVoDec(txtNabStX.Text))
-                oNovaNabC = Math.Round(Konv.TxtVoDec(txtNabRX.Text))
+                oTekNabC = Konv.TxtVoDec(txtNabStX.Text)
+                oNovaNabC = Konv.TxtVoDec(txtNabRX.Text)
                 PresmZgolNabCX(oTekNabC, oNovaNabC, wZgolProc)
                 txtZgolProcX.Text = wZgolProc.ToString("0.00")
                 PresmPrikaziNovaProdMarzaX()
