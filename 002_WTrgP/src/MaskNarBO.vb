@@ -2015,6 +2015,7 @@ Public Class MaskNarBO
             End If
             Dim ID As String = FMatic.Sifra
             FMatic.Close()
+            FMatic.Dispose()
             If ID <> "" Then
                 Dim IDTxt As Integer = TxtVoInt(ID)
                 Dim SqlCmd As New SqlCommand
@@ -2033,8 +2034,8 @@ Public Class MaskNarBO
 
                         Citac = .ExecuteReader()
 
-                        ' Only the number is used. If no row comes back, the number field is
-                        ' cleared.
+                        ' Only the number is used. If no row comes back, the number field keeps
+                        ' its content.
                         If Citac.Read Then
                             Sifra_OE = ObjVoStr(Citac.Item("Sifra_OE"))
                             Sifra_nar = ObjVoStr(Citac.Item("Sifra_Nar"))
@@ -2050,7 +2051,7 @@ Public Class MaskNarBO
                     MessageBox.Show(ex.Message)
 
                 End Try
-                txtBroj_nar.Text = Broj_Nar
+                If Broj_Nar IsNot Nothing Then txtBroj_nar.Text = Broj_Nar
             End If
         End If
     End Sub
