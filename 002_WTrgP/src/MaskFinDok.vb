@@ -855,12 +855,13 @@ Public Class MaskFinDok
 
     Private Sub txtBrNal_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrNal.Validated
 
-        MojFinDok.Broj_Nal = Convert.ToInt32(txtBrNal.Text)
+        MojFinDok.Broj_Nal = Konv.TxtVoInt(txtBrNal.Text)
 
         If MojFinDok.Broj_Nal = 0 Then
             txtBrNal.Text = "0"
             Call GreskaProv.SetError(txtBrNal, resTek.GetStrRob("otvorinal"))
         Else
+            GreskaProv.SetError(txtBrNal, "")
             ' Proposes the order's date as the document date, except for stored documents or when
             ' PredlDatNaDok is "N".
             If MojFinDok.SostObj <> SostDataObj.DefiniranOdBaza AndAlso MojFinDok.PredlDatNaDok <> "N" Then
