@@ -890,11 +890,12 @@ Public Class MaskFinOdobr
     Private Sub txtBrNal_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrNal.Validated
         ' A zero voucher number is kept as "0" and flagged with an error. A non-zero number gives
         ' its date to a document not loaded from the database, unless PredlDatNaDok is N.
-        MojFinDok.Broj_Nal = CInt(txtBrNal.Text)
+        MojFinDok.Broj_Nal = Konv.TxtVoInt(txtBrNal.Text)
         If MojFinDok.Broj_Nal = 0 Then
             txtBrNal.Text = "0"
             GreskaProv.SetError(txtBrNal, resTek.GetStrRob("otvorinal"))
         Else
+            GreskaProv.SetError(txtBrNal, "")
             If MojFinDok.SostObj <> SostDataObj.DefiniranOdBaza AndAlso MojFinDok.PredlDatNaDok <> "N" Then
                 txtDatDok.Value = MojFinDok.Datum_Nal
                 MojFinDok.Datum_Dok = txtDatDok.Value
