@@ -1046,13 +1046,14 @@ Public Class MaskKasStav
     End Sub
 
     Private Sub txtBrNal_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrNal.Validated
-        MojKasStav.Broj_Nal = CType(txtBrNal.Text, Integer)
+        MojKasStav.Broj_Nal = Konv.TxtVoInt(txtBrNal.Text)
         ' Order number 0 leaves the entry without an order, and the error provider asks for one to
         ' be opened.
         If MojKasStav.Broj_Nal = 0 Then
             txtBrNal.Text = "0"
             GreskaProv.SetError(txtBrNal, resTek.GetStrRob("otvorinal"))
         Else
+            GreskaProv.SetError(txtBrNal, "")
             ' A stored entry keeps its own date; only new entries take the date field here.
             If MojKasStav.SostObj <> SostDataObj.DefiniranOdBaza Then
                 MojKasStav.Datum_Dok = txtDatDok.Value
