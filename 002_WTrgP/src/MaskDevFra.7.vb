@@ -182,9 +182,7 @@ Partial Public Class MaskDevFra
     End Sub
 
     Private Sub txtKurs_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKurs.Validated
-        ' Convert.ToDecimal parses with the current culture and throws on empty or non-numeric
-        ' text.
-        MojDevFra.Kurs = Convert.ToDecimal(txtKurs.Text)
+        MojDevFra.Kurs = Konv.TxtVoDec(txtKurs.Text)
 
     End Sub
 
