@@ -139,9 +139,9 @@ Partial Public Class MaskInvPopis
 			j = -1
 			For i = 0 To brojRedici - 1
 
-				' Only rows with both a sales point code and a customer code are taken; a row with
-				' either blank is skipped without a message.
-				If (lstLPopis.Pole("SifMesto", i + 1).Trim <> "" And lstLPopis.Pole("SifKup", i + 1).Trim <> "") Then
+				' Rows with both the sales point code and the customer code blank are skipped; a row
+				' with only one of them is refused with a message.
+				If (lstLPopis.Pole("SifMesto", i + 1).Trim <> "" Or lstLPopis.Pole("SifKup", i + 1).Trim <> "") Then
 					Dim sSifKup As String = lstLPopis.Pole("sifKup", i + 1).Trim
 					Dim sSifMesto As String = lstLPopis.Pole("sifMesto", i + 1).Trim
 
@@ -265,6 +265,7 @@ Partial Public Class MaskInvPopis
 			Dim s, sSif As String
 			sSif = pom.Odbrano
 			s = pom.Ime
+			pom.Dispose()
 			If sSif <> "" Then
 				Dim ind As Integer
 				ind = sSif.IndexOf(" ")
@@ -328,12 +329,14 @@ Partial Public Class MaskInvPopis
 		If txtPopis.Text = "" Then txtPopis.Text = "1"
 	End Sub
 	''' <summary>
-	''' Every entry into this field replaces its text with the next free number for the current
-	''' unit. The unit comes from the record, which txtSifOE_Validated updates, so the unit must be
-	''' validated first.
+	''' Entry into this field replaces its text with the next free number for the current unit,
+	''' unless a record loaded from the database is shown: it keeps its number. The unit comes from
+	''' the record, which txtSifOE_Validated updates, so the unit must be validated first.
 	''' </summary>
 	Private Sub txtBrInvP_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrInvP.Enter
-		txtBrInvP.Text = Konv.IntVoStr(BazaInvPopis.SledenBroj(MojInvPopis.Sifra_OE, modPrv.cn, False))
+		If MojInvPopis.SostObj <> SostDataObj.DefiniranOdBaza Then
+			txtBrInvP.Text = Konv.IntVoStr(BazaInvPopis.SledenBroj(MojInvPopis.Sifra_OE, modPrv.cn, False))
+		End If
 	End Sub
 
 	Protected Overrides Sub PecatiTekObjekt()

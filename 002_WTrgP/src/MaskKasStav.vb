@@ -828,8 +828,9 @@ Public Class MaskKasStav
             Dim AnalKarti As New BazaAnal
             If AnalKarti.Podigni(txtKto.Text, PodigniOpcii.Postoecki, Nothing) Then
                 If TekDaliDev = "D" AndAlso AnalKarti.DaliDev <> "D" Then
+                    ' A currency entry may go to a denar account: the message only warns, and the
+                    ' checks below still run.
                     Por("VnDevKto")
-                    Return (True)
                 ElseIf TekDaliDev <> "D" AndAlso AnalKarti.DaliDev = "D" Then
                     Por("VnDenKto")
                     Return (False)
@@ -1045,13 +1046,14 @@ Public Class MaskKasStav
     End Sub
 
     Private Sub txtBrNal_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrNal.Validated
-        MojKasStav.Broj_Nal = CType(txtBrNal.Text, Integer)
+        MojKasStav.Broj_Nal = Konv.TxtVoInt(txtBrNal.Text)
         ' Order number 0 leaves the entry without an order, and the error provider asks for one to
         ' be opened.
         If MojKasStav.Broj_Nal = 0 Then
             txtBrNal.Text = "0"
             GreskaProv.SetError(txtBrNal, resTek.GetStrRob("otvorinal"))
         Else
+            GreskaProv.SetError(txtBrNal, "")
             ' A stored entry keeps its own date; only new entries take the date field here.
             If MojKasStav.SostObj <> SostDataObj.DefiniranOdBaza Then
                 MojKasStav.Datum_Dok = txtDatDok.Value
@@ -1602,6 +1604,7 @@ Public Class MaskKasStav
             End If
             Dim sSif As String = frmMt.Sifra
             frmMt.Close()
+            frmMt.Dispose()
             If sSif <> "" Then
                 txtKasaGrupa.Text = sSif
             End If

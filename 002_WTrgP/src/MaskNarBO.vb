@@ -209,10 +209,14 @@ Public Class MaskNarBO
                 bForsKomerc = TekParam.ZemiStrOdReader("nar_fors_komerc", Citac)
                 bForsDat = TekParam.ZemiStrOdReader("nar_fors_dat", Citac)
                 bNarSamoDat = TekParam.ZemiStrOdReader("nar_samo_dat", Citac)
-                ' Integer settings become text, so an unset value of 0 becomes "0", not "".
+                ' Integer settings become text, so an unset value of 0 becomes "0", not "";
+                ' for the second default type "0" is turned into "", since it means none.
                 bDefOe = TekParam.ZemiIntOdReader("nar_brz_oe", Citac).ToString
                 bDefNar = TekParam.ZemiIntOdReader("nar_brz_dok", Citac).ToString
                 bDefNar2 = TekParam.ZemiIntOdReader("nar_brz_dok2", Citac).ToString
+                If bDefNar2 = "0" Then
+                    bDefNar2 = ""
+                End If
                 KontrPovNarKup = TekParam.ZemiStrOdReader("kontr_pov_nar_kup", Citac)
                 RabatNeLokac = TekParam.ZemiStrOdReader("rabat_ne_lokac", Citac)
                 acRabatNeLokac = RabatNeLokac.Split(",")
@@ -431,7 +435,7 @@ Public Class MaskNarBO
         End If
         '**************************  PredlOdZalZero  *********************************
         With cmdPredlOdZal0
-            .Location = New Point(650, 300)
+            .Location = New Point(650, 350)
             .Size = New Size(120, 35)
             .Text = resTek.GetStrRob("p-zal0")
             .TabStop = False
@@ -1262,6 +1266,9 @@ Public Class MaskNarBO
                 Cenovnici(UBound(Cenovnici)) = ImeCenaFakturna
             End If
             If OpciiGrp("koi-fix-ceni", Cenovnici, KojaF) Then
+                ' For "K" the list has no CenaNaslov0 entry, so the entries after the fixed lists
+                ' come back one lower than their codes.
+                If PodTipNar = "K" AndAlso TekParam.CeniFixKolku > 0 AndAlso KojaF > TekParam.CeniFixKolku Then KojaF += 1
                 If KojaF = TekParam.CeniFixKolku + 1 Then
                     MatStavki.btnCena0.Checked = True
                 ElseIf KojaF = 1 Then
@@ -1617,7 +1624,7 @@ Public Class MaskNarBO
 
     Private Sub PresmDospevanje(ByVal PresmDatum As Boolean) 'True - presmetka datum dospevanje, False - presmetka rok
         If PresmDatum Then
-            txtDatum_dosp.Value = DateAdd(DateInterval.Day, CType(txtRok.Text, Double), txtDatum_dok.Value)
+            txtDatum_dosp.Value = DateAdd(DateInterval.Day, CType(TxtVoInt(txtRok.Text), Double), txtDatum_dok.Value)
         Else
             txtRok.Text = CType(DateDiff(DateInterval.Day, txtDatum_dok.Value, txtDatum_dosp.Value), String)
         End If
@@ -2008,6 +2015,7 @@ Public Class MaskNarBO
             End If
             Dim ID As String = FMatic.Sifra
             FMatic.Close()
+            FMatic.Dispose()
             If ID <> "" Then
                 Dim IDTxt As Integer = TxtVoInt(ID)
                 Dim SqlCmd As New SqlCommand
@@ -2026,8 +2034,8 @@ Public Class MaskNarBO
 
                         Citac = .ExecuteReader()
 
-                        ' Only the number is used. If no row comes back, the number field is
-                        ' cleared.
+                        ' Only the number is used. If no row comes back, the number field keeps
+                        ' its content.
                         If Citac.Read Then
                             Sifra_OE = ObjVoStr(Citac.Item("Sifra_OE"))
                             Sifra_nar = ObjVoStr(Citac.Item("Sifra_Nar"))
@@ -2043,7 +2051,7 @@ Public Class MaskNarBO
                     MessageBox.Show(ex.Message)
 
                 End Try
-                txtBroj_nar.Text = Broj_Nar
+                If Broj_Nar IsNot Nothing Then txtBroj_nar.Text = Broj_Nar
             End If
         End If
     End Sub

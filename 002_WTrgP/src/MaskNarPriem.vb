@@ -658,8 +658,10 @@ Public Class MaskNarPriem
             End If
             .BeseToc200 = .Toc200
             If .Kto.Trim = "" Then .Kto = BazaTipDok.PrvoKonto(.Sifra_dok)
-            .Sifra_Kup = lbltxtKup.Text
-            .Sifra_Obj = lbltxtObj.Text
+            If Not (.Sifra_Za = "3" AndAlso lbltxtKup.Text = "" AndAlso .Kom_i_Prim_Tipd = "D") Then
+                .Sifra_Kup = lbltxtKup.Text
+                .Sifra_Obj = lbltxtObj.Text
+            End If
             ' The document date is always set to today on save, whatever the date field held.
             .Datum_dok = Date.Today
             .Rok = Konv.TxtVoInt(lbltxtRokDosp.Text)
@@ -1088,6 +1090,7 @@ Public Class MaskNarPriem
                 rez = True
             End With
         Catch Ex As Exception
+            MessageBox.Show(Ex.Message)
             rez = False
         End Try
 
@@ -1202,7 +1205,7 @@ Public Class MaskNarPriem
 
         If RezVred <> "" Then
             Dim NarID As Integer
-            Dim OrgCom, SifraNar, brojnar As String
+            Dim OrgCom As String = "", SifraNar As String = "", brojnar As String = ""
 
             NarID = Konv.TxtVoInt(RezVred)
             Dim rs As SqlDataReader
@@ -1231,6 +1234,7 @@ Public Class MaskNarPriem
                     MessageBox.Show(Ex.Message)
                 End Try
             End With
+            If brojnar = "" Then ParkirajAkt() : Exit Sub
             CistoPrevOdProfra(OrgCom, SifraNar, brojnar)
 
             ParkirajAkt()

@@ -813,6 +813,7 @@ Public Class MaskNarStavMul
 
             .Parameters.Add(New SqlParameter("@procosn", SqlDbType.Decimal))
             .Parameters("@procosn").Direction = ParameterDirection.Output
+            .Parameters("@procosn").Scale = 4
 
             .Parameters.Add(New SqlParameter("@vlez", SqlDbType.Decimal))
             .Parameters("@vlez").Direction = ParameterDirection.Output
@@ -1682,6 +1683,7 @@ Public Class MaskNarStavMul
 
         Dim mpo As New PrikZalSiteOe(wSifArt, wImeArt)
         mpo.ShowDialog()
+        mpo.Dispose()
 
     End Sub
 
@@ -2516,6 +2518,9 @@ Public Class MaskNarStavMul
 
             If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
 
+            Else
+                Beep()
+                MsgBox("Fiksnite ceni ne se zapisani")
             End If
         End With
 

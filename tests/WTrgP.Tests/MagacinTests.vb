@@ -48,7 +48,7 @@ Public Class MagacinTests
             Sub(m)
                 VnesiOrgEd(m, "1")
                 Pred = Redovi(m, "id", "ime")
-                VnesiRed(m, 2, {"id", "ime", "barkod"}, {"txtSolsalixID", "txtSolsalixIme", "txtSolsalixBarkod"}, {"C", "Regal C", "2000000000035"})
+                VnesiRed(m, 3, {"id", "ime", "barkod"}, {"txtSolsalixID", "txtSolsalixIme", "txtSolsalixBarkod"}, {"C", "Regal C", "2000000000035"})
                 VnesiOrgEd(m, "1")
                 Posle = Redovi(m, "id", "ime", "barkod")
             End Sub)
@@ -56,6 +56,26 @@ Public Class MagacinTests
         Assert.Equal({"A|Regal A", "B|Regal B"}, Pred)
         Assert.Equal({"A|Regal A|2000000000011", "B|Regal B|2000000000028", "C|Regal C|2000000000035"}, Posle)
         Assert.Contains("EXEC sp_ZacuvajWhmSekcijaSta @Sifra_Oe='1', @Solsalix_ID='C', @Solsalix_Ime='Regal C'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub SekcijaSoSmenetIDNeOstanuvaPodStariotID()
+        Dim Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskWhmSekcii)(Poraki, SqlStandIn.Meni("a-sekkonf"),
+            Sub(m)
+                VnesiOrgEd(m, "41")
+                ' In the empty row after unit 41's shelf M, section E is stored, then its ID is
+                ' changed to F in the same row.
+                Dim Red As Integer = Redovi(m, "id").Length + 1
+                VnesiRed(m, Red, {"id", "ime", "barkod"}, {"txtSolsalixID", "txtSolsalixIme", "txtSolsalixBarkod"}, {"E", "Regal E", "2000000000053"})
+                VnesiRed(m, Red, {"id", "ime"}, {"txtSolsalixID", "txtSolsalixIme"}, {"F", "Regal E"})
+                VnesiOrgEd(m, "41")
+                Posle = Redovi(m, "id", "ime")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("F|Regal E", Posle)
+        Assert.DoesNotContain("E|Regal E", Posle)
+        Assert.Contains("EXEC sp_BrisiWhmSekcija @Sifra_Oe='41', @Solsalix_ID='E'", Sql.Log())
     End Sub
 
     <Fact>
@@ -67,8 +87,8 @@ Public Class MagacinTests
                 Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-lokkonf", "", "", "", Nothing, Nothing)
                 VnesiOrgEd(m, "1")
                 Dim Polinja As String() = {"txtLokacID", "txtLokacIme", "txtSolsalixId", "txtLokacBarkod"}
-                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", ""})
-                VnesiRed(m, 2, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", "2100000000033"})
+                VnesiRed(m, 3, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", ""})
+                VnesiRed(m, 3, {"lokcid", "ime", "sekcid", "barkod"}, Polinja, {"B-01", "Regal B polica 1", "B", "2100000000033"})
                 VnesiOrgEd(m, "1")
                 Posle = Redovi(m, "lokcid", "ime", "barkod", "sekcid")
                 m.Close()
