@@ -135,6 +135,7 @@ Public Class ObrExp1Pat
         Dim cmd As New SqlCommand
         Dim strCom As String
         Dim dr As SqlDataReader
+        Dim napraveni As New System.Collections.Generic.List(Of String)
         ' The agent is required only in agent mode, the unit always, and region 1 only in document
         ' mode.
         If KomintZaPat = "D" AndAlso txtSifPat.Text = "" Then
@@ -164,6 +165,7 @@ Public Class ObrExp1Pat
                     ' dropped before the next run.
                     .CommandText = "CREATE TABLE ##TmpDokr (DokrID int)"
                     .ExecuteNonQuery()
+                    napraveni.Add("##TmpDokr")
                     ' Both date bounds are inclusive. Only documents with VlIzl='I' and Sifra_Za=1
                     ' are taken, for customers whose region matches region 1 or any filled-in
                     ' region or city.
@@ -192,6 +194,7 @@ Public Class ObrExp1Pat
                                " brprodmesta smallint, braktprodmesta smallint, kdrugo2 smallint, dirdistr char(1)," & _
                                " zemaod varchar(15), MozeIsporaka char(1), Uces decimal(6,2))"
                 .ExecuteNonQuery()
+                napraveni.Add("##TMPKOM")
                 strCom = "INSERT INTO ##TMPKOM SELECT SIFRA_KUP, " & _
                         "Substring(IMEKUP,1,30), SUBSTRING(ADRESA, 1, 30), SUBSTRING(SMESTO,1, 10), " & _
                          "POSTA, TELEFON, SIFRA_NIVO, ROK_DOSP, KASA, KOJACENA, " & _
@@ -260,6 +263,7 @@ Public Class ObrExp1Pat
                                "kdrugo1 smallint, kdrugo3 smallint, brprodmesta smallint, braktprodmesta smallint, " & _
                                "kdrugo2 smallint)"
                 .ExecuteNonQuery()
+                napraveni.Add("##TMPOBJ")
                 ' Only sites with Sifra_Obj above zero and not marked inactive are taken, and only
                 ' for customers already in ##TMPKOM. This must therefore run after the DELETE
                 ' above.
@@ -279,7 +283,7 @@ Public Class ObrExp1Pat
                         ' matching both filters is written once.
                         strCom = strCom & " UNION SELECT SIFRA_KUP, Sifra_Obj, SUBSTRING(IMEOBJ,1,30), SUBSTRING(ADRESA, 1, 30), " & _
                                  "SUBSTRING(SMESTO,1, 10), POSTA, TELEFON, aktiven, tipkup, sifra_grad, " & _
-                                 "kdrugo1, kdrugo3, brprodmesta, braktprodmesta, kdrugo2 FROM KObjekti WHERE Sifra_Obj > 0 AND SIfra_kup IN (SELECT Sifra_Kup " & _
+                                 "kdrugo1, kdrugo3, brprodmesta, braktprodmesta, kdrugo2 FROM KObjekti WHERE Sifra_Obj > 0 AND (Aktiven IS NULL OR Aktiven<>'N') AND SIfra_kup IN (SELECT Sifra_Kup " & _
                                  "FROM Komint WHERE (Aktiven IS NULL OR Aktiven<>'N') AND KDrugo4 = @SifKDrugo4)"
                     End If
                 ElseIf txtSifReg1.Text <> "" Then
@@ -301,6 +305,7 @@ Public Class ObrExp1Pat
                 System.Windows.Forms.Application.DoEvents()
                 .CommandText = "CREATE TABLE ##TMPFRI (SIFRA_MEST int, SIFRA_KUP CHAR(6), Sifra_OBJ smallint)"
                 .ExecuteNonQuery()
+                napraveni.Add("##TMPFRI")
                 ' A fridge counts unless DaliSporen is 'D'; NULL counts as not set.
                 .CommandText = "INSERT INTO ##TMPFRI SELECT Sifra_mest, SIFRA_KUP, Sifra_Obj " & _
                                "FROM ProdMest WHERE Sifra_Kup IN (SELECT Sifra_Kup FROM ##TMPKOM) AND (DaliSporen IS NULL OR DaliSporen<>'D')"
@@ -313,6 +318,7 @@ Public Class ObrExp1Pat
                                " NOM CHAR(25), DogCena decimal(18,6), Malcena decimal(18,6), Zaliha decimal(18,6), ProcOsn decimal(6,2), " & _
                                "SodrziEd decimal(9,3), GotCena decimal(18,6), KolkuDrg float)"
                 .ExecuteNonQuery()
+                napraveni.Add("##TMPART")
                 ' The scan_c_lanvenex_dogc parameter picks the price: the unit's own LANVENEX.CENA when
                 ' "D", otherwise the catalogue DOGCENA.
                 If CenaOdLanvenexVoDogcena = "D" Then
@@ -346,6 +352,7 @@ Public Class ObrExp1Pat
                 System.Windows.Forms.Application.DoEvents()
                 .CommandText = "CREATE TABLE ##TMPBAR (SIFRA_Art varchar(20), NOM CHAR(25))"
                 .ExecuteNonQuery()
+                napraveni.Add("##TMPBAR")
                 ' Barcodes are taken only for exported articles, so this must follow the ##TMPART
                 ' insert.
                 .CommandText = "INSERT INTO ##TMPBAR SELECT Sifra_Art, Substring(nom,1,25) FROM ABarKod " & _
@@ -358,6 +365,7 @@ Public Class ObrExp1Pat
 
                 .CommandText = "CREATE TABLE ##TmpBrDok (SIFRA_Dok smallint, Broj_Dok int, Sifra_Oe smallint)"
                 .ExecuteNonQuery()
+                napraveni.Add("##TmpBrDok")
                 If ScanSamoNar = "D" Then
                     ' In this mode the agent code stands in for the unit, both in the filter and
                     ' in the third column written.
@@ -435,6 +443,7 @@ Public Class ObrExp1Pat
                         .Parameters.Add(New SqlParameter("@SaldoOdEdnaOE", ScanSaldoOrg))
                     End If
                     .ExecuteNonQuery()
+                    napraveni.Add("##TmpSld")
                     strCom = "bcp ##TmpSld out " & PatekaRaskn & "SaldaKup.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
                     Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
                     TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se salda kup." & ChrW(13) & ChrW(10)
@@ -442,6 +451,7 @@ Public Class ObrExp1Pat
                     .CommandType = CommandType.Text
                     .CommandText = "DROP TABLE ##TmpSld"
                     .ExecuteNonQuery()
+                    napraveni.Remove("##TmpSld")
                 End If
 
 
@@ -452,6 +462,7 @@ Public Class ObrExp1Pat
                 .Parameters.Clear()
                 .Parameters.Add(New SqlParameter("@StaviVoTabela", "D"))
                 .ExecuteNonQuery()
+                napraveni.Add("##TmpPodelbi")
                 strCom = "bcp ##TmpPodelbi out " & PatekaRaskn & "PodelbiK.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
                 Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se podelbi za kup." & ChrW(13) & ChrW(10)
@@ -487,14 +498,27 @@ Public Class ObrExp1Pat
             End With
         Catch ex As Exception
             ' Any failure stops the export here. Files already written stay in place, and the
-            ' tables after the failing step are not dropped.
+            ' work tables made so far are dropped.
             MessageBox.Show(ex.Message)
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
+            If napraveni.Count > 0 Then
+                Dim strBrisi As String = ""
+                For Each ime As String In napraveni
+                    strBrisi = strBrisi & "IF OBJECT_ID('tempdb.." & ime & "') IS NOT NULL DROP TABLE " & ime & " "
+                Next
+                Dim cmdBrisi As New SqlCommand(strBrisi, cn)
+                Try
+                    cmdBrisi.ExecuteNonQuery()
+                Catch
+                End Try
+            End If
         End Try
     End Sub
 
     Private Sub PratiDokumVoScan()
         Dim cmd As New SqlCommand
         Dim strCom As String
+        Dim napravena As Boolean = False
         Try
             With cmd
                 .Connection = cn
@@ -504,6 +528,7 @@ Public Class ObrExp1Pat
                 .CommandText = "CREATE TABLE ##TMPstavr (Tip char(3), Broj Char(6), Sifra_Kup char(6), Rabat decimal(6,2), " & _
                                "Rok smallint, Sifra_Art varchar(20), Kolic decimal(18,4), Cena decimal(18,4), Cdatum_Dok char(10), Sifra_OE smallint)"
                 .ExecuteNonQuery()
+                napravena = True
                 ' When DanDokCena is 'D' the document price is taken as stored. Otherwise Posn
                 ' percent is added and the result is rounded to 2 places, e.g. 100 with Posn 18
                 ' gives 118.00.
@@ -532,11 +557,16 @@ Public Class ObrExp1Pat
                 System.Windows.Forms.Application.DoEvents()
                 .CommandText = "DROP TABLE ##TmpStavr"
                 .ExecuteNonQuery()
+                napravena = False
             End With
         Catch ex As Exception
-            ' A failure here only shows a message. Eksportiraj then carries on, drops its tables
-            ' and runs the batch.
-            MessageBox.Show(ex.Message)
+            ' A failure here drops this step's work table and passes the error on, so Eksportiraj
+            ' shows it, drops its tables and does not run the batch.
+            If napravena Then
+                cmd.CommandText = "DROP TABLE ##TmpStavr"
+                cmd.ExecuteNonQuery()
+            End If
+            Throw
         End Try
 
     End Sub
