@@ -96,7 +96,7 @@ Partial Public Class ObrExpDeta
     End Function
 
     Protected Overrides Sub IzvrsiObrabotka()
-        Dim DaliImaPravo As Boolean = True
+        Dim DaliImaPravo As Boolean = False
         Dim Dozvoleni As String
         Dim c As Integer
         Dozvoleni = TekParam.ZemiStr("DozvOegEdExpDeta")
@@ -108,14 +108,15 @@ Partial Public Class ObrExpDeta
 
                 If NizaOeZaImport(c).ToString = txtOrgEd.Text Then
 
+                    DaliImaPravo = True
                     ExportirajPodatoci()
 
                 End If
             Next c
         End If
-        ' DaliImaPravo is never changed, so the stock export depends only on the checkbox and
-        ' not on the allowed list.
-        If chExpZal.Checked = DaliImaPravo Then
+        ' DaliImaPravo is set only when the OE is in the allowed list, so the stock export
+        ' needs both that and the checkbox.
+        If chExpZal.Checked AndAlso DaliImaPravo Then
             EksoprtirajZaliha()
         End If
 
@@ -141,8 +142,12 @@ Partial Public Class ObrExpDeta
         presimelt = Konv.ObjVoStr(txtDatum_Do.Value)
 
         ' Takes characters 0-1, 3-4 and 8-9 of each date string, so a string shorter than 10
-        ' characters throws here before any database work. For example, OE "101" from
+        ' characters is rejected here before any database work. For example, OE "101" from
         ' "05.03.2024" to "31.03.2024" gives "101_050324_310324".
+        If preziml.Length < 10 OrElse presimelt.Length < 10 Then
+            MessageBox.Show("Nevaliden datum.")
+            Exit Sub
+        End If
         datumef = Konv.ObjVoStr(txtOrgEd.Text) & "_" & preziml.Substring(0, 2) & preziml.Substring(3, 2) & preziml.Substring(8, 2) & "_" & presimelt.Substring(0, 2) & presimelt.Substring(3, 2) & presimelt.Substring(8, 2)
 
         With cmd
