@@ -149,12 +149,12 @@ Public Class ObrExpIxlatia
         Dim PlainFileName As String
 
         Javi("Begining Material Export...", True)
-        Javi("Date: " & txtMaterDatum.Text)
+        Javi("Date: " & txtInvOptDatum.Text)
         If ProveriDir() = False Then Return
 
         ' The name is month, day and four-digit year. Month 3 and day 5 give "MK_Material_0305"
         ' followed by the year and ".dat".
-        ImePrat = "MK_Material_" & SrediSifra(Konv.ObjVoStr(txtMaterDatum.Value.Month), 2) & SrediSifra(Konv.ObjVoStr(txtMaterDatum.Value.Day), 2) & Konv.ObjVoStr(txtMaterDatum.Value.Year) & ".dat"
+        ImePrat = "MK_Material_" & SrediSifra(Konv.ObjVoStr(txtInvOptDatum.Value.Month), 2) & SrediSifra(Konv.ObjVoStr(txtInvOptDatum.Value.Day), 2) & Konv.ObjVoStr(txtInvOptDatum.Value.Year) & ".dat"
 
         PlainFileName = sPateka & "\" & ImePrat
 
@@ -195,18 +195,22 @@ Public Class ObrExpIxlatia
 
 
                 ' -c writes character data, -C850 uses code page 850 and -t"|" makes the pipe the
-                ' field separator. The path is passed unquoted, so sPateka and the file name must
-                ' not contain spaces.
-                sSQLLinija = "bcp ##TmpMaterExp out " & PlainFileName & " -c" & _
+                ' field separator. The path is quoted, so its backslashes and any spaces reach bcp
+                ' as they are.
+                sSQLLinija = "bcp ##TmpMaterExp out """ & PlainFileName & """ -c" & _
                         " -C850" & _
                         " -S " & ImeNaSQLServerot & _
                         " -U" & ImeNaUserot & _
                         " -P" & Passwordot & _
                         " -t""|"""
 
-                ' Wait is True, so the file is complete before it can be handed to the batch
+                ' The process is awaited, so the file is complete before it can be handed to the batch
                 ' script.
-                Shell(sSQLLinija, AppWinStyle.Hide, True)
+                If PokreniBcp(sSQLLinija) <> 0 Then
+                    Javi("ERROR: bcp did not complete successfully.")
+                    Javi(vbCrLf & "Operation terminated!")
+                    Exit Sub
+                End If
                 Javi("Done!")
 
                 If chkAutoTrans.CheckState = CheckState.Checked Then
@@ -320,14 +324,18 @@ Public Class ObrExpIxlatia
                 Javi("Writing " & BrojRec & " records to Flat File: " & PlainFileName)
 
 
-                sSQLLinija = "bcp ##Zal out " & PlainFileName & " -c" & _
+                sSQLLinija = "bcp ##Zal out """ & PlainFileName & """ -c" & _
                         " -C850" & _
                         " -S " & ImeNaSQLServerot & _
                         " -U" & ImeNaUserot & _
                         " -P" & Passwordot & _
                         " -t""|"""
 
-                Shell(sSQLLinija, AppWinStyle.Hide, True)
+                If PokreniBcp(sSQLLinija) <> 0 Then
+                    Javi("ERROR: bcp did not complete successfully.")
+                    Javi(vbCrLf & "Operation terminated!")
+                    Exit Sub
+                End If
                 Javi("Done!")
             End With
 
@@ -344,6 +352,16 @@ Public Class ObrExpIxlatia
         End If
     End Sub
 
+
+    Private Function PokreniBcp(ByVal sLinija As String) As Integer
+        Dim psi As New Diagnostics.ProcessStartInfo("bcp", sLinija.Substring(4))
+        psi.UseShellExecute = False
+        psi.CreateNoWindow = True
+        Using p As Diagnostics.Process = Diagnostics.Process.Start(psi)
+            p.WaitForExit()
+            Return p.ExitCode
+        End Using
+    End Function
 
     Private Function DaliPostoiBat() As Boolean
         Dim InfoZaPrat As IO.FileInfo
