@@ -123,6 +123,9 @@ Public Class ObrExpLjMlekLorreto
             txtPatekaExport.Text = "C:\Lorreto\"
             Exit Sub
         End If
+        If Not sPateka.EndsWith("\") Then
+            sPateka &= "\"
+        End If
 
         With Cmd
             .Connection = cn
@@ -231,21 +234,25 @@ Public Class ObrExpLjMlekLorreto
             System.IO.File.Delete(sPateka)
         End If
         Dim objTW As System.IO.TextWriter = System.IO.File.CreateText(sPateka)
-        Dim DRow As DataRow
-        For Each DRow In dsZaTxt.Rows
-            Dim Red As String = ""
-            For Each obj As Object In DRow.ItemArray
-                Red &= obj.ToString.Trim & ";"
-            Next
-            ' Trim removes only whitespace, so the trailing semicolon stays on every line.
-            objTW.WriteLine(Red.Trim)
-        Next
         Try
-            objTW.Flush()
-            objTW.Close()
-        Catch ex As System.Exception
+            Dim DRow As DataRow
+            For Each DRow In dsZaTxt.Rows
+                Dim Red As String = ""
+                For Each obj As Object In DRow.ItemArray
+                    Red &= obj.ToString.Trim & ";"
+                Next
+                ' Trim removes only whitespace, so the trailing semicolon stays on every line.
+                objTW.WriteLine(Red.Trim)
+            Next
+            Try
+                objTW.Flush()
+                objTW.Close()
+            Catch ex As System.Exception
 
-            Return False
+                Return False
+            End Try
+        Finally
+            objTW.Dispose()
         End Try
 
         Return True
