@@ -11,7 +11,7 @@ Public Class ObrExpPellaria
     Private dsCsv As DataSet = New DataSet()
     Dim strImeFile As String = "ExpSkopjeMK"
     Dim mseparator As Char = ";"c
-    Dim mTextQualifier As Char = ";"c
+    Dim mTextQualifier As Char = """"c
 
     Sub New(ByVal AktMoznost As String)
         MyBase.New("", AktMoznost)
@@ -171,6 +171,7 @@ Public Class ObrExpPellaria
                 End If
             End With
 
+            dsCsv.Reset()
             loDA.SelectCommand = loCmd
             loDA.Fill(dsCsv)
 
@@ -196,8 +197,10 @@ Public Class ObrExpPellaria
             mCSV.CSVDataSet.Reset()
 
         Catch ex As Exception
-            ' Errors while writing are not shown. The status text below is set either way.
+            ' Errors while writing are shown, and the status text below is then not set.
             Application.DoEvents()
+            MsgBox(ex.Message)
+            Exit Sub
 
         End Try
         TekstPoraki.Text = "GOTOVO."
@@ -235,15 +238,15 @@ Public Class ObrExpPellaria
                         'Determaning TextQualifyre
                         '----------------------------------------------------------
                         If InStr(r.Item(k).ToString(), mseparator) > 0 Then
-                            csvRow = csvRow + mTextQualifier + r.Item(k).ToString() + mTextQualifier
+                            csvRow = csvRow + mTextQualifier + r.Item(k).ToString().Replace("""", """""") + mTextQualifier
                         Else
                             csvRow = csvRow + r.Item(k).ToString()
                         End If
                     End If
                 Next
-                ' mTextQualifier is also ";", so every line ends with an extra ";". A value
-                ' containing ";" is wrapped in ";" on both sides.
-                csvRow = csvRow + mTextQualifier
+                ' Every line ends with a separator. A value containing ";" is wrapped in double
+                ' quotes on both sides.
+                csvRow = csvRow + mseparator
                 sw.WriteLine(csvRow)
             Next
         Next
