@@ -220,10 +220,10 @@ Partial Public Class ObrExpPodatociDM
     ''' <summary>
     ''' ByRef lets the file name reach the caller's parameters. The name is cleared first, so when
     ''' silent export is off no path is passed on. Example: folder "c:\IbExp" with sheet "Prijem"
-    ''' gives "c:\IbExp\Prijem". The folder text is used untrimmed here.
+    ''' gives "c:\IbExp\Prijem". The folder text is trimmed first.
     ''' </summary>
     Private Sub OdrExpImeAkoTreba(ByRef wExcelParam As WTrgP.OfficeExcel.ExcelGenerator.ExcelParamStru)
-        Dim wFolder As String = txtEksportVoFolder.Text
+        Dim wFolder As String = txtEksportVoFolder.Text.Trim
         wExcelParam.AutoSaveAsFileName = ""
         If chkMozeEksport.Checked = False Then
             Exit Sub
