@@ -120,6 +120,8 @@ Public Class ObrExpPodrav
         Dim SoKoi As String
         Dim KojaFirma As String
         Dim StrPom As String
+        Dim bImaPat As Boolean = False
+        Dim bImaKomint As Boolean = False
 
         sTipDk = lstTipDokProd.DajCekirani
         SoKoi = lstOrgEd.DajCekirani
@@ -152,6 +154,7 @@ Public Class ObrExpPodrav
                                 & "Mesto CHAR(35), Zemja CHAR(3), OrgEd CHAR(8), " _
                                 & "DatDo CHAR(8), DatOd char(8), OznG char(1), OznSm char(1))"
                     .ExecuteNonQuery()
+                    bImaPat = True
                     ' There is no column list, so the SELECT order must match the CREATE order
                     ' above.
                     .CommandText = "INSERT INTO ##tmpPat " _
@@ -211,6 +214,7 @@ Public Class ObrExpPodrav
                             & "TELEFON CHAR(16), FAH CHAR(10), POSTA CHAR(10), " _
                             & " REGION CHAR(3), ADRESA CHAR(35), DDV CHAR(16), DOBAV CHAR(10))"
                 .ExecuteNonQuery()
+                bImaKomint = True
                 ' Firm 12 and customer 0045 give 12-0045; only customers with KDrugo3 set are
                 ' written.
                 .CommandText = "INSERT INTO ##TMPKomint " _
@@ -258,16 +262,35 @@ Public Class ObrExpPodrav
                 If chkPat.Checked Then
                     .CommandText = "DROP TABLE ##TMPPat"
                     .ExecuteNonQuery()
+                    bImaPat = False
                 End If
 
                 .CommandText = "DROP TABLE ##TMPKomint"
                 .ExecuteNonQuery()
+                bImaKomint = False
             End With
 
             cmdDt = Nothing
         Catch exc As Exception
             ' An error ends the remaining steps; files already written are left in place.
             MessageBox.Show(exc.Message)
+            ' Tables made by this run are removed so the next run can create them again.
+            Try
+                With cmdDt
+                    .Connection = cn
+                    .CommandType = CommandType.Text
+                    .Parameters.Clear()
+                    If bImaPat Then
+                        .CommandText = "DROP TABLE ##TMPPat"
+                        .ExecuteNonQuery()
+                    End If
+                    If bImaKomint Then
+                        .CommandText = "DROP TABLE ##TMPKomint"
+                        .ExecuteNonQuery()
+                    End If
+                End With
+            Catch
+            End Try
         End Try
     End Sub
 
