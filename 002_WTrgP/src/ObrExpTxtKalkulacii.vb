@@ -336,7 +336,7 @@ Private Sub cmdBrowFile_Click(ByVal sender As System.Object, ByVal e As System.E
         .FileName = ""
         .Filter = "All files (*.*)|*.*"
         If .ShowDialog = Windows.Forms.DialogResult.OK Then
-            txtPatekaExcel.Text = .FileName
+            txtPatekaExcel.Text = System.IO.Path.GetDirectoryName(.FileName).TrimEnd("\"c) + "\"
         End If
     End With
 End Sub
@@ -358,6 +358,7 @@ Private Sub cmdOdLista_Click(ByVal sender As System.Object, ByVal e As System.Ev
         frmSelect.ShowDialog()
         Token = frmSelect.OdbranToken
         frmSelect.Close()
+        frmSelect.Dispose()
     Catch ex As Exception
         MessageBox.Show(ex.Message)
         Exit Sub
