@@ -118,10 +118,10 @@ Partial Public Class ObrExpWS
             .InitialDirectory = txtPatekaExcel.Text
             .FileName = ""
             .Filter = "All files (*.*)|*.*"
-            ' The full path of the chosen file goes into the text box. The export then appends a
+            ' The folder of the chosen file goes into the text box. The export then appends a
             ' backslash and ExpFile to whatever text is there.
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
-                txtPatekaExcel.Text = .FileName
+                txtPatekaExcel.Text = System.IO.Path.GetDirectoryName(.FileName)
             End If
         End With
 
