@@ -114,6 +114,7 @@ Public Class ObrExportCALNORELCydelix
             sdaEksportira.Fill(dsEksportira)
 
         Catch exEksporit As Exception
+            TekstPoraki.Text = "Neuspe{no eksportirani podatoci"
             Exit Sub
         End Try
 
@@ -121,7 +122,7 @@ Public Class ObrExportCALNORELCydelix
             ' The file name is always "Cydelix.xls" inside the chosen folder.
             ZacuvajExcel1(dsEksportira, Path.Combine(bPateka, bImeFajl))
         Catch exEksporit As Exception
-
+            TekstPoraki.Text = "Neuspe{no eksportirani podatoci"
         End Try
 
     End Sub
@@ -394,9 +395,8 @@ Public Class ObrExportCALNORELCydelix
                 ElseIf co = 4 OrElse co = 5 Then
                     objRange.NumberFormat = "000000"
                 End If
-                ' An empty Tables(1) makes Rows(0) throw here, so the outer Catch reports failure
-                ' after the first sheet was already filled.
-                objRange.Value = CreateArray(tblTable.Rows(0)(co - 1), tblTable, co - 1)
+                ' An empty Tables(1) writes no values, so the second sheet keeps only its header row.
+                If tblTable.Rows.Count > 0 Then objRange.Value = CreateArray(tblTable.Rows(0)(co - 1), tblTable, co - 1)
             Next
 
             objWorkSheet.Columns.AutoFit()
@@ -430,6 +430,23 @@ Public Class ObrExportCALNORELCydelix
             End Try
 
         Catch exEks As Exception
+
+            Try
+                If objWorkBook IsNot Nothing Then
+                    objWorkBook.Close(False)
+                    Osl_COM_Obj(objWorkBook)
+                End If
+            Catch
+            End Try
+            Try
+                If objExcelApp IsNot Nothing Then
+                    objExcelApp.Quit()
+                    Osl_COM_Obj(objExcelApp)
+                End If
+            Catch
+            End Try
+            GC.Collect()
+            GC.WaitForPendingFinalizers()
 
             Application.DoEvents()
             TekstPoraki.Text = "Neuspe{no eksportirani podatoci"
