@@ -249,6 +249,7 @@ Public Class ObrExportLanvolio
         Dim txt As String
         '
         imeFajl = imeInv & "_" & Now.ToString("yyyyMMdd") & "_" & kod
+        Try
         fajl.PocniFile(txtPatekaExcel.Text, imeFajl)
         While (citac.Read())
             ' The upper bound is FieldCount - 1, giving exactly one slot per column for GetValues.
@@ -276,10 +277,12 @@ Public Class ObrExportLanvolio
             ' Cleared so the next row starts empty, since vo_redica is declared outside the loop.
             vo_redica = String.Empty
         End While
+        Finally
         fajl.GotovoFile()
         ' The reader holds the shared connection until it is closed, so each export must finish
         ' here before the next one starts.
         citac.Close()
+        End Try
 
     End Sub
     '
