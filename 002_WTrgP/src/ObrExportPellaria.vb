@@ -166,14 +166,16 @@ Public Class ObrExportPellaria
             Try
                 NapraviXML(ds, ExpIme)
             Catch e As Exception
+                MessageBox.Show("GRESKA PRI EKSPORT NA " & ExpIme & ": " & e.Message)
             End Try
         Catch e As Exception
+            MessageBox.Show("GRESKA PRI EKSPORT NA " & ExpIme & ": " & e.Message)
         End Try
     End Sub
 
     Private Sub NapraviXML(ByVal tabela As DataTable, ByVal ExpIme As String)
-        ' The path box text must end in "\" because the name is appended directly.
-        Dim pateka As String = txtPatekaExport.Text + ExpIme + ".xml"
+        ' The file name is combined with the path box text, with or without a trailing "\".
+        Dim pateka As String = Path.Combine(txtPatekaExport.Text, ExpIme + ".xml")
         Dim red As DataRow, kol As DataColumn
         Dim doc As New XmlDocument
 
