@@ -104,8 +104,7 @@ Public Class ObrExportZennovo
         Dim cmd As New SqlClient.SqlCommand
         Dim da As New SqlClient.SqlDataAdapter
         Dim ds As New DataSet
-        ' The file name is appended to this text without a separator, so it must end in "\"; the
-        ' default and the browse button both ensure that.
+        ' The file name is joined to this text with Path.Combine, so a trailing "\" is optional.
         Dim Pateka As String = txtPatekaExport.Text
 
         If Pateka = "" Then
@@ -134,11 +133,14 @@ Public Class ObrExportZennovo
             ' the order ZacuvajXML indexes.
             da.Fill(ds)
         Catch e As Exception
+            TekstPoraki.Text = e.Message
+            Return
         End Try
 
         Try
-            ZacuvajXML(ds, Pateka + bImeFajl)
+            ZacuvajXML(ds, Path.Combine(Pateka, bImeFajl))
         Catch e2 As Exception
+            TekstPoraki.Text = e2.Message
         End Try
     End Sub
 
