@@ -49,6 +49,7 @@ Public Class ObrFaktOdNar
 
     Private pnlStavki As New Panel
     Private daliFakturirani As Boolean = False
+    Private sifOePodignata As String = ""
 
     Private resPorTek As ResN = ResNasi.ResPorDaj()
 
@@ -369,6 +370,7 @@ Public Class ObrFaktOdNar
                 With MojList
                     .PocniCrtanje()
                     .BrisiLista()
+                    sifOePodignata = txtSifOe.Text
 
                     Dim niza() As String
                     Dim OeDokBroj As String
@@ -537,9 +539,9 @@ Public Class ObrFaktOdNar
                         Else 'Ova e slucaj sa fakturiranite, ovde go nema proverkatadal moze da se vnese, tuku se obiduva od pozadina-SP
 
                             ' The unit code, document code and document number are passed as
-                            ' integers, converted from the text in the field and the hidden
-                            ' columns.
-                            If OtvoriFaktura(wNarId, Konv.ObjVoInt(txtSifOe.Text.Trim), Konv.ObjVoInt(wSifraDok), Konv.ObjVoInt(wBrDok), wStatus, sqlTrans, wPorakaNeVneseniFakt) = True Then
+                            ' integers, converted from the unit the rows were loaded for and the
+                            ' hidden columns.
+                            If OtvoriFaktura(wNarId, Konv.ObjVoInt(sifOePodignata.Trim), Konv.ObjVoInt(wSifraDok), Konv.ObjVoInt(wBrDok), wStatus, sqlTrans, wPorakaNeVneseniFakt) = True Then
                                 sqlTrans.Commit()
 
                                 ' In reopen mode, "U" means the invoice was reopened. "K" and any
@@ -600,11 +602,11 @@ Public Class ObrFaktOdNar
                             ' others through FakturaKalkulacija.
                             If wDaliDev = wKatch Then
                                 Application.DoEvents()
-                                IzvMater.DevFra(TipPecati, txtSifOe.Text, wBrDok, TipObrazec.Faktura, False, BrojKopi, "E", wSifraDok, "", PrikaziSto.Kolicina, GrupirajPo.PoNisto, DaNe.Ne, "", "N")
+                                IzvMater.DevFra(TipPecati, sifOePodignata, wBrDok, TipObrazec.Faktura, False, BrojKopi, "E", wSifraDok, "", PrikaziSto.Kolicina, GrupirajPo.PoNisto, DaNe.Ne, "", "N")
 
                             Else
                                 Application.DoEvents()
-                                IzvMater.FakturaKalkulacija(TipPecati, txtSifOe.Text, wSifraDok, wBrDok, "", TipObrazec.Faktura, False, DaNe.Ne, BrojKopi, KojaCena.Osnovna, KojaCena.Osnovna, "D", DaNe.Ne, DaNe.Da, DaNe.Ne)
+                                IzvMater.FakturaKalkulacija(TipPecati, sifOePodignata, wSifraDok, wBrDok, "", TipObrazec.Faktura, False, DaNe.Ne, BrojKopi, KojaCena.Osnovna, KojaCena.Osnovna, "D", DaNe.Ne, DaNe.Da, DaNe.Ne)
                             End If
 
                         Catch ex As Exception
