@@ -397,6 +397,7 @@ Public Class ObrFinRazl
             Next
         Catch exc As Exception
             MsgBox("GRESKA:" & exc.Message)
+            bFinRazl = Nothing
             ' dr is unassigned if ExecuteReader itself failed, so a failure to close is ignored
             ' here.
             Try
