@@ -606,7 +606,6 @@ Public Class ObrFinVoGstav
 				OpisZaGstav = ""
 				' A rule that yields zero in both local and foreign amounts adds no entry.
 				If CNetoIznos <> 0 Or PomIznosDev <> 0 Then
-					TekTipDok.TekRbr += 1
 					If DodajGstavkiOdDok(GstavkiOdDok, MAvtKont(j), TekFinDok, TekTipDok, CNetoIznos, PomIznosDev, sDD, _
 					OpisZaGstav, OpcZaDivizii, SkrFinDok, KtoZaIzr, CDolzi, CPobaruva) = False Then
 						GstavkiOdDok = Nothing
@@ -918,12 +917,12 @@ Public Class ObrFinVoGstav
     End Sub
 
     Private Sub txtBrDokOd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrDokOd.Validated
-        txtBrDokOd.Text.Trim()
+        txtBrDokOd.Text = txtBrDokOd.Text.Trim()
 
     End Sub
 
     Private Sub txtBrDokDo_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrDokDo.Validated
-        txtBrDokDo.Text.Trim()
+        txtBrDokDo.Text = txtBrDokDo.Text.Trim()
 
     End Sub
 End Class
