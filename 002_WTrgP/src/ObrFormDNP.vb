@@ -381,6 +381,11 @@ Partial Public Class ObrFormDNP
         '2. Se vrakaat Dok i broj
         '3. Za tie dok se naoga kol i iznosi po konkreten art.br. magacin posebno
 
+        If TekTabela Is Nothing Then
+            PorakaCekaj.Brisi()
+            Exit Sub
+        End If
+
         Dim iTekTab As Integer = TekTabela.Rows.Count
 
         '------------ napolni tabela so dokumenti-------------
@@ -425,8 +430,12 @@ Partial Public Class ObrFormDNP
         Next
 
         ' This trims the array to the i+1 collected entries. With nothing marked, i stays -1 and
-        ' the array becomes empty, so MarkirajDok loops zero times.
+        ' processing stops here without creating a document.
         ReDim Preserve acOeDokBr(i)
+        If i < 0 Then
+            PorakaCekaj.Brisi()
+            Exit Sub
+        End If
         '------------ kraj napolni tabela so dokum------------
 
         Call NajdiArtKolic(acStavr, txtOrgEd.Text, txtTipDokList.Text, sListaDokBr, Konv.TxtVoDec(txtMarza.Text))
@@ -451,16 +460,17 @@ Partial Public Class ObrFormDNP
                 sqlTrans.Rollback()
             ElseIf MojDokr.Zacuvaj(wGreska, sqlTrans) = False Then
                 sqlTrans.Rollback()
+            Else
+                sqlTrans.Commit()
+                Uspeh = True
             End If
-
-            sqlTrans.Commit()
-            Uspeh = True
 
         Catch ex As Exception
             Try
                 sqlTrans.Rollback()
             Catch
             End Try
+            JaviGreska(ex.Message, False)
         End Try
 
         ' DoEvents lets the form repaint after the wait message is removed and before printing
@@ -479,6 +489,8 @@ Partial Public Class ObrFormDNP
             End If
 
         End If
+
+        If Uspeh = False Then Exit Sub
 
         '------------ kraj za ovaa tabela od dokumenti-------------
         TekTabela.Rows.Clear()
