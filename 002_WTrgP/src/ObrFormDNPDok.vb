@@ -8,6 +8,7 @@ Public Class ObrFormDNPDok
     Private TekTabela As DataTable
     Private bGridAktiven As Boolean = False
     Private bEdnasVleze As Boolean = False
+    Private bRand As New Random
 
     Public Sub New(ByVal AktMoznost As String)
         MyBase.New("", AktMoznost)
@@ -676,7 +677,7 @@ Public Class ObrFormDNPDok
     ''' <summary>
     ''' Builds one new document from a template by walking the template items in order and taking
     ''' matching source quantities until the target is reached. Returns True only when something was
-    ''' taken.
+    ''' taken and saved.
     ''' </summary>
     Private Function KreirajEdenDok(ByVal wSifOe As String, ByVal wSifDok As String, ByVal wBrojDok As String, ByVal acPren() As ArtKolCen, ByVal wKolku As Integer, ByVal wMaxIznos As Decimal, ByRef wKumulSiteSmetkiOstatok As Decimal, ByVal wDatum_Dok As Date) As Boolean
 
@@ -703,6 +704,10 @@ Public Class ObrFormDNPDok
         Dim wmacNovi As Integer = -1
         ReDim nizNovi(wmacNovi)
         wVoNovite = False
+        Dim wKolicPred(wKolku - 1) As Decimal
+        For bI = 0 To wKolku - 1
+            wKolicPred(bI) = acPren(bI).Kolic
+        Next
 
         ' The target for this document is the whole remainder when that fits under the limit.
         ' Otherwise it is a random amount capped at the remainder. Example: remainder 500 and
@@ -777,10 +782,17 @@ Public Class ObrFormDNPDok
         Next
 
         If wVoNovite Then
-            ' The remainder drops by the amount placed before the save, and the save result does
-            ' not change what this function returns.
-            wKumulSiteSmetkiOstatok = wKumulSiteSmetkiOstatok - wSoFaktori
+            ' The remainder drops by the amount placed only when the save succeeds. A failed save
+            ' puts the taken quantities back and the function returns False.
             Dim wKumulSerDoc As Boolean = FormirajDokument(nizNovi, wDatum_Dok)
+            If wKumulSerDoc Then
+                wKumulSiteSmetkiOstatok = wKumulSiteSmetkiOstatok - wSoFaktori
+            Else
+                For bI = 0 To wKolku - 1
+                    acPren(bI).Kolic = wKolicPred(bI)
+                Next
+                wVoNovite = False
+            End If
         End If
         Return wVoNovite
     End Function
@@ -881,7 +893,7 @@ Public Class ObrFormDNPDok
     Private Function NajdiRandomSuma(ByVal wMaxIznos As Decimal) As Decimal
         'Vrakja slucajna suma od 40% do 100% od wMaxIznos
 
-        Dim rand As New Random
+        Dim rand As Random = bRand
         ' Math.Round on a Decimal rounds halves to even, and both bounds become whole numbers, so
         ' any fraction of the limit is lost.
         Dim gore As Integer = Convert.ToInt32(Math.Round(wMaxIznos, 0))
@@ -916,7 +928,9 @@ Public Class ObrFormDNPDok
 
         Call NapraviStavr(acKolCen, acStavr)
 
-        Call NapraviDokr(MojOpstDokRO, acStavr, wDatum_Dok)
+        If Not NapraviDokr(MojOpstDokRO, acStavr, wDatum_Dok) Then
+            Return False
+        End If
 
         Return MojOpstDokRO.Zacuvaj(Mojgreski)
     End Function
