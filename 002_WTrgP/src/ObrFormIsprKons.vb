@@ -404,8 +404,8 @@ Public Class ObrFormIsprKons
         Catch ex As Exception
             bUspesno = False
             Try
-            Catch ex2 As Exception
                 MojRs.Close()
+            Catch ex2 As Exception
             End Try
             MessageBox.Show(ex.GetBaseException.ToString + " " + ex.Message)
         End Try
