@@ -166,7 +166,7 @@ Public Class ObrGenPopis
             .DisplayMember = "getIme"
             .ValueMember = "getKod"
             If (TekParam.SifAvtoDel = "D") Then
-                .TopIndex = 1
+                .SelectedIndex = 1
             End If
 
         End With
@@ -351,12 +351,11 @@ Public Class ObrGenPopis
             .Connection = cn
             .CommandTimeout = 500
             .CommandType = CommandType.Text
-            nPrv = lstPodr.TopIndex
-            ' The entry at the top of the list decides the order, so it is also selected to show
-            ' the choice.
-            lstPodr.SetSelected(nPrv, True)
+            nPrv = lstPodr.SelectedIndex
+            ' The selected entry decides the order, and it stays selected to show the choice.
+            If nPrv >= 0 Then lstPodr.SetSelected(nPrv, True)
             ' Index 1 is the second list entry (by location), which joins KatArt to order by
-            ' Lokacija. Any other top index orders by article code.
+            ' Lokacija. Any other index orders by article code.
             If nPrv = 1 Then
                 .CommandText = "SELECT T.* FROM ##TmpZal T INNER JOIN KatArt K ON T.Sifra_Art=K.Sifra_Art ORDER BY K.Lokacija, T.Sifra_Art"
             Else
@@ -434,7 +433,7 @@ Public Class ObrGenPopis
         For nVo = 0 To nBroenje Step BrLista
             nPom = BrLista
             If nBroenje - nVo + 1 < nPom Then nPom = nBroenje - nVo + 1
-            ReDim ArrL(nPom)
+            ReDim ArrL(nPom - 1)
             Array.Copy(ArrF, nVo, ArrL, 0, nPom)
             nPrv += 1
             arlL(nPrv) = New BazaLPopis
@@ -465,7 +464,8 @@ Public Class ObrGenPopis
                 End With
             Next
         Catch ex As Exception
-
+            TekstPoraki.Text += ex.Message & vbCrLf
+            Return False
         End Try
         Return True
     End Function
