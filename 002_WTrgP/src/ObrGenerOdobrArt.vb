@@ -111,8 +111,10 @@ Partial Public Class ObrGenerOdobrArt
                 End If
                 ' This must come before the loop because NapraviDokZaEdnaOe reads Sifra_Dok,
                 ' Sifra_Za and Plus_Minus from wMojTipDok.
-                If wMojTipDok.Podigni(TipDokOdobrenie, PodigniOpcii.Postoecki, greska) Then
-
+                If Not wMojTipDok.Podigni(TipDokOdobrenie, PodigniOpcii.Postoecki, greska) Then
+                    TekstPoraki.BackColor = Color.Red
+                    TekstPoraki.AppendText(vbCrLf & "Postapkata e NEuspesno zavrsena!")
+                    Exit Sub
                 End If
                 Dim wKto As String = BazaTipDok.PrvoKonto(TipDokOdobrenie)
                 ' One document is saved per unit. A failed unit does not stop the loop, and
@@ -159,8 +161,9 @@ Partial Public Class ObrGenerOdobrArt
 
                 .CommandText = "sp_Prod_PoOE"
 
-                ' Only the group's unit list is sent. An empty list goes as NULL.
+                ' The group's unit list is sent, or the single unit when no group is entered. An empty value goes as NULL.
                 Dim pom As String = KoiOrgEd
+                If pom = "" Then pom = SifOrgEd
                 If pom = "" Then
                     .Parameters.Add(New SqlParameter("@KoiOE", DBNull.Value))
                 Else
