@@ -375,10 +375,10 @@ Public Class ObrImpArtExcelBelnotra
                 ' still running.
                 Application.DoEvents()
             Next
-            TekstPoraki.Text = resTek.GetStrRob("uspesno")
+            If TekstPoraki.Text = "" Then TekstPoraki.Text = resTek.GetStrRob("uspesno")
             lbltxtBrojac.Text = resTek.GetStrRob("vneseni-stavki") & ": " & Konv.ObjVoStr(brojVneseni)
         Catch ex As Exception
-            If Transakcija IsNot Nothing Then Transakcija.Rollback()
+            If Transakcija IsNot Nothing AndAlso Transakcija.Connection IsNot Nothing Then Transakcija.Rollback()
             MsgBox(ex.ToString)
         End Try
     End Sub
@@ -487,9 +487,14 @@ SledenRed:
             ' without touching the database.
             ReDim Preserve acImp(b)
 
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        Finally
             ' False closes the workbook without saving, so the source file is never changed.
-            xlWorkBook.Close(False)
-            NAR(xlWorkBook)
+            If xlWorkBook IsNot Nothing Then
+                xlWorkBook.Close(False)
+                NAR(xlWorkBook)
+            End If
             xlApp.Quit()
             NAR(xlApp)                          ' release the Application object
             ' The worksheet and range objects are never passed to NAR. Collecting and waiting
@@ -498,9 +503,6 @@ SledenRed:
             System.GC.Collect()
             System.GC.WaitForPendingFinalizers()
             System.Threading.Thread.CurrentThread.CurrentCulture = AZC
-        Catch ex As Exception
-            MessageBox.Show(ex.Message)
-        Finally
         End Try
     End Function
     ''' <summary>
