@@ -343,23 +343,27 @@ SledZapis:
             ' array becomes empty.
             ReDim Preserve acImp(wCi)
 
-            w.Close(False)
+        Catch s2 As Exception
+
+            ReDim acImp(-1)
+            MessageBox.Show(s2.Message)
+
+        Finally
 
             ' Each COM object is released until its count reaches zero, and then the collector
             ' runs so the Excel process can exit after Quit.
-            NAR(w)
+            If r IsNot Nothing Then NAR(r)
+            If s IsNot Nothing Then NAR(s)
+            If w IsNot Nothing Then
+                w.Close(False)
+                NAR(w)
+            End If
 
             x.Quit()
 
             NAR(x)
             GC.Collect()
             GC.WaitForPendingFinalizers()
-
-        Catch s2 As Exception
-
-            MessageBox.Show(s2.Message)
-
-        Finally
 
             System.Threading.Thread.CurrentThread.CurrentCulture = Ci
 
@@ -419,7 +423,7 @@ SledZapis:
         Try
             Dim blob As Byte()
             Dim imgfile As FileStream = Nothing
-            imgfile = New FileStream(FileName, FileMode.Open)
+            imgfile = New FileStream(FileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim f As New System.IO.FileInfo(FileName)
             Dim longjno As Long = f.Length
             Dim thisnumber As Integer
