@@ -511,7 +511,7 @@ Partial Public Class ObrImpExcelDMPredPriem
 
     Private Sub Me_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
-        If e.KeyCode = Keys.F6 Then
+        If e.KeyCode = Keys.F6 AndAlso cmdImportNew.Visible Then
             CistoPocniImport()
             e.Handled = True
         End If
