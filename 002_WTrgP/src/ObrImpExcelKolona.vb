@@ -273,6 +273,7 @@ WTI_II:
 
             XlBook.Close(False)
             XlBook = Nothing
+            AplikacExcel.Quit()
             AplikacExcel = Nothing
 
             System.Threading.Thread.CurrentThread.CurrentCulture = PropCultureInfo
@@ -287,6 +288,11 @@ WTI_II:
             Try
                 XlBook.Close()
             Catch excT As Exception
+            End Try
+
+            Try
+                AplikacExcel.Quit()
+            Catch excQ As Exception
             End Try
 
         Finally
