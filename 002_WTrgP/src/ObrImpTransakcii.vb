@@ -153,7 +153,10 @@ Public Class ObrImpTransakcii
         Dim rezultat As Boolean = True
 
         dat = txtPatekaExcel.Text.Trim
-        ProcitajOdFajl(dat, StSuma, stavki)
+        stavki.Clear()
+        If Not ProcitajOdFajl(dat, StSuma, stavki) Then
+            Return False
+        End If
 
         '---------------------------------------------------------------------
         wSqlComm = New SqlCommand
