@@ -937,6 +937,7 @@ Public Class ObrImpTxtKalk
 
         Dim DaliImportOK As Boolean = False
 
+        Try
         InsertCmdInic(cmdInsert)
 
         Token = ObjVoInt64(UnvTokenStamp.DajTokenStamp())
@@ -1031,7 +1032,9 @@ Public Class ObrImpTxtKalk
             wZapis += 1
         End While
 
-        objReader.Close()
+        Finally
+            objReader.Close()
+        End Try
 
         Return DaliImportOK
     End Function
