@@ -168,14 +168,17 @@ Public Class ObrImportDok
 
         'Ako ne uspee da zeme slogovi od DOKUMENTI odma trgni
         If Me.ZemiDokOdCen(cnCen, Citac, ImeTabelaCentrala) = False Then
+            cnCen.Close()
             Return False
         End If
 
 
         'Dodadeno 17.12.2009 za da moze da ja zatvori konekcijata kako stavka1 treba
         If Me.SmestiVoPole(Citac, acImpGen) = False Then
+            cnCen.Close()
             Return False
         End If
+        cnCen.Close()
 
         PrevzemiDok_Dokr_Online = Me.Cisto_Prevzemi_Dok(acImpGen)
 
@@ -540,7 +543,7 @@ Public Class ObrImportDok
             ' Trims to the i + 1 rows actually read. With no rows, i is -1 and the result is an
             ' empty array, so the document loop does not run.
             ReDim Preserve acImpGen(i)
-            Me.PrikPor("Procitav " & i)
+            Me.PrikPor("Procitav " & (i + 1))
             PrvoSostoj = True
         Catch ex As Exception
             ' A read error returns False with no rows. PrevzemiDok_Dokr_Online then stops before
