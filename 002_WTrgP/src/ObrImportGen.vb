@@ -20,6 +20,7 @@ Public Class ObrImportGen
 
         wTokenStamp = wobrImpTxtKalk.PoslTokenStamp
         wdsNar = wobrImpTxtKalk.VratiData
+        wobrImpTxtKalk.Dispose()
 
         ' vidi da li je nesto vraceno
         If wdsNar Is Nothing = False AndAlso wdsNar.Tables.Count >= 1 Then
