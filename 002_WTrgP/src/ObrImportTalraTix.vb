@@ -464,7 +464,7 @@ Partial Public Class ObrImportTalraTix
                 End While
                 sqlTrans.Commit()
             Else
-                sqlTrans.Rollback()
+                If sqlTrans IsNot Nothing AndAlso sqlTrans.Connection IsNot Nothing Then sqlTrans.Rollback()
                 Return False
             End If
 
@@ -545,6 +545,7 @@ Partial Public Class ObrImportTalraTix
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            If sqlTrans IsNot Nothing AndAlso sqlTrans.Connection IsNot Nothing Then sqlTrans.Rollback()
 
             Return False
         End Try
@@ -570,6 +571,7 @@ Partial Public Class ObrImportTalraTix
         Catch ex As Exception
             Dim poraka As String
             poraka = ex.ToString
+            MessageBox.Show(ex.Message)
 
             Return False
         End Try
@@ -675,6 +677,7 @@ Partial Public Class ObrImportTalraTix
 
             Dim poraka As String
             poraka = ex.ToString
+            MessageBox.Show(ex.Message)
 
             Return False
         End Try
