@@ -39,6 +39,7 @@ Partial Public Class obrKniz
         Dim Ind1 As Integer
         Dim Ind2 As Integer
         Dim RednoPovr As Integer
+        Dim TekPovr As Integer
         Dim RedPovrzPartSt As Integer
         Dim TekStDR_i As Integer
         Dim SekundenBrojRC As Integer
@@ -369,12 +370,12 @@ Partial Public Class obrKniz
                 '######################### ZA ZBIRNI NALOZI ########################
                 If TekNalog.DaliZbiren = "D" Then
                     ' Builds one UPDATE that links every member to this voucher. A comma is
-                    ' written before every member after index 0, and the closing parenthesis is
-                    ' added once after the loop.
+                    ' written before every member after the first one written, and the closing
+                    ' parenthesis is added once after the loop.
                     If sCmdAzurZb = "" Then
                         sCmdAzurZb = "UPDATE Dokr SET Sifra_Nal=" & TekNalogMPom.iSifNal & ", Broj_Nal=" & TekNalogMPom.iBrNal & " WHERE DokrID IN ("
                     End If
-                    If SekundenBroj > 0 Then
+                    If Not sCmdAzurZb.EndsWith("(") Then
                         sCmdAzurZb += ", "
                     End If
                     sCmdAzurZb = sCmdAzurZb & TekMatDokMPom.DokrID.ToString
@@ -425,7 +426,7 @@ Partial Public Class obrKniz
 
                             bFoundPosn = False
 
-                            For IndP As Integer = 0 To UBound(VrStavki)
+                            For IndP As Integer = 0 To RedKtoPovrsen
                                 If VrStavki(IndP).POsn = ObjVoDec(.Item("POsn")) Then
                                     Ind1 = IndP
                                     bFoundPosn = True
@@ -488,11 +489,11 @@ Partial Public Class obrKniz
                             VrStavki1(RednoPovrzPartSt).Dok_Rabat = VrStavki1(RednoPovrzPartSt).Dok_Rabat + ObjVoDec(.Item("Dok_Rabat"))
                             VrStavki1(RednoPovrzPartSt).DokNeto_PredRabat = VrStavki1(RednoPovrzPartSt).DokNeto_PredRabat + ObjVoDec(.Item("DokNeto_PredRabat"))
                             If TekMatDokMPom.sVlIzl = "V" Then
-                                VrStavki1(RednoPovrzPartSt).Mag_NetoRazl = VrStavki1(RednoPovrzPartSt).Mag_NetoRazl + (VrStavki1(RednoPovrzPartSt).Mag_Neto - VrStavki1(RednoPovrzPartSt).Dok_NetoBezDDV)
-                                VrStavki1(RednoPovrzPartSt).Mag_NetoRazlNab = VrStavki1(RednoPovrzPartSt).Mag_NetoRazlNab + (VrStavki1(RednoPovrzPartSt).Mag_Neto - VrStavki1(RednoPovrzPartSt).Mag_Nab)
+                                VrStavki1(RednoPovrzPartSt).Mag_NetoRazl = VrStavki1(RednoPovrzPartSt).Mag_Neto - VrStavki1(RednoPovrzPartSt).Dok_NetoBezDDV
+                                VrStavki1(RednoPovrzPartSt).Mag_NetoRazlNab = VrStavki1(RednoPovrzPartSt).Mag_Neto - VrStavki1(RednoPovrzPartSt).Mag_Nab
                             Else
-                                VrStavki1(RednoPovrzPartSt).Mag_NetoRazl = VrStavki1(RednoPovrzPartSt).Mag_NetoRazl + (VrStavki1(RednoPovrzPartSt).Mag_Neto - VrStavki1(RednoPovrzPartSt).Mag_Nab)
-                                VrStavki1(RednoPovrzPartSt).Mag_NetoRazlNab = VrStavki1(RednoPovrzPartSt).Mag_NetoRazlNab + (VrStavki1(RednoPovrzPartSt).Dok_NetoBezDDV - VrStavki1(RednoPovrzPartSt).Mag_Nab)
+                                VrStavki1(RednoPovrzPartSt).Mag_NetoRazl = VrStavki1(RednoPovrzPartSt).Mag_Neto - VrStavki1(RednoPovrzPartSt).Mag_Nab
+                                VrStavki1(RednoPovrzPartSt).Mag_NetoRazlNab = VrStavki1(RednoPovrzPartSt).Dok_NetoBezDDV - VrStavki1(RednoPovrzPartSt).Mag_Nab
 
                                 ' DokDDV_Malo is collected only for vouchers with ImaDanok "N",
                                 ' and only when sVlIzl is not "V".
@@ -501,8 +502,8 @@ Partial Public Class obrKniz
                                 End If
                             End If
 
-                            VrStavki1(RednoPovrzPartSt).Mag_RazlDokMag = VrStavki1(RednoPovrzPartSt).Mag_RazlDokMag + (VrStavki1(RednoPovrzPartSt).Dok_NetoBezDDV - VrStavki1(RednoPovrzPartSt).Mag_Neto)
-                            VrStavki1(RednoPovrzPartSt).Mag_Minus_Nab = VrStavki1(RednoPovrzPartSt).Mag_Minus_Nab + (VrStavki1(RednoPovrzPartSt).Mag_Neto - VrStavki1(RednoPovrzPartSt).Mag_Nab)
+                            VrStavki1(RednoPovrzPartSt).Mag_RazlDokMag = VrStavki1(RednoPovrzPartSt).Dok_NetoBezDDV - VrStavki1(RednoPovrzPartSt).Mag_Neto
+                            VrStavki1(RednoPovrzPartSt).Mag_Minus_Nab = VrStavki1(RednoPovrzPartSt).Mag_Neto - VrStavki1(RednoPovrzPartSt).Mag_Nab
 
                             VrednostPoArtStav(SekundenBrojRC).KtoOdArt = ObjVoStr(.Item("Kto_Anal")).Trim
                             VrednostPoArtStav(SekundenBrojRC).POsn = ObjVoDec(.Item("POsn"))
@@ -629,7 +630,7 @@ Partial Public Class obrKniz
                             For Ind2 = 0 To RednoPovr
                                 If StaviOpis_DK <> "D" AndAlso realKtoAn(Ind2).Trim = cKtoAnal AndAlso realKtoPov(Ind2) = cKojaVal Then
                                     bNovaStavka = False
-                                    RednoPovr = Ind2
+                                    TekPovr = Ind2
                                     Exit For
                                 End If
                             Next
@@ -644,17 +645,18 @@ Partial Public Class obrKniz
                                     ReDim Preserve realKtoPov(RedPovrzPartSt)
                                     ReDim Preserve cOpisStavDK(RedPovrzPartSt)
                                 End If
+                                TekPovr = RednoPovr
                             End If
 
                             dIzn1Poz = ObjVoDec(.Item("Danok1"))
                             dIzn2Poz = ObjVoDec(.Item("Danok2"))
                             cTipDevKalk = ObjVoStr(.Item("TipDevKalk"))
 
-                            realKtoAn(RednoPovr) = cKtoAnal
-                            realKtoPov(RednoPovr) = cKojaVal
-                            realIznosi(RednoPovr) = realIznosi(RednoPovr) + ObjVoDec(.Item("IznDen"))
-                            realIznosiDev(RednoPovr) = realIznosiDev(RednoPovr) + ObjVoDec(.Item("IznDev"))
-                            cOpisStavDK(RednoPovr) = cOpis
+                            realKtoAn(TekPovr) = cKtoAnal
+                            realKtoPov(TekPovr) = cKojaVal
+                            realIznosi(TekPovr) = realIznosi(TekPovr) + ObjVoDec(.Item("IznDen"))
+                            realIznosiDev(TekPovr) = realIznosiDev(TekPovr) + ObjVoDec(.Item("IznDev"))
+                            cOpisStavDK(TekPovr) = cOpis
 
                             ' Rows with TipDevKalk "C" feed the "car-" tax and base amounts; all
                             ' other rows feed the "dom-" ones. Danok1 pairs with ProcDDV1 and
@@ -666,8 +668,8 @@ Partial Public Class obrKniz
                                 dIznDPBrDev = dIznDPBrDev + dIzn1Poz
                                 dIznDPDomDev = dIznDPDomDev + dIzn2Poz
                             End If
-                            dToc200Vk = dToc200Vk + realIznosi(RednoPovr)
-                            dToc200VkDev = dToc200VkDev + realIznosiDev(RednoPovr)
+                            dToc200Vk = dToc200Vk + realIznosi(TekPovr)
+                            dToc200VkDev = dToc200VkDev + realIznosiDev(TekPovr)
                         Loop
                         .Close()
                     End With
