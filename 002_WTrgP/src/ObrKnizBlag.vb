@@ -299,6 +299,7 @@ Public Class ObrKnizBlag
 
             If BezGreska = False Then
                 ' Exit Function returns the default False and skips all posting.
+                OslobTekNalog(SifNal, BrNalog)
                 Exit Function
             End If
 
@@ -618,11 +619,21 @@ Public Class ObrKnizBlag
 
                             With GStavkiKnizBlag(i2)
 
-                                SrvGlk.AzStavka(.Sifra_Nal, .Broj_nal, .Datum_Nal, .RbrNalog + vsDog, .Kto, .Datum_dok, "0", "", .Sifra_OE, "", .Dolzi.ToString, .Pobaruva.ToString, .Opis, "P", "",
+                                Dim RezAz As SrvGlk.RezAzStavkaGlk = SrvGlk.AzStavka(.Sifra_Nal, .Broj_nal, .Datum_Nal, .RbrNalog + vsDog, .Kto, .Datum_dok, "0", "", .Sifra_OE, "", .Dolzi.ToString, .Pobaruva.ToString, .Opis, "P", "",
                                                 0, 0, "", "", .KojaVal, .Kurs.ToString, .Dev_Dolzi.ToString, .Dev_Pobaruva.ToString, Nothing, "", .Sifra_Div, "", "")
+                                ' A zero line comes back Izbrisano (nothing to write); only a not-saved result stops.
+                                If RezAz = SrvGlk.RezAzStavkaGlk.NeEZacuvano OrElse RezAz = SrvGlk.RezAzStavkaGlk.NeEZacuvanoGreska Then
+                                    txZaPoraki.BackColor = Color.Red
+                                    SsPrevz = True
+                                    Exit For
+                                End If
 
                                 If Kto_Anal_Kontra_Avt.Trim <> "" Then
-                                    Doknizi_Kontra_Stavki(Kto_Blag, Kto_Anal_Kontra_Avt, GStavkiKnizBlag(i2), vsDog)
+                                    If Not Doknizi_Kontra_Stavki(Kto_Blag, Kto_Anal_Kontra_Avt, GStavkiKnizBlag(i2), vsDog) Then
+                                        txZaPoraki.BackColor = Color.Red
+                                        SsPrevz = True
+                                        Exit For
+                                    End If
                                 End If
 
                             End With
@@ -640,13 +651,13 @@ Public Class ObrKnizBlag
                     ' error it is the index of the failing line.
                     txZaPoraki.Text += "Vneseni " & (i2 + vsDog).ToString & " stavki vo nalog " & SifNal & "/" & BrNalog
 
-                    ' Runs after the Try, so the order is released even when a posting step
-                    ' failed.
-                    OslobTekNalog(SifNal, BrNalog)
-
                 End If
 
             End If
+
+            ' Runs after the Try, so the order is released even when a posting step
+            ' failed or there was nothing to post.
+            OslobTekNalog(SifNal, BrNalog)
 
         Next ZapSocStav
 
@@ -862,7 +873,8 @@ Public Class ObrKnizBlag
 
 
     ''' <summary>
-    ''' Saves at RbrNalog plus the offset. Returns True only when AzStavka reports Zacuvano.
+    ''' Saves at RbrNalog plus the offset. Returns False only when AzStavka reports the line not
+    ''' saved; a zero line (Izbrisano) goes on.
     ''' </summary>
     Private Shared Function CistoZacuvajStavka(ByVal wGStavka As GStavki, ByVal wOffset_Rbr As Integer) As Boolean
         'Zacuva stavka predhodno generirana na dadeniot RbrNalog
@@ -886,8 +898,9 @@ Public Class ObrKnizBlag
 
         Dim RvalRv As Integer = 0
 
-        If SrvGlk.AzStavka(SifNal, BrNal, DatNal, RbNal, Kto, DatDok, St, DP, SifOrg, TDok, SDolzi, SPobaruva, WOpis, DevDP, BrInterenNal, RvalRv, 0, "", "",
-                           wGStavka.KojaVal, wGStavka.Kurs.ToString, wGStavka.Dev_Dolzi.ToString, wGStavka.Dev_Pobaruva.ToString, Nothing, "", wGStavka.Sifra_Div, "", "") <> SrvGlk.RezAzStavkaGlk.Zacuvano Then
+        Dim RezAz As SrvGlk.RezAzStavkaGlk = SrvGlk.AzStavka(SifNal, BrNal, DatNal, RbNal, Kto, DatDok, St, DP, SifOrg, TDok, SDolzi, SPobaruva, WOpis, DevDP, BrInterenNal, RvalRv, 0, "", "",
+                           wGStavka.KojaVal, wGStavka.Kurs.ToString, wGStavka.Dev_Dolzi.ToString, wGStavka.Dev_Pobaruva.ToString, Nothing, "", wGStavka.Sifra_Div, "", "")
+        If RezAz = SrvGlk.RezAzStavkaGlk.NeEZacuvano OrElse RezAz = SrvGlk.RezAzStavkaGlk.NeEZacuvanoGreska Then
             Return False
         End If
         Return True

@@ -1129,6 +1129,26 @@ Public Class PostavkiTests
     End Sub
 
     <Fact>
+    Public Sub PrazenBlagajnickiIzvestajNeOstanuvaZafaten()
+        Dim Prv As String = "", Vtor As String = ""
+        ' The cash statement 30/1 (seed/30-finansii.sql) has no entries: the program says so, and
+        ' the statement is not left held, so the same once more says the same, not that another
+        ' station holds it.
+        Otvori(Of WTrgP.ObrKnizBlag)("operator", {"lozinka"}, "a-knzblag",
+            Sub(e)
+                Vnesi(e, "txtSifNal", "30")
+                Vnesi(e, "txtBrNal", "1")
+                Klikni(e, "cmdObrabotka")
+                Prv = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                Klikni(e, "cmdObrabotka")
+                Vtor = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Assert.Equal("NEMA NI EDEN DOKUMENT ZA A@URIRAWE.", Prv)
+        Assert.Equal(Prv, Vtor)
+    End Sub
+
+    <Fact>
     Public Sub AvtomatskotoKontiranjeKniziUramnotezeniStavki()
         Dim Tekst As String = "", Stavki As Object = Nothing, Saldo As Object = Nothing
         Dim Tekoven As Integer
