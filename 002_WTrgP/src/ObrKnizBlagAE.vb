@@ -243,7 +243,10 @@ Public Class ObrKnizBlagAE
                         txZaPoraki.BackColor = System.Drawing.Color.Red
                     End Try
                 End If
-                If Not bGreskaVoKnizenje Then Exit Function
+                If Not bGreskaVoKnizenje Then
+                    OslobTekNalog(SifNal, BrNalog)
+                    Exit Function
+                End If
 
                 BrojOpravDok = 0
                 Dim Max As Integer = 100
@@ -329,28 +332,29 @@ Public Class ObrKnizBlagAE
                                        GstavkiOdDok(Gr1).KojaVal, GstavkiOdDok(Gr1).Kurs.ToString, GstavkiOdDok(Gr1).Dev_Dolzi.ToString,
                                        GstavkiOdDok(Gr1).Dev_Pobaruva.ToString, Nothing, "", GstavkiOdDok(Gr1).Sifra_Div, "", "")
 
-                                ' A line that is not saved is not reported, and the loop moves on
+                                ' A line that is not saved is reported, and the loop moves on
                                 ' to the next one.
-                                If RezAz <> SrvGlk.RezAzStavkaGlk.Zacuvano Then Continue For
-
+                                If RezAz <> SrvGlk.RezAzStavkaGlk.Zacuvano Then
+                                    txZaPoraki.Text &= "Stavkata " & RbrNalog.ToString & " ne e zacuvana" & vbCrLf
+                                    txZaPoraki.BackColor = System.Drawing.Color.Red
+                                    Continue For
+                                End If
+                                KolStav = KolStav + 1
                             Next
-                            ' After the loop Gr1 equals UBound + 1, the number of lines tried,
-                            ' including any that AzStavka did not save. If an exception is thrown,
-                            ' KolStav stays 0.
-                            KolStav = Gr1
+                            ' KolStav counts only the lines that AzStavka saved, including those
+                            ' saved before an exception.
                         Catch ex As Exception
                             txZaPoraki.Text &= ex.Message & vbCrLf
                             txZaPoraki.BackColor = System.Drawing.Color.Red
 
                         End Try
                         txZaPoraki.Text &= "Vneseni " & KolStav.ToString & " stavki vo nalog " & SifNal & "/" & BrNalog
-                        ' Releases the lock taken by ZafatiNalog once the insert loop has
-                        ' finished.
-                        OslobTekNalog(SifNal, BrNalog)
 
                     End If
 
                 End If '//RezKas
+                ' Releases the lock taken by ZafatiNalog, whether or not any line was inserted.
+                OslobTekNalog(SifNal, BrNalog)
             End If '//zafati nalog
         Next  '//povtorno zemanje nalog
         ' This message also appears when the order could not be locked, because RezKas is only set
@@ -394,13 +398,13 @@ Public Class ObrKnizBlagAE
         End If
         If wKasDok.P_I = "P" Then
             NapraviGStav(wGstavkiOdDok, wKasSmetka, "600", wKasDok.Dolzi, wKasDok.Pobaruva, txtSifNal.Text, txtBrNal.Text, DatNal, RbrNal,
-                wKasDok.KojaVal, wKasDok.Dev_Pobar, wKasDok.Dev_Dolzi, "", DatNal, Opis)
+                wKasDok.KojaVal, wKasDok.Dev_Dolzi, wKasDok.Dev_Pobar, "", DatNal, Opis)
 
             If wKasDok.KasaGrupa = "PAR" Or wKasDok.KasaGrupa = "BIF" Or wKasDok.KasaGrupa = "UGO" Or wKasDok.KasaGrupa = "BEX" Then
-                ' Divides Dolzi by 1.18 and rounds to 2 places; for example, Dolzi 100.00 gives
-                ' 84.75 on account 26010. The revenue line below gets the remainder of 15.25, so
-                ' the credits always add up to Dolzi.
-                dDDV = CDec(System.Math.Round(wKasDok.Dolzi / 1.18, 2))
+                ' Takes Dolzi less Dolzi divided by 1.18 and rounded to 2 places; for example,
+                ' Dolzi 100.00 gives 15.25 on account 26010. The revenue line below gets the
+                ' remainder of 84.75, so the credits always add up to Dolzi.
+                dDDV = wKasDok.Dolzi - CDec(System.Math.Round(wKasDok.Dolzi / 1.18, 2))
                 NapraviGStav(wGstavkiOdDok, "26010", "600", 0, dDDV, txtSifNal.Text, txtBrNal.Text, DatNal, RbrNal,
                 "", 0, 0, "", DatNal, Opis)
             End If
@@ -417,8 +421,8 @@ Public Class ObrKnizBlagAE
             ' 10201 otherwise. Opis keeps the text chosen for the group above.
             If wKasDok.TipBlag = "KAR" Then wKasSmetka = "10210" Else wKasSmetka = "10201"
             'Pobaruvanje
-            NapraviGStav(wGstavkiOdDok, wKasSmetka, "600", wKasDok.Pobaruva, wKasDok.Pobaruva, txtSifNal.Text, txtBrNal.Text, DatNal, RbrNal,
-                wKasDok.KojaVal, wKasDok.Dev_Pobar, wKasDok.Dev_Dolzi, "", DatNal, Opis)
+            NapraviGStav(wGstavkiOdDok, wKasSmetka, "600", wKasDok.Dolzi, wKasDok.Pobaruva, txtSifNal.Text, txtBrNal.Text, DatNal, RbrNal,
+                wKasDok.KojaVal, wKasDok.Dev_Dolzi, wKasDok.Dev_Pobar, "", DatNal, Opis)
         End If
     End Sub
 
