@@ -281,7 +281,7 @@ Partial Public Class ObrKnizDP
 
             ' If the delete failed, nothing new is posted for this order, so new entries are never
             ' mixed with old ones.
-            If AvtoPren = False Then Exit Function
+            If AvtoPren = False Then OslobTekNalog(wSifNal, wBrNal) : Exit Function
             BrojNaStavkiVoNal = 0
             iVoTranz = 100
             ' The array starts with 101 slots and grows by 100 whenever the next row would not
@@ -382,6 +382,7 @@ Partial Public Class ObrKnizDP
                                 AzurKomanda.Parameters.Add(New SqlParameter("@BrDokOd", DBNull.Value))
                                 AzurKomanda.Parameters.Add(New SqlParameter("@BrDokDo", DBNull.Value))
 
+                                MatDokum = New MatDokumenti : MatDokum.Datum_Dok = LinKasDok(i).Datum_Dok
                                 DSIPodaci = AzurKomanda.ExecuteReader
                                 If DSIPodaci.Read Then
                                     MatDokum.sOEDok = Convert.ToString(DSIPodaci!Sifra_OE)
@@ -477,6 +478,7 @@ Partial Public Class ObrKnizDP
                     OslobTekNalog(wSifNal, wBrNal)
                 End If
             End If
+            If wCommand Is Nothing Then OslobTekNalog(wSifNal, wBrNal)
         End If
         If ImaZapis = False Then
             txtPor.Text &= vbCrLf & "NEMA NI EDEN DOKUMENT ZA A@URIRAWE"
@@ -500,10 +502,10 @@ Partial Public Class ObrKnizDP
             .Sifra_Nal = SifNal
             .Broj_Nal = TekBrNal
             If .Podigni(True, PodigniOpcii.Postoecki, Greska) = False Then
-                txZaPoraki.Text = resTek.GetStrRob("otvorinal")
+                txZaPoraki.Text &= resTek.GetStrRob("otvorinal") & vbCrLf
                 Return False
             ElseIf .Sts_kniz = "D" Then
-                txZaPoraki.Text = resTek.GetStrRob("proknal")
+                txZaPoraki.Text &= resTek.GetStrRob("proknal") & vbCrLf
                 Return False
             End If
             DatNal = .Datum_Nal
