@@ -61,7 +61,9 @@ Partial Public Class ObrKnizPromet
                 TekstPoraki.Text = "Otvoreni se stavkite"
             End With
         Catch ex As Exception
-            trSQL.Rollback()
+            If trSQL IsNot Nothing Then
+                trSQL.Rollback()
+            End If
             MsgBox(ex.ToString)
         End Try
 
@@ -167,7 +169,9 @@ Partial Public Class ObrKnizPromet
             Exit Sub
         End If
 
-        ZafatiNalog(Nothing, txtSifNal.Text.Trim(), txtBrNal.Text.Trim())
+        If Not ZafatiNalog(TekstPoraki, txtSifNal.Text.Trim(), txtBrNal.Text.Trim()) Then
+            Exit Sub
+        End If
 
         '################################################
         '###     AZURIRAJ  ZAGLAVJE  I STAVKI         ###            
@@ -258,12 +262,13 @@ Partial Public Class ObrKnizPromet
         Dim aRspeh As Boolean = True
         ' Line numbers continue after the highest Rbr already in the order. For example, with an
         ' existing max of 12 and three non-zero lines, they get 13, 14 and 15.
-        Dim MaxVal As Integer = OdrediBrNal(txtSifNal.Text.Trim(), txtBrNal.Text.Trim())
+        Dim MaxVal As Integer
         iMax = 0
-        iMax += MaxVal
 
         Dim StDolzi, StPobaruva As Decimal
         Try
+            MaxVal = OdrediBrNal(txtSifNal.Text.Trim(), txtBrNal.Text.Trim())
+            iMax += MaxVal
             trSQL = cn.BeginTransaction
 
             For i = 0 To UBound(bStavki)
@@ -494,7 +499,7 @@ Partial Public Class ObrKnizPromet
             End With
 
         Catch ex As Exception
-
+            Throw
         End Try
         Return MaxVal
 
