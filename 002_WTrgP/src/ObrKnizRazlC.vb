@@ -188,6 +188,7 @@ Public Class ObrKnizRazlC
         ' rules are rebuilt for each unit.
         If txtGrOrgEd.Text <> "" Then
             Dim BazaGrOrg As New BazaGrOrg
+            brGrOE = -1
             With BazaGrOrg
                 If .Podigni(txtGrOrgEd.Text, PodigniOpcii.Postoecki, greska) Then
                     brGrOE = UBound(.OrgEdinici)
@@ -476,7 +477,7 @@ Public Class ObrKnizRazlC
                                                  KomBaraj1.Datum_Nal.Year <> MatDok(nBrs).Datum_Dok.Year Then
                                                     txtZaPor.Text = txtZaPor.Text & "dok. " & UnvFormat.OeDokBroj(MatDok(nBrs).sOEDok, TekNalog(0).iTipDok.ToString, MatDok(nBrs).sBrDok)
                                                     If TekParam.Drzava = "HR" OrElse TekParam.Drzava = "SR" OrElse TekParam.Drzava = "CG" Then
-                                                        txtZaPor.Text = txtZaPor.Text & "nije azuriran posto datum naloga je iz drugog meseca"
+                                                        txtZaPor.Text = txtZaPor.Text & "nije azuriran posto datum naloga je iz drugog meseca" & vbNewLine
                                                     Else
                                                         txtZaPor.Text = txtZaPor.Text & "ne e a`uriran bidejki datumot na nalogot e vo drug mesec" & vbNewLine
                                                     End If
@@ -521,6 +522,8 @@ Public Class ObrKnizRazlC
 
                                                 End Try
                                                 bsemi = False
+                                                ima = False
+                                                Exit For
 
                                             End If
 
@@ -738,7 +741,7 @@ Public Class ObrKnizRazlC
                             If .Sts_kniz = "D" Then
                                 txtZaPor.Text = txtZaPor.Text & "NALOGOT " & _
                                 Nalozi(bprivnum).iSifNal & "/" & _
-                                Convert.ToString(Nalozi(bprivnum).iBrNal) & _
+                                Convert.ToString(.Broj_Nal) & _
                                 " E ZATVOREN I NE E IZVRSENO AZURIRANJE ZA OVOJ TIP" & vbNewLine
                             Else
                                 Nalozi(bprivnum).DatNal = .Datum_Nal
