@@ -119,7 +119,7 @@ Public Class ObrKnizRazlFin
 		Dim ArrOE() As String
 		Dim wZatvNal As Boolean = False
 		Dim bGreska As Greski
-		Dim Max As Integer
+		Dim Max As Integer = -1
 		If txtGrOrgEd.Text <> "" Then
 			Dim bGrOrg As New BazaGrOrg
 			If bGrOrg.Podigni(txtGrOrgEd.Text, PodigniOpcii.Postoecki, bGreska) Then
@@ -276,6 +276,7 @@ Public Class ObrKnizRazlFin
 				' GstavkiOd must start as Nothing, because NapraviGStav signals a failed account
 				' lookup by leaving it Nothing.
 				Erase GstavkiOd
+				bDaliKniz = True
 				NapraviGStav(GstavkiOd, SAvtKont, RazlFin(wiRazlFin), ArrRazlFin, MaxRBRNal, wPorAktivnosti, ArtKontMap)
 				If GstavkiOd Is Nothing Then
 					bDaliKniz = False
@@ -533,17 +534,23 @@ Public Class ObrKnizRazlFin
 				If MAvtKont(i).Po_Art_Kto = "D" Then
 					For j = 0 To UBound(RazlFinZaRedenj)
 						If RazlFinZaRedenj(j).Sifra_OE = EdenBroj.Sifra_OE AndAlso RazlFinZaRedenj(j).Broj_RazlFin = EdenBroj.Broj_RazlFin Then
-							DodajGstavkiOdDok(GstavkiOdDok, MAvtKont(i), RazlFinZaRedenj(j), wTekRbr, OpisGstav, bAvtKontArtMap)
+							If Not DodajGstavkiOdDok(GstavkiOdDok, MAvtKont(i), RazlFinZaRedenj(j), wTekRbr, OpisGstav, bAvtKontArtMap) Then
+								Exit Sub
+							End If
 						End If
 					Next j
 				Else
-					DodajGstavkiOdDok(GstavkiOdDok, MAvtKont(i), tmpRazlFin, wTekRbr, OpisGstav, bAvtKontArtMap)
+					If Not DodajGstavkiOdDok(GstavkiOdDok, MAvtKont(i), tmpRazlFin, wTekRbr, OpisGstav, bAvtKontArtMap) Then
+						Exit Sub
+					End If
 				End If
 			Else
 				For j = 0 To UBound(TekRazlFin)
 					If TekRazlFin(j).Sifra_OE = EdenBroj.Sifra_OE AndAlso TekRazlFin(j).Broj_RazlFin = EdenBroj.Broj_RazlFin Then
 						If TekRazlFin(j).Posn = MAvtKont(i).POsn Then
-							DodajGstavkiOdDok(GstavkiOdDok, MAvtKont(i), TekRazlFin(j), wTekRbr, OpisGstav, bAvtKontArtMap)
+							If Not DodajGstavkiOdDok(GstavkiOdDok, MAvtKont(i), TekRazlFin(j), wTekRbr, OpisGstav, bAvtKontArtMap) Then
+								Exit Sub
+							End If
 						End If
 					End If
 				Next j
@@ -685,11 +692,13 @@ Public Class ObrKnizRazlFin
 				Dim bKonto As New BazaAnal
 				If bKonto.Podigni(KontoOdAvtKont, PodigniOpcii.Postoecki, bGreska) Then
 					If bKonto.Sufiks_Avt = "" Then
-						Call MessageBox.Show("morasufixkto", KontoOdAvtKont)
+						Call Msg.Por("morasufixkto", KontoOdAvtKont)
 						Return False
 					Else
 						NaKonto = KontoOdAvtKont + bKonto.Sufiks_Avt
 					End If
+				Else
+					Return False
 				End If
 			End If
 			Return True
