@@ -103,7 +103,7 @@ Public Class ObrKomercUsl
             Msg.Por("vnkom")
             Exit Sub
         End If
-        ' This is False when no customer is loaded, and then the typed values stay on screen.
+        ' This is False when no customer is loaded or the save fails, and then the typed values stay on screen.
         ' Otherwise they are saved and the screen is reset.
         If CistoPotvrdi() = False Then Exit Sub
         BlanPolinja()
@@ -177,6 +177,8 @@ Public Class ObrKomercUsl
             ' False keeps the code and name as typed, and only the contract fields are
             ' overwritten. The date lookup below runs even if the load failed.
             DodeliOdBazaKom(False)
+        Else
+            MojKomint = Nothing
         End If
         NajdiPoslDatumOpstiUslovi()
     End Sub
@@ -236,7 +238,7 @@ Public Class ObrKomercUsl
 
         End With
 
-        Return True
+        Return wStatus
     End Function
 
     Private Sub BlanPolinja()
