@@ -149,7 +149,8 @@ Public Class ObrKomercUslTip
         ' channel's date.
         OvozmKontroli(False)
         NajdiPoslDatumOpstiUslovi()
-        OvozmKontroli(True)
+        ' They come back on only when the lookup left no message.
+        OvozmKontroli(TekstPoraki.Text = "")
     End Sub
 
     Private Sub NajdiPoslDatumOpstiUslovi()
