@@ -74,13 +74,14 @@ Public Class ObrKon1Psion
         ' The export has to finish first, because the batch job started next loads the file it
         ' writes.
         EdenEksportiraj()
-        DosEdenSraboti(txtOrgEd.Text, txtAltOrgEd.Text)
+        If iGreska = 0 Then DosEdenSraboti(txtOrgEd.Text, txtAltOrgEd.Text)
         ActiveControl = cmdKraj
     End Sub
 #End Region
 
 #Region " Transfer na Podatoci od DOS "
     Private Sub EdenEksportiraj()
+        iGreska = 0
 
         Try
             With cmdVoDB
@@ -117,8 +118,9 @@ Public Class ObrKon1Psion
             End With
 
         Catch ex As Exception
-            ' Any error skips the remaining steps, and IzvrsiObrabotka still starts the batch file
-            ' afterwards.
+            ' Any error skips the remaining steps, and IzvrsiObrabotka then does not start the
+            ' batch file.
+            iGreska = 1
             MessageBox.Show(ex.Message)
         End Try
 
