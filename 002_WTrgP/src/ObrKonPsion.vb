@@ -58,12 +58,14 @@ Public Class ObrKonPsion
 
     Protected Overrides Sub IzvrsiObrabotka()
         Eksportiraj()
-        DosSraboti()
+        If iGreska = 0 Then DosSraboti()
         Me.ActiveControl = Me.cmdKraj
     End Sub
 
     Private Sub Eksportiraj()
         Dim CommandStr As String
+        Dim Kreirani As Boolean = False
+        iGreska = 0
         Try
             With Me
                 ' Global ## tables are used because bcp runs as a separate process with its own
@@ -87,6 +89,7 @@ Public Class ObrKonPsion
                     .CommandType = CommandType.Text
                     .CommandText = "CREATE TABLE ##TMPBROJ (Sifra_OE smallint, Broj_FRA int, Broj_KAS int)"
                     .ExecuteNonQuery()
+                    Kreirani = True
                     .CommandText = "CREATE TABLE ##DOKRBROJ (Sifra_OE smallint, Broj_FRA int)"
                     .ExecuteNonQuery()
 
@@ -313,7 +316,24 @@ Public Class ObrKonPsion
                 End With
             End With
         Catch ex As Exception
+            iGreska = 1
+            ' Only tables this run began to create are dropped; those of another station that is
+            ' exporting at the same time stay.
+            If Kreirani Then BrisiTmpTabeli()
             MessageBox.Show(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub BrisiTmpTabeli()
+        Dim ime As String
+        Try
+            cmdVoDB.CommandType = CommandType.Text
+            cmdVoDB.Parameters.Clear()
+            For Each ime In New String() {"##TMPBROJ", "##DOKRBROJ", "##FINBROJ", "##TMPKOMINT", "##TMPKomVk", "##TMPKomDosp", "##TMPART", "##TMPBRAND", "##TMPProd", "##TMPNepl", "##TMPZaliha", "##TMPBarKod"}
+                cmdVoDB.CommandText = "IF OBJECT_ID('tempdb.." & ime & "') IS NOT NULL DROP TABLE " & ime
+                cmdVoDB.ExecuteNonQuery()
+            Next
+        Catch
         End Try
     End Sub
 
