@@ -65,7 +65,6 @@ Public Class ObrKonfDat
             ' text, e.g. "12/31/" followed by the current year minus one.
             DatVre.NapraviDatumMDY("12/31/" + (Date.Today.Year - 1).ToString, dat)
             Me.txtZatvoreno_Do.Value = dat
-            MsgBox(dat)
         Catch r As Exception
             MsgBox(r.Message)
             ' If that text cannot be turned into a date, use the day before PrvDatumGod of today.
@@ -80,6 +79,7 @@ Public Class ObrKonfDat
 
     Protected Overrides Sub IzvrsiObrabotka()
         Dim cmd As SqlCommand = New SqlCommand
+        Dim zacuvano As Boolean = False
         Dim trag As SqlTransaction
 
         Try
@@ -114,6 +114,7 @@ Public Class ObrKonfDat
 
             End With
 
+            zacuvano = True
             Me.TekstPoraki.Text = resTek.GetStrRob("uspesno")
 
         Catch ex As Exception
@@ -124,9 +125,11 @@ Public Class ObrKonfDat
 
         End Try
 
-        ' This runs after the save even when the save failed, and its own message replaces the
-        ' save's message.
+        ' This runs after the save even when the save failed. A failed save keeps its own message.
         Me.KreirajConstraint()
+        If Not zacuvano Then
+            Me.TekstPoraki.Text = resTek.GetStrRob("neuspesno")
+        End If
 
 
     End Sub

@@ -602,6 +602,14 @@ Public Class PostavkiTests
     End Sub
 
     <Fact>
+    Public Sub KonfiguracijataNaDatumiSeOtvoraBezPoraka()
+        ' a-konfdat opened on an ordinary day shows the screen alone, with no box of its default date.
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrKonfDat)("operator", {"lozinka"}, "a-konfdat",
+            Sub(e) Klikni(e, "cmdKraj"))
+        Assert.Empty(Poraki)
+    End Sub
+
+    <Fact>
     Public Sub NalogotSePrenumeriraSoNegovitePromeni()
         Dim Smeni = Function(Od As String, Vo As String) Otvori(Of WTrgP.ObrSmeniBrNal)("operator", {"lozinka"}, "a-smenibrnal",
             Sub(e)
