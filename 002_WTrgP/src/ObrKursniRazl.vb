@@ -460,7 +460,7 @@ Public Class ObrKursniRazl
 
     Private Sub cmdPrik_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrik.Click
         Dim Cmd As New System.Data.SqlClient.SqlCommand
-        Dim Rez As System.Data.SqlClient.SqlDataReader
+        Dim Rez As System.Data.SqlClient.SqlDataReader = Nothing
         Dim Razlika As Decimal, NovaLinija() As String, MwsMzs As Decimal, Str As String, MwsMzsGLK As Decimal, TotalDol As Decimal = 0, TotalPob As Decimal = 0
 
         If chSamoSint.Checked Then ' Samo salda od GLK.
@@ -546,7 +546,7 @@ Public Class ObrKursniRazl
             lstStavki.ZavrsiCrtanjeBezFokus()
             lstStavki.PocniBezFokus()
         Catch ex As Exception
-
+            If Rez IsNot Nothing AndAlso Not Rez.IsClosed Then Rez.Close()
             MessageBox.Show(ex.Message)
         End Try
     End Sub
