@@ -338,6 +338,7 @@ Public Class ObrMMOZalPoOrg
                 .Close()
             End With
         Catch ex As System.Exception
+            MsgBox(ex.Message)
         End Try
         ' A blank row is always added after the loaded rows so a new article can be entered.
         ' This also happens when nothing was read.
@@ -421,6 +422,7 @@ Public Class ObrMMOZalPoOrg
 
                         End Try
                         MsgBox(exx.Message)
+                        cmdObrabotka.Enabled = True
                         Exit Sub
                     End Try
 
@@ -458,6 +460,7 @@ Public Class ObrMMOZalPoOrg
 
                             End Try
                             MsgBox(exx.Message)
+                            cmdObrabotka.Enabled = True
                             Exit Sub
                         End Try
                     End If
@@ -467,6 +470,9 @@ Public Class ObrMMOZalPoOrg
                         Trans.Rollback()
                     Catch exx As Exception
                     End Try
+                    MsgBox(ex.Message)
+                    cmdObrabotka.Enabled = True
+                    Exit Sub
                 End Try
             End If
         Next
@@ -489,12 +495,12 @@ Public Class ObrMMOZalPoOrg
 
         Dim i As Integer
         Dim sInd As String
-        Dim VrBoja, VrVel As Integer
+        Dim VrBoja, VrVel As String
         For i = 1 To bBroj
             sInd = Konv.ObjVoStr(lstOptZalOE.Pole("art", i))
             If TekParam.DaliPelveLin = "D" Then
-                VrBoja = Konv.ObjVoInt(lstOptZalOE.Pole("boja", i))
-                VrVel = Konv.ObjVoInt(lstOptZalOE.Pole("vel", i))
+                VrBoja = lstOptZalOE.Pole("boja", i)
+                VrVel = lstOptZalOE.Pole("vel", i)
             End If
             If sInd <> "" Then
                 With cmd
@@ -505,8 +511,8 @@ Public Class ObrMMOZalPoOrg
                     .Parameters.Add(New SqlParameter("@Sifra_Oe", Konv.ObjVoInt(txtOrgEd.Text)))
                     .Parameters.Add(New SqlParameter("@Sifra_Art", sInd))
                     If TekParam.DaliPelveLin = "D" Then
-                        .Parameters.Add(New SqlParameter("@Sifra_Boja", VrBoja))
-                        .Parameters.Add(New SqlParameter("@Sifra_Velic", VrVel))
+                        .Parameters.Add(New SqlParameter("@Sifra_Boja", IIf(VrBoja = "", DBNull.Value, VrBoja)))
+                        .Parameters.Add(New SqlParameter("@Sifra_Velic", IIf(VrVel = "", DBNull.Value, VrVel)))
                     End If
                     .ExecuteNonQuery()
                 End With
