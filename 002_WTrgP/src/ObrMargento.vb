@@ -71,7 +71,7 @@ Public Class ObrMargento
         End If
 
         ' "D" marks the last document as already used for collecting points.
-        If Iskoristena.ToUpper = "D" Then
+        If ObjVoStr(Iskoristena).ToUpper = "D" Then
             Msg.Por("iskoristeni-poeni")
             Me.Close()
             Return
@@ -110,7 +110,7 @@ Public Class ObrMargento
     Private Sub frmAbout_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown, txtSoberi.KeyDown, txtStorno.KeyDown, txtIskoristi.KeyDown
         ' Shortcut keys are handled both on the form and in each text box.
         If e.KeyCode = Keys.F3 Then
-            Sobiraj()
+            btnSobiraj_Click(btnSobiraj, EventArgs.Empty)
         ElseIf e.KeyCode = Keys.F4 Then
             Storno()
         ElseIf e.KeyCode = Keys.F5 Then
@@ -402,6 +402,7 @@ Public Class ObrMargento
             End If
             dr.Close()
         Catch exp As Exception
+            MsgBox(exp.ToString)
             Try
                 dr.Close()
 
@@ -421,7 +422,7 @@ Public Class ObrMargento
     End Function
 
     ''' <summary>
-    ''' Errors are ignored here, so the caller's local flag is set even if the database write fails.
+    ''' Errors are shown here, but the caller's local flag is set even if the database write fails.
     ''' </summary>
     Private Sub ZapisiIskoristena()
         Dim Cmd As New SqlClient.SqlCommand
@@ -438,6 +439,7 @@ Public Class ObrMargento
             End With
 
         Catch exp As Exception
+            MsgBox(exp.ToString)
 
         End Try
     End Sub
