@@ -964,9 +964,9 @@ Public Class ObrMarkEDINarac
                     wkomint = MojList.Pole("sifkup", KolkuviRed).Trim
                     wSifOE1 = MojList.Pole("sifoe", KolkuviRed).Trim
 
-                    wSifNar1 = MojList.Pole("sifdok", KolkuviRed).Trim
+                    wSifNar1 = MojList.Pole("sifnar", KolkuviRed).Trim
 
-                    wBrNar1 = MojList.Pole("brdok", KolkuviRed).Trim
+                    wBrNar1 = MojList.Pole("brnar", KolkuviRed).Trim
                     Dim wIznos As Decimal
                     wIznos = Konv.TxtVoDec(MojList.Pole("iznos", KolkuviRed))
                     If wSifStsNar <> "" Then JeOK = DozvLimit(wkomint, Konv.ObjVoDec(MojList.Pole("iznos", KolkuviRed)), wSifOE1, wSifNar1, wBrNar1)
@@ -981,7 +981,7 @@ Public Class ObrMarkEDINarac
                     If JeOK Then
                         If wSifStsNar <> "" Then JeOK = PostaviStatus(wSifStsNar, wNarId, Nothing, Nothing)
                     Else
-                        wPoraka = resTek.GetStrRob("nar-pocnat-dokr").Replace("__", Konv.ObjVoStr(MojList.Pole("oedokbroj", KolkuviRed)))
+                        wPoraka = resTek.GetStrRob("nar-pocnat-dokr").Replace("__", Konv.ObjVoStr(MojList.Pole("oenarbroj", KolkuviRed)))
                         wPoraka &= " " & DokZ
                         Msg.Kazi(EkranOpst.PrefixNeKod & wPoraka)
                     End If
@@ -1049,7 +1049,7 @@ Public Class ObrMarkEDINarac
                 ' single empty entry, which the ElseIf below catches.
                 OpredeliDivizija(Podat, wSifOE, wSifNar, wBrNar)
 
-                If UBound(Podat) > 1 Then
+                If UBound(Podat) > 0 Then
                     Msg.Por("artrazldiv", "Komint: " & wSifKup)
                     DozvLimit = False
                     Exit Function
@@ -1131,6 +1131,7 @@ Public Class ObrMarkEDINarac
             SqlCit.Close()
 
         Catch ex As Exception
+            If SqlCit IsNot Nothing AndAlso Not SqlCit.IsClosed Then SqlCit.Close()
             MessageBox.Show(ex.Message)
         End Try
     End Sub
