@@ -163,8 +163,8 @@ Public Class ObrMarkIspLista
         Dim wLista As String
         Dim wStLista As String
         ' Each row whose list number differs from the stored one goes through its own transaction
-        ' in ProbajStaviLista. The loop stops one row before the end of the table.
-        For k As Integer = 0 To TekTabela.Rows.Count - 2
+        ' in ProbajStaviLista. The loop covers every row of the table.
+        For k As Integer = 0 To TekTabela.Rows.Count - 1
             Dim wRow As DataRow = TekTabela.Rows(k)
             wLista = Konv.ObjVoStr(wRow("identif_br")).Trim
             wStLista = Konv.ObjVoStr(wRow("stidentif_br")).Trim
@@ -500,6 +500,7 @@ Public Class ObrMarkIspLista
                 wTrans.Commit()
             Else
                 wTrans.Rollback()
+                JaviGreska("Ne e zapisana listata za dokument " & UnvFormat.OeDokBroj(wSifOe, wSifDok, wBrojDok) & " " & wGreska.Poraka, False)
             End If
         Catch ex As Exception
             Try
@@ -507,6 +508,7 @@ Public Class ObrMarkIspLista
             Catch ex1 As Exception
             End Try
             wOk = False
+            JaviGreska(ex.Message, False)
         End Try
 
         Return wOk
