@@ -42,6 +42,7 @@ Public Class ObrNovaVerzija
     Protected Overrides Sub IzvrsiObrabotka()
 
         Try
+            If ProcessObj IsNot Nothing Then ProcessObj.Dispose()
             ProcessObj = New System.Diagnostics.Process
 
             ' You have to specify the executable of the program
