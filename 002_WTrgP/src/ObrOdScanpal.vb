@@ -151,6 +151,9 @@ Public Class ObrOdScanpal
                 End With
             End Try
         End If
+        If DbfCn IsNot Nothing AndAlso DbfCn.State = CInt(ADODB.ObjectStateEnum.adStateOpen) Then
+            DbfCn.Close()
+        End If
         DbfCn = Nothing
         ' This shows only whether the source could be reached. Errors during the import are
         ' written to TekstPoraki but do not clear it.
@@ -308,6 +311,9 @@ Public Class ObrOdScanpal
             MessageBox.Show(exp.Message)
             Rez.Uspeh = False
         Finally
+            If rs.State = CInt(ADODB.ObjectStateEnum.adStateOpen) Then
+                rs.Close()
+            End If
             rs = Nothing
             CmdObj = Nothing
         End Try
@@ -317,7 +323,9 @@ Public Class ObrOdScanpal
         Rez.Vreme = TimeDodadeno
 
         With TekstPoraki
-            .Text &= vbCrLf & resTek.GetStrRob("uspesno")
+            If Rez.Uspeh Then
+                .Text &= vbCrLf & resTek.GetStrRob("uspesno")
+            End If
         End With
 
         Return Rez
@@ -367,6 +375,7 @@ Public Class ObrOdScanpal
             Rez.Uspeh = False
         Else
             Rez.Uspeh = True
+            Rez.VkZapisi = SiteZapisi.Length
         End If
         Try
             If Rez.Uspeh Then
@@ -417,6 +426,7 @@ Public Class ObrOdScanpal
                         If ZemiKolic = "D" Then
                             If Zap.Length <= TekParam.ArtSir + 10 Then
                                 PomKol = 0
+                                OpcDok = 0
                             Else
                                 PomKol = Konv.TxtVoDec(Zap.Substring(TekParam.ArtSir, 9))
                                 OpcDok = Konv.TxtVoInt(Zap.Substring(TekParam.ArtSir + 10))
