@@ -285,7 +285,7 @@ Public Class ObrOdobrenija
         Dim f As Integer
         Dim wSpecOdobr As String
         Dim PosDozC2 As Integer = 0
-        Dim drpDoc As SqlClient.SqlDataReader
+        Dim drpDoc As SqlClient.SqlDataReader = Nothing
         Dim KoiCeniKup As String = ""
 
         ' This turns each character of the setting into a comma-separated list. Example: "ABC"
@@ -485,6 +485,9 @@ Public Class ObrOdobrenija
             End With
 
         Catch ex As Exception
+            If drpDoc IsNot Nothing AndAlso Not drpDoc.IsClosed Then
+                drpDoc.Close()
+            End If
             TekstPoraki.Text = TekKup & ": " & "Greska vo presmetka na odobrenija"
             TekstPoraki.BackColor = Color.Red
             Exit Sub
