@@ -66,6 +66,7 @@ Public Class ObrOslobodiDok
     Protected Overrides Sub DrugoLoad()
 
         Dim fontNum As New System.Drawing.Font(TekProm.fontTekNum, 11)
+        fontNum.Dispose()
 
         TekstPoraki.Height = 50
         Me.ActiveControl = txtSifra_Oe
