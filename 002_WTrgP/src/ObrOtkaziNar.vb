@@ -213,7 +213,9 @@ Public Class ObrOtkaziNar
 
             End With
 
-            DajStavNar(MoiStavkiNar)
+            If Not DajStavNar(MoiStavkiNar) Then
+                Exit Sub
+            End If
             With MoNarZatv
 
                 .Stavki = MoiStavkiNar
@@ -223,6 +225,7 @@ Public Class ObrOtkaziNar
 
                 If .Zacuvaj(Greski) Then
                     TekstPoraki.Text = "VNESENO E OTKAZUVANJE ZA NARACKATA SO broj " + UnvFormat.OeDokBroj(.Sifra_oe, .Sifra_Nar, .Broj_Nar)
+                    OdPocetok()
                 Else
                     TekstPoraki.Text = "NARACKATA ZA OTKAZUVANJE NE SE ZACUVA"
                 End If
@@ -420,6 +423,7 @@ Public Class ObrOtkaziNar
 
                 If .SostObj = SostDataObj.DefiniranOdBaza Then
                     lblSifkom.Text = .Sifra_Kup
+                    lblImeKom.Text = ""
 
                     ' The customer name is filled only when the customer code exists.
                     If .Sifra_Kup <> "" Then
@@ -445,6 +449,11 @@ Public Class ObrOtkaziNar
                         End If
                     End If
 
+                Else
+                    lblSifkom.Text = ""
+                    lblImeKom.Text = ""
+                    lblDDatDok.Text = ""
+                    lstStavki.BrisiLista()
                 End If
 
             End With
@@ -581,6 +590,8 @@ Public Class ObrOtkaziNar
             End If
 
         Catch ex As Exception
+            lstStavki.BrisiLista()
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
