@@ -166,11 +166,15 @@ Public Class ObrOtkupMleko
 
         If txtSifraArt.Text = "" Then
             Por("VnArt")
+            cmdObrabotka.Enabled = True
             Exit Sub
         End If
 
         OdrediPodZaArt(txtSifraArt.Text, wPosn, wSifTar, wCena, wDanCena)
-        If Not ProvTipDok(Konto) Then Exit Sub
+        If Not ProvTipDok(Konto) Then
+            cmdObrabotka.Enabled = True
+            Exit Sub
+        End If
 
         wBrNev = 0
         wBrAzu = 0
