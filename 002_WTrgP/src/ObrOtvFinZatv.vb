@@ -180,6 +180,14 @@ Partial Public Class ObrOtvFinZatv
           lblIznos.Text = Format(.Dolzi + .Pobaruva, "##,###,###,###.00")
           lblZatvIzn.Text = Format(.PlatDolzi + .PlatPobar, "##,###,###,###.00")
           DodeliStavki(MojaBDok)
+        Else
+          lblSifkom.Text = ""
+          lblImeKom.Text = ""
+          lblDDatDok.Text = ""
+          lblDDatDosp.Text = ""
+          lblIznos.Text = ""
+          lblZatvIzn.Text = ""
+          lstStavki.BrisiLista()
         End If
       End With
     End If
