@@ -187,6 +187,7 @@ Public Class ObrOtvKniz
                 ReDim DokrzbID(0)
                 TekSifUsl = -1
                 TipSif = -1
+                BrStav = -1
                 MaxTekBroj = 20
                 ReDim ListaDokrID(BrDev)
                 VnesLog = True
