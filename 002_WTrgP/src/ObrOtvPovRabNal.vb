@@ -221,6 +221,10 @@ Public Class ObrOtvPovRabNal
 		If BrojStavki > 0 Then
 			BrojStavki1 = -1
 			For i = 0 To BrojStavki - 1
+				BrojStav = MojList.Pole("sifart", i + 1).Trim
+				SifArtStav = MojList.Pole("sifartsurov", i + 1).Trim
+				LotStav = MojList.Pole("lot", i + 1).Trim
+				AltKolicStav = Konv.TxtVoDec(MojList.Pole("broevi", i + 1))
 				If SifArtStav <> "" Then
 					If BrojStav <> "" AndAlso AltKolicStav <> 0 AndAlso SifArtStav <> "" AndAlso LotStav <> "" Then
 						BrojStavki1 += 1
@@ -255,10 +259,10 @@ Public Class ObrOtvPovRabNal
 								Dim gRabN(0) As BazaRabN.RabNStavki
 
 								bRabN.Sifra_OeTros = SifOeTros
-								' Each order takes the number after bBrSost. After a save, bBrSost
-								' becomes that number, so a starting value of 100 gives orders
-								' 101, 102 and so on.
-								bRabN.BrojRabN = Konv.ObjVoStr(bBrSost + 1)
+								' Each order takes the number in bBrSost. After a save, bBrSost
+								' becomes the next number, so a starting value of 100 gives orders
+								' 100, 101 and so on.
+								bRabN.BrojRabN = Konv.ObjVoStr(bBrSost)
 								bRabN.Sifra_OeProiz = SifOeProiz
 								bRabN.Sifra_Art = BrojStav
 								bRabN.Sifra_Art_Sur = SifArtStav
@@ -285,13 +289,15 @@ Public Class ObrOtvPovRabNal
 										ReDim Preserve IzmPol(Bizv + 10)
 									End If
 									IzmPol(Bizv - 1) = bRabN.BrojRabN
-									bBrSost = Konv.ObjVoInt(bRabN.BrojRabN)
+									bBrSost = Konv.ObjVoInt(bRabN.BrojRabN) + 1
 									' Only saved rows have their codes and lot cleared. A row
 									' whose save failed keeps its values in the grid.
 									MojList.Stavi("sifart", i + 1, "")
 									MojList.Stavi("sifartsurov", i + 1, "")
 
 									MojList.Stavi("lot", i + 1, "")
+								Else
+									bImaGreska = True
 								End If
 							End If
 						End If
@@ -329,7 +335,7 @@ Public Class ObrOtvPovRabNal
 			End If
 		End If
 
-		' The form is reset only when at least one order was saved. Otherwise the grid stays as
+		' The form is reset only when at least one order was saved and none failed. Otherwise the grid stays as
 		' entered and focus returns to the raw material.
 		If bImaGreska = False AndAlso Bizv > 0 Then
 			BlanPolinja()
