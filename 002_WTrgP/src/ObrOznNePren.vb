@@ -140,7 +140,7 @@ Public Class ObrOznNePren
             Try
                 RowOk = True
                 If tDokr.Podigni(Sifra_OE, Sifra_Dok, SqlR, Sifra_Prim, StatusDod, PodigniOpcii.Postoecki, AktPod) = False Then
-                    txtZaPoraki.Text = txtZaPoraki.Text & resTek.GetStrRob("nepostoi") & " " & tDokr.Sifra_prim & "-" & Sifra_Dok & "/" & SqlR
+                    txtZaPoraki.Text = txtZaPoraki.Text & resTek.GetStrRob("nepostoi") & " " & Sifra_OE & "-" & Sifra_Dok & "/" & SqlR & vbCrLf
                     txtZaPoraki.BackColor = Color.Red
                     txtZaPoraki.ForeColor = Color.Black
                     RowOk = False
