@@ -100,6 +100,8 @@ Public Class ObrPerCenGrOrg
 
     ''---//---//---//---//---//---//---//---//---//---//---//---//---//---//---//---//---//---//--
     Private Function ValidirajKontroli() As Boolean
+        If txtTipPerCen.Text.Trim = String.Empty Then GreskaProv.SetError(txtTipPerCen, resTek.GetStrRob("mora-da-se-vnese"))
+        If txtVaziZaGrOrg.Text.Trim = String.Empty Then GreskaProv.SetError(txtVaziZaGrOrg, resTek.GetStrRob("mora-da-se-vnese"))
         ' Joins both fields' error texts, so a message on either field makes the check fail. The
         ' date field is not checked here.
         ValidirajKontroli = IIf(GreskaProv.GetError(txtTipPerCen) & GreskaProv.GetError(txtVaziZaGrOrg) <> String.Empty, False, True)
