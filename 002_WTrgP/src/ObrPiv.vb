@@ -193,6 +193,7 @@ Public Class ObrPiv
             MsgBox("ObrPiv.DrugoLoad(...) -> Povrzuvanje so DBF " & vbCrLf & vbCrLf & a.Message, MsgBoxStyle.Critical + MsgBoxStyle.OKOnly)
             Javi("Neuspeshno povrzuvanje!", False)
             Me.cmdObrabotka.Enabled = False
+            Return
         End Try
 
         ' Customer columns are stored as the raw reader values. SrediText converts them to
@@ -231,6 +232,7 @@ Public Class ObrPiv
             Dim a As Exception = ex
             MsgBox("ObrPiv.IzvrsiObrabotka()" & vbCrLf & "Prezemanje od Komint" & vbCrLf & vbCrLf & "Greska: " & a.Message, MsgBoxStyle.OKOnly)
             Javi("Greska pri prezemanje od Komint!", True)
+            oledbkon.Close()
             Return
         End Try
 
@@ -255,6 +257,7 @@ Public Class ObrPiv
         Catch ex As Exception
             Dim a As Exception = ex
             MsgBox("Prezemanje na postoecki shifri" & vbCrLf & "----------------" & vbCrLf & a.Message, MsgBoxStyle.Critical + MsgBoxStyle.OKOnly)
+            oledbkon.Close()
             Return
         End Try
         Javi(Konv.ObjVoStr(Dupl.BrElem), False)
@@ -361,6 +364,7 @@ Public Class ObrPiv
             Javi("Nova Sostojba:" & Konv.ObjVoStr(i) & " zapisi.", False)
         Catch ex As Exception
             MsgBox("Prezemanje na nova Sostojba" & vbCrLf & "----------------" & vbCrLf & ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.OKOnly)
+            oledbkon.Close()
             Return
         End Try
 
@@ -399,6 +403,7 @@ Public Class ObrPiv
             Dim a As Exception = ex
             MsgBox("ObrPiv.IzvrsiObrabotka()" & vbCrLf & "Prezemanje od Objekti" & vbCrLf & vbCrLf & "Greska: " & a.Message, MsgBoxStyle.OKOnly)
             Javi("Greska pri prezemanje od objekti!", True)
+            oledbkon.Close()
             Return
         End Try
 
@@ -505,6 +510,7 @@ Public Class ObrPiv
             Dim a As Exception = ex
             MsgBox("ObrPiv.IzvrsiObrabotka()" & vbCrLf & "Tabela Magacinsko" & vbCrLf & vbCrLf & "Greska: " & a.Message, MsgBoxStyle.OKOnly)
             Javi("Greska pri prezemanje od objekti!", True)
+            oledbkon.Close()
             Return
         End Try
 
@@ -616,6 +622,7 @@ Public Class ObrPiv
             Dim a As Exception = ex
             MsgBox("ObrPiv.IzvrsiObrabotka()" & vbCrLf & "Tabela Finansiio" & vbCrLf & vbCrLf & "Greska: " & a.Message, MsgBoxStyle.OKOnly)
             Javi("Greska pri prezemanje od AnFinDok!", True)
+            oledbkon.Close()
             Return
         End Try
 
