@@ -314,6 +314,7 @@ Public Class ObrPodelNar
         Dim PomKObj As New BazaKObj
         ' Cleared on every load, so values from a previously loaded order cannot carry over.
         wDaliMagStvar = False
+        txtNovaKolic1.ReadOnly = False
         wDokrID = 0
         wOrigNar = 0
         wOrigSiraOtkaz = 0
@@ -525,7 +526,7 @@ Public Class ObrPodelNar
         Dim NovaKolic As Decimal
 
         TipNar = MojTipNar.DaliDev
-        If OrigSiraOtkaz.Trim = "" Then
+        If OrigSiraOtkaz.Trim = "" Or wOrigSiraOtkaz = 0 Then
             With TekstPoraki
                 .Text = .Text & resTek.GetStrRob("nevneseno") & "." & resTek.GetStrRob("p-nema") & resTek.GetStrRob("m-sif-nar-zatv") & vbCrLf
             End With
@@ -538,6 +539,7 @@ Public Class ObrPodelNar
 
             For j = 1 To 5
                 AddRedica = False
+                DaliGenerira = False
                 Dim NewMatDevNarStavki() As DevFraStavki
                 ReDim NewMatDevNarStavki(-1)
                 Dim l As Integer = -1
@@ -616,7 +618,7 @@ Public Class ObrPodelNar
                                         End If
 
                                         If Not ObrZbMarkPrevNarac.PostaviPrevoznik(.Sifra_oe.ToString, .Sifra_Nar.ToString, .Broj_DevN, MojNaracDev.MojaBazaNarac.Sifra_Prev.ToString, MojNaracDev.MojaBazaNarac.Opis, MojNaracDev.MojaBazaNarac.Smena, sqlTrans) Then
-                                            Uspeal = False
+                                            DaliGenerira = True
                                         End If
                                     End If
                                 End If
@@ -932,7 +934,7 @@ Public Class ObrPodelNar
     ''' failed release is reported.
     ''' </summary>
     Private Sub OslobodiProcesPodelba(ByVal Kazi As Boolean)
-        If Not MojNarac Is Nothing Then
+        If Not MojNarac Is Nothing AndAlso MojNarac.NarID > 0 Then
             If MojNarac.NarID > 0 Then
                 If Not UnvNarForm.OslobodiProcesPodelbaNaracka(MojNarac.NarID) Then
                     If Kazi = True Then Msg.Por("nar-brsPodel-ne")
