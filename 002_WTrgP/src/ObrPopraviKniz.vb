@@ -152,11 +152,15 @@ Public Class ObrPopraviKniz
                 ReDim SO(brso)
                 SO = tmp.OrgEdinici
             End If
-            ' Each call clears the message box first, so after the loop it shows only the last
-            ' unit's report.
+            ' Each call clears the message box first, so the reports gathered so far are kept
+            ' aside and shown again after each unit.
+            Dim SitePoraki As String = ""
             For i As Integer = 0 To brso
+                TekstPoraki.Text = ""
                 AzurDokumenti(SO(i), txtSifDok.Text, txtBrDokOd.Text, txtBrDokDo.Text, _
                     txtDatOd.Value, txtDatDo.Value, txtBrNal.Text, TekstPoraki)
+                SitePoraki &= TekstPoraki.Text & vbCrLf
+                TekstPoraki.Text = SitePoraki
             Next
         Else
             AzurDokumenti(txtOrgEd.Text, txtSifDok.Text, txtBrDokOd.Text, txtBrDokDo.Text, _
