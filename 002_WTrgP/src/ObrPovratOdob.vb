@@ -15,6 +15,7 @@ Public Class ObrPovratOdob
     Dim GreskaProv As New System.Windows.Forms.ErrorProvider
     Private bSifOE As String, bBrNar As String, bSifArt As String, bSifNar As String = "90"
     Private iW As Integer = 0
+    Private bZapisano As Boolean = False
     Private bKojaObr As String = ""
 
     Protected Overrides Function ImeObrabotka() As String
@@ -97,18 +98,20 @@ Public Class ObrPovratOdob
             wLokac = bLokPriem
         End If
 
-        If txtPriem.Text.Trim <> "" AndAlso txtStornoFra.Text.Trim <> "" AndAlso iW = 2 Then
+        If iW = 2 Then
             ' On a split line the two quantities together must not exceed the total. For example,
             ' with a total of 10, 6 plus 5 is rejected and 6 plus 4 is accepted.
             If wVkupno < (wStornoFra + wPriem) Then Msg.Por("KolicPomala", " <= " & wVkupno.ToString) : Exit Sub
         End If
 
-        ' With one row, a single call writes whatever was entered. Any other row count writes
-        ' twice, once per location, and each call sends only its own quantity.
+        ' With one row, a single call writes whatever was entered. More than one row writes
+        ' twice, once per location, and each call sends only its own quantity. With no rows
+        ' nothing is written.
         If iW = 1 Then
             Promeni(wStornoFra, wPriem, wNeodob, wLokac, "")
-        Else
+        ElseIf iW > 1 Then
             Promeni(wStornoFra, wPriem, wNeodob, wLokac, "1")
+            If Not bZapisano Then Exit Sub
             Promeni(wStornoFra, wPriem, wNeodob, wLokac, "2")
         End If
 
@@ -138,6 +141,7 @@ Public Class ObrPovratOdob
         bSifNar = txtSifra_Nar.Text.Trim
         bBrNar = txtBroj_Nar.Text.Trim
         bSifArt = txtSifra_Art.Text.Trim
+        iW = 0
 
         Dim bGreski As Greski
         Try
@@ -220,6 +224,7 @@ Public Class ObrPovratOdob
 
     Private Sub Promeni(ByVal wStornoFra As Decimal, ByVal wPriem As Decimal, ByVal wNeodob As String, ByVal wLokac As String, ByVal wKoe As String)
         Dim bCmd As New SqlClient.SqlCommand
+        bZapisano = False
 
         Try
             With bCmd
@@ -232,14 +237,14 @@ Public Class ObrPovratOdob
                 .Parameters.Add("@Broj_Nar", bBrNar)
                 .Parameters.Add("@Sifra_Art", bSifArt)
                 If wKoe = "1" Then
-                    .Parameters.Add("@StornoFra", wStornoFra)
+                    .Parameters.Add("@StornoFra", IIf(txtStornoFra.Text.Trim = "", DBNull.Value, wStornoFra))
                     .Parameters.Add("@Priem", DBNull.Value)
                     .Parameters.Add("@PrifPredlog", DBNull.Value)
                     .Parameters.Add("@Lokacija", bLokFra)
                     .Parameters.Add("@Koe", wKoe)
                 ElseIf wKoe = "2" Then
                     .Parameters.Add("@StornoFra", DBNull.Value)
-                    .Parameters.Add("@Priem", wPriem)
+                    .Parameters.Add("@Priem", IIf(txtPriem.Text.Trim = "", DBNull.Value, wPriem))
                     .Parameters.Add("@PrifPredlog", DBNull.Value)
                     .Parameters.Add("@Lokacija", bLokPriem)
                     .Parameters.Add("@Koe", wKoe)
@@ -251,6 +256,7 @@ Public Class ObrPovratOdob
                     .Parameters.Add("@Lokacija", wLokac)
                 End If
                 .ExecuteNonQuery()
+                bZapisano = True
             End With
         Catch ex As Exception
             MsgBox(ex.Message)
