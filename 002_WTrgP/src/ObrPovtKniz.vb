@@ -275,12 +275,16 @@ Public Class ObrPovtKniz : Inherits ObrOpst
                 End With
             End If
         Catch e As Exception
-            ' A failure in the query or renumbering phase only closes the reader. Processing still
-            ' continues below with the documents already collected.
+            ' A failure in the query or renumbering phase closes the reader, shows the error and
+            ' stops processing.
             Try
                 rdr.Close()
             Catch
             End Try
+            TekstPoraki.Text = TekstPoraki.Text & e.Message & vbNewLine
+            TekstPoraki.BackColor = System.Drawing.Color.Red
+            cmdObrabotka.Enabled = True
+            Exit Sub
         End Try
 
         For i = 0 To periodi
