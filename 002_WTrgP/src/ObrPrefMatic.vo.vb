@@ -412,6 +412,7 @@ Partial Public Class ObrPrefMaticVoObj
             File.Create(PatekaRaskn & "AbarKod1.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try
@@ -440,7 +441,7 @@ Partial Public Class ObrPrefMaticVoObj
     Private Sub BrisiCeni()
         If bBrisiAkoNeZema = "N" Then Exit Sub
         Try
-            File.Create(PatekaRaskn & "PoslCeni1.txt").Close()
+            File.Create(PatekaRaskn & "PoslCeni.txt").Close()
 
         Catch ex As Exception
 

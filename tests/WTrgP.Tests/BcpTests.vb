@@ -101,6 +101,31 @@ Public Class BcpTests
         Assert.Equal("", File.ReadAllText(Papka & "KartKor1.txt"))
         Assert.Empty(Poraki)
     End Sub
+
+    <Fact>
+    Public Sub PrefrlanjetoBezCeniGiBriseCeniteOdPrethodnoto()
+        ' A run with the prices, then one with the prices box unticked: the prices file the unit
+        ' reads is emptied, so it does not take the old prices again.
+        Dim BrDena As Integer = Math.Max(1000, (Date.Today - New Date(2024, 6, 10)).Days + 30)
+        Dim Moja As String = WTrgP.Zemi.MojaOrgEd
+        Try
+            For Each Ceni As Boolean In {True, False}
+                VoEkran(Of WTrgP.ObrPrefMaticVoObj)("a-matkonobj",
+                    Sub(o)
+                        SqlStandIn.Kontrola(o, "txtBrDena").Text = CStr(BrDena)
+                        CType(SqlStandIn.Kontrola(o, "chKart"), CheckBox).Checked = False
+                        CType(SqlStandIn.Kontrola(o, "chCeni"), CheckBox).Checked = Ceni
+                        CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                    End Sub,
+                    Sub() WTrgP.Zemi.MojaOrgEd = "65")
+                If Ceni Then Assert.NotEmpty(File.ReadAllLines(Papka & "PoslCeni.txt"))
+            Next
+        Finally
+            WTrgP.Zemi.MojaOrgEd = Moja
+        End Try
+        Assert.Equal("", File.ReadAllText(Papka & "PoslCeni.txt"))
+        Assert.Empty(Poraki)
+    End Sub
     <Fact>
     Public Sub KonsolidacijataGiPisuvaZalihiteNaEdinicataZaSkenerot()
         Dim Tekst As String = ""
