@@ -104,6 +104,7 @@ Partial Public Class ObrPrenosNalog
         Dim WimeBaza As String = Me.lstFirParal.SelektiranoIme
 
         Dim i As Integer
+        Dim uspeh As Boolean = False
 
         If txtSifra_Nal.Text = "" Then
             Msg.Por("VnSifNal") : Exit Sub
@@ -125,7 +126,7 @@ Partial Public Class ObrPrenosNalog
             ' Both checks run before the shared connection is switched, so the source entry is
             ' loaded while modPrv.cn still points at the main database.
             modPrv.cn.Close()
-            If Not UnvKonekcija.NapraviKonekcija_IstServerDrugaBaza(WimeBaza, modPrv.cn) Then Exit Sub
+            If UnvKonekcija.NapraviKonekcija_IstServerDrugaBaza(WimeBaza, modPrv.cn) Then
 
             For i = 0 To MojGStavUI.Length - 1
 
@@ -174,11 +175,13 @@ Partial Public Class ObrPrenosNalog
                 End If
 
             Next
+            uspeh = True
+            End If
         Catch ex As Exception
             MsgBox(ex.ToString)
         Finally
 
-            TekstPoraki.Text = "Uspe{no prenesen nalog " & Sif_Nal & "/" & Br_Nal
+            If uspeh Then TekstPoraki.Text = "Uspe{no prenesen nalog " & Sif_Nal & "/" & Br_Nal
 
         End Try
         ' This runs after the Try block even when an exception was caught, closing modPrv.cn and
@@ -254,6 +257,7 @@ Partial Public Class ObrPrenosNalog
 
                 With WGNal
 
+                    MojGStavUI = Nothing
                     If Not .StavkiUI Is Nothing Then
                         ' The copy takes UBound plus one elements, so a UBound of 4 copies 5
                         ' lines.
