@@ -88,7 +88,7 @@ Partial Public Class ObrPresmNabCenGotProiz
         Try
             ' Abs makes the order of the bounds irrelevant. For example, 10 to 60 passes (a
             ' difference of 50), while 10 to 61 is refused with a message.
-            If Math.Abs(BrojRabN_DoInt - BrojRabN_OdInt) > MaxRabNal Then
+            If BrojRabN_Do.Trim <> "" AndAlso Math.Abs(BrojRabN_DoInt - BrojRabN_OdInt) > MaxRabNal Then
                 Msg.Por("max-nalozi", ": " & Konv.ObjVoStr(MaxRabNal))
                 Return False
             End If

@@ -319,6 +319,21 @@ Public Class TroskoviTests
         Assert.Contains("EXEC sp_PresmNabCenaGotProiz @Sifra_OeRab=38, @BrojRabN_Od=1, @SamoPregl='N'", Sql.Log())
     End Sub
     <Fact>
+    Public Sub NabavnaCenaNaEdenNalogNad50()
+        ' Order 60 alone (no upper bound) is one order, not a range of more than 50: it runs.
+        Dim Tekst As String = Nothing
+        Dim Poraka = SoPoraki("a-presm-nabcen-gp",
+            Sub(o)
+                Vnesi(o, "txtOrgEd", "38")
+                Vnesi(o, "txtBrDok", "60")
+                Klikni(o, "cmdObrabotka")
+                Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
+            End Sub)
+        Assert.Empty(Poraka)
+        Assert.Equal(WTrgP.ResNasi.ResTekDaj().GetStrRob("uspesno"), Tekst)
+        Assert.Contains("EXEC sp_PresmNabCenaGotProiz @Sifra_OeRab=38, @BrojRabN_Od=60, @SamoPregl='N'", Sql.Log())
+    End Sub
+    <Fact>
     Public Sub SintetikaPoVidoviNaTrosok()
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgIzvPoVrstiNaTrosok)(Poraki, SqlStandIn.Meni("a-sintet-vrst-tros"),
