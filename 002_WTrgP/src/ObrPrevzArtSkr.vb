@@ -81,8 +81,8 @@ Partial Public Class ObrPrevzArtSkr
     ''' <summary>
     ''' Takes recently added articles from the other database and creates only the codes missing
     ''' locally, together with their barcodes. Articles that already exist are skipped and never
-    ''' updated, so running it again over the same days adds nothing new. Returns False only when
-    ''' the service call fails or throws; otherwise True.
+    ''' updated, so running it again over the same days adds nothing new. Returns False when
+    ''' the service call fails or throws, or when an article cannot be saved; otherwise True.
     ''' </summary>
     Private Function ZemiArt(ByVal KlkDena As Integer) As Boolean
         Dim MenStek As Integer = 0
@@ -212,8 +212,11 @@ Partial Public Class ObrPrevzArtSkr
         Else
             TekstPoraki.Text = TekstPoraki.Text & "Nema novi art. "
         End If
+        If Not Uspesno Then
+            TekstPoraki.Text = TekstPoraki.Text & vbCrLf & "Nekoi art. ne se zacuvani"
+        End If
 
-        Return True
+        Return Uspesno
 
     End Function
 
