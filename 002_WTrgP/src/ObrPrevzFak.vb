@@ -144,7 +144,7 @@ Public Class ObrPrevzFak
             PrvoKonto = BazaTipDok.PrvoKonto(TipDok)
         End If
 
-        If PostaviParametri(txtFakt.Text, cmd, rs, myConn, BrFak) Then
+        If OtvoreniFajli AndAlso PostaviParametri(txtFakt.Text, cmd, rs, myConn, BrFak) Then
             ' With empty filter values OtvoriSta opens the whole line-item table only to check
             ' that it can be opened. It overwrites OtvoreniFajli with the result, and the
             ' recordset is then dropped.
@@ -329,11 +329,13 @@ Public Class ObrPrevzFak
             End If
 
         Catch er As Exception
-            MessageBox.Show(er.Message + ":" + BrPrevFak.ToString() + ":" + CStr(rs.AbsolutePosition) + ":" + Convert.ToString(rs.Fields("BrFak").Value))
+            MessageBox.Show(er.Message + ":" + BrPrevFak.ToString() + ":" + CStr(rs.AbsolutePosition) + ":" + If(rs.EOF OrElse rs.BOF, "", Convert.ToString(rs.Fields("BrFak").Value)))
             OtvoreniFajli = False
         Finally
+            If rs.State <> CInt(ObjectStateEnum.adStateClosed) Then rs.Close()
             rs = Nothing : cmd = Nothing
             rs1 = Nothing : cmd1 = Nothing
+            If myConn.State <> CInt(ObjectStateEnum.adStateClosed) Then myConn.Close()
         End Try
 
 
@@ -441,6 +443,7 @@ Public Class ObrPrevzFak
 
             End While
         End If
+        If rs.State <> CInt(ObjectStateEnum.adStateClosed) Then rs.Close()
         cmd = Nothing
         rs = Nothing
         Return DobroE

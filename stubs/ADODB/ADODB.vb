@@ -157,6 +157,13 @@ Namespace ADODB
             End Get
         End Property
 
+        ''' <summary>True before the first record; with no MovePrevious that is only an empty recordset.</summary>
+        Public ReadOnly Property BOF As Boolean
+            Get
+                Return Redovi.Count = 0
+            End Get
+        End Property
+
         Public ReadOnly Property EOF As Boolean
             Get
                 Return Pozicija >= Redovi.Count
