@@ -471,9 +471,13 @@ Public Class ObrPrifaten
 
         Catch ex As ArithmeticException
 
-            IzvMater.FakturaKalkulacija("E", SifOe, SifDok, BrDok, "", _
-                                Toznaka, False, DaNe.Ne, 1, KojaCena.Osnovna, _
-                                KojaCena.Osnovna, "X", DaNe.Ne, DaNe.Da, DaNe.Ne)
+            Try
+                IzvMater.FakturaKalkulacija("E", SifOe, SifDok, BrDok, "", _
+                                    Toznaka, False, DaNe.Ne, 1, KojaCena.Osnovna, _
+                                    KojaCena.Osnovna, "X", DaNe.Ne, DaNe.Da, DaNe.Ne)
+            Catch ex2 As Exception
+                MsgBox(ex2.Message, MsgBoxStyle.Information, "Greska pri pecatenje-izlez")
+            End Try
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "Greska pri pecatenje-izlez")
