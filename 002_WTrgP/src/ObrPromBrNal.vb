@@ -80,6 +80,9 @@ Public Class ObrPromBrNal : Inherits ObrOpst
         AddHandler txtSifNal.Enter, AddressOf Pole_Enter1
         AddHandler txtBrNal.Enter, AddressOf Pole_Enter1
         AddHandler txtDatNal.Enter, AddressOf Pole_Enter1
+        AddHandler txtSifNal.Leave, AddressOf Pole_Enter
+        AddHandler txtBrNal.Leave, AddressOf Pole_Enter
+        AddHandler txtDatNal.Leave, AddressOf Pole_Enter
     End Sub
     Private Sub Pole_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
         bGridAktiven = False
