@@ -142,7 +142,13 @@ Public Class ObrPromCStil
         Me.rdbCena1.Text = TekParam.CenaNaslov1
         Me.rdbCena2.Text = TekParam.CenaNaslov2
         Me.rdbCena3.Text = TekParam.CenaNaslov3
-        Me.rdbCena1.Checked = True
+        If bDaliCena1 Or Not (bDaliCena2 Or bDaliCena3) Then
+            Me.rdbCena1.Checked = True
+        ElseIf bDaliCena2 Then
+            Me.rdbCena2.Checked = True
+        Else
+            Me.rdbCena3.Checked = True
+        End If
 
     End Sub
 
@@ -188,10 +194,10 @@ Public Class ObrPromCStil
             Return
         End If
 
-        PromCenaStil(Stil, NovaCena, Procent, Zaokr, Me.TekstPoraki, bKojaCena)
-        ' The return value is not checked, so the style and new price are cleared even after a
-        ' failure or an empty style.
-        BlanPolinja(True)
+        ' The style and new price are cleared only when every article was updated.
+        If PromCenaStil(Stil, NovaCena, Procent, Zaokr, Me.TekstPoraki, bKojaCena) Then
+            BlanPolinja(True)
+        End If
         Parkiraj()
 
     End Sub
