@@ -19,6 +19,7 @@ Partial Public Class ObrPromCena
     Private OgrPromArtIma As String = TekParam.ZemiStr("OgrPromArtIma")
     Private DaliApt5 As String = TekParam.ZemiStr("apt5_kaderabotam").Trim
     Private PromcNabC As String = TekParam.ZemiStr("Promc_NabC").Trim
+    Private DogCenaPostavena As Boolean
 
     Public Sub New(ByVal AktMoznost As String)
         MyBase.New("", AktMoznost)
@@ -264,11 +265,13 @@ Partial Public Class ObrPromCena
 
                         If VrziDogcOvaaOrgEd(OrgEd(j)) Then
                             PostaviDogCena(txtSifArt.Text, NovaCena)
-                            TekstPoraki.Text += vbNewLine + "Promeneto vo {ifrovnik."
+                            If DogCenaPostavena Then
+                                TekstPoraki.Text += vbNewLine + "Promeneto vo {ifrovnik."
+                            End If
                         End If
                         If chKasa.Checked Or chKasaAPT5.Checked Then
                             If chKasaAPT5.Checked Then
-                                SmeniCenaVoAPT5(txtSifArt.Text.Trim, txtOrgEd.Text.Trim)
+                                SmeniCenaVoAPT5(txtSifArt.Text.Trim, OrgEd(j).Trim)
                                 TekstPoraki.Text += vbNewLine + "Preneseno na kasa."
                             Else
                                 If DaliApt5 = "" Then
@@ -321,10 +324,11 @@ Partial Public Class ObrPromCena
         Try
             Dim sc As New System.ServiceProcess.ServiceController
             sc.ServiceName = "IBPosService"
-            ' A stopped service is started before the custom command is sent. Any service error is
+            ' A stopped service is started (waiting at most 30 s) before the custom command is sent. Any service error is
             ' only shown, and the price already saved stays.
             If sc.Status = ServiceProcess.ServiceControllerStatus.Stopped Then
                 sc.Start()
+                sc.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, TimeSpan.FromSeconds(30))
             End If
             sc.ExecuteCommand(201)
         Catch ex As Exception
@@ -751,8 +755,7 @@ Partial Public Class ObrPromCena
             .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
             .ExecuteNonQuery()
 
-            If CInt(.Parameters("@Greska").Value) = 0 Then
-            End If
+            DogCenaPostavena = (CInt(.Parameters("@Greska").Value) = 0)
         End With
 
     End Sub
