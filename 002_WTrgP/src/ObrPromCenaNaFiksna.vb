@@ -334,6 +334,7 @@ Public Class ObrPromCenaNaFiksna
         Dim CenaUdojb As Decimal = 0
 
 
+        Try
         While drZa.Read
             SiftZa = Convert.ToString(drZa("Sifra_Art"))
 
@@ -354,7 +355,7 @@ Public Class ObrPromCenaNaFiksna
 
             ' Both ends of the range are inclusive. The price compared is the one picked by the
             ' radio buttons, not the new price.
-            If CenaUdojb >= COd AndAlso CenaUdojb <= CDo Then
+            If CenaUdojb >= COd AndAlso (txtCenaDo.Text.Trim = "" OrElse CenaUdojb <= CDo) Then
                 Vkl = False
 
                 ' If the document could not be loaded or has no items, wArtOdDok is empty while
@@ -385,7 +386,9 @@ Public Class ObrPromCenaNaFiksna
 
         ' The reader has to be closed before sp_902 runs, because the updates use the same
         ' connection cn.
-        drZa.Close()
+        Finally
+            drZa.Close()
+        End Try
 
 
         ' The procedure expects "D" or "N" for the promotional-sale flag.
