@@ -233,6 +233,7 @@ Partial Public Class ObrPromCenaPgr
 
     Private Sub ProveriPrikaziCeni()
         Dim acCeni() As Decimal
+        lbltxtTekCena.Text = ""
         If Not DajCeniPgr(acCeni) Then Exit Sub
         If acCeni Is Nothing Then Exit Sub
         Dim brCeni As Integer = acCeni.Length
