@@ -389,6 +389,9 @@ Public Class ObrPromCeniGrupno
             TekGO = New BazaGrOrg
             If TekGO.Podigni(Me.txtGOrgEd.Text, PodigniOpcii.Postoecki, Gres) Then
                 nizOrgEd = TekGO.OrgEdinici
+            Else
+                Msg.Por("MoraOrgIliGrOrg")
+                Exit Sub
             End If
         End If
 
