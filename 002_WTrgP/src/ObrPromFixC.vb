@@ -101,7 +101,14 @@ Public Class ObrPromFixC
 
         Me.optCenaNsl1.Font = New Font(TekProm.fontTek, 10)
         Me.optCenaNsl1.Text = TekParam.CenaNaslov1
-        Me.optCenaNsl1.Checked = True
+        ' With no price title at all, level 1 is used.
+        If TekParam.CenaNaslov1.ToString.Trim <> "" Or (TekParam.CenaNaslov2.ToString.Trim = "" And TekParam.CenaNaslov3.ToString.Trim = "") Then
+            Me.optCenaNsl1.Checked = True
+        ElseIf TekParam.CenaNaslov2.ToString.Trim <> "" Then
+            Me.optCenaNsl2.Checked = True
+        Else
+            Me.optCenaNsl3.Checked = True
+        End If
 
         Me.optCenaNsl2.Font = New Font(TekProm.fontTek, 10)
         Me.optCenaNsl2.Text = TekParam.CenaNaslov2
@@ -172,7 +179,7 @@ Public Class ObrPromFixC
 
         ' Minus 100 percent would turn the price into 0. For example, 250 becomes 250 * (1 - 1) =
         ' 0.
-        If dc = -100 Then
+        If dc <= -100 Then
             Me.TekstPoraki.Text = "CENATA KE SE SVEDE NA 0 - NE E PROMENETO"
             Exit Sub
         End If
