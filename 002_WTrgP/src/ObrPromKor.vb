@@ -261,6 +261,8 @@ Public Class ObrPromKorNaSka
 
     End Sub 'New
 
+    Private bBojaPoraki As Color
+
     Protected Overrides Function ImeObrabotka() As String
         Return ""
     End Function
@@ -354,9 +356,11 @@ Public Class ObrPromKorNaSka
 
                 ' This is reached only if ExecuteNonQuery returned without throwing.
                 TekstPoraki.Text = "Postapkata e uspe{no zavr{ena"
+                If TekstPoraki.BackColor = Color.Red Then TekstPoraki.BackColor = bBojaPoraki
             End With
         Catch ex As Exception
             TekstPoraki.Text = "POSTAPKATA NE E ZAVR[ENA"
+            If TekstPoraki.BackColor <> Color.Red Then bBojaPoraki = TekstPoraki.BackColor
             TekstPoraki.BackColor = Color.Red
             MessageBox.Show(ex.Message)
         End Try
