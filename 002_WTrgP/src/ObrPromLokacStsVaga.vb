@@ -463,8 +463,9 @@ Public Class ObrPromLokacStsVaga
         End If
 
         Dim sqltr As SqlTransaction = cn.BeginTransaction
+        Dim wBrojDok As String = Konv.ObjVoStr(wGreska)
 
-        Uspesno = DodajDokr(txtSifOe.Text.Trim, wSifra_Dok, Konv.ObjVoStr(wGreska), wDokrID, _
+        Uspesno = DodajDokr(txtSifOe.Text.Trim, wSifra_Dok, wBrojDok, wDokrID, _
                                 cn, sqltr, MojCmd, wTipNal, 0, 0, 0, 0, 0, _
                                 "0", "", txtSifOe.Text.Trim, VlIzl, wSifra_Za, Date.Now, ImeNaUserot)
 
@@ -475,7 +476,7 @@ Public Class ObrPromLokacStsVaga
         End If
         If Uspesno Then
             sqltr.Commit()
-            Msg.Kazi("", "Formiran e Dokument " & txtSifOe.Text.Trim & "-" & wSifra_Dok & "/" & Konv.ObjVoStr(wGreska))
+            Msg.Kazi("", "Formiran e Dokument " & txtSifOe.Text.Trim & "-" & wSifra_Dok & "/" & wBrojDok)
         Else
             Try
                 sqltr.Rollback()
@@ -489,7 +490,7 @@ Public Class ObrPromLokacStsVaga
     ''' Reads the direction and order type of the document type. Any stored Vl_Izl other than "V"
     ''' becomes "I". Returns False when no TipDok row exists or the query throws.
     ''' </summary>
-    Private Shared Function NajdiTipDok(ByRef VlIzl As String, ByVal wSifra_Dok As Integer, ByVal wSifra_Za As String, ByRef wTipNal As String) As Boolean
+    Private Shared Function NajdiTipDok(ByRef VlIzl As String, ByVal wSifra_Dok As Integer, ByRef wSifra_Za As String, ByRef wTipNal As String) As Boolean
         Dim readTemp As SqlDataReader
         Dim Uspesno As Boolean = False
         Dim MojCmd As New SqlCommand()
@@ -779,7 +780,7 @@ Public Class ObrPromLokacStsVaga
         Dim wSifOe As Integer = 0
         wImaWhmOe = False
         Dim wSamoDozvIsporaka As String = "X"
-        Dim wArtIzborMag As frmSelektWHMLot
+        Dim wArtIzborMag As frmSelektWHMLot = Nothing
         Dim wGreski As Greski
         Dim wWHmOE As BazaOrgEd
 
@@ -839,6 +840,9 @@ Public Class ObrPromLokacStsVaga
             wArtIzborMag.Close()
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+        Finally
+            If wArtIzborMag IsNot Nothing Then wArtIzborMag.Dispose()
+            wSeldbSost.Dispose()
         End Try
 
     End Sub
