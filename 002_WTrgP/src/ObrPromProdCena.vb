@@ -200,8 +200,8 @@ Public Class ObrPromProdCena
             ' The price codes "1" to "7" are passed as @KojaCena, and "7" is the special price.
             ' SmeniCena writes nothing when the old and new values are equal.
             Call SmeniCena(StC1, C1, "1")
-            If TekParam.CeniFixKolku > 0 Then Call SmeniCena(StC2, C2, "2")
-            If TekParam.CeniFixKolku > 1 Then Call SmeniCena(StC3, C3, "3")
+            If TekParam.CeniFixKolku > 1 Then Call SmeniCena(StC2, C2, "2")
+            If TekParam.CeniFixKolku > 2 Then Call SmeniCena(StC3, C3, "3")
             If TekParam.CeniFixDod > 0 Then Call SmeniCena(StC4, C4, "4")
             If TekParam.CeniFixDod > 1 Then Call SmeniCena(StC5, C5, "5")
             If TekParam.CeniFixDod > 2 Then Call SmeniCena(StC6, C6, "6")
