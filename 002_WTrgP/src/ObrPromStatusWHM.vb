@@ -92,7 +92,7 @@ Public Class ObrPromStatusWHM
         MyBase.DodPoleOpisMe("m-oe", 3, lblSifOe, txtSifOe, lblImeOe, 8)
         MyBase.DodPoleOpisMe("p-art", 10, lblSifArt, txtSifArt, lblImeArt, 20)
         If wStatLokac = "L" Then
-            MyBase.DodPoleOpisMe("Lokacija", 6, lblLokac, txtLokac, lblImeStatus, 20)
+            MyBase.DodPoleOpisMe("Lokacija", 6, lblLokac, txtLokac, lblImeLokac, 20)
         Else
             MyBase.DodPoleOpisMe("status", 4, lblStatus, txtStatus, lblImeStatus, 20)
         End If
@@ -245,6 +245,7 @@ Public Class ObrPromStatusWHM
                 ' A zero new quantity posts nothing for this row, but Staklo has already moved on.
                 ' That leaves an empty slot, which DodajMagStavr skips.
                 If NovaKolic <> 0 Then
+                    Ind = Ind + 1
                     NovStavr(Staklo).Rbr = Rbr
                     NovStavr(Staklo).VlIzl = "V"
                     NovStavr(Staklo).Sifra_Art = Me.txtSifArt.Text.Trim
@@ -289,8 +290,9 @@ Public Class ObrPromStatusWHM
                 End If
             End If
         Next
-        ' Leaves one unfilled slot after the last entry. With no qualifying row this gives a
+        ' Leaves one unfilled slot after the last entry. With no filled entry this gives a
         ' one-slot array, which AzurirajPromStatus treats as nothing to post.
+        If Ind = 0 Then Staklo = -1
         ReDim Preserve NovStavr(Staklo + 1)
         AzurOK = AzurirajPromStatus(NovStavr)
         If AzurOK Then
@@ -397,6 +399,7 @@ Public Class ObrPromStatusWHM
                 tmpSSCC = Konv.ObjVoStr(MyRead("SSCC_Oznaka")).Trim
                 ' Packages = stock / units per package. Example: Sostojba 120 with ImaKomerc 12
                 ' gives 10. When ImaKomerc is 0 the division is skipped.
+                tmpPakuv = 0
                 If StaraKolicBase <> 0 Then
                     tmpPakuv = tmpKolic / StaraKolicBase
                 End If
@@ -490,8 +493,9 @@ Public Class ObrPromStatusWHM
         ' The document-type, number and journal lookups run before the transaction starts. Only
         ' the header and its lines share the transaction, so they are committed or rolled back
         ' together.
+        Dim WacBrojDokStr As String = Konv.ObjVoStr(WacBrojDok)
         CurrTans = cn.BeginTransaction()
-        DaliIma = DodajDokr(Me.txtSifOe.Text.Trim, wSif_Dok, Konv.ObjVoStr(WacBrojDok), WacDokrID, cn, _
+        DaliIma = DodajDokr(Me.txtSifOe.Text.Trim, wSif_Dok, WacBrojDokStr, WacDokrID, cn, _
                      CurrTans, MojCmd, WacTipNal, 0, 0, 0, 0, 0, "0", _
                      "", Me.txtSifOe.Text.Trim(), VlIzl, Sif_Za, Date.Now, ImeNaUserot)
         If DaliIma Then
@@ -503,9 +507,9 @@ Public Class ObrPromStatusWHM
         End If
         If DaliIma Then
             CurrTans.Commit()
-            ' The message uses WacBrojDok as computed by NajdiBrDok. DodajDokr receives a string
-            ' copy, so its @Broj_Dok output does not update this variable.
-            Msg.Kazi("", "Formiran e Dokument " + Me.txtSifOe.Text.Trim + "-" + CStr(wSif_Dok) + "\" + Konv.ObjVoStr(WacBrojDok))
+            ' The message uses the number that DodajDokr returns through its @Broj_Dok output,
+            ' held in WacBrojDokStr.
+            Msg.Kazi("", "Formiran e Dokument " + Me.txtSifOe.Text.Trim + "-" + CStr(wSif_Dok) + "\" + WacBrojDokStr)
         Else
             Try
                 CurrTans.Rollback()

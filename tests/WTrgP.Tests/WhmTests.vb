@@ -307,6 +307,28 @@ Public Class WhmTests
     End Sub
 
     <Fact>
+    Public Sub PromenaNaLokacijaBezKolicinaNeFormiraDokument()
+        Dim Poraka As New List(Of String), Pocetok As Integer = Sql.Log().Length
+        Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
+            Sub()
+                Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-magpromlokac", "", "", "", Nothing, Nothing)
+                Vnesi(e, "txtSifOe", "41")
+                Vnesi(e, "txtSifArt", "002001")
+                Vnesi(e, "txtLokac", "M-01")
+                Klikni(e, "cmdPrikazi")
+                ' The row gets a new location, but its new quantity is left at zero.
+                VnesiRed(e, "lstStavki", 1, {"lokac"}, {"txtPloviLokac"}, {"M-02"})
+                CType(SqlStandIn.Kontrola(e, "lstStavki"), WTrgP.NasLstEd).OdiNaRedicaKolona(2, "kolicnov")
+                Klikni(e, "cmdObrabotka")
+                e.Close()
+            End Sub, Sub(m) Poraka.Add(m.Poraka & m.Poraka2))
+        Assert.Empty(Poraki)
+        ' Nothing moves, so no (empty) document is formed.
+        Assert.Empty(Poraka)
+        Assert.DoesNotContain("sp_ZacuvajDokr", Sql.Log().Substring(Pocetok))
+    End Sub
+
+    <Fact>
     Public Sub PromenaNaStatusFormiraDokument()
         Dim Pred As String() = Nothing, Posle As String() = Nothing, Poraka As New List(Of String), Karantin As String() = Nothing
         Sql.VoEkran(Of WTrgP.MsgKopce)(Poraki,
