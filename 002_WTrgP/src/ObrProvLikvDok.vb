@@ -377,6 +377,10 @@ Public Class ObrProvLikvDok
                 SqlDataReader1.Close()
             Catch
             End Try
+            pBeseOrgEd = ""
+            pBeseSifDok = ""
+            pBeseBrDok = ""
+            BrsLstDok()
             MessageBox.Show(EX.Message)
         End Try
 
@@ -546,6 +550,9 @@ Public Class ObrProvLikvDok
         txtOrgEd.Text = ""
         txtSifDok.Text = ""
         txtBrDok.Text = ""
+        pBeseOrgEd = ""
+        pBeseSifDok = ""
+        pBeseBrDok = ""
         BrsLstDok()
         BrsLstDok2()
         Me.ActiveControl = txtOrgEd
