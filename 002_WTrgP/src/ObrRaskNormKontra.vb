@@ -196,10 +196,13 @@ Public Class ObrRaskNormKontra
                 BOrgEd(0) = txtOrgEd.Text.Trim
             End If
         Catch ex As Exception
+            TekstPoraki.Text = ex.Message
+            Application.DoEvents()
             Try
                 drC.Close()
             Catch
             End Try
+            Return False
         End Try
 
         Return True
@@ -221,7 +224,7 @@ Public Class ObrRaskNormKontra
         Dim i, jNew, jBroj As Integer
         If DokZaRaskn Is Nothing Then Return False
         jNew = UBound(DokZaRaskn)
-        If jNew <= 0 Then Return False
+        If jNew < 0 Then Return False
 
         Dim SqlCmd As New SqlCommand
         Dim SqlTrans As SqlTransaction
@@ -348,6 +351,8 @@ Public Class ObrRaskNormKontra
                 End If
                 ReDim Preserve BOrgEd(i)
             Catch ex As Exception
+                TekstPoraki.Text = ex.Message
+                Application.DoEvents()
                 Try
                     drC.Close()
                 Catch
