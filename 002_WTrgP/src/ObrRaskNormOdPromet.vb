@@ -211,6 +211,8 @@ Partial Public Class ObrRaskNormOdPromet
                     reader.Close()
                 Catch
                 End Try
+                TekstPoraki.Text = ex.Message
+                Return (False)
             End Try
         End If
 
@@ -249,6 +251,8 @@ Partial Public Class ObrRaskNormOdPromet
                     reader.Close()
                 Catch
                 End Try
+                TekstPoraki.Text = ex.Message
+                Return (False)
             End Try
 
         End If
