@@ -646,6 +646,10 @@ SledenFile:
             wI = -1
             While tekReader.Read()
                 wI += 1
+                If wI > UBound(iSifMark) Then
+                    ReDim Preserve iSifMark(wI + 50)
+                    ReDim Preserve iSifOE(wI + 50)
+                End If
                 iSifMark(wI) = Convert.ToString(tekReader("Sifra_Mark"))
             End While
             tekReader.Close()
@@ -724,6 +728,7 @@ SledenFile:
             SemSifOE = 0
             IDPopis = 0
             rPop = -1
+            Proven = True
 
             With cmdOdDB
                 .Connection = cn
@@ -753,8 +758,8 @@ SledenFile:
             End With
             With tekReader
                 While .Read
-                    ' Proven is set once per call and never reset. After one file reports unknown
-                    ' articles, every later file in this call is skipped as well.
+                    ' Proven is reset for each file. Only a file that reports unknown articles is
+                    ' skipped.
                     If Proven Then
                         TekstPoraki.Text &= "NE POSTOJAT ARTIKLITE "
                     Else
@@ -1063,7 +1068,7 @@ SledenFile:
                                 iStavr(redStav).STDokCena = tCena
                                 iStavr(redStav).STMagCena = tCena
                                 iStavr(redStav).STKolic = Konv.ObjVoDec(.Item("Kolic"))
-                                iStavr(redStav).STRBr = rPrginv
+                                iStavr(redStav).STRBr = redStav + 1
                                 iStavr(redStav).STPTar = Convert.ToString(.Item("Sifra_Tar"))
                                 iStavr(redStav).STPOsn = Convert.ToDecimal(.Item("ProcOsn"))
                                 iStavr(redStav).STPOsnPren = Convert.ToDecimal(.Item("ProcOsn"))

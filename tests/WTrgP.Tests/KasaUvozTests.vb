@@ -98,6 +98,14 @@ Public Class KasaUvozTests
     End Sub
 
     <Fact>
+    Public Sub StavkiteNaNarackataOdKasataImaatRedniBroevi()
+        ' Each line of an order keeps its own number, in the file's order.
+        Dim Tekst As String = Rasknizi("WNarac2.txt", "63,8,2027-04-13,001001,1,brasno", "63,8,2027-04-13,002001,3,sok")
+        Assert.Contains("Vnesena naracka 63/8", Tekst)
+        Assert.Equal("1 001001, 2 002001", Vrednost("SELECT group_concat(r, ', ') FROM (SELECT s.RBr || ' ' || s.Sifra_Art AS r FROM Naracki n JOIN StaNaracki s ON s.NarID = n.NarID WHERE n.Sifra_oe = 63 AND n.Broj_nar = 8 ORDER BY s.StaNarID)"))
+    End Sub
+
+    <Fact>
     Public Sub FiskalenPrometSeZacuvuva()
         Dim Tekst As String = Rasknizi("WFisk1.txt", "63,2027-04-14,1,1180,105,0,1000,85,200,12,30")
         Assert.Contains("EXEC sp_Citaj_BulkFisk @BulkFile='" & Papka & "WFisk1.txt'", Sql.Log())
