@@ -116,7 +116,7 @@ Public Class ObrRasknProm
                 Dim iDatumTek As Date = txtOd.Value
                 Dim iDatumDo As Date = txtDo.Value
                 Dim SqlTrans As SqlTransaction
-                Dim lUspeh As Boolean = True
+                Dim lUspeh As Boolean = (iDatumTek <= iDatumDo)
 
                 SqlTrans = cn.BeginTransaction
                 While (iDatumTek <= iDatumDo)
