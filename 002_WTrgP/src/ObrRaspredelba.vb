@@ -784,6 +784,8 @@ KrajNaOdr:
             ' Follow-up processing runs only after commit, so it never sees rolled-back documents.
             ' It is done only for the two issues and the second warehouse's negative document.
             Trans.Commit()
+            TransDefiniran = False
+            bImaPresmetano = False : bImaRaspredeleno = False
 
             If ZemiPren Then
                 MojDok.NaknadniObr(SostDataObj.DefiniranNov)
@@ -1243,7 +1245,7 @@ KrajNaOdr:
         txt2SakaIzn.Text = ""
 
         ' The period and recipient are remembered so that changing them clears the result.
-        bImaPresmetano = True
+        bImaPresmetano = True : bImaRaspredeleno = False
         bStarDatOd = txtDatOd.Value : bStarDatDo = txtDatDo.Value
         bStarPrima = txtPrima.Text.Trim
 
