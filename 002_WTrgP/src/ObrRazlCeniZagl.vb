@@ -380,9 +380,10 @@ Public Class ObrRazlCeniZagl
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
 
-        ' Runs after the Try block, so both lists are cleared whether or not every call succeeded.
+        ' Runs after the Try block only when every call succeeded; otherwise both lists are kept.
         BrisiEkran()
 
     End Sub
@@ -531,7 +532,7 @@ Public Class ObrRazlCeniZagl
     End Sub
 
     ''' <summary>
-    ''' Lets at most one header row carry "+". Marking is refused whenever any row already holds
+    ''' Lets at most one header row carry "+". Marking is refused whenever another row already holds
     ''' "+", so another mark must be removed with "-" first.
     ''' </summary>
     Private Sub txtPlusZ_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtPlusZ.KeyPress
@@ -547,7 +548,7 @@ Public Class ObrRazlCeniZagl
                     BrojPlusovi = BrojPlusovi + 1
                 End If
             Next
-            If BrojPlusovi > 0 Then
+            If BrojPlusovi > 0 AndAlso txtPlusZ.Text <> "+" Then
                 Msg.Por("ima-2-markred")
                 txtPlusZ.Text = " "
                 e.Handled = True
@@ -584,8 +585,9 @@ Public Class ObrRazlCeniZagl
         End If
 
         For BrojGolemina = 1 To MojListZ.BrojNaRedici
-            If MojListZ.Pole("brojrazl", BrojGolemina) <> "" AndAlso MojListZ.Pole("brojtrkng") = "" Then
+            If MojListZ.Pole("brojrazl", BrojGolemina) <> "" AndAlso MojListZ.Pole("brojtrkng", BrojGolemina) = "" Then
                 Msg.Por("ima-nov-dok")
+                Exit Sub
             End If
         Next
 
