@@ -528,6 +528,7 @@ Public Class ObrSMCenArtNab
 
             If Not Ok Then
                 Trans.Rollback()
+                If wStatus <> "" Then MsgBox(wStatus)
                 Exit Sub
 
             End If
