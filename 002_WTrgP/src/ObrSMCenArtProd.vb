@@ -12,6 +12,7 @@ Public Class ObrSMCenArtProd
 
 	Private bTekOperac As TekOperac
 	Private bImaPromena As Boolean
+	Private sVcitanArt As String = ""
 	Private WithEvents bTimer As Timer
 	Private bBeseGlava As BazaTenokSMCenArtProd.SMCenArtProdGlava
 
@@ -342,9 +343,10 @@ Public Class ObrSMCenArtProd
 				wUspeh = BazaTenokSMCenArtProd.ZacuvajCenGlava(cGlavaCen, cTransakcija, wPorakaVoZapis)
 			End If
 
-			' A False result rolls back; wPorakaVoZapis is shown only when an exception is caught.
+			' A False result rolls back and shows wPorakaVoZapis.
 			If wUspeh = False Then
 				cTransakcija.Rollback()
+				MsgBox(wPorakaVoZapis)
 				Exit Sub
 			End If
 
@@ -418,10 +420,12 @@ Public Class ObrSMCenArtProd
 		wSifArt = txtArt.Text.Trim
 
 		If wSifArt = "" Then Exit Sub
+		If wSifArt = sVcitanArt Then Exit Sub
 
 		txtArt.ReadOnly = False
-		' Lists are loaded and the first row shown in browse mode each time a non-empty article
-		' code is validated.
+		sVcitanArt = wSifArt
+		' Lists are loaded and the first row shown in browse mode when a non-empty article code
+		' other than the loaded one is validated; leaving the field unchanged keeps the entries.
 		ProbajPopolniCen(wSifArt)
 		bTekOperac = TekOperac.Browse
 		SetDaliMozeEditOperac()
@@ -461,6 +465,8 @@ Public Class ObrSMCenArtProd
 						lstCenDob.DodajRedica(wRed)
 					Next wRedProm
 				End If
+			Else
+				MsgBox(wPorakaGreska)
 			End If
 
 			' -------------------------------------------------------------
@@ -609,6 +615,7 @@ Public Class ObrSMCenArtProd
 		SetDaliMozeEditOperac()
 
 		Me.txtArt.ReadOnly = False
+		sVcitanArt = ""
 		txtArt.Focus()
 	End Sub
 
