@@ -471,7 +471,7 @@ Partial Public Class ObrSMCenArtProdGen
 
         optAnalizaX.Checked = True
 
-        grboxOptX.Top = grboxOsn.Top
+        grboxOptX.Top = grboxOsnX.Top
         ' The options group sits 10 px right of the main group on this tab.
         grboxOptX.Left = grboxOsnX.Left + grboxOsnX.Width + 10
 
@@ -612,7 +612,7 @@ Partial Public Class ObrSMCenArtProdGen
         DodPoleDesnoTxt(1, 10, lblVaziOd, optRedoven)
         optRedoven.Text = resTek.GetStrRob("redoven")
         DodPole("vazi-do", 8, lblVaziDo, txtVaziDo)
-        DodPoleDesnoTxt(1, 10, lblAkciski, optAkciski)
+        DodPoleDesnoTxt(1, 10, lblVaziDo, optAkciski)
         optAkciski.Text = resTek.GetStrRob("akciski")
 
         DodPoleDesnoBezLbl(20, cmdNovCen, lblVaziDo, 45)
