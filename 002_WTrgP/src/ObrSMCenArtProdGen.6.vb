@@ -476,7 +476,8 @@ Partial Public Class ObrSMCenArtProdGen
                 wIzlez = BazaTenokSMCenArtProd.ZatvoriCenDoDatum(wZatSMCenArtProdId, wCena.Sifra_Art, wCena.Vazi_Od.AddDays(-1), wTransakcija, wIzlezPoraka)
             End If
 
-            If wCena.SmCenArtProdId > 0 Then
+            If Not wIzlez Then
+            ElseIf wCena.SmCenArtProdId > 0 Then
                 wIzlez = BazaTenokSMCenArtProd.IzmeniCenGlava(wCena, wTransakcija, wIzlezPoraka)
                 If wIzlez Then
                     If Od_Org_Zemeno_W(wCena.Sifra_Art, wCena.SmCenArtProdId) Then
