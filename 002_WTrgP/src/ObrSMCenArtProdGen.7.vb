@@ -307,8 +307,8 @@ Partial Public Class ObrSMCenArtProdGen
             cGlavaDok.Sifra_Art = acAkcCeni(indx1).Sifra_Art
             cGlavaDok.CenaProd = acAkcCeni(indx1).AkcCena
             ' Every collected row must have a price above zero, or the whole save is refused with
-            ' a message naming the article.
-            If cGlavaDok.CenaProd <= 0 Then
+            ' a message naming the article; a stored row with a cleared price passes to be deleted.
+            If cGlavaDok.CenaProd <= 0 AndAlso Not (acAkcCeni(indx1).IdCen1 > 0 AndAlso acAkcCeni(indx1).Sifra_Art_Orig.Trim <> "") Then
                 Msg.Kazi("art-nema-prod-cena", ".Art:" + cGlavaDok.Sifra_Art)
                 Return False
             End If
@@ -461,6 +461,11 @@ Partial Public Class ObrSMCenArtProdGen
                                 wNCena1 = wNabCabRec.NetoNabavna
                             End If
 
+                            wSMArtPodat = Nothing
+                            wimeart = ""
+                            wprodcena = 0
+                            wProcOsn = ""
+                            wNabCena = 0
                             If UnvSM.NajdiArtPodatEf(wSifArt, wSMArtPodat) Then
                                 wimeart = wSMArtPodat.ImeArt
                                 wprodcena = wSMArtPodat.ProdCenaBruto

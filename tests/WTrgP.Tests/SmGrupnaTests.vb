@@ -338,4 +338,36 @@ Public Class SmGrupnaTests
         End Try
         Assert.Equal("Vikend 93", Ime)
     End Sub
+
+    <Fact>
+    Public Sub IsprazmetaAkciskaCenaGoVaditArtiklotOdAkcijata()
+        ' A promotion "Den 93" of today and tomorrow with package 930003 at 70; the promotion opened
+        ' again, its price cleared and saved: the package's promotional price is deleted. (It starts
+        ' today, so the promotions' choice offers it first; it is put off at the end.)
+        Try
+            VoCenovnik(New Queue(Of String)(), "",
+                Sub(m)
+                    Tab(m, "MojTabOtvAkc")
+                    Application.DoEvents()
+                    Klikni(m, "cmdNovAkcCen_OTV")
+                    SqlStandIn.Kontrola(m, "txtImeAkcCen_OTV").Text = "Den 93"
+                    CType(SqlStandIn.Kontrola(m, "txtVaziOd_OTV"), DateTimePicker).Value = Date.Today
+                    CType(SqlStandIn.Kontrola(m, "txtVaziDo_OTV"), DateTimePicker).Value = Date.Today.AddDays(1)
+                    Klikni(m, "cmdObrabotka")
+                    Tab(m, "MojTabAkc")
+                    Application.DoEvents()
+                    Klikni(m, "cmdYOdberiAkcCen")
+                    VnesiAkcCena(m, 1, "930003", "70")
+                    Klikni(m, "cmdObrabotka")
+                    Klikni(m, "cmdYOdberiAkcCen")
+                    VnesiAkcCena(m, 1, "930003", "")
+                    Klikni(m, "cmdObrabotka")
+                End Sub)
+            Assert.Empty(Poraki)
+            Assert.Contains("EXEC sp_SM_ZacuvajSMCenArtProd @Sifra_Art='930003'", Sql.Log())
+            Assert.Equal("0", Procitaj("SELECT COUNT(*) FROM SmCenArtProd s JOIN SMCenProdGrupen g ON g.SmCenArtProdGrupenID = s.SmCenArtProdGrupenID WHERE g.SmCenProdAkc_Ime = 'Den 93'"))
+        Finally
+            Izvrsi("UPDATE SMCenProdGrupen SET SmCenArtProdAktiven = 'N' WHERE SmCenProdAkc_Ime = 'Den 93'")
+        End Try
+    End Sub
 End Class
