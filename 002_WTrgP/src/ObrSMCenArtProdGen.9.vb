@@ -39,7 +39,10 @@ Partial Public Class ObrSMCenArtProdGen
         End If
         If wIdOrg = 0 OrElse acSmCenArtPr_Org_W Is Nothing OrElse acSmCenArtPr_Org_W.Length <= 0 Then
             Dim wMsgErr As String = ""
-            If BazaTenokSMCenArtProd.PodigniGrOrgZaArt(wSifArt, acSmCenArtPr_Org_W, wMsgErr) Then
+            If Not BazaTenokSMCenArtProd.PodigniGrOrgZaArt(wSifArt, acSmCenArtPr_Org_W, wMsgErr) Then
+                If wMsgErr <> "" Then
+                    MsgBox(wMsgErr)
+                End If
             End If
         End If
     End Sub
@@ -194,6 +197,7 @@ Partial Public Class ObrSMCenArtProdGen
                 Dim wFrmSpisCen As New frmSelektAkcCen(ds.Tables(0))
                 wFrmSpisCen.ShowDialog()
                 wStrIdCenGlava = wFrmSpisCen.OdbranCenId
+                wFrmSpisCen.Dispose()
                 wIdCenGlava = Konv.ObjVoInt(wStrIdCenGlava)
                 If wIdCenGlava > 0 Then
                     If BazaTenokSmCenProdGrupen.PodigniCenProdGrupenGlava(wIdCenGlava, cGlavaCen, wMsgGreska) _
