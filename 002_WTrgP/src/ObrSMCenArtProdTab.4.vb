@@ -229,7 +229,7 @@ Partial Public Class ObrSMCenArtProdTab
         ' column needs its editor added here as well.
         grWboxOsn.Controls.AddRange(New Control() {lstCenDob_NNN, txtId_NNN, txtCenaNab_NNN, _
                txtRabat1_NNN, txtDodaj1_NNN, txtRabat2_NNN, txtDodaj2_NNN, txtRabat3_NNN, txtDodaj3_NNN, _
-               txtVaziOd_NNN, txtVaziDo_NNN, txtRedAkc_NNN, txtAktiven_NNN})
+               txtVaziOd_NNN, txtVaziDo_NNN, txtRedAkc_NNN, txtAktiven_NNN, txtCenaEff_NNN})
 
         ' The supplier-discount grid stacks 100 px above the NNN grid, in the same column and 90
         ' px tall, so a 10 px gap remains. For example, if txtWNovaCenaProd.Top is 200, this grid
@@ -418,7 +418,7 @@ Partial Public Class ObrSMCenArtProdTab
         lblXImeAkcCen.AutoSize = True
         ZavrsiGroup(400)
         optAnalizaX.Checked = True
-        grboxOptX.Top = grboxOsn.Top
+        grboxOptX.Top = grboxOsnX.Top
         ' The options group is placed 10 px right of the main group-change group.
         grboxOptX.Left = grboxOsnX.Left + grboxOsnX.Width + 10
 
@@ -537,7 +537,7 @@ Partial Public Class ObrSMCenArtProdTab
         DodPoleDesnoTxt(1, 10, lblVaziOd, optRedoven)
         optRedoven.Text = resTek.GetStrRob("redoven")
         DodPole("vazi-do", 8, lblVaziDo, txtVaziDo)
-        DodPoleDesnoTxt(1, 10, lblAkciski, optAkciski)
+        DodPoleDesnoTxt(1, 10, lblVaziDo, optAkciski)
         optAkciski.Text = resTek.GetStrRob("akciski")
 
         DodPoleDesnoBezLbl(20, cmdNovCen, lblVaziDo, 45)
