@@ -928,7 +928,8 @@ Partial Public Class ObrSMCenArtProdTab
             If MojTabCel.SelectedIndex = 2 Then
                 Return BojaEdit
             End If
-        ElseIf bTekOperac_OTV = TekOperac.Izmena OrElse bTekOperac_OTV = TekOperac.Nov Then
+        End If
+        If bTekOperac_OTV = TekOperac.Izmena OrElse bTekOperac_OTV = TekOperac.Nov Then
             If MojTabCel.SelectedIndex = 3 Then
                 Return BojaEdit
             End If
