@@ -164,6 +164,7 @@ Partial Public Class ObrSMCenArtProdTab
             IDPro = Konv.ObjVoInt(sIDPro)
 
             sRedAkc = frmSelCen.RedAkc
+            frmSelCen.Dispose()
 
 
             If IDPro > 0 Then
@@ -593,9 +594,9 @@ Partial Public Class ObrSMCenArtProdTab
             ' A positive ID means an existing price row, which is updated. Zero means the row is
             ' inserted.
             If cGlTemp.SmCenArtProdId > 0 Then
-                IzvrseniSkriptite = BazaTenokSMCenArtProd.IzmeniCenGlava(cGlTemp, tran, sGreskaEx)
+                IzvrseniSkriptite = IzvrseniSkriptite AndAlso BazaTenokSMCenArtProd.IzmeniCenGlava(cGlTemp, tran, sGreskaEx)
             Else
-                IzvrseniSkriptite = BazaTenokSMCenArtProd.ZacuvajCenGlava(cGlTemp, tran, sGreskaEx)
+                IzvrseniSkriptite = IzvrseniSkriptite AndAlso BazaTenokSMCenArtProd.ZacuvajCenGlava(cGlTemp, tran, sGreskaEx)
             End If
 
             If IzvrseniSkriptite = False Then
