@@ -251,7 +251,7 @@ Partial Public Class ObrSMCenArtProdTab
             cGlavaDok.Sifra_Art = acAkcCeni(i).Sifra_Art
             cGlavaDok.CenaProd = acAkcCeni(i).AkcCena
 
-            If cGlavaDok.CenaProd <= 0 Then
+            If cGlavaDok.CenaProd <= 0 AndAlso acAkcCeni(i).IdCen1 <= 0 Then
                 Msg.Kazi("art-nema-prod-cena", ".Art:" & cGlavaDok.Sifra_Art)
                 Return False
             End If
@@ -427,6 +427,13 @@ Partial Public Class ObrSMCenArtProdTab
                                 wNabCen = wNabCenaNeto
                                 rstUnvSMArtEf.NabCenaNeto = wNabCen
                             End If
+                        Else
+                            rstUnvSMArtEf = New UnvSM.SMArtPodat
+                            wImeArt = ""
+                            wProd_Cena = 0
+                            wProcOsn = rstUnvSMArtEf.ProcOsn.ToString
+                            wNabCen = wNabCenaNeto
+                            rstUnvSMArtEf.NabCenaNeto = wNabCen
                         End If
                         rstUnvSMArtEf.AkcCenaBruto = rstSMCenArtProdGlava(red).CenaProd
                         PresmProcenti_Y(rstUnvSMArtEf, wOpstaAkcProcent, wOpstaAkcCena)
