@@ -73,6 +73,9 @@ Partial Public Class ObrSMCenArtProdTab
                         oUspesno = BazaTenokSMCenArtProd.ZatvoriCenDoDatum(acCeni(I).Id_Za_Zatv, _
                                     oGlavaDok.Sifra_Art, oGlavaDok.Vazi_Od.AddDays(-1), _
                                     oPrenosnaT, wMsg)
+                        If Not oUspesno Then
+                            Exit For
+                        End If
                     End If
 
                     oUspesno = BazaTenokSMCenArtProd.ZacuvajCenGlava(oGlavaDok, oPrenosnaT, wMsg)
@@ -785,6 +788,7 @@ Partial Public Class ObrSMCenArtProdTab
                 Dim frmCenovnik As New frmSelektAkcCen(dsPodatoci.Tables(0))
                 frmCenovnik.ShowDialog()
                 Dim woIdNa_Cen As String = frmCenovnik.OdbranCenId
+                frmCenovnik.Dispose()
                 Dim woId_Cen As Integer = Konv.ObjVoInt(woIdNa_Cen)
                 If woId_Cen <= 0 Then
                 Else
