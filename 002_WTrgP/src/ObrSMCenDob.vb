@@ -446,6 +446,9 @@ Public Class ObrSMCenDob
 
             If Not uspesno Then
                 wTrans.Rollback()
+                If wPraka <> "" Then
+                    MsgBox(wPraka)
+                End If
                 Exit Sub
             End If
 
@@ -998,6 +1001,9 @@ Public Class ObrSMCenDob
 
                 bStavkaUspeh = BazaTenokSMCenDob.ZacuvajCenStavki(cGlavaDok, cStavka, EdnaTrans, wPoraka)
                 If Not bStavkaUspeh Then
+                    If wPoraka <> "" Then
+                        MsgBox(wPoraka)
+                    End If
                     Exit For
                 End If
 
