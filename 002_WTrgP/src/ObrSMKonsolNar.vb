@@ -158,7 +158,7 @@ Public Class ObrSMKonsolNar
 
         ''1.2 Ja zema prethodnata tabela za orgedinici i za sekoja OE ja polni tabelata BazaNarcki
         ''      koja racno ke bide staven od strana na korisnikot a od koja se preneseni voedniot zbir
-        PodgPoedKonsol(acOrgEd, MojNarPoed)
+        If Not PodgPoedKonsol(acOrgEd, MojNarPoed) Then Exit Sub
 
         ''ostatok od stranata ima razlika vo odnos na obicen formation.  Pr nekoi broevi se od baza a ne samo od forma 
 
@@ -228,6 +228,7 @@ Public Class ObrSMKonsolNar
 
             End Try
             MsgBox(ex.Message)
+            Exit Sub
         End Try
 
 
@@ -312,6 +313,7 @@ Public Class ObrSMKonsolNar
                     If PorakaRabExc <> "" Then
                         MsgBox(PorakaRabExc)
                     End If
+                    Exit Sub
                 Else
                     SqlTrans.Commit()
 
@@ -483,7 +485,7 @@ Public Class ObrSMKonsolNar
         For Br1 = 0 To BrMax - 1
             Dim MojNar1 As New BazaNaracki
             MojNarPoed(Br1) = MojNar1
-            Podg_1_Konsol(acOrgEd(Br1), MojNar1)
+            If Not Podg_1_Konsol(acOrgEd(Br1), MojNar1) Then Return False
         Next Br1
         Return True
 
@@ -555,6 +557,7 @@ Public Class ObrSMKonsolNar
 
             End Try
             MsgBox(ex.Message)
+            Return False
         End Try
 
 
