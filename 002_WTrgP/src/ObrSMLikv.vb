@@ -468,9 +468,9 @@ Public Class ObrSMLikv
         Catch ex As Exception
             Uspesno = False
             Try
-
-            Catch ex2 As Exception
                 dr.Close()
+            Catch ex2 As Exception
+
             End Try
             System.Windows.Forms.MessageBox.Show(ex.GetBaseException.ToString & " " & ex.Message)
         End Try
@@ -794,7 +794,7 @@ Public Class ObrSMLikv
             If TekParam.Drzava = "BH" Then
                 OfMoneyT = " km"
             ElseIf TekParam.Drzava = "HR" Then
-                OfMoneyT = " kuna"
+                OfMoneyT = " eur"
             ElseIf TekParam.Drzava = "SR" Then
                 OfMoneyT = " din"
             ElseIf TekParam.Drzava = "HR" OrElse TekParam.Drzava = "CG" Then
@@ -851,7 +851,7 @@ Public Class ObrSMLikv
             MsgBox(ex.Message)
         End Try
         wForm = Nothing
-        Return True
+        Return Uspesno
     End Function
     Private Function NapraviStorno(ByVal wSifOe As String, ByVal wSifDok As String, ByVal wBrojDok As String, ByVal wDokrId As Integer) As Boolean
         If TxtVoInt(wSifOe) <= 0 OrElse wDokrId <= 0 Then
@@ -975,7 +975,7 @@ Public Class ObrSMLikv
                 Catch ex2 As Exception
 
                 End Try
-
+                MsgBox(ex.Message)
             End Try
         End With
         Return Uspesno
@@ -1117,7 +1117,7 @@ Public Class ObrSMLikv
             'A sporno nema primatel = nekvo ispravka ne znam za koj arhivski dokument
             Exit Sub
         End If
-        If Not UnvMater.DajKoiCeniIMoze(txtSifra_Dok.Text, wMojDokr.Sifra_oe, wMojDokr.Sifra_prim, wTxTipdPredlCena, wTxTipdPredlCenaM, wTipdPredlNabcGrupa, sMagacinski, sPoslednaNabc) Then Exit Sub
+        If Not UnvMater.DajKoiCeniIMoze(wMojDokr.Sifra_dok, wMojDokr.Sifra_oe, wMojDokr.Sifra_prim, wTxTipdPredlCena, wTxTipdPredlCenaM, wTipdPredlNabcGrupa, sMagacinski, sPoslednaNabc) Then Exit Sub
         If (sMagacinski = "N" AndAlso wMojDokr.VlIzl = "I" AndAlso TekParam.PrivDozvoliDokCenaIzlez = "D" AndAlso TekKorisnik.ProvPrivKonceptDefNe(Korisnik.PrivKoncept.DozvoliDokCenaIzlez) = "D") Then sMagacinski = "D"
         wPredvidenaCena = 0 : wPredvidenaCenaM = 0
         If Not wTxTipdPredlCena = "" Then
