@@ -169,6 +169,7 @@ Partial Public Class ObrSSCCGenerirajPecati
             ' and returns False.
             Return True
         Catch ex As Exception
+            MsgBox(ex.ToString)
         End Try
     End Function
     Public Shared Function Generiraj_I_Pecati_SSCC( _
@@ -221,6 +222,7 @@ Partial Public Class ObrSSCCGenerirajPecati
             Generiraj_I_Pecati_SSCC = True
 
         Catch ex As Exception
+            MsgBox(ex.ToString)
             ' If the failure comes after Commit, Rollback throws and is ignored; the function
             ' then returns False.
             Try
