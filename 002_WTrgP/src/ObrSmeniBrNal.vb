@@ -73,7 +73,9 @@ Public Class ObrSmeniBrNal
             Exit Sub
         End If
         Dim sqlTrans As SqlClient.SqlTransaction
+        iGreska = 0
         Dim StatusOd As String = ProveriNalog(ObjVoInt(txtSifNal.Text), ObjVoInt(txtBrNal.Text))
+        If iGreska <> 0 Then Exit Sub
         ' Status "D" on the source order stops the change, and the message names it as
         ' type/number.
         If StatusOd = "D" Then
@@ -84,6 +86,7 @@ Public Class ObrSmeniBrNal
         ' This check looks at both orders together. "K" and "D" each stop with their own message,
         ' and any other status continues.
         Dim StatusVo As String = ProveriNalog1(ObjVoInt(txtSifNal.Text), ObjVoInt(txtBrNal.Text), ObjVoInt(txtSifNalVo.Text), ObjVoInt(txtBrNalVo.Text))
+        If iGreska <> 0 Then Exit Sub
         If StatusVo = "K" Then
             Msg.Por("a-navimastavki")
 
@@ -115,8 +118,7 @@ Public Class ObrSmeniBrNal
 
 
             sqlTrans.Commit()
-            ' Text is appended, not replaced, so an error written by a check earlier in this run
-            ' stays visible.
+            ' Text is appended, not replaced.
             TekstPoraki.Text += vbCrLf & resTek.GetStrRob("uspesno")
         Catch ex As Exception
             sqlTrans.Rollback()
@@ -158,7 +160,7 @@ Public Class ObrSmeniBrNal
             TekstPoraki.BackColor = Color.Red
             TekstPoraki.ForeColor = Color.Black
             TekstPoraki.Text += resTek.GetStrRob("neuspesno") & vbCrLf & ex.Message
-
+            iGreska = 1
         End Try
 
     End Function
@@ -190,7 +192,7 @@ Public Class ObrSmeniBrNal
             TekstPoraki.BackColor = Color.Red
             TekstPoraki.ForeColor = Color.Black
             TekstPoraki.Text += resTek.GetStrRob("neuspesno") & vbCrLf & ex.Message
-
+            iGreska = 1
         End Try
 
     End Function
