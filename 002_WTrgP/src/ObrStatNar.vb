@@ -328,14 +328,17 @@ Public Class ObrStatNar
 
         Dim Cmd As New SqlClient.SqlCommand
         Dim RBr As Integer
+        Dim bUspeh As Boolean = True
 
         Try
             ' Each order is updated on its own call. StaviStatusNar catches its own errors, so a
             ' failing order does not stop the rest, and its error text is appended to Poraki.
             For RBr = 0 To iHigh
                 Dim I As Integer = RBr
-                StaviStatusNar(NarackiZaPopravka(I).Sifra_Oe, NarackiZaPopravka(I).Sifra_Nar, _
-                    NarackiZaPopravka(I).Broj_Nar, bStatNar, Poraki)
+                If Not StaviStatusNar(NarackiZaPopravka(I).Sifra_Oe, NarackiZaPopravka(I).Sifra_Nar, _
+                    NarackiZaPopravka(I).Broj_Nar, bStatNar, Poraki) Then
+                    bUspeh = False
+                End If
             Next
         Catch Ex As Exception
             Poraki = Poraki + " " + Ex.Message
@@ -346,7 +349,7 @@ Public Class ObrStatNar
             Poraki = Poraki & vbNewLine
         End If
         Poraki = Poraki + resTek.GetStrRob("vneseno")
-        Return True
+        Return bUspeh
     End Function
     ''' <summary>
     ''' This is shared and public, so it can be called without the form. It uses the shared
