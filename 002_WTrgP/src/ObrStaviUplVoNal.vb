@@ -82,6 +82,7 @@ Public Class ObrStaviUplVoNal
         txtSifKup.Font = TekFontNum
         txtSifNalDok.Font = TekFontNum
         txtBrNalDok.Font = TekFontNum
+        PostaviNumParam()
 
 
         MojList = New NasLstEd("Mojlist", 2, 5, 720, 300, Nothing, True, TekFontLista, TekFontStavki)
