@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports System.Diagnostics
 Imports WTrgP.OfficeExcel
 ''' <summary>
 ''' Exports one customer's document lines and the article list either to two Excel workbooks or,
@@ -157,6 +158,9 @@ Public Class ObrStavrVoDBF
     ''' </summary>
     Private Function Eksportiraj() As Boolean
         Dim cm As New SqlClient.SqlCommand
+        Dim pSufiks As String = Guid.NewGuid().ToString("N")
+        Dim pTabSt As String = "##TMPstavr" & pSufiks
+        Dim pTabArt As String = "##TmpArt" & pSufiks
         Try
             With cm
                 .Connection = cn
@@ -165,12 +169,12 @@ Public Class ObrStavrVoDBF
                 Dim pWP, pStrKomanda As String
                 ' A global (##) temp table is needed because bcp runs as a separate process on its
                 ' own connection and cannot see a session-local # table.
-                .CommandText = "CREATE TABLE ##TMPstavr (SIFRA_ART varchar(20), POsn decimal(6,2), Cena decimal(18,4), Kolic decimal(18,4), " & _
+                .CommandText = "CREATE TABLE " & pTabSt & " (SIFRA_ART varchar(20), POsn decimal(6,2), Cena decimal(18,4), Kolic decimal(18,4), " & _
                     "Uces decimal(6,2), Sifra_OE smallint, Sifa_Dok smallint, Broj_Dok int)"
                 .ExecuteNonQuery()
                 ' When DanDokCena is 'D' the stored price is kept as is; otherwise tax is added,
                 ' e.g. DokCena 100 with POsn 18 gives 118, rounded to 8 decimals.
-                pStrKomanda = "INSERT INTO ##TmpStavr SELECT Sifra_Art, POsn, (Case WHEN DanDokCena='D' Then DokCena Else " & _
+                pStrKomanda = "INSERT INTO " & pTabSt & " SELECT Sifra_Art, POsn, (Case WHEN DanDokCena='D' Then DokCena Else " & _
                 "Round(DokCena*(1+Posn/100),8) End),Kolic, Uces, Sifra_Oe, Sifra_Dok, Broj_Dok FROM Stavr WHERE " & _
                     "DokrID IN (SELECT DokrID FROM Dokr WHERE Sifra_Kup=@SifKup AND VlIzl='I' "
                 .Parameters.AddWithValue("@SifKup", txtSifKup.Text.Trim)
@@ -198,35 +202,51 @@ Public Class ObrStavrVoDBF
                 .ExecuteNonQuery()
 
                 ' -c writes character format, and -C850 uses code page 850 for the text.
-                pWP = "bcp ##TMPstavr out " & PatekaRaskn & "stavr1.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                ' Wait is True, so the file is fully written before the next step runs.
-                Shell(pWP, AppWinStyle.MinimizedNoFocus, True)
+                pWP = pTabSt & " out """ & PatekaRaskn & "stavr1.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                ' The helper waits for bcp to exit, so the file is fully written before the next step runs.
+                PokreniBcp(pWP)
                 TekstPoraki.Text += "Prefrleni se stavkite" & Chr(13) & Chr(10)
                 ' Lets the form repaint the progress text while the export blocks the UI thread.
                 System.Windows.Forms.Application.DoEvents()
 
-                .CommandText = "CREATE TABLE ##TmpArt (SIFRA_ART varchar(20), ImeArt varchar(40), POsn decimal(6,2))"
+                .CommandText = "CREATE TABLE " & pTabArt & " (SIFRA_ART varchar(20), ImeArt varchar(40), POsn decimal(6,2))"
                 .ExecuteNonQuery()
-                .CommandText = "INSERT INTO ##TmpArt SELECT A.Sifra_Art, A.ImeArt, T.ProcOsn FROM KatArt A INNER JOIN Tarifi T ON A.Sifra_Tar=T.Sifra_Tar"
+                .CommandText = "INSERT INTO " & pTabArt & " SELECT A.Sifra_Art, A.ImeArt, T.ProcOsn FROM KatArt A INNER JOIN Tarifi T ON A.Sifra_Tar=T.Sifra_Tar"
                 .ExecuteNonQuery()
-                pWP = "bcp ##TmpArt out " & PatekaRaskn & "Artikli.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(pWP, AppWinStyle.MinimizedNoFocus, True)
+                pWP = pTabArt & " out """ & PatekaRaskn & "Artikli.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                PokreniBcp(pWP)
                 TekstPoraki.Text += "Prefrleni se artiklite" & Chr(13) & Chr(10)
                 System.Windows.Forms.Application.DoEvents()
 
-                .CommandText = "DROP TABLE ##TmpStavr"
+                .CommandText = "DROP TABLE " & pTabSt
                 .ExecuteNonQuery()
-                .CommandText = "DROP TABLE ##TmpArt"
+                .CommandText = "DROP TABLE " & pTabArt
                 .ExecuteNonQuery()
             End With
 
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Try
+                cm.Parameters.Clear()
+                cm.CommandText = "IF OBJECT_ID('tempdb.." & pTabSt & "') IS NOT NULL DROP TABLE " & pTabSt & _
+                    "; IF OBJECT_ID('tempdb.." & pTabArt & "') IS NOT NULL DROP TABLE " & pTabArt
+                cm.ExecuteNonQuery()
+            Catch
+            End Try
             Return False
         End Try
 
         Return True
     End Function
+    Private Sub PokreniBcp(ByVal pArgs As String)
+        Dim psi As New ProcessStartInfo("bcp", pArgs)
+        psi.UseShellExecute = False
+        psi.CreateNoWindow = True
+        Using p As Process = Process.Start(psi)
+            p.WaitForExit()
+            If p.ExitCode <> 0 Then Throw New Exception("Bcp ne zavrsi uspesno (kod " & p.ExitCode.ToString() & ").")
+        End Using
+    End Sub
     Private Function PrenesiVoDBF() As Boolean
         Dim pBatFile As String = PatekaIzv & "wExpZ.bat"
         ' Waits for the batch job to finish; the result is always reported as success.
