@@ -345,7 +345,7 @@ Public Class ObrStorno
             MyTransaction = cn.BeginTransaction
             Try
                 WriteSucces = DokrMagStav.Zacuvaj(JavlGreska, MyTransaction)
-                If IzmenotoProizvodstvo Then
+                If IzmenotoProizvodstvo AndAlso WriteSucces Then
                     WriteSucces = DokrPoProd.Zacuvaj(JavlGreska, MyTransaction)
                 End If
                 If WriteSucces Then
@@ -372,6 +372,7 @@ Public Class ObrStorno
                     MyTransaction.Rollback()
                 Catch ex2 As Exception
                 End Try
+                TekstPoraki.Text = resTek.GetStrRob("nevneseno") & ": " & ex.Message
             End Try
 
             ' The accounting step runs only after a committed write. It runs outside the
@@ -506,11 +507,11 @@ Public Class ObrStorno
                     If Not MyStavrDanMagCena = MojDokrOrig.DanMagCena Then
                         If MyStavrDanMagCena = "D" Then
                             ' Converts the summary price between the two price bases using the
-                            ' item's rate. For example, 100 at 18 becomes 118.00, and 118 at 18
-                            ' becomes 100.00 in the other direction.
-                            MyStavr(redenBrStavr).STMagCena = Math.Round(MyStavrMagCena * (1 + (MyStavprProcOsn / 100)), 2)
-                        Else
+                            ' item's rate. For example, 118 at 18 becomes 100.00, and 100 at 18
+                            ' becomes 118.00 in the other direction.
                             MyStavr(redenBrStavr).STMagCena = Math.Round(MyStavrMagCena / (1 + (MyStavprProcOsn / 100)), 2)
+                        Else
+                            MyStavr(redenBrStavr).STMagCena = Math.Round(MyStavrMagCena * (1 + (MyStavprProcOsn / 100)), 2)
                         End If
                     End If
 
@@ -751,6 +752,7 @@ Public Class ObrStorno
                 MyTransaction.Rollback()
             Catch ex2 As Exception
             End Try
+            TekstPoraki.Text = resTek.GetStrRob("nevneseno") & ": " & ex.Message
         End Try
     End Sub
 

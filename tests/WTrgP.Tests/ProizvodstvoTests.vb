@@ -834,6 +834,40 @@ Public Class ProizvodstvoTests
         Assert.Equal("R94-1 R94-2", Vrednost("SELECT group_concat(e.KontrSer, ' ') FROM EvProizvod e JOIN Dokr d ON d.DokrID = e.DokrId WHERE d.Sifra_oe = 94 AND d.Sifra_dok = 602"))
     End Sub
 
+    <Fact>
+    Public Sub StornoSoDokumentPoProizvodstvoJaVadiDanokotOdCenata()
+        ' ObrStornoNaprDokPoProd, the documents (stored data no screen sets), a-storno: unit 60's
+        ' receipt 192/1 of 10.4.2024 at net prices is reversed; document 196 is built from that day's
+        ' bill 100/1, which sold the sugar at 105 with its 5 % tax, so 196 takes it at 100 net.
+        Dim Poraka As String = ""
+        Konfig("ObrStornoNaprDokPoProd", "1", "D")
+        Vrednost("UPDATE TipDok SET Sifra_Dok_Storno = 602 WHERE Sifra_dok = 192")
+        Vrednost("INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Datum_dok, DanDokCena, DanMagCena, Toc200) VALUES (60, 192, 1, 'V', '4', '2024-04-10', 'N', 'N', 200), (60, 100, 1, 'I', '1', '2024-04-10', 'D', 'D', 210)")
+        Vrednost("INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, VlIzl, Kolic, Cena, DokCena, MagCena, POsn, PTar, Uces, DanDokCena) " &
+                 "SELECT DokrID, 60, Sifra_dok, 1, 1, Datum_dok, '001002', VlIzl, 2, Toc200 / 2, Toc200 / 2, Toc200 / 2, 5, '002', 0, DanDokCena FROM Dokr WHERE Sifra_oe = 60 AND Sifra_dok IN (100, 192)")
+        Try
+            Sql.VoEkran(Of WTrgP.MsgKraj)(Poraki,
+                Sub()
+                    Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-storno", "", "", "", Nothing, Nothing)
+                    Vnesi(e, "txtSifOe", "60")
+                    Vnesi(e, "txtSifDok", "192")
+                    Vnesi(e, "txtBrDok", "1")
+                    CType(SqlStandIn.Kontrola(e, "txtNovDatum"), DateTimePicker).Value = New Date(2024, 4, 20)
+                    Dim Kopce As Button = CType(SqlStandIn.Kontrola(e, "cmdObrabotka"), Button)
+                    Kopce.Focus()
+                    Application.DoEvents()
+                    Kopce.PerformClick()
+                    Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text
+                    e.Close()
+                End Sub, Sub(k) CType(SqlStandIn.Kontrola(k, "KopceDA"), Button).PerformClick())
+        Finally
+            Vrednost("UPDATE TipDok SET Sifra_Dok_Storno = NULL WHERE Sifra_dok = 192")
+            Konfig("ObrStornoNaprDokPoProd", "1", "")
+        End Try
+        Assert.StartsWith("Vnesendok 60-602/", Poraka)
+        Assert.Equal("100.000000", Vrednost("SELECT MagCena FROM Stavr WHERE Sifra_OE = 60 AND Sifra_Dok = 196"))
+    End Sub
+
     ''' <summary>Sets a Konfig column as a-konfigizm does (field, its size, value, action D).</summary>
     Private Sub Konfig(ByVal Pole As String, ByVal Golemina As String, ByVal Vrednost As String)
         Sql.VoEkran(Of WTrgP.ObrKonfigIzm)(Poraki, SqlStandIn.Meni("a-konfigizm"),
