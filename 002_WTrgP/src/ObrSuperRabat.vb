@@ -234,7 +234,11 @@ Partial Public Class ObrSuperRabat
             TekstPoraki.Text = "Kreiran dokument 1/313-" + lNovBroj.ToString
             ' Zero copies books the document without printing the approval.
             If Konv.TxtVoInt(txtBrKopii.Text) > 0 Then
-                IzvMater.Odobrenie("E", SifOESpecRab, SifDokSpecRab, lNovBroj.ToString, TipObrazec.Odobrenie, False, Konv.TxtVoInt(txtBrKopii.Text))
+                Try
+                    IzvMater.Odobrenie("E", SifOESpecRab, SifDokSpecRab, lNovBroj.ToString, TipObrazec.Odobrenie, False, Konv.TxtVoInt(txtBrKopii.Text))
+                Catch exPec As Exception
+                    MsgBox(exPec.ToString)
+                End Try
             End If
             ' Inputs are cleared only after a successful booking. On an error they stay so the
             ' user can retry.
