@@ -38,6 +38,7 @@ Public Class ObrTruncateLog
 
     Protected Overrides Sub DrugoLoad()
         Dim font1 As New Font(TekProm.fontTekNum, 11)
+        font1.Dispose()
         TekstPoraki.Height = 50
 
         ActiveControl = txtZapocni
