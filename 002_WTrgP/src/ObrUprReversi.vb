@@ -3,6 +3,7 @@ Imports System.Data.SqlClient
 Public Class ObrUprReversi
 
     Private bGridAktiven As Boolean = False
+    Private bObrabZacuvana As Boolean = False
 
     Protected PorakaCekajTemp, PorakaCekajPredl As JaviPor
 
@@ -422,8 +423,8 @@ Public Class ObrUprReversi
         Catch ex As Exception
             Podig1 = False
             Try
-            Catch ex1 As Exception
                 rdr1.Close()
+            Catch ex1 As Exception
             End Try
             MessageBox.Show(ex.GetBaseException.ToString & " " & ex.Message)
         End Try
@@ -481,11 +482,12 @@ Public Class ObrUprReversi
         'Prvo da go staviam na neaktiven btnObrabotka
         cmdObrabotka.Enabled = False
 
+        bObrabZacuvana = False
         CistaObrab()
 
         cmdObrabotka.Enabled = True
 
-        PodigniNefakturirani()
+        If bObrabZacuvana Then PodigniNefakturirani()
         Return
 
     End Sub
@@ -673,6 +675,7 @@ Public Class ObrUprReversi
             ' Printing runs only after the commit, so a print failure never undoes the save.
             If MSeZacusha Then
                 SqlTrans.Commit()
+                bObrabZacuvana = True
                 MsgBox("Zacuvano " & MBrOe & "  i  " & MBrFakt)
                 Pecati(MDokrFakt)
                 Exit Sub
@@ -685,6 +688,7 @@ Public Class ObrUprReversi
                 SqlTrans.Rollback()
             Catch ExIgn As Exception
             End Try
+            MsgBox(Ex.Message)
         End Try
     End Sub
     Private Function NapraviDokr(ByRef wMojDokr As BazaDokr _
