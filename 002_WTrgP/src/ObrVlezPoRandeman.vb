@@ -453,7 +453,8 @@ Partial Public Class ObrVlezPoRandeman
             tr.Commit()
             MessageBox.Show("VNESEN E % RANDEMAN")
         Catch ex As Exception
-            Try : tr.Rollback() : MessageBox.Show("NE E VNESEN % RANDEMAN " & ex.Message) : Catch e1 As Exception : End Try
+            Try : tr.Rollback() : Catch e1 As Exception : End Try
+            MessageBox.Show("NE E VNESEN % RANDEMAN " & ex.Message)
         End Try
 
         ' Runs after both commit and rollback, so the grid is emptied and the header re-enabled in
