@@ -493,6 +493,7 @@ Public Class ObrVnesFaktOdLenta
         timProveri.Enabled = True
     End Sub
     Private Sub ObrVnesFaktOdLenta_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+        timProveri.Enabled = False
         StopLenta()
     End Sub
 
@@ -638,7 +639,7 @@ Public Class ObrVnesFaktOdLenta
                             'MagCena 16.03.2007
                             If MojNar.DanDokCena = wStavkiDok(k).STDanMagCena Then
                                 wStavkiDok(k).STMagCena = MojNar.Stavki(j).STDokCena
-                            ElseIf MojNar.Stavki(j).STDanMagCena = "D" Then
+                            ElseIf MojNar.Stavki(j).STDanDokCena = "D" Then
                                 'pretvranje vo ddv
                                 wStavkiDok(k).STMagCena = Math.Round(MojNar.Stavki(j).STDokCena / (1 + MojNar.Stavki(j).STPOsn / 100), 4)
                             Else
@@ -682,7 +683,9 @@ Public Class ObrVnesFaktOdLenta
         End If
 
         If k > -1 Then
-            ZacuvajMaterijalno(Vo_Sifra_OE, wStavkiDok, MojNar, DatSoVreme, wSpecFormaPec, TipDok, NacinZatvNar)
+            If Not ZacuvajMaterijalno(Vo_Sifra_OE, wStavkiDok, MojNar, DatSoVreme, wSpecFormaPec, TipDok, NacinZatvNar) Then
+                Return False
+            End If
         End If
 
         Return True
@@ -805,7 +808,7 @@ Public Class ObrVnesFaktOdLenta
 
                                     If IznosKol >= PrimenKol Then Exit For
                                 Next
-                                If PrimenKol > IznosKol Then
+                                If PrimenKol > IznosKol AndAlso UBound(PodelbaPaketiZalEx) >= 0 Then
                                     BrojacStavr = BrojacStavr + 1
                                     ReDim Preserve StavrDodolzinu(BrojacStavr)
                                     StavrDodolzinu(BrojacStavr) = TekStavr(i)
