@@ -39,7 +39,7 @@ Public Class ObrVnesUplatiZaKomint
         NovBezGroup()
 
         DodPoleOpisMe("p-kom_od", 6, lblSifra_KupOd, txtSifra_KupOd, lblImeKupOd, 30)
-        DodPoleOpisMe("p-kom_od", 6, lblSifra_KupDo, txtSifra_KupDo, lblImeKupDo, 30)
+        DodPoleOpisMe("p-kom_do", 6, lblSifra_KupDo, txtSifra_KupDo, lblImeKupDo, 30)
         DodPoleMe("m-datdok", 8, lblDatum, txtDatum)
         DodPoleMe("m-iznos", 8, lblIznos, txtIznos)
 
@@ -58,6 +58,7 @@ Public Class ObrVnesUplatiZaKomint
     Private Const kSifra_Oe As String = "1"
     Protected Overrides Sub DrugoLoad()
         Dim x As New Font(TekProm.fontTekNum, 11)
+        x.Dispose()
 
         TekstPoraki.Height = 150
 
