@@ -96,10 +96,12 @@ Public Class ObrWHMPopisIFC
         cmdObrabotka.Enabled = False
 
 
-        JaviPoraka("", False)
-        CistObr()
-
-        cmdObrabotka.Enabled = True
+        Try
+            JaviPoraka("", False)
+            CistObr()
+        Finally
+            cmdObrabotka.Enabled = True
+        End Try
     End Sub
 
 #End Region
