@@ -126,6 +126,7 @@ Public Class ObrZatvDenIsp
         MojList.Pocni()
 
         txtPlus.MaxLength = 1
+        PostaviNumParam()
 
     End Sub
 
