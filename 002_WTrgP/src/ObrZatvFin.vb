@@ -293,7 +293,7 @@ Public Class ObrZatvFin
                 .Parameters.Add(New SqlParameter("@Sifra_OE", IIf(txtSifOE.Text = "", System.DBNull.Value, txtSifOE.Text)))
                 ' The group parameter is passed only to the domestic procedure. The currency
                 ' procedure gets @KojaVal instead, and only when currency amounts are shown.
-                If Not txtKojaVal.Enabled Then .Parameters.Add(New SqlParameter("@Koi_OE", IIf(txtSifGOe.Text = "", System.DBNull.Value, txtSifGOe.Text)))
+                If S2 <> "D" Then .Parameters.Add(New SqlParameter("@Koi_OE", IIf(txtSifGOe.Text = "", System.DBNull.Value, txtSifGOe.Text)))
                 If txtKto.Text = "" Then
                     .Parameters.Add(New SqlParameter("@Kto", System.DBNull.Value))
                 Else
@@ -468,7 +468,7 @@ Public Class ObrZatvFin
                 Dim OtvIzn As Decimal = TxtVoDec(txtOtvIznos.Text), CeloIzn, Proc, IznZatv As Decimal
                 CeloIzn = TxtVoDec(txtCelIznDok.Text) : Proc = TxtVoDec(P1)
                 IznZatv = Math.Round(CeloIzn * (1 - Proc / 100) - (CeloIzn - OtvIzn), 0)
-                If TxtVoDec(txtDolzi.Text) > 0 Then
+                If txtDP.Text = "D" Then
 
                     txtDolzi.Text = IznZatv.ToString(bIznosFormat) : txtSakamIznZatv.Text = txtDolzi.Text
                 Else
