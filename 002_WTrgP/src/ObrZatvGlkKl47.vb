@@ -265,7 +265,7 @@ Public Class ObrZatvGlkKl47
             End If
 
             'ZATVORAM 700
-            If SrvGlk.AzStavka(txtSifNal.Text, txtBrNal.Text, DatNal, I + 1, txtKtoZatv7.Text, DatNal, "0", "", "",
+            If SrvGlk.AzStavka(txtSifNal.Text, txtBrNal.Text, DatNal, I + 2, txtKtoZatv7.Text, DatNal, "0", "", "",
                                        "", KL70.ToString, "0", "zatv.", "P", "N",
                                        0, 0, "", "", "", "0", "0", "0",
                                        Nothing, "", "", "", "") <> SrvGlk.RezAzStavkaGlk.Zacuvano Then
@@ -287,7 +287,7 @@ Public Class ObrZatvGlkKl47
                 gri1 = 0
             End If
 
-            If SrvGlk.AzStavka(txtSifNal.Text, txtBrNal.Text, DatNal, I + 1, txtKtoIzr7.Text, DatNal, "0", "", "",
+            If SrvGlk.AzStavka(txtSifNal.Text, txtBrNal.Text, DatNal, I + 3, txtKtoIzr7.Text, DatNal, "0", "", "",
                                "", gri2.ToString, gri1.ToString, "zatv.", "P", "N",
                                0, 0, "", "", "", "0", "0", "0",
                                Nothing, "", "", "", "") <> SrvGlk.RezAzStavkaGlk.Zacuvano Then
