@@ -190,6 +190,9 @@ Public Class ObrZatvNarZal
             With BazaOrged
                 If .Podigni(txtGrOrgEd.Text, PodigniOpcii.Postoecki, gre1) Then
                     KoiOE = .DajNizaOrgEd
+                Else
+                    MsgBox("Greska pri podiganje GRORG")
+                    Return False
                 End If
             End With
         Else
@@ -285,6 +288,7 @@ Public Class ObrZatvNarZal
         ' Starts as an empty array. BrStav stays -1 until a row is added, which is what the check
         ' after the loop relies on.
         ReDim Naracki(-1)
+        Try
         With readerMaska
             While .Read
                 ArtVl = readerMaska("Sifra_art").ToString
@@ -311,12 +315,15 @@ Public Class ObrZatvNarZal
             End While
             .Close()
         End With
+        Finally
+            readerMaska.Close()
+        End Try
         If BrStav < 0 Then
             TekstPoraki.Text = "Nema takvi stavki"
             Exit Sub
         End If
 
-        MaskNarStavki.DrugiPodatMatStavki(Naracki, txtOrgEd.Text, "D", "D")
+        MaskNarStavki.DrugiPodatMatStavki(Naracki, OrgEd, "D", "D")
         IzlezNar = New BazaNaracki
         With IzlezNar
             .ForsNov = True
