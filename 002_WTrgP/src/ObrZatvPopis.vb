@@ -601,15 +601,15 @@ Public Class ObrZatvPopis
             End If
 
         Catch ex As Exception
-            ' Any error, including one from ExecuteReader, returns False just like an empty list.
-            ' If rdr was never opened, Close fails and its message is appended.
+            ' Any error, including one from ExecuteReader, is passed on to the caller, unlike an
+            ' empty list. If rdr was never opened, Close fails and its message is appended.
             Try
                 rdr.Close()
             Catch ex1 As Exception
                 TekstPoraki.Text &= ex1.Message
             End Try
 
-            Return False
+            Throw
         End Try
 
     End Function
