@@ -562,7 +562,7 @@ Public Class ObrZbFaktForm
         ReDim sOeDok(0)
         idIndx = 0
         ac(idIndx) = TxtVoInt(MojList.Pole("dokrid", iW))
-        sOeDok(idIndx) = SifGOe
+        sOeDok(idIndx) = SifGOe.Trim
 
         tVraboj = ""
         If OdatNaEdenKup = True AndAlso OdatNaEdenKupPosebno = True Then
