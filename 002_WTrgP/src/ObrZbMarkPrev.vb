@@ -1298,8 +1298,8 @@ Partial Public Class ObrZbMarkPrev
         ' is "D".
         If DopTekst_MarkTovL = "D" AndAlso wKojPodred = "T" Then
 
-            PU.ShowDialog()
             PU.Location = New Point(100, 0)
+            PU.ShowDialog()
             DopTekstTovL = PU.STekst
 
         End If
@@ -1538,7 +1538,10 @@ Partial Public Class ObrZbMarkPrev
 
         ' The customer payment nalog is resolved first. If it cannot be found or made, nothing is
         ' posted for any row.
-        If Not NajdiDok_TekNal(wPodZaUpl) Then Exit Sub
+        If Not NajdiDok_TekNal(wPodZaUpl) Then
+            Call OvozmoziKontroli(True)
+            Exit Sub
+        End If
 
 
         Dim ubrprevoz As Integer = 20
@@ -1594,7 +1597,7 @@ Partial Public Class ObrZbMarkPrev
                 Next t
                 If Not wPostoi Then
                     wPoslDok += 1
-                    If wPoslDok > ubrprevoz Then
+                    If wPoslDok > ubrtipd Then
                         ubrtipd += 10
                         ReDim Preserve ArrTipd(ubrtipd)
                     End If
