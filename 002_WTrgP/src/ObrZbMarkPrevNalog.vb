@@ -460,8 +460,9 @@ Public Class ObrZbMarkPrevNalog
     Private Sub MojList_VoNovaRedica(ByVal Kojaredica As Integer) Handles MojList.VoNovaRedica
         PrikSumi(False)
         If DodOpisNarIspor.Trim = "D" Then
-            ' Runs only for Kojaredica of 1 or more, and reads the text from row Kojaredica + 1.
-            If Kojaredica - 1 >= 0 Then
+            ' Runs for Kojaredica of 0 or more. Kojaredica counts from 0 and Pole from 1, so the
+            ' text is read from row Kojaredica + 1, the current one.
+            If Kojaredica >= 0 Then
                 If Not MojList.Pole("opis", Kojaredica + 1) Is Nothing Then
                     SlobTekst.Text = ObjVoStr(MojList.Pole("opis", Kojaredica + 1))
                 Else
@@ -1244,11 +1245,13 @@ Public Class ObrZbMarkPrevNalog
 
                         ' A row is written only when type and unit are both filled or both blank.
                         ' A row with just one of them is left unwritten with no message.
+                        wFNal = True
                         If wStavSifDokO1 <> "" AndAlso wStavFaktOe <> "" Then
                             wFNal = PostaviNalog(wSifNar, wBroj, wSifOe, wStavSifDokO1, wStavFaktOe, DatumDokO1, wBrojNar, wStavPrimaOe, DodOpisNarIspor, wStavOperOper, Nothing, Nothing)
                         ElseIf wStavSifDokO1 = "" AndAlso wStavFaktOe = "" Then
                             wFNal = PostaviNalog(wSifNar, wBroj, wSifOe, wStavSifDokO1, wStavFaktOe, DatumDokO1, wBrojNar, wStavPrimaOe, DodOpisNarIspor, wStavOperOper, Nothing, Nothing)
                         End If
+                        If Not wFNal Then Msg.Kazi(PrefixNeKod & ObjVoStr(MojList.Pole("oedokbroj", MojInd)))
                     Else
                         Dim wPor As String
                         ' The "__" in the text is replaced by the order reference from the row.
@@ -1325,10 +1328,10 @@ Public Class ObrZbMarkPrevNalog
 
                 OpredeliDivizija(wSifDiviz, wSifOE, wSifNar, wBrNar)
 
-                ' Three or more division rows reject the order; with one or two, the first entry
+                ' Two or more division rows reject the order; with one, the first entry
                 ' is used. An empty first entry means no row was returned, or an item has no
                 ' division.
-                If UBound(wSifDiviz) > 1 Then
+                If UBound(wSifDiviz) > 0 Then
                     Msg.Por("artrazldiv", "Komint: " & wSifKup)
 
                     Return False
