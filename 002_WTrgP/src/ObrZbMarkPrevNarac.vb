@@ -986,7 +986,7 @@ Public Class ObrZbMarkPrevNarac
             Application.DoEvents()
             IzvMater.Naracka("E", txtOe.Text, txtDok.Text, txtBroj.Text, False, "", DaNe.Da, DaNe.Ne, DaNe.Ne, TipObrazec.Nisto)
 
-            PorakaCekajPredl.Javi()
+            PorakaCekajPredl.Brisi()
         ElseIf wStr = "/" Then
             e.Handled = True
             CistoRazniOpcii()
@@ -1613,6 +1613,9 @@ Public Class ObrZbMarkPrevNarac
                         Exit Sub
                     End If
                     wSifDob = .Sifra_OE
+                Else
+                    MessageBox.Show("Vnesete vo koja org.ed. e prevoznikot")
+                    Exit Sub
                 End If
             End With
 
@@ -1981,7 +1984,7 @@ Public Class ObrZbMarkPrevNarac
                 Dim wGlavnaID As Integer
                 Dim wPomID As Integer = 0
                 If Not UnvNarForm.NajdiParametriGlavnaNarOdPodNar(txtOe.Text, txtDok.Text, txtBroj.Text, "", wDokrId, wGlavnaID, wPomID) Then
-                    wDokrId = Convert.ToInt32(txtDokrID.Text)
+                    wDokrId = Konv.TxtVoInt(txtDokrID.Text)
                 End If
                 UnvNarForm.PrikaziPodNaracki(wDokrId, txtDev.Text)
 
