@@ -1140,7 +1140,9 @@ Public Class ObrZbMarkPrevRalmelia
                     ' changed.
                     wBazaDokr.NajdiSmestiZbirovi(wBazaDokr.DanDokCena, wBazaDokr.DanMagCena, wBazaDokr.Kod_Danok)
 
-                    wBazaDokr.Zacuvaj(Greska)
+                    If Not wBazaDokr.Zacuvaj(Greska) Then
+                        MessageBox.Show("Ne e vnesena kasa za " & UnvFormat.OeDokBroj(wSifra_OE, wSifra_Dok, wBroj_Dok) & ControlChars.NewLine & Greska.Poraka)
+                    End If
 
                 End If
             End If
@@ -1364,7 +1366,7 @@ Public Class ObrZbMarkPrevRalmelia
                         .VleguvaVoRekap = "D"
 
                         If Not .Zacuvaj(Gresk) Then
-                            TekstPoraki.Text &= "NE E NAPRAVEN NALOG 1 ZA TIP NALOG " & wSifNal & ControlChars.NewLine
+                            MessageBox.Show("NE E NAPRAVEN NALOG 1 ZA TIP NALOG " & wSifNal & ControlChars.NewLine & Gresk.Poraka)
                             Return False
                         End If
                     End With
