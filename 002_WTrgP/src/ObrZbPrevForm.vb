@@ -663,13 +663,17 @@ Partial Public Class ObrZbPrevForm
                     If Array.IndexOf(Komint_CALNOREL_3Kopii.Split(","c), wSifraKup) >= 0 Then wKopii = 3
 
                 End If
-                ' An ArithmeticException gets one identical retry. If the retry throws too,
-                ' nothing here catches it and it propagates to the caller. Other exceptions are
-                ' only shown, and the invoice stays saved.
+                ' An ArithmeticException gets one identical retry. If the retry throws too, its
+                ' message is only shown. Other exceptions are only shown, and the invoice stays
+                ' saved.
                 Try
                     IzvMater.FakturaKalkulacija("P", wFormOe, wFormDok, wFormBroj, "", TipObrazec.Faktura, False, DaNe.Ne, wKopii, KojaCena.Osnovna, KojaCena.Osnovna, "X", DaliRazdrobi, DaNe.Da, DaNe.Ne)
                 Catch ex As ArithmeticException
-                    IzvMater.FakturaKalkulacija("P", wFormOe, wFormDok, wFormBroj, "", TipObrazec.Faktura, False, DaNe.Ne, wKopii, KojaCena.Osnovna, KojaCena.Osnovna, "X", DaliRazdrobi, DaNe.Da, DaNe.Ne)
+                    Try
+                        IzvMater.FakturaKalkulacija("P", wFormOe, wFormDok, wFormBroj, "", TipObrazec.Faktura, False, DaNe.Ne, wKopii, KojaCena.Osnovna, KojaCena.Osnovna, "X", DaliRazdrobi, DaNe.Da, DaNe.Ne)
+                    Catch ex2 As Exception
+                        MsgBox(ex2.Message, MsgBoxStyle.Information, "Greska pri pecatenje-izlez")
+                    End Try
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Information, "Greska pri pecatenje-izlez")
                 End Try
@@ -812,7 +816,7 @@ Partial Public Class ObrZbPrevForm
         Dim dozvolen As Boolean
 
         wTextSifra = txtSifDok2.Text
-        dozvolen = False
+        dozvolen = (wTextSifra = "")
 
         For j = 0 To UBound(bSiteKombAccr)
             If wTextSifra = bSiteKombAccr(j).Sifra_Dok Then
