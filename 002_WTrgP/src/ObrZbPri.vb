@@ -238,6 +238,7 @@ Public Class ObrZbPri
             Dim DanObvrz As Boolean
             For i = 0 To TekDokrZaBaza
                 DanObvrz = False
+                PrivLice = ""
                 If MNKup.Podigni(TekSifKup(i), PodigniOpcii.Postoecki, Gr) Then
                     PrivLice = MNKup.Priv_Lice
                     If PrivLice = "2" Then
@@ -281,6 +282,7 @@ Public Class ObrZbPri
                             If Not WPostoi Then
                                 Brojac += 1
                                 ReDim Preserve StavkaN(Brojac)
+                                j2 = Brojac
                                 Dim M As Decimal = TekStavki(j).MagCena
                                 ' In the "D" mode and in SR, the line price is Cena × Vrednost,
                                 ' which replaces the private-seller reduction above. SR then goes
@@ -334,9 +336,9 @@ Public Class ObrZbPri
                                 End If
 
                             End If
-                            StavkaN(Brojac).STKolic += TekStavki(j).Kolic
+                            StavkaN(j2).STKolic += TekStavki(j).Kolic
                             If TekParam.Drzava <> "SR" AndAlso PresmOtkSamoSoMasl <> "D" Then
-                                StavkaN(Brojac).STDokCena += TekStavki(j).Kolic * Cm
+                                StavkaN(j2).STDokCena += TekStavki(j).Kolic * Cm
                             End If
                             WPostoi = False
                             ' This collects each original document once, so each one is linked to
@@ -361,7 +363,7 @@ Public Class ObrZbPri
                                 ' In price-averaging mode STDokCena holds the sum of quantity ×
                                 ' price, and this turns it into a weighted average. For example, 2
                                 ' at 10 and 3 at 12.5 give (20 + 37.5) / 5 = 11.5.
-                                StavkaN(j).STDokCena = Math.Round((StavkaN(j).STDokCena / StavkaN(j).STKolic), 2)
+                                If StavkaN(j).STKolic <> 0 Then StavkaN(j).STDokCena = Math.Round((StavkaN(j).STDokCena / StavkaN(j).STKolic), 2)
                                 StavkaN(j).STMagCena = StavkaN(j).STDokCena
                                 StavkaN(j).STNabCena = StavkaN(j).STDokCena
                             Next
@@ -469,6 +471,8 @@ Public Class ObrZbPri
                 tr.Rollback()
             Catch exRoll As Exception
             End Try
+            Me.TekstPoraki.Text += resTek.GetStrRob("nevneseno") & " dok. " & MojDokr.Broj_dok & " za kup. " & MojDokr.Sifra_Kup & " GR: " & ex.Message & vbCrLf
+            iVkNevneseni += 1
         End Try
     End Sub
     ''' <summary>
@@ -619,7 +623,11 @@ Public Class ObrZbPri
                     .Parameters.Add(New SqlParameter("@DokrID_Zb", MD.DokrID))
                     .ExecuteNonQuery()
                 End With
-                MD.Brisi(Gr, tr)
+                If Not MD.Brisi(Gr, tr) Then
+                    tr.Rollback()
+                    MessageBox.Show(Gr.Poraka)
+                    Exit Sub
+                End If
                 tr.Commit()
                 TekstPoraki.Text = resTek.GetStrRob("izbrisano") & " dok. " & UnvFormat.OeDokBroj(txtSifOE.Text, txtSifDok.Text, txtBrDok.Text)
                 txtBrDok.Text = ""
