@@ -317,13 +317,14 @@ Public Class ObrZbirnaNaracka
                     Catch grEx
 
                         ' The rollback is wrapped because it can throw once the transaction is
-                        ' already finished. The error is swallowed and the loop goes on with the
-                        ' next customer and site.
+                        ' already finished. The error is shown in the message list and the loop
+                        ' goes on with the next customer and site.
                         Try
                             mojaTrans.Rollback()
                         Catch grEx1
 
                         End Try
+                        TekstPoraki.Text = TekstPoraki.Text & vbCrLf & "Ne e formirana nara~ka: " & grEx.Message
 
                     End Try
 
@@ -331,7 +332,9 @@ Public Class ObrZbirnaNaracka
 
             Next rwNar
 
-        Catch
+        Catch grEx
+
+            MsgBox(grEx.ToString)
 
         End Try
 
@@ -530,7 +533,8 @@ Public Class ObrZbirnaNaracka
             If bKom <> "" Then
                 Call UnvKomObj.KomObjZemi(bKom, lstObj)
                 bBeseKom = txtKomint.Text.Trim
-
+            Else
+                bBeseKom = ""
             End If
         End If
     End Sub
