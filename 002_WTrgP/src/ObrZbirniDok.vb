@@ -771,6 +771,7 @@ Public Class ObrZbirniDok
 				TekstPoraki.Text += vbCrLf & "Ne mo`e da se vnese dok. " & SifDokNeg
 				TekstPoraki.BackColor = Color.Red
 			End If
+			If Not SnimiZatv Then Exit Sub
 			tr.Commit()
 			ZatvorenaTransakcija = False
 			If iPoz > -1 Then
