@@ -28,6 +28,9 @@ Namespace Excel
         ''' <summary>How many sheets Workbooks.Add puts in a new workbook.</summary>
         Public Property SheetsInNewWorkbook As Integer = 1
 
+        ''' <summary>Kept for the callers; no dialog is ever shown here.</summary>
+        Public Property DisplayAlerts As Boolean = True
+
         Public ReadOnly Property Workbooks As Workbooks
             Get
                 Return wKnigi

@@ -13,7 +13,7 @@ Namespace OfficeExcel
         Public Sub CreateExcel(ByRef PrvDataSet As DataSet, ByVal KojIzv As String, ByVal datum As Date, Optional ByVal lsStartCell As String = "A1")
             Dim dz As Boolean = True
             Dim liNumek As Integer
-            Dim lbt As Excel.Application
+            Dim lbt As Excel.Application = Nothing
             Dim lbk As Excel.Workbook
             Dim lbs As Excel.Worksheet
             Dim lvs As String
@@ -53,6 +53,7 @@ Namespace OfficeExcel
             End If
 
 
+            Try
             lbt = New Excel.ApplicationClass
 
             ' With one sheet per new workbook, the workbook holds only the "SUMMARY REPORT" sheet.
@@ -67,7 +68,7 @@ Namespace OfficeExcel
             lvssrz = Right(lsStartCell, 1) 'dodadeno da go vcita brojot na redicata
 
             lvs = lsStartCell
-            liNumek = 6
+            liNumek = Konv.ObjVoInt(lvssrz)
 
             'PrvDataSet ja sodrzi celata tabela so podatoci
             For lsTabela = 0 To PrvDataSet.Tables.Count - 1
@@ -119,7 +120,7 @@ Namespace OfficeExcel
                     ' liRedovi + 1.
                     ljsr = lbs.get_Range(lbs.Cells(liFirstRow + 1, liCOLF + liColloop), lbs.Cells(liFirstRow + liRedovi, liCOLF + liColloop))
 
-                    ljsr.Value = CreateArray(lsMyDt.Rows(0).Item(liColloop), lsMyDt, liColloop)
+                    If liRedovi > 0 Then ljsr.Value = CreateArray(lsMyDt.Rows(0).Item(liColloop), lsMyDt, liColloop)
 
                     'sega da obideme del od Formatiranje
                     If liColloop > 1 Then
@@ -598,13 +599,24 @@ Namespace OfficeExcel
 
             Next lsTabela
 
-            ' Only this method's reference is dropped. Excel keeps running and stays open for the
+            Finally
+            ' An Excel instance that was never shown is closed and released.
+            If lbt IsNot Nothing AndAlso Not lbt.Visible Then
+                lbt.DisplayAlerts = False
+                lbt.Quit()
+                Try
+                    Marshal.ReleaseComObject(lbt)
+                Catch
+                End Try
+            End If
+
+            ' Only this method's reference is dropped. A shown Excel keeps running and stays open for the
             ' user.
             lbt = Nothing
 
-            ' The culture is restored by name, and this line is reached only if no exception
-            ' escaped the loop above.
+            ' The culture is restored by name, also when an exception escaped the loop above.
             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo(saveculture)
+            End Try
         End Sub
 
     End Class
