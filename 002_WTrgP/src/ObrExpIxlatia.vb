@@ -239,14 +239,14 @@ Public Class ObrExpIxlatia
         Dim sTmp As String
 
         Javi("Begining Inventory Export...", True)
-        Javi("Date: " & txtMaterDatum.Text)
+        Javi("Date: " & txtInvOptDatum.Text)
 
         Try
 
 
             If ProveriDir() = False Then Exit Sub
 
-            ImePrat = "MK_Inventory_" & SrediSifra(Konv.ObjVoStr(txtMaterDatum.Value.Month), 2) & SrediSifra(Konv.ObjVoStr(txtMaterDatum.Value.Day), 2) & Konv.ObjVoStr(txtMaterDatum.Value.Year) & ".dat"
+            ImePrat = "MK_Inventory_" & SrediSifra(Konv.ObjVoStr(txtInvOptDatum.Value.Month), 2) & SrediSifra(Konv.ObjVoStr(txtInvOptDatum.Value.Day), 2) & Konv.ObjVoStr(txtInvOptDatum.Value.Year) & ".dat"
 
             PlainFileName = sPateka & "\" & ImePrat
 
