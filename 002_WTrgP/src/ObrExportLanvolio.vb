@@ -250,7 +250,9 @@ Public Class ObrExportLanvolio
         '
         imeFajl = imeInv & "_" & Now.ToString("yyyyMMdd") & "_" & kod
         Try
-        fajl.PocniFile(txtPatekaExcel.Text, imeFajl)
+        Dim sPateka As String = txtPatekaExcel.Text
+        If sPateka <> "" AndAlso Not sPateka.EndsWith("\") Then sPateka &= "\"
+        fajl.PocniFile(sPateka, imeFajl)
         While (citac.Read())
             ' The upper bound is FieldCount - 1, giving exactly one slot per column for GetValues.
             Dim vrednost(citac.FieldCount - 1) As Object
