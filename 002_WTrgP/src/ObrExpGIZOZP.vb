@@ -160,7 +160,9 @@ Public Class ObrExpGIZOZP
         Dim strm As New DatExportTXT
 
         Dim strX As String = imeInv
-        strm.PocniFile(txtPatekaExcel.Text, strX)
+        Dim sPateka As String = txtPatekaExcel.Text
+        If sPateka <> "" AndAlso Not sPateka.EndsWith("\") Then sPateka &= "\"
+        strm.PocniFile(sPateka, strX)
 
         If ImeNaProc = "sp_ExportGIZ_SUMAR" Then
             For Each dtr In tabela.Rows
