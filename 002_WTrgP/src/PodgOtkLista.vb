@@ -317,7 +317,7 @@ Public Class PodgOtkLista
     Private mseparator As Char = "!"c
     'Declare a text qualifier object for using in CSV file 
     'when the values contain the separator characters 
-    Private mTextQualifier As Char = "!"c
+    Private mTextQualifier As Char = """"c
 
     ' Save changes to a delimited file
     Public Sub SaveAsCSVIndex(ByVal sCSVFile As String)
@@ -350,7 +350,7 @@ Public Class PodgOtkLista
                             ' the data contains the separator
                             If InStr(row(col).ToString, mseparator) > 0 Then
                                 outstr = outstr & mTextQualifier & _
-                           row(col).ToString & mTextQualifier
+                           row(col).ToString.Replace("""", """""") & mTextQualifier
 
                             Else
                                 outstr += row(col).ToString
@@ -358,9 +358,9 @@ Public Class PodgOtkLista
                             End If
                         End If
                     Next
-                    ' Separator and qualifier are both "!", so every line ends with an extra "!".
-                    ' A value containing "!" is also wrapped in "!" on both sides.
-                    outstr += mTextQualifier
+                    ' Every line ends with a separator. A value containing "!" is wrapped in double
+                    ' quotes on both sides.
+                    outstr += mseparator
                     wtr.WriteLine(outstr)
                 Next
             Next
