@@ -64,6 +64,7 @@ Public Class ObrExp
 	End Sub
 
     Private Sub Eksportiraj()
+        Dim bImaArt, bImaSoArt As Boolean
         Try
             Dim bx, br As Boolean
             bx = False
@@ -107,6 +108,7 @@ Public Class ObrExp
                     ' connection and cannot see a local # table from cn.
                     .CommandText = "CREATE TABLE ##TMPART (SIFRA_ART varchar(20), IMEART CHAR(30), NOM CHAR(25), EDMERA CHAR(5), SIFRA_PODG CHAR(6), SIFRA_TAR SMALLINT, MKProiz char(1))"
                     .ExecuteNonQuery()
+                    bImaArt = True
                     ' The name is cut to 30 characters to fit IMEART CHAR(30). Longer names would
                     ' otherwise fail the insert.
                     .CommandText = "INSERT INTO ##TMPART SELECT SIFRA_ART, Substring(IMEART,1,30), NOM, EDMERA, SIFRA_PODG, SIFRA_TAR, MkProiz FROM KATART"
@@ -118,6 +120,7 @@ Public Class ObrExp
                     Application.DoEvents()
                     .CommandText = "CREATE TABLE ##TMPSOART (SIFRA_OE SMALLINT, SIFRA_ART varchar(20), KOLICINA DECIMAL(18,6), CENA DECIMAL(18,6))"
                     .ExecuteNonQuery()
+                    bImaSoArt = True
                     ' cmdVoDB is reused, so parameters are cleared before and after to keep @SifOE
                     ' off the other statements.
                     .Parameters.Clear()
@@ -135,8 +138,10 @@ Public Class ObrExp
                     ' The drops must come after both bcp exports, which read these tables.
                     .CommandText = "DROP TABLE ##TMPART"
                     .ExecuteNonQuery()
+                    bImaArt = False
                     .CommandText = "DROP TABLE ##TMPSOART"
                     .ExecuteNonQuery()
+                    bImaSoArt = False
                 End With
             End If
             ' This always returns True, so the message shows whenever no exception was raised.
@@ -144,6 +149,19 @@ Public Class ObrExp
             If br Then MsgBox("Postapkata e zavrsena")
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            ' Tables made by this run are removed so the next run can create them again.
+            Try
+                cmdVoDB.Parameters.Clear()
+                If bImaArt Then
+                    cmdVoDB.CommandText = "DROP TABLE ##TMPART"
+                    cmdVoDB.ExecuteNonQuery()
+                End If
+                If bImaSoArt Then
+                    cmdVoDB.CommandText = "DROP TABLE ##TMPSOART"
+                    cmdVoDB.ExecuteNonQuery()
+                End If
+            Catch
+            End Try
         End Try
     End Sub
 
