@@ -126,6 +126,7 @@ Partial Public Class ObrKonScanpal
             TekstPoraki.Text = resTek.GetStrRob("nepostoi") + " " + resTek.GetStrRob("p-OE")
             Exit Sub
         End If
+        Dim napraveni As New List(Of String)
         Try
             '1. Prefrluvawe na site artikli na scanpal
 
@@ -144,6 +145,7 @@ Partial Public Class ObrKonScanpal
                         ' only see global temporary tables, not a local # table of this session.
                         .CommandText = "CREATE TABLE ##TMPART (SIFRA_ART VARCHAR(20), IMEART CHAR(30), EDMERA CHAR(5), NOM CHAR(25), DogCena decimal(18,6), Malcena decimal(18,6), Zaliha decimal(18,6), ProcOsn decimal(6,2), SodrziEd decimal(9,3), ImeArt2 varchar (50), Dozvoleno char(1))"
                         .ExecuteNonQuery()
+                        napraveni.Add("##TMPART")
 
 
                         sLanveNexOs = "INSERT INTO ##TMPART SELECT K.SIFRA_ART, Substring(K.IMEART,1,30), K.EDMERA, K.NOM, K.DOGCENA, K.MALCENA, S.VLEZ - S.IZLEZ AS ZALIHA, T.ProcOsn, K.SodrziEd, K.ImeArt2, O.Dozvoleno FROM KATART K With(NOLOCK) "
@@ -182,6 +184,7 @@ Partial Public Class ObrKonScanpal
 
                         .CommandText = "CREATE TABLE ##TMPBAR (SIFRA_Art varchar(20), NOM CHAR(25))"
                         .ExecuteNonQuery()
+                        napraveni.Add("##TMPBAR")
 
                         ' Barcodes are limited to the exported articles, so this must run after
                         ' ##TMPART is filled and before it is dropped.
@@ -196,9 +199,11 @@ Partial Public Class ObrKonScanpal
 
                         .CommandText = "DROP TABLE ##TMPART"
                         .ExecuteNonQuery()
+                        napraveni.Remove("##TMPART")
 
                         .CommandText = "DROP TABLE ##TMPBAR"
                         .ExecuteNonQuery()
+                        napraveni.Remove("##TMPBAR")
                     End With
                 Else
 
@@ -211,6 +216,7 @@ Partial Public Class ObrKonScanpal
                         .Parameters.AddWithValue("@SifOE", txtSifOE.Text)
                         .CommandText = "CREATE TABLE ##TMPSOART (SIFRA_ART CHAR(6), VLEZ Decimal(18,6), IZLEZ Decimal(18,6), CENA Decimal(18,6), Dozvoleno char(1))"
                         .ExecuteNonQuery()
+                        napraveni.Add("##TMPSOART")
 
                         sLanveNexOs = "INSERT INTO ##TMPSOART SELECT S.SIFRA_ART, S.VLEZ, S.IZLEZ, S.CENA, A.Dozvoleno FROM LANVENEX S " & _
                                     "LEFT OUTER JOIN OptZalPoOe A ON S.Sifra_Art=A.Sifra_Art AND A.Sifra_OE=@SifOE " & _
@@ -251,6 +257,7 @@ Partial Public Class ObrKonScanpal
                         If sPref = "A" Then
                             .CommandText = "CREATE TABLE ##TMPART (SIFRA_ART VARCHAR(20), IMEART CHAR(30), EDMERA CHAR(5), NOM CHAR(25), DogCena decimal(18,6), Malcena decimal(18,6))"
                             .ExecuteNonQuery()
+                            napraveni.Add("##TMPART")
 
                             sLanveNexOs = "INSERT INTO ##TMPART SELECT K.SIFRA_ART, Substring(K.IMEART,1,30), K.EDMERA, K.NOM, K.DOGCENA, K.MALCENA FROM KATART K "
                             If chSiteArt.Checked Then
@@ -272,6 +279,7 @@ Partial Public Class ObrKonScanpal
 
                             .CommandText = "CREATE TABLE ##TMPBAR (SIFRA_Art varchar(20), NOM CHAR(25))"
                             .ExecuteNonQuery()
+                            napraveni.Add("##TMPBAR")
 
                             .CommandText = "INSERT INTO ##TMPBAR SELECT Sifra_Art, Substring(nom,1,25) FROM ABarKod WHERE Sifra_Art IN (SELECT Sifra_Art FROM ##TMPART) "
                             .ExecuteNonQuery()
@@ -284,13 +292,16 @@ Partial Public Class ObrKonScanpal
 
                             .CommandText = "DROP TABLE ##TMPART"
                             .ExecuteNonQuery()
+                            napraveni.Remove("##TMPART")
 
                             .CommandText = "DROP TABLE ##TMPBAR"
                             .ExecuteNonQuery()
+                            napraveni.Remove("##TMPBAR")
                         End If
 
                         .CommandText = "DROP TABLE ##TMPSOART"
                         .ExecuteNonQuery()
+                        napraveni.Remove("##TMPSOART")
                     End With
                 End If
 
@@ -306,6 +317,15 @@ Partial Public Class ObrKonScanpal
             ' Any failure while exporting is shown here, and the transfer batches are then not
             ' run.
             MessageBox.Show(ex.Message)
+            ' Tables made by this run are removed so the next run can create them again.
+            Try
+                cmdVoDB.Parameters.Clear()
+                For Each ime As String In napraveni
+                    cmdVoDB.CommandText = "DROP TABLE " & ime
+                    cmdVoDB.ExecuteNonQuery()
+                Next
+            Catch
+            End Try
         End Try
 
     End Sub
