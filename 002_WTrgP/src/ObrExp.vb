@@ -80,24 +80,24 @@ Public Class ObrExp
                 End If
             End If
             If bx Then
-                Dim cmd As String = "bcp " & ImeNaBazata & "..Grupi out " & _
-                    PatekaRaskn & "grupi1.txt -c -C850 -S" & _
+                Dim cmd As String = "bcp " & ImeNaBazata & "..Grupi out """ & _
+                    PatekaRaskn & "grupi1.txt"" -c -C850 -S" & _
                     ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                ' Wait is True, so each bcp finishes writing its file before the next step starts.
-                Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                ' PokreniBcp waits, so each bcp finishes writing its file before the next step starts.
+                PokreniBcp(cmd)
                 TekstPoraki.Text = "Prefrleni se grupite" & vbCrLf
 
-                cmd = "bcp " & ImeNaBazata & "..Podgrupi out " & _
-                PatekaRaskn & "podgrup1.txt -c -C850 -S" & _
+                cmd = "bcp " & ImeNaBazata & "..Podgrupi out """ & _
+                PatekaRaskn & "podgrup1.txt"" -c -C850 -S" & _
                 ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                PokreniBcp(cmd)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se podgrupite" & vbCrLf
                 Application.DoEvents()
 
-                cmd = "bcp " & ImeNaBazata & "..Abarkod out " & _
-                PatekaRaskn & "Abarkod1.txt -c -C850 -S" & _
+                cmd = "bcp " & ImeNaBazata & "..Abarkod out """ & _
+                PatekaRaskn & "Abarkod1.txt"" -c -C850 -S" & _
                 ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                PokreniBcp(cmd)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se bar-kodovite" & vbCrLf
                 Application.DoEvents()
                 With cmdVoDB
@@ -113,9 +113,9 @@ Public Class ObrExp
                     ' otherwise fail the insert.
                     .CommandText = "INSERT INTO ##TMPART SELECT SIFRA_ART, Substring(IMEART,1,30), NOM, EDMERA, SIFRA_PODG, SIFRA_TAR, MkProiz FROM KATART"
                     .ExecuteNonQuery()
-                    cmd = "bcp ##TMPART out " & PatekaRaskn & "Katart1.txt -c -C850 -S" & _
+                    cmd = "bcp ##TMPART out """ & PatekaRaskn & "Katart1.txt"" -c -C850 -S" & _
                     ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                    Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                    PokreniBcp(cmd)
                     TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se artiklite" & vbCrLf
                     Application.DoEvents()
                     .CommandText = "CREATE TABLE ##TMPSOART (SIFRA_OE SMALLINT, SIFRA_ART varchar(20), KOLICINA DECIMAL(18,6), CENA DECIMAL(18,6))"
@@ -130,9 +130,9 @@ Public Class ObrExp
                     .CommandText = "INSERT INTO ##TMPSOART SELECT SIFRA_OE, SIFRA_ART, VLEZ-IZLEZ, CENA FROM LANVENEX WHERE SIFRA_OE = @SifOE"
                     .ExecuteNonQuery()
                     .Parameters.Clear()
-                    cmd = "bcp ##TMPSOART out " & PatekaRaskn & "Lanvenex1.txt -c -C850 -S" & _
+                    cmd = "bcp ##TMPSOART out """ & PatekaRaskn & "Lanvenex1.txt"" -c -C850 -S" & _
                     ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                    Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                    PokreniBcp(cmd)
                     TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se sostojbi/ceni" & vbCrLf
                     Application.DoEvents()
                     ' The drops must come after both bcp exports, which read these tables.
@@ -163,6 +163,17 @@ Public Class ObrExp
             Catch
             End Try
         End Try
+    End Sub
+
+    Private Sub PokreniBcp(ByVal pKomanda As String)
+        ' The exit code is checked, so a failed bcp stops the export before the transfer batch.
+        Dim psi As New ProcessStartInfo("bcp", pKomanda.Substring(4))
+        psi.UseShellExecute = False
+        psi.CreateNoWindow = True
+        Using p As Process = Process.Start(psi)
+            p.WaitForExit()
+            If p.ExitCode <> 0 Then Throw New Exception("bcp: " & p.ExitCode.ToString())
+        End Using
     End Sub
 
     Private Function PrenesiVoTrgApt() As Boolean
