@@ -174,10 +174,10 @@ Partial Public Class ObrKonScanpal
 
                         ' Option -c writes plain character rows and -C850 writes them in code page
                         ' 850, which is the format the batch scripts send to the terminal.
-                        sLanveNexOs = "bcp ##TMPART out c:\scanpal\Katart.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                        sLanveNexOs = "bcp ##TMPART out ""c:\scanpal\Katart.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
                         ' Waiting for bcp to exit makes sure the file is complete before the next
                         ' step reads the temporary tables or drops them.
-                        Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                        PokreniBcp(sLanveNexOs)
 
                         TekstPoraki.Text &= "Prefrleni se artiklite" & vbCrLf
                         Application.DoEvents()
@@ -190,8 +190,8 @@ Partial Public Class ObrKonScanpal
                         ' ##TMPART is filled and before it is dropped.
                         .CommandText = "INSERT INTO ##TMPBAR SELECT Sifra_Art, Substring(nom,1,25) FROM ABarKod WHERE Sifra_Art IN (SELECT Sifra_Art FROM ##TMPART) "
                         .ExecuteNonQuery()
-                        sLanveNexOs = "bcp ##TMPBAR out c:\scanpal\ABARKOD.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                        Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                        sLanveNexOs = "bcp ##TMPBAR out ""c:\scanpal\ABARKOD.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                        PokreniBcp(sLanveNexOs)
 
                         TekstPoraki.Text &= "Prefrleni se bar-kodovi" & vbCrLf
                         Application.DoEvents()
@@ -247,8 +247,8 @@ Partial Public Class ObrKonScanpal
                             End If
                             .ExecuteNonQuery()
                         End If
-                        sLanveNexOs = "bcp ##TMPSOART out c:\Scanpal\Lanvenex_s.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                        Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                        sLanveNexOs = "bcp ##TMPSOART out ""c:\Scanpal\Lanvenex_s.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                        PokreniBcp(sLanveNexOs)
 
 
                         TekstPoraki.Text &= "Prefrleni se zalihi, ceni" & vbCrLf
@@ -271,8 +271,8 @@ Partial Public Class ObrKonScanpal
 
                             .ExecuteNonQuery()
 
-                            sLanveNexOs = "bcp ##TMPART out c:\scanpal\Katart.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                            Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                            sLanveNexOs = "bcp ##TMPART out ""c:\scanpal\Katart.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                            PokreniBcp(sLanveNexOs)
 
                             TekstPoraki.Text &= "Prefrleni se artiklite" & vbCrLf
                             Application.DoEvents()
@@ -283,8 +283,8 @@ Partial Public Class ObrKonScanpal
 
                             .CommandText = "INSERT INTO ##TMPBAR SELECT Sifra_Art, Substring(nom,1,25) FROM ABarKod WHERE Sifra_Art IN (SELECT Sifra_Art FROM ##TMPART) "
                             .ExecuteNonQuery()
-                            sLanveNexOs = "bcp ##TMPBAR out c:\scanpal\ABARKOD.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                            Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                            sLanveNexOs = "bcp ##TMPBAR out ""c:\scanpal\ABARKOD.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                            PokreniBcp(sLanveNexOs)
 
                             TekstPoraki.Text &= "Prefrleni se bar-kodovi" & vbCrLf
                             Application.DoEvents()
@@ -328,6 +328,17 @@ Partial Public Class ObrKonScanpal
             End Try
         End Try
 
+    End Sub
+
+    Private Sub PokreniBcp(ByVal pKomanda As String)
+        ' The exit code is checked, so a failed bcp stops the export before the transfer batch.
+        Dim psi As New ProcessStartInfo("bcp", pKomanda.Substring(4))
+        psi.UseShellExecute = False
+        psi.CreateNoWindow = True
+        Using p As Process = Process.Start(psi)
+            p.WaitForExit()
+            If p.ExitCode <> 0 Then Throw New Exception("bcp: " & p.ExitCode.ToString())
+        End Using
     End Sub
 
     ''' <summary>
