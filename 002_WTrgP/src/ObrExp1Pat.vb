@@ -250,10 +250,10 @@ Public Class ObrExp1Pat
                 ' ##TMPKOM, so they follow this removal.
                 .CommandText = "DELETE FROM ##TmpKom WHERE Aktiven='N'"
                 .ExecuteNonQuery()
-                ' bcp writes character format in code page 850. Shell waits for it to finish
-                ' (third argument True), so each file is complete before the next table is built.
-                strCom = "bcp ##TMPKOM out " & PatekaRaskn & "KOMINT.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
+                ' bcp writes character format in code page 850. PokreniBcp waits for it to finish,
+                ' so each file is complete before the next table is built.
+                strCom = "bcp ##TMPKOM out """ & PatekaRaskn & "KOMINT.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                PokreniBcp(strCom)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se komintenti" & ChrW(13) & ChrW(10)
                 ' DoEvents lets the progress text repaint between the long steps.
                 System.Windows.Forms.Application.DoEvents()
@@ -299,8 +299,8 @@ Public Class ObrExp1Pat
                 End If
                 .CommandText = strCom
                 .ExecuteNonQuery()
-                strCom = "bcp ##TMPOBJ out " & PatekaRaskn & "Objekti.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
+                strCom = "bcp ##TMPOBJ out """ & PatekaRaskn & "Objekti.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                PokreniBcp(strCom)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se objekti" & ChrW(13) & ChrW(10)
                 System.Windows.Forms.Application.DoEvents()
                 .CommandText = "CREATE TABLE ##TMPFRI (SIFRA_MEST int, SIFRA_KUP CHAR(6), Sifra_OBJ smallint)"
@@ -310,8 +310,8 @@ Public Class ObrExp1Pat
                 .CommandText = "INSERT INTO ##TMPFRI SELECT Sifra_mest, SIFRA_KUP, Sifra_Obj " & _
                                "FROM ProdMest WHERE Sifra_Kup IN (SELECT Sifra_Kup FROM ##TMPKOM) AND (DaliSporen IS NULL OR DaliSporen<>'D')"
                 .ExecuteNonQuery()
-                strCom = "bcp ##TMPFRI out " & PatekaRaskn & "FRIZID.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
+                strCom = "bcp ##TMPFRI out """ & PatekaRaskn & "FRIZID.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                PokreniBcp(strCom)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se fri`ideri" & ChrW(13) & ChrW(10)
                 System.Windows.Forms.Application.DoEvents()
                 .CommandText = "CREATE TABLE ##TMPART (SIFRA_ART VARCHAR(20), IMEART CHAR(30), EDMERA CHAR(5)," & _
@@ -346,8 +346,8 @@ Public Class ObrExp1Pat
                 End If
                 .CommandText = strCom
                 .ExecuteNonQuery()
-                strCom = "bcp ##TMPART out " & PatekaRaskn & "Katart.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
+                strCom = "bcp ##TMPART out """ & PatekaRaskn & "Katart.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                PokreniBcp(strCom)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se artiklite" & ChrW(13) & ChrW(10)
                 System.Windows.Forms.Application.DoEvents()
                 .CommandText = "CREATE TABLE ##TMPBAR (SIFRA_Art varchar(20), NOM CHAR(25))"
@@ -358,8 +358,8 @@ Public Class ObrExp1Pat
                 .CommandText = "INSERT INTO ##TMPBAR SELECT Sifra_Art, Substring(nom,1,25) FROM ABarKod " & _
                                "WHERE Sifra_Art IN (SELECT Sifra_Art FROM ##TMPART) "
                 .ExecuteNonQuery()
-                strCom = "bcp ##TMPBAR out " & PatekaRaskn & "ABARKOD.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
+                strCom = "bcp ##TMPBAR out """ & PatekaRaskn & "ABARKOD.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                PokreniBcp(strCom)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se bar-kodovi" & ChrW(13) & ChrW(10)
                 System.Windows.Forms.Application.DoEvents()
 
@@ -412,8 +412,8 @@ Public Class ObrExp1Pat
                     .ExecuteNonQuery()
                 End If
 
-                strCom = "bcp ##TMPBRDOK out " & PatekaRaskn & "BRDOK.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
+                strCom = "bcp ##TMPBRDOK out """ & PatekaRaskn & "BRDOK.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                PokreniBcp(strCom)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se broevi na dok." & ChrW(13) & ChrW(10)
                 System.Windows.Forms.Application.DoEvents()
 
@@ -444,8 +444,8 @@ Public Class ObrExp1Pat
                     End If
                     .ExecuteNonQuery()
                     napraveni.Add("##TmpSld")
-                    strCom = "bcp ##TmpSld out " & PatekaRaskn & "SaldaKup.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                    Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
+                    strCom = "bcp ##TmpSld out """ & PatekaRaskn & "SaldaKup.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                    PokreniBcp(strCom)
                     TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se salda kup." & ChrW(13) & ChrW(10)
                     System.Windows.Forms.Application.DoEvents()
                     .CommandType = CommandType.Text
@@ -463,8 +463,8 @@ Public Class ObrExp1Pat
                 .Parameters.Add(New SqlParameter("@StaviVoTabela", "D"))
                 .ExecuteNonQuery()
                 napraveni.Add("##TmpPodelbi")
-                strCom = "bcp ##TmpPodelbi out " & PatekaRaskn & "PodelbiK.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
+                strCom = "bcp ##TmpPodelbi out """ & PatekaRaskn & "PodelbiK.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                PokreniBcp(strCom)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se podelbi za kup." & ChrW(13) & ChrW(10)
                 System.Windows.Forms.Application.DoEvents()
 
@@ -551,8 +551,8 @@ Public Class ObrExp1Pat
                 strCom = strCom & " ORDER BY D.DokrID, S.DokId"
                 .CommandText = strCom
                 .ExecuteNonQuery()
-                strCom = "bcp ##TMPstavr out " & PatekaRaskn & "PrimiD1.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(strCom, AppWinStyle.MinimizedNoFocus, True)
+                strCom = "bcp ##TMPstavr out """ & PatekaRaskn & "PrimiD1.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                PokreniBcp(strCom)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se dokumentite" & ChrW(13) & ChrW(10)
                 System.Windows.Forms.Application.DoEvents()
                 .CommandText = "DROP TABLE ##TmpStavr"
@@ -569,6 +569,16 @@ Public Class ObrExp1Pat
             Throw
         End Try
 
+    End Sub
+    Private Sub PokreniBcp(ByVal pKomanda As String)
+        ' The exit code is checked, so a failed bcp stops the export before the scanner batch.
+        Dim psi As New ProcessStartInfo("bcp", pKomanda.Substring(4))
+        psi.UseShellExecute = False
+        psi.CreateNoWindow = True
+        Using p As Process = Process.Start(psi)
+            p.WaitForExit()
+            If p.ExitCode <> 0 Then Throw New Exception("bcp: " & p.ExitCode.ToString())
+        End Using
     End Sub
     ''' <summary>
     ''' Picks the transfer batch file and runs it maximized, waiting for it. The result is always
