@@ -434,6 +434,7 @@ Partial Public Class ObrImpExcelDMPredPriem
 
             objBook.Close(False)
             objBook = Nothing
+            oExcel.Quit()
             oExcel = Nothing
             System.Threading.Thread.CurrentThread.CurrentCulture = vKulSt
             Application.DoEvents()
@@ -451,6 +452,11 @@ Partial Public Class ObrImpExcelDMPredPriem
                 objBook.Close()
             Catch ex11 As Exception
 
+            End Try
+
+            Try
+                oExcel.Quit()
+            Catch exQ As Exception
             End Try
         Finally
             objBook = Nothing
