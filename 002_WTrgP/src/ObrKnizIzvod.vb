@@ -997,6 +997,10 @@ Public Class ObrKnizIzvod
             MessageBox.Show(ex.Message)
         Finally
             objBook = Nothing
+            Try
+                objExcel.Quit()
+            Catch exQ As Exception
+            End Try
             objExcel = Nothing
         End Try
     End Sub
