@@ -320,6 +320,10 @@ Public Class ObrExcelNarLanleno
             Thread.CurrentThread.CurrentCulture = myRegionalInfo
         Finally
             xwbRabf = Nothing
+            Try
+                ExcApp.Quit()
+            Catch exQ As Exception
+            End Try
             ExcApp = Nothing
         End Try
 
