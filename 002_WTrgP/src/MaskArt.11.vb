@@ -71,7 +71,7 @@ Partial Public Class MaskArt
                 Dim buf() As Byte
                 Try
                     Dim fs As FileStream = Nothing
-                    fs = New FileStream(mojafajl, FileMode.Open) 'Open the file
+                    fs = New FileStream(mojafajl, FileMode.Open, FileAccess.Read, FileShare.ReadWrite) 'Open the file
                     Dim fi As New FileInfo(mojafajl)
                     Dim slobG As Long
                     Dim Bafer As Integer
