@@ -423,6 +423,7 @@ Partial Public Class ObrPrefMaticVoObj
             File.Create(PatekaRaskn & "KomArt1.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try
@@ -434,6 +435,7 @@ Partial Public Class ObrPrefMaticVoObj
             File.Create(PatekaRaskn & "Lanvenex1.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try
@@ -444,6 +446,7 @@ Partial Public Class ObrPrefMaticVoObj
             File.Create(PatekaRaskn & "PoslCeni.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try
@@ -456,6 +459,7 @@ Partial Public Class ObrPrefMaticVoObj
             File.Create(PatekaRaskn & "SalKor1.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try
