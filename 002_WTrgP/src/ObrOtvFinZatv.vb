@@ -169,6 +169,7 @@ Partial Public Class ObrOtvFinZatv
         .Broj_dok = txtBrDok.Text
         If .SostObj = SostDataObj.DefiniranOdBaza Then
           lblSifkom.Text = .Sifra_Kup
+          lblImeKom.Text = ""
           ' The partner name is set only when Podigni finds the partner.
           If MojaBKom.Podigni(lblSifkom.Text, PodigniOpcii.Postoecki, Greski) Then lblImeKom.Text = MojaBKom.ImeKup
           lblDDatDok.Text = Format(.Datum_Dok, "dd/MM/yyyy")
