@@ -54,8 +54,6 @@ Public Class ObrSledenBrDok
     End Sub
 
     Protected Overrides Sub DrugoLoad()
-        Dim fonttekstpor As New Font(TekProm.fontTekNum, 11)
-
         TekstPoraki.Height = 50
         Me.ActiveControl = txtSifra_Oe
     End Sub
