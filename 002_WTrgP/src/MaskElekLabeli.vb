@@ -18,8 +18,6 @@ Partial Public Class MaskElekLabeli
     End Sub
 
     Protected Overrides Sub NacrtajEkran()
-        Dim fontNum As New Font(TekProm.fontTekNum, 10)
-        Dim fontTxt As New Font(TekProm.fontTek, 10)
 
         GreskaProv.ContainerControl = Me
         OpstiPodatociForma("meni-lpopis", 500, TekProm.fontTekNum, 9)
