@@ -360,7 +360,7 @@ Public Class ObrPromKnizDok
                             ' fields are blanked rather than left over from an earlier document.
                             txtIspratnica.Text = ""
 
-                            txtDatum_dok.Value = .Datum_dok.AddDays(.Rok_Dosp)
+                            txtDatum_dok.Value = .Datum_dok
                             txtRok.Text = .Rok_Dosp.ToString
                             ' The "#" pattern drops leading zeros. For example, 1234.5 shows as
                             ' "1,234.50" and 0.5 shows as ".50".

@@ -840,6 +840,23 @@ Public Class PostavkiTests
     End Sub
 
     <Fact>
+    Public Sub ZbirnataFakturaSeOtvoraSoNejziniotDatum()
+        Dim Datumi As New List(Of Date)
+        Otvori(Of WTrgP.ObrPromKnizDok)("operator", {"lozinka"}, "a-promkniz",
+            Sub(e)
+                ' The collective invoice 95/145/1 of 20.4.2027, with 15 days to pay.
+                Vnesi(e, "txtOrgEd", "95")
+                Vnesi(e, "txtSifDok", "145")
+                Vnesi(e, "txtBrDok", "1")
+                Datumi.Add(CType(SqlStandIn.Kontrola(e, "txtDatum_dok"), WTrgP.DatumTextBox).Value)
+                Datumi.Add(CType(SqlStandIn.Kontrola(e, "txtDatum_dosp"), WTrgP.DatumTextBox).Value)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Equal({New Date(2027, 4, 20), New Date(2027, 5, 5)}, Datumi.ToArray())
+    End Sub
+
+    <Fact>
     Public Sub LeviotMeniSeSkrivaIPovtornoSeVkluciva()
         Dim Sostojbi As New List(Of String)
         Assert.True(Sql.Zapocni("", "", Sub(f) If TypeOf f Is WTrgP.KorNajavi Then SqlStandIn.VnesiNajava(f, "operator", "lozinka") Else f.Close(),
