@@ -465,8 +465,8 @@ Public Class ObrPromStatusWHM
         Dim CurrTans As SqlTransaction
         Dim DaliIma As Boolean = False
         Dim VlIzl As String = "I"
-        ' This form always posts under document type 860 with destination code "2". Both are
-        ' passed on to sp_ZacuvajDokr.
+        ' This form always posts under document type 860; its destination code ("2" until the
+        ' type is read) comes from TipDok. Both are passed on to sp_ZacuvajDokr.
         Dim wSif_Dok As Integer = 860
         Dim Sif_Za As String = "2"
         Dim WacBrojDok As Integer = 0
@@ -520,7 +520,7 @@ Public Class ObrPromStatusWHM
     End Function
 
     ' DODEL OD DODAVANJE DOKUMENT. 
-    Private Shared Function NajdiTipDok(ByRef VlIzl As String, ByVal wSifra_Dok As Integer, ByVal wSifra_Za As String) As Boolean
+    Private Shared Function NajdiTipDok(ByRef VlIzl As String, ByVal wSifra_Dok As Integer, ByRef wSifra_Za As String) As Boolean
         Dim myRead As SqlDataReader
         Dim MyCmm As New SqlCommand
         Dim DaliNajden As Boolean = False
@@ -538,8 +538,6 @@ Public Class ObrPromStatusWHM
                     If VlIzl <> "V" Then
                         VlIzl = "I"
                     End If
-                    ' wSifra_Za is ByVal, so this value does not reach the caller, and Sif_Za
-                    ' stays "2".
                     wSifra_Za = Konv.ObjVoStr(myRead.Item("Sifra_Za"))
                     DaliNajden = True
                 Else
