@@ -121,6 +121,7 @@ Public Class ObrBrisiRazlCeni
                 .ExecuteNonQuery()
             End With
             TekstPoraki.Text = resTek.GetStrRob("uspesno")
+            TekstPoraki.ResetBackColor()
 
         Catch ex As Exception
             TekstPoraki.Text = TekstPoraki.Text & vbCrLf & ex.Message & vbCrLf & resTek.GetStrRob("neuspesno")
