@@ -111,6 +111,7 @@ Public Class ObrKonfigIzm
             End With
 
             Me.TekstPoraki.Text = resTek.GetStrRob("uspesno")
+            Me.TekstPoraki.ResetBackColor()
 
         Catch ex As Exception
             Me.TekstPoraki.Text = resTek.GetStrRob("neuspesno")
