@@ -151,6 +151,7 @@ Partial Public Class ObrPresmAkcRabat
             End With
 
             TekstPoraki.Text = TekstPoraki.Text & "Postapkata zavr{i"
+            TekstPoraki.ResetBackColor()
         Catch ex As Exception
             ' Any failure shows only "Neuspesno". The exception text is not displayed.
             TekstPoraki.BackColor = Color.Red
