@@ -84,6 +84,7 @@ Public Class obrNabCeniFIFO
             End With
 
             TekstPoraki.Text = resTek.GetStrRob("uspesno")
+            TekstPoraki.ResetBackColor()
 
         Catch ex
             ' Any failure, including a timeout, shows the failure text in red along with the
