@@ -115,6 +115,7 @@ Public Class ObrPrevzFak
         Try
             myConn.Open()
             TekstPoraki.Text = "Se povrzav so (Dbf) podatocite"
+            TekstPoraki.ResetBackColor()
             OtvoreniFajli = True
             Application.DoEvents()
         Catch er As Exception
