@@ -206,6 +206,7 @@ Public Class ObrKnizPopis
 			mojRPopis.ForsIzmPriAzur = True
 			If mojRPopis.Zacuvaj(SqlLog) = True Then
 				TekstPoraki.Text = resTek.GetStrRob("uspesno")
+				TekstPoraki.ResetBackColor()
 				PostaviDanCena()
 				ZapisiLog()
 			Else
