@@ -237,6 +237,7 @@ Partial Public Class obrLikvidiraj
         BrisiPolinja(True)
         BlanKlucevi()
         TekstPoraki.Text = resTek.GetStrRob("uspesno")
+        TekstPoraki.ResetBackColor()
 
     End Sub
 
