@@ -177,6 +177,7 @@ Partial Public Class ObrSMCenArtProdGen
                     If lAcCeniX(I).Id_Za_Zatv > 0 Then
                         bIzb = BazaTenokSMCenArtProd.ZatvoriCenDoDatum(lAcCeniX(I).Id_Za_Zatv, cGlava.Sifra_Art,
                                                                        cGlava.Vazi_Od.AddDays(-1), trn, sMsgGreska)
+                        If bIzb = False Then Exit For
                     End If
 
                     bIzb = BazaTenokSMCenArtProd.ZacuvajCenGlava(cGlava, trn, sMsgGreska)
