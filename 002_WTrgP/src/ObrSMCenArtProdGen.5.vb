@@ -969,14 +969,13 @@ Partial Public Class ObrSMCenArtProdGen
                 Case 2 'Gi osvezuva samo boite na edit kontrolite
                     Return BojaEdit
             End Select
-        Else
+        End If
             If bTekOperac_OTV = TekOperac.Izmena OrElse bTekOperac_OTV = TekOperac.Nov Then
                 Select Case Me.MojTabCel.SelectedIndex
                     Case 3
                         Return BojaEdit
                 End Select
             End If
-        End If
 
         Return BojaPozadinaObr
 
