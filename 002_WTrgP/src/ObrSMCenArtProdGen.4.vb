@@ -258,7 +258,7 @@ Partial Public Class ObrSMCenArtProdGen
         grWboxOsn.Controls.AddRange(New Control() {lstCenDob_NNN, txtId_NNN, txtCenaNab_NNN, txtRabat1_NNN, txtDodaj1_NNN, _
             txtRabat2_NNN, txtDodaj2_NNN, _
             txtRabat3_NNN, _
-            txtDodaj3_NNN, txtVaziOd_NNN, txtVaziDo_NNN, txtRedAkc_NNN, txtAktiven_NNN})
+            txtDodaj3_NNN, txtVaziOd_NNN, txtVaziDo_NNN, txtRedAkc_NNN, txtAktiven_NNN, txtCenaEff_NNN})
 
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         lstCenDob_DDD = New NasLstEd("cendob_ddd", CType(((txtWNovaCenaProd.Left + txtWNovaCenaProd.Width) + 35), _
