@@ -949,6 +949,7 @@ SledenFile:
             ' Ova pole Opis1, vo slucaj doka ne postoi vo tabelata TmpNarac podole
 
             BrisiTmpNar()
+            Proven = True
 
             With cmdOdDB
                 ImPoleOpis = True
@@ -981,8 +982,8 @@ SledenFile:
             End With
             With tekReader
                 While .Read
-                    ' Proven is not reset between files. After unknown articles in one file, all
-                    ' later files in this call are skipped.
+                    ' Proven is reset for each file. Only a file that reports unknown articles is
+                    ' skipped.
                     If Proven Then
                         TekstPoraki.Text &= "NE POSTOJAT ARTIKLITE "
                     Else
