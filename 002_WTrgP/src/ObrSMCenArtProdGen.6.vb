@@ -122,6 +122,7 @@ Partial Public Class ObrSMCenArtProdGen
             Dim wIzbCenaStr = frmSelCen.OdbranCenId
             Dim wIzbCena As Integer = Konv.ObjVoInt(wIzbCenaStr)
             wRedAkc = frmSelCen.RedAkc
+            frmSelCen.Dispose()
             If wIzbCena > 0 Then
                 Dim wGlavaCen As New BazaTenokSMCenArtProd.SMCenArtProdGlava
                 If BazaTenokSMCenArtProd.PodigniCenGlava_1(wShifraArt, wIzbCena, wGlavaCen, wIzlezPoraka) Then
@@ -185,6 +186,7 @@ Partial Public Class ObrSMCenArtProdGen
                 Dim frmSelAkcCen As New frmSelektAkcCen(wAkcDs.Tables(0))
                 frmSelAkcCen.ShowDialog()
                 Dim wIzbranaAkcijaStr = frmSelAkcCen.OdbranCenId
+                frmSelAkcCen.Dispose()
                 Dim wIzbranaAkcija As Integer = Konv.ObjVoInt(wIzbranaAkcijaStr)
 
                 If wIzbranaAkcija > 0 Then
