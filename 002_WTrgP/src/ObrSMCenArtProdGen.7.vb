@@ -385,6 +385,7 @@ Partial Public Class ObrSMCenArtProdGen
                 Dim frmSelektAkcCen1 As New frmSelektAkcCen(wTabAkciiCen.Tables(0))
                 frmSelektAkcCen1.ShowDialog()
                 wOpisZbog = frmSelektAkcCen1.OdbranCenId
+                frmSelektAkcCen1.Dispose()
                 Dim wSelektCenaId As Integer = Konv.ObjVoInt(wOpisZbog)
                 ' A cancelled dialog or an id that is not a number gives zero, and then nothing is
                 ' loaded.
