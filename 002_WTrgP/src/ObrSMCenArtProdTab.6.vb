@@ -248,6 +248,7 @@ Partial Public Class ObrSMCenArtProdTab
             Dim sIDCensProd As String
             Dim IDCensProd As Integer
             sIDCensProd = frmSelAkcCen.OdbranCenId
+            frmSelAkcCen.Dispose()
             IDCensProd = Konv.ObjVoInt(sIDCensProd)
 
             If IDCensProd > 0 Then
