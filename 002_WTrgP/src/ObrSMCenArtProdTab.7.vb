@@ -354,6 +354,7 @@ Partial Public Class ObrSMCenArtProdTab
                 Dim fInfo As New frmSelektAkcCen(rst.Tables(0))
                 fInfo.ShowDialog()
                 wIzlezenId = fInfo.OdbranCenId
+                fInfo.Dispose()
                 wIdCenGr = Konv.ObjVoInt(wIzlezenId)
 
                 If wIdCenGr > 0 Then
