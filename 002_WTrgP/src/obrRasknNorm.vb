@@ -188,8 +188,11 @@ Public Class obrRasknNorm
                 End If
             Catch ex1 As Exception
                 Try
+                    dr.Close()
                 Catch ex2 As Exception
                 End Try
+                Me.TekstPoraki.Text = ex1.Message
+                Return False
             End Try
         End If
         Return True
