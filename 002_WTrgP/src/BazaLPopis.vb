@@ -606,8 +606,8 @@ Public Class BazaLPopis
 
         Catch ex As Exception
             Try
-            Catch ex1 As Exception
                 dr.Close()
+            Catch ex1 As Exception
             End Try
 
         End Try
