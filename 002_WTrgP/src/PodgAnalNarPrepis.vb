@@ -72,7 +72,7 @@ Public Class PodgAnalNarPrepis
         DodPoleOpisMe(AltIm.NajdiOpcImeMaska("m-grkomerc"), 6, lblGPat, txtGPat, lblImeGPat, 10)
         DodPoleOpisMe(AltIm.NajdiOpcImeMaska("p-komerc"), 6, lblPatnik, txtPat, lblImePat, 10)
         DodPoleOpisMe("p-art_od", 6, lblArtOd, txtArtOd, lblImeArtOd, 15)
-        DodPoleOpisMe("p-art_od", 6, lblArtDo, txtArtDo, lblImeArtDo, 15)
+        DodPoleOpisMe("p-art_do", 6, lblArtDo, txtArtDo, lblImeArtDo, 15)
         DodPoleOpisMe("Grupa", 6, lblGr, txtGr, lblImeGr, 10)
         DodPoleOpisMe(AltIm.NajdiOpcImeMaska("Podgrupa"), 6, lblPodg, txtPodg, lblImePodg, 10)
         ZavrsiNovBezGroup()
