@@ -46,7 +46,7 @@ Partial Public Class PodgNeispArt
         NovGroup(Me.grboxArtikl, "p-art")
 
         DodPoleOpis("p-art_od", 6, lblArtOd, txtArtOd, lblImeArtOd, 15)
-        DodPoleOpis("p-art_od", 6, lblArtDo, txtArtDo, lblImeArtDo, 15)
+        DodPoleOpis("p-art_do", 6, lblArtDo, txtArtDo, lblImeArtDo, 15)
         DodPoleOpis("Grupa", 6, lblGr, txtGr, lblImeGr, 10)
         DodPoleOpis(AltIm.NajdiOpcImeMaska("Podgrupa"), 6, lblPodg, txtPodg, lblImePodg, 10)
 
