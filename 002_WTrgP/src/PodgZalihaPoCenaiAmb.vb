@@ -49,8 +49,8 @@ Public Class PodgZalihaPoCenaiAmb
         NovBezGroup()
         NadoluTekMe(1)
         DodPoleOpisMe("p-OE", 6, lblSifra_Oe, txtOe, lblIme_Oe, 10)
-        DodPoleMe("m-datdo", 8, lblDatOd, txtDatOd)
-        DodPoleMe("m-datod", 8, lblDatDo, txtDatDo)
+        DodPoleMe("m-datod", 8, lblDatOd, txtDatOd)
+        DodPoleMe("m-datdo", 8, lblDatDo, txtDatDo)
         DodPoleOpisMe("m-SifDok", 6, lblSifra_Dok, txtSifra_Dok, lblImeDok, 10)
 
         DodPoleOpisMe("komint", 6, lblSifra_Kup, txtSifra_Kup, lblImeKup, 10)
