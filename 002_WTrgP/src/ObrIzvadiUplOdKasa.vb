@@ -81,6 +81,7 @@ Public Class ObrIzvadiUplOdKasa
         txtSifKup.Font = fontNeFokus
         txtSifNalDok.Font = fontNeFokus
         txtBrNalDok.Font = fontNeFokus
+        PostaviNumParam()
         MojList = New NasLstEd("Mojlist", 2, 5, 720, 300, Nothing, True, fontPaint, fontFokus)
         MojList.TabIndex = 0
         MojList.MozeBrisenjeRed = True
