@@ -75,7 +75,11 @@ Public Class ObrZapBrTrgKng
         ' Whatever the outcome, the loaded document and the text boxes are cleared so the next run
         ' starts empty.
         MojDokr.Odnovo()
-        For Each ctrl As System.Windows.Forms.Control In Me.Controls
+        IsprazniPolinja(Me)
+    End Sub
+
+    Private Sub IsprazniPolinja(ByVal roditel As System.Windows.Forms.Control)
+        For Each ctrl As System.Windows.Forms.Control In roditel.Controls
             If TypeOf ctrl Is TextBox Then
                 ' The message box is skipped so the success or error text stays visible after the
                 ' fields are cleared; it relies on the name set in DrugoLoad.
@@ -83,6 +87,7 @@ Public Class ObrZapBrTrgKng
                     ctrl.Text = ""
                 End If
             End If
+            IsprazniPolinja(ctrl)
         Next
     End Sub
 
