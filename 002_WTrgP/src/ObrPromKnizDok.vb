@@ -114,9 +114,6 @@ Public Class ObrPromKnizDok
 
     Protected Overrides Sub IzvrsiObrabotka()
 
-        Dim MyCtl As Control
-        Dim T As TextBox
-
         ' This is cleared so that the type class of the previous document cannot carry over when
         ' this run fails before reloading it.
         TekSifraZa = ""
@@ -133,13 +130,22 @@ Public Class ObrPromKnizDok
         ' refused or never ran. The user has to enter the document again each time.
         MojDokr.Odnovo()
 
-        For Each MyCtl In Me.Controls
+        IsprazniPolinja(Me)
+
+    End Sub
+
+    Private Sub IsprazniPolinja(ByVal Roditel As Control)
+        Dim MyCtl As Control
+        Dim T As TextBox
+
+        For Each MyCtl In Roditel.Controls
             If TypeOf MyCtl Is TextBox Then
                 T = MyCtl
                 ' The message box is recognised by the name set in DrugoLoad. If that name
                 ' changed, the result message would be wiped straight after it is written.
                 If LCase(T.Name) <> "tekstporaki" Then T.Text = ""
             End If
+            IsprazniPolinja(MyCtl)
         Next
 
     End Sub
