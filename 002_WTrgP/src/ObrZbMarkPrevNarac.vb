@@ -1343,7 +1343,7 @@ Public Class ObrZbMarkPrevNarac
                     Return False
                 End If
                 OpredeliDivizija(ListaDivizii, wSifOE, wSifNar, wBrNar)
-                If UBound(ListaDivizii) > 1 Then
+                If UBound(ListaDivizii) > 0 Then
                     Msg.Por("artrazldiv", "Komint: " & wSifKup)
                     Return False
                 End If
