@@ -578,7 +578,7 @@ Public Class ObrZbMarkPrevNarac
 
         PrikSumi(False)
 
-        cntRedica = Kojaredica - 1
+        cntRedica = Kojaredica
 
         If cntRedica >= 0 Then
 
