@@ -226,6 +226,29 @@ Public Class ObrOpcTests
         Assert.Contains("EXEC sp_DajDokZaDokrVoZbirni @Datum_Do='2027-10-31 00:00:00.000', @Sifra_Kup_Od='009001'", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub ZbirnaBeleskaGiSobiraIstiteArtikli()
+        ' a-obrzbpri for supplier 000002 up to 12.11.2025: after the 150 l of raw milk (004001) of the
+        ' intake 301/88/2 comes 301/88/3 with 5 tea (900001) and then 50 l of milk; the note holds
+        ' 200 l of milk and 5 tea.
+        Dim Beleska As String = Nothing
+        Izvrsi("INSERT INTO Dokr (Sifra_oe, Sifra_dok, Broj_dok, VlIzl, Sifra_Za, Sifra_nal, Broj_nal, Sifra_Kup, Datum_dok, DanDokCena, Pec_Fisc) " &
+               "VALUES (301, 88, 3, 'V', '2', 10, 0, '000002', '2025-11-12', 'N', 0)")
+        Izvrsi("INSERT INTO Stavr (DokrID, Sifra_OE, Sifra_Dok, Broj_Dok, RBr, Datum_Dok, Sifra_Art, Sifra_Kup, VlIzl, Kolic, Cena, DokCena, MagCena, NabCena, POsn, PTar, Uces, DanDokCena) " &
+               "SELECT d.DokrID, 301, 88, 3, s.RBr, d.Datum_dok, s.Art, '000002', 'V', s.Kolic, s.Cena, s.Cena, s.Cena, s.Cena, 5, '002', 0, 'N' " &
+               "FROM Dokr d JOIN (SELECT 1 AS RBr, '900001' AS Art, 5 AS Kolic, 30 AS Cena UNION ALL SELECT 2, '004001', 50, 32) s WHERE d.Sifra_oe = 301 AND d.Sifra_dok = 88 AND d.Broj_dok = 3")
+        Sql.VoEkran(Of WTrgP.ObrZbPri)(Poraki, SqlStandIn.Meni("a-obrzbpri"),
+            Sub(o)
+                Vnesi(o, "txtSifKupOd", "000002")
+                Vnesi(o, "txtSifKupDo", "000002")
+                CType(SqlStandIn.Kontrola(o, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 12)
+                Klikni(o, "cmdObrabotka")
+                Beleska = Procitaj("SELECT group_concat(Sifra_Art || ' ' || CAST(Kolic AS INT), ', ') FROM (SELECT Sifra_Art, Kolic FROM Stavr " &
+                                   "WHERE DokrID = (SELECT MAX(DokrID) FROM Dokr WHERE Sifra_Kup = '000002' AND Sifra_dok = 2) ORDER BY RBr)")
+            End Sub)
+        Assert.Equal("004001 200, 900001 5", Beleska)
+    End Sub
+
     ''' <summary>Runs a-raskn-promet for unit 90 on Den with Konfig Dokr_100_Po_Smetki set to Nacin; returns the issues made that day as number:article quantity.</summary>
     Private Function Rasknizi(ByVal Nacin As String, ByVal Den As Date) As String
         Dim Izdatnici As String = Nothing
