@@ -1392,12 +1392,10 @@ Partial Public Class ObrZbMarkPrev
                     Return False
                 End If
                 ' A given nalog number must exist and must not be booked (Sts_kniz "D"). A booked
-                ' one is reported in TekstPoraki and rejected.
+                ' one is reported in a message box, since DrugoLoad hides TekstPoraki, and rejected.
                 If .Sts_kniz = "D" Then
-                    With TekstPoraki
-                        .Text = .Text + "NALOGOT " + wPodZaUpl.Sifra_Nal + "/" + wBrNal + _
-                                " E ZATVOREN I NE MOZE DA SE VNESUVA" + vbCrLf
-                    End With
+                    MessageBox.Show("NALOGOT " + wPodZaUpl.Sifra_Nal + "/" + wBrNal + _
+                                " E ZATVOREN I NE MOZE DA SE VNESUVA")
                     Return False
                 End If
                 wPodZaUpl.Broj_nal = wBrNal
