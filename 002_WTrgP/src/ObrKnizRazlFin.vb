@@ -315,6 +315,8 @@ Public Class ObrKnizRazlFin
 								Catch
 								End Try
 								bDaliKniz = False
+								bDalidaPravimGstav = False
+								Exit For
 							End If
 						Next wi
 						If bDaliKniz Then
