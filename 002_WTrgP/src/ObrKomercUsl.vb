@@ -163,6 +163,9 @@ Public Class ObrKomercUsl
         OvozmKontroli(False)
         DodeliKup()
         OvozmKontroli(True)
+        ' The mask stays off when the date lookup left a message, so it cannot open with the
+        ' previous customer's date.
+        If TekstPoraki.Text <> "" Then cmdOpsti.Enabled = False
     End Sub
 
     Private Sub DodeliKup()
