@@ -82,6 +82,7 @@ Public Class ObrKon1Psion
 #Region " Transfer na Podatoci od DOS "
     Private Sub EdenEksportiraj()
         iGreska = 0
+        Dim Kreirana As Boolean = False
 
         Try
             With cmdVoDB
@@ -94,6 +95,7 @@ Public Class ObrKon1Psion
                 ' connection, and bcp reads through its own login.
                 .CommandText = "CREATE TABLE ##TMPNajnova (Sifra_oe smallint, Sifra_Art char(6), Kolic decimal(12,2))"
                 .ExecuteNonQuery()
+                Kreirana = True
 
                 ' Quantity on hand is Vlez minus Izlez, e.g. 120 in and 45 out exports as 75.00.
                 .CommandText = "INSERT INTO ##TMPNajnova " & _
@@ -121,6 +123,15 @@ Public Class ObrKon1Psion
             ' Any error skips the remaining steps, and IzvrsiObrabotka then does not start the
             ' batch file.
             iGreska = 1
+            ' A table this run created is dropped here too, so the next run's CREATE TABLE does
+            ' not fail.
+            If Kreirana Then
+                Try
+                    cmdVoDB.CommandText = "DROP TABLE ##TMPNajnova"
+                    cmdVoDB.ExecuteNonQuery()
+                Catch
+                End Try
+            End If
             MessageBox.Show(ex.Message)
         End Try
 
