@@ -289,7 +289,7 @@ Public Class ObrMMOZalPoOrg
         lstOptZalOE.PocniCrtanje()
         lstOptZalOE.BrisiLista()
 
-        Dim reader As SqlDataReader
+        Dim reader As SqlDataReader = Nothing
         Dim cmd As New SqlCommand
 
         Dim Redz As Integer
@@ -338,6 +338,7 @@ Public Class ObrMMOZalPoOrg
                 .Close()
             End With
         Catch ex As System.Exception
+            If reader IsNot Nothing AndAlso Not reader.IsClosed Then reader.Close()
             MsgBox(ex.Message)
         End Try
         ' A blank row is always added after the loaded rows so a new article can be entered.
