@@ -321,7 +321,7 @@ Partial Public Class obrKniz
                     ' An empty suffix stops the posting, because the account alone would not be
                     ' analytic.
                     If wAnal.Sufiks_Avt = "" Then
-                        MessageBox.Show("morasufixkto", KontoOdAvtKont + " dok." + UnvFormat.OeDokBroj(wTekDok.sOEDok, wSifDok, wTekDok.sBrDok))
+                        Msg.Por("morasufixkto", KontoOdAvtKont + " dok." + UnvFormat.OeDokBroj(wTekDok.sOEDok, wSifDok, wTekDok.sBrDok))
 
                         DajTocnoKontoSporedArtikal = False
 
