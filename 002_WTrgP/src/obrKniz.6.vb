@@ -314,8 +314,7 @@ Partial Public Class obrKniz
                 Dim wAnal As New BazaAnal
                 Dim wGreska As Greski
 
-                ' If the analytic account cannot be loaded, NaKonto is left unchanged and the
-                ' function still returns True.
+                ' If the analytic account cannot be loaded, the function returns False.
                 If wAnal.Podigni(KontoOdAvtKont, PodigniOpcii.Postoecki, wGreska) = True Then
 
                     ' An empty suffix stops the posting, because the account alone would not be
@@ -329,6 +328,9 @@ Partial Public Class obrKniz
                     End If
 
                     NaKonto = KontoOdAvtKont + wAnal.Sufiks_Avt
+                Else
+                    DajTocnoKontoSporedArtikal = False
+                    Exit Function
                 End If
 
             Else
