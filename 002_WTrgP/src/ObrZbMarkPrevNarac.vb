@@ -1389,7 +1389,7 @@ Public Class ObrZbMarkPrevNarac
     Private Sub OpredeliDivizija(ByRef wSifDiv() As String, ByVal wSifOE As String, ByVal wSifNar As String, ByVal wBrNar As String)
         Dim wIndeks As Integer = -1
         Dim SqlNar As SqlCommand
-        Dim rsDiv As SqlDataReader
+        Dim rsDiv As SqlDataReader = Nothing
         SqlNar = New SqlCommand
         ' Starts with one slot so callers can always read element 0. Rows then fill from index 0.
         ReDim wSifDiv(0)
@@ -1414,6 +1414,7 @@ Public Class ObrZbMarkPrevNarac
             rsDiv.Close()
 
         Catch ex As Exception
+            If rsDiv IsNot Nothing AndAlso Not rsDiv.IsClosed Then rsDiv.Close()
             MessageBox.Show(ex.Message)
         End Try
 
