@@ -1383,7 +1383,7 @@ Public Class ObrZbMarkPrevNalog
     End Function
 
     Private Sub OpredeliDivizija(ByRef wSifDiv() As String, ByVal wSifOE As String, ByVal wSifNar As String, ByVal wBrNar As String)
-        Dim Reader As SqlClient.SqlDataReader
+        Dim Reader As SqlClient.SqlDataReader = Nothing
         Dim SelCmd As New SqlClient.SqlCommand
         Dim wBroj As Integer = -1
         ' The array starts with one empty slot, so the caller always gets an array. Each returned
@@ -1415,6 +1415,7 @@ Public Class ObrZbMarkPrevNalog
             Reader.Close()
 
         Catch ex As Exception
+            If Reader IsNot Nothing AndAlso Not Reader.IsClosed Then Reader.Close()
             MessageBox.Show(ex.Message)
         End Try
 
