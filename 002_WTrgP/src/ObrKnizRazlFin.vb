@@ -157,7 +157,7 @@ Public Class ObrKnizRazlFin
 			If Not (bNal.Datum_Nal.Month = DatumDo.Month AndAlso bNal.Datum_Nal.Year = DatumDo.Year) Then
 				txtZaPoraki.Text = txtZaPoraki.Text + "Nalog " + UnvFormat.TipnalBrojnal(SAvtKont(0).Sifra_Nal, Konv.TxtVoInt(SAvtKont(0).Broj_Nal))
 				If TekParam.Drzava = "HR" OrElse TekParam.Drzava = "SR" OrElse TekParam.Drzava = "CG" Then
-					txtZaPoraki.Text = txtZaPoraki.Text + "nije azuriran posto datum naloga je iz drugog meseca"
+					txtZaPoraki.Text = txtZaPoraki.Text + "nije azuriran posto datum naloga je iz drugog meseca" + vbCrLf
 				Else
 					txtZaPoraki.Text = txtZaPoraki.Text + "ne e a`uriran bidejki datumot na nalogot e vo drug mesec" + vbCrLf
 				End If
