@@ -141,6 +141,7 @@ Public Class ObrPopisAmbalaza  'VLEZNI
 
         If txtGrOrgEd.Text <> "" Then
             MojGrOrgEd = New BazaGrOrg
+            BrOrgEd = -1
             If MojGrOrgEd.Podigni(txtGrOrgEd.Text, PodigniOpcii.Postoecki, Greska) Then
                 ' UBound gives the last index, so the loop from 0 runs over every unit in the
                 ' group. Each unit gets its own document.
