@@ -237,6 +237,7 @@ Partial Public Class obrKniz
         If Not txtGrOrgEd.Text = "" Then
 
             Dim GrOrg As New BazaGrOrg
+            iMaxIndex = -1
 
             If GrOrg.Podigni(txtGrOrgEd.Text _
                                 , PodigniOpcii.Postoecki _
