@@ -66,7 +66,7 @@ Public Class ObrSmeniBilans
             TekstPoraki.Text = "Gotovo"
             sqlTrans.Commit()
         Catch ex As Exception
-            sqlTrans.Rollback()
+            If sqlTrans IsNot Nothing Then sqlTrans.Rollback()
             MessageBox.Show(ex.Message)
         End Try
 
