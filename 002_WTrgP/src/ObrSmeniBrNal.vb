@@ -121,7 +121,7 @@ Public Class ObrSmeniBrNal
             ' Text is appended, not replaced.
             TekstPoraki.Text += vbCrLf & resTek.GetStrRob("uspesno")
         Catch ex As Exception
-            sqlTrans.Rollback()
+            If sqlTrans IsNot Nothing Then sqlTrans.Rollback()
             TekstPoraki.BackColor = Color.Red
             TekstPoraki.ForeColor = Color.Black
             TekstPoraki.Text += resTek.GetStrRob("neuspesno") & vbCrLf & ex.Message
