@@ -257,6 +257,9 @@ Partial Public Class PrevzDbf
 
         End If
 
+        If DbfCn IsNot Nothing AndAlso DbfCn.State = CInt(ADODB.ObjectStateEnum.adStateOpen) Then
+            DbfCn.Close()
+        End If
         DbfCn = Nothing
 
         ' Start is enabled again only when the connection failed. After a run it stays disabled,
