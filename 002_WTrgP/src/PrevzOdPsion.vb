@@ -269,6 +269,9 @@ Public Class PrevzOdPsion
             End Try
         End If
 
+        If DbfCn IsNot Nothing AndAlso DbfCn.State = CInt(ADODB.ObjectStateEnum.adStateOpen) Then
+            DbfCn.Close()
+        End If
         DbfCn = Nothing
 
         ' Start is re-enabled only when the connection failed, so a completed import cannot be run
