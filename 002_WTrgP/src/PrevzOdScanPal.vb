@@ -294,6 +294,9 @@ Public Class PrevzOdScanPal
             End Try
         End If
 
+        If DbfCn IsNot Nothing AndAlso DbfCn.State = CInt(ADODB.ObjectStateEnum.adStateOpen) Then
+            DbfCn.Close()
+        End If
         DbfCn = Nothing
 
         ' After a successful connection, Start stays disabled. The same form cannot import the
