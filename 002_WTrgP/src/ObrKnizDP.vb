@@ -460,14 +460,15 @@ Partial Public Class ObrKnizDP
                                    "", 0, 0, "", "", wCommand(iBrGLinKas).KojaVal, wCommand(iBrGLinKas).Kurs.ToString, _
                                    wCommand(iBrGLinKas).Dev_Dolzi.ToString, wCommand(iBrGLinKas).Dev_Pobaruva.ToString, _
                                    Nothing, "", wCommand(iBrGLinKas).Sifra_Div, "", "") <> SrvGlk.RezAzStavkaGlk.Zacuvano Then
-
+                                txtPor.Text &= "Stavkata " & wCommand(iBrGLinKas).RbrNalog.ToString & " ne e zacuvana" & vbCrLf
+                                txtPor.BackColor = Color.Red
+                            Else
+                                iBrGStav += 1
                             End If
 
                         Next
-                        ' After the loop the counter is one past the last index, which equals the
-                        ' number of entries sent. If an exception stops the loop, this line is
-                        ' skipped and the reported count stays 0.
-                        iBrGStav = iBrGLinKas
+                        ' iBrGStav counts only the entries that AzStavka saved, including those
+                        ' saved before an exception.
                     Catch E1 As Exception
                         txtPor.Text &= E1.Message & vbCrLf
                         txtPor.BackColor = Color.Red
