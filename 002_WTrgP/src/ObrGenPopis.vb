@@ -242,6 +242,7 @@ Public Class ObrGenPopis
                 TekstPoraki.Text += resTek.GetStrRob("neuspesno")
             Else
                 TekstPoraki.Text = resTek.GetStrRob("uspesno")
+                TekstPoraki.ResetBackColor()
             End If
             BrisiTmp()
         Catch ex As Exception
