@@ -116,6 +116,7 @@ Public Class ObrKonfDat
 
             zacuvano = True
             Me.TekstPoraki.Text = resTek.GetStrRob("uspesno")
+            Me.TekstPoraki.ResetBackColor()
 
         Catch ex As Exception
             Me.TekstPoraki.Text = resTek.GetStrRob("neuspesno")
@@ -153,6 +154,7 @@ Public Class ObrKonfDat
             End With
 
             Me.TekstPoraki.Text = resTek.GetStrRob("uspesno")
+            Me.TekstPoraki.ResetBackColor()
 
         Catch ex As Exception
             Me.TekstPoraki.Text = resTek.GetStrRob("neuspesno")
