@@ -120,6 +120,7 @@ Public Class ObrSmeniBrNal
             sqlTrans.Commit()
             ' Text is appended, not replaced.
             TekstPoraki.Text += vbCrLf & resTek.GetStrRob("uspesno")
+            TekstPoraki.ResetBackColor()
         Catch ex As Exception
             If sqlTrans IsNot Nothing Then sqlTrans.Rollback()
             TekstPoraki.BackColor = Color.Red
