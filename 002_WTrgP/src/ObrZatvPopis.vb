@@ -253,6 +253,7 @@ Public Class ObrZatvPopis
                 ' also discards both documents saved earlier on the same transaction.
                 If CType(.Parameters("@Greska").Value, Int32) = 0 Then
                     TekstPoraki.Text &= vbNewLine & resTek.GetStrRob("uspesno")
+                    TekstPoraki.ResetBackColor()
                 Else
                     TekstPoraki.Text &= vbNewLine & resTek.GetStrRob("neuspesno")
                     Try
