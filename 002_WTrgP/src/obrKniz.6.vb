@@ -91,11 +91,11 @@ Partial Public Class obrKniz
                     ' Mag_Neto 120, Mag_Nab 100 and Dok_NetoBezDDV 110, "V" gives NetoRazl 10 and
                     ' NetoRazlNab 20, while other documents give NetoRazl 20 and NetoRazlNab 10.
                     If TekMatDok.sVlIzl = "V" Then
-                        wVredPOsnDiv(Ind3).Mag_NetoRazl = wVredPOsnDiv(Ind3).Mag_NetoRazl + (wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Dok_NetoBezDDV)
-                        wVredPOsnDiv(Ind3).Mag_NetoRazlNab = wVredPOsnDiv(Ind3).Mag_NetoRazlNab + (wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab)
+                        wVredPOsnDiv(Ind3).Mag_NetoRazl = wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Dok_NetoBezDDV
+                        wVredPOsnDiv(Ind3).Mag_NetoRazlNab = wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab
                     Else
-                        wVredPOsnDiv(Ind3).Mag_NetoRazl = wVredPOsnDiv(Ind3).Mag_NetoRazl + (wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab)
-                        wVredPOsnDiv(Ind3).Mag_NetoRazlNab = wVredPOsnDiv(Ind3).Mag_NetoRazlNab + (wVredPOsnDiv(Ind3).Dok_NetoBezDDV - wVredPOsnDiv(Ind3).Mag_Nab)
+                        wVredPOsnDiv(Ind3).Mag_NetoRazl = wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab
+                        wVredPOsnDiv(Ind3).Mag_NetoRazlNab = wVredPOsnDiv(Ind3).Dok_NetoBezDDV - wVredPOsnDiv(Ind3).Mag_Nab
 
                         ' Retail VAT is collected only for non-"V" documents read with wImaDanok
                         ' "N"; in every other case DokDDV_Malo stays zero.
@@ -104,8 +104,8 @@ Partial Public Class obrKniz
                         End If
                     End If
 
-                    wVredPOsnDiv(Ind3).Mag_RazlDokMag = wVredPOsnDiv(Ind3).Mag_RazlDokMag + (wVredPOsnDiv(Ind3).Dok_NetoBezDDV - wVredPOsnDiv(Ind3).Mag_Neto)
-                    wVredPOsnDiv(Ind3).Mag_Minus_Nab = wVredPOsnDiv(Ind3).Mag_Minus_Nab + (wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab)
+                    wVredPOsnDiv(Ind3).Mag_RazlDokMag = wVredPOsnDiv(Ind3).Dok_NetoBezDDV - wVredPOsnDiv(Ind3).Mag_Neto
+                    wVredPOsnDiv(Ind3).Mag_Minus_Nab = wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab
 
                     'LINK: generator za vrednosti na del na knizenje
                     'od nekoj dokument
