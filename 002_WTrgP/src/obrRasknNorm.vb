@@ -204,6 +204,7 @@ Public Class obrRasknNorm
         If txtGrOrgEd.Text <> "" Then
             Dim mBG As New BazaGrOrg, mGreski As Greski
             Dim idx As Integer, wOrgEd() As String, MAX As Integer
+            MAX = -1
             If mBG.Podigni(txtGrOrgEd.Text, PodigniOpcii.Postoecki, mGreski) Then
                 ' Every unit in the chosen group is processed with the same type, number and date
                 ' filters.
