@@ -536,7 +536,7 @@ Public Class obrRasknNorm
             ' documents that were rolled back.
             Me.TekstPoraki.Text &= ZapisiceSoDokrID
         Catch ex As Exception
-            Transakcija.Rollback()
+            If Transakcija IsNot Nothing Then Transakcija.Rollback()
             Me.TekstPoraki.Text &= vbCrLf & ex.Message
         End Try
         Return bStavNezapisani
