@@ -64,6 +64,7 @@ Public Class ObrExp
 	End Sub
 
     Private Sub Eksportiraj()
+        Dim bImaArt, bImaSoArt As Boolean
         Try
             Dim bx, br As Boolean
             bx = False
@@ -79,24 +80,24 @@ Public Class ObrExp
                 End If
             End If
             If bx Then
-                Dim cmd As String = "bcp " & ImeNaBazata & "..Grupi out " & _
-                    PatekaRaskn & "grupi1.txt -c -C850 -S" & _
+                Dim cmd As String = "bcp " & ImeNaBazata & "..Grupi out """ & _
+                    PatekaRaskn & "grupi1.txt"" -c -C850 -S" & _
                     ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                ' Wait is True, so each bcp finishes writing its file before the next step starts.
-                Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                ' PokreniBcp waits, so each bcp finishes writing its file before the next step starts.
+                PokreniBcp(cmd)
                 TekstPoraki.Text = "Prefrleni se grupite" & vbCrLf
 
-                cmd = "bcp " & ImeNaBazata & "..Podgrupi out " & _
-                PatekaRaskn & "podgrup1.txt -c -C850 -S" & _
+                cmd = "bcp " & ImeNaBazata & "..Podgrupi out """ & _
+                PatekaRaskn & "podgrup1.txt"" -c -C850 -S" & _
                 ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                PokreniBcp(cmd)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se podgrupite" & vbCrLf
                 Application.DoEvents()
 
-                cmd = "bcp " & ImeNaBazata & "..Abarkod out " & _
-                PatekaRaskn & "Abarkod1.txt -c -C850 -S" & _
+                cmd = "bcp " & ImeNaBazata & "..Abarkod out """ & _
+                PatekaRaskn & "Abarkod1.txt"" -c -C850 -S" & _
                 ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                PokreniBcp(cmd)
                 TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se bar-kodovite" & vbCrLf
                 Application.DoEvents()
                 With cmdVoDB
@@ -107,17 +108,19 @@ Public Class ObrExp
                     ' connection and cannot see a local # table from cn.
                     .CommandText = "CREATE TABLE ##TMPART (SIFRA_ART varchar(20), IMEART CHAR(30), NOM CHAR(25), EDMERA CHAR(5), SIFRA_PODG CHAR(6), SIFRA_TAR SMALLINT, MKProiz char(1))"
                     .ExecuteNonQuery()
+                    bImaArt = True
                     ' The name is cut to 30 characters to fit IMEART CHAR(30). Longer names would
                     ' otherwise fail the insert.
                     .CommandText = "INSERT INTO ##TMPART SELECT SIFRA_ART, Substring(IMEART,1,30), NOM, EDMERA, SIFRA_PODG, SIFRA_TAR, MkProiz FROM KATART"
                     .ExecuteNonQuery()
-                    cmd = "bcp ##TMPART out " & PatekaRaskn & "Katart1.txt -c -C850 -S" & _
+                    cmd = "bcp ##TMPART out """ & PatekaRaskn & "Katart1.txt"" -c -C850 -S" & _
                     ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                    Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                    PokreniBcp(cmd)
                     TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se artiklite" & vbCrLf
                     Application.DoEvents()
                     .CommandText = "CREATE TABLE ##TMPSOART (SIFRA_OE SMALLINT, SIFRA_ART varchar(20), KOLICINA DECIMAL(18,6), CENA DECIMAL(18,6))"
                     .ExecuteNonQuery()
+                    bImaSoArt = True
                     ' cmdVoDB is reused, so parameters are cleared before and after to keep @SifOE
                     ' off the other statements.
                     .Parameters.Clear()
@@ -127,16 +130,18 @@ Public Class ObrExp
                     .CommandText = "INSERT INTO ##TMPSOART SELECT SIFRA_OE, SIFRA_ART, VLEZ-IZLEZ, CENA FROM LANVENEX WHERE SIFRA_OE = @SifOE"
                     .ExecuteNonQuery()
                     .Parameters.Clear()
-                    cmd = "bcp ##TMPSOART out " & PatekaRaskn & "Lanvenex1.txt -c -C850 -S" & _
+                    cmd = "bcp ##TMPSOART out """ & PatekaRaskn & "Lanvenex1.txt"" -c -C850 -S" & _
                     ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                    Shell(cmd, AppWinStyle.MinimizedNoFocus, True)
+                    PokreniBcp(cmd)
                     TekstPoraki.Text = TekstPoraki.Text & "Prefrleni se sostojbi/ceni" & vbCrLf
                     Application.DoEvents()
                     ' The drops must come after both bcp exports, which read these tables.
                     .CommandText = "DROP TABLE ##TMPART"
                     .ExecuteNonQuery()
+                    bImaArt = False
                     .CommandText = "DROP TABLE ##TMPSOART"
                     .ExecuteNonQuery()
+                    bImaSoArt = False
                 End With
             End If
             ' This always returns True, so the message shows whenever no exception was raised.
@@ -144,7 +149,31 @@ Public Class ObrExp
             If br Then MsgBox("Postapkata e zavrsena")
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            ' Tables made by this run are removed so the next run can create them again.
+            Try
+                cmdVoDB.Parameters.Clear()
+                If bImaArt Then
+                    cmdVoDB.CommandText = "DROP TABLE ##TMPART"
+                    cmdVoDB.ExecuteNonQuery()
+                End If
+                If bImaSoArt Then
+                    cmdVoDB.CommandText = "DROP TABLE ##TMPSOART"
+                    cmdVoDB.ExecuteNonQuery()
+                End If
+            Catch
+            End Try
         End Try
+    End Sub
+
+    Private Sub PokreniBcp(ByVal pKomanda As String)
+        ' The exit code is checked, so a failed bcp stops the export before the transfer batch.
+        Dim psi As New ProcessStartInfo("bcp", pKomanda.Substring(4))
+        psi.UseShellExecute = False
+        psi.CreateNoWindow = True
+        Using p As Process = Process.Start(psi)
+            p.WaitForExit()
+            If p.ExitCode <> 0 Then Throw New Exception("bcp: " & p.ExitCode.ToString())
+        End Using
     End Sub
 
     Private Function PrenesiVoTrgApt() As Boolean

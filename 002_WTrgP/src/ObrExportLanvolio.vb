@@ -249,7 +249,10 @@ Public Class ObrExportLanvolio
         Dim txt As String
         '
         imeFajl = imeInv & "_" & Now.ToString("yyyyMMdd") & "_" & kod
-        fajl.PocniFile(txtPatekaExcel.Text, imeFajl)
+        Try
+        Dim sPateka As String = txtPatekaExcel.Text
+        If sPateka <> "" AndAlso Not sPateka.EndsWith("\") Then sPateka &= "\"
+        fajl.PocniFile(sPateka, imeFajl)
         While (citac.Read())
             ' The upper bound is FieldCount - 1, giving exactly one slot per column for GetValues.
             Dim vrednost(citac.FieldCount - 1) As Object
@@ -276,10 +279,12 @@ Public Class ObrExportLanvolio
             ' Cleared so the next row starts empty, since vo_redica is declared outside the loop.
             vo_redica = String.Empty
         End While
+        Finally
         fajl.GotovoFile()
         ' The reader holds the shared connection until it is closed, so each export must finish
         ' here before the next one starts.
         citac.Close()
+        End Try
 
     End Sub
     '

@@ -434,6 +434,7 @@ Partial Public Class ObrImpExcelDMPredPriem
 
             objBook.Close(False)
             objBook = Nothing
+            oExcel.Quit()
             oExcel = Nothing
             System.Threading.Thread.CurrentThread.CurrentCulture = vKulSt
             Application.DoEvents()
@@ -451,6 +452,11 @@ Partial Public Class ObrImpExcelDMPredPriem
                 objBook.Close()
             Catch ex11 As Exception
 
+            End Try
+
+            Try
+                oExcel.Quit()
+            Catch exQ As Exception
             End Try
         Finally
             objBook = Nothing
@@ -511,7 +517,7 @@ Partial Public Class ObrImpExcelDMPredPriem
 
     Private Sub Me_KeyDown(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
-        If e.KeyCode = Keys.F6 Then
+        If e.KeyCode = Keys.F6 AndAlso cmdImportNew.Visible Then
             CistoPocniImport()
             e.Handled = True
         End If

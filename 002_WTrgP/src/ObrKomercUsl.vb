@@ -103,7 +103,7 @@ Public Class ObrKomercUsl
             Msg.Por("vnkom")
             Exit Sub
         End If
-        ' This is False when no customer is loaded, and then the typed values stay on screen.
+        ' This is False when no customer is loaded or the save fails, and then the typed values stay on screen.
         ' Otherwise they are saved and the screen is reset.
         If CistoPotvrdi() = False Then Exit Sub
         BlanPolinja()
@@ -163,6 +163,9 @@ Public Class ObrKomercUsl
         OvozmKontroli(False)
         DodeliKup()
         OvozmKontroli(True)
+        ' The mask stays off when the date lookup left a message, so it cannot open with the
+        ' previous customer's date.
+        If TekstPoraki.Text <> "" Then cmdOpsti.Enabled = False
     End Sub
 
     Private Sub DodeliKup()
@@ -177,6 +180,8 @@ Public Class ObrKomercUsl
             ' False keeps the code and name as typed, and only the contract fields are
             ' overwritten. The date lookup below runs even if the load failed.
             DodeliOdBazaKom(False)
+        Else
+            MojKomint = Nothing
         End If
         NajdiPoslDatumOpstiUslovi()
     End Sub
@@ -236,7 +241,7 @@ Public Class ObrKomercUsl
 
         End With
 
-        Return True
+        Return wStatus
     End Function
 
     Private Sub BlanPolinja()

@@ -74,13 +74,15 @@ Public Class ObrKon1Psion
         ' The export has to finish first, because the batch job started next loads the file it
         ' writes.
         EdenEksportiraj()
-        DosEdenSraboti(txtOrgEd.Text, txtAltOrgEd.Text)
+        If iGreska = 0 Then DosEdenSraboti(txtOrgEd.Text, txtAltOrgEd.Text)
         ActiveControl = cmdKraj
     End Sub
 #End Region
 
 #Region " Transfer na Podatoci od DOS "
     Private Sub EdenEksportiraj()
+        iGreska = 0
+        Dim Kreirana As Boolean = False
 
         Try
             With cmdVoDB
@@ -93,6 +95,7 @@ Public Class ObrKon1Psion
                 ' connection, and bcp reads through its own login.
                 .CommandText = "CREATE TABLE ##TMPNajnova (Sifra_oe smallint, Sifra_Art char(6), Kolic decimal(12,2))"
                 .ExecuteNonQuery()
+                Kreirana = True
 
                 ' Quantity on hand is Vlez minus Izlez, e.g. 120 in and 45 out exports as 75.00.
                 .CommandText = "INSERT INTO ##TMPNajnova " & _
@@ -117,8 +120,18 @@ Public Class ObrKon1Psion
             End With
 
         Catch ex As Exception
-            ' Any error skips the remaining steps, and IzvrsiObrabotka still starts the batch file
-            ' afterwards.
+            ' Any error skips the remaining steps, and IzvrsiObrabotka then does not start the
+            ' batch file.
+            iGreska = 1
+            ' A table this run created is dropped here too, so the next run's CREATE TABLE does
+            ' not fail.
+            If Kreirana Then
+                Try
+                    cmdVoDB.CommandText = "DROP TABLE ##TMPNajnova"
+                    cmdVoDB.ExecuteNonQuery()
+                Catch
+                End Try
+            End If
             MessageBox.Show(ex.Message)
         End Try
 

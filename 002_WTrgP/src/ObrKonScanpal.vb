@@ -126,6 +126,7 @@ Partial Public Class ObrKonScanpal
             TekstPoraki.Text = resTek.GetStrRob("nepostoi") + " " + resTek.GetStrRob("p-OE")
             Exit Sub
         End If
+        Dim napraveni As New List(Of String)
         Try
             '1. Prefrluvawe na site artikli na scanpal
 
@@ -144,6 +145,7 @@ Partial Public Class ObrKonScanpal
                         ' only see global temporary tables, not a local # table of this session.
                         .CommandText = "CREATE TABLE ##TMPART (SIFRA_ART VARCHAR(20), IMEART CHAR(30), EDMERA CHAR(5), NOM CHAR(25), DogCena decimal(18,6), Malcena decimal(18,6), Zaliha decimal(18,6), ProcOsn decimal(6,2), SodrziEd decimal(9,3), ImeArt2 varchar (50), Dozvoleno char(1))"
                         .ExecuteNonQuery()
+                        napraveni.Add("##TMPART")
 
 
                         sLanveNexOs = "INSERT INTO ##TMPART SELECT K.SIFRA_ART, Substring(K.IMEART,1,30), K.EDMERA, K.NOM, K.DOGCENA, K.MALCENA, S.VLEZ - S.IZLEZ AS ZALIHA, T.ProcOsn, K.SodrziEd, K.ImeArt2, O.Dozvoleno FROM KATART K With(NOLOCK) "
@@ -172,23 +174,24 @@ Partial Public Class ObrKonScanpal
 
                         ' Option -c writes plain character rows and -C850 writes them in code page
                         ' 850, which is the format the batch scripts send to the terminal.
-                        sLanveNexOs = "bcp ##TMPART out c:\scanpal\Katart.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                        sLanveNexOs = "bcp ##TMPART out ""c:\scanpal\Katart.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
                         ' Waiting for bcp to exit makes sure the file is complete before the next
                         ' step reads the temporary tables or drops them.
-                        Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                        PokreniBcp(sLanveNexOs)
 
                         TekstPoraki.Text &= "Prefrleni se artiklite" & vbCrLf
                         Application.DoEvents()
 
                         .CommandText = "CREATE TABLE ##TMPBAR (SIFRA_Art varchar(20), NOM CHAR(25))"
                         .ExecuteNonQuery()
+                        napraveni.Add("##TMPBAR")
 
                         ' Barcodes are limited to the exported articles, so this must run after
                         ' ##TMPART is filled and before it is dropped.
                         .CommandText = "INSERT INTO ##TMPBAR SELECT Sifra_Art, Substring(nom,1,25) FROM ABarKod WHERE Sifra_Art IN (SELECT Sifra_Art FROM ##TMPART) "
                         .ExecuteNonQuery()
-                        sLanveNexOs = "bcp ##TMPBAR out c:\scanpal\ABARKOD.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                        Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                        sLanveNexOs = "bcp ##TMPBAR out ""c:\scanpal\ABARKOD.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                        PokreniBcp(sLanveNexOs)
 
                         TekstPoraki.Text &= "Prefrleni se bar-kodovi" & vbCrLf
                         Application.DoEvents()
@@ -196,9 +199,11 @@ Partial Public Class ObrKonScanpal
 
                         .CommandText = "DROP TABLE ##TMPART"
                         .ExecuteNonQuery()
+                        napraveni.Remove("##TMPART")
 
                         .CommandText = "DROP TABLE ##TMPBAR"
                         .ExecuteNonQuery()
+                        napraveni.Remove("##TMPBAR")
                     End With
                 Else
 
@@ -211,6 +216,7 @@ Partial Public Class ObrKonScanpal
                         .Parameters.AddWithValue("@SifOE", txtSifOE.Text)
                         .CommandText = "CREATE TABLE ##TMPSOART (SIFRA_ART CHAR(6), VLEZ Decimal(18,6), IZLEZ Decimal(18,6), CENA Decimal(18,6), Dozvoleno char(1))"
                         .ExecuteNonQuery()
+                        napraveni.Add("##TMPSOART")
 
                         sLanveNexOs = "INSERT INTO ##TMPSOART SELECT S.SIFRA_ART, S.VLEZ, S.IZLEZ, S.CENA, A.Dozvoleno FROM LANVENEX S " & _
                                     "LEFT OUTER JOIN OptZalPoOe A ON S.Sifra_Art=A.Sifra_Art AND A.Sifra_OE=@SifOE " & _
@@ -241,8 +247,8 @@ Partial Public Class ObrKonScanpal
                             End If
                             .ExecuteNonQuery()
                         End If
-                        sLanveNexOs = "bcp ##TMPSOART out c:\Scanpal\Lanvenex_s.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                        Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                        sLanveNexOs = "bcp ##TMPSOART out ""c:\Scanpal\Lanvenex_s.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                        PokreniBcp(sLanveNexOs)
 
 
                         TekstPoraki.Text &= "Prefrleni se zalihi, ceni" & vbCrLf
@@ -251,6 +257,7 @@ Partial Public Class ObrKonScanpal
                         If sPref = "A" Then
                             .CommandText = "CREATE TABLE ##TMPART (SIFRA_ART VARCHAR(20), IMEART CHAR(30), EDMERA CHAR(5), NOM CHAR(25), DogCena decimal(18,6), Malcena decimal(18,6))"
                             .ExecuteNonQuery()
+                            napraveni.Add("##TMPART")
 
                             sLanveNexOs = "INSERT INTO ##TMPART SELECT K.SIFRA_ART, Substring(K.IMEART,1,30), K.EDMERA, K.NOM, K.DOGCENA, K.MALCENA FROM KATART K "
                             If chSiteArt.Checked Then
@@ -264,19 +271,20 @@ Partial Public Class ObrKonScanpal
 
                             .ExecuteNonQuery()
 
-                            sLanveNexOs = "bcp ##TMPART out c:\scanpal\Katart.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                            Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                            sLanveNexOs = "bcp ##TMPART out ""c:\scanpal\Katart.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                            PokreniBcp(sLanveNexOs)
 
                             TekstPoraki.Text &= "Prefrleni se artiklite" & vbCrLf
                             Application.DoEvents()
 
                             .CommandText = "CREATE TABLE ##TMPBAR (SIFRA_Art varchar(20), NOM CHAR(25))"
                             .ExecuteNonQuery()
+                            napraveni.Add("##TMPBAR")
 
                             .CommandText = "INSERT INTO ##TMPBAR SELECT Sifra_Art, Substring(nom,1,25) FROM ABarKod WHERE Sifra_Art IN (SELECT Sifra_Art FROM ##TMPART) "
                             .ExecuteNonQuery()
-                            sLanveNexOs = "bcp ##TMPBAR out c:\scanpal\ABARKOD.txt -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
-                            Shell(sLanveNexOs, AppWinStyle.MinimizedNoFocus, True)
+                            sLanveNexOs = "bcp ##TMPBAR out ""c:\scanpal\ABARKOD.txt"" -c -C850 -S" & ImeNaSQLServerot & " -U" & ImeNaUserot & " -P" & Passwordot
+                            PokreniBcp(sLanveNexOs)
 
                             TekstPoraki.Text &= "Prefrleni se bar-kodovi" & vbCrLf
                             Application.DoEvents()
@@ -284,13 +292,16 @@ Partial Public Class ObrKonScanpal
 
                             .CommandText = "DROP TABLE ##TMPART"
                             .ExecuteNonQuery()
+                            napraveni.Remove("##TMPART")
 
                             .CommandText = "DROP TABLE ##TMPBAR"
                             .ExecuteNonQuery()
+                            napraveni.Remove("##TMPBAR")
                         End If
 
                         .CommandText = "DROP TABLE ##TMPSOART"
                         .ExecuteNonQuery()
+                        napraveni.Remove("##TMPSOART")
                     End With
                 End If
 
@@ -306,8 +317,28 @@ Partial Public Class ObrKonScanpal
             ' Any failure while exporting is shown here, and the transfer batches are then not
             ' run.
             MessageBox.Show(ex.Message)
+            ' Tables made by this run are removed so the next run can create them again.
+            Try
+                cmdVoDB.Parameters.Clear()
+                For Each ime As String In napraveni
+                    cmdVoDB.CommandText = "DROP TABLE " & ime
+                    cmdVoDB.ExecuteNonQuery()
+                Next
+            Catch
+            End Try
         End Try
 
+    End Sub
+
+    Private Sub PokreniBcp(ByVal pKomanda As String)
+        ' The exit code is checked, so a failed bcp stops the export before the transfer batch.
+        Dim psi As New ProcessStartInfo("bcp", pKomanda.Substring(4))
+        psi.UseShellExecute = False
+        psi.CreateNoWindow = True
+        Using p As Process = Process.Start(psi)
+            p.WaitForExit()
+            If p.ExitCode <> 0 Then Throw New Exception("bcp: " & p.ExitCode.ToString())
+        End Using
     End Sub
 
     ''' <summary>

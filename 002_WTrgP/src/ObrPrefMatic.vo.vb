@@ -412,6 +412,7 @@ Partial Public Class ObrPrefMaticVoObj
             File.Create(PatekaRaskn & "AbarKod1.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try
@@ -422,6 +423,7 @@ Partial Public Class ObrPrefMaticVoObj
             File.Create(PatekaRaskn & "KomArt1.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try
@@ -433,6 +435,7 @@ Partial Public Class ObrPrefMaticVoObj
             File.Create(PatekaRaskn & "Lanvenex1.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try
@@ -440,9 +443,10 @@ Partial Public Class ObrPrefMaticVoObj
     Private Sub BrisiCeni()
         If bBrisiAkoNeZema = "N" Then Exit Sub
         Try
-            File.Create(PatekaRaskn & "PoslCeni1.txt").Close()
+            File.Create(PatekaRaskn & "PoslCeni.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try
@@ -455,6 +459,7 @@ Partial Public Class ObrPrefMaticVoObj
             File.Create(PatekaRaskn & "SalKor1.txt").Close()
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
 
 
         End Try

@@ -258,7 +258,7 @@ Partial Public Class ObrSMCenArtProdGen
         grWboxOsn.Controls.AddRange(New Control() {lstCenDob_NNN, txtId_NNN, txtCenaNab_NNN, txtRabat1_NNN, txtDodaj1_NNN, _
             txtRabat2_NNN, txtDodaj2_NNN, _
             txtRabat3_NNN, _
-            txtDodaj3_NNN, txtVaziOd_NNN, txtVaziDo_NNN, txtRedAkc_NNN, txtAktiven_NNN})
+            txtDodaj3_NNN, txtVaziOd_NNN, txtVaziDo_NNN, txtRedAkc_NNN, txtAktiven_NNN, txtCenaEff_NNN})
 
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         lstCenDob_DDD = New NasLstEd("cendob_ddd", CType(((txtWNovaCenaProd.Left + txtWNovaCenaProd.Width) + 35), _
@@ -471,7 +471,7 @@ Partial Public Class ObrSMCenArtProdGen
 
         optAnalizaX.Checked = True
 
-        grboxOptX.Top = grboxOsn.Top
+        grboxOptX.Top = grboxOsnX.Top
         ' The options group sits 10 px right of the main group on this tab.
         grboxOptX.Left = grboxOsnX.Left + grboxOsnX.Width + 10
 
@@ -612,7 +612,7 @@ Partial Public Class ObrSMCenArtProdGen
         DodPoleDesnoTxt(1, 10, lblVaziOd, optRedoven)
         optRedoven.Text = resTek.GetStrRob("redoven")
         DodPole("vazi-do", 8, lblVaziDo, txtVaziDo)
-        DodPoleDesnoTxt(1, 10, lblAkciski, optAkciski)
+        DodPoleDesnoTxt(1, 10, lblVaziDo, optAkciski)
         optAkciski.Text = resTek.GetStrRob("akciski")
 
         DodPoleDesnoBezLbl(20, cmdNovCen, lblVaziDo, 45)

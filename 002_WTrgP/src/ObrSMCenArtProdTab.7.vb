@@ -251,7 +251,7 @@ Partial Public Class ObrSMCenArtProdTab
             cGlavaDok.Sifra_Art = acAkcCeni(i).Sifra_Art
             cGlavaDok.CenaProd = acAkcCeni(i).AkcCena
 
-            If cGlavaDok.CenaProd <= 0 Then
+            If cGlavaDok.CenaProd <= 0 AndAlso acAkcCeni(i).IdCen1 <= 0 Then
                 Msg.Kazi("art-nema-prod-cena", ".Art:" & cGlavaDok.Sifra_Art)
                 Return False
             End If
@@ -354,6 +354,7 @@ Partial Public Class ObrSMCenArtProdTab
                 Dim fInfo As New frmSelektAkcCen(rst.Tables(0))
                 fInfo.ShowDialog()
                 wIzlezenId = fInfo.OdbranCenId
+                fInfo.Dispose()
                 wIdCenGr = Konv.ObjVoInt(wIzlezenId)
 
                 If wIdCenGr > 0 Then
@@ -427,6 +428,13 @@ Partial Public Class ObrSMCenArtProdTab
                                 wNabCen = wNabCenaNeto
                                 rstUnvSMArtEf.NabCenaNeto = wNabCen
                             End If
+                        Else
+                            rstUnvSMArtEf = New UnvSM.SMArtPodat
+                            wImeArt = ""
+                            wProd_Cena = 0
+                            wProcOsn = rstUnvSMArtEf.ProcOsn.ToString
+                            wNabCen = wNabCenaNeto
+                            rstUnvSMArtEf.NabCenaNeto = wNabCen
                         End If
                         rstUnvSMArtEf.AkcCenaBruto = rstSMCenArtProdGlava(red).CenaProd
                         PresmProcenti_Y(rstUnvSMArtEf, wOpstaAkcProcent, wOpstaAkcCena)

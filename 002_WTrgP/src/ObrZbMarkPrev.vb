@@ -1298,8 +1298,8 @@ Partial Public Class ObrZbMarkPrev
         ' is "D".
         If DopTekst_MarkTovL = "D" AndAlso wKojPodred = "T" Then
 
-            PU.ShowDialog()
             PU.Location = New Point(100, 0)
+            PU.ShowDialog()
             DopTekstTovL = PU.STekst
 
         End If
@@ -1392,12 +1392,10 @@ Partial Public Class ObrZbMarkPrev
                     Return False
                 End If
                 ' A given nalog number must exist and must not be booked (Sts_kniz "D"). A booked
-                ' one is reported in TekstPoraki and rejected.
+                ' one is reported in a message box, since DrugoLoad hides TekstPoraki, and rejected.
                 If .Sts_kniz = "D" Then
-                    With TekstPoraki
-                        .Text = .Text + "NALOGOT " + wPodZaUpl.Sifra_Nal + "/" + wBrNal + _
-                                " E ZATVOREN I NE MOZE DA SE VNESUVA" + vbCrLf
-                    End With
+                    MessageBox.Show("NALOGOT " + wPodZaUpl.Sifra_Nal + "/" + wBrNal + _
+                                " E ZATVOREN I NE MOZE DA SE VNESUVA")
                     Return False
                 End If
                 wPodZaUpl.Broj_nal = wBrNal
@@ -1538,7 +1536,10 @@ Partial Public Class ObrZbMarkPrev
 
         ' The customer payment nalog is resolved first. If it cannot be found or made, nothing is
         ' posted for any row.
-        If Not NajdiDok_TekNal(wPodZaUpl) Then Exit Sub
+        If Not NajdiDok_TekNal(wPodZaUpl) Then
+            Call OvozmoziKontroli(True)
+            Exit Sub
+        End If
 
 
         Dim ubrprevoz As Integer = 20
@@ -1594,7 +1595,7 @@ Partial Public Class ObrZbMarkPrev
                 Next t
                 If Not wPostoi Then
                     wPoslDok += 1
-                    If wPoslDok > ubrprevoz Then
+                    If wPoslDok > ubrtipd Then
                         ubrtipd += 10
                         ReDim Preserve ArrTipd(ubrtipd)
                     End If

@@ -578,7 +578,7 @@ Public Class ObrZbMarkPrevNarac
 
         PrikSumi(False)
 
-        cntRedica = Kojaredica - 1
+        cntRedica = Kojaredica
 
         If cntRedica >= 0 Then
 
@@ -986,7 +986,7 @@ Public Class ObrZbMarkPrevNarac
             Application.DoEvents()
             IzvMater.Naracka("E", txtOe.Text, txtDok.Text, txtBroj.Text, False, "", DaNe.Da, DaNe.Ne, DaNe.Ne, TipObrazec.Nisto)
 
-            PorakaCekajPredl.Javi()
+            PorakaCekajPredl.Brisi()
         ElseIf wStr = "/" Then
             e.Handled = True
             CistoRazniOpcii()
@@ -1343,7 +1343,7 @@ Public Class ObrZbMarkPrevNarac
                     Return False
                 End If
                 OpredeliDivizija(ListaDivizii, wSifOE, wSifNar, wBrNar)
-                If UBound(ListaDivizii) > 1 Then
+                If UBound(ListaDivizii) > 0 Then
                     Msg.Por("artrazldiv", "Komint: " & wSifKup)
                     Return False
                 End If
@@ -1389,7 +1389,7 @@ Public Class ObrZbMarkPrevNarac
     Private Sub OpredeliDivizija(ByRef wSifDiv() As String, ByVal wSifOE As String, ByVal wSifNar As String, ByVal wBrNar As String)
         Dim wIndeks As Integer = -1
         Dim SqlNar As SqlCommand
-        Dim rsDiv As SqlDataReader
+        Dim rsDiv As SqlDataReader = Nothing
         SqlNar = New SqlCommand
         ' Starts with one slot so callers can always read element 0. Rows then fill from index 0.
         ReDim wSifDiv(0)
@@ -1414,6 +1414,7 @@ Public Class ObrZbMarkPrevNarac
             rsDiv.Close()
 
         Catch ex As Exception
+            If rsDiv IsNot Nothing AndAlso Not rsDiv.IsClosed Then rsDiv.Close()
             MessageBox.Show(ex.Message)
         End Try
 
@@ -1613,6 +1614,9 @@ Public Class ObrZbMarkPrevNarac
                         Exit Sub
                     End If
                     wSifDob = .Sifra_OE
+                Else
+                    MessageBox.Show("Vnesete vo koja org.ed. e prevoznikot")
+                    Exit Sub
                 End If
             End With
 
@@ -1981,7 +1985,7 @@ Public Class ObrZbMarkPrevNarac
                 Dim wGlavnaID As Integer
                 Dim wPomID As Integer = 0
                 If Not UnvNarForm.NajdiParametriGlavnaNarOdPodNar(txtOe.Text, txtDok.Text, txtBroj.Text, "", wDokrId, wGlavnaID, wPomID) Then
-                    wDokrId = Convert.ToInt32(txtDokrID.Text)
+                    wDokrId = Konv.TxtVoInt(txtDokrID.Text)
                 End If
                 UnvNarForm.PrikaziPodNaracki(wDokrId, txtDev.Text)
 

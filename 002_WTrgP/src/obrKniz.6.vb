@@ -91,11 +91,11 @@ Partial Public Class obrKniz
                     ' Mag_Neto 120, Mag_Nab 100 and Dok_NetoBezDDV 110, "V" gives NetoRazl 10 and
                     ' NetoRazlNab 20, while other documents give NetoRazl 20 and NetoRazlNab 10.
                     If TekMatDok.sVlIzl = "V" Then
-                        wVredPOsnDiv(Ind3).Mag_NetoRazl = wVredPOsnDiv(Ind3).Mag_NetoRazl + (wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Dok_NetoBezDDV)
-                        wVredPOsnDiv(Ind3).Mag_NetoRazlNab = wVredPOsnDiv(Ind3).Mag_NetoRazlNab + (wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab)
+                        wVredPOsnDiv(Ind3).Mag_NetoRazl = wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Dok_NetoBezDDV
+                        wVredPOsnDiv(Ind3).Mag_NetoRazlNab = wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab
                     Else
-                        wVredPOsnDiv(Ind3).Mag_NetoRazl = wVredPOsnDiv(Ind3).Mag_NetoRazl + (wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab)
-                        wVredPOsnDiv(Ind3).Mag_NetoRazlNab = wVredPOsnDiv(Ind3).Mag_NetoRazlNab + (wVredPOsnDiv(Ind3).Dok_NetoBezDDV - wVredPOsnDiv(Ind3).Mag_Nab)
+                        wVredPOsnDiv(Ind3).Mag_NetoRazl = wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab
+                        wVredPOsnDiv(Ind3).Mag_NetoRazlNab = wVredPOsnDiv(Ind3).Dok_NetoBezDDV - wVredPOsnDiv(Ind3).Mag_Nab
 
                         ' Retail VAT is collected only for non-"V" documents read with wImaDanok
                         ' "N"; in every other case DokDDV_Malo stays zero.
@@ -104,8 +104,8 @@ Partial Public Class obrKniz
                         End If
                     End If
 
-                    wVredPOsnDiv(Ind3).Mag_RazlDokMag = wVredPOsnDiv(Ind3).Mag_RazlDokMag + (wVredPOsnDiv(Ind3).Dok_NetoBezDDV - wVredPOsnDiv(Ind3).Mag_Neto)
-                    wVredPOsnDiv(Ind3).Mag_Minus_Nab = wVredPOsnDiv(Ind3).Mag_Minus_Nab + (wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab)
+                    wVredPOsnDiv(Ind3).Mag_RazlDokMag = wVredPOsnDiv(Ind3).Dok_NetoBezDDV - wVredPOsnDiv(Ind3).Mag_Neto
+                    wVredPOsnDiv(Ind3).Mag_Minus_Nab = wVredPOsnDiv(Ind3).Mag_Neto - wVredPOsnDiv(Ind3).Mag_Nab
 
                     'LINK: generator za vrednosti na del na knizenje
                     'od nekoj dokument
@@ -314,14 +314,13 @@ Partial Public Class obrKniz
                 Dim wAnal As New BazaAnal
                 Dim wGreska As Greski
 
-                ' If the analytic account cannot be loaded, NaKonto is left unchanged and the
-                ' function still returns True.
+                ' If the analytic account cannot be loaded, the function returns False.
                 If wAnal.Podigni(KontoOdAvtKont, PodigniOpcii.Postoecki, wGreska) = True Then
 
                     ' An empty suffix stops the posting, because the account alone would not be
                     ' analytic.
                     If wAnal.Sufiks_Avt = "" Then
-                        MessageBox.Show("morasufixkto", KontoOdAvtKont + " dok." + UnvFormat.OeDokBroj(wTekDok.sOEDok, wSifDok, wTekDok.sBrDok))
+                        Msg.Por("morasufixkto", KontoOdAvtKont + " dok." + UnvFormat.OeDokBroj(wTekDok.sOEDok, wSifDok, wTekDok.sBrDok))
 
                         DajTocnoKontoSporedArtikal = False
 
@@ -329,6 +328,9 @@ Partial Public Class obrKniz
                     End If
 
                     NaKonto = KontoOdAvtKont + wAnal.Sufiks_Avt
+                Else
+                    DajTocnoKontoSporedArtikal = False
+                    Exit Function
                 End If
 
             Else

@@ -188,8 +188,11 @@ Public Class obrRasknNorm
                 End If
             Catch ex1 As Exception
                 Try
+                    dr.Close()
                 Catch ex2 As Exception
                 End Try
+                Me.TekstPoraki.Text = ex1.Message
+                Return False
             End Try
         End If
         Return True
@@ -201,6 +204,7 @@ Public Class obrRasknNorm
         If txtGrOrgEd.Text <> "" Then
             Dim mBG As New BazaGrOrg, mGreski As Greski
             Dim idx As Integer, wOrgEd() As String, MAX As Integer
+            MAX = -1
             If mBG.Podigni(txtGrOrgEd.Text, PodigniOpcii.Postoecki, mGreski) Then
                 ' Every unit in the chosen group is processed with the same type, number and date
                 ' filters.
@@ -532,7 +536,7 @@ Public Class obrRasknNorm
             ' documents that were rolled back.
             Me.TekstPoraki.Text &= ZapisiceSoDokrID
         Catch ex As Exception
-            Transakcija.Rollback()
+            If Transakcija IsNot Nothing Then Transakcija.Rollback()
             Me.TekstPoraki.Text &= vbCrLf & ex.Message
         End Try
         Return bStavNezapisani

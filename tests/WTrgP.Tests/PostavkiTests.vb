@@ -602,6 +602,14 @@ Public Class PostavkiTests
     End Sub
 
     <Fact>
+    Public Sub KonfiguracijataNaDatumiSeOtvoraBezPoraka()
+        ' a-konfdat opened on an ordinary day shows the screen alone, with no box of its default date.
+        Dim Poraki As List(Of String) = Otvori(Of WTrgP.ObrKonfDat)("operator", {"lozinka"}, "a-konfdat",
+            Sub(e) Klikni(e, "cmdKraj"))
+        Assert.Empty(Poraki)
+    End Sub
+
+    <Fact>
     Public Sub NalogotSePrenumeriraSoNegovitePromeni()
         Dim Smeni = Function(Od As String, Vo As String) Otvori(Of WTrgP.ObrSmeniBrNal)("operator", {"lozinka"}, "a-smenibrnal",
             Sub(e)
@@ -829,6 +837,23 @@ Public Class PostavkiTests
 
         Assert.Contains("EXEC sp_IzmeniKnizenDok @Sifra_OE='1', @Sifra_Dok='10', @Broj_Dok='1'", Sql.Log())
         Assert.Equal({"Dokneazur", "Uspesno", "15"}, Tekst.Select(Function(t) t.Trim()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ZbirnataFakturaSeOtvoraSoNejziniotDatum()
+        Dim Datumi As New List(Of Date)
+        Otvori(Of WTrgP.ObrPromKnizDok)("operator", {"lozinka"}, "a-promkniz",
+            Sub(e)
+                ' The collective invoice 95/145/1 of 20.4.2027, with 15 days to pay.
+                Vnesi(e, "txtOrgEd", "95")
+                Vnesi(e, "txtSifDok", "145")
+                Vnesi(e, "txtBrDok", "1")
+                Datumi.Add(CType(SqlStandIn.Kontrola(e, "txtDatum_dok"), WTrgP.DatumTextBox).Value)
+                Datumi.Add(CType(SqlStandIn.Kontrola(e, "txtDatum_dosp"), WTrgP.DatumTextBox).Value)
+                Klikni(e, "cmdKraj")
+            End Sub)
+
+        Assert.Equal({New Date(2027, 4, 20), New Date(2027, 5, 5)}, Datumi.ToArray())
     End Sub
 
     <Fact>
@@ -1126,6 +1151,26 @@ Public Class PostavkiTests
         Assert.Equal("D", Convert.ToString(Zatvoren))
         Assert.Equal("Proknal", Povtorno)
         Assert.Equal({1, 0}, {Pred, Neslozeni()})
+    End Sub
+
+    <Fact>
+    Public Sub PrazenBlagajnickiIzvestajNeOstanuvaZafaten()
+        Dim Prv As String = "", Vtor As String = ""
+        ' The cash statement 30/1 (seed/30-finansii.sql) has no entries: the program says so, and
+        ' the statement is not left held, so the same once more says the same, not that another
+        ' station holds it.
+        Otvori(Of WTrgP.ObrKnizBlag)("operator", {"lozinka"}, "a-knzblag",
+            Sub(e)
+                Vnesi(e, "txtSifNal", "30")
+                Vnesi(e, "txtBrNal", "1")
+                Klikni(e, "cmdObrabotka")
+                Prv = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                Klikni(e, "cmdObrabotka")
+                Vtor = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                Klikni(e, "cmdKraj")
+            End Sub)
+        Assert.Equal("NEMA NI EDEN DOKUMENT ZA A@URIRAWE.", Prv)
+        Assert.Equal(Prv, Vtor)
     End Sub
 
     <Fact>
