@@ -53,9 +53,10 @@ PY
     echo "$proj $name $cls" >> "$R/red"
   done
 done
-# A run that ends without xunit's summary (a native crash of Mono's graphics libraries) is tried
-# once more; a process still running after 10 minutes (one that hangs in Mono's graphics code) is
-# ended and tried once more (and Xvfb with it, should it not end). One that hangs on exit is ended
+# A run that ends without xunit's summary (a native crash of Mono's graphics libraries: now and
+# then libgdiplus frees a font's fontconfig data twice as the Font is finalized) is tried again, up to
+# three runs in all; a process still running after 10 minutes (one that hangs in Mono's graphics
+# code) is ended and tried again the same way (and Xvfb with it, should it not end). One that hangs on exit is ended
 # 20 s after its summary. Mono's report of a native crash at times stops in an assertion of its own
 # (threads.c) and the process then sits: 30 s after the report began, it is ended. The output goes to a file, and whatever a
 # class's run started and left behind (a stand-in, socat, cupsd) is ended after it, so that nothing
@@ -73,7 +74,7 @@ Rabota() {
   folder=net48; [ "$k" -eq 1 ] || folder=net48-$k
   while read -r proj name cls < <(flock "$R/red.lock" sh -c 'head -1 "$1"; sed -i 1d "$1"' - "$R/red") && [ -n "$cls" ]; do
     T0=$SECONDS
-    for try in 1 2; do
+    for try in 1 2 3; do
       id="$$-$k-$cls-$try"
       (cd "$proj/bin/Debug/$folder" && env TEST_IZVRSUVANJE="$id" timeout -k 10 630 xvfb-run -a -n $((100 * k)) timeout -k 10 600 mono xunit.console.exe "$name.dll" -noshadow -noappdomain -parallel none -class "$name.$cls" > "$R/$cls.out" 2>&1) &
       pid=$!; pad=0; kraj=0
