@@ -13,7 +13,7 @@ Namespace OfficeExcel
         ''' column letter and one row digit: "AB12" would be read as column A, row 2.
         ''' </summary>
         Public Sub CreateExcelDrug(ByRef PrvDataSet As DataSet, ByVal datum As DateTime, _
-            ByVal RabDena As Integer, ByVal PomRabDena As Integer, Optional ByVal lsStartCell As String = "A1")
+            ByVal RabDena As Integer, ByVal PomRabDena As Integer, Optional ByVal lsStartCell As String = "A7")
             Dim lsEndRow As String
             Dim lsChar As String
             Dim xlsApp As Excel.Application
@@ -21,15 +21,17 @@ Namespace OfficeExcel
             Dim xlsWS As Excel.Worksheet
             Dim xlsRange As Excel.Range
             Dim lEndRow As Integer
+            Dim lBandRad As Integer
 
             ' The thread runs under en-US while Excel is driven. lCur keeps the original name so
-            ' it can be rebuilt at the end. This restore only happens if the method reaches its
-            ' last lines.
+            ' it can be rebuilt at the end. The restore runs in a Finally block, so it also
+            ' happens when the Excel work fails.
             Dim lCur As String = System.Threading.Thread.CurrentThread.CurrentCulture.ToString()
             If System.Threading.Thread.CurrentThread.CurrentCulture.LCID <> New System.Globalization.CultureInfo("en-US").LCID Then
                 Dim us As New System.Globalization.CultureInfo("en-US")
                 System.Threading.Thread.CurrentThread.CurrentCulture = us
             End If
+            Try
 
             xlsApp = New Excel.Application
             ' This keeps the new workbook to one sheet, which is renamed and receives every table.
@@ -61,7 +63,7 @@ Namespace OfficeExcel
             Dim lKom As System.Runtime.InteropServices.COMException
 
             ' cicle for extracting tables one after the other
-            lEndRow = 6
+            lEndRow = Konv.ObjVoInt(Right(lsStartCell, 1))
             liTabInd = 0
             For liTabInd = 0 To PrvDataSet.Tables.Count - 1
 
@@ -77,9 +79,9 @@ Namespace OfficeExcel
                 ' same header row.
                 If liTabInd Mod 2 = 0 AndAlso liTabInd <> 0 Then
                     lArrSummaryColumns = ArrSumNeKumul
-                    ' With lEndRow at 6 and a previous table of 20 rows, the next band's header
+                    ' With lEndRow at 6 and a longest band table of 20 rows, the next band's header
                     ' row becomes 6 + 20 + 9 = 35.
-                    lEndRow = lEndRow + (Rad + 9)
+                    lEndRow = lEndRow + (Math.Max(lBandRad, Rad) + 9)
                     lsStartCell = Left(lsEndRow, 1) & lEndRow
                     Try
                         lStartColumn = lEndRow
@@ -95,6 +97,7 @@ Namespace OfficeExcel
                 End If
                 Prv = PrvDataSet.Tables(liTabInd)
                 Rad = PrvDataSet.Tables(liTabInd).Rows.Count
+                If liTabInd Mod 2 = 0 Then lBandRad = Rad
                 Kol = PrvDataSet.Tables(liTabInd).Columns.Count
 
                 For lil = 0 To Kol - 1
@@ -473,9 +476,9 @@ Namespace OfficeExcel
 
                     xlsRange = xlsWS.Range(ConvertToAlpha(lStartRow + 24) & (lStartColumn + 1), ConvertToAlpha(lStartRow + 24) & (lStartColumn + Rad + 1))
                     Dim prodDug As String = ConvertToAlpha(lStartRow + 23) & (lStartColumn + 1) & "/" & ConvertToAlpha(lStartRow + 6) & (lStartColumn + 1)
-                    ' The ratio is divided by 100 before the percent format is applied. For
-                    ' example, 5000 over 100000 gives 0.05, which shows as 0.05%.
-                    xlsRange.Formula = "=IF(ISERROR(" & prodDug & "),0,(" & prodDug & "/100))"
+                    ' The percent format scales the ratio by 100. For example, 5000 over
+                    ' 100000 gives 0.05, which shows as 5.00%.
+                    xlsRange.Formula = "=IF(ISERROR(" & prodDug & "),0,(" & prodDug & "))"
                     xlsRange.NumberFormat = "0.00%"
 
                     xlsRange = xlsWS.Range(ConvertToAlpha(lStartRow + 13) & (lStartColumn + 1), ConvertToAlpha(lStartRow + 13) & (lStartColumn + Rad + 1))
@@ -660,6 +663,7 @@ Namespace OfficeExcel
             ' for the user.
             xlsApp = Nothing
 
+            Finally
             ' Only the caller's culture name was kept, so the culture is rebuilt from that name.
             ' Its number separators are then forced to "." and ",", so after this call the thread
             ' formats numbers US-style whatever the caller used before.
@@ -672,6 +676,7 @@ Namespace OfficeExcel
             c.NumberFormat = nmfi
 
             System.Threading.Thread.CurrentThread.CurrentCulture = c
+            End Try
         End Sub
     End Class
 End Namespace
