@@ -286,9 +286,9 @@ Partial Public Class ExcelGenerator
             RngWithValues.Formula = "=COUNT(" & ConvertToAlpha(ColDodat + 5) & RowDodat + 4 & ":" & ConvertToAlpha(ColDodat + 5) & RowDodat + llRows & ")"
 
             RngWithValues = mExcelWorksheet.Range(ConvertToAlpha(ColDodat + 5) & RowDodat + 3, ConvertToAlpha(ColDodat + llCols - 1) & RowDodat + 3)
-            ' Per column the count is divided by 10 and multiplied by 100, so a count of 7 shows
-            ' 70.
-            RngWithValues.Formula = "=" & ConvertToAlpha(ColDodat + 5) & RowDodat + 2 & "/10*100"
+            ' Per column the count is divided by the number of data rows and multiplied by 100,
+            ' so a count of 7 out of 10 rows shows 70.
+            RngWithValues.Formula = "=" & ConvertToAlpha(ColDodat + 5) & RowDodat + 2 & "/" & (llRows - 3) & "*100"
 
             RngWithValues = mExcelWorksheet.Range(ConvertToAlpha(ColDodat + 2) & RowDodat + 1, ConvertToAlpha(ColDodat + llCols - 1) & RowDodat + 1)
             RngWithValues.NumberFormat = "0"
@@ -419,8 +419,8 @@ Partial Public Class ExcelGenerator
 
                 ' Rows are keyed on both codes joined together. A repeated pair is skipped the
                 ' same way, which keeps the code and name arrays in step.
-                HshRedMatrix.Add(drr("Sifra_Red").ToString + drr("Sifra_Red_2").ToString, "") 'spojuvanje na dvete sifri za vo hashtable
-                ArrRowItems_all.Add(drr("Sifra_Red").ToString + drr("Sifra_Red_2").ToString) 'spojuvanje na dvete sifri za vo hashtable
+                HshRedMatrix.Add(drr("Sifra_Red").ToString + ControlChars.NullChar + drr("Sifra_Red_2").ToString, "") 'spojuvanje na dvete sifri za vo hashtable
+                ArrRowItems_all.Add(drr("Sifra_Red").ToString + ControlChars.NullChar + drr("Sifra_Red_2").ToString) 'spojuvanje na dvete sifri za vo hashtable
 
                 ArrRowItems_n.Add(drr("Sifra_Red"))
                 ArrRowNames_n.Add(drr("Ime_Red"))
@@ -433,9 +433,13 @@ Partial Public Class ExcelGenerator
         Next
 
         For i = 0 To ArrKolNames.Count - 1
-            ' Columns are named by Ime_Kolona. Two codes with the same name, or a name equal to
-            ' one of the fixed columns, make this Add throw.
-            dt.Columns.Add(Konv.ObjVoStr(ArrKolNames(i)))
+            ' Columns are named by Ime_Kolona. A name already taken by another column gets its
+            ' code appended.
+            If dt.Columns.Contains(Konv.ObjVoStr(ArrKolNames(i))) Then
+                dt.Columns.Add(Konv.ObjVoStr(ArrKolNames(i)) & " (" & Konv.ObjVoStr(ArrKolItems(i)) & ")")
+            Else
+                dt.Columns.Add(Konv.ObjVoStr(ArrKolNames(i)))
+            End If
 
         Next
         ' Three identical rows of column codes are added because the sheet uses the first three
@@ -459,9 +463,9 @@ Partial Public Class ExcelGenerator
                     ImeKolonaRed = Konv.ObjVoStr(drr("Ime_Kolona"))
                     SifraRed = Konv.ObjVoStr(ArrRowItems_n(k))
                     SifraRedTbl = Konv.ObjVoStr(drr("Sifra_Red"))
-                    ' Cells are matched on the column name and on the joined row key.
-                    If (Konv.ObjVoStr(ArrKolNames(i)) = Konv.ObjVoStr(drr("Ime_Kolona"))) _
-                    AndAlso (Konv.ObjVoStr(ArrRowItems_all(k)) = Konv.ObjVoStr(drr("Sifra_Red").ToString + drr("Sifra_Red_2").ToString)) Then
+                    ' Cells are matched on the column code and on the joined row key.
+                    If (Konv.ObjVoStr(ArrKolItems(i)) = Konv.ObjVoStr(drr("Sifra_Kolona"))) _
+                    AndAlso (Konv.ObjVoStr(ArrRowItems_all(k)) = Konv.ObjVoStr(drr("Sifra_Red").ToString + ControlChars.NullChar + drr("Sifra_Red_2").ToString)) Then
 
                         ' Data rows sit after the three header rows, hence k + 3. When several
                         ' source rows match the same cell, the last one wins.
