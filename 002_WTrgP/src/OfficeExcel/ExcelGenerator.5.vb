@@ -30,6 +30,7 @@ Partial Public Class ExcelGenerator
             Dim lCulture As New System.Globalization.CultureInfo("en-US")
             System.Threading.Thread.CurrentThread.CurrentCulture = lCulture
         End If
+        Try
 
         'Pokazi Excel
         Dim oXlApp As Excel.Application = New Excel.ApplicationClass()
@@ -236,9 +237,10 @@ Partial Public Class ExcelGenerator
         ' The workbook stays open in Excel for the user. Only this reference is dropped.
         oXlApp = Nothing
 
+        Finally
         ' The culture is rebuilt from its name, but a new NumberFormatInfo replaces its number
         ' settings. The thread ends with "." as the decimal and "," as the group separator,
-        ' whatever it had before. If an exception is thrown earlier, the thread stays on en-US.
+        ' whatever it had before. This also runs when an exception is thrown earlier.
         Dim CultureInfo1 As System.Globalization.CultureInfo = New System.Globalization.CultureInfo(lsCurrentCulture)
         Dim nfi As System.Globalization.NumberFormatInfo = New System.Globalization.NumberFormatInfo
         nfi.CurrencyDecimalSeparator = "."
@@ -247,6 +249,7 @@ Partial Public Class ExcelGenerator
         nfi.NumberGroupSeparator = ","
         CultureInfo1.NumberFormat = nfi
         System.Threading.Thread.CurrentThread.CurrentCulture = CultureInfo1
+        End Try
     End Sub
 
     ''' <summary>
