@@ -37,6 +37,7 @@ Partial Public Class ExcelGenerator
             EnglishCulture = New CultureInfo("en-US")
             Thread.CurrentThread.CurrentCulture = EnglishCulture
         End If
+        Try
 
         oExcel = New Excel.ApplicationClass()
         'open a new workbook
@@ -66,7 +67,7 @@ Partial Public Class ExcelGenerator
 
 
             'Next Table Start Position
-            If Xk = 1 Then
+            If Xk >= 1 Then
                 'Kumulativ
                 lArrSummaryColumns = ArrSumNeKumul
                 ' The next table starts below the previous one's data rows plus 9. With the base
@@ -431,6 +432,7 @@ Partial Public Class ExcelGenerator
             oExcel.Visible = True
         Next Xk
         oExcel = Nothing
+        Finally
 
         ' Only the saved culture name is reused. Its number format is replaced by a new
         ' NumberFormatInfo with "." decimal and "," group separators, so its other settings are
@@ -444,6 +446,7 @@ Partial Public Class ExcelGenerator
         oNumberInfo.NumberGroupSeparator = ","
         oCultureInfo.NumberFormat = oNumberInfo
         Thread.CurrentThread.CurrentCulture = oCultureInfo
+        End Try
     End Sub
 
 #End Region
