@@ -92,7 +92,7 @@ Partial Public Class ExcelGenerator
         For i As Integer = 1 To 12
             ds.Tables(0).Columns.Add(i.ToString & "/" & Konv.ObjVoStr(datDo.Year).Substring(2) & " (" & Sto & ")")
         Next
-        ds.Tables(0).Columns.Add("01.01-" & Konv.ObjVoStr(datDo.Day) & "." & Konv.ObjVoStr(datDo.Month) & Konv.ObjVoStr(datDo.Year).Substring(2) & "Cumulative (" & Sto & ")")
+        ds.Tables(0).Columns.Add("01.01-" & Konv.ObjVoStr(datDo.Day) & "." & Konv.ObjVoStr(datDo.Month) & "." & Konv.ObjVoStr(datDo.Year).Substring(2) & "Cumulative (" & Sto & ")")
         ds.Tables(0).Columns.Add("% Total Sales (Cumulative)")
         ds.Tables(0).Columns.Add("% Total Channel Sales (Cumulative)")
         ds.Tables(0).Columns.Add("LAST 3 MONTHS' AVG (" & Sto & ")")
