@@ -36,6 +36,7 @@ Partial Public Class ExcelGenerator
         Dim orgRedStart As String = lsStartCell
         Dim k, rowCount, rstart, cstart, columnCount, columnCount2, vkBrojKolona As Integer
 
+        Try
         ExcelApp = New Excel.ApplicationClass
 
         ExcelBookk = ExcelApp.Workbooks.Open("C:\IB\ZVL.xls")
@@ -74,10 +75,10 @@ Partial Public Class ExcelGenerator
                 rowCount = PrvDataSet.Tables(i).Rows.Count
                 columnCount = PrvDataSet.Tables(i).Columns.Count
 
-                For j As Integer = 0 To columnCount - 1
+                For j As Integer = 0 To If(rowCount > 0, columnCount, 0) - 1
 
                     ' Data fills rows rstart + 1 to rstart + rowCount, below the header at rstart.
-                    ' Rows(0) is read on the next line, so every table must have at least one row.
+                    ' Rows(0) is read on the next line, so columns are filled only when the table has rows.
                     rng = ExcelSheet.Range(ExcelSheet.Cells(rstart + 1, cstart + j), ExcelSheet.Cells(rstart + rowCount, cstart + j))
 
                     'Put the values from the new data column into the new range in the Excel Sheet.
@@ -246,7 +247,7 @@ Partial Public Class ExcelGenerator
                 rowCount = PrvDataSet.Tables(i).Rows.Count
                 columnCount2 = PrvDataSet.Tables(i).Columns.Count
 
-                For j As Integer = 0 To columnCount2 - 1
+                For j As Integer = 0 To If(rowCount > 0, columnCount2, 0) - 1
 
                     rng = ExcelSheet.Range(ExcelSheet.Cells(rstart + 1, cstart + j), ExcelSheet.Cells(rstart + rowCount, cstart + j))
 
@@ -314,7 +315,7 @@ Partial Public Class ExcelGenerator
                         Else
                             iRow = iRow + 1 + Konv.ObjVoInt(Sum3(iAlp))
                         End If
-                        rng = ExcelSheet.Range(ConvertToAlpha(cstart + 1) & CInt(rstart + iRow), ConvertToAlpha(cstart + columnCount2 - 1) & CInt(rstart + iRow))
+                        rng = ExcelSheet.Range(ConvertToAlpha(cstart + 1) & CInt(rstart + 1 + iRow), ConvertToAlpha(cstart + columnCount2 - 1) & CInt(rstart + 1 + iRow))
                         rng.Interior.ColorIndex = 35
                         rng.Font.Bold = True
 
@@ -351,11 +352,9 @@ Partial Public Class ExcelGenerator
                     rng.Font.Bold = True
 
                     rng = ExcelSheet.Range(ConvertToAlpha(cstart + 7) & CInt(rstart + rowCount + 3), ConvertToAlpha(cstart + columnCount2 - 1) & CInt(rstart + rowCount + 3))
-                    ' The grand total adds the supplier total row to row rstart - 12 of the same
-                    ' column. That is the customer total row only when the first table starts at
-                    ' row 7: its total sits at 7 + n + 1, this table starts at n + 20, and n + 20
-                    ' - 12 = n + 8.
-                    rng.Formula = "=" & ConvertToAlpha(cstart + 7) & CInt(rstart - 12) & "+" & ConvertToAlpha(cstart + 7) & CInt(rstart + rowCount + 1)
+                    ' The grand total adds the supplier total row to the customer total row of the
+                    ' same column, which sits at the first table's start row + n + 1.
+                    rng.Formula = "=" & ConvertToAlpha(cstart + 7) & CInt(Konv.ObjVoInt(Right(lsStartCell, 1)) + vkBrojKolona + 1) & "+" & ConvertToAlpha(cstart + 7) & CInt(rstart + rowCount + 1)
                     rng.Font.Bold = True
 
                     rng = ExcelSheet.Range(ConvertToAlpha(cstart) & CInt(rstart + rowCount + 3), ConvertToAlpha(cstart + columnCount2 - 1) & CInt(rstart + rowCount + 3))
@@ -374,6 +373,14 @@ Partial Public Class ExcelGenerator
 
             End If
         Next
+        Catch
+            If ExcelApp IsNot Nothing Then
+                ExcelApp.DisplayAlerts = False
+                ExcelApp.Quit()
+            End If
+            System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo(currentCulture)
+            Throw
+        End Try
 
 
         ' Excel is left open and visible for the user, and only the local reference is dropped.
