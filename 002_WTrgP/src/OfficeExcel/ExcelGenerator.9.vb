@@ -21,6 +21,7 @@ Namespace OfficeExcel
                         ByVal SamoSaldo As Boolean) As DataSet
             Dim SpecKomKto As New DataSet
             Dim GlobalSmetka As New Hashtable
+            Dim GlobalPodel As New Hashtable
             ' With As New on several names, each variable gets its own ArrayList. KomintK, Kto and
             ' SifraZach run parallel by index i, and KomintPodel, SifraPodel and ImePodel run
             ' parallel by index j.
@@ -55,8 +56,9 @@ Namespace OfficeExcel
                 ' This has its own Try so that a later row of an account already seen can still
                 ' register a new sub-unit of that account.
                 Try
-                    GlobalSmetka.Add _
-                        (Konv.ObjVoStr(R("Kto")) + Konv.ObjVoStr(R("SifraPodel")), "")
+                    GlobalPodel.Add _
+                        (CStr(Konv.ObjVoStr(R("Kto")).Length) + "|" + _
+                         Konv.ObjVoStr(R("Kto")) + Konv.ObjVoStr(R("SifraPodel")), "")
                     KomintPodel.Add(R("Kto"))
                     SifraPodel.Add(R("SifraPodel"))
                     ImePodel.Add(R("ImePodel"))
