@@ -78,7 +78,7 @@ Public Class OpenOffDriv
 
 		Dim cOpenOffGen As New OpenOffGen()
 
-		' This is the only path that returns False. All other outcomes return True.
+		' This path and a failed ZavrsiFile return False. All other outcomes return True.
 		If (cOpenOffGen.PocniPostapka(wFile) = False) Then
 			MsgBox("Ne uspea")
 			Return False
@@ -120,6 +120,8 @@ Public Class OpenOffDriv
 				' With no OpenOffice found, the user is shown the file path instead.
 				Msg.Por("ne-OpenOffice", wFile)
 			End If
+		Else
+			Return False
 		End If
 
 		Return True
@@ -356,9 +358,9 @@ Public Class OpenOffDriv
 			End If
 
 			dbIndexStyle = wBase + iNumTipNeden
-			' ExtendedProperties.Add throws if the key already exists, so a given DataTable can
-			' pass through this export only once.
-			wTabelata.Columns(i).ExtendedProperties.Add("stilindex", dbIndexStyle)
+			' Assigning by key replaces any value left by an earlier export of the same
+			' DataTable.
+			wTabelata.Columns(i).ExtendedProperties("stilindex") = dbIndexStyle
 			' ***********************************
 
 			' obezbedi unikaten stil - dolu
@@ -378,7 +380,7 @@ Public Class OpenOffDriv
 			End If
 
 			dbIndexStyle = wBase + iNumTipDolu
-			wTabelata.Columns(i).ExtendedProperties.Add("stilinddolu", dbIndexStyle)
+			wTabelata.Columns(i).ExtendedProperties("stilinddolu") = dbIndexStyle
 			' ***********************************
 
 		Next
@@ -455,7 +457,7 @@ Public Class OpenOffDriv
 			' The width is rounded to 2 decimals and written without trailing zeros. For example,
 			' 80.456 becomes "80.46" and 80.5 becomes "80.5".
 			Dim wIsK As Decimal = Math.Round(lnKoefIskor * aKoloniKarakteristiki(j).Sirina, 2)
-			wOpis = wIsK.ToString("0.##")
+			wOpis = wIsK.ToString("0.##", System.Globalization.CultureInfo.InvariantCulture)
 
 			aKoloniKarakteristiki(j).IndexStyle = Konv.ObjVoInt(wTabelata.Columns(i).ExtendedProperties("stilindex"))
 			wOOG.DodajKolona(wOpis, aKoloniKarakteristiki(j).IndexStyle)
@@ -469,8 +471,8 @@ Public Class OpenOffDriv
 
 		' The left texts span the first half of the columns and the right text spans the rest. For
 		' example, 5 columns give 2 on the left and 3 on the right. The merge argument is the span
-		' minus one.
-		wNKolLGore = dbNumColumns \ 2
+		' minus one. A single column goes to the left texts only.
+		wNKolLGore = Math.Max(1, dbNumColumns \ 2)
 		wNKolLDolu = dbNumColumns - wNKolLGore
 
 		wOOG.DodajNovRed_Visina("17")
@@ -483,7 +485,9 @@ Public Class OpenOffDriv
 
 		wOOG.DodajNovRed_Visina("50")
 		wOOG.DodajCell_Text_Merge(LevoDolu, (wNKolLGore - 1).ToString(), "s80")
-		wOOG.DodajCell_Text_Merge(DesnoDolu, (wNKolLDolu - 1).ToString(), "s80")
+		If (wNKolLDolu > 0) Then
+			wOOG.DodajCell_Text_Merge(DesnoDolu, (wNKolLDolu - 1).ToString(), "s80")
+		End If
 		wOOG.ZatvoriTekRed()
 
 		' -------------------------------------------
@@ -598,8 +602,13 @@ Public Class OpenOffDriv
 			Catch e As Exception
 				'Ignore & continue
 
+			Finally
+				If (site IsNot Nothing) Then site.Close()
+				site = Nothing
 			End Try
 		Next
+
+		VlezenReg.Close()
 
 		Return EsteInstalirano
 
