@@ -88,9 +88,9 @@ Public Class OpenOffGen
 
     Public Function DodajCell_Text(ByVal wSodrzina As String, ByVal wSpecStyleId As String) As Boolean
         If (wSpecStyleId = "") Then
-            DdjLin("<Cell>" & "<Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & wSodrzina & "</Data></Cell>", 4)
+            DdjLin("<Cell>" & "<Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & System.Security.SecurityElement.Escape(wSodrzina) & "</Data></Cell>", 4)
         Else
-            DdjLin("<Cell ss:StyleID=" & bNav & wSpecStyleId & bNav & ">" & "<Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & wSodrzina & "</Data></Cell>", 4)
+            DdjLin("<Cell ss:StyleID=" & bNav & wSpecStyleId & bNav & ">" & "<Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & System.Security.SecurityElement.Escape(wSodrzina) & "</Data></Cell>", 4)
 
         End If
         Return True
@@ -717,7 +717,10 @@ Public Class OpenOffGen
     ''' </summary>
     Public Function ZavrsiFile() As Boolean
         Try
-            Call ZapisiVoFile()
+            If (Not ZapisiVoFile()) Then
+                Call IscistiResursi()
+                Return False
+            End If
             Call IscistiResursi()
         Catch ex As Exception
             Call IscistiResursi()
@@ -749,7 +752,7 @@ Public Class OpenOffGen
 
         Dim vDatumStr As String
 
-        vDatumStr = wDatumVreme.ToString("yyyy-MM-ddTHH:mm:ssZ")
+        vDatumStr = wDatumVreme.ToUniversalTime().ToString("yyyy-MM-ddTHH:mm:ssZ")
 
         '----------
         ' ZA PROVERKA:
@@ -808,7 +811,7 @@ Public Class OpenOffGen
         If (iBojaExcel = 40) Then Return OpenOffGen.Boi.LGoldenRod
         If (iBojaExcel = 41) Then Return OpenOffGen.Boi.Blue
         If (iBojaExcel = 37) Then Return OpenOffGen.Boi.LBlue
-        If (iBojaExcel = 16) Then Return OpenOffGen.Boi.LSlateGray
+        If (iBojaExcel = 16) Then Return OpenOffGen.Boi.SlateGray
         If (iBojaExcel = 48) Then Return OpenOffGen.Boi.LSlateGray
 
         Return OpenOffGen.Boi.Def
@@ -820,6 +823,6 @@ Public Class OpenOffGen
     ''' "12,50" becomes "12.50".
     ''' </summary>
     Private Function VoUS(ByVal wOldStr As String) As String
-        Return wOldStr.Replace(",", ".")
+        Return wOldStr.Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberGroupSeparator, "").Replace(System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator, ".")
     End Function
 End Class
