@@ -21,6 +21,14 @@ Public Class OpstChkListBox
 
     End Function
 
+    Private Function UslovSodrzi(ByVal Uslov As String, ByVal Vrednost As String) As Boolean
+        If Vrednost = "" Then Return False
+        For Each Del As String In Uslov.Split(","c)
+            If Del.Trim.Trim(Chr(39)) = Vrednost Then Return True
+        Next
+        Return False
+    End Function
+
 
     Public Sub New()
         Me.BorderStyle = BorderStyle.FixedSingle
@@ -342,9 +350,9 @@ Public Class OpstChkListBox
                 NovoIme = Convert.ToString(ObjReader(ImeKolona))
                 i = InStr(Uslov, NovoIme)
 
-                ' A row passes when its column value occurs anywhere inside Uslov. For example,
-                ' Uslov "10,20" keeps "10" and "20", and also "1", "0" and "2".
-                If InStr(Uslov, Convert.ToString(ObjReader(ImeKolona))) > 0 Then
+                ' A row passes when its column value equals one of the comma-separated entries of
+                ' Uslov, quotes and spaces aside. For example, Uslov "10,20" keeps only "10" and "20".
+                If UslovSodrzi(Uslov, NovoIme) Then
                     DodajElement(Ime, Kluc)
                 End If
             End If
@@ -507,8 +515,8 @@ Public Class OpstChkListBox
     End Sub
 
     Public Sub PopolniListaZavrsi()
-        ' Binds only when at least one row was added. On an empty result, DataSource,
-        ' DisplayMember and ValueMember are not reassigned.
+        ' Binds only when at least one row was added. On an empty result, DataSource is
+        ' cleared, and DisplayMember and ValueMember are not reassigned.
         If bImaZapis = True Then
             With Me
                 .DataSource = arrMatic
@@ -517,7 +525,8 @@ Public Class OpstChkListBox
                 .DisplayMember = "getIme"
                 .ValueMember = "getKod"
             End With
-
+        Else
+            Me.DataSource = Nothing
         End If
     End Sub
 
