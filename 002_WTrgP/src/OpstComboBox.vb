@@ -104,6 +104,7 @@ Public Class OpstComboBox
     Protected Overrides Sub OnClick(ByVal e As System.EventArgs)
         ' A click always asks for the list to open, whatever bPagackiPriVlez says.
         NapraviPriVlez(False, True)
+        MyBase.OnClick(e)
     End Sub
 
     ''' <summary>
