@@ -20,17 +20,20 @@ Public Class OpstLblSlika
     Public Sub Postavi(ByVal visina As Integer)
 
         If visina = 0 Then visina = 1
-        Dim MojaIkona As Image
+        Dim MojaIkona As Image = Nothing
         Dim MojaMapa As Drawing.Bitmap
 
         Try
             MojaIkona = Image.FromFile(bLokacIkona)
             MojaMapa = New Drawing.Bitmap(MojaIkona, CType(visina * (MojaIkona.Width / MojaIkona.Height), Integer), visina)
+            Dim StaraSlika As Image = Me.Image
             Me.Image = MojaMapa
+            If StaraSlika IsNot Nothing Then StaraSlika.Dispose()
             Me.Size = New System.Drawing.Size(Me.Image.Width, Me.Image.Height)
         Catch MyEx As Exception
             Me.Size = New System.Drawing.Size(0, 0)
-
+        Finally
+            If MojaIkona IsNot Nothing Then MojaIkona.Dispose()
         End Try
 
     End Sub
