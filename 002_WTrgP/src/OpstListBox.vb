@@ -12,6 +12,7 @@ Public Class OpstListBox
         If e.KeyChar = Chr(13) Then
             OnDoubleClick(e)
         End If
+        MyBase.OnKeyPress(e)
 
 
     End Sub
@@ -30,6 +31,7 @@ Public Class OpstListBox
 
     End Sub
     Protected Overrides Sub OnClick(ByVal e As System.EventArgs)
+        MyBase.OnClick(e)
         OnEnter(e)
     End Sub
 
@@ -39,13 +41,16 @@ Public Class OpstListBox
     Protected Overrides Sub OnDoubleClick(ByVal e As System.EventArgs)
         Me.Height = 20
         Me.TopIndex = Me.SelectedIndex
+        MyBase.OnDoubleClick(e)
         SendKeys.Send(vbTab)
     End Sub
     ''' <summary>
     ''' Leaving the control by validation collapses it as well.
     ''' </summary>
     Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
-        OnDoubleClick(e)
+        Me.Height = 20
+        Me.TopIndex = Me.SelectedIndex
+        MyBase.OnValidating(e)
     End Sub
 
     Public Sub New()
