@@ -99,6 +99,7 @@ Public Class OpstMaskTabPage
         If BaraNorrelor Then
             Me.Dispose()
         End If
+        Return BaraNorrelor
     End Function
  
     Private Sub frmArt_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
@@ -172,7 +173,7 @@ Public Class OpstMaskTabPage
                 Else
                     If MojType = "DatumTextBox" Then
                         ctl.Enabled = DrugoEnabled
-                    ElseIf MojType = "TextBox" Or MojType = "NumTextBox" Or MojType = "TugaSifra" OrElse MojType = "StrTextBox" OrElse MojType = "Kluc" OrElse MojType = "OpstTextBox" Then
+                    ElseIf (MojType = "TextBox" Or MojType = "NumTextBox" Or MojType = "TugaSifra" OrElse MojType = "StrTextBox" OrElse MojType = "Kluc" OrElse MojType = "OpstTextBox") AndAlso TypeOf ctl Is OpstTextBox Then
                         TekOpstTextBox = ctl
                         TekOpstTextBox.MojReadOnly(Not DrugoEnabled)
                     End If
@@ -233,11 +234,17 @@ Public Class OpstMaskTabPage
         cmd.BackColor = System.Drawing.Color.FromArgb(CType(189, Byte), CType(189, Byte), CType(214, Byte))
         cmd.FlatStyle = FlatStyle.Popup
         cmd.Image = System.Drawing.Image.FromFile(KojaSlika)
+        AddHandler cmd.Disposed, AddressOf OslobodiSlika
         cmd.ImageAlign = ContentAlignment.BottomRight
         cmd.TextAlign = ContentAlignment.BottomLeft
         cmd.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
     End Sub
 
+
+    Private Sub OslobodiSlika(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim cmd As Button = CType(sender, Button)
+        If cmd.Image IsNot Nothing Then cmd.Image.Dispose()
+    End Sub
 
     ''' <summary>
     ''' Banner text for the current state. A leading "*" marks unsaved changes.
