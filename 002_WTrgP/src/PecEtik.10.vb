@@ -8,7 +8,7 @@ Partial Public Class PecEtik
     ''' <summary>
     ''' Builds the declaration-label form and prints from inside the constructor. Creating an
     ''' instance loads every layout setting, looks up the article and fills one label record.
-    ''' Unless KolkuEtik is negative, it then calls PecatiOpst with that count, all before the
+    ''' Unless KolkuEtik is negative or the article is not found, it then calls PecatiOpst with that count, all before the
     ''' caller gets the object back.
     ''' </summary>
     Public Sub New(ByVal VoForma As EkranOpst, ByVal SifArt As String, ByVal SpecOzn As String, ByVal CelTekstDekl As String, ByVal KolkuEtik As Integer, ByVal DzabeParam As DaNe, ByVal LotKolic As String)
@@ -896,13 +896,14 @@ Partial Public Class PecEtik
         ' format are still read above on each call.
         bKojaEtiketa = "mikdekl"
         ArtTab = New BazaArtikl
-        ' When the article is not found, imeart, nom and podgr are never assigned and stay
-        ' Nothing. The subgroup lookup below is then called with Nothing, and the label record
-        ' is filled with Nothing rather than empty strings.
+        ' When the article is not found, the constructor returns here without filling a
+        ' label record or printing.
         If ArtTab.Podigni(SifArt, PodigniOpcii.Postoecki, er) = True Then
             imeart = ArtTab.ImeArt.Trim
             nom = ArtTab.Nom
             podgr = ArtTab.Sifra_podg
+        Else
+            Exit Sub
         End If
         PodA = New BazaPodgrupi
         If PodA.Podigni(podgr, PodigniOpcii.Postoecki, er) = True Then
