@@ -1049,9 +1049,9 @@ Partial Public Class PecEtik : Inherits System.Windows.Forms.Form
                     ' ObjVoStr returns them.
                     .bImeArt2 = Konv.ObjVoStr(dtVoReader.Item("Sifra_Pat")).Trim
                 End With
-                ' Exit For leaves only the copy loop for the current row. The Do loop still goes
-                ' on to read the next row from the reader.
-                If bVoForm.SakaPrekin = True Then Exit For
+                ' Exit Do leaves both the copy loop and the read loop; the labels built so far
+                ' are still printed below.
+                If bVoForm.SakaPrekin = True Then Exit Do
             Next
         Loop
         ' The reader is closed before printing starts, so the shared connection is free again. A
