@@ -996,11 +996,12 @@ Partial Public Class PecEtik
                 KojTekstEtiketa(i).bSif_bar = Konv.ObjVoStr(red.Item("Sifra_Mest"))
 
                 ' The form's interrupt flag is checked after the entry has been added, so the
-                ' entry just built stays in the array. Exit For ends only the copies of the
-                ' current row.
-                If bVoForm.SakaPrekin Then Exit For
+                ' entry just built stays in the array. GoTo leaves the copies of the current
+                ' row and the remaining rows; the entries built so far are still printed.
+                If bVoForm.SakaPrekin Then GoTo Kraj
             Next b
         Next red
+Kraj:
 
         ' Printing runs from inside the constructor, so creating this form prints the batch at
         ' once. The call happens only when at least one entry was built.
