@@ -156,9 +156,9 @@ Partial Public Class PecEtik
                         .bSif_bar = .bSif_bar & vbCrLf & Konv.ObjVoStr(dr!Nom).Trim
                     End If
                 End With
-                ' Checked after each copy. Exit For leaves only the copy loop, so the read loop
-                ' goes on to the next article.
-                If bVoForm.SakaPrekin Then Exit For
+                ' Checked after each copy. Exit Do leaves the copy loop and the read loop; the
+                ' entries built so far are still printed below.
+                If bVoForm.SakaPrekin Then Exit Do
             Next
         Loop
         ' Closed before printing so the connection is no longer held by an open reader while the
