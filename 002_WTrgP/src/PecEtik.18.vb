@@ -445,7 +445,7 @@ Partial Public Class PecEtik
                         .bCena2 = Konv.ObjVoDouble(dr("DogCena"))
                     ElseIf dKojaCena2 = KojaCena.MalCena Then
                         .bCena2 = Konv.ObjVoDouble(dr("MalCena"))
-                        If sKojaCena = "D" Then
+                        If sKojaCena2 = "D" Then
                             .bCenaBezDDV = Math.Round(Konv.ObjVoDouble(dr("MalCena")) / (1 + (.bDDVProc / 100)), 2)
                             .bCenaSoDDV = Math.Round(Konv.ObjVoDouble(dr("MalCena")), 2)
 
@@ -459,10 +459,9 @@ Partial Public Class PecEtik
                         .bCena2 = Konv.ObjVoDouble(dr("SpeCena"))
                     End If
                 End With
-                ' Exit For leaves only the copy loop for the current article, and the While loop
-                ' goes on reading rows. So after SakaPrekin turns true, each later article still
-                ' adds one entry before this check runs again.
-                If bVoForm.SakaPrekin Then Exit For
+                ' Exit While leaves both the copy loop and the While loop, so no further rows are
+                ' read once SakaPrekin turns true; the entries built so far are still printed.
+                If bVoForm.SakaPrekin Then Exit While
             Next
         End While
         ' The reader is closed before PecatiOpst runs, so any use of the shared connection during
