@@ -50,14 +50,14 @@ Partial Public Class PecEtik
             For k = iBrojacDosegaVkupno To brEtik
 
                 j = k
-                ' These fonts are built only when their names are set. The "1a" price draw uses
-                ' FontDenG directly.
+                ' These fonts are built only when their names are set. The "1a" price draw falls
+                ' back to fLatGol when FontDenG is not built.
                 If FontDenGol <> "" Then FontDenG = New System.Drawing.Font(FontDenGol, GFontDenGol, FontStyle.Bold)
                 If FontPariGol <> "" Then FontPariG = New System.Drawing.Font(FontPariGol, GFontPariGol, FontStyle.Bold)
 
                 Dim fontCrtka12 As New Font("Arial Narrow", 14, FontStyle.Strikeout)
                 ' Replaces the small font only when both a name and a nonzero size are configured.
-                If sFKirMal.Trim <> "" AndAlso sGKirMal <> 0 Then fMal = New Font(sFKirMal, sGKirMal, FontStyle.Regular)
+                If sFKirMal.Trim <> "" AndAlso sGKirMal <> 0 Then fMal.Dispose() : fMal = New Font(sFKirMal, sGKirMal, FontStyle.Regular)
 
 
                 Dim fInfo As Font
@@ -120,7 +120,7 @@ Partial Public Class PecEtik
 
 
                 If bKojaEtiketa = "1a" Then
-                    e.Graphics.DrawString(Format(KojTekstEtiketa(j).bCena, "#,###,###0.00") & "/" & Format(KojTekstEtiketa(j).bCena2, "#,###,###0.00"), FontDenG, Brushes.Black, DenRect, strf)
+                    e.Graphics.DrawString(Format(KojTekstEtiketa(j).bCena, "#,###,###0.00") & "/" & Format(KojTekstEtiketa(j).bCena2, "#,###,###0.00"), If(FontDenG, fLatGol), Brushes.Black, DenRect, strf)
                 Else
                     ' With Option Strict Off the price converts to Boolean, so a zero price prints
                     ' nothing here.
@@ -133,7 +133,7 @@ Partial Public Class PecEtik
                             e.Graphics.DrawString(centi, FontDenG, Brushes.Black, DenRect, strf)
                             ' The fraction and the currency text are placed by point and include
                             ' bLMarg. DenRect and the other rectangles above do not include it.
-                            If EtikPecPari <> "N" Then e.Graphics.DrawString(pari, FontPariG, Brushes.Black, bLMarg + iPariX + (iBrEtikHor * bEtikHorOff), iPariY + iTMarg + (iBrEtikVert * bEtikVertOff))
+                            If EtikPecPari <> "N" Then e.Graphics.DrawString(pari, If(FontPariG, fLatMid), Brushes.Black, bLMarg + iPariX + (iBrEtikHor * bEtikHorOff), iPariY + iTMarg + (iBrEtikVert * bEtikVertOff))
                         Else
                             ' The whole part is drawn smaller as the price gains digits so it fits
                             ' DenRect. Above 99999 it uses 28 pt, above 9999 32 pt, above 999 36
@@ -195,6 +195,12 @@ Partial Public Class PecEtik
                 Else
                     e.Graphics.DrawString("{ifra" & vbCrLf & KojTekstEtiketa(j).bSif_art, New Font("Mac C Swiss", 10, FontStyle.Bold), Brushes.Black, bLMarg + iSifArtX + (iBrEtikHor * bEtikHorOff), iSifArtY + iTMarg + (iBrEtikVert * bEtikVertOff))
                 End If
+                If FontDenG IsNot Nothing Then FontDenG.Dispose()
+                If FontPariG IsNot Nothing Then FontPariG.Dispose()
+                fontCrtka12.Dispose()
+                fInfo.Dispose()
+                fInfo2.Dispose()
+                fCena2.Dispose()
 
                 iBrojac = iBrojac + 1
 
@@ -1058,6 +1064,8 @@ Partial Public Class PecEtik
 
                 End If
             Next k
+            If PicLanravan.Image IsNot Nothing Then PicLanravan.Image.Dispose()
+            PicLanravan.Dispose()
 
         ElseIf bKojaEtiketa = "kor" Then
 
@@ -1256,9 +1264,9 @@ Partial Public Class PecEtik
                             ' a height of 20 gives 11 units below the top. The current price
                             ' starts 10 units under that line.
                             Dim vi As Integer = ObjVoInt(vo.Height / 2 + 1)
-                            ' Math.Floor drops the fraction before formatting, so an old price of
-                            ' 12.90 prints as 12.00.
-                            e.Graphics.DrawString(Format(Math.Floor(KojTekstEtiketa(k).bStaraCena), "#####0.00") & RTrim(resTek.GetStrRob("drzava_val")), FontCenaGap, Brushes.Black, rDenarF, strf)
+                            ' The old price keeps its fraction, so an old price of 12.90 prints
+                            ' as 12.90.
+                            e.Graphics.DrawString(Format(KojTekstEtiketa(k).bStaraCena, "#####0.00") & RTrim(resTek.GetStrRob("drzava_val")), FontCenaGap, Brushes.Black, rDenarF, strf)
                             ' The line is 100 units long, the same as the width of the price
                             ' rectangle.
                             e.Graphics.DrawLine(System.Drawing.Pens.Black, iDenariXF + (iBrEtikHor * bEtikHorOffF), iDenariYF + (iBrEtikVert * bEtikVertOffF) + vi, iDenariXF + (iBrEtikHor * bEtikHorOffF) + 100, iDenariYF + (iBrEtikVert * bEtikVertOffF) + vi)
@@ -1334,6 +1342,8 @@ Partial Public Class PecEtik
 
                 End If
             Next k
+            PicGap.Image.Dispose()
+            PicGap.Dispose()
 
         ElseIf bKojaEtiketa = "gol" Then
 
