@@ -101,6 +101,7 @@ Partial Public Class PecEtik
             Else
                 gr.DrawString(Kodot, FFont, Brushes.Black, x, y + bVisinaLenta + bOffYPredCovecki)
             End If
+            FFont.Dispose()
         End If
     End Sub
 
@@ -216,8 +217,10 @@ Partial Public Class PecEtik
             ' The first digit is never drawn as bars; it only selects the odd/even pattern used
             ' for digits 2 to 7.
             wISBN = Parity(Mid(xstr, 1, 1))
-            gr.DrawString(Mid(KontDigit, 1, 1), New Font("Tahoma", 7, FontStyle.Bold), Brushes.Black _
-          , x, y + Visina)
+            Using fPrva As New Font("Tahoma", 7, FontStyle.Bold)
+                gr.DrawString(Mid(KontDigit, 1, 1), fPrva, Brushes.Black _
+              , x, y + Visina)
+            End Using
 
             'Print prvo quiet zone, pa leftside guard.
             x = x + 10
@@ -265,11 +268,13 @@ Partial Public Class PecEtik
                 'print the rightside guard
                 PecatiEAN("101", gr, x, y, Sirina, Visina, True)
 
-                gr.DrawString(Mid(KontDigit, 2, 6), New Font("Tahoma", 7, FontStyle.Bold), Brushes.Black _
-               , xPoc, y + Visina)
+                Using fTekst As New Font("Tahoma", 7, FontStyle.Bold)
+                    gr.DrawString(Mid(KontDigit, 2, 6), fTekst, Brushes.Black _
+                   , xPoc, y + Visina)
 
-                gr.DrawString(Mid(KontDigit, 8, 6), New Font("Tahoma", 7, FontStyle.Bold), Brushes.Black _
-               , DigitRedosled, y + Visina)
+                    gr.DrawString(Mid(KontDigit, 8, 6), fTekst, Brushes.Black _
+                   , DigitRedosled, y + Visina)
+                End Using
 
             End If
         End If
@@ -331,11 +336,13 @@ Partial Public Class PecEtik
         'print the rightside guard
         PecatiEAN("101", gr, x, y, Sirina, Visina, True)
 
-        gr.DrawString(Mid(KontDigit, 1, 4), New Font("Tahoma", 7, FontStyle.Bold), Brushes.Black _
-       , xPoc, y + Visina)
+        Using fTekst As New Font("Tahoma", 7, FontStyle.Bold)
+            gr.DrawString(Mid(KontDigit, 1, 4), fTekst, Brushes.Black _
+           , xPoc, y + Visina)
 
-        gr.DrawString(Mid(KontDigit, 5, 4), New Font("Tahoma", 7, FontStyle.Bold), Brushes.Black _
-       , DigitRedosled, y + Visina)
+            gr.DrawString(Mid(KontDigit, 5, 4), fTekst, Brushes.Black _
+           , DigitRedosled, y + Visina)
+        End Using
     End Sub
 
     ''' <summary>
@@ -443,7 +450,7 @@ Partial Public Class PecEtik
         FFont = New Font(bImeFont, bGoleminaFont)
         Dim xPoc As Single = x
 
-        If strBarKod.Trim() = "" Then Exit Sub
+        If strBarKod.Trim() = "" Then FFont.Dispose() : Exit Sub
 
         For i = 1 To Len(strBarKod)
             If (Mid(strBarKod, i, 1) = "1") Then
@@ -456,8 +463,11 @@ Partial Public Class PecEtik
         If iSirBar > 0 Then
             gr.DrawString(BarKodot, FFont, Brushes.Black, xPoc, y + Visina)
         Else
-            gr.DrawString(BarKodot, New Font("Tahoma", 9, FontStyle.Regular), Brushes.Black, xPoc, y + Visina)
+            Using fTahoma As New Font("Tahoma", 9, FontStyle.Regular)
+                gr.DrawString(BarKodot, fTahoma, Brushes.Black, xPoc, y + Visina)
+            End Using
         End If
+        FFont.Dispose()
     End Sub
 
     Private Sub PecLentaSing(ByVal gr As Graphics, ByVal x As Single, ByVal y As Single, ByVal Sirina As Single, ByVal Visina As Single)
