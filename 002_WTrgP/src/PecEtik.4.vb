@@ -1049,9 +1049,11 @@ Partial Public Class PecEtik
                 EtikBroj = Vlez - Izlez
                 ' Labels follow stock only for a balance from 1 to 31999. For example, 3 copies
                 ' requested with Vlez 10 and Izlez 4 gives 3 * 6 = 18 labels. A zero, negative or
-                ' larger balance leaves brEtik untouched here.
+                ' larger balance uses the requested copies.
                 If EtikBroj > 0 AndAlso EtikBroj < 32000 Then
                     brEtik = iiiBrEtik * EtikBroj
+                Else
+                    brEtik = iiiBrEtik
                 End If
             End If
             For i = 1 To brEtik
@@ -1239,7 +1241,7 @@ Partial Public Class PecEtik
                                 .bStaraCenaSoDDV = math.round(Konv.ObjVoDouble(rs.Item("SpeCena")) * (1 + (Me.KojTekstEtiketa(TekEtikBroj).bDDVProc / 100)), 2)
                             End If
                         End If
-                        .bStaraCenaPak = System.Math.Round(Me.KojTekstEtiketa(TekEtikBroj).bCenaSoDDV * Me.KojTekstEtiketa(TekEtikBroj).bImaKomerc, 2)
+                        .bStaraCenaPak = System.Math.Round(Me.KojTekstEtiketa(TekEtikBroj).bStaraCenaSoDDV * Me.KojTekstEtiketa(TekEtikBroj).bImaKomerc, 2)
                         ' mag and gc are the same flags as dc and mc, so MalCena and DogCena get
                         ' VAT treatment here exactly as above.
                         If mag = "D" Then
