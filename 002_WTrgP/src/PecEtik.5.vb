@@ -1042,6 +1042,7 @@ Partial Public Class PecEtik
             .Parameters.Add(New SqlClient.SqlParameter("@Imadodatna", DBNull.Value))
         End With
         AdoRs = AdoComm.ExecuteReader
+        Try
         ' BrRed starts at -1 so the first label lands at index 0. If no row passes the filter
         ' it stays -1, and printing is skipped at the end.
         BrRed = -1
@@ -1236,7 +1237,7 @@ Partial Public Class PecEtik
                                 KojTekstEtiketa(BrRed).bStaraCenaSoDDV = Math.Round(Konv.ObjVoDouble(AdoRs.Item("SpeCena")) * (1 + KojTekstEtiketa(BrRed).bDDVProc / 100), 2)
                             End If
                         End If
-                        KojTekstEtiketa(BrRed).bStaraCenaPak = Math.Round(KojTekstEtiketa(BrRed).bCenaSoDDV * KojTekstEtiketa(BrRed).bImaKomerc, 2)
+                        KojTekstEtiketa(BrRed).bStaraCenaPak = Math.Round(KojTekstEtiketa(BrRed).bStaraCenaSoDDV * KojTekstEtiketa(BrRed).bImaKomerc, 2)
                         ' Old retail and old contract prices are always shown with VAT, using
                         ' the global flags read above.
                         If StanCena2 = "D" Then
@@ -1267,8 +1268,10 @@ Partial Public Class PecEtik
                 Next er
             End If
         Loop
+        Finally
         ' The reader is closed before printing starts.
         AdoRs.Close()
+        End Try
         ' Printing runs only when at least one label was built.
         If BrRed >= 0 Then
             PecatiOpst(1)
