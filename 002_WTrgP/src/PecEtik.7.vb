@@ -55,6 +55,7 @@ Partial Public Class PecEtik
             End If
         End With
         dr = cmd.ExecuteReader
+        Try
 
         sSifArt = ""
         sLotDatum = ""
@@ -103,7 +104,8 @@ Partial Public Class PecEtik
                         End If
 
                         .bDatRok = ""
-                        If sDaliDatum <> "N" And .bImeArt2 <> "" Then
+                        DatRokStr = ""
+                        If sDaliDatum <> "N" And .bImeArt2.Length >= 6 Then
                             ' The first six lot characters are read as YYMMDD and rearranged to
                             ' DD.MM.YY for parsing, e.g. lot "240315…" becomes "15.03.24".
                             datrok = Konv.ObjVoDate(.bImeArt2.Substring(4, 2) + "." + .bImeArt2.Substring(2, 2) + "." + .bImeArt2.Substring(0, 2))
@@ -152,7 +154,9 @@ Partial Public Class PecEtik
                 Next i2
             End If
         Loop
-        dr.Close()
+        Finally
+            dr.Close()
+        End Try
 
         If kVkEtiketi >= 0 Then
             PecatiOpst(1)
