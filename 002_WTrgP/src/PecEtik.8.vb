@@ -7,8 +7,8 @@ Partial Public Class PecEtik
 
     ''' <summary>
     ''' Loads every label layout setting, fills the barcode tables, reads the article and builds a
-    ''' single label record. It prints only when KolkuEtik is zero or more; a negative count leaves
-    ''' a fully set-up form that has printed nothing.
+    ''' single label record. It prints only when KolkuEtik is zero or more and the article is found;
+    ''' otherwise it leaves a fully set-up form that has printed nothing.
     ''' </summary>
     Sub New(ByVal VoForma As EkranOpst, ByVal SifArt As String, ByVal SpecOzn As String, ByVal LotBr As String, ByVal KolkuEtik As Integer)
         MyBase.New()
@@ -1013,6 +1013,7 @@ Partial Public Class PecEtik
 
         Dim BArtD As New BazaArtikl
         Dim GreskaB As Greski
+        Dim bArtNajden As Boolean = False
 
         ' If the article is not found, the error in GreskaB is not read. The name and Nom stay
         ' Nothing, DeklArt and EdMera stay empty, and RokTraDen stays 0, so no expiry date is
@@ -1026,6 +1027,7 @@ Partial Public Class PecEtik
             EdMera = BArtD.EdM.Trim
 
             SifBar2 = BArtD.Nom
+            bArtNajden = True
 
         End If
 
@@ -1085,8 +1087,8 @@ Partial Public Class PecEtik
         ' This is the article's Nom, or Nothing if the lookup failed.
         KojTekstEtiketa(Bef).bSif_bar2 = SifBar2
 
-        ' A negative count skips printing entirely. Zero still calls PecatiOpst.
-        If KolkuEtik >= 0 Then
+        ' A negative count or a failed article lookup skips printing entirely. Zero still calls PecatiOpst.
+        If KolkuEtik >= 0 AndAlso bArtNajden Then
             PecatiOpst(KolkuEtik)
         End If
 
