@@ -190,6 +190,8 @@ Partial Public Class PecEtik2
 
                     LogoPB.Image = Image.FromFile(LogoFile)
                     e.Graphics.DrawImage(LogoPB.Image, LeftMarg + LogoX + iBrEtikHor * EtikHorOff, TopMarg + LogoY + iBrEtikVert * EtikVertOff, LogoSir, LogoVis)
+                    LogoPB.Image.Dispose()
+                    LogoPB.Dispose()
                 End If
             End If
 
