@@ -84,7 +84,9 @@ Partial Public Class PecEtik2
 
 		If BarKodBroj.ToLower = "d" Then
 			' PokX keeps the left edge, because x has moved past the last module.
-			gr.DrawString(BarKodot, New Font(SifArtFont, GFontBarKod, FontStyle.Bold), Brushes.Black, PokX, y + Visina)
+			Using fntBroj As New Font(SifArtFont, GFontBarKod, FontStyle.Bold)
+				gr.DrawString(BarKodot, fntBroj, Brushes.Black, PokX, y + Visina)
+			End Using
 		End If
 
 	End Sub
@@ -104,9 +106,9 @@ Partial Public Class PecEtik2
 		Dim ff As Font
 
 		PreStrana = Chr(202)
-		ff = New Font("Code 128", GFontBarKod, FontStyle.Regular)
 		ean128 = ""
 		If xstr.Trim = "" Then Exit Sub
+		ff = New Font("Code 128", GFontBarKod, FontStyle.Regular)
 		xstr = Replace(xstr, " ", "")
 		SumKod = 206
 		sTagr = " !" & Chr(34) & "#$%&'()*+,-./0123456789:;<=>?@ABCDEFGHIJKLMNOPQRSTUVWXYZ[\]^_`abcdefghijklmnopqrstuvwxyz{|}~" & Chr(0) & Chr(1) & Chr(2) & Chr(3) & Chr(4) & Chr(5) & Chr(6) & Chr(7) & Chr(8) & Chr(9) & Chr(10) & Chr(255)
@@ -135,9 +137,12 @@ Partial Public Class PecEtik2
 
 			height = sizef.Height
 
-			gr.DrawString(xstrZagr, New Font("Tahoma", 7, FontStyle.Bold), Brushes.Black, x + 10, y + height + 1)
+			Using fntZagr As New Font("Tahoma", 7, FontStyle.Bold)
+				gr.DrawString(xstrZagr, fntZagr, Brushes.Black, x + 10, y + height + 1)
+			End Using
 
 		End If
+		ff.Dispose()
 
 	End Sub
 End Class
