@@ -76,7 +76,7 @@ Partial Public Class PecEtik2
 
             If DatOd <> "" Then
                 .Parameters.Add(New SqlParameter("@Datum_Od", Convert.ToDateTime(DatOd)))
-                .Parameters.Add(New SqlParameter("@Datum_Do", Convert.ToDateTime(DatOd)))
+                .Parameters.Add(New SqlParameter("@Datum_Do", Convert.ToDateTime(If(DatDo <> "", DatDo, DatOd))))
             Else
                 .Parameters.Add(New SqlParameter("@Datum_Od", DBNull.Value))
                 .Parameters.Add(New SqlParameter("@Datum_Do", DBNull.Value))
@@ -121,7 +121,11 @@ Partial Public Class PecEtik2
             End If
 
             .Parameters.Add(New SqlParameter("@Sifra_Razl", KojaPromena))
-            .Parameters.Add(New SqlParameter("@ZgolNam", DBNull.Value))
+            If bZgolNam = "" Then
+                .Parameters.Add(New SqlParameter("@ZgolNam", DBNull.Value))
+            Else
+                .Parameters.Add(New SqlParameter("@ZgolNam", bZgolNam))
+            End If
             .Parameters.Add(New SqlParameter("@SoDanok", sProcitajPodr))
             .Parameters.Add(New SqlParameter("@SoStavki", "D"))
             If OrigDok = "" Then
