@@ -133,8 +133,8 @@ Partial Public Class PecEtik2
                 del1 = Vlez - Izlez
                 If del1 <= 0 Then GoTo 111
                 If del1 >= 32000 Then GoTo 111
+                brEtik = del1
             End If
-111:
             ' Each row is repeated brEtik times. If brEtik is 0 or less, no row adds a label, dw2
             ' stays -1 and nothing is printed.
             For dw1 = 1 To brEtik
@@ -245,6 +245,7 @@ Partial Public Class PecEtik2
                     If bVoForm.SakaPrekin = True Then GoTo 100
                 End With
             Next
+111:
         End While
 100:
         ' Closed before printing so the shared connection is free again. This also runs on the
