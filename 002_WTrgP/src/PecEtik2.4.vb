@@ -106,14 +106,15 @@ Public Sub New(ByVal VoForma As EkranOpst, ByVal SifOrgEd As String, ByVal Sifra
                 KojTekstEtiketa(m).bSif_bar = (Konv.ObjVoStr(dr.Item("Nomen")).Trim)
 
                 If KojTekstEtiketa(m).bSif_bar = "" Then KojTekstEtiketa(m).bSif_bar = KojTekstEtiketa(m).bSif_art
-                ' This overrides the fallback above. The article code becomes the barcode only
-                ' when SifArtKakoBarKod is Da; otherwise Nomen is taken as is.
+                ' The article code becomes the barcode when SifArtKakoBarKod is Da; otherwise
+                ' Nomen is taken, and an empty Nomen falls back to the article code.
                 If SifArtKakoBarKod = DaNe.Da Then
                     'ne zema nomen tuku svojata SifArt - od clean, za slucaj kaj nas sekoja stavka
                     'ima ista barkod-sifra (sifart) kako sto bese od najavata dadena i od clean
                     KojTekstEtiketa(m).bSif_bar = KojTekstEtiketa(m).bSif_art
                 Else
                     KojTekstEtiketa(m).bSif_bar = (Konv.ObjVoStr(dr.Item("Nomen")).Trim)
+                    If KojTekstEtiketa(m).bSif_bar = "" Then KojTekstEtiketa(m).bSif_bar = KojTekstEtiketa(m).bSif_art
                 End If
                 ' Names are upper-cased and trimmed before printing, so the label text never
                 ' depends on the stored case.
