@@ -479,10 +479,9 @@ Partial Public Class PecEtikGS1
             ' marker out of IndexOf, which returns 0 for an empty string and would copy the whole
             ' of DeklArt into the field.
             If RodenoVoZamena.Trim <> "" Then
-                ' Each value runs to the end of DeklArt, so an earlier marker also captures every
-                ' later marker and its value. With markers "#R" and "#L" in "x#Rmk#L42", bRodenoVo
-                ' gets "mk#L42" while bLot gets "42". The marker is searched as stored, with its
-                ' spaces; Trim is used only for the blank test.
+                ' Each value runs to the next marker or to the end of DeklArt. With markers "#R"
+                ' and "#L" in "x#Rmk#L42", bRodenoVo gets "mk" while bLot gets "42". The marker
+                ' is searched as stored, with its spaces; Trim is used only for the blank test.
                 If bTekst.DeklArt.IndexOf(RodenoVoZamena) >= 0 Then
                     bTekst.bRodenoVo = DajTekstIzmegu(bTekst.DeklArt, RodenoVoZamena)
                 End If
@@ -499,9 +498,8 @@ Partial Public Class PecEtikGS1
             End If
             If DatKolenjeZamena.Trim <> "" Then
                 If bTekst.DeklArt.IndexOf(DatKolenjeZamena) >= 0 Then
-                    ' The captured text runs to the end of DeklArt, so if other marked text
-                    ' follows this marker, the whole tail goes to Konv.ObjVoDate, not just the
-                    ' date.
+                    ' The captured text stops at the next marker, so only the text up to it goes
+                    ' to Konv.ObjVoDate.
                     bTekst.bDatKolenje = Konv.ObjVoDate(DajTekstIzmegu(bTekst.DeklArt, DatKolenjeZamena))
                 End If
             End If
@@ -564,7 +562,8 @@ Partial Public Class PecEtikGS1
     End Sub
 
     ''' <summary>
-    ''' Returns everything from just after the first occurrence of Zamena to the end of Izvor. For
+    ''' Returns everything from just after the first occurrence of Zamena to the next non-blank
+    ''' marker, or to the end of Izvor when no other marker follows. For
     ''' Izvor "ab#cd" and Zamena "#", IndexOf gives 2, so iStart is 3 and iKraj is 5 - 3 = 2, and
     ''' the result is "cd". A marker at the very end gives "", and so does a marker that is not
     ''' found.
@@ -576,9 +575,17 @@ Partial Public Class PecEtikGS1
             Try
                 Dim iStart, iKraj As Integer
                 iStart = Izvor.IndexOf(Zamena) + Zamena.Length
-                ' iKraj is a length, not an end index. iStart + iKraj always equals Izvor.Length,
-                ' so the Substring stops exactly at the end of Izvor.
+                ' iKraj is a length, not an end index. iStart + iKraj never exceeds Izvor.Length,
+                ' so the Substring stops at the next marker or at the end of Izvor.
                 iKraj = Izvor.Length - (Izvor.IndexOf(Zamena) + Zamena.Length)
+                For Each sOzn As String In New String() {RodenoVoZamena, OdgledanoVoZamena, ZaklanoVoZamena, DatKolenjeZamena, DaSeCuvaDoZamena, RasecenoVoZamena, DatRasekuvZamena, UvoznikZamena, ProizPakuvZamena, MegOznakaZamena, DatRagjanjeZamena, RasaZamena, BrMarkZamena, BrZdrSertZamena, LotZamena}
+                    If sOzn IsNot Nothing AndAlso sOzn.Trim <> "" Then
+                        Dim iNaredna As Integer = Izvor.IndexOf(sOzn, iStart)
+                        If iNaredna >= 0 AndAlso iNaredna - iStart < iKraj Then
+                            iKraj = iNaredna - iStart
+                        End If
+                    End If
+                Next
                 DajTekstIzmegu = Izvor.Substring(iStart, iKraj)
             Catch ex As Exception
                 DajTekstIzmegu = ""
