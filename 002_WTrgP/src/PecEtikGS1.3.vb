@@ -97,9 +97,9 @@ Partial Public Class PecEtikGS1
                         .bCount = "COUNT" & vbCrLf & .bCount
                     End If
                     .bCountUnitMeasure = Konv.ObjVoStr(rs("KolicEdMera")).Trim
-                    If (sDaliMK = "D" AndAlso .bCount <> "") Then
+                    If (sDaliMK = "D" AndAlso .bCountUnitMeasure <> "") Then
                         .bCountUnitMeasure = "KOL.ED.MERA" & vbCrLf & .bCountUnitMeasure
-                    ElseIf (sDaliMK = "N" AndAlso .bCount <> "") Then
+                    ElseIf (sDaliMK = "N" AndAlso .bCountUnitMeasure <> "") Then
                         .bCountUnitMeasure = "COUNT" & vbCrLf & .bCountUnitMeasure
                     End If
                     .bBatch = Konv.ObjVoStr(rs("Batch")).Trim
