@@ -45,7 +45,7 @@ Partial Public Class PecEtikGS1
                 ' The six characters are read as three two-digit pairs and printed in reverse pair
                 ' order, joined with dots. For example, "250131" becomes "31.01.25". Any other
                 ' trimmed length leaves bBestBefore unset.
-                KojTekstEtiketa(iBrojac).bBestBefore = RokUpotreba.Substring(4, 2) & "." & RokUpotreba.Substring(2, 2) & "." & RokUpotreba.Substring(0, 2)
+                KojTekstEtiketa(iBrojac).bBestBefore = RokUpotreba.Trim.Substring(4, 2) & "." & RokUpotreba.Trim.Substring(2, 2) & "." & RokUpotreba.Trim.Substring(0, 2)
             End If
             ' A negative count builds the record without printing, while zero is still passed on
             ' to PecatiOpst.
