@@ -617,7 +617,7 @@ Partial Public Class PecEtikGS1
         ' pairs are reversed and joined with dots, so "251231" becomes "31.12.25". For any other
         ' length bBestBefore is left unset.
         If RokUpotreba.Trim.Length = 6 Then KojTekstEtiketa(StmpRed).bBestBefore = _
-            RokUpotreba.Substring(4, 2) & "." & RokUpotreba.Substring(2, 2) & "." & RokUpotreba.Substring(0, 2)
+            RokUpotreba.Trim.Substring(4, 2) & "." & RokUpotreba.Trim.Substring(2, 2) & "." & RokUpotreba.Trim.Substring(0, 2)
         KojTekstEtiketa(StmpRed).bRodenoVo = RodenoVo
         KojTekstEtiketa(StmpRed).bOdgledanoVo = OdgledanoVo
         KojTekstEtiketa(StmpRed).bZaklanoVo = ZaklanoVo
