@@ -28,6 +28,7 @@ Partial Public Class PecEtikGS1
             ' IsValid is false when the name matches no installed printer, so checking first shows
             ' a message instead of letting Print throw.
             If pd.PrinterSettings.IsValid Then
+                pd.PrinterSettings.Copies = CShort(iBrEtik)
                 pd.Print()
             Else
                 MessageBox.Show("Printer is invalid.")
