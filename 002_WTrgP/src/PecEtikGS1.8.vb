@@ -120,6 +120,8 @@ Partial Public Class PecEtikGS1
                     e.Graphics.DrawImage(LogoPictureBox1.Image, LeftMarg + LogoX +
                                          iBrEtikHor * EtikHorOff, TopMarg + LogoY +
                                          iBrEtikVert * EtikVertOff, LogoSir, LogoVis)
+                    LogoPictureBox1.Image.Dispose()
+                    LogoPictureBox1.Dispose()
                 End If
             End If
 
@@ -720,8 +722,10 @@ countEL:
                 If KojTekstEtiketa(i).bSSCCKod IsNot Nothing Then
                     If KojTekstEtiketa(i).bSSCCKod.Trim <> "" Then
                         ' PecBarKod is called without a size, so the SSCC width and height are
-                        ' placed in SirinaBar and VisinaBar first. The GS1 barcode call above sets
-                        ' neither, and draws with whatever values they hold at that moment.
+                        ' placed in SirinaBar and VisinaBar first, and the layout's values are put back
+                        ' afterwards, so the next label's GS1 barcode keeps its own size.
+                        Dim SirinaBarPrethodna = SirinaBar
+                        Dim VisinaBarPrethodna = VisinaBar
                         SirinaBar = SirinaSSCC
                         VisinaBar = VisinaSSCC
                         If Not PecBarKod(NarGraf, KojTekstEtiketa(i).bSSCCKod.Trim,
@@ -733,6 +737,8 @@ countEL:
                             ' and the label continues.
                             Msg.Por("gr-pec-sscc")
                         End If
+                        SirinaBar = SirinaBarPrethodna
+                        VisinaBar = VisinaBarPrethodna
                     End If
                 End If
             End If
