@@ -185,9 +185,11 @@ Partial Public Class PecEtikGS1
         If DaliSSCC = "D" AndAlso SSCCBroj.ToLower = "d" Then
             xfont = New System.Drawing.Font("Tahoma", GFontSSCC, FontStyle.Regular)
             gr.DrawString(BarKodPrik, xfont, Brushes.Black, x, y + VisinaBar + 2)
+            xfont.Dispose()
         ElseIf BarKodBroj.ToLower = "d" Then
             xfont = New System.Drawing.Font("Tahoma", GFontBarKod, FontStyle.Regular)
             gr.DrawString(BarKodPrik, xfont, Brushes.Black, x, y + VisinaBar + 2)
+            xfont.Dispose()
         End If
 
         PecBarKod = True
@@ -353,6 +355,7 @@ Partial Public Class PecEtikGS1
             gr.DrawString(Mid(Entir, 2, 6), fontFrb, Brushes.Black, midx, y + VisinaBar)
             gr.DrawString(Mid(Entir, 8, 6), fontFrb, Brushes.Black, Xoffset, y + VisinaBar)
         End If
+        fontFrb.Dispose()
 
     End Sub
 
@@ -442,6 +445,7 @@ Partial Public Class PecEtikGS1
         secRezultat = ""
 
         If xstr.Trim = "" Then
+            fontFrb.Dispose()
             Exit Sub
         End If
         ' 206 = 104 for the start symbol + 102 for the leading Chr(202) at weight 1. That is also
@@ -468,9 +472,12 @@ Partial Public Class PecEtikGS1
             gr.DrawString(secRezultat, fontFrb, Brushes.Black, x, y)
             Dim Xzm As SizeF = gr.MeasureString(secRezultat, fontFrb)
             Dim Yval As Single = Xzm.Height
-            gr.DrawString(xstrZagr, New Font("Tahoma", 7, FontStyle.Bold), Brushes.Black, x + 10, y + Yval + 1)
+            Using fontZagr As New Font("Tahoma", 7, FontStyle.Bold)
+                gr.DrawString(xstrZagr, fontZagr, Brushes.Black, x + 10, y + Yval + 1)
+            End Using
 
         End If
+        fontFrb.Dispose()
     End Sub
 
 
