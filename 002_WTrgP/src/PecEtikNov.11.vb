@@ -50,6 +50,9 @@ Partial Public Class PecEtikNov
                 pd.DefaultPageSettings.Landscape = True
             End If
 
+            ' Convert.ToInt16 throws above 32767 copies; the Catch below reports that as a message.
+            pd.PrinterSettings.Copies = Convert.ToInt16(iBrEtik)
+
             ' Checking here avoids the exception Print raises for an unknown printer name.
             If pd.PrinterSettings.IsValid Then
                 pd.Print()
