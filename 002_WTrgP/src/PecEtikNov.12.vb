@@ -111,6 +111,8 @@ Partial Public Class PecEtikNov
                     ' The logo file is read again for every label on the page.
                     Lg.Image = Image.FromFile(bFileLogo)
                     e.Graphics.DrawImage(Lg.Image, LeftMarg + LogoX + (iBrEtikHor * EtikHorOff), TopMarg + LogoY + (iBrEtikVert * EtikVertOff), LogoSir, LogoVis)
+                    Lg.Image.Dispose()
+                    Lg.Dispose()
                 End If
             End If
 
@@ -162,9 +164,9 @@ Partial Public Class PecEtikNov
                                 pozDec = vred.IndexOf(",")
                             End If
                             iDuz = vred.Length
-                            ' Only one missing digit is filled, with a single "0".
+                            ' Missing digits are filled with "0".
                             If iDuz - pozDec - 1 < CenaDecimali Then
-                                rPar = vred.Substring(pozDec + 1, CenaDecimali - 1) + "0"
+                                rPar = vred.Substring(pozDec + 1).PadRight(CenaDecimali, "0"c)
                             Else
                                 rPar = vred.Substring(pozDec + 1, CenaDecimali)
                             End If
@@ -174,11 +176,11 @@ Partial Public Class PecEtikNov
                             End If
                         Else
                             ' Outside BH the decimals come from arithmetic. Example with
-                            ' CenaDecimali 2 and price 12.34: 1234 Mod 1200 = 34, giving "34".
+                            ' CenaDecimali 2 and price 12.34: 1234 Mod 100 = 34, giving "34".
                             ' Format "#0" rounds the remainder, so a floating result such as
-                            ' 33.9999 still shows "34". PadRight adds trailing zeros up to
+                            ' 33.9999 still shows "34". PadLeft adds leading zeros up to
                             ' CenaDecimali.
-                            rPar = Format(KojTekstEtiketa(iBr).bCena * dbDecOznaka Mod (Int(KojTekstEtiketa(iBr).bCena) * dbDecOznaka), "#0").PadRight(CenaDecimali, "0"c)
+                            rPar = Format(KojTekstEtiketa(iBr).bCena * dbDecOznaka Mod dbDecOznaka, "#0").PadLeft(CenaDecimali, "0"c)
                         End If
 
                         r = DajRect(LeftMarg + PariX + (iBrEtikHor * EtikHorOff), TopMarg + PariY + (iBrEtikVert * EtikVertOff), PariRectW, PariRectH)
@@ -215,7 +217,7 @@ Partial Public Class PecEtikNov
                         End If
                         rPar = rPar & vbNewLine & CenaValuta
                     Else
-                        rPar = Format(KojTekstEtiketa(iBr).bCena * dbDecOznaka Mod (Int(KojTekstEtiketa(iBr).bCena) * dbDecOznaka), "#0").PadRight(CenaDecimali, "0"c) & vbNewLine & CenaValuta
+                        rPar = Format(KojTekstEtiketa(iBr).bCena * dbDecOznaka Mod dbDecOznaka, "#0").PadLeft(CenaDecimali, "0"c) & vbNewLine & CenaValuta
                     End If
                     rVal = ""
                     r = DajRect(LeftMarg + PariX + (iBrEtikHor * EtikHorOff), TopMarg + PariY + (iBrEtikVert * EtikVertOff), PariRectW, PariRectH)
@@ -249,6 +251,28 @@ PreskokCena:
             ' Text of the rounded euro amount; the separator position in it splits the whole and
             ' decimal parts.
             vredEn = Konv.ObjVoStr(dbCena)
+            If vredEn.IndexOf(",") = -1 Then
+                pozDecEn = vredEn.IndexOf(".")
+            Else
+                pozDecEn = vredEn.IndexOf(",")
+            End If
+
+            ' The whole part is the text before the separator, so "10.25" gives 10. With
+            ' no separator the whole string is taken; a leading separator gives 0.
+            If pozDecEn > 0 Then
+                dbCenaEn = Konv.ObjVoInt(vredEn.Substring(0, pozDecEn))
+            Else
+                If pozDecEn < 0 Then
+                    dbCenaEn = Konv.ObjVoInt(vredEn)
+                Else
+                    dbCenaEn = 0
+                End If
+            End If
+
+            r = DajRect(LeftMarg + EDenariX + (iBrEtikHor * EtikHorOff), TopMarg + EDenariY + (iBrEtikVert * EtikVertOff), EDenariRectW, EDenariRectH)
+            fmt = DajAlligne(EDenariAlligneH, EDenariAlligneV)
+            fnt = DajFont(EDenariFont, EDenariGFont, EDenariSFont)
+            e.Graphics.DrawString(Format(dbCenaEn, "#0"), fnt, Brushes.Black, r, fmt)
             If EOdvoiPariVal = "D" Then
                 'pomomina napisana cena bez valuta
                 If EPariPrikDali = "D" Then
@@ -262,7 +286,7 @@ PreskokCena:
                     iDuzEn = vredEn.Length
                     ' Same padding rule as the main price: "10.5" with ECenaDecimali 2 gives "50".
                     If iDuzEn - pozDecEn - 1 < ECenaDecimali Then
-                        rParEn = vredEn.Substring(pozDecEn + 1, ECenaDecimali - 1) + "0"
+                        rParEn = vredEn.Substring(pozDecEn + 1).PadRight(ECenaDecimali, "0"c)
                     Else
                         rParEn = vredEn.Substring(pozDecEn + 1, ECenaDecimali)
                     End If
@@ -270,23 +294,7 @@ PreskokCena:
                         rParEn = "00"
                     End If
 
-                    ' The whole part is the text before the separator, so "10.25" gives 10. With
-                    ' no separator the whole string is taken; a leading separator gives 0.
-                    If pozDecEn > 0 Then
-                        dbCenaEn = Konv.ObjVoInt(vredEn.Substring(0, pozDecEn))
-                    Else
-                        If pozDecEn < 0 Then
-                            dbCenaEn = Konv.ObjVoInt(vredEn)
-                        Else
-                            dbCenaEn = 0
-                        End If
-                    End If
-
                     '********************
-                    r = DajRect(LeftMarg + EDenariX + (iBrEtikHor * EtikHorOff), TopMarg + EDenariY + (iBrEtikVert * EtikVertOff), EDenariRectW, EDenariRectH)
-                    fmt = DajAlligne(EDenariAlligneH, EDenariAlligneV)
-                    fnt = DajFont(EDenariFont, EDenariGFont, EDenariSFont)
-                    e.Graphics.DrawString(Format(dbCenaEn, "#0"), fnt, Brushes.Black, r, fmt)
 
                     r = DajRect(LeftMarg + EPariX + (iBrEtikHor * EtikHorOff), TopMarg + EPariY + (iBrEtikVert * EtikVertOff), EPariRectW, EPariRectH)
                     fmt = DajAlligne(EPariAlligneH, EPariAlligneV)
@@ -315,14 +323,14 @@ PreskokCena:
                 If pozDecEn = -1 Then
                     rParEn = "00"
                 End If
-                rParEn = rParEn & vbNewLine & CenaValuta
+                rParEn = rParEn & vbNewLine & ECenaValuta
+                ' Runs only in the combined layout.
+                rValEn = ""
+                r = DajRect(LeftMarg + EPariX + (iBrEtikHor * EtikHorOff), TopMarg + EPariY + (iBrEtikVert * EtikVertOff), EPariRectW, EPariRectH)
+                fmt = DajAlligne(EPariAlligneH, EPariAlligneV)
+                fnt = DajFont(EPariFont, EPariGFont, EPariSFont)
+                e.Graphics.DrawString(rParEn, fnt, Brushes.Black, r, fmt)
             End If
-            ' Runs after both branches of the EOdvoiPariVal test, not only the combined one.
-            rValEn = ""
-            r = DajRect(LeftMarg + EPariX + (iBrEtikHor * EtikHorOff), TopMarg + EPariY + (iBrEtikVert * EtikVertOff), EPariRectW, EPariRectH)
-            fmt = DajAlligne(EPariAlligneH, EPariAlligneV)
-            fnt = DajFont(EPariFont, EPariGFont, EPariSFont)
-            e.Graphics.DrawString(rParEn, fnt, Brushes.Black, r, fmt)
 PreskokECena:
 
             'Stara cena
@@ -401,6 +409,8 @@ Preskok_Bar_kod:
                     Lg2.Size = New Size(20, 20)
                     Lg2.Image = Image.FromFile(Logo2File)
                     e.Graphics.DrawImage(Lg2.Image, LeftMarg + Logo2X + (iBrEtikHor * EtikHorOff), TopMarg + Logo2Y + (iBrEtikVert * EtikVertOff), Logo2Sir, Logo2Vis)
+                    Lg2.Image.Dispose()
+                    Lg2.Dispose()
                 End If
             End If
 
