@@ -158,8 +158,9 @@ Partial Public Class PecEtikNov
         PecElement(gr, aSo1, aSo2, aTerm, 0, 0)
         ' "d" in any case prints the digits below the bars.
         If Me.BarKodBroj.ToLower = "d" Then
-            Dim cFont As New Font("Tahoma", GFontBarKod, FontStyle.Regular)
-            gr.DrawString(Kodot, cFont, Brushes.Black, x, y + VisinaBar + 2)
+            Using cFont As New Font("Tahoma", GFontBarKod, FontStyle.Regular)
+                gr.DrawString(Kodot, cFont, Brushes.Black, x, y + VisinaBar + 2)
+            End Using
         End If
     End Sub
     ''' <summary>
@@ -274,10 +275,12 @@ Partial Public Class PecEtikNov
         PecatiEAN(xDolu, gr, x, y, False)
         PecatiEAN("101", gr, x, y, True) 'Zavresen za nogata.
         If Me.BarKodBroj.ToLower = "d" Then
+            cFont.Dispose()
             cFont = New Font("Tahoma", 7, FontStyle.Bold)
             gr.DrawString(Mid(sKodot, 2, 6), cFont, Brushes.Black, aPomCo1, y + VisinaBar)
             gr.DrawString(Mid(sKodot, 8, 6), cFont, Brushes.Black, aPomCo2, y + VisinaBar)
         End If
+        cFont.Dispose()
     End Sub
     Private Sub KreirajEAN8(ByVal gr As Graphics, ByVal xstr As String, ByVal x As Int32, ByVal y As Int32, ByVal Sirina As Int32, ByVal Visina As Int32)
     End Sub
@@ -352,7 +355,9 @@ Partial Public Class PecEtikNov
             End If
             x += Sirina
         Next
-        gr.DrawString(BarKodot, New Font(SifArtFont, GFontBarKod, FontStyle.Bold), Brushes.Black, MermaX, y + Visina)
+        Using bFont As New Font(SifArtFont, GFontBarKod, FontStyle.Bold)
+            gr.DrawString(BarKodot, bFont, Brushes.Black, MermaX, y + Visina)
+        End Using
         Return
     End Sub
 
@@ -380,6 +385,7 @@ Partial Public Class PecEtikNov
         ' make sense with that font.
         Dim cFont As New Font("Code 128", GFontBarKod, FontStyle.Regular)
         If xstr.Trim = "" Then
+            cFont.Dispose()
             Exit Sub
         End If
         ' The sum starts at 206: the Start B value 104 plus the leading FNC1 value 102 at weight
@@ -410,8 +416,11 @@ Partial Public Class PecEtikNov
             sizeSS = gr.MeasureString(xstrBC, cFont)
             heightSS = sizeSS.Height
             'Citliva do skener vnesena informacija
-            gr.DrawString(xstrZagr, New Font("Tahoma", 7, FontStyle.Bold), Brushes.Black, x + 10, y + heightSS + 1)
+            Using zFont As New Font("Tahoma", 7, FontStyle.Bold)
+                gr.DrawString(xstrZagr, zFont, Brushes.Black, x + 10, y + heightSS + 1)
+            End Using
         End If
+        cFont.Dispose()
     End Sub
     Private Sub EtikDefaultKoord()
         'Parametri od PEC_LJ
