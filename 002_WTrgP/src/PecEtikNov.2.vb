@@ -604,7 +604,7 @@ Partial Public Class PecEtikNov
         LinKup1AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup1AlligneV"))
         If LinKup1AlligneV = "" Then LinKup1AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinKup1Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup1Font"))
         If LinKup1Font = "" Then LinKup1Font = "Tahoma"
 
         LinKup1SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup1SFont"))
@@ -634,7 +634,7 @@ Partial Public Class PecEtikNov
         LinKup2AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup2AlligneV"))
         If LinKup2AlligneV = "" Then LinKup2AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinKup2Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup2Font"))
         If LinKup2Font = "" Then LinKup2Font = "Tahoma"
 
         LinKup2SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup2SFont"))
@@ -664,7 +664,7 @@ Partial Public Class PecEtikNov
         LinKup3AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup3AlligneV"))
         If LinKup3AlligneV = "" Then LinKup3AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinKup3Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup3Font"))
         If LinKup3Font = "" Then LinKup3Font = "Tahoma"
 
         LinKup3SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup3SFont"))
@@ -694,7 +694,7 @@ Partial Public Class PecEtikNov
         LinKup4AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup4AlligneV"))
         If LinKup4AlligneV = "" Then LinKup4AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinKup4Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup4Font"))
         If LinKup4Font = "" Then LinKup4Font = "Tahoma"
 
         LinKup4SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup4SFont"))
@@ -724,7 +724,7 @@ Partial Public Class PecEtikNov
         LinKup5AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup5AlligneV"))
         If LinKup5AlligneV = "" Then LinKup5AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinKup5Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup5Font"))
         If LinKup5Font = "" Then LinKup5Font = "Tahoma"
 
         LinKup5SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinKup5SFont"))
@@ -754,7 +754,7 @@ Partial Public Class PecEtikNov
         LinFir1AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir1AlligneV"))
         If LinFir1AlligneV = "" Then LinFir1AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinFir1Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir1Font"))
         If LinFir1Font = "" Then LinFir1Font = "Tahoma"
 
         LinFir1SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir1SFont"))
@@ -784,7 +784,7 @@ Partial Public Class PecEtikNov
         LinFir2AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir2AlligneV"))
         If LinFir2AlligneV = "" Then LinFir2AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinFir2Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir2Font"))
         If LinFir2Font = "" Then LinFir2Font = "Tahoma"
 
         LinFir2SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir2SFont"))
@@ -814,7 +814,7 @@ Partial Public Class PecEtikNov
         LinFir3AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir3AlligneV"))
         If LinFir3AlligneV = "" Then LinFir3AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinFir3Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir3Font"))
         If LinFir3Font = "" Then LinFir3Font = "Tahoma"
 
         LinFir3SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir3SFont"))
@@ -844,7 +844,7 @@ Partial Public Class PecEtikNov
         LinFir4AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir4AlligneV"))
         If LinFir4AlligneV = "" Then LinFir4AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinFir4Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir4Font"))
         If LinFir4Font = "" Then LinFir4Font = "Tahoma"
 
         LinFir4SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir4SFont"))
@@ -874,7 +874,7 @@ Partial Public Class PecEtikNov
         LinFir5AlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir5AlligneV"))
         If LinFir5AlligneV = "" Then LinFir5AlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        LinFir5Font = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir5Font"))
         If LinFir5Font = "" Then LinFir5Font = "Tahoma"
 
         LinFir5SFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "LinFir5SFont"))
@@ -906,7 +906,7 @@ Partial Public Class PecEtikNov
         BrutoAlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "BrutoAlligneV"))
         If BrutoAlligneV = "" Then BrutoAlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        BrutoFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "BrutoFont"))
         If BrutoFont = "" Then BrutoFont = "Tahoma"
 
         BrutoSFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "BrutoSFont"))
@@ -936,7 +936,7 @@ Partial Public Class PecEtikNov
         NetoAlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "NetoAlligneV"))
         If NetoAlligneV = "" Then NetoAlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        NetoFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "NetoFont"))
         If NetoFont = "" Then NetoFont = "Tahoma"
 
         NetoSFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "NetoSFont"))
@@ -966,7 +966,7 @@ Partial Public Class PecEtikNov
         BrKutijaAlligneV = ObjVoStr(ZemiOdXML_Nov(ImeXML, "BrKutijaAlligneV"))
         If BrKutijaAlligneV = "" Then BrKutijaAlligneV = "T"
 
-        PodgFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "PodgFont"))
+        BrKutijaFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "BrKutijaFont"))
         If BrKutijaFont = "" Then BrKutijaFont = "Tahoma"
 
         BrKutijaSFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "BrKutijaSFont"))
