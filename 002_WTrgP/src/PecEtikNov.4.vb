@@ -299,7 +299,7 @@ Partial Public Class PecEtikNov
       ' Subgroups are always included, whatever the caller passed.
       .Parameters.Add(New SqlParameter("@SoPodgrupi", "D"))
 
-      .Parameters.Add(New SqlParameter("@PocnuvaSo", "D"))
+      .Parameters.Add(New SqlParameter("@PocnuvaSo", If(PocnuvaSo = DaNe.Da, "D", "N")))
       .Parameters.Add(New SqlParameter("@KolkuMesta", KolkuMesta))
 
       If Lokacija = "" Then
@@ -321,6 +321,7 @@ Partial Public Class PecEtikNov
     Dim _110x301 As Integer
 
 
+    Try
     Do While myReader2.Read()
       If BrEtikPoZaliha = DaNe.Da Then
         Vlez = Konv.ObjVoInt(myReader2("Vlez"))
@@ -553,8 +554,10 @@ Partial Public Class PecEtikNov
     Loop
 
 
+    Finally
     ' Closing the reader frees the shared connection before printing starts.
     myReader2.Close()
+    End Try
 
 
     ' Printing starts only when at least one entry was filled.
