@@ -151,6 +151,7 @@ Partial Public Class PecEtikNov
         ' The reader runs on the shared connection cn, which must already be open, and stays open
         ' until the loop ends.
         rs = wCmd.ExecuteReader
+        Try
 
         indPE = -1
 
@@ -434,7 +435,9 @@ Partial Public Class PecEtikNov
             End If
 
         Loop
-        rs.Close()
+        Finally
+            rs.Close()
+        End Try
 
         ' PecatiOpst is called only when at least one label was built. An empty range or a
         ' document with no lines prints nothing and shows no message.
