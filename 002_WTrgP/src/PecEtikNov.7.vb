@@ -154,6 +154,8 @@ Partial Public Class PecEtikNov
         Dim aBr As Integer = -1
 
         Dim i As Integer
+        ' SakaPrekin clears the request once it is confirmed, so the answer is kept here.
+        Dim bPrekinato As Boolean = False
 
 
         While rdr.Read
@@ -267,10 +269,11 @@ Partial Public Class PecEtikNov
                     End If
 
                     ' The check comes after the current copy is filled, so that copy is kept. Exit
-                    ' For leaves only the copy loop. The While loop goes on to the next row, which
-                    ' again gets its first copy before this check.
+                    ' While leaves both the copy loop and the row loop, so no further rows are
+                    ' read.
                     If bVoForm.SakaPrekin Then
-                        Exit For
+                        bPrekinato = True
+                        Exit While
                     End If
                 End With
             Next
@@ -280,8 +283,9 @@ Partial Public Class PecEtikNov
         rdr.Close()
 
 
-        ' Printing is started only when at least one label entry exists.
-        If aBr >= 0 Then PecatiOpst(1)
+        ' Printing is started only when at least one label entry exists and the run was not
+        ' cancelled.
+        If aBr >= 0 AndAlso Not bPrekinato Then PecatiOpst(1)
     End Sub
 
 End Class
