@@ -19,7 +19,8 @@ Public Class PickArt
         ds = New DataSet
         ds.Tables.Clear()
         ' Adding throws ArgumentException if the DataTable already belongs to another DataSet, so
-        ' the caller must pass a table that is not in one.
+        ' it is first detached from the DataSet it is in.
+        If bdtSpremna.DataSet IsNot Nothing Then bdtSpremna.DataSet.Tables.Remove(bdtSpremna)
         ds.Tables.Add(bdtSpremna)
         Dim SimnatiVrednosti As String
         IzvPick.PickListArt(ds, New IzvPreglOpstPick.KalBackNaSekoePole(AddressOf IzlezOdPole), New IzvPreglOpstPick.KalBackCistoSprovediNesto(AddressOf VidiPress), SimnatiVrednosti)
