@@ -250,7 +250,7 @@ Partial Public Class PodgAnPr
         ' The three unit selectors exclude each other. Entering one clears the other two.
         If txtOrgEd.Text.Trim <> "" Then
             txtGOrgEd.Text = ""
-            lblGOrgEd.Text = ""
+            lblGImeOrgEd.Text = ""
             lstOrgEd.Decekiraj()
         Else
             lblImeOrgEd.Text = ""
@@ -260,19 +260,19 @@ Partial Public Class PodgAnPr
     Private Sub txtGOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtGOrgEd.Validated
         If txtGOrgEd.Text.Trim <> "" Then
             txtOrgEd.Text = ""
-            lblOrgEd.Text = ""
+            lblImeOrgEd.Text = ""
             lstOrgEd.Decekiraj()
         Else
-            lblGOrgEd.Text = ""
+            lblGImeOrgEd.Text = ""
         End If
     End Sub
 
     Private Sub lstOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstOrgEd.Validated
         If lstOrgEd.DaliECekirano Then
             txtOrgEd.Text = ""
-            lblOrgEd.Text = ""
+            lblImeOrgEd.Text = ""
             txtGOrgEd.Text = ""
-            lblGOrgEd.Text = ""
+            lblGImeOrgEd.Text = ""
         End If
     End Sub
 
