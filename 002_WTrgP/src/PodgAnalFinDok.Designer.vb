@@ -74,7 +74,7 @@ Partial Class PodgAnalFinDok
     Private WithEvents txtKomint As New TugaSifra("Komint", 6, lblImeKomint, Nothing)
     Dim lblKomintDo As New System.Windows.Forms.Label
     Dim lblImeKomintDo As New System.Windows.Forms.Label
-    Private WithEvents txtKomintDo As New TugaSifra("Komint", 6, lblImeKomint, Nothing)
+    Private WithEvents txtKomintDo As New TugaSifra("Komint", 6, lblImeKomintDo, Nothing)
     Dim lblIme As New System.Windows.Forms.Label
     Private WithEvents txtImeOd As New OpstTextBox
     Private WithEvents txtImeDo As New OpstTextBox
