@@ -538,7 +538,7 @@ Public Class PodgAnalFinDok
                     DrOrgEd = .DajNizaOrgEd
                 End If
             End With
-            DrKos = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            DrKos = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             OrgEd = ""
         Else 'medju orgedinicite i checkirana
             OrgEd = ""
@@ -695,12 +695,13 @@ Public Class PodgAnalFinDok
     End Sub
 
     ''' <summary>
-    ''' Unlike the by-partner options, this only shows or hides the checkbox and leaves its checked
-    ''' state unchanged.
+    ''' Unlike the by-partner options, this shows the checkbox without checking it. Leaving the
+    ''' option hides and unchecks it.
     ''' </summary>
     Private Sub optPoOrgEd_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles optPoOrgEd.CheckedChanged
         If optPoOrgEd.Checked = False Then
             chStavki.Visible = False
+            chStavki.Checked = False
         Else
             chStavki.Visible = True
         End If
