@@ -893,9 +893,10 @@ Public Class PodgAnalKatSpecPakuv
         Dim sLok As String = txtKomint.Text.Trim
 
         ' The object list is cleared whenever the partner code differs from the last one loaded.
-        ' It is refilled only for a non-empty code, and bBeseKom is updated only then.
+        ' It is refilled only for a non-empty code, and bBeseKom records the code it now matches.
         If bBeseKom <> sLok Then
             lstObj.BrisiCelaLista()
+            bBeseKom = sLok
             If sLok <> "" Then
                 UnvKomObj.KomObjZemi(sLok, lstObj)
                 bBeseKom = txtKomint.Text.Trim
