@@ -407,7 +407,7 @@ Public Class PodgAnalMatArt
             If BazaGO.Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, oGreski) = Poteg Then
                 NizaOrgEd = BazaGO.DajNizaOrgEd
             End If
-            nizaNa = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            nizaNa = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             GOrgEd = ""
         End If
         If chSamoFisc.Checked = Poteg Then
