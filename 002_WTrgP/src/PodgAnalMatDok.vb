@@ -1627,7 +1627,7 @@ Partial Class PodgAnalMatDok
             Me.txtDrugo4.Text = ""
             Me.txtDrugo5.Text = ""
             Me.grboxPodArt.Visible = False
-        Else
+        ElseIf Me.chArtikli.CheckState <> 0 Then
             Me.grboxPoArtikli.Visible = True
             Me.grboxPodArt.Visible = True
 
