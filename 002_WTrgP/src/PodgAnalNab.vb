@@ -306,6 +306,15 @@ Public Class PodgAnalNab
         End If
         Return Staa
     End Function
+    Private Sub txtKom_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKom.Validated
+        ' The report takes its account from txtKom, so the exclude box follows that field.
+        If txtKom.Text.Trim <> "" Then
+            chKto.CheckState = CheckState.Unchecked
+            chKto.Visible = True
+        Else
+            chKto.Visible = False
+        End If
+    End Sub
     Private Sub txtLok_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLok.Validated
         If txtLok.Text.Trim <> "" Then
             chLok.CheckState = CheckState.Unchecked
