@@ -178,7 +178,7 @@ Public Class PodgAnalNarPrepis
             If TekuvaGO.Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, Nothing) = PrvIVtori Then
                 GrOrgEd = TekuvaGO.DajNizaOrgEd
             End If
-            ImeGrOrgEd = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            ImeGrOrgEd = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             OrgEd = ""
         End If
 
@@ -233,9 +233,10 @@ Public Class PodgAnalNarPrepis
         Dim iKomint As String = txtKomint.Text.Trim
 
         ' The site list is cleared and reloaded only when the client code changes. An empty code
-        ' just clears the list and leaves bBeseKom unchanged.
+        ' just clears the list.
         If bBeseKom <> iKomint Then
             lstObj.BrisiCelaLista()
+            bBeseKom = iKomint
 
             If iKomint <> "" Then
                 UnvKomObj.KomObjZemi(iKomint, lstObj)
@@ -277,6 +278,7 @@ Public Class PodgAnalNarPrepis
     ''' Remembered ticks are reapplied on every repaint.
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+        MyBase.OnPaint(e)
         lstTipNar.CekirajPoZapameteno()
     End Sub
 
