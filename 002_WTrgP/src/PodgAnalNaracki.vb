@@ -682,6 +682,7 @@ Partial Public Class PodgAnalNaracki
         t = txtKomint.Text.Trim
         If bBeseKom <> t Then
             lstObj.BrisiCelaLista()
+            bBeseKom = t
             If t <> "" Then
                 UnvKomObj.KomObjZemi(t, lstObj)
                 bBeseKom = txtKomint.Text.Trim
