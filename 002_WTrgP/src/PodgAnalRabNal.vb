@@ -276,8 +276,10 @@ Partial Public Class PodgAnalRabNal
             End If
         Else
             ' Other reports start from the default cost and production units read from parameters
-            ' when the form was created.
-            txtOrgEd.Text = DefProizOrgTrosok.ToString
+            ' when the form was created, except a restricted unit, which stays as set above.
+            If Zemi.OgraniciSamoNaOrgedIzv = "" Then
+                txtOrgEd.Text = DefProizOrgTrosok.ToString
+            End If
             txtPOrgEd.Text = DefProizOrgProizv.ToString
         End If
 
