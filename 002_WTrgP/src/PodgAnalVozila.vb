@@ -254,8 +254,8 @@ Public Class PodgAnalVozila
             lstObj.BrisiCelaLista()
             If tekKom <> "" Then
                 UnvKomObj.KomObjZemi(tekKom, lstObj)
-                bBeseKom = txtKomint.Text.Trim
             End If
+            bBeseKom = tekKom
         End If
 
     End Sub
