@@ -170,7 +170,7 @@ Partial Public Class PodgAnalWHM
 
         sImeOperator = ""
         If (txtOperator.Text <> "") Then
-            If (lblImeOperator.Text <> "") Then
+            If (lblImeOperator.Text = "") Then
                 sImeOperator = BazaOperatori.ImeDaj(txtOperator.Text)
             Else
                 sImeOperator = lblImeOperator.Text.Trim
@@ -246,6 +246,7 @@ Partial Public Class PodgAnalWHM
     End Property
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+        MyBase.OnPaint(e)
         ' Re-applies the remembered document-type ticks on every repaint.
         lstTipDok.CekirajPoZapameteno()
     End Sub
