@@ -664,12 +664,12 @@ Public Class PodgArt
                 .Add(New ArrListBox(pCenaF, "Fakturna"))
             End If
 
-            ' The first and second characters of DodCeni456 switch on Cena 4 and Cena 5. Once
-            ' non-empty, the setting needs at least two characters, or Substring(1, 1) throws.
+            ' The first and second characters of DodCeni456 switch on Cena 4 and Cena 5. A
+            ' one-character setting leaves Cena 5 off.
             If TekParam.KojaFirma = "CALNOREL" OrElse (bDodCeni456 <> "" AndAlso bDodCeni456.Substring(0, 1) = "D") Then
                 .Add(New ArrListBox("Cena 4", "PCena4"))
             End If
-            If TekParam.KojaFirma = "CALNOREL" OrElse (bDodCeni456 <> "" AndAlso bDodCeni456.Substring(1, 1) = "D") Then
+            If TekParam.KojaFirma = "CALNOREL" OrElse (Len(bDodCeni456) > 1 AndAlso bDodCeni456.Substring(1, 1) = "D") Then
                 .Add(New ArrListBox("Cena 5", "PCena5"))
             End If
             .Add(New ArrListBox("Edine~na mera", "Edmera"))
