@@ -108,6 +108,15 @@ Public Class PodgBarKod
     End Sub
     Private Sub DodajHandleri()
         AddHandler txtBarKod.Enter, AddressOf Pole_Enter1
+        AddHandler txtLMarg.Enter, AddressOf Pole_Enter
+        AddHandler txtTMarg.Enter, AddressOf Pole_Enter
+        AddHandler txtSirina.Enter, AddressOf Pole_Enter
+        AddHandler txtVisina.Enter, AddressOf Pole_Enter
+        AddHandler txtBrEtikHor.Enter, AddressOf Pole_Enter
+        AddHandler txtBrEtikVert.Enter, AddressOf Pole_Enter
+        AddHandler txtEtikHorOff.Enter, AddressOf Pole_Enter
+        AddHandler txtEtikVertOff.Enter, AddressOf Pole_Enter
+        AddHandler txtBrKopii.Enter, AddressOf Pole_Enter
     End Sub
     Private Sub Pole_Enter(ByVal sender As Object, ByVal e As EventArgs)
         bGridAktiven = False
