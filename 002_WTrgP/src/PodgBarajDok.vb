@@ -534,6 +534,7 @@ Public Class PodgBarajDok
 		txtIznos_Od.Text = ""
 		txtIznos_Do.Text = ""
 		txtBIntBr.Text = ""
+		txtIspratnica.Text = ""
     End Sub
 
     Private Sub PostaviLabeli()
