@@ -117,7 +117,7 @@ Partial Public Class PodgBlanPopLista
         DodPoleOpis("od", 6, lblArt, txtArtOd, lblImeArt, 15) 'KatArt
 
         'Treto lice
-        DodPoleOpis("od", 6, lblArtDo, txtArtDo, lblImeArtDo, 15) 'KatArt
+        DodPoleOpis("do", 6, lblArtDo, txtArtDo, lblImeArtDo, 15) 'KatArt
 
         DodPoleOpis(AltIm.NajdiOpcImeMaska("p-pod_art1"), 4, lblDr1, txtDrugo1, lblImeDr1, 15)
         DodPoleOpis(AltIm.NajdiOpcImeMaska("p-pod_art2"), 4, lblDr2, txtDrugo2, lblImeDr2, 15)
@@ -206,7 +206,7 @@ Partial Public Class PodgBlanPopLista
 
         grboxZal.Height += 10
 
-        PopolniListi()
+        If btnTekZal.Checked Then PopolniListi() Else PopolniListi1()
 
         UnvFunkcii.PostaviDefSifBrand(txtBrandOd)
 
