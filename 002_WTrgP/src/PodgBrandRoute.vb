@@ -463,7 +463,7 @@ Public Class PodgBrandRoute
         If chRazbij.CheckState = CheckState.Unchecked Then Razbij = DaNe.Ne
 
         If sKojBrand = "O" Then
-            ZemiVrednosti(ZbirOrg, GrOrg, BrandOd, DatOd, DatDo, Razbij, txtSifraOd.Text.Trim, txtArtOd.Text.Trim, txtArtDo.Text.Trim)
+            ZemiVrednosti(ZbirOrg, GrOrg, BrandOd, DatOd, DatDo, Razbij, txtKom.Text.Trim, txtArtOd.Text.Trim, txtArtDo.Text.Trim)
         Else
             IzvKomerc.BrandProm(KadeIzv, txtOrgEd.Text.Trim, GrOrg, BrandOd, BrandDo, ZbirBrand, DatOd, DatDo, _
                             KomintOb, PodrOE, txtZapisi.Text.Trim, txtPod1.Text.Trim, txtPod2.Text.Trim, txtTipKup.Text.Trim, _
@@ -848,7 +848,9 @@ Public Class PodgBrandRoute
 
         ' The image is drawn before the text so the five lines, 20 units apart, sit on top of it.
         ' With the default TTProcent the fifth line is empty.
-        e.Graphics.DrawImage(Image.FromFile(PatekaExe & "oblace.gif"), PocetC, PocetR, SirinaC, VisinaR)
+        Using Slika As Image = Image.FromFile(PatekaExe & "oblace.gif")
+            e.Graphics.DrawImage(Slika, PocetC, PocetR, SirinaC, VisinaR)
+        End Using
 
         e.Graphics.DrawString(Naslov, fLatMid, Brushes.Black, x + 20, y + 3)
         e.Graphics.DrawString(Aktivni, fLatMid, Brushes.Black, x + 20, y + 23)
