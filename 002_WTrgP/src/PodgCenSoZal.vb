@@ -5,6 +5,7 @@ Public Class PodgCenSoZal
         InitializeComponent()
     End Sub
     Private KoiOE As String
+    Private GrOrgEdNeNajden As Boolean
 
     Protected Overrides Function ImeIzvestaj() As String
         Return "CENOVNIK NA ARTIKLI SO ZALIHA"
@@ -230,6 +231,9 @@ Public Class PodgCenSoZal
         End If
         If chLok.CheckState = CheckState.Checked Then VoPredh = DaNe.Da
         VidiKoiOE()
+        If GrOrgEdNeNajden Then
+            Exit Sub
+        End If
         IzvMater.CenovnikSoZaliha(KadeIzv, KoiOE, txtArtOd.Text, txtArtDo.Text, _
         txtGr.Text, txtPodg.Text, txtLok.Text, VoPredh, txtKom.Text, Podreduv, KoiZal, _
         PopOstanatiCeni, txtDrugo1.Text, txtDrugo2.Text, txtDrugo3.Text, txtDrugo4.Text, _
@@ -241,15 +245,21 @@ Public Class PodgCenSoZal
     ''' </summary>
     Private Sub VidiKoiOE()
         Const da = True
+        GrOrgEdNeNajden = False
         If Not txtOrgEd.Text.Trim = "" Then
             KoiOE = txtOrgEd.Text.Trim
         ElseIf (Not txtGOrgEd.Text.Trim = "") And txtOrgEd.Text.Trim = "" Then
             Dim bazitaGrOrgEd As New BazaGrOrg
             Dim greMs As Greski
-            ' Only a successful lookup of the group sets KoiOE; if it fails, KoiOE keeps whatever
-            ' value it already held.
+            ' Only a successful lookup of the group sets KoiOE; if it fails, KoiOE is cleared,
+            ' the user is told and the report is not run.
             If bazitaGrOrgEd.Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, greMs) = da Then
                 KoiOE = bazitaGrOrgEd.DajNizaOrgEd
+            Else
+                KoiOE = Nothing
+                GrOrgEdNeNajden = True
+                MsgBox(resTek.GetStrRob("p-gr_orged"), MsgBoxStyle.Exclamation)
+                Me.ActiveControl = txtGOrgEd
             End If
         Else
             KoiOE = lstOrgEd.DajCekirani
