@@ -255,6 +255,7 @@ Partial Public Class PodgDailyTracking
         DodPole("meni-komint", 6, lblSifra, txtSifraOd)
         DodPoleDesnoTxt(1, 6, lblSifra, txtSifraDo)
         DodPole("prazen", 30, lblImeSifraOd, lblImeSifraOd)
+        DodPole("prazen", 30, lblImeSifra, lblImeSifra)
 
         ZavrsiGroup(390)
 
