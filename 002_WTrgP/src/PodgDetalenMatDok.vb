@@ -406,7 +406,7 @@ Public Class PodgDetalenMatDok
             End With
 
             sOrgEd = ""
-            sNazOrgEd = txtOrgEd.Text & " " & bgo.ImeGrOrg
+            sNazOrgEd = txtGOrgEd.Text & " " & bgo.ImeGrOrg
         End If
 
         If chRabat.CheckState = CheckState.Checked Then bRezTip = DaNe.Da
@@ -490,6 +490,7 @@ Public Class PodgDetalenMatDok
             Else
                 txtVlIz.Text = "I"
             End If
+            txtVlIz_Validated(txtVlIz, EventArgs.Empty)
         End If
     End Sub
 
@@ -509,6 +510,8 @@ Public Class PodgDetalenMatDok
                 UnvKomObj.KomObjZemi(sTrKomint, lstObj)
 
                 bBeseKom = txtKomint.Text.Trim()
+            Else
+                bBeseKom = ""
             End If
 
         End If
