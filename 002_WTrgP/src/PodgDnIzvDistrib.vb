@@ -218,7 +218,7 @@ Partial Public Class PodgDnIzvDistrib
         Dim GrSor As String
         Dim PorParam As PodreduvanjeKomerc = PodreduvanjeKomerc.PoSifra
         Dim PodredGradovi As String
-        Dim Tip As String
+        Dim Tip As String = txtTipKup.Text.Trim
         Dim PodRegioni As String
         Dim IzborDat As String
         Dim TipDok As String
