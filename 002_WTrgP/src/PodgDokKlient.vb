@@ -164,7 +164,7 @@ Public Class PodgDokKlient
         End If
 
         IzvMater.PreglDokKlient(KadeIzv, OrgED, PrvDatum, PosDatum, txtSif_KlientOd.Text.Trim, txtSif_KlientDo.Text.Trim, _
-                            txtTipDok.Text.Trim, txtBrDokOd.Text, txtBrDokDo.Text.Trim, txtOperator.Text.Trim, TipDV, GrPo, TipEd)
+                            txtTipDok.Text.Trim, txtBrDokOd.Text.Trim, txtBrDokDo.Text.Trim, txtOperator.Text.Trim, TipDV, GrPo, TipEd)
 
     End Sub
 
