@@ -130,9 +130,9 @@ Partial Class PodgEditXML
     End Function
 
     Protected Overrides Sub IzvrsiPrikaz()
-        ' Focus() tries to move input focus to the grid tab and returns whether it succeeded. When
-        ' it does, the grid is saved; otherwise the raw text is written.
-        If Me.MojTabProba.Focus() = True Then
+        ' When the grid tab is the selected tab, the grid is saved; otherwise the raw text is
+        ' written.
+        If Me.MojTabCel.SelectedTab Is Me.MojTabProba Then
             FileStuff.PromeniXML(Me.ImeXML)
         Else
             ' Blank or whitespace-only text is never written, so the text tab cannot empty a file.
