@@ -604,11 +604,15 @@ Public Class PodgElekLabeli
                     If sGreska <> "" Then
                         Msg.Por("esl-greska")
                     End If
-                    ' The antenna is switched off and the session closed only on the path where
-                    ' the antenna was switched on.
+                    ' The antenna is switched off only on the path where it was switched on.
                     Me.esl.IskluciAnteni()
                     Me.esl.Zavrsi()
+                Else
+                    Me.esl.Zavrsi()
+                    Msg.Por("esl-greska")
                 End If
+            Else
+                Msg.Por("esl-greska")
             End If
 
 
@@ -670,6 +674,7 @@ Public Class PodgElekLabeli
                     If Me.esl.VkluciAntena(1) Then
                         Thread.Sleep(10000)
                         sGreska = ""
+                        If KojTekstEtiketa IsNot Nothing Then
                         For i As Integer = 0 To KojTekstEtiketa.Length - 1
                             Dim nCena As Decimal = Konv.ObjVoDec(KojTekstEtiketa(i).bCena)
                             Dim nIdLab As Integer = KojTekstEtiketa(i).bIDLabela
@@ -677,6 +682,7 @@ Public Class PodgElekLabeli
                                 sGreska &= nIdLab.ToString() & vbCrLf
                             End If
                         Next
+                        End If
                         If sGreska <> "" Then
                             Msg.Por("esl-greska")
                         End If
@@ -719,14 +725,15 @@ Public Class PodgElekLabeli
 
 
     ''' <summary>
-    ''' Sets the test flag and then runs the normal send path. IzvrsiPrikaz clears the flag at its
-    ''' end.
+    ''' Sets the test flag, runs the normal send path and clears the flag again, also when
+    ''' IzvrsiPrikaz returns early.
     ''' </summary>
     Private Sub cmdTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTest.Click
 
         PecEtik.bTestEtiketa = DaNe.Da
 
         IzvrsiPrikaz()
+        PecEtik.bTestEtiketa = DaNe.Ne
 
 
     End Sub
@@ -767,7 +774,7 @@ Public Class PodgElekLabeli
     End Sub
 
     ''' <summary>
-    ''' AcceptChanges runs before WriteXml. oDS is then disposed and set to Nothing, so PodigniXML
+    ''' AcceptChanges runs before WriteXml. If the write succeeds, oDS is then disposed and set to Nothing, so PodigniXML
     ''' must run before oDS is used again, as cmdXML_Click does.
     ''' </summary>
     Private Sub PromeniXML()
@@ -776,6 +783,8 @@ Public Class PodgElekLabeli
         Try
             oDS.WriteXml(PatekaXML & ImeXML)
         Catch exc As Exception
+            MessageBox.Show(exc.Message)
+            Exit Sub
         End Try
 
         oDS.Dispose()
@@ -785,7 +794,7 @@ Public Class PodgElekLabeli
 
     Private Sub cmdXML_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdXML.Click
         PromeniXML()
-        PodigniXML()
+        If IsNothing(oDS) Then PodigniXML()
     End Sub
 
     ''' <summary>
@@ -833,6 +842,7 @@ Public Class PodgElekLabeli
         If (Not Naracka.NarednaForma Is Nothing) Then oForm.ActiveControl = Naracka.NarednaForma
         Dim NarId As String = Naracka.Sifra
         Naracka.Close()
+        Naracka.Dispose()
         ' An empty Sifra means the dialog was closed without a pick, so nothing is prefilled.
         If NarId <> "" Then
             Dim NarIdInt As Integer = Konv.TxtVoInt(NarId)
