@@ -249,7 +249,7 @@ Public Class PodgEtikABarPak
     End Sub
 
     Private Sub txtKolicEdMera_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtKolicEdMera.Validated
-        If txtKolicEdMera.Text.Trim <> "" Then
+        If txtKolicEdMera.Text.Trim <> "" AndAlso kolic <> 0 Then
             ' Units are converted to whole packages and then back, so the unit field always shows
             ' a whole number of packages. For example, with 12 per package, 24 units gives 2
             ' packages and stays 24.
