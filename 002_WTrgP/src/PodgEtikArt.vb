@@ -367,10 +367,10 @@ Partial Public Class PodgEtikArt
     End Sub
 
     Private Sub cmdXML_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdXML.Click
-        ' PromeniXML disposes the DataSet and clears oDS, so PodigniXML must follow to rebuild
-        ' the grid from the saved file.
+        ' After a successful save PromeniXML disposes the DataSet and clears oDS, so PodigniXML
+        ' must follow to rebuild the grid from the saved file.
         PromeniXML()
-        PodigniXML()
+        If IsNothing(oDS) Then PodigniXML()
     End Sub
 
     Private Sub OPT_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
@@ -398,10 +398,13 @@ Partial Public Class PodgEtikArt
         End If
 
         Try
-            ' Read errors are swallowed, and the grid then shows an empty or partly filled
-            ' DataSet without any message.
+            ' On a read error a message is shown and no DataSet is kept, so nothing can be saved
+            ' over the file.
             oDS.ReadXml((PatekaXML & ImeXML))
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            oDS.Dispose()
+            oDS = Nothing
         End Try
 
         If IsNothing(grd_Data.DataSource) Then
@@ -422,10 +425,12 @@ Partial Public Class PodgEtikArt
         ' before the write.
         oDS.AcceptChanges()
         Try
-            ' Write errors are swallowed. The file is left as it was, yet the DataSet is still
-            ' disposed below.
+            ' On a write error a message is shown and the DataSet is kept, so the edits stay in
+            ' the grid.
             oDS.WriteXml((PatekaXML & ImeXML))
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Exit Sub
         End Try
         oDS.Dispose()
         oDS = Nothing
