@@ -135,8 +135,8 @@ Partial Public Class PodgExcel
         sKojExcel(6) = "Agents"
 
         BrCekirani = 0
-        ' Checked entries are counted before any export runs, so ExcelOK has the total to compare
-        ' against.
+        ' Checked entries are counted before any export runs, so ExcelOK and ExcelKO can count
+        ' down to the last one.
         For k = 0 To lstExcel.Items.Count - 1
             If lstExcel.GetItemChecked(k) = PoCek Then BrCekirani = BrCekirani + 1
         Next
@@ -241,15 +241,18 @@ Partial Public Class PodgExcel
         ' exported.
         lblPoraka1.Text = lblPoraka1.Text & sKojExcel(k) & ".xls e eksportiran" & ControlChars.NewLine
         k = k + 1
-        ' k is the list position just passed, compared with the count of checked entries. For
-        ' example, with all seven checked, the message shows after the seventh block.
-        If k = BrCekirani Then lblPoraka1.Text = lblPoraka1.Text & ControlChars.NewLine & "EKSPORTIRANJETO E ZAVRSENO !"
+        ' BrCekirani counts the checked entries still to run. For example, with all seven
+        ' checked, the message shows after the seventh block.
+        BrCekirani = BrCekirani - 1
+        If BrCekirani = 0 Then lblPoraka1.Text = lblPoraka1.Text & ControlChars.NewLine & "EKSPORTIRANJETO E ZAVRSENO !"
     End Sub
     Private Sub ExcelKO()
         ' This must also read the name before k is moved on.
         lblPoraka1.Text = lblPoraka1.Text & ControlChars.NewLine & sKojExcel(k) & ".xls ne e eksportiran"
         lblPoraka1.Text = lblPoraka1.Text & "  " & Greska & ControlChars.NewLine
         k = k + 1
+        BrCekirani = BrCekirani - 1
+        If BrCekirani = 0 Then lblPoraka1.Text = lblPoraka1.Text & ControlChars.NewLine & "EKSPORTIRANJETO E ZAVRSENO !"
     End Sub
     Private Sub txtOd_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtOd.ValueChanged
         ' Editing either date clears "all dates", so the typed range is the one used.
