@@ -309,6 +309,9 @@ Public Class PodgExcelAfter
 
     Private Function PostoiFolder(ByVal Pateka As String) As Boolean
         Dim dir As DirectoryInfo
+        If String.IsNullOrEmpty(Pateka) Then
+            Return False
+        End If
         dir = New DirectoryInfo(Pateka)
         If dir.Exists Then
             Return True
