@@ -469,7 +469,7 @@ Public Class PodgFiTabela
 
       ' From and To must fall in the same year. From in year N and To in year N+1 gives 1 and is
       ' refused.
-      If god2 - god1 > 0 Then
+      If god2 - god1 <> 0 Then
         Msg.Por("IstaGodina")
         Exit Sub
       End If
@@ -509,10 +509,10 @@ Public Class PodgFiTabela
 
       If Me.optPoOrgEd.Checked = True Then
         vidPer = "O"
-        ' With more than one unit checked, the units are saved as a unit group under the fixed
-        ' code COSTMO. Only when that save creates the group is GrOEd switched to COSTMO. If a
+        ' With at least one unit checked, the units are saved as a unit group under the fixed
+        ' code COSTMO. Only when that save succeeds is GrOEd switched to COSTMO. If a
         ' group with that code already exists, it is deleted and saved again.
-        If ArrOE.Length > 1 Then
+        If ArrOE.Length > 0 Then
           With PrevzemiGrORg
             .Odnovo()
             .PostaviSostojbaKogaVekeMoras(SostDataObj.DefiniranNov)
@@ -521,7 +521,7 @@ Public Class PodgFiTabela
             .OrgEdinici = ArrOE
             If .Podigni(True, PodigniOpcii.Postoecki, KoiRed_S) Then
               .Brisi(KoiRed_S)
-              .Zacuvaj(KoiRed_S)
+              If .Zacuvaj(KoiRed_S) = True Then GrOEd = "COSTMO"
             Else
               If .Zacuvaj(KoiRed_S) = True Then
                 GrOEd = "COSTMO"
@@ -550,7 +550,7 @@ Public Class PodgFiTabela
 
       ' The COSTMO group is deleted after the report, so it holds the units only while the report
       ' runs. This depends only on the count of checked units, not on the chosen option.
-      If ArrOE.Length > 1 Then
+      If ArrOE.Length > 0 Then
         With PrevzemiGrORg
           .Odnovo()
           .PostaviSostojbaKogaVekeMoras(SostDataObj.DefiniranNov)
