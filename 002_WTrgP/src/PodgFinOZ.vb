@@ -199,7 +199,7 @@ Public Class PodgFinOZ
 
 
                         Dim sDob As String
-                        Dim bMozeDaFin As Boolean
+                        Dim bMozeDaFin As Boolean = False
                         ' The first number with no stored document ends the whole run with a
                         ' message. Documents before it have already been printed.
                         If BazaTD.SostObj = SostDataObj.DefiniranOdBaza Then
