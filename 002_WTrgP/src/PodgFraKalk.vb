@@ -664,7 +664,7 @@ Public Class PodgFraKalk
 
   If J >= 50 Then
    ' Proverka gates the print loop below. When chFisc is ticked, the fiscal check further down
-   ' assigns Proverka again.
+   ' runs only if the user confirmed.
    Proverka = Msg.Norrelor("p-brdok", DaNe.Ne)
   End If
 
@@ -735,7 +735,7 @@ Public Class PodgFraKalk
    If txtOrgEd.Text.Trim = "" OrElse txtSifraDok.Text.Trim = "" Then
     Msg.Por("MoraOrgEdISifDok")
     Proverka = False
-   Else
+   ElseIf Proverka Then
     Proverka = False
     Dim TipDokFisc As New BazaTipDok
     If TipDokFisc.Podigni(txtSifraDok.Text.Trim, PodigniOpcii.Postoecki) Then
