@@ -73,10 +73,10 @@ Public Class PodgGrpProdRazlC
     Protected Overrides Sub DrugoLoad()
         Me.ActiveControl = txtOrgEd
         chSite.Text = resTek.GetStrRob("p-check")
+        txtOd.Value = DatVre.PrvDatumGod(Now)
         ' The date handler clears chSite, so any date assignment after this line that raises
         ' ValueChanged leaves it unchecked.
         chSite.Checked = True
-        txtOd.Value = DatVre.PrvDatumGod(Now)
         optGr.Checked = True
 
         lstTipDokProd.NepolniSifri = "100,101"
