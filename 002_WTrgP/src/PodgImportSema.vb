@@ -264,6 +264,7 @@ Public Class PodgImportSema
 
         FormImpPasusi = New ObrImpTxtKalk("a-qwe", bTekImeImp, TipImport)
         FormImpPasusi.ShowDialog()
+        FormImpPasusi.Dispose()
 
         ' Reloading after the dialog closes shows the batch the file import just created, so the
         ' steps run against it.
