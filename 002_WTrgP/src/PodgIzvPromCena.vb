@@ -358,7 +358,7 @@ Public Class PodgIzvPromCena
                         ' stays unassigned.
                         If .Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, GElem) = bIzvrsi Then sNaOrgEd2 = .DajNizaOrgEd
                     End With
-                    sNaGrOrgEd2 = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+                    sNaGrOrgEd2 = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
                     sNaOrgEd1 = ""
                 End If
             End If
