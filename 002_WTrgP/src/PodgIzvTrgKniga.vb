@@ -327,6 +327,10 @@ Public Class PodgIzvTrgKniga
             Else
                 ' The services listing uses only the single unit. The group box and the list are
                 ' hidden while chUsl is checked.
+                If txtOrgEd.Text.Trim = "" Then
+                    Msg.Por("VnOrgEd")
+                    Exit Sub
+                End If
                 IzvMater.ETU(KadeIzv, txtOrgEd.Text, PromOd, PromDo)
             End If
         End If
@@ -391,11 +395,13 @@ Public Class PodgIzvTrgKniga
             chSite.Visible = False
 
             grboxSelect.Visible = True
-            lblGOrgEd.Visible = True
             lblGImeOrgEd.Visible = True
-            txtGOrgEd.Visible = True
-            lstOrgEd.Visible = True
-            lblLstOE.Visible = True
+            If Zemi.OgraniciSamoNaOrgedIzv = "" Then
+                lblGOrgEd.Visible = True
+                txtGOrgEd.Visible = True
+                lstOrgEd.Visible = True
+                lblLstOE.Visible = True
+            End If
             lblOtv.Visible = True
             txtOtv.Visible = True
             lblPoc.Visible = True
