@@ -151,7 +151,7 @@ Public Class PodgKartArt
         DodPoleMe("m-datdok", 8, lblOd, txtOd)
         DodPoleMeDesnoTxt(1, 8, lblOd, txtDo)
         DodPoleMe("prazen", 10, lblch, chSite)
-        If sKojIzv <> "SAMB" OrElse sKojIzv <> "SPAMB" Then DodPoleOpisMe("m-grnar", 6, lblGrNar, txtGrNar, lblImeGrNar, 10)
+        If sKojIzv <> "SAMB" AndAlso sKojIzv <> "SPAMB" Then DodPoleOpisMe("m-grnar", 6, lblGrNar, txtGrNar, lblImeGrNar, 10)
         If sKojIzv = "SAMB" OrElse sKojIzv = "KAMB" OrElse sKojIzv = "SPAMB" Then
             DodPoleOpisMe("komint", 6, lblKomint, txtKomint, lblImeKomint, 10)
             DodPoleMe("m-obj", 18, lblSifra_Obj, lstObj)
@@ -469,6 +469,7 @@ Public Class PodgKartArt
         If rbRastecki.Checked = True Then VoBroevi = RastiOpagja.Rastecki
 
         If chVredn.Checked = True Then MagVredni = DaNe.Da
+        KontrSer = ""
         If chPrikKontrSer.Checked = True Then
             ' Showing control series or deadlines overrides chVredn. Values are never sent
             ' together with KolDobav = Da.
@@ -664,6 +665,8 @@ Public Class PodgKartArt
             If Be <> "" Then
                 Call UnvKomObj.KomObjZemi(Be, lstObj)
                 bBeseKom = txtKomint.Text.Trim
+            Else
+                bBeseKom = ""
             End If
         End If
     End Sub
