@@ -705,6 +705,7 @@ Public Class PodgKartIOS
                         .ExecuteNonQuery()
                     End With
                 Catch exc As Exception
+                    MsgBox(exc.Message)
                 End Try
             End If
             ' ImePret, the address and bank fields, the coordinates and the logo ID hold whatever
@@ -926,6 +927,7 @@ Public Class PodgKartIOS
 
         If btnDevIOS.Checked = True Then
 
+            chKupDob.Checked = False
             chKupDob.Visible = False
 
             chZatv.Checked = False
