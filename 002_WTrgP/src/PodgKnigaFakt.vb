@@ -245,8 +245,6 @@ Partial Public Class PodgKnigaFakt
         End If
 
         chSite.Text = resTek.GetStrRob("p-check")
-        ' The document date range starts as "all". The order date range starts active.
-        chSite.Checked = True
         lblch.Top = chSite.Top
         chSite1.Text = resTek.GetStrRob("p-check")
         lblch1.Top = chSite1.Top
@@ -259,6 +257,8 @@ Partial Public Class PodgKnigaFakt
             ' reports default to the first day of the year.
             txtOd.Value = DatVre.PrvDatumMesec(Now)
         End If
+        ' The document date range starts as "all". The order date range starts active.
+        chSite.Checked = True
 
         chSoSaldo.Checked = True
         chSoSaldo.Text = resTek.GetStrRob("p-samo_sosaldo")
