@@ -244,8 +244,9 @@ Partial Public Class PodgKonsigIzvCD
 
         Call VidiKoiOE(lcOrgEd, lcKoiOE)
 
-        ' Only the summary requires a consignor or a group. The other reports run with both empty.
-        If lcOrgEd = "" AndAlso lcKoiOE = "" AndAlso optSumaren.Checked = True Then
+        ' Only the summary requires a consignor or a group. The other reports run with both empty,
+        ' unless a group was entered that did not load.
+        If lcOrgEd = "" AndAlso lcKoiOE = "" AndAlso (optSumaren.Checked = True OrElse txtGOrgEd.Text.Trim <> "") Then
             Msg.Por("VnOrgEdGOrgEd")
             Exit Sub
         End If
