@@ -311,7 +311,7 @@ Public Class PodgKorisnici
             Me.ActiveControl = txtOd
             ' PF presets the unit and the invoice type from the setting, but only on load, not
             ' after confirming.
-            txtOrgEd.Text = "1"
+            txtOrgEd.Text = OrgEdKart
             txtTipDok.Text = ZemiStr("TipDokFkKart")
         ElseIf sKojIzv = "DEP" Then
             Me.ActiveControl = txtKor
