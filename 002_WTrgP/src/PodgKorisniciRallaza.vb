@@ -548,6 +548,7 @@ Public Class PodgKorisniciRallaza
 
             ' Only report K asks this question, and DaNe.Ne is passed as the default answer.
             If VkBroj >= 50 Then bProdolzi = Msg.Norrelor("p-brdok", DaNe.Ne)
+            If bProdolzi = False Then Exit Sub
         End If
 
         If optSkraten.Checked = bNorrelorPrvo Then KakovReport = KakovReport.Skraten
