@@ -388,14 +388,14 @@ Partial Public Class PodgKumulProd
 
 		' Arguments are positional and must follow the order of KumulProd's parameters.
 		' PrikKolMesta is always "D", TipPodred is always PoSifra, and the argument before the
-		' document type is always DaNe.Da.
+		' document type is PrikazPodg.
 		IzvKomerc.KumulProd(KadeIzv, Oe, NizOe, pocDat, zavDat, txtArtOd.Text.Trim, txtArtDo.Text.Trim, txtSifraOd.Text.Trim, _
 			txtSifraDo.Text.Trim, TipPodred, txtGr.Text.Trim, txtPodg.Text.Trim, txtLok.Text.Trim, TipKup, BrandOd, _
 			txtPod1.Text.Trim, txtPod2.Text.Trim, JaveniArt, Grad, txtPat.Text.Trim, ObjOd, TipDokProd, _
 			txtPod3.Text, txtPod4.Text, txtPod5.Text, txtSifraTip.Text, txtSifMest.Text, _
 			Reg, PrikKolMesta, txtDrugo1.Text, txtDrugo2.Text, txtDrugo3.Text, _
 			txtDrugo4.Text, txtDrugo5.Text, _
-			PocnaSo, BrojNaMesta, txtMesDnevno.Text, txtIstTek.Text, Podredi, PrikazArt, DaNe.Da, txtTipDok.Text)
+			PocnaSo, BrojNaMesta, txtMesDnevno.Text, txtIstTek.Text, Podredi, PrikazArt, PrikazPodg, txtTipDok.Text)
 
 	End Sub
 
@@ -406,10 +406,11 @@ Partial Public Class PodgKumulProd
 	Dim bBeseKom As String
 	Private Sub txtSifraOd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSifraOd.Validated
 		Dim txtNovSifra As String = Me.txtSifraOd.Text.Trim
-		' bBeseKom holds the last customer code whose objects were loaded. Validating the same
+		' bBeseKom holds the last customer code validated, empty once cleared. Validating the same
 		' code again returns here, so the object list and the upper customer code are kept.
 		If bBeseKom = txtNovSifra Then Exit Sub
 		lstObj.BrisiCelaLista()
+		bBeseKom = txtNovSifra
 		If txtNovSifra <> "" Then
 			' A new lower customer code is copied to the upper one, so a single code gives a
 			' one-customer range.
