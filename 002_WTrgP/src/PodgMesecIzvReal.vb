@@ -248,6 +248,7 @@ Partial Public Class PodgMesecIzvReal
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         lstTipDokProd.CekirajPoZapameteno()
+        MyBase.OnPaint(e)
 
     End Sub
 
