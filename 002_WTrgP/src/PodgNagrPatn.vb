@@ -100,6 +100,7 @@ Public Class PodgNagrPatn
                 PrijaviSe = NajdiOperPoLogin(wLogin, wPass, wSifra_OE, wSifra_GOe)
             End If
         End If
+        frm.Dispose()
 
     End Function
 
