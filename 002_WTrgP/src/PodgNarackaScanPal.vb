@@ -708,11 +708,10 @@ Public Class PodgNarackaScanPal
             IndeksNar = -1
             Do While NarKomercReader.Read
 
-                IndeksNar = IndeksNar + 1
-                ReDim Preserve KoiNar(IndeksNar)
-                ' The element is added even when a key column is blank. Its fields then stay
-                ' Nothing, and the later loops still visit it.
+                ' An element is added only when all three key columns are filled in.
                 If ObjVoStr(NarKomercReader("Sifra_Oe")).Trim <> "" AndAlso ObjVoStr(NarKomercReader("Sifra_Nar")).Trim <> "" AndAlso ObjVoStr(NarKomercReader("Broj_Nar")).Trim <> "" Then
+                    IndeksNar = IndeksNar + 1
+                    ReDim Preserve KoiNar(IndeksNar)
                     KoiNar(IndeksNar).Sifra_Oe = ObjVoStr(NarKomercReader("Sifra_Oe"))
                     KoiNar(IndeksNar).Sifra_Nar = ObjVoStr(NarKomercReader("Sifra_Nar"))
                     KoiNar(IndeksNar).Broj_Nar = ObjVoStr(NarKomercReader("Broj_Nar"))
@@ -810,10 +809,9 @@ Public Class PodgNarackaScanPal
                         .CommandType = CommandType.StoredProcedure
                         .CommandText = "sp_VratiLokacii"
                         .Parameters.Clear()
-                        ' Convert.ToInt16 throws on non-numeric text or values above 32767. The
-                        ' date path uses ObjVoInt instead.
-                        .Parameters.Add(New SqlClient.SqlParameter("@Sifra_OE", Convert.ToInt16(Me.txtOrgEd.Text.Trim)))
-                        .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Nar", Convert.ToInt16(Me.txtSifraNarac.Text.Trim)))
+                        ' The unit and type are converted with ObjVoInt, as on the date path.
+                        .Parameters.Add(New SqlClient.SqlParameter("@Sifra_OE", ObjVoInt(Me.txtOrgEd.Text.Trim)))
+                        .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Nar", ObjVoInt(Me.txtSifraNarac.Text.Trim)))
                         .Parameters.Add(New SqlClient.SqlParameter("@Broj_Nar", strDoBroj))
                         If txtLok.Text = "" Then
                             .Parameters.Add(New SqlClient.SqlParameter("@Lokacija", DBNull.Value))
@@ -975,12 +973,18 @@ Public Class PodgNarackaScanPal
                                 IzvMater.Naracka(Me.KadeIzv, Me.txtOrgEd.Text, Me.txtSifraNarac.Text, sVRKP, SoLokFlag, txtLok.Text.Trim, DaliPecSoVredn, DaliPrikSlika, DaliDelArtGr, TipObrazec.Nisto)
 
                             End If
+                            If SakaPrekin() Then
+                                Exit Sub
+                            End If
                         Next
                     Else
                         ' In date mode every selected order is printed as a plain order, whatever
                         ' the offer and loading-list options say.
                         For i = 0 To UBound(KoiNar)
                             IzvMater.Naracka(Me.KadeIzv, KoiNar(i).Sifra_Oe, KoiNar(i).Sifra_Nar, KoiNar(i).Broj_Nar, SoLokFlag, txtLok.Text, DaliPecSoVredn, DaliPrikSlika, DaliDelArtGr, TipObrazec.Nisto)
+                            If SakaPrekin() Then
+                                Exit Sub
+                            End If
                         Next
 
                     End If
@@ -991,15 +995,21 @@ Public Class PodgNarackaScanPal
                             ' The numbered path takes the unit and type from the form and the
                             ' number and location from the list.
                             IzvMater.Naracka(Me.KadeIzv, Me.txtOrgEd.Text, Me.txtSifraNarac.Text, KoiNarSoLok(ii).Br_Nar, SoLokFlag, KoiNarSoLok(ii).Lokacija, DaliPecSoVredn, DaliPrikSlika, DaliDelArtGr, TipObrazec.Nisto)
+                            If SakaPrekin() Then
+                                Exit Sub
+                            End If
                         Next
                     Else
                         For i = 0 To UBound(KoiNarSoLok)
                             IzvMater.Naracka(Me.KadeIzv, KoiNarSoLok(i).Sif_Oe, KoiNarSoLok(i).Sif_Nar, KoiNarSoLok(i).Br_Nar, SoLokFlag, KoiNarSoLok(i).Lokacija, DaliPecSoVredn, DaliPrikSlika, DaliDelArtGr, TipObrazec.Nisto)
+                            If SakaPrekin() Then
+                                Exit Sub
+                            End If
                         Next
                     End If
 
                 End If
-                ' Interruption is checked once, after the whole batch of orders.
+                ' Interruption is checked after each order and again after the whole batch.
                 If SakaPrekin() Then
                     Exit Sub
                 End If
