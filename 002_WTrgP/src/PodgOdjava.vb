@@ -631,6 +631,9 @@ Public Class PodgOdjava
 
         If txtOrgEd.Text.Trim <> "" Then
             txtGOrgEd.Text = ""
+            chPoOrgEd.Visible = False
+            chPoOrgEd.Checked = False
+            chDozvArt.Visible = Not chKarticki.Checked
             lblAktArt.Visible = True
             txtAktArt.Visible = True
             lblDodAktArt.Visible = True
