@@ -39,7 +39,6 @@ Public Class PodgObrtZaliha
         NovContainer(pnlDesen)
         NovBezGroup()
         NadoluTekMe(0.01)
-        DodPoleOpisMe("zbbrand", 6, lblSifZbiren, txtSifZbiren, lblImeSifZbiren, 10)
         DodPoleOpisMe("Grupa", 6, lblGr, txtGr, lblImeGr, 10)
         DodPoleOpisMe(AltIm.NajdiOpcImeMaska("Podgrupa"), 6, lblPodg, txtPodg, lblImePodg, 10)
         DodPoleMe("Lokacija", 10, lblLok, txtLok)
