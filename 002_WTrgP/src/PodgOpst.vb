@@ -539,10 +539,22 @@ Partial Public Class PodgOpst
         cmd.TabIndex = MojTabIndex
         cmd.BackColor = Color.FromArgb(189, 189, 214)
         cmd.FlatStyle = FlatStyle.Popup
-        cmd.Image = Image.FromFile(KojaSlika)
+        Using slika As Image = Image.FromFile(KojaSlika)
+            cmd.Image = New Bitmap(slika)
+        End Using
+        AddHandler cmd.Disposed, AddressOf OslobodiSlika
         cmd.ImageAlign = ContentAlignment.BottomRight
         cmd.TextAlign = ContentAlignment.BottomLeft
         cmd.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
+    End Sub
+
+    Private Sub OslobodiSlika(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim cmd As Button = CType(sender, Button)
+        If cmd.Image IsNot Nothing Then
+            Dim slika As Image = cmd.Image
+            cmd.Image = Nothing
+            slika.Dispose()
+        End If
     End Sub
 
     Private Sub cmdPrikazi_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrikazi.Click
@@ -600,7 +612,7 @@ Partial Public Class PodgOpst
                 Call IzleziOdPole()
                 ' Focus is moved to cmdPrikazi first so the field being edited is left before the
                 ' run.
-                Me.CistoIzvrsiPrikaz(True, SpecFormatPrikaz.Neutralen)
+                If PocnaPecatenje = False Then Me.CistoIzvrsiPrikaz(True, SpecFormatPrikaz.Neutralen)
                 e.Handled = True
             ElseIf e.KeyCode = Keys.Up Then
                 If MozePreviewNavig() = False Then
