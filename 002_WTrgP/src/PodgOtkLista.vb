@@ -273,10 +273,12 @@ Public Class PodgOtkLista
             End With
 
             adaper.SelectCommand = komanda
-            ' Any error from this fill is swallowed, and the export carries on.
+            ' An error from this fill ends the export and is passed to the caller.
             adaper.Fill(dsCsv)
 
         Catch ex As Exception
+            dsCsv.Reset()
+            Throw
         End Try
 
         ' This fill executes the procedure again, outside any handler, so an error here ends the
@@ -301,6 +303,8 @@ Public Class PodgOtkLista
 
         Catch ex As Exception
             Application.DoEvents()
+            dsCsv.Reset()
+            Throw
         End Try
 
     End Sub
@@ -341,7 +345,7 @@ Public Class PodgOtkLista
                     ' the separator
                     For col = 0 To .Tables(i).Columns.Count - 1
                         ' Add a separator if needed
-                        If outstr.Length > 0 Then outstr = outstr & mseparator
+                        If col > 0 Then outstr = outstr & mseparator
                         ' A null column adds nothing, but the separator is still written, so later
                         ' columns keep their positions.
                         If row(col) IsNot DBNull.Value Then
