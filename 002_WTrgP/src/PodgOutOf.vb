@@ -321,7 +321,7 @@ Public Class PodgOutOf
         ' The report call gets the raw date text and the unit code trimmed, while the other codes
         ' go as typed.
         IzvKomerc.OutOf(KadeIzv, txtOrgEd.Text.Trim, txtGOrgEd.Text, txtOd.Text, txtDo.Text, txtArtOd.Text, _
-                                 txtArtDo.Text, txtKom.Text, txtGr.Text, "", txtLok.Text, txtBrandOd.Text, _
+                                 txtArtDo.Text, txtKom.Text, txtGr.Text, txtPodg.Text, txtLok.Text, txtBrandOd.Text, _
                                  txtZbBrand.Text, txtDrugo1.Text, txtDrugo2.Text, txtDrugo3.Text, _
                                  txtDrugo4.Text, txtDrugo5.Text)
     End Sub
