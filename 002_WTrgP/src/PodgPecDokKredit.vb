@@ -124,6 +124,9 @@ Partial Public Class PodgPecDokKredit
             Exit Sub
         End If
 
+        Dim BrKreditPrv As String = txtBrKredit.Text.Trim
+        If BrKreditPrv = "" Then BrKreditPrv = txtBrKreditDo.Text.Trim
+
         ' za da moze blanko
         If txtBrKreditDo.Text.Trim = "" Then
             ' Only the first number was given, so exactly one credit is printed.
@@ -132,7 +135,7 @@ Partial Public Class PodgPecDokKredit
             ' Count of credits with both ends included: from 10 to 14 gives 14 - 10 + 1 = 5. A
             ' "to" below "from" gives zero or less, and the loop then prints nothing.
             BrKreditOd = Konv.TxtVoInt(txtBrKreditDo.Text.Trim) - _
-                Konv.TxtVoInt(txtBrKredit.Text.Trim) + 1
+                Konv.TxtVoInt(BrKreditPrv) + 1
         End If
 
         If optIsprKom.Checked = Zakruzi Then
@@ -146,7 +149,7 @@ Partial Public Class PodgPecDokKredit
         For iBrKredit = 0 To BrKreditOd - 1
             ' Each credit number is the first number plus the loop offset, turned back into text
             ' for the print call.
-            BrKred = Convert.ToString(Konv.TxtVoInt(txtBrKredit.Text.Trim) + iBrKredit)
+            BrKred = Convert.ToString(Konv.TxtVoInt(BrKreditPrv) + iBrKredit)
 
             ' Only the reminder takes the calculation date, and that field is visible only while
             ' the reminder option is selected.
