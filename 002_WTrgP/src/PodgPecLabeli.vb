@@ -709,7 +709,7 @@ Public Class PodgPecLabeli
 
         chPoIzbor.Text = resTek.GetStrRob("p-po_izbor")
 
-        chPecCeni.Checked = True
+        chPecCeni.Checked = (KojaFirma <> "CALNOREL")
         chPecBarKod.Checked = True
         chPecIme.Checked = True
 
@@ -1097,6 +1097,10 @@ Public Class PodgPecLabeli
             ' Drops the trailing comma. For example, with the first and third boxes ticked and
             ' texts A and C, buk goes from "'A','C'," to "'A','C'". This needs at least one of the
             ' three boxes ticked, and opt902 is ticked on load.
+            If buk = "" Then
+                PecEtik.bTestEtiketa = DaNe.Ne
+                Exit Sub
+            End If
             buk = buk.Remove(Len(buk) - 1, 1)
 
             aa = txtBrDok.Text
@@ -1193,11 +1197,12 @@ Public Class PodgPecLabeli
 
                         If (j - lk) > 100 Then
                             If Not Msg.Norrelor("pec-etik", "", DaNe.Da) Then
-                                ' Leaving here skips the reset of PecEtik.bTestEtiketa at the end
-                                ' of the method.
+                                ' PecEtik.bTestEtiketa is reset before leaving here.
+                                PecEtik.bTestEtiketa = DaNe.Ne
                                 Exit Sub
                             End If
                         ElseIf (j - lk) < 0 Then
+                            PecEtik.bTestEtiketa = DaNe.Ne
                             Exit Sub
                         End If
 
@@ -1334,12 +1339,12 @@ Public Class PodgPecLabeli
 
         ' BrojNaRedici counts the grid rows, but Pole takes a 1-based row index, hence tekpole +
         ' 1.
+        KojTekstEtiketa = New TxtEtik() {}
         maxpole = lstArt.BrojNaRedici - 1
 
         If maxpole >= 0 Then
-            ' d3 starts at -1, so the first label goes to index 0. Because d3 restarts on every
-            ' call, the first ReDim Preserve cuts the array back to one element. A second run
-            ' therefore rebuilds it from index 0.
+            ' d3 starts at -1, so the first label goes to index 0. The array is cleared at the
+            ' start of every call, so a second run rebuilds it from index 0.
             d3 = -1
             powpole = -1
             For tekpole = 0 To maxpole
