@@ -18,6 +18,8 @@ Public Class PodgPecSpecDok
         GreskaProv.ContainerControl = Me
         Dim fontMnogGolemNum As New Font(TekProm.fontTekNum, 10)
         Dim fontMnogGolemTxt As New Font(TekProm.fontTek, 10)
+        fontMnogGolemNum.Dispose()
+        fontMnogGolemTxt.Dispose()
 
         '--- Opsta postavka ---
         OpstiPodatociForma("meni-kart_art", 380, TekProm.fontTekNum, 9, 880)
