@@ -76,7 +76,6 @@ Public Class PodgPlanPvoIsporaka
         NovContainer(pnlDesen)
         NovBezGroup()
         NadoluTekMe(0.01F)
-        DodPoleOpisMe("m-dobavuvac", 6, lblDob, txtDob, lblImeDob, 10)
         ZavrsiNovBezGroup()
         DefContainer()
     End Sub
