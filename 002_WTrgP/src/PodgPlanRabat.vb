@@ -163,7 +163,7 @@ Public Class PodgPlanRabat
 
 
       ''''' Izvestaj
-      IzvPlan.PreglPlanRabat(KadeIzv, Convert.ToInt32(txtGodina.Text), txtImePlan.Text, scNizaOrg, sPGrupa, sGrupa, "", SBrand, Sifrata1, txtArtOd.Text, txtArtDo.Text, txtDatOd.Value, txtDatDo.Value)
+      IzvPlan.PreglPlanRabat(KadeIzv, Konv.TxtVoInt(txtGodina.Text), txtImePlan.Text, scNizaOrg, sPGrupa, sGrupa, "", SBrand, Sifrata1, txtArtOd.Text, txtArtDo.Text, txtDatOd.Value, txtDatDo.Value)
    End Sub
 
     Private Sub lstOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstOrgEd.Validated
