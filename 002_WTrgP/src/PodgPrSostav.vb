@@ -166,9 +166,10 @@ Public Class PodgPrSostav
         With grboxOpt
             .Top = .Top - 230
         End With
-        ' txtOd_ValueChanged unchecks chSite, and chSite was checked a few lines above; if
-        ' this assignment raises ValueChanged, the all-dates default is undone.
+        ' txtOd_ValueChanged unchecks chSite, and chSite was checked a few lines above; it is
+        ' checked again after this assignment so the all-dates default is kept.
         txtOd.Value = DatVre.PrvDatumGod(Now)
+        chSite.Checked = True
         chStavki.Checked = True
         optOptZalOe.Checked = True
 
