@@ -209,6 +209,8 @@ Public Class PodgPregKomint
     Private Sub DodajHandleri()
         AddHandler txtSifKom.Enter, AddressOf Pole_Enter1
         AddHandler txtObj.Enter, AddressOf Pole_Enter1
+        AddHandler txtSifKom.Leave, AddressOf Pole_Enter
+        AddHandler txtObj.Leave, AddressOf Pole_Enter
     End Sub
 
     Private Sub Pole_Enter(ByVal sender As Object, ByVal e As EventArgs)
@@ -220,8 +222,8 @@ Public Class PodgPregKomint
 
     End Sub
     ''' <summary>
-    ''' Returns False once a grid code or object field has been entered, since Pole_Enter1 sets the
-    ''' flag.
+    ''' Returns False while a grid code or object field is active, since Pole_Enter1 sets the
+    ''' flag on enter and Pole_Enter clears it on leave.
     ''' </summary>
     Protected Overrides Function MozePreviewNavig() As Boolean
         If bGridAktiven Then
@@ -545,8 +547,8 @@ Public Class PodgPregKomint
             End If
 
         Else
-            LeftMargin = txtLMarg.Text
-            BrEtik = txtBrEtik.Text
+            LeftMargin = Konv.ObjVoInt(txtLMarg.Text)
+            BrEtik = Konv.ObjVoInt(txtBrEtik.Text)
             ' The starting label must fit on one sheet. With 24 labels per sheet, 24 passes and 25
             ' is refused.
             If Konv.ObjVoInt(txtOdEtikBr.Text) > MaxBrEtik Then
@@ -767,8 +769,8 @@ Public Class PodgPregKomint
             lblPodr.Visible = True
             lstPodr.Visible = True
             chSamoAkt.Visible = True
-            lblDatum.Visible = True
-            txtDatum.Visible = True
+            lblDatum.Visible = chSamoAkt.Checked
+            txtDatum.Visible = chSamoAkt.Checked
             lblOd.Visible = False
             txtOd.Visible = False
             txtDo.Visible = False
