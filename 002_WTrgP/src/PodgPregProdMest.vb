@@ -481,10 +481,10 @@ Public Class PodgPregProdMest
         sTek = txtKom.Text.Trim
 
         ' bBeseKom holds the last customer the object list was loaded for, so the list is rebuilt
-        ' only when the code changes. Clearing the code empties the list but leaves bBeseKom
-        ' unchanged.
+        ' only when the code changes. Clearing the code empties the list and resets bBeseKom.
         If bBeseKom <> sTek Then
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             If sTek <> "" Then
                 txtKom.Text = sTek
                 UnvKomObj.KomObjZemi(sTek, lstObj)
