@@ -262,6 +262,7 @@ Public Class PodgPregZalStil
         ImportOKO.ShowDialog()
 
         dd1 = ImportOKO.VratiData
+        ImportOKO.Dispose()
 
         If dd1 Is Nothing OrElse dd1.Tables Is Nothing OrElse dd1.Tables.Count <= 0 Then Return
 
@@ -326,6 +327,7 @@ Public Class PodgPregZalStil
         btnOpasPromCena.Enabled = False
         Dim oc As New ObrPromCStil("a-prom-cena-stil", txtStilTXT.Text.Trim)
         oc.ShowDialog()
+        oc.Dispose()
         btnOpasPromCena.Enabled = True
 
     End Sub
@@ -346,6 +348,7 @@ Public Class PodgPregZalStil
             ImportOKO.ShowDialog()
 
             dd1 = ImportOKO.VratiData
+            ImportOKO.Dispose()
 
             If dd1 Is Nothing OrElse dd1.Tables Is Nothing OrElse dd1.Tables.Count <= 0 Then Return
 
