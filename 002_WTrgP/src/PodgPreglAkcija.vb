@@ -58,8 +58,8 @@ Partial Public Class PodgPreglAkcija
     End Sub
     Protected Overrides Sub DrugoLoad()
 
-        ' An empty KojIzv puts the cursor in txtGOrgEd1; any other value puts it in txtOd.
-        If sKojIzv = "" Then ' Ako ne doagja od poggroups 
+        ' An empty KojIzv puts the cursor in txtGOrgEd1 when it is on the form; otherwise it goes to txtOd.
+        If sKojIzv = "" AndAlso Me.Contains(txtGOrgEd1) Then ' Ako ne doagja od poggroups 
             Me.ActiveControl = txtGOrgEd1
         Else
             Me.ActiveControl = txtOd
