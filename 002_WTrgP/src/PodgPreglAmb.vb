@@ -417,9 +417,10 @@ Public Class PodgPreglAmb
         If sKojIzv = "AKART" OrElse sKojIzv = "KAKOM" Then
             Dim Kom As String = Me.txtKom.Text
             ' The objects are reloaded only when the code differs from the last one loaded. A
-            ' blank code just empties the list and leaves bBeseKom unchanged.
+            ' blank code just empties the list and stores the blank code in bBeseKom.
             If bBeseKom <> Kom Then
                 Me.lstObj.BrisiCelaLista()
+                bBeseKom = Kom
                 If Kom <> "" Then
                     txtKom.Text = Kom : UnvKomObj.KomObjZemi(Kom, lstObj)
                     bBeseKom = Me.txtKom.Text
