@@ -256,7 +256,7 @@ Partial Public Class PodgPreglNalog
             DaliDaSePecatiStandard = DaNe.Da
         End If
 
-        If chStrana.Checked = True Then
+        If chStrana.Checked = True AndAlso (chPoOrgEd.Checked OrElse chPoOrgEdPrima.Checked) Then
             DaliPecatiPeolaStrana = DaNe.Da
         End If
 
