@@ -139,9 +139,9 @@ Public Class PodgPreglServis
         chOtvoreni.Text = resTek.GetStrRob("p-otvoreni")
         chZavrseniNezatv.Text = resTek.GetStrRob("zavrseni-nezatv")
         chZavrseniNezatv.Width += 40
+        txtOd.Value = PrvDatumGod(Now)
         chSite.Checked = True
         chSite.Text = resTek.GetStrRob("p-check")
-        txtOd.Value = PrvDatumGod(Now)
 
         IminjataPostavi()
         txtArt.VoForma = Me
