@@ -208,6 +208,7 @@ Public Class PodgPresmQualerexKart
         End With
 
         rdrBaza = CmdTrans.ExecuteReader
+        Try
 
         StavSedTab = BaraSe
         StavSedBSt = -1
@@ -244,6 +245,10 @@ Public Class PodgPresmQualerexKart
             Loop
             .Close()
         End With
+        Finally
+            rdrBaza.Close()
+            CmdTrans.Dispose()
+        End Try
 
         ' Shrinks the buffer to the rows actually read. With no rows this gives an empty array,
         ' the grouping loop is skipped, and nothing is saved or printed.
