@@ -199,6 +199,7 @@ Partial Public Class PodgProd
             DodPoleOpisMe(AltIm.NajdiOpcImeMaska("p-pod_art3"), 4, lblDr3, txtDrugo3, lblImeDr3, 15)
             DodPoleOpisMe(AltIm.NajdiOpcImeMaska("p-pod_art4"), 4, lblDr4, txtDrugo4, lblImeDr4, 15)
             DodPoleOpisMe(AltIm.NajdiOpcImeMaska("p-pod_art5"), 4, lblDr5, txtDrugo5, lblImeDr5, 15)
+            ZavrsiNovBezGroup()
 
             NovTabEden("meni-TD", MojTabTipDokProd, MojTabCel)
             NovContainer(MojTabTipDokProd)
@@ -314,13 +315,13 @@ Partial Public Class PodgProd
         Me.ActiveControl = lstOrgEd
         chSite.Text = resTek.GetStrRob("p-check")
         lblch.Top = chSite.Top
+        txtDatOd.Value = PrvDatumGod(Now)
         ' Every kind except abc starts with all dates selected.
         If sKojIzv <> "abc" Then
             chSite.Checked = True
         End If
         chVklOProd.Text = resTek.GetStrRob("p-vkl_nulaprod")
         chVklOProd.Checked = True
-        txtDatOd.Value = PrvDatumGod(Now)
         txtDatNabOd.Value = PrvDatumGod(Now)
         chSiteNab.Text = resTek.GetStrRob("p-check")
         ' This is set after txtDatNabOd is assigned. A ValueChanged raised by that assignment
