@@ -556,7 +556,7 @@ Public Class PodgProdGrpBy
         End If
 
         If InStr(KoiPrik, "T") > 0 Then
-            lstPrikazi.SetItemChecked(3, True)
+            lstPrikazi.SetItemChecked(lstPrikazi.Items.Count - 1, True)
         End If
 
     End Sub
