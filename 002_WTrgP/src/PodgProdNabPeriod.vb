@@ -162,6 +162,7 @@ Partial Public Class PodgProdNabPeriod
         txtOd.Name = "dtOd"
         txtDo.Name = "dtDo"
 
+        txtDrugo1.Name = "tDrugo1"
         txtDrugo2.Name = "tDrugo2"
         txtDrugo3.Name = "tDrugo3"
         txtDrugo4.Name = "tDrugo4"
@@ -169,7 +170,7 @@ Partial Public Class PodgProdNabPeriod
         txtKom.Name = "tKom"
         txtGr.Name = "tGr"
         txtPodg.Name = "tPodg"
-        txtLok.Name = "tLok"
+        txtSifZbiren.Name = "tSifZbiren"
         txtBrandOd.Name = "tBrandOd"
 
         lstPodr.Name = "olbPodr"
