@@ -370,7 +370,7 @@ Public Class PodgProdObjPoMes
             If GrOrgObj.Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, GreskiZaPostapkata2) = True Then
                 GrupaOrgEd = GrOrgObj.DajNizaOrgEd
             End If
-            NazivFirma = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            NazivFirma = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             OrgEd = ""
         Else
             OrgEd = ""
@@ -672,7 +672,7 @@ Public Class PodgProdObjPoMes
     Private Sub MojTabParalBaza_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MojTabParalBaza.Paint
         Dim Poz As Integer
         Dim Kolk As Integer
-        ' Re-checks, on each repaint, the positions saved at the last Leave of the tab. The saved
+        ' Re-checks, on the first repaint after returning, the positions saved at the last Leave of the tab. The saved
         ' values are list positions, so they only match while lstFirParal keeps the same items in
         ' the same order.
         If KoiPrik.Trim <> "" Then
@@ -681,6 +681,7 @@ Public Class PodgProdObjPoMes
             For Poz = 0 To Kolk
                 lstFirParal.SetItemChecked(Konv.ObjVoInt(Lista(Poz)), True)
             Next
+            KoiPrik = ""
         End If
 
     End Sub
