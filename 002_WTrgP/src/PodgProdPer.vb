@@ -190,10 +190,14 @@ Public Class PodgProdPer
             '--- Zosto treba da go najde koj tip na sifarnik i dali ke go dodade prefixot
             '   ne e netocno toa, de e odvoeno
             With gorgEd
-                ' If the group cannot be loaded, sOrgEdIzbrana stays Nothing and the report runs
-                ' with no unit filter value.
+                ' If the group cannot be loaded, the field is marked and the report does not run.
                 If .Podigni(Me.txtGOrgEd.Text, PodigniOpcii.Postoecki, gJavnoPredupreduvanje) = Sostoj Then
+                    GreskaProv.SetError(Me.txtGOrgEd, "")
                     sOrgEdIzbrana = .DajNizaOrgEd
+                Else
+                    GreskaProv.SetError(Me.txtGOrgEd, Me.lblGOrgEd.Text)
+                    Me.ActiveControl = Me.txtGOrgEd
+                    Exit Sub
                 End If
             End With
 
@@ -230,11 +234,13 @@ Public Class PodgProdPer
     Private Sub txtOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOrgEd.Validated
         If Me.txtOrgEd.Text.Trim <> "" Then
             Me.txtGOrgEd.Text = ""
+            GreskaProv.SetError(Me.txtGOrgEd, "")
             Me.lstOrgEd.Decekiraj()
         End If
     End Sub
 
     Private Sub txtGOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtGOrgEd.Validated
+        GreskaProv.SetError(Me.txtGOrgEd, "")
         If Me.txtGOrgEd.Text.Trim <> "" Then
             Me.txtOrgEd.Text = ""
             Me.lstOrgEd.Decekiraj()
@@ -248,6 +254,7 @@ Public Class PodgProdPer
         Dim Vistina As Boolean = True
         If Me.lstOrgEd.DaliECekirano = Vistina Then
             Me.txtGOrgEd.Text = ""
+            GreskaProv.SetError(Me.txtGOrgEd, "")
             Me.txtOrgEd.Text = ""
         End If
 
