@@ -889,10 +889,13 @@ Partial Public Class PodgProdPoGodMesPatKup
     ''' <summary>
     ''' Puts back the measure checks saved in KoiPrik each time the first tab repaints. It only ever
     ''' checks items and never unchecks them. The indices 0 to 8 follow the order in which
-    ''' PopolniLista adds the items, so reordering that list means changing these indices too.
+    ''' PopolniLista adds the items, and those after V move down by one when V is left out, so
+    ''' reordering that list means changing these indices too.
     ''' Matching with InStr works because every code is a single, distinct letter.
     ''' </summary>
     Private Sub MojTabOsnoven_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MojTabOsnoven.Paint
+        Dim BezV As Integer = 0
+        If PrikVredn = "N" AndAlso MeniPC = "WRG" Then BezV = 1
         If InStr(KoiPrik, "K") > 0 Then
             lstPrikazi.SetItemChecked(0, True)
         End If
@@ -903,22 +906,22 @@ Partial Public Class PodgProdPoGodMesPatKup
             lstPrikazi.SetItemChecked(2, True)
         End If
         If InStr(KoiPrik, "B") > 0 Then
-            lstPrikazi.SetItemChecked(3, True)
+            lstPrikazi.SetItemChecked(3 - BezV, True)
         End If
         If InStr(KoiPrik, "T") > 0 Then
-            lstPrikazi.SetItemChecked(4, True)
+            lstPrikazi.SetItemChecked(4 - BezV, True)
         End If
         If InStr(KoiPrik, "L") > 0 Then
-            lstPrikazi.SetItemChecked(5, True)
+            lstPrikazi.SetItemChecked(5 - BezV, True)
         End If
         If InStr(KoiPrik, "O") > 0 Then
-            lstPrikazi.SetItemChecked(6, True)
+            lstPrikazi.SetItemChecked(6 - BezV, True)
         End If
         If InStr(KoiPrik, "F") > 0 Then
-            lstPrikazi.SetItemChecked(7, True)
+            lstPrikazi.SetItemChecked(7 - BezV, True)
         End If
         If InStr(KoiPrik, "P") > 0 Then
-            lstPrikazi.SetItemChecked(8, True)
+            lstPrikazi.SetItemChecked(8 - BezV, True)
         End If
     End Sub
 
