@@ -312,11 +312,11 @@ Partial Public Class PodgProdPoGrPodg
 	End Sub
 	
 	''' <summary>
-	''' Choosing from the list clears both text boxes only when a group was entered.
+	''' Choosing from the list clears both text boxes when units are ticked or a group was entered.
 	''' </summary>
 	Private Sub lstOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstOrgEd.Validated
 		
-		If txtGOrgEd.Text <> "" Then
+		If txtGOrgEd.Text <> "" Or lstOrgEd.DaliECekirano = True Then
 			txtGOrgEd.Text = ""
 			txtOrgEd.Text = ""
 		End If
