@@ -97,7 +97,7 @@ Partial Public Class PodgProdPoObj
         DodPoleOpis(AltIm.NajdiOpcImeMaska("p-pod_art4"), 4, lblDr4, txtDrugo4, lblImeDr4, 15)
         DodPoleOpis(AltIm.NajdiOpcImeMaska("p-pod_art5"), 4, lblDr5, txtDrugo5, lblImeDr5, 15)
         ZavrsiGroup(390)
-        If sKojIzv = "Obj" Then
+        If sKojIzv <> "Obj" Then
             NovGroup(grboxPodKom, pnlDesen, "p-pod_kom")
             DodPoleOpis(AltIm.NajdiOpcImeMaska("meni-kdr1"), 4, lblPod1, txtPod1, lblImePod1, 10)
             DodPoleOpis(AltIm.NajdiOpcImeMaska("meni-kdr2"), 4, lblPod2, txtPod2, lblImePod2, 10)
@@ -194,7 +194,7 @@ Partial Public Class PodgProdPoObj
                     sNizaOrgEd = .DajNizaOrgEd
                 End If
             End With
-            sGrOrgEd = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            sGrOrgEd = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             sOrgEd = ""
         Else
             sOrgEd = "" : sNizaOrgEd = lstOrgEd.DajCekirani()
