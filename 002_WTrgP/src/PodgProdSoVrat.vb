@@ -677,13 +677,16 @@ Public Class PodgProdSoVrat
 			If Me.IspolniObjSporedKomint(Me.txtSifraOd.Text.Trim) = VrakjajBroj Then
 				Me.lstObj.Visible = True
 				Me.lblSifra_Obj.Visible = True
+				Me.chSiteObj.Visible = True
 			Else
 				Me.lstObj.Visible = False
 				Me.lblSifra_Obj.Visible = False
+				Me.chSiteObj.Visible = False
 			End If
 		Else
 			Me.lstObj.Visible = False
 			Me.lblSifra_Obj.Visible = False
+			Me.chSiteObj.Visible = False
 		End If
 	End Sub
 
