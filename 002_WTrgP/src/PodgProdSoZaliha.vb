@@ -204,6 +204,7 @@ Public Class PodgProdSoZaliha
         DodPoleOpisMe("Grupa", 6, lblGr, txtGr, lblImeGr, 10)
         DodPoleOpisMe(AltIm.NajdiOpcImeMaska("Podgrupa"), 6, lblPodg, txtPodg, lblImePodg, 10)
         DodPoleMe("Lokacija", 10, lblLok, txtLok)
+        DodPoleMe("prazen", 16, lblPocnuvaSo, chPocnuvaSo)
         DodPoleOpisMe("prazen", 4, lblSifraTip, txtSifraTip, lblImeSifraTip, 10)
         DodPoleOpisMe(AltIm.NajdiOpcImeMaska("p-komerc"), 6, lblPatnik, txtPat, lblImePat, 10)
         DodPoleOpisMe("prazen", 2, lblIstTek, txtIstTek, lblOpisIstTek, 10)
@@ -513,10 +514,10 @@ Public Class PodgProdSoZaliha
         Dim sifraPoOd As String = txtSifraOd.Text
         If bBeseKom <> sifraPoOd Then
             lstObj.BrisiCelaLista()
+            bBeseKom = sifraPoOd
             If sifraPoOd <> "" Then
                 txtSifraDo.Text = sifraPoOd
                 UnvKomObj.KomObjZemi(sifraPoOd, lstObj)
-                bBeseKom = txtSifraOd.Text
             End If
         End If
     End Sub
