@@ -254,7 +254,7 @@ Public Class PodgProdSporedba
 		lblOpisIstTek.Text = resTek.GetStrRob("p-ist_tek")
 		optZArt.Checked = True
 		
-		If TekParam.KojaFirma <> "ELBELIA" AndAlso TekParam.FirmaRPT.Trim <> "SOLLALOR" Then
+		If TekParam.KojaFirma.Trim <> "ELBELIA" AndAlso TekParam.FirmaRPT.Trim <> "SOLLALOR" Then
 			' Only in the short layout do the two groups share a tab. The grouping box is placed 5
 			' pixels to the right of the measure box, at the same top.
 			grboxGrpBy.Left = grboxOpt.Left + grboxOpt.Width + 5
