@@ -104,6 +104,7 @@ Public Class PodgProdVrat
         ' Reload sites only when the code differs from the one last loaded.
         If sKojIzv <> "NAPL" AndAlso bBeseKom <> sSifKomInt Then
             lstObj.BrisiCelaLista()
+            bBeseKom = sSifKomInt
             If sSifKomInt <> "" Then
                 txtSifraDo.Text = sSifKomInt
                 UnvKomObj.KomObjZemi(sSifKomInt, lstObj)
