@@ -350,8 +350,8 @@ Public Class PodgProdVratZito
             Msg.Por("VnOrgEd") : Exit Sub
         End If
 
-        ' chKolicRazlO keeps its value while hidden. It starts checked and is cleared only
-        ' when optPoArtPoKup is deselected. So other options may still send KolProd = Da,
+        ' chKolicRazlO keeps its value while hidden. It starts checked and is checked again
+        ' when optPoArtPoKup is deselected. So other options send KolProd = Da,
         ' except optPoArt, which forces Ne below.
         If chKolicRazlO.Checked = False Then KolProd = DaNe.Ne
         ' Only optProizVrat uses a single day: both dates become txtOd and chSite is ignored.
@@ -434,7 +434,7 @@ Public Class PodgProdVratZito
             chKolicRazlO.Visible = True
             chKolicRazlO.Checked = True
         Else
-            chKolicRazlO.Checked = False
+            chKolicRazlO.Checked = True
             chKolicRazlO.Visible = False
         End If
     End Sub
