@@ -665,7 +665,7 @@ Partial Public Class PodgPromArtTez
                 optAltKolic.Checked = False
                 optAltKolic.Visible = False
 
-                chNabCeni.Visible = True
+                chNabCeni.Visible = TekKorisnik.ProvPrivKoncept(Korisnik.PrivKoncept.NabavniCeni) <> "N"
             End If
         End If
     End Sub
@@ -736,7 +736,7 @@ Partial Public Class PodgPromArtTez
             chSoDanok.Visible = True
             chVred.Visible = True
             chRazlCena.Visible = True
-            chNabCeni.Visible = True
+            chNabCeni.Visible = TekKorisnik.ProvPrivKoncept(Korisnik.PrivKoncept.NabavniCeni) <> "N"
             chPrikCena.Visible = True
             If txtGOrgEd.Text <> "" Then chSoPodZbirovi.Visible = True
             grboxKont.Visible = True
