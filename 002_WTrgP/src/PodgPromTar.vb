@@ -310,9 +310,9 @@ Public Class PodgPromTar
         End If
 
         DanokEvidNaVl = DaNe.Da
-        ' Only an exact "V" selects the input ledger; any other value gives output. The Validated
-        ' handler upper-cases the field first.
-        If txtKniga.Text = "V" Then
+        ' Only "V", ignoring surrounding spaces, selects the input ledger; any other value gives
+        ' output. The Validated handler upper-cases the field first.
+        If txtKniga.Text.Trim = "V" Then
             VlezIzlPromTar = VlezIzlez.Vlez
         End If
 
@@ -462,7 +462,7 @@ Public Class PodgPromTar
             chSubRPod1.Checked = False
             chSubRPod1.Visible = False
         Else
-            chSubRPod1.Visible = True
+            chSubRPod1.Visible = (txtKniga.Text.Trim <> "V")
         End If
     End Sub
 
