@@ -518,6 +518,7 @@ Public Class PodgPrometDM5
         Else
             lstTipDokProd.CekirajPoZapameteno()
         End If
+        MyBase.OnPaint(e)
     End Sub
 
     ''' <summary>
