@@ -199,7 +199,11 @@ Partial Public Class PodgRabFisc
     End Sub
 
     Protected Overrides Sub NaknPoPotv()
-        Me.ActiveControl = cmdKontrolenIzvestaj
+        If Zemi.FiscPrn = "D" Then
+            Me.ActiveControl = cmdKraj
+        Else
+            Me.ActiveControl = cmdKontrolenIzvestaj
+        End If
     End Sub
 
     Protected Overrides Function TocnaVisina() As Integer
