@@ -68,7 +68,7 @@ Public Class PodgRabNalPPFazi
             End With
 
 
-            Dim frm As New frmSelektRabNalGen(cmd, "", "")
+            Using frm As New frmSelektRabNalGen(cmd, "", "")
             frm.ShowDialog()
             Dim oe As String = frm.OdbranOE.Trim
             Dim br As String = frm.OdbranBroj.Trim
@@ -82,6 +82,7 @@ Public Class PodgRabNalPPFazi
             ' Queues an Enter keystroke to the active window, as if the user had confirmed the
             ' number by hand.
             SendKeys.Send(ChrW(13))
+            End Using
 
         Catch ex As Exception
             ' Any failure of the query or picker is only shown as a message and is not rethrown.
