@@ -122,9 +122,9 @@ Public Class OpenOffGen
     ''' </summary>
     Public Function DodajCell_Text_Merge(ByVal wSodrzina As String, ByVal wMergeKelli As String, ByVal wSpecStyleId As String) As Boolean
         If (wSpecStyleId = "") Then
-            DdjLin("<Cell ss:MergeAcross=" & bNav & wMergeKelli & bNav & ">" & "<Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & wSodrzina & "</Data></Cell>", 4)
+            DdjLin("<Cell ss:MergeAcross=" & bNav & wMergeKelli & bNav & ">" & "<Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & System.Security.SecurityElement.Escape(wSodrzina) & "</Data></Cell>", 4)
         Else
-            DdjLin("<Cell ss:MergeAcross=" & bNav & wMergeKelli & bNav & " ss:StyleID=" & bNav & wSpecStyleId & bNav & ">" & "<Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & wSodrzina & "</Data></Cell>", 4)
+            DdjLin("<Cell ss:MergeAcross=" & bNav & wMergeKelli & bNav & " ss:StyleID=" & bNav & wSpecStyleId & bNav & ">" & "<Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & System.Security.SecurityElement.Escape(wSodrzina) & "</Data></Cell>", 4)
         End If
         Return True
     End Function
@@ -507,7 +507,7 @@ Public Class OpenOffGen
 
 
     Public Sub NovTekSheet(ByVal wImeSheet As String)
-        DdjLin("<Worksheet ss:Name=" & bNav & wImeSheet & bNav & ">", 1)
+        DdjLin("<Worksheet ss:Name=" & bNav & System.Security.SecurityElement.Escape(wImeSheet) & bNav & ">", 1)
     End Sub
 
     Public Sub ZatvoriTekSheet()
