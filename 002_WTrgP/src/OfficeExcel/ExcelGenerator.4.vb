@@ -90,7 +90,8 @@ Partial Public Class ExcelGenerator
     Public Sub CreateExcelSold(ByRef PrvDataSet As DataSet, ByVal KojIzv As String, ByVal datum As Date, Optional ByVal lsStartCell As String = "A1")
 
         ' The name of the current culture is saved so it can be restored at the end, and Excel is
-        ' driven under en-US until then. The restore runs only if the whole export completes.
+        ' driven under en-US until then. The restore runs in a Finally block, so it also happens when
+        ' the export fails.
         Dim DecimalSeparatorSave As String = System.Threading.Thread.CurrentThread.CurrentCulture.ToString  'zacuvuvanje na aktivniot kulturen info 
 
         If System.Threading.Thread.CurrentThread.CurrentCulture.LCID <> New System.Globalization.CultureInfo("en-US").LCID Then
@@ -98,6 +99,7 @@ Partial Public Class ExcelGenerator
             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("en-US")
 
         End If
+        Try
 
         Dim mExcelApp As Excel.Application
         Dim mExcelWorkbook As Excel.Workbook
@@ -328,7 +330,9 @@ Partial Public Class ExcelGenerator
         ' user.
         mExcelApp = Nothing
 
+        Finally
         System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo(DecimalSeparatorSave) 'vrakjanje na kulturen info
+        End Try
 
     End Sub
 
