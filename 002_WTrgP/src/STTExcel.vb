@@ -40,8 +40,8 @@ Public Class STTExcel
         Dim bUsaF As Boolean = False
         Dim stUsaF As String
         ' Unless excel_kako_us is "N", the thread runs under en-US while Excel is driven. The
-        ' previous culture is restored only after the file is opened, and only if it was changed
-        ' here.
+        ' previous culture is restored at the end, also when a step fails, and only if it was
+        ' changed here.
         If TekParam.ZemiStr("excel_kako_us") <> "N" Then
             stUsaF = Konv.ObjVoStr(System.Threading.Thread.CurrentThread.CurrentCulture)
             If System.Threading.Thread.CurrentThread.CurrentCulture.LCID <> (New System.Globalization.CultureInfo("en-US")).LCID Then
@@ -49,6 +49,7 @@ Public Class STTExcel
                 bUsaF = True
             End If
         End If
+        Try
         Dim meseci1(44) As String
         Dim Zbir1 As String
         Dim PrevGodina As Int32
@@ -269,9 +270,11 @@ EndLoop:
         proc.StartInfo.FileName = "C:\IB\rptTemp.xls"
         ' The saved file is opened with the program associated with it.
         proc.Start()
+        Finally
         If bUsaF Then
             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo(stUsaF)
         End If
+        End Try
     End Sub
 
     ''' <summary>
