@@ -140,10 +140,14 @@ Partial Public Class OpstTugaComboBox
 
             ' Code and name are split at the first space; without a space the split falls back to
             ' the code length of this code list.
+            Dim s As Integer = 1
             p = InStr(Odbrano, " ")
-            If p < 1 Then p = Sifrovnici.OdrDolzSifra(bKojSifrovnik)
+            If p < 1 Then
+                p = Sifrovnici.OdrDolzSifra(bKojSifrovnik) + 1
+                s = 0
+            End If
             Sifra = Mid(Odbrano, 1, p - 1)
-            Ime = Mid(Odbrano, p + 1)
+            Ime = Mid(Odbrano, p + s)
 
             If bNapolnet = False Then
                 Me.BrisiCelaLista()
