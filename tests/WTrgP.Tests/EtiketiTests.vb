@@ -226,6 +226,34 @@ Public Class EtiketiTests
     End Sub
 
     <Fact>
+    Public Sub EtiketaPoSeriskiBrojSoKratokLotSePecati()
+        ' a-pecetik_serbr on the receipt 20/1 of unit 59 whose item's lot is only 4 characters (2405):
+        ' the label is printed with that lot as it is and no expiry date.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String()
+        Izvrsi("UPDATE MagStavr SET LotBr = '2405' WHERE Sifra_Oe = 59 AND SpecOzn = '5310000000036001P002001'")
+        Try
+            Strana = Ispecateno(
+                Sub()
+                    VoEkranSoPoraki(Of WTrgP.PodgRabNalog)("a-pecetik_serbr", Kazani,
+                        Sub(p)
+                            Vnesi(p, "txtOrgEd", "59")
+                            Vnesi(p, "txtSifraDok", "20")
+                            Vnesi(p, "txtBrDok", "1")
+                            Pritisni(p, "cmdPrikazi")
+                        End Sub, "<BrEtikHorLANRAVAN>1</BrEtikHorLANRAVAN><BrEtikVertLANRAVAN>1</BrEtikVertLANRAVAN><FontImeArtLANRAVAN>DejaVu Sans</FontImeArtLANRAVAN>" &
+                                 "<GFontImeArtLANRAVAN>10</GFontImeArtLANRAVAN><FontKolicLANRAVAN>DejaVu Sans</FontKolicLANRAVAN><GFontKolicLANRAVAN>10</GFontKolicLANRAVAN><RectImeSirLANRAVAN>300</RectImeSirLANRAVAN>" &
+                                 "<RectImeVisLANRAVAN>30</RectImeVisLANRAVAN><KolicMIKY>40</KolicMIKY><LotBrMIKY>60</LotBrMIKY><RokMIKY>80</RokMIKY><BarKodMIKY>100</BarKodMIKY><VisinaBarLANRAVAN>20</VisinaBarLANRAVAN><SirinaBarLANRAVAN>1</SirinaBarLANRAVAN>")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE MagStavr SET LotBr = '240510' WHERE Sifra_Oe = 59 AND SpecOzn = '5310000000036001P002001'")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"Dali pec etik dok"}, Kazani)
+        Assert.Equal({"SOK PORTOKAL 1L", "2001 l", "2405", "5310000000036001P002001"}, Strana)
+    End Sub
+
+    <Fact>
     Public Sub EtiketiNaWhmLokacii()
         ' a-pec_lok_whm: the labels of unit 59's locations at x E (E-01 and E-02), one each on the
         ' printer chosen, by the template that ships in C:\ib\Etiketi\ (Osnovna: name, coordinates,
