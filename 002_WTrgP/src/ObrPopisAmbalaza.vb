@@ -329,6 +329,7 @@ Public Class ObrPopisAmbalaza  'VLEZNI
         tSifKom = txtSifKup.Text
         If bBeseKom <> tSifKom Then
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             If tSifKom <> "" Then
                 UnvKomObj.KomObjZemi(tSifKom, lstObj)
                 bBeseKom = txtSifKup.Text
