@@ -281,6 +281,7 @@ Public Class PodgAMDVreme
         If bBeseKom <> BrKom Then
 
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
 
             If BrKom <> "" Then
                 UnvKomObj.KomObjZemi(BrKom, lstObj)
