@@ -197,6 +197,7 @@ Public Class PodgKartArtPelveLin
         ' loaded. A blank code leaves the list empty.
         If bBeseKom <> TekstKom Then
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             If TekstKom <> "" Then
                 UnvKomObj.KomObjZemi(TekstKom, lstObj)
                 bBeseKom = txtKomint.Text.Trim
