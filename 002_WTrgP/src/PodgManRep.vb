@@ -357,6 +357,7 @@ Partial Public Class PodgManRep
 
         If bBeseKom <> sTek Then
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             If sTek <> "" Then
                 txtKup.Text = sTek
                 UnvKomObj.KomObjZemi(sTek, lstObj)
