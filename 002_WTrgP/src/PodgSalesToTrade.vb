@@ -799,6 +799,7 @@ Public Class PodgSalesToTrade
         Dim NovKomint As String = txtSifraOd.Text.Trim
         If bBeseKom <> NovKomint Then
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             If NovKomint <> "" Then
                 txtSifraDo.Text = NovKomint
                 UnvKomObj.KomObjZemi(NovKomint, lstObj)
