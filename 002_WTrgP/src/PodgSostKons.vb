@@ -178,6 +178,7 @@ Public Class PodgSostKons
         ' The comparison uses trimmed text, so surrounding spaces do not force a reload.
         If bBeseKom <> sTek Then
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             If sTek <> "" Then
                 UnvKomObj.KomObjZemi(sTek, lstObj)
                 bBeseKom = txtSifraOd.Text.Trim
