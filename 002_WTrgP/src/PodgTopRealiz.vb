@@ -844,6 +844,7 @@ Public Class PodgTopRealiz
         If bBeseKom <> ActKomOd Then
             ' The object list is cleared on every code change, even when the new code is empty.
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
 
             If ActKomOd <> "" Then
                 txtSifraDo.Text = ActKomOd
