@@ -358,6 +358,7 @@ Partial Public Class Podg_SM_AMD
         ' is reloaded only for a non-empty code.
         If bBeseKom <> noobeKom Then
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             If noobeKom <> "" Then
                 UnvKomObj.KomObjZemi(noobeKom, Me.lstObj)
                 bBeseKom = txtKomint.Text.Trim
