@@ -599,6 +599,7 @@ Public Class Podg_SM_AnalNar
 
         If bBeseKom <> BazaKomint Then
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             If BazaKomint <> "" Then
                 UnvKomObj.KomObjZemi(BazaKomint, lstObj)
                 bBeseKom = txtKomint.Text.Trim
