@@ -597,7 +597,7 @@ Public Class PodgSalesToTrade
             ' unassigned and is passed on as Nothing.
             If bGr.Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki) = bBroj Then NizaOrgEd = bGr.DajNizaOrgEd
             bGr = Nothing
-            sGrOrgEd = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            sGrOrgEd = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             OrgEd = ""
         Else
             OrgEd = ""
