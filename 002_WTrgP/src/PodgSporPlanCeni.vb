@@ -141,7 +141,7 @@ Public Class PodgSporPlanCeni
                 sOrgOd = cGrm.DajNizaOrgEd
             End If
             cGrm = Nothing
-            sImeRep = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            sImeRep = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             sOrgEd = ""
         End If
 
