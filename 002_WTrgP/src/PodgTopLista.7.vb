@@ -233,9 +233,9 @@ Partial Public Class PodgTopLista
                 End If
                 bgr = Nothing
 
-                ' sNazivOrgEd, the group code plus its label, is set only on the group path. On
+                ' sNazivOrgEd, the group code plus its name, is set only on the group path. On
                 ' the other paths it is passed on unassigned.
-                sNazivOrgEd = txtGOrgEd.Text & " " & lblGOrgEd.Text
+                sNazivOrgEd = txtGOrgEd.Text & " " & lblGImeOrgEd.Text
                 sOrgEd = ""
             Else
                 sOrgEd = ""
