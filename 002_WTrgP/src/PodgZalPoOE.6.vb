@@ -586,8 +586,8 @@ Partial Public Class PodgZalPoOE
             OrgEd = txtOrgEd.Text.Trim()
             KoiOE = ""
         ElseIf txtGOrgEd.Text.Trim() <> "" And txtOrgEd.Text.Trim() = "" Then
-            ' The group code is joined to its label with a space.
-            KojaGOrgEd = txtGOrgEd.Text.Trim() & " " & lblGOrgEd.Text.Trim()
+            ' The group code is joined to its name with a space.
+            KojaGOrgEd = txtGOrgEd.Text.Trim() & " " & lblGImeOrgEd.Text.Trim()
 
             ' For current stock, the group is expanded to its list of units. If the group fails to
             ' load, KoiOE keeps its cleared value.
