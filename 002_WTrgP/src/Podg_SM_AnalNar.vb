@@ -450,8 +450,8 @@ Public Class Podg_SM_AnalNar
                 End If
             End With
 
-            ' Group code plus its label text.
-            IdOrgString = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            ' Group code plus its name.
+            IdOrgString = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             PrOrgString = ""
         End If
 
