@@ -191,6 +191,20 @@ Public Class IzvFinOpcTests
     End Sub
 
     <Fact>
+    Public Sub AnalitikaNaFinDokImeNaKomintentDo()
+        ' a-analfindok, partners from 008601 to 008602: each code field shows its own partner's name.
+        Dim Od As String = "", Do1 As String = ""
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgAnalFinDok)(g, "a-analfindok")
+                      Vnesi(p, "txtKomint", "008601") : Vnesi(p, "txtKomintDo", "008602")
+                      Od = SqlStandIn.Kontrola(p, "lblImeKomint").Text : Do1 = SqlStandIn.Kontrola(p, "lblImeKomintDo").Text
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"Kupuvac 86", "Dobavuvac 86"}, {Od.Trim(), Do1.Trim()})
+    End Sub
+
+    <Fact>
     Public Sub KarticaNaKupuvacDeviznaZatvoreniIPoDivizii()
         ' a-kartkup for 008601 in November: the foreign-currency card and statement, the card with
         ' its settlements, the settled items, and (Konfig divizspec D) the card by divisions.

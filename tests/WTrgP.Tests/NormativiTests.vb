@@ -352,6 +352,20 @@ Public Class NormativiTests
         Assert.Equal({"10|Karton|0.2"}, Redovi)
         Assert.Contains("EXEC sp_Anal_KatSpec_Zb @Sifra_Za='3'", Sql.Log())
     End Sub
+    ' The partner 920002's two objects are offered again when its code is cleared and typed anew.
+    <Fact>
+    Public Sub ObjektiteNaKomintentotPoBrisenjeNaSifrata()
+        Dim Objekti As Integer = -1
+        Sql.VoEkran(Of WTrgP.PodgAnalKatSpecPakuv)(Poraki, SqlStandIn.Meni("a-mes_evid_pak"),
+            Sub(p)
+                Vnesi(p, "txtKomint", "920002")
+                Vnesi(p, "txtKomint", "")
+                Vnesi(p, "txtKomint", "920002")
+                Objekti = CType(SqlStandIn.Kontrola(p, "lstObj"), ComboBox).Items.Count
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal(2, Objekti)
+    End Sub
     ''' <summary>Fills the production screen for the bakery 982 (types 50 / 60), October 2024, grid.</summary>
     Private Shared Sub PekaraOktomvri(ByVal p As Form)
         Vnesi(p, "txtOrgEd", "982")
