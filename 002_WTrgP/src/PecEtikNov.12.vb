@@ -208,7 +208,7 @@ Partial Public Class PecEtikNov
                         End If
                         iDuz = vred.Length
                         If iDuz - pozDec - 1 < CenaDecimali Then
-                            rPar = vred.Substring(pozDec + 1, CenaDecimali - 1) + "0"
+                            rPar = vred.Substring(pozDec + 1).PadRight(CenaDecimali, "0"c)
                         Else
                             rPar = vred.Substring(pozDec + 1, CenaDecimali)
                         End If
@@ -316,7 +316,7 @@ PreskokCena:
                 End If
                 iDuzEn = vredEn.Length
                 If iDuzEn - pozDecEn - 1 < ECenaDecimali Then
-                    rParEn = vredEn.Substring(pozDecEn + 1, ECenaDecimali - 1) + "0"
+                    rParEn = vredEn.Substring(pozDecEn + 1).PadRight(ECenaDecimali, "0"c)
                 Else
                     rParEn = vredEn.Substring(pozDecEn + 1, ECenaDecimali)
                 End If
