@@ -229,6 +229,27 @@ Public Class ParamOpc13Tests
         Assert.Equal({"030001 5300000300011", "030003 5300000300035"}, BarKodovi)
     End Sub
 
+    ' a-pregart where Konfig DodCeni456 is "D" (price 4 only, one character): the screen opens and
+    ' lists the same barcodes as above.
+    <Fact>
+    Public Sub KatalogSoSamoCena4()
+        Dim BarKodovi As String() = Nothing
+        Konfig("DodCeni456", "D")
+        Try
+            Sql.VoEkran(Of WTrgP.PodgArt)(Poraki, SqlStandIn.Meni("a-pregart"),
+                Sub(p)
+                    Vnesi(p, "txtArtOd", "030001")
+                    Vnesi(p, "txtArtDo", "030003")
+                    Vnesi(p, "txtLok", "L30")
+                    BarKodovi = VoPregled(p, "sp_Katart_BarKod", "Sifra_Art", "Nom")
+                End Sub)
+        Finally
+            Konfig("DodCeni456", "")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal({"030001 5300000300011", "030003 5300000300035"}, BarKodovi)
+    End Sub
+
     ' a-tekzal of unit 30 where Konfig PodgPocnuvaSo D offers "starts with": subgroup 300001 with its
     ' first 4 characters holds 030001 and 030002 (subgroups 3000..), not 030003 (303001).
     <Fact>
