@@ -389,7 +389,7 @@ Public Class PodgBrandRoute
                 With GrupaOE
                     If .Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, Gres) = True Then GrOrg = .DajNizaOrgEd
                 End With
-                Org = (txtGOrgEd.Text.Trim & " ") & lblGOrgEd.Text.Trim
+                Org = (txtGOrgEd.Text.Trim & " ") & lblGImeOrgEd.Text.Trim
                 ZbirOrg = ""
             Else
                 ZbirOrg = ""
