@@ -688,7 +688,12 @@ Public Class PodgElekLabeli
                         End If
                         Me.esl.IskluciAnteni()
                         Me.esl.Zavrsi()
+                    Else
+                        Me.esl.Zavrsi()
+                        Msg.Por("esl-greska")
                     End If
+                Else
+                    Msg.Por("esl-greska")
                 End If
             End If
         End If
