@@ -1149,9 +1149,11 @@ Public Class PodgPecEtik2
 #Region " XML "
 
     Private Sub cmdTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTest.Click
-        ' The flag must be set before IzvrsiPrikaz runs, which clears it again at its end.
+        ' The flag must be set before IzvrsiPrikaz runs, and is cleared again after it, also when it
+        ' returns early.
         PecEtik.bTestEtiketa = DaNe.Da
         IzvrsiPrikaz()
+        PecEtik.bTestEtiketa = DaNe.Ne
 
     End Sub
 
