@@ -105,9 +105,9 @@ Partial Public Class PodgSpecPrincip
         chSite.Text = modPrv.resTek.GetStrRob("p-check")
         ' The report starts with the check box ticked, covering all dates. The date fields are
         ' filled only as starting values.
-        chSite.Checked = True
         txtOd.Value = DatVre.PrvDatumGod(Now)
         txtDatPoc.Value = DatVre.PrvDatumGod(Now)
+        chSite.Checked = True
 
         lstKojaSpec.Height += 5
 
