@@ -643,6 +643,25 @@ Public Class IzvFinOpcTests
         Assert.Equal({"ORGTROS|86||Edinica 86|2460"}, Raspored.Where(Function(r) r.StartsWith("ORGTROS|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(5))).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub KorisnickaTabelaZaEdnaCekiranaEdinica()
+        ' Table 86 for November by units with only unit 86 ticked: the report holds unit 86 alone
+        ' (saved for the report as group COSTMO), not every unit with postings.
+        Dim PoEd As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgFiTabela)(g, "a-pregl_fitab")
+                      Vnesi(p, "txtFiTabela", "86")
+                      Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                      Izberi(p, "btnEkran")
+                      Izberi(p, "optPoOrgEd") : Cekiraj(p, "lstOrgEd", "86")
+                      Kopce(p, "cmdPrikazi") : PoEd = Izvestaj()
+                  End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_OdFiTabelaPoOrgEd @FiID=86, @Za_GrOrgEd='COSTMO'", Sql.Log())
+        Assert.Equal({"86|1|Prihodi 86|K|86|Edinica 86|1845", "86|2|Banka 86|K|86|Edinica 86|615"},
+                     PoEd.Where(Function(r) r.StartsWith("86|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(7))).ToArray())
+    End Sub
+
     ''' <summary>a-knfakt for unit 86 in November on the screen: the rows of each choice in turn (radio buttons, several separated by commas).</summary>
     Private Function KnigiNaFakturi(ByVal Izbori As String()) As List(Of List(Of String))
         Dim Rez As New List(Of List(Of String))
