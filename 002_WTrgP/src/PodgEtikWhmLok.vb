@@ -253,5 +253,6 @@ Public Class PodgEtikWhmLok
 
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         lstIzborLokac.CekirajPoZapameteno()
+        MyBase.OnPaint(e)
     End Sub
 End Class
