@@ -291,5 +291,6 @@ Public Class PodgNagrPatn2
         If sKojIzv = "ET" Then
             lstTipDokProd.CekirajPoZapameteno()
         End If
+        MyBase.OnPaint(e)
     End Sub
 End Class
