@@ -202,6 +202,7 @@ Public Class PodgPlakKomp
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         lstKto.CekirajPoZapameteno()
+        MyBase.OnPaint(e)
     End Sub
 
     Protected Overrides Function DefMeniLevo() As String()
