@@ -623,6 +623,7 @@ Public Class PodgProdArtPatnKumul
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         lstTipDokProd.CekirajPoZapameteno()
+        MyBase.OnPaint(e)
     End Sub
 
 End Class
