@@ -641,6 +641,7 @@ Public Class PodgWHM
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         ' For SPOR the remembered document types are checked again on every paint.
         If sKojIzv = "SPOR" Then lstTipDok.CekirajPoZapameteno()
+        MyBase.OnPaint(e)
     End Sub
     Private Sub chIdentifKart_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chIdentifKart.CheckedChanged
         Const Da As Boolean = True
