@@ -129,6 +129,25 @@ Public Class ParamOpc18Tests
         Assert.Equal(Site, GrupaGR35)
     End Sub
 
+    ' a-kartart: client 003501 typed, cleared and typed again offers its objects again (the object
+    ' list stayed empty, issue 85).
+    <Fact>
+    Public Sub KarticaArtiklObjektiPoPovtorenKlient()
+        Dim Pred As Integer, Posle As Integer
+        Sql.VoEkran(Of WTrgP.PodgKartArt)(Poraki, SqlStandIn.Meni("a-kartart"),
+            Sub(p)
+                Dim Obj = CType(SqlStandIn.Kontrola(p, "lstObj"), ComboBox)
+                Vnesi(p, "txtKomint", "003501")
+                Pred = Obj.Items.Count
+                Vnesi(p, "txtKomint", "")
+                Vnesi(p, "txtKomint", "003501")
+                Posle = Obj.Items.Count
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.True(Pred > 1)
+        Assert.Equal(Pred, Posle)
+    End Sub
+
     ' a-kartart of 035001 in unit 35 where the site keeps control numbers (Konfig rokkontr K): "So
     ' kontrser" with number 35A keeps the receipt 35/20/1 of that number.
     <Fact>
