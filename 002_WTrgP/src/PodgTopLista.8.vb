@@ -191,8 +191,7 @@ Partial Public Class PodgTopLista
 
     ''' <summary>
     ''' bBeseKom holds the last code whose objects were loaded, so validating the same code again
-    ''' keeps the list and skips the reload. An empty code clears the list and leaves bBeseKom
-    ''' unchanged.
+    ''' keeps the list and skips the reload. An empty code clears the list and bBeseKom.
     ''' </summary>
     Private Sub txtSifraOd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSifraOd.Validated
         Dim novaSif As String = txtSifraOd.Text
@@ -200,6 +199,7 @@ Partial Public Class PodgTopLista
             Exit Sub
         End If
         lstObj.BrisiCelaLista()
+        bBeseKom = ""
         If novaSif = "" Then
         Else
             ' Copies the code into the upper bound, so a single code becomes a one-code range.
