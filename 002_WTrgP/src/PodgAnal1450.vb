@@ -60,12 +60,12 @@ Partial Public Class PodgAnal1450
     Protected Overrides Sub DrugoLoad()
         Me.ActiveControl = txtNal
         ' Both "all" boxes start checked, so by default both date ranges go out as empty strings.
+        txtOd.Value = DatVre.PrvDatumGod(Now)
+        txtValOd.Value = DatVre.PrvDatumGod(Now)
         chSite.Checked = True
         chSite.Text = resTek.GetStrRob("p-check")
         chSiteVal.Checked = True
         chSiteVal.Text = resTek.GetStrRob("p-check")
-        txtOd.Value = DatVre.PrvDatumGod(Now)
-        txtValOd.Value = DatVre.PrvDatumGod(Now)
         IminjataPostavi()
     End Sub	'DrugoLoad
 
