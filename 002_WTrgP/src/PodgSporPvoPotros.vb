@@ -62,11 +62,11 @@ Public Class PodgSporPvoPotros
         txtTipDok.Text = DefProizTipdProizv.ToString
         txtTipDokTros.Text = DefProizTipdTrosok.ToString
         Me.ActiveControl = txtOrgEd
-        chSite.Checked = True
-        chSite.Text = resTek.GetStrRob("p-check")
         ' Only the start date gets a default here; the end date keeps whatever DatumTextBox starts
         ' with.
         txtOd.Value = DatVre.PrvDatumGod(Now)
+        chSite.Checked = True
+        chSite.Text = resTek.GetStrRob("p-check")
         chSamoVod.Text = resTek.GetStrRob("tros_samo_vodart")
         ' chSamoVod is pre-checked only when KojaFirma matches this value; otherwise it starts
         ' unchecked.
