@@ -246,7 +246,6 @@ Public Class PodgPvoPoRabNal
             txtTDPvo2.Text = DefProizTipdProizv2.ToString()
         End If
         txtTipDokTros.Text = DefProizTipdTrosok.ToString
-        chSite.Checked = True
         chSite.Text = resTek.GetStrRob("p-check")
         If sKojIzv <> "TekPvo" Then
             txtOd.Value = DatVre.PrvDatumGod(Now())
@@ -257,6 +256,7 @@ Public Class PodgPvoPoRabNal
             lblOd.Text = resTek.GetStrRob("p-plan_pvo_od")
             lblBrDok.Text = resTek.GetStrRob("p-br_rabnal")
         End If
+        chSite.Checked = True
         lblOpisPrikazi.Text = resTek.GetStrRob("p-trgotsite")
 
         chPoDatumRabNal.Text = resTek.GetStrRob("p-po_datrabnal")
