@@ -58,6 +58,24 @@ Public Class SttTests
     End Sub
 
     <Fact>
+    Public Sub OutOfStockSamoZaPodgrupata()
+        ' a-outof for unit 51 in March 2023 with subgroup 000001 (flour and sugar): the subgroup
+        ' typed on the screen reaches the procedure, and sugar still heads the list.
+        Environment.SetEnvironmentVariable("EXCEL_FOLDER", Papka)
+        Sql.VoEkran(Of WTrgP.PodgOutOf)(Poraki, SqlStandIn.Meni("a-outof"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "51")
+                Datum(p, "txtOd", New Date(2023, 3, 1))
+                Datum(p, "txtDo", New Date(2023, 3, 31))
+                Vnesi(p, "txtPodg", "000001")
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("1002 Secer kristal 1kg 2023-03-15", Kniga().Last())
+        Assert.Contains("@Sifra_Podg='000001'", Sql.Log())
+    End Sub
+
+    <Fact>
     Public Sub ProdazbaPoTipKupuvacIHierarhija()
         ' a-mes_trade: unit 51, quantities up to 31.3.2023: flour and sugar (subgroup 000001) to
         ' type T51 40 in March, 45 since January, 5 in March 2022; to type M 80; juice 10 to T51.
