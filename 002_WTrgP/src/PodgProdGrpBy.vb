@@ -540,8 +540,8 @@ Public Class PodgProdGrpBy
     End Sub
 
     ''' <summary>
-    ''' Re-checks the display items from the codes kept in KoiPrik. InStr only matches correctly
-    ''' while every code is a single distinct letter.
+    ''' Re-checks the display items from the codes kept in KoiPrik, on the first repaint after they
+    ''' were kept. InStr only matches correctly while every code is a single distinct letter.
     ''' </summary>
     Private Sub MojTabOsnoven_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MojTabOsnoven.Paint
         If InStr(KoiPrik, "K") > 0 Then
@@ -558,6 +558,7 @@ Public Class PodgProdGrpBy
         If InStr(KoiPrik, "T") > 0 Then
             lstPrikazi.SetItemChecked(lstPrikazi.Items.Count - 1, True)
         End If
+        KoiPrik = ""
 
     End Sub
     ''' <summary>
