@@ -887,7 +887,7 @@ Partial Public Class PodgProdPoGodMesPatKup
     End Sub
 
     ''' <summary>
-    ''' Puts back the measure checks saved in KoiPrik each time the first tab repaints. It only ever
+    ''' Puts back the measure checks saved in KoiPrik on the first repaint after they were saved. It only ever
     ''' checks items and never unchecks them. The indices 0 to 8 follow the order in which
     ''' PopolniLista adds the items, and those after V move down by one when V is left out, so
     ''' reordering that list means changing these indices too.
@@ -923,6 +923,7 @@ Partial Public Class PodgProdPoGodMesPatKup
         If InStr(KoiPrik, "P") > 0 Then
             lstPrikazi.SetItemChecked(8 - BezV, True)
         End If
+        KoiPrik = ""
     End Sub
 
     Private Sub txtPod1_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPod1.Validated
