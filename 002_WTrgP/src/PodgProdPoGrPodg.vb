@@ -238,7 +238,7 @@ Partial Public Class PodgProdPoGrPodg
 				sOpa = prGrOrg.DajNizaOrgEd
 			End If
 			
-			sOpisOE = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+			sOpisOE = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
 			sOE = ""
 			
 		Else
