@@ -536,6 +536,7 @@ Public Class PodgProdVratZito
             lstObj.Visible = True
         Else
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             lblSifra_Obj.Visible = False
             lstObj.Visible = False
         End If
