@@ -122,6 +122,26 @@ Public Class ParamOpc16Tests
         Assert.Equal({"033001 1 4 250", "033002 2 5 80"}, Razbij)
         Assert.Equal({"033001 1 2 200", "033003 1 2 100"}, DatVnes)
     End Sub
+
+    ' a-prod_obj_brojn: the client mark 33 (003301) is typed into the client subdivision field the
+    ' screen shows, and keeps 033001 and 033003.
+    <Fact>
+    Public Sub ProdazbaPoBrojNaObjektiPoOznakaNaKupuvacotOdEkranot()
+        Dim Klasa As String() = Nothing
+        Dim NaEkranot As Boolean = False
+        Sql.VoEkran(Of WTrgP.PodgProdPoObj)(Poraki, SqlStandIn.Meni("a-prod_obj_brojn"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "33")
+                Vnesi(p, "txtOd", "2033-03-01")
+                Vnesi(p, "txtDo", "2033-03-31")
+                NaEkranot = SqlStandIn.Kontrola(p, "txtPod1").FindForm() Is p
+                Vnesi(p, "txtPod1", "33")
+                Klasa = VoPregled(p, "sp_ProdPoKomObj", "Sifra_Art", "BrojObj", "Kolic", "Iznos")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.True(NaEkranot)
+        Assert.Equal({"033001 1 2 200", "033003 1 2 100"}, Klasa)
+    End Sub
     ' a-promcenaproc for unit group GR33 (no unit): 10 % more on 033001 (100 to 110), kept as a price
     ' change of unit 33, which a-izv_prom_ceni for unit 33 lists with the unit's stock (-2: two sold).
     <Fact>
