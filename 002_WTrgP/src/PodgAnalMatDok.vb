@@ -1201,7 +1201,7 @@ Partial Class PodgAnalMatDok
             With New BazaGrOrg
                 If .Podigni(Me.txtGOrgEd.Text, PodigniOpcii.Postoecki, Greski) = True Then GrupiraniKomintenti = .DajNizaOrgEd()
             End With
-            Org2 = Me.txtGOrgEd.Text.Trim & " " & Me.lblGOrgEd.Text.Trim : s = ""
+            Org2 = Me.txtGOrgEd.Text.Trim & " " & Me.lblGImeOrgEd.Text.Trim : s = ""
         End If
         If Me.chSamoFisc.Checked = True Then DaliSamoFisc = DaNe.Da
         If Me.chSamoNeFisc.Checked = True Then bSamoNeFisc = DaNe.Da
