@@ -542,7 +542,7 @@ Partial Public Class PodgAnalNaracki
             With TocenGrOrgED
                 If .Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, Greska) = True Then GrOrgKrajEd = .DajNizaOrgEd
             End With
-            GrOrgKrajT = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            GrOrgKrajT = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             ImeOrgED = ""
         End If
 
