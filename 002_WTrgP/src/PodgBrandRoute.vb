@@ -374,7 +374,7 @@ Public Class PodgBrandRoute
                 GrOrg = ""
             ElseIf txtGOrgEd.Text.Trim <> "" And txtOrgEd.Text.Trim = "" Then
                 GrOrg = txtGOrgEd.Text.Trim 'Znaci da ima nekoja vrednost
-                Org = (txtGOrgEd.Text.Trim & " ") & lblGOrgEd.Text.Trim
+                Org = (txtGOrgEd.Text.Trim & " ") & lblGImeOrgEd.Text.Trim
                 ZbirOrg = ""
             Else
                 ZbirOrg = ""
