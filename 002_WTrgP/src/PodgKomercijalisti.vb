@@ -397,7 +397,7 @@ Partial Class PodgKomercijalisti
         ElseIf txtGOrgEd.Text.Trim <> "" And txtOrgEd.Text.Trim = "" Then
             Dim GrOEd As BazaGrOrg = New BazaGrOrg
             If GrOEd.Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, Greski) = True Then GOrgEd = GrOEd.DajNizaOrgEd
-            TIsOrgEd = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            TIsOrgEd = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             NivoOE = ""
         Else
             NivoOE = ""
