@@ -657,7 +657,7 @@ Public Class PodgTopRealiz
                 ' If the group fails to load, GorOrgIme is left unassigned.
                 If .Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki) = bezPar Then GorOrgIme = .DajNizaOrgEd
             End With
-            FromSoErr = txtGOrgEd.Text.Trim + " " + lblGOrgEd.Text.Trim
+            FromSoErr = txtGOrgEd.Text.Trim + " " + lblGImeOrgEd.Text.Trim
             sOrgEd = ""
         Else
             sOrgEd = ""
