@@ -42,10 +42,10 @@ Partial Public Class PodgVirman
             End If
         Else
             Dim tt As String = txtNalog.Text.Trim
-            ' The bank list is rebuilt only when the code differs from the one last loaded. An
-            ' empty code clears the list without updating the cache.
+            ' The bank list is rebuilt only when the code differs from the one last loaded.
             If bBeseBan <> tt Then
                 lstBan.BrisiCelaLista()
+                bBeseBan = ""
                 If tt <> "" Then UnvKomBanki.KomObjZemi(tt, lstBan) : bBeseBan = txtNalog.Text.Trim
             End If
         End If
@@ -63,6 +63,7 @@ Partial Public Class PodgVirman
             Dim tt As String = txtNalog1.Text.Trim
             If bBeseBan1 <> tt Then
                 lstBan1.BrisiCelaLista()
+                bBeseBan1 = ""
                 If tt <> "" Then UnvKomBanki.KomObjZemi(tt, lstBan1) : bBeseBan1 = txtNalog1.Text.Trim
             End If
         End If
@@ -106,6 +107,7 @@ Partial Public Class PodgVirman
             Dim tt As String = txtPrimac.Text.Trim
             If bPBeseBan <> tt Then
                 lstPBan.BrisiCelaLista()
+                bPBeseBan = ""
                 If tt <> "" Then UnvKomBanki.KomObjZemi(tt, lstPBan) : bPBeseBan = txtPrimac.Text.Trim
             End If
         End If
@@ -414,6 +416,7 @@ Partial Public Class PodgVirman
             Dim tt As String = txtNalIOS.Text
             If bPIOSBeseBan <> tt Then
                 lstBanNalIOS.BrisiCelaLista()
+                bPIOSBeseBan = ""
                 If tt <> "" Then UnvKomBanki.KomObjZemi(tt, lstBanNalIOS) : bPIOSBeseBan = txtNalIOS.Text
             End If
         End If
@@ -434,6 +437,7 @@ Partial Public Class PodgVirman
             Dim tt As String = txtSifra_kup.Text
             If bNIOSBeseBan <> tt Then
                 lstBanKupIOS.BrisiCelaLista()
+                bNIOSBeseBan = ""
                 If tt <> "" Then UnvKomBanki.KomObjZemi(tt, lstBanKupIOS) : bNIOSBeseBan = txtSifra_kup.Text
             End If
         End If
