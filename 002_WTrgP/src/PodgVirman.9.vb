@@ -498,6 +498,7 @@ Partial Public Class PodgVirman
             ' loaded.
             If bNIzvBeseBan = BrPP Then Exit Sub
             lstBanNalIzv.BrisiCelaLista()
+            bNIzvBeseBan = ""
             If BrPP <> "" Then
                 UnvKomBanki.KomObjZemi(BrPP, lstBanNalIzv)
                 bNIzvBeseBan = txtINalog.Text
@@ -533,6 +534,7 @@ Partial Public Class PodgVirman
             Dim BrPP As String = txtIPrimac.Text
             If bPIzvBeseBan = BrPP Then Exit Sub
             lstBanKupIzv.BrisiCelaLista()
+            bPIzvBeseBan = ""
             If BrPP <> "" Then
                 UnvKomBanki.KomObjZemi(BrPP, lstBanKupIzv)
                 bPIzvBeseBan = txtIPrimac.Text
