@@ -944,6 +944,7 @@ Public Class PodgAnalKatSpecPakuv
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         lstTipDok.CekirajPoZapameteno()
         lstOrgEdDevVl.CekirajPoZapameteno()
+        MyBase.OnPaint(e)
     End Sub
 
     ''' <summary>
