@@ -195,6 +195,7 @@ Public Class PodgGrpProdRazlC
         ' Runs on every repaint, not only once after load, so the remembered checks are reapplied
         ' each time.
         lstTipDokProd.CekirajPoZapameteno()
+        MyBase.OnPaint(e)
     End Sub
 
     Protected Overrides Function DefMeniLevo() As String()
