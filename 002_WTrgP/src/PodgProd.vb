@@ -1014,6 +1014,7 @@ Partial Public Class PodgProd
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         lstOrgEd.CekirajPoZapameteno()
+        MyBase.OnPaint(e)
     End Sub
 
 
