@@ -1201,7 +1201,7 @@ Partial Class PodgAnalMatDok
             With New BazaGrOrg
                 If .Podigni(Me.txtGOrgEd.Text, PodigniOpcii.Postoecki, Greski) = True Then GrupiraniKomintenti = .DajNizaOrgEd()
             End With
-            Org2 = Me.txtGOrgEd.Text.Trim & " " & Me.lblGOrgEd.Text.Trim : s = ""
+            Org2 = Me.txtGOrgEd.Text.Trim & " " & Me.lblGImeOrgEd.Text.Trim : s = ""
         End If
         If Me.chSamoFisc.Checked = True Then DaliSamoFisc = DaNe.Da
         If Me.chSamoNeFisc.Checked = True Then bSamoNeFisc = DaNe.Da
@@ -1627,7 +1627,7 @@ Partial Class PodgAnalMatDok
             Me.txtDrugo4.Text = ""
             Me.txtDrugo5.Text = ""
             Me.grboxPodArt.Visible = False
-        Else
+        ElseIf Me.chArtikli.CheckState <> 0 Then
             Me.grboxPoArtikli.Visible = True
             Me.grboxPodArt.Visible = True
 

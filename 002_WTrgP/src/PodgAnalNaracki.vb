@@ -542,7 +542,7 @@ Partial Public Class PodgAnalNaracki
             With TocenGrOrgED
                 If .Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, Greska) = True Then GrOrgKrajEd = .DajNizaOrgEd
             End With
-            GrOrgKrajT = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            GrOrgKrajT = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             ImeOrgED = ""
         End If
 
@@ -682,6 +682,7 @@ Partial Public Class PodgAnalNaracki
         t = txtKomint.Text.Trim
         If bBeseKom <> t Then
             lstObj.BrisiCelaLista()
+            bBeseKom = t
             If t <> "" Then
                 UnvKomObj.KomObjZemi(t, lstObj)
                 bBeseKom = txtKomint.Text.Trim

@@ -597,7 +597,7 @@ Public Class PodgSalesToTrade
             ' unassigned and is passed on as Nothing.
             If bGr.Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki) = bBroj Then NizaOrgEd = bGr.DajNizaOrgEd
             bGr = Nothing
-            sGrOrgEd = txtGOrgEd.Text.Trim & " " & lblGOrgEd.Text.Trim
+            sGrOrgEd = txtGOrgEd.Text.Trim & " " & lblGImeOrgEd.Text.Trim
             OrgEd = ""
         Else
             OrgEd = ""
@@ -799,6 +799,7 @@ Public Class PodgSalesToTrade
         Dim NovKomint As String = txtSifraOd.Text.Trim
         If bBeseKom <> NovKomint Then
             lstObj.BrisiCelaLista()
+            bBeseKom = ""
             If NovKomint <> "" Then
                 txtSifraDo.Text = NovKomint
                 UnvKomObj.KomObjZemi(NovKomint, lstObj)

@@ -191,6 +191,20 @@ Public Class IzvFinOpcTests
     End Sub
 
     <Fact>
+    Public Sub AnalitikaNaFinDokImeNaKomintentDo()
+        ' a-analfindok, partners from 008601 to 008602: each code field shows its own partner's name.
+        Dim Od As String = "", Do1 As String = ""
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgAnalFinDok)(g, "a-analfindok")
+                      Vnesi(p, "txtKomint", "008601") : Vnesi(p, "txtKomintDo", "008602")
+                      Od = SqlStandIn.Kontrola(p, "lblImeKomint").Text : Do1 = SqlStandIn.Kontrola(p, "lblImeKomintDo").Text
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"Kupuvac 86", "Dobavuvac 86"}, {Od.Trim(), Do1.Trim()})
+    End Sub
+
+    <Fact>
     Public Sub KarticaNaKupuvacDeviznaZatvoreniIPoDivizii()
         ' a-kartkup for 008601 in November: the foreign-currency card and statement, the card with
         ' its settlements, the settled items, and (Konfig divizspec D) the card by divisions.
@@ -627,6 +641,25 @@ Public Class IzvFinOpcTests
         Assert.Equal({"86|1|Prihodi 86|K|1845|0|-1845", "86|2|Banka 86|K|615|0|-615"}, DvaPer.Where(Function(r) r.StartsWith("86|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(7))).ToArray())
         Assert.Equal({"86|1|Prihodi 86|K|1845|0|1845|0", "86|2|Banka 86|K|615|0|615|0"}, TX.Where(Function(r) r.StartsWith("86|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(8))).ToArray())
         Assert.Equal({"ORGTROS|86||Edinica 86|2460"}, Raspored.Where(Function(r) r.StartsWith("ORGTROS|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(5))).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub KorisnickaTabelaZaEdnaCekiranaEdinica()
+        ' Table 86 for November by units with only unit 86 ticked: the report holds unit 86 alone
+        ' (saved for the report as group COSTMO), not every unit with postings.
+        Dim PoEd As List(Of String) = Nothing
+        VoProgram(Sub(g)
+                      Dim p = Otvori(Of WTrgP.PodgFiTabela)(g, "a-pregl_fitab")
+                      Vnesi(p, "txtFiTabela", "86")
+                      Datum(p, "txtOd", New Date(2026, 11, 1)) : Datum(p, "txtDo", New Date(2026, 11, 30))
+                      Izberi(p, "btnEkran")
+                      Izberi(p, "optPoOrgEd") : Cekiraj(p, "lstOrgEd", "86")
+                      Kopce(p, "cmdPrikazi") : PoEd = Izvestaj()
+                  End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains("EXEC sp_OdFiTabelaPoOrgEd @FiID=86, @Za_GrOrgEd='COSTMO'", Sql.Log())
+        Assert.Equal({"86|1|Prihodi 86|K|86|Edinica 86|1845", "86|2|Banka 86|K|86|Edinica 86|615"},
+                     PoEd.Where(Function(r) r.StartsWith("86|")).Select(Function(r) String.Join("|", r.Split("|"c).Take(7))).ToArray())
     End Sub
 
     ''' <summary>a-knfakt for unit 86 in November on the screen: the rows of each choice in turn (radio buttons, several separated by commas).</summary>
