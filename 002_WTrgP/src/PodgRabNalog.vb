@@ -246,10 +246,11 @@ Public Class PodgRabNalog
         ElseIf sKojIzv = "ETIK" AndAlso TekParam.DaliPelveLin = "D" Then
             NovGroupRadio(grboxKojaEtiketa, Me.pnlDesen, "p-pecati")
             Dim j As Integer = -1
+            If Directory.Exists(PatekaXML) Then
             For Each file In Directory.GetFiles(PatekaXML)
-                j = j + 1
                 FI = New FileInfo(file)
                 If FI.Extension = ".xml" Then
+                    j = j + 1
                     opt = New OpstRadioButton
                     DodPoleRadio("prazen", opt)
                     opt.Text = Replace(FI.Name, ".xml", "")
@@ -263,6 +264,7 @@ Public Class PodgRabNalog
                     End If
                 End If
             Next
+            End If
             ZavrsiGroupRadio(190)
         End If
         DefContainer()
@@ -375,9 +377,9 @@ Public Class PodgRabNalog
         If chIdentifKart.Checked = True Then DaliBroj = DaNe.Da
         If chPrikCena.Checked = True Then DaliSoSekoj = DaNe.Da
         If sKojIzv = "KL" Then
-            ' KL needs the unit, the document code and at least one of the two document numbers
-            ' before anything is printed.
-            If txtOrgEd.Text = "" OrElse txtSifraDok.Text = "" OrElse (txtBrDok.Text = "" AndAlso txtBrDokDo.Text = "") Then
+            ' KL needs the unit, the document code and the "from" document number before anything
+            ' is printed.
+            If txtOrgEd.Text = "" OrElse txtSifraDok.Text = "" OrElse txtBrDok.Text = "" Then
                 Msg.Por("MoraOrgSifBrDok")
                 Exit Sub
             End If
@@ -506,9 +508,9 @@ Public Class PodgRabNalog
     End Sub
 
     Protected Overrides Function IzvrsiPredPrikaz() As Boolean
-        ' The document check runs only when SerBrVoMagStavr is "D". Otherwise this always returns
-        ' True.
-        If TekParam.ZemiStr("SerBrVoMagStavr") <> "D" Then Return True
+        ' The document check runs only for ETIK when SerBrVoMagStavr is "D". Otherwise this always
+        ' returns True.
+        If sKojIzv <> "ETIK" OrElse TekParam.ZemiStr("SerBrVoMagStavr") <> "D" Then Return True
         Return ProveriFormirajEtiketi()
     End Function
 
