@@ -48,7 +48,6 @@ Public Class PodgRandGR
                         txtDo)
             DodPoleMe("prazen", 10, lblch, _
                       chSite)
-            DodPoleMe("p-kontr_br", 18, lblKontrSer, txtKontrSer)
             DodPoleOpisMe("komint", 6, lblKom, txtKom, lblImeKom, 10)
             DodPoleMe("meni-art", 28, lblArt, lstArt)
             ZavrsiNovBezGroup()
