@@ -291,7 +291,7 @@ Partial Public Class PodgRekap
 
                 If iCountDok > iSize Then
                     iSize += 50
-                    ReDim Preserve PromNal(iSize), NezbDok(iSize), BrPrim(iSize), SifDokNal(iSize)
+                    ReDim Preserve PromNal(iSize), NezbDok(iSize), BrPrim(iSize), SifDokNal(iSize), SifProc(iSize), BrNalProc(iSize)
                 End If
 
                 SqlStr = Convert.ToString(MySqlDataReader("VIOE"))
@@ -454,7 +454,6 @@ Partial Public Class PodgRekap
             End With
 
             BrRek += 1
-            lblNslLst.Text += " " + Convert.ToString(BrRek)
 
             Dim BrojNaRedica As Integer
             BrojNaRedica = lstDokum.BrojNaRedici
@@ -539,13 +538,13 @@ Partial Public Class PodgRekap
             ' unit. SkTrans tells the handler a rollback is needed.
             MyTrans = cn.BeginTransaction
             SkTrans = True
-            ' Marking goes by document type only. Every unsummarized DOKR row of a ticked type
-            ' that has a journal number gets 'D', whichever journal it belongs to.
-            Dim sIzraz As String = "UPDATE DOKR SET VoRekap = 'D' WHERE VoRekap IS NULL AND BROJ_NAL IS NOT NULL AND SIFRA_DOK IN ("
+            ' Marking goes by document type and journal. Only unsummarized DOKR rows of a ticked
+            ' type that belong to the ticked journal get 'D'.
+            Dim sIzraz As String = "UPDATE DOKR SET VoRekap = 'D' WHERE VoRekap IS NULL AND BROJ_NAL IS NOT NULL AND ("
             Dim k2 As Integer
             For k2 = 0 To j
-                If k2 > 0 Then sIzraz += ", "
-                sIzraz += Convert.ToString(OrgE(k2))
+                If k2 > 0 Then sIzraz += " OR "
+                sIzraz += "(SIFRA_DOK = " & Convert.ToString(OrgE(k2)) & " AND SIFRA_NAL = " & Convert.ToString(AdvE(k2)) & " AND BROJ_NAL = " & Convert.ToString(BroevE(k2)) & ")"
             Next
             sIzraz += ")"
 
@@ -605,6 +604,7 @@ Partial Public Class PodgRekap
 
             If sGreski <> "" Then MsgBox(sGreski)
 
+            lblNslLst.Text += " " + Convert.ToString(BrRek)
             NapraviRek = BrRek
         Catch ex As Exception
             ' Rolls back only once the transaction has started. Any failure returns 0, so
