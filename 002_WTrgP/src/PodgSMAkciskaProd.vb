@@ -174,7 +174,7 @@ Partial Public Class PodgSMAkciskaProd
     Private Sub SrediImeBtn(ByVal wImaNekojFilter As Boolean)
         ' Existing asterisks are removed first, so repeated calls never stack markers. For
         ' example, "Filters" with a filter set becomes "*  Filters".
-        Dim wZbor As String = PU.Text.Replace("*", "")
+        Dim wZbor As String = btnArt.Text.Replace("*", "").TrimStart()
         If wImaNekojFilter Then
             wZbor = "*  " & wZbor
         End If
