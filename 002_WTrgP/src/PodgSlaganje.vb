@@ -89,9 +89,9 @@ Public Class PodgSlaganje
         Dim DaliNal As DaNe = DaNe.Da
 
         ' DateDiff with DateInterval.Year counts calendar-year boundaries crossed, not elapsed
-        ' time, so a range from the start of one year to the end of the next gives 1 and is
-        ' accepted.
-        If DateDiff(DateInterval.Year, txtDatOd.Value, txtDatDo.Value) > 1 Then
+        ' time, so any range that reaches into the following year gives 1 or more and is
+        ' rejected.
+        If DateDiff(DateInterval.Year, txtDatOd.Value, txtDatDo.Value) > 0 Then
             Msg.Por("IstaGodina")
             Return
         End If
