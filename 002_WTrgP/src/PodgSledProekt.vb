@@ -253,6 +253,8 @@ Partial Class PodgSledProekt
         Dim VnesProekt As String = Prasupat.txtProekt.Text.Trim
         If VnesProekt = "" Then
             MsgBox("Ne e vnesen proekt")
+            Prasupat.Dispose()
+            Exit Sub
         End If
 
         Dim VnesOEd As String = Prasupat.txtSifOe.Text.Trim
@@ -289,6 +291,7 @@ Partial Class PodgSledProekt
 
         End If
 
+        Prasupat.Dispose()
 
     End Sub
     Private Sub NacrtajMozniDokumenti(ByVal wGrDok As String)
@@ -398,6 +401,8 @@ Partial Class PodgSledProekt
         Dim VnesProekt As String = Prasupat.txtProekt.Text.Trim
         If VnesProekt = "" Then
             MsgBox("Ne e vnesen proekt")
+            Prasupat.Dispose()
+            Exit Sub
         End If
 
         Dim VnesOEd As String = Prasupat.txtSifOe.Text.Trim
@@ -424,6 +429,8 @@ Partial Class PodgSledProekt
         Else
             MsgBox("Nepoznata opcija")
         End If
+
+        Prasupat.Dispose()
 
     End Sub
 
