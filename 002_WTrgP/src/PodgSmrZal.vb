@@ -74,6 +74,7 @@ Partial Public Class PodgSmrZal
         If Zemi.OgraniciSamoNaOrgedIzv <> "" Then  'ako da zatorci prvata org.ed.
             txtOrgEd.Text = Zemi.OgraniciSamoNaOrgedIzv
             txtOrgEd.ReadOnly = True
+            txtGOrgEd.ReadOnly = True
         End If
 
         lstPodr.Height = 50
