@@ -103,7 +103,7 @@ Public Class PodgSostArtPelveLin
         AddHandler txtStKolic.Enter, AddressOf Pole_Enter1
 
 
-        AddHandler txtStOe.Enter, AddressOf Pole_Enter1
+        AddHandler txtStImeOE.Enter, AddressOf Pole_Enter1
         AddHandler txtStVel.Enter, AddressOf Pole_Enter1
         AddHandler txtStImeVel.Enter, AddressOf Pole_Enter1
         AddHandler txtStBoja.Enter, AddressOf Pole_Enter1
@@ -154,6 +154,7 @@ Public Class PodgSostArtPelveLin
     ''' </summary>
     Private Sub PrikSostUslovno(ByVal DaliJaviPoraka As Boolean)
         If txtSifArt.Text.Trim = "" Then
+            pBeseSifArt = ""
             BlanPolinja()
             Exit Sub
         End If
