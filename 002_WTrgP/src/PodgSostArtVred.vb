@@ -198,6 +198,7 @@ Public Class PodgSostArtVred
 
         If txtSifArt.Text.Trim() = "" Then
             BlanPolinja()
+            pBeseSifArt = ""
             Exit Sub
         End If
         ' The last shown unit, group and article act as a cache key, so revalidating unchanged
@@ -446,6 +447,7 @@ Public Class PodgSostArtVred
             Dim ImeArt As String = lblImeArt.Text.Trim
             Dim frPrikSiteOeZal As New PrikZalSiteOe(SifArt, ImeArt)
             frPrikSiteOeZal.ShowDialog()
+            frPrikSiteOeZal.Dispose()
 
         End With
     End Sub
