@@ -170,9 +170,9 @@ Public Class PodgSpecCekovi
             dpdod = txtDospOd.Value
             dpdodo = txtDospDo.Value
         End If
-        If chIsklDatum.Checked = Da Then
+        If chIsklDatum.Checked = False Then
             ' Formatting as dd.MM.yyyy and then stripping the dots gives eight digits in ddMMyyyy
-            ' order. When the box is unchecked, DatPec stays Nothing and no date is printed.
+            ' order. When the box is checked, DatPec stays Nothing and no date is printed.
             DatPec = Format(txtDatum.Value, "dd.MM.yyyy")
             DatPec = Replace(DatPec, ".", "")
         End If
@@ -248,7 +248,7 @@ Public Class PodgSpecCekovi
         If Len(SrediIznos) > 18 Then Return "************" 'Iznos e nadminat
         If Len(SrediIznos) < 17 Then
             SrediIznos = "**" & SrediIznos
-        ElseIf Len(SrediIznos) = 16 Then
+        ElseIf Len(SrediIznos) = 17 Then
             SrediIznos = "*" & SrediIznos
         End If
         ' A blank separator setting removes every literal "." or "," from the result, so 1234.5
