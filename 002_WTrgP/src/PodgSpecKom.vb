@@ -908,7 +908,14 @@ Partial Public Class PodgSpecKom
                     End If
                 End If
             ElseIf lstKojaSpec.TopIndex = 4 Then
-                KonZaRealizirani = DaNe.Da
+                If chKupDob.Checked = True Then
+                    PrevzemiSdDDO4 = DaNe.Da
+                    If chPoPatnik.Checked = True Then
+                        StyDev = DaNe.Da
+                    End If
+                Else
+                    KonZaRealizirani = DaNe.Da
+                End If
             Else
                 PrevzemiSdDDO4 = DaNe.Da
                 If chPoPatnik.Checked = True Then
@@ -936,6 +943,7 @@ Partial Public Class PodgSpecKom
             lstFirParal.Decekiraj()
             chPrikZaedno2Bazi.Checked = False
             chSaldoRO.Checked = False
+            FirParal = ""
         End If
         ' Unit and unit group exclude each other. A unit wins, and the group is passed only when
         ' no unit is set. The two Validated handlers also keep only one of them filled.
