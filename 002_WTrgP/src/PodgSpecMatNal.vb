@@ -162,6 +162,8 @@ Public Class PodgSpecMatNal
                     End If
                 End If
             End With
+        Else
+            chRabat.CheckState = CheckState.Unchecked : chRabat.Visible = False
         End If
     End Sub
 
