@@ -979,10 +979,10 @@ Partial Public Class PodgSpecNenplPob
             txtKtoKontra.Visible = True
             lblImeKtoKontra.Visible = True
             lblPrikPoslNab.Visible = False
-            chPrikPoslNab.Checked = False
-            chPrikPoslNab.Visible = False
             chPrikRok.Checked = False
             chPrikRok.Visible = False
+            chPrikPoslNab.Checked = False
+            chPrikPoslNab.Visible = False
             lstTipDok.Decekiraj()
             lstTipDok.Visible = False
             lblTipDok.Visible = False
@@ -1322,7 +1322,7 @@ Partial Public Class PodgSpecNenplPob
             txtKojaVal.Text = ""
             txtKojaVal.Visible = False
             lblKojaVal.Visible = False
-            lblImeVal.Visible = True
+            lblImeVal.Visible = False
         End If
 
     End Sub
