@@ -92,10 +92,10 @@ Public Class PodgSporMatFin
     Protected Overrides Sub DrugoLoad()
         Me.ActiveControl = txtKonto
         chSite.Text = resTek.GetStrRob("p-check")
-        chSite.CheckState = CheckState.Checked
         chSite1.Text = resTek.GetStrRob("p-check")
         txtDatOd.Value = DatVre.PrvDatumGod(Now)
         txtDatNeazOd.Value = DatVre.PrvDatumGod(Now)
+        chSite.CheckState = CheckState.Checked
         chSoDanok.Text = resTek.GetStrRob("p-cena_so_danok")
         chOrged.Text = resTek.GetStrRob("p-samood_orged")
         chPoMes.Text = resTek.GetStrRob("p-po_meseci")
