@@ -233,14 +233,14 @@ Partial Public Class PodgSporPopisi
     End Sub
 
     Private Sub txtGOrgEd_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles txtGOrgEd.Validated
-        If Zemi.OgraniciSamoNaOrgedIzv.Trim <> "" AndAlso txtGOrgEd.Text.Trim <> "" Then
+        If txtGOrgEd.Text.Trim <> "" Then
             txtOrgEd.Text = ""
         End If
         DajKoiOE()
     End Sub
 
     Private Sub txtOrgEd_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles txtOrgEd.Validated
-        If Zemi.OgraniciSamoNaOrgedIzv.Trim <> "" AndAlso txtOrgEd.Text.Trim <> "" Then
+        If txtOrgEd.Text.Trim <> "" Then
             txtGOrgEd.Text = ""
         End If
         DajKoiOE()
