@@ -166,6 +166,7 @@ Public Class PodgSporedba
             strSQL = strSQL & " AND Vlez-Izlez <> 0"
         End If
 
+        Try
         sComm1 = New SqlClient.SqlCommand
         With sComm1
             .Connection = sCn
@@ -192,7 +193,10 @@ Public Class PodgSporedba
             Loop
         End With
 
-        sCn.Close()
+        Finally
+            If drLanveNex IsNot Nothing Then drLanveNex.Close()
+            sCn.Close()
+        End Try
 
         Return True
     End Function
