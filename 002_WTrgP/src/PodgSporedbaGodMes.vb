@@ -46,7 +46,7 @@ Public Class PodgSporedbaGodMes
         NadoluTekMe(0.1)
         DodPoleOpisMe(AltIm.NajdiOpcImeMaska("p-divizija"), 3, lblDivizija, txtDivizija, lblImeDivizija, 20)
         ZavrsiNovBezGroup()
-        NovTabEden("podelba", MojTabPrv, MojTabCel)
+        NovTabEden("p-pod_kom", MojTabPrv, MojTabCel)
         NovContainer(MojTabPrv)
 
         NovGroup(grboxPodKom, MojTabPrv, "p-pod_kom")
