@@ -149,7 +149,7 @@ Inherits PodgOpst
     Private WithEvents txtPat As New TugaSifra("Patnici", 4, lblImePat, , True)
     Private lblPatnikDo As New Label()
     Private lblImePatDo As New Label()
-    Private WithEvents txtPatDo As New TugaSifra("Patnici", 4, lblImePat, , True)
+    Private WithEvents txtPatDo As New TugaSifra("Patnici", 4, lblImePatDo, , True)
 
     Private lblIstTek As New Label()
     Private lblOpisIstTek As New Label()
