@@ -132,10 +132,13 @@ Public Class PodgSumPrTipDok
         ElseIf txtGOrgEd.Text.Trim <> "" And txtOrgEd.Text.Trim = "" Then
             'ако е зададена група магацини
             GrpOE = New BazaGrOrg
-            ' If the group cannot be loaded, wNizaOrgEd stays "", so the report gets no warehouse
-            ' filter. ImaNasl is always True here.
+            ' If the group cannot be loaded, the report is not run and focus returns to the group
+            ' field. ImaNasl is always True here.
             If GrpOE.Podigni(txtGOrgEd.Text, PodigniOpcii.Postoecki, Greski) = ImaNasl Then
                 wNizaOrgEd = GrpOE.DajNizaOrgEd
+            Else
+                Me.ActiveControl = txtGOrgEd
+                Exit Sub
             End If
             wOrgEd = ""
         Else
