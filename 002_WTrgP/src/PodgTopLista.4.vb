@@ -134,7 +134,7 @@ Partial Public Class PodgTopLista
                 DodPoleMe("prazen", 15, lblChPod6, chKPod6)
             End If
             DodPoleOpisMe(AltIm.NajdiOpcImeMaska("podelba7"), 4, lblPod7, txtPod7, lblImePod7, 10)
-            If sKojTop <> "TopOrgEd" AndAlso sKojTop = "ProdPoKup" Then
+            If sKojTop <> "TopOrgEd" AndAlso sKojTop <> "ProdPoKup" Then
                 DodPoleMe("prazen", 15, lblChPod7, chKPod7)
             End If
 
@@ -281,7 +281,7 @@ Partial Public Class PodgTopLista
             DodPoleMe("prazen", 20, lblKomKomerc, chKomKomerc)
         End If
 
-        If sKojTop = "TopOrgEd" OrElse sKojTop = "BrandTopPoMes" OrElse sKojTop = "BrandTopPod2" OrElse sKojTop = "PayVsTurn" OrElse sKojTop = "ProdPoKup" Then
+        If sKojTop = "BrandTopPoMes" OrElse sKojTop = "BrandTopPod2" OrElse sKojTop = "PayVsTurn" OrElse sKojTop = "ProdPoKup" Then
             DodPoleOpisMe("prazen", 2, lblIstTek, txtIstTek, lblOpisIstTek, 10)
         End If
         If sKojTop = "TopVrednost" OrElse sKojTop = "TopKupuvac" Then
