@@ -197,7 +197,8 @@ Partial Public Class PodgTopLista
                 .Width = 200
                 .PopolniLista("Patnici")
             End With
-        ElseIf sKojTop = "TopKupuvac" Then
+        End If
+        If sKojTop = "TopKupuvac" Then
             grboxTopOrgEd.Top = grboxTopOrgEd.Top + 80
             grboxKolVredn.Top = grboxTopOrgEd.Top
             grboxKolVredn.Left = grboxTopOrgEd.Left + grboxTopOrgEd.Width + 5
