@@ -278,7 +278,9 @@ Partial Public Class PodgTopLista
         End If
 
         If sKojTop = "OptimZal" Then
-            If DateDiff(DateInterval.Day, txtOd.Value, txtDo.Value) < Convert.ToDouble(txtDenovi.Text) Then
+            Dim dDenovi As Double
+            Double.TryParse(txtDenovi.Text, dDenovi)
+            If DateDiff(DateInterval.Day, txtOd.Value, txtDo.Value) < dDenovi Then
                 Msg.Por("VreIntPomal")
                 Return
             End If
