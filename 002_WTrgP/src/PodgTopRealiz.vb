@@ -807,7 +807,7 @@ Public Class PodgTopRealiz
         ElseIf sKojIzv = "PNK" Then
 
             IzvKomerc.PrdNplPoKomint(KadeIzv, sOrgEd, GorOrgIme, dteOd, dteDo, txtSifraOd.Text, txtSifraDo.Text, txtTipKup.Text, txtDrugo1.Text, txtDrugo2.Text, LimitGrad, txtPat.Text, txtIstTek.Text, _
-                            Filkojficear, pfer, txtDrugo3.Text, txtDrugo4.Text, txtDrugo5.Text, "", Patnikk, sOdBr, KojaCena, sKomObj)
+                            Filkojficear, pfer, txtDrugo3.Text, txtDrugo4.Text, txtDrugo5.Text, txtSifraTip.Text, Patnikk, sOdBr, KojaCena, sKomObj)
 
         ElseIf sKojIzv = "PKM" Then
 
