@@ -157,7 +157,7 @@ Partial Public Class PodgVirman
         ' MojList, and pnlDodPod with the totals goes in the same panel.
         pnlStavki.Controls.AddRange(New Control() {MojList,
             txtPlus, txtBrojDok, txtOeDokBroj, txtOtvIznos,
-            txtDatum, txtDatPoIOS.DatumBox, txtDatDosp, txtDatDosp.DatumBox,
+            txtDatPoIOS, txtDatPoIOS.DatumBox, txtDatDosp, txtDatDosp.DatumBox,
             txtDolzi, txtPobaruva, txtOe, txtDok, txtBroj, txtAnID, pnlDodPod})
         MojTabIOS.Controls.AddRange(New Control() {pnlStavki})
 
