@@ -261,6 +261,7 @@ Partial Public Class PodgVirman
                 txtNalog.Text = SifraNalog
                 txtNalIOS.Text = SifraNalog
                 txtMesto.Text = MestoNalog
+                txtMesto1.Text = MestoNalog
             End If
             Me.ActiveControl = txtNalog
             Me.ActiveControl = txtNalog1
