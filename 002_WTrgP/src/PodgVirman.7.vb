@@ -287,6 +287,7 @@ Partial Public Class PodgVirman
             nloc = 100
             ReDim DokZaNal(nloc)
             Dim SqlReader As SqlDataReader = myCmd.ExecuteReader
+            Try
             While SqlReader.Read()
                 nRed = nRed + 1
                 If nRed > nloc Then
@@ -315,8 +316,9 @@ Partial Public Class PodgVirman
                     .Datum_Dok = Konv.ObjVoStr(SqlReader("Datum_Dok"))
                 End With
             End While
-
+            Finally
             SqlReader.Close()
+            End Try
 
             nloc = nRed
             ' With no rows, nRed is -1, so the array becomes empty and the print loop is skipped.
@@ -512,9 +514,10 @@ Partial Public Class PodgVirman
         ' Changes are accepted before writing, so the file holds only current values.
         oDS.AcceptChanges()
         Try
-            ' Write failures are ignored.
+            ' Write failures are shown to the user.
             oDS.WriteXml(PatekaVirmani & KojXML)
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
         ' oDS is Nothing afterwards, so PodigniXML must run before oDS is used again.
         oDS.Dispose() : oDS = Nothing
