@@ -1943,13 +1943,13 @@ Partial Public Class PodgVkrstProdKom
             lblIstTek.Visible = True
             txtIstTek.Visible = True
             grboxPodArt.Visible = True
-            chKPod1.Checked = True
-            chKPod2.Checked = True
-            chKPod3.Checked = True
-            chKPod4.Checked = True
-            chKPod5.Checked = True
-            chKPod6.Checked = True
-            chKPod7.Checked = True
+            chKPod1.Checked = False
+            chKPod2.Checked = False
+            chKPod3.Checked = False
+            chKPod4.Checked = False
+            chKPod5.Checked = False
+            chKPod6.Checked = False
+            chKPod7.Checked = False
             chPocnuvaSo.Visible = True
             txtKolkuMesta.Visible = True
 
@@ -2018,13 +2018,13 @@ Partial Public Class PodgVkrstProdKom
             lblIstTek.Visible = True
             txtIstTek.Visible = True
             grboxPodArt.Visible = True
-            chKPod1.Checked = True
-            chKPod2.Checked = True
-            chKPod3.Checked = True
-            chKPod4.Checked = True
-            chKPod5.Checked = True
-            chKPod6.Checked = True
-            chKPod7.Checked = True
+            chKPod1.Checked = False
+            chKPod2.Checked = False
+            chKPod3.Checked = False
+            chKPod4.Checked = False
+            chKPod5.Checked = False
+            chKPod6.Checked = False
+            chKPod7.Checked = False
             chPocnuvaSo.Visible = True
             txtKolkuMesta.Visible = True
 
@@ -2183,7 +2183,9 @@ Partial Public Class PodgVkrstProdKom
     End Sub
 
     Private Sub MojTabOsnoven_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MojTabOsnoven.Paint
-        Dim zbor As Integer = 6
+        Dim vPomest As Integer = 0
+        If PrikVredn = "N" AndAlso MeniPC = "WRG" Then vPomest = 1
+        Dim zbor As Integer = 6 - vPomest
 
         ' Each code letter maps to a fixed position in lstPrikazi. These indexes must follow the
         ' order in which PopolniLista adds items: K, B, V, A, T, N, then R (only with the
@@ -2198,34 +2200,35 @@ Partial Public Class PodgVkrstProdKom
             lstPrikazi.SetItemChecked(2, True)
         End If
         If InStr(KoiPrik, "A") > 0 Then
-            lstPrikazi.SetItemChecked(3, True)
+            lstPrikazi.SetItemChecked(3 - vPomest, True)
         End If
         If InStr(KoiPrik, "T") > 0 Then
-            lstPrikazi.SetItemChecked(4, True)
+            lstPrikazi.SetItemChecked(4 - vPomest, True)
         End If
         If InStr(KoiPrik, "N") > 0 Then
-            lstPrikazi.SetItemChecked(5, True)
+            lstPrikazi.SetItemChecked(5 - vPomest, True)
         End If
         If InStr(KoiPrik, "R") > 0 Then
-            lstPrikazi.SetItemChecked(6, True)
+            lstPrikazi.SetItemChecked(6 - vPomest, True)
         End If
 
         ' Without the cost-price privilege the "R" item is never added, so H, F and L each move up
-        ' one place. With the privilege, L ends at index 6 + 3 = 9; without it, at 6 + 2 = 8.
+        ' one place. With the privilege, L ends at index 6 + 3 = 9; without it, at 6 + 2 = 8; each
+        ' one lower when the value item is left out.
         If Not modPrv.TekKorisnik.ProvPrivKoncept(Korisnik.PrivKoncept.NabavniCeni) = "N" Then
             If InStr(KoiPrik, "H") > 0 Then
-                lstPrikazi.SetItemChecked(7, True)
+                lstPrikazi.SetItemChecked(7 - vPomest, True)
             End If
             If InStr(KoiPrik, "F") > 0 Then
-                lstPrikazi.SetItemChecked(8, True)
+                lstPrikazi.SetItemChecked(8 - vPomest, True)
             End If
             zbor += 3
         Else
             If InStr(KoiPrik, "H") > 0 Then
-                lstPrikazi.SetItemChecked(6, True)
+                lstPrikazi.SetItemChecked(6 - vPomest, True)
             End If
             If InStr(KoiPrik, "F") > 0 Then
-                lstPrikazi.SetItemChecked(7, True)
+                lstPrikazi.SetItemChecked(7 - vPomest, True)
             End If
             zbor += 2
 
@@ -2374,7 +2377,7 @@ Partial Public Class PodgVkrstProdKom
     ''' </summary>
     Private Sub MojTabParalBaza_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MojTabParalBaza.Paint
         Dim Cekiraj() As String
-        If KoiPrikP.Trim <> "" Then
+        If KoiPrikP.Trim <> "" AndAlso lstFirParal.Visible Then
             Dim VrednostaGreski As Integer
             Dim pomocen As Integer
             Cekiraj = Split(KoiPrikP, ",")

@@ -57,4 +57,31 @@ Public Class VkrstTests
         Assert.Contains("@Pod1=945", Sql.Log())
         Assert.Contains("@KFPod1='D'", Sql.Log())
     End Sub
+
+    ' The short active count ticked and unticked again leaves the seven contra boxes clear, so
+    ' division 945 still selects its buyer 000053 (before, all seven came back ticked and hidden).
+    <Fact>
+    Public Sub SkratenVkluciIskluciKontraOstanuvaPrazna()
+        Dim Rez As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgVkrstProdKom)(Poraki, SqlStandIn.Meni("a-vkrs_pokom"),
+            Sub(p)
+                Dim Skraten As CheckBox = CType(SqlStandIn.Kontrola(p, "chSkraten"), CheckBox)
+                Skraten.Checked = True
+                Skraten.Checked = False
+                SqlStandIn.Kontrola(p, "txtOrgEd").Text = "53"
+                CType(SqlStandIn.Kontrola(p, "txtOd"), DateTimePicker).Value = New Date(2023, 6, 1)
+                CType(SqlStandIn.Kontrola(p, "txtDo"), DateTimePicker).Value = New Date(2023, 6, 30)
+                Dim Prikazi As CheckedListBox = CType(SqlStandIn.Kontrola(p, "lstPrikazi"), CheckedListBox)
+                Prikazi.SetItemChecked(0, True)
+                Prikazi.SetItemChecked(2, True)
+                CType(SqlStandIn.Kontrola(p, "btnPreview"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "optLevoKomint"), RadioButton).Checked = True
+                CType(SqlStandIn.Kontrola(p, "optDesnoMes"), RadioButton).Checked = True
+                SqlStandIn.Kontrola(p, "txtPod1").Text = "945"
+                CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                Rez = Redovi()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"000053|Kupuvac Oznaka|06|06|2|94.4|80|80|0"}, Rez)
+    End Sub
 End Class
