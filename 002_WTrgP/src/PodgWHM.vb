@@ -612,7 +612,7 @@ Public Class PodgWHM
             Me.lblSifArt.Text = resTek.GetString("p-art")
 
             txtSifArtDo.Text = ""
-            Me.chIzvExpiryDate.Visible = True
+            Me.chIzvExpiryDate.Visible = TekParam.WHMNov10
         End If
     End Sub
     ''' <summary>
