@@ -277,6 +277,7 @@ Partial Public Class PodgZalGrupOE
             chLok.Visible = True
         Else
             chLok.Visible = False
+            chLok.CheckState = CheckState.Unchecked
         End If
     End Sub
     ''' <summary>
