@@ -48,9 +48,9 @@ Public Class PodgZalOptMinMaks
         ' Defaults meet the date checks in IzvrsiPrikaz: the stock date is the first day of next
         ' month, always after today.
         txtDatum.Value = DatVre.PrvDatumMesec(Today.AddMonths(1))
-        txtOd.Value = DatVre.PrvDatumGod(Today)
-        ' Last day of the previous month, so the default period runs from the start of the year to
-        ' the end of last month.
+        txtOd.Value = DatVre.PrvDatumGod(DatVre.PrvDatumMesec(Today).AddDays(-1))
+        ' Last day of the previous month, so the default period runs from the start of that month's
+        ' year to the end of last month.
         txtDo.Value = DatVre.PrvDatumMesec(Today).AddDays(-1)
         btnEkran.Checked = True
     End Sub
