@@ -519,7 +519,7 @@ Public Class PodgZalPoKontBr
     End Sub
 
     Private Sub lstOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstOrgEd.Validated
-        If lstOrgEd.DaliECekirano = True Then
+        If lstOrgEd.DaliECekirano = True AndAlso Zemi.OgraniciSamoNaOrgedIzv = "" Then
             txtOrgEd.Text = ""
             txtGOrgEd.Text = ""
         End If
