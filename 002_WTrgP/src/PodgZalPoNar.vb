@@ -209,13 +209,13 @@ Public Class PodgZalPoNar
 
     End Sub
     ''' <summary>
-    ''' A unit and a unit group are mutually exclusive. Entering a unit clears the group and copies
-    ''' the unit into the stock unit field as its default.
+    ''' A unit and a unit group are mutually exclusive. Entering a unit clears the group and, outside
+    ''' date mode, copies the unit into the stock unit field as its default.
     ''' </summary>
     Private Sub txtOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOrgEd.Validated
         If txtOrgEd.Text.Trim <> "" Then
             txtGOrgEd.Text = ""
-            txtOrgEdZal.Text = txtOrgEd.Text
+            If chNaDatum.Checked = False Then txtOrgEdZal.Text = txtOrgEd.Text
         End If
     End Sub
     ''' <summary>
