@@ -118,7 +118,10 @@ Public Class PodgZalPoNarac
         Dim strNarId As String
 
         ' An empty number is accepted without a lookup, so a row can be left blank.
-        If txtBrDok.Text.Trim = String.Empty Then Return True
+        If txtBrDok.Text.Trim = String.Empty Then
+            txtNarID.Text = ""
+            Return True
+        End If
         With objSlog
             .Sifra_oe = txtOrgEd.Text.Trim
             .Sifra_Nar = txtTipDok.Text.Trim
