@@ -312,10 +312,6 @@ Partial Public Class PodgZalPoOE
             NovBezGroup()
             DodPoleMe("regularen", 2, lblchkSezonski, chkSezonski)
             DodPoleMe("p-drugi", 2, lblchkASezonski, chkASezonski)
-
-            NovBezGroup()
-            DodPoleMe("regularen", 2, lblchkSezonski, chkSezonski)
-            DodPoleMe("p-drugi", 2, lblchkASezonski, chkASezonski)
             NadoluTekMe(1)
             DodPoleMe("oneshot", 2, lblchkPromotiven, chkPromotiven)
             DodPoleMe("p-drugi", 2, lblchkAPromotiven, chkAPromotiven)
