@@ -677,7 +677,7 @@ Partial Public Class PodgZalPoOE
             End If
             PopolniListi()
             optPoNisto.Checked = True
-            chCrossTab.Visible = True
+            If (chNaDatum.Checked = False) Then chCrossTab.Visible = True
             ' Both settings are stored as "D" or other values.
             If TekZalPrikProd = "D" Then grboxProd.Visible = True
             If TekZalTovList = "D" Then chTovList.Checked = False
