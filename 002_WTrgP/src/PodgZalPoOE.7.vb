@@ -189,6 +189,10 @@ Partial Public Class PodgZalPoOE
 
         If chKarticki.CheckState = CheckState.Checked Then
 
+            ' Clearing chNaDatum fires its own handler, which changes some of the visibility set
+            ' below, so it is cleared first.
+            chNaDatum.Checked = False
+
             txtDatum.Visible = True
             lblDatum.Visible = True
 
@@ -210,10 +214,6 @@ Partial Public Class PodgZalPoOE
             PopolniListi()
             optPoNisto.Checked = True
             grboxOpt.Visible = False
-
-            ' Clearing chNaDatum fires its own handler, which changes some of the visibility set
-            ' above.
-            chNaDatum.Checked = False
 
             ' The serial-number range is shown only in this mode.
             lblSerBr.Visible = True
@@ -330,7 +330,7 @@ Partial Public Class PodgZalPoOE
             txtDivizija.Text = ""
             txtDivizija.ReadOnly = True
         Else
-            txtDivizija.Enabled = False
+            txtDivizija.ReadOnly = False
         End If
     End Sub
 

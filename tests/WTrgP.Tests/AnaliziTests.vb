@@ -73,6 +73,25 @@ Public Class AnaliziTests
         Assert.Equal({"002001 110 12 98"}, Redici)
     End Sub
 
+    ''' <summary>
+    ''' a-tekzal: "Razbij" empties and locks the division; unticking it again leaves the division
+    ''' open for the user to type one.
+    ''' </summary>
+    <Fact>
+    Public Sub DivizijaSeOtvoraPoRazbij()
+        Dim Otvoreno As Boolean
+        Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-tekzal"),
+            Sub(p)
+                CType(SqlStandIn.Kontrola(p, "chRazbij"), CheckBox).Checked = True
+                CType(SqlStandIn.Kontrola(p, "chRazbij"), CheckBox).Checked = False
+                Dim Div As TextBox = CType(SqlStandIn.Kontrola(p, "txtDivizija"), TextBox)
+                Otvoreno = Div.Enabled AndAlso Not Div.ReadOnly
+            End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.True(Otvoreno)
+    End Sub
+
     <Fact>
     Public Sub CenovnikNaPodgrupaVoPregled()
         Dim Redici As String() = Nothing
