@@ -2,10 +2,10 @@ Partial Public Class PodgZalPoPelveLin
 
     Dim Shared PatekaXML As String = "C:\ib\Etiketi\"
     ''' <summary>
-    ''' This is shared by every instance of the screen and holds the chosen label template name
+    ''' This belongs to each instance of the screen and holds the chosen label template name
     ''' without its extension. It stays empty while the folder has no template.
     ''' </summary>
-    Dim Shared ImeXML As String = ""
+    Dim ImeXML As String = ""
 
     Dim file As String
     Dim FI As System.IO.FileInfo
@@ -59,16 +59,17 @@ Partial Public Class PodgZalPoPelveLin
         NovGroupRadio(grboxKojaEtiketa, pnlDesen, "p-pecati")
         ' Starting at -1 means the first .xml file found gets 0 and is preselected.
         Dim Redica As Integer = -1
+        If System.IO.Directory.Exists(PatekaXML) Then
         For Each file In System.IO.Directory.GetFiles(PatekaXML)
             FI = New System.IO.FileInfo(file)
-            ' The extension check is case-sensitive, so a file ending in ".XML" gets no button.
-            If FI.Extension = ".xml" Then
+            ' The extension check ignores case, so a file ending in ".XML" also gets a button.
+            If String.Equals(FI.Extension, ".xml", StringComparison.OrdinalIgnoreCase) Then
                 Redica = Redica + 1
                 opt = New OpstRadioButton
                 DodPoleRadio("prazen", opt)
                 ' Replace removes every ".xml" in the name, so "Cena.xml" becomes "Cena" and
                 ' "a.xml.xml" becomes "a".
-                opt.Text = Replace(FI.Name, ".xml", "")
+                opt.Text = Replace(FI.Name, ".xml", "", 1, -1, CompareMethod.Text)
                 opt.Name = opt.Text
                 ' The handler is attached before the first button is checked, so that check
                 ' already stores its name in ImeXML. Swapping these steps would leave ImeXML empty
@@ -79,6 +80,7 @@ Partial Public Class PodgZalPoPelveLin
                 End If
             End If
         Next
+        End If
         ZavrsiGroupRadio(190)
 
         NovBezGroup()
