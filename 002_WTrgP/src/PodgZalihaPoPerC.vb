@@ -94,5 +94,6 @@ Public Class PodgZalihaPoPerC
 
     Private Sub chNaDatum_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chNaDatum.CheckedChanged
         txtDatum.Visible = chNaDatum.Checked
+        lblDatum.Visible = chNaDatum.Checked
     End Sub
 End Class
