@@ -115,12 +115,12 @@ Partial Public Class ObrPolniKnigaTrg
                         .Parameters.Add(New SqlParameter("@Sifra_Oe", IIf(txtOrgEd.Text = "", DBNull.Value, txtOrgEd.Text)))
                         .Parameters.Add(New SqlParameter("@Koi_Oe", IIf(txtGOrgEd.Text = "", DBNull.Value, txtGOrgEd.Text)))
                         .ExecuteNonQuery()
+                        TekstPoraki.Text = "Vnesen fisk. promet vo trgovska kniga"
                     End With
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)
                     Exit Try
                 End Try
-                TekstPoraki.Text = "Vnesen fisk. promet vo trgovska kniga"
             End If
         Else
             TekstPoraki.Text = "Zapocni poleto e postaveno na N"
