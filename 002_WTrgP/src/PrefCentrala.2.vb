@@ -55,8 +55,8 @@ Partial Public Class PrefCentrala
         lblImeDok.Size = New Size(40, 14)
         lblImeDok.Font = New Font(TekProm.fontTekNum, 8)
 
-        ' The document-number range and recipient fields get positions and captions only when
-        ' PratiSoBrojDok is "D".
+        ' The document-number range fields get positions and captions only when PratiSoBrojDok is
+        ' "D". The recipient fields are always placed.
         If PratiSoBrojDok = "D" Then
             lblBrDok.Location = New Point(5, 66)
             lblBrDok.Size = New Size(60, 14)
@@ -70,17 +70,17 @@ Partial Public Class PrefCentrala
             txtBrDokDo.Location = New Point(118, 66)
             txtBrDokDo.Size = New Size(40, 14)
             txtBrDokDo.Font = New Font(TekProm.fontTekNum, 8)
-
-            lblSifPrim.Location = New Point(162, 66)
-            lblSifPrim.Size = New Size(37, 14)
-            lblSifPrim.Text = "Prima"
-
-            txtSifPrim.Location = New Point(205, 50)
-            txtSifPrim.Size = New Size(30, 14)
-
-            lblImePrim.Location = New Point(240, 66)
-            lblImePrim.Size = New Size(50, 14)
         End If
+
+        lblSifPrim.Location = New Point(162, 66)
+        lblSifPrim.Size = New Size(37, 14)
+        lblSifPrim.Text = "Prima"
+
+        txtSifPrim.Location = New Point(205, 66)
+        txtSifPrim.Size = New Size(30, 14)
+
+        lblImePrim.Location = New Point(240, 66)
+        lblImePrim.Size = New Size(50, 14)
 
 
         lblDatDo.Location = New Point(80, 43)
@@ -380,10 +380,7 @@ Partial Public Class PrefCentrala
                                            lblDatDo, txtDatDo, lblBrDena, txtBrDena, chPratiDok, _
                                            chPratiNar, chPratiArt, chPratiKom, _
                                            chPratiPodSifr, lblSifDok, txtSifDok, lblImeDok, _
-                                           lblBrDok, _
-                                           txtBrDokOd, txtBrDokDo, _
-                                           lblSifPrim, _
-                                           txtSifPrim, lblImePrim, _
+                                           lblSifPrim, txtSifPrim, lblImePrim, _
                                            chFinDok, _
                                            chZemiArt, chZemiKom, chZemiPodSifrArt, _
                                            chZemiPodSifrKom, chSamoOsnPod, _
@@ -396,6 +393,10 @@ Partial Public Class PrefCentrala
         If wZemiOdCen.IndexOf("I") > -1 Then
             Me.Controls.AddRange(New Control() {lblSifGrad, txtSifGrad, lblImeGrad, _
                                                 lblSifReg, txtSifReg, lblImeReg})
+        End If
+
+        If PratiSoBrojDok = "D" Then
+            Me.Controls.AddRange(New Control() {lblBrDok, txtBrDokOd, txtBrDokDo})
         End If
 
 
