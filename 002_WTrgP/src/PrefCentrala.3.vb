@@ -110,9 +110,11 @@ Partial Public Class PrefCentrala
         ' Raboti pumps messages with Application.DoEvents, so the buttons are disabled to keep a
         ' second run from starting during this one.
         Me.cmdPocni.Enabled = False
+        Me.cmdZemi.Enabled = False
         Me.cmdKraj.Enabled = False
         Raboti("N")
         Me.cmdPocni.Enabled = True
+        Me.cmdZemi.Enabled = True
         Me.cmdKraj.Enabled = True
         Me.PostapkataVoTek = False
     End Sub
@@ -499,6 +501,7 @@ Partial Public Class PrefCentrala
             ReDim Preserve NajdiKoiDokOdKonfig(idk)
         Catch Ex As Exception
             Try : rs.Close() : Catch : End Try
+            Throw
         End Try
     End Sub
 
