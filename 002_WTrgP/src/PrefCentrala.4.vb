@@ -49,6 +49,7 @@ Partial Public Class PrefCentrala
         stsGr.Value = 0
         Try
             With DSPodg.Tables(0)
+                VnesiPodgrupi = True
                 For tk = 0 To .Rows.Count - 1
                     elg = elg + 1
                     TekEl = .Rows(tk).Item("Sifra_Podg").ToString
@@ -68,14 +69,13 @@ Partial Public Class PrefCentrala
                     BPodg.Sifra_Gru = ObjVoStr(.Rows(tk).Item("Sifra_Gr"))
 
 
-                    If BPodg.Zacuvaj(Greska) = True Then
+                    If BPodg.Zacuvaj(Greska) = False Then
                         VnesiPodgrupi = False
                     End If
                     stsGr.Value = tk
                     ' Shows a one-based position. For example, the first of 12 rows shows "1/12".
                     lblStsGr.Text = (tk + 1).ToString + "/" + BrPodg.ToString
                 Next
-                VnesiPodgrupi = True
             End With
         Catch ex As Exception
             VnesiPodgrupi = False
@@ -121,6 +121,7 @@ Partial Public Class PrefCentrala
         stsGr.Value = 0
         Try
             With DSPodg.Tables(0)
+                VnesiAmbalazi = True
                 For tk = 0 To .Rows.Count - 1
                     elg = elg + 1
                     TekEl = .Rows(tk).Item("Sifra_Amb").ToString
@@ -141,13 +142,12 @@ Partial Public Class PrefCentrala
                     BPodg.PlastTez = ObjVoDec(.Rows(tk).Item("Tezina_Amb"))
 
 
-                    If BPodg.Zacuvaj(Greska) = True Then
+                    If BPodg.Zacuvaj(Greska) = False Then
                         VnesiAmbalazi = False
                     End If
                     stsGr.Value = tk
                     lblStsGr.Text = (tk + 1).ToString + "/" + BrPodg.ToString
                 Next
-                VnesiAmbalazi = True
             End With
         Catch ex As Exception
             VnesiAmbalazi = False
@@ -181,6 +181,7 @@ Partial Public Class PrefCentrala
         TekGranka = TxtVoInt(txtBrDena.Text)
         ' Each pass handles one classification. For example, j = 3 requests "Drugo3" and reads
         ' columns "Sifra_3" and "Ime_3".
+        VnesiDrugoArt = True
         For j = 1 To 5
             PolaSif = "Sifra_" + j.ToString
             PajtonIme = "Ime_" + j.ToString
@@ -220,13 +221,12 @@ Partial Public Class PrefCentrala
                         End If
                         BPodg.Ime = ObjVoStr(.Rows(tk).Item(PajtonIme))
 
-                        If BPodg.Zacuvaj(Greska) = True Then
+                        If BPodg.Zacuvaj(Greska) = False Then
                             VnesiDrugoArt = False
                         End If
                         stsDrZaArt.Value = tk
                         lblStsDok.Text = (tk + 1).ToString + "/" + BrPodg.ToString
                     Next
-                    VnesiDrugoArt = True
                 End With
             Catch ex As Exception
                 VnesiDrugoArt = False
@@ -274,6 +274,7 @@ Partial Public Class PrefCentrala
         stsDrZaArt.Value = 0
         Try
             With DSPodg.Tables(0)
+                VnesiTarifi = True
                 For tk = 0 To .Rows.Count - 1
                     elg = elg + 1
                     TekEl = .Rows(tk).Item("Sifra_Tar").ToString
@@ -287,13 +288,12 @@ Partial Public Class PrefCentrala
                     BPodg.ImeTarifa = ObjVoStr(.Rows(tk).Item("ImeTar"))
                     BPodg.ProcOsn = ObjVoDec(.Rows(tk).Item("ProcOsn"))
 
-                    If BPodg.Zacuvaj(Greska) = True Then
+                    If BPodg.Zacuvaj(Greska) = False Then
                         VnesiTarifi = False
                     End If
                     stsDrZaArt.Value = tk
                     lblStsDok.Text = (tk + 1).ToString + "/" + BrPodg.ToString
                 Next
-                VnesiTarifi = True
             End With
         Catch ex As Exception
             VnesiTarifi = False
@@ -357,6 +357,7 @@ Partial Public Class PrefCentrala
         BrKomint = DSKomint.Tables(0).Rows.Count
         stsKomint.Maximum = BrKomint
         stsKomint.Value = 0
+        VnesiKomint = True
         Try
             With DSKomint.Tables(0)
                 For tk = 0 To .Rows.Count - 1
@@ -437,7 +438,6 @@ Partial Public Class PrefCentrala
                     stsKomint.Value = tk
                     lblStsKom.Text = (tk + 1).ToString + "/" + BrKomint.ToString
                 Next
-                VnesiKomint = True
             End With
         Catch ex As Exception
             VnesiKomint = False
