@@ -56,6 +56,7 @@ Partial Public Class PrefCentrala
         brKupObj = dsObj.Tables(0).Rows.Count
         stsKomint.Maximum = brKupObj
         stsKomint.Value = 0
+        VnesiKObjekti = True
         Try
             With dsObj.Tables(0)
                 For n = 0 To .Rows.Count - 1
@@ -116,9 +117,8 @@ Partial Public Class PrefCentrala
                     ' go out of range.
                     stsKomint.Value = n
                     ' Position is shown 1-based, e.g. the last of 120 rows shows "120/120".
-                    lblStsDok.Text = CStr(n + 1) & "/" & CStr(brKupObj)
+                    lblStsKom.Text = CStr(n + 1) & "/" & CStr(brKupObj)
                 Next
-                VnesiKObjekti = True
             End With
         Catch ex As Exception
             VnesiKObjekti = False
@@ -192,6 +192,7 @@ Partial Public Class PrefCentrala
         brZapisi = dsArt.Tables(0).Rows.Count
         stsKatArt.Maximum = brZapisi
         stsKatArt.Value = 0
+        VnesiArtikli = True
         Try
             With dsArt.Tables(0)
                 For n = 0 To .Rows.Count - 1
@@ -275,7 +276,6 @@ Partial Public Class PrefCentrala
                     stsKatArt.Value = n
                     lblStsArt.Text = CStr(n + 1) & "/" & CStr(brZapisi)
                 Next
-                VnesiArtikli = True
             End With
         Catch ex As Exception
             VnesiArtikli = False
@@ -325,7 +325,6 @@ Partial Public Class PrefCentrala
                         MsgBox(ex.Message)
                     End Try
                 Next
-                VnesiArtikli = True
             End With
         End If
         ' Only article codes are reported back. Barcodes written above are not marked.
@@ -399,6 +398,7 @@ Partial Public Class PrefCentrala
         brZapisi = dsDrg.Tables(0).Rows.Count
         stsDrZaArt.Maximum = brZapisi
         stsDrZaArt.Value = 0
+        VnesiBarKodovi = True
 
         With sqlComI
             .Connection = cn
@@ -428,7 +428,6 @@ Partial Public Class PrefCentrala
                     MsgBox(ex.Message)
                 End Try
             Next
-            VnesiBarKodovi = True
         End With
 
     End Function
