@@ -222,7 +222,7 @@ Partial Public Class PrefCentrala
             'FAZA 2 Prenos na devizni kalkulacii
             lblStatus.Text = "PRAKAM " & ds3.Tables(0).Rows.Count & " devizni kalk."
             Application.DoEvents()
-            Greska = PratiCentral.PratiDevKalk(ds3, ds5)
+            Greska = PratiCentral.PratiDevKalk(ds3, ds5) OrElse Greska
 
             lblTekNar.BackColor = Color.AntiqueWhite
             'Ne smee da ima rezultat na druga faza
@@ -256,6 +256,7 @@ Partial Public Class PrefCentrala
             Next
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Greska = True
         End Try
         Return Not Greska
     End Function
@@ -378,6 +379,7 @@ Partial Public Class PrefCentrala
             Next
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+            Greska = True
         End Try
         Return Not Greska
     End Function
@@ -387,7 +389,7 @@ Partial Public Class PrefCentrala
     Private Sub DodajProblemi(ByVal Sifra_OE As String, ByVal Sifra_Dok As String, ByVal Broj_Dok As String, ByVal Sifra_prim As String, ByVal Status As String, ByVal Opis As String)
         Dim lvwi As System.Windows.Forms.ListViewItem
         'Dodavanje na red vo Grid
-        t = 1
+        t = Me.lvwStatus.Items.Count + 1
         lvwi = New System.Windows.Forms.ListViewItem(t.ToString)
         Me.lvwStatus.Items.Add(lvwi)
         With lvwi
