@@ -316,6 +316,7 @@ Partial Public Class PrefCentrala
         stsIOS.Maximum = BrojRedovi
         stsIOS.Value = 0
         Try
+            ZemiNaplata = True
             With dsRez.Tables(0)
                 For i = 0 To .Rows.Count - 1
                     BrojReden += 1
@@ -349,7 +350,6 @@ Partial Public Class PrefCentrala
                     lblStsIOS.Text = (i + 1).ToString & "/" & BrojRedovi.ToString
                 Next i
             End With
-            ZemiNaplata = True
         Catch ex As Exception
             ZemiNaplata = False
             MsgBox(ex.Message)
@@ -441,6 +441,7 @@ Partial Public Class PrefCentrala
                 lblStsIOS.Text = (i + 1).ToString & "/" & BrojRedovi.ToString
             Next i
         End With
+        ZemiFinDok = True
         With dsRez1.Tables(0)
             BrojRedovi = .Rows.Count
             stsIOS.Maximum = BrojRedovi
@@ -546,7 +547,6 @@ Partial Public Class PrefCentrala
                 stsIOS.Value = i
                 lblStsIOS.Text = (i + 1).ToString & "/" & BrojRedovi.ToString
             Next i
-            ZemiFinDok = True
         End With
     End Function
 
