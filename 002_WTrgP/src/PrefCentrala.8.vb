@@ -87,12 +87,12 @@ Partial Public Class PrefCentrala
                     objBaza.Sopst_mat = Konv.ObjVoStr(.Rows(i).Item("Sopst_Mat"))
                     ' Zacuvaj is called once per row on the same objBaza instance. Each
                     ' iteration's Podigni call is what ties the save to the current Sifra_Pat.
-                    If objBaza.Zacuvaj(Gr) = True Then zapisOK = False
+                    If objBaza.Zacuvaj(Gr) = False Then RedBroj = RedBroj + 1
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & intBr.ToString
                 Next
             End With
-            zapisOK = True
+            zapisOK = (RedBroj = 0)
         Catch ex As Exception
             zapisOK = False
             MsgBox(ex.Message)
@@ -143,11 +143,11 @@ Partial Public Class PrefCentrala
                     Application.DoEvents()
                     zatvori = IIf(objBaza.Podigni(strSifra, PodigniOpcii.PostoiNepostoi, Gr) = True, True, False)
                     objBaza.ImeBrend = Konv.ObjVoStr(.Rows(i).Item("Ime_Drg1"))
-                    If objBaza.Zacuvaj(Gr) = True Then zapisOK = False
+                    If objBaza.Zacuvaj(Gr) = False Then RedBroj = RedBroj + 1
                     lblStsDok.Text = (i + 1).ToString & "/" & intBr.ToString
                 Next
             End With
-            zapisOK = True
+            zapisOK = (RedBroj = 0)
         Catch ex As Exception
             zapisOK = False
             MsgBox(ex.Message)
@@ -196,11 +196,11 @@ Partial Public Class PrefCentrala
                     ' VnesiZbirniBrandovi uses as the key of its records.
                     objBaza.Sif_Zbiren = Konv.ObjVoStr(.Rows(i).Item("Sifra_Drg1"))
 
-                    If objBaza.Zacuvaj(Gr) = True Then zapisOK = False
+                    If objBaza.Zacuvaj(Gr) = False Then RedBroj = RedBroj + 1
                     lblStsDok.Text = (i + 1).ToString & "/" & intBr.ToString
                 Next
             End With
-            zapisOK = True
+            zapisOK = (RedBroj = 0)
         Catch ex As Exception
             zapisOK = False
             MsgBox(ex.Message)
@@ -275,12 +275,12 @@ Partial Public Class PrefCentrala
                     Application.DoEvents()
                     zatvori = IIf(objBaza.Podigni(strSifra, PodigniOpcii.PostoiNepostoi, Gr) = True, True, False)
                     objBaza.ImeGrad = Konv.ObjVoStr(.Rows(i).Item("ImeGrad"))
-                    If objBaza.Zacuvaj(Gr) = True Then zapisOK = False
+                    If objBaza.Zacuvaj(Gr) = False Then RedBroj = RedBroj + 1
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & intBr.ToString
                 Next
             End With
-            zapisOK = True
+            zapisOK = (RedBroj = 0)
         Catch ex As Exception
             zapisOK = False
             MsgBox(ex.Message)
@@ -326,12 +326,12 @@ Partial Public Class PrefCentrala
                     Application.DoEvents()
                     zatvori = IIf(objBaza.Podigni(strSifra, PodigniOpcii.PostoiNepostoi, Gr) = True, True, False)
                     objBaza.ImeRegion = Konv.ObjVoStr(.Rows(i).Item("ImeRegion"))
-                    If objBaza.Zacuvaj(Gr) = True Then zapisOK = False
+                    If objBaza.Zacuvaj(Gr) = False Then RedBroj = RedBroj + 1
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & intBr.ToString
                 Next
             End With
-            zapisOK = True
+            zapisOK = (RedBroj = 0)
         Catch ex As Exception
             zapisOK = False
             MsgBox(ex.Message)
@@ -376,12 +376,12 @@ Partial Public Class PrefCentrala
                     Application.DoEvents()
                     zatvori = IIf(objBaza.Podigni(strSifra, PodigniOpcii.PostoiNepostoi, Gr) = True, True, False)
                     objBaza.ImeTipKup = Konv.ObjVoStr(.Rows(i).Item("ImeTipKup"))
-                    If objBaza.Zacuvaj(Gr) = True Then zapisOK = False
+                    If objBaza.Zacuvaj(Gr) = False Then RedBroj = RedBroj + 1
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & intBr.ToString
                 Next
             End With
-            zapisOK = True
+            zapisOK = (RedBroj = 0)
         Catch ex As Exception
             zapisOK = False
             MsgBox(ex.Message)
@@ -433,12 +433,12 @@ Partial Public Class PrefCentrala
                     objBaza.Uces = Konv.ObjVoDec(.Rows(i).Item("Uces"))
                     ' KojaCena is stored as a string, unlike the numeric fields set just above it.
                     objBaza.KojaCena = Konv.ObjVoStr(.Rows(i).Item("KojaCena"))
-                    If objBaza.Zacuvaj(Gr) = True Then zapisOK = False
+                    If objBaza.Zacuvaj(Gr) = False Then RedBroj = RedBroj + 1
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & intBr.ToString
                 Next
             End With
-            zapisOK = True
+            zapisOK = (RedBroj = 0)
         Catch ex As Exception
             zapisOK = False
             MsgBox(ex.Message)
@@ -484,12 +484,12 @@ Partial Public Class PrefCentrala
                     Application.DoEvents()
                     zatvori = IIf(objBaza.Podigni(strSifra, PodigniOpcii.PostoiNepostoi, Gr) = True, True, False)
                     objBaza.Ime = Konv.ObjVoStr(.Rows(i).Item("Ime_1K"))
-                    If objBaza.Zacuvaj(Gr) = True Then zapisOK = False
+                    If objBaza.Zacuvaj(Gr) = False Then RedBroj = RedBroj + 1
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & intBr.ToString
                 Next
             End With
-            zapisOK = True
+            zapisOK = (RedBroj = 0)
         Catch ex As Exception
             zapisOK = False
             MsgBox(ex.Message)
@@ -536,12 +536,12 @@ Partial Public Class PrefCentrala
                     Application.DoEvents()
                     zatvori = IIf(objBaza.Podigni(strSifra, PodigniOpcii.PostoiNepostoi, Gr) = True, True, False)
                     objBaza.Ime = Konv.ObjVoStr(.Rows(i).Item("Ime_2K"))
-                    If objBaza.Zacuvaj(Gr) = True Then zapisOK = False
+                    If objBaza.Zacuvaj(Gr) = False Then RedBroj = RedBroj + 1
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & intBr.ToString
                 Next
             End With
-            zapisOK = True
+            zapisOK = (RedBroj = 0)
         Catch ex As Exception
             zapisOK = False
             MsgBox(ex.Message)
