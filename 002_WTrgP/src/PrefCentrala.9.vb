@@ -77,8 +77,8 @@ Partial Public Class PrefCentrala
 
                     bAz.Ime = Konv.ObjVoStr(.Rows(i)("Ime_3K"))
 
-                    If bAz.Zacuvaj(rGreska) Then
-                        VnesiKDrugo3 = False
+                    If Not bAz.Zacuvaj(rGreska) Then
+                        Return False
                     End If
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & brZap.ToString
