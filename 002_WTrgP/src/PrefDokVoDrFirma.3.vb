@@ -66,6 +66,7 @@ Partial Public Class PrefDokVoDrFirma
         Dim Uspeh As Boolean = True
 
         Try
+            Poraka = ""
 
             If chZemiPodSifrKom.Checked = True Then
                 If VnesiGrad() = False Then
@@ -158,11 +159,14 @@ Partial Public Class PrefDokVoDrFirma
             End If
 
 
-            ' This overwrites any error text set by the steps above, so a run that reaches here
-            ' always reports GOTOVO.
-            Poraka = "GOTOVO"
+            ' GOTOVO is reported only when none of the steps above set an error text.
+            If String.IsNullOrEmpty(Poraka) Then
+                Poraka = "GOTOVO"
 
-            ZemiOdCen = RezultatiPrefrlanje.Gotovo
+                ZemiOdCen = RezultatiPrefrlanje.Gotovo
+            Else
+                ZemiOdCen = RezultatiPrefrlanje.Neuspeh
+            End If
         Catch ex As Exception
             MessageBox.Show(ex.Message)
             GoTo Greska
@@ -185,6 +189,7 @@ Greska:
         Dim NajdiOE, NajdiSifDok, NajdiSifObj As Integer
 
         Try
+            Poraka = ""
             If chPratiPodSifr.Checked = True Then
                 If PratiSitePodSifr() = True Then chPratiPodSifr.Checked = False
             End If
@@ -210,7 +215,7 @@ Greska:
                     NajdiSifObj = 0
                     KonigStr = ""
                     i = 0
-                    LimitRedica = 0
+                    LimitRedica = -1
                     Zapisano = True
                 Else
                     LimitRedica = UBound(NajdiKoiDokPrenesi)
@@ -238,10 +243,12 @@ Greska:
             If chPratiNar.Checked = True Then
             End If
 
-            Poraka = "GOTOVO"
+            If String.IsNullOrEmpty(Poraka) Then
+                Poraka = "GOTOVO"
 
-            PratiSe = RezultatiPrefrlanje.Gotovo
-            Exit Function
+                PratiSe = RezultatiPrefrlanje.Gotovo
+                Exit Function
+            End If
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         End Try
@@ -348,6 +355,7 @@ Greska:
                 dr.Close()
             Catch ex2 As Exception
             End Try
+            Throw
         End Try
     End Sub
 
@@ -394,6 +402,7 @@ Greska:
     Private Function VnesiGrupi() As Boolean
         Dim U As Integer = 0
         Dim BazaG As New BazaGrupi
+        Dim GreskaZacuvaj As Boolean = False
         Dim LimArt, i, BrDena As Integer
         Dim PostojiG As String
         Dim Dozvoli As Boolean
@@ -429,17 +438,17 @@ Greska:
                         Dozvoli = False
                     End If
                     BazaG.ImeGrupa = Konv.ObjVoStr(.Rows(i).Item("Ime_Gr"))
-                    If BazaG.Zacuvaj(Greski) = True Then
-                        Dozvola = False : GoTo ProdolzhiVoIf
+                    If BazaG.Zacuvaj(Greski) = False Then
+                        GreskaZacuvaj = True : GoTo ProdolzhiVoIf
                     End If
 ProdolzhiVoIf:
                     ' The label counts from 1 and the bar uses the zero-based index. For example,
                     ' the third of 10 rows shows 3/10 with the bar at 2.
                     stsGr.Value = i : lblStsGr.Text = (i + 1).ToString & "/" & LimArt.ToString
                 Next
-                ' Dozvola becomes True once the loop ends, whatever Zacuvaj returned for single
-                ' rows. Only an exception makes the function return False.
-                Dozvola = True
+                ' Dozvola becomes True once the loop ends only if every Zacuvaj succeeded. A failed
+                ' save or an exception makes the function return False.
+                Dozvola = Not GreskaZacuvaj
             End With
         Catch ex As Exception
             Dozvola = False
@@ -515,6 +524,7 @@ ProdolzhiVoIf:
         Dim LimArt, BrDena, j As Integer
         Dim PostojiG As String
         Dim KoeDrugo As Integer
+        Dim GreskaPodelba As Boolean = False
         Dim Dozvoli As Boolean
         Dim Greski As Greski
         Dim Dozvola As Boolean = False
@@ -567,13 +577,13 @@ ProdolzhiVoIf:
                     Dozvola = True
                 End With
             Catch ex As Exception
-                Dozvola = False
+                Dozvola = False : GreskaPodelba = True
                 MsgBox(ex.Message)
             End Try
         Next
-        ' Dozvola is set again by every division, so the result reflects only the last one
-        ' processed.
-        Return Dozvola
+        ' Dozvola is set again by every division, and GreskaPodelba keeps a failure from any
+        ' earlier division.
+        Return Dozvola AndAlso Not GreskaPodelba
     End Function
 
 #End Region

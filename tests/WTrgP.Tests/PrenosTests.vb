@@ -123,6 +123,35 @@ Public Class PrenosTests
     End Sub
 
     <Fact>
+    Public Sub PrenosNaDokumentiBezKonfiguracijaNemaNoviDokumenti()
+        ' No transfer configuration is kept (KonfDokPrenos is empty): sending the documents finds
+        ' none to send, and the run ends as done.
+        Dim Url As New Uri(CStr(Activator.CreateInstance(GetType(WTrgP.mdiPrv).Assembly.GetType("WTrgP.WebRefSrv.wTrgSrv")).Url))
+        Dim Server As Process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(Sql.Papka, "WebServices.exe") & """ " & Url.Port & " """ & Path.Combine(Papka, "ws.log") & """") With {.UseShellExecute = False})
+        Dim Status As String = "", TekNar As String = ""
+
+        Try
+            Threading.Thread.Sleep(1500)
+            Sql.VoEkran(Of WTrgP.PrefDokVoDrFirma)(Poraki, Sub() GetType(WTrgP.MeniAktSite).GetMethod("PrefDokVoDrFirma", BindingFlags.Static Or BindingFlags.NonPublic).Invoke(Nothing, New Object() {""}),
+                Sub(f)
+                    For Each Ch As String In {"chPratiKom", "chPratiNar", "chFinDok", "chPratiArt", "chPratiPodSifr"}
+                        CType(SqlStandIn.Kontrola(f, Ch), CheckBox).Checked = False
+                    Next
+                    CType(SqlStandIn.Kontrola(f, "chPratiDok"), CheckBox).Checked = True
+                    CType(SqlStandIn.Kontrola(f, "cmdPocni"), Button).PerformClick()
+                    Status = SqlStandIn.Kontrola(f, "lblStatus").Text
+                    TekNar = SqlStandIn.Kontrola(f, "lblTekNar").Text
+                End Sub)
+        Finally
+            Server.Kill()
+        End Try
+
+        Assert.Empty(Poraki)
+        Assert.Equal("GOTOVO", Status)
+        Assert.Equal("NEMA novi dok.", TekNar)
+    End Sub
+
+    <Fact>
     Public Sub KarticaVoTabelaSeIzvezuvaVoExcel()
         ' The card is shown in the grid ("Ekran"), laid out by sp_stavr_kart_art.xml beside the
         ' program; its Excel button hands the grid to Excel, which the stand-in saves into
