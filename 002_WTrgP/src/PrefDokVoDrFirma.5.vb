@@ -49,6 +49,7 @@ Partial Public Class PrefDokVoDrFirma
         Me.stsKatArt.Value = 0
         Try
             With dsKatArt.Tables(0)
+                VnesiArtikli = True
                 For i = 0 To .Rows.Count - 1
                     tst += 1
                     Sifra = .Rows(i).Item("Sifra_Art").ToString
@@ -120,7 +121,6 @@ Partial Public Class PrefDokVoDrFirma
                     ' One-based position over the total. For example, "5/120" after the fifth row.
                     lblStsArt.Text = (i + 1).ToString & "/" & BrRedovi.ToString
                 Next i
-                VnesiArtikli = True
             End With
         Catch ex As Exception
             VnesiArtikli = False
@@ -163,7 +163,6 @@ Partial Public Class PrefDokVoDrFirma
                         MsgBox(ex.Message)
                     End Try
                 Next
-                VnesiArtikli = True
             End With
         End If
         If ZapisiKonfObjMatic > 0 Then
@@ -246,6 +245,7 @@ Partial Public Class PrefDokVoDrFirma
             .CommandText = "sp_ZacuvajABarKod"
         End With
         With dsDrZaArt.Tables(0)
+            VnesiBarKodovi = True
             For j = 0 To .Rows.Count - 1
                 Try
                     tst += 1
@@ -268,7 +268,6 @@ Partial Public Class PrefDokVoDrFirma
                     MsgBox(ex.Message)
                 End Try
             Next
-            VnesiBarKodovi = True
         End With
     End Function
     ''' <summary>
@@ -414,6 +413,7 @@ Partial Public Class PrefDokVoDrFirma
             Next i
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show(ex.Message)
+            Prakaj = True
         End Try
         Return Not Prakaj
     End Function
