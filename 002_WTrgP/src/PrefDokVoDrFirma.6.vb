@@ -14,7 +14,7 @@ Partial Public Class PrefDokVoDrFirma
     Private Sub DodajProblemi(ByVal Sifra_OE As String, ByVal Sifra_Dok As String, ByVal Broj_Dok As String, ByVal Sifra_prim As String, ByVal Status As String, ByVal Opis As String)
         Dim lstItem As ListViewItem
 
-        s = 1
+        s = s + 1
         lstItem = New ListViewItem(s.ToString)
 
         lvwStatus.Items.Add(lstItem)
@@ -61,6 +61,7 @@ Partial Public Class PrefDokVoDrFirma
         Dim bExc As Boolean
 
         bExc = False
+        ZemiFinDok = True
         daFin = New DataSet
         daNar = New DataSet
         sc = New SqlCommand
@@ -269,7 +270,6 @@ Partial Public Class PrefDokVoDrFirma
             lblStsNar.Text = (i + 1).ToString & "/" & brojac.ToString
 
         Next
-        ZemiFinDok = True
 
 
         ObjFin = Nothing
