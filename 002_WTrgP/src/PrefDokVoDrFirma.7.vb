@@ -74,8 +74,8 @@ Partial Public Class PrefDokVoDrFirma
                     Obj.Uces = Konv.ObjVoDec(.Rows(i).Item("Uces"))
                     Obj.KojaCena = Konv.ObjVoStr(.Rows(i).Item("KojaCena"))
 
-                    If Obj.Zacuvaj(W) Then
-                        VnesiNivo = False
+                    If Not Obj.Zacuvaj(W) Then
+                        Return False
                     End If
 
                     stsDrZaKom.Value = i + 1
@@ -144,8 +144,8 @@ Partial Public Class PrefDokVoDrFirma
                     End If
                     Obj.Ime = Konv.ObjVoStr(.Rows(i).Item("Ime_1K"))
 
-                    If Obj.Zacuvaj(W) Then
-                        VnesiKDrugo1 = False
+                    If Not Obj.Zacuvaj(W) Then
+                        Return False
                     End If
 
                     stsDrZaKom.Value = i + 1
@@ -212,8 +212,8 @@ Partial Public Class PrefDokVoDrFirma
                     End If
                     Obj.Ime = Konv.ObjVoStr(.Rows(i).Item("Ime_2K"))
 
-                    If Obj.Zacuvaj(W) Then
-                        VnesiKDrugo2 = False
+                    If Not Obj.Zacuvaj(W) Then
+                        Return False
                     End If
 
                     stsDrZaKom.Value = i + 1
@@ -280,8 +280,8 @@ Partial Public Class PrefDokVoDrFirma
                     End If
                     Obj.Ime = Konv.ObjVoStr(.Rows(i).Item("Ime_3K"))
 
-                    If Obj.Zacuvaj(W) Then
-                        VnesiKDrugo3 = False
+                    If Not Obj.Zacuvaj(W) Then
+                        Return False
                     End If
 
                     stsDrZaKom.Value = i + 1
@@ -348,8 +348,8 @@ Partial Public Class PrefDokVoDrFirma
                     End If
                     Obj.Ime = Konv.ObjVoStr(.Rows(i).Item("Ime_4K"))
 
-                    If Obj.Zacuvaj(W) Then
-                        VnesiKDrugo4 = False
+                    If Not Obj.Zacuvaj(W) Then
+                        Return False
                     End If
 
                     stsDrZaKom.Value = i + 1
@@ -417,8 +417,8 @@ Partial Public Class PrefDokVoDrFirma
                     End If
                     Obj.Ime = Konv.ObjVoStr(.Rows(i).Item("Ime_5K"))
 
-                    If Obj.Zacuvaj(W) Then
-                        VnesiKDrugo5 = False
+                    If Not Obj.Zacuvaj(W) Then
+                        Return False
                     End If
 
                     stsDrZaKom.Value = i + 1
