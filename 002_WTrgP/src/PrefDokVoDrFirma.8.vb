@@ -142,7 +142,7 @@ Partial Public Class PrefDokVoDrFirma
 				.CommandType = CommandType.Text
 				TekSql = "SELECT * FROM " & KojaTabela
 				' Only these names get the day filter; every other table is always sent in full.
-				If LCase(KojaTabela) = "podgrupi" OrElse LCase(KojaTabela) = "drpodel" Then
+				If LCase(KojaTabela) = "podgrupi" OrElse LCase(KojaTabela) = "drgpodel" Then
 					' Zero or a negative day count sends every row.
 					If BrDena > 0 Then
 						Dim KoeDat As Date
