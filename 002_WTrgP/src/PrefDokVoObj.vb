@@ -559,6 +559,7 @@ Public Class PrefDokVoObj
 
     Private Function RabotiSoObj(ByVal TekItem As ListViewItem, ByRef Poraka As String) As RezultatiPrefrlanje
         Try
+            Poraka = ""
             If optSamoNar.Checked = False Then
 
                 If chkBezMatic.Checked = False Then
@@ -595,6 +596,9 @@ Public Class PrefDokVoObj
                     Poraka = "greska - razliki"
                     Return RezultatiPrefrlanje.Neuspeh
                 End If
+            End If
+            If Poraka <> "" Then
+                Return RezultatiPrefrlanje.Neuspeh
             End If
             Poraka = "GOTOVO"
             Return RezultatiPrefrlanje.Gotovo
@@ -954,6 +958,7 @@ Public Class PrefDokVoObj
         Dim Cit As SqlDataReader
         Dim BrArt As Integer
         Dim SifriArt() As String
+        Dim TekOK As Boolean
         Dim Ispraten As Boolean
 
         With KomandaObj
@@ -1035,6 +1040,7 @@ Public Class PrefDokVoObj
                         MsgBox("Podigni - ARTIKL " & SifriArt(Indeks))
                         NemalGreska = False
                     Else
+                        TekOK = True
 
                         If Ispraten = True Then
                             With BazaArtikl2
@@ -1043,6 +1049,7 @@ Public Class PrefDokVoObj
                                 If .Podigni(SifriArt(Indeks), PodigniOpcii.Postoecki, Greska, cnObj) = False Then
                                     MsgBox("Objekt Podigni - ARTIKL " & SifriArt(Indeks))
                                     NemalGreska = False
+                                    TekOK = False
                                 Else
                                     Dim DodKodovi As Integer = UBound(.BarKodovi)
                                     ReDim ArtKodovi(DodKodovi)
@@ -1057,7 +1064,7 @@ Public Class PrefDokVoObj
                             .PostaviSostojbaKogaVekeMoras(SostDataObj.DefiniranNov)
                         End If
 
-                        If NemalGreska Then
+                        If TekOK Then
                             .ProveriIstBarKod = DaNe.Ne
 
                             If .Zacuvaj(Greska, cnObj) = False Then
