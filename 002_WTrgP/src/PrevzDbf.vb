@@ -536,6 +536,7 @@ Partial Public Class PrevzDbf
                 rs.MoveNext()
             Loop
         End If
+        If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         cmd = Nothing
         rs = Nothing
     End Sub
@@ -588,8 +589,8 @@ Partial Public Class PrevzDbf
                     lblRecNo.Text = rs.AbsolutePosition.ToString
 
                     ImaGreska = False
-                    If rs.Fields("Sifra_OE") Is System.DBNull.Value OrElse rs.Fields("Sifra_Dok") Is System.DBNull.Value OrElse _
-                       rs.Fields("Broj_dok") Is System.DBNull.Value Then
+                    If rs.Fields("Sifra_OE").Value Is System.DBNull.Value OrElse rs.Fields("Sifra_Dok").Value Is System.DBNull.Value OrElse _
+                       rs.Fields("Broj_dok").Value Is System.DBNull.Value Then
                         ImaGreska = True
                     Else
                         Sifra_oe = Convert.ToString(rs.Fields("sifra_oe").Value)
@@ -902,6 +903,7 @@ Partial Public Class PrevzDbf
                 rs.MoveNext()
             Loop
         End If
+        If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         cmd = Nothing
         rs = Nothing
         Return DobroE
@@ -1147,7 +1149,7 @@ Partial Public Class PrevzDbf
     End Sub
     Private Sub DodajVoStatus(ByVal Rez As UvozRezult)
         Static r As Integer
-        r = 1
+        r += 1
         Dim lvwI As System.Windows.Forms.ListViewItem = New System.Windows.Forms.ListViewItem(r.ToString())
         Me.lvwStatus.Items.Add(lvwI)
         With lvwI
