@@ -244,25 +244,37 @@ Public Class PrevzOdPsion
 
                 Dim t0 As Date = Now
 
+                Dim bSiteUspeh As Boolean = True
+                Dim rTek As UvozRezult
+
                 KolkuTabeli += 1 '1
                 Me.stsTabeli.Value = KolkuTabeli
                 ' Order items first, then payments, then activities. Each result becomes one row
                 ' in the status list.
-                DodajVoStatus(DajOrdItems)
+                rTek = DajOrdItems
+                bSiteUspeh = bSiteUspeh AndAlso rTek.Uspeh
+                DodajVoStatus(rTek)
 
                 KolkuTabeli += 1 '2
                 Me.stsTabeli.Value = KolkuTabeli
-                DodajVoStatus(DajPays)
+                rTek = DajPays
+                bSiteUspeh = bSiteUspeh AndAlso rTek.Uspeh
+                DodajVoStatus(rTek)
 
                 KolkuTabeli += 1 '3
                 Me.stsTabeli.Value = KolkuTabeli
-                DodajVoStatus(DajAkcija)
+                rTek = DajAkcija
+                bSiteUspeh = bSiteUspeh AndAlso rTek.Uspeh
+                DodajVoStatus(rTek)
 
                 Me.stsTabeli.Value = KolkuTabeli + 1
 
-                ' Runs the deletion batch once all three imports have returned. Each Daj function
-                ' catches its own exceptions, so it is reached even when a table reported failure.
-                OdDosBrisi()
+                ' Runs the deletion batch only when all three imports have reported success. Each
+                ' Daj function catches its own exceptions and reports failure in Uspeh.
+                DbfCn.Close()
+                If bSiteUspeh Then
+                    OdDosBrisi()
+                End If
 
             Catch tE As Exception
                 MessageBox.Show(tE.Message)
@@ -334,11 +346,11 @@ Public Class PrevzOdPsion
 
                         ' Any missing key field skips the row. The GoTo bypasses the conversions,
                         ' and bDobro stays False for every later step.
-                        If res.Fields("Tocna_OE") Is DBNull.Value _
-                        OrElse res.Fields("Sifra_Kup") Is DBNull.Value _
-                        OrElse res.Fields("CDatum") Is DBNull.Value _
-                        OrElse res.Fields("CVreme") Is DBNull.Value _
-                        OrElse res.Fields("Aktivnost") Is DBNull.Value Then
+                        If res.Fields("Tocna_OE").Value Is DBNull.Value _
+                        OrElse res.Fields("Sifra_Kup").Value Is DBNull.Value _
+                        OrElse res.Fields("CDatum").Value Is DBNull.Value _
+                        OrElse res.Fields("CVreme").Value Is DBNull.Value _
+                        OrElse res.Fields("Aktivnost").Value Is DBNull.Value Then
                             bDobro = False
                             GoTo sldNext
                         End If
@@ -426,6 +438,7 @@ sldNext:
             MessageBox.Show(Errs.Message + ":" + DajAkcija.PrevZapisi.ToString + " (Kupuvac:" + Convert.ToString(res.Fields("sifra_kup").Value) + ")")
             DajAkcija.Uspeh = False
         Finally
+            If res.State = ADODB.ObjectStateEnum.adStateOpen Then res.Close()
             res = Nothing
             cmd = Nothing
         End Try
@@ -481,9 +494,9 @@ sldNext:
 
                 bDobro = True
 
-                If res.Fields("Sifra_OE") Is DBNull.Value _
-                OrElse res.Fields("Sifra_Dok") Is DBNull.Value _
-                OrElse res.Fields("Broj_dok") Is DBNull.Value Then
+                If res.Fields("Sifra_OE").Value Is DBNull.Value _
+                OrElse res.Fields("Sifra_Dok").Value Is DBNull.Value _
+                OrElse res.Fields("Broj_dok").Value Is DBNull.Value Then
                     bDobro = False
                 Else
 
@@ -606,6 +619,7 @@ sldNext:
             MessageBox.Show(Errs.Message + ":" + DajPays.PrevZapisi.ToString + ":" & res.AbsolutePosition & ":" + Convert.ToString(res.Fields("Broj_dok").Value))
             DajPays.Uspeh = False
         Finally
+            If res.State = ADODB.ObjectStateEnum.adStateOpen Then res.Close()
             res = Nothing
             cmd = Nothing
         End Try
@@ -667,11 +681,12 @@ sldNext:
 
         PostaviParametri("psn_ordh", DajOrdItems, cmd, res)
 
-        ' psn_ordi is opened here only to confirm it can be opened, and the recordset is dropped
+        ' psn_ordi is opened here only to confirm it can be opened, and the recordset is closed
         ' at once. The items are read again per header in NajdiStavr and NajdiStavNar. If this
         ' open fails, the whole table counts as failed.
         If DajOrdItems.Uspeh Then
             OtvoriSta("psn_ordi", DobroE, cmdStavki, resStavki, "", "", "", "", "")
+            If resStavki.State = ADODB.ObjectStateEnum.adStateOpen Then resStavki.Close()
             cmdStavki = Nothing
             resStavki = Nothing
             DajOrdItems.Uspeh = DobroE
@@ -695,9 +710,9 @@ sldNext:
 
                 bDobro = True
 
-                If res.Fields("Sifra_OE") Is DBNull.Value _
-                OrElse res.Fields("Sifra_Dok") Is DBNull.Value _
-                OrElse res.Fields("Broj_dok") Is DBNull.Value Then
+                If res.Fields("Sifra_OE").Value Is DBNull.Value _
+                OrElse res.Fields("Sifra_Dok").Value Is DBNull.Value _
+                OrElse res.Fields("Broj_dok").Value Is DBNull.Value Then
                     bDobro = False
                 Else
 
@@ -977,6 +992,7 @@ sldNext:
             MessageBox.Show(Errs.Message + ":" + DajOrdItems.PrevZapisi.ToString + ":" & res.AbsolutePosition & ":" + Convert.ToString(res.Fields("Broj_dok").Value))
             DajOrdItems.Uspeh = False
         Finally
+            If res.State = ADODB.ObjectStateEnum.adStateOpen Then res.Close()
             res = Nothing
             cmd = Nothing
             resStavki = Nothing
@@ -1108,6 +1124,7 @@ sldNext:
 
 extNajdi:
 
+        If resStavki.State = ADODB.ObjectStateEnum.adStateOpen Then resStavki.Close()
         cmdStavki = Nothing
         resStavki = Nothing
 
@@ -1223,6 +1240,7 @@ extNajdi:
 
 extNajdiNar:
 
+        If resStavki.State = ADODB.ObjectStateEnum.adStateOpen Then resStavki.Close()
         cmdStavki = Nothing
         resStavki = Nothing
 
