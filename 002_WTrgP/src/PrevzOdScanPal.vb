@@ -744,7 +744,7 @@ Public Class PrevzOdScanPal
             Dim pS As String
             pS = exc.Message & ":" & Status.PrevZapisi.ToString() & ":" & _
               rs1.AbsolutePosition & ":" & _
-              Convert.ToString(rs1.Fields("Broj_dok").Value)
+              Convert.ToString(rs1.Fields("Broj").Value)
 
             MessageBox.Show(pS)
             Status.Uspeh = False
@@ -936,6 +936,9 @@ Public Class PrevzOdScanPal
             End While
         End If
 
+        If rs1.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rs1.Close()
+        End If
         cmd1 = Nothing
         rs1 = Nothing
 
