@@ -135,8 +135,10 @@ Public Class PrevzOperacii
             Dim Pocnal As DateTime = Now
             KolkuTabeli += 1
             stsTabeli.Value = KolkuTabeli
-            DodajVoStatus(DajOperacii())
+            Dim Rezultat As UvozRezult = DajOperacii()
+            DodajVoStatus(Rezultat)
             stsTabeli.Value = KolkuTabeli + 1
+            UspesnoZavrseno = Rezultat.Uspeh
         Catch exc As Exception
             MessageBox.Show(exc.Message)
         End Try
