@@ -78,6 +78,7 @@ Public Class PrikRabN
 		End If
 
 		Dim cmd As New SqlClient.SqlCommand
+		Dim wCrtanje As Boolean = False
 		Try
 			With cmd
 				.Connection = cn
@@ -93,6 +94,7 @@ Public Class PrikRabN
 
 				With lstStavki
 					.PocniCrtanje()
+					wCrtanje = True
 					.BrisiLista()
 					Dim wArray() As String
 
@@ -120,6 +122,15 @@ Public Class PrikRabN
 			Catch
 
 			End Try
+			If wCrtanje Then
+				With lstStavki
+					.BrisiLista()
+					.DodajRedica()
+					.ZavrsiCrtanjeBezFokus()
+					.Pocni()
+				End With
+			End If
+			MessageBox.Show(ex.Message)
 		End Try
 
 	End Sub
