@@ -728,6 +728,8 @@ Public Class ProvMinusJako
         If Not wDaliBris Then
             Dim i As Integer
             For i = 0 To mBrMagStav - 1
+                If Not ((mAcMagStav(i).SMatUsl IsNot Nothing) AndAlso _
+                      (mAcMagStav(i).SMatUsl = "U")) Then
                 mKlucWMS.Sifra_Art = mAcMagStav(i).Sifra_Art
                 mKlucWMS.Lokac_ID = mAcMagStav(i).LokacPrima
                 mKlucWMS.LotBr = mAcMagStav(i).LotBr
@@ -740,6 +742,7 @@ Public Class ProvMinusJako
                 DodajKolicWMS(mMapArt, mKlucWMS, _
                        mZnak * mAcMagStav(i).Kolic, _
                        ProvMinusJako.VoKojaKolic.VoKolicSega)
+                End If
             Next
         End If
 
