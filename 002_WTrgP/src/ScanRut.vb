@@ -34,7 +34,7 @@ Public Class ScanRut
         TextBox1.TabStop = False : TextBox2.TabStop = False
         TextBox1.Enabled = False : TextBox2.Enabled = False
 
-        ' One-shot timer: the tick disables it and starts Primi once the form is processing
+        ' One-shot timer: the tick disables it and starts Primi or Prati once the form is processing
         ' messages, so the transfer begins without Button1, which stays disabled.
         bTimer = New System.Windows.Forms.Timer
         bTimer.Interval = 300
@@ -559,6 +559,10 @@ LI_KRAJ:
 
     Private Sub bTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bTimer.Tick
         bTimer.Enabled = False
-        Primi()
+        If bKojaOperacija = "ZEMI" Then
+            Primi()
+        Else
+            Prati()
+        End If
     End Sub
 End Class
