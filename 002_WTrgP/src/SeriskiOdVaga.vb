@@ -187,8 +187,8 @@ Public Class SeriskiOdVaga
                             PrethStr = Str
                             ' The line must hold at least Poc+Dolz characters (17 with the
                             ' defaults). A shorter one throws here after PrethStr and StBr are
-                            ' already updated. The catch then stops reading until the next tick,
-                            ' with no event.
+                            ' already updated. The catch then stops reading until the next tick
+                            ' and raises SeriskiGreska.
                             RaiseEvent PrimenString(Str.Substring(Poc, Dolz))
                             Application.DoEvents()
                             Str = ""
@@ -201,7 +201,8 @@ Public Class SeriskiOdVaga
                 End While
 
             Catch ex As Exception
-
+                sGreska = ex.Message
+                RaiseEvent SeriskiGreska(ex.Message)
             End Try
         End If
 
