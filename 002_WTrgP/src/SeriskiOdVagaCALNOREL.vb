@@ -39,6 +39,7 @@ Public Class SeriskiOdVagaCALNOREL
 
     Dim StBr As Integer = 0
     Dim DaliSt As Boolean = False
+    Dim VoCitanje As Boolean = False
     Public Event SeriskiGreska(ByVal pGreska As String)
     Public Sub New()
         TimRead = New System.Windows.Forms.Timer
@@ -120,7 +121,13 @@ Public Class SeriskiOdVagaCALNOREL
         End Get
     End Property
     Private Sub TimRead_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimRead.Tick
-        ZemiOdSer()
+        If VoCitanje Then Exit Sub
+        VoCitanje = True
+        Try
+            ZemiOdSer()
+        Finally
+            VoCitanje = False
+        End Try
         StBr += 1
     End Sub
     Private Sub ZemiOdSer()
