@@ -47,7 +47,7 @@ Public Class SeriskiOdVagaLanravan
 
             End Try
             Try
-                DeliSo = Konv.ObjVoInt(Drow("DeliSo" & CStr(wKojaVaga)))
+                DeliSo = Konv.ObjVoDec(Drow("DeliSo" & CStr(wKojaVaga)))
             Catch ex As Exception
 
             End Try
@@ -92,6 +92,7 @@ Public Class SeriskiOdVagaLanravan
             ' The timeout is set before Open.
             Seriski.Timeout = 200
             Seriski.Open(Com, BaudRate, 8, Rs232OdVagaLanravan.DataParity.Parity_None, Rs232OdVagaLanravan.DataStopBit.StopBit_1, 4096)
+            Return Seriski.IsOpen
 
         Catch ex As Exception
             sGreska = ex.Message
