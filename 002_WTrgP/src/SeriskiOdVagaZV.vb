@@ -106,6 +106,8 @@ Public Class SeriskiOdVagaZV
 
             End While
         Catch ex As Exception
+            sGreska = ex.Message
+            RaiseEvent SeriskiGreska(ex.Message)
         End Try
 
     End Function
