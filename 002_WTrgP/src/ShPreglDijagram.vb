@@ -316,8 +316,9 @@ Public Class shPreglDijagram
                 oExcFmtOpts.ExcelConstantColumnWidth = 4000
             End If
         End If
-        ' The report is loaded again here and filled from dsTek only.
-        oRpt.Load(modPrv.PatekaRep & sImeRep & ".rpt")
+        ' For "StXLS" the report is loaded here; "XLS" keeps the one loaded by PostTekRep. It is
+        ' filled from dsTek only.
+        If sOutput <> "XLS" Then oRpt.Load(modPrv.PatekaRep & sImeRep & ".rpt")
         oRpt.SetDataSource(dsTek)
         oDestOpts.DiskFileName = KojXLS
         oExp = oRpt.ExportOptions
@@ -388,6 +389,7 @@ Public Class shPreglDijagram
             Else
                 pdvImePret.Value = Zemi.ImePret
             End If
+            pvCollection.Clear()
             pvCollection.Add(pdvImePret)
             oRpt.DataDefinition.ParameterFields("IMEPRET").ApplyCurrentValues(pvCollection)
             If TekParam.AdresaPret <> "" Then
@@ -395,6 +397,7 @@ Public Class shPreglDijagram
             Else
                 pdvAdresa.Value = Zemi.AdresaPret
             End If
+            pvCollection.Clear()
             pvCollection.Add(pdvAdresa)
             oRpt.DataDefinition.ParameterFields("ADRESA").ApplyCurrentValues(pvCollection)
             If TekParam.MestoPret <> "" Then
@@ -402,6 +405,7 @@ Public Class shPreglDijagram
             Else
                 pdvSMesto.Value = Zemi.MestoPret
             End If
+            pvCollection.Clear()
             pvCollection.Add(pdvSMesto)
             oRpt.DataDefinition.ParameterFields("SMESTO").ApplyCurrentValues(pvCollection)
 
@@ -645,8 +649,28 @@ Public Class shPreglDijagram
                     Case ReportObjectKind.SubreportObject
                         crSRptObj = CType(crReportObject, SubreportObject)
                         crRep = crSRptObj.OpenSubreport(crSRptObj.SubreportName)
+                        PrikaziVrednSekcii(crRep.ReportDefinition.Sections)
                     Case Else
                 End Select
+            Next
+        Next
+    End Sub
+    Private Sub PrikaziVrednSekcii(ByVal crSections As Sections)
+        Dim crSection As Section
+        Dim crReportObject As ReportObject
+        Dim crDbField As FieldObject
+        Dim sIme As String
+        For Each crSection In crSections
+            For Each crReportObject In crSection.ReportObjects
+                If crReportObject.Kind = ReportObjectKind.FieldObject Then
+                    crDbField = CType(crReportObject, FieldObject)
+                    sIme = crDbField.DataSource.FormulaName.ToLower
+                    If sIme Like "*vred*" Or sIme Like "*cen*" Or sIme Like "*razl*" _
+                    Or sIme Like "*vr_*" Or sIme Like "*vrnab*" Or sIme Like "*vrprod*" _
+                    Or sIme Like "*vk_*" Then
+                        CType(crDbField, ReportObject).ObjectFormat.EnableSuppress = True
+                    End If
+                End If
             Next
         Next
     End Sub
