@@ -110,15 +110,15 @@ Public Class Sifrovnici
         End With
     End Sub
     ''' <summary>
-    ''' An empty or all-blank code returns True because the loop never runs. Any all-digit code
-    ''' returns True, not only zeros. A Nothing argument fails at Trim.
+    ''' An empty or all-blank code returns True because the loop never runs. Any other code
+    ''' made only of zeros returns True. A Nothing argument fails at Trim.
     ''' </summary>
     Public Shared Function CistaNulaSifraDaliE(ByVal wSifra As String) As Boolean
         wSifra = wSifra.Trim
         Dim lw As String
         For i As Integer = 0 To wSifra.Length - 1
             lw = wSifra.Substring(i, 1)
-            If lw < "0" OrElse lw > "9" Then Return False
+            If lw <> "0" Then Return False
         Next
         Return True
     End Function

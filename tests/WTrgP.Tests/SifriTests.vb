@@ -67,6 +67,7 @@ Public Class SifriTests
     <InlineData("a-drgpodel", "944", "txtIme=Test brend", "SP_ZacuvajBrand")>
     <InlineData("a-ktoan", "9440", "txtIme=Test konto;txtDaliOrg=N;txtDaliKupuv=K;txtDaliDev=N;txtOtvPrenos=D;txtMozeTrans=D", "SP_ZacuvajAnal")>
     <InlineData("a-edmeri", "KG9", "txtIme=Test merka;txtOpis=Proba", "SP_ZacuvajEdmeriList")>
+    <InlineData("a-edmeri", "943", "txtIme=Samo broevi", "SP_ZacuvajEdmeriList")>
     <InlineData("a-podoblast", "944", "txtIme=Test podoblast", "sp_ZacuvajPodOblast")>
     <InlineData("a-layout", "944", "txtIme=Test raspored", "SP_ZacuvajLayOut")>
     <InlineData("a-layoutunit", "944", "txtIme=Test edinica", "SP_ZacuvajLayOutUnit")>
@@ -80,12 +81,12 @@ Public Class SifriTests
     End Sub
 
     ' One harmless mistake per code-table screen: the program names the first required field left
-    ' empty (or refuses a unit code of digits only) and saves nothing.
+    ' empty (or refuses a unit code of zeros only) and saves nothing.
     <Theory>
     <InlineData("a-orged", "943", "txtIme=Bez oznaka", "NevnesenoPoleGM", "@Sifra_OE=943")>
     <InlineData("a-tipdok", "948", "txtIme=Bez nalog", "NevnesenoPoleSif nal", "@Sifra_Dok=948")>
     <InlineData("a-tipnal", "943", "txtIme=Bez knizenje", "NevnesenoPoleKnizi", "@Sifra_Nal=943")>
-    <InlineData("a-edmeri", "943", "txtIme=Samo broevi", "", "@Edmera='943'")>
+    <InlineData("a-edmeri", "000", "txtIme=Samo nuli", "", "@Edmera='000'")>
     Public Sub GreskaVoSifraNeSeZacuvuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String, ByVal Poraka As String, ByVal Param As String)
         ZacuvajOtvori(Kod, Sifra, Polinja)
         Assert.Equal({If(Poraka = "", "", Poraka & vbLf & vbLf)}, Poraki.ToArray())
