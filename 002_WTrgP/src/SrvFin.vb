@@ -139,6 +139,7 @@ Public Class SrvFin
                     wTrans.Rollback()
                 Catch ex2 As Exception
                 End Try
+                wItem = False
                 MessageBox.Show(ex.Message)
             End Try
             Return wItem
