@@ -359,6 +359,8 @@ Public Class SrvGlk
         Dim Rezultat As RezAzStavkaGlk
 
         Dim MorZapisBezFin As Boolean = False
+        Dim StarGstId As Integer = wGstId
+        Dim StarAnId As Integer = wAnId
 
 
         Rezultat = RezAzStavkaGlk.NeEZacuvano
@@ -744,6 +746,11 @@ Public Class SrvGlk
 
             End Try
 
+        End If
+
+        If Rezultat <> RezAzStavkaGlk.Zacuvano AndAlso Rezultat <> RezAzStavkaGlk.Izbrisano Then
+            wGstId = StarGstId
+            wAnId = StarAnId
         End If
 
         CistoAzStavka = Rezultat
@@ -1962,6 +1969,7 @@ Public Class SrvGlk
         If TekParam.DivizSpec = "D" OrElse TekParam.DivizSpec = "T" Then
             If Not BazaTenokGstAnDiv.BrisiGstAnDiv(sqlTrans, wGstID, wAnID, Greska) Then
 
+                MsgBox(Greska)
                 Return RezAzStavkaGlk.NeEZacuvano
 
             End If
