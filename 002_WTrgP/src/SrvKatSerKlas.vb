@@ -61,22 +61,24 @@ Public Class SrvKatSerKlas
             wNewOldMode = "V"
 Zapocni:
             KrZapis = New NorrelorKatSerBrKlas(acStaSer, wNewOldMode, wMojDokr.VlIzl, wMojDokr.Sifra_oe)
-            KrZapis.ShowDialog()
-            ' acStaSer takes the dialog's result before the answer is checked, so the caller's
-            ' array holds it even when False is returned.
-            acStaSer = KrZapis.acStaSerDaj
-            If KrZapis.KakoPotvrda = NorrelorKatSerBrKlas.KakoPopolniPotvrda.PotvrdaNazadNaDok Then
-                Return False
-            ElseIf KrZapis.KakoPotvrda = NorrelorKatSerBrKlas.KakoPopolniPotvrda.BaraSlobodenVnes Then
-                wNewOldMode = "S"
-                acStaSer = KopirajRez(acStaSerBackup)
-                Call IscistiVrzaniPodatoci(acStaSer)
-                GoTo Zapocni
-            ElseIf KrZapis.KakoPotvrda = NorrelorKatSerBrKlas.KakoPopolniPotvrda.BaraVrzanVnes Then
-                wNewOldMode = "V"
-                acStaSer = KopirajRez(acStaSerBackup)
-                GoTo Zapocni
-            End If
+            Using KrZapis
+                KrZapis.ShowDialog()
+                ' acStaSer takes the dialog's result before the answer is checked, so the caller's
+                ' array holds it even when False is returned.
+                acStaSer = KrZapis.acStaSerDaj
+                If KrZapis.KakoPotvrda = NorrelorKatSerBrKlas.KakoPopolniPotvrda.PotvrdaNazadNaDok Then
+                    Return False
+                ElseIf KrZapis.KakoPotvrda = NorrelorKatSerBrKlas.KakoPopolniPotvrda.BaraSlobodenVnes Then
+                    wNewOldMode = "S"
+                    acStaSer = KopirajRez(acStaSerBackup)
+                    Call IscistiVrzaniPodatoci(acStaSer)
+                    GoTo Zapocni
+                ElseIf KrZapis.KakoPotvrda = NorrelorKatSerBrKlas.KakoPopolniPotvrda.BaraVrzanVnes Then
+                    wNewOldMode = "V"
+                    acStaSer = KopirajRez(acStaSerBackup)
+                    GoTo Zapocni
+                End If
+            End Using
         End If
 
         Return True
@@ -128,7 +130,7 @@ Zapocni:
                     MsgBox("Greska pri podignanje na seriski broevi " & wSifra_Art)
                     Return False
                 End If
-                ' Each recorded stock line uses up one unit. Quantity 5 with 3 recorded lines
+                ' Each recorded stock line not already taken uses up one unit. Quantity 5 with 3 recorded lines
                 ' takes the 3 and leaves 2 to generate or propose. Quantity 2.5 takes 3 lines. A
                 ' zero or negative quantity takes none and adds none.
                 Dim wNePrev As Decimal = wKolic
@@ -136,6 +138,7 @@ Zapocni:
                     Dim u As Integer
                     For u = 0 To wElem.Length - 1
                         If wNePrev <= 0 Then Exit For
+                        If VekjePrevzemen(wSifra_Art, wElem(u).SpecOzn, acStaSer, wKolkuDosega) Then Continue For
                         wNePrev -= 1
                         If Not CistoPrevzemiSerArt(wSifra_Art, MyArt.ImeArt, wElem(u).SpecOzn, acStaSer, wKolkuDosega, wTekMax) Then
                             MsgBox("Greska vo prevzemanje seriski broevi " & wSifra_Art)
@@ -328,6 +331,13 @@ Zapocni:
         wMojDokr.DokrMagStavr = wStavr
         wMojDokr.DokrAzMagStavr = "D"
         Return True
+    End Function
+
+    Private Shared Function VekjePrevzemen(ByVal wSifra_Art As String, ByVal wSpecOzn As String, ByVal acStaSer() As BazaKatSerKlas.KatSerKlasStru, ByVal wKolkuDosega As Integer) As Boolean
+        For k As Integer = 0 To wKolkuDosega
+            If acStaSer(k).Sifra_Art = wSifra_Art AndAlso acStaSer(k).KontrSer = wSpecOzn Then Return True
+        Next k
+        Return False
     End Function
 
     Private Shared Function KopirajRez(ByVal acStaSer() As BazaKatSerKlas.KatSerKlasStru) As BazaKatSerKlas.KatSerKlasStru()
