@@ -131,10 +131,12 @@ Public Class SrvStavr
         Dim wFixOpcija As Integer
         Dim wFixOpcijaM As Integer
 
-        ' SegaKomintKDrugo1 is an instance field and is only overwritten when the customer loads,
-        ' so otherwise it keeps the value from an earlier document handled by this instance.
+        ' SegaKomintKDrugo1 is an instance field; it takes the loaded customer's value and is
+        ' cleared when the customer does not load.
         If wAlKomint.Podigni(MojDokr.Sifra_Kup, PodigniOpcii.Postoecki, wGreski) Then
             SegaKomintKDrugo1 = wAlKomint.KDrugo1
+        Else
+            SegaKomintKDrugo1 = ""
         End If
 
 
@@ -428,6 +430,7 @@ Public Class SrvStavr
                 'namesto golemoto ili
                 Case "D", "F"
                     '--------------Presmetki------------------
+                    Cena = 0
                     PresmNabCenaOdLanvenex( _
                         MojDokr, _
                         wSifArt, _
@@ -465,6 +468,7 @@ Public Class SrvStavr
                     If MojDokr.NabFifo = "D" AndAlso MojDokr.VlIzl = "I" Then
                         'ako treba nabavna
                         '--------------Presmetki------------------
+                        Cena = 0
                         OdrNNabCena( _
                             MojDokr, _
                             wSifArt, _
