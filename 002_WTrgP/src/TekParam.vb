@@ -1236,6 +1236,7 @@ Public Class TekParam
     Public Shared Sub ImaLiCustomPaper()
         Dim sqlRead As SqlClient.SqlDataReader
         Dim sqlComm As New SqlClient.SqlCommand
+        Dim CitajProcitano As Boolean = False
         Try
             With sqlComm
                 .Connection = cn
@@ -1243,6 +1244,7 @@ Public Class TekParam
                 .CommandText = "sp_DaliPecatimeCustom"
                 .Parameters.Clear()
                 sqlRead = .ExecuteReader
+                CitajProcitano = True
             End With
             With sqlRead
                 If .Read Then
@@ -1253,7 +1255,7 @@ Public Class TekParam
                 .Close()
             End With
         Catch ex As Exception
-
+            If CitajProcitano Then sqlRead.Close()
         End Try
     End Sub
 
