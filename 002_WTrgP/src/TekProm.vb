@@ -16,9 +16,9 @@ Public Module TekProm
     Public KoiOeZalF12 As String = ""
 
     Public Sub StaviLatFontKakoTekoven()
-        ' Copies the current fontTekNum value, not fontTekLat. A later change to fontTekNum is not
+        ' Copies the current fontTekLat value. A later change to fontTekLat is not
         ' picked up until this is called again.
-        fontTek = fontTekNum
+        fontTek = fontTekLat
     End Sub
     Public Sub StaviLatYUFontKakoTekoven()
         fontTek = fontTekLatYU
