@@ -729,6 +729,8 @@ Public Class TugaSifra
             If TekProm.DaliPoIme(Text) Then Me.MaxLength = 0
         End If
 
+        MyBase.OnTextChanged(e)
+
 
     End Sub
 
@@ -1180,6 +1182,7 @@ Public Class TugaSifra
         wSifKupKartFilt = LManOd.SifKupKartFilt
 
         LManOd.Close()
+        LManOd.Dispose()
 
         PrikMaticTab = False
 
