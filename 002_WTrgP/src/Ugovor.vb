@@ -187,6 +187,7 @@ Public Class BazaStaProd : Inherits BazaOpstObj
 
         Catch Egreska As Exception
             MsgBox("Smesti: " + Egreska.Message + Egreska.Source + Egreska.GetBaseException.ToString)
+            Throw
         End Try
     End Sub
 
@@ -349,8 +350,10 @@ Public Class BazaStaProd : Inherits BazaOpstObj
             Return bSifra_Kup
         End Get
         Set(ByVal Value As String)
-            bSifra_Kup = Value.Trim
-            If Value <> bSifra_Kup Then ObrabCepnat(True)
+            If Value.Trim <> bSifra_Kup Then
+                bSifra_Kup = Value.Trim
+                ObrabCepnat(True)
+            End If
         End Set
     End Property
 
@@ -364,8 +367,10 @@ Public Class BazaStaProd : Inherits BazaOpstObj
             Return bSifra_Obj
         End Get
         Set(ByVal Value As String)
-            bSifra_Obj = Value.Trim
-            If Value <> bSifra_Obj Then ObrabCepnat(True)
+            If Value.Trim <> bSifra_Obj Then
+                bSifra_Obj = Value.Trim
+                ObrabCepnat(True)
+            End If
         End Set
     End Property
     Public Property Sifra_Ser() As String
@@ -373,8 +378,10 @@ Public Class BazaStaProd : Inherits BazaOpstObj
             Return bSifra_Ser
         End Get
         Set(ByVal Value As String)
-            bSifra_Ser = Value.Trim
-            If Value <> bSifra_Ser Then ObrabCepnat(True)
+            If Value.Trim <> bSifra_Ser Then
+                bSifra_Ser = Value.Trim
+                ObrabCepnat(True)
+            End If
         End Set
     End Property
 
@@ -403,8 +410,10 @@ Public Class BazaStaProd : Inherits BazaOpstObj
             Return bIznos
         End Get
         Set(ByVal Value As Decimal)
-            bIznos = Value
-            If Value <> bIznos Then ObrabCepnat(True)
+            If Value <> bIznos Then
+                bIznos = Value
+                ObrabCepnat(True)
+            End If
         End Set
     End Property
     ''' <summary>
@@ -417,8 +426,10 @@ Public Class BazaStaProd : Inherits BazaOpstObj
             Return bIdentifBr
         End Get
         Set(ByVal Value As String)
-            bIdentifBr = Value.Trim
-            If Value <> bIdentifBr Then ObrabCepnat(True)
+            If Value.Trim <> bIdentifBr Then
+                bIdentifBr = Value.Trim
+                ObrabCepnat(True)
+            End If
         End Set
     End Property
 
@@ -432,8 +443,10 @@ Public Class BazaStaProd : Inherits BazaOpstObj
             Return bSifra_Pat
         End Get
         Set(ByVal Value As String)
-            bSifra_Pat = Value.Trim
-            If Value <> bSifra_Pat Then ObrabCepnat(True)
+            If Value.Trim <> bSifra_Pat Then
+                bSifra_Pat = Value.Trim
+                ObrabCepnat(True)
+            End If
         End Set
     End Property
 
@@ -447,8 +460,10 @@ Public Class BazaStaProd : Inherits BazaOpstObj
             Return bSifra_PatZal
         End Get
         Set(ByVal Value As String)
-            bSifra_PatZal = Value.Trim
-            If Value <> bSifra_PatZal Then ObrabCepnat(True)
+            If Value.Trim <> bSifra_PatZal Then
+                bSifra_PatZal = Value.Trim
+                ObrabCepnat(True)
+            End If
         End Set
     End Property
 
