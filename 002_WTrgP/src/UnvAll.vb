@@ -223,7 +223,7 @@ Public Class UnvRokKontr
                 wNovKontrSer = TekKontrSer
                 BazaDokr.DajKontrSer(wNovKontrSer, wRok, wKBr)
 
-                Dim frmOpst As New frmOpstSel(cmd, wKBr, "KontrSer", 200, "Receptura", 5, 200)
+                Using frmOpst As New frmOpstSel(cmd, wKBr, "KontrSer", 200, "Receptura", 5, 200)
 
                 wImaKbr = False
                 With frmOpst
@@ -246,6 +246,7 @@ Public Class UnvRokKontr
                         TekKontrSer = ""
                     End If
                 End With
+                End Using
             Loop
 
         Catch ex As Exception
@@ -319,6 +320,7 @@ izminalo:
             End While
             rdr.Close()
         Catch ex As Exception
+            If rdr IsNot Nothing Then rdr.Close()
             MsgBox(ex.Message)
             ' On an error the result is False, and wRez holds the rows read before the
             ' failure.
