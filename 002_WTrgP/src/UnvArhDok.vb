@@ -50,9 +50,9 @@ Public Class UnvArhDok
                 mProcess.StartInfo.FileName = modPrv.PatekaExe + "wArhDokPregled.exe"
                 mProcess.StartInfo.UseShellExecute = False
                 mProcess.StartInfo.CreateNoWindow = True
-                ' An example argument is E=<exe folder> N="<title>" D=<path1>;<path2>. Only the
-                ' title is quoted.
-                mProcess.StartInfo.Arguments = "E=" + modPrv.PatekaExe + " N=" + Chr(34) + Naslov + Chr(34) + " D=" + patekaLocal2
+                ' An example argument is E="<exe folder>" N="<title>" D="<path1>;<path2>". The
+                ' title and the paths are quoted.
+                mProcess.StartInfo.Arguments = "E=" + Chr(34) + modPrv.PatekaExe + IIf(modPrv.PatekaExe.EndsWith("\"), "\", "") + Chr(34) + " N=" + Chr(34) + Naslov + Chr(34) + " D=" + Chr(34) + patekaLocal2 + Chr(34)
                 mProcess.Start()
                 ' Blocks the calling thread until the viewer exits, so the user works with the
                 ' viewer before control returns.
@@ -227,16 +227,28 @@ Public Class UnvArhDok
             For i As Integer = 0 To MaxDrugDok
                 '*************************************************************
                 Dim Ime As String = IO.Path.GetFileName(DrugiDokumenti(i).PatekaDokLocal)
-                ' A stored path with no file name gets a random "ArhDok<number>" name. The same
-                ' number can come up twice, and then the later file overwrites the earlier one.
+                ' A stored path with no file name gets a random "ArhDok<number>" name. A name
+                ' already used earlier in this batch gets a numeric prefix below.
                 If (Ime.Trim = "") Then
                     iGen = gRandom.Next
                     Ime = "ArhDok" + iGen.ToString
                 End If
+                Dim OsnovnoIme As String = Ime
+                Dim brPovtor As Integer = 0
+                Dim j As Integer = 0
+                Do While j < i
+                    If String.Compare(DrugiDokumenti(j).PatekaDokTemp, TekPateka + Ime, True) = 0 Then
+                        brPovtor += 1
+                        Ime = brPovtor.ToString + "_" + OsnovnoIme
+                        j = 0
+                    Else
+                        j += 1
+                    End If
+                Loop
+                Dim fs As System.IO.Stream = Nothing
                 Try
                     Dim maxByte As Integer = 1024
                     Dim MS As System.IO.MemoryStream
-                    Dim fs As System.IO.Stream
                     Dim bytes As Integer
 
                     ' A document with no bytes makes this constructor throw. Only that file is
@@ -273,6 +285,7 @@ Public Class UnvArhDok
                 Catch ex As Exception
                     ' The error is shown and the loop goes on. That path is left out of
                     ' ZacuvaniPateki, and uspZac still becomes True.
+                    If Not fs Is Nothing Then fs.Close()
                     MsgBox("Nemozam da zazuvam privremeno : " + ex.Message)
                 End Try
                 '*************************************************************
