@@ -37,6 +37,7 @@ Public Class UnvDataTable
             d1.Rows.Add(DRvo)
         Next
         dsGl.Tables.Add(d1)
+        Return d1
     End Function
     ''' <summary>
     ''' Copies by column name, driven by OdTabela's columns. A target row without one of those
@@ -95,6 +96,7 @@ Public Class UnvDataTable
             ' the padding rows. A later adapter update will not see any of them.
             dsGl.Tables(ImeTabela).AcceptChanges()
         End If
+        Return dsGl.Tables(ImeTabela)
     End Function
     ''' <summary>
     ''' Pads the table to a multiple of ModRedovi; when ModRedovi &gt; 0, BrRedovi is ignored. With
@@ -135,6 +137,7 @@ Public Class UnvDataTable
             Next
             dsGl.Tables(ImeTabela).AcceptChanges()
         End If
+        Return dsGl.Tables(ImeTabela)
     End Function
 
 
