@@ -202,7 +202,7 @@ Public Class UnvDepozAmb
         Dim wDepoz As Decimal
         Dim Proc As New SqlCommand
         Dim wSifGrupa As String
-        Dim wReader As SqlDataReader
+        Dim wReader As SqlDataReader = Nothing
         Dim N As Integer
 
         N = -1
@@ -234,6 +234,7 @@ Public Class UnvDepozAmb
             End With
 
         Catch ex As Exception
+            If Not (wReader Is Nothing OrElse wReader.IsClosed) Then wReader.Close()
             Return False
         End Try
 
