@@ -363,9 +363,9 @@ Public Class UnvForsSer
 
     If wVrati = False Then Exit Function
     Stavi_Spec_Forma_Pec(wSifOe, wSifDok, wBrojDok, "")
-    ' If the first set call fails this stays "", so the restore below writes "".
+    ' If the first set call fails this stays "" and the restore below is skipped.
     wTekstPred_Bese = ""
-    Stavi_TekstPred_Pec(wSifOe, wSifDok, wBrojDok, _
+    Dim wTekstPostaven As Boolean = Stavi_TekstPred_Pec(wSifOe, wSifDok, wBrojDok, _
                                 wTekstPred, wTekstPred_Bese)
 
     IzvMater.FakturaKalkulacija("E", wSifOe.ToString, _
@@ -374,8 +374,10 @@ Public Class UnvForsSer
                                 KojaCena.Osnovna, KojaCena.Osnovna, "X", _
                                 DaNe.Ne, DaNe.Da, DaNe.Ne)
     ' The text handed back by this restoring call is not kept.
-    Stavi_TekstPred_Pec(wSifOe, wSifDok, wBrojDok, _
-                                wTekstPred_Bese, "")
+    If wTekstPostaven Then
+      Stavi_TekstPred_Pec(wSifOe, wSifDok, wBrojDok, _
+                                  wTekstPred_Bese, "")
+    End If
 
   End Function
 
