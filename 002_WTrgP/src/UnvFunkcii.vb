@@ -432,7 +432,7 @@ Public Class UnvFunkcii
                 End If
             Next
 
-            Sostav = Sostav & "'" & arrRedici(ind).Trim() & "'"
+            Sostav = Sostav & "'" & Replace(arrRedici(ind).Trim(), "'", "`") & "'"
             Return Sostav
         End If
         Return Vratena
@@ -738,7 +738,7 @@ Public Class UnvFunkcii
                 End If
             Next
 
-            Sostav = Sostav & "'" & arrRedici(ind).Trim() & "'"
+            Sostav = Sostav & "'" & Replace(arrRedici(ind).Trim(), "'", "`") & "'"
 
             Sostav = Replace(Sostav, "*", Chr(32))
 
