@@ -257,17 +257,18 @@ Partial Public Class UnvMater
         selRead = .ExecuteReader(CommandBehavior.Default)
 
         ' True only when the return code is 0 and the procedure returns at least one row.
-        If Convert.ToInt32(.Parameters("@Greska").Value) = 0 Then
-          If selRead.Read Then
-            uspeh = True
-          Else
-            uspeh = False
-          End If
+        ' The return code is set only after the reader is closed.
+        If selRead.Read Then
+          uspeh = True
         Else
           uspeh = False
         End If
 
         selRead.Close()
+
+        If Convert.ToInt32(.Parameters("@Greska").Value) <> 0 Then
+          uspeh = False
+        End If
 
       End With
 
@@ -415,8 +416,8 @@ Partial Public Class UnvMater
 
       greska = Convert.ToInt32(.Parameters("@Greska").Value)
 
-      If greska = 0 Then
-
+      If greska <> 0 Then
+        Throw New DataException("sp_PostaviCeni returned " & greska.ToString())
       End If
 
     End With
