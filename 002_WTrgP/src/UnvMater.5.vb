@@ -598,6 +598,7 @@ Partial Public Class UnvMater
 
                 .Parameters.Add(New SqlParameter("@DokCena", SqlDbType.Decimal))
                 .Parameters("@DokCena").Direction = ParameterDirection.Output
+                .Parameters("@DokCena").Scale = 6
 
                 .ExecuteNonQuery()
 
@@ -633,6 +634,7 @@ Partial Public Class UnvMater
 
                 .Parameters.Add(New SqlParameter("@DokCena", SqlDbType.Decimal))
                 .Parameters("@DokCena").Direction = ParameterDirection.Output
+                .Parameters("@DokCena").Scale = 6
 
                 .ExecuteNonQuery()
 
