@@ -222,6 +222,7 @@ Partial Public Class UnvMater
                 .Parameters("@alt_ime2").Direction = ParameterDirection.Output
                 .Parameters.Add(New SqlParameter("@procosn", SqlDbType.Decimal))
                 .Parameters("@procosn").Direction = ParameterDirection.Output
+                .Parameters("@procosn").Scale = 4
                 .ExecuteNonQuery()
                 ' These lookups differ in case from the declared names; the parameter collection
                 ' still finds them by name.
