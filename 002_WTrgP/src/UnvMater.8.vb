@@ -144,6 +144,7 @@ Partial Public Class UnvMater
         ' The reader runs on the shared connection cn, which must already be open. Without MARS,
         ' no other reader can be open on it until this one is closed.
         edr = cm.ExecuteReader
+        Try
 
         ' Starting at -1 makes the first row land at index 0.
         Broj = -1
@@ -368,8 +369,10 @@ Partial Public Class UnvMater
             End With
         End While
 
+        Finally
         ' Closing the reader frees cn for the next command.
         edr.Close()
+        End Try
 
 
     End Sub
