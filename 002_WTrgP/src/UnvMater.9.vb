@@ -75,7 +75,7 @@ Partial Public Class UnvMater
             ' FormatException is thrown.
             If DatOd <> "" Then
                 .Parameters.Add(New SqlParameter("@Datum_Od", Convert.ToDateTime(DatOd)))
-                .Parameters.Add(New SqlParameter("@Datum_Do", Convert.ToDateTime(DatOd)))
+                .Parameters.Add(New SqlParameter("@Datum_Do", Convert.ToDateTime(If(DatDo <> "", DatDo, DatOd))))
             Else
                 .Parameters.Add(New SqlParameter("@Datum_Od", DBNull.Value))
                 .Parameters.Add(New SqlParameter("@Datum_Do", DBNull.Value))
