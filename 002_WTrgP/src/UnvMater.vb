@@ -447,6 +447,7 @@ Partial Public Class UnvMater
       .Parameters("@smatusl").Direction = ParameterDirection.Output
       .Parameters.Add(New SqlClient.SqlParameter("@procosn", Data.SqlDbType.Decimal))
       .Parameters("@procosn").Direction = ParameterDirection.Output
+      .Parameters("@procosn").Scale = 4
       .Parameters.Add(New SqlClient.SqlParameter("@vlez", Data.SqlDbType.Decimal))
       .Parameters("@vlez").Direction = ParameterDirection.Output
       .Parameters("@vlez").Scale = 4
