@@ -18,8 +18,8 @@ Public Class UnvNarLogist
         ReDim acStaNarac(-1)
 
         c = 10000
-        ' Bounds 0 to 10000 give 10001 slots. A 10002nd row throws IndexOutOfRangeException, which
-        ' lands in the Catch, so the call returns False.
+        ' Bounds 0 to 10000 give 10001 slots to start with. The read loop grows the array when
+        ' it fills up.
         ReDim acStaNarac(c)
 
         i = -1
@@ -60,6 +60,11 @@ Public Class UnvNarLogist
                 While rs.Read
 
                     i = i + 1
+
+                    If i > c Then
+                        c = c * 2
+                        ReDim Preserve acStaNarac(c)
+                    End If
 
                     acStaNarac(i).STSifra_Art = Konv.ObjVoStr(rs("sifra_art"))
                     acStaNarac(i).STImeArt = Konv.ObjVoStr(rs("imeart"))
