@@ -64,6 +64,7 @@ Public Class UnvUDFFunk
         dr.Close()
       Catch
       End Try
+      MsgBox(ex.Message)
 
     End Try
 
