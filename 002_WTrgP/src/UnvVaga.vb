@@ -27,6 +27,7 @@ Public Class UnvVaga
                 If wLot.Trim = "" Then
                     Msg.Por("nema-lot-vaga")
                     ' Returns before the dialog opens, so nothing is weighed for this line.
+                    lstStavki.KolkuNaednasPrazni(10)
                     Exit Sub
                 Else
                     frmOdVagaZV.Lot = wLot
