@@ -16,6 +16,7 @@ Public Class UsrPrefer
   Public Shared Function WriteUserPref(ByVal VoForma As Form, ByVal KojaPodg As String) As Boolean
     Dim kontr() As Control
     Dim ak As Boolean = True
+    Dim iStreamWriter As IO.StreamWriter = Nothing
 
     WriteUserPref = False
     Try
@@ -27,7 +28,7 @@ Public Class UsrPrefer
       End If
       Dim PomStr As String = "C:\ib\wtrg\Data\" & KojaPodg & ".xml"
       Dim iFileStream As New IO.FileStream(PomStr, IO.FileMode.Create)
-      Dim iStreamWriter As New IO.StreamWriter(iFileStream)
+      iStreamWriter = New IO.StreamWriter(iFileStream)
 
       Dim c As Control
       Dim i As Integer
@@ -107,6 +108,7 @@ Public Class UsrPrefer
       iStreamWriter.Close()
       Return True
     Catch ex As Exception
+      If iStreamWriter IsNot Nothing Then iStreamWriter.Close()
       MsgBox(ex.Message)
     End Try
   End Function
@@ -271,9 +273,10 @@ Public Class UsrPrefer
   ''' False and leaves the array unset, which callers test with IsNothing.
   ''' </summary>
   Private Shared Function CitajPrefOdXml(ByVal KojaPodg As String, ByRef KoiPolinja() As SitePrefPolinja) As Boolean
+    Dim MK As Xml.XmlTextReader = Nothing
     Try
       Dim PomStr As String = "C:\ib\wtrg\Data\" & KojaPodg & ".xml"
-      Dim MK As New Xml.XmlTextReader(PomStr)
+      MK = New Xml.XmlTextReader(PomStr)
       ' Stops the reader from fetching external resources referenced in the file.
       MK.XmlResolver = Nothing
       If Not System.IO.File.Exists(PomStr) Then Return False
@@ -305,6 +308,8 @@ Public Class UsrPrefer
       ReDim Preserve KoiPolinja(iUB)
       Return True
     Catch ex As Exception
+      If MK IsNot Nothing Then MK.Close()
+      KoiPolinja = Nothing
       MsgBox(ex.Message)
     End Try
   End Function
