@@ -48,8 +48,8 @@ Public Class VerzijaFramework
     'FrameWork 1.0 SP3	ImaRevision 6018
     Public Shared Function DaliELosiot_SP_FW1_0_Instaliran() As Boolean
 
-        ' True only when 1.0 is installed and its service pack level is 3 or more. Any exception,
-        ' such as a missing component key, gives False.
+        ' True only when 1.0 is installed and its service pack level is 3 or more. Any exception
+        ' gives False.
         Try
 
             Dim loFramework1_0 As Boolean = IsNetfx10Installed()
@@ -177,8 +177,7 @@ Public Class VerzijaFramework
 
     ''' <summary>
     ''' Reads the Version value from the Active Setup component key. Example: "1,0,3705,3" splits
-    ''' into four parts and returns 3. An empty value returns -1. If the chosen key is absent, the
-    ''' GetValue call throws, so callers check IsNetfx10Installed first.
+    ''' into four parts and returns 3. An empty value or an absent chosen key returns -1.
     ''' </summary>
     Private Shared Function GetNetfx10SPLevel() As Integer
 
@@ -193,6 +192,10 @@ Public Class VerzijaFramework
             loKeyFw10 = Registry.LocalMachine.OpenSubKey(NET_FX_10_SPx_OCM_REG_KEY_NAME, False)
         Else
             loKeyFw10 = Registry.LocalMachine.OpenSubKey(NET_FX_10_SPx_MSI_REG_KEY_NAME, False)
+        End If
+
+        If loKeyFw10 Is Nothing Then
+            Return loSPLevel
         End If
 
         ' Get the key value (build number).
