@@ -175,7 +175,7 @@ Public Class BazaRabotnik
                 bTelefon = Konv.ObjVoStr(.Item("Telefon")).Trim
                 bTelefon_Mob = Konv.ObjVoStr(.Item("Telefon_Mob")).Trim
                 bAdresa = Konv.ObjVoStr(.Item("Adresa")).Trim
-                bemail_adr = Konv.ObjVoStr(.Item("email_adr"))
+                bemail_adr = Konv.ObjVoStr(.Item("email_adr")).Trim
                 bRabMesto = Konv.ObjVoStr(.Item("RabMesto")).Trim
                 bSifra_Oe = Konv.ObjVoStr(.Item("Sifra_Oe")).Trim
 
