@@ -101,6 +101,14 @@ Public Class frmAbout
 
     End Sub
 
+    Private Sub frmAbout_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+
+        Dim slika As System.Drawing.Image = Me.Ok.Image
+        Me.Ok.Image = Nothing
+        If slika IsNot Nothing Then slika.Dispose()
+
+    End Sub
+
     Private Sub Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Ok.Click
 
         Call Zavrsi()
