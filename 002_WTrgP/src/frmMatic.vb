@@ -273,9 +273,10 @@ Partial Public Class frmMatic
                     KodZaAzur = ObjVoStr(Rdr("KOD")).Trim
                 End If
                 Rdr.Close()
+                If sImeSif Is Nothing Then sImeSif = ""
                 Search = sImeSif.IndexOf(",")
                 If Search <= 0 Then
-                    Search = 20
+                    Search = Math.Min(20, sImeSif.Length)
                 End If
                 sImeSif = sImeSif.Substring(0, Search)
                 sOpenSite1 = sOpen
@@ -1090,6 +1091,8 @@ Partial Public Class frmMatic
     End Sub
 
     Private Sub AnalScanListi()
+
+        If sPolinja Is Nothing OrElse UBound(sPolinja) < 3 Then Exit Sub
 
         Dim pSifArt As String = lsvMatic.Pole(sPolinja(1))
         Dim pSifOE As String = lsvMatic.Pole(sPolinja(0))

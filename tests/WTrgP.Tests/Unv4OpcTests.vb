@@ -334,6 +334,39 @@ Public Class Unv4OpcTests
         Assert.Equal("Kosula 5 deklarirana", Ime.Trim())
     End Sub
     ''' <summary>
+    ''' a-kartart, F12 in the client field: the clients' list (frmMatic KOMINT, three columns) opens;
+    ''' F4 there (the scan list's analysis, which reads four columns) leaves the list as it was.
+    ''' </summary>
+    <Fact>
+    Public Sub F4VoListataNaKomintentiNePaga()
+        Dim Lista As String() = Nothing, Greska As String = Nothing
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim m As Form = WTrgP.MeniAktSite.MeniAkt("a-kartart", "", "", "", Nothing, Nothing)
+                Dim Kom As Control = SqlStandIn.Kontrola(m, "txtKomint")
+                Kom.Focus()
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Kom, New Object() {New KeyEventArgs(Keys.F12)})
+                Application.DoEvents()
+                m.Close()
+            End Sub,
+            Sub(f)
+                If TypeOf f Is WTrgP.frmMatic Then
+                    Dim l = CType(SqlStandIn.Kontrola(f, "lsvMatic"), WTrgP.NasLstEd)
+                    Lista = Enumerable.Range(0, l.Items.Count).Select(Function(r) l.Items(r).SubItems(1).Text.Trim() & " " & l.Items(r).SubItems(2).Text.Trim()).Where(Function(t) t.Trim() <> "").ToArray()
+                    Try
+                        GetType(Form).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, New Object() {New KeyEventArgs(Keys.F4)})
+                    Catch ex As Exception
+                        Greska = ex.GetBaseException().Message
+                    End Try
+                ElseIf Not f.IsMdiChild Then
+                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                End If
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Null(Greska)
+        Assert.Contains("000001 Kupuvac", Lista)
+    End Sub
+    ''' <summary>
     ''' a-kartart with Konfig tip_dozvorgart SIF (only the allowed articles) and group GR05 of unit 5
     ''' allowed the codes 050001 to 050003: "Kosula" typed in the article field and F12 lists the
     ''' allowed shirts 050001 and 050002, not 050006 (sp_PreglKatArtSamoDozvArt).
