@@ -139,19 +139,22 @@ Public Class frmSelektBrMarkica
         ReDim sVred(6)
 
         With selRed
-            ' A result with no rows leaves the grid empty, and the form still opens.
-            While .Read
+            Try
+                ' A result with no rows leaves the grid empty, and the form still opens.
+                While .Read
 
-                ima = True
-                sVred(0) = ObjVoStr(selRed("BrMarkica")).Trim
-                sVred(1) = ObjVoStr(selRed("Sifra_Div")).Trim
-                sVred(2) = ObjVoStr(selRed("ImeDiv")).Trim
-                sVred(3) = ObjVoStr(selRed("Broj")).ToString
+                    ima = True
+                    sVred(0) = ObjVoStr(selRed("BrMarkica")).Trim
+                    sVred(1) = ObjVoStr(selRed("Sifra_Div")).Trim
+                    sVred(2) = ObjVoStr(selRed("ImeDiv")).Trim
+                    sVred(3) = ObjVoStr(selRed("Broj")).ToString
 
-                lsvMatic.DodajRedica(sVred)
+                    lsvMatic.DodajRedica(sVred)
 
-            End While
-            .Close()
+                End While
+            Finally
+                .Close()
+            End Try
         End With
 
         lsvMatic.ZavrsiCrtanje()
