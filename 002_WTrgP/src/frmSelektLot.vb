@@ -147,6 +147,7 @@ Public Class frmSelektLot
 
         bIma = False
         ReDim sVred(1)
+        Try
         With reader
             Do While .Read
                 bIma = True
@@ -160,6 +161,11 @@ Public Class frmSelektLot
             Loop
             .Close()
         End With
+        Finally
+            If Not reader.IsClosed Then
+                reader.Close()
+            End If
+        End Try
 
         lsvMatic.ZavrsiCrtanje()
 
