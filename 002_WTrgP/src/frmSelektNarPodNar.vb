@@ -193,6 +193,7 @@ Public Class frmSelektNarPodNar
 
         vlStavki = ""
         Dim bIma As Boolean = False
+        Try
         With reader
             Do While .Read
                 bIma = True
@@ -228,6 +229,9 @@ Public Class frmSelektNarPodNar
             Loop
             .Close()
         End With
+        Finally
+            reader.Close()
+        End Try
 
         lsvMatic.ZavrsiCrtanje()
 
