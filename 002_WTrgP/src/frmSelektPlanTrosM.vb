@@ -116,6 +116,7 @@ Public Class frmSelektPlanTrosM
         ' this same array for every row.
         ReDim sVred(6)
 
+        Try
         With dr
             While .Read
                 imaRedici = True
@@ -131,8 +132,10 @@ Public Class frmSelektPlanTrosM
 
                 lsvMatic.DodajRedica(sVred)
             End While
-            .Close()
         End With
+        Finally
+            dr.Close()
+        End Try
 
         lsvMatic.ZavrsiCrtanje()
         lsvMatic.Pocni()
@@ -229,6 +232,7 @@ Public Class frmSelektPlanTrosM
     ''' Nothing, and the properties below turn that into "".
     ''' </summary>
     Public Sub PrvZapis()
+        If sVred Is Nothing Then ReDim sVred(6)
         sOdbranSifra_Div = sVred(2)
         sOdbranRbrZetva = sVred(4)
         sOdbranKolicKapac = sVred(5)
