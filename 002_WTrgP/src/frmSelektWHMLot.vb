@@ -210,9 +210,10 @@ Public Class frmSelektWHMLot
 
         End With
 
-        ' Opens a reader on the caller's command. It is closed only at the end of a successful
-        ' read.
+        ' Opens a reader on the caller's command. It is closed when the read ends, also after an
+        ' error.
         RsMat = selCmd.ExecuteReader()
+        Try
 
         PostoimaPrv = False
         ReDim sVred(5) 'azuriraj 5
@@ -240,7 +241,9 @@ Public Class frmSelektWHMLot
 
         End While
 
-        RsMat.Close()
+        Finally
+            RsMat.Close()
+        End Try
         RsMat = Nothing
         lsvMatic.ZavrsiCrtanje()
         lsvMatic.Pocni()
