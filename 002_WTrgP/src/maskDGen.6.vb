@@ -64,7 +64,6 @@ Partial Public Class MaskDGen
                     Else
                         IzvMater.FakturaKalkulacija("P", TekSDok, TekSifDok, TekBroj, "", TekObrazec, False, bPecatiBezDan, KolkuKolku, KojaCena.Osnovna, KojaCena.Osnovna, Chr(88), DaNe.Ne, DaNe.Da, DaNe.Ne)
                     End If
-                    IzvMater.FakturaKalkulacija("P", TekSDok, TekSifDok, TekBroj, "", TekObrazec, False, bPecatiBezDan, KolkuKolku, KojaCena.Osnovna, KojaCena.Osnovna, Chr(88), DaNe.Ne, DaNe.Da, DaNe.Ne)
                 Catch exc As Exception
                     MsgBox(exc.Message, MsgBoxStyle.Information, "Greska pri pecatenje-izlez")
                 End Try
@@ -584,7 +583,12 @@ Partial Public Class MaskDGen
                     .Parameters.Item("@Greska").Direction = ParameterDirection.ReturnValue
 
                     tbl = .ExecuteReader(CommandBehavior.Default)
-                    ' A nonzero return value means the rows are not read, so the list stays
+                    Dim Redovi As New System.Collections.Generic.List(Of String())
+                    While tbl.Read
+                        Redovi.Add(New String() {tbl.Item("Sifra_Obj").ToString, tbl.Item("ImeObj").ToString})
+                    End While
+                    tbl.Close()
+                    ' A nonzero return value means the rows are not added, so the list stays
                     ' empty and the sites are hidden below.
                     If Convert.ToInt32(.Parameters.Item("@Greska").Value) = 0 Then
                         OK = True
@@ -593,9 +597,9 @@ Partial Public Class MaskDGen
                     End If
 
                     If OK Then
-                        While tbl.Read
-                            vRed = tbl.Item("Sifra_Obj").ToString
-                            ImeObj = tbl.Item("ImeObj").ToString
+                        For Each Red As String() In Redovi
+                            vRed = Red(0)
+                            ImeObj = Red(1)
                             ' vo kontrolata (ogui list box) vo koja sto se loadiraat
                             ' podatocite
                             Me.lstObj.Dodaj(vRed, ImeObj)
@@ -605,8 +609,7 @@ Partial Public Class MaskDGen
                                 ImaObjekti += 1
                             End If
 
-                        End While
-                        tbl.Close()
+                        Next
                         ' Odi na soodvetniot objekt, ne nasliluvaj
                         ' Ne menuvaj na default objektot
                         Me.lstObj.OdberiZapis(SifObj, False)
