@@ -17,7 +17,7 @@ Public Class MaskBrojacVlezDen
     Dim lblBrVlezovi As New Label    '=4=
     Dim WithEvents txtBrVlezovi As New NumTextBox(True)
     Dim lblOpisVlez As New Label    '=5=
-    Dim WithEvents txtOpisVlez As New NumTextBox(True)
+    Dim WithEvents txtOpisVlez As New OpstTextBox
     Dim lblImeOe As New Label
     Dim grboxOsn As New System.Windows.Forms.GroupBox
 
