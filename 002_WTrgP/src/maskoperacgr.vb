@@ -25,6 +25,7 @@ Public Class MaskOperacGr
         DodPole("Sifra", 10, lblSifra, txtSifra)
         DodPole("Ime", 30, lblIme, txtIme)
         ZavrsiGroup(624)
+        wFont.Dispose()
     End Sub
 
     Protected Overrides Sub DrugoLoad()
