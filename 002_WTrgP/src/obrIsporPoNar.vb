@@ -311,6 +311,9 @@ Public Class ObrIsporPoNar
         Dim POsn As Decimal
         Dim Sifra_Tar As String
         Dim NeOdobr As String
+        Dim Sifra_OENar As String
+        Dim Sifra_Nar As String
+        Dim Broj_Nar As String
     End Structure
 
     Protected Overrides Sub IzvrsiObrabotka()
@@ -498,6 +501,7 @@ Public Class ObrIsporPoNar
         Dim dJDok As Integer
         Dim wStavki() As Stavr
         Dim wStavID1 As Integer = -1
+        Dim wZacuvani As Integer = 0
 
         ' Sized for every grid row, then trimmed with ReDim Preserve. Each counter starts at -1,
         ' so ReDim Preserve to -1 leaves an empty array and the loops over it run zero times.
@@ -532,6 +536,9 @@ Public Class ObrIsporPoNar
                 ArtStav(wUlez).Sifra_Tar = lstStavki.Pole("Sifra_Tar", i)
                 ArtStav(wUlez).POsn = Konv.TxtVoDec(lstStavki.Pole("POsn", i))
                 ArtStav(wUlez).DokCena = Konv.TxtVoDec(lstStavki.Pole("NNabCena", i))
+                ArtStav(wUlez).Sifra_OENar = lstStavki.Pole("Sifra_Oe", i)
+                ArtStav(wUlez).Sifra_Nar = lstStavki.Pole("Sifra_Nar", i)
+                ArtStav(wUlez).Broj_Nar = lstStavki.Pole("Broj_Nar", i)
 
                 Dim postoi As Boolean = False
                 ' Rows are grouped into one document by customer, object, document unit
@@ -602,14 +609,19 @@ Public Class ObrIsporPoNar
                 ' failed save leaves its orders untouched, and the loop goes on with the next
                 ' document.
                 If NovDokr.Zacuvaj(AktGreski) Then
+                    wZacuvani = wZacuvani + 1
 
                     'za site stavki od dokumentot
-                    For i = 0 To UBound(NovDokr.Stavki)
-                        ' Every saved item is reported against the order keys kept for its
-                        ' document, which come from the group's first row. Quantities are read
-                        ' back from the saved document, not from the grid.
-                        UpdateStaNarac(dokumenti(dJDok).Sifra_OENar, dokumenti(dJDok).Sifra_Nar, dokumenti(dJDok).Broj_Nar, NovDokr.Stavki(i).STSifra_Art, _
-                                        NovDokr.Stavki(i).STKolic, "")
+                    i = -1
+                    For wI As Integer = 0 To wUlez
+                        ' Every saved item is reported against the order keys of its own grid
+                        ' row. Quantities are read back from the saved document, not from the grid.
+                        If ArtStav(wI).Sifra_Kup = dokumenti(dJDok).Sifra_Kup AndAlso ArtStav(wI).Sifra_Obj = dokumenti(dJDok).Sifra_Obj AndAlso _
+                            ArtStav(wI).Sifra_OE = dokumenti(dJDok).Sifra_OE AndAlso ArtStav(wI).Sifra_Dok = dokumenti(dJDok).Sifra_Dok Then
+                            i = i + 1
+                            UpdateStaNarac(ArtStav(wI).Sifra_OENar, ArtStav(wI).Sifra_Nar, ArtStav(wI).Broj_Nar, NovDokr.Stavki(i).STSifra_Art, _
+                                            NovDokr.Stavki(i).STKolic, "")
+                        End If
                     Next
 
                     ' A copy count of 0 or less saves the documents without printing. The note is
@@ -629,8 +641,8 @@ Public Class ObrIsporPoNar
             For dJDok = 0 To wStavID1
                 UpdateStaNarac(NeOdobr(dJDok).Sifra_OE, NeOdobr(dJDok).Sifra_Nar, NeOdobr(dJDok).Broj_Nar, NeOdobr(dJDok).Sifra_Art, 0, "N")
             Next
-            ' Counts the documents attempted (wIzlez + 1), not only those saved successfully.
-            TekstPoraki.Text = "Vneseni se " & (wIzlez + 1).ToString & " dokumenti" & vbNewLine
+            ' Counts only the documents saved successfully.
+            TekstPoraki.Text = "Vneseni se " & wZacuvani.ToString & " dokumenti" & vbNewLine
             If wStavID1 > -1 Then
                 TekstPoraki.Text += "Vneseni se " & (wStavID1 + 1).ToString & " neodobreni artikli"
             End If
