@@ -204,7 +204,7 @@ Partial Public Class obrKniz
                 ' liquidated documents of the listed types.
                 If sAzSamoTipDokLikv <> "" AndAlso Nalozi(b).DaliZbiren <> "D" AndAlso Nalozi(b).DaliMater <> "N" Then
                     .Parameters.Add(New SqlParameter("@AzSamoTipDokLikv", sAzSamoTipDokLikv))
-                    .Parameters.Add(New SqlParameter("@SamoLikvidirani", "L"))
+                    If Not .Parameters.Contains("@SamoLikvidirani") Then .Parameters.Add(New SqlParameter("@SamoLikvidirani", "L"))
                 End If
 
                 dr_DokToAZ = .ExecuteReader
@@ -412,7 +412,7 @@ Partial Public Class obrKniz
                         ' A document whose receiving unit maps to a different order kind releases
                         ' the current order and takes a new number. Kniz(0) is rebuilt from
                         ' Nalozi(b), so later documents of this unit go to the new order.
-                        If (Nalozi(b).Sifra_Za = "3") AndAlso DaliAvtKont = "D" Then
+                        If DodadenaStavka AndAlso (Nalozi(b).Sifra_Za = "3") AndAlso DaliAvtKont = "D" Then
                             'Prebaruvanje na avtomatskite konta za ovaa kombinacija Nal-Dok-OrgJed-OrgJPrim
                             For x = 0 To UBound(SAvtKont)
                                 If SAvtKont(x).Sifra_Dok = Kniz(0).iTipDok.ToString AndAlso SAvtKont(x).Sifra_OE = ArrOE(k) AndAlso SAvtKont(x).Sifra_Prim = MatDok(m).sOEPrim Then
@@ -543,7 +543,7 @@ Partial Public Class obrKniz
                                         Dim nal = New BazaNalozi
                                         If nal.Podigni(GStav(0).Sifra_Nal, Konv.TxtVoInt(GStav(0).Broj_nal), PodigniOpcii.Postoecki, Greska) Then
                                             If nal.Datum_Nal.Month <> MatDok(m).Datum_Dok.Month OrElse nal.Datum_Nal.Year <> MatDok(m).Datum_Dok.Year Then
-                                                txtZaPor.Text = "dok. " & UnvFormat.OeDokBroj(MatDok(m).sOEDok, Kniz(0).iTipDok.ToString, MatDok(m).sBrDok) & "ne e a`uriran bidejki datumot na nalogot e vo drug mesec" & vbCrLf
+                                                txtZaPor.Text = txtZaPor.Text & "dok. " & UnvFormat.OeDokBroj(MatDok(m).sOEDok, Kniz(0).iTipDok.ToString, MatDok(m).sBrDok) & "ne e a`uriran bidejki datumot na nalogot e vo drug mesec" & vbCrLf
                                                 bDaliOdlozi = False
                                                 bZapisiVoFinDok = False
                                             End If
@@ -754,6 +754,7 @@ Partial Public Class obrKniz
                                             bNovSqlTekst = "UPDATE DevFra SET Broj_nal = " & Kniz(0).iBrNal & _
                                                 ", Sifra_Nal = " & Convert.ToInt16(Kniz(0).iSifNal) & _
                                                 " WHERE Sifra_OE = " & Convert.ToInt32(MatDok(m).sOEDok) & _
+                                                 " AND Sifra_Dok = " & Convert.ToInt32(Kniz(0).iTipDok) & _
                                                  " AND Broj_DevF = " & Convert.ToInt32(MatDok(m).sBrDok)
                                             With cmAzGsta
                                                 .CommandType = CommandType.Text

@@ -243,6 +243,28 @@ Public Class ParamOpc12Tests
         Assert.StartsWith("A`urirano za dokument 29/20 - 1 dokumenti vo nalog", Poraka)
     End Sub
 
+    ' a-azurdok with Konfig likvid_mag D and AzSamoTipDokLikv naming another type (21): the
+    ' receipts still post only when liquidated, so the unliquidated 2906 is not posted.
+    <Fact>
+    Public Sub AzuriranjeSamoLikvidiraniSoDrugTipVoAzSamoTipDokLikv()
+        Dim Poraka As String = Nothing
+        Konfig("likvid_mag", "D") : Konfig("AzSamoTipDokLikv", "21")
+        Try
+            Sql.VoEkran(Of WTrgP.obrKniz)(Poraki, SqlStandIn.Meni("a-azurdok"),
+                Sub(e)
+                    Vnesi(e, "txtOrgEd", "29") : Vnesi(e, "txtSifDok", "20")
+                    Vnesi(e, "txtBrDokOd", "2906") : Vnesi(e, "txtBrDokDo", "2906")
+                    Vnesi(e, "txtDatOd", "2031-07-01") : Vnesi(e, "txtDatDo", "2031-07-31")
+                    Pritisni(e, "cmdObrabotka")
+                    Poraka = SqlStandIn.Kontrola(e, "TekstPoraki").Text.Trim()
+                End Sub)
+        Finally
+            Konfig("likvid_mag", "N") : Konfig("AzSamoTipDokLikv", "")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.StartsWith("NE SE A@URIRA NI EDEN DOKUMENT ZA Org.29", Poraka)
+    End Sub
+
     ' a-etik-rok-lot in English script (optEng): the GS1 label of coffee 029007's box carries the
     ' article's alternative name, "Ground coffee 29", not "Kafe 29 mleano".
     <Fact>
