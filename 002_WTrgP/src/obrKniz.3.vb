@@ -160,6 +160,7 @@ Partial Public Class obrKniz
                             bvo1 = True
                         Else
                             txtZaPor.Text += "NE E NAPRAVEN NALOG 1 ZA TIP NALOG " + Nalozi(i).iSifNal + vbCrLf
+                            bvo1 = True
                         End If
                     End With
                 Else
