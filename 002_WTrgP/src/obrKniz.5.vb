@@ -230,7 +230,7 @@ Partial Public Class obrKniz
 
                     wImaDivVoEvidOsnSredSt = False
                     For i = 0 To MaxSifdiv
-                        If wVredDiv(MaxSifdiv).Sifra_Div = wVredPOsnDiv(MaxPOsn).Sifra_Div Then
+                        If wVredDiv(i).Sifra_Div = wVredPOsnDiv(MaxPOsn).Sifra_Div Then
                             wImaDivVoEvidOsnSredSt = True
                             Exit For
                         End If
@@ -242,19 +242,19 @@ Partial Public Class obrKniz
                         ReDim Preserve wVredDiv(MaxSifdiv)
                         wVredDiv(MaxSifdiv).Sifra_Div = wVredPOsnDiv(MaxPOsn).Sifra_Div
                     End If
-                    wVredDiv(MaxSifdiv).Dok_NetoBezDDV += wVredPOsnDiv(MaxPOsn).Dok_NetoBezDDV
-                    wVredDiv(MaxSifdiv).Dok_DDV += wVredPOsnDiv(MaxPOsn).Dok_DDV
-                    wVredDiv(MaxSifdiv).Mag_Nab += wVredPOsnDiv(MaxPOsn).Mag_Nab
-                    wVredDiv(MaxSifdiv).Mag_DDV += wVredPOsnDiv(MaxPOsn).Mag_DDV
-                    wVredDiv(MaxSifdiv).Mag_Neto += wVredPOsnDiv(MaxPOsn).Mag_Neto
-                    wVredDiv(MaxSifdiv).Mag_SoDDV += wVredPOsnDiv(MaxPOsn).Mag_SoDDV
-                    wVredDiv(MaxSifdiv).Dok_Rabat += wVredPOsnDiv(MaxPOsn).Dok_Rabat
-                    wVredDiv(MaxSifdiv).DokNeto_PredRabat += wVredPOsnDiv(MaxPOsn).DokNeto_PredRabat
-                    wVredDiv(MaxSifdiv).Mag_NetoRazl += wVredPOsnDiv(MaxPOsn).Mag_NetoRazl
-                    wVredDiv(MaxSifdiv).Mag_NetoRazlNab += wVredPOsnDiv(MaxPOsn).Mag_NetoRazlNab
-                    wVredDiv(MaxSifdiv).DokDDV_Malo += wVredPOsnDiv(MaxPOsn).DokDDV_Malo
-                    wVredDiv(MaxSifdiv).Mag_RazlDokMag += wVredPOsnDiv(MaxPOsn).Mag_RazlDokMag
-                    wVredDiv(MaxSifdiv).Mag_Minus_Nab += wVredPOsnDiv(MaxPOsn).Mag_Minus_Nab
+                    wVredDiv(i).Dok_NetoBezDDV += wVredPOsnDiv(MaxPOsn).Dok_NetoBezDDV
+                    wVredDiv(i).Dok_DDV += wVredPOsnDiv(MaxPOsn).Dok_DDV
+                    wVredDiv(i).Mag_Nab += wVredPOsnDiv(MaxPOsn).Mag_Nab
+                    wVredDiv(i).Mag_DDV += wVredPOsnDiv(MaxPOsn).Mag_DDV
+                    wVredDiv(i).Mag_Neto += wVredPOsnDiv(MaxPOsn).Mag_Neto
+                    wVredDiv(i).Mag_SoDDV += wVredPOsnDiv(MaxPOsn).Mag_SoDDV
+                    wVredDiv(i).Dok_Rabat += wVredPOsnDiv(MaxPOsn).Dok_Rabat
+                    wVredDiv(i).DokNeto_PredRabat += wVredPOsnDiv(MaxPOsn).DokNeto_PredRabat
+                    wVredDiv(i).Mag_NetoRazl += wVredPOsnDiv(MaxPOsn).Mag_NetoRazl
+                    wVredDiv(i).Mag_NetoRazlNab += wVredPOsnDiv(MaxPOsn).Mag_NetoRazlNab
+                    wVredDiv(i).DokDDV_Malo += wVredPOsnDiv(MaxPOsn).DokDDV_Malo
+                    wVredDiv(i).Mag_RazlDokMag += wVredPOsnDiv(MaxPOsn).Mag_RazlDokMag
+                    wVredDiv(i).Mag_Minus_Nab += wVredPOsnDiv(MaxPOsn).Mag_Minus_Nab
                 End While
                 .Close()
             End With
