@@ -113,8 +113,8 @@ Partial Public Class obrKniz
                     IstoOE = False
 
                     For Ind1 = 0 To Ind4
-                        If wVredDiv(Ind4).Sifra_Div = wVredPOsnDiv(Ind3).Sifra_Div _
-                        AndAlso wVredDiv(Ind4).KtoOdArt.Trim = wVredPOsnDiv(Ind3).KtoOdArt.Trim Then
+                        If wVredDiv(Ind1).Sifra_Div = wVredPOsnDiv(Ind3).Sifra_Div _
+                        AndAlso wVredDiv(Ind1).KtoOdArt.Trim = wVredPOsnDiv(Ind3).KtoOdArt.Trim Then
                             IstoOE = True
                             Exit For
                         End If
@@ -130,25 +130,27 @@ Partial Public Class obrKniz
                         wVredDiv(Ind4).Sifra_Div = wVredPOsnDiv(Ind3).Sifra_Div
                         wVredDiv(Ind4).KtoOdArt = wVredPOsnDiv(Ind3).KtoOdArt
 
+                        Ind1 = Ind4
+
                     End If
 
-                    wVredDiv(Ind4).Dok_NetoBezDDV = wVredDiv(Ind4).Dok_NetoBezDDV + wVredPOsnDiv(Ind3).Dok_NetoBezDDV
-                    wVredDiv(Ind4).Dok_DDV = wVredDiv(Ind4).Dok_DDV + wVredPOsnDiv(Ind3).Dok_DDV
+                    wVredDiv(Ind1).Dok_NetoBezDDV = wVredDiv(Ind1).Dok_NetoBezDDV + wVredPOsnDiv(Ind3).Dok_NetoBezDDV
+                    wVredDiv(Ind1).Dok_DDV = wVredDiv(Ind1).Dok_DDV + wVredPOsnDiv(Ind3).Dok_DDV
 
-                    wVredDiv(Ind4).Mag_Nab = wVredDiv(Ind4).Mag_Nab + wVredPOsnDiv(Ind3).Mag_Nab
-                    wVredDiv(Ind4).Mag_DDV = wVredDiv(Ind4).Mag_DDV + wVredPOsnDiv(Ind3).Mag_DDV
-                    wVredDiv(Ind4).Mag_Neto = wVredDiv(Ind4).Mag_Neto + wVredPOsnDiv(Ind3).Mag_Neto
-                    wVredDiv(Ind4).Mag_SoDDV = wVredDiv(Ind4).Mag_SoDDV + wVredPOsnDiv(Ind3).Mag_SoDDV
+                    wVredDiv(Ind1).Mag_Nab = wVredDiv(Ind1).Mag_Nab + wVredPOsnDiv(Ind3).Mag_Nab
+                    wVredDiv(Ind1).Mag_DDV = wVredDiv(Ind1).Mag_DDV + wVredPOsnDiv(Ind3).Mag_DDV
+                    wVredDiv(Ind1).Mag_Neto = wVredDiv(Ind1).Mag_Neto + wVredPOsnDiv(Ind3).Mag_Neto
+                    wVredDiv(Ind1).Mag_SoDDV = wVredDiv(Ind1).Mag_SoDDV + wVredPOsnDiv(Ind3).Mag_SoDDV
 
-                    wVredDiv(Ind4).Dok_Rabat = wVredDiv(Ind4).Dok_Rabat + wVredPOsnDiv(Ind3).Dok_Rabat
-                    wVredDiv(Ind4).DokNeto_PredRabat = wVredDiv(Ind4).DokNeto_PredRabat + wVredPOsnDiv(Ind3).DokNeto_PredRabat
+                    wVredDiv(Ind1).Dok_Rabat = wVredDiv(Ind1).Dok_Rabat + wVredPOsnDiv(Ind3).Dok_Rabat
+                    wVredDiv(Ind1).DokNeto_PredRabat = wVredDiv(Ind1).DokNeto_PredRabat + wVredPOsnDiv(Ind3).DokNeto_PredRabat
 
-                    wVredDiv(Ind4).Mag_NetoRazl = wVredDiv(Ind4).Mag_NetoRazl + wVredPOsnDiv(Ind3).Mag_NetoRazl
-                    wVredDiv(Ind4).Mag_NetoRazlNab = wVredDiv(Ind4).Mag_NetoRazlNab + wVredPOsnDiv(Ind3).Mag_NetoRazlNab
+                    wVredDiv(Ind1).Mag_NetoRazl = wVredDiv(Ind1).Mag_NetoRazl + wVredPOsnDiv(Ind3).Mag_NetoRazl
+                    wVredDiv(Ind1).Mag_NetoRazlNab = wVredDiv(Ind1).Mag_NetoRazlNab + wVredPOsnDiv(Ind3).Mag_NetoRazlNab
 
-                    wVredDiv(Ind4).DokDDV_Malo = wVredDiv(Ind4).DokDDV_Malo + wVredPOsnDiv(Ind3).DokDDV_Malo
-                    wVredDiv(Ind4).Mag_RazlDokMag = wVredDiv(Ind4).Mag_RazlDokMag + wVredPOsnDiv(Ind3).Mag_RazlDokMag
-                    wVredDiv(Ind4).Mag_Minus_Nab = wVredDiv(Ind4).Mag_Minus_Nab + wVredPOsnDiv(Ind3).Mag_Minus_Nab
+                    wVredDiv(Ind1).DokDDV_Malo = wVredDiv(Ind1).DokDDV_Malo + wVredPOsnDiv(Ind3).DokDDV_Malo
+                    wVredDiv(Ind1).Mag_RazlDokMag = wVredDiv(Ind1).Mag_RazlDokMag + wVredPOsnDiv(Ind3).Mag_RazlDokMag
+                    wVredDiv(Ind1).Mag_Minus_Nab = wVredDiv(Ind1).Mag_Minus_Nab + wVredPOsnDiv(Ind3).Mag_Minus_Nab
                 Loop
             End With
 
@@ -562,6 +564,7 @@ Partial Public Class obrKniz
 
                 .Parameters.Add(New SqlParameter("@Iznos", SqlDbType.Decimal))
                 .Parameters("@Iznos").Direction = ParameterDirection.Output
+                .Parameters("@Iznos").Scale = 2
                 .Parameters("@Iznos").Value = ""
 
                 dr = .ExecuteReader()
