@@ -407,13 +407,14 @@ Partial Public Class obrLikvidiraj
 
     Private Sub txtBrNal_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrNal.Validated
         Dim Nal As String
-        ' The typed number is not passed on, so the next number for the type is looked up. A
-        ' result of 0 marks the field with the error.
-        Nal = VidiNalog(lblTipNal.Text)
+        ' The typed number is passed on and checked; with no number typed, the next number for the
+        ' type is looked up. A result of 0 marks the field with the error.
+        Nal = VidiNalog(lblTipNal.Text, txtBrNal.Text)
         If Konv.TxtVoInt(Nal) = 0 Then
             txtBrNal.Text = "0"
             GreskaProv.SetError(txtBrNal, resTek.GetStrRob("otvorinal"))
         Else
+            GreskaProv.SetError(txtBrNal, "")
             ' Only for the default document code is the chosen number kept as the proposal for
             ' later documents.
             If txtSifDok.Text = SifDokPrv Then TekBrNalKnig = txtBrNal.Text
