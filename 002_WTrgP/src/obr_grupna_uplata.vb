@@ -88,6 +88,7 @@ Public Class ObrGrupnaUplKorFixIznos
 
 
         Dim cmd As New SqlClient.SqlCommand
+        Dim Poraka As String = ""
         Dim rdr As SqlClient.SqlDataReader
         Dim I As Integer
         Dim UpsTot As Integer = 0
@@ -193,14 +194,14 @@ Public Class ObrGrupnaUplKorFixIznos
             Next
 
         Catch ex As Exception
-            TekstPoraki.Text &= vbCrLf & ex.Message
+            Poraka = vbCrLf & ex.Message
 
 
         End Try
-        TekstPoraki.Text = "Vneseni " & UpsTot.ToString & " uplati"
+        TekstPoraki.Text = "Vneseni " & UpsTot.ToString & " uplati" & Poraka
 
-        If UpsTot + GreskiTot < Vel Then
-            TekstPoraki.Text &= ", a ne se vneseni " & (Vel - UpsTot).ToString
+        If UpsTot + GreskiTot < Vel + 1 Then
+            TekstPoraki.Text &= ", a ne se vneseni " & (Vel + 1 - UpsTot).ToString
         End If
 
 
@@ -334,7 +335,8 @@ Public Class ObrGrupnaUplKor
     Protected Overrides Sub IzvrsiObrabotka()
 
         Dim cmd As New SqlClient.SqlCommand
-        Dim rdr As SqlClient.SqlDataReader
+        Dim rdr As SqlClient.SqlDataReader = Nothing
+        Dim Poraka As String = ""
         Dim I As Integer
         Dim UpsTot As Integer = 0
         Dim GreskiTot As Integer = 0
@@ -432,13 +434,15 @@ Public Class ObrGrupnaUplKor
             Next
 
         Catch ex As Exception
-            TekstPoraki.Text &= vbCrLf & ex.Message
+            Poraka = vbCrLf & ex.Message
 
+        Finally
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
         End Try
-        TekstPoraki.Text = "Vneseni " & UpsTot.ToString & " uplati"
+        TekstPoraki.Text = "Vneseni " & UpsTot.ToString & " uplati" & Poraka
 
-        If UpsTot + GreskiTot < Vel Then
-            TekstPoraki.Text &= ", a ne se vneseni " & (Vel - UpsTot).ToString
+        If UpsTot + GreskiTot < Vel + 1 Then
+            TekstPoraki.Text &= ", a ne se vneseni " & (Vel + 1 - UpsTot).ToString
         End If
 
         ' Clearing the customer means another run needs the customer entered again.
