@@ -527,6 +527,7 @@ Partial Public Class PodgVirman
         Try
             oDSF.WriteXml(PatekaVirmani & KojXML)
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
         ' oDSF is Nothing afterwards, so PodigniXMLF must run before oDSF is used again.
         oDSF.Dispose() : oDSF = Nothing
