@@ -280,7 +280,7 @@ Partial Public Class PodgTopLista
             chSkraten.Visible = False
         Else
             chNabavki.Visible = True
-            chSiteArt.Visible = False
+            chSiteArt.Visible = True
             chSkraten.Visible = True
         End If
     End Sub
