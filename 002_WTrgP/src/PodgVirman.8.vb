@@ -198,6 +198,7 @@ Partial Public Class PodgVirman
                 mRead = .ExecuteReader
             End With
             With mRead
+                Try
                 If .Read Then
                     Select Case Konv.ObjVoStr(mRead.Item("Sifra_Virman"))
                         Case "PP10" : opt10.Checked = True
@@ -233,26 +234,28 @@ Partial Public Class PodgVirman
                         ' Splits the number into 3, 3 and 5 characters. For example, "12345678901"
                         ' becomes "123", "456" and "78901".
                         If MojBroj.Length > 2 Then txtUpla.Text = MojBroj.Substring(0, 3)
-                        If MojBroj.Length > 3 Then txtUplb.Text = MojBroj.Substring(3, 3)
-                        If MojBroj.Length > 6 Then txtUplc.Text = MojBroj.Substring(6, 5)
+                        If MojBroj.Length > 3 Then txtUplb.Text = MojBroj.Substring(3, Math.Min(3, MojBroj.Length - 3))
+                        If MojBroj.Length > 6 Then txtUplc.Text = MojBroj.Substring(6, Math.Min(5, MojBroj.Length - 6))
                     End If
                     MojBroj = Konv.ObjVoStr(mRead.Item("Budzet"))
                     If MojBroj <> "" Then
                         ' Splits the number into 10, 3 and 2 characters, 15 in all.
                         If MojBroj.Length > 9 Then txtBuga.Text = MojBroj.Substring(0, 10)
-                        If MojBroj.Length > 10 Then txtBugb.Text = MojBroj.Substring(10, 3)
-                        If MojBroj.Length > 13 Then txtBugc.Text = MojBroj.Substring(13, 2)
+                        If MojBroj.Length > 10 Then txtBugb.Text = MojBroj.Substring(10, Math.Min(3, MojBroj.Length - 10))
+                        If MojBroj.Length > 13 Then txtBugc.Text = MojBroj.Substring(13, Math.Min(2, MojBroj.Length - 13))
                     End If
                     MojBroj = Konv.ObjVoStr(mRead.Item("Prihodna"))
                     If MojBroj <> "" Then
                         ' Splits the number into 6 and 2 characters, 8 in all.
                         If MojBroj.Length > 5 Then txtPriha.Text = MojBroj.Substring(0, 6)
-                        If MojBroj.Length > 6 Then txtPrihb.Text = MojBroj.Substring(6, 2)
+                        If MojBroj.Length > 6 Then txtPrihb.Text = MojBroj.Substring(6, Math.Min(2, MojBroj.Length - 6))
                     End If
                 End If
+                Finally
                 ' The reader is closed before any further work, so cn is free for other commands.
                 ' SqlClient allows only one open reader per connection by default.
                 .Close()
+                End Try
             End With
             ' Without this reset, a code equal to the previous one would skip the reload in the
             ' Validated handlers.
@@ -287,10 +290,10 @@ Partial Public Class PodgVirman
                 cmdPrikazi.Text = resTek.GetStrRob("priv-vnes")
             End If
             ' Image.FromFile throws if the icon file is missing from PatekaExe.
-            cmdPrikazi.Image = Image.FromFile(PatekaExe & "save.ico")
+            PostaviSlika("save.ico")
         Else
             SamoSave = DaNe.Ne
-            cmdPrikazi.Image = Image.FromFile(PatekaExe & "printers2.ico")
+            PostaviSlika("printers2.ico")
             cmdPrikazi.Text = resTek.GetStrRob("p-pecati")
         End If
     End Sub
@@ -298,13 +301,19 @@ Partial Public Class PodgVirman
     Private Sub chBrisi_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chBrisi.CheckedChanged
         If chBrisi.Checked = True Then
             chSamoSave.Checked = False : SamoBrisi = DaNe.Da
-            cmdPrikazi.Image = Image.FromFile(PatekaExe & "Rec1.ico")
+            PostaviSlika("Rec1.ico")
             cmdPrikazi.Text = chBrisi.Text
         Else
             SamoBrisi = DaNe.Ne
-            cmdPrikazi.Image = Image.FromFile(PatekaExe & "printers2.ico")
+            PostaviSlika("printers2.ico")
             cmdPrikazi.Text = resTek.GetStrRob("p-pecati")
         End If
+    End Sub
+
+    Private Sub PostaviSlika(ByVal ImeDat As String)
+        Dim stara As Image = cmdPrikazi.Image
+        cmdPrikazi.Image = Image.FromFile(PatekaExe & ImeDat)
+        If stara IsNot Nothing Then stara.Dispose()
     End Sub
 
     Private Sub txtUpla_Enter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtUpla.Enter
