@@ -1275,13 +1275,13 @@ Public Partial Class PodgIzvBat
             lblIstTek.Visible = True
             txtIstTek.Visible = True
             grboxPodArt.Visible = True
-            chKPod1.Checked = True
-            chKPod2.Checked = True
-            chKPod3.Checked = True
-            chKPod4.Checked = True
-            chKPod5.Checked = True
-            chKPod6.Checked = True
-            chKPod7.Checked = True
+            chKPod1.Checked = False
+            chKPod2.Checked = False
+            chKPod3.Checked = False
+            chKPod4.Checked = False
+            chKPod5.Checked = False
+            chKPod6.Checked = False
+            chKPod7.Checked = False
             chPocnuvaSo.Visible = True
             txtKolkuMesta.Visible = True
         End If
@@ -1341,13 +1341,13 @@ Public Partial Class PodgIzvBat
             lblIstTek.Visible = True
             txtIstTek.Visible = True
             grboxPodArt.Visible = True
-            chKPod1.Checked = True
-            chKPod2.Checked = True
-            chKPod3.Checked = True
-            chKPod4.Checked = True
-            chKPod5.Checked = True
-            chKPod6.Checked = True
-            chKPod7.Checked = True
+            chKPod1.Checked = False
+            chKPod2.Checked = False
+            chKPod3.Checked = False
+            chKPod4.Checked = False
+            chKPod5.Checked = False
+            chKPod6.Checked = False
+            chKPod7.Checked = False
             chPocnuvaSo.Visible = True
             txtKolkuMesta.Visible = True
         End If
