@@ -619,7 +619,7 @@ Partial Public Class PodgTopLista
     ''' saved text must be comma-separated integers that are valid item indexes of lstFirParal.
     ''' </summary>
     Private Sub MojTabParalBaza_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MojTabParalBaza.Paint
-        If KoiPrik.Trim <> "" Then
+        If KoiPrik.Trim <> "" AndAlso lstFirParal.Visible Then
             Dim mv() As String = Split(KoiPrik, ",")
             Dim itt, kraj As Integer
             kraj = UBound(mv)
