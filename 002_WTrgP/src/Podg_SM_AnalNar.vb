@@ -643,7 +643,7 @@ Public Class Podg_SM_AnalNar
 
     ''' <summary>
     ''' The limit view is on-screen only, so the destination choice is hidden while it is checked.
-    ''' Unchecking it switches to preview and shows the choice again.
+    ''' Unchecking it keeps on-screen output and shows the choice again.
     ''' </summary>
     Private Sub chLimitPoDiv_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chLimitPoDiv.CheckedChanged
         Const P As Boolean = True
@@ -652,7 +652,7 @@ Public Class Podg_SM_AnalNar
             btnEkran.Checked = True
             grpKadePrikazi.Visible = False
         Else
-            btnPreview.Checked = True
+            btnEkran.Checked = True
             grpKadePrikazi.Visible = True
         End If
 
