@@ -660,6 +660,7 @@ Partial Public Class PodgZalMMO
 			chLok.Visible = True
 		Else
 			chLok.Visible = False
+			chLok.Checked = False
 		End If
 	End Sub
 	
