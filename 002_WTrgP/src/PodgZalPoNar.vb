@@ -236,6 +236,7 @@ Public Class PodgZalPoNar
             chLok.Visible = True
         Else
             chLok.Visible = False
+            chLok.CheckState = CheckState.Unchecked
         End If
     End Sub
     ''' <summary>
