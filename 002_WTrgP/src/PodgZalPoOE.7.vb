@@ -269,6 +269,7 @@ Partial Public Class PodgZalPoOE
             chLok.Visible = True
         Else
             chLok.Visible = False
+            chLok.Checked = False
         End If
 
     End Sub
