@@ -299,6 +299,7 @@ Public Class PodgCenSoZal
             chLok.Visible = True
         Else
             chLok.Visible = False
+            chLok.CheckState = CheckState.Unchecked
         End If
     End Sub
     ''' <summary>
