@@ -317,14 +317,15 @@ Public Class PodgRealPromet
     End Sub
 
     ''' <summary>
-    ''' Blanking the location also hides chLok. Its checked state is kept and still read in
-    ''' IzvrsiPrikaz.
+    ''' Blanking the location also hides and unchecks chLok, so IzvrsiPrikaz does not read a
+    ''' hidden checked box.
     ''' </summary>
     Private Sub txtLok_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLok.Validated
         If txtLok.Text.Trim <> "" Then
             chLok.Visible = True
         Else
             chLok.Visible = False
+            chLok.Checked = False
         End If
     End Sub
     Private Sub txtPodg_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPodg.Validated
