@@ -256,7 +256,7 @@ Partial Public Class PodgZalPoBrand
             If optSoDDV.Checked = True Then DodNovaCena = DaNe.Da
         End If
 
-        ' chLok may be hidden but keeps its state, so a hidden checked box still sets NaKonLst.
+        ' chLok is unchecked whenever it is hidden, so only a shown checked box sets NaKonLst.
         If chLok.CheckState = CheckState.Checked Then
             NaKonLst = DaNe.Da
         End If
@@ -294,14 +294,15 @@ Partial Public Class PodgZalPoBrand
     End Sub
 
     ''' <summary>
-    ''' The checkbox is offered only once a location is entered. Clearing the location hides it
-    ''' without unchecking it.
+    ''' The checkbox is offered only once a location is entered. Clearing the location hides and
+    ''' unchecks it.
     ''' </summary>
     Private Sub txtLok_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLok.Validated
         If txtLok.Text.Trim <> "" Then
             chLok.Visible = True
         Else
             chLok.Visible = False
+            chLok.CheckState = CheckState.Unchecked
         End If
     End Sub
     Protected Overrides Function DefMeniLevo() As String()
