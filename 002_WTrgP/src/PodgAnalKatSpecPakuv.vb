@@ -828,11 +828,12 @@ Public Class PodgAnalKatSpecPakuv
     End Sub
 
     ''' <summary>
-    ''' Any checked item clears both code fields, so the list is used as the filter.
+    ''' Any checked item clears both code fields, so the list is used as the filter, unless the
+    ''' user is limited to one unit.
     ''' </summary>
     Private Sub lstOrgEd_Validated(ByVal sender As Object, ByVal e As EventArgs) Handles lstOrgEd.Validated
         Const bt As Boolean = True
-        If lstOrgEd.DaliECekirano = bt Then
+        If lstOrgEd.DaliECekirano = bt AndAlso Zemi.OgraniciSamoNaOrgedIzv = "" Then
             txtOrgEd.Text = "" : txtGOrgEd.Text = ""
         End If
     End Sub
