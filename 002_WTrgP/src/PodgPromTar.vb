@@ -424,7 +424,7 @@ Public Class PodgPromTar
     End Sub
 
     Private Sub lstOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstOrgEd.Validated
-        If lstOrgEd.DaliECekirano = True Then
+        If lstOrgEd.DaliECekirano = True AndAlso Zemi.OgraniciSamoNaOrgedIzv = "" Then
             txtOrgEd.Text = ""
             txtGOrgEd.Text = ""
 
