@@ -245,7 +245,7 @@ Partial Public Class PodgSmrPromet
     End Sub
     Private Sub lstOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstOrgEd.Validated
         Dim daLi As Boolean = True
-        If lstOrgEd.DaliECekirano = daLi Then
+        If lstOrgEd.DaliECekirano = daLi AndAlso Zemi.OgraniciSamoNaOrgedIzv = "" Then
             txtOrgEd.Text = ""
             txtGOrgEd.Text = ""
 
