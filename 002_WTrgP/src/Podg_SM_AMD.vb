@@ -346,7 +346,7 @@ Partial Public Class Podg_SM_AMD
 
     Private Sub lstOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstOrgEd.Validated
         Dim da As Boolean = True
-        If lstOrgEd.DaliECekirano = da Then
+        If lstOrgEd.DaliECekirano = da AndAlso Zemi.OgraniciSamoNaOrgedIzv = "" Then
             txtGOrgEd.Text = ""
             txtOrgEd.Text = ""
         End If
