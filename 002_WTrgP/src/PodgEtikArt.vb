@@ -8,11 +8,11 @@ Partial Public Class PodgEtikArt
     Dim GreskaProv As New ErrorProvider
 
     ''' <summary>
-    ''' Both fields are Shared, so the chosen layout file name survives closing the form and
-    ''' carries into the next instance. ImeXML stays empty until a layout button is checked.
+    ''' The folder is Shared; the chosen layout file name belongs to each instance of the form.
+    ''' ImeXML stays empty until a layout button is checked.
     ''' </summary>
     Private Shared PatekaXML As String = "C:\ib\wtrg\Etiketi\"
-    Private Shared ImeXML As String = ""
+    Private ImeXML As String = ""
 
     Private file As String
     Private FI As System.IO.FileInfo
@@ -116,18 +116,19 @@ Partial Public Class PodgEtikArt
 
         NovGroupRadio(grboxKojaEtiketa, pnlLev, "p-pecati")
         Dim icount As Integer = -1
-        ' Each .xml file in the layout folder becomes one radio button. The extension test is
-        ' case-sensitive, so a file ending in ".XML" gets no button. With no matching files,
-        ' ImeXML keeps its previous value.
+        ' Each .xml file in the layout folder becomes one radio button. The extension test
+        ' ignores case, so a file ending in ".XML" gets a button too. With no matching files, or
+        ' no folder, ImeXML stays empty.
+        If System.IO.Directory.Exists(PatekaXML) Then
         For Each file In System.IO.Directory.GetFiles(PatekaXML)
             FI = New System.IO.FileInfo(file)
-            If FI.Extension = ".xml" Then
+            If String.Equals(FI.Extension, ".xml", StringComparison.OrdinalIgnoreCase) Then
                 icount = icount + 1
                 opt = New OpstRadioButton()
                 DodPoleRadio("prazen", opt)
                 ' The button text must stay the bare file name, because OPT_CheckedChanged
                 ' adds ".xml" back to it to rebuild the path.
-                opt.Text = Replace(FI.Name, ".xml", "")
+                opt.Text = Replace(FI.Name, ".xml", "", 1, -1, CompareMethod.Text)
                 opt.Name = opt.Text
                 ' The handler is attached before the first button is checked. Checking it then
                 ' sets ImeXML and loads that layout into the grid while the form is being
@@ -136,6 +137,7 @@ Partial Public Class PodgEtikArt
                 If icount = 0 Then opt.Checked = True
             End If
         Next
+        End If
         ZavrsiGroupRadio(200)
 
         NovBezGroup()
