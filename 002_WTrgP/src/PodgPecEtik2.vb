@@ -145,11 +145,11 @@ Public Class PodgPecEtik2
 
 
     ''' <summary>
-    ''' Shared fields, so every open instance of this form reads and writes the same layout folder
-    ''' and selected file name.
+    ''' The layout folder is Shared by every open instance of this form; the selected file name
+    ''' belongs to each instance.
     ''' </summary>
     Private Shared PatekaXML As String = "C:\ib\wtrg\Etiketi\"
-    Private Shared ImeXML As String = ""
+    Private ImeXML As String = ""
     Dim file As String
     Dim FI As IO.FileInfo
     Dim opt As OpstRadioButton
@@ -233,18 +233,19 @@ Public Class PodgPecEtik2
         Dim row As Integer = -1
         ' row counts every file in the folder, not only .xml files. The default layout is
         ' therefore selected only when the first file returned is an .xml file.
+        If System.IO.Directory.Exists(PatekaXML) Then
         For Each file In System.IO.Directory.GetFiles(PatekaXML)
             row = row + 1
             FI = New System.IO.FileInfo(file)
-            ' The extension comparison is case-sensitive, so a file ending in ".XML" gets no radio
+            ' The extension comparison ignores case, so a file ending in ".XML" also gets a radio
             ' button.
-            If FI.Extension = ".xml" Then
+            If String.Equals(FI.Extension, ".xml", StringComparison.OrdinalIgnoreCase) Then
 
                 opt = New OpstRadioButton
                 DodPoleRadio("prazen", opt)
                 ' The radio text is the file name without ".xml". OPT_CheckedChanged appends
                 ' ".xml" again to rebuild ImeXML.
-                opt.Text = Replace(FI.Name, ".xml", "")
+                opt.Text = Replace(FI.Name, ".xml", "", 1, -1, CompareMethod.Text)
                 opt.Name = opt.Text
                 ' The handler is attached before Checked is set, so checking the default radio
                 ' already loads its layout into the grid.
@@ -254,6 +255,7 @@ Public Class PodgPecEtik2
                 End If
             End If
         Next
+        End If
 
         ZavrsiGroupRadio(230)
 
