@@ -38,17 +38,17 @@ Public Class PodgEtikWhmLok
         'Citanje od direktorium i podesuvanje na RadioButtoni
         Dim Ind As Integer = -1
         Dim Rb As OpstRadioButton
-        ' GetFiles throws if this folder does not exist, so the screen cannot be drawn without it.
-        Dim _arrFilePaths As String() = System.IO.Directory.GetFiles("C:\ib\Etiketi\")
+        ' A missing folder gives no files, so the screen is still drawn, without templates.
+        Dim _arrFilePaths As String() = If(System.IO.Directory.Exists("C:\ib\Etiketi\"), System.IO.Directory.GetFiles("C:\ib\Etiketi\"), New String() {})
         For Each file In _arrFilePaths
             FI = New System.IO.FileInfo(file)
-            ' The extension test is case-sensitive, so a file ending in ".XML" gets no button.
-            If FI.Extension = ".xml" Then
+            ' The extension test ignores case, so a file ending in ".XML" also gets a button.
+            If String.Equals(FI.Extension, ".xml", StringComparison.OrdinalIgnoreCase) Then
                 Rb = New OpstRadioButton
                 DodPoleRadio("prazen", Rb)
                 ' The button name is the template file name without ".xml", and that name is what
                 ' gets passed for printing.
-                Rb.Text = Replace(FI.Name, ".xml", "")
+                Rb.Text = Replace(FI.Name, ".xml", "", 1, -1, CompareMethod.Text)
                 Rb.Name = Rb.Text
                 Ind = Ind + 1
                 ' Only the first template found starts checked.
