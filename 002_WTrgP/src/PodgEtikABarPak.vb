@@ -72,11 +72,11 @@ Public Class PodgEtikABarPak
         End If
         For Each file In System.IO.Directory.GetFiles(FileDir)
             FI = New System.IO.FileInfo(file)
-            ' Only files whose extension is exactly lowercase ".xml" become template choices.
-            If FI.Extension = ".xml" Then
+            ' Files with the extension ".xml", in any case, become template choices.
+            If String.Equals(FI.Extension, ".xml", StringComparison.OrdinalIgnoreCase) Then
                 optEtiketa = New OpstRadioButton
                 DodPoleRadio("prazen", optEtiketa)
-                optEtiketa.Text = Replace(FI.Name, ".xml", "")
+                optEtiketa.Text = Replace(FI.Name, ".xml", "", 1, -1, CompareMethod.Text)
                 ' The radio button's name holds the file name without its extension, and
                 ' IzvrsiPrikaz turns it back into a path.
                 optEtiketa.Name = optEtiketa.Text
