@@ -150,8 +150,8 @@ Partial Public Class PrefCentrala
 
                     bAz.Ime = Konv.ObjVoStr(.Rows(i)("Ime_4K"))
 
-                    If bAz.Zacuvaj(rGreska) Then
-                        VnesiKDrugo4 = False
+                    If Not bAz.Zacuvaj(rGreska) Then
+                        Return False
                     End If
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & brZap.ToString
@@ -221,8 +221,8 @@ Partial Public Class PrefCentrala
 
                     bAz.Ime = Konv.ObjVoStr(.Rows(i)("Ime_5K"))
 
-                    If bAz.Zacuvaj(rGreska) Then
-                        VnesiKDrugo5 = False
+                    If Not bAz.Zacuvaj(rGreska) Then
+                        Return False
                     End If
                     stsDrZaKom.Value = i + 1
                     lblstsDrZaKom.Text = (i + 1).ToString & "/" & brZap.ToString
