@@ -681,8 +681,9 @@ Partial Public Class PrefCentrala
                 .CommandType = CommandType.Text
                 s = "SELECT * FROM " & KojaTabela
                 ' The name is compared after lowercasing. Of the names PratiSitePodSifr passes,
-                ' only "Podgrupi" matches here, so every other table is always sent whole.
-                If LCase(KojaTabela) = "podgrupi" OrElse LCase(KojaTabela) = "drpodel" Then
+                ' only "Podgrupi" and "DrgPodel" match here, so every other table is always sent
+                ' whole.
+                If LCase(KojaTabela) = "podgrupi" OrElse LCase(KojaTabela) = "drgpodel" Then
                     ' With zero or a negative day count, no WHERE clause is added and the whole
                     ' table is sent. With 7, rows added or changed on or after the date 7 days
                     ' before today are sent.
