@@ -553,8 +553,7 @@ Partial Public Class PrefCentrala
 
     ''' <summary>
     ''' Downloads groups and saves each row through BazaGrupi. Returns True only when the loop
-    ''' finishes without an exception. A row whose Zacuvaj fails does not change the result, and an
-    ''' empty list returns True.
+    ''' finishes without an exception and every Zacuvaj succeeded. An empty list returns True.
     ''' </summary>
     Private Function VnesiGrupi() As Boolean
         Dim xij As Integer
@@ -590,6 +589,7 @@ Partial Public Class PrefCentrala
         stsGr.Value = 0
         Try
             With ds.Tables(0)
+                ZemiGotovo = True
                 For Idd = 0 To .Rows.Count - 1
                     BrojObrab += 1
                     ImeGr = .Rows(Idd).Item("Sifra_Gr").ToString
@@ -601,7 +601,7 @@ Partial Public Class PrefCentrala
                         NemaPromena = False
                     End If
                     bg.ImeGrupa = Konv.ObjVoStr(.Rows(Idd).Item("Ime_Gr"))
-                    If bg.Zacuvaj(Greski) Then
+                    If Not bg.Zacuvaj(Greski) Then
                         ZemiGotovo = False
                     End If
                     ' The bar is set to the zero-based index, so it stops one below its maximum
@@ -609,7 +609,6 @@ Partial Public Class PrefCentrala
                     stsGr.Value = Idd
                     lblStsGr.Text = (Idd + 1).ToString & "/" & BrSipat.ToString
                 Next
-                ZemiGotovo = True
             End With
         Catch ex As Exception
             ZemiGotovo = False
