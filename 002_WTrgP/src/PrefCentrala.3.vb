@@ -254,7 +254,8 @@ Partial Public Class PrefCentrala
                 Call ZemiFinDokSe()
             End If
 
-            ' This overwrites any step message set above.
+            ' GOTOVO is reported only when none of the steps above set a message.
+            If Poraka <> "" Then Return RezultatiPrefrlanje.Neuspeh
             Poraka = "GOTOVO"
             ZemiOdCen = RezultatiPrefrlanje.Gotovo
         Catch Ex As Exception
@@ -371,6 +372,7 @@ Partial Public Class PrefCentrala
                 Next
             End If
 
+            If Poraka <> "" Then Return RezultatiPrefrlanje.Neuspeh
             Poraka = "GOTOVO"
             PratiSe = RezultatiPrefrlanje.Gotovo
         Catch Ex As Exception
