@@ -465,6 +465,7 @@ ProdolzhiVoIf:
         Dim U As Integer = 0
 
         Dim BazaG As New BazaPodgrupi
+        Dim GreskaZacuvaj As Boolean = False
         Dim LimArt, i, BrDena As Integer
         Dim PostojiG As String
         Dim Dozvoli As Boolean
@@ -499,13 +500,13 @@ ProdolzhiVoIf:
                     BazaG.ImePodGr = Konv.ObjVoStr(.Rows(i).Item("Ime_Podg"))
                     BazaG.ImePodGr2 = Konv.ObjVoStr(.Rows(i).Item("Ime_Podg2"))
                     BazaG.Sifra_Gru = Konv.ObjVoStr(.Rows(i).Item("Sifra_Gr"))
-                    If BazaG.Zacuvaj(Greski) = True Then
-                        Dozvola = False : GoTo ProdolzhiVoIf
+                    If BazaG.Zacuvaj(Greski) = False Then
+                        GreskaZacuvaj = True : GoTo ProdolzhiVoIf
                     End If
 ProdolzhiVoIf:
                     stsGr.Value = i : lblStsGr.Text = (i + 1).ToString & "/" & LimArt.ToString
                 Next
-                Dozvola = True
+                Dozvola = Not GreskaZacuvaj
             End With
         Catch ex As Exception
             Dozvola = False
@@ -568,8 +569,8 @@ ProdolzhiVoIf:
                             Dozvoli = False
                         End If
                         BazaG.Ime = Konv.ObjVoStr(.Rows(j).Item(ImeD))
-                        If BazaG.Zacuvaj(Greski) = True Then
-                            Dozvola = False : GoTo ProdolzhiVoIf
+                        If BazaG.Zacuvaj(Greski) = False Then
+                            GreskaPodelba = True : GoTo ProdolzhiVoIf
                         End If
 ProdolzhiVoIf:
                         stsDrZaArt.Value = j : lblStsDok.Text = (j + 1).ToString & "/" & LimArt.ToString
@@ -594,6 +595,7 @@ ProdolzhiVoIf:
         Dim U As Integer = 0
 
         Dim BazaG As New BazaTarifi
+        Dim GreskaZacuvaj As Boolean = False
         Dim LimArt, i, BrDena As Integer
         Dim PostojiG As String
         Dim Dozvoli As Boolean
@@ -631,13 +633,13 @@ ProdolzhiVoIf:
                     BazaG.ImeTarifa = Konv.ObjVoStr(.Rows(i).Item("ImeTar"))
                     ' ProcOsn is read as a decimal through Konv.ObjVoDec.
                     BazaG.ProcOsn = Konv.ObjVoDec(.Rows(i).Item("ProcOsn"))
-                    If BazaG.Zacuvaj(Greski) = True Then
-                        Dozvola = False : GoTo ProdolzhiVoIf
+                    If BazaG.Zacuvaj(Greski) = False Then
+                        GreskaZacuvaj = True : GoTo ProdolzhiVoIf
                     End If
 ProdolzhiVoIf:
                     stsDrZaArt.Value = i : lblStsDok.Text = (i + 1).ToString & "/" & LimArt.ToString
                 Next
-                Dozvola = True
+                Dozvola = Not GreskaZacuvaj
             End With
         Catch ex As Exception
             Dozvola = False
