@@ -385,6 +385,7 @@ Partial Public Class PrefDokVoDrFirma
 
         Try
             Dim rTabela As DataTable = dsPodatoci.Tables(0)
+            Uspesno = True
             For i = 0 To rTabela.Rows.Count - 1
                 BrojacNeuspesni = BrojacNeuspesni + 1
                 Sifra = rTabela.Rows(i).Item("Sifra_Pat").ToString
@@ -417,16 +418,13 @@ Partial Public Class PrefDokVoDrFirma
                 End With
 
 
-                If BazaPat.Zacuvaj(Poraka) = True Then
+                If BazaPat.Zacuvaj(Poraka) = False Then
                     Uspesno = False
                 End If
                 ' Value is i + 1, so the bar reaches Maximum on the last row.
                 stsDrZaKom.Value = i + 1
                 lblstsDrZaKom.Text = (i + 1).ToString & "/" & brojac.ToString
             Next
-            ' This is reached only when every row ran without an exception. The per-row save
-            ' results do not change the returned value.
-            Uspesno = True
             rTabela = Nothing
 
 
@@ -476,6 +474,7 @@ Partial Public Class PrefDokVoDrFirma
 
         Try
             Dim rTabela As DataTable = dsPodatoci.Tables(0)
+            Uspesno = True
             For i = 0 To rTabela.Rows.Count - 1
                 BrojacNeuspesni = BrojacNeuspesni + 1
                 Sifra = rTabela.Rows(i).Item("Sifra_Drg").ToString
@@ -496,12 +495,11 @@ Partial Public Class PrefDokVoDrFirma
                 End With
 
 
-                If BazaBrand.Zacuvaj(Poraka) = True Then
+                If BazaBrand.Zacuvaj(Poraka) = False Then
                     Uspesno = False
                 End If
                 lblStsDok.Text = (i + 1).ToString & "/" & brojac.ToString
             Next
-            Uspesno = True
             rTabela = Nothing
 
 
@@ -580,6 +578,7 @@ Partial Public Class PrefDokVoDrFirma
 
         Try
             Dim rTabela As DataTable = dsPodatoci.Tables(0)
+            Uspesno = True
             For i = 0 To rTabela.Rows.Count - 1
                 BrojacNeuspesni = BrojacNeuspesni + 1
                 Sifra = rTabela.Rows(i).Item("Sifra_Grad").ToString
@@ -598,14 +597,13 @@ Partial Public Class PrefDokVoDrFirma
                 End With
 
 
-                If BazaGrad.Zacuvaj(Poraka) = True Then
+                If BazaGrad.Zacuvaj(Poraka) = False Then
                     Uspesno = False
                 End If
                 stsDrZaKom.Value = i + 1
                 lblstsDrZaKom.Text = (i + 1).ToString & "/" & brojac.ToString
             Next
 
-            Uspesno = True
             rTabela = Nothing
         Catch ex As Exception
 
@@ -653,6 +651,7 @@ Partial Public Class PrefDokVoDrFirma
 
         Try
             Dim rTabela As DataTable = dsPodatoci.Tables(0)
+            Uspesno = True
             For i = 0 To rTabela.Rows.Count - 1
                 BrojacNeuspesni = BrojacNeuspesni + 1
                 Sifra = rTabela.Rows(i).Item("Sifra_Reg").ToString
@@ -669,14 +668,13 @@ Partial Public Class PrefDokVoDrFirma
                     .ImeRegion = ObjVoStr(rTabela.Rows(i).Item("ImeRegion"))
                 End With
 
-                If BazaGRegion.Zacuvaj(Poraka) = True Then
+                If BazaGRegion.Zacuvaj(Poraka) = False Then
                     Uspesno = False
                 End If
                 stsDrZaKom.Value = i + 1
                 lblstsDrZaKom.Text = (i + 1).ToString & "/" & brojac.ToString
             Next
 
-            Uspesno = True
             rTabela = Nothing
         Catch ex As Exception
             Uspesno = False
@@ -724,6 +722,7 @@ Partial Public Class PrefDokVoDrFirma
 
         Try
             Dim rTabela As DataTable = dsPodatoci.Tables(0)
+            Uspesno = True
             For i = 0 To rTabela.Rows.Count - 1
                 BrojacNeuspesni = BrojacNeuspesni + 1
                 Sifra = rTabela.Rows(i).Item("TipKup").ToString
@@ -740,14 +739,13 @@ Partial Public Class PrefDokVoDrFirma
                     .ImeTipKup = ObjVoStr(rTabela.Rows(i).Item("ImeTipKup"))
                 End With
 
-                If BazaGTipKup.Zacuvaj(Poraka) = True Then
+                If BazaGTipKup.Zacuvaj(Poraka) = False Then
                     Uspesno = False
                 End If
                 stsDrZaKom.Value = i + 1
                 lblstsDrZaKom.Text = (i + 1).ToString & "/" & brojac.ToString
             Next
 
-            Uspesno = True
             rTabela = Nothing
         Catch ex As Exception
             Uspesno = False
