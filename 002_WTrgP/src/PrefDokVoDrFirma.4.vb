@@ -15,8 +15,8 @@ Partial Public Class PrefDokVoDrFirma
 
 
     ''' <summary>
-    ''' Returns True once the loop ends without an exception. Returns False when the fetch fails or
-    ''' the report back fails. A row that fails to save does not stop the loop.
+    ''' Returns True once the loop ends without an exception and every row saved. Returns False when
+    ''' the fetch fails or the report back fails. A row that fails to save does not stop the loop.
     ''' </summary>
     Private Function VnesiKomint() As Boolean
         ' ===================================================
@@ -80,6 +80,7 @@ Partial Public Class PrefDokVoDrFirma
         StavkiKupci = DsMatic.Tables(0)
         Try
 
+            VnesiKomint = True
             For i = 0 To StavkiKupci.Rows.Count - 1
                 BrKup += 1
                 ireKom = StavkiKupci.Rows(i).Item("Sifra_Kup").ToString()
@@ -178,8 +179,6 @@ Partial Public Class PrefDokVoDrFirma
                 Me.lblStsKom.Text = CInt(i + 1).ToString + "/" + Naraci.ToString
             Next
 
-
-            VnesiKomint = True
 
             StavkiKupci = Nothing
 
@@ -282,6 +281,7 @@ Partial Public Class PrefDokVoDrFirma
         StavkiKupci = DsMatic.Tables(0)
         Try
 
+            VnesiKObjekti = True
             For i = 0 To StavkiKupci.Rows.Count - 1
                 BrKup += 1
                 ireKom = StavkiKupci.Rows(i).Item("Sifra_Kup").ToString()
@@ -346,7 +346,6 @@ Partial Public Class PrefDokVoDrFirma
                 Me.lblStsDok.Text = CInt(i + 1).ToString + "/" + Naraci.ToString
             Next
 
-            VnesiKObjekti = True
             StavkiKupci = Nothing
 
         Catch ex As Exception
