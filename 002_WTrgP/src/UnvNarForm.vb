@@ -43,8 +43,7 @@ Public Class UnvNarForm
 						' Rounds the quantity to a whole number of packs of cImaKomerc, using
 						' banker's rounding: 13 with a pack of 5 gives 2.6, so 3 packs and 15;
 						' 12.5 with a pack of 5 gives 2.5, so 2 packs and 10. A quantity under
-						' half a pack rounds to 0, and the item is still added because the check
-						' for a quantity above zero has already run.
+						' half a pack rounds to 0, and the item is then left out.
 						wKolic = Math.Round(wKolic / UkupnoRab, 0) * UkupnoRab
 					End If
 					Dim DaliGiNajdov As Boolean = UnvMater.NajdiCeniITar(SifOeNar, wSifs, wCena, TExt, wBrStav, ImeMaterija, ImeMerka, wTip)
@@ -58,9 +57,9 @@ Public Class UnvNarForm
 						' 100.3, so 100.
 						wCena = Math.Round(wCena * (1 + (wBrStav / 100)), 0)
 					End If
-					' Only rows where both the price lookup and the catalogue lookup succeed
-					' become items. Other rows are dropped without any message.
-					If DaliGiNajdov = True Then
+					' Only rows where both the price lookup and the catalogue lookup succeed and
+					' the quantity is above zero become items. Other rows are dropped without any message.
+					If DaliGiNajdov = True AndAlso wKolic > 0 Then
 						wBrK = wBrK + 1
 						If wBrK > wStavki Then
 							wStavki = wStavki + 50
@@ -230,13 +229,13 @@ Public Class UnvNarForm
 		Dim wOrig_Sifra_Nar As String = ""
 		Dim wOrig_Broj_Nar As String = ""
 		Dim Pod_NarID As String
-		Pod_NarID = Konv.ObjVoStr(MojStarNar.NarID)
+		Pod_NarID = Konv.ObjVoStr(StNarID)
 		Dim pomInt As Integer = 0
 		' If the old order is itself a sub-order of another order, that original is loaded in its
 		' place, so the supplement is linked to the top order. Otherwise the old order counts as
 		' the original.
 		If NajdiParametriGlavnaNarOdPodNar(wOrig_Sifra_Oe, wOrig_Sifra_Nar, wOrig_Broj_Nar, Pod_NarID, wNarID_Org, wOrig_SifraNarOtkaz, pomInt) = overenoPresmetan Then
-			If wNarID_Org <> MojStarNar.NarID Then
+			If wNarID_Org <> StNarID Then
 				If NajdiNarPoNarID(wNarID_Org, wSifOePod, wSifNarPod, wBrNarPod, wDaliDevPod) = False Then
 					Return False
 				End If
@@ -262,7 +261,7 @@ Public Class UnvNarForm
 		' reports failure, the whole transaction is rolled back rather than only part of it.
 		Try
 			SoRezultat = False
-			If wDaliDevPod = "D" Then
+			If wDaliDevGlav = "D" Then
 				wVoTran = cn.BeginTransaction
 				If MojaBazaDevNarPod.Zacuvaj(Greska, wVoTran) = False Then
 					SoRezultat = True
@@ -270,11 +269,11 @@ Public Class UnvNarForm
 				If ObrZbMarkPrevNalog.PostaviNalog(MojaBazaDevNarPod.Sifra_oe.ToString, _
 												MojaBazaDevNarPod.Sifra_Nar.ToString, _
 												MojaBazaDevNarPod.MojaBazaNarac.Broj_Nar.ToString, _
-												MojODevNarPod.MojaBazaNarac.Sifra_Za_Dok, _
-												MojODevNarPod.MojaBazaNarac.Sifra_Za_Org, _
-												MojODevNarPod.MojaBazaNarac.Dat_Isporaka, _
+												If(wDaliDevPod = "D", MojODevNarPod.MojaBazaNarac.Sifra_Za_Dok, MojStarNar.Sifra_Za_Dok), _
+												If(wDaliDevPod = "D", MojODevNarPod.MojaBazaNarac.Sifra_Za_Org, MojStarNar.Sifra_Za_Org), _
+												If(wDaliDevPod = "D", MojODevNarPod.MojaBazaNarac.Dat_Isporaka, MojStarNar.Dat_Isporaka), _
 												"", _
-												MojODevNarPod.MojaBazaNarac.Sifra_Za_Prim, _
+												If(wDaliDevPod = "D", MojODevNarPod.MojaBazaNarac.Sifra_Za_Prim, MojStarNar.Sifra_Za_Prim), _
 												"", _
 												"", _
 												wVoTran, _
@@ -297,11 +296,11 @@ Public Class UnvNarForm
 				If ObrZbMarkPrevNalog.PostaviNalog(MojaBazaNarPod.Sifra_oe.ToString, _
 												MojaBazaNarPod.Sifra_Nar.ToString, _
 												MojaBazaNarPod.Broj_Nar.ToString, _
-												MojStarNar.Sifra_Za_Dok, _
-												MojStarNar.Sifra_Za_Org, _
-												MojStarNar.Dat_Isporaka, _
+												If(wDaliDevPod = "D", MojODevNarPod.MojaBazaNarac.Sifra_Za_Dok, MojStarNar.Sifra_Za_Dok), _
+												If(wDaliDevPod = "D", MojODevNarPod.MojaBazaNarac.Sifra_Za_Org, MojStarNar.Sifra_Za_Org), _
+												If(wDaliDevPod = "D", MojODevNarPod.MojaBazaNarac.Dat_Isporaka, MojStarNar.Dat_Isporaka), _
 												"", _
-												MojStarNar.Sifra_Za_Prim, _
+												If(wDaliDevPod = "D", MojODevNarPod.MojaBazaNarac.Sifra_Za_Prim, MojStarNar.Sifra_Za_Prim), _
 												"", _
 												"", _
 												wVoTran, _
@@ -325,7 +324,7 @@ Public Class UnvNarForm
 			End Try
 			Return False
 		End Try
-		Return True
+		Return Not SoRezultat
 	End Function
 
 	''' <summary>
@@ -669,6 +668,7 @@ Public Class UnvNarForm
 			End Try
 			MessageBox.Show(ex.Message)
 			rez = False
+			Return False
 		End Try
 		' The procedure returns rows only for orders that are not original, so the result is
 		' inverted: no row with a non-empty NarID means the order is original.
@@ -695,8 +695,9 @@ Public Class UnvNarForm
 				wRez = Konv.ObjVoStr(.Parameters("@Rezultat").Value)
 				If wRez.Trim = "D" Then
 					PorRez = False
+				Else
+					PorRez = True
 				End If
-				PorRez = True
 			End With
 		Catch ex As Exception
 			PorRez = False
@@ -724,8 +725,9 @@ Public Class UnvNarForm
 				wRez = Konv.ObjVoStr(.Parameters("@Rezultat").Value)
 				If wRez.Trim = "D" Then
 					PorRez = False
+				Else
+					PorRez = True
 				End If
-				PorRez = True
 			End With
 		Catch ex As Exception
 			PorRez = False
@@ -1153,6 +1155,7 @@ Public Class UnvNarForm
 					End If
 				End If
 			End If
+			Return PD
 		Catch ex As Exception
 			MessageBox.Show(ex.Message)
 
@@ -1176,6 +1179,8 @@ Public Class UnvNarForm
 		Next
 		If DaliOtvoreniRacki = False Then
 			Msg.Por("p-usp-otvNar")
+		Else
+			MsgBox(PorGreskaOtv)
 		End If
 	End Sub
 

@@ -101,6 +101,28 @@ Public Class PodelNarTests
         Assert.Equal("", String.Join("|", Poraki))
     End Sub
 
+    ' a-podelnar, an approved order of unit 14 (14/55/9) held for splitting by another screen
+    ' (NarVoPodelba): the program says so and does not take the order.
+    <Fact>
+    Public Sub NarackaVoPodelbaNaDrugEkranNeSeZema()
+        Izvrsi("INSERT INTO Naracki (Sifra_oe, Sifra_nar, Broj_nar, Sifra_Kup, Datum_nar, Dat_Ocek, Stat_Nar, Toc200, DanDokCena, DanMagCena, Kurs, " &
+               "Uces, Kasa, Rok, SiteTros, Prevoz, Osiguruv, Carina, Spedicija, Dat_Isporaka) VALUES (14, 55, 9, '000001', '2026-12-10', '2026-12-20', 'O', 0, 'D', 'D', 1, 0, 0, 0, 0, 0, 0, 0, 0, '2026-12-20')")
+        Izvrsi("INSERT INTO NarVoPodelba (NarID, Sifra_Oper, Vreme) SELECT NarID, 'drug', datetime('now') FROM Naracki WHERE Sifra_oe = 14 AND Sifra_nar = 55 AND Broj_nar = 9")
+        Dim Kazani As New List(Of String)
+        Try
+            Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+                Sub()
+                    Dim e As Form = WTrgP.MeniAktSite.MeniAkt("a-podelnar", "", "", "", Nothing, Nothing)
+                    Vnesi(e, "txtOrgEd", "14") : Vnesi(e, "txtSifNar", "55") : Vnesi(e, "txtBroj_Nar", "9")
+                    e.Close()
+                End Sub, Sub(p) Kazani.Add(CStr(CType(p, Object).Poraka).Trim()))
+        Finally
+            Izvrsi("DELETE FROM NarVoPodelba WHERE NarID IN (SELECT NarID FROM Naracki WHERE Sifra_oe = 14 AND Sifra_nar = 55 AND Broj_nar = 9)")
+            Izvrsi("DELETE FROM Naracki WHERE Sifra_oe = 14 AND Sifra_nar = 55 AND Broj_nar = 9")
+        End Try
+        Assert.Contains("Nar set podel ne", String.Join("|", Kazani))
+    End Sub
+
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
               k As New SqlClient.SqlCommand(Tekst, v)
