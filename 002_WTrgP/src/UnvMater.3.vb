@@ -691,6 +691,7 @@ Partial Public Class UnvMater
             .Parameters("@edmera").Direction = ParameterDirection.Output
             .Parameters.Add(New SqlClient.SqlParameter("@procosn", SqlDbType.Decimal))
             .Parameters("@procosn").Direction = ParameterDirection.Output
+            .Parameters("@procosn").Scale = 4
             .Parameters.Add(New SqlClient.SqlParameter("@sifra_tar", SqlDbType.Char, 3))
             .Parameters("@sifra_tar").Direction = ParameterDirection.Output
             .Parameters.Add(New SqlClient.SqlParameter("@nabcena", SqlDbType.Decimal))
