@@ -596,6 +596,7 @@ Public Class Kluc
       ' Name searches lift the length limit, since a TextBox MaxLength of 0 means no limit.
       Me.MaxLength = 0
     End If
+    MyBase.OnTextChanged(e)
   End Sub
 
   Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
