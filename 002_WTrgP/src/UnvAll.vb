@@ -138,6 +138,7 @@ Public Class UnvRokKontr
                     End If
                 End If
             End With
+            frmpras.Dispose()
         Loop
 
 
@@ -183,6 +184,7 @@ Public Class UnvRokKontr
                     End If
                 End If
             End With
+            frmpras.Dispose()
         Loop
 
 
