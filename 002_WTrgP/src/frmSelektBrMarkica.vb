@@ -196,6 +196,7 @@ Public Class frmSelektBrMarkica
         Dim offx As Integer = (KojPoRed - 1) * KonfOffSlednaFormaX
         Dim offy As Integer = ((KojPoRed - 1) Mod KonfMaxSledniFormiNadolu) * KonfOffSlednaFormaY
 
+        Me.StartPosition = FormStartPosition.Manual
         Me.Location = New Point(KonfPocX + offx, KonfPocY + offy)
 
     End Sub
