@@ -242,6 +242,7 @@ Public Class frmSelektLot
 
         Dim sPomesteno As Integer = (KojPoRed - 1) * KonfOffSlednaFormaX
         Dim sOdgornaPoRed As Integer = ((KojPoRed - 1) Mod KonfMaxSledniFormiNadolu) * KonfOffSlednaFormaY
+        Me.StartPosition = FormStartPosition.Manual
         Me.Location = New Point(KonfPocX + sPomesteno, KonfPocY + sOdgornaPoRed)
 
     End Sub
