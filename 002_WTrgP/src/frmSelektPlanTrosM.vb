@@ -223,6 +223,7 @@ Public Class frmSelektPlanTrosM
         ' the previous one. It cycles 1 to 10: X steps 40 each time, while Y wraps every 5. For
         ' example, the 7th dialog opens at (200 + 6*40, 70 + (6 Mod 5)*40) = (440, 110).
         YOffSleden = ((KojPoRed - 1) Mod KonfMaxSledniFormiNadolu) * KonfOffSlednaFormaY
+        Me.StartPosition = FormStartPosition.Manual
         Me.Location = New System.Drawing.Point(KonfPocX + XOffSleden, KonfPocY + YOffSleden)
     End Sub ' NajdiLocation
 
