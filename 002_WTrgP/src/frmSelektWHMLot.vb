@@ -346,6 +346,7 @@ Public Class frmSelektWHMLot
         NovX = ((KojPoRed - 1) * KonfOffSlednaFormaX)
         NovY = (((KojPoRed - 1) Mod KonfMaxSledniFormiNadolu) * KonfOffSlednaFormaY)
 
+        Me.StartPosition = FormStartPosition.Manual
         Me.Location = New System.Drawing.Point(KonfPocX + NovX, KonfPocY + NovY)
 
     End Sub
