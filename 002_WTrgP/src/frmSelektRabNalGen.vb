@@ -172,6 +172,7 @@ Public Class frmSelektRabNalGen
         End With
 
         RsMat = selCmd.ExecuteReader()
+        Try
 
         PostoimaPrv = False
         ReDim sVred(5) 'azuriraj 5
@@ -195,7 +196,9 @@ Public Class frmSelektRabNalGen
 
         End While
 
-        RsMat.Close()
+        Finally
+            RsMat.Close()
+        End Try
         RsMat = Nothing
         lsvMatic.ZavrsiCrtanje()
         lsvMatic.Pocni()
