@@ -384,6 +384,8 @@ Public Class BazaGrAnalPlan
     End Sub
     Public Overrides Sub DrugoReset()
         bIme_GrAnalPlan = ""
+        bSubtotal1 = ""
+        bSubtotal2 = ""
         ReDim b(0)
         b(0) = ""
         ReDim bStavkiKonto(-1)
