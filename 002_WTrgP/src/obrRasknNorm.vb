@@ -163,6 +163,7 @@ Public Class obrRasknNorm
             If BG.Podigni(Me.txtGrOrgEd.Text, PodigniOpcii.Postoecki, Gr) Then
                 If BG.GotovPro <> "D" Then
                     Me.TekstPoraki.Text = "Za grupa org.ed. " & txtGrOrgEd.Text & " ne e predvideno raskn.po normativ"
+                    Return False
                 End If
             End If
         End If
@@ -537,6 +538,7 @@ Public Class obrRasknNorm
             Me.TekstPoraki.Text &= ZapisiceSoDokrID
         Catch ex As Exception
             If Transakcija IsNot Nothing Then Transakcija.Rollback()
+            bStavNezapisani = False
             Me.TekstPoraki.Text &= vbCrLf & ex.Message
         End Try
         Return bStavNezapisani
