@@ -391,6 +391,8 @@ Partial Public Class MaskDevFra
         If Me.MojDevFra.Broj_nal = 0 Then
             Me.txtBrNal.Text = "0"
             GreskaProv.SetError(txtBrNal, resTek.GetStrRob("otvorinal"))
+        Else
+            GreskaProv.SetError(txtBrNal, "")
         End If
     End Sub
     Private Sub txtIspratnica_Validated(ByVal sender As Object, ByVal e As System.EventArgs) _
