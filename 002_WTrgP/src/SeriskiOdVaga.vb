@@ -36,6 +36,7 @@ Public Class SeriskiOdVaga
 
     Dim StBr As Integer = 0
     Dim DaliSt As Boolean = False
+    Dim VoCitanje As Boolean = False
 
     Public Sub New(Optional ByVal OdNovKonfig As Boolean = False)
         TimRead = New Timer
@@ -159,7 +160,13 @@ Public Class SeriskiOdVaga
 
 
     Private Sub TimRead_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimRead.Tick
-        ZemiOdSer()
+        If VoCitanje Then Exit Sub
+        VoCitanje = True
+        Try
+            ZemiOdSer()
+        Finally
+            VoCitanje = False
+        End Try
         StBr += 1
     End Sub
 
