@@ -155,8 +155,8 @@ Public Class SeriskiOdVagaCALNOREL
                         StBr = 0
                         PrethStr = Str
                         ' The line must be at least Poc + Dolz characters long, CR included; 8 + 9
-                        ' needs 17. A shorter line throws into the empty Catch. PrethStr is
-                        ' already set, so that line is not reported again.
+                        ' needs 17. A shorter line throws into the Catch and raises SeriskiGreska.
+                        ' PrethStr is already set, so that line is not reported again.
                         RaiseEvent PrimenString(Str.Substring(Poc, Dolz))
                         System.Windows.Forms.Application.DoEvents()
                         Str = ""
@@ -169,6 +169,8 @@ Public Class SeriskiOdVagaCALNOREL
                 End If
             End While
         Catch ex As Exception
+            sGreska = ex.Message
+            RaiseEvent SeriskiGreska(ex.Message)
         End Try
 
     End Sub
