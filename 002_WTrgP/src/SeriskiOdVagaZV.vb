@@ -35,9 +35,9 @@ Public Class SeriskiOdVagaZV
         iVal = Konv.ObjVoInt(Zemi.ZemiDrugXML(modPrv.PatekaKonfig, "VagaKonfig.xml", "VagaBaudRate"))
         If iVal <> Nothing Then BaudRate = iVal
 
-        iVal = Konv.ObjVoInt(Zemi.ZemiDrugXML(modPrv.PatekaKonfig, "VagaKonfig.xml", "DeliSo"))
-        ' The divisor is read as a whole number, and 0 keeps 1.
-        If iVal <> Nothing Then DeliSo = Konv.ObjVoDec(iVal)
+        Dim dVal As Decimal = Konv.ObjVoDec(Zemi.ZemiDrugXML(modPrv.PatekaKonfig, "VagaKonfig.xml", "DeliSo"))
+        ' The divisor may be fractional, and 0 keeps 1.
+        If dVal <> 0 Then DeliSo = dVal
 
         iVal = Konv.ObjVoInt(Zemi.ZemiDrugXML(modPrv.PatekaKonfig, "VagaKonfig.xml", "ChrPocetok"))
         If iVal <> Nothing Then ChrPocetok = Konv.ObjVoInt(iVal)
