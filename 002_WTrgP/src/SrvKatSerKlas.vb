@@ -111,10 +111,12 @@ Zapocni:
         ReDim Preserve acStaSer(wKolkuDosega)
         If wKolkuDosega >= 0 Then
             KrZapis = New NorrelorKatSerBrKlas(acStaSer, "V", wMojDokr.VlIzl, wMojDokr.Sifra_oe)
-            KrZapis.ShowDialog()
-            acStaSer = KrZapis.acStaSerDaj
-            ' Returning False sends the user back to the document.
-            If KrZapis.KakoPotvrda = NorrelorKatSerBrKlas.KakoPopolniPotvrda.PotvrdaNazadNaDok Then Return False
+            Using KrZapis
+                KrZapis.ShowDialog()
+                acStaSer = KrZapis.acStaSerDaj
+                ' Returning False sends the user back to the document.
+                If KrZapis.KakoPotvrda = NorrelorKatSerBrKlas.KakoPopolniPotvrda.PotvrdaNazadNaDok Then Return False
+            End Using
         End If
         Return True
     End Function
