@@ -542,6 +542,7 @@ Public Class SrvStavr
                 ' The literal 0 discards the discount output; only the price is kept.
                 Case "D", "F"
                     'presmetki------------------
+                    Cena = 0
                     PresmNabCenaOdLanvenex( _
                         MojDokr, _
                         wSifArt, _
@@ -611,6 +612,7 @@ Public Class SrvStavr
                       AndAlso IgnVleciKatProsPrima <> "D" Then
                         'ako treba nabavna
                         '--------------Presmetki------------------
+                        Cena = 0
                         OdrNNabCena( _
                         MojDokr, _
                         wSifArt, _
