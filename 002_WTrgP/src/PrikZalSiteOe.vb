@@ -108,6 +108,7 @@ Public Class PrikZalSiteOe
 
 		Dim wDr As SqlClient.SqlDataReader
 		Dim cmd As New SqlClient.SqlCommand
+		Dim wCrtam As Boolean = False
 
 		Try
 			With cmd
@@ -123,6 +124,7 @@ Public Class PrikZalSiteOe
 
 			With lstStavki
 				.PocniCrtanje()
+				wCrtam = True
 				.BrisiLista()
 				Dim wArray() As String
 				While wDr.Read
@@ -151,6 +153,7 @@ Public Class PrikZalSiteOe
 				' A trailing empty row follows the data, as in the initial layout.
 				.DodajRedica()
 				.ZavrsiCrtanjeBezFokus()
+				wCrtam = False
 				.Pocni()
 			End With
 
@@ -160,6 +163,11 @@ Public Class PrikZalSiteOe
 			Catch
 
 			End Try
+
+			If wCrtam Then
+				lstStavki.ZavrsiCrtanjeBezFokus()
+			End If
+			MsgBox(ex.Message)
 
 		End Try
 
