@@ -129,9 +129,9 @@ Public Class PodgAktivnosti
         Me.ActiveControl = txtOrgEd
         chSite.Top -= 10
         chSite.Text = resTek.GetStrRob("p-check")
-        chSite.CheckState = CheckState.Checked
 
         txtOd.Value = DatVre.PrvDatumGod(Now)
+        chSite.CheckState = CheckState.Checked
         ' Falls back to unit "1" when no default organisational unit is configured.
         If TekParam.DefOrg <> "" Then txtOrgEd.Text = TekParam.DefOrg Else txtOrgEd.Text = "1"
 
