@@ -122,9 +122,9 @@ Public Class PodgAnalNab
         chSite.Top = chSite.Top - 10
         chSite.Text = resTek.GetStrRob("p-check")
         lblch.Top = chSite.Top
-        chSite.CheckState = CheckState.Checked
 
         txtDatOd.Value = (DatVre.PrvDatumGod(Now))
+        chSite.CheckState = CheckState.Checked
 
         lstOrgEd.PopolniLista("OrgEd")
         lstOrgEdZal.PopolniLista("OrgEd")
