@@ -74,9 +74,9 @@ Public Class PodgNeraskStavki
         Me.ActiveControl = txtOrgEd
 
         chSite.Text = resTek.GetStrRob("p-check")
-        chSite.CheckState = CheckState.Checked
 
         txtOd.Value = DatVre.PrvDatumGod(Now)
+        chSite.CheckState = CheckState.Checked
         ' Limits typing to the configured article code width, the same width SrediSifra is given.
         txtArtDo.MaxLength = ArtSir
     End Sub
