@@ -40,8 +40,8 @@ Public Class PodgNaplPoDiv
         ' Focus starts on the document type, the first field to fill.
         Me.ActiveControl = txtSifNal
         chSite.Text = resTek.GetStrRob("p-check")
-        chSite.CheckState = CheckState.Checked
         txtDatOd.Value = PrvDatumGod(Now)
+        chSite.CheckState = CheckState.Checked
     End Sub
 
     Protected Overrides Sub NaknPoPotv()
