@@ -69,10 +69,10 @@ Partial Public Class PodgSMAkciskaProd
 
         chSite.Top = chSite.Top - 10
         chSite.Text = resTek.GetStrRob("p-check")
-        chSite.CheckState = CheckState.Checked
 
         ' Only the start date gets a default; the end date keeps its own initial value.
         txtOd.Value = DatVre.PrvDatumGod(Now)
+        chSite.CheckState = CheckState.Checked
 
         txtOrgEd.Text = ""
 
