@@ -176,7 +176,7 @@ Public Class PodgMaticArtDM5
         Dim wIme As String
         ' Any old "*" markers are stripped first so repeated calls never stack them, e.g. "*
         ' Artikli" becomes "*  Artikli" again, not "*  *  Artikli".
-        wIme = Me.PU.Text.Replace("*", "")
+        wIme = Me.btnArt.Text.Replace("*", "").TrimStart()
         If wImaNekojFilter Then wIme = "*  " & wIme
 
         Me.btnArt.Text = wIme
