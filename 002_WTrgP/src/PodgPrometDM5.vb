@@ -343,7 +343,7 @@ Public Class PodgPrometDM5
     ''' therefore show a single "*  " prefix and never stack them.
     ''' </summary>
     Private Sub SrediImeBtn(ByVal wImaNekojFilter As Boolean)
-        Dim wIme As String = Me.PU.Text.Replace("*", "")
+        Dim wIme As String = btnArt.Text.Replace("*", "").TrimStart()
         If wImaNekojFilter Then wIme = "*  " & wIme
         btnArt.Text = wIme
     End Sub
