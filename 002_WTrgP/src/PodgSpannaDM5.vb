@@ -164,12 +164,12 @@ Protected Overrides Sub DrugoLoad()
     End Sub
 
     ''' <summary>
-    ''' The "*" marker is stripped from the dialog's title first, so repeated calls never stack it.
-    ''' For example, a title of "Articles" with a filter set becomes "*  Articles", and without a
-    ''' filter stays "Articles".
+    ''' The "*" marker is stripped from the button's caption first, so repeated calls never stack
+    ''' it. For example, a caption of "Articles" with a filter set becomes "*  Articles", and
+    ''' without a filter stays "Articles".
     ''' </summary>
     Private Sub SrediImeBtn(ByVal wImaNekojFilter As Boolean)
-        Dim wIme As String = PU.Text.Replace("*", "")
+        Dim wIme As String = btnArt.Text.Replace("*", "").TrimStart()
 
         If wImaNekojFilter Then
             wIme = "*  " & wIme
