@@ -204,6 +204,7 @@ Public Class PodgSostArt
         ' An empty article clears the list instead of querying.
         If txtSifArt.Text.Trim() = "" Then
             Call BlanPolinja()
+            pBeseSifArt = ""
             Exit Sub
         End If
 
