@@ -423,6 +423,7 @@ Public Class PodgSostArt
         Dim frm As New PrikZalSiteOe(SifArt, ImeArt)
 
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub DirektnoPecati()
