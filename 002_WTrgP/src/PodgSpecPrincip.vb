@@ -176,7 +176,7 @@ Partial Public Class PodgSpecPrincip
         artgr = CType(optArt, RadioButton).Text.Trim
         ' An empty or blank unit field is passed as "", not as spaces.
         If (CType(txtOrgEd.Text.Trim, String) <> "") Then OrgEd = txtOrgEd.Text.Trim
-        If (CType(txtGOrgEd.Text.Trim, String) <> "") Then GrOrgEd = txtGOrgEd.Text
+        If (CType(txtGOrgEd.Text.Trim, String) <> "") Then GrOrgEd = txtGOrgEd.Text.Trim
         ' When the check box is ticked, od and do1 stay Nothing and no date range is passed on.
         ' Only datpoc is always sent.
         If chSite.Checked = False Then
