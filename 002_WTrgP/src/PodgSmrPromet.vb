@@ -130,6 +130,7 @@ Partial Public Class PodgSmrPromet
         If Zemi.OgraniciSamoNaOrgedIzv <> "" Then
             txtOrgEd.Text = Zemi.OgraniciSamoNaOrgedIzv
             txtOrgEd.ReadOnly = True
+            txtGOrgEd.ReadOnly = True
         End If
 
         lstOrgEd.PopolniLista("OrgEd")
