@@ -135,6 +135,7 @@ Public Class PodgPromTar
         If Zemi.OgraniciSamoNaOrgedIzv <> "" Then
             txtOrgEd.Text = Zemi.OgraniciSamoNaOrgedIzv
             txtOrgEd.ReadOnly = True
+            txtGOrgEd.ReadOnly = True
         End If
 
         lstOrgEd.PopolniLista("OrgEd")
