@@ -540,15 +540,15 @@ Partial Public Class PodgVirman
         ' Decimal compared with Nothing is zero, so a zero amount prints as blank.
         If sIznos = Nothing Then Return ""
         ' Pads the amount with asterisks for the slip field. Lengths under 17 get "**" in front,
-        ' 17 and 18 stay as they are, and over 18 become asterisks only. For example, 1234.5 gives
-        ' "**1,234.50", while "12,345,678,901.00" has 17 characters and is left unchanged.
+        ' 17 gets "*", 18 stays as it is, and over 18 become asterisks only. For example, 1234.5 gives
+        ' "**1,234.50", while "12,345,678,901.00" has 17 characters and gets one "*".
         Dim sIzn As String = Format(sIznos, "###,###,###,##0.00")
 
         If Len(sIzn) > 18 Then
             Return "************"
         ElseIf Len(sIzn) < 17 Then
             sIzn = "**" & sIzn
-        ElseIf Len(sIzn) = 16 Then
+        ElseIf Len(sIzn) = 17 Then
             sIzn = "*" & sIzn
         End If
 
