@@ -135,6 +135,7 @@ Public Class PodgPromTar
         If Zemi.OgraniciSamoNaOrgedIzv <> "" Then
             txtOrgEd.Text = Zemi.OgraniciSamoNaOrgedIzv
             txtOrgEd.ReadOnly = True
+            txtGOrgEd.ReadOnly = True
         End If
 
         lstOrgEd.PopolniLista("OrgEd")
@@ -424,7 +425,7 @@ Public Class PodgPromTar
     End Sub
 
     Private Sub lstOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstOrgEd.Validated
-        If lstOrgEd.DaliECekirano = True Then
+        If lstOrgEd.DaliECekirano = True AndAlso Zemi.OgraniciSamoNaOrgedIzv = "" Then
             txtOrgEd.Text = ""
             txtGOrgEd.Text = ""
 

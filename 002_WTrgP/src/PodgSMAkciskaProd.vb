@@ -69,10 +69,10 @@ Partial Public Class PodgSMAkciskaProd
 
         chSite.Top = chSite.Top - 10
         chSite.Text = resTek.GetStrRob("p-check")
-        chSite.CheckState = CheckState.Checked
 
         ' Only the start date gets a default; the end date keeps its own initial value.
         txtOd.Value = DatVre.PrvDatumGod(Now)
+        chSite.CheckState = CheckState.Checked
 
         txtOrgEd.Text = ""
 
@@ -174,7 +174,7 @@ Partial Public Class PodgSMAkciskaProd
     Private Sub SrediImeBtn(ByVal wImaNekojFilter As Boolean)
         ' Existing asterisks are removed first, so repeated calls never stack markers. For
         ' example, "Filters" with a filter set becomes "*  Filters".
-        Dim wZbor As String = PU.Text.Replace("*", "")
+        Dim wZbor As String = btnArt.Text.Replace("*", "").TrimStart()
         If wImaNekojFilter Then
             wZbor = "*  " & wZbor
         End If

@@ -287,6 +287,7 @@ Partial Public Class PodgVirman
             nloc = 100
             ReDim DokZaNal(nloc)
             Dim SqlReader As SqlDataReader = myCmd.ExecuteReader
+            Try
             While SqlReader.Read()
                 nRed = nRed + 1
                 If nRed > nloc Then
@@ -315,8 +316,9 @@ Partial Public Class PodgVirman
                     .Datum_Dok = Konv.ObjVoStr(SqlReader("Datum_Dok"))
                 End With
             End While
-
+            Finally
             SqlReader.Close()
+            End Try
 
             nloc = nRed
             ' With no rows, nRed is -1, so the array becomes empty and the print loop is skipped.
@@ -512,9 +514,10 @@ Partial Public Class PodgVirman
         ' Changes are accepted before writing, so the file holds only current values.
         oDS.AcceptChanges()
         Try
-            ' Write failures are ignored.
+            ' Write failures are shown to the user.
             oDS.WriteXml(PatekaVirmani & KojXML)
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
         ' oDS is Nothing afterwards, so PodigniXML must run before oDS is used again.
         oDS.Dispose() : oDS = Nothing
@@ -524,6 +527,7 @@ Partial Public Class PodgVirman
         Try
             oDSF.WriteXml(PatekaVirmani & KojXML)
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
         ' oDSF is Nothing afterwards, so PodigniXMLF must run before oDSF is used again.
         oDSF.Dispose() : oDSF = Nothing
@@ -536,15 +540,15 @@ Partial Public Class PodgVirman
         ' Decimal compared with Nothing is zero, so a zero amount prints as blank.
         If sIznos = Nothing Then Return ""
         ' Pads the amount with asterisks for the slip field. Lengths under 17 get "**" in front,
-        ' 17 and 18 stay as they are, and over 18 become asterisks only. For example, 1234.5 gives
-        ' "**1,234.50", while "12,345,678,901.00" has 17 characters and is left unchanged.
+        ' 17 gets "*", 18 stays as it is, and over 18 become asterisks only. For example, 1234.5 gives
+        ' "**1,234.50", while "12,345,678,901.00" has 17 characters and gets one "*".
         Dim sIzn As String = Format(sIznos, "###,###,###,##0.00")
 
         If Len(sIzn) > 18 Then
             Return "************"
         ElseIf Len(sIzn) < 17 Then
             sIzn = "**" & sIzn
-        ElseIf Len(sIzn) = 16 Then
+        ElseIf Len(sIzn) = 17 Then
             sIzn = "*" & sIzn
         End If
 

@@ -110,9 +110,11 @@ Partial Public Class PrefCentrala
         ' Raboti pumps messages with Application.DoEvents, so the buttons are disabled to keep a
         ' second run from starting during this one.
         Me.cmdPocni.Enabled = False
+        Me.cmdZemi.Enabled = False
         Me.cmdKraj.Enabled = False
         Raboti("N")
         Me.cmdPocni.Enabled = True
+        Me.cmdZemi.Enabled = True
         Me.cmdKraj.Enabled = True
         Me.PostapkataVoTek = False
     End Sub
@@ -252,7 +254,8 @@ Partial Public Class PrefCentrala
                 Call ZemiFinDokSe()
             End If
 
-            ' This overwrites any step message set above.
+            ' GOTOVO is reported only when none of the steps above set a message.
+            If Poraka <> "" Then Return RezultatiPrefrlanje.Neuspeh
             Poraka = "GOTOVO"
             ZemiOdCen = RezultatiPrefrlanje.Gotovo
         Catch Ex As Exception
@@ -369,6 +372,7 @@ Partial Public Class PrefCentrala
                 Next
             End If
 
+            If Poraka <> "" Then Return RezultatiPrefrlanje.Neuspeh
             Poraka = "GOTOVO"
             PratiSe = RezultatiPrefrlanje.Gotovo
         Catch Ex As Exception
@@ -499,6 +503,7 @@ Partial Public Class PrefCentrala
             ReDim Preserve NajdiKoiDokOdKonfig(idk)
         Catch Ex As Exception
             Try : rs.Close() : Catch : End Try
+            Throw
         End Try
     End Sub
 
@@ -550,8 +555,7 @@ Partial Public Class PrefCentrala
 
     ''' <summary>
     ''' Downloads groups and saves each row through BazaGrupi. Returns True only when the loop
-    ''' finishes without an exception. A row whose Zacuvaj fails does not change the result, and an
-    ''' empty list returns True.
+    ''' finishes without an exception and every Zacuvaj succeeded. An empty list returns True.
     ''' </summary>
     Private Function VnesiGrupi() As Boolean
         Dim xij As Integer
@@ -587,6 +591,7 @@ Partial Public Class PrefCentrala
         stsGr.Value = 0
         Try
             With ds.Tables(0)
+                ZemiGotovo = True
                 For Idd = 0 To .Rows.Count - 1
                     BrojObrab += 1
                     ImeGr = .Rows(Idd).Item("Sifra_Gr").ToString
@@ -598,7 +603,7 @@ Partial Public Class PrefCentrala
                         NemaPromena = False
                     End If
                     bg.ImeGrupa = Konv.ObjVoStr(.Rows(Idd).Item("Ime_Gr"))
-                    If bg.Zacuvaj(Greski) Then
+                    If Not bg.Zacuvaj(Greski) Then
                         ZemiGotovo = False
                     End If
                     ' The bar is set to the zero-based index, so it stops one below its maximum
@@ -606,7 +611,6 @@ Partial Public Class PrefCentrala
                     stsGr.Value = Idd
                     lblStsGr.Text = (Idd + 1).ToString & "/" & BrSipat.ToString
                 Next
-                ZemiGotovo = True
             End With
         Catch ex As Exception
             ZemiGotovo = False

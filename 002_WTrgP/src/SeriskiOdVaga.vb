@@ -36,6 +36,7 @@ Public Class SeriskiOdVaga
 
     Dim StBr As Integer = 0
     Dim DaliSt As Boolean = False
+    Dim VoCitanje As Boolean = False
 
     Public Sub New(Optional ByVal OdNovKonfig As Boolean = False)
         TimRead = New Timer
@@ -159,7 +160,13 @@ Public Class SeriskiOdVaga
 
 
     Private Sub TimRead_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimRead.Tick
-        ZemiOdSer()
+        If VoCitanje Then Exit Sub
+        VoCitanje = True
+        Try
+            ZemiOdSer()
+        Finally
+            VoCitanje = False
+        End Try
         StBr += 1
     End Sub
 
@@ -187,8 +194,8 @@ Public Class SeriskiOdVaga
                             PrethStr = Str
                             ' The line must hold at least Poc+Dolz characters (17 with the
                             ' defaults). A shorter one throws here after PrethStr and StBr are
-                            ' already updated. The catch then stops reading until the next tick,
-                            ' with no event.
+                            ' already updated. The catch then stops reading until the next tick
+                            ' and raises SeriskiGreska.
                             RaiseEvent PrimenString(Str.Substring(Poc, Dolz))
                             Application.DoEvents()
                             Str = ""
@@ -201,7 +208,8 @@ Public Class SeriskiOdVaga
                 End While
 
             Catch ex As Exception
-
+                sGreska = ex.Message
+                RaiseEvent SeriskiGreska(ex.Message)
             End Try
         End If
 

@@ -39,6 +39,7 @@ Public Class SeriskiOdVagaCALNOREL
 
     Dim StBr As Integer = 0
     Dim DaliSt As Boolean = False
+    Dim VoCitanje As Boolean = False
     Public Event SeriskiGreska(ByVal pGreska As String)
     Public Sub New()
         TimRead = New System.Windows.Forms.Timer
@@ -120,7 +121,13 @@ Public Class SeriskiOdVagaCALNOREL
         End Get
     End Property
     Private Sub TimRead_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimRead.Tick
-        ZemiOdSer()
+        If VoCitanje Then Exit Sub
+        VoCitanje = True
+        Try
+            ZemiOdSer()
+        Finally
+            VoCitanje = False
+        End Try
         StBr += 1
     End Sub
     Private Sub ZemiOdSer()
@@ -148,8 +155,8 @@ Public Class SeriskiOdVagaCALNOREL
                         StBr = 0
                         PrethStr = Str
                         ' The line must be at least Poc + Dolz characters long, CR included; 8 + 9
-                        ' needs 17. A shorter line throws into the empty Catch. PrethStr is
-                        ' already set, so that line is not reported again.
+                        ' needs 17. A shorter line throws into the Catch and raises SeriskiGreska.
+                        ' PrethStr is already set, so that line is not reported again.
                         RaiseEvent PrimenString(Str.Substring(Poc, Dolz))
                         System.Windows.Forms.Application.DoEvents()
                         Str = ""
@@ -162,6 +169,8 @@ Public Class SeriskiOdVagaCALNOREL
                 End If
             End While
         Catch ex As Exception
+            sGreska = ex.Message
+            RaiseEvent SeriskiGreska(ex.Message)
         End Try
 
     End Sub

@@ -138,6 +138,7 @@ Public Class UnvRokKontr
                     End If
                 End If
             End With
+            frmpras.Dispose()
         Loop
 
 
@@ -183,6 +184,7 @@ Public Class UnvRokKontr
                     End If
                 End If
             End With
+            frmpras.Dispose()
         Loop
 
 
@@ -223,7 +225,7 @@ Public Class UnvRokKontr
                 wNovKontrSer = TekKontrSer
                 BazaDokr.DajKontrSer(wNovKontrSer, wRok, wKBr)
 
-                Dim frmOpst As New frmOpstSel(cmd, wKBr, "KontrSer", 200, "Receptura", 5, 200)
+                Using frmOpst As New frmOpstSel(cmd, wKBr, "KontrSer", 200, "Receptura", 5, 200)
 
                 wImaKbr = False
                 With frmOpst
@@ -246,6 +248,7 @@ Public Class UnvRokKontr
                         TekKontrSer = ""
                     End If
                 End With
+                End Using
             Loop
 
         Catch ex As Exception
@@ -319,6 +322,7 @@ izminalo:
             End While
             rdr.Close()
         Catch ex As Exception
+            If rdr IsNot Nothing Then rdr.Close()
             MsgBox(ex.Message)
             ' On an error the result is False, and wRez holds the rows read before the
             ' failure.

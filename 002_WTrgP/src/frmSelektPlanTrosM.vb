@@ -116,6 +116,7 @@ Public Class frmSelektPlanTrosM
         ' this same array for every row.
         ReDim sVred(6)
 
+        Try
         With dr
             While .Read
                 imaRedici = True
@@ -131,8 +132,10 @@ Public Class frmSelektPlanTrosM
 
                 lsvMatic.DodajRedica(sVred)
             End While
-            .Close()
         End With
+        Finally
+            dr.Close()
+        End Try
 
         lsvMatic.ZavrsiCrtanje()
         lsvMatic.Pocni()
@@ -220,6 +223,7 @@ Public Class frmSelektPlanTrosM
         ' the previous one. It cycles 1 to 10: X steps 40 each time, while Y wraps every 5. For
         ' example, the 7th dialog opens at (200 + 6*40, 70 + (6 Mod 5)*40) = (440, 110).
         YOffSleden = ((KojPoRed - 1) Mod KonfMaxSledniFormiNadolu) * KonfOffSlednaFormaY
+        Me.StartPosition = FormStartPosition.Manual
         Me.Location = New System.Drawing.Point(KonfPocX + XOffSleden, KonfPocY + YOffSleden)
     End Sub ' NajdiLocation
 
@@ -229,6 +233,7 @@ Public Class frmSelektPlanTrosM
     ''' Nothing, and the properties below turn that into "".
     ''' </summary>
     Public Sub PrvZapis()
+        If sVred Is Nothing Then ReDim sVred(6)
         sOdbranSifra_Div = sVred(2)
         sOdbranRbrZetva = sVred(4)
         sOdbranKolicKapac = sVred(5)

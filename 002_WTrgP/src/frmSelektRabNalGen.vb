@@ -172,6 +172,7 @@ Public Class frmSelektRabNalGen
         End With
 
         RsMat = selCmd.ExecuteReader()
+        Try
 
         PostoimaPrv = False
         ReDim sVred(5) 'azuriraj 5
@@ -195,7 +196,9 @@ Public Class frmSelektRabNalGen
 
         End While
 
-        RsMat.Close()
+        Finally
+            RsMat.Close()
+        End Try
         RsMat = Nothing
         lsvMatic.ZavrsiCrtanje()
         lsvMatic.Pocni()
@@ -260,6 +263,7 @@ Public Class frmSelektRabNalGen
         NovX = ((KojPoRed - 1) * KonfOffSlednaFormaX)
         NovY = (((KojPoRed - 1) Mod KonfMaxSledniFormiNadolu) * KonfOffSlednaFormaY)
 
+        Me.StartPosition = FormStartPosition.Manual
         Me.Location = New System.Drawing.Point(KonfPocX + NovX, KonfPocY + NovY)
 
     End Sub
