@@ -70,7 +70,7 @@ Public Class PodgKonsAnaliza
 
         chSite.Text = modPrv.resTek.GetStrRob("p-check")
 
-        txtOd.Value = DatVre.PrvDatumGod(Date.Today).AddDays(1)
+        txtOd.Value = DatVre.PrvDatumGod(Date.Today)
 
     End Sub
 
