@@ -217,7 +217,7 @@ Public Class rtnCrrCfr
         Dim wVoGrupata As Integer
         Const wMaxVoGrupata As Integer = 5000
         ' Group slots run from 0 to 5000 and the array is reused for every document. A document
-        ' with more than 5001 rows overflows it, and slots past wVoGrupata keep values from an
+        ' with more than 5001 rows makes it grow, and slots past wVoGrupata keep values from an
         ' earlier group.
         Dim acCfr(wMaxVoGrupata) As Cfr
 
@@ -245,6 +245,9 @@ Public Class rtnCrrCfr
                     wStaraBrDok = wSegaBrDok
                 Else
                     wVoGrupata += 1
+                    If wVoGrupata > acCfr.GetUpperBound(0) Then
+                        ReDim Preserve acCfr(wVoGrupata * 2)
+                    End If
                 End If
 
                 acCfr(wVoGrupata).Sifra_Art = Konv.ObjVoStr(.Item("Sifra_Art"))
