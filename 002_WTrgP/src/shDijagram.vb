@@ -70,12 +70,14 @@ Public Class shDijagram
         Dim NejziPanel As NasPanelPopUpDijagram = New NasPanelPopUpDijagram(5, 100, wCoeckiIminjaColumns, wVrednCoeckiIminja, wiVredCol)
         NejziPanel.Aktiviraj()
         NejziPanel.ShowDialog()
-        If NejziPanel.ImaRezultat = False Then Return False
+        If NejziPanel.ImaRezultat = False Then NejziPanel.Dispose() : Return False
         wTopX = NejziPanel.TopX
         wPrikOstatok = NejziPanel.PrikOst
         gOdbranaKolona = NejziPanel.OdbranNaslov
         gOdbranaVredn = NejziPanel.OdbranaVredn
         gDolzNaslov = NejziPanel.DolzNaslov
+        wVidDijagram = NejziPanel.KojDijagram
+        NejziPanel.Dispose()
         Dim wNiza() As String
         wNiza = Split(wColumnNameIminjaColumns, ",")
         ' The index chosen in the panel refers to the header list, so the same index must be used
@@ -94,7 +96,6 @@ Public Class shDijagram
         ' Sorting by total happens only when a top-X limit is set. With 0 the groups keep their
         ' label order and all are shown.
         If wTopX > 0 Then Call Sortiraj(GrupiranaTabela, VrDD, True)
-        wVidDijagram = NejziPanel.KojDijagram
         If NapolniTabela(Ds.Tables(0), GrupiranaTabela, wTopX, wPrikOstatok, gDolzNaslov) = False Then Return False
         ' Grouping can leave no rows, for example when every row has a non-blank xxxsum12. The
         ' call still counts as successful.
@@ -160,6 +161,7 @@ Public Class shDijagram
         ' OrigTabela is a ByVal parameter, so the sorted copy replaces only this local reference
         ' and the caller's table keeps its row order.
         Call Sortiraj(OrigTabela, wColNameIminja, False)
+        kolkuRedovi = OrigTabela.Rows.Count
         Try
             For Iter = 0 To kolkuRedovi - 1
                 DrowOrig = OrigTabela.Rows(Iter)

@@ -107,4 +107,71 @@ Public Class CrtanjeTests
         Assert.Equal(3, Boja.Count)
         Assert.True(Boja.All(Function(b) b > 2), "colours on the buttons: " & String.Join(", ", Boja))
     End Sub
+
+    ' a-tekzal, unit 1, Ekran: the first row is selected by its header and deleted with Delete,
+    ' then Dijagram; its panel is taken over with Pregled. The chart groups the rows left and
+    ' opens its window, with no message.
+    <Fact>
+    Public Sub DijagramotGoCrtaIzvestajotSoIzbrisanRed()
+        Dim Izbrisan As Boolean, Dijagram As Boolean
+        ' The report shows its Dijagram button only where the site keeps Konfig grid2dijagram.
+        Izvrsi("UPDATE Konfig SET grid2dijagram = 'D'")
+        Try
+            Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+                Sub(g)
+                    Dim Videni As New List(Of Form)
+                    Using Tajmer As New System.Windows.Forms.Timer With {.Interval = 200}
+                        AddHandler Tajmer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso Not f.IsMdiChild AndAlso f IsNot g AndAlso Not TypeOf f Is WTrgP.IzvPreglOpst AndAlso Not TypeOf f Is WTrgP.shPreglDijagram AndAlso Not Videni.Contains(f)).ToList().ForEach(
+                            Sub(f)
+                                Videni.Add(f)
+                                If TypeOf f Is WTrgP.NasPanelPopUpDijagram Then
+                                    CType(SqlStandIn.Kontrola(f, "cmdBaraj"), Button).PerformClick()
+                                Else
+                                    Poraki.Add(SqlStandIn.TekstNaPoraka(f))
+                                    f.Close()
+                                End If
+                            End Sub)
+                        Tajmer.Start()
+                        SqlStandIn.Meni("a-tekzal")()
+                        Dim p As WTrgP.PodgZalPoOE = g.MdiChildren.OfType(Of WTrgP.PodgZalPoOE)().Single()
+                        SqlStandIn.Kontrola(p, "txtOrgEd").Text = "1"
+                        CType(SqlStandIn.Kontrola(p, "btnEkran"), RadioButton).Checked = True
+                        CType(SqlStandIn.Kontrola(p, "cmdPrikazi"), Button).PerformClick()
+                        Dim Izv = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Single()
+                        Dim Mreza = CType(SqlStandIn.Kontrola(Izv, "dgIzv"), DataGrid)
+                        Dim Tabela As DataTable = CType(Mreza.BindingContext(Mreza.DataSource, Mreza.DataMember), CurrencyManager).List.Cast(Of DataRowView)().First().Row.Table
+                        Mreza.Focus()
+                        Mreza.Select(0)
+                        Dim Dolu As Message = Message.Create(Mreza.Handle, &H100, New IntPtr(Keys.Delete), IntPtr.Zero)
+                        If Mreza.PreProcessControlMessage(Dolu) <> PreProcessControlState.MessageProcessed Then Mreza.WindowTarget.OnMessage(Dolu)
+                        Application.DoEvents()
+                        Izbrisan = Tabela.Rows.Cast(Of DataRow)().Any(Function(r) r.RowState = DataRowState.Deleted)
+                        CType(SqlStandIn.Kontrola(Izv, "btnDiagram"), Button).PerformClick()
+                        Dijagram = Application.OpenForms.OfType(Of WTrgP.shPreglDijagram)().Any()
+                        Application.OpenForms.OfType(Of WTrgP.shPreglDijagram)().ToList().ForEach(Sub(d) d.Close())
+                        ' Mono leaves the other windows disabled after the panel hides itself (Deaktiviraj),
+                        ' and a disabled window takes no Close.
+                        Application.OpenForms.Cast(Of Form)().ToList().ForEach(Sub(f) f.Enabled = True)
+                        Izv.Close()
+                        For Each f As Form In g.MdiChildren
+                            f.Dispose()
+                        Next
+                    End Using
+                End Sub))
+        Finally
+            Izvrsi("UPDATE Konfig SET grid2dijagram = NULL")
+        End Try
+
+        Assert.True(Izbrisan)
+        Assert.Empty(Poraki)
+        Assert.True(Dijagram)
+    End Sub
+
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
 End Class
