@@ -496,9 +496,8 @@ Public Class OpstSifComboBox : Inherits OpstComboBoxSoSifra
       End If
     Else ' ne go nasol barem delumno
       SelectionStart = Text.Length
-      ' This runs when nothing matches. The list must hold at least one item, because setting
-      ' SelectedIndex to 0 on an empty list throws.
-      SelectedIndex = 0
+      ' This runs when nothing matches. The first item is selected when the list has one.
+      If Items.Count > 0 Then SelectedIndex = 0
     End If
 
   End Sub

@@ -148,6 +148,22 @@ Public Class ParamOpc18Tests
         Assert.Equal(Pred, Posle)
     End Sub
 
+    ' a-kartart: a letter typed in the object box before any client is chosen (its list is empty)
+    ' stays there; selecting the first of no objects threw (issue 89).
+    <Fact>
+    Public Sub KarticaArtiklBukvaVoPraznaListaObjekti()
+        Dim Otipkano As String = Nothing
+        Sql.VoEkran(Of WTrgP.PodgKartArt)(Poraki, SqlStandIn.Meni("a-kartart"),
+            Sub(p)
+                Dim Obj = CType(SqlStandIn.Kontrola(p, "lstObj"), ComboBox)
+                Obj.Focus()
+                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Obj, New Object() {New KeyPressEventArgs("a"c)})
+                Otipkano = Obj.Text
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("a", Otipkano)
+    End Sub
+
     ' a-kartart of 035001 in unit 35 where the site keeps control numbers (Konfig rokkontr K): "So
     ' kontrser" with number 35A keeps the receipt 35/20/1 of that number.
     <Fact>
