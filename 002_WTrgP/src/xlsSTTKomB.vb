@@ -8,6 +8,8 @@ Public Class xlsSTTKomB
     Private wDatum As String
     Private tNaslov As String
     Private tPatnik As String
+    Private tRabDenMes As String
+    Private tRabDenTek As String
     Private wKojIzv As String
     Private Podreduvanjw As String
     Private NaslovRpt As String
@@ -251,7 +253,7 @@ Public Class xlsSTTKomB
                             ' the cell shows #DIV/0!.
                             Range.Formula = "=(" & ConvertToAlpha(STARTCOLUMNINDEX + 2) & STARTROWINDEX + piRed & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & STARTROWINDEX + piRed & ")/(" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 1 & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 2 & ")"
 
-                        ElseIf k = arrBrRed.Count - 1 Then
+                        ElseIf k > 0 AndAlso k = arrBrRed.Count - 1 Then
 
                             ' The last type is "Total Solrozo-m", so the group handled here is
                             ' the one before it, whose TOTAL row sits right above the SUBTOTAL
@@ -605,24 +607,26 @@ Public Class xlsSTTKomB
 
     Public Property RabDenMes() As String
         Get
-            Return tPatnik
+            Return tRabDenMes
         End Get
         Set(ByVal Value As String)
             ' The column 4 and 7 formulas read the value written in column 3 here, one row above
             ' the start.
             TextRange(Range, 2, -1, 2, -1, "Vkupno denovi")
+            tRabDenMes = Value
             TextRange(Range, 3, -1, 3, -1, Value)
         End Set
     End Property
 
     Public Property RabDenTek() As String
         Get
-            Return tPatnik
+            Return tRabDenTek
         End Get
         Set(ByVal Value As String)
             ' The column 4 and 7 formulas read the elapsed-day count written here, two rows above
             ' the start.
             TextRange(Range, 2, -2, 2, -2, "Denovi")
+            tRabDenTek = Value
             TextRange(Range, 3, -2, 3, -2, Value)
         End Set
     End Property
