@@ -128,6 +128,7 @@ Public Class Zemi
             If reader.NodeType = XmlNodeType.Element And reader.Name = sPole Then
                 Dim VratiGo As String
                 VratiGo = reader.ReadInnerXml
+                reader.Close()
                 Return VratiGo
             End If
         End While
@@ -151,6 +152,7 @@ Public Class Zemi
                 If reader.NodeType = XmlNodeType.Element And reader.Name = sPole Then
                     Dim VratiGo As String
                     VratiGo = reader.ReadInnerXml
+                    reader.Close()
                     Return VratiGo
                 End If
             End While
