@@ -111,7 +111,7 @@ Partial Public Class PodgSmrPromet
     Protected Overrides Sub DrugoLoad()
         SamoEkran_i_Def()
         Me.ActiveControl = Me.txtOrgEd
-        txtDatumOd.Value = DatVre.PrvDatumGod(Date.Today).AddDays(1)
+        txtDatumOd.Value = DatVre.PrvDatumGod(Date.Today)
         chSiteDatumi.Text = resTek.GetStrRob("p-check")
         chStavki.CheckState = CheckState.Checked
         chStavki.Text = resTek.GetStrRob("p-stavki")
