@@ -201,8 +201,7 @@ Partial Public Class PodgBlanPopLista
         End If
 
         txtDatSost.Value = Today
-        ' The start date defaults to one day after the date DatVre.PrvDatumGod returns for today.
-        txtPocDat.Value = DatVre.PrvDatumGod(Today).AddDays(1)
+        txtPocDat.Value = DatVre.PrvDatumGod(Today)
 
         grboxZal.Height += 10
 
