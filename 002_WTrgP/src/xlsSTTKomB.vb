@@ -276,27 +276,30 @@ Public Class xlsSTTKomB
                         piRed = Red
                     Next k
 
-                    DelRange(Range, 5, SubTotal, 5, SubTotal, 2, SubTotal, 3, SubTotal)
-                    DelRange(Range, 6, SubTotal, 6, SubTotal, 2, SubTotal, 4, SubTotal)
+                    ' With no data types there is no SUBTOTAL row, and offset 0 is the header row.
+                    If SubTotal > 0 Then
+                        DelRange(Range, 5, SubTotal, 5, SubTotal, 2, SubTotal, 3, SubTotal)
+                        DelRange(Range, 6, SubTotal, 6, SubTotal, 2, SubTotal, 4, SubTotal)
 
-                    ZemiCistRange(Range, 7, SubTotal, 7, SubTotal)
-                    Range.Formula = "=(" & ConvertToAlpha(STARTCOLUMNINDEX + 2) & STARTROWINDEX + SubTotal & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & STARTROWINDEX + SubTotal & ")/(" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 1 & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 2 & ")"
+                        ZemiCistRange(Range, 7, SubTotal, 7, SubTotal)
+                        Range.Formula = "=(" & ConvertToAlpha(STARTCOLUMNINDEX + 2) & STARTROWINDEX + SubTotal & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & STARTROWINDEX + SubTotal & ")/(" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 1 & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 2 & ")"
 
-                    ' On the SUBTOTAL row, columns 8 and 9 divide the row by itself, so they show
-                    ' 100%.
-                    ProcKol(Range, 8, SubTotal, 8, SubTotal, 2, SubTotal, 2, SubTotal)
-                    ProcKol(Range, 9, SubTotal, 9, SubTotal, 3, SubTotal, 3, SubTotal)
-                    ZemiCistRange(Range, 2, SubTotal, 4, SubTotal)
-                    ' Adds column 2 of every header but the last. Since headers mirror their group
-                    ' totals, this is the sum of the group totals; the references shift to columns
-                    ' 3 and 4 across the range.
-                    If Formula IsNot Nothing Then
-                        Range.Formula = "=" & Formula.TrimEnd("+"c)
+                        ' On the SUBTOTAL row, columns 8 and 9 divide the row by itself, so they show
+                        ' 100%.
+                        ProcKol(Range, 8, SubTotal, 8, SubTotal, 2, SubTotal, 2, SubTotal)
+                        ProcKol(Range, 9, SubTotal, 9, SubTotal, 3, SubTotal, 3, SubTotal)
+                        ZemiCistRange(Range, 2, SubTotal, 4, SubTotal)
+                        ' Adds column 2 of every header but the last. Since headers mirror their group
+                        ' totals, this is the sum of the group totals; the references shift to columns
+                        ' 3 and 4 across the range.
+                        If Formula IsNot Nothing Then
+                            Range.Formula = "=" & Formula.TrimEnd("+"c)
+                        End If
+
+                        'Suma za redovi i lesiti i desni 
+                        ZemiCistRange(Range, 0, SubTotal, COLUMNCOUNT - 1, SubTotal)
+                        Range.Interior.ColorIndex = 38
                     End If
-
-                    'Suma za redovi i lesiti i desni 
-                    ZemiCistRange(Range, 0, SubTotal, COLUMNCOUNT - 1, SubTotal)
-                    Range.Interior.ColorIndex = 38
 
                     ZemiCistRange(Range, 0, RECORDCOUNT, COLUMNCOUNT - 1, RECORDCOUNT)
                     Range.Interior.ColorIndex = 38
