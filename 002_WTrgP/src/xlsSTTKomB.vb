@@ -8,6 +8,8 @@ Public Class xlsSTTKomB
     Private wDatum As String
     Private tNaslov As String
     Private tPatnik As String
+    Private tRabDenMes As String
+    Private tRabDenTek As String
     Private wKojIzv As String
     Private Podreduvanjw As String
     Private NaslovRpt As String
@@ -251,7 +253,7 @@ Public Class xlsSTTKomB
                             ' the cell shows #DIV/0!.
                             Range.Formula = "=(" & ConvertToAlpha(STARTCOLUMNINDEX + 2) & STARTROWINDEX + piRed & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & STARTROWINDEX + piRed & ")/(" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 1 & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 2 & ")"
 
-                        ElseIf k = arrBrRed.Count - 1 Then
+                        ElseIf k > 0 AndAlso k = arrBrRed.Count - 1 Then
 
                             ' The last type is "Total Solrozo-m", so the group handled here is
                             ' the one before it, whose TOTAL row sits right above the SUBTOTAL
@@ -274,27 +276,30 @@ Public Class xlsSTTKomB
                         piRed = Red
                     Next k
 
-                    DelRange(Range, 5, SubTotal, 5, SubTotal, 2, SubTotal, 3, SubTotal)
-                    DelRange(Range, 6, SubTotal, 6, SubTotal, 2, SubTotal, 4, SubTotal)
+                    ' With no data types there is no SUBTOTAL row, and offset 0 is the header row.
+                    If SubTotal > 0 Then
+                        DelRange(Range, 5, SubTotal, 5, SubTotal, 2, SubTotal, 3, SubTotal)
+                        DelRange(Range, 6, SubTotal, 6, SubTotal, 2, SubTotal, 4, SubTotal)
 
-                    ZemiCistRange(Range, 7, SubTotal, 7, SubTotal)
-                    Range.Formula = "=(" & ConvertToAlpha(STARTCOLUMNINDEX + 2) & STARTROWINDEX + SubTotal & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & STARTROWINDEX + SubTotal & ")/(" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 1 & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 2 & ")"
+                        ZemiCistRange(Range, 7, SubTotal, 7, SubTotal)
+                        Range.Formula = "=(" & ConvertToAlpha(STARTCOLUMNINDEX + 2) & STARTROWINDEX + SubTotal & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & STARTROWINDEX + SubTotal & ")/(" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 1 & "-" & ConvertToAlpha(STARTCOLUMNINDEX + 3) & "$" & STARTROWINDEX - 2 & ")"
 
-                    ' On the SUBTOTAL row, columns 8 and 9 divide the row by itself, so they show
-                    ' 100%.
-                    ProcKol(Range, 8, SubTotal, 8, SubTotal, 2, SubTotal, 2, SubTotal)
-                    ProcKol(Range, 9, SubTotal, 9, SubTotal, 3, SubTotal, 3, SubTotal)
-                    ZemiCistRange(Range, 2, SubTotal, 4, SubTotal)
-                    ' Adds column 2 of every header but the last. Since headers mirror their group
-                    ' totals, this is the sum of the group totals; the references shift to columns
-                    ' 3 and 4 across the range.
-                    If Formula IsNot Nothing Then
-                        Range.Formula = "=" & Formula.TrimEnd("+"c)
+                        ' On the SUBTOTAL row, columns 8 and 9 divide the row by itself, so they show
+                        ' 100%.
+                        ProcKol(Range, 8, SubTotal, 8, SubTotal, 2, SubTotal, 2, SubTotal)
+                        ProcKol(Range, 9, SubTotal, 9, SubTotal, 3, SubTotal, 3, SubTotal)
+                        ZemiCistRange(Range, 2, SubTotal, 4, SubTotal)
+                        ' Adds column 2 of every header but the last. Since headers mirror their group
+                        ' totals, this is the sum of the group totals; the references shift to columns
+                        ' 3 and 4 across the range.
+                        If Formula IsNot Nothing Then
+                            Range.Formula = "=" & Formula.TrimEnd("+"c)
+                        End If
+
+                        'Suma za redovi i lesiti i desni 
+                        ZemiCistRange(Range, 0, SubTotal, COLUMNCOUNT - 1, SubTotal)
+                        Range.Interior.ColorIndex = 38
                     End If
-
-                    'Suma za redovi i lesiti i desni 
-                    ZemiCistRange(Range, 0, SubTotal, COLUMNCOUNT - 1, SubTotal)
-                    Range.Interior.ColorIndex = 38
 
                     ZemiCistRange(Range, 0, RECORDCOUNT, COLUMNCOUNT - 1, RECORDCOUNT)
                     Range.Interior.ColorIndex = 38
@@ -605,24 +610,26 @@ Public Class xlsSTTKomB
 
     Public Property RabDenMes() As String
         Get
-            Return tPatnik
+            Return tRabDenMes
         End Get
         Set(ByVal Value As String)
             ' The column 4 and 7 formulas read the value written in column 3 here, one row above
             ' the start.
             TextRange(Range, 2, -1, 2, -1, "Vkupno denovi")
+            tRabDenMes = Value
             TextRange(Range, 3, -1, 3, -1, Value)
         End Set
     End Property
 
     Public Property RabDenTek() As String
         Get
-            Return tPatnik
+            Return tRabDenTek
         End Get
         Set(ByVal Value As String)
             ' The column 4 and 7 formulas read the elapsed-day count written here, two rows above
             ' the start.
             TextRange(Range, 2, -2, 2, -2, "Denovi")
+            tRabDenTek = Value
             TextRange(Range, 3, -2, 3, -2, Value)
         End Set
     End Property
