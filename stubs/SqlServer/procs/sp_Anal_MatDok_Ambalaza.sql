@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_Anal_MatDok_Ambalaza (IzvMater.38.vb AAnalMatDok; a-analmatdok
+-- Stand-in for SQL Server: procedure sp_Anal_MatDok_Ambalaza (IzvMater.AAnalMatDok.vb AAnalMatDok; a-analmatdok
 -- "Po art" with Konfig AmbalPoDok D and "Ambalaza" ticked: the packaging subreport): the packaging
 -- items (articles of the packaging catalogue KatAmb) of the documents the analysis picks (view
 -- AnalStavr), per packaging article: pieces in, pieces out, their weight and value. Filters (a null

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_Cenovnik_Gr_Orged (IzvMater.27.vb Cenovnik; a-cenovnik for a
+-- Stand-in for SQL Server: procedure sp_Cenovnik_Gr_Orged (IzvMater.Cenovnik.vb Cenovnik; a-cenovnik for a
 -- group of units or several checked units): the price list as sp_lanvenex_zaliha_oe gives it for one
 -- unit, with the stock summed over the units @Koi_OE names (a list "97,98" or a group of units,
 -- SGrOrg; @Sifra_OE as well when given): per article its inputs, outputs, stock, last and average purchase price there and its

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_DajVkTezTrosZaRabNal @DokrID, OUTPUT @VkTezinaTros (MaskMagStavr.5.vb
+-- Stand-in for SQL Server: procedure sp_DajVkTezTrosZaRabNal @DokrID, OUTPUT @VkTezinaTros (MaskMagStavr.DodeliOdObj.vb
 -- DajZaProcRand: a-magstavr saving the receipt of a work order in a unit that takes the supplier from the
 -- items, OrgEd Dobav_Stavr V; the items' yield is their quantity over this weight): the total weight the
 -- work order of document @DokrID (DokRabNal) consumed: the items (Stavr) of its outgoing documents

@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_DajZalihaZaLaden @Koi_Art_Proizv, @Sifra_Oe_Zal, @Datum_Do
--- (MaskZapPrerab.11.vb cmdPoMapArt_Click: a-zprerab's button "Predlozi", shown with Konfig MapArtPrerab D):
+-- (MaskZapPrerab.PoMapArtPredlDokPotr.vb cmdPoMapArt_Click: a-zprerab's button "Predlozi", shown with Konfig MapArtPrerab D):
 -- the stock of unit @Sifra_Oe_Zal up to @Datum_Do (Stavr, incoming less outgoing) of the materials that
 -- the recipes (Sostav) of the produced articles @Koi_Art_Proizv ("A1, A2") are made of, with the
 -- article's name, unit, tariff and its rate, and weight (KatArt.tezina).

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_DuploVneseni_SeriskiBr (IzvMater.57.vb PromArtSoSerBr; a-promart
+-- Stand-in for SQL Server: procedure sp_DuploVneseni_SeriskiBr (IzvMater.ArtSoSerBr.vb PromArtSoSerBr; a-promart
 -- with Konfig SerBrDali D, "So ser br" and "Dupli ser br" ticked): the serial numbers entered twice,
 -- the output items (Stavr, direction I) of an article whose serial number (KontrSer) other output
 -- items of that article also carry, with the same filters as sp_ProdazbaNaKarticki (dates, unit or

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_IzvPlanRabPoOper (IzvMater.104.vb IzvPlanRabPoOper;
+-- Stand-in for SQL Server: procedure sp_IzvPlanRabPoOper (IzvMater.ProdSporedbaAkcArtPDVPrijava.vb IzvPlanRabPoOper;
 -- a-plan-rab-po-oper, confirm and print): the plan of work per operation @Sifra_Oe / @Broj_Plan (every
 -- unit's or plan's when NULL) with its rows (PlanRabPoOper, PlanRabPoOperStav): the day to do it, the
 -- cost centre, division, operation, worker and machines with their names, planned hours and quantity.

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_KarticaNaSerBr (IzvMater.43.vb KartArtSerBr; a-kartart with a
+-- Stand-in for SQL Server: procedure sp_KarticaNaSerBr (IzvMater.KarticaArtSostAmb.vb KartArtSerBr; a-kartart with a
 -- serial number typed, Konfig SerBrDali or SerBrIzv D): the card of article @Sifra_Art for serial
 -- number @SeriskiBr: the stored document items (Stavr) carrying that serial number (KontrSer) between
 -- the optional dates, each with its document, unit, partner, direction, quantity in or out and price.

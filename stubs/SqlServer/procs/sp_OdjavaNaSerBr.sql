@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_OdjavaNaSerBr (IzvMater.43.vb KartArtSerBr: the subreport
+-- Stand-in for SQL Server: procedure sp_OdjavaNaSerBr (IzvMater.KarticaArtSostAmb.vb KartArtSerBr: the subreport
 -- under a-kartart's serial-number card): the sign-off of serial number @SeriskiBr of article
 -- @Sifra_Art, the outputs (Stavr items of direction I) carrying it between the optional dates: to
 -- which partner, on which document, how many, at what price.

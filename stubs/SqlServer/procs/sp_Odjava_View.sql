@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_Odjava_View (IzvMater.42.vb Odjava; a-odjava with Konfig
+-- Stand-in for SQL Server: procedure sp_Odjava_View (IzvMater.Odjava.vb Odjava; a-odjava with Konfig
 -- BrzaOdjava D, the quick sign-off; its grid and report are the turnover's, sp_stavr_prom_art_n):
 -- per article the stock in unit @Sifra_OE (or the unit group @KoiOE) on @Datum_Dok_Od (the items,
 -- Stavr, up to that day; none before when null), what came in and went out after it up to today, the

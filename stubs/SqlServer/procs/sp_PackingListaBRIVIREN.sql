@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_PackingListaBRIVIREN @SifrA_oe, @Sifra_Dok, @Broj_Dok
--- (IzvMater.101.vb PecPakingListaITI; a-ispfakt "Packing list" with Konfig ItiDali D): the packing
+-- (IzvMater.PregIzvZastoi.vb PecPakingListaITI; a-ispfakt "Packing list" with Konfig ItiDali D): the packing
 -- list of document @SifrA_oe / @Sifra_Dok / @Broj_Dok: its items (Stavr) with the article, quantity,
 -- packages (the item's own count, Stavr.BrAmbal, else the quantity over what the article's package
 -- holds, KatAmb.SodrziArt) and the net and gross weights from the catalog (KatArt.tezina, BTezina).

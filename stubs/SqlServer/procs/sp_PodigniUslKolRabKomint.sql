@@ -1,6 +1,6 @@
 -- Stand-in for SQL Server: procedure sp_PodigniUslKolRabKomint @Sifra_Kup, @Tip_Podelba
 -- (BazaUslKolRabKomint.vb: a-matdok's client with Konfig podelartzarabat V on a unit with OsnUslProd D,
--- MaskDokr.10.vb, takes the client's discount for the document's division): the client's discounts
+-- MaskDokr.ZemiListaObjIDrugo.vb, takes the client's discount for the document's division): the client's discounts
 -- of the kind @Tip_Podelba from UslKolRabKomint, one row a division (its name from Divizii).
 SELECT u.Sifra_Podelba AS Sifra_Podelba, IFNULL(d.ImeDiv, '') AS ImePodelba, u.Tip_Podelba AS Tip_Podelba, u.Rabat AS Rabat
 FROM UslKolRabKomint u

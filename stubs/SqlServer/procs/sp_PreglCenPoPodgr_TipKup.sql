@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_PreglCenPoPodgr_TipKup @Drugo1, @TipKup (IzvMater.73.vb
+-- Stand-in for SQL Server: procedure sp_PreglCenPoPodgr_TipKup @Drugo1, @TipKup (IzvMater.KorPreglFakt.vb
 -- PreglCenPoPodgrKup; a-pregl-cenpopodgr with Konfig PodelArtVoCenPoPodgr 1): the discounts the
 -- client-type groups (Gtipkup) have on the articles' divisions: the rows of CenPoPodgr kept under a
 -- group's code with kind A (an article division, Drugo1, as a-cenkompodgr saves them), with the group's

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_PreglRabNalPoFazi @Sifra_OE, @BrojRabN (IzvMater.48.vb PecRabNal
+-- Stand-in for SQL Server: procedure sp_PreglRabNalPoFazi @Sifra_OE, @BrojRabN (IzvMater.PregledOrcPecRabNal.vb PecRabNal
 -- with Konfig RN_SoPProces D, in the LANRAVAN / BELNOTRA layouts: the phases subreport under the
 -- printed work order): the phase records of work order @Sifra_OE / @BrojRabN (RabNalPPFazi, not
 -- cancelled) in the order of the phases: phase and its name, day, article, quantity, price and lot.

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_Pregled_Narac_Art_LANRAVAN (IzvMater.36.vb AnalNaracki;
+-- Stand-in for SQL Server: procedure sp_Pregled_Narac_Art_LANRAVAN (IzvMater.AnalNaracki.vb AnalNaracki;
 -- a-anal_naracki with Konfig firmarpt LANRAVAN, output Ekran): the items of stored orders (Naracki,
 -- StaNaracki) by article: ordered quantity and value, what was realised on them (Stavr items carrying
 -- the order's NarID), what is left, and the article's current stock in the units of the group

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_Pregled_Narac_Art_MTRX (IzvMater.36.vb AnalNaracki;
+-- Stand-in for SQL Server: procedure sp_Pregled_Narac_Art_MTRX (IzvMater.AnalNaracki.vb AnalNaracki;
 -- a-anal_naracki "Po art" with Konfig BO_Dob D, output Ekran): the ordered articles against the
 -- orders' partners, one row per article and partner with the quantity and value (after the items'
 -- discount) summed over the stored orders (Naracki, StaNaracki) the filters pick: order type, unit

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_Pregled_Narac_SaldoDiv (IzvMater.36.vb AnalNaracki;
+-- Stand-in for SQL Server: procedure sp_Pregled_Narac_SaldoDiv (IzvMater.AnalNaracki.vb AnalNaracki;
 -- a-anal_naracki with Konfig AN_LimitPoDiv D, "Limit po div" ticked, output Ekran): the stored orders
 -- (Naracki, StaNaracki) split by the division of their articles (KatArt.sifra_div), each with its
 -- value with tax, the client's limit in that division (KomLimitDiv), the client's balance there (the

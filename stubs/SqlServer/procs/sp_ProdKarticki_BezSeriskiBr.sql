@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_ProdKarticki_BezSeriskiBr (IzvMater.57.vb PromArtSoSerBr;
+-- Stand-in for SQL Server: procedure sp_ProdKarticki_BezSeriskiBr (IzvMater.ArtSoSerBr.vb PromArtSoSerBr;
 -- a-promart with Konfig SerBrDali D, "So ser br" and "Bez ser br" ticked): the cards sold without a
 -- serial number, the output items (Stavr, direction I) with no KontrSer of articles that carry serial
 -- numbers on other items, between the optional dates in unit @Sifra_OE (or the list @Koi_OE), of the

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_ProdazbaNaKarticki (IzvMater.57.vb PromArtSoSerBr; a-promart
+-- Stand-in for SQL Server: procedure sp_ProdazbaNaKarticki (IzvMater.ArtSoSerBr.vb PromArtSoSerBr; a-promart
 -- with Konfig SerBrDali D and "So ser br" ticked; also its "Izv dostava" and "Po gradovi" prints): the
 -- sold cards, the output items (Stavr, direction I) carrying a serial number (KontrSer) between the
 -- optional dates in unit @Sifra_OE (or the units of the list @Koi_OE), of articles @Sifra_Art_Od ..

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_Promet_Tarifi_Podelba1 (IzvMater.30.vb PromTar; a-promtar for
+-- Stand-in for SQL Server: procedure sp_Promet_Tarifi_Podelba1 (IzvMater.PromTar.vb PromTar; a-promtar for
 -- the output ledger, "I": the subreport "Podelba 1" under the turnover by tax rate): the items of the
 -- stored documents (view AnalStavr) split by the articles' first division (KatArt.sifra_drg →
 -- DrgPodel.Sifra_drg1 → DrgPodel1) and, with @PoTarifi D, by tax rate: number of documents, value

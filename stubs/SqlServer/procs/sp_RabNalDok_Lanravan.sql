@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_RabNalDok_Lanravan @Sifra_OERab, @Broj_RabN, @Tip_RabStav
--- (IzvMater.48.vb PecRabNal with Konfig KojaFirma LANRAVAN or BELNOTRA: a-pec_rabnal's print in that
+-- (IzvMater.PregledOrcPecRabNal.vb PecRabNal with Konfig KojaFirma LANRAVAN or BELNOTRA: a-pec_rabnal's print in that
 -- firm's layout): as sp_RabNalDok, the order's header (RabNal) with the items of its documents of kind
 -- @Tip_RabStav (T its requisitions: those linked to it in DokRabNal, or its cost document of type
 -- proiz_tipd_trosok in unit proiz_org_trosok numbered as the order), one row per item, each also at

@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_RabNalDok_Od_StaRabNal @Sifra_OERab, @Broj_RabN [, @BrStavkiNaStr]
--- (IzvMater.49.vb PecRabNalOdStaRabNal: a-pec_rabnal "Nalog za proizvodstvo"; IzvMater.68.vb PecRabNLogo
+-- (IzvMater.PecRabNalZap.vb PecRabNalOdStaRabNal: a-pec_rabnal "Nalog za proizvodstvo"; IzvMater.ZalArtSoTeziniPecRabNLogo.vb PecRabNLogo
 -- with Konfig RNodStaRN D): work order @Sifra_OERab / @Broj_RabN (RabNal) with the articles it is to
 -- produce (StaRabNal): quantity, price, value, raw material quantity, control series and note, with
 -- the order's client and product. @BrStavkiNaStr (items a page) numbers the rows' pages.

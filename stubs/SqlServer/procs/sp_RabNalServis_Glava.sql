@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_RabNalServis_Glava @Sifra_OeRab, @Broj_RabN [, @AutoAuto]
--- (IzvMater.68.vb PecRabNLogo: the header subreport of the work order on the firm's own form): work
+-- (IzvMater.ZalArtSoTeziniPecRabNLogo.vb PecRabNLogo: the header subreport of the work order on the firm's own form): work
 -- order @Sifra_OeRab / @Broj_RabN (RabNal) with its unit, client, dates, product, description, note,
 -- worker, warranty and type.
 SELECT r.Sifra_oeRab AS Sifra_OERab, o.ImeOrg, r.Broj_RabN, r.Datum_Otv, r.Datum_Zatv, r.Datum_Rok, r.Sifra_Kup, k.ImeKup,

@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_RabNalServis_Glava_ZIK @Sifra_OeRab, @Broj_RabN [, @AutoAuto]
--- (IzvMater.68.vb PecRabNLogo with Konfig zemjod D: the header subreport of the work order on the
+-- (IzvMater.ZalArtSoTeziniPecRabNLogo.vb PecRabNLogo with Konfig zemjod D: the header subreport of the work order on the
 -- firm's own form): as sp_RabNalServis_Glava, work order @Sifra_OeRab / @Broj_RabN (RabNal) with its
 -- unit, client, dates, product, description and note, and the labour booked on it (RabNalIzrab):
 -- hours and their value.

@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_RabNalServis_Stavki @Sifra_OeRab, @Broj_RabN, @Iznos OUTPUT,
--- @Tip_RabNal OUTPUT (IzvMater.68.vb PecRabNLogo: a-pec_rabnal / a-servis_rn_pecat with Konfig
+-- @Tip_RabNal OUTPUT (IzvMater.ZalArtSoTeziniPecRabNLogo.vb PecRabNLogo: a-pec_rabnal / a-servis_rn_pecat with Konfig
 -- CijRabNal set, the work order on the firm's own form): the items of the documents linked to work
 -- order @Sifra_OeRab / @Broj_RabN (DokRabNal → Stavr), one row each with its value, and as outputs the
 -- order's total and its type (RabNal.Tip_RabNal).

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_RabNal_RabCasovi_Stavki @Sifra_Oe, @Broj_RabN (IzvMater.68.vb
+-- Stand-in for SQL Server: procedure sp_RabNal_RabCasovi_Stavki @Sifra_Oe, @Broj_RabN (IzvMater.ZalArtSoTeziniPecRabNLogo.vb
 -- PecRabNLogo with Konfig zemjod D: the labour subreport under the work order on the firm's own
 -- form): the labour hours booked on work order @Sifra_Oe / @Broj_RabN (RabNalIzrab): worker, day,
 -- operation, hours, price of an hour and value.

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_RabNal_ZaPeriod (IzvMater.49.vb PecRabNalPeriod; a-pec_rnal_per,
+-- Stand-in for SQL Server: procedure sp_RabNal_ZaPeriod (IzvMater.PecRabNalZap.vb PecRabNalPeriod; a-pec_rnal_per,
 -- the work order for a period): what production used and made between @Datum_Od and @Datum_Do, from
 -- the stored document items (Stavr): the materials (Vid R) of the document types of the list
 -- @TipDok_Repro in unit @Sifra_OERepro, the finished goods (Vid G) of the types @TipDok_Gotov in unit

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_SaldoDob_KtoPobar (IzvMater.41.vb PromArt; a-promart for one
+-- Stand-in for SQL Server: procedure sp_SaldoDob_KtoPobar (IzvMater.PromArt.vb PromArt; a-promart for one
 -- partner, valued, with Konfig SaldoDobVoPromArt D: the subreport under the turnover): the partner's
 -- balance by account from its documents (KomintDok), on the accounts of the list @KoiKta (Konfig
 -- KontaDobVoPromArt, e.g. "2200,2201"; every account when NULL), in unit @Sifra_OE or the units of the

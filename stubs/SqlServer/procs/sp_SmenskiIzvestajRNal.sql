@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_SmenskiIzvestajRNal @Sifra_OERab, @Broj_RabN, @Sifra_Smena,
--- @Datum_Dok (IzvMater.100.vb SmenskiIzv; a-pec_rabnal "Smenski izv"): the shift report of work order
+-- @Datum_Dok (IzvMater.ProdArtKupPodelArt.vb SmenskiIzv; a-pec_rabnal "Smenski izv"): the shift report of work order
 -- @Sifra_OERab / @Broj_RabN: the items of its documents (DokRabNal → Stavr) of shift @Sifra_Smena
 -- dated @Datum_Dok, with the shift's name, the document's kind (Tip_RabStav), worker and machine.
 SELECT r.Sifra_oeRab AS Sifra_OERab, r.Broj_RabN, d.Sifra_Smena, m.Ime_Smena, d.Datum_Dok, d.Tip_RabStav, d.Sifra_Rab, d.Sifra_Mas,

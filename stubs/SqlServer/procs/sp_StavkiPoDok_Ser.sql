@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_StavkiPoDok_Ser (IzvMater.6.vb FakturaKalkulacija: a-ispfakt's
+-- Stand-in for SQL Server: procedure sp_StavkiPoDok_Ser (IzvMater.FakturaKalkulacija.vb FakturaKalkulacija: a-ispfakt's
 -- invoice or valued delivery note on the vehicle form, Spec_Forma_Pec V, with Konfig MatDokSoSerBr D):
 -- the items of document @Sifra_OE / @Sifra_Dok / @Broj_Dok as SP_StavkiPoDok gives them, with the
 -- vehicle's data (Vozila: mark, chassis and engine numbers, year, registration); @KontrSer and

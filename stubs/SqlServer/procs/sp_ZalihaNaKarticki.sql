@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_ZalihaNaKarticki (IzvMater.57.vb ZalArtSoSerBr; a-tekzal with
+-- Stand-in for SQL Server: procedure sp_ZalihaNaKarticki (IzvMater.ArtSoSerBr.vb ZalArtSoSerBr; a-tekzal with
 -- Konfig SerBrDali D and "So ser br" ticked): the stock on @Datum by article and serial number: the
 -- stored document items (Stavr) carrying a serial number (KontrSer) up to that day in unit @Sifra_OE
 -- (or the units of the list @Koi_OE), in less out, with the unit's current price (its price change saved last, RazlCeni, else KatArt.Cena) and value.

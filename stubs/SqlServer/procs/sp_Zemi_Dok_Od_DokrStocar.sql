@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: procedure sp_Zemi_Dok_Od_DokrStocar @Sifra_Oe, @Sifra_Dok, @Broj_Dok
--- (IzvMater.106.vb IzvDokStocar; a-vnes-dokr-stocar, confirm and print): the livestock document
+-- (IzvMater.DokStocarIzvLocalXML.vb IzvDokStocar; a-vnes-dokr-stocar, confirm and print): the livestock document
 -- @Sifra_Oe / @Sifra_Dok / @Broj_Dok (every one when a key is NULL): its header (Dokr) and its animals
 -- (DokrStocar): kind, cost centre and division with their names, tag, head count, weight, price and
 -- value, breed, the parents' tags and the day.

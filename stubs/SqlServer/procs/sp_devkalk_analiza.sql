@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_devkalk_analiza, no parameters (MaskDevKalk.13.vb CistaAnalizaCeni:
+-- Stand-in for SQL Server: procedure sp_devkalk_analiza, no parameters (MaskDevKalk.AnalizaCeni.vb CistaAnalizaCeni:
 -- a-devkalk's button m-analiza, shown with Konfig auto_devkalk_sysceni D): the columns of the price
 -- analysis, typed as a calculation's items (DevStavk) and articles (KatArt) keep them, and no rows (the
 -- screen adds one row per item of the calculation on the screen itself, in its order): article, name,

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: procedure sp_stavr_kart_art_izlez (IzvMater.3.vb KarticaArtikalSamoVlez:
+-- Stand-in for SQL Server: procedure sp_stavr_kart_art_izlez (IzvMater.KarticaArtikalSamoVlez.vb KarticaArtikalSamoVlez:
 -- F9 "Kartica za komintent" on an item of a-matdok's output document, or of an order): the outputs
 -- (Stavr, direction I) of article @Sifra_Art, to client @Sifra_Kup when given, in unit @Sifra_OE or the
 -- units of group @KoiOE (SGrOrg) when given, between the optional document dates: each with its

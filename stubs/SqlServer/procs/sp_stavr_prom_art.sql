@@ -8,7 +8,7 @@
 -- (KatArt.Cena); with @CenaPl_POsnOdArt_BezDDV 'D' ("Planski ceni") at its unit's planned price of
 -- its date without tax, as sp_stavr_kart_art; with @SoDDV 'D' the tax of the article's tariff added.
 -- @SoPrenosnici 'N' ("Neprik pren") leaves out transfers (documents of Sifra_Za 3). @DajTekSost is
--- sent to the packaging card's listing procedure (IzvMater.43), not here.
+-- sent to the packaging card's listing procedure (IzvMater.KarticaArtSostAmb), not here.
 SELECT COALESCE(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic END), 0) AS Vlez,
        COALESCE(SUM(CASE WHEN s.VlIzl = 'I' THEN s.Kolic END), 0) AS Izlez,
        COALESCE(SUM(CASE WHEN s.VlIzl = 'V' THEN s.Kolic * CASE WHEN @PoProdaznaC = 'D' THEN a.Cena ELSE s.Cena END
