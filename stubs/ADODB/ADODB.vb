@@ -63,7 +63,7 @@ Namespace ADODB
             Dim Kraj As Integer = Ostatok.IndexOfAny(New Char() {";"c, """"c})
             Dim Folder As String = If(Kraj < 0, Ostatok, Ostatok.Substring(0, Kraj)).Trim
             ' A Windows folder (C:\Scanpal\) not there under that name: its backslashes as folders, as
-            ' Mono's file calls (MONO_IOMAP) take them, so the shipped C:/Scanpal/ (issue 65).
+            ' Mono's file calls (MONO_IOMAP) take them, so the shipped C:/Scanpal/.
             If Not Directory.Exists(Folder) Then Folder = Folder.Replace("\"c, "/"c)
             If Not Directory.Exists(Folder) Then Throw New DirectoryNotFoundException("[ODBC dBASE Driver] '" & Folder & "' is not a valid path.")
             Papka = Folder

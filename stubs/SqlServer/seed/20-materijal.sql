@@ -1,4 +1,4 @@
--- Stand-in for SQL Server, seed part: material documents (issue 16). Document headers (Dokr; their
+-- Stand-in for SQL Server, seed part: material documents. Document headers (Dokr; their
 -- items are in Stavr, wtrg.sql), orders and pro-formas (Naracki, StaNaracki), compensations and
 -- price changes. Columns are named as the program's parameters and readers name them.
 

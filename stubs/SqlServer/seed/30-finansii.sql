@@ -1,4 +1,4 @@
--- Stand-in for SQL Server, finance (issue 17): accounts, journals, postings, financial documents
+-- Stand-in for SQL Server, finance: accounts, journals, postings, financial documents
 -- and their settlements, the cash book and bank statements, with the few rows the finance jobs
 -- start from. Procedures of this area: procs/ (sp_PodigniNalozi, SP_ZacuvajANFINDOK,
 -- SP_ZacuvajGStav, sp_IOS_Zatv, sp_KartIOS_Komint, sp_ZacuvajKasStav ...).

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server, seed part: the reports of the Анализи menu (issue 18): the view their
+-- Stand-in for SQL Server, seed part: the reports of the Анализи menu: the view their
 -- procedures share and the documents they are tried on.
 
 -- Each item of a stored material document (Stavr by DokrID) with its header (Dokr), article,

@@ -1,4 +1,4 @@
--- Seed of the warehouse area (issue 22, WHM): the sections (Solsalix) and the storage locations of
+-- Seed of the warehouse area (WHM): the sections (Solsalix) and the storage locations of
 -- a warehouse unit, kept on a-sekkonf / a-lokkonf (MaskWhmSekcii, MaskWhmLokacii and their detail
 -- editors MaskWhmSekcija, MaskWhmLokacija) and listed by a-prsekmag / a-prlokacmag. IDs compare
 -- without case, as on the server's collation.

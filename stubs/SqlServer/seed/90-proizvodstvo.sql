@@ -1,4 +1,4 @@
--- Seed of the production area (issue 22, production): bills of material (a-sostav, MaskSostav /
+-- Seed of the production area: bills of material (a-sostav, MaskSostav /
 -- BazaSostav: the raw materials of a finished article), a finished article made of the core
 -- articles of 10-osnovni.sql and its recipe.
 CREATE TABLE Sostav (

@@ -1,4 +1,4 @@
--- Seed of the planning area (issue 22, planning and costing): the article plans of an org unit
+-- Seed of the planning area (planning and costing): the article plans of an org unit
 -- (a-plan-az by month, a-plan-az-god for the year; BazaPlanAz), one header per unit, plan name,
 -- year and kind (PlanGodMes 'M' monthly, 'G' yearly) and one item per article and month (month 0
 -- in a yearly plan).

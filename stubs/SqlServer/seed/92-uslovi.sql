@@ -1,5 +1,5 @@
--- Stand-in seed of issue 23 (prices and conditions, credit limits, collective invoices and
--- deliveries, packaging deposit, consignment, points of sale): the tables those screens keep and
+-- Stand-in seed of the screens of prices and conditions, credit limits, collective invoices and
+-- deliveries, packaging deposit, consignment, points of sale: the tables those screens keep and
 -- the few rows they need beyond 10-osnovni.sql.
 
 -- A client's price list (MaskCenovnik, a-vnes_cenpokomint): one row per client and article, read

@@ -1,4 +1,4 @@
--- Seed of issue 23's second part (h25): service work orders, vehicles and transport, loans and
+-- Seed of service work orders, vehicles and transport, loans and
 -- cheques, code tables of divisions. Each table below belongs to the screens named beside it.
 
 -- Kinds of transport (a-vidvozila: a-vnes_vidvozila MaskvidVozila / BazaVidVozila, read through

@@ -1,5 +1,5 @@
 -- Stand-in seed for the foreign-currency documents (a-devkalk: BazaDevKalk) and the management
--- reports of issue 23: the currency calculation's header (DevKalk, keyed by unit, type, number)
+-- reports: the currency calculation's header (DevKalk, keyed by unit, type, number)
 -- and its items in the currency with the costs spread on them (DevStavk). The calculation's
 -- material document is the ordinary Dokr/Stavr one the screen stores beside it (SP_ZacuvajDokr).
 CREATE TABLE DevKalk (

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: seed of deliveries and collective invoices (issue 23: a-zb-fakt,
+-- Stand-in for SQL Server: seed of deliveries and collective invoices (a-zb-fakt,
 -- a-uprav-ispor, a-uprav-ispor-ispor, a-uprav-narac, a-nar_pvoisp), packaging deposit (a-ambalaza,
 -- a-pregledi_amb) and consignment stock (a-izv_kons). Unit 95 (Isporaka) in group IS keeps
 -- delivery notes of type 140 to buyer 000095; a collective invoice of type 145 gathers them.

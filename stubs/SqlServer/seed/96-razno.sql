@@ -1,4 +1,4 @@
--- Issue 23's leftovers (RaznoTests): the markets (a-mark) of the Други мат.ознаки menu, empty;
+-- Leftovers (RaznoTests): the markets (a-mark) of the Други мат.ознаки menu, empty;
 -- Matic_* views for sp_PodigniMatic and SP_BrisiMatic.
 CREATE TABLE Marketi (
     Sifra_Mark NVARCHAR(6) PRIMARY KEY COLLATE NOCASE, ImeMark NVARCHAR(50), ID_Server NVARCHAR(50),

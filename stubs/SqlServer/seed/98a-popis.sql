@@ -1,4 +1,4 @@
--- Stock counts worked through (issue 20: a-rpopis, a-zpopis, a-opopis and the count reports):
+-- Stock counts worked through (a-rpopis, a-zpopis, a-opopis and the count reports):
 -- warehouse unit 37 of its own, its stock of early 2025 and two counts of it.
 
 -- The processed count (a-rpopis): per article the counted quantity (Popis), the book stock on

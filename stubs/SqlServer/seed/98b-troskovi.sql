@@ -1,4 +1,4 @@
--- Seed of costing (issue 22: the a-pog-knig submenu's cost screens and a-mpresm-nabcen). Codes of
+-- Seed of costing (the a-pog-knig submenu's cost screens and a-mpresm-nabcen). Codes of
 -- its own: operation 000038, parcel (cost centre) 38, crop (division) 38, cost types 38 to 40,
 -- production line 38, unit 38 with its articles 0038xx, work order 38/1 and journal 38/1.
 

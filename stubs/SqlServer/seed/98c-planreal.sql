@@ -1,4 +1,4 @@
--- Production plan against realisation (issue 22, helper 39): production phases, the phases of a
+-- Production plan against realisation: production phases, the phases of a
 -- process, work-order phases, plans of work per operation and their realisation.
 
 -- Production phases (a-proizfazi, BazaProizFazi): a number, a name and the flags of what a phase

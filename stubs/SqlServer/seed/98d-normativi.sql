@@ -1,4 +1,4 @@
--- Issue 22: production norms, milk purchase and packaging records (NormativiTests).
+-- Production norms, milk purchase and packaging records (NormativiTests).
 -- Purchase price lists of milk (a-cenovnikotkup, a-preglcenovnikotkup): per article and start
 -- date, one row per fat level (Vrednost1) with its price, and per protein level (Vrednost2) with
 -- Cena2. Stored: raw milk 004001 from 01.12.2026, fat 3.5 at 30 and 4.0 at 33, protein 3.0 at 2.

@@ -1,4 +1,4 @@
--- Issue 23: customer cards, loans and interest (helper 42). Own codes only: card holder 00004201,
+-- Customer cards, loans and interest. Own codes only: card holder 00004201,
 -- loan 1/42.
 
 -- A holder of a loan card (KartKor, 50-prodazba.sql), of client 000001.

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: seed of promotion sales and their reviews (issue 23, MeniDod49:
+-- Stand-in for SQL Server: seed of promotion sales and their reviews (MeniDod49:
 -- a-zbpoart_akcii, a-preglprod_akcii, a-detpregl_akcii, a-kontr_akcii, a-presmakcrabat, a-preg_kol_rab,
 -- a-katasortlista). Unit 43 (Akcii) sells its own articles coffee 004301 and biscuits 004302 in the
 -- package 004309 of promotion AK43 (2 coffee at 50 and 1 biscuits at 58, 5 % off) in July 2027; a sale

@@ -1,4 +1,4 @@
--- The code tables and divisions of issue 23 (SifriTests): one row with code 945 (or its nearest
+-- The code tables and divisions (SifriTests): one row with code 945 (or its nearest
 -- form) in each table whose list a-preg*/a-pod_* shows, so the lists can be checked.
 INSERT INTO Patnici (Sifra_Pat, ImePat) VALUES (945, 'Patnik 945');
 INSERT INTO Tarifi (Sifra_Tar, ImeTar, ProcOsn) VALUES ('945', 'Tarifa 945', 0);

@@ -1,4 +1,4 @@
--- Stand-in seed for the finance reports of issues 20/23 (FinIzvTests): client 004601 (Partner 46),
+-- Stand-in seed for the finance reports (FinIzvTests): client 004601 (Partner 46),
 -- buyer and supplier at once, with documents of unit 46 in June 2026, journal 40/1: its invoice
 -- F-4601 of 1180 (180 VAT, due in 30 days) of which 300 is paid, the supplier's invoice D-46 of 472
 -- (72 VAT) to it, and compensation 4601 closing 100 of each. Open: 780 owed to us, 372 owed by us.

@@ -1,4 +1,4 @@
--- Sales reports and prices of issue 23 (helper 47): unit 47 'Izvestai PP' with documents of March 2024
+-- Sales reports and prices: unit 47 'Izvestai PP' with documents of March 2024
 -- only, so no other area's report sees them. Received 2024-03-01 from supplier 000002 (type 132):
 -- 20 of 001001 at 40, 10 of 001002 at 45. Sold (type 110, 5 % tax, prices without tax) through
 -- salesman 71 and carrier 000001: 2024-03-04 invoice 1 to buyer 000001, 5 of 001001 at 50 and 2 of

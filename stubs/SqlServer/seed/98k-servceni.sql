@@ -1,4 +1,4 @@
--- Seed of issue 23's service orders and price tables (h48): the reviews of transport payments and
+-- Seed of the service orders and price tables: the reviews of transport payments and
 -- the service order reports and price tables of unit 48.
 
 -- The allowance list per kind of transport (a-pregC_vidvozila, sp_Matic_Pregled 'CenVidVozila'):

@@ -1,4 +1,4 @@
--- Issue 23's approvals and management reports (MenOdobTests): unit 49 and its data of 2024 only.
+-- Approvals and management reports (MenOdobTests): unit 49 and its data of 2024 only.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (49, 'Probna 49', 'G', 'M', 'N', 'N', 'Skopje');
 

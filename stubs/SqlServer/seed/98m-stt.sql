@@ -1,4 +1,4 @@
--- Management reports of MeniDod50 (h50): stock of unit 51 in March 2023 for a-outof
+-- Management reports of MeniDod50: stock of unit 51 in March 2023 for a-outof
 -- (sp_Zaliha_KriticnaZaliha). 001001: 100 in, 70 sold -> 30 left, 13 days of stock at March's
 -- rate; 001002: 50 in, 50 sold on 15.03 -> out of stock since then; 002001: 100 in, 10 sold.
 -- The sales by article hierarchy and buyer type (a-mes_kanali/_trade/_area,

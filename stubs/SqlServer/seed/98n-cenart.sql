@@ -1,4 +1,4 @@
--- Seed of issue 23's article prices and calculation groups (h51).
+-- Seed of the article prices and calculation groups.
 
 -- A client's groups for calculation (a-presm_grupi, BazaPresmGrupi; printed by
 -- a-pregl_presm_grupi): one row per client and group number.

@@ -1,4 +1,4 @@
--- The crossed sales' division filters (issue 19, VkrstTests): buyer 000053 is of buyer division
+-- The crossed sales' division filters (VkrstTests): buyer 000053 is of buyer division
 -- (Kdrugo1) 945; unit 53 sold it 2 l of juice 002001 at 40 and buyer 000001 (no division) 1 kg of
 -- sugar 001002 at 60 on 2023-06-15 (type 110); the unit and the year keep them out of other rows.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)

@@ -1,4 +1,4 @@
--- Issue 23: customer cards and loyalty (helper 54, KartKorTests). Own codes only: unit 55, client
+-- Customer cards and loyalty (KartKorTests). Own codes only: unit 55, client
 -- 550001, card holders 550000xx; dates in 2024.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (55, 'Kartici korisnici', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server: seed of the projects' reports, objects and the cleaning / processing records
--- (issue 23, ProektiTests): unit 56 (Proekti) holds the documents these tests add.
+-- (ProektiTests): unit 56 (Proekti) holds the documents these tests add.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (56, 'Proekti', 'M', 'M', 'N', 'N', 'Skopje');
 

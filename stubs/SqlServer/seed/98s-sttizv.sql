@@ -1,4 +1,4 @@
--- Sales-to-trade reports of MeniDod50 (h56): unit 57's sales for a-SalesToTrade, a-sttc
+-- Sales-to-trade reports of MeniDod50: unit 57's sales for a-SalesToTrade, a-sttc
 -- (sp_ProdPoMesArtHier) and a-sttkupbrend (sp_ProdazbaPoPodelbi). Two articles in one category
 -- tree (5731 > 5721 > 5711 and 5712): 057001 (chocolate, 0.1 kg, 10 a carton, 5 cartons a
 -- pallet) sold to 057001 of trade channel 571 and 057002 (sweets, 5712) to 057002 of channel

@@ -1,4 +1,4 @@
--- Seed of issue 23's price tables and comparisons (h57): unit 58, its articles 580001 and 580002 and
+-- Seed of the price tables and comparisons: unit 58, its articles 580001 and 580002 and
 -- its supplier 580001, which no other seed uses.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (58, 'Magacin 58', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Seed of the labels (issues 22 and 23): unit 59 "Prodavnica 59" with electronic shelf labels
+-- Seed of the labels: unit 59 "Prodavnica 59" with electronic shelf labels
 -- (a-vnes-labeli, a-zal-elek-labeli, a-razl-elek-labeli) on the existing articles: orange juice
 -- 002001 carries label 5901; the receipt 20/1 of 12 l of it (10.5.2024; its labels: a-pec_lab_prdok2)
 -- and its price change 902/1 (12.5.2024) from 90 to 95.

@@ -1,4 +1,4 @@
--- Document operations and record screens of unit 60 (issues 19 and 23, DokObrTests).
+-- Document operations and record screens of unit 60 (DokObrTests).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (60, 'Edinica 60', 'G', 'M', 'N', 'N', 'Skopje');
 -- Shop layouts 60 and 61 and their units 60 and 61 (a-layout, a-layoutunit), and the units each layout holds

@@ -1,4 +1,4 @@
--- Stand-in seed for the finance processing of issue 20 (FinObrTests), all in unit 61.
+-- Stand-in seed for the finance processing (FinObrTests), all in unit 61.
 -- The average purchase price of a group of units (ObrFinRazl in mode G, a-upr-grupa: Konfig
 -- moze_grp_pros D lets the screen stay open; SP_NajdiFinRazl_Grupa): group PROS61 holds unit 61,
 -- which received 10 kg of 001002 at 40 and 10 at 60 in March 2024 and sent out 10 at 40, so at the

@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server, seed part: the register's files, the scanner's order prints and its
--- count sheets (issues 19 and 20), in unit 62 of their own, with days of 2027.
+-- count sheets, in unit 62 of their own, with days of 2027.
 
 -- Market 62 is unit 62 (a-raskn posts a register's file of market 62 into its documents 100/101).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, Sifra_Mark)

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server, seed part: the exports through bcp (issues 19 and 20: a-export,
+-- Stand-in for SQL Server, seed part: the exports through bcp (a-export,
 -- a-matkonobj, a-konscanpal), in unit 65 of its own.
 
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)

@@ -1,4 +1,4 @@
--- Stand-in seed for the automatic accounting of issue 20 (AvtKontTests, obrKniz, a-azurdok with
+-- Stand-in seed for the automatic accounting (AvtKontTests, obrKniz, a-azurdok with
 -- Konfig daliavtkont D), all in unit 66.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (66, 'Avtomatsko kontiranje', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Seed of a-sm-cenartprod, an article's sales price lists (h66).
+-- Seed of a-sm-cenartprod, an article's sales price lists.
 
 -- An article's sales price lists (BazaTenokSMCenArtProd): price and validity, regular (R) or
 -- promotional (A, of a group list SmCenArtProdGrupenID); and each list's prices per unit group.

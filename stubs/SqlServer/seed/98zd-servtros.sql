@@ -1,4 +1,4 @@
--- Seed of the service orders' consumption report (h67, a-potr-servis): unit 68's order 68/1
+-- Seed of the service orders' consumption report (a-potr-servis): unit 68's order 68/1
 -- (10.5.2024, client 000001, car 002001) with its parts as a requisition (type 50) linked to it
 -- (DokRabNal): 3 pieces of sugar 001002 sold at 60, at a stored cost of 45.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)

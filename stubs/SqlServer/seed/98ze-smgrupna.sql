@@ -1,5 +1,5 @@
 -- Seed of a-sm-cenartprod's group change of sales prices, its tabular screen and the supplier's
--- terms of an article (h1), all of unit 69.
+-- terms of an article, all of unit 69.
 
 -- Unit 69; layout 69 with its one unit (shelf 69) holding articles 690001 and 690002.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)

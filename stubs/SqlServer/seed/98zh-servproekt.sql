@@ -1,4 +1,4 @@
--- Seed of unit 72 (h4): the service orders' consumption by article (a-potr-servis "po artikli",
+-- Seed of unit 72: the service orders' consumption by article (a-potr-servis "po artikli",
 -- sp_Specif_RabNal_Servis_Tros) and the projects' review by article (a-preglproekti, sp_proekt_pregl_art).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (72, 'Servis 72', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Stand-in seed of the production and finance procedures (helper h7, ProizFinProcTests), all in
+-- Stand-in seed of the production and finance procedures (ProizFinProcTests), all in
 -- unit 75: currency calculation 75/132/1 of March 2027 (its material document not yet posted) with
 -- the supplier's invoice 75/802/1 stored with it (ANFINDOK Broj_Kalk 1, Sifra_DokDK 132), which
 -- sp_PodigniAnFinDokDevKalk gives back when a-devkalk reopens the calculation.

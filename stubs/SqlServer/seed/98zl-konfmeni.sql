@@ -1,4 +1,4 @@
--- Stand-in seed of the menu changes (helper h31, MeniKonfTests): each submenu that MeniDef.vb
+-- Stand-in seed of the menu changes (MeniKonfTests): each submenu that MeniDef.vb
 -- defines and that no built-in menu, tile box or toolbar holds is put, as its "header+" option,
 -- under the built-in top menu of its area (MeniParam.ZemiOdKonfig applies the rows at login through
 -- MeniDef.DodajOdzemiMoznost, in the order stored; linijapred D puts a separator before the option).

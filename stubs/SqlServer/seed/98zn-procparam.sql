@@ -1,4 +1,4 @@
--- The procedures that now honour what the screens send (issue 32 part 2, ProcParamTests), unit 77:
+-- The procedures that now honour what the screens send (ProcParamTests), unit 77:
 -- group of units G77 (its one member 77, one price list for all: a-cengrorg1 takes it) and group
 -- of sales reps G77 (rep 71).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)

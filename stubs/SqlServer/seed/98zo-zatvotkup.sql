@@ -1,4 +1,4 @@
--- Stand-in seed of issue 32's journals and milk intake (ZatvOtkupTests, ProdazbaTests).
+-- Stand-in seed of the journals and milk intake (ZatvOtkupTests, ProdazbaTests).
 -- Journal 10/78 of June does not balance (a credit of 100 on account 7878 with no debit), so
 -- a-zatvnal leaves it open and names it.
 INSERT INTO Anal (Kto_Anal, ImeAnal, Kto_Sint) VALUES ('7878', 'Prihodi 78', '787');

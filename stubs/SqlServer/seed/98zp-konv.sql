@@ -1,4 +1,4 @@
--- Stand-in seed of the date round trips (issue 34, KonvEkraniTests), in unit 79: buyer 790001 owes
+-- Stand-in seed of the date round trips (KonvEkraniTests), in unit 79: buyer 790001 owes
 -- invoice F-100 (79/10/1) of 1 December 2026 and is owed receipt P-101 (79/20/1) of 14 December;
 -- a-komp_sost proposes to offset the two.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)

@@ -1,4 +1,4 @@
--- Seed of ProcStandInTests (issue 32, the procedures the stand-in had no file for): client 000080
+-- Seed of ProcStandInTests (the procedures the stand-in had no file for): client 000080
 -- with its tax and registration numbers (a-komint refuses another client with either:
 -- sp_ProvKupIstDanocen, sp_ProvKupIstMatBr); unit 80's order 80/55/1, taken whole into invoice
 -- 80/10/1 (its item links the order, Stavr.NarID; the realisation row StaNaracReal marks the item

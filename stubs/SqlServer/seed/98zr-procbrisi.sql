@@ -1,4 +1,4 @@
--- Deletes and changes of tables whose save the stand-in had (issue 32), unit 81: one code of each
+-- Deletes and changes of tables whose save the stand-in had, unit 81: one code of each
 -- code table that ProcBrisiTests deletes in its screen (operation 82, sub-operation 81/1 of operation 81,
 -- process 81, layout 81 and layout unit 81, journal 81/1 of journal type 81), client 810002 given
 -- to salesman 81 (a-komint deletes it, a-komintpat then lists none), the automatic accounting rules

@@ -1,4 +1,4 @@
--- Stand-in seed of the consignment procedures (helper h32c, ProcSifrTests), all in unit 82:
+-- Stand-in seed of the consignment procedures (ProcSifrTests), all in unit 82:
 -- consignment documents in a currency (a-konsdok, MaskKonsDok / BazaKonsDok) of type 820, a receipt
 -- into consignment (Dev D, Sifra_Za 2, TipDok 1, Vl_Izl V, as the screen takes them), from supplier
 -- 820001 on account 2200.

@@ -1,4 +1,4 @@
--- Stand-in seed of the write procedures of issue 32 (helper h32d, ProcZapisTests), all in unit 83:
+-- Stand-in seed of the write procedures (ProcZapisTests), all in unit 83:
 -- client 830001, articles 830001 and 830002 (a sales price list of 830002 is made by the test),
 -- the client's pro-forma 83/10/1 of 2 x 830001 at 50, and its loyalty card holder 83000001
 -- (type 0008).

@@ -1,4 +1,4 @@
--- The item card at sales prices (issue 32 part 2, ProcKartTests), unit 84: article 840001 (VAT
+-- The item card at sales prices (ProcKartTests), unit 84: article 840001 (VAT
 -- 18 %, bought at 40, sold at 100) received twice, 10 pieces on 5.10.2026 and 5 on 10.11.2026.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (84, 'Proc 84', 'G', 'M', 'N', 'N', 'Skopje');

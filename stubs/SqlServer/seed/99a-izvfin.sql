@@ -1,4 +1,4 @@
--- Stand-in seed for the finance reports' other choices of issue 39 (IzvFinOpcTests): unit 86 with
+-- Stand-in seed for the finance reports' other choices (IzvFinOpcTests): unit 86 with
 -- buyer 008601 (Kupuvac 86) and supplier 008602 (Dobavuvac 86), documents in euros (kurs 61.50)
 -- in journal 10/86, split over divisions 86 and 87:
 --   F-8600 of 1.10.2026, 123 (2 EUR), division 86: before the period the tests ask from 1.11.;

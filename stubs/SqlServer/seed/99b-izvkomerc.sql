@@ -1,4 +1,4 @@
--- Commercial reports of issue 39 (part izvkomerc): unit 87 'Komercijala 87' with documents of
+-- Commercial reports: unit 87 'Komercijala 87' with documents of
 -- September 2027, so no other area's report sees them. Salesmen 87 and 88 form group G87; client
 -- 008701 is in client division 1 code 87, 008702 and 008703 in none.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)

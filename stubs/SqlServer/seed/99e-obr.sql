@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: seed of the processing screens (issue 40, part obr: ObrOpcTests) in unit 90
+-- Stand-in for SQL Server: seed of the processing screens (ObrOpcTests) in unit 90
 -- (seed/90-proizvodstvo.sql's Pogon leb, whose documents are of 2025) from September 2027 on, with its
 -- own articles 9000xx and clients 0090xx.
 

@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server, the helper procedures of the processing, transfer and printing screens
--- (issue 40, second half; UnvOpcTests): unit 91 and its rows. The unit gives quantity discounts on
+-- (UnvOpcTests): unit 91 and its rows. The unit gives quantity discounts on
 -- its invoices (Rabati3 3, KolicUslRabat A; the ranges of seed 98g-akcii.sql).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, Rabati3, KolicUslRabat)
 VALUES (91, 'Edinica 91', 'G', 'M', 'N', 'N', 'Skopje', '3', 'A');

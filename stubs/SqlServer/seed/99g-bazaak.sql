@@ -1,4 +1,4 @@
--- Stand-in seed of issue 42's first half (record screens Baza*/Mask* A..K), unit 92 and its codes.
+-- Stand-in seed of the record screens Baza*/Mask* A..K, unit 92 and its codes.
 
 -- a-avtkont shows a rule's amount as the code typed in its grid ('9 fin-iznos' shows 9): unit 92's
 -- group KNIZ92 posts the service invoices (type 660, document group USLUGA66) as unit 66's group

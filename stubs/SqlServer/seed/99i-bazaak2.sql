@@ -1,4 +1,4 @@
--- Stand-in seed of issue 42's record screens, second part of the first half (bazaak2): unit 94's
+-- Stand-in seed of record screens: unit 94's
 -- codes (clients 0094xx, articles 94xxxx, types and groups 94x).
 
 -- Unit 94 (seed/94-menadzment.sql) works with subgroup 940001 (group 94) and its client 009401 of

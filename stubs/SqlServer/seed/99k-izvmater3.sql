@@ -1,4 +1,4 @@
--- Rows only the report screens' tests of part izvmater3 need (IzvMater3OpcTests): unit 97, May 2029,
+-- Rows only the report screens' tests need (IzvMater3OpcTests): unit 97, May 2029,
 -- which no other part uses; clients 0097xx, articles 97xxxx, documents and orders numbered 97xx.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (97, 'Magacin 97', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Report procedures of part izvcd (issue 39): unit 99 'Izvestai 99' with suppliers 009901 and 009902,
+-- Report procedures: unit 99 'Izvestai 99' with suppliers 009901 and 009902,
 -- buyer 009903 and articles 990001 (supplier 009901, subgroup 990001) and 990002, 990003 (supplier
 -- 009902, subgroups 990001 and 990002), sold in October 2027 and in October 2026 (the year before, for
 -- a-prod_po_dob's comparison with the previous database).

@@ -1,5 +1,5 @@
 -- Stand-in for SQL Server, the helper procedures the document screens call behind Konfig switches
--- (issue 40, Unv*.vb helpers; Unv2OpcTests): unit 76 and its rows.
+-- (Unv*.vb; Unv2OpcTests): unit 76 and its rows.
 -- The unit gives three discounts on its documents (Rabati3 3), none of them by quantity ranges.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, Rabati3)
 VALUES (76, 'Edinica 76', 'G', 'M', 'N', 'N', 'Skopje', '3');

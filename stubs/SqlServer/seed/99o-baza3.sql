@@ -1,4 +1,4 @@
--- Stand-in seed of issue 42's record screens, third pass (unit 78).
+-- Stand-in seed of record screens (unit 78).
 -- Journal 78/1 (FinansiiTests, Konfig finizvsys D): the rent of 500 on account 4780, spread by the
 -- financial keys 781 (300) and 782 (200), then its payment from account 1078.
 INSERT INTO TipNal (Sifra_Nal, ImeNal, Knizi, SvojNal) VALUES (78, 'Nalog 78', 'D', 'N');

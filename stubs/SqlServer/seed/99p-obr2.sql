@@ -1,5 +1,5 @@
--- Stand-in for SQL Server: seed of the processing and printing screens of part obr2 (issue 40,
--- Obr2OpcTests) in unit 51 (seed/98m-stt.sql's Magacin 51), from May 2028 on, with its own clients
+-- Stand-in for SQL Server: seed of the processing and printing screens
+-- (Obr2OpcTests) in unit 51 (seed/98m-stt.sql's Magacin 51), from May 2028 on, with its own clients
 -- 0051xx and articles 51xxxx.
 
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, KojaCena, Ziro, Banka) VALUES

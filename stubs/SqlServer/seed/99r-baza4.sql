@@ -1,4 +1,4 @@
--- Stand-in seed of issue 42's record screens, fourth pass (unit 46).
+-- Stand-in seed of record screens (unit 46).
 -- Unit 46 keeps lots by row (OrgEd.LotoviIma D; ProizvodstvoTests: a requisition with Konfig
 -- PredlLotZaLokacVoTreb proposes the last lot received): flour 460001, kept at location R46, came in
 -- with receipt 46/20/4601 of 2026-12-01 in lot L46-1 (30) and with receipt 46/20/4602 of

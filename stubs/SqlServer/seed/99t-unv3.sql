@@ -1,5 +1,5 @@
--- Stand-in for SQL Server, the helper procedures (Unv*.vb) behind the screens' Konfig switches, round 4
--- (issue 40; Unv3OpcTests): unit 45 and its rows.
+-- Stand-in for SQL Server, the helper procedures (Unv*.vb) behind the screens' Konfig switches
+-- (Unv3OpcTests): unit 45 and its rows.
 -- The unit keeps its purchase prices by FIFO (NabFifo D).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, NabFifo)
 VALUES (45, 'Edinica 45', 'G', 'M', 'N', 'N', 'Skopje', 'D');

@@ -1,4 +1,4 @@
--- Rows only the report screens' tests of part izv4 need (IzvMater4OpcTests): unit 3, March 2030,
+-- Rows only the report screens' tests need (IzvMater4OpcTests): unit 3, March 2030,
 -- which no other part uses; client 000301, articles 30000x, documents numbered 300xx.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (3, 'Magacin 3', 'G', 'M', 'N', 'N', 'Skopje');

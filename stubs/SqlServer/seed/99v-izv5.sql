@@ -1,5 +1,5 @@
--- Stand-in seed of issue 39's prints and document views, fifth pass of the material reports (izv5,
--- unit 4; IzvMater5OpcTests).
+-- Stand-in seed of the material reports' prints and document views (unit 4;
+-- IzvMater5OpcTests).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (4, 'Konfekcija 4', 'G', 'M', 'N', 'N', 'Ohrid');
 -- Van 404001 (a-vozila, confirm and print: the statement of conformity, sp_PecatiIzjava): its chassis

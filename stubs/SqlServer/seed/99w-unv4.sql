@@ -1,5 +1,5 @@
--- Stand-in for SQL Server, the helper procedures (Unv*.vb) behind the screens' Konfig switches, round 5
--- (issue 40; Unv4OpcTests): unit 5 and its rows.
+-- Stand-in for SQL Server, the helper procedures (Unv*.vb) behind the screens' Konfig switches
+-- (Unv4OpcTests): unit 5 and its rows.
 -- Unit 5 takes the planned prices into its documents (OrgEd.Vleci_PlanskaC D) and belongs to group
 -- GR05, whose planned price of 050001 is 64.50 without VAT from 2024 (an older one of 2023 at 60).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad, Vleci_PlanskaC)

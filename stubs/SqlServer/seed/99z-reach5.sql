@@ -1,5 +1,5 @@
--- Stand-in for SQL Server, the procedures an audit found reached (issues 40 and 42, part reach5;
--- Unv4OpcTests): unit 10 and its rows.
+-- Stand-in for SQL Server, the procedures an audit found reached
+-- (Unv4OpcTests): unit 10 and its rows.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (10, 'Edinica 10', 'G', 'M', 'N', 'N', 'Skopje');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Danocen, Aktiven) VALUES

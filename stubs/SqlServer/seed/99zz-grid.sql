@@ -1,4 +1,4 @@
--- Stand-in seed of issue 50's reopened currency calculation (GridEscTests), all in unit 11:
+-- Stand-in seed of the reopened currency calculation (GridEscTests), all in unit 11:
 -- calculation 11/132/1 of April 2027 with the supplier's invoice 11/802/1 on its tab "m-devusl"
 -- (TipDevKalk U, 100 EUR at 61.5) and the customs document 11/802/2 on its tab "m-cardok"
 -- (TipDevKalk C) with its cost lines Carina 800 and Spedicija 200 (DevCar, sp_PodigniDevCar).

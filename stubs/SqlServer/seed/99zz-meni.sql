@@ -1,4 +1,4 @@
--- Stand-in seed of issue 50 (MeniLevoTests): the codes that reach MeniAkt only from the left menus
+-- Stand-in seed of MeniLevoTests: the codes that reach MeniAkt only from the left menus
 -- of screens (MeniAktSite.Akt.vb, "Codes that reach MeniAkt from the left menus ..."), which the
 -- seeded operator sees in the left panel (no KonfMeniUser row: Zemi.MeniOznPC stays empty and
 -- MeniLevoPrik runs) and here in the menus too. Each code whose host screen a menu code opens is

@@ -1,5 +1,5 @@
--- Stand-in for SQL Server: seed of the extra options on F11 and the journal's Tab (issues 47, 50:
--- ObrDodOpcTests) in unit 12, with seed/99e-obr.sql's tea 900001 (retail 45) and honey 900002 (220).
+-- Stand-in for SQL Server: seed of the extra options on F11 and the journal's Tab
+-- (ObrDodOpcTests) in unit 12, with seed/99e-obr.sql's tea 900001 (retail 45) and honey 900002 (220).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (12, 'Magacin Popis', 'G', 'M', 'N', 'N', 'Skopje');
 

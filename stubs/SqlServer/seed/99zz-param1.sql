@@ -1,4 +1,4 @@
--- Stand-in seed: the report options that take effect (issue 53, part param1): unit 16 'Parametri 16'
+-- Stand-in seed: the report options that take effect: unit 16 'Parametri 16'
 -- and its invoices of May 2030, which no other area's report sees. Salesmen 16 and 17; buyer 001601
 -- (town G16, type T16, objects 1 and 2) and 001602 (town G17, whose present salesman is 16); articles
 -- of brand 16: 001601 'Zeta 16' (2 brand units, 0.5 kg a piece) and 001602 'Alfa 16' (3, 1.5 kg).

@@ -1,4 +1,4 @@
--- Report options of issue 53 (ParamOpc10Tests), unit 26: articles 260001 of brand 2601 (in the
+-- Report options (ParamOpc10Tests), unit 26: articles 260001 of brand 2601 (in the
 -- collective brand 26) and 260002 of brand 2602, received on 5.1.2031.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (26, 'Magacin 26', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Seed of the stand-in SQL Server (issue 53, part param11): unit 28's rows for the report options
+-- Seed of the stand-in SQL Server: unit 28's rows for the report options
 -- tests (ParamOpc11Tests).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (28, 'Parametri 28', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Seed of the stand-in SQL Server (issue 53, part param12): unit 29's rows for the report options
+-- Seed of the stand-in SQL Server: unit 29's rows for the report options
 -- tests (ParamOpc12Tests), all of July 2031.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (29, 'Parametri 29', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Seed of the stand-in SQL Server (issue 53, part param13): unit 30's rows for the report options
+-- Seed of the stand-in SQL Server: unit 30's rows for the report options
 -- tests (ParamOpc13Tests).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (30, 'Parametri 30', 'G', 'M', 'N', 'N', 'Skopje');

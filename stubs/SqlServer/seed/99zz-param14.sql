@@ -1,4 +1,4 @@
--- Seed of the stand-in SQL Server (issue 53, part param14): unit 31's rows for the report options
+-- Seed of the stand-in SQL Server: unit 31's rows for the report options
 -- tests (ParamOpc14Tests).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (31, 'Parametri 31', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Seed of the stand-in SQL Server (issue 53, part param15): unit 32's rows for the report options
+-- Seed of the stand-in SQL Server: unit 32's rows for the report options
 -- tests (ParamOpc15Tests).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (32, 'Parametri 32', 'G', 'M', 'N', 'N', 'Skopje');

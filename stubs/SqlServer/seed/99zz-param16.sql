@@ -1,4 +1,4 @@
--- Stand-in seed: the report options that take effect (issue 53, part param16): unit 33 'Parametri 33'
+-- Stand-in seed: the report options that take effect: unit 33 'Parametri 33'
 -- and its invoices of March 2033, which no other area's report sees. Articles 033001 (mark Drugo1 33),
 -- 033002 (brand 33) and 033003 (location L33, made of one 033001 and one 033002); buyers 003301
 -- (client mark KDrugo1 33) and 003302 (town G33).

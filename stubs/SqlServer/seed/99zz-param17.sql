@@ -1,4 +1,4 @@
--- Stand-in seed: the report options that take effect (issue 53, part param17): unit 34 'Parametri 34'
+-- Stand-in seed: the report options that take effect: unit 34 'Parametri 34'
 -- and its documents of August and September 2029, which no other area's report sees. Salesmen 34
 -- and 340. Buyers: 003401 (town G34, region R34, type T34, kind 834, level 34, division 1 34, its
 -- present salesman 340), 003402 (town G341, region R341, salesman 340, not active) and 003403 (town

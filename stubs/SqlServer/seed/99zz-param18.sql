@@ -1,4 +1,4 @@
--- Report options of issue 53 (ParamOpc18Tests), unit 35 'Kartica 35' (unit group GR35): article
+-- Report options (ParamOpc18Tests), unit 35 'Kartica 35' (unit group GR35): article
 -- 035001 'Kartica 35' (tariff 18 %, planned price 118 with tax from 1.1.2032 for GR35) and its
 -- documents of 2032, booked in journals 35/1 of 15.3.2032 and 35/2 of 15.4.2032 (a-kartart's journal
 -- dates): receipt 35/20/1 of 1.3, 10 at 50, control number 35A (journal 35/1); invoice 35/10/1 of 10.3 to 003501 object 1,

@@ -1,4 +1,4 @@
--- Report options of issue 53 (ParamOpc19Tests), unit 36 'Komerc 36' (a-stt_pokomerc): client 003601,
+-- Report options (SttPoKomercTests), unit 36 'Komerc 36' (a-stt_pokomerc): client 003601,
 -- whose present salesman is 37, takes invoice 36/10/1 of 10.3.2033 by salesman 36: 2 of 036001
 -- (division 1 number 36, brand 36 of brand group 36) at 10 and 3 of 036002 (brand 37, no group) at 10.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)

@@ -1,4 +1,4 @@
--- Stand-in seed: the report options that take effect (issue 53, part param20): unit 39 'Parametri 39'
+-- Stand-in seed: the report options that take effect: unit 39 'Parametri 39'
 -- and its invoices of March 2029, which no other area's report sees. Buyers 003901 (division 1 34,
 -- level 34, region R34) and 003902 (region R341), the lookups of seed/99zz-param17.sql; plastic
 -- crate 039001 (0.5 kg a piece), 4 on invoice 39/10/1 to 003901 and 6 on 39/10/2 to 003902, at 10.

@@ -1,5 +1,5 @@
--- Seed of the stand-in SQL Server (issue 53, part param21): unit 40's rows for the report options
--- tests (ParamOpc21Tests). Buyer 004001 (5 %) has the invoice F-4001 (1180 with 180 VAT, March 2040)
+-- Seed of the stand-in SQL Server: unit 40's rows for the report options
+-- tests (FinOdobrenijaTests). Buyer 004001 (5 %) has the invoice F-4001 (1180 with 180 VAT, March 2040)
 -- on account 1200, not paid.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (40, 'Parametri 40', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Stand-in for SQL Server, seed of issue 53 (ParamOpc3Tests): what the save and delete procedures
+-- Stand-in for SQL Server, seed of ZiroSmetkiTests: what the save and delete procedures
 -- need to take the parameters they are sent.
 -- SP_BrisiMatic's view when the caller sends no @Tabela: BazaKBanki (a-kbanki) deletes a client's
 -- account by @Sifra_kup and @RbrBan, so its Kluc is the two joined.

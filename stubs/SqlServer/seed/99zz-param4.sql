@@ -1,4 +1,4 @@
--- Report options of issue 53 (sp_Prod_PoOE, a-toplistaorg's groupings): unit 20 sold in October 2027
+-- Report options (sp_Prod_PoOE, a-toplistaorg's groupings): unit 20 sold in October 2027
 -- flour on invoice 20/10/1 (10 at 50, buyer 020001, salesman 201 of group G20, carrier 000001) and
 -- on invoice 20/10/2 (4 at 50, buyer 020002, salesman 202, carrier 000002).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg) VALUES (20, 'Edinica 20');

@@ -1,4 +1,4 @@
--- Stand-in seed: the report options that take effect (issue 53, part param5): unit 21 'Parametri 21'
+-- Stand-in seed: the report options that take effect: unit 21 'Parametri 21'
 -- and its invoices of March 2031. Articles 002101 'Materijal 21' (M) and 002102 'Usluga 21' (U).
 -- Invoices (type 10): 21/10/1 to 001601 by salesman 16, keyed by operator 21 on 10.3, 1 of 002101
 -- and 2 of 002102 at 10; 21/10/2 to no client, by no salesman, of level 97, in journal

@@ -1,4 +1,4 @@
--- Stand-in seed: the report options that take effect (issue 53, part param6): unit 22 'Parametri 22'
+-- Stand-in seed: the report options that take effect: unit 22 'Parametri 22'
 -- and its packaging of June 2030, which no other area's report sees. Packaging 002201 'Zeta amb 22'
 -- and 002202 'Alfa amb 22' (the names in the other order than the codes); invoice 22/10/1 to buyer
 -- 000001 by carrier 000001: 3 of 002201 and 5 of 002202.

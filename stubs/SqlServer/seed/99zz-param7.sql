@@ -1,4 +1,4 @@
--- Seed of the stand-in SQL Server (issue 53, part param7): unit 23's rows for the report options
+-- Seed of the stand-in SQL Server: unit 23's rows for the report options
 -- tests (ParamOpc7Tests).
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (23, 'Parametri 23', 'G', 'M', 'N', 'N', 'Skopje');

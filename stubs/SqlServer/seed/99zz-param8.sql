@@ -1,4 +1,4 @@
--- param8 (unit 24): rows the tests of issue 53's procedures (ParamOpc8Tests) read.
+-- Unit 24: rows the tests of the report procedures (ParamOpc8Tests) read.
 -- a-pregl-abarpak: two cartons with barcodes, 240001 of division 71 and article mark Drugo1 945,
 -- 240002 of division 72 without marks.
 -- 240001 is packed in crates 950009 (a-zbpr_amboe's full packaging).

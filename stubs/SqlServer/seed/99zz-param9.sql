@@ -1,4 +1,4 @@
--- Report options of issue 53 (ParamOpc9Tests), unit 25's share: two articles with packaging
+-- Report options (ParamOpc9Tests), unit 25's share: two articles with packaging
 -- (a-proizv_spec_pak): 250001 of brand 25 (in brand group 25) with article mark Drugo1 25, and
 -- 250002 of brand 26 (no group) with Drugo7 25.
 INSERT INTO DrgPodel1 (Sifra_Drg1, Ime_drg1) VALUES ('25', 'Brendovi 25');

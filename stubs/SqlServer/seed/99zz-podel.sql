@@ -1,4 +1,4 @@
--- Stand-in for SQL Server, issue 49 (PodelNarTests): unit 14 and its rows.
+-- Stand-in for SQL Server, PodelNarTests: unit 14 and its rows.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (14, 'Edinica 14', 'G', 'M', 'N', 'N', 'Skopje');
 -- An order's delivery assignment (SP_Postavi_Nalog_Ispor; SP_PodigniNaracki reads it back): the

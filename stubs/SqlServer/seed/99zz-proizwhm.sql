@@ -1,4 +1,4 @@
--- Stand-in seed of issues 51 and 52 (production receipts and phases, warehouse expiry, pallets and
+-- Stand-in seed of the production receipts and phases, warehouse expiry, pallets and
 -- status), unit 17 "Proizvodstvo 17".
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (17, 'Proizvodstvo 17', 'G', 'M', 'N', 'N', 'Skopje');

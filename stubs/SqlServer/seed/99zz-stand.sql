@@ -1,4 +1,4 @@
--- Stand-in for SQL Server, seed of issue 48 (StandInVrednostiTests): unit 13 and its clients' balances
+-- Stand-in for SQL Server, seed of StandInVrednostiTests: unit 13 and its clients' balances
 -- beyond a small money value, and how far ahead a typed date may go.
 INSERT INTO OrgEd (Sifra_OE, ImeOrg, GolMal, SMatFin, CeniSoDanok, DanDokMaska, OrgGrad)
 VALUES (13, 'Edinica 13', 'G', 'M', 'N', 'N', 'Skopje');

@@ -1,4 +1,4 @@
--- Issue 64 (Ceni64Tests): unit 642 and its group of units G642 (a plant), a recipe priced three ways.
+-- FakturiCeniTests: unit 642 and its group of units G642 (a plant), a recipe priced three ways.
 -- Cake 642001 is made by recipe R64 of 2 kg of cream 642002 (5 % tax) and 1 of box 642003 (18 %).
 -- Planned prices of G642 from 1.1.2026: the cream's 63 stored with tax (DanCena 'D': 60 without),
 -- the box's 20 without (23.60 with). Unit 642 received the cream at 40 (10 kg) and at 44 (10 kg):

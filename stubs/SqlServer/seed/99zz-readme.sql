@@ -1,4 +1,4 @@
--- Stand-in for SQL Server: seed of readme59 (issue 59). sp_Konfig with an empty field name: SQL
+-- Stand-in for SQL Server: seed of the README's examples. sp_Konfig with an empty field name: SQL
 -- Server refuses a column named by an empty name with its error 1038; inserting here raises it
 -- (SQLite raises errors only in triggers, as sp_password_Odbieno does).
 CREATE TABLE sp_Konfig_Odbieno (Pole NVARCHAR(128));

@@ -1,4 +1,4 @@
--- Issues 58 and 64: the invoices (10), the register's bills (100) and returns (101) that a-azurdok
+-- The invoices (10), the register's bills (100) and returns (101) that a-azurdok
 -- posts take the buyers' account, as the client documents 801 do (obrKniz: a type without an
 -- account stops the posting with "Nedefktozatd"). KoeKto also lists the accounts a document of the
 -- type may carry (MaskDokr's check on saving): the foreign buyers' 1210 too, which unit 77's
