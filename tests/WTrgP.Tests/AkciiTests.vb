@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Promotions and their reviews, packaging reports, vehicles, projects and routes (issue 23, seed
+''' Promotions and their reviews, packaging reports, vehicles, projects and routes (seed
 ''' 98g-akcii.sql: unit 43's promotion sales of July 2027 in package 004309 of promotion AK43).
 ''' </summary>
 <Collection("WTrgP")>

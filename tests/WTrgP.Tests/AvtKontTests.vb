@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The automatic accounting of issue 20 (a-azurdok, obrKniz) against the SQL Server stand-in (seed
+''' The automatic accounting (a-azurdok, obrKniz) against the SQL Server stand-in (seed
 ''' 98zb-avtkont.sql, unit 66): the screen's fields typed as a user does, its own button pressed, the
 ''' journal entries read back from the stand-in's database, and the program's own message for a
 ''' harmless mistake.

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The exports through SQL Server's bcp (issues 19 and 20), in unit 65 (seed/98za-bcp.sql): the
+''' The exports through SQL Server's bcp, in unit 65 (seed/98za-bcp.sql): the
 ''' program's Shell("bcp ...") reaches the stand-in bcp (stubs/Bcp) through a launcher on PATH in
 ''' the test's own folder; the site's batch files (wvoapt.bat) are not there.
 ''' </summary>
@@ -130,7 +130,7 @@ Public Class BcpTests
     Public Sub KonsolidacijataGiPisuvaZalihiteNaEdinicataZaSkenerot()
         Dim Tekst As String = ""
         ' The installation's c:\Scanpal: this Mono takes it as the folder c:/Scanpal of the working
-        ' folder (backslashes as folders, case kept), the C:/Scanpal/ that ships beside the exe (issue 65).
+        ' folder (backslashes as folders, case kept), the C:/Scanpal/ that ships beside the exe.
         VoEkran(Of WTrgP.ObrKonScanpal)("a-konscanpal",
             Sub(o)
                 SqlStandIn.Kontrola(o, "txtSifOE").Text = "65"

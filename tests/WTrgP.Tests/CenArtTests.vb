@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 23: the clients' groups for calculation (MeniDod81/86). Each job opens from its menu code,
+''' The clients' groups for calculation (MeniDod81/86). Each job opens from its menu code,
 ''' works on the stand-in's stored rows (seed/98n-cenart.sql) and is checked against what reached
 ''' the stand-in.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 23: price tables and comparisons (MeniDod86, MeniDod20, MeniDod2). Each job opens from its
+''' Price tables and comparisons (MeniDod86, MeniDod20, MeniDod2). Each job opens from its
 ''' menu code, works on the stand-in's stored rows of unit 58 (seed/98t-censpor.sql) and is checked
 ''' against what reached the stand-in.
 ''' </summary>

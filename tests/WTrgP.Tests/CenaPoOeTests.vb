@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 58.1: a price change holds for the unit it was made in; the readers of a unit's current
+''' A price change holds for the unit it was made in; the readers of a unit's current
 ''' price give that unit's price (its newest change, else the article's own price).
 ''' </summary>
 <Collection("WTrgP")>

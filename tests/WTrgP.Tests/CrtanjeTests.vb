@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issues 57 and 59: what WTrgP draws under Mono, read back from the controls' own painting
+''' What WTrgP draws under Mono, read back from the controls' own painting
 ''' (DrawToBitmap): the report grid's rows, the left panel's entries, the screens' buttons.
 ''' </summary>
 <Collection("WTrgP")>

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Document operations and record screens of issues 19 and 23 on unit 60 (seed/98v-dokobr.sql): the
+''' Document operations and record screens on unit 60 (seed/98v-dokobr.sql): the
 ''' reversal of a stored receipt (a-storno), a shop layout's units (a-layoutelem), the cost centres
 ''' of the cost updates (a-konfazurtros), the groups of brands (a-drgpodel1), the trade book's list
 ''' (a-matpreg_trg_kniga) and the shortened order entry (a-nar-skr, a-nar-skrM).

@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The finance reports of issues 20/23 from their menu codes against the SQL Server stand-in (seed
+''' The finance reports from their menu codes against the SQL Server stand-in (seed
 ''' 30-finansii.sql and 98i-finizv.sql): filters typed as a user does, Prikazi pressed, the rows of
 ''' the report window read, and one harmless mistake per job answered by the program's own message.
 ''' </summary>

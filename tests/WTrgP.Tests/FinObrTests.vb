@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The finance processing of issue 20 from its menu codes against the SQL Server stand-in (seed
+''' The finance processing from its menu codes against the SQL Server stand-in (seed
 ''' 98w-finobr.sql, unit 61): the screen's fields typed as a user does, its own buttons pressed, the
 ''' result read back from the reopened record and the stand-in's log, and one harmless mistake per
 ''' job answered by the program's own message.

@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 47: Escape on a report's grid ("Ekran") closes the grid and leaves WTrgP running;
-''' issue 50: a-devkalk's tabs each show their own page after a calculation is reopened.
+''' Escape on a report's grid ("Ekran") closes the grid and leaves WTrgP running;
+''' a-devkalk's tabs each show their own page after a calculation is reopened.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class GridEscTests

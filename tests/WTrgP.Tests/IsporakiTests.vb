@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Deliveries and collective invoices (issue 23, seed 95-isporaki.sql): carriers put on the
+''' Deliveries and collective invoices (seed 95-isporaki.sql): carriers put on the
 ''' delivery notes of unit 95, collective invoices formed from them, reviewed and taken apart.
 ''' </summary>
 <Collection("WTrgP")>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that ended in error 2812 (issue 39, part izvcd), chosen as a user does: the option,
+''' Report options that ended in error 2812, chosen as a user does: the option,
 ''' then Ekran (the rows in a grid) or Preview (the viewer). The rows are seed/99m-izvcd.sql's: unit 99's
 ''' sales of October 2027 and of October 2026.
 ''' </summary>

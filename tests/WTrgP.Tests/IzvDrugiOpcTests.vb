@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The other report screens (issue 39): the options, groupings and outputs of a menu code's report
+''' The other report screens: the options, groupings and outputs of a menu code's report
 ''' that called a procedure the stand-in lacked, or a grid layout the program did not ship, run
 ''' through the screen as a user chooses them (seed/99d-izvdrugi.sql, unit 89).
 ''' </summary>
@@ -321,7 +321,7 @@ Public Class IzvDrugiOpcTests
         ' The Pregled button of the code screens lists their table in the grid (sp_list_* and
         ' sp_PregledPrivilegii*, each with its layout): the rows of seed/99d-izvdrugi.sql.
         Dim Redovi As String() = {
-            Pregled(Of WTrgP.ÌàskEkvivArt)("a-ekvivart", "Sifra_Art", "890002", "IdEkviv", "Rbr", "ImeArt"), Pregled(Of WTrgP.MaskFormulaDef)("a-formuladef", "Sifra_Formula", "F89", "Ime_Formula", "Formula1"),
+            Pregled(Of WTrgP.MaskEkvivArt)("a-ekvivart", "Sifra_Art", "890002", "IdEkviv", "Rbr", "ImeArt"), Pregled(Of WTrgP.MaskFormulaDef)("a-formuladef", "Sifra_Formula", "F89", "Ime_Formula", "Formula1"),
             Pregled(Of WTrgP.MaskKomintPat)("a-komintpat", "Sifra_Pat", "89", "ImePat", "Sifra_Kup", "ImeKup"), Pregled(Of WTrgP.MaskKreditOpomena)("a-opomenakredit", "Sifra_oe", "89", "Broj_kredit", "ImeTipOpomena", "Kratok_Opis_Opomena"),
             Pregled(Of WTrgP.MaskKreditStatus)("a-kreditstatus", "Status_Kredit", "89", "ImeStatusKredit"), Pregled(Of WTrgP.MaskKreditTipOpomena)("a-kredittipopomena", "Tip_Opomena", "89", "ImeTipOpomena"),
             Pregled(Of WTrgP.MaskProekt)("a-proekt", "Broj_Proekt", "008900", "ImeProekt"), Pregled(Of WTrgP.MaskVozila)("a-vozila", "Sifra_Art", "890020", "ImeArt", "KomOznaka", "BrSasija"),

@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The finance report screens' other choices (issue 39) against the SQL Server stand-in (seed
+''' The finance report screens' other choices against the SQL Server stand-in (seed
 ''' 99a-izvfin.sql, unit 86): the option chosen as a user chooses it, Prikazi pressed, and the rows
 ''' of the report window (viewer or "Ekran" grid) read.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The commercial report screens' options, groupings and outputs that ended in error 2812 (issue 39),
+''' The commercial report screens' options, groupings and outputs that ended in error 2812,
 ''' chosen as a user does: the option, then Ekran (the rows in a grid) or Preview (the viewer). The
 ''' rows are seed/99b-izvkomerc.sql's: unit 87's documents and routes of September 2027.
 ''' </summary>

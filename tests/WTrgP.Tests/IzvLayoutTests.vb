@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report screens whose "Ekran" output had no grid layout beside the exe (issue 39): the option,
+''' Report screens whose "Ekran" output had no grid layout beside the exe: the option,
 ''' then Ekran, and the grid shows the layout's columns (one per column the procedure returns) with
 ''' the rows of existing seeds.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The stock and card report screens whose option, Konfig setting or parallel company called a
-''' procedure the stand-in lacked (issue 39, part izv4): each screen opened from its menu code as a
+''' procedure the stand-in lacked: each screen opened from its menu code as a
 ''' user opens it, the filters typed, the option chosen (a Konfig column or a parallel company set
 ''' first as a-konfigizm would, and set back), Prikazi pressed and the report window's rows read.
 ''' Rows from seed/99u-izv4.sql (unit 3) and, for the ledger, seed/99a-izvfin.sql (unit 86).

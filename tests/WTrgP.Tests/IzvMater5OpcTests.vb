@@ -5,8 +5,8 @@ Imports CrystalDecisions.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The prints and document views of the material area whose procedure the stand-in lacked (issue 39,
-''' izv5): each screen opened from its menu code, a Konfig column set first where the path needs it
+''' The prints and document views of the material area whose procedure the stand-in lacked:
+''' each screen opened from its menu code, a Konfig column set first where the path needs it
 ''' (as a-konfigizm would, and set back), the fields typed and the button pressed; the rows read back
 ''' from the report window, or the print's calls from the stand-in's log. The rows come from
 ''' seed/99v-izv5.sql (unit 4, articles 404xxx).

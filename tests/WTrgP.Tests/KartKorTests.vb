@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 23: customer cards and loyalty. Each job is run in its screen as a user does, from the
+''' Customer cards and loyalty. Each job is run in its screen as a user does, from the
 ''' stored rows of seed/98q-kartkor.sql: unit 55, client 550001 with holders 55000001 (300 charged,
 ''' 100 paid) and 55000002 (150 charged), their register sales of June 2024; unit 1's e-mail holders
 ''' 55000011 and 55000012.

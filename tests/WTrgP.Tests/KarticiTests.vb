@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 23: customer cards, loans and interest. Each job is typed into its screen as a user does,
+''' Customer cards, loans and interest. Each job is typed into its screen as a user does,
 ''' saved and reopened, or its report is shown from stored rows (seed/98f-kartici.sql: card holder
 ''' 00004201, loan 1/42 with three instalments of 1000, the first paid; holder 00004202, loans 1/43 and 1/44).
 ''' </summary>

@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The register's files and the scanners (issues 19 and 20), in unit 62 (seed/98x-kasafajl.sql):
+''' The register's files and the scanners, in unit 62 (seed/98x-kasafajl.sql):
 ''' a register's sales file loaded into PRODAZBA and posted (a-raskn), the receiving slip and the
 ''' picking list of an order (a-naracka_scan, Konfig SifAvtoDel D), a count sheet from the
 ''' scanner's dBASE file (a-od-scanpal) and an XML file opened through the program's file dialog
@@ -165,7 +165,7 @@ Public Class KasaFajlTests
     ''' Runs a-od-scanpal for unit 62 on the day given: the installation's c:\scanpal\wzemi.bat
     ''' (Mono's Shell looks for it as c:/scanpal/wzemi.bat, then starts the file of the literal
     ''' name, so both are written) and the scanner's table primi.dbf (field zapis: the article's code and the quantity counted)
-    ''' in C:\Scanpal\, the C:/Scanpal/ that ships beside the exe (issue 65); the screen's messages.
+    ''' in C:\Scanpal\, the C:/Scanpal/ that ships beside the exe; the screen's messages.
     ''' </summary>
     Private Function OdSkener(ByVal Datum As Date, ByVal ParamArray Zapisi As String()) As String
         Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\scanpal\wzemi.bat")

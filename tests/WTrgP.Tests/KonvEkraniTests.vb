@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' What the screens write and read back (issue 34, seed 98zp-konv.sql), on this machine's culture
+''' What the screens write and read back (seed 98zp-konv.sql), on this machine's culture
 ''' (the invariant one, month first): a compensation's document dates (a-komp_sost), a payment
 ''' order's amount with thousands (a-virman), the options of a-blok-komint beside its message box,
 ''' and a menu entry chosen while a screen is maximised.

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 23's approvals and management reports (MeniDod88, MeniDod50, MeniDod8, MeniDod11,
+''' Approvals and management reports (MeniDod88, MeniDod50, MeniDod8, MeniDod11,
 ''' MeniDod18) typed into their screens as a user does, against unit 49's data of 2024
 ''' (seed/98l-menodob.sql).
 ''' </summary>
@@ -235,7 +235,7 @@ Public Class MenOdobTests
     <Fact>
     Public Sub EkvivalentniArtikliSeZacuvuvaatIOtvoraat()
         Dim Posle As String() = Nothing
-        Sql.VoEkran(Of WTrgP.ÌàskEkvivArt)(Poraki, SqlStandIn.Meni("a-ekvivart"),
+        Sql.VoEkran(Of WTrgP.MaskEkvivArt)(Poraki, SqlStandIn.Meni("a-ekvivart"),
             Sub(m)
                 ' Group EKV49: flour counts 1, juice 2; saved, then the code again reopens it.
                 Vnesi(m, "txtGrpArt", "EKV49")

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The foreign-currency documents (a-devkalk, a-devfri, a-devnar) and the management reports of issue 23 from their
+''' The foreign-currency documents (a-devkalk, a-devfri, a-devnar) and the management reports from their
 ''' menu entries against the SQL Server stand-in, typed as a user types them.
 ''' </summary>
 <Collection("WTrgP")>

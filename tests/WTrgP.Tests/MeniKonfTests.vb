@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The submenus that MeniDef.vb defines outside its built-in menus (issue 31), put under the
+''' The submenus that MeniDef.vb defines outside its built-in menus, put under the
 ''' built-in top menus by the KonfMeni rows of seed/98zl-konfmeni.sql, which the program applies at
 ''' login (MeniParam.ZemiOdKonfig).
 ''' </summary>

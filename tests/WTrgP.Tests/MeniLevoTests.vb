@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 50: the left-menu screens in the seeded operator's menus (seed/99zz-meni.sql), the
+''' The left-menu screens in the seeded operator's menus (seed/99zz-meni.sql), the
 ''' currency documents of unit 86 in a-kursnirazl, the register's daily report (a-dnizv_maloprod)
 ''' and a sale on credit at the register (payment method 3 Kredit).
 ''' </summary>
@@ -235,7 +235,7 @@ Public Class MeniLevoTests
     End Sub
 
     ''' <summary>
-    ''' Issue 63: the left panel shows the active screen's list. a-kumul_prod and a-brutobilans
+    ''' The left panel shows the active screen's list. a-kumul_prod and a-brutobilans
     ''' open; a click into a-kumul_prod (behind) brings its list; closing it brings the list of
     ''' a-brutobilans, and closing that the tiles' own.
     ''' </summary>

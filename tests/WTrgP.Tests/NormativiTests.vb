@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Production norms, milk purchase and packaging records (issue 22) against the SQL Server
+''' Production norms, milk purchase and packaging records against the SQL Server
 ''' stand-in (seed/98d-normativi.sql): purchase price lists of milk, shifts, and the reports that
 ''' compute from stored data.
 ''' </summary>

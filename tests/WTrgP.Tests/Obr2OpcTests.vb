@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The procedures of the processing and printing screens that part obr2 wrote (issue 40), each
+''' The procedures of the processing and printing screens, each
 ''' through its screen as a user runs it, on the rows of seed/99p-obr2.sql (unit 51, clients 0051xx).
 ''' </summary>
 <Collection("WTrgP")>

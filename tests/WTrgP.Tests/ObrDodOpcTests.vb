@@ -3,9 +3,9 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The extra options a-genpop opens with F11 (issue 47, seed/99zz-obr.sql: unit 12's count 12 of
-''' 31.12.2027), a-pec_lab_razl2 with no change code ticked (issue 47, unit 59 of
-''' seed/98u-etiketi.sql) and Tab in a-gknal's rows (issue 50, journal type 10 of seed/30-finansii.sql),
+''' The extra options a-genpop opens with F11 (seed/99zz-obr.sql: unit 12's count 12 of
+''' 31.12.2027), a-pec_lab_razl2 with no change code ticked (unit 59 of
+''' seed/98u-etiketi.sql) and Tab in a-gknal's rows (journal type 10 of seed/30-finansii.sql),
 ''' each driven as a user does.
 ''' </summary>
 <Collection("WTrgP")>

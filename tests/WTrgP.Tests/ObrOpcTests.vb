@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Processing screens whose run or option called a procedure the stand-in lacked (issue 40, part
-''' obr), each run as a user does it on seed/99e-obr.sql (unit 90).
+''' Processing screens whose run or option called a procedure the stand-in lacked,
+''' each run as a user does it on seed/99e-obr.sql (unit 90).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ObrOpcTests

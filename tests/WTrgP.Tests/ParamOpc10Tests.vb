@@ -4,7 +4,7 @@ Imports CrystalDecisions.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the stand-in's procedures accepted and dropped (issue 53, procedures M–Z),
+''' Report options that the stand-in's procedures accepted and dropped (procedures M–Z),
 ''' chosen as a user does: the option, then Ekran (the rows in a grid).
 ''' </summary>
 <Collection("WTrgP")>

@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param11), chosen as a user does: the option, then Preview and Prikazi. The rows are
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does: the option, then Preview and Prikazi. The rows are
 ''' seed/99zz-param11.sql's: unit 28's invoices of March 2032.
 ''' </summary>
 <Collection("WTrgP")>

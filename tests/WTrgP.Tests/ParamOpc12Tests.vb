@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param12), chosen as a user does. The rows are seed/99zz-param12.sql's (unit 29, plant GR29, July 2031).
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does. The rows are seed/99zz-param12.sql's (unit 29, plant GR29, July 2031).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc12Tests

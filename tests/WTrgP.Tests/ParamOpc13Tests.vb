@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param13), chosen as a user does: the option, then Preview and Prikazi. The rows are
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does: the option, then Preview and Prikazi. The rows are
 ''' seed/99zz-param13.sql's: unit 30's articles and client 003001's invoices of July 2031.
 ''' </summary>
 <Collection("WTrgP")>

@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param14), chosen as a user does. The rows are seed/99zz-param14.sql's (unit 31, unit group GR31).
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does. The rows are seed/99zz-param14.sql's (unit 31, unit group GR31).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc14Tests

@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param15), chosen as a user does. The rows are seed/99zz-param15.sql's (unit 32, salesmen's group P32).
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does. The rows are seed/99zz-param15.sql's (unit 32, salesmen's group P32).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc15Tests

@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param16), chosen as a user does. The rows are seed/99zz-param16.sql's: unit 33's invoices of March 2033.
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does. The rows are seed/99zz-param16.sql's: unit 33's invoices of March 2033.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc16Tests

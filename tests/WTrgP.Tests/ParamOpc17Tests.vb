@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param17), chosen as a user does: the option, then Prikazi. The rows are seed/99zz-param17.sql's:
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does: the option, then Prikazi. The rows are seed/99zz-param17.sql's:
 ''' unit 34's documents of August and September 2029 and its buyers 003401..003403.
 ''' </summary>
 <Collection("WTrgP")>

@@ -3,8 +3,8 @@ Imports CrystalDecisions.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param18), chosen as a user does. The rows are seed/99zz-param18.sql's (unit 35, unit group GR35).
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does. The rows are seed/99zz-param18.sql's (unit 35, unit group GR35).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc18Tests
@@ -130,7 +130,7 @@ Public Class ParamOpc18Tests
     End Sub
 
     ' a-kartart: client 003501 typed, cleared and typed again offers its objects again (the object
-    ' list stayed empty, issue 85).
+    ' list stayed empty).
     <Fact>
     Public Sub KarticaArtiklObjektiPoPovtorenKlient()
         Dim Pred As Integer, Posle As Integer
@@ -149,7 +149,7 @@ Public Class ParamOpc18Tests
     End Sub
 
     ' a-kartart: a letter typed in the object box before any client is chosen (its list is empty)
-    ' stays there; selecting the first of no objects threw (issue 89).
+    ' stays there; selecting the first of no objects threw.
     <Fact>
     Public Sub KarticaArtiklBukvaVoPraznaListaObjekti()
         Dim Otipkano As String = Nothing

@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param1), chosen as a user does: the option, then Preview and Prikazi. The rows are
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does: the option, then Preview and Prikazi. The rows are
 ''' seed/99zz-param1.sql's: unit 16's invoices of May 2030.
 ''' </summary>
 <Collection("WTrgP")>

@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param20), chosen as a user does: the option, then Prikazi. The buyers 003401..003403 are
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does: the option, then Prikazi. The buyers 003401..003403 are
 ''' seed/99zz-param17.sql's, unit 39's invoices and buyers 003901, 003902 seed/99zz-param20.sql's.
 ''' </summary>
 <Collection("WTrgP")>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the stand-in's procedures accepted and dropped (issue 53, procedures M–Z),
+''' Report options that the stand-in's procedures accepted and dropped (procedures M–Z),
 ''' chosen as a user does: the option, then Ekran (the rows in a grid).
 ''' </summary>
 <Collection("WTrgP")>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the stand-in's procedures accepted and dropped (issue 53, the rest), chosen as a
+''' Report options that the stand-in's procedures accepted and dropped, chosen as a
 ''' user does: the option, then Ekran (the rows in a grid).
 ''' </summary>
 <Collection("WTrgP")>

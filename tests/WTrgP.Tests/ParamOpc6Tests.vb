@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param6), chosen as a user does. The rows are seed/99zz-param6.sql's: unit 22's packaging of June 2030.
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does. The rows are seed/99zz-param6.sql's: unit 22's packaging of June 2030.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc6Tests

@@ -2,8 +2,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param7), chosen as a user does. The rows are seed/99zz-param7.sql's (unit 23, unit group GR23).
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does. The rows are seed/99zz-param7.sql's (unit 23, unit group GR23).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc7Tests

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Options of report screens that the stand-in's procedures accepted and dropped (issue 53), chosen
+''' Options of report screens that the stand-in's procedures accepted and dropped, chosen
 ''' as a user does: the fields, then Ekran (the rows in a grid). Rows in seed/99zz-param8.sql (unit 24).
 ''' </summary>
 <Collection("WTrgP")>

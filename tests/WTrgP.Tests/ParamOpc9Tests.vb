@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the stand-in's procedures accepted and dropped (issue 53, the ninth share of
-''' procedures), chosen on their screens as a user does.
+''' Report options that the stand-in's procedures accepted and dropped,
+''' chosen on their screens as a user does.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ParamOpc9Tests

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Production plan against realisation (issue 22, seed/98c-planreal.sql): production phases and the
+''' Production plan against realisation (seed/98c-planreal.sql): production phases and the
 ''' phases of a process, work orders by phase, plans of work per operation carried into their
 ''' realisation, and the reviews that compute from them.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Planning and costing (issue 22): article plans by month and year, general plans, budgets and
+''' Planning and costing: article plans by month and year, general plans, budgets and
 ''' planned prices typed into their grids, saved and found again by their key, and the reviews that
 ''' compute from them; also the livestock breeds and the kinds of packaging material.
 ''' </summary>

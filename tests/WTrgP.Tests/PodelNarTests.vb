@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 49 (seed 99zz-podel.sql, unit 14): a-podelnar's save, a warehouse location's stock after an
+''' On seed 99zz-podel.sql, unit 14: a-podelnar's save, a warehouse location's stock after an
 ''' issue, a-kartart's opening balance in the grid.
 ''' </summary>
 <Collection("WTrgP")>

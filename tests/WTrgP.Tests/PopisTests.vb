@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The stock-count jobs of menu Попис (issue 20) from their menu codes against the SQL Server
+''' The stock-count jobs of menu Попис from their menu codes against the SQL Server
 ''' stand-in (seed 98a-popis.sql: unit 37 with 50 kg sugar in stock; count 37 of 31.03.2025,
 ''' processed: flour 5, sugar 47, juice 4; count 38 of 30.06.2025, its sheet changed since: sugar
 ''' 48, juice 3): processing, closing and reopening a count, and the count reports,

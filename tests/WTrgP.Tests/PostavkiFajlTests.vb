@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Jobs that need the settings and files the program ships with (issue 33): the register's payments
+''' Jobs that need the settings and files the program ships with: the register's payments
 ''' to the receipt's two decimals, a right taken away from a database role (Operacii's defaults), a
 ''' price label laid out by the shipped Konfig.xml, and the collective invoices' review and the card
 ''' holders' specification in the grid (their layouts beside the program).

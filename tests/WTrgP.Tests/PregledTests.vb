@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The code-table lists under a-pdrugimat (issue 23): each opens from its menu entry in grid view
+''' The code-table lists under a-pdrugimat: each opens from its menu entry in grid view
 ''' ("Ekran") and shows the table's stored codes with their names through sp_Matic_Pregled.
 ''' </summary>
 <Collection("WTrgP")>

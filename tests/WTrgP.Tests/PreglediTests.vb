@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The lists of articles (a-pregart), clients (a-pregkomint) and objects (a-pregobj) (issue 23):
+''' The lists of articles (a-pregart), clients (a-pregkomint) and objects (a-pregobj):
 ''' each opens from its menu entry and shows in the viewer the seeded rows of seed/10-osnovni.sql;
 ''' the invoices bought by card holders (a-kart_preglfakt) those of seed/98o-pregledi.sql.
 ''' </summary>

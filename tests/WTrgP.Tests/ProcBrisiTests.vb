@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Deletes and changes of tables whose save the SQL stand-in already had (issue 32): each screen's
+''' Deletes and changes of tables whose save the SQL stand-in already had: each screen's
 ''' delete or change, done as a user does, is seen in what the screen finds when the code is typed
 ''' again (seed 98zr-procbrisi.sql, unit 81).
 ''' </summary>

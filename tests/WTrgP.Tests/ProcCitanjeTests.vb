@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Reading procedures the stand-in lacked (issue 32: a missing one answers error 2812), met on a
+''' Reading procedures the stand-in lacked (a missing one answers error 2812), met on a
 ''' screen's usual path: the report of a screen with its default output, a code typed into a field.
 ''' The salesmen's routes are seed/98g-akcii.sql's: salesman 71 on 10.7.2027 planned 000001, who got
 ''' invoice 43/10/1 that day, and 000002.

@@ -3,7 +3,7 @@ Imports CrystalDecisions.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The item card at sales prices (issue 32 part 2): with "Prod cena" and "So danok" ticked a
+''' The item card at sales prices: with "Prod cena" and "So danok" ticked a
 ''' receipt of seed/98zu-prockart.sql (unit 84, article 840001 bought at 40, sold at 100, VAT 18 %)
 ''' is valued at the sales price with tax, both in the opening balance and on its own row.
 ''' </summary>

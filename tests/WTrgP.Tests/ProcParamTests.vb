@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The stand-in's procedures take what the screens send (issue 32 part 2): each option below, set as
+''' The stand-in's procedures take what the screens send: each option below, set as
 ''' a user sets it, narrows or changes the rows of seed/98zn-procparam.sql (unit 77, unit group and
 ''' group of sales reps G77, June 2019).
 ''' </summary>

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 32's procedures of consignment documents in a currency (a-konsdok, MaskKonsDok), typed into
+''' Procedures of consignment documents in a currency (a-konsdok, MaskKonsDok), typed into
 ''' the screen as a user does, against unit 82's data (seed/98zs-procsifr.sql).
 ''' </summary>
 <Collection("WTrgP")>

@@ -2,7 +2,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Write procedures that screens of the shipped menus call on their usual path (issue 32), each
+''' Write procedures that screens of the shipped menus call on their usual path, each
 ''' through its screen as a user does it, on seed/98zt-proczapis.sql (unit 83): a pro-forma is
 ''' deleted (sp_BrisiStaPozic), a card holder is changed (sp_BrisiKartKorDetali) and a chosen sales
 ''' price list is changed (sp_SM_IzmeniSMCenArtProd).

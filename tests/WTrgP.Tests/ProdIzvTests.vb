@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The sales reports and price screens of issue 23 (helper 47) from their menu entries against the SQL
+''' The sales reports and price screens from their menu entries against the SQL
 ''' Server stand-in: unit 47's documents of March 2024 (seed/98j-prodizv.sql).
 ''' </summary>
 <Collection("WTrgP")>

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Projects (issue 23: the overview and the situation print of MeniDof75), objects, and the cleaning and
+''' Projects (the overview and the situation print of MeniDof75), objects, and the cleaning and
 ''' processing records (seed 98r-proekti.sql, unit 56; project 004300 of seed 98g-akcii.sql read only).
 ''' </summary>
 <Collection("WTrgP")>

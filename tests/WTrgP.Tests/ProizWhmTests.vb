@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Production receipts and phases, the warehouse's expiry report, pallets and status (issues 51
-''' and 52), driven from the menu on unit 17 (seed/99zz-proizwhm.sql).
+''' Production receipts and phases, the warehouse's expiry report, pallets and status,
+''' driven from the menu on unit 17 (seed/99zz-proizwhm.sql).
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ProizWhmTests

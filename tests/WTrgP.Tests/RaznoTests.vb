@@ -2,7 +2,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Issue 23's leftovers: the code tables of the Други мат.ознаки menu (a-drugimat), the travel costs
+''' Leftovers: the code tables of the Други мат.ознаки menu (a-drugimat), the travel costs
 ''' (a-trospatn, a-preg_doktros) and the customer cards' code lists and review (a-nivocenikartkor,
 ''' a-cenkartkor, a-preglkor_jalvarex), saved, found again and changed through the screens' own code
 ''' against the SQL stand-in (seed 96-razno.sql).

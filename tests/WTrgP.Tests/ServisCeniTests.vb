@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 23: the service orders' reports and the price tables not done before. Each job opens from
+''' The service orders' reports and the price tables not done before. Each job opens from
 ''' its menu code, computes from the stand-in's stored rows (seed/98k-servceni.sql) and is checked
 ''' against what reached the stand-in.
 ''' </summary>

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 23's second part: service work orders, vehicles and transport, loans and cheques, the code
+''' Service work orders, vehicles and transport, loans and cheques, the code
 ''' tables of divisions. Each job is typed into its screen as a user does, saved and reopened from
 ''' the stand-in (seed/93-servis.sql).
 ''' </summary>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The code tables and divisions of issue 23 (Артикли → code tables, their lists and the division
+''' The code tables and divisions (Артикли → code tables, their lists and the division
 ''' layers): a row typed into a code-table screen is saved and found again by its code; the lists
 ''' show the stored rows (seed/98h-sifri.sql) through the screens' own code.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 48, through the screens on the stand-in's seed (seed/99zz-stand.sql, unit 13): money values
+''' Through the screens on the stand-in's seed (seed/99zz-stand.sql, unit 13): money values
 ''' below zero and above a small money's range, one current price of an article in a unit, the packing
 ''' code of a-etik-rok-lot, and dates of the examples typed ahead of today.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 23's management reports of MeniDod50 typed into their screens as a user does, against
+''' Management reports of MeniDod50 typed into their screens as a user does, against
 ''' unit 51's stock and sales of March 2023 (seed/98m-stt.sql).
 ''' </summary>
 <Collection("WTrgP")>

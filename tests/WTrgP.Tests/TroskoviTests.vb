@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Costing (issue 22): cost norms, the plan of the work by parcel and crop, prices and norms of the
+''' Costing: cost norms, the plan of the work by parcel and crop, prices and norms of the
 ''' kinds of cost, and the cost prices of finished products that compute from them (seed
 ''' 98b-troskovi.sql).
 ''' </summary>

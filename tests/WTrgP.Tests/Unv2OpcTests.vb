@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The helper procedures (Unv*.vb) the document screens call, most behind a Konfig switch (issue 40),
+''' The helper procedures (Unv*.vb) the document screens call, most behind a Konfig switch,
 ''' each through its screen as a user runs it, on the rows of seed/99n-unv2.sql (unit 76).
 ''' </summary>
 <Collection("WTrgP")>

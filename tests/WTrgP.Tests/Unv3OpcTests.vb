@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The helper procedures (Unv*.vb) the screens call behind a Konfig switch (issue 40, round 4), each
+''' The helper procedures (Unv*.vb) the screens call behind a Konfig switch, each
 ''' through its screen as a user runs it, on the rows of seed/99t-unv3.sql (unit 45).
 ''' </summary>
 <Collection("WTrgP")>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The helper procedures (Unv*.vb) the screens call behind a Konfig switch (issue 40, round 5), each
+''' The helper procedures (Unv*.vb) the screens call behind a Konfig switch, each
 ''' through its screen as a user runs it, on the rows of seed/99w-unv4.sql (unit 5).
 ''' </summary>
 <Collection("WTrgP")>

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The helper procedures the processing, transfer and printing screens call (issue 40, second half),
+''' The helper procedures the processing, transfer and printing screens call,
 ''' each through its screen as a user runs it, on the rows of seed/99f-unv.sql (unit 91).
 ''' </summary>
 <Collection("WTrgP")>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Prices and conditions per client (issue 23): a client's price list typed into a-vnes_cenpokomint
+''' Prices and conditions per client: a client's price list typed into a-vnes_cenpokomint
 ''' is stored, found again on reopening and then gives a document's price for that client.
 ''' </summary>
 <Collection("WTrgP")>

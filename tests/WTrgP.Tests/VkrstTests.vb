@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The crossed sales (PodgVkrstProdKom, a-vkrs_pokom) filtered by a buyer division (issue 19):
+''' The crossed sales (PodgVkrstProdKom, a-vkrs_pokom) filtered by a buyer division:
 ''' unit 53's June 2023 (seed 98p-vkrst.sql) sold buyer 000053, of division 945, and buyer 000001.
 ''' </summary>
 <Collection("WTrgP")>

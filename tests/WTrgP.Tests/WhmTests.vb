@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' The warehouse (WHM, issue 22), second part: the code tables of a-whmmagdef (packing types,
+''' The warehouse (WHM), second part: the code tables of a-whmmagdef (packing types,
 ''' operators, location groups, operators' warehouse rights, barcodes per packing), the warehouse
 ''' documents and their reviews, and the label screens, driven from the menu.
 ''' </summary>

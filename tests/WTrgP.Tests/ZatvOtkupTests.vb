@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 32's jobs against the SQL Server stand-in (seed/98zo-zatvotkup.sql): a-zatvnal closes a
+''' Jobs against the SQL Server stand-in (seed/98zo-zatvotkup.sql): a-zatvnal closes a
 ''' journal whose client posting balances it, a-vnes_finodb finds the account the screen looks up in
 ''' capitals, and a-otkupmleko lists a mark's suppliers for a new day's first receipt.
 ''' </summary>

@@ -4,11 +4,11 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 58 (items 2 to 7): the recipes' price choice, the travel costs' end date, the credit
+''' The recipes' price choice, the travel costs' end date, the credit
 ''' status lists, posting the register's bills, unit 14's documents and the scale reopened.
 ''' </summary>
 <Collection("WTrgP")>
-Public Class StandIn58Tests
+Public Class StandInPresmetkiTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
 

@@ -3,11 +3,11 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 57, items 3 to 5: a-cen_so_zal with a location, a-rabnal-pp-fazi reopened and
+''' a-cen_so_zal with a location, a-rabnal-pp-fazi reopened and
 ''' a-toplistaorg grouped by buyer, driven from the menu as a user does.
 ''' </summary>
 <Collection("WTrgP")>
-Public Class Ekrani57Tests
+Public Class CenovnikFazaTopListaTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
 

@@ -3,11 +3,11 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' A record screen shown as a dialog and closed with Kraj (issue 63): the section editor of
+''' A record screen shown as a dialog and closed with Kraj: the section editor of
 ''' a-sekkonf and the location editor of a-lokkonf, opened by D in a grid row's Edit cell.
 ''' </summary>
 <Collection("WTrgP")>
-Public Class Dijalozi63Tests
+Public Class DijaloziKrajTests
     Private ReadOnly Sql As SqlStandIn
 
     Public Sub New(ByVal Fixture As SqlStandIn)
@@ -81,7 +81,7 @@ Public Class Dijalozi63Tests
     End Sub
 
     ''' <summary>
-    ''' Issue 68 item 2: a-sekkonf's editor (unit 1, D in row 1's Edit cell, Tab), a click into the
+    ''' a-sekkonf's editor (unit 1, D in row 1's Edit cell, Tab), a click into the
     ''' Opis and " XYZ" typed after it, then Kraj answered Ne: the editor stays open with what was
     ''' typed. Then Kraj again, answered Vo red, closes it.
     ''' </summary>
@@ -153,7 +153,7 @@ Public Class Dijalozi63Tests
 
     <Fact>
     Public Sub LokacijaZapisanaPaZatvorenaSoKrajGiVrakaZapisanite()
-        ' Issue 68 item 1: in row A-02's editor a new description and barcode are typed and saved
+        ' In row A-02's editor a new description and barcode are typed and saved
         ' (Zapisi, cmdPotv), which resets the editor; then Kraj, and the row is left for row 1.
         Dim Poraki As New List(Of String), Vrateno As String = Nothing
         Sql.VoEkran(Of WTrgP.MaskWhmLokacija)(Poraki,

@@ -4,11 +4,11 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 63, items 2 and 3: a-trospatn's loaded row saved with its own date, and a-cen_so_zal's
+''' a-trospatn's loaded row saved with its own date, and a-cen_so_zal's
 ''' and a-mag_sost's "Prik na" group chosen with the mouse where the screen shows it.
 ''' </summary>
 <Collection("WTrgP")>
-Public Class Ekrani63Tests
+Public Class DatumPrikNaTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
 

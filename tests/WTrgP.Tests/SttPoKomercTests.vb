@@ -3,11 +3,11 @@ Imports CrystalDecisions.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Report options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param19), chosen as a user does. The rows are seed/99zz-param19.sql's (unit 36).
+''' Report options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does. The rows are seed/99zz-param19.sql's (unit 36).
 ''' </summary>
 <Collection("WTrgP")>
-Public Class ParamOpc19Tests
+Public Class SttPoKomercTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
 

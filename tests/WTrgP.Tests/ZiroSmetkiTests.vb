@@ -2,11 +2,11 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 53, the save and delete procedures: a parameter the screen sends that picks the row or
+''' The save and delete procedures: a parameter the screen sends that picks the row or
 ''' decides what is written takes effect on the stand-in (seed 99zz-param3.sql, unit 19).
 ''' </summary>
 <Collection("WTrgP")>
-Public Class ParamOpc3Tests
+Public Class ZiroSmetkiTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
 

@@ -3,12 +3,12 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 64: invoices posted, planned prices stored with tax, a-pec_treb_GR's price choice and the
+''' Invoices posted, planned prices stored with tax, a-pec_treb_GR's price choice and the
 ''' price change saved last. Units 87 and 23 are the seed's; unit 642 (group G642) is
-''' seed/99zz-cene64.sql's.
+''' seed/99zz-ceni.sql's.
 ''' </summary>
 <Collection("WTrgP")>
-Public Class Ceni64Tests
+Public Class FakturiCeniTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
 

@@ -3,11 +3,11 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' README's examples as written (issue 59): a-export and a-raskn in the program's own folder
+''' README's examples as written: a-export and a-raskn in the program's own folder
 ''' c:\izvestai\, a-zb-prev-form's tax, a-tipdok's seeded type 945.
 ''' </summary>
 <Collection("WTrgP")>
-Public Class Primeri59Tests
+Public Class ReadmePrimeriTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
 

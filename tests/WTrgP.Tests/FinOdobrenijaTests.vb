@@ -2,11 +2,11 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Options that the screen sends and the stand-in's procedure used to drop (issue 53, part
-''' param21), chosen as a user does. The rows are seed/99zz-param21.sql's (unit 40, March 2040).
+''' Options that the screen sends and the stand-in's procedure used to drop,
+''' chosen as a user does. The rows are seed/99zz-param21.sql's (unit 40, March 2040).
 ''' </summary>
 <Collection("WTrgP")>
-Public Class ParamOpc21Tests
+Public Class FinOdobrenijaTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
 

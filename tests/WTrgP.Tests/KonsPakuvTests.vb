@@ -2,12 +2,12 @@ Imports System.Windows.Forms
 Imports Xunit
 
 ''' <summary>
-''' Issue 49, part 1: procedures of record classes the README called unreached, which a screen that a
+''' Procedures of record classes the README called unreached, which a screen that a
 ''' menu code opens does call: a-preg_konsig's declaration field (MaskKonsDok.OdberiKonsDok,
 ''' SP_VlezoviKons) and a-katpakuv (BazaKatPakuv: sp_PodigniKatPakuv, SP_ZacuvajKatPakuv).
 ''' </summary>
 <Collection("WTrgP")>
-Public Class Audit49Tests
+Public Class KonsPakuvTests
     Private ReadOnly Sql As SqlStandIn
     Private ReadOnly Poraki As New List(Of String)
 
