@@ -548,7 +548,7 @@ Partial Public Class MaskDokRabNal
 
 	Private Sub Pole_KeyDown2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
 		' Escape returns the grid to the article cell and moves focus to the date.
-		If e.KeyValue = 27 Then
+		If e.KeyValue = Keys.Escape Then
             lstStavki2.VratiSeVoKelija("sifart")
             Me.ActiveControl = txtDatDok
         End If

@@ -899,7 +899,7 @@ Partial Public Class MaskDokrOdobr
     End Sub
     Private Sub Pole_KeyDown2(ByVal sender As Object, ByVal e As KeyEventArgs)
         ' 27 is the Escape key code. Escape from a grid field returns focus to the header date.
-        If e.KeyValue = 27 Then
+        If e.KeyValue = Keys.Escape Then
             lstStavki.VratiSeVoKelija("sifra_art")
             Me.ActiveControl = txtDatDok
         End If

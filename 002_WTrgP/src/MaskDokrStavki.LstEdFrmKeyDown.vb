@@ -511,7 +511,7 @@ Partial Public Class MaskDokrStavki
 
         ' On Escape the list cursor goes back to the article-code cell before leaving item entry.
         ' This way the list is in a known column when it is entered again.
-        If (e.KeyValue = 27) Then 'ESCAPE
+        If (e.KeyValue = Keys.Escape) Then 'ESCAPE
 
             MojList.VratiSeVoKelija("sifra_art")
 

@@ -1162,7 +1162,7 @@ Public Class MaskKonsDok
     End Sub
     Private Sub Pole_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ' Esc collapses the grid and moves focus to the partner field.
-        If e.KeyValue = 27 Then 'Esc
+        If e.KeyValue = Keys.Escape Then 'Esc
             lstStavki.VratiSeVoKelija("sifart")
             ProbajNazadStavki()
             Me.ActiveControl = txtSifKup

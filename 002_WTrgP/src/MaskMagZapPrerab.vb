@@ -1154,14 +1154,14 @@ Public Class MaskMagZapPrerab
     ''' Esc (KeyValue 27) leaves the grid and moves focus to the document date.
     ''' </summary>
     Private Sub Pole_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 27 Then
+        If e.KeyValue = Keys.Escape Then
             lstStavki.VratiSeVoKelija("sifra_art")
             Me.ActiveControl = txtDatDok
         End If
     End Sub
 
     Private Sub Pole_KeyDown2(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 27 Then
+        If e.KeyValue = Keys.Escape Then
             lstStavki2.VratiSeVoKelija("sifra_art")
             Me.ActiveControl = txtDatDok
         End If

@@ -164,11 +164,11 @@ Partial Public Class MaskRabNServis
 
  Private Sub Pole_KeyDown2(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
   ' Escape (27) returns to the article code cell instead of going to the form.
-  If e.KeyValue = 27 Then lstStavki.VratiSeVoKelija("sifra_art") : e.Handled = True
+  If e.KeyValue = Keys.Escape Then lstStavki.VratiSeVoKelija("sifra_art") : e.Handled = True
  End Sub
 
  Private Sub Pole_KeyDownDog(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-  If e.KeyValue = 27 Then lstStavDog.VratiSeVoKelija("pozsif") : e.Handled = True
+  If e.KeyValue = Keys.Escape Then lstStavDog.VratiSeVoKelija("pozsif") : e.Handled = True
  End Sub
 
  Private Sub lstStavki_VoNovaRedica(ByVal KojaRedica As Integer) Handles lstStavki.VoNovaRedica

@@ -620,7 +620,7 @@ Public Class MaskRazlProd
     Private Sub Pole_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ' 27 is the Escape key. It returns the grid to the article-code cell and moves focus to
         ' the date field.
-        If e.KeyValue = 27 Then
+        If e.KeyValue = Keys.Escape Then
             lstStavki.VratiSeVoKelija("sifart")
             Me.ActiveControl = txtDatum_Dok
         End If

@@ -196,9 +196,9 @@ Public Class PromLozinka
             If nControlName = "TextBox" OrElse nControlName = "OpstTextBox" Then bElement = True
 
             If bElement Then
-                If e.KeyCode = 40 Then
+                If e.KeyCode = Keys.Down Then
                     SendKeys.Send(Chr(9))
-                ElseIf e.KeyCode = 38 Then
+                ElseIf e.KeyCode = Keys.Up Then
                     SendKeys.Send("+" & Chr(9))
                 End If
             End If
