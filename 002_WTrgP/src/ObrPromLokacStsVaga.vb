@@ -678,7 +678,7 @@ Public Class ObrPromLokacStsVaga
             End Try
             ' A failed call whose return value reads 55500 still counts as saved. The document id
             ' and number are then taken from the output parameters.
-            If wGreska = 55500 Then
+            If wGreska = BazaOpstObj.GreskaPovekeObidiSepakUspesno Then
                 wDokrID = Convert.ToInt32(MojCmd.Parameters("@dokrid").Value)
                 wBrojDok = Convert.ToString(MojCmd.Parameters("@Broj_dok").Value)
                 Uspesno = True

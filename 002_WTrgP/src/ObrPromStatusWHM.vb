@@ -716,7 +716,7 @@ Public Class ObrPromStatusWHM
             End Try
             ' Code 55500 counts as success. The header ID and number are taken from the output
             ' parameters, and the caller goes on to the lines.
-            If Greska = 55500 Then  'greska pri vmetnuvanje Golema poraka
+            If Greska = BazaOpstObj.GreskaPovekeObidiSepakUspesno Then  'greska pri vmetnuvanje Golema poraka
                 wDokrID = Convert.ToInt32(MojCmd.Parameters("@dokrid").Value)
                 wBrojDok = Convert.ToString(MojCmd.Parameters("@Broj_dok").Value)
                 DaliUspesno = True
