@@ -297,7 +297,7 @@ Public Class DataGridIfc
 	ByVal wKolic As String, _
 	ByVal wCena As String, _
 	ByVal wDDV As String, _
-	ByVal wMak9 As String)
+	ByVal wMK As String)
 	  ' ====================================================================
 
 	  Dim NewRow As DataRow = Tabelata.NewRow
@@ -307,7 +307,7 @@ Public Class DataGridIfc
 		.Item("Kolic") = wKolic
 		.Item("Cena") = wCena
 		.Item("DDV") = wDDV
-		.Item("MK") = wMak9
+		.Item("MK") = wMK
 	End With
 
 	  Tabelata.Rows.Add(NewRow)

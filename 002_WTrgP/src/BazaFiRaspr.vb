@@ -203,8 +203,8 @@ Public Class BazaFiRaspr
 		Podigni = MyBase.Podigni(False, OpcPostoi, NasaGreska)
 	End Function
 	Private Function SebePodigni() As Boolean
-		Dim NeLjubomorno As Greski
-		SebePodigni = MyBase.Podigni(True, PodigniOpcii.PostoiNepostoi, NeLjubomorno)
+		Dim NasaGreska As Greski
+		SebePodigni = MyBase.Podigni(True, PodigniOpcii.PostoiNepostoi, NasaGreska)
 	End Function
 	
 	''' <summary>

@@ -248,8 +248,8 @@ Public Class BazaFiskProm
 		Podigni = MyBase.Podigni(False, OpcPostoi, NasaGreska)
 	End Function
 	Private Function SebePodigni() As Boolean
-		Dim NeLjubomorno As Greski
-		SebePodigni = MyBase.Podigni(True, PodigniOpcii.PostoiNepostoi, NeLjubomorno)
+		Dim NasaGreska As Greski
+		SebePodigni = MyBase.Podigni(True, PodigniOpcii.PostoiNepostoi, NasaGreska)
 	End Function
 	
 	''' <summary>

@@ -1868,19 +1868,19 @@ Public Class BazaNaracki
                 bStaNar = Nothing
                 Exit Property
             End If
-            Dim Donden As Int32 = UBound(Value)
+            Dim PoslIndeks As Int32 = UBound(Value)
 
             ' The incoming array is copied, so later changes to the caller's array do not reach
             ' the order.
-            Dim pValue(Donden) As StaNaracki
-            Array.Copy(Value, pValue, Donden + 1)
+            Dim pValue(PoslIndeks) As StaNaracki
+            Array.Copy(Value, pValue, PoslIndeks + 1)
 
             ' A different length replaces the array with default elements, so every element
             ' compares unequal and is taken over.
             If bStaNar Is Nothing OrElse pValue.Length <> bStaNar.Length Then
-                ReDim bStaNar(Donden)
+                ReDim bStaNar(PoslIndeks)
             End If
-            For i As Integer = 0 To Donden
+            For i As Integer = 0 To PoslIndeks
                 ' ObrabCepnat runs once for each changed element.
                 If pValue(i).Equals(bStaNar(i)) Then
                 Else

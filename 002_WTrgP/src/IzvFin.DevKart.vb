@@ -55,7 +55,7 @@ Partial Public Class IzvFin
         Dim DoKrai As String = "D"
         Dim Orientacija As String = "L"
         Dim PoStavki As String = "N"
-        Dim Prornuvaj As String = "N"
+        Dim ProredStr As String = "N"
         Dim KomintVr As String = ""
         Dim OtvStav As String = "D"
         Dim naslov As String
@@ -82,7 +82,7 @@ Partial Public Class IzvFin
         End If
 
         If PoKonta = DaNe.Da Then PoStavki = "D"
-        If Prored = DaNe.Da Then Prornuvaj = "D"
+        If Prored = DaNe.Da Then ProredStr = "D"
 
         If Stavki = DaNe.Ne Then
             OtvStav = "N"
@@ -291,7 +291,7 @@ Partial Public Class IzvFin
 
         f.OutPutNa = EkranPrinter
         f.Orientacija = Orientacija
-        f.Prored = Prornuvaj
+        f.Prored = ProredStr
 
         f.PostTekRep(cmd)
         ' The prior balance covers everything up to the day before the chosen start date. For

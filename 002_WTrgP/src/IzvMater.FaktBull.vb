@@ -46,7 +46,7 @@ Partial Public Class IzvMater
         Dim KompFirma As String
         Dim FraKompjFont As String
         Dim FraFrapLab As String
-        Dim FoDefener As String
+        Dim Draft15 As String
         Dim konst15Naz As String
         Dim TipPod As String
 
@@ -120,9 +120,9 @@ Partial Public Class IzvMater
         FraKompjFont = TekParam.ZemiStr("fra_stil")
 
         ' A "D" setting selects the Cond15 font name. Any other value keeps Condensed.
-        FoDefener = Zemi.Draft15
+        Draft15 = Zemi.Draft15
         konst15Naz = "Condensed"
-        If FoDefener = "D" Then konst15Naz = "Cond15"
+        If Draft15 = "D" Then konst15Naz = "Cond15"
 
         FraFrapLab = ""
         ' The style setting packs a font letter and a label letter. It is split only when at
@@ -138,7 +138,7 @@ Partial Public Class IzvMater
         Virman = New ZemiVirman
         Dim Stamp As String = Konv.ObjVoStr(ZemiVirman.ZemiXMLOpst(PatekaKonfig, "FaktPec.xml", "Stampac"))
         Dim sifraEd As String = Konv.ObjVoStr(ZemiVirman.ZemiXMLOpst(PatekaKonfig, "FaktPec.xml", "Edm"))
-        Dim ProreduPoEStr As Short = Konv.TxtVoInt16(ZemiVirman.ZemiXMLOpst(PatekaKonfig, "FaktPec.xml", "BrStavki"))
+        Dim BrStavkiPoStr As Short = Konv.TxtVoInt16(ZemiVirman.ZemiXMLOpst(PatekaKonfig, "FaktPec.xml", "BrStavki"))
         Dim SirFont As Short = Konv.TxtVoInt16(ZemiVirman.ZemiXMLOpst(PatekaKonfig, "FaktPec.xml", "SirFakt"))
         Dim VisFont As Short = Konv.TxtVoInt16(ZemiVirman.ZemiXMLOpst(PatekaKonfig, "FaktPec.xml", "VisFakt"))
         Dim LeftMargin As Single = Konv.TxtVoInt16(ZemiVirman.ZemiXMLOpst(PatekaKonfig, "FaktPec.xml", "LMarg"))
@@ -466,11 +466,11 @@ Partial Public Class IzvMater
                 End If
             End With
 
-            ' The counter starts at 0, so with ProreduPoEStr = 20 rows 1 to 20 fill page 1,
+            ' The counter starts at 0, so with BrStavkiPoStr = 20 rows 1 to 20 fill page 1,
             ' and row 21 opens page 2 and becomes its row 1. With a value of 0, a new page
             ' starts before every row, including the first.
             BrRedNaStrana = BrRedNaStrana + 1
-            If BrRedNaStrana > ProreduPoEStr Then
+            If BrRedNaStrana > BrStavkiPoStr Then
                 ' The page header repeated below must stay in step with the first-page header
                 ' printed before the loop. Only continuation pages print a page number,
                 ' starting at 2.

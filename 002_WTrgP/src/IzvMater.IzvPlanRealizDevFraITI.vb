@@ -138,7 +138,7 @@ Partial Public Class IzvMater
         Dim Pakuv, ModelColor, RepGrupa, KrajTekstPredmet, BrPartija, AltSifArt, Kontakt, Brojki, IznosSoBukvi, IznosSoDDV, OpisOdstap As String
         Dim TekstSubGore, TekstSubDolu, OpisPorac, AdresaObj, TekstNaVrska, ZacKr, TrosTekst As String
         Dim VidiKont, VidiDatRok, KontrBr, SerBr, Grupa, TekstSub, TekstSub1, TekstSub2 As String
-        Dim TipLogo, DecKolic, DecCena, PeriodNa_Demunaga, PetiGod As Integer
+        Dim TipLogo, DecKolic, DecCena, VisMemoGore, VisMemoDolu As Integer
         Dim KurX As Decimal
         Dim Font1, Font2, Font3, Font4, Font5, Font6, Font7, Font8 As Font
         Dim Koord1, Koord2, Koord3, Koord4, Koord5, Koord6, Koord7, Koord8 As Koordinati
@@ -271,7 +271,7 @@ Partial Public Class IzvMater
                       adresaPartner, mestoPartner, DatDok, DatDospecDoc, TehPrijem, Pakuv, ModelColor, RepGrupa, KrajTekstPredmet, BrPartija, _
                       Font1, Font2, Font3, Font4, Font5, Font6, Font7, Font8, Koord1, Koord2, Koord3, _
                       TipLogo, AltSifArt, Kontakt, Brojki, IznosSoBukvi, IznosSoDDV, OpisOdstap, DecKolic, DecCena, TekstSubGore, _
-                      Koord4, Koord5, Koord6, Koord7, TekstSubDolu, OpisPorac, PeriodNa_Demunaga, PetiGod, AdresaObj, Koord8, _
+                      Koord4, Koord5, Koord6, Koord7, TekstSubDolu, OpisPorac, VisMemoGore, VisMemoDolu, AdresaObj, Koord8, _
                       "", TekstNaVrska, ZacKr, "", TrosTekst, "")
 
         NazivRab = "DEVIZNA FAKTURA"
@@ -302,7 +302,7 @@ Partial Public Class IzvMater
 
         IzvFrm.FormatFaktLogo(Font1, Font2, Font3, Font4, Font5, Font6, Font7, Font8, _
                             Koord1, Koord2, Koord3, AltSifArt, Koord4, Koord5, Koord6, Koord7, _
-                            "", PeriodNa_Demunaga, PetiGod, Koord8)
+                            "", VisMemoGore, VisMemoDolu, Koord8)
 
         IzvFrm.Startuvaj()
 

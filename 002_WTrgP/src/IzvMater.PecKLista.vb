@@ -48,7 +48,7 @@ Partial Public Class IzvMater
 
         NazivKL = "KAMATNA LISTA BR. " & BrKLista
 
-        Dim Martica As String = "LK"
+        Dim TipObr As String = "LK"
         Dim DatBr As Integer = 0
         Dim DatG As Integer = 0
         Dim Telef As String
@@ -59,7 +59,7 @@ Partial Public Class IzvMater
         ' The company header, fonts and coordinates used by the report come from this call for
         ' document mark "LK". When TipOrgE is "LK", the phone, account, bank and tax number also
         ' stay as found here.
-        NajdiPodZaDok(Martica, DatBr, DatG, HedRep, NazivFirma, Kor, ZirokupDef, BankaDef, DDvB, Telef, "", Kor, "", "", "", "", "", FontKol, FontBroevi, FontKomp, FontOpis, FontInfoKup, FontNaslov, FontFirma, FontAdresa, KoordBroevi, KoordInfoKup, KoordOpis, 0, "", "", "", "", "", "", 0, 0, "", KoordFirma, KoordAdresa, KoordNaslov, KoordKomp, "", "", 0, 0, "", KoordKol, "", "", "", TipOrgE, "", "")
+        NajdiPodZaDok(TipObr, DatBr, DatG, HedRep, NazivFirma, Kor, ZirokupDef, BankaDef, DDvB, Telef, "", Kor, "", "", "", "", "", FontKol, FontBroevi, FontKomp, FontOpis, FontInfoKup, FontNaslov, FontFirma, FontAdresa, KoordBroevi, KoordInfoKup, KoordOpis, 0, "", "", "", "", "", "", 0, 0, "", KoordFirma, KoordAdresa, KoordNaslov, KoordKomp, "", "", 0, 0, "", KoordKol, "", "", "", TipOrgE, "", "")
         ' Any other organisation type replaces those details with the ones held in Zemi. Posta1 is
         ' only assigned in this branch.
         If TipOrgE <> "LK" Then

@@ -57,7 +57,7 @@ Partial Public Class IzvMater
         Dim VkKasaSkidka As Decimal, CenaVaRac As Decimal
         Dim SpecificDoc As String, BarKodirajNar As String, KupProdKont As String
         Dim AdrPrev1fir As String, Spremil As String
-        Dim BrojNar As String, BrojGotoovoa As String
+        Dim BrojNar As String, BrojNarBezZnaci As String
         Dim DatIsp As String, VlIzlNar As String
         Dim Rok As Integer, SCKoefNar As Integer
         Dim Greska As Greski
@@ -104,7 +104,7 @@ Partial Public Class IzvMater
         AdrPrev1fir = ""
         Spremil = ""
         BrojNar = ""
-        BrojGotoovoa = ""
+        BrojNarBezZnaci = ""
         DatIsp = ""
         VlIzlNar = ""
 
@@ -153,9 +153,9 @@ Partial Public Class IzvMater
                     If Spremil.Trim <> "" Then Podsmetka = resOpisi.GetStrRob("fa-spremil") & Spremil
 
                     ' For example, OE 12, type 3 and number 456 give "12-3/456" in BrojNar and
-                    ' "123456" in BrojGotoovoa.
+                    ' "123456" in BrojNarBezZnaci.
                     BrojNar = Konv.ObjVoStr(rdr("Sifra_Oe")) & "-" & Konv.ObjVoStr(rdr("Sifra_Nar")) & "/" & Konv.ObjVoStr(rdr("Broj_Nar"))
-                    BrojGotoovoa = Replace(BrojNar, "-", "") : BrojGotoovoa = Replace(BrojGotoovoa, "/", "")
+                    BrojNarBezZnaci = Replace(BrojNar, "-", "") : BrojNarBezZnaci = Replace(BrojNarBezZnaci, "/", "")
                     DogBr = Konv.ObjVoStr(rdr("Identif_Br")).Trim
                     SCKoefNar = Konv.ObjVoInt(rdr("NarId"))
 

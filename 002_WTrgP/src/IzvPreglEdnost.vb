@@ -241,15 +241,15 @@ Public Class IzvPreglEdnost
         MaxEl = BrMater
         ReDim Preserve ArtKol(MaxEl)
         Dim Poraka As String = ""
-        Dim ModDabisitPoraka As String = ""
+        Dim PorakaGreska As String = ""
 
         If BrMater > -1 Then
             Dim tran As SqlTransaction
             tran = cn.BeginTransaction
             ' The delete and the save share one transaction. If either fails, both are rolled
-            ' back, and ModDabisitPoraka carries the reason.
-            If BazaTenokStaPotv.BrisiCenGlava(gSifraOe, gSifraDok, gBrojDok, tran, ModDabisitPoraka) Then
-                If BazaTenokStaPotv.ZacuvajStaPotv(gSifraOe, gSifraDok, gBrojDok, ArtKol, tran, ModDabisitPoraka) Then
+            ' back, and PorakaGreska carries the reason.
+            If BazaTenokStaPotv.BrisiCenGlava(gSifraOe, gSifraDok, gBrojDok, tran, PorakaGreska) Then
+                If BazaTenokStaPotv.ZacuvajStaPotv(gSifraOe, gSifraDok, gBrojDok, ArtKol, tran, PorakaGreska) Then
                     tran.Commit()
                     Poraka = "Dokument " & gSifraOe & "-" & gSifraDok & "/" & gBrojDok & vbCr
                 Else
@@ -257,15 +257,15 @@ Public Class IzvPreglEdnost
                 End If
                 ' SmeniStat runs after the save commits or rolls back, outside the transaction. It
                 ' is skipped when the delete fails.
-                BazaTenokStaPotv.SmeniStat(gSifraOe, gSifraDok, gBrojDok, ModDabisitPoraka)
+                BazaTenokStaPotv.SmeniStat(gSifraOe, gSifraDok, gBrojDok, PorakaGreska)
             Else
                 tran.Rollback()
             End If
         End If
 
         ' Poraka is filled only after a commit, so an empty Poraka means nothing was stored.
-        If Poraka = "" AndAlso ModDabisitPoraka <> "" Then
-            MsgBox("Ne e vneseno (" & ModDabisitPoraka & ")")
+        If Poraka = "" AndAlso PorakaGreska <> "" Then
+            MsgBox("Ne e vneseno (" & PorakaGreska & ")")
         ElseIf Poraka = "" Then
             MsgBox("Nema sto da se vnese")
         Else

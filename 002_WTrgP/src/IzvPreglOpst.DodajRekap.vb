@@ -617,7 +617,7 @@ Partial Public Class IzvPreglOpst
         Dim writeTable As DataTable
         Dim acPripadniMerge() As String
         Dim Vrednost As String
-        Dim nistira As String
+        Dim ImeNovaKol As String
         Dim NovaKol As DataColumn
         Dim NovaVrednost As String
 
@@ -634,8 +634,8 @@ Partial Public Class IzvPreglOpst
             Vrednost = writeTable.Columns(iTekKol).ColumnName
             ' The key names were uppercased, so column names match case-insensitively.
             If Array.IndexOf(acPripadniMerge, Vrednost.ToUpper) < 0 Then
-                nistira = NovaVrednost & writeTable.Columns(iTekKol).ColumnName
-                NovaKol = New DataColumn(nistira, writeTable.Columns(iTekKol).DataType)
+                ImeNovaKol = NovaVrednost & writeTable.Columns(iTekKol).ColumnName
+                NovaKol = New DataColumn(ImeNovaKol, writeTable.Columns(iTekKol).DataType)
                 Tabela.Columns.Add(NovaKol)
             End If
         Next iTekKol

@@ -740,12 +740,12 @@ Public Class IzvWHM
       NazivSP = "sp_Sporedba_Magacinsko_Materijalno_Zaliha"
       Naslov = "SPOREDBA NA ZALIHA PO MAGACINSKO I MATERIJALNO RABOTEWE"
       Upat = "" : TekstUp = ""
-      Dim SamoPotoerekStr As String = "N"
+      Dim SamoArtSoMagStr As String = "N"
       If OrgEd = "" Then Msg.Por("VnOrgEd") : Exit Sub
 
       ' The OE line below starts with vbCrLf. When this flag is off, Upat begins with a line
       ' break, which Trim removes when the viewer is built.
-      If SamoArtSoMag = DaNe.Da Then SamoPotoerekStr = "D" : Upat = "Samo artikli so magacinska evidencija"
+      If SamoArtSoMag = DaNe.Da Then SamoArtSoMagStr = "D" : Upat = "Samo artikli so magacinska evidencija"
       Dim SifOE As New BazaOrgEd
       If SifOE.Podigni(OrgEd, PodigniOpcii.Postoecki, Greska) Then
          Upat = Upat & vbCrLf & OrgEd & " " & SifOE.ImeOE
@@ -766,7 +766,7 @@ Public Class IzvWHM
          .CommandTimeout = TekOpc.TimeOutOgromen
          .CommandType = CommandType.StoredProcedure
          .CommandText = NazivSP
-         .Parameters.Add(New SqlParameter("@SamoArtSoMag", SamoPotoerekStr))
+         .Parameters.Add(New SqlParameter("@SamoArtSoMag", SamoArtSoMagStr))
          .Parameters.Add(New SqlParameter("@Sifra_Art", IIf(Art = "", DBNull.Value, Art)))
          .Parameters.Add(New SqlParameter("@Sifra_Oe", IIf(OrgEd = "", DBNull.Value, Konv.ObjVoInt(OrgEd))))
          .Parameters.Add(New SqlParameter("@Datum_Do", System.Convert.ToDateTime(DatDokDo)))

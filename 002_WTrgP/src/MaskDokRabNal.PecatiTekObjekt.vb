@@ -479,7 +479,7 @@ Partial Public Class MaskDokRabNal
                                 Dim KomercVoEtik As Integer
                                 Dim MoreOdEden As Boolean = False
                                 Dim wPriemSSCC As String = ""
-                                Dim xb79 As Integer
+                                Dim BrPolniPak As Integer
                                 For i As Integer = 0 To UBound(MojDokRabNal.Stavki)
                                     KomercVoPak = 0
                                     StvKomerc = 0
@@ -515,10 +515,10 @@ Partial Public Class MaskDokRabNal
                                             Dim wZaKolic As Decimal = 1
                                             If IsNothing(BBK2) = False AndAlso BBK2.ZaKolic > 0 Then
                                                 ' Full packages and remainder. For example, qty 250,
-                                                ' BBK2 100 and BBK3 10 give xb79 = 2 and
+                                                ' BBK2 100 and BBK3 10 give BrPolniPak = 2 and
                                                 ' KomercVoEtik = 100/10 = 10. 2*100 ≠ 250, so
                                                 ' olk1voedPak = 250 - 2*100 = 50.
-                                                xb79 = Math.Floor(MojDokRabNal.Stavki(i).STKolic / BBK2.ZaKolic)
+                                                BrPolniPak = Math.Floor(MojDokRabNal.Stavki(i).STKolic / BBK2.ZaKolic)
                                                 wZaKolic = BBK2.ZaKolic
                                                 If BBK3.ZaKolic > 0 Then
                                                     KomercVoEtik = BBK2.ZaKolic / BBK3.ZaKolic
@@ -527,17 +527,17 @@ Partial Public Class MaskDokRabNal
                                                 End If
                                             Else
                                                 If BBK3.ZaKolic > 0 Then
-                                                    xb79 = Math.Floor(MojDokRabNal.Stavki(i).STKolic / BBK3.ZaKolic)
+                                                    BrPolniPak = Math.Floor(MojDokRabNal.Stavki(i).STKolic / BBK3.ZaKolic)
                                                     wZaKolic = BBK3.ZaKolic
                                                 Else
-                                                    xb79 = ObjVoInt(MojDokRabNal.Stavki(i).STKolic)
+                                                    BrPolniPak = ObjVoInt(MojDokRabNal.Stavki(i).STKolic)
                                                 End If
                                             End If
                                             Dim olk1voedPak As Integer
-                                            If (xb79 * wZaKolic) = MojDokRabNal.Stavki(i).STKolic Then
+                                            If (BrPolniPak * wZaKolic) = MojDokRabNal.Stavki(i).STKolic Then
                                                 olk1voedPak = 0
                                             Else
-                                                olk1voedPak = MojDokRabNal.Stavki(i).STKolic - (xb79 * wZaKolic)
+                                                olk1voedPak = MojDokRabNal.Stavki(i).STKolic - (BrPolniPak * wZaKolic)
                                             End If
                                             ' With PecZbirnaEtikImaKomerc "D" and KomercVoPak
                                             ' above 0, the package count, units per label and
@@ -545,23 +545,23 @@ Partial Public Class MaskDokRabNal
                                             If TekParam.ZemiStr("PecZbirnaEtikImaKomerc") = "D" Then
                                                 If KomercVoPak > 0 Then
                                                     KomercVoEtik = KomercVoPak
-                                                    xb79 = ObjVoInt(MojDokRabNal.Stavki(i).STKolic / KomercVoPak)
-                                                    If ObjVoDec(xb79 * KomercVoPak) = MojDokRabNal.Stavki(i).STKolic Then
+                                                    BrPolniPak = ObjVoInt(MojDokRabNal.Stavki(i).STKolic / KomercVoPak)
+                                                    If ObjVoDec(BrPolniPak * KomercVoPak) = MojDokRabNal.Stavki(i).STKolic Then
                                                         olk1voedPak = 0
                                                     Else
-                                                        olk1voedPak = ObjVoInt(MojDokRabNal.Stavki(i).STKolic - (xb79 * KomercVoPak))
+                                                        olk1voedPak = ObjVoInt(MojDokRabNal.Stavki(i).STKolic - (BrPolniPak * KomercVoPak))
                                                     End If
                                                 End If
                                             End If
-                                            ' One label run for the full packages, with xb79
+                                            ' One label run for the full packages, with BrPolniPak
                                             ' copies. The SSCC from the row is passed only when
                                             ' DaliSSCCEdenArtPriem is "D".
-                                            If xb79 > 0 Then
+                                            If BrPolniPak > 0 Then
                                                 If TekParam.DaliSSCCEdenArtPriem = "D" Then
                                                     wPriemSSCC = MojDokRabNal.Stavki(i).STSSCC
-                                                    Dim xpecgs1 As New PecEtikGS1(Me, MojDokRabNal.Stavki(i).STSifra_Art, BBK3.SifPak, MojDokRabNal.Stavki(i).STRok, MojDokRabNal.Stavki(i).STKontrSer, wDaliEtiketa2, xb79, KomercVoEtik, PotekaEtik, "", wPriemSSCC)
+                                                    Dim xpecgs1 As New PecEtikGS1(Me, MojDokRabNal.Stavki(i).STSifra_Art, BBK3.SifPak, MojDokRabNal.Stavki(i).STRok, MojDokRabNal.Stavki(i).STKontrSer, wDaliEtiketa2, BrPolniPak, KomercVoEtik, PotekaEtik, "", wPriemSSCC)
                                                 Else
-                                                    Dim xpecgs1 As New PecEtikGS1(Me, MojDokRabNal.Stavki(i).STSifra_Art, BBK3.SifPak, MojDokRabNal.Stavki(i).STRok, MojDokRabNal.Stavki(i).STKontrSer, DaNe.Ne, xb79, KomercVoEtik, PotekaEtik, "", "")
+                                                    Dim xpecgs1 As New PecEtikGS1(Me, MojDokRabNal.Stavki(i).STSifra_Art, BBK3.SifPak, MojDokRabNal.Stavki(i).STRok, MojDokRabNal.Stavki(i).STKontrSer, DaNe.Ne, BrPolniPak, KomercVoEtik, PotekaEtik, "", "")
                                                 End If
                                             End If
                                             If olk1voedPak > 0 Then

@@ -1,4 +1,4 @@
-partial class ÌàskEkvivArt
+partial class MaskEkvivArt
     Inherits WTrgP.MaskOpst
 
     'Required by the Windows Form Designer

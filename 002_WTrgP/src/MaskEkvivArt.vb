@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 ''' Screen for one group of equivalent articles: a group code plus a grid of article code, name and
 ''' quantity. Saving is refused when two rows have the same code.
 ''' </summary>
-Public Class ÌàskEkvivArt
+Public Class MaskEkvivArt
 	Inherits WTrgP.MaskOpst
 	Private WithEvents lstStavki As WTrgP.NasLstEd
 	Private WithEvents MojEkvivArt As BazaEkvivArt

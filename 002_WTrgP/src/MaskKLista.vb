@@ -25,9 +25,9 @@ Partial Public Class MaskKLista
 
     Protected Overrides Sub NacrtajEkran()
         Dim toolT As New System.Windows.Forms.ToolTip
-        Dim fọnt As Font, fontN As Font
+        Dim fontT As Font, fontN As Font
         fontN = New Font(fontTekNum, 10)
-        fọnt = New Font(fontTek, 10)
+        fontT = New Font(fontTek, 10)
 
         GreskaProv.ContainerControl = Me
         OpstiPodatociForma("meni-KLista", 590, fontTekNum, 9)
@@ -48,7 +48,7 @@ Partial Public Class MaskKLista
         txtZgol.Text = "10"
         txtBrDok.DelOdKluc = True
 
-        lstStavki = New NasLstEd("dok", 5, lblVkIzn.Top + 30, 605, 300, Nothing, True, fontN, fọnt)
+        lstStavki = New NasLstEd("dok", 5, lblVkIzn.Top + 30, 605, 300, Nothing, True, fontN, fontT)
 
         With lstStavki
             .PocniCrtanje()

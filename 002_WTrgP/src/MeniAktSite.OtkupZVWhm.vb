@@ -412,7 +412,7 @@ Partial Public Class MeniAktSite
 
     Private Shared Sub EkvivArt(ByVal AktMoznost As String)
         Dim Baza As New BazaEkvivArt
-        Dim Frm As New ÌàskEkvivArt(Baza, AktMoznost)
+        Dim Frm As New MaskEkvivArt(Baza, AktMoznost)
         Frm.MdiParent = oForm
         Frm.Show()
         PoslForm = Frm

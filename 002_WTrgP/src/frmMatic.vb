@@ -653,7 +653,7 @@ Partial Public Class frmMatic
         Dim cmd As New SqlClient.SqlCommand
         Dim j As Integer
         Dim rdr As SqlClient.SqlDataReader
-        Dim doosobinet As String = ""
+        Dim sOstatok As String = ""
 
         If sSifIme = "S" AndAlso TekParam.DM5 = "D" AndAlso sKojSifr.ToUpper <> "KATART" AndAlso (sKojSifr.ToUpper <> "PATNICI" OrElse ObjVoStr(bSifKupKartFilt).Trim = "") Then
             Uslov = ""
@@ -672,87 +672,87 @@ Partial Public Class frmMatic
                             If Uslov.IndexOf("LIKE '/") >= 0 OrElse Uslov.IndexOf("LIKE N'/") >= 0 Then
                                 Uslov = Replace(Uslov, "LIKE '/", "LIKE '%")
                                 Uslov = Replace(Uslov, "LIKE N'/", "LIKE N'%")
-                                doosobinet = " WHERE " & sPrefix & sImeIme & Uslov & " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
+                                sOstatok = " WHERE " & sPrefix & sImeIme & Uslov & " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
                             Else
-                                doosobinet = " WHERE " & sPrefix & sImeSif & Uslov & " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
+                                sOstatok = " WHERE " & sPrefix & sImeSif & Uslov & " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
                             End If
                         Else
                             If TekParam.OEMDali = True Then
-                                doosobinet = " WHERE " & sImeIme & Uslov & " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
+                                sOstatok = " WHERE " & sImeIme & Uslov & " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
                             Else
-                                doosobinet = " WHERE " & sImeIme & Uslov & " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
+                                sOstatok = " WHERE " & sImeIme & Uslov & " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
                             End If
                         End If
 
                     ElseIf TekParam.ProdAvto = "D" AndAlso TekParam.PrefixForsSer <> "" Then
                         If sOpenSite1.StartsWith("DOM") Then
                             If sSifIme = "S" Then
-                                doosobinet = " WHERE K." & sImeSif & Uslov
+                                sOstatok = " WHERE K." & sImeSif & Uslov
                             Else
-                                doosobinet = " WHERE " & sImeIme & Uslov
+                                sOstatok = " WHERE " & sImeIme & Uslov
                             End If
-                            doosobinet &= " GROUP BY K.SIFRA_ART, P.Ime_5, K.IMEART, K.EdMera, K.DogCena, K.MalCena, V.BrSasija, V.BrMotor, S.Cena  ORDER BY " & sImeIme
+                            sOstatok &= " GROUP BY K.SIFRA_ART, P.Ime_5, K.IMEART, K.EdMera, K.DogCena, K.MalCena, V.BrSasija, V.BrMotor, S.Cena  ORDER BY " & sImeIme
                         Else
-                            doosobinet = " WHERE " & sImeIme & Uslov & " GROUP BY K.SIFRA_ART, P.Ime_5, K.IMEART, K.EdMera, K.DogCena, K.MalCena, V.BrSasija, V.BrMotor ORDER BY " & sImeIme
+                            sOstatok = " WHERE " & sImeIme & Uslov & " GROUP BY K.SIFRA_ART, P.Ime_5, K.IMEART, K.EdMera, K.DogCena, K.MalCena, V.BrSasija, V.BrMotor ORDER BY " & sImeIme
                         End If
                     ElseIf sOpenSite1 = "" And sOpen <> "" Then
-                        doosobinet = " WHERE " & sImeIme & Uslov & " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.Nabavna , K.DogCena, C.Cena ORDER BY Zaliha Desc"
+                        sOstatok = " WHERE " & sImeIme & Uslov & " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.Nabavna , K.DogCena, C.Cena ORDER BY Zaliha Desc"
                     ElseIf sOpenSite1.StartsWith("ANI") And sOpen <> "" Then
-                        doosobinet = " WHERE " & sImeIme & Uslov & " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.Nabavna , K.DogCena, K.MalCena ORDER BY Zaliha Desc"
+                        sOstatok = " WHERE " & sImeIme & Uslov & " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.Nabavna , K.DogCena, K.MalCena ORDER BY Zaliha Desc"
                     ElseIf sOpenSite1.StartsWith("CALNOREL") And sOpen <> "" Then
-                        doosobinet = " WHERE " & sImeIme & Uslov & " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.GotCena"
+                        sOstatok = " WHERE " & sImeIme & Uslov & " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.GotCena"
                         If sOpenSite1 = "PKBZN" Then
-                            doosobinet &= ", K.Nabavna ORDER BY Zaliha Desc"
+                            sOstatok &= ", K.Nabavna ORDER BY Zaliha Desc"
                         ElseIf sOpenSite1 = "PKBZ" Then
-                            doosobinet &= " ORDER BY Zaliha Desc"
+                            sOstatok &= " ORDER BY Zaliha Desc"
                         Else
-                            doosobinet &= " ORDER BY " & sImeIme & " Asc, Zaliha Desc"
+                            sOstatok &= " ORDER BY " & sImeIme & " Asc, Zaliha Desc"
                         End If
                     ElseIf sOpenSite1.StartsWith("VIN") And sOpen <> "" Then
-                        doosobinet = " WHERE " & sImeIme & Uslov & " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.GotCena, K.Nabavna ORDER BY Zaliha Desc"
+                        sOstatok = " WHERE " & sImeIme & Uslov & " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.GotCena, K.Nabavna ORDER BY Zaliha Desc"
                     ElseIf sOpenSite1.StartsWith("ZAL") OrElse sOpenSite1.Trim.StartsWith("Z2C") OrElse sOpenSite1.Trim.StartsWith("Z3C") _
                        OrElse sOpenSite1.Trim.StartsWith("ZAD") OrElse sOpenSite1.Trim.StartsWith("ZAZ") OrElse sOpenSite1.Trim.StartsWith("ZNP") _
                         OrElse sOpenSite1.Trim.StartsWith("Z7C") Then
                         If sSifIme = "S" Then
-                            doosobinet = " WHERE K." & sImeSif & Uslov
+                            sOstatok = " WHERE K." & sImeSif & Uslov
                         Else
-                            doosobinet = " WHERE " & sImeIme & Uslov
+                            sOstatok = " WHERE " & sImeIme & Uslov
                         End If
-                        doosobinet &= " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn "
+                        sOstatok &= " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn "
                         If sOpenSite1.Trim.StartsWith("Z2C") Then
-                            doosobinet &= ", K.DogCena, K.MalCena, K.ImaKomerc "
+                            sOstatok &= ", K.DogCena, K.MalCena, K.ImaKomerc "
                         ElseIf sOpenSite1.Trim.StartsWith("Z3C") OrElse sOpenSite1.Trim.StartsWith("Z7C") Then
-                            doosobinet &= ", K.DogCena, K.MalCena, K.GotCena, K.ImaKomerc, Dob.IMEKUP "
+                            sOstatok &= ", K.DogCena, K.MalCena, K.GotCena, K.ImaKomerc, Dob.IMEKUP "
                         ElseIf sOpenSite1.Trim.StartsWith("ZAD") Then
-                            doosobinet &= ", Z.Cena, K.ImaKomerc, K.Nom "
+                            sOstatok &= ", Z.Cena, K.ImaKomerc, K.Nom "
                         ElseIf sOpenSite1.Trim.StartsWith("ZNP") Then
-                            doosobinet &= ", Z.Cena, K.Nabavna, K.Nom "
+                            sOstatok &= ", Z.Cena, K.Nabavna, K.Nom "
                         ElseIf sOpenSite1.Trim.StartsWith("ZAZ") Then
-                            doosobinet &= ", Z.Cena "
+                            sOstatok &= ", Z.Cena "
                         End If
                         If sSifIme = "S" Then
-                            doosobinet &= " ORDER BY K.Sifra_Art Asc"
+                            sOstatok &= " ORDER BY K.Sifra_Art Asc"
                         Else
-                            doosobinet &= " ORDER BY " & sImeIme & " Asc"
+                            sOstatok &= " ORDER BY " & sImeIme & " Asc"
                         End If
 
                     ElseIf ObjVoStr(bSifKupKartFilt) = "ZB" Then
                         If sSifIme = "S" Then
-                            doosobinet = " WHERE KategArt = '1' and " & sPrefix & sImeSif & Uslov & " ORDER BY " & sPrefix & sImeSif
+                            sOstatok = " WHERE KategArt = '1' and " & sPrefix & sImeSif & Uslov & " ORDER BY " & sPrefix & sImeSif
                         Else
-                            doosobinet = " WHERE KategArt = '1' and " & sPrefix & sImeIme & Uslov & " ORDER BY " & sPrefix & sImeIme
+                            sOstatok = " WHERE KategArt = '1' and " & sPrefix & sImeIme & Uslov & " ORDER BY " & sPrefix & sImeIme
                         End If
                     Else
                         If sSifIme = "S" Then
-                            doosobinet = " WHERE " & sPrefix & sImeSif & Uslov & " ORDER BY " & sPrefix & sImeSif
+                            sOstatok = " WHERE " & sPrefix & sImeSif & Uslov & " ORDER BY " & sPrefix & sImeSif
                         Else
-                            doosobinet = " WHERE " & sPrefix & sImeIme & Uslov & " ORDER BY " & sPrefix & sImeIme
+                            sOstatok = " WHERE " & sPrefix & sImeIme & Uslov & " ORDER BY " & sPrefix & sImeIme
                         End If
                     End If
                 ElseIf UCase(sKojSifr) = "KOBJEKTI" Then
-                    doosobinet = " WHERE Sifra_Kup = " & sKrit
+                    sOstatok = " WHERE Sifra_Kup = " & sKrit
                 ElseIf UCase(sKojSifr) = "DEKLART" Then
-                    doosobinet = " WHERE Sifra_Art = " & sKrit
+                    sOstatok = " WHERE Sifra_Art = " & sKrit
                 ElseIf UCase(sKojSifr) = "DEKLARTKUPUVACI" Then
                     Dim wPoz As Integer = sKrit.IndexOf("*=")
                     Dim wArt As String = sKrit
@@ -761,80 +761,80 @@ Partial Public Class frmMatic
                         wArt = sKrit.Substring(0, wPoz)
                         wKrit = sKrit.Substring(wPoz + 2)
                     End If
-                    doosobinet = " WHERE D.Sifra_Art = " & wArt
+                    sOstatok = " WHERE D.Sifra_Art = " & wArt
                     If wKrit.Trim <> "" Then
-                        doosobinet = doosobinet & " AND DK.Sifra_Kup = " & wKrit
+                        sOstatok = sOstatok & " AND DK.Sifra_Kup = " & wKrit
                     End If
                 ElseIf UCase(sKojSifr) = "WHMLOKACIJA" OrElse UCase(sKojSifr) = "WHMSEKCIJA" Then
-                    doosobinet = " WHERE Sifra_Oe = " & sKrit
+                    sOstatok = " WHERE Sifra_Oe = " & sKrit
                 ElseIf UCase(sKojSifr) = "KATPAKUV" Then
-                    doosobinet = " WHERE Sifra_Art = " & sKrit
+                    sOstatok = " WHERE Sifra_Art = " & sKrit
                 ElseIf UCase(sKojSifr) = "TIPAKTIV" Then
-                    doosobinet = " WHERE Tip_Akt = " & sKrit
+                    sOstatok = " WHERE Tip_Akt = " & sKrit
                 ElseIf UCase(sKojSifr) = "KLIENTI" Then
                     If sSifIme = "S" Then
-                        doosobinet = " WHERE " & sPrefix & sImeSif & Uslov & " ORDER BY " & sPrefix & sImeSif
+                        sOstatok = " WHERE " & sPrefix & sImeSif & Uslov & " ORDER BY " & sPrefix & sImeSif
                     Else
-                        doosobinet = " WHERE " & sPrefix & sImeIme & Uslov & " OR PREZIMEKLIENT " & Uslov & " ORDER BY " & sPrefix & sImeIme
+                        sOstatok = " WHERE " & sPrefix & sImeIme & Uslov & " OR PREZIMEKLIENT " & Uslov & " ORDER BY " & sPrefix & sImeIme
                     End If
                 ElseIf UCase(sKojSifr) = "PODOPERAC" Then
-                    doosobinet = " WHERE Sif_Oper = " & sKrit
+                    sOstatok = " WHERE Sif_Oper = " & sKrit
                 ElseIf UCase(sKojSifr) = "SOSTAVKONTR" Then
-                    doosobinet = " WHERE Sifra_Art = " & sKrit
+                    sOstatok = " WHERE Sifra_Art = " & sKrit
                 ElseIf sSifIme = "S" Then
-                    doosobinet = " WHERE " & sPrefix & sImeSif & Uslov & " ORDER BY " & sPrefix & sImeSif
+                    sOstatok = " WHERE " & sPrefix & sImeSif & Uslov & " ORDER BY " & sPrefix & sImeSif
                 Else
-                    doosobinet = " WHERE " & sPrefix & sImeIme & Uslov & " ORDER BY " & sPrefix & sImeIme
+                    sOstatok = " WHERE " & sPrefix & sImeIme & Uslov & " ORDER BY " & sPrefix & sImeIme
                 End If
             Else
                 If UCase(sKojSifr) = "KATART" Then
                     If ObjVoStr(bSifKupKartFilt) = "ZB" Then
-                        doosobinet = " WHERE KategArt = '1' ORDER BY ImeARt "
+                        sOstatok = " WHERE KategArt = '1' ORDER BY ImeARt "
                     ElseIf TekParam.SifAvtoDel = "D" Then
                         If TekParam.OEMDali = True Then
-                            doosobinet = " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
+                            sOstatok = " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
                         Else
-                            doosobinet = " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
+                            sOstatok = " GROUP BY K.SIFRA_ART, K.IMEART, P.Ime_Podg, K.DogCena, B.Ime_2, A.Nom ORDER BY " & sImeIme
                         End If
                     ElseIf TekParam.ProdAvto = "D" AndAlso TekParam.PrefixForsSer <> "" Then
                         If sOpen.StartsWith("DOM") Then
-                            doosobinet = " GROUP BY K.SIFRA_ART, P.Ime_5, K.IMEART, K.EdMera, K.DogCena, K.MalCena, V.BrSasija, S.Cena  ORDER BY " & sImeIme
+                            sOstatok = " GROUP BY K.SIFRA_ART, P.Ime_5, K.IMEART, K.EdMera, K.DogCena, K.MalCena, V.BrSasija, S.Cena  ORDER BY " & sImeIme
                         Else
-                            doosobinet = " GROUP BY K.SIFRA_ART, P.Ime_5, K.IMEART, K.EdMera, K.DogCena, K.MalCena, V.BrSasija ORDER BY " & sImeIme
+                            sOstatok = " GROUP BY K.SIFRA_ART, P.Ime_5, K.IMEART, K.EdMera, K.DogCena, K.MalCena, V.BrSasija ORDER BY " & sImeIme
                         End If
                     ElseIf sOpenSite1 = "" And sOpen <> "" Then
-                        doosobinet = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.Nabavna , K.DogCena, C.Cena, K.DaliSurov ORDER BY Zaliha Desc"
+                        sOstatok = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.Nabavna , K.DogCena, C.Cena, K.DaliSurov ORDER BY Zaliha Desc"
                     ElseIf sOpenSite1.StartsWith("CALNOREL") And sOpen <> "" Then
-                        doosobinet = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.GotCena"
+                        sOstatok = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.GotCena"
                         If sOpenSite1 = "PKBZN" Then
-                            doosobinet &= ", K.Nabavna ORDER BY Zaliha Desc"
+                            sOstatok &= ", K.Nabavna ORDER BY Zaliha Desc"
                         ElseIf sOpenSite1 = "PKBZ" Then
-                            doosobinet &= " ORDER BY Zaliha Desc"
+                            sOstatok &= " ORDER BY Zaliha Desc"
                         Else
-                            doosobinet &= " ORDER BY " & sImeIme & " Asc, Zaliha Desc"
+                            sOstatok &= " ORDER BY " & sImeIme & " Asc, Zaliha Desc"
                         End If
                     ElseIf sOpenSite1.StartsWith("VIN") And sOpen <> "" Then
-                        doosobinet = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.GotCena, K.Nabavna ORDER BY Zaliha Desc"
+                        sOstatok = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.GotCena, K.Nabavna ORDER BY Zaliha Desc"
                     ElseIf sOpenSite1.StartsWith("ZAL") OrElse sOpenSite1.Trim.StartsWith("Z2C") OrElse sOpenSite1.Trim.StartsWith("Z3C") _
                         OrElse sOpenSite1.StartsWith("ZAD") OrElse sOpenSite1.StartsWith("ZAZ") OrElse sOpenSite1.StartsWith("ZNP") _
                          OrElse sOpenSite1.StartsWith("Z7C") Then
-                        doosobinet = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn "
+                        sOstatok = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn "
                         If sOpenSite1.Trim.StartsWith("Z2C") Then
-                            doosobinet &= ", K.DOGCENA, K.MALCENA, K.IMAKOMERC "
+                            sOstatok &= ", K.DOGCENA, K.MALCENA, K.IMAKOMERC "
                         ElseIf sOpenSite1.Trim.StartsWith("Z3C") Then
-                            doosobinet &= ", K.DOGCENA, K.MALCENA, K.Gotcena, K.IMAKOMERC, Dob.ImeKup "
+                            sOstatok &= ", K.DOGCENA, K.MALCENA, K.Gotcena, K.IMAKOMERC, Dob.ImeKup "
                         ElseIf sOpenSite1.Trim.StartsWith("Z7C") Then
-                            doosobinet &= ", K.DOGCENA, K.MALCENA, K.Gotcena, K.IMAKOMERC, Dob.ImeKup "
+                            sOstatok &= ", K.DOGCENA, K.MALCENA, K.Gotcena, K.IMAKOMERC, Dob.ImeKup "
                         ElseIf sOpenSite1.Trim.StartsWith("ZAD") Then
-                            doosobinet &= ", Z.Cena, K.IMAKOMERC, K.Nom "
+                            sOstatok &= ", Z.Cena, K.IMAKOMERC, K.Nom "
                         ElseIf sOpenSite1.Trim.StartsWith("ZNP") Then
-                            doosobinet &= ", Z.Cena, K.Nabavna, K.Nom "
+                            sOstatok &= ", Z.Cena, K.Nabavna, K.Nom "
                         ElseIf sOpenSite1.Trim.StartsWith("ZAZ") Then
-                            doosobinet &= ", Z.Cena "
+                            sOstatok &= ", Z.Cena "
                         End If
-                        doosobinet &= " ORDER BY " & sImeIme
+                        sOstatok &= " ORDER BY " & sImeIme
                     ElseIf sPrefix <> "" Then
-                        doosobinet = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.Nabavna, K.DaliSurov "
+                        sOstatok = " GROUP BY K.Sifra_Art, K.ImeArt, K.EdMera, T.ProcOsn, K.DogCena, K.MalCena, K.Nabavna, K.DaliSurov "
                     End If
 
 
@@ -844,7 +844,7 @@ Partial Public Class frmMatic
             .Connection = cn
             .CommandType = CommandType.Text
 
-            pomocna = (sOpen & doosobinet).Replace("$$$", ",")
+            pomocna = (sOpen & sOstatok).Replace("$$$", ",")
             .CommandText = pomocna
             rdr = .ExecuteReader
             Dim NetoKgrPost As Integer = -1

@@ -98,7 +98,7 @@ Partial Public Class obrKniz
         Dim cKtoAnal As String
         Dim cKojaVal As String
         Dim UceInd As Integer
-        Dim da8 As Boolean
+        Dim RazlStavena As Boolean
         Dim i As Integer
         Dim nk As Integer
         Dim ib As Integer
@@ -1110,7 +1110,7 @@ Partial Public Class obrKniz
         ' line mostly on the credit side gets Pobaruva raised by 0.03 instead. Gaps of 5 or more
         ' are left as they are.
         If dVkDolzi <> dVkPobaruva AndAlso Math.Abs(dVkDolzi - dVkPobaruva) < 5 AndAlso Not (GstavkiOdDok Is Nothing) Then
-            da8 = False
+            RazlStavena = False
             If UBound(KtoZaRazlika) > -1 Then
                 For nk = 0 To UBound(KtoZaRazlika)
                     For i = 0 To UBound(GstavkiOdDok)
@@ -1124,7 +1124,7 @@ Partial Public Class obrKniz
                             Else
                                 GstavkiOdDok(i).Pobaruva = GstavkiOdDok(i).Pobaruva + (dVkDolzi - dVkPobaruva)
                             End If
-                            da8 = True
+                            RazlStavena = True
                             If Not (OpcZaDivizii = "T" Or OpcZaDivizii = "D") Then
                                 Exit For
                             Else
@@ -1142,7 +1142,7 @@ Partial Public Class obrKniz
                             Exit For
                         End If
                     Next
-                    If da8 Then
+                    If RazlStavena Then
                         Exit For
                     End If
                 Next
@@ -1150,7 +1150,7 @@ Partial Public Class obrKniz
             ' No voucher line carries a listed account, so a new balancing line is added from the
             ' first template of this document type and unit with FillRazl "D". The same
             ' receiving-unit filter as in the main loop applies.
-            If da8 = False Then
+            If RazlStavena = False Then
                 For ib = 0 To UBound(MAvtKont)
                     If MAvtKont(ib).Sifra_Dok = TekNalog.iTipDok.ToString AndAlso MAvtKont(ib).Sifra_OE = TekMatDok.sOEDok AndAlso MAvtKont(ib).FillRazl = "D" Then
                         If TekMatDok.sSifZa = "3" AndAlso Not TekMatDok.sOEPrim = MAvtKont(ib).Sifra_Prim Then
