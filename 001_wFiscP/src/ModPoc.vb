@@ -176,8 +176,6 @@ End Structure
 
 
     Private Function PrevzemiXml(ByVal wTable As DataTable, ByVal wTablePlak As DataTable, ByRef wFiscParam As FiscParam, ByRef wKakoOtvoriFiok As KakoOtvoriFiok) As FiscKomandi
-        Dim Komanda As FiscKomandi
-
         ' These column names must match what NajdiGridParam fills and what PecatiArtSmetka and
         ' PecatiPlakSmetka read. The columns are untyped, so values are converted on read.
         wTable.Columns.Add("ImeArt")
@@ -190,9 +188,7 @@ End Structure
         wTablePlak.Columns.Add("NacinPlak")
         wTablePlak.Columns.Add("Por1")
         wTablePlak.Columns.Add("Por2")
-        Komanda = DataGridIfc.NajdiGridParam(wTable, wTablePlak, "Smetka", wFiscParam, wKakoOtvoriFiok)
-
-        Return Komanda
+        Return DataGridIfc.NajdiGridParam(wTable, wTablePlak, "Smetka", wFiscParam, wKakoOtvoriFiok)
     End Function
 
     ''' <summary>
@@ -633,9 +629,7 @@ End Structure
 
             Dim RezultatOdFisk, Odgovor As String
 
-            Dim StSt As String
-            StSt = FiscPrn.DijagnostikaEkran(Odgovor, RezultatOdFisk)
-            Console.WriteLine(StSt)
+            Console.WriteLine(FiscPrn.DijagnostikaEkran(Odgovor, RezultatOdFisk))
 
         End If
 
@@ -841,7 +835,7 @@ End Structure
 
         If IsBit(Brojka, 0) Then
             PoPrint = False
-            If IsBit(Brojka, CType(2, Integer)) Then
+            If IsBit(Brojka, 2) Then
                 wKajNemaHartija = "kontrolna lenta"
             Else
                 wKajNemaHartija = "lenta za smetki"
@@ -1066,9 +1060,9 @@ End Structure
                 Console.WriteLine("DNEVEN IZVESTAJ: ")
                 ' The printer reports amounts in hundredths. 12345 is shown as 123.45. The return
                 ' value of DnevenEkran is not checked.
-                Console.WriteLine("VKUPEN PROMET:  " & CType((VkupenIznos / 100), Single).ToString)
-                Console.WriteLine("Promet A:  " & CType((IznosA / 100), Single).ToString)
-                Console.WriteLine("Promet B:  " & CType((IznosB / 100), Single).ToString)
+                Console.WriteLine("VKUPEN PROMET:  " & (VkupenIznos / 100).ToString)
+                Console.WriteLine("Promet A:  " & (IznosA / 100).ToString)
+                Console.WriteLine("Promet B:  " & (IznosB / 100).ToString)
 
                 Call StisniNesto()
 

@@ -117,7 +117,7 @@ Public Class BazaInvPopis
     End Function
 
     Protected Overrides Sub Smesti(ByVal sqlRead As System.Data.SqlClient.SqlDataReader, ByVal DaliSifra As Boolean)
-        Dim iMinus As Integer = CInt(-1)
+        Dim iMinus As Integer = -1
         Try
             If DaliSifra Then
                 bSifra_Oe = CInt(sqlRead("Sifra_Oe"))
@@ -283,9 +283,9 @@ Public Class BazaInvPopis
             .Parameters.Add(New SqlClient.SqlParameter("@sifra_Oe", sifra_Oe))
             sqlRead = .ExecuteReader
             If sqlRead.Read Then
-                If sqlRead(CInt(0)) IsNot System.DBNull.Value Then
+                If sqlRead(0) IsNot System.DBNull.Value Then
                     ' The first column of the first row plus one. For example, 41 gives 42.
-                    NovBroj = System.Convert.ToInt32(sqlRead(CInt(0))) + 1
+                    NovBroj = System.Convert.ToInt32(sqlRead(0)) + 1
                 End If
             End If
             sqlRead.Close()
@@ -310,8 +310,8 @@ Public Class BazaInvPopis
             .Parameters.Add(New SqlClient.SqlParameter("@brojInvP", brojInvP))
             sqlRead = .ExecuteReader
             If sqlRead.Read Then
-                If sqlRead(CInt(0)) IsNot System.DBNull.Value Then
-                    Datum = System.Convert.ToDateTime(sqlRead(CInt(0)))
+                If sqlRead(0) IsNot System.DBNull.Value Then
+                    Datum = System.Convert.ToDateTime(sqlRead(0))
                 End If
             Else
                 ' Only a missing row gives today. A row with a null value leaves the Date default

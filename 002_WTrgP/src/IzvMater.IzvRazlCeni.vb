@@ -41,19 +41,19 @@ Partial Public Class IzvMater
         NazivSP = sPrintOneSP
         ImeRep = "crIzvRazlCeni"
         NazivNaIzvestaj = modPrv.resOpisi.GetStrRob("rt-izv_promc").ToUpper
-        OrientIzvest = CStr("P")
+        OrientIzvest = "P"
 
         Dim PodredProd As String
         Dim SoDanok, sWhereNZ, RazlStav As String
-        Dim Zgolem_Namal As String = CStr("Z")
-        Dim NulaZal As String = CStr("S")
+        Dim Zgolem_Namal As String = "Z"
+        Dim NulaZal As String = "S"
         Dim KoiKup As String ' cPrikazKupuvac
         Dim BrFra As String
         ' "S" stays in force for orderings the Select below does not list, such as PoDatNal and
         ' PoKonto.
-        PodredProd = CStr("S")
-        SoDanok = CStr("D")
-        RazlStav = CStr("D")
+        PodredProd = "S"
+        SoDanok = "D"
+        RazlStav = "D"
 
         FiltriPomosni = ""
         FiltriSostav = ""
@@ -86,11 +86,11 @@ Partial Public Class IzvMater
 
         Select Case Podreduv
             Case Podreduvanje.PoDatum
-                PodredProd = CStr("D")
+                PodredProd = "D"
             Case Podreduvanje.PoIme
-                PodredProd = CStr("A")
+                PodredProd = "A"
             Case Podreduvanje.PoSifra
-                PodredProd = CStr("S")
+                PodredProd = "S"
             Case Podreduvanje.PoBrFra
                 PodredProd = "F"
             Case Podreduvanje.PoBrFraGrp
@@ -103,9 +103,9 @@ Partial Public Class IzvMater
 
         Select Case ZgNam
             Case ZgolemNamal.Namaluvanje
-                Zgolem_Namal = CStr("N")
+                Zgolem_Namal = "N"
             Case ZgolemNamal.Zgolemuvanje
-                Zgolem_Namal = CStr("Z")
+                Zgolem_Namal = "Z"
             Case ZgolemNamal.ZgolNamal
                 ' Both increases and decreases map to an empty code, which reaches the procedure
                 ' as DBNull. The default is "Z".
@@ -113,7 +113,7 @@ Partial Public Class IzvMater
         End Select
 
         If Danok = DaNe.Ne Then
-            SoDanok = CStr("N")
+            SoDanok = "N"
         End If
 
 
@@ -123,21 +123,21 @@ Partial Public Class IzvMater
             Case Podreduvanje.PoDatNal
                 ImeRep = "crIzvRazlCeniDat90X"
                 If Stavki = DaNe.Ne Then
-                    RazlStav = CStr("N")
+                    RazlStav = "N"
                 End If
             Case Podreduvanje.PoKonto
                 ImeRep = "crIzvRazlCeni90X"
 
                 If Stavki = DaNe.Ne Then
-                    RazlStav = CStr("N")
+                    RazlStav = "N"
                 End If
             Case Else
                 If Stavki = DaNe.Da Then
                     ImeRep = "crIzvRazlCeni"
-                    RazlStav = CStr("D")
+                    RazlStav = "D"
                 Else
                     ImeRep = "crIzvRazlCeniBezSt"
-                    RazlStav = CStr("N")
+                    RazlStav = "N"
                 End If
         End Select
         ' This must stay after the template choice above, because it overrides ImeRep, the
@@ -152,7 +152,7 @@ Partial Public Class IzvMater
         ' WhereRazl is never sent to the stored procedure. It only reaches the report through
         ' dlgIzvest.IzvRazlCeni.
         If KolicRazlOdO = DaNe.Da Then
-            WhereRazl = CStr("D")
+            WhereRazl = "D"
         End If
 
         'Za "Po datum"

@@ -291,8 +291,7 @@ Public Class MaskAkciiPromo
             End If
         End If
 
-        Dim bOK As Boolean = ProveriStavki()
-        Return bOK
+        Return ProveriStavki()
     End Function
 
     ''' <summary>

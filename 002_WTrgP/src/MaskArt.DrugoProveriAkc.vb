@@ -554,7 +554,7 @@ Partial Public Class MaskArt
                         ' barcode. The retry passes "N" once the user has agreed.
                         BarkodSor = ""
                         If Not wts.ProveriArt(ref_art, ArtikliWeb, BarKodoviWeb, UpdType, msgerr, BarkodSor, "N", MesPort) Then
-                            MessageBox.Show("NE MOZE DA SE VNESE ARTIKL VO DRUGIOT OBJ. " & CType(vbCrLf, String) + msgerr)
+                            MessageBox.Show("NE MOZE DA SE VNESE ARTIKL VO DRUGIOT OBJ. " & vbCrLf + msgerr)
                         Else
                             MojArtikl.Prenesen = MesPort
                         End If
@@ -563,7 +563,7 @@ Partial Public Class MaskArt
                     End If
                     resp = Nothing
                 Else
-                    MessageBox.Show("NE MOZE DA SE VNESE ARTIKL VO DRUGIOT OBJ. " & CType(vbCrLf, String) + msgerr)
+                    MessageBox.Show("NE MOZE DA SE VNESE ARTIKL VO DRUGIOT OBJ. " & vbCrLf + msgerr)
                 End If
             Else
                 MojArtikl.Prenesen = MesPort

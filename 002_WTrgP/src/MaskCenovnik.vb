@@ -542,8 +542,7 @@ Public Class MaskCenovnik
     Protected Overrides Function DrugoProveriAkc() As Boolean
         ' Also writes the grid into MojCenovnik.StavkiCen and the history into StavkiHCen. Fails
         ' only on a repeated article.
-        Dim retProv As Boolean = ProveriStavki()
-        Return retProv
+        Return ProveriStavki()
     End Function
 
     Private Function ProveriStavki() As Boolean

@@ -303,9 +303,9 @@ Partial Public Class MaskDGen
         If NajgolemaStavka > 0 Then
             ' Sized for every grid row and trimmed afterwards. If no row qualifies, IndekStavka
             ' stays -1 and the array ends up empty.
-            ReDim MatStavki(CInt(NajgolemaStavka))
+            ReDim MatStavki(NajgolemaStavka)
             IndekStavka = -1
-            For BrStav = 0 To CInt(NajgolemaStavka) - 1
+            For BrStav = 0 To NajgolemaStavka - 1
                 Dim NajnovSifArt As String = lstOpst.Pole("sifra_art", BrStav + 1).Trim
                 If NajnovSifArt <> "" Then
 

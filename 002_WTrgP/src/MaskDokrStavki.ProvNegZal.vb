@@ -242,7 +242,7 @@ Partial Public Class MaskDokrStavki
     If bVoForma.MojDokr.Stavki Is Nothing Then Exit Sub
     Dim wPoDdv As String = "D"
     If bVoForma.chkMagSoDanok.Checked = False Then wPoDdv = "N"
-    For I As Int32 = 0 To CInt(UBound(bVoForma.MojDokr.Stavki))
+    For I As Int32 = 0 To UBound(bVoForma.MojDokr.Stavki)
       With bVoForma.MojDokr.Stavki(I)
         Dim wCenaProd As Decimal
         Dim wSifTC As String = ""
@@ -455,10 +455,10 @@ Partial Public Class MaskDokrStavki
   Public Sub PredloziKontrBr()
     If bVoForma.MojDokr.Stavki Is Nothing Then Exit Sub
     Dim acLP() As LPopis
-    For I As Int32 = 0 To CInt(UBound(bVoForma.MojDokr.Stavki))
+    For I As Int32 = 0 To UBound(bVoForma.MojDokr.Stavki)
       With bVoForma.MojDokr.Stavki(I)
         If UnvRokKontr.NajdiKontrSer(bVoForma.MojDokr.Sifra_oe, bVoForma.MojDokr.Stavki(I).STSifra_Art, acLP) = True Then
-          For J As Int32 = 0 To CInt(UBound(acLP))
+          For J As Int32 = 0 To UBound(acLP)
             If acLP(J).Kolicina >= bVoForma.MojDokr.Stavki(I).STKolic Then
               .STKontrSer = acLP(J).KontrSer
               Exit For

@@ -77,8 +77,7 @@ Partial Public Class MaskElekLabeli
     ''' No extra checks here, so entries are always accepted.
     ''' </summary>
     Protected Overrides Function DrugoProveriAkc() As Boolean
-        Dim br As Boolean = True
-        Return br
+        Return True
     End Function
 
     Protected Overrides Sub OdPocetok()

@@ -188,8 +188,7 @@ Public Class MaskEvDekl
     End Sub
 
     Protected Overrides Function DrugoProveriAkc() As Boolean
-        Dim bVrati As Boolean = ProveriStavki()
-        Return bVrati
+        Return ProveriStavki()
     End Function
     Private Function ProveriStavki() As Boolean
         Dim iBRed As Integer = lstStavki.BrojNaRedici

@@ -124,8 +124,7 @@ Public Class MaskGotSurOrg
     End Sub
 
     Protected Overrides Function DrugoProveriAkc() As Boolean
-        Dim bRet As Boolean = ProveriStavki()
-        Return bRet
+        Return ProveriStavki()
     End Function
     Private Function ProveriStavki() As Boolean
         Dim ix, br, kx As Integer

@@ -230,7 +230,7 @@ Partial Public Class MaskMagStavr
             .CommandText = cmdTxt
             .Connection = cn
             .Parameters.Clear()
-            .Parameters.Add(New SqlClient.SqlParameter("@sifra_art", CType(wSifArt, String)))
+            .Parameters.Add(New SqlClient.SqlParameter("@sifra_art", wSifArt))
             ' The org unit text is converted to Int16, so the value must fit that range.
             .Parameters.Add(New SqlClient.SqlParameter("@sifra_oe", Konv.TxtVoInt16(txtSifOETros.Text)))
             ' Output sizes and scales should match the procedure's declarations, or returned

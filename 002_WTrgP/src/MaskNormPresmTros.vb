@@ -59,8 +59,7 @@ Partial Public Class MaskNormPresmTros
 		lblOpis.Text = resTek.GetStrRob("uslovi-opis")
 	End Sub
 	Protected Overrides Function DrugoProveriAkc() As Boolean
-		Dim bVrednostZad As Boolean = ProveriStavki()
-		Return bVrednostZad
+		Return ProveriStavki()
 	End Function
 
 	Private Function ProveriStavki() As Boolean

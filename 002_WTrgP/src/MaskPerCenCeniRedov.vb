@@ -509,7 +509,7 @@ Public Class MaskPerCenCeniRedov
     ''' </summary>
     Private Function Presm_1_Marza(ByVal wNabCena As Decimal, ByVal wNovaCena As Decimal) As Decimal
         If wNabCena <> Decimal.Zero Then
-            Return CDec(Math.Round(((wNovaCena / wNabCena) - 1) * 100, 2))
+            Return Math.Round(((wNovaCena / wNabCena) - 1) * 100, 2)
         End If
         Return Decimal.Zero
     End Function

@@ -417,8 +417,7 @@ Public Class MaskPlanProdProiz
     End Sub
 
     Protected Overrides Function DrugoProveriAkc() As Boolean
-        Dim Vrati As Boolean = ProveriStavki()
-        Return Vrati
+        Return ProveriStavki()
     End Function
 
     ''' <summary>

@@ -178,8 +178,7 @@ Public Class MaskRabNalPPFazi
     ''' </summary>
     Protected Overrides Function DrugoProveriAkc() As Boolean
 
-        Dim daliIspravni As Boolean = True
-        Return daliIspravni
+        Return True
 
     End Function
 

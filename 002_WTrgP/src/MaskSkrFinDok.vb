@@ -219,7 +219,7 @@ Public Class MaskSkrFinDok
             ' A "-" type makes iZnak -1. Every other value gives 1.
             If MojFinDok.bTDPlusMinus = "-" Then iZnak = -1 Else iZnak = 1
             txtBrDok.Text = MojFinDok.Broj_dok
-            iBrNal = CType(MojFinDok.Broj_Nal, Integer)
+            iBrNal = MojFinDok.Broj_Nal
         Else
             MsgBox(resTek.GetStrRob("nematerdok"))
             txtSifDok.Text = ""

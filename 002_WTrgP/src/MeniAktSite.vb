@@ -11,8 +11,7 @@ Partial Public Class MeniAktSite
         ' result falls back to the menu resource text.
         If Sir <> AktMoznost Then Return Sir
         Dim InitRes As ResN = ResNasi.ResMeniDaj()
-        Dim Ress As String = InitRes.GetStrRob(AktMoznost)
-        Return Ress
+        Return InitRes.GetStrRob(AktMoznost)
     End Function
     Public Shared Function MeniAkt(ByVal AktMoznost As String) As Form
         ' Missing arguments are passed on as Nothing.

@@ -357,8 +357,8 @@ Public Class ObrExcelNarLanleno
                 .Connection = cn
                 .Parameters.Clear()
 
-                .Parameters.Add(New SqlParameter("@Sifra_Oe", CType(wSifOe, String)))
-                .Parameters.Add(New SqlParameter("@Sifra_Art", CType(wSifArt, String)))
+                .Parameters.Add(New SqlParameter("@Sifra_Oe", wSifOe))
+                .Parameters.Add(New SqlParameter("@Sifra_Art", wSifArt))
                 .Parameters.Add(New SqlParameter("@OptDozvoleno", SqlDbType.Char, 1))
                 .Parameters("@OptDozvoleno").Direction = ParameterDirection.Output
                 .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))

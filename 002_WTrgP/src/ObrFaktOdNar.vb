@@ -484,7 +484,7 @@ Public Class ObrFaktOdNar
 
             ' Only rows marked "+" are processed. txtPlus_KeyPress sets the mark only on rows with
             ' a positive dokrid.
-            If CType(wPorakaNeVneseni, String).Trim = "+" Then
+            If wPorakaNeVneseni.Trim = "+" Then
 
 
                 wDokrId = Konv.ObjVoInt(MojList.Pole("dokrid", wRedica))

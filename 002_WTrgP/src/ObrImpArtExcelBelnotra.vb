@@ -362,14 +362,14 @@ Public Class ObrImpArtExcelBelnotra
 
                     brojVneseni += 1
                     If InsertUpdate = 1 Then
-                        DirectCast(Red, DataRow)("status") = "INSERT-> " & Konv.ObjVoStr(Sifra_Art)
+                        Red("status") = "INSERT-> " & Konv.ObjVoStr(Sifra_Art)
                     ElseIf InsertUpdate = 2 Then
-                        DirectCast(Red, DataRow)("status") = "UPDATE"
+                        Red("status") = "UPDATE"
                     End If
                 Else
                     Transakcija.Rollback()
                     TekstPoraki.Text &= wNestoPoraka & vbNewLine
-                    DirectCast(Red, DataRow)("status") = wNestoPoraka
+                    Red("status") = wNestoPoraka
                 End If
                 ' Keeps the form responsive and lets each status appear while the loop is
                 ' still running.

@@ -408,10 +408,10 @@ Public Class ObrSMLikv
                 If Me.txtSifra_Kup.Text.Trim <> "" Then
                     .Parameters.Add(New SqlParameter("@Sifra_Kup", Me.txtSifra_Kup.Text.Trim))
                 End If
-                .Parameters.Add(New SqlParameter("@Datum_Dok_Od", DirectCast(Me.txtDatumOd.Value, Date)))
-                .Parameters.Add(New SqlParameter("@Datum_Dok_Do", DirectCast(Me.txtDatumDo.Value, Date)))
+                .Parameters.Add(New SqlParameter("@Datum_Dok_Od", Me.txtDatumOd.Value))
+                .Parameters.Add(New SqlParameter("@Datum_Dok_Do", Me.txtDatumDo.Value))
                 .Parameters.Add(New SqlParameter("@KoiSMSt", KoiSMSt))
-                dr = DirectCast(.ExecuteReader(), SqlDataReader)
+                dr = .ExecuteReader()
                 Uspesno = True
             End With
             If Uspesno Then

@@ -66,8 +66,8 @@ Public Class ObrSledenBrDok
     Protected Overrides Sub IzvrsiObrabotka()
         ' The untrimmed text is what gets sent to the database, while the empty checks below use
         ' trimmed text.
-        bSifOe = CStr(txtSifra_Oe.Text)
-        bSifDok = CStr(txtSifra_Dok.Text)
+        bSifOe = txtSifra_Oe.Text
+        bSifDok = txtSifra_Dok.Text
 
         If txtSifra_Oe.Text.Trim = "" Then
             MessageBox.Show("Vnesete Organizaciona edinica")

@@ -128,7 +128,7 @@ Partial Public Class PecEtikNov
             .Parameters.Clear()
 
             '*** Dodadeno zatoa sto vo selektot parametarot ZgolNam se sporeduva penesto LIKE
-            If ZgolNamCeni <> DaNe.Nisto Then : .Parameters.Add(New SqlParameter("@ZgolNam", CType(sZgolNamCeni, String))) : End If
+            If ZgolNamCeni <> DaNe.Nisto Then : .Parameters.Add(New SqlParameter("@ZgolNam", sZgolNamCeni)) : End If
 
             ' The unit and document type are sent as 16-bit integers and the document number as a
             ' 32-bit integer, so the text keys must fit those ranges.

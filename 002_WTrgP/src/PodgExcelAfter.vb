@@ -193,7 +193,7 @@ Public Class PodgExcelAfter
 
             ' Every procedure in ExportVoTxt is called with these three parameters, so each must
             ' accept @Sifra_OE, @Datum_Od and @Datum_Do.
-            .Parameters.Add(New SqlParameter("@Sifra_OE", CType(txtOrged.Text.Trim, String)))
+            .Parameters.Add(New SqlParameter("@Sifra_OE", txtOrged.Text.Trim))
             .Parameters.Add(New SqlParameter("@Datum_Od", CType(txtDatumOd.Value, Date)))
             .Parameters.Add(New SqlParameter("@Datum_Do", CType(txtDatumDo.Value, Date)))
 

@@ -146,19 +146,18 @@ Public Class PodgIspListi
 	End Function
 
 	Protected Overrides Sub IzvrsiPrikaz()
-		Dim d101 As Boolean = True
 		Dim pop_ode As String
 		Dim evot_izvisp As Boolean
 		' pop_ode is "D" when PoArt is checked and "N" otherwise.
 		pop_ode = "N"
 
-		If Me.btnEvOtkup.Checked = d101 Then
+		If Me.btnEvOtkup.Checked = True Then
 			evot_izvisp = True
 		Else
 			evot_izvisp = False
 		End If
 
-		If Me.PoArt.Checked = d101 Then
+		If Me.PoArt.Checked = True Then
 			pop_ode = "D"
 		End If
 

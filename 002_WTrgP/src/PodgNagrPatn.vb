@@ -175,7 +175,7 @@ Public Class PodgNagrPatn
             stavki = DaNe.Ne
         End If
         If MozePregled = True Then
-            IzvFin.NagrPatn(KadeIzv, txtPat.Text, CType(txtGodina.Value.Year, Integer), CType(txtGodina.Value.Month, Integer), stavki, txtGOrgEd.Text)
+            IzvFin.NagrPatn(KadeIzv, txtPat.Text, txtGodina.Value.Year, txtGodina.Value.Month, stavki, txtGOrgEd.Text)
         Else
             System.Windows.Forms.MessageBox.Show("Ne e dozvolen pregled za korisnikot " + wLogin)
         End If

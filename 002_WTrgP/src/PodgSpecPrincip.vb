@@ -175,8 +175,8 @@ Partial Public Class PodgSpecPrincip
         ' was given in NacrtajEkran.
         artgr = CType(optArt, RadioButton).Text.Trim
         ' An empty or blank unit field is passed as "", not as spaces.
-        If (CType(txtOrgEd.Text.Trim, String) <> "") Then OrgEd = txtOrgEd.Text.Trim
-        If (CType(txtGOrgEd.Text.Trim, String) <> "") Then GrOrgEd = txtGOrgEd.Text.Trim
+        If (txtOrgEd.Text.Trim <> "") Then OrgEd = txtOrgEd.Text.Trim
+        If (txtGOrgEd.Text.Trim <> "") Then GrOrgEd = txtGOrgEd.Text.Trim
         ' When the check box is ticked, od and do1 stay Nothing and no date range is passed on.
         ' Only datpoc is always sent.
         If chSite.Checked = False Then
@@ -240,11 +240,11 @@ Partial Public Class PodgSpecPrincip
     ''' leaves the other untouched.
     ''' </summary>
     Private Sub txtOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtOrgEd.Validated
-        If (CType(txtOrgEd.Text.Trim, String) <> "") Then txtGOrgEd.Text = "" Else Exit Sub
+        If (txtOrgEd.Text.Trim <> "") Then txtGOrgEd.Text = "" Else Exit Sub
     End Sub
 
     Private Sub txtGOrgEd_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtGOrgEd.Validated
-        If (CType(txtGOrgEd.Text.Trim, String) <> "") Then txtOrgEd.Text = "" Else Exit Sub
+        If (txtGOrgEd.Text.Trim <> "") Then txtOrgEd.Text = "" Else Exit Sub
     End Sub
 #End Region
 

@@ -50,7 +50,7 @@ Public Class PodgZVProd1 : Inherits WTrgP.PodgOpst
     Protected Overloads Overrides Function ImeInterno() As String
         ' The internal name combines the user, the report variant and a fixed suffix. Each user
         ' and each variant therefore gets a different name.
-        Return modPrv.ImeNaUserot & CStr(sKojIzv) & "ZVProd1"
+        Return modPrv.ImeNaUserot & sKojIzv & "ZVProd1"
     End Function
 
     Protected Overrides Sub NacrtajEkran()

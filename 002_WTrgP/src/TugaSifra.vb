@@ -1004,7 +1004,7 @@ Public Class TugaSifra
         ' PrikMaticTab may have reverted it to Tag.
         Me.Text = wText
         If lista Then
-            opstoImeSif.Text = CStr(wVratiIme).Trim
+            opstoImeSif.Text = wVratiIme.Trim
             ImaPromena = True
             ImaPromenaPoPgUpDn = True
         End If
@@ -1039,10 +1039,10 @@ Public Class TugaSifra
         Dim DaliKorisnikBil As String = "I"
 
         ' A text filter is built only for numeric-code catalogues or for text starting with *.
-        If Not MozeAlfaSifra OrElse CStr(wText).StartsWith("*") Then
+        If Not MozeAlfaSifra OrElse wText.StartsWith("*") Then
             ' For articles limited by Tip_DozvOrgArt, a leading * becomes a % wildcard. For
             ' example, *abc gives LIKE N'%abc%'.
-            If KojSifrovnik = "KatArt" AndAlso CStr(TekParam.Tip_DozvOrgArt).Trim <> "" AndAlso CStr(wText).StartsWith("*") Then
+            If KojSifrovnik = "KatArt" AndAlso TekParam.Tip_DozvOrgArt.Trim <> "" AndAlso wText.StartsWith("*") Then
                 If wText.Length > 1 Then
                     wText = "%" & wText.Substring(1)
                 Else
@@ -1056,18 +1056,18 @@ Public Class TugaSifra
             If Not IsNumeric(wText) Then
 
                 If Sifrovnici.UnicodePrebarDali(KojSifrovnik) Then
-                    If CStr(wText) <> "" Then
+                    If wText <> "" Then
                         ' Quotes are doubled inside the literal, and the N prefix marks it as
                         ' Unicode.
                         VrataIDodatNaSifr = " LIKE N'" & wText.Replace("'", "''") & "%'"
                     End If
                 Else
                     If TekParam.OstaviCistoLatinF12 = "D" Then
-                        If CStr(wText) <> "" Then
+                        If wText <> "" Then
                             VrataIDodatNaSifr = " LIKE '" & wText.Replace("'", "''") & "%'"
                         End If
                     Else
-                        If CStr(wText) <> "" Then
+                        If wText <> "" Then
                             VrataIDodatNaSifr = " LIKE N'" & wText.Replace("'", "''") & "%'"
                         End If
                     End If
@@ -1103,13 +1103,13 @@ Public Class TugaSifra
 
         ' For KatArt in mode D, or compact text codes without leading zeros, a prefix code filter
         ' replaces any name filter. Empty text gives LIKE '%'.
-        If Not CStr(wText).StartsWith("*") Then
+        If Not wText.StartsWith("*") Then
             If KojSifrovnik = "KatArt" AndAlso TekParam.AlfaKatart = "D" Then
                 If TekParam.AlfaKatartPoc = "D" Then
                     DaliKorisnikBil = "S"
                     VrataIDodatNaSifr = " LIKE '" & wText.Replace("'", "''") & "%'" 'Sifra
                 End If
-            ElseIf wPoKompaktnaVerzija AndAlso Not wKarakteristikiSifrovnici.CistoNumericki AndAlso (Not wKarakteristikiSifrovnici.ZapocnuvaSoNum) AndAlso Not CStr(wText).StartsWith("*") AndAlso wKarakteristikiSifrovnici.VodeckiNuli = WTrgP.Sifrovnici.KakviVodeckiNuli.NemaVodeckiNuli Then
+            ElseIf wPoKompaktnaVerzija AndAlso Not wKarakteristikiSifrovnici.CistoNumericki AndAlso (Not wKarakteristikiSifrovnici.ZapocnuvaSoNum) AndAlso Not wText.StartsWith("*") AndAlso wKarakteristikiSifrovnici.VodeckiNuli = WTrgP.Sifrovnici.KakviVodeckiNuli.NemaVodeckiNuli Then
                 DaliKorisnikBil = "S"
                 VrataIDodatNaSifr = " LIKE '" & wText.Replace("'", "''") & "%'"
 

@@ -20,7 +20,7 @@ Partial Public Class UnvMater
             .Connection = cn
             .Parameters.Clear()
 
-            .Parameters.Add(New SqlParameter("@sifra_art", CStr(wSifArt)))
+            .Parameters.Add(New SqlParameter("@sifra_art", wSifArt))
             ' The optional parameters are added only when the setting is filled in, so the
             ' procedure must supply its own default when one is left out.
             If TekParam.OeZaNabCeni <> "" Then
@@ -31,7 +31,7 @@ Partial Public Class UnvMater
                 .Parameters.Add(New SqlParameter("@TipDokPriem", Konv.TxtVoInt16(TekParam.DokZaNabCeni)))
             End If
 
-            .Parameters.Add(New SqlParameter("@Datum_Do", CDate(Datum_Do)))
+            .Parameters.Add(New SqlParameter("@Datum_Do", Datum_Do))
             ' The supplier code comes back as fixed-length Char(14), so a shorter code arrives
             ' space-padded.
             .Parameters.Add(New SqlParameter("@sifra_kup", SqlDbType.Char, 14))
@@ -75,7 +75,7 @@ Partial Public Class UnvMater
             .Connection = cn
             .Parameters.Clear()
 
-            .Parameters.Add(New SqlParameter("@sifra_art", CStr(wSifArt)))
+            .Parameters.Add(New SqlParameter("@sifra_art", wSifArt))
             .Parameters.Add(New SqlParameter("@NabCenaSoDDV", SqlDbType.Decimal))
             .Parameters("@NabCenaSoDDV").Direction = ParameterDirection.Output
             .Parameters("@NabCenaSoDDV").Scale = 4
@@ -480,9 +480,9 @@ Partial Public Class UnvMater
 
             .Parameters.Clear()
 
-            .Parameters.Add(New SqlParameter("@sifra_oe", CStr(wOe)))
-            .Parameters.Add(New SqlParameter("@sifra_nar", CStr(wSifNar)))
-            .Parameters.Add(New SqlParameter("@broj_nar", CStr(wBrojNar)))
+            .Parameters.Add(New SqlParameter("@sifra_oe", wOe))
+            .Parameters.Add(New SqlParameter("@sifra_nar", wSifNar))
+            .Parameters.Add(New SqlParameter("@broj_nar", wBrojNar))
             .Parameters.Add(New SqlParameter("@Greska", SqlDbType.Int))
             .Parameters("@Greska").Direction = ParameterDirection.ReturnValue
             .ExecuteNonQuery()

@@ -120,7 +120,7 @@ End Function
 Public Shared Function DajPrvElem(ByVal cTekst As String, ByVal cDelim As Char) As String
 
   Dim acPole() As String
-  acPole = cTekst.Trim.Split(CType(cDelim, Char))
+  acPole = cTekst.Trim.Split(cDelim)
   If (acPole Is Nothing) Then
     Return ""
   End If

@@ -51,8 +51,7 @@ Public Shared Function PotvPriem ( SifOe As String , SifDok As String , BrDok As
     If (Not (Norrelor("potv-priem-vo", SifPrim, DaNe.Ne, True))) Then Return False
     .Sifra_prim = StaviSifPrim
     Dim xGr As Greski
-    Dim Rez As Boolean = .Zacuvaj(xGr)
-    Return Rez
+    Return .Zacuvaj(xGr)
   End With
 
 End Function

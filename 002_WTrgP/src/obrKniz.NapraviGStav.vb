@@ -141,7 +141,7 @@ Partial Public Class obrKniz
                     .CommandType = CommandType.StoredProcedure
                     .CommandText = "SP_PodigniDokRaspr"
                     .Parameters.Clear()
-                    .Parameters.Add(New SqlParameter("@DokrID", CType(TekMatDok.DokrID, Integer)))
+                    .Parameters.Add(New SqlParameter("@DokrID", TekMatDok.DokrID))
                     TekRegD = .ExecuteReader()
                 End With
 
@@ -179,7 +179,7 @@ Partial Public Class obrKniz
                 .CommandType = CommandType.StoredProcedure
                 .CommandText = "sp_PodigniDokrZbStaZaAzur"
                 .Parameters.Clear()
-                .Parameters.Add(New SqlParameter("@DokrZbID", CType(TekMatDok.DokrID, Integer)))
+                .Parameters.Add(New SqlParameter("@DokrZbID", TekMatDok.DokrID))
                 TekRegD = .ExecuteReader
             End With
 
@@ -405,8 +405,8 @@ Partial Public Class obrKniz
                         End If
                     End If
                     .Parameters.Clear()
-                    .Parameters.Add(New SqlParameter("@DokrID", CType(TekMatDokMPom.DokrID, Integer)))
-                    .Parameters.Add(New SqlParameter("@ImaDanok", CType(TekNalogMPom.ImaDanok, String)))
+                    .Parameters.Add(New SqlParameter("@DokrID", TekMatDokMPom.DokrID))
+                    .Parameters.Add(New SqlParameter("@ImaDanok", TekNalogMPom.ImaDanok))
                     TekRegD = .ExecuteReader
                 End With
 
@@ -606,9 +606,9 @@ Partial Public Class obrKniz
                         .CommandType = CommandType.StoredProcedure
                         .CommandText = "sp_IznPoTarZaDevKalk"
                         .Parameters.Clear()
-                        .Parameters.Add(New SqlParameter("@Sifra_OE", CType(TekMatDokMPom.sOEDok, String)))
+                        .Parameters.Add(New SqlParameter("@Sifra_OE", TekMatDokMPom.sOEDok))
                         .Parameters.Add(New SqlParameter("@Sifra_DokDK", TekNalogMPom.iTipDok))
-                        .Parameters.Add(New SqlParameter("@Broj_Dok", CType(TekMatDokMPom.sBrDok, String)))
+                        .Parameters.Add(New SqlParameter("@Broj_Dok", TekMatDokMPom.sBrDok))
                         If StaviOpis_DK = "D" Then
                             .Parameters.Add(New SqlParameter("@So_Opis", CType("D", String)))
                         Else
@@ -686,9 +686,9 @@ Partial Public Class obrKniz
                         .CommandType = CommandType.StoredProcedure
                         .CommandText = "sp_PodigniDevKalk"
                         .Parameters.Clear()
-                        .Parameters.Add(New SqlParameter("@Sifra_OE", CType(TekMatDokMPom.sOEDok, String)))
+                        .Parameters.Add(New SqlParameter("@Sifra_OE", TekMatDokMPom.sOEDok))
                         .Parameters.Add(New SqlParameter("@Sifra_Dok", TekNalogMPom.iTipDok))
-                        .Parameters.Add(New SqlParameter("@Broj_Kalk", CType(TekMatDokMPom.sBrDok, String)))
+                        .Parameters.Add(New SqlParameter("@Broj_Kalk", TekMatDokMPom.sBrDok))
                         TekRegD = .ExecuteReader
                     End With
 
@@ -714,8 +714,8 @@ Partial Public Class obrKniz
                     ' discount/100), times the calculation's rate. Example: 10 × 5.00 × 0.80 = 40,
                     ' and at rate 61.5 this gives 2460.
                     cmd2 = New SqlCommand("select sum(s.kolic * s.devcena * (1-s.uces/100))* k.kurs from devstavk s inner join devkalk k on s.sifra_oe=k.sifra_oe and s.broj_kalk=k.broj_kalk and s.sifra_dok=k.sifra_Dok where k.sifra_oe=@Sifra_OE and k.broj_kalk=@Broj_Kalk AND k.Sifra_Dok=@Sifra_Dok group by k.sifra_oe, k.broj_kalk, k.kurs", cn)
-                    cmd2.Parameters.Add(New SqlParameter("@Sifra_OE", CType(TekMatDokMPom.sOEDok, String)))
-                    cmd2.Parameters.Add(New SqlParameter("@Broj_Kalk", CType(TekMatDokMPom.sBrDok, String)))
+                    cmd2.Parameters.Add(New SqlParameter("@Sifra_OE", TekMatDokMPom.sOEDok))
+                    cmd2.Parameters.Add(New SqlParameter("@Broj_Kalk", TekMatDokMPom.sBrDok))
                     cmd2.Parameters.Add(New SqlParameter("@Sifra_Dok", TekNalogMPom.iTipDok))
                     dFakturnaVrednost = ObjVoDec(cmd2.ExecuteScalar)
                 End If

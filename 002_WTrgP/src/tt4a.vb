@@ -12,8 +12,7 @@ Public Class OpstTextBox : Inherits TextBox
 
   Property DelOdKluc() As Boolean
     Get
-      Dim b As Boolean = bDelOdKluc
-      Return b
+      Return bDelOdKluc
     End Get
     Set(ByVal Value As Boolean)
       bDelOdKluc = Value
@@ -22,8 +21,7 @@ Public Class OpstTextBox : Inherits TextBox
 
   Property MozeReadOnly() As Boolean
     Get
-      Dim b As Boolean = bMozeReadOnly
-      Return b
+      Return bMozeReadOnly
     End Get
     Set(ByVal Value As Boolean)
       bMozeReadOnly = Value
@@ -566,8 +564,7 @@ Public Class OpstRadioButton : Inherits System.Windows.Forms.RadioButton
 
   Property DelOdKluc() As Boolean
     Get
-      Dim b As Boolean = bDelOdKluc
-      Return b
+      Return bDelOdKluc
     End Get
     Set(ByVal Value As Boolean)
       bDelOdKluc = Value
