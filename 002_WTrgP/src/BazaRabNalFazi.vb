@@ -175,7 +175,6 @@ Public Class BazaRabNalFazi
 
     End Sub
     Public Overrides Function VoRed(ByRef NasaGreska As Greski, ByVal cnTek As SqlConnection) As Boolean
-        Dim DobarosRed As Boolean = False
         Dim ProvBroj As String
         Dim NotNevneseno As String = resTek.GetStrRob("nevneseno")
         Dim Pole As String = resTek.GetStrRob("pole")

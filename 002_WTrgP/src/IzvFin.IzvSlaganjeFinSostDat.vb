@@ -425,7 +425,6 @@ Partial Public Class IzvFin
         Dim Selekcija As String = ""
         Dim Izvestaj As IzvPreglFin
         Dim GreskaZapis As Greski
-        Dim Nuldena As String = "D"
         Dim PomOE As BazaOrgEd
         Dim PomKOE As BazaGrOrg
         Dim Prebaraj As BazaKomint

@@ -804,7 +804,6 @@ Public Class IzvWHM
       NazivSP = "sp_Sporedba_MagStavr_Stavr"
       Naslov = "SPOREDBA NA MGACINSKA I MATERIJALNA ZALIHA"
       Upat = "" : TekstUp = ""
-      Dim SoPotoerekStr As String = "N"
       If Sifra_Oe_WHM = "" Then Msg.Por("VnOrgEd") : Exit Sub
 
       ' Anything other than "E" or "R", empty included, becomes "S".
