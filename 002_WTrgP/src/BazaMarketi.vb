@@ -82,9 +82,9 @@ Public Class BazaMarketi
     Public Overrides Function VoRed(ByRef NasaGreska As Greski, ByVal cnTek As SqlClient.SqlConnection) As Boolean
         Dim sNema As String = resTek.GetStrRob("nevneseno")
         Dim sPole As String = resTek.GetStrRob("pole")
-        Dim Govna As String
+        Dim ImePole As String
 
-        Govna = ""
+        ImePole = ""
 
         If eSostojba = SostDataObj.Nedefiniran Then
             NasaGreska.Poraka = "Nedefiniran"
@@ -94,11 +94,11 @@ Public Class BazaMarketi
         ' Only the name is required. Server and database may stay empty; the two counts must be
         ' whole numbers in the Int16 range.
         Dim nBroj As Short
-        If Not Short.TryParse(bBrVrab, nBroj) Then Govna = resTek.GetStrRob("p-br_vrab")
-        If Not Short.TryParse(bMKvadr, nBroj) Then Govna = resTek.GetStrRob("p-m_kvadr")
-        If bImeMarketi = "" Then Govna = resTek.GetStrRob("m-ime_mark")
-        If Govna <> "" Then
-            NasaGreska.Poraka = sNema & sPole & Govna
+        If Not Short.TryParse(bBrVrab, nBroj) Then ImePole = resTek.GetStrRob("p-br_vrab")
+        If Not Short.TryParse(bMKvadr, nBroj) Then ImePole = resTek.GetStrRob("p-m_kvadr")
+        If bImeMarketi = "" Then ImePole = resTek.GetStrRob("m-ime_mark")
+        If ImePole <> "" Then
+            NasaGreska.Poraka = sNema & sPole & ImePole
             Return False
         End If
         Return True

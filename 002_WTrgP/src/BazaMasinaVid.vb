@@ -65,9 +65,9 @@ Public Class BazaMasinaVid
     Public Overrides Function VoRed(ByRef NasaGreska As Greski, ByVal cnTek As SqlClient.SqlConnection) As Boolean
         Dim sNema As String = resTek.GetStrRob("nevneseno")
         Dim sPole As String = resTek.GetStrRob("pole")
-        Dim Govna As String
+        Dim ImePole As String
 
-        Govna = ""
+        ImePole = ""
 
         If eSostojba = SostDataObj.Nedefiniran Then
             NasaGreska.Poraka = "Nedefiniran"
@@ -75,10 +75,10 @@ Public Class BazaMasinaVid
         End If
 
         ' Only the key is required here. An empty name or short name still passes the check.
-        If bSifra_MasVid = "" Then Govna = resTek.GetStrRob("l-sifr-mas")
+        If bSifra_MasVid = "" Then ImePole = resTek.GetStrRob("l-sifr-mas")
 
-        If Govna <> "" Then
-            NasaGreska.Poraka = sNema & sPole & Govna
+        If ImePole <> "" Then
+            NasaGreska.Poraka = sNema & sPole & ImePole
             Return False
         End If
         Return True

@@ -80,10 +80,10 @@ Public Class BazaMasini
     Public Overrides Function VoRed(ByRef NasaGreska As Greski, ByVal cnTek As SqlClient.SqlConnection) As Boolean
         Dim sNema As String = resTek.GetStrRob("nevneseno")
         Dim sPole As String = resTek.GetStrRob("pole")
-        Dim Govna As String
+        Dim ImePole As String
 
 
-        Govna = ""
+        ImePole = ""
         If eSostojba = SostDataObj.Nedefiniran Then
             NasaGreska.Poraka = "Nedefiniran"
             Return False
@@ -92,12 +92,12 @@ Public Class BazaMasini
         ' ElseIf stops at the first missing field, so each failed check names one field only, the
         ' name before the key.
         If bImeMas = "" Then
-            Govna = resTek.GetStrRob("m-ImeAmb")
+            ImePole = resTek.GetStrRob("m-ImeAmb")
         ElseIf bSifra_Mas = "" Then
-            Govna = resTek.GetStrRob("m-SifAmb")
+            ImePole = resTek.GetStrRob("m-SifAmb")
         End If
-        If Govna <> "" Then
-            NasaGreska.Poraka = sNema & sPole & Govna
+        If ImePole <> "" Then
+            NasaGreska.Poraka = sNema & sPole & ImePole
             Return False
         End If
         Return True

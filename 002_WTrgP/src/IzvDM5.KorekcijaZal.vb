@@ -30,8 +30,8 @@ Partial Public Class IzvDM5
         OpEdi = ""
 
         ' Every flag starts as "N", so any filter the caller leaves at Ne is still sent, as "N".
-        Dim NaZál1, NemaProdPoDatum2, ImaPrometPoDatum3, NebroenPoDatum4, NoviArtPoDatum5 As String
-        NaZál1 = "N" : NemaProdPoDatum2 = "N" : ImaPrometPoDatum3 = "N" : NebroenPoDatum4 = "N" : NoviArtPoDatum5 = "N"
+        Dim NegZal1, NemaProdPoDatum2, ImaPrometPoDatum3, NebroenPoDatum4, NoviArtPoDatum5 As String
+        NegZal1 = "N" : NemaProdPoDatum2 = "N" : ImaPrometPoDatum3 = "N" : NebroenPoDatum4 = "N" : NoviArtPoDatum5 = "N"
 
 
         ' Nothing is sent to the database without an org unit. The message is shown and the report
@@ -40,7 +40,7 @@ Partial Public Class IzvDM5
             Msg.Por("VnOrgEd")
             Exit Sub
         End If
-        If PrikNegZal = DaNe.Da Then NaZál1 = "D"
+        If PrikNegZal = DaNe.Da Then NegZal1 = "D"
 
         ' If the unit cannot be loaded, OpEdi stays empty and the header has no unit line, but the
         ' report still runs.
@@ -89,7 +89,7 @@ Partial Public Class IzvDM5
             ' The date parameters are added whether or not their flag is "D", so every date string
             ' is converted here even for filters that are off.
             .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Oe", Konv.ObjVoInt(OrgEd)))
-            .Parameters.Add(New SqlClient.SqlParameter("@NegZal1", NaZál1))
+            .Parameters.Add(New SqlClient.SqlParameter("@NegZal1", NegZal1))
             '  PRIKAZ NA ARTIKLI BEZ PRODAZBA
             .Parameters.Add(New SqlClient.SqlParameter("@NaZalihaBezProd2", NemaProdPoDatum2))
             .Parameters.Add(New SqlClient.SqlParameter("@NemaProdPoDatum2", Konv.ObjVoDate(DatNemaProdDo)))

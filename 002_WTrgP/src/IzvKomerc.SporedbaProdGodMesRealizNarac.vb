@@ -11,13 +11,13 @@ Partial Public Class IzvKomerc
         Dim ImeKomInt As String
         Dim IzvPreglKom As IzvPreglKomerc, IzvP As IzvPreglOpisi, FlaOpisi() As String
         Dim repfile As String, repName As String, spName As String, nazpecatenje As String, PromenetoVoTabelarenIzvestaj As String, PromenetoVoTabelarenIzvestaj1 As String
-        Dim PodvrskaVoÈoa As String, PodvrskaVoÈoa1 As String, VrstaIzvestaj As String, VrtiSpored As String
+        Dim OpisPeriod As String, OpisPeriod1 As String, VrstaIzvestaj As String, VrtiSpored As String
         Dim FKupac As String
         Dim GreskaEnt As Greski, Naziv As String, Naziv1 As String, NivoNaCen As String
         'SO NOV SP 20.03.2006
         spName = "sp_Prod_Sporedba_Po_Godini_i_Meseci"
         repfile = "crSporedbaPoGod"
-        nazpecatenje = "PRODA@BA I SPOREDBA NA PRODA@BATA PO GODINI" : PodvrskaVoÈoa = "S" : strOpis = "" : StrOpis1 = "" : VrstaIzvestaj = "P" : VrtiSpored = "" : FKupac = "N"
+        nazpecatenje = "PRODA@BA I SPOREDBA NA PRODA@BATA PO GODINI" : OpisPeriod = "S" : strOpis = "" : StrOpis1 = "" : VrstaIzvestaj = "P" : VrtiSpored = "" : FKupac = "N"
 
         FKupac = "N" : If KFKomint = DaNe.Da Then FKupac = "D"
         If Dob <> "" Then
@@ -170,12 +170,12 @@ Partial Public Class IzvKomerc
     Public Shared Sub RealizNaracPoDen(ByVal EkranPrinter As String, ByVal DatOd As String, ByVal DatDo As String, ByVal SifNar As String, ByVal Realizirani As DaNe, ByVal PoDok As DaNe, ByVal Stavki As DaNe)
         Dim cm As New SqlCommand, StrOpis As String
         Dim IzvPreglKom As IzvPreglKomerc
-        Dim repfile As String, repName As String, spName As String, nazpecatenje As String, PodvrskaVoÈoa As String
+        Dim repfile As String, repName As String, spName As String, nazpecatenje As String, OpisPeriod As String
         Dim Stav As String, PoDokS As String, Real As String
         Dim PodvDod As String
 
         repfile = "crRealizNaracDni" : spName = "sp_Realiz_Naracki" : nazpecatenje = "REALIZACIJA NA NARA^KI"
-        StrOpis = "" : PodvrskaVoÈoa = "" : Stav = "D" : PoDokS = "D" : Real = "" : PodvDod = ""
+        StrOpis = "" : OpisPeriod = "" : Stav = "D" : PoDokS = "D" : Real = "" : PodvDod = ""
 
         ' Stav controls only what is displayed through Prikazi. It is never sent to the procedure.
         If Stavki = DaNe.Ne Then Stav = "N"
@@ -194,7 +194,7 @@ Partial Public Class IzvKomerc
         If SifNar <> "" Then StrOpis += vbNewLine + "Nara~ki: " + SifNar
 
         ' The period line is added only when a start date is given.
-        If DatOd <> "" Then PodvrskaVoÈoa = " od " + Konv.DateTimeVoDat(DatOd) + " do " + Konv.DateTimeVoDat(DatDo) + vbNewLine
+        If DatOd <> "" Then OpisPeriod = " od " + Konv.DateTimeVoDat(DatOd) + " do " + Konv.DateTimeVoDat(DatDo) + vbNewLine
 
         With cm
             .Connection = cn
@@ -233,7 +233,7 @@ Partial Public Class IzvKomerc
         End With
 
         ' The period text is passed as the second description line.
-        IzvPreglKom = New IzvPreglKomerc(repfile, spName, nazpecatenje, StrOpis.Trim, PodvrskaVoÈoa.Trim)
+        IzvPreglKom = New IzvPreglKomerc(repfile, spName, nazpecatenje, StrOpis.Trim, OpisPeriod.Trim)
         IzvPreglKom.Text = nazpecatenje : IzvPreglKom.OutPutNa = EkranPrinter
         IzvPreglKom.PostTekRep(cm)
         IzvPreglKom.Prikazi(Stav)

@@ -991,12 +991,12 @@ Public Class IzvPreglOpstPick
         Dim BrRedici As Integer
         Dim ValVred1 As Decimal
         Dim TekRed As DataRow
-        Dim ArrRicina() As DataRow
+        Dim PodredeniRedovi() As DataRow
         Dim BagTabVredNovi As DataTable
         Dim tSet As DataSet
         Dim TekPrReco As DataRow
         Dim FormNov As String
-        Dim NasolvNov As String
+        Dim ImePocSost As String
         Dim AcUnsi() As String
         Dim ACIdTutaGrupi() As String
         Dim UbAcGrupi As Integer
@@ -1021,8 +1021,8 @@ Public Class IzvPreglOpstPick
             BagTabVredNovi = Tabela.Clone
             tSet = Tabela.DataSet
 
-            ArrRicina = Tabela.Select("1=1", PodrediPo, DataViewRowState.CurrentRows)
-            For Each TekRed In ArrRicina
+            PodredeniRedovi = Tabela.Select("1=1", PodrediPo, DataViewRowState.CurrentRows)
+            For Each TekRed In PodredeniRedovi
                 BagTabVredNovi.ImportRow(TekRed)
             Next
 
@@ -1085,12 +1085,12 @@ Public Class IzvPreglOpstPick
                     ElseIf dgc.FormulaNaPocSost = "D" Then
                     Else
                         FormNov = Tabela.Columns(ImePole).Expression
-                        NasolvNov = "pc__" & ImePole
+                        ImePocSost = "pc__" & ImePole
                         ' The column formula is wrapped so that only the "I" row reads the stored
                         ' value from pc__<field>, e.g. "a*b" becomes iif (xxxsum12='I',pc__x,a*b).
                         ' The table must already have that pc__ column.
-                        Tabela.Columns(ImePole).Expression = "iif (xxxsum12='I'," & NasolvNov & "," & FormNov & ")"
-                        StaviPocSost(ImePole, acSpremniVrednosti, TekPrReco, NasolvNov)
+                        Tabela.Columns(ImePole).Expression = "iif (xxxsum12='I'," & ImePocSost & "," & FormNov & ")"
+                        StaviPocSost(ImePole, acSpremniVrednosti, TekPrReco, ImePocSost)
 
                     End If
 

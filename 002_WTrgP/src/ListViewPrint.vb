@@ -350,9 +350,9 @@ Public Class ListViewPrint
         Dim CurItem As ListViewItem
         Dim CurCol As Integer
         Dim CurRow As Integer
-        Dim RellMargin As Double
+        Dim CurY As Double
         Dim redfe As Drawing.Rectangle
-        Dim relfob As Double
+        Dim LeftMargin As Double
         Dim frm As Windows.Forms.Form
         Dim gra As Graphics
         Dim MOBottom As Int32
@@ -564,28 +564,28 @@ Public Class ListViewPrint
             ' 30+0+15+15 and row 20 give (1000-80)\20-2 = 44 rows on the first page.
             mRowsFirstPage = ((PageHeight - (TitleHeight + OpisHeight + ImePretHeight + StranaBrHeight + mRowHeight))) \ mRowHeight - 2
 
-            RellMargin = PageHeight
+            CurY = PageHeight
             If mRepeatTitle Then
-                RellMargin = RellMargin - TitleHeight - ImePretHeight
+                CurY = CurY - TitleHeight - ImePretHeight
             End If
 
             If mRepeatOpis Then
-                RellMargin = RellMargin - OpisHeight - StranaBrHeight
+                CurY = CurY - OpisHeight - StranaBrHeight
             End If
 
             ' Da go zeme predvid i podnaslov kako red pri padanje i site potrebni relacii
             If mRepeatColumnHeadings Then
                 ' Two rows are reserved for the heading band, which is drawn 2.5 row heights tall.
-                RellMargin = RellMargin - mRowHeight * 2
+                CurY = CurY - mRowHeight * 2
             End If
 
             ' so takvo margini napravi da se pecati traeno, za orient, a za normal e citav
             'SO SITE RELACII
             If DefaultPageSettings.Landscape = True Then
                 ' Landscape keeps two spare rows per continuation page and portrait keeps one.
-                mRowsPerPage = ((RellMargin) \ mRowHeight - 2)
+                mRowsPerPage = ((CurY) \ mRowHeight - 2)
             Else
-                mRowsPerPage = ((RellMargin) \ mRowHeight - 1)
+                mRowsPerPage = ((CurY) \ mRowHeight - 1)
             End If
 
             ' Determine the number of pages high (rows)
@@ -613,23 +613,23 @@ Public Class ListViewPrint
         ' this action occurs for every page
         CalcPageCols()
         If DefaultPageSettings.Landscape = True Then
-            RellMargin = PrinterSettings.DefaultPageSettings.Margins.Top / 100 * e.Graphics.DpiX
+            CurY = PrinterSettings.DefaultPageSettings.Margins.Top / 100 * e.Graphics.DpiX
         Else
-            RellMargin = PrinterSettings.DefaultPageSettings.Margins.Top / 100 * e.Graphics.DpiY
+            CurY = PrinterSettings.DefaultPageSettings.Margins.Top / 100 * e.Graphics.DpiY
         End If
         If DefaultPageSettings.Landscape = True Then
-            relfob = PrinterSettings.DefaultPageSettings.Margins.Left / 100 * e.Graphics.DpiY
+            LeftMargin = PrinterSettings.DefaultPageSettings.Margins.Left / 100 * e.Graphics.DpiY
         Else
-            relfob = PrinterSettings.DefaultPageSettings.Margins.Left / 100 * e.Graphics.DpiX
+            LeftMargin = PrinterSettings.DefaultPageSettings.Margins.Left / 100 * e.Graphics.DpiX
         End If
 
         ' Print the report header line
-        CurPt = relfob
+        CurPt = LeftMargin
         ' The header line is drawn whenever sImePret is non-blank, matching the height reserved
         ' for it.
         If Trim$(sImePret) <> "" And (mRowFrom = 0 Or mRepeatTitle) Then
-            e.Graphics.DrawString(sImePret, CType(mOpisFont, Font), Brushes.Black, CSng(CurPt), CSng(RellMargin))
-            RellMargin = RellMargin + ((mOpisFont.height) * yScale * 1.2)
+            e.Graphics.DrawString(sImePret, CType(mOpisFont, Font), Brushes.Black, CSng(CurPt), CSng(CurY))
+            CurY = CurY + ((mOpisFont.height) * yScale * 1.2)
         End If
 
         If mReportTitle > "" Then
@@ -661,18 +661,18 @@ Public Class ListViewPrint
             End If
 
             If mPrintPageNumber Then
-                e.Graphics.DrawString(Format(Date.Now, "dd.MM.yy HH:mm"), mNslKoloniFont, Brushes.Black, CSng(relfob), CSng(RellMargin))
+                e.Graphics.DrawString(Format(Date.Now, "dd.MM.yy HH:mm"), mNslKoloniFont, Brushes.Black, CSng(LeftMargin), CSng(CurY))
 
                 If DefaultPageSettings.Landscape = True Then
                     ' The page number sits a fixed 1030 or 630 device pixels left of the printable
                     ' width. Its position on paper therefore depends on printer dpi.
-                    e.Graphics.DrawString(StrBr, CType(mOpisFont, Font), Brushes.Black, CSng(PageWidth - 1030), CSng(RellMargin))
+                    e.Graphics.DrawString(StrBr, CType(mOpisFont, Font), Brushes.Black, CSng(PageWidth - 1030), CSng(CurY))
                 Else
-                    e.Graphics.DrawString(StrBr, CType(mOpisFont, Font), Brushes.Black, CSng(PageWidth - 630), CSng(RellMargin))
+                    e.Graphics.DrawString(StrBr, CType(mOpisFont, Font), Brushes.Black, CSng(PageWidth - 630), CSng(CurY))
                 End If
             End If
 
-            RellMargin = RellMargin + ((mOpisFont.height) * yScale * 1.2)
+            CurY = CurY + ((mOpisFont.height) * yScale * 1.2)
 
             Dim SizeObject As SizeF
             SizeObject = e.Graphics.MeasureString(mReportTitle, CType(mTitleFont, Font))
@@ -683,8 +683,8 @@ Public Class ListViewPrint
             PrintPoint = CLng(PageWidth - TitleSize) \ 2
             If PrintPoint < 0 Then PrintPoint = 0
             If mRowFrom = 0 Or mRepeatTitle Then
-                e.Graphics.DrawString(mReportTitle, CType(mTitleFont, Font), Brushes.Black, CSng(relfob + PrintPoint), CSng(RellMargin))
-                RellMargin = RellMargin + ((mTitleFont.height) * yScale * 1.5)
+                e.Graphics.DrawString(mReportTitle, CType(mTitleFont, Font), Brushes.Black, CSng(LeftMargin + PrintPoint), CSng(CurY))
+                CurY = CurY + ((mTitleFont.height) * yScale * 1.5)
             End If
         End If
 
@@ -694,13 +694,13 @@ Public Class ListViewPrint
             SizeObject = e.Graphics.MeasureString(mReportOpis, CType(mOpisFont, Font))
             Osh = CInt(SizeObject.Width)
 
-            e.Graphics.DrawString(mReportOpis, CType(mOpisFont, Font), Brushes.Black, CSng(relfob), CSng(RellMargin))
+            e.Graphics.DrawString(mReportOpis, CType(mOpisFont, Font), Brushes.Black, CSng(LeftMargin), CSng(CurY))
             ' The second description starts 50 pixels after the measured width of the first.
-            e.Graphics.DrawString(mReportOpisD, CType(mOpisFont, Font), Brushes.Black, CSng(relfob + Osh + 50), CSng(RellMargin))
+            e.Graphics.DrawString(mReportOpisD, CType(mOpisFont, Font), Brushes.Black, CSng(LeftMargin + Osh + 50), CSng(CurY))
 
             ' iiEnter is the line count of the longer description. A 3-line text beside a 1-line
             ' text advances 3 lines.
-            RellMargin = RellMargin + ((mOpisFont.height) * yScale * iiEnter)
+            CurY = CurY + ((mOpisFont.height) * yScale * iiEnter)
         End If
 
         ' Headings always appear above the first row band. On later bands they appear only when
@@ -709,12 +709,12 @@ Public Class ListViewPrint
             Dim red As Integer = Konv.ObjVoInt(System.Math.Round(mRowHeight * 2.5, 0))
             Dim r As Rectangle
             Dim objRegion As Region
-            CurPt = relfob
+            CurPt = LeftMargin
             For CurCol = mColumnFrom To mColumnTo
                 ' **** Print column header
                 If ColWidths(CurCol) > 0 Then
                     'Create rectangle for printing.
-                    r = New Rectangle(CInt(CurPt), CInt(RellMargin), CInt(ColWidths(CurCol) * xScale), red)
+                    r = New Rectangle(CInt(CurPt), CInt(CurY), CInt(ColWidths(CurCol) * xScale), red)
                     ' Set clipping region to the rectangle.
                     redfe = r
                     objRegion = New Region(redfe)
@@ -729,14 +729,14 @@ Public Class ListViewPrint
                     If mPrintGridLines Then e.Graphics.DrawRectangle(Pens.DarkGray, r)
                 End If
                 PrintPoint = AdjustAlignment(ColHeadings(CurCol), r.Width, e.Graphics, HorizAlign(CurCol), mNslKoloniFont)
-                e.Graphics.DrawString(ColHeadings(CurCol), mNslKoloniFont, Brushes.Black, CSng(CurPt + PrintPoint), CSng(RellMargin))
+                e.Graphics.DrawString(ColHeadings(CurCol), mNslKoloniFont, Brushes.Black, CSng(CurPt + PrintPoint), CSng(CurY))
                 CurPt = CurPt + (ColWidths(CurCol) * xScale)
             Next
-            RellMargin = RellMargin + red
+            CurY = CurY + red
         End If
 
         For CurRow = mRowFrom To mRowTo
-            CurPt = relfob
+            CurPt = LeftMargin
 
             CurItem = mListView.Items(CurRow)
             For CurCol = mColumnFrom To mColumnTo
@@ -746,7 +746,7 @@ Public Class ListViewPrint
                     'Create rectangle for printing.
                     Dim r As Rectangle
                     Dim objRegion As Region
-                    r = New Rectangle(CInt(CurPt), CInt(RellMargin), CInt(ColWidths(CurCol) * xScale), CInt(mRowHeight))
+                    r = New Rectangle(CInt(CurPt), CInt(CurY), CInt(ColWidths(CurCol) * xScale), CInt(mRowHeight))
                     ' Set clipping region to the rectangle.
                     redfe = r
                     objRegion = New Region(redfe)
@@ -760,11 +760,11 @@ Public Class ListViewPrint
                     Dim CellText As String = CurItem.SubItems(CurCol).Text
                     ' Cell text uses the subitem's own font. mGridFont sets only row height and
                     ' the alignment measurement.
-                    e.Graphics.DrawString(CurItem.SubItems(CurCol).Text, CurItem.SubItems(CurCol).Font, Brushes.Black, CSng(CurPt + PrintPoint), CSng(RellMargin))
+                    e.Graphics.DrawString(CurItem.SubItems(CurCol).Text, CurItem.SubItems(CurCol).Font, Brushes.Black, CSng(CurPt + PrintPoint), CSng(CurY))
                     CurPt = CurPt + (ColWidths(CurCol) * xScale)
                 End If
             Next
-            RellMargin = RellMargin + mRowHeight
+            CurY = CurY + mRowHeight
         Next
 
         ' Total pages are high times wide. The last page restores the font that was saved before
@@ -783,13 +783,13 @@ Public Class ListViewPrint
             Dim msni As Integer
             msni = macTekstPosle.Length
             If msni > 0 Then
-                RellMargin = RellMargin + (mOpisFont.Height * yScale)
+                CurY = CurY + (mOpisFont.Height * yScale)
                 e.Graphics.ResetClip()
             End If
 
             For msni = 0 To macTekstPosle.Length - 1
-                e.Graphics.DrawString(macTekstPosle(msni), CType(mOpisFont, Font), Brushes.Black, CSng(relfob), CSng(RellMargin))
-                RellMargin = RellMargin + ((mOpisFont.Height) * yScale * 1.2)
+                e.Graphics.DrawString(macTekstPosle(msni), CType(mOpisFont, Font), Brushes.Black, CSng(LeftMargin), CSng(CurY))
+                CurY = CurY + ((mOpisFont.Height) * yScale * 1.2)
             Next
         End If
 
