@@ -136,11 +136,11 @@ Public Class KorNorrelorLoz
 
     Private Function AlgorPwd(ByVal wVnese As String) As Boolean
         If bPodTipLoz = PodTipoviLoz.PromenaNaCena Then
-            Return wVnese.ToUpper = "PROM902X"
+            Return DigestNaKod(wVnese.ToUpper) = "936CCC6EC42C6E957CE83BCDE484BD6C4FDC57A7"
         ElseIf bPodTipLoz = PodTipoviLoz.PromenaCenaETC Then
-            Return wVnese.ToUpper = "PROM903Y!"
+            Return DigestNaKod(wVnese.ToUpper) = "5BEC364DA4A78A84B901AB56F78174AD91497B1D"
         ElseIf bPodTipLoz = PodTipoviLoz.BrisenjeBaza Then
-            Return wVnese.ToUpper = "BRISGOD2"
+            Return DigestNaKod(wVnese.ToUpper) = "7EBB9F0F046D74953A42868FB058ECED5D1DEA77"
         ElseIf bPodTipLoz = PodTipoviLoz.IzlezPoleGrid Then
             Return AlgorPwdGrid(wVnese)
         ElseIf bPodTipLoz = PodTipoviLoz.IzlezRedicaGrid Then
@@ -167,6 +167,13 @@ Public Class KorNorrelorLoz
         If wKoderogengen = wVnese.ToLower Then Return True
 
         Return False
+    End Function
+    ' The fixed codes are kept only as their PBKDF2 digests (salted with the kind of authorization),
+    ' so that they can't be read from the program.
+    Private Function DigestNaKod(ByVal wVnese As String) As String
+        Using wKdf As New System.Security.Cryptography.Rfc2898DeriveBytes(wVnese, System.Text.Encoding.UTF8.GetBytes(bPodTipLoz.ToString), 10000)
+            Return BitConverter.ToString(wKdf.GetBytes(20)).Replace("-", "")
+        End Using
     End Function
     Private Function AlgorPwdGrid(ByVal wVnese As String) As Boolean       'zema predvid denovi i mesec i godina
         Dim wtoday As DateTime = Today

@@ -91,4 +91,37 @@ Public Class FormiTests
         Assert.Empty(Poraki)
         Assert.Equal(1, Glavni)
     End Sub
+
+    ''' <summary>
+    ''' The authorization for deleting the database takes its fixed code as typed in its field and
+    ''' refuses another; the code itself is not in the program's file.
+    ''' </summary>
+    <Fact>
+    Public Sub AvtorizacijaSoFiksenKodNeGoCuvaKodotVoProgramata()
+        Dim Odgovori As New List(Of Boolean)
+        Assert.True(Sql.Zapocni("", "", Sub(f) SqlStandIn.VnesiNajava(f, "operator", "lozinka"),
+            Sub(g)
+                For Each Kod As String In {"brisgod2", "brisgod3"}
+                    Using Tajmer As New Timer With {.Interval = 200}
+                        AddHandler Tajmer.Tick,
+                            Sub()
+                                Dim f As Form = Application.OpenForms.OfType(Of WTrgP.KorNorrelorLoz)().FirstOrDefault(Function(x) x.Visible)
+                                If f Is Nothing Then Return
+                                Dim Pole As Control = SqlStandIn.Kontrola(f, "txtIzbor1")
+                                Pole.Focus()
+                                Pole.Text = Kod
+                                CType(SqlStandIn.Kontrola(f, "KopceDA"), Button).PerformClick()
+                                If f.Visible Then CType(SqlStandIn.Kontrola(f, "KopceNE"), Button).PerformClick()
+                            End Sub
+                        Tajmer.Start()
+                        Odgovori.Add(WTrgP.KorNorrelorLoz.AvtorizirajBrisenjeNaBaza())
+                    End Using
+                Next
+            End Sub))
+
+        Assert.Equal({True, False}, Odgovori.ToArray())
+        ' The program's strings are UTF-16, at even or odd offsets in the file.
+        Dim Programa As Byte() = IO.File.ReadAllBytes(GetType(WTrgP.KorNorrelorLoz).Assembly.Location)
+        Assert.DoesNotContain("BRISGOD2", Text.Encoding.Unicode.GetString(Programa) & Text.Encoding.Unicode.GetString(Programa, 1, Programa.Length - 1))
+    End Sub
 End Class
