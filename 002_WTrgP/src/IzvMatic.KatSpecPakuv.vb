@@ -221,6 +221,7 @@ Partial Public Class IzvMatic
             .Parameters.Add(New SqlParameter("@Drugo", IIf(APod7 = "", DBNull.Value, Konv.ObjVoInt(APod7))))
             .Parameters.Add(New SqlParameter("@Lokacija", IIf(Lok = "", DBNull.Value, Lok)))
             .Parameters.Add(New SqlParameter("@Kto", IIf(Dob = "", DBNull.Value, Dob)))
+            .Parameters.Add(New SqlParameter("@Sifra_TipMat", IIf(TipMat = "", DBNull.Value, Konv.ObjVoInt(TipMat))))
         End With
 
         ' The detail procedure name goes to the viewer while the command attached below runs the
