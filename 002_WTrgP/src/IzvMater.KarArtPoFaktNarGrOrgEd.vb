@@ -312,7 +312,7 @@ Partial Public Class IzvMater
             SubTitle = resOpisi.GetStrRob("n-zal_neg") & vbCrLf
         ElseIf KoiArt = KojaZaliha.Nula Then
             KoiArtikli = "0"
-            SubTitle = resOpisi.GetStrRob("n-zal_poz") & vbCrLf
+            SubTitle = resOpisi.GetStrRob("n-zal_edn_nula") & vbCrLf
         End If
 
         ' IzborCena is the price letter handed to Izv.GrOrgEd. The currency price adds its own

@@ -168,6 +168,23 @@ Public Class IzvMaterOpcTests
         Assert.Equal({"88 880001 14", "88 880003 -1", "88 880009 -5"}, GrupaRazb)
     End Sub
 
+    ''' <summary>a-tekzal by the unit group G88 with the zero-stock choice: the heading names zero stock.</summary>
+    <Fact>
+    Public Sub ZalihaNaGrupaSoNulaVoNaslovot()
+        Dim Naslov As String() = Nothing
+        Sql.VoEkran(Of WTrgP.PodgZalPoOE)(Poraki, SqlStandIn.Meni("a-tekzal"),
+            Sub(p)
+                Vnesi(p, "txtOrgEd", "")
+                Vnesi(p, "txtGOrgEd", "G88")
+                Stikliraj(p, "optNula", True)
+                Prikazi(p, True)
+                Naslov = Izvestaj().lblNaslovGrid1.Items.Cast(Of String)().ToArray()
+                Izvestaj().Close()
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Contains(CStr(CallByName(SqlStandIn.ModPrv.GetField("resOpisi").GetValue(Nothing), "GetStrRob", CallType.Method, "n-zal_edn_nula")), Naslov)
+    End Sub
+
     ''' <summary>
     ''' a-analmatdok in unit 88: "Zbirno" sums the documents per type; "Po art" adds the subgroup
     ''' subreport; "Meni fin razl" the financial difference of 2026-10-25.
