@@ -6,7 +6,7 @@ Public Class ScanpalRut
     ''' A transfer ends when MKOLKU_200 of these characters arrive in a row.
     ''' </summary>
     Private KRAJ_CELOSEN As String = Chr(200)
-    Private MKOLKU_200 As Integer = 1
+    Private MKOLKU_200 As Integer = 3
 
     Public Sub New()
         MyBase.New()
@@ -191,8 +191,8 @@ Public Class ScanpalRut
     ''' <summary>
     ''' Terminator characters are held in wPrivr instead of being added to the text. If a CR or
     ''' an ordinary character comes before MKOLKU_200 of them have arrived in a row, the held
-    ''' characters are flushed into the text as ordinary data. With MKOLKU_200 = 1 the first
-    ''' terminator ends the transfer at once.
+    ''' characters are flushed into the text as ordinary data, so a lone one inside a record or its
+    ''' sum stays data.
     ''' </summary>
     Private Sub Obr1Char(ByVal cVneseno As String, ByRef wProbajProcit As String, ByRef wStatus As String, ByRef wK200 As Int32, ByRef wPrivr As String)
         If cVneseno = Chr(13) Then

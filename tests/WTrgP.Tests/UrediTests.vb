@@ -249,6 +249,51 @@ Public Class UrediTests
     End Sub
 
     <Fact>
+    Public Sub SkenerotScanpalPrakaZapisSoSumaNa200()
+        ' scanpal_xp 'D': ScanpalRut reads COM 1 unasked, in the same protocol. The record 0010010099
+        ' (99 of 001001) sums to 968, so its sum's second character is Chr(200), yet only three end.
+        Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\scanpal\wzemi.bat")
+        Dim Mapa As String = Path.Combine(Environment.CurrentDirectory, "c:")
+        Process.Start("sh", "-c ""mkdir -p '" & Mapa & "/scanpal' && printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "' && cp '" & Bat & "' '" & Mapa & "/scanpal/wzemi.bat'""").WaitForExit()
+        Dim Zapisi As New List(Of Byte)
+        For Each z As String In {"qkqk2", "0010023", "0010010099"}
+            Dim Suma As Integer = ("qyqy" & z).Sum(Function(c) AscW(c))
+            Zapisi.AddRange(Text.Encoding.ASCII.GetBytes("qyqy" & z))
+            Zapisi.AddRange({Suma \ 256, Suma Mod 256}.Select(Function(b) CByte(If(b = 13, 14, b))))
+            Zapisi.Add(13)
+        Next
+        Zapisi.AddRange({200, 200, 200})
+        Using k As New SqlClient.SqlCommand("UPDATE Konfig SET scanpal_xp = 'D'", New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"))
+            k.Connection.Open()
+            k.ExecuteNonQuery()
+            Try
+                SoUred(1, Sub(Ured)
+                              ' Waits in the line until the dialog reads it.
+                              Ured.Write(Zapisi.ToArray(), 0, Zapisi.Count)
+                              VoGlaven(
+                                  Sub(g)
+                                      OdUredi("a-nar-odscanpal")()
+                                      Dim o As WTrgP.ObrDokOdScanpal = g.MdiChildren.OfType(Of WTrgP.ObrDokOdScanpal)().Single()
+                                      Vnesi(o, "txtSifra_kup", "000001", "txtDatum")
+                                      CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                                      CType(SqlStandIn.Kontrola(o, "cmdKraj"), Button).PerformClick()
+                                  End Sub,
+                                  Function(f) TypeOf f Is WTrgP.ScanpalRut)
+                          End Sub)
+            Finally
+                k.CommandText = "UPDATE Konfig SET scanpal_xp = 'X'"
+                k.ExecuteNonQuery()
+                k.Connection.Dispose()
+                Process.Start("rm", "-rf '" & Bat & "' '" & Mapa & "'").WaitForExit()
+            End Try
+        End Using
+
+        ' Only how many copies to print: no warning of a record missing.
+        Assert.Single(Poraki)
+        Assert.Contains("@RBr=2, @Sifra_art='001001', @Kolic=99,", Sql.Log())
+    End Sub
+
+    <Fact>
     Public Sub ProdazbaNaKasaSePecatiNaOicFiskalniotPrinter()
         ' Konfig.xml's FiscPrn D (set here as the start would read it) sends the register's receipt
         ' to IzvFiscDuna, the OIC printer's driver, which reads the sale's items back.
