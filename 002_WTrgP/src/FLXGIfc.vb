@@ -838,7 +838,7 @@ Public Class FLXGIfc
             Return wOpisDat & " > " & wApos & VoSqlDat(txtPocDatum.Value) & wApos
         ElseIf wTipDatOpseg = DatVre.TipDatOpseg.LessThan Then
             Return wOpisDat & " < " & wApos & VoSqlDat(txtPocDatum.Value) & wApos
-        ElseIf wTipDatOpseg = DatVre.TipDatOpseg.GreaterEqual Then
+        ElseIf wTipDatOpseg = DatVre.TipDatOpseg.Equal Then
             Return wOpisDat & " = " & wApos & VoSqlDat(txtPocDatum.Value) & wApos
         Else
             Return ""
