@@ -399,16 +399,18 @@ Public Class BazaKStapki1
             Dim Pom(NovPom) As StKStapki1
             Array.Copy(Value, Pom, NovPom + 1)
             ' A length change reallocates bStavki with default elements, which are then
-            ' compared with the new values.
+            ' compared with the new values. The change of length itself marks the object
+            ' changed, so dropping rows, even all of them, counts as a change.
             If bStavki Is Nothing OrElse Pom.Length <> bStavki.Length Then
                 ReDim bStavki(NovPom)
+                ObrabCepnat(True)
             End If
 
             Dim i As Int32
 
             For i = 0 To NovPom
-                ' The object is marked changed only when an element differs. Assigning the
-                ' same values again marks nothing.
+                ' Otherwise the object is marked changed only when an element differs.
+                ' Assigning the same values again marks nothing.
                 If Not Pom(i).Equals(bStavki(i)) Then
                     bStavki(i) = Pom(i)
                     ObrabCepnat(True)
