@@ -231,7 +231,7 @@ Public Class BazaRutiPlan
         If bSifra_Pat = "" Then
             SeuUstvari = resTek.GetStrRob("meni-OE")
         ElseIf bDenOdNedela = "" Then
-            SeuUstvari = resTek.GetStrRob("")
+            SeuUstvari = resTek.GetStrRob("m-denodnedela")
 
         End If
 
