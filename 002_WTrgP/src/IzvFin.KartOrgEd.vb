@@ -102,6 +102,18 @@ Partial Public Class IzvFin
                 .Parameters.Add(New SqlParameter("@Kto", DBNull.Value))
             End If
 
+            If SifKomint <> "" Then
+                .Parameters.Add(New SqlParameter("@Sifra_Kup_Od", SifKomint))
+            Else
+                .Parameters.Add(New SqlParameter("@Sifra_Kup_Od", DBNull.Value))
+            End If
+
+            If SifKomintDo <> "" Then
+                .Parameters.Add(New SqlParameter("@Sifra_Kup_Do", SifKomintDo))
+            Else
+                .Parameters.Add(New SqlParameter("@Sifra_Kup_Do", DBNull.Value))
+            End If
+
             ' Both unit parameters are sent when both codes are filled. Only the heading gives
             ' SifOrgEd precedence.
             If SifOrgEd <> "" Then

@@ -788,6 +788,22 @@ Public Class IzvFinOpcTests
     End Sub
 
     <Fact>
+    Public Sub KarticaPoOrgEdSamoZaKomintentot()
+        ' a-kart_orged for 008602 in unit 86: its invoice D-8601 only, none of 008601's documents.
+        Dim Kartica As List(Of String)
+        VoProgram(Sub(g)
+                      Dim k = Otvori(Of WTrgP.PodgKartOrgEd)(g, "a-kart_orged")
+                      Vnesi(k, "txtKomint", "008602") : Vnesi(k, "txtKomintDo", "008602") : Vnesi(k, "txtOrgEd", "86")
+                      Datum(k, "txtOd", New Date(2026, 1, 1))
+                      Izberi(k, "btnEkran") : Kopce(k, "cmdPrikazi") : Kartica = Izvestaj()
+                  End Sub)
+
+        Assert.Empty(Poraki)
+        Assert.Contains(Kartica, Function(r) r.Contains("|D-8601|"))
+        Assert.DoesNotContain(Kartica, Function(r) r.Contains("|008601|"))
+    End Sub
+
+    <Fact>
     Public Sub PriznaniciNaEkran()
         ' a-kasa_primi for cash book 86's receipt 1 on the screen, whose grid did not ship: 615 from
         ' 008601.
