@@ -385,6 +385,7 @@ Partial Public Class IzvFin
                 .Parameters.Add(New SqlParameter("@Broj_SpecFin", BrojSpecif))
                 .Parameters.Add(New SqlParameter("@Kurs", SqlDbType.Decimal))
                 .Parameters("@Kurs").Direction = ParameterDirection.Output
+                .Parameters("@Kurs").Scale = 6
                 ' The procedure runs once here, only to read the @Kurs output. The same command,
                 ' still holding the output parameter, is then handed to the report. If @Kurs comes
                 ' back NULL, Convert.ToDecimal throws, and the Catch below shows the message.
