@@ -1324,7 +1324,7 @@ Public Class IzvPopis
     ''' <summary>
     ''' Builds the header texts into Koment and then sInfo. If an org-unit code is given but cannot
     ''' be loaded, a message is shown and the sub returns before PolniKoment. In that case sInfo
-    ''' keeps whatever it held before.
+    ''' is left with empty header blocks.
     ''' </summary>
     Private Shared Sub DajKoment(ByVal SifOrgEd As String, ByVal DatOd As String, Optional ByVal DatDo As String = "", _
         Optional ByVal Status As String = "", Optional ByVal DrugKoment As String = "", Optional ByVal ArtOd As String = "", Optional ByVal Artdo As String = "", _
@@ -1347,6 +1347,7 @@ Public Class IzvPopis
             Uspesno = Rep.Podigni(SifOrgEd.Trim(), PodigniOpcii.Postoecki, gGreska)
             If Not Uspesno Then
                 Msg.Por("NepozOrgEd")
+                ReDim sInfo(4)
                 Exit Sub
             Else
                 Koment(0) = Rep.Sifra_OE & " " & Rep.ImeOE

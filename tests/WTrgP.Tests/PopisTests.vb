@@ -217,6 +217,26 @@ Public Class PopisTests
     End Sub
 
     <Fact>
+    Public Sub ListaNaPopisniListiNepoznataEdinica()
+        ' Unit 37, then unit 777 that does not exist, each run with F8: the program says so, and the
+        ' second header does not keep unit 37's line.
+        Dim Zaglavija As New List(Of String)
+        VoProgram(Sub(g)
+                      Dim p As WTrgP.PodgPopis = Otvori(Of WTrgP.PodgPopis)(g, "a-lista_popis")
+                      For Each Edinica As String In {"37", "777"}
+                          Vnesi(p, "txtOrgEd", Edinica)
+                          GetType(Control).GetMethod("OnKeyUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(p, New Object() {New KeyEventArgs(Keys.F8)})
+                          Izvestaj()
+                          Zaglavija.Add(Zaglavie)
+                      Next
+                      Vnesi(p, "txtOrgEd", "")
+                  End Sub)
+        Assert.Contains(Poraki, Function(m) m.Contains("Nepoz org ed"))
+        Assert.Contains("37 Popis magacin", Zaglavija(0))
+        Assert.DoesNotContain("Popis magacin", Zaglavija(1))
+    End Sub
+
+    <Fact>
     Public Sub ArtikliNaPopisnaLista()
         ' No sheet number: the program asks for one.
         Dim Redovi = Pregled("a-art_popis", {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", ""}, {"txtOrgEd", "37", "txtOd", Mart, "txtBrLista", "1"})
