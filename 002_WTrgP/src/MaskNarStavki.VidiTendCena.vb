@@ -334,7 +334,7 @@ NaProvIzvoz:
 	End Sub
 	
 	Private Sub btnFakturna_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnFakturna.Click
-		OdrCenaF(16)
+		OdrCenaF(18)
 	End Sub
 	
 	Private Sub btnSpeCena_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnSpeCena.Click

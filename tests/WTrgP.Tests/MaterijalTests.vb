@@ -1393,4 +1393,27 @@ Public Class MaterijalTests
         End Try
         Assert.Equal("008001 0|001002 2", Procitaj("SELECT group_concat(s.Sifra_Art || ' ' || CAST(ROUND(s.NabCena / s.DokCena) AS INT), '|') FROM Stavr s JOIN Dokr d ON d.DokrID = s.DokrID WHERE d.Sifra_oe = 1 AND d.Sifra_dok = 20 AND d.Broj_dok = " & Broj))
     End Sub
+    <Fact>
+    Public Sub ProfakturaKopceFakturnaDavaFakturnaCena()
+        ' Konfig ceni_fix_kolku 3 and fakturna_sifrovnik D (read at the login): a-profak, a new
+        ' pro-forma of unit 1 to 000001, 5 of 001001 typed, then the invoice-price button: the price
+        ' becomes the article's invoice price, 38.5 (seed/10-osnovni.sql), not its sixth price (0).
+        Dim Cena As String = ""
+        Izvrsi("UPDATE Konfig SET ceni_fix_kolku = 3, fakturna_sifrovnik = 'D'")
+        Try
+            VoMaska(Of WTrgP.MaskNar)("a-profak",
+                Sub(e)
+                    SqlStandIn.Kontrola(e, "txtSifra_oe").Focus()
+                    Vnesi(e, Keys.Tab, "1", "10", Nothing, "000001")
+                    Pole(e, "MatStavki", "txtSifraArt").Focus()
+                    Vnesi(e, Keys.Enter, "1001", "5")
+                    CType(Pole(e, "MatStavki", "btnFakturna"), RadioButton).PerformClick()
+                    Application.DoEvents()
+                    Cena = Pole(e, "MatStavki", "txtCena").Text
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET ceni_fix_kolku = NULL, fakturna_sifrovnik = NULL")
+        End Try
+        Assert.Equal(38.5D, CDec(Cena))
+    End Sub
 End Class
