@@ -469,18 +469,19 @@ Partial Public Class MaskNarStavBO
     End Sub
 
     Private Sub btnFakturna_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFakturna.Click
-        OdrCenaF(16)
+        OdrCenaF(18)
     End Sub
 
     ''' <summary>
-    ''' wKojaCena uses the lookup codes 1, 2, 3, 14, 15 and 16, not the option numbers of
-    ''' PostaviVoMatstavki. A failed lookup or an unknown code leaves txtCena unchanged.
+    ''' wKojaCena uses the lookup codes 1, 2, 3, 14, 15, 16 and 18 (the invoice price), not the
+    ''' option numbers of PostaviVoMatstavki. A failed lookup or an unknown code leaves txtCena
+    ''' unchanged.
     ''' </summary>
     Private Sub OdrCenaF(ByVal wKojaCena As Integer)
         '    Za momentlana sifra i  magacinski objekt ja ostanuva kontrolata..
         Dim TekDec1, TekDec2 As Decimal
         Dim TekSif, TekSif1 As String
-        Dim Stopa, Stopa1, Stopa2, Stopa3, wProcDDV_PD As Decimal
+        Dim Stopa, Stopa1, Stopa2, Stopa3, wProcDDV_PD, wFaktCena As Decimal
         TekSif = bVoForma.txtSifra_oe.Text
         TekSif1 = txtSifraArt.Text
 
@@ -488,7 +489,7 @@ Partial Public Class MaskNarStavBO
         If UnvMater.NajdiCeniITar(TekSif, TekSif1, 0, "", 0, "", "", "", _
                                    0, _
                                    TekDec1, TekDec2, Stopa, wProcDDV_PD, Stopa1, Stopa2, Stopa3, _
-                                   0) = False Then
+                                   wFaktCena) = False Then
             Return
         End If
         If wKojaCena = 1 Then
@@ -503,6 +504,8 @@ Partial Public Class MaskNarStavBO
             txtCena.Text = Stopa2.ToString
         ElseIf wKojaCena = 16 Then
             txtCena.Text = Stopa3.ToString
+        ElseIf wKojaCena = 18 Then
+            txtCena.Text = wFaktCena.ToString
         End If
     End Sub
 #End Region
