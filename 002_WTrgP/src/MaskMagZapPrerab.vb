@@ -1011,7 +1011,7 @@ Public Class MaskMagZapPrerab
             Stavkite(i).STImeArt = wImeArt
 
             If (wTekMagDokRabNal.AltKolicDali = "D") Then
-                If wImaKomercSoa <> 0 Then
+                If wImaKomercSoa = 0 Then
                     Stavkite(i).STAlt_Kolic = 0
                 End If
             Else
