@@ -511,7 +511,7 @@ Partial Public Class MaskMagStavr
                 Stavkite(ii).STImeArt = sImeArt
 
                 If MojDokr.AltKolicDali = "D" Then
-                    If dAltKolic <> 0 Then
+                    If dAltKolic = 0 Then
                         Stavkite(ii).STAlt_Kolic = 0
                     End If
                 Else
