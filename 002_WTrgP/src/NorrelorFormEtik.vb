@@ -190,10 +190,10 @@ Public Class NorrelorFormEtik
         Dim acZaPecat() As ZaPecatenje
 
         ZemiOdGridVoZaPecatenje(acZaPecat, bacBarKodSamo)
-        ' A False here (serial overflow or a failed lookup) leaves the form open with nothing
-        ' saved.
+        ' A False from either call (serial overflow or a failed lookup) leaves the form open with
+        ' nothing saved.
         If Not FormirajLotSer(acZaPecat, acLotSer) Then Return
-        PopolniMagStavrStavki(acLotSer, acStavki)
+        If Not PopolniMagStavrStavki(acLotSer, acStavki) Then Return
 
 
         Dim wBaza As New BazaOrgEd
