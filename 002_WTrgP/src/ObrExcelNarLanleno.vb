@@ -228,17 +228,17 @@ Public Class ObrExcelNarLanleno
             Next
             xwbRabf.Close()
             Thread.CurrentThread.CurrentCulture = myRegionalInfo
-            Dim SpisIntBroj As String = ""
+            Dim SpisIntBroj As New List(Of String)
             Dim BrojStavkiPom As Integer = NoviNarackii.Length
             Dim br As Integer = 0
             Dim mns As New BazaKomint
             Dim pove As Boolean
             Dim MojaKO As New BazaKObj
-            ' A new order starts at each row whose IntBr differs from the last order built.
-            ' SpisIntBroj changes only after the customer and outlet checks pass, so every row of
+            ' A new order starts at each row whose IntBr is not among the orders already built.
+            ' SpisIntBroj grows only after the customer and outlet checks pass, so every row of
             ' a rejected order is checked and reported again.
             For i = 1 To UBound(NoviNarackii)
-                If NoviNarackii(i).IntBr <> SpisIntBroj AndAlso NoviNarackii(i).IntBr <> "" Then
+                If Not SpisIntBroj.Contains(NoviNarackii(i).IntBr) AndAlso NoviNarackii(i).IntBr <> "" Then
                     NoviNarackii(i).SifKup = SrediSifra(NoviNarackii(i).SifKup, 6)
                     ' An outlet code that is not a positive number is cleared, so the order is
                     ' saved without an outlet and the outlet check is skipped.
@@ -276,7 +276,7 @@ Public Class ObrExcelNarLanleno
                     MojNar.DanDokCena = "D"
                     MojNar.DanMagCena = "D"
                     MojNar.CenaIznos = ""
-                    SpisIntBroj = NoviNarackii(i).IntBr
+                    SpisIntBroj.Add(NoviNarackii(i).IntBr)
                     ' Starting at -1 puts the first matching line at index 0. The array is sized
                     ' for every row and trimmed to the matches afterwards.
                     br = -1
