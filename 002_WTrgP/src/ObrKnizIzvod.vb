@@ -234,6 +234,7 @@ Public Class ObrKnizIzvod
         End If
         If UBound(bVirPodat) < 0 Then
             Por("NemaPodZaKnz")
+            ReDim bZbVirPodat(-1)
             Return True
         End If
         ' Grouping per customer, with closing of open entries, happens only when some order has an
@@ -704,7 +705,10 @@ Public Class ObrKnizIzvod
         Dim brGreska As Integer = 0
         ' Nothing means no file was read, as with no path or no bank chosen, and stops posting.
         If wStavki Is Nothing Then Return False
-        If UBound(wStavki) < 0 Then Return True
+        If UBound(wStavki) < 0 Then
+            ReDim bZbVirPodat(-1)
+            Return True
+        End If
         Dim iSt, iSta As Integer
         Dim Odobri As Boolean
         Dim ImaNeNajdKup As Boolean = False
