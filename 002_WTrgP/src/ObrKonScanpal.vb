@@ -243,7 +243,7 @@ Partial Public Class ObrKonScanpal
                                             "WHERE K.Sifra_Art NOT IN (SELECT Sifra_Art FROM ##TMPSOART)"
 
                             If TekParam.ProvOptDozv = "Z" Then
-                                .CommandText &= " AND (A.Dozvoleno Is Null Or A.Dozvoleno <> 'D') "
+                                .CommandText &= " AND (A.Dozvoleno Is Null Or A.Dozvoleno = 'D') "
                             End If
                             .ExecuteNonQuery()
                         End If

@@ -148,6 +148,37 @@ Public Class BcpTests
         Assert.Equal({"File not found."}, Poraki.Select(Function(p) p.Trim()))
     End Sub
 
+    ''' <summary>Runs SQL text on the stand-in, as the operator.</summary>
+    Private Sub Izvrsi(ByVal Tekst As String)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),
+              k As New SqlClient.SqlCommand(Tekst, v)
+            v.Open()
+            k.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub KonsolidacijataSoSiteArtikliGiPrakaSamoDozvolenite()
+        ' Konfig prov_optdozv Z, unit 92 (no stock rows), all articles checked: the yogurt 920003
+        ' the unit may keep (OptZalPoOe Dozvoleno D) goes to the scanner, the cheese 920002 it may
+        ' not keep (N) does not.
+        Izvrsi("UPDATE Konfig SET prov_optdozv = 'Z'")
+        Try
+            VoEkran(Of WTrgP.ObrKonScanpal)("a-konscanpal",
+                Sub(o)
+                    SqlStandIn.Kontrola(o, "txtSifOE").Text = "92"
+                    CType(SqlStandIn.Kontrola(o, "chSiteArt"), CheckBox).Checked = True
+                    CType(SqlStandIn.Kontrola(o, "cmdObrabotka"), Button).PerformClick()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET prov_optdozv = NULL")
+        End Try
+        Dim Sifri As String() = File.ReadAllLines("c:/Scanpal/Lanvenex_s.txt").Select(Function(r) r.Split(vbTab(0))(0)).ToArray()
+        File.Delete("c:/Scanpal/Lanvenex_s.txt")
+        Assert.Contains("920003", Sifri)
+        Assert.DoesNotContain("920002", Sifri)
+    End Sub
+
     <Fact>
     Public Sub KonsolidacijataBezEdinicaNePravNista()
         Dim Tekst As String = ""
