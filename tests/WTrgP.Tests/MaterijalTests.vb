@@ -1359,6 +1359,47 @@ Public Class MaterijalTests
     End Sub
 
     <Fact>
+    Public Sub PriemnicaSoAltKolicinaJaCuvaAltKolicinataNaArtiklSoFaktor()
+        ' Konfig MagSt_VoStavr_TipD 20 (read as the screen opens), unit 7 with alternative quantities
+        ' (OrgEd Alt_Kolic_Dali D) and yeast 070003 packed 6 a box (KatArt imakomerc 6): a-magstavr, a
+        ' new receipt (20) of unit 7 from supplier 000002, 12 of the yeast in 2 boxes typed and saved:
+        ' the document's item keeps the 2 boxes typed as its alternative quantity.
+        Dim Napisi = Sub(m As Form, Ime As String, Tekst As String)
+                         Dim k As Control = SqlStandIn.Kontrola(m, Ime)
+                         k.Focus()
+                         k.Text = Tekst
+                         m.SelectNextControl(k, True, True, True, True)
+                     End Sub
+        Izvrsi("UPDATE Konfig SET MagSt_VoStavr_TipD = '20'")
+        Izvrsi("UPDATE OrgEd SET Alt_Kolic_Dali = 'D' WHERE Sifra_OE = 7")
+        Izvrsi("UPDATE KatArt SET imakomerc = 6 WHERE Sifra_Art = '070003'")
+        Try
+            VoMaska(Of WTrgP.MaskMagStavr)("a-magstavr",
+                Sub(m)
+                    Napisi(m, "txtSifOETros", "7")
+                    Napisi(m, "txtSifDok", "20")
+                    SqlStandIn.Kontrola(m, "txtBrDok").Focus()
+                    Application.DoEvents()
+                    Napisi(m, "txtSifra_kup", "000002")
+                    Dim l = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                    For Each p As String() In {({"sifart", "txtSifArt", "070003"}), ({"kolic", "txtKolic", "12"}), ({"altserbr", "txtAltSerBr", "2"})}
+                        l.OdiNaRedicaKolona(1, p(0))
+                        SqlStandIn.Kontrola(m, p(1)).Text = p(2)
+                    Next
+                    l.OdiNaRedicaKolona(2, "sifart")
+                    Application.DoEvents()
+                    CType(SqlStandIn.Kontrola(m, "cmdPotv"), Button).PerformClick()
+                    Application.DoEvents()
+                End Sub)
+        Finally
+            Izvrsi("UPDATE Konfig SET MagSt_VoStavr_TipD = NULL")
+            Izvrsi("UPDATE OrgEd SET Alt_Kolic_Dali = NULL WHERE Sifra_OE = 7")
+            Izvrsi("UPDATE KatArt SET imakomerc = 0 WHERE Sifra_Art = '070003'")
+        End Try
+        Assert.Equal("070003 12 2", Procitaj("SELECT s.Sifra_Art || ' ' || CAST(s.Kolic AS INT) || ' ' || CAST(s.Alt_Kolic AS INT) FROM Stavr s WHERE s.Sifra_OE = 7 AND s.Sifra_Dok = 20 AND s.Sifra_Art = '070003'"))
+    End Sub
+
+    <Fact>
     Public Sub PriemnicaSoFiksnaMarzaGoDavaProdaznataCenaOdOpsegot()
         ' Konfig fix_marza_fond 2 (read as the screen opens): a-matdok, a new receipt (20) of unit 7
         ' from supplier 000002: 10 of medicine 807001 at 80 falls in the band up to 100, whose fixed
