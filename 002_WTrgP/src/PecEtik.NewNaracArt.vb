@@ -144,6 +144,7 @@ Partial Public Class PecEtik
                     End If
                     .bImeart = UCase(Konv.ObjVoStr(q_dr("ImeArt"))).Trim
                     .bImeArt2 = UCase(Konv.ObjVoStr(q_dr("ImeArt2"))).Trim
+                    .bImaKomerc = Konv.ObjVoDouble(q_dr("ImaKomerc"))
                     ' POsn is read as the VAT percentage and used in both directions below. A rate
                     ' of 0 leaves the prices with and without VAT equal.
                     .bDDVProc = Konv.ObjVoDouble(q_dr("POsn"))

@@ -378,6 +378,46 @@ Public Class EtiketiTests
         Assert.Contains("EXEC sp_lanvenex_zaliha_oe @Sifra_OE=59", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub EtiketiNaNarackaSoCenaNaPaket()
+        ' a-pec_lab_ponar in the extra layout ("d": prices without and with tax, pieces a pack and
+        ' the pack's price): order 55/1 of unit 1 (flour 001001 x 4, juice 002001 x 1 at 75 with 18 %
+        ' tax), one label an item; the juice comes in packs of 12 (KatArt.ImaKomerc), so its label
+        ' shows 12 x 75.00 = 900.00 a pack and 12 a pack. The layout (Konfig) puts the name, the pack's
+        ' price and the pieces a pack at the label's top, the other fields below them.
+        Dim Kazani As New List(Of String)
+        Dim Strana As String()
+        Izvrsi("UPDATE KatArt SET imakomerc = 12 WHERE Sifra_Art = '002001'")
+        Try
+            Strana = Ispecateno(
+                Sub()
+                    VoEkranSoPoraki(Of WTrgP.PodgPecLabeli)("a-pec_lab_ponar", Kazani,
+                        Sub(p)
+                            Vnesi(p, "txtOrgEd", "1")
+                            Vnesi(p, "txtTipNar", "55")
+                            Vnesi(p, "txtBrDok", "1")
+                            Vnesi(p, "txtBrEtik", "1")
+                            CType(SqlStandIn.Kontrola(p, "opt5"), RadioButton).Checked = True
+                            Pritisni(p, "cmdPrikazi")
+                        End Sub,
+                        "<BrEtikHorD>1</BrEtikHorD><BrEtikVertD>1</BrEtikVertD><R0S>300</R0S><R0V>600</R0V>" &
+                        "<FImeArt>DejaVu Sans</FImeArt><GFImeArt>10</GFImeArt><FNaslov>DejaVu Sans</FNaslov><GFNaslov>7</GFNaslov>" &
+                        "<FCenaG>DejaVu Sans</FCenaG><GFCenaG>12</GFCenaG><FCenaS>DejaVu Sans</FCenaS><GFCenaS>12</GFCenaS><FCenaM>DejaVu Sans</FCenaM><GFCenaM>9</GFCenaM>" &
+                        "<DImeArtX>5</DImeArtX><DImeArtY>5</DImeArtY><R1S>290</R1S><R1V>20</R1V>" &
+                        "<DCenaPakX>0</DCenaPakX><DCenaPakY>30</DCenaPakY><R7S>290</R7S><R7V>60</R7V>" &
+                        "<DParcPakX>0</DParcPakX><DParcPakY>100</DParcPakY><R4S>40</R4S><R4V>120</R4V>" &
+                        "<DCenaBezY>300</DCenaBezY><DCenaSoY>300</DCenaSoY><DSifArtY>300</DSifArtY><DDDVY>300</DDDVY><NCenaBezY>300</NCenaBezY><NCenaSoY>300</NCenaSoY>" &
+                        "<NKartonY>300</NKartonY><NDDVY>300</NDDVY><NCenaPakY>300</NCenaPakY><DSifBarY>400</DSifBarY>")
+                End Sub)
+        Finally
+            Izvrsi("UPDATE KatArt SET imakomerc = 0 WHERE Sifra_Art = '002001'")
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        Assert.Contains("EXEC sp_Pregled_Narac_Art @Sifra_Nar=55, @Sifra_OE=1, @KoiOE=NULL, @Broj_Nar_Od=1, @Broj_Nar_Do=1", Sql.Log())
+        Assert.Equal({"SOK PORTOKAL 1L", "900.00", "12"}, Strana.SkipWhile(Function(r) r <> "SOK PORTOKAL 1L").Take(3))
+    End Sub
+
     ''' <summary>Runs SQL text on the stand-in, as the operator.</summary>
     Private Sub Izvrsi(ByVal Tekst As String)
         Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false"),

@@ -1,12 +1,12 @@
 -- Stand-in for SQL Server: procedure sp_Pregled_Narac_Art, the items of stored orders (Naracki,
 -- StaNaracki) by article (PecEtik: the labels of an order, a-pec_lab_ponar): per item the article's
--- code, barcode (Nomen), names, tax rate, quantity and the order's price (DokCena, DanDokCena);
--- @DajTekCena 'D' also gives the catalog's current retail price (CenaTekovna, with tax). Filters: order
--- type, unit (@Sifra_OE or the list @KoiOE), number and date ranges, client and the type's
--- direction (@VlIzl); @Podred 'R' orders by the item's line, otherwise by article. Named only:
+-- code, barcode (Nomen), names, tax rate, pack size (ImaKomerc), quantity and the order's price
+-- (DokCena, DanDokCena); @DajTekCena 'D' also gives the catalog's current retail price (CenaTekovna,
+-- with tax). Filters: order type, unit (@Sifra_OE or the list @KoiOE), number and date ranges, client
+-- and the type's direction (@VlIzl); @Podred 'R' orders by the item's line, otherwise by article. Named only:
 -- @Alt_Ime2 (sent by PodgPecEtik2's order labels, which no menu code opens: PecLabPoNar gets "").
 SELECT n.Sifra_oe AS Sifra_OE, n.Sifra_nar AS Sifra_Nar, n.Broj_nar AS Broj_Nar, s.RBr, s.Sifra_Art,
-       IFNULL(a.Nom, '') AS Nomen, a.ImeArt, IFNULL(a.ImeArt2, '') AS ImeArt2, IFNULL(s.POsn, 0) AS POsn,
+       IFNULL(a.Nom, '') AS Nomen, a.ImeArt, IFNULL(a.ImeArt2, '') AS ImeArt2, IFNULL(s.POsn, 0) AS POsn, IFNULL(a.ImaKomerc, 0) AS ImaKomerc,
        s.Kolic, s.DokCena, IFNULL(s.DanDokCena, 'N') AS DanDokCena,
        CASE WHEN @DajTekCena = 'D' THEN IFNULL(a.MalCena, 0) END AS CenaTekovna, 'D' AS DanCenatek
 FROM Naracki n
