@@ -579,7 +579,7 @@ Partial Public Class PecEtikNov
         BrDokPecGFont = ObjVoInt(ZemiOdXML_Nov(ImeXML, "BrDokPecGFont"))
         If BrDokPecGFont = 0 Then BrDokPecGFont = 12
 
-        BrDokPecSFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "FirmaSFont"))
+        BrDokPecSFont = ObjVoStr(ZemiOdXML_Nov(ImeXML, "BrDokPecSFont"))
 
         ' Five customer lines and five firm lines follow. Each has its own flag, position, box,
         ' frame, alignment and size, with defaults of 80 × 20 and size 11.

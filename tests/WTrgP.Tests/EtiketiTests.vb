@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Text.RegularExpressions
 Imports System.Windows.Forms
 Imports Xunit
 
@@ -416,6 +417,49 @@ Public Class EtiketiTests
         Assert.Empty(Kazani)
         Assert.Contains("EXEC sp_Pregled_Narac_Art @Sifra_Nar=55, @Sifra_OE=1, @KoiOE=NULL, @Broj_Nar_Od=1, @Broj_Nar_Do=1", Sql.Log())
         Assert.Equal({"SOK PORTOKAL 1L", "900.00", "12"}, Strana.SkipWhile(Function(r) r <> "SOK PORTOKAL 1L").Take(3))
+    End Sub
+
+    <Fact>
+    Public Sub EtiketaSoBrojNaDokumentVoSvojStil()
+        ' a-pec_lab_prdok2 by a template of the user's own in C:\ib\wtrg\Etiketi\ (BrDok: only the
+        ' document's number, in bold DejaVu Sans; no firm line, so no style of the firm's): the receipt
+        ' 20/1 of unit 59 gives one label "TK: 59-20/1" in the bold face. The template goes where the
+        ' screen lists it and where it reads it (see WTrgP.vbproj's label templates).
+        Dim Sablon As String = "<?xml version=""1.0"" encoding=""utf-8""?><Etiketi><Etiketa><TopMarg>5</TopMarg><LeftMarg>5</LeftMarg>" &
+            "<BrEtikHor>1</BrEtikHor><BrEtikVert>1</BrEtikVert><ImePec>N</ImePec><CenaPec>N</CenaPec><StCenaPec>N</StCenaPec><ECenaPec>N</ECenaPec>" &
+            "<SifArtPec>N</SifArtPec><BarKodPec>N</BarKodPec><BrDokPec>D</BrDokPec><BrDokPecX>0</BrDokPecX><BrDokPecY>0</BrDokPecY>" &
+            "<BrDokPecFont>DejaVu Sans</BrDokPecFont><BrDokPecGFont>10</BrDokPecGFont><BrDokPecSFont>B</BrDokPecSFont></Etiketa></Etiketi>"
+        Dim Listana As String = "C:\ib\wtrg\Etiketi\/BrDok.xml", Citana As String = "C:/ib/wtrg/Etiketi/BrDok.xml", Imenuvana As String = "C:\ib\wtrg\Etiketi\BrDok.xml"
+        Dim Kazani As New List(Of String)
+        Dim Strana As String()
+        File.WriteAllText(Listana, Sablon)
+        File.WriteAllText(Citana, Sablon)
+        ' The file of that whole name, beside the others: Mono (MONO_IOMAP) writes no such name itself.
+        Process.Start(New ProcessStartInfo("cp", "-- """ & Citana & """ """ & Imenuvana & """") With {.UseShellExecute = False}).WaitForExit()
+        Try
+            Strana = Ispecateno(
+                Sub()
+                    VoEkranSoPoraki(Of WTrgP.PodgPecEtik2)("a-pec_lab_prdok2", Kazani,
+                        Sub(p)
+                            CType(p.Controls.Find("BrDok", True).Single(), RadioButton).Checked = True
+                            Vnesi(p, "txtOrgEd", "59")
+                            Vnesi(p, "txtSifraDok", "20")
+                            Vnesi(p, "txtBrDok", "1")
+                            CType(SqlStandIn.Kontrola(p, "cboPrinteri"), ComboBox).SelectedItem = "Labeli"
+                            Pritisni(p, "cmdPrikazi")
+                        End Sub)
+                End Sub)
+        Finally
+            File.Delete(Listana)
+            File.Delete(Citana)
+            File.Delete(Imenuvana)
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+        Assert.Equal({"TK: 59-20/1"}, Strana)
+        ' The page's only face, as the printer gets it.
+        Dim Rabota As String = File.ReadAllText(Directory.GetFiles(Labeli.Spool, "d*").OrderBy(Function(f) f).Last())
+        Assert.Equal({"DejaVuSans-Bold"}, Regex.Matches(Rabota, "%%BeginResource: font (\S+)").Cast(Of Match)().Select(Function(m) m.Groups(1).Value))
     End Sub
 
     ''' <summary>Runs SQL text on the stand-in, as the operator.</summary>
