@@ -183,8 +183,9 @@ Public Class MaskDivizii
                txtKojaSmetka.Text = .KojaSmetka
 
 
-               ' This box and txtGrDiv both show and write the same GrDiv property, so whichever
-               ' box is validated last sets the stored value.
+               ' This box and txtGrDiv both show and write the same GrDiv property; each one's
+               ' Validated handler copies the value into the other, so neither writes back a stale
+               ' value.
                txtGrDivizii.Text = .GrDiv
 
                txtSifra_PProces.Text = .Proces
@@ -234,6 +235,7 @@ Public Class MaskDivizii
 
        Private Sub txtGrDiv_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtGrDiv.Validated
            MoiDivizii.GrDiv = txtGrDiv.Text.Trim
+           txtGrDivizii.Text = MoiDivizii.GrDiv
        End Sub
 
        Private Sub txtImeGrDiv_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtImeGrDiv.Validated
@@ -250,6 +252,7 @@ Public Class MaskDivizii
 
        Private Sub txtGrDivizii_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtGrDivizii.Validated
            MoiDivizii.GrDiv = txtGrDivizii.Text.Trim
+           txtGrDiv.Text = MoiDivizii.GrDiv
        End Sub
        Private Sub txtSifra_PProces_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSifra_PProces.Validated
            MoiDivizii.Proces = txtSifra_PProces.Text.Trim

@@ -907,6 +907,54 @@ Public Class PlaniranjeTests
         Assert.Contains("EXEC SP_ZacuvajDivizii @Sifra_Div=83, @ImeDiv='Kravi', @Sif_Prik=NULL", Sql.Log())
     End Sub
     <Fact>
+    Public Sub GrupaNaDivizijaIzbranaOdListataSeZacuvuva()
+        ' With the group's code and name on the screen (Konfig Div_Prik_GrDiv D) and the group
+        ' picked from the list of groups (zemjod D): division 85 saved in group G87 by its code,
+        ' then moved to group 85 (made on a-maskgrdiviz) picked from the list; going back over the
+        ' code box keeps group 85.
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskGrDiviz)(Poraki, SqlStandIn.Meni("a-maskgrdiviz"),
+            Sub(m)
+                Vnesi(m, "txtSifra", "000085")
+                Vnesi(m, "txtIme", "Ovcarstvo")
+                Klikni(m, "cmdPotv")
+            End Sub)
+        Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false")
+            v.Open()
+            Using k As New SqlClient.SqlCommand("UPDATE Konfig SET Div_Prik_GrDiv = 'D'", v) : k.ExecuteNonQuery() : End Using
+        End Using
+        Try
+            Sql.VoEkran(Of WTrgP.MaskDivizii)(Poraki,
+                Sub()
+                    WTrgP.TekParam.Zemjod = "D"
+                    SqlStandIn.Meni("a-divizii")()
+                End Sub,
+                Sub(m)
+                    Vnesi(m, "txtSifra", "85")
+                    Vnesi(m, "txtIme", "Ovci 85")
+                    Vnesi(m, "txtGrDiv", "G87")
+                    Klikni(m, "cmdPotv")
+                    Vnesi(m, "txtSifra", "85")
+                    Vnesi(m, "txtGrDivizii", "85")
+                    Dim Kod As Control = SqlStandIn.Kontrola(m, "txtGrDiv")
+                    Kod.Focus()
+                    m.SelectNextControl(Kod, True, True, True, True)
+                    Klikni(m, "cmdPotv")
+                    Vnesi(m, "txtSifra", "85")
+                    Procitano = SqlStandIn.Kontrola(m, "txtGrDiv").Text & "|" & SqlStandIn.Kontrola(m, "txtGrDivizii").Text
+                End Sub)
+        Finally
+            Using v As New SqlClient.SqlConnection("Data Source=" & Sql.ImeServer & ";Initial Catalog=wtrg;User ID=operator;Password=lozinka;Pooling=false")
+                v.Open()
+                Using k As New SqlClient.SqlCommand("UPDATE Konfig SET Div_Prik_GrDiv = NULL", v) : k.ExecuteNonQuery() : End Using
+            End Using
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Equal("000085|000085", Procitano)
+        Assert.Contains("EXEC SP_IzmeniDivizii @Sifra_Div=85, @ImeDiv='Ovci 85', @Sif_Prik=NULL, @ImeStr=NULL, @Gr_Div='000085'", Sql.Log())
+    End Sub
+
+    <Fact>
     Public Sub GrupaNaDiviziiSeMenuvaIPovtornoOtvora()
         Dim Prv As String = Nothing, Vtor As String = Nothing
         Sql.VoEkran(Of WTrgP.MaskGrDiviz)(Poraki, SqlStandIn.Meni("a-maskgrdiviz"),
