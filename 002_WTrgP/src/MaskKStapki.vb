@@ -24,6 +24,7 @@ Public Class MaskKStapki
         NovGroup(grboxOsn)
         DodPole("m-datod", 8, lblDatum, txtDatum)
         DodPole("p-god_qualerex_stapka", 6, lblGReal, txtGReal)
+        DodPole("p-god_reval_stapka", 6, lblGReval, txtGReval)
         ZavrsiGroup(624)
         txtDatum.DelOdKluc = True
 

@@ -314,6 +314,31 @@ Public Class ServisTests
     End Sub
 
     <Fact>
+    Public Sub RevalorizacionaStapkaSeZacuvuvaIPovtornoOtvora()
+        ' Both yearly rates of a new date are typed on the screen, saved and shown again.
+        Dim Procitano As String = Nothing
+        Sql.VoEkran(Of WTrgP.MaskKStapki)(Poraki, SqlStandIn.Meni("a-kstapki"),
+            Sub(m)
+                Dim Otvori = Sub(Den As Date)
+                                 Dim Datum = CType(SqlStandIn.Kontrola(m, "txtDatum"), DateTimePicker)
+                                 Datum.Focus()
+                                 Datum.Value = Den
+                                 m.SelectNextControl(Datum, True, True, True, True)
+                             End Sub
+                Otvori(New Date(2026, 8, 8))
+                Vnesi(m, "txtGReal", "8.25")
+                Vnesi(m, "txtGReval", "3.5")
+                Pritisni(m, "cmdPotv")
+                Otvori(New Date(2026, 1, 1))
+                Otvori(New Date(2026, 8, 8))
+                Procitano = SqlStandIn.Kontrola(m, "txtGReal").Text.TrimEnd("0"c) & "|" & SqlStandIn.Kontrola(m, "txtGReval").Text.TrimEnd("0"c)
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("8.25|3.5", Procitano)
+        Assert.Contains("EXEC SP_ZacuvajKStapki @Datum_Od='2026-08-08", Sql.Log())
+    End Sub
+
+    <Fact>
     Public Sub NastanVoDnevnikSeZacuvuvaIPovtornoOtvora()
         Dim Procitano As String = Nothing
         Sql.VoEkran(Of WTrgP.MaskDnevAkt)(Poraki, SqlStandIn.Meni("a-vnes_dnev"),
