@@ -62,6 +62,8 @@ Public Class MaskLayOutUnit
         DodPole(NajdiOpcImeMaska("m-ime_layout_unit"), 30, lblIme, txtIme)
         ' Set after DodPole, so the Unicode font is the last one applied to the name box.
         txtIme.Font = TekProm.FontMaskiUnicode
+        DodPole(NajdiOpcImeMaska("m-param1"), 2, lblParamLayoutUnit1, txtParamLayoutUnit1)
+        DodPole(NajdiOpcImeMaska("m-param2"), 2, lblParamLayoutUnit2, txtParamLayoutUnit2)
 
         ZavrsiGroup(624)
 

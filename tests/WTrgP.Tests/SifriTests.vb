@@ -71,6 +71,7 @@ Public Class SifriTests
     <InlineData("a-podoblast", "944", "txtIme=Test podoblast", "sp_ZacuvajPodOblast")>
     <InlineData("a-layout", "944", "txtIme=Test raspored", "SP_ZacuvajLayOut")>
     <InlineData("a-layoutunit", "944", "txtIme=Test edinica", "SP_ZacuvajLayOutUnit")>
+    <InlineData("a-layoutunit", "946", "txtIme=Edinica so parametri;txtParamLayoutUnit1=A;txtParamLayoutUnit2=B", "SP_ZacuvajLayOutUnit")>
     <InlineData("a-kathier", "944", "txtIme=Test hierarhija;txtAltIme=Test", "SP_ZacuvajKatHier")>
     <InlineData("a-formuladef", "F944", "txtIme=Test formula;txtDaliZaok=D;txtBrDecimali=2", "SP_ZacuvajFormulaDef")>
     Public Sub NovaSifraSeZacuvuvaIOtvora(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String, ByVal Proc As String)
