@@ -36,6 +36,7 @@ Public Class MaskPrevoznik
         DodPoleOpis("m-SifNal", 3, lblSifNal, txtSifNal, lblImeNal, 30)
         DodPoleOpis("m-SifOE", 3, lblSifOE, txtSifOE, lblImeOE, 30)
         DodPole("mp-voziloreg", 15, lblVozilo, txtVozilo)
+        DodPole("regist", 15, lblRegistracija, txtRegistracija)
         DodPole("m-opis", 35, lblOpis, txtOpis)
         DodPole("vid-vozilo", 15, lblVidVozilo, txtVidVozilo)
         DodPole("broj", 15, lblIdentif_Br, txtIdentif_br)

@@ -56,6 +56,7 @@ Public Class RaznoTests
     <InlineData("a-banki", "500", "txtIme=Stopanska banka|txtZiro=100000000050012|txtDBr=4030000000005")>
     <InlineData("a-granal", "12", "txtIme=Kupuvaci vo zemjata|txtSIme=Kup zemja")>
     <InlineData("a-prevoznik", "000007", "txtIme=Brz Prevoz|txtAdresa=Ilindenska 5|txtSMesto=Tetovo|txtTelefon=044 123 456")>
+    <InlineData("a-prevoznik", "000008", "txtIme=Kombi 8|txtVozilo=Kombi|txtRegistracija=SK-808-AB")>
     Public Sub SifrarnikSeZacuvuvaINaogjaIMenuva(ByVal Kod As String, ByVal Sifra As String, ByVal Polinja As String)
         Dim Pola = Polinja.Split("|"c).Select(Function(p) p.Split("="c)).ToArray()
         Dim Procitani As String = Nothing, Izmeneto As String = Nothing
