@@ -110,10 +110,10 @@ Public Class ObrPovrziNarFaktRALLAZA
 					TekstPoraki.Text = "Neuspe{no izmeneta devizna nara~ka"
 				End If
 			Else 'Ne postoi takva naracka
-				TekstPoraki.Text = "Ne postoi nara~ka od status 5 so broj: " + wIdentif_Br
+				TekstPoraki.Text = "Ne postoi nara~ka od status 5 so broj: " + wBroj_Proekt
 			End If
 		Else 'Ne postoi takva naracka
-			TekstPoraki.Text = "Ne postoi devizna nara~ka so broj: " + wBroj_Proekt
+			TekstPoraki.Text = "Ne postoi devizna nara~ka so broj: " + wIdentif_Br
 		End If
 
 		' This runs after any database outcome, success or failure, so both numbers must be
