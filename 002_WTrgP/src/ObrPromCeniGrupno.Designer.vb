@@ -40,6 +40,7 @@ Partial Class ObrPromCeniGrupno
     Private lblGImeOrgEd As New Label
     Private WithEvents txtGOrgEd As New TugaSifra("GrOrg", 6, lblGImeOrgEd, True, Nothing)
     Private txtImaProm As New OpstTextBox
+    Private txtPosn As New OpstTextBox
     Private WithEvents txtImeArt As New OpstTextBox
     Private WithEvents txtSifArt As New TugaSifra("KatArt", 6, txtImeArt, GreskaProv)
     Private WithEvents txtEdMera As New OpstTextBox

@@ -96,6 +96,8 @@ Public Class ObrPromCeniGrupno
         MojList.DodajKolona("imaprom", "", txtImaProm, 0, True, Nothing)
         MojList.DodajKolona("nabcena", resTek.GetStrRob("m-nabcena"), txtNabCena, 110, True, Nothing)
         MojList.DodajKolona("procmarza", resTek.GetStrRob("m-procmarza"), txtProcMarza, 80, True, Nothing)
+        ' Zero width hides this column too. It carries the tax percent PromCena raises the price by.
+        MojList.DodajKolona("posn", "", txtPosn, 0, True, Nothing)
         MojList.DodajRedica()
 
         MojList.ZavrsiCrtanje()
@@ -315,10 +317,10 @@ Public Class ObrPromCeniGrupno
                         ProcMarza = 0
                     End If
                     ' Values follow the DodajKolona order: sifart, imeart, edmera, tekcena,
-                    ' tekcenaddv (the DanCena flag), novacena, imaprom, nabcena, procmarza. The
-                    ' new price and the change flag start empty, so no loaded row is saved until a
-                    ' new price is entered.
-                    MojList.DodajRedica({.Item("Sifra_Art").ToString, .Item("ImeArt").ToString, .Item("EdMera").ToString, NovaCena.ToString, DanCena, "", "", Nabavna.ToString, ProcMarza.ToString})
+                    ' tekcenaddv (the DanCena flag), novacena, imaprom, nabcena, procmarza, posn.
+                    ' The new price and the change flag start empty, so no loaded row is saved
+                    ' until a new price is entered.
+                    MojList.DodajRedica({.Item("Sifra_Art").ToString, .Item("ImeArt").ToString, .Item("EdMera").ToString, NovaCena.ToString, DanCena, "", "", Nabavna.ToString, ProcMarza.ToString, Posn.ToString})
 
 
                 End While
@@ -492,11 +494,16 @@ Public Class ObrPromCeniGrupno
         End If
 
         real = Konv.ObjVoDec(txtNabCena.Text)
-        ' With a zero purchase price the margin cell keeps its previous text. Here the new price
-        ' is compared with the purchase price directly. Example: 150 / 120 gives 25.00.
+        ' With a zero purchase price the margin cell keeps its previous text. Otherwise the same
+        ' rule as in Predlozi: with DanCena "D" the new price is compared with the purchase price
+        ' directly (150 / 120 gives 25.00), else it is first raised by the row's tax percent.
         If real <> 0 Then
 
-            Me.txtProcMarza.Text = Math.Round((novacena / real - 1) * 100, 2).ToString
+            If txtTekCenaDDV.Text = "D" Then
+                Me.txtProcMarza.Text = Math.Round((novacena / real - 1) * 100, 2).ToString
+            Else
+                Me.txtProcMarza.Text = Math.Round((((novacena * (1 + (Konv.TxtVoDec(txtPosn.Text) / 100))) / real - 1) * 100), 2).ToString
+            End If
 
         End If
 
@@ -540,6 +547,7 @@ Public Class ObrPromCeniGrupno
                 txtTekCena.Text = cena.ToString
                 txtTekCenaDDV.Text = DanCena
                 txtNabCena.Text = real.ToString
+                txtPosn.Text = DDV.ToString
 
 
                 If real > 0 Then

@@ -439,6 +439,28 @@ Public Class MaterijalTests
         Assert.Equal({"63.8000", "62.0000"}, {Na1001, Na1002})
     End Sub
 
+    <Fact>
+    Public Sub NovataCenaGoPokazuvaMarzataKakoPriPredlogot()
+        Dim Nabavna As Decimal, Marza As String = ""
+        ' a-promcenagrid: unit 1 keeps its prices without VAT, so the margin counts the price with
+        ' its VAT (sugar 001002, 5 %) against the purchase price, for a new price as for the proposed one.
+        VoMaska(Of WTrgP.ObrPromCeniGrupno)("a-promcenagrid",
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtOrgEdProm").Focus()
+                Vnesi(e, Keys.Tab, "1")
+                SqlStandIn.Kontrola(e, "txtSifPodgr").Focus()
+                Vnesi(e, Keys.Tab, "1")
+                CType(SqlStandIn.Kontrola(e, "cmdPredlozi"), Button).PerformClick()
+                Dim Lista = CType(Objekt(e, "MojList"), WTrgP.NasLstEd)
+                Dim Red As Integer = Enumerable.Range(1, Lista.BrojNaRedici).First(Function(r) Lista.Pole("sifart", r) = "001002")
+                Nabavna = Decimal.Parse(Lista.Pole("nabcena", Red), Globalization.CultureInfo.InvariantCulture)
+                Lista.OdiNaRedicaKolona(Red, "novacena", True)
+                Vnesi(e, Keys.Enter, "63")
+                Marza = Lista.Pole("procmarza", Red)
+            End Sub)
+        Assert.Equal(Math.Round((63D * 1.05D / Nabavna - 1) * 100, 2), Decimal.Parse(Marza, Globalization.CultureInfo.InvariantCulture))
+    End Sub
+
     ' What the screen's error provider says beside a field (an unknown code: "Nepostoi").
     Private Shared Function GreskaNa(ByVal Ekran As Form, ByVal Pole As String) As String
         Return CType(Objekt(Ekran, "GreskaProv"), ErrorProvider).GetError(SqlStandIn.Kontrola(Ekran, Pole))
