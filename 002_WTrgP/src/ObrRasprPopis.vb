@@ -356,8 +356,11 @@ Public Class ObrRasprPopis
             ZacuvajPLista(MPLista2)
             ZacuvajPLista(MPLista1)
         Catch ex As Exception
+            ' The second unit's sheet, if it was saved, is deleted again, so that unit does not keep
+            ' its half of the move without the first unit's.
+            Dim GrBr As Greski
             Try
-
+                If MPLista2.SostObj = SostDataObj.DefiniranOdBaza Then MPLista2.Brisi(GrBr)
             Catch ex1 As Exception
             End Try
             MsgBox(ex.Message)
@@ -437,7 +440,8 @@ Public Class ObrRasprPopis
 
         Dim GrEq As Greski
 
-        MojLPopis.Zacuvaj(GrEq)
+        ' A sheet that is not saved raises, so ZacuvajPopisnaLista reports it and undoes the other.
+        If Not MojLPopis.Zacuvaj(GrEq) Then Throw New Exception("Ne e zacuvana popisna lista " & MojLPopis.BrojLista.ToString & " vo org." & MojLPopis.Sifra_OE & " " & GrEq.Poraka)
         With TekstPoraki
             .Text &= "Zacuvana popisna lista " & MojLPopis.BrojLista.ToString & " vo org." & MojLPopis.Sifra_OE & vbCrLf
         End With
