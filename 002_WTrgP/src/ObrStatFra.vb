@@ -170,10 +170,13 @@ Public Class ObrStatFra
                 .Parameters.Add(New SqlParameter("@Dokr_Stat", "K"))
             End If
 
-            ' An empty region omits the parameter entirely, unlike the unit and document type,
-            ' which are sent as NULL.
+            ' An empty region or carrier omits the parameter entirely, unlike the unit and document
+            ' type, which are sent as NULL.
             If txtRegion.Text.Trim <> "" Then
                 .Parameters.Add(New SqlParameter("@Sifra_Reg", txtRegion.Text.Trim))
+            End If
+            If txtPrevoznik.Text.Trim <> "" Then
+                .Parameters.Add(New SqlParameter("@Sifra_Prev", txtPrevoznik.Text.Trim))
             End If
             'Raspreden
 

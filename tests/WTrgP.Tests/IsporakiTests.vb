@@ -193,6 +193,22 @@ Public Class IsporakiTests
         Assert.Contains("EXEC sp_Stavi_StatusDok @Sifra_OE='95', @Sifra_Dok='10', @Broj_Dok='1', @Dokr_Stat='K'", Sql.Log())
     End Sub
     <Fact>
+    Public Sub PregledotNaFakturiGiDavaSamoOdVnesenotoPrevoznik()
+        Dim Lista As String() = Nothing
+        ' a-preglfri: unit 95's delivery notes (type 140) of May 2027 carried by 000002 only.
+        Sql.VoEkran(Of WTrgP.ObrStatFra)(Poraki, SqlStandIn.Meni("a-preglfri"),
+            Sub(e)
+                SqlStandIn.Kontrola(e, "txtSifra_Oe").Text = "95"
+                SqlStandIn.Kontrola(e, "txtSifra_Dok").Text = "140"
+                Vnesi(e, "txtPrevoznik", "000002")
+                Period(e, "txtDatOd", "txtDatDo", New Date(2027, 5, 1), New Date(2027, 5, 31))
+                Klikni(e, "cmdPredlozi")
+                Lista = Redovi(e, "lstFra", "celbrlst", "prevlst")
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal({"95-140/3|000002", "95-140/4|000002"}, Lista)
+    End Sub
+    <Fact>
     Public Sub NarackaOdPrometotNaKupuvacot()
         Dim Poraka As String = "", BezPromet As String = ""
         Sql.VoEkran(Of WTrgP.ObrNaracKup)(Poraki, SqlStandIn.Meni("a-obr-narac-kup"),
