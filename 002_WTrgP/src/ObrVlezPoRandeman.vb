@@ -439,9 +439,10 @@ Partial Public Class ObrVlezPoRandeman
                     With cmdKol
                         .Parameters.Clear()
                         .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Art", SifraArt))
-                        ' The save uses DefGrOrg and the delivery date in txtDatum as the key,
-                        ' together with the article.
-                        .Parameters.Add(New SqlClient.SqlParameter("@Sif_GrOrg", DefGrOrg))
+                        ' The save uses the unit group in txtSifGOe (the one the rows were loaded
+                        ' for) and the delivery date in txtDatum as the key, together with the
+                        ' article.
+                        .Parameters.Add(New SqlClient.SqlParameter("@Sif_GrOrg", txtSifGOe.Text))
                         .Parameters.Add(New SqlClient.SqlParameter("@Datum", txtDatum.Value))
                         ' The yield goes out multiplied by 100, so 82.35 % is sent as 8235.
                         ' Rounding to two places first keeps this product a whole number.

@@ -562,6 +562,39 @@ Public Class ProizvodstvoTests
         Assert.Contains("EXEC sp_IzmeniStavrProcRand @Sifra_Art='005002', @Sif_GrOrg='DISTM', @Datum='2025-11-20 00:00:00.000', @Proc_Rand=7800", Sql.Log())
     End Sub
     <Fact>
+    Public Sub RandmanotSeZacuvuvaVoVnesenataGrupaNaEdinici()
+        Dim Pred As String() = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.ObrVlezPoRandeman)(Poraki, SqlStandIn.Meni("a-vlezporand"),
+            Sub(m)
+                ' Plant KLAN2 (not the default DISTM): unit 504 delivered 600 kg of half carcasses on
+                ' 21.11.2025; supplier 000002's receipt marked, the yield 75 % typed, saved, shown again.
+                Vnesi(m, "txtSifGOe", "KLAN2")
+                Vnesi(m, "txtSifKup", "000002")
+                CType(SqlStandIn.Kontrola(m, "txtDatOdSur"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 13)
+                CType(SqlStandIn.Kontrola(m, "txtDatDoSur"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 30)
+                CType(SqlStandIn.Kontrola(m, "cmdPrikVlez"), Button).PerformClick()
+                VnesiRed(m, "lstSur", 1, {"ok"}, {"txtOK"}, {"+"})
+                Dim Prikazi = Function() As String()
+                                  CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2025, 11, 21)
+                                  Dim Kopce As Button = CType(SqlStandIn.Kontrola(m, "cmdPrik"), Button)
+                                  Kopce.Focus()
+                                  Application.DoEvents()
+                                  Kopce.PerformClick()
+                                  Return Redovi(m, "MojList", "sifart", "isptez", "procrand", "tezziva")
+                              End Function
+                Pred = Prikazi()
+                VnesiRed(m, "MojList", 1, {"procrand"}, {"txtProcRand"}, {"75"})
+                Dim Obrabotka As Button = CType(SqlStandIn.Kontrola(m, "cmdObrabotka"), Button)
+                Obrabotka.Focus()
+                Application.DoEvents()
+                Obrabotka.PerformClick()
+                Posle = Prikazi()
+            End Sub)
+        Assert.Contains("VNESEN E % RANDEMAN", Assert.Single(Poraki))
+        Assert.Equal({"005002|600|0|0"}, Pred)
+        Assert.Equal({"005002|600|75|800"}, Posle)
+    End Sub
+    <Fact>
     Public Sub RandmanNaMesoPoArtikl()
         Dim Redovi As String() = Nothing
         Sql.VoEkran(Of WTrgP.PodgMeso)(Poraki, SqlStandIn.Meni("a-rand-meso"),
