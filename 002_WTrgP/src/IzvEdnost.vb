@@ -251,6 +251,7 @@ Partial Public Class IzvEdnost
     FormaRaspIzv.Text = TekstNaFormaRaspIzv
     FormaRaspIzv.OutPutNa = EkranPrinter
     FormaRaspIzv.PostTekRep(_vv)
+    FormaRaspIzv.GrpBy(PoDatum)
     FormaRaspIzv.Startuvaj()
     ' Or evaluates both comparisons. The result matches OrElse because neither side has effects.
     If EkranPrinter = "E" Or EkranPrinter = "G" Then FormaRaspIzv.Show()
