@@ -178,6 +178,7 @@ Partial Public Class IzvKomerc
     Else
       pRazbij = "N"
     End If
+    If KomintKObj = KomintObjekt.Objekt Then Pr1 = "O"
 
     ' DajKoment takes its arguments by position. The empty strings hold places for filters this
     ' report does not use, so keep their count and order.
