@@ -50,10 +50,10 @@ Partial Public Class IzvMater
             Opis3 = "br. nara~ka od " + BrNarOd + " do" + BrNarDo
         End If
 
-        ' DatNarDo is converted here only when DatNarOd is set, so DatNarOd must not be filled
-        ' while DatNarDo is empty. Convert.ToDateTime would throw on the empty string.
+        ' Only DatNarOd is checked here. An empty DatNarDo leaves the end of the period blank in
+        ' the caption.
         If DatNarOd <> "" Then
-            Opis3 = Opis3 & vbCrLf & "od " & Convert.ToString(Format(Convert.ToDateTime(DatNarOd), "dd/MM/yyyy")) & " do " & Convert.ToString(Format(Convert.ToDateTime(DatNarDo), "dd/MM/yyyy")) & vbCrLf
+            Opis3 = Opis3 & vbCrLf & "od " & Convert.ToString(Format(Convert.ToDateTime(DatNarOd), "dd/MM/yyyy")) & " do " & If(DatNarDo = "", "", Convert.ToString(Format(Convert.ToDateTime(DatNarDo), "dd/MM/yyyy"))) & vbCrLf
         End If
 
         If Komint <> "" Then
@@ -162,7 +162,7 @@ Partial Public Class IzvMater
         End If
 
         If DatNarOd <> "" Then
-            Opis3 = "od " + Format(Convert.ToDateTime(DatNarOd), "dd/MM/yyyy") + " do " + Format(Convert.ToDateTime(DatNarDo), "dd/MM/yyyy")
+            Opis3 = "od " + Format(Convert.ToDateTime(DatNarOd), "dd/MM/yyyy") + " do " + If(DatNarDo = "", "", Format(Convert.ToDateTime(DatNarDo), "dd/MM/yyyy"))
         End If
 
         ' A GrPat of only spaces leaves the caption out, but it is not "" at the parameter step,
@@ -276,10 +276,9 @@ Partial Public Class IzvMater
             Opis2 = Opis2 & KojaGOrgEd & vbCrLf
         End If
 
-        ' The same rule applies here: when DatDokOd is set, DatDokDO must be filled too, or the
-        ' date conversion throws.
+        ' The same rule applies here: an empty DatDokDO leaves the end of the period blank.
         If DatDokOd <> "" Then
-            Opis2 = Opis2 & "od " & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do " & Convert.ToString(Format(Convert.ToDateTime(DatDokDO), "dd/MM/yyyy")) & vbCrLf
+            Opis2 = Opis2 & "od " & Convert.ToString(Format(Convert.ToDateTime(DatDokOd), "dd/MM/yyyy")) & " do " & If(DatDokDO = "", "", Convert.ToString(Format(Convert.ToDateTime(DatDokDO), "dd/MM/yyyy"))) & vbCrLf
         End If
 
         If TipDok <> "" Then
@@ -302,9 +301,9 @@ Partial Public Class IzvMater
             Opis3 = Opis3 & "br. nalog od " & BrNalOd & " do" + BrNalDo & vbCrLf
         End If
 
-        ' The same rule applies here: when DatNalOd is set, DatNalDo must be filled too.
+        ' The same rule applies here: an empty DatNalDo leaves the end of the period blank.
         If DatNalOd <> "" Then
-            Opis3 = Opis3 & "od " & Convert.ToString(Format(Convert.ToDateTime(DatNalOd), "dd/MM/yyyy")) & " do " & Convert.ToString(Format(Convert.ToDateTime(DatNalDo), "dd/MM/yyyy"))
+            Opis3 = Opis3 & "od " & Convert.ToString(Format(Convert.ToDateTime(DatNalOd), "dd/MM/yyyy")) & " do " & If(DatNalDo = "", "", Convert.ToString(Format(Convert.ToDateTime(DatNalDo), "dd/MM/yyyy")))
         End If
 
         If BrDokOd <> "" Then
