@@ -407,11 +407,11 @@ Partial Public Class IzvMater
             .CommandText = rutProc
 
             .Parameters.Clear()
-            ' The unit code must parse as an integer and both dates as dates. Convert.ToInt32 and
-            ' Convert.ToDateTime throw on an empty or malformed string.
+            ' The unit code must parse as an integer and each given date as a date. Convert.ToInt32
+            ' and Convert.ToDateTime throw on a malformed string; an empty date is sent as DBNull.
             .Parameters.Add(New SqlParameter("@Sifra_OE", Convert.ToInt32(SifOrgEd)))
-            .Parameters.Add(New SqlParameter("@Datum_Od", Convert.ToDateTime(DatDokOd)))
-            .Parameters.Add(New SqlParameter("@Datum_Do", Convert.ToDateTime(DatDokDo)))
+            .Parameters.Add(New SqlParameter("@Datum_Od", If(DatDokOd <> "", CObj(Convert.ToDateTime(DatDokOd)), DBNull.Value)))
+            .Parameters.Add(New SqlParameter("@Datum_Do", If(DatDokDo <> "", CObj(Convert.ToDateTime(DatDokDo)), DBNull.Value)))
             .Parameters.Add(New SqlParameter("@SoPocSost", SoPocSost))
         End With
 
