@@ -23,7 +23,7 @@ Partial Public Class IzvKomerc
                                   ByVal Gradovi As String, ByVal KPod3 As String, ByVal KPod4 As String, ByVal KPod5 As String, _
                                   ByVal SifTip As String, ByVal Regioni As String, ByVal KomercKako As String, ByVal PoKojDatum As String, _
                                   ByVal Stavki As DaNe, ByVal APod1 As String, ByVal APod2 As String, ByVal APod3 As String, ByVal APod4 As String, ByVal APod5 As String, _
-                                  ByVal PocnuvaSo As DaNe)
+                                  ByVal PocnuvaSo As DaNe, ByVal KolkuMesta As String)
 
 
         Dim cmdNov As New SqlCommand
@@ -113,6 +113,11 @@ Partial Public Class IzvKomerc
             .Parameters.Add(New SqlParameter("@Podred", Podreduvanje))
             .Parameters.Add(New SqlParameter("@KomercKako", KomercKako))
             .Parameters.Add(New SqlParameter("@PoKojDatum", PoKojDatum))
+            ' The starts-with option and its digit count are sent only while the option is ticked.
+            If PocnuvaSo = DaNe.Da Then
+                .Parameters.Add(New SqlParameter("@PocnuvaSo", "D"))
+                .Parameters.Add(New SqlParameter("@KolkuMesta", Konv.ObjVoInt(KolkuMesta)))
+            End If
         End With
         frmIzvestaj = New IzvPreglKomerc(naziv, sNazSP, FNaziv, infoOpis1, infoOpis2)
         frmIzvestaj.ImaFlaOpisi = True
