@@ -158,6 +158,13 @@ Partial Public Class PodgVirman
         Dim bPreliminarenIznos As Decimal = 0
         Dim bDolziPobaruva As String
         Dim bZatvorenIznos As Decimal
+        ' The side with the smaller total is marked in full and its total is the limit for the
+        ' other side; with equal totals the debit side is marked and the credit side is filled.
+        For bRedica = 1 To MojList.BrojNaRedici
+            bDolzi += Konv.TxtVoDec(MojList.Pole("dolzi", bRedica))
+            bPobaruva += Konv.TxtVoDec(MojList.Pole("pobaruva", bRedica))
+        Next
+        If bDolzi > bPobaruva Then bDolziPobaruva = "P" : bZatvorenIznos = bPobaruva Else bDolziPobaruva = "D" : bZatvorenIznos = bDolzi
         For bRedica = 1 To MojList.BrojNaRedici
             bDolzi = Konv.TxtVoDec(MojList.Pole("dolzi", bRedica))
             bPobaruva = Konv.TxtVoDec(MojList.Pole("pobaruva", bRedica))
