@@ -197,7 +197,7 @@ Public Class PodgZalTezina
         Dim YesSir As Boolean = True
 
         Stavki = DaNe.Da
-        ' PrikaziNulti is never changed below, so it always goes out as Ne.
+        ' PrikaziNulti fills the KFLok slot of ZalArtSoTezini: Da only while chLok is ticked.
         PrikaziNulti = DaNe.Ne
         Danok = DaNe.Da
         PrikIskl = DaNe.Da
@@ -221,6 +221,7 @@ Public Class PodgZalTezina
         If lstPodr.SelectedIndex = 1 Then Podr = Podreduvanje.PoIme Else Podr = Podreduvanje.PoSifra
         If chStavki.Checked = False Then Stavki = DaNe.Ne
         If chPrikIskl.Checked = False Then PrikIskl = DaNe.Ne
+        If chLok.Checked = YesSir Then PrikaziNulti = DaNe.Da
         ' NaDatum stays Nothing unless chNaDatum is ticked, so the date is sent only when the date
         ' box is on.
         If chNaDatum.Checked = YesSir Then NaDatum = txtDatum.Value.ToString
