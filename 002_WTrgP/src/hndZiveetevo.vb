@@ -21,7 +21,7 @@ Public Class hndZiveetevo
         ' Upper bound 3 gives four entries; raise it together with any added entry.
         ReDim acZiveetevo(3)
         Dodaj_1_Status(acZiveetevo(0), "S", resTek.GetStrRob("m-stan"))
-        Dodaj_1_Status(acZiveetevo(1), "SG", resTek.GetStrRob("m-kukagradina"))
+        Dodaj_1_Status(acZiveetevo(1), "KG", resTek.GetStrRob("m-kukagradina"))
         Dodaj_1_Status(acZiveetevo(2), "BG", resTek.GetStrRob("m-kukabezgradina"))
         Dodaj_1_Status(acZiveetevo(3), "SG", resTek.GetStrRob("m-stangradina"))
     End Sub
