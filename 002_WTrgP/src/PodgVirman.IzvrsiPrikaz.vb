@@ -395,15 +395,16 @@ Partial Public Class PodgVirman
                 Dim sKluc As String
 
                 Dim nInd As Integer
-                ' TopIndex is the first visible item, not the checked one. Index 0 leaves sKluc
-                ' empty, and 1 to 4 map to PP10 to PP50.
+                ' TopIndex is the entry shown in the one-row list. The indexes follow the order
+                ' PopolniListi adds the entries: 0 is PP30, 1 the empty entry (every form, sKluc
+                ' empty), 2 PP10, 3 PP40 and 4 PP50.
                 nInd = lstKoiVirm.TopIndex
                 lstKoiVirm.SetSelected(nInd, True)
 
                 sKluc = ""
-                If lstKoiVirm.TopIndex = 1 Then
+                If lstKoiVirm.TopIndex = 2 Then
                     sKluc = "PP10"
-                ElseIf lstKoiVirm.TopIndex = 2 Then
+                ElseIf lstKoiVirm.TopIndex = 0 Then
                     sKluc = "PP30"
                 ElseIf lstKoiVirm.TopIndex = 3 Then
                     sKluc = "PP40"

@@ -476,6 +476,12 @@ Public Class FinansiiTests
                       Otvoreno = String.Join("|", {"txtNalog", "txtPrimac", "txtIznos", "txtPovPrim", "txtCel"}.Select(Function(k) SqlStandIn.Kontrola(v, k).Text))
                       Kopce(v, "cmdPrikazi")
                       If Izv.Visible Then Izv.Close()
+                      ' The list again, of the PP10 orders only (the list's third entry, Pp10).
+                      Tabovi.SelectedTab = CType(SqlStandIn.Kontrola(v, "MojTabIzv"), TabPage)
+                      Application.DoEvents()
+                      CType(SqlStandIn.Kontrola(v, "lstKoiVirm"), ListBox).SelectedIndex = 2
+                      Kopce(v, "cmdPrikazi")
+                      For Each f As Form In Application.OpenForms.OfType(Of WTrgP.IzvPreglExcel)().ToList() : f.Close() : Next
                   End Sub)
 
         Assert.Contains(Poraki, Function(p) p.Contains("VnNalogPrim") OrElse p.Contains("Vn nalog"))
@@ -486,6 +492,7 @@ Public Class FinansiiTests
         Assert.Equal("000001|000002|590.00|D-7|Plakanje po faktura D-7", Otvoreno)
         ' The reopened order went to the printer.
         Assert.Equal(Pred + 1, Directory.GetFiles(Stampac.Spool, "d*").Length)
+        Assert.Contains("@KoiVirmani='PP10'", Log)
     End Sub
 
     <Fact>
