@@ -133,6 +133,7 @@ Public Class BazaPelveLinSostav
                 bSifArt = Convert.ToString(sqlRead.Item("Sifra_Art"))
                 bSifBoja = Convert.ToString(sqlRead.Item("Sifra_Boja"))
             End If
+            If sOdArt = "" AndAlso sOdBoja = "" Then bImeBoja = Convert.ToString(sqlRead.Item("ImeBoja"))
 
         Catch ex As Exception
             ' A read error shows a message and the load continues. Fields read before the
