@@ -253,7 +253,7 @@ Public Class BazaCenGrOrg1
 
         Try
             If DaliSifra = True Then
-                bSifGrOrg = Convert.ToString(sqlRead.Item("Sifra_Art")).Trim()
+                bSifGrOrg = Convert.ToString(sqlRead.Item("Sif_GrOrg")).Trim()
             End If
 
         Catch oExcept As System.Exception
