@@ -341,6 +341,7 @@ Public Class BazaDokrOdobr
 					bDanNacinPresm = Konv.ObjVoStr(sqlRead("DanNacinPresm"))
 					bImaDanok = Konv.ObjVoStr(sqlRead("ImaDanok"))
 				End If
+				.STRbr = Konv.ObjVoInt(sqlRead("Rbr"))
 				.Sifra_Art = Konv.ObjVoStr(sqlRead("Sifra_Art"))
 				.ImeMat =  Konv.ObjVoStr(sqlRead("ImeMat"))
 				.Kolic = Konv.ObjVoDec(sqlRead("Kolic"))
