@@ -404,7 +404,9 @@ Public Class MaskPelveLinSostav
 
             greengrass.ShowDialog()
 
-            If Not MoiPelveLinSostav.DrugPodigni(greengrass.txtSifBoja.Text, greengrass.txtArt.Text, PodigniOpcii.Postoecki, Poraka) Then
+            ' A dialog closed without confirming takes nothing over.
+            If Not greengrass.Izbra Then
+            ElseIf Not MoiPelveLinSostav.DrugPodigni(greengrass.txtSifBoja.Text, greengrass.txtArt.Text, PodigniOpcii.Postoecki, Poraka) Then
                 MsgBox("Ne postoi sostavnica za " & greengrass.txtArt.Text & " i " & greengrass.txtSifBoja.Text)
             Else
                 ' After DrugPodigni loads the other composition, the state is set back to
