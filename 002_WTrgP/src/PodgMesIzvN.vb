@@ -329,10 +329,10 @@ Public Class PodgMesIzvN
         lstReg.Width = 200
         lstReg.PopolniLista("Gregion")
 
-        ' This runs after the branch above, so txtOrgEd always starts as "5", even where it was
-        ' set to POrgEd. Setting Text in code does not raise Validated, so the group field and the
+        ' In the special mode without a menu PC code txtOrgEd starts as "5"; a unit set to POrgEd
+        ' above stays. Setting Text in code does not raise Validated, so the group field and the
         ' list are not cleared here.
-        txtOrgEd.Text = "5"
+        If MeniPC = "" AndAlso TekParam.PosebniMaski = PosebniMaskiMozni.Telnevex Then txtOrgEd.Text = "5"
 
         ' Working days must be filled at load for the initial date. Later they are refreshed only
         ' by txtOd's events.
