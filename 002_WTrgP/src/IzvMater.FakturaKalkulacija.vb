@@ -433,6 +433,15 @@ Partial Public Class IzvMater
         BrDok = BrDok.Trim
 
         If KojObrazec = TipObrazec.Faktura OrElse KojObrazec = TipObrazec.IspratnicaSoVrednost Then
+            ' The document's Likvid mark: "M" while it waits to be liquidated.
+            With KomPom
+                .Connection = modPrv.cn
+                .CommandText = "SELECT Likvid FROM Dokr WHERE Sifra_oe = @Sifra_OE AND Sifra_dok = @Sifra_Dok AND Broj_dok = @Broj_Dok"
+                .Parameters.Add(New SqlParameter("@Sifra_OE", Konv.TxtVoInt(SifOrgEd)))
+                .Parameters.Add(New SqlParameter("@Sifra_Dok", Konv.TxtVoInt(SifTipDok)))
+                .Parameters.Add(New SqlParameter("@Broj_Dok", Konv.TxtVoInt(BrDok)))
+                StatusDok = Konv.ObjVoStr(.ExecuteScalar)
+            End With
             If StatusDok = "M" Then
                 Msg.Por("DokNeLikvid")
                 Exit Sub

@@ -160,6 +160,32 @@ Public Class IzvMater2OpcTests
     End Sub
 
     ''' <summary>
+    ''' a-ispfakt, invoice 146/10/1 (seed 99zz-izv2.sql), saved for liquidation and not yet liquidated:
+    ''' the program says so (its own message, MsgOpst) and opens no report.
+    ''' </summary>
+    <Fact>
+    Public Sub NelikvidiranaFakturaNeSePecati()
+        Dim Pred As Integer = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Count()
+        Dim Prozorci As Integer
+        Dim Kazani As New List(Of String)
+        Sql.VoEkran(Of WTrgP.MsgOpst)(Poraki,
+            Sub()
+                Dim p As Form = WTrgP.MeniAktSite.MeniAkt("a-ispfakt", "", "", "", Nothing, Nothing)
+                Vnesi(p, "txtOrgEd", "146")
+                Vnesi(p, "txtSifraDok", "10")
+                Vnesi(p, "txtBrDok", "1")
+                Klikni(p, "cmdPrikazi")
+                Prozorci = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Count()
+                Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Skip(Pred).ToList().ForEach(Sub(f) f.Close())
+                p.Close()
+            End Sub, Sub(m) Kazani.Add(m.Poraka.Trim()))
+
+        Assert.Empty(Poraki)
+        Assert.Equal({"Dok ne likvid"}, Kazani)
+        Assert.Equal(Pred, Prozorci)
+    End Sub
+
+    ''' <summary>
     ''' a-pregl-zbdok "Pec komdok hrana": unit 95's collective invoices of type 955 in March 2028, each
     ''' printed as the commercial document for food: 95/955/9501 with its notes' 12 kg of meat 950003
     ''' and 10 pieces of 950001.
