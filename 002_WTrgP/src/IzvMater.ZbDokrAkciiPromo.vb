@@ -295,18 +295,22 @@ Partial Public Class IzvMater
 
             .Parameters.Add(New SqlParameter("@PoIsprat", SqlDbType.Decimal))
             .Parameters("@PoIsprat").Direction = ParameterDirection.Output
+            .Parameters("@PoIsprat").Scale = 4
 
             .Parameters.Add(New SqlParameter("@Danok_Isprat", SqlDbType.Decimal))
             .Parameters("@Danok_Isprat").Direction = ParameterDirection.Output
+            .Parameters("@Danok_Isprat").Scale = 4
 
             .Parameters.Add(New SqlParameter("@Br_Isprat", SqlDbType.Decimal))
             .Parameters("@Br_Isprat").Direction = ParameterDirection.Output
 
             .Parameters.Add(New SqlParameter("@PoDok", SqlDbType.Decimal))
             .Parameters("@PoDok").Direction = ParameterDirection.Output
+            .Parameters("@PoDok").Scale = 4
 
             .Parameters.Add(New SqlParameter("@Danok_Dok", SqlDbType.Decimal))
             .Parameters("@Danok_Dok").Direction = ParameterDirection.Output
+            .Parameters("@Danok_Dok").Scale = 4
 
             .Parameters.Add(New SqlParameter("@Br_Isprat_Dok", SqlDbType.Decimal))
             .Parameters("@Br_Isprat_Dok").Direction = ParameterDirection.Output
@@ -316,9 +320,11 @@ Partial Public Class IzvMater
 
             .Parameters.Add(New SqlParameter("@PoIspZbFakt", SqlDbType.Decimal))
             .Parameters("@PoIspZbFakt").Direction = ParameterDirection.Output
+            .Parameters("@PoIspZbFakt").Scale = 4
 
             .Parameters.Add(New SqlParameter("@Danok_IspZbFakt", SqlDbType.Decimal))
             .Parameters("@Danok_IspZbFakt").Direction = ParameterDirection.Output
+            .Parameters("@Danok_IspZbFakt").Scale = 4
 
             .ExecuteNonQuery()
 

@@ -38,10 +38,14 @@ Public Class IsporakiTests
             Where(Function(s) s.Trim("|"c) <> "").ToArray()
     End Function
 
-    ''' <summary>The rows of the report window the screen opened in the viewer (closed after reading).</summary>
+    Private Shared Zaglavie As String = ""
+
+    ''' <summary>The rows of the report window the screen opened in the viewer (closed after reading); its
+    ''' header and parameters are kept in Zaglavie.</summary>
     Private Shared Function Izvestaj(ByVal Red As Func(Of DataGridViewRow, String)) As String()
         Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
         Dim Viewer As CrystalDecisions.Windows.Forms.CrystalReportViewer = Izv.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().Single()
+        Zaglavie = String.Join(vbLf, Viewer.Controls.OfType(Of Label)().Select(Function(l) l.Text))
         Dim Rezultat As String() = Viewer.Controls.OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Red).ToArray()
         Izv.Close()
         Return Rezultat
@@ -310,6 +314,8 @@ Public Class IsporakiTests
         ' April: note 5 (3000) in the seeded collective invoice 95/145/1, unless another test took it apart.
         Assert.Single(Kontrola)
         Assert.Contains(Kontrola(0), {"5 95/145/1 3000 3000 1", "5  3000 0 0"})
+        ' The totals keep their decimals: note 5's tax is 142.86.
+        Assert.Contains("Danok_Isprat = 142.86", Zaglavie)
         Assert.Contains("EXEC sp_Kontrolen_Izv_ZbFakt @Sifra_GrOrg='IS', @Sifra_Dok=140", Sql.Log())
     End Sub
 
