@@ -169,6 +169,7 @@ Partial Public Class IzvMater
             If ImaDodatnaOdDok.Trim <> "" Then
                 ImaDodatna = ImaDodatnaOdDok
             End If
+            KojTesktKnDok = ImaDodatnaOdDok.Trim
 
             ' Rounding, prefix and suffix come from TekParam only for invoices. For other forms
             ' PrefixFri is "", and SufixFri is Nothing, which concatenates as "".
@@ -200,8 +201,8 @@ Partial Public Class IzvMater
             End With
 
             ' When the document type's Sifra_Za is "3", two cases are refused. Invoice,
-            ' delivery-note and requisition forms are refused when the text kind is "P".
-            ' Calculation, packing-list and receipt forms are refused when it is "D".
+            ' delivery-note and requisition forms are refused when the document's ImaDodatna is
+            ' "P". Calculation, packing-list and receipt forms are refused when it is "D".
             If PodDokr = "3" Then
                 If (KojObrazec = TipObrazec.Faktura Or KojObrazec = TipObrazec.IspratnicaBezVrednost _
                     Or KojObrazec = TipObrazec.IspratnicaSoVrednost Or KojObrazec = TipObrazec.Trebuvanje) _
