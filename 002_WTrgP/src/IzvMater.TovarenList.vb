@@ -93,6 +93,13 @@ Partial Public Class IzvMater
 
         ' Trimming first means keys made only of spaces count as empty in the check below.
         SifOrgEd = SifOrgEd.Trim : SifTipDok = SifTipDok.Trim : BrDok = BrDok.Trim
+        ' The document's Likvid mark: "M" while it waits to be liquidated.
+        With New SqlClient.SqlCommand("SELECT Likvid FROM Dokr WHERE Sifra_oe = @Sifra_OE AND Sifra_dok = @Sifra_Dok AND Broj_dok = @Broj_Dok", modPrv.cn)
+            .Parameters.Add(New SqlClient.SqlParameter("@Sifra_OE", Konv.TxtVoInt(SifOrgEd)))
+            .Parameters.Add(New SqlClient.SqlParameter("@Sifra_Dok", Konv.TxtVoInt(SifTipDok)))
+            .Parameters.Add(New SqlClient.SqlParameter("@Broj_Dok", Konv.TxtVoInt(BrDok)))
+            TipDokOzn = Konv.ObjVoStr(.ExecuteScalar)
+        End With
         If TipDokOzn = "M" Then Msg.Por("DokNeLikvid") : Exit Sub
         KalkSoNiza = TekParam.ZemiStr("Dali_SodrziEd")
         If DaliRazdrobi = DaNe.Da Then Decimali = "D"

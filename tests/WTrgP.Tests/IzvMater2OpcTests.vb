@@ -161,7 +161,8 @@ Public Class IzvMater2OpcTests
 
     ''' <summary>
     ''' a-ispfakt, invoice 146/10/1 (seed 99zz-izv2.sql), saved for liquidation and not yet liquidated:
-    ''' the program says so (its own message, MsgOpst) and opens no report.
+    ''' as an invoice and as a loading list, the program says so (its own message, MsgOpst) and opens no
+    ''' report.
     ''' </summary>
     <Fact>
     Public Sub NelikvidiranaFakturaNeSePecati()
@@ -175,13 +176,15 @@ Public Class IzvMater2OpcTests
                 Vnesi(p, "txtSifraDok", "10")
                 Vnesi(p, "txtBrDok", "1")
                 Klikni(p, "cmdPrikazi")
+                Stikliraj(p, "optTovList", True)
+                Klikni(p, "cmdPrikazi")
                 Prozorci = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Count()
                 Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Skip(Pred).ToList().ForEach(Sub(f) f.Close())
                 p.Close()
             End Sub, Sub(m) Kazani.Add(m.Poraka.Trim()))
 
         Assert.Empty(Poraki)
-        Assert.Equal({"Dok ne likvid"}, Kazani)
+        Assert.Equal({"Dok ne likvid", "Dok ne likvid"}, Kazani)
         Assert.Equal(Pred, Prozorci)
     End Sub
 
