@@ -394,9 +394,9 @@ Partial Public Class MaskNar
 
 		txtSifra_nar.Text = bDefNar
 		txtSifra_nar_Validated(Nothing, Nothing)
-		' An empty default order code makes the field read-only. A non-empty one leaves it
+		' A set default order code makes the field read-only. An empty one leaves it
 		' editable. In both cases the code is validated first.
-		If bDefNar.Trim = "" Then
+		If bDefNar.Trim <> "" Then
 			txtSifra_nar.ReadOnly = True
 		Else
 			txtSifra_nar.ReadOnly = False

@@ -165,4 +165,24 @@ Public Class NaracProcTests
         Assert.Contains("EXEC sp_DajTipNarZaPrik @Sifra_OE='93', @Sifra_Dok='10', @Sifra_Nar=NULL OUTPUT", Sql.Log())
     End Sub
 
+    <Fact>
+    Public Sub NarackaNaKupuvacGoDrziSvojotTip()
+        ' a-nar_prod opens with its order type 55 set and locked: PageDown in the type field does
+        ' not step on to the next order type.
+        Dim Tip As String = Nothing
+        Sql.VoEkran(Of Form)(Poraki,
+            Sub()
+                Dim n As Form = CType(WTrgP.MeniAktSite.MeniAkt("a-nar_prod", "", "", "", Nothing, Nothing), Form)
+                Dim Pole As Control = SqlStandIn.Kontrola(n, "txtSifra_nar")
+                Pole.Focus()
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Pole, {New KeyEventArgs(Keys.PageDown)})
+                Tip = Pole.Text
+                n.Dispose()
+            End Sub,
+            Sub(d)
+                If TypeOf d IsNot WTrgP.MeniKvadr Then Poraki.Add(d.GetType().Name & " " & SqlStandIn.TekstNaPoraka(d))
+            End Sub)
+        Assert.Empty(Poraki)
+        Assert.Equal("55", Tip)
+    End Sub
 End Class
