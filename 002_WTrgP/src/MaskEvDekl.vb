@@ -374,7 +374,7 @@ Public Class MaskEvDekl
         sDok = forPod.txtDok.Text
         sBroj = forPod.txtBroj.Text
 
-        If Not MojDevFra.Podigni(sOE, sDok, sBroj, PodigniOpcii.Postoecki, Grski) Then forPod.Dispose() : Msg.Por("neizbra") : Exit Sub
+        If Not forPod.Izbra OrElse Not MojDevFra.Podigni(sOE, sDok, sBroj, PodigniOpcii.Postoecki, Grski) Then forPod.Dispose() : Msg.Por("neizbra") : Exit Sub
 
         sOE = forPod.txtOE.Text
         sDok = forPod.txtDok.Text

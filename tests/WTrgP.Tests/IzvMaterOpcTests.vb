@@ -610,4 +610,29 @@ Public Class IzvMaterOpcTests
         Assert.Equal({"8801 88-10-8802 008801 8801100000 Artikli 88 20.0000 22.0000 400.0000 410.0000"}, Tabela)
         Assert.Equal({"2026 8801 SK-8801-AB Tabanovce"}, Pregled)
     End Sub
+
+    ''' <summary>
+    ''' a-vlizl: a new declaration 2026/8802, "cmd-prevz-dok" asks for the invoice; 94/110/1 (seed/94-menadzment.sql)
+    ''' typed and the question left with Kraj: the invoice is not read, nothing is taken over.
+    ''' </summary>
+    <Fact>
+    Public Sub DeklaracijaNePrevzemaFakturaPoOtkaz()
+        Dim BrojDok As String = Nothing, Pred As Integer = Sql.Log().Length
+        Sql.VoEkran(Of WTrgP.NorrelorKojDok)(Poraki,
+            Sub()
+                SqlStandIn.Meni("a-vlizl")()
+                Dim m As Form = Application.OpenForms.OfType(Of WTrgP.MaskEvDekl)().Single()
+                Vnesi(m, "txtGodina", "2026") : Vnesi(m, "txtRbr", "8802")
+                CType(SqlStandIn.Kontrola(m, "cmdPrezemi"), Button).PerformClick()
+                BrojDok = SqlStandIn.Kontrola(m, "txtBrojDok").Text
+                m.Dispose()
+            End Sub,
+            Sub(d)
+                Vnesi(d, "txtOE", "94") : Vnesi(d, "txtDok", "110") : Vnesi(d, "txtBroj", "1")
+                CType(SqlStandIn.Kontrola(d, "cmdKraj"), Button).PerformClick()
+            End Sub)
+
+        Assert.Equal("", BrojDok)
+        Assert.DoesNotContain("SP_PodigniDevFra", Sql.Log().Substring(Pred))
+    End Sub
 End Class
