@@ -304,10 +304,18 @@ Partial Public Class MaskGKNal
         Return True
     End Function
     Private Function ProvPobar() As Boolean
-        Dim wVal, wStVal As Decimal
+        Dim wVal, wStVal, wDolzi As Decimal
         wVal = Konv.TxtVoDec(txtPobar.Text.Trim)
         wStVal = Me.bBesePobar
         If wVal <> bBesePobar Then
+            If bDaliKupuv = "D" OrElse bDaliKupuv = "K" Then
+                wDolzi = Konv.TxtVoDec(lblNeZatvIzn.Text)
+                If wDolzi <> wStVal Then
+                    If (wVal > 0 AndAlso wStVal < 0) OrElse (wVal < 0 AndAlso wStVal > 0) Then
+                        Msg.Por("NeMozeDrStr") : Return False
+                    End If
+                End If
+            End If
             MarkImaPromena()
             Dim wPrPoG As Boolean = False
             If bPoNovoZatv Is Nothing OrElse (wVal = 0 AndAlso wStVal <> 0) OrElse (wVal > 0 AndAlso wStVal < 0) OrElse (wVal < 0 AndAlso wStVal > 0) Then

@@ -781,4 +781,36 @@ Public Class FinansiiTests
         Assert.Matches("EXEC sp_StavkiPoDok @Sifra_OE=1, @Sifra_Dok=10, @Broj_Dok=\d+, [^\n]*@Sifra_Kup='000601'", Log)
         Assert.Contains("EXEC sp_OznProknizenKasStav @Broj_Dok=" & Broj & ", @Sifra_Nal=6, @P_I='P'", Log)
     End Sub
+
+    <Fact>
+    Public Sub GKNalUplataSoZatvoranjeNeGoMenuvaZnakot()
+        ' a-gknal, journal type 78: buyer 002801's payment of 100 in unit 28 on 1200 (number F-2801)
+        ' closes its invoice F-2801 (seed/99zz-param11.sql; F6, "+", F6); its credit then typed as
+        ' -100 is refused, as its debit would be, and the closing stays.
+        Dim Zatv As String = ""
+        VoProgram(Sub(g)
+                      Dim e As WTrgP.MaskGKNal = Otvori(Of WTrgP.MaskGKNal)(g, "a-gknal")
+                      Vnesi(e, "txtSifNal", "78") : Vnesi(e, "txtBrNal", Nothing)
+                      Grid(e, "lstStavki").OdiNaRedicaKolona(1, "kto")
+                      Kelii(e, "1200", Nothing, "28", "2801", Nothing, "F-2801", Nothing, "100")
+                      Dim Kluc = Sub(k As Keys)
+                                     GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(e, New Object() {New KeyEventArgs(k)})
+                                     Application.DoEvents()
+                                 End Sub
+                      Kluc(Keys.F6)
+                      GetType(Control).GetMethod("OnKeyPress", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(e.ActiveControl, New Object() {New KeyPressEventArgs("+"c)})
+                      Application.DoEvents()
+                      Kluc(Keys.F6)
+                      Grid(e, "lstStavki").OdiNaRedicaKolona(1, "pobar")
+                      Kelii(e, "-100")
+                      Dim l As WTrgP.NasLstEd = Grid(e, "lstStZatv")
+                      For r As Integer = 1 To l.BrojNaRedici
+                          If l.Pole("ok", r) = "+" Then Zatv &= l.Pole("brdok", r).Trim() & "|" & l.Pole("iznzazatv", r)
+                      Next
+                      Kopce(e, "cmdPonisti")
+                  End Sub, "Dali moze")
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Ne moze dr str"))
+        Assert.Equal("F-2801|100.00", Zatv)
+    End Sub
 End Class
