@@ -1191,11 +1191,12 @@ Public Class PodgPecEtik2
     End Sub
 
     ''' <summary>
-    ''' Writes the grid contents over the current layout file and then releases oDS. A layout must
-    ''' have been loaded first; otherwise oDS is Nothing.
+    ''' Writes the grid contents over the current layout file and then releases oDS. With no layout
+    ''' loaded oDS is Nothing, and there is nothing to write.
     ''' </summary>
     Private Sub PromeniXML()
 
+        If IsNothing(oDS) Then Exit Sub
         oDS.AcceptChanges()
         ' A failed write is not reported. The reload that follows shows what the file still
         ' contains.

@@ -380,6 +380,26 @@ Public Class EtiketiTests
     End Sub
 
     <Fact>
+    Public Sub KoordinatiBezSablonNeSeZapisuvaat()
+        ' a-pec_lab_prdok2 while C:\ib\wtrg\Etiketi\ holds no template: the coordinates tab has no
+        ' layout loaded, and its save button leaves the screen without an error.
+        Dim Sablon As String = "C:\ib\wtrg\Etiketi\/Osnovna.xml", Trgnat As String = "WTrgP.Tests-Osnovna.xml.tmp"
+        Dim Kazani As New List(Of String)
+        File.Move(Sablon, Trgnat)
+        Try
+            VoEkranSoPoraki(Of WTrgP.PodgPecEtik2)("a-pec_lab_prdok2", Kazani,
+                Sub(p)
+                    CType(SqlStandIn.Kontrola(p, "MojTabCel"), TabControl).SelectedTab = CType(SqlStandIn.Kontrola(p, "MojTabProba"), TabPage)
+                    Pritisni(p, "cmdXML")
+                End Sub)
+        Finally
+            File.Move(Trgnat, Sablon)
+        End Try
+        Assert.Empty(Poraki)
+        Assert.Empty(Kazani)
+    End Sub
+
+    <Fact>
     Public Sub EtiketiNaNarackaSoCenaNaPaket()
         ' a-pec_lab_ponar in the extra layout ("d": prices without and with tax, pieces a pack and
         ' the pack's price): order 55/1 of unit 1 (flour 001001 x 4, juice 002001 x 1 at 75 with 18 %
