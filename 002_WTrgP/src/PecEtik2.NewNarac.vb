@@ -16,6 +16,7 @@ Partial Public Class PecEtik2
         Dim rNarac As SqlClient.SqlDataReader
         ' Stored before the input checks because the label loop reads its SakaPrekin flag.
         bVoForm = VoForma
+        bImeFajl = sKojaEtiketa
         ' Each missing input shows a message and returns before any query runs. The form is still
         ' created, but nothing is printed.
         If OrgEd = "" Then

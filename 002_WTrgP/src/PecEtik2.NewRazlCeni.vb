@@ -31,6 +31,7 @@ Partial Public Class PecEtik2
         sProcitajPodr = "D"
 
         bVoForm = VoForma
+        bImeFajl = sKojaEtiketa
 
         ' Without an organisational unit, or without a difference code, the constructor returns
         ' before any query. The form is then created but prints nothing.

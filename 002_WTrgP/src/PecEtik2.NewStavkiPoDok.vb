@@ -12,6 +12,7 @@ Public Sub New(ByVal VoForma As EkranOpst, ByVal SifOrgEd As String, ByVal Sifra
     ' nothing is printed. When this first check fails, bVoForm has not been set yet.
     If SifOrgEd = "" Then Call Msg.Por("VnOrgEd") : Exit Sub
     bVoForm = VoForma
+    bImeFajl = sKojaEtiketa
     If SifraDok = "" Then Call Msg.Por("VnTipDok") : Exit Sub
     If BrojDok = "" Then Call Msg.Por("VnBrDok") : Exit Sub
     Dim oldCommand As SqlCommand

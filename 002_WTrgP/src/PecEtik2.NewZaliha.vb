@@ -36,6 +36,7 @@ Partial Public Class PecEtik2
             ArtikalDo = ArtikalOd
         End If
         bVoForm = VoForma
+        bImeFajl = sKojaEtiketa
 
         Druga = "S" 'od lokacija da odi po grupi pa po podgrupa
         Dim sKoiArtikli As String
