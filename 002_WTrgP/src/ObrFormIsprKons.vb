@@ -592,14 +592,16 @@ Public Class ObrFormIsprKons
         Dim wMojDokr As BazaDokr
         Dim wGreski As Greski
 
-        ' A message appears only when Zacuvaj succeeds. NapraviDokr always returns True as
-        ' written.
+        ' NapraviDokr always returns True as written. A failed save is reported before the list
+        ' reloads.
         If NapraviDokr(wMojDokr, txtSifOe.Text, Me.txtKom.Text, acSpremniStavki) Then
             Dim wpor As String
             With wMojDokr
                 If .Zacuvaj(wGreski) Then
                     wpor = UnvFormat.OeDokBroj(.Sifra_oe, .Sifra_dok, .Broj_dok)
                     MsgBox("Formiran dokument broj: " + wpor)
+                Else
+                    MsgBox("Ne e formiran dokument " + wGreski.Poraka)
                 End If
             End With
         End If
