@@ -195,9 +195,10 @@ Public Class ObrExcelNarLanleno
                 wKolic = ObjVoDec(xrgRaboten.Value)
                 Brc = Brc + 1
 
-                ' Only the mapped code goes into the order. A row whose mapped code is not a known
-                ' article is reported and dropped, and the rest of its order still imports.
-                MapirajArtikal(wSifArt, wSifArtNasa)
+                ' Only the mapped code goes into the order. A row whose mapping fails or whose mapped
+                ' code is not a known article is reported and dropped, and the rest of its order
+                ' still imports.
+                If Not MapirajArtikal(wSifArt, wSifArtNasa) Then wSifArtNasa = ""
                 Dim wBArt As New BazaArtikl
                 Dim kol As Integer
                 If wBArt.Podigni(wSifArtNasa) Then
