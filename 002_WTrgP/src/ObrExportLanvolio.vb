@@ -272,9 +272,9 @@ Public Class ObrExportLanvolio
                 End Try
                 vo_redica = vo_redica & txt & "|"
             Next
-            ' TrimEnd removes every trailing pipe, so empty values at the end of a row leave no
-            ' separator either.
-            vo_redica = vo_redica.TrimEnd(New Char() {"|"c})
+            ' Only the pipe after the last value is removed, so empty values at the end of a row
+            ' keep their separators and every row has the same number of fields.
+            vo_redica = vo_redica.Remove(vo_redica.Length - 1)
             fajl.ZapisiRedica(vo_redica)
             ' Cleared so the next row starts empty, since vo_redica is declared outside the loop.
             vo_redica = String.Empty
