@@ -16,9 +16,9 @@ Partial Public Class PodgTopLista
     End Property
 
     ''' <summary>
-    ''' For TopVrednost, ticking brand mode swaps the article options for the brand list. For
-    ''' TopKupuvac it clears and hides the article list. For every kind, the txtPosr filter is
-    ''' hidden while brand mode is on.
+    ''' For TopVrednost, ticking brand mode swaps the article options and the salesman list for the
+    ''' brand list. For TopKupuvac it clears and hides the salesman list. For every kind, the txtPosr
+    ''' filter is hidden while brand mode is on.
     ''' </summary>
     Private Sub chPoBrand_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chPoBrand.CheckedChanged
         Dim vkl = True
@@ -41,6 +41,8 @@ Partial Public Class PodgTopLista
                 chSiteArt.Visible = False
                 chSkraten.Checked = False
                 chSkraten.Visible = False
+                lstPat.Decekiraj()
+                lstPat.Visible = False
             Else
                 chSubBrand.CheckState = CheckState.Unchecked
                 chSubBrand.Visible = False

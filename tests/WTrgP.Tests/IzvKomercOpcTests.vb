@@ -36,6 +36,12 @@ Public Class IzvKomercOpcTests
         If TypeOf Kopce Is RadioButton Then CType(Kopce, RadioButton).Checked = True Else CType(Kopce, CheckBox).Checked = True
     End Sub
 
+    ''' <summary>Ticks the item of code Kod in a checked list.</summary>
+    Private Shared Sub Cekiraj(ByVal Ekran As Form, ByVal Lista As String, ByVal Kod As String)
+        Dim l = CType(SqlStandIn.Kontrola(Ekran, Lista), CheckedListBox)
+        l.SetItemChecked(Enumerable.Range(0, l.Items.Count).First(Function(k) CType(l.Items(k), WTrgP.ArrListBox).getKod.Trim() = Kod), True)
+    End Sub
+
     Private Shared Function Tekst(ByVal Vrednost As Object) As String
         If TypeOf Vrednost Is Decimal OrElse TypeOf Vrednost Is Double Then Return CDec(Vrednost).ToString("0.##")
         Return Convert.ToString(Vrednost).Trim()
@@ -110,7 +116,8 @@ Public Class IzvKomercOpcTests
 
     ' a-toplistavred for unit 87 in September 2027: with "Nabavki" the articles bought (100 coffee at 40,
     ' 50 tea at 20, 30 juice at 10), with "Prik. prodazba" beside them what was sold of them, and "Po
-    ' brend" the sales of brand 87 (15 coffee and 10 tea for 1300).
+    ' brend" the sales of brand 87 (15 coffee and 10 tea for 1300): it swaps the salesman list for the
+    ' brand list, so salesman 88, checked before, no longer filters.
     <Fact>
     Public Sub TopListaNaArtikliNabavkiIBrendovi()
         Dim Nabavki As String() = Nothing, SoProd As String() = Nothing, Brendovi As String() = Nothing
@@ -123,6 +130,7 @@ Public Class IzvKomercOpcTests
                 SoProd = Prikazi(p, "btnPreview", "Sifra_Art", "Kolic", "KolicProd", "VrednostProd")
                 Otstrani(p, "chPrikProd")
                 Otstrani(p, "chNabavki")
+                Cekiraj(p, "lstPat", "88")
                 Izberi(p, "chPoBrand")
                 Brendovi = Prikazi(p, "btnEkran", "Sifra_Brand", "Ime_Brand", "Kolic", "Vrednost")
             End Sub)
