@@ -413,7 +413,7 @@ proveri:
 
         End If
 
-        IzvKomerc.ProdGodPlan(KadeIzv, OrgEd, TipDatDokProd, DatumOd, DatumDo, txtArtOd.Text, txtArtDo.Text, txtSifraOd.Text, txtSifraDo.Text, Podredi, txtKom.Text, txtGr.Text, txtPodg.Text, txtLok.Text, txtTipKup.Text, txtBrandOd.Text, txtPod1.Text, txtPod2.Text, TipDokProd, ReferencaStavka, ChGradovi, txtPod3.Text, txtPod4.Text, txtPod5.Text, txtSifraTip.Text, ChRegion, txtIstTek.Text, DatVnes, Stavki, txtDrugo1.Text, txtDrugo2.Text, txtDrugo3.Text, txtDrugo4.Text, txtDrugo5.Text, PocnuvaSoo, KolkuMesta)
+        IzvKomerc.ProdGodPlan(KadeIzv, OrgEd, TipDatDokProd, DatumOd, DatumDo, txtArtOd.Text, txtArtDo.Text, txtSifraOd.Text, txtSifraDo.Text, Podredi, txtKom.Text, txtGr.Text, txtPodg.Text, txtLok.Text, txtTipKup.Text, txtBrandOd.Text, txtPod1.Text, txtPod2.Text, TipDokProd, ChPatnici, ChGradovi, txtPod3.Text, txtPod4.Text, txtPod5.Text, txtSifraTip.Text, ChRegion, txtIstTek.Text, DatVnes, Stavki, txtDrugo1.Text, txtDrugo2.Text, txtDrugo3.Text, txtDrugo4.Text, txtDrugo5.Text, PocnuvaSoo, KolkuMesta)
 
     End Sub
 
