@@ -19,6 +19,7 @@ Public Class PodgProdVratProdZL
         NovBezGroup()
 
         DodPoleOpisMe("p-OE", 6, lblOrgEd, txtOrgEd, lblImeOrgEd, 10)
+        DodPoleOpisMe("p-gr_orged", 6, lblGOrgEd, txtGOrgEd, lblGImeOrgEd, 10)
         DodPoleMe("datum", 8, lblOd, txtOd)
         DodPoleMeDesnoTxt(1, 8, lblOd, txtDo)
         DodPoleMe("prazen", 10, lblch, chSite)
