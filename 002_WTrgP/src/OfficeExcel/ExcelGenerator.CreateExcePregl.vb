@@ -220,7 +220,7 @@ Namespace OfficeExcel
 
                         If lbNaprai_Set_Format = True Then
                             lObjRange = lObjSheet.Range(lObjSheet.Cells(lIntSetStartCellDataRed + 1, lIntSetStartCellData + j), lObjSheet.Cells(lIntSetStartCellDataRed + RowLen, lIntSetStartCellData + j))
-                            lObjRange.Value = CreateArray(lData.Rows(0).Item(j), lData, j)
+                            If lData.Rows.Count > 0 Then lObjRange.Value = CreateArray(lData.Rows(0).Item(j), lData, j)
 
                             ' The "boja" property is an Excel ColorIndex. Only values above 0 are
                             ' applied.

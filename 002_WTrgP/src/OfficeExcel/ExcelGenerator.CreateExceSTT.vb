@@ -91,9 +91,9 @@ Partial Public Class ExcelGenerator
                 Dim mybounds As Excel.Range
                 mybounds = oSheet.Range(oSheet.Cells(lBrPrv + 1, lBrKol + colIndex), oSheet.Cells(lBrPrv + rowIndex, lBrKol + colIndex))
 
-                ' Rows(0) is read before anything is written, so each table needs at least one
-                ' row. Data rows start one below the header row.
-                mybounds.Value = CreateArray(PdvSheme.Rows(0).Item(colIndex), PdvSheme, colIndex)
+                ' Rows(0) is read before anything is written, so an empty table writes no values.
+                ' Data rows start one below the header row.
+                If rowIndex > 0 Then mybounds.Value = CreateArray(PdvSheme.Rows(0).Item(colIndex), PdvSheme, colIndex)
                 ' The first six columns are text; the rest show one decimal.
                 If colIndex > 5 Then
                     mybounds.NumberFormat = "0.0"

@@ -103,9 +103,8 @@ Namespace OfficeExcel
                 For lil = 0 To Kol - 1
 
                     xlsRange = xlsWS.Range(xlsWS.Cells(lStartColumn + 1, lStartRow + lil), xlsWS.Cells(lStartColumn + Rad, lStartRow + lil))
-                    ' Row 0 is read for every column, so each table needs at least one row. An
-                    ' empty table throws here, and no Try catches it.
-                    xlsRange.Value = CreateArray(Prv.Rows(0).Item(lil), Prv, lil)
+                    ' Row 0 is read for every column, so an empty table writes no values.
+                    If Rad > 0 Then xlsRange.Value = CreateArray(Prv.Rows(0).Item(lil), Prv, lil)
 
                     ' Column offsets 0 and 1 hold the representative's identifying fields and stay
                     ' General. All other columns start as "0.0".
