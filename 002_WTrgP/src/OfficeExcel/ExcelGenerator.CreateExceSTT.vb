@@ -8,7 +8,7 @@ Partial Public Class ExcelGenerator
 
 #Region " Public Methods "
 
-    Public Sub CreateExceSTT(ByRef PrvDataSet As DataSet, ByVal AltIme As DaNe, ByVal datumOd As System.DateTime, ByVal datumDo As System.DateTime, ByVal PrikRabDena As String, ByVal PrikPomRabDena As String, ByVal delArt As System.Collections.ArrayList, Optional ByVal lsStartCell As String = "A1")
+    Public Sub CreateExceSTT(ByRef PrvDataSet As DataSet, ByVal AltIme As DaNe, ByVal datumOd As System.DateTime, ByVal datumDo As System.DateTime, ByVal PrikRabDena As String, ByVal PrikPomRabDena As String, ByVal delArt As System.Collections.ArrayList, Optional ByVal lsStartCell As String = "A7")
 
         '''izmeneto na 1.2.2005
         Dim lsFont As String
