@@ -70,6 +70,7 @@ Namespace OfficeExcel
             lIntSheet = 1
 
             Try
+                Try
                 Dim i, j, lIntRedStart, RowLen, ColLen As Integer
                 Dim lsStartCellVoShema As String
                 Dim lsPrefiksRed As String
@@ -442,9 +443,10 @@ Namespace OfficeExcel
                     lObjAppx = Nothing
                 End If
 
-                ' The culture is rebuilt from its saved name. Unless DM5 is "D", its separators
-                ' are set to "." for decimals and "," for grouping, so the restored culture is not
-                ' the same as the one in place before.
+                Finally
+                ' The culture is rebuilt from its saved name, also when the export fails. Unless
+                ' DM5 is "D", its separators are set to "." for decimals and "," for grouping, so
+                ' the restored culture is not the same as the one in place before.
                 If SmeniRegionalna_PrevediBrojKulturaEN = True Then
 
                     Dim KultReg As CultureInfo = New CultureInfo(KulturaEN)
@@ -464,6 +466,7 @@ Namespace OfficeExcel
 
                     Thread.CurrentThread.CurrentCulture = KultReg
                 End If
+                End Try
 
             Catch ex As Exception
                 MsgBox(ex.Message)
