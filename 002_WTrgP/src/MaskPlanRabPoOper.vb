@@ -325,8 +325,8 @@ Public Class MaskPlanRabPoOper
 
             For j = 0 To GridRedica
                 ' Values must follow the column order given to DodajKolona in NacrtajEkran,
-                ' fifteen in all. The "#" format shows hours and quantity as whole numbers and a
-                ' zero as an empty cell, so 7.25 shows as 7.
+                ' fifteen in all. Hours and quantity keep up to four decimals with a dot, as
+                ' ProveriStavki reads them back, and a zero shows as an empty cell.
                 StavkiGrid = New String() {Konv.ObjVoStr(PlanRabPoOperSt(j).Datum_ZaReal), _
                                            Konv.ObjVoStr(PlanRabPoOperSt(j).Sifra_TrosM), _
                                            Konv.ObjVoStr(PlanRabPoOperSt(j).ImeTrosM), _
@@ -340,8 +340,8 @@ Public Class MaskPlanRabPoOper
                                            PlanRabPoOperSt(j).ImeMas, _
                                            PlanRabPoOperSt(j).Sifra_Mas_Prikl, _
                                            PlanRabPoOperSt(j).ImeMas_Prikl, _
-                                           PlanRabPoOperSt(j).RabCasoviPlan.ToString("#"), _
-                                           PlanRabPoOperSt(j).KolicinaPlan.ToString("#")}
+                                           PlanRabPoOperSt(j).RabCasoviPlan.ToString("#.####", Globalization.CultureInfo.InvariantCulture), _
+                                           PlanRabPoOperSt(j).KolicinaPlan.ToString("#.####", Globalization.CultureInfo.InvariantCulture)}
                 .DodajRedica(StavkiGrid)
             Next j
             ' A trailing empty row is left for entering the next item.

@@ -134,6 +134,29 @@ Public Class PlanRealTests
     End Sub
 
     <Fact>
+    Public Sub PlanSoDelovniCasoviGiCuvaDelovitePriPovtornoZacuvuvanje()
+        Dim Broj As String = Nothing, Posle As String() = Nothing
+        Sql.VoEkran(Of WTrgP.MaskPlanRabPoOper)(Poraki, SqlStandIn.Meni("a-plan-rab-po-oper"),
+            Sub(m)
+                Vnesi(m, "txtOrgEd", "1")
+                Broj = SqlStandIn.Kontrola(m, "txtBrPlan").Text
+                Vnesi(m, "txtBrPlan", Broj)
+                Vnesi(m, "txtDelovGod", "2026")
+                VnesiRed(m, "lst", 1, {"Sif_TrosM", "Sif_Div", "RabCasovi", "Kolicina"},
+                         {"txtTrosMesto", "txtDivizija", "txtRabCasovi", "txtKolicina"}, {"1", "82", "7.25", "60.5"})
+                Klikni(m, "cmdPotv")
+                ' Opened again and saved unchanged, the plan keeps its hours and quantity.
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtBrPlan", Broj)
+                Klikni(m, "cmdPotv")
+                Vnesi(m, "txtOrgEd", "1")
+                Vnesi(m, "txtBrPlan", Broj)
+                Posle = Redovi(m, "lst", "Sif_TrosM", "RabCasovi", "Kolicina")
+            End Sub)
+        Assert.Equal("1|7.25|60.5", String.Join(";", Posle))
+    End Sub
+
+    <Fact>
     Public Sub PlanotZaDenotSePrenesuvaVoRealizacija()
         Dim Poraka As String = Nothing, Stavki As String() = Nothing
         Sql.VoEkran(Of WTrgP.ObrPlanRabPoOperVoReal)(Poraki, SqlStandIn.Meni("a-obr-prenplanvoreal"),
