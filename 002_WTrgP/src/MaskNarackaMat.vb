@@ -377,7 +377,12 @@ Partial Public Class MaskNar
             .Stavki = acSpecNar
             .NajdiSmestiZbirovi(.DanDokCena, .DanMagCena, .Kod_Danok)
             Dim Greska As Greski
-            .Zacuvaj(Greska)
+            ' A split order that fails to save is neither counted nor queued for printing.
+            If Not .Zacuvaj(Greska) Then
+                MsgBox(resTek.GetStrRob("nevneseno") & " " & Greska.Poraka)
+                .PostaviBrNarAkoMoras(LocPrivBrNar)
+                Exit Sub
+            End If
             bKolkuPecOeDok = bKolkuPecOeDok + 1
             Dim ZnaciCountZaArray As Integer = bKolkuPecOeDok - 1
             ' bacPecOeDok is never resized here, so it must already hold at least as many elements
