@@ -125,7 +125,7 @@ Partial Public Class MaskDokr
                 ' This list is split on a single space, unlike the comma lists elsewhere. Two
                 ' spaces in a row give an empty entry, e.g. "A  B" becomes {"A", "", "B"}.
                 acRabatKomIsklTip = RabatKomIsklTip.Split(" ")
-                RabatOgrTipIma = Convert.ToBoolean(IIf(acRabatKomIsklTip Is Nothing OrElse UBound(acRabatKomIsklTip) < 0, False, True))
+                RabatOgrTipIma = Convert.ToBoolean(IIf(acRabatKomIsklTip Is Nothing OrElse UBound(acRabatKomIsklTip) < 0 OrElse (UBound(acRabatKomIsklTip) = 0 AndAlso acRabatKomIsklTip(0) = ""), False, True))
 
                 bDaliSodrziEd = TekParam.ZemiStrOdReader("Dali_SodrziEd", rstKonf)
 
