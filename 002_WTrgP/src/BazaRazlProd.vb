@@ -370,6 +370,11 @@ Public Class BazaRazlProd
 #Region " Smesti "
 
     Protected Overrides Sub Smesti(ByVal sqlRead As SqlDataReader, ByVal DaliSifra As Boolean)
+        ' A load by the public overload takes its key, so the lines and a later save use it.
+        If DaliSifra Then
+            bSifra_oe = pSifra_oe
+            bBroj_dok = pBroj_dok
+        End If
     End Sub
 #End Region
 
