@@ -312,6 +312,7 @@ Public Class BrzaArtGridSifra
         If Not Me.ReadOnly AndAlso Me.Enabled Then
             e.Cancel = JasOtfrli
         End If
+        MyBase.OnValidating(e)
     End Sub
 
     Public Overrides Function VoRed() As Boolean
