@@ -1810,6 +1810,7 @@ Public Class IzvPreglFin
 
         Dim frmNal As New NorrelorZaVirman("a-qwe")
         frmNal.ShowDialog()
+        If Not frmNal.Izbra Then Exit Sub
         DatVirm = frmNal.txtDatVir.Value
         txtSifra = frmNal.txtSifra.Text
         txtNacin = frmNal.txtNacin.Text

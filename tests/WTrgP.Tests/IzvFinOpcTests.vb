@@ -558,6 +558,27 @@ Public Class IzvFinOpcTests
     End Sub
 
     <Fact>
+    Public Sub ZatvorenDijalogZaVirmaniNeZacuvuvaNalozi()
+        ' a-dob for 008602 on the screen, Konfig DaliVirman and MarkDokZaAvtVnIzvod D: D-8601 (2460 owed)
+        ' is marked for payment; F8 opens the payment-order dialog, which the user closes: no order.
+        Dim Pred As Integer = Sql.Log().Length
+        SoKonfig(Sub()
+                     VoProgram(Sub(g)
+                                   Dim p = Otvori(Of WTrgP.PodgSpecOtvSta)(g, "a-dob")
+                                   Vnesi(p, "txtSifraOd", "008602") : Vnesi(p, "txtSifraDo", "008602")
+                                   Izberi(p, "btnEkran") : Kopce(p, "cmdPrikazi")
+                                   Dim Izv As WTrgP.IzvPreglOpst = Application.OpenForms.OfType(Of WTrgP.IzvPreglOpst)().Last()
+                                   GetType(Control).GetMethod("OnKeyUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Izv, New Object() {New KeyEventArgs(Keys.F8)})
+                                   Izv.Close()
+                               End Sub)
+                 End Sub, "DaliVirman", "D", "MarkDokZaAvtVnIzvod", "D")
+
+        Assert.Contains(Poraki, Function(p) p.Contains("Nalogodavac"))
+        Assert.DoesNotContain(Poraki, Function(p) p.Contains("virmani"))
+        Assert.DoesNotContain("sp_ZacuvajVirmani", Sql.Log().Substring(Pred))
+    End Sub
+
+    <Fact>
     Public Sub NeplateniDokumentiKonsolidiranoIPlus()
         ' a-nepl_fakt (the suppliers) for 008601 and 008602 on 30.11.2026: "Konsolidirano" on the
         ' screen (Konfig DaliAvic D) nets each supplier's two sides; with Konfig FirmaRPT LJM the

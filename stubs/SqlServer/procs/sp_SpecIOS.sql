@@ -4,12 +4,14 @@
 -- and posting date, client code and name range, unit, accounts (@KoiKta) and external number; by
 -- client, then by due date (@Podred ending in V) or document date. A material document's account is
 -- its own (Dokr.Kto), else its type's (TipDok.KoeKto, the first code given); one with neither is
--- kept under every account.
+-- kept under every account. The open amount's two sides (cdolzi, cpobar) and the payment-order
+-- marks the grid fills (iznplak, ok; IzvPreglOpst.GridSredi, IzvPreglFin.VnesiVirmani) come last.
 SELECT Sifra_Kup AS sifra_kup, ImeKup AS imekup, Sifra_OE AS sifra_oe, Sifra_Dok AS sifra_dok, ImeDok AS imedok,
        Broj_Dok AS broj_dok, BrojDok AS brojdok, Datum_Dok AS datum_dok, Datum_Dosp AS datum_dosp, Kto AS kto,
        Dolzi AS dolzi, Pobaruva AS pobaruva, Plateno_Dolzi + Plateno_Pobar AS plateno,
        Dolzi - Plateno_Dolzi - (Pobaruva - Plateno_Pobar) AS otvoreno,
-       CAST(julianday('now', 'localtime', 'start of day') - julianday(Datum_Dosp) AS INTEGER) AS denovi
+       CAST(julianday('now', 'localtime', 'start of day') - julianday(Datum_Dosp) AS INTEGER) AS denovi,
+       Dolzi - Plateno_Dolzi AS cdolzi, Pobaruva - Plateno_Pobar AS cpobar, 0.0 AS iznplak, '' AS ok
 FROM KomintDok
 WHERE Dolzi - Plateno_Dolzi - (Pobaruva - Plateno_Pobar) <> 0
   AND (@Sifra_Za IS NULL OR Sifra_Za = CAST(@Sifra_Za AS TEXT)) AND (@Sifra_Dok IS NULL OR Sifra_Dok = CAST(@Sifra_Dok AS INTEGER))
