@@ -202,9 +202,13 @@ Public Class IzvPreglOpstPick
             End If
 
         Catch ex As ArithmeticException
-            If GridSredi(dsTek, dgIzv, sImeStProc, acSpremniVrednosti, SufiksXml, FiltTab, True, sCrTabela) = False Then
-                Msg.Kazi("probaj-preview")
-            End If
+            Try
+                If GridSredi(dsTek, dgIzv, sImeStProc, acSpremniVrednosti, SufiksXml, FiltTab, True, sCrTabela) = False Then
+                    Msg.Kazi("probaj-preview")
+                End If
+            Catch ex2 As Exception
+                MsgBox(ex2.Message)
+            End Try
 
         Catch ex As Exception
             MsgBox(ex.Message)
