@@ -156,7 +156,7 @@ Public Class ObrOtkupMleko
 #End Region
 #Region "Obrabotka"
     Protected Overrides Sub IzvrsiObrabotka()
-        Dim i, wBrNev, wBrAzu As Integer
+        Dim i, wBrNev, wBrAzu, wBrDok As Integer
         Dim wCena, wPosn As Decimal
         Dim wSifTar, wDanCena As String
         Dim Konto As String
@@ -185,13 +185,21 @@ Public Class ObrOtkupMleko
                 ' only when a quantity edit changes the value it had when the row was entered, so
                 ' unchanged suppliers are never saved again.
                 If .Pole("sifkup", i).Trim <> "" AndAlso .Pole("cepnat", i) = "D" Then
-                    If VnesiEdenDok(.Pole("sifkup", i).Trim, TxtVoDec(.Pole("kol", i)), TxtVoInt(.Pole("brdok", i)), Konto, wCena, wPosn, wSifTar) Then
+                    wBrDok = TxtVoInt(.Pole("brdok", i))
+                    If VnesiEdenDok(.Pole("sifkup", i).Trim, TxtVoDec(.Pole("kol", i)), wBrDok, Konto, wCena, wPosn, wSifTar) Then
                         wBrNev = wBrNev + 1
+                        ' A saved row takes its document's number (none once deleted) and drops its
+                        ' flag, so a retry after another row failed does not save it again.
+                        .Stavi("brdok", i, IIf(wBrDok > 0, wBrDok.ToString, ""))
+                        .Stavi("cepnat", i, "")
                     Else
                         wBrAzu = wBrAzu + 1
                     End If
                 End If
             Next
+            ' The current row's edit boxes take the new values too, or leaving it would write the
+            ' old ones back.
+            .OsveziOdLista()
         End With
 
         ' Only the message language depends on the country setting. The counts are the same in
@@ -321,7 +329,7 @@ Public Class ObrOtkupMleko
         Return True
     End Function
 
-    Private Function VnesiEdenDok(ByVal wSifKup As String, ByVal wKolic As Decimal, ByVal wBrDok As Integer, _
+    Private Function VnesiEdenDok(ByVal wSifKup As String, ByVal wKolic As Decimal, ByRef wBrDok As Integer, _
                         ByVal wKonto As String, ByVal wCena As Decimal, ByVal wPosn As Decimal, ByVal wSifTar As String) As Boolean
         Dim KojaDok As New BazaDokr
         Dim greska As New Greski
@@ -336,6 +344,7 @@ Public Class ObrOtkupMleko
         ElseIf wKolic = 0 AndAlso wBrDok > 0 Then
             If KojaDok.Podigni(txtOrgEd.Text, DefSifDok, wBrDok.ToString, "", "", PodigniOpcii.Postoecki, greska) Then
                 If KojaDok.Brisi(greska) Then
+                    wBrDok = 0
                     Return (True)
                 Else
                     Por("doknemen", UnvFormat.OeDokBroj(txtOrgEd.Text, DefSifDok, wBrDok.ToString))
@@ -392,6 +401,7 @@ Public Class ObrOtkupMleko
 
                 KojaDok.Znak = 1
                 If KojaDok.Zacuvaj(greska) Then
+                    wBrDok = TxtVoInt(KojaDok.Broj_dok)
                     Return True
                 Else
                     ' There is no Return on this path, so the function returns the Boolean default

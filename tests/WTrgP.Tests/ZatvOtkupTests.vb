@@ -4,7 +4,8 @@ Imports Xunit
 ''' <summary>
 ''' Jobs against the SQL Server stand-in (seed/98zo-zatvotkup.sql): a-zatvnal closes a
 ''' journal whose client posting balances it, a-vnes_finodb finds the account the screen looks up in
-''' capitals, and a-otkupmleko lists a mark's suppliers for a new day's first receipt.
+''' capitals, and a-otkupmleko lists a mark's suppliers for a new day's first receipt and,
+''' after a row failed, saves again only that row.
 ''' </summary>
 <Collection("WTrgP")>
 Public Class ZatvOtkupTests
@@ -133,6 +134,49 @@ Public Class ZatvOtkupTests
         Assert.Contains("Vneseni se 1 dok.", Assert.Single(Poraki))
         Assert.Equal({"780001|Kooperant 78|50.0000|1"}, Posle)
         Assert.Contains("@KDrugo1='78'", Sql.Log())
+    End Sub
+
+    <Fact>
+    Public Sub OtkupNaMlekoPoNeuspesenRedNePovtoruvaZacuvaniot()
+        Dim Poslednata As String = "", Brojki As Object = Nothing
+        Sql.VoEkran(Of WTrgP.ObrOtkupMleko)(Poraki, SqlStandIn.Meni("a-otkupmleko"),
+            Sub(m)
+                ' The purchase unit 983 (its own receipt numbers), article 001001 on 13.12.2026, the two
+                ' cooperants of mark 71.
+                Dim Stavki = CType(SqlStandIn.Kontrola(m, "lstStavki"), WTrgP.NasLstEd)
+                Dim Prikazi = Sub()
+                                  Vnesi(m, "txtOrgEd", "983")
+                                  Vnesi(m, "txtSifraArt", "001001")
+                                  CType(SqlStandIn.Kontrola(m, "txtDatum"), WTrgP.DatumTextBox).Value = New Date(2026, 12, 13)
+                                  Dim Oznaka = CType(SqlStandIn.Kontrola(m, "txtDrugo1"), WTrgP.OpstComboBoxSoSifra)
+                                  Oznaka.Focus()
+                                  Oznaka.OdberiZapisTocnaSifra("71")
+                                  m.SelectNextControl(Oznaka, True, True, True, True)
+                                  Kopce(m, "cmdPrik")
+                              End Sub
+                Dim Kolicina = Sub(Red As Integer, Kol As String, Potoa As Integer)
+                                   Stavki.OdiNaRedicaKolona(Red, "kol")
+                                   SqlStandIn.Kontrola(m, "txtKolicina").Text = Kol
+                                   Stavki.OdiNaRedicaKolona(Potoa, "kol")
+                               End Sub
+                ' 710002's 30 is saved; listed again, 710001 gets 40 and 710002 35, but another
+                ' station has meanwhile removed 710002's receipt, so only 710001's is saved.
+                Prikazi()
+                Kolicina(2, "30", 1)
+                Kopce(m, "cmdObrabotka")
+                Prikazi()
+                Kolicina(1, "40", 2)
+                Kolicina(2, "35", 1)
+                Procitaj("DELETE FROM Stavr WHERE DokrID IN (SELECT DokrID FROM Dokr WHERE Sifra_Kup = '710002' AND Sifra_dok = 88)")
+                Procitaj("DELETE FROM Dokr WHERE Sifra_Kup = '710002' AND Sifra_dok = 88")
+                Kopce(m, "cmdObrabotka")
+                ' Processing again retries only the row that failed.
+                Kopce(m, "cmdObrabotka")
+                Poslednata = Poraki.Last()
+                Brojki = Procitaj("SELECT COUNT(*) FROM Dokr WHERE Sifra_Kup = '710001' AND Sifra_dok = 88")
+            End Sub)
+        Assert.Contains("Vneseni se 0 dok. neuspesni zapisi 1", Poslednata)
+        Assert.Equal(1, Convert.ToInt32(Brojki))
     End Sub
 
 End Class

@@ -10,3 +10,7 @@ VALUES (10, 78, '2026-06-30', '2026-06-30', '7878', 0, 100, 'S', 'N', 0, 1, 'Nal
 INSERT INTO KDrugo1 (Sifra_1K, Ime_1K) VALUES (78, 'Kooperanti 78');
 INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, Kdrugo1)
 VALUES ('780001', 'Kooperant 78', 'Selo 78', 'Bitola', '', '', 'D', 78);
+-- Mark 71's two cooperants (a-otkupmleko in the purchase unit 983: a retry after one row failed).
+INSERT INTO KDrugo1 (Sifra_1K, Ime_1K) VALUES (71, 'Kooperanti 71');
+INSERT INTO Komint (Sifra_Kup, ImeKup, Adresa, SMesto, Telefon, Danocen, Aktiven, Kdrugo1)
+VALUES ('710001', 'Kooperant 71', 'Selo 71', 'Bitola', '', '', 'D', 71), ('710002', 'Kooperant 72', 'Selo 71', 'Bitola', '', '', 'D', 71);
