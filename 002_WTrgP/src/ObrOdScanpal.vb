@@ -284,6 +284,12 @@ Public Class ObrOdScanpal
                     .StavkiLPopis = LPopisMatr
                     If .Zacuvaj(Greski) Then
                         Rez.PrevZapisi += 1
+                    Else
+                        ' A sheet not saved (a closed count, or a new number refused) is neither
+                        ' announced nor printed.
+                        Rez.Uspeh = False
+                        TekstPoraki.Text &= vbCrLf & resTek.GetStrRob("neuspesno") & vbCrLf & Greski.Poraka
+                        Return Rez
                     End If
                 End With
                 Msg.Kazi("vnesen-popis", " " & Str(VoKat.BrojLista))
@@ -476,6 +482,10 @@ Public Class ObrOdScanpal
                     .StavkiLPopis = LPopisM
                     If .Zacuvaj(Greski) Then
                         Rez.PrevZapisi += 1
+                    Else
+                        Rez.Uspeh = False
+                        TekstPoraki.Text &= vbCrLf & resTek.GetStrRob("neuspesno") & vbCrLf & Greski.Poraka
+                        Return Rez
                     End If
                 End With
                 Msg.Kazi("vnesen-popis", " " & Str(BrDokPolSta))
@@ -507,7 +517,9 @@ Public Class ObrOdScanpal
         Rez.Vreme = TimeDodadeno
 
         With TekstPoraki
-            .Text &= vbCrLf & resTek.GetStrRob("uspesno")
+            If Rez.Uspeh Then
+                .Text &= vbCrLf & resTek.GetStrRob("uspesno")
+            End If
         End With
 
         Return Rez

@@ -165,9 +165,10 @@ Public Class KasaFajlTests
     ''' Runs a-od-scanpal for unit 62 on the day given: the installation's c:\scanpal\wzemi.bat
     ''' (Mono's Shell looks for it as c:/scanpal/wzemi.bat, then starts the file of the literal
     ''' name, so both are written) and the scanner's table primi.dbf (field zapis: the article's code and the quantity counted)
-    ''' in C:\Scanpal\, the C:/Scanpal/ that ships beside the exe; the screen's messages.
+    ''' in C:\Scanpal\, the C:/Scanpal/ that ships beside the exe, read with Konfig scanpal_xp Xp; the
+    ''' screen's messages.
     ''' </summary>
-    Private Function OdSkener(ByVal Datum As Date, ByVal ParamArray Zapisi As String()) As String
+    Private Function OdSkener(ByVal Datum As Date, ByVal Xp As String, ByVal ParamArray Zapisi As String()) As String
         Dim Bat As String = Path.Combine(Environment.CurrentDirectory, "c:\scanpal\wzemi.bat")
         Process.Start("sh", "-c ""printf '#!/bin/sh\n' > '" & Bat & "' && chmod +x '" & Bat & "' && mkdir -p c:/scanpal && cp '" & Bat & "' c:/scanpal/wzemi.bat""").WaitForExit()
         ' The scanner's dBASE III table: one character field of 20.
@@ -182,13 +183,14 @@ Public Class KasaFajlTests
         End Using
         ' Copied by an outside program into the scanner's folder.
         File.Move(Papka & "primi.dbf", "C:/Scanpal/primi.dbf")
-        ' An installation whose scanner leaves its table in c:\scanpal: scanpal_xp neither D nor X
-        ' (the seed's X reads a scanner on a serial line).
-        Dim Xp As String = Vrednost("SELECT scanpal_xp FROM Konfig")
-        Vrednost("UPDATE Konfig SET scanpal_xp = 'N'")
+        ' N: an installation whose scanner leaves its table in c:\scanpal (neither D nor X); the
+        ' seed's X reads a scanner on a serial line.
+        Dim Bese As String = Vrednost("SELECT scanpal_xp FROM Konfig")
+        Vrednost("UPDATE Konfig SET scanpal_xp = '" & Xp & "'")
         Dim Tekst As String = ""
         Try
-            VoEkran(Of WTrgP.ObrOdScanpal)("a-od-scanpal", AddressOf Da,
+            ' The serial scanner's window (scanpal_xp X) is left to close itself.
+            VoEkran(Of WTrgP.ObrOdScanpal)("a-od-scanpal", Function(f) TypeOf f Is WTrgP.ScanRut OrElse Da(f),
                 Sub(o)
                     SqlStandIn.Kontrola(o, "txtSifOE").Text = "62"
                     CType(SqlStandIn.Kontrola(o, "txtDatum"), DateTimePicker).Value = Datum
@@ -196,7 +198,7 @@ Public Class KasaFajlTests
                     Tekst = SqlStandIn.Kontrola(o, "TekstPoraki").Text
                 End Sub)
         Finally
-            Vrednost("UPDATE Konfig SET scanpal_xp = '" & Xp & "'")
+            Vrednost("UPDATE Konfig SET scanpal_xp = '" & Bese & "'")
             Process.Start("rm", "-rf '" & Bat & "' c:/scanpal/wzemi.bat C:/Scanpal/primi.dbf").WaitForExit()
         End Try
         Return Tekst
@@ -206,7 +208,7 @@ Public Class KasaFajlTests
     Public Sub PopisnaListaOdSkenerotSeZacuvuva()
         ' Flour 001001: 7 counted, juice 002001: 2, on sheet 1 (the scanner's numbers start at 5001
         ' only after a sheet of theirs).
-        Dim Tekst As String = OdSkener(New Date(2027, 3, 20), "0010017", "0020012")
+        Dim Tekst As String = OdSkener(New Date(2027, 3, 20), "N", "0010017", "0020012")
         Assert.Contains("Prevzemam Tabela primi so 2 zapisi.", Tekst)
         Assert.Equal("1 1 001001 7, 1 2 002001 2", Vrednost("SELECT group_concat(Broj || ' ' || Rbr || ' ' || Sifra_art || ' ' || Popis, ', ') FROM LPopis WHERE IDPopis = 30"))
         ' The message of the sheet's number, then the print options (closed: nothing printed).
@@ -216,10 +218,36 @@ Public Class KasaFajlTests
     <Fact>
     Public Sub SkenerBezPopisZaDenotNeJaPraznitLentata()
         ' No count of unit 62 on 21.3.2027: the screen says so before the batch runs.
-        Dim Tekst As String = OdSkener(New Date(2027, 3, 21), "0010017")
+        Dim Tekst As String = OdSkener(New Date(2027, 3, 21), "N", "0010017")
         ' (Its text "nemapopis" is missing from the program's strings, which then show the key.)
         Assert.Equal("Nemapopis", Tekst)
         Assert.Empty(Poraki)
+    End Sub
+
+    <Fact>
+    Public Sub SkenerVoZatvorenPopisNeSeJaviKakoVnesen()
+        ' Unit 62's count of 22.3.2027 is closed: the sheet is refused, and the screen says so
+        ' instead of announcing and printing a sheet.
+        Dim Tekst As String = OdSkener(New Date(2027, 3, 22), "N", "0010017")
+        Assert.Contains("Neuspesno" & vbCrLf & "Zatvpopis", Tekst)
+        Assert.DoesNotContain("Uspesno", Tekst)
+        Assert.Empty(Poraki)
+        Assert.Equal("0", Vrednost("SELECT COUNT(*) FROM LPopis WHERE IDPopis = 31"))
+    End Sub
+
+    <Fact>
+    Public Sub SkenerNaLinijataBezZapisiNeJaviUspesno()
+        ' The seed's scanner on line COM3 (scanpal_xp X), with no device there: nothing is received.
+        Dim Linija As String = Environment.GetEnvironmentVariable("RS232_COM3")
+        Environment.SetEnvironmentVariable("RS232_COM3", Papka & "nema-skener")
+        Dim Tekst As String
+        Try
+            Tekst = OdSkener(New Date(2027, 3, 20), "X")
+        Finally
+            Environment.SetEnvironmentVariable("RS232_COM3", Linija)
+        End Try
+        Assert.Contains("Ne uspeav da dobijam nieden podatok", Tekst)
+        Assert.DoesNotContain("Uspesno", Tekst)
     End Sub
 
     ''' <summary>

@@ -17,3 +17,6 @@ UNION ALL SELECT NarID, 2, '002001', 2, 75, 75, 18, '001', 0, 'D', 'D', 'l', '' 
 -- the count screens propose); the scanner's first sheet of it gets number 1.
 INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, Sifra_dokK, Sifra_dokV, Broj_dok_k, Broj_dok_v)
 VALUES (30, 62, '2027-03-20', 'Popis kasa', 'N', 'N', 'N', 991, 992, 0, 0);
+-- Its count of 22.3.2027 is closed: no sheet may be added to it.
+INSERT INTO Popis (IDPopis, Sifra_Oe, Datum, Opis, Celosen, Zatvoren, Izmenet, Sifra_dokK, Sifra_dokV, Broj_dok_k, Broj_dok_v)
+VALUES (31, 62, '2027-03-22', 'Popis kasa zatvoren', 'N', 'D', 'N', 991, 992, 0, 0);
